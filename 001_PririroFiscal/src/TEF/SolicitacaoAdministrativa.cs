@@ -1,0 +1,20 @@
+using Pririro.Fiscal.Base;
+using Pririro.Fiscal.Base.Resources;
+using Pririro.Fiscal.ECF;
+
+namespace Pririro.Fiscal.TEF
+{
+	/// <summary>
+	/// Classe que representa uma solicitacao administrativa TEF.
+	/// </summary>
+	public class SolicitacaoAdministrativa : Solicitacao
+	{
+
+		/// <summary>
+		/// Every administrative request is built with the fixed operation code "ADM".
+		/// </summary>
+		internal SolicitacaoAdministrativa() : base("ADM")
+		{
+		}
+	}
+}

@@ -1,0 +1,14 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace NFeConsulta3PR
+    
+    ''' <summary>
+    ''' The same name exists in nfeConsultaNF, NfeConsulta4 and NFeConsultaBA. Qualify it by
+    ''' namespace.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3752.0")> _
+    Public Delegate Sub nfeConsultaNFCompletedEventHandler(ByVal sender As Object, ByVal e As nfeConsultaNFCompletedEventArgs)
+    
+End Namespace

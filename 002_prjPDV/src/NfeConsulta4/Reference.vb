@@ -1,0 +1,14 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace NfeConsulta4
+    
+    ''' <summary>
+    ''' The same name exists in nfeConsultaNF, NFeConsulta3PR and NFeConsultaBA. Qualify it by
+    ''' namespace.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3752.0")> _
+    Public Delegate Sub nfeConsultaNFCompletedEventHandler(ByVal sender As Object, ByVal e As nfeConsultaNFCompletedEventArgs)
+    
+End Namespace

@@ -1,0 +1,14 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace RecepcaoEvento
+    
+    ''' <summary>
+    ''' The same name exists in nfeRecepcaoEvento3GO and NfeRecepcaoEvento4. Qualify it by
+    ''' namespace.
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.8.3752.0")> _
+    Public Delegate Sub nfeRecepcaoEventoCompletedEventHandler(ByVal sender As Object, ByVal e As nfeRecepcaoEventoCompletedEventArgs)
+    
+End Namespace

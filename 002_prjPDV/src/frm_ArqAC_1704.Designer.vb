@@ -1,0 +1,247 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frm_ArqAC_1704
+    Inherits System.Windows.Forms.Form
+
+    'Descartar substituições de formulário para limpar a lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Exigido pelo Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'OBSERVAÇÃO: O procedimento a seguir é exigido pelo Windows Form Designer
+    'Pode ser modificado usando o Windows Form Designer.  
+    'Não o modifique usando o editor de códigos.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frm_ArqAC_1704))
+        Me.lbl_Inicio = New System.Windows.Forms.Label()
+        Me.txt_DtInicial = New System.Windows.Forms.TextBox()
+        Me.btn_Confirmar = New System.Windows.Forms.Button()
+        Me.btn_Cancelar = New System.Windows.Forms.Button()
+        Me.lbl_Final = New System.Windows.Forms.Label()
+        Me.txt_DtFinal = New System.Windows.Forms.TextBox()
+        Me.X_GerarArquivo_Cotepe = New System.Windows.Forms.CheckBox()
+        Me.X_GerarArquivo_CotepeMFD = New System.Windows.Forms.CheckBox()
+        Me.X_GerarArquivo_CotepeTDM = New System.Windows.Forms.CheckBox()
+        Me.gb_Tipo_Arquivo = New System.Windows.Forms.GroupBox()
+        Me.GroupBox2 = New System.Windows.Forms.GroupBox()
+        Me.X_COO = New System.Windows.Forms.RadioButton()
+        Me.X_Data = New System.Windows.Forms.RadioButton()
+        Me.gb_Tipo_Arquivo.SuspendLayout()
+        Me.GroupBox2.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'lbl_Inicio
+        '
+        Me.lbl_Inicio.BackColor = System.Drawing.Color.Transparent
+        Me.lbl_Inicio.Font = New System.Drawing.Font("Segoe UI", 15.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_Inicio.ForeColor = System.Drawing.Color.FromArgb(CType(CType(250, Byte), Integer), CType(CType(90, Byte), Integer), CType(CType(35, Byte), Integer))
+        Me.lbl_Inicio.Location = New System.Drawing.Point(12, 63)
+        Me.lbl_Inicio.Name = "lbl_Inicio"
+        Me.lbl_Inicio.Size = New System.Drawing.Size(193, 41)
+        Me.lbl_Inicio.TabIndex = 6
+        Me.lbl_Inicio.Text = "DATA INICIAL"
+        Me.lbl_Inicio.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        '
+        'txt_DtInicial
+        '
+        Me.txt_DtInicial.BackColor = System.Drawing.SystemColors.ButtonFace
+        Me.txt_DtInicial.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.txt_DtInicial.Font = New System.Drawing.Font("Segoe UI", 18.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txt_DtInicial.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.txt_DtInicial.Location = New System.Drawing.Point(215, 64)
+        Me.txt_DtInicial.Name = "txt_DtInicial"
+        Me.txt_DtInicial.Size = New System.Drawing.Size(193, 39)
+        Me.txt_DtInicial.TabIndex = 1
+        Me.txt_DtInicial.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        '
+        'btn_Confirmar
+        '
+        Me.btn_Confirmar.Font = New System.Drawing.Font("Segoe UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_Confirmar.Location = New System.Drawing.Point(215, 148)
+        Me.btn_Confirmar.Name = "btn_Confirmar"
+        Me.btn_Confirmar.Size = New System.Drawing.Size(101, 23)
+        Me.btn_Confirmar.TabIndex = 4
+        Me.btn_Confirmar.Text = "&CONFIRMAR"
+        Me.btn_Confirmar.UseVisualStyleBackColor = True
+        '
+        'btn_Cancelar
+        '
+        Me.btn_Cancelar.Font = New System.Drawing.Font("Segoe UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_Cancelar.Location = New System.Drawing.Point(319, 148)
+        Me.btn_Cancelar.Name = "btn_Cancelar"
+        Me.btn_Cancelar.Size = New System.Drawing.Size(89, 23)
+        Me.btn_Cancelar.TabIndex = 5
+        Me.btn_Cancelar.Text = "CANCELA&R"
+        Me.btn_Cancelar.UseVisualStyleBackColor = True
+        '
+        'lbl_Final
+        '
+        Me.lbl_Final.BackColor = System.Drawing.Color.Transparent
+        Me.lbl_Final.Font = New System.Drawing.Font("Segoe UI", 15.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_Final.ForeColor = System.Drawing.Color.FromArgb(CType(CType(250, Byte), Integer), CType(CType(90, Byte), Integer), CType(CType(35, Byte), Integer))
+        Me.lbl_Final.Location = New System.Drawing.Point(12, 105)
+        Me.lbl_Final.Name = "lbl_Final"
+        Me.lbl_Final.Size = New System.Drawing.Size(193, 41)
+        Me.lbl_Final.TabIndex = 7
+        Me.lbl_Final.Text = "DATA FINAL"
+        Me.lbl_Final.TextAlign = System.Drawing.ContentAlignment.MiddleRight
+        '
+        'txt_DtFinal
+        '
+        Me.txt_DtFinal.BackColor = System.Drawing.SystemColors.ButtonFace
+        Me.txt_DtFinal.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.txt_DtFinal.Font = New System.Drawing.Font("Segoe UI", 18.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txt_DtFinal.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.txt_DtFinal.Location = New System.Drawing.Point(215, 106)
+        Me.txt_DtFinal.Name = "txt_DtFinal"
+        Me.txt_DtFinal.Size = New System.Drawing.Size(193, 39)
+        Me.txt_DtFinal.TabIndex = 2
+        Me.txt_DtFinal.TextAlign = System.Windows.Forms.HorizontalAlignment.Right
+        '
+        'X_GerarArquivo_Cotepe
+        '
+        Me.X_GerarArquivo_Cotepe.AutoSize = True
+        Me.X_GerarArquivo_Cotepe.BackColor = System.Drawing.Color.Transparent
+        Me.X_GerarArquivo_Cotepe.Font = New System.Drawing.Font("Segoe UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.X_GerarArquivo_Cotepe.ForeColor = System.Drawing.Color.FromArgb(CType(CType(66, Byte), Integer), CType(CType(66, Byte), Integer), CType(CType(72, Byte), Integer))
+        Me.X_GerarArquivo_Cotepe.Location = New System.Drawing.Point(17, 21)
+        Me.X_GerarArquivo_Cotepe.Name = "X_GerarArquivo_Cotepe"
+        Me.X_GerarArquivo_Cotepe.Size = New System.Drawing.Size(312, 17)
+        Me.X_GerarArquivo_Cotepe.TabIndex = 0
+        Me.X_GerarArquivo_Cotepe.Text = "MEMÓRIA FISCAL COMPLETA ARQ. MF (COTEPE 17/04)"
+        Me.X_GerarArquivo_Cotepe.UseVisualStyleBackColor = False
+        '
+        'X_GerarArquivo_CotepeMFD
+        '
+        Me.X_GerarArquivo_CotepeMFD.AutoSize = True
+        Me.X_GerarArquivo_CotepeMFD.BackColor = System.Drawing.Color.Transparent
+        Me.X_GerarArquivo_CotepeMFD.Checked = True
+        Me.X_GerarArquivo_CotepeMFD.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.X_GerarArquivo_CotepeMFD.Font = New System.Drawing.Font("Segoe UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.X_GerarArquivo_CotepeMFD.ForeColor = System.Drawing.Color.FromArgb(CType(CType(66, Byte), Integer), CType(CType(66, Byte), Integer), CType(CType(72, Byte), Integer))
+        Me.X_GerarArquivo_CotepeMFD.Location = New System.Drawing.Point(17, 44)
+        Me.X_GerarArquivo_CotepeMFD.Name = "X_GerarArquivo_CotepeMFD"
+        Me.X_GerarArquivo_CotepeMFD.Size = New System.Drawing.Size(320, 17)
+        Me.X_GerarArquivo_CotepeMFD.TabIndex = 1
+        Me.X_GerarArquivo_CotepeMFD.Text = "MEMÓRIA FISCAL COMPLETA ARQ. MFD (COTEPE 17/04)"
+        Me.X_GerarArquivo_CotepeMFD.UseVisualStyleBackColor = False
+        '
+        'X_GerarArquivo_CotepeTDM
+        '
+        Me.X_GerarArquivo_CotepeTDM.AutoSize = True
+        Me.X_GerarArquivo_CotepeTDM.BackColor = System.Drawing.Color.Transparent
+        Me.X_GerarArquivo_CotepeTDM.Font = New System.Drawing.Font("Segoe UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.X_GerarArquivo_CotepeTDM.ForeColor = System.Drawing.Color.FromArgb(CType(CType(66, Byte), Integer), CType(CType(66, Byte), Integer), CType(CType(72, Byte), Integer))
+        Me.X_GerarArquivo_CotepeTDM.Location = New System.Drawing.Point(17, 66)
+        Me.X_GerarArquivo_CotepeTDM.Name = "X_GerarArquivo_CotepeTDM"
+        Me.X_GerarArquivo_CotepeTDM.Size = New System.Drawing.Size(320, 17)
+        Me.X_GerarArquivo_CotepeTDM.TabIndex = 2
+        Me.X_GerarArquivo_CotepeTDM.Text = "MEMÓRIA FISCAL COMPLETA ARQ. TDM (COTEPE 17/04)"
+        Me.X_GerarArquivo_CotepeTDM.UseVisualStyleBackColor = False
+        '
+        'gb_Tipo_Arquivo
+        '
+        Me.gb_Tipo_Arquivo.Controls.Add(Me.X_GerarArquivo_Cotepe)
+        Me.gb_Tipo_Arquivo.Controls.Add(Me.X_GerarArquivo_CotepeMFD)
+        Me.gb_Tipo_Arquivo.Controls.Add(Me.X_GerarArquivo_CotepeTDM)
+        Me.gb_Tipo_Arquivo.Location = New System.Drawing.Point(12, 174)
+        Me.gb_Tipo_Arquivo.Name = "gb_Tipo_Arquivo"
+        Me.gb_Tipo_Arquivo.Size = New System.Drawing.Size(396, 85)
+        Me.gb_Tipo_Arquivo.TabIndex = 3
+        Me.gb_Tipo_Arquivo.TabStop = False
+        Me.gb_Tipo_Arquivo.Text = "Tipo Memória Completa"
+        Me.gb_Tipo_Arquivo.Visible = False
+        '
+        'GroupBox2
+        '
+        Me.GroupBox2.Controls.Add(Me.X_COO)
+        Me.GroupBox2.Controls.Add(Me.X_Data)
+        Me.GroupBox2.Location = New System.Drawing.Point(12, 12)
+        Me.GroupBox2.Name = "GroupBox2"
+        Me.GroupBox2.Size = New System.Drawing.Size(396, 43)
+        Me.GroupBox2.TabIndex = 0
+        Me.GroupBox2.TabStop = False
+        Me.GroupBox2.Text = " Tipo de Leitura "
+        '
+        'X_COO
+        '
+        Me.X_COO.AutoSize = True
+        Me.X_COO.BackColor = System.Drawing.Color.Transparent
+        Me.X_COO.Font = New System.Drawing.Font("Segoe UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.X_COO.ForeColor = System.Drawing.Color.FromArgb(CType(CType(66, Byte), Integer), CType(CType(66, Byte), Integer), CType(CType(72, Byte), Integer))
+        Me.X_COO.Location = New System.Drawing.Point(153, 20)
+        Me.X_COO.Name = "X_COO"
+        Me.X_COO.Size = New System.Drawing.Size(73, 17)
+        Me.X_COO.TabIndex = 1
+        Me.X_COO.Text = "POR COO"
+        Me.X_COO.UseVisualStyleBackColor = False
+        '
+        'X_Data
+        '
+        Me.X_Data.AutoSize = True
+        Me.X_Data.BackColor = System.Drawing.Color.Transparent
+        Me.X_Data.Checked = True
+        Me.X_Data.Font = New System.Drawing.Font("Segoe UI", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.X_Data.ForeColor = System.Drawing.Color.FromArgb(CType(CType(66, Byte), Integer), CType(CType(66, Byte), Integer), CType(CType(72, Byte), Integer))
+        Me.X_Data.Location = New System.Drawing.Point(14, 20)
+        Me.X_Data.Name = "X_Data"
+        Me.X_Data.Size = New System.Drawing.Size(78, 17)
+        Me.X_Data.TabIndex = 0
+        Me.X_Data.TabStop = True
+        Me.X_Data.Text = "POR DATA"
+        Me.X_Data.UseVisualStyleBackColor = False
+        '
+        'frm_ArqAC_1704
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.BackColor = System.Drawing.SystemColors.ButtonFace
+        Me.ClientSize = New System.Drawing.Size(430, 175)
+        Me.Controls.Add(Me.GroupBox2)
+        Me.Controls.Add(Me.gb_Tipo_Arquivo)
+        Me.Controls.Add(Me.lbl_Final)
+        Me.Controls.Add(Me.txt_DtFinal)
+        Me.Controls.Add(Me.btn_Cancelar)
+        Me.Controls.Add(Me.btn_Confirmar)
+        Me.Controls.Add(Me.lbl_Inicio)
+        Me.Controls.Add(Me.txt_DtInicial)
+        Me.Font = New System.Drawing.Font("Segoe UI", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "frm_ArqAC_1704"
+        Me.Text = "ARQ. AC ATO COTEPE 17/04"
+        Me.gb_Tipo_Arquivo.ResumeLayout(False)
+        Me.gb_Tipo_Arquivo.PerformLayout()
+        Me.GroupBox2.ResumeLayout(False)
+        Me.GroupBox2.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents lbl_Inicio As System.Windows.Forms.Label
+    Friend WithEvents txt_DtInicial As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Confirmar As System.Windows.Forms.Button
+    Friend WithEvents btn_Cancelar As System.Windows.Forms.Button
+    Friend WithEvents lbl_Final As System.Windows.Forms.Label
+    Friend WithEvents txt_DtFinal As System.Windows.Forms.TextBox
+    Friend WithEvents X_GerarArquivo_Cotepe As System.Windows.Forms.CheckBox
+    Friend WithEvents X_GerarArquivo_CotepeMFD As System.Windows.Forms.CheckBox
+    Friend WithEvents X_GerarArquivo_CotepeTDM As System.Windows.Forms.CheckBox
+    Friend WithEvents gb_Tipo_Arquivo As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents X_COO As System.Windows.Forms.RadioButton
+    Friend WithEvents X_Data As System.Windows.Forms.RadioButton
+End Class

@@ -1,0 +1,57 @@
+Partial Class frm_Clientes
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label120 As System.Windows.Forms.Label
+    Friend WithEvents Label121 As System.Windows.Forms.Label
+    Friend WithEvents txt_PrDesconto_Boleto As System.Windows.Forms.TextBox
+    Friend WithEvents Label122 As System.Windows.Forms.Label
+    Friend WithEvents txt_NrDias_Desconto_Boleto As System.Windows.Forms.TextBox
+    Friend WithEvents Label123 As System.Windows.Forms.Label
+    Friend WithEvents cmb_Exibir_Historico_Movimentacao As System.Windows.Forms.ComboBox
+    Friend WithEvents Label124 As System.Windows.Forms.Label
+    Friend WithEvents cmb_Ativo As System.Windows.Forms.ComboBox
+    Friend WithEvents btn_Serasa_Consulta_Simples As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Serasa_Consulta_Pendencias As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txt_NrSequencial As System.Windows.Forms.TextBox
+    Friend WithEvents Label125 As System.Windows.Forms.Label
+    Friend WithEvents Label126 As System.Windows.Forms.Label
+    Friend WithEvents txt_PrDesconto_Financeiro As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Enderecos_Entrega As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Servicos_Autorizados As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cmb_Retem_IRRF As System.Windows.Forms.ComboBox
+    Friend WithEvents Label128 As System.Windows.Forms.Label
+    Friend WithEvents cmb_Retem_INSS As System.Windows.Forms.ComboBox
+    Friend WithEvents Label127 As System.Windows.Forms.Label
+    Friend WithEvents cmb_Entidade_Publica As System.Windows.Forms.ComboBox
+    Friend WithEvents Label129 As System.Windows.Forms.Label
+    Friend WithEvents Label130 As System.Windows.Forms.Label
+    Friend WithEvents txt_NrDiasLibera_Venda As System.Windows.Forms.TextBox
+    Friend WithEvents gb_Retencoes As System.Windows.Forms.GroupBox
+    Friend WithEvents Label131 As System.Windows.Forms.Label
+    Friend WithEvents cmb_Retem_PIS As System.Windows.Forms.ComboBox
+    Friend WithEvents Label132 As System.Windows.Forms.Label
+    Friend WithEvents cmb_Retem_CSLL As System.Windows.Forms.ComboBox
+    Friend WithEvents cmb_Retem_Cofins As System.Windows.Forms.ComboBox
+    Friend WithEvents Label133 As System.Windows.Forms.Label
+    Friend WithEvents Label134 As System.Windows.Forms.Label
+    Friend WithEvents txt_PrCota_Capital_Funrural As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Cabecalho As System.Windows.Forms.Panel
+    Friend WithEvents stb_Usuarios As System.Windows.Forms.StatusStrip
+    Friend WithEvents ed_DtCadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_DtCadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_Usuario_Cadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_Usuario As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_DtAtualizacao As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_DtAtualizacao As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_Usuario_Atualizou As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_UsuarioAt As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents pnl_Principal As System.Windows.Forms.Panel
+    Friend WithEvents btn_Validar As System.Windows.Forms.Button
+    Friend WithEvents Label135 As System.Windows.Forms.Label
+    Friend WithEvents txt_NrDias_Validade_Orcamento As TextBox
+    Friend WithEvents ToolStripMenuItem4 As ToolStripSeparator
+    Friend WithEvents btn_Dados_Padroes_Empresa As ToolStripMenuItem
+    Friend WithEvents txt_DtAbertura As TextBox
+    Friend WithEvents Label136 As System.Windows.Forms.Label
+    Friend WithEvents btn_Dependentes As ToolStripMenuItem
+End Class

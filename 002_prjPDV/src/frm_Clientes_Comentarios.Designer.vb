@@ -1,0 +1,536 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frm_Clientes_Comentarios
+    Inherits System.Windows.Forms.Form
+
+    'Descartar substituições de formulário para limpar a lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Exigido pelo Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'OBSERVAÇÃO: O procedimento a seguir é exigido pelo Windows Form Designer
+    'Pode ser modificado usando o Windows Form Designer.  
+    'Não o modifique usando o editor de códigos.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frm_Clientes_Comentarios))
+        Dim DataGridViewCellStyle4 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
+        Dim DataGridViewCellStyle1 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
+        Dim DataGridViewCellStyle2 As System.Windows.Forms.DataGridViewCellStyle = New System.Windows.Forms.DataGridViewCellStyle()
+        Me.bar_Menu = New System.Windows.Forms.ToolStrip()
+        Me.btn_Novo = New System.Windows.Forms.ToolStripButton()
+        Me.btn_Editar = New System.Windows.Forms.ToolStripButton()
+        Me.btn_Excluir = New System.Windows.Forms.ToolStripButton()
+        Me.separador1 = New System.Windows.Forms.ToolStripSeparator()
+        Me.btn_Imprimir = New System.Windows.Forms.ToolStripButton()
+        Me.separador2 = New System.Windows.Forms.ToolStripSeparator()
+        Me.btn_Salvar = New System.Windows.Forms.ToolStripButton()
+        Me.btn_Cancelar = New System.Windows.Forms.ToolStripButton()
+        Me.separador3 = New System.Windows.Forms.ToolStripSeparator()
+        Me.btn_Ajuda = New System.Windows.Forms.ToolStripButton()
+        Me.btn_Informacao = New System.Windows.Forms.ToolStripButton()
+        Me.separador4 = New System.Windows.Forms.ToolStripSeparator()
+        Me.btn_Sair = New System.Windows.Forms.ToolStripButton()
+        Me.Loading = New MRG.Controls.UI.LoadingCircleToolStripMenuItem()
+        Me.btn_Historico_Alteracoes = New System.Windows.Forms.ToolStripButton()
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.lbl_ID = New System.Windows.Forms.Label()
+        Me.ed_Cliente = New System.Windows.Forms.TextBox()
+        Me.lbl_Cliente = New System.Windows.Forms.Label()
+        Me.Label7 = New System.Windows.Forms.Label()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.GroupBox2 = New System.Windows.Forms.GroupBox()
+        Me.txt_Comentarios = New System.Windows.Forms.TextBox()
+        Me.Label62 = New System.Windows.Forms.Label()
+        Me.stb_Usuarios = New System.Windows.Forms.StatusStrip()
+        Me.ed_DtCadastro = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.lbl_DtCadastro = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.ed_Usuario_Cadastro = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.lbl_Usuario = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.ed_DtAtualizacao = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.lbl_DtAtualizacao = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.ed_Usuario_Atualizou = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.lbl_UsuarioAt = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.ed_Item = New System.Windows.Forms.TextBox()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.dgv_Detalhamento = New System.Windows.Forms.DataGridView()
+        Me.StatusStrip1 = New System.Windows.Forms.StatusStrip()
+        Me.st_Status = New System.Windows.Forms.ToolStripStatusLabel()
+        Me.CD_ITEM = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.DS_COMENTARIO = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.bar_Menu.SuspendLayout()
+        Me.GroupBox1.SuspendLayout()
+        Me.GroupBox2.SuspendLayout()
+        Me.stb_Usuarios.SuspendLayout()
+        CType(Me.dgv_Detalhamento, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.StatusStrip1.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'bar_Menu
+        '
+        Me.bar_Menu.BackColor = System.Drawing.SystemColors.ButtonFace
+        Me.bar_Menu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btn_Novo, Me.btn_Editar, Me.btn_Excluir, Me.separador1, Me.btn_Imprimir, Me.separador2, Me.btn_Salvar, Me.btn_Cancelar, Me.separador3, Me.btn_Ajuda, Me.btn_Informacao, Me.separador4, Me.btn_Sair, Me.Loading, Me.btn_Historico_Alteracoes})
+        Me.bar_Menu.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.HorizontalStackWithOverflow
+        Me.bar_Menu.Location = New System.Drawing.Point(0, 0)
+        Me.bar_Menu.Name = "bar_Menu"
+        Me.bar_Menu.RenderMode = System.Windows.Forms.ToolStripRenderMode.System
+        Me.bar_Menu.Size = New System.Drawing.Size(781, 25)
+        Me.bar_Menu.TabIndex = 0
+        '
+        'btn_Novo
+        '
+        Me.btn_Novo.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Novo.Image = CType(resources.GetObject("btn_Novo.Image"), System.Drawing.Image)
+        Me.btn_Novo.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Novo.Name = "btn_Novo"
+        Me.btn_Novo.Size = New System.Drawing.Size(23, 22)
+        '
+        'btn_Editar
+        '
+        Me.btn_Editar.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Editar.Image = CType(resources.GetObject("btn_Editar.Image"), System.Drawing.Image)
+        Me.btn_Editar.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Editar.Name = "btn_Editar"
+        Me.btn_Editar.Size = New System.Drawing.Size(23, 22)
+        '
+        'btn_Excluir
+        '
+        Me.btn_Excluir.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Excluir.Image = CType(resources.GetObject("btn_Excluir.Image"), System.Drawing.Image)
+        Me.btn_Excluir.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Excluir.Name = "btn_Excluir"
+        Me.btn_Excluir.Size = New System.Drawing.Size(23, 22)
+        '
+        'separador1
+        '
+        Me.separador1.Name = "separador1"
+        Me.separador1.Size = New System.Drawing.Size(6, 25)
+        '
+        'btn_Imprimir
+        '
+        Me.btn_Imprimir.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Imprimir.Image = CType(resources.GetObject("btn_Imprimir.Image"), System.Drawing.Image)
+        Me.btn_Imprimir.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Imprimir.Name = "btn_Imprimir"
+        Me.btn_Imprimir.Size = New System.Drawing.Size(23, 22)
+        '
+        'separador2
+        '
+        Me.separador2.Name = "separador2"
+        Me.separador2.Size = New System.Drawing.Size(6, 25)
+        '
+        'btn_Salvar
+        '
+        Me.btn_Salvar.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Salvar.Image = CType(resources.GetObject("btn_Salvar.Image"), System.Drawing.Image)
+        Me.btn_Salvar.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Salvar.Name = "btn_Salvar"
+        Me.btn_Salvar.Size = New System.Drawing.Size(23, 22)
+        '
+        'btn_Cancelar
+        '
+        Me.btn_Cancelar.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Cancelar.Image = CType(resources.GetObject("btn_Cancelar.Image"), System.Drawing.Image)
+        Me.btn_Cancelar.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Cancelar.Name = "btn_Cancelar"
+        Me.btn_Cancelar.Size = New System.Drawing.Size(23, 22)
+        '
+        'separador3
+        '
+        Me.separador3.Name = "separador3"
+        Me.separador3.Size = New System.Drawing.Size(6, 25)
+        '
+        'btn_Ajuda
+        '
+        Me.btn_Ajuda.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Ajuda.Image = CType(resources.GetObject("btn_Ajuda.Image"), System.Drawing.Image)
+        Me.btn_Ajuda.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Ajuda.Name = "btn_Ajuda"
+        Me.btn_Ajuda.Size = New System.Drawing.Size(23, 22)
+        '
+        'btn_Informacao
+        '
+        Me.btn_Informacao.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Informacao.Image = CType(resources.GetObject("btn_Informacao.Image"), System.Drawing.Image)
+        Me.btn_Informacao.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Informacao.Name = "btn_Informacao"
+        Me.btn_Informacao.Size = New System.Drawing.Size(23, 22)
+        Me.btn_Informacao.Text = "ToolStripButton4"
+        '
+        'separador4
+        '
+        Me.separador4.Name = "separador4"
+        Me.separador4.Size = New System.Drawing.Size(6, 25)
+        '
+        'btn_Sair
+        '
+        Me.btn_Sair.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Sair.Image = CType(resources.GetObject("btn_Sair.Image"), System.Drawing.Image)
+        Me.btn_Sair.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Sair.Name = "btn_Sair"
+        Me.btn_Sair.Size = New System.Drawing.Size(23, 22)
+        '
+        'Loading
+        '
+        Me.Loading.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
+        Me.Loading.LoadingCircleControl.AccessibleName = "Loading"
+        Me.Loading.LoadingCircleControl.Active = False
+        Me.Loading.LoadingCircleControl.Color = System.Drawing.SystemColors.GradientInactiveCaption
+        Me.Loading.LoadingCircleControl.InnerCircleRadius = 8
+        Me.Loading.LoadingCircleControl.Location = New System.Drawing.Point(0, 0)
+        Me.Loading.LoadingCircleControl.Name = "Loading"
+        Me.Loading.LoadingCircleControl.NumberSpoke = 24
+        Me.Loading.LoadingCircleControl.OuterCircleRadius = 9
+        Me.Loading.LoadingCircleControl.RotationSpeed = 100
+        Me.Loading.LoadingCircleControl.Size = New System.Drawing.Size(26, 22)
+        Me.Loading.LoadingCircleControl.SpokeThickness = 4
+        Me.Loading.LoadingCircleControl.StylePreset = MRG.Controls.UI.LoadingCircle.StylePresets.IE7
+        Me.Loading.LoadingCircleControl.TabIndex = 1
+        Me.Loading.LoadingCircleControl.Text = "Aguarde Carregando..."
+        Me.Loading.LoadingCircleControl.Visible = False
+        Me.Loading.Name = "Loading"
+        Me.Loading.Size = New System.Drawing.Size(26, 22)
+        Me.Loading.Text = "Aguarde Carregando..."
+        Me.Loading.Visible = False
+        '
+        'btn_Historico_Alteracoes
+        '
+        Me.btn_Historico_Alteracoes.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Historico_Alteracoes.Image = CType(resources.GetObject("btn_Historico_Alteracoes.Image"), System.Drawing.Image)
+        Me.btn_Historico_Alteracoes.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Historico_Alteracoes.Name = "btn_Historico_Alteracoes"
+        Me.btn_Historico_Alteracoes.Size = New System.Drawing.Size(23, 22)
+        Me.btn_Historico_Alteracoes.ToolTipText = "Log / Histórico de Alterações"
+        '
+        'GroupBox1
+        '
+        Me.GroupBox1.Controls.Add(Me.lbl_ID)
+        Me.GroupBox1.Controls.Add(Me.ed_Cliente)
+        Me.GroupBox1.Controls.Add(Me.lbl_Cliente)
+        Me.GroupBox1.Controls.Add(Me.Label7)
+        Me.GroupBox1.Controls.Add(Me.Label1)
+        Me.GroupBox1.Dock = System.Windows.Forms.DockStyle.Top
+        Me.GroupBox1.Location = New System.Drawing.Point(0, 25)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.Size = New System.Drawing.Size(781, 69)
+        Me.GroupBox1.TabIndex = 1
+        Me.GroupBox1.TabStop = False
+        Me.GroupBox1.Text = "Dados do Lançamento"
+        '
+        'lbl_ID
+        '
+        Me.lbl_ID.AutoSize = True
+        Me.lbl_ID.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_ID.Location = New System.Drawing.Point(220, 19)
+        Me.lbl_ID.Name = "lbl_ID"
+        Me.lbl_ID.Size = New System.Drawing.Size(42, 13)
+        Me.lbl_ID.TabIndex = 1
+        Me.lbl_ID.Text = "00000"
+        '
+        'ed_Cliente
+        '
+        Me.ed_Cliente.BackColor = System.Drawing.SystemColors.Window
+        Me.ed_Cliente.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ed_Cliente.Location = New System.Drawing.Point(128, 15)
+        Me.ed_Cliente.Name = "ed_Cliente"
+        Me.ed_Cliente.Size = New System.Drawing.Size(60, 21)
+        Me.ed_Cliente.TabIndex = 0
+        Me.ed_Cliente.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lbl_Cliente
+        '
+        Me.lbl_Cliente.AutoSize = True
+        Me.lbl_Cliente.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_Cliente.Location = New System.Drawing.Point(128, 43)
+        Me.lbl_Cliente.Name = "lbl_Cliente"
+        Me.lbl_Cliente.Size = New System.Drawing.Size(51, 13)
+        Me.lbl_Cliente.TabIndex = 2
+        Me.lbl_Cliente.Text = "CLIENTE"
+        '
+        'Label7
+        '
+        Me.Label7.AutoSize = True
+        Me.Label7.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label7.Location = New System.Drawing.Point(72, 43)
+        Me.Label7.Name = "Label7"
+        Me.Label7.Size = New System.Drawing.Size(46, 13)
+        Me.Label7.TabIndex = 54
+        Me.Label7.Text = "Cliente"
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.Location = New System.Drawing.Point(73, 19)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(45, 13)
+        Me.Label1.TabIndex = 48
+        Me.Label1.Text = "Código"
+        '
+        'GroupBox2
+        '
+        Me.GroupBox2.Controls.Add(Me.txt_Comentarios)
+        Me.GroupBox2.Controls.Add(Me.Label62)
+        Me.GroupBox2.Controls.Add(Me.stb_Usuarios)
+        Me.GroupBox2.Controls.Add(Me.ed_Item)
+        Me.GroupBox2.Controls.Add(Me.Label3)
+        Me.GroupBox2.Dock = System.Windows.Forms.DockStyle.Top
+        Me.GroupBox2.Location = New System.Drawing.Point(0, 94)
+        Me.GroupBox2.Name = "GroupBox2"
+        Me.GroupBox2.Size = New System.Drawing.Size(781, 172)
+        Me.GroupBox2.TabIndex = 2
+        Me.GroupBox2.TabStop = False
+        Me.GroupBox2.Text = "Lançamento dos Itens "
+        '
+        'txt_Comentarios
+        '
+        Me.txt_Comentarios.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txt_Comentarios.Location = New System.Drawing.Point(131, 77)
+        Me.txt_Comentarios.MaxLength = 5000
+        Me.txt_Comentarios.Multiline = True
+        Me.txt_Comentarios.Name = "txt_Comentarios"
+        Me.txt_Comentarios.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.txt_Comentarios.Size = New System.Drawing.Size(621, 89)
+        Me.txt_Comentarios.TabIndex = 2
+        Me.txt_Comentarios.Tag = "tag_Comentarios"
+        '
+        'Label62
+        '
+        Me.Label62.AutoSize = True
+        Me.Label62.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label62.Location = New System.Drawing.Point(48, 81)
+        Me.Label62.Name = "Label62"
+        Me.Label62.Size = New System.Drawing.Size(67, 13)
+        Me.Label62.TabIndex = 218
+        Me.Label62.Tag = "tag_Comentarios"
+        Me.Label62.Text = "Comentários"
+        '
+        'stb_Usuarios
+        '
+        Me.stb_Usuarios.Dock = System.Windows.Forms.DockStyle.Top
+        Me.stb_Usuarios.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ed_DtCadastro, Me.lbl_DtCadastro, Me.ed_Usuario_Cadastro, Me.lbl_Usuario, Me.ed_DtAtualizacao, Me.lbl_DtAtualizacao, Me.ed_Usuario_Atualizou, Me.lbl_UsuarioAt})
+        Me.stb_Usuarios.Location = New System.Drawing.Point(3, 17)
+        Me.stb_Usuarios.Name = "stb_Usuarios"
+        Me.stb_Usuarios.Size = New System.Drawing.Size(775, 22)
+        Me.stb_Usuarios.TabIndex = 0
+        Me.stb_Usuarios.Text = "StatusStrip1"
+        '
+        'ed_DtCadastro
+        '
+        Me.ed_DtCadastro.Name = "ed_DtCadastro"
+        Me.ed_DtCadastro.Size = New System.Drawing.Size(93, 17)
+        Me.ed_DtCadastro.Text = "Cadastrado em: "
+        '
+        'lbl_DtCadastro
+        '
+        Me.lbl_DtCadastro.BorderSides = System.Windows.Forms.ToolStripStatusLabelBorderSides.Right
+        Me.lbl_DtCadastro.BorderStyle = System.Windows.Forms.Border3DStyle.Adjust
+        Me.lbl_DtCadastro.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_DtCadastro.Name = "lbl_DtCadastro"
+        Me.lbl_DtCadastro.Size = New System.Drawing.Size(130, 17)
+        Me.lbl_DtCadastro.Text = "99/99/9999 00:00:00"
+        Me.lbl_DtCadastro.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'ed_Usuario_Cadastro
+        '
+        Me.ed_Usuario_Cadastro.Name = "ed_Usuario_Cadastro"
+        Me.ed_Usuario_Cadastro.Size = New System.Drawing.Size(31, 17)
+        Me.ed_Usuario_Cadastro.Text = " por "
+        '
+        'lbl_Usuario
+        '
+        Me.lbl_Usuario.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_Usuario.Name = "lbl_Usuario"
+        Me.lbl_Usuario.Size = New System.Drawing.Size(111, 17)
+        Me.lbl_Usuario.Text = "Usuário Cadastrou"
+        '
+        'ed_DtAtualizacao
+        '
+        Me.ed_DtAtualizacao.Name = "ed_DtAtualizacao"
+        Me.ed_DtAtualizacao.Size = New System.Drawing.Size(92, 17)
+        Me.ed_DtAtualizacao.Text = " Atualizado em: "
+        '
+        'lbl_DtAtualizacao
+        '
+        Me.lbl_DtAtualizacao.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_DtAtualizacao.Name = "lbl_DtAtualizacao"
+        Me.lbl_DtAtualizacao.Size = New System.Drawing.Size(140, 17)
+        Me.lbl_DtAtualizacao.Text = "99/99/9999 00:00:0000"
+        '
+        'ed_Usuario_Atualizou
+        '
+        Me.ed_Usuario_Atualizou.Name = "ed_Usuario_Atualizou"
+        Me.ed_Usuario_Atualizou.Size = New System.Drawing.Size(31, 17)
+        Me.ed_Usuario_Atualizou.Text = " por "
+        '
+        'lbl_UsuarioAt
+        '
+        Me.lbl_UsuarioAt.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_UsuarioAt.Name = "lbl_UsuarioAt"
+        Me.lbl_UsuarioAt.Size = New System.Drawing.Size(106, 17)
+        Me.lbl_UsuarioAt.Text = "Usuário Atualizou"
+        '
+        'ed_Item
+        '
+        Me.ed_Item.BackColor = System.Drawing.SystemColors.Window
+        Me.ed_Item.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ed_Item.Location = New System.Drawing.Point(131, 53)
+        Me.ed_Item.Name = "ed_Item"
+        Me.ed_Item.Size = New System.Drawing.Size(60, 21)
+        Me.ed_Item.TabIndex = 1
+        Me.ed_Item.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'Label3
+        '
+        Me.Label3.AutoSize = True
+        Me.Label3.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label3.Location = New System.Drawing.Point(77, 57)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(35, 13)
+        Me.Label3.TabIndex = 29
+        Me.Label3.Text = "Item"
+        '
+        'dgv_Detalhamento
+        '
+        Me.dgv_Detalhamento.AllowUserToAddRows = False
+        Me.dgv_Detalhamento.AllowUserToDeleteRows = False
+        Me.dgv_Detalhamento.AllowUserToOrderColumns = True
+        Me.dgv_Detalhamento.AutoSizeColumnsMode = System.Windows.Forms.DataGridViewAutoSizeColumnsMode.ColumnHeader
+        Me.dgv_Detalhamento.BackgroundColor = System.Drawing.Color.White
+        Me.dgv_Detalhamento.ColumnHeadersBorderStyle = System.Windows.Forms.DataGridViewHeaderBorderStyle.[Single]
+        Me.dgv_Detalhamento.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.CD_ITEM, Me.DS_COMENTARIO})
+        Me.dgv_Detalhamento.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.dgv_Detalhamento.EditMode = System.Windows.Forms.DataGridViewEditMode.EditProgrammatically
+        Me.dgv_Detalhamento.Location = New System.Drawing.Point(0, 266)
+        Me.dgv_Detalhamento.Name = "dgv_Detalhamento"
+        Me.dgv_Detalhamento.RowHeadersBorderStyle = System.Windows.Forms.DataGridViewHeaderBorderStyle.[Single]
+        Me.dgv_Detalhamento.RowHeadersWidthSizeMode = System.Windows.Forms.DataGridViewRowHeadersWidthSizeMode.DisableResizing
+        DataGridViewCellStyle4.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.dgv_Detalhamento.RowsDefaultCellStyle = DataGridViewCellStyle4
+        Me.dgv_Detalhamento.RowTemplate.Height = 16
+        Me.dgv_Detalhamento.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
+        Me.dgv_Detalhamento.Size = New System.Drawing.Size(781, 231)
+        Me.dgv_Detalhamento.TabIndex = 3
+        '
+        'StatusStrip1
+        '
+        Me.StatusStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.st_Status})
+        Me.StatusStrip1.Location = New System.Drawing.Point(0, 475)
+        Me.StatusStrip1.Name = "StatusStrip1"
+        Me.StatusStrip1.Size = New System.Drawing.Size(781, 22)
+        Me.StatusStrip1.TabIndex = 4
+        Me.StatusStrip1.Text = "StatusStrip1"
+        '
+        'st_Status
+        '
+        Me.st_Status.AutoSize = False
+        Me.st_Status.Name = "st_Status"
+        Me.st_Status.Size = New System.Drawing.Size(500, 17)
+        Me.st_Status.Text = "Status"
+        Me.st_Status.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
+        '
+        'CD_ITEM
+        '
+        Me.CD_ITEM.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.None
+        Me.CD_ITEM.DataPropertyName = "CD_ITEM"
+        DataGridViewCellStyle1.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleCenter
+        Me.CD_ITEM.DefaultCellStyle = DataGridViewCellStyle1
+        Me.CD_ITEM.FillWeight = 47.70442!
+        Me.CD_ITEM.HeaderText = "Item"
+        Me.CD_ITEM.Name = "CD_ITEM"
+        Me.CD_ITEM.Width = 40
+        '
+        'DS_COMENTARIO
+        '
+        Me.DS_COMENTARIO.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.Fill
+        Me.DS_COMENTARIO.DataPropertyName = "DS_COMENTARIO"
+        DataGridViewCellStyle2.Alignment = System.Windows.Forms.DataGridViewContentAlignment.MiddleLeft
+        DataGridViewCellStyle2.Format = "d"
+        DataGridViewCellStyle2.NullValue = Nothing
+        Me.DS_COMENTARIO.DefaultCellStyle = DataGridViewCellStyle2
+        Me.DS_COMENTARIO.FillWeight = 129.813!
+        Me.DS_COMENTARIO.HeaderText = "Comentário"
+        Me.DS_COMENTARIO.Name = "DS_COMENTARIO"
+        '
+        'frm_Clientes_Comentarios
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(781, 497)
+        Me.Controls.Add(Me.StatusStrip1)
+        Me.Controls.Add(Me.dgv_Detalhamento)
+        Me.Controls.Add(Me.GroupBox2)
+        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.bar_Menu)
+        Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.KeyPreview = True
+        Me.Name = "frm_Clientes_Comentarios"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Tag = "4"
+        Me.Text = "Cadastro de Comentários de Clientes"
+        Me.bar_Menu.ResumeLayout(False)
+        Me.bar_Menu.PerformLayout()
+        Me.GroupBox1.ResumeLayout(False)
+        Me.GroupBox1.PerformLayout()
+        Me.GroupBox2.ResumeLayout(False)
+        Me.GroupBox2.PerformLayout()
+        Me.stb_Usuarios.ResumeLayout(False)
+        Me.stb_Usuarios.PerformLayout()
+        CType(Me.dgv_Detalhamento, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.StatusStrip1.ResumeLayout(False)
+        Me.StatusStrip1.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents bar_Menu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_Novo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Editar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Excluir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Imprimir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Salvar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Cancelar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Ajuda As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Informacao As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Sair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents lbl_Cliente As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents ed_Item As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents ed_Cliente As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_ID As System.Windows.Forms.Label
+    Friend WithEvents Loading As MRG.Controls.UI.LoadingCircleToolStripMenuItem
+    Friend WithEvents dgv_Detalhamento As System.Windows.Forms.DataGridView
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents st_Status As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents stb_Usuarios As System.Windows.Forms.StatusStrip
+    Friend WithEvents ed_DtCadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_DtCadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_Usuario_Cadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_Usuario As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_DtAtualizacao As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_DtAtualizacao As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_Usuario_Atualizou As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_UsuarioAt As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents btn_Historico_Alteracoes As System.Windows.Forms.ToolStripButton
+    Friend WithEvents txt_Comentarios As TextBox
+    Friend WithEvents Label62 As Label
+    Friend WithEvents CD_ITEM As DataGridViewTextBoxColumn
+    Friend WithEvents DS_COMENTARIO As DataGridViewTextBoxColumn
+End Class

@@ -1,0 +1,53 @@
+Partial Class frm_Financeiro_Baixa_Titulos
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents BindingNavigatorCountItem As ToolStripLabel
+    Friend WithEvents BindingNavigatorMoveFirstItem As ToolStripButton
+    Friend WithEvents BindingNavigatorMovePreviousItem As ToolStripButton
+    Friend WithEvents BindingNavigatorSeparator As ToolStripSeparator
+    Friend WithEvents BindingNavigatorPositionItem As ToolStripTextBox
+    Friend WithEvents BindingNavigatorSeparator1 As ToolStripSeparator
+    Friend WithEvents BindingNavigatorMoveNextItem As ToolStripButton
+    Friend WithEvents BindingNavigatorMoveLastItem As ToolStripButton
+    Friend WithEvents BindingNavigatorSeparator2 As ToolStripSeparator
+    Friend WithEvents nav_Bar As BindingNavigator
+    Friend WithEvents ToolStripLabel1 As ToolStripLabel
+    Friend WithEvents btn_Ajuda As ToolStripButton
+    Friend WithEvents btn_Pesquisar As ToolStripButton
+    Friend WithEvents btn_Limpar As ToolStripButton
+    Friend WithEvents btn_Baixar As ToolStripButton
+    Friend WithEvents separador1 As ToolStripSeparator
+    Friend WithEvents ToolStripButton1 As ToolStripButton
+    Friend WithEvents ToolStripButton2 As ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents ToolStripTextBox1 As ToolStripTextBox
+    Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
+    Friend WithEvents ToolStripButton3 As ToolStripButton
+    Friend WithEvents ToolStripButton4 As ToolStripButton
+    Friend WithEvents ToolStripSeparator3 As ToolStripSeparator
+    Friend WithEvents btn_Sair As ToolStripButton
+    Friend WithEvents separador4 As ToolStripSeparator
+    Friend WithEvents gb_Filtro As GroupBox
+    Friend WithEvents txt_NrDocumento_Inicial As TextBox
+    Friend WithEvents txt_NrDocumento_Final As TextBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label5 As Label
+    Friend WithEvents lbl_Entidade As Label
+    Friend WithEvents btn_Entidade As Button
+    Friend WithEvents Label8 As Label
+    Friend WithEvents txt_Entidade As TextBox
+    Friend WithEvents lbl_Filial As Label
+    Friend WithEvents btn_Filial As Button
+    Friend WithEvents Label4 As Label
+    Friend WithEvents ed_Filial As TextBox
+    Friend WithEvents lbl_Empresa As Label
+    Friend WithEvents btn_Empresa As Button
+    Friend WithEvents Label6 As Label
+    Friend WithEvents ed_Empresa As TextBox
+    Friend WithEvents txt_VlInicial As TextBox
+    Friend WithEvents txt_VlFinal As TextBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents txt_DtInicial As TextBox
+    Friend WithEvents txt_DtFinal As TextBox
+End Class

@@ -1,0 +1,49 @@
+Partial Class frm_Financeiro_Baixa_Titulos
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents pnl_Titulos As System.Windows.Forms.Panel
+    Friend WithEvents btn_Gerar_Cheques As ToolStripButton
+    Friend WithEvents ToolStripSeparator4 As ToolStripSeparator
+    Friend WithEvents btn_Baixa_Coletiva As ToolStripButton
+    Friend WithEvents ToolStripSeparator5 As ToolStripSeparator
+    Friend WithEvents lbl_Conta_Corrente As Label
+    Friend WithEvents btn_Conta_Corrente As Button
+    Friend WithEvents Label9 As Label
+    Friend WithEvents txt_Conta_Corrente As TextBox
+    Friend WithEvents grb_Visualizar As GroupBox
+    Friend WithEvents X_Todos As RadioButton
+    Friend WithEvents X_Baixados As RadioButton
+    Friend WithEvents X_Vencidos As RadioButton
+    Friend WithEvents X_AVencer As RadioButton
+    Friend WithEvents gb_BaixaColetiva As GroupBox
+    Friend WithEvents lbl_Moeda As Label
+    Friend WithEvents btn_Moeda As Button
+    Friend WithEvents Label20 As Label
+    Friend WithEvents txt_Moeda As TextBox
+    Friend WithEvents txt_DtRecebimento As TextBox
+    Friend WithEvents lab_DtColetiva As Label
+    Friend WithEvents lbl_Historico As Label
+    Friend WithEvents btn_Historico As Button
+    Friend WithEvents Label7 As Label
+    Friend WithEvents txt_Historico As TextBox
+    Friend WithEvents lbl_Conta_Corrente_Baixa As Label
+    Friend WithEvents btn_Conta_Corrente_Baixa As Button
+    Friend WithEvents Label11 As Label
+    Friend WithEvents txt_Conta_Corrente_Baixa As TextBox
+    Friend WithEvents btn_Executa_Baixa As Button
+    Friend WithEvents btn_Cancelar_Baixa As Button
+    Friend WithEvents Label10 As Label
+    Friend WithEvents txt_NrCheque As TextBox
+    Friend WithEvents ToolStripSeparator6 As ToolStripSeparator
+    Friend WithEvents lbl_Grupo As Label
+    Friend WithEvents btn_Grupo As Button
+    Friend WithEvents lab_Grupo As Label
+    Friend WithEvents txt_Grupo As TextBox
+    Friend WithEvents btn_Gerar_Cheques_Unico As ToolStripButton
+    Friend WithEvents Label19 As Label
+    Friend WithEvents txt_FrPagto As TextBox
+    Friend WithEvents btn_FrPagto As Button
+    Friend WithEvents lbl_FrPagto As Label
+End Class

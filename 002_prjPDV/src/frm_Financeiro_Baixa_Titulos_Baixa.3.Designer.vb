@@ -1,0 +1,55 @@
+Partial Class frm_Financeiro_Baixa_Titulos_Baixa
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txt_VlJuros As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents txt_NrCheque As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Historico As System.Windows.Forms.Label
+    Friend WithEvents btn_Historico As System.Windows.Forms.Button
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txt_Historico As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Conta_Corrente As System.Windows.Forms.Label
+    Friend WithEvents btn_Conta_Corrente As System.Windows.Forms.Button
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents txt_Conta_Corrente As System.Windows.Forms.TextBox
+    Friend WithEvents ed_Item As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents ed_NrParcela As System.Windows.Forms.TextBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents lbl_Moeda As System.Windows.Forms.Label
+    Friend WithEvents btn_Moeda As System.Windows.Forms.Button
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents txt_Moeda As System.Windows.Forms.TextBox
+    Friend WithEvents dgv_Detalhamento As System.Windows.Forms.DataGridView
+    Friend WithEvents lab_Origem As System.Windows.Forms.Label
+    Friend WithEvents ed_VlParcela As System.Windows.Forms.TextBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents ed_DtVencimento As System.Windows.Forms.TextBox
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents lbl_Conta_CTB As System.Windows.Forms.Label
+    Friend WithEvents btn_Conta_CTB As System.Windows.Forms.Button
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents txt_Conta_CTB As System.Windows.Forms.TextBox
+    Friend WithEvents ed_CNPJCPF As System.Windows.Forms.TextBox
+    Friend WithEvents ed_VlSaldo As System.Windows.Forms.TextBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents btn_Custos As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Recibo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ed_Filial As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Filial As System.Windows.Forms.Label
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents st_Status As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents CD_ITEM As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NR_CHEQUE As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DT_PAGAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_DESCONTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_JURO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_PAGAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents CD_CONTA_CORRENTE As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DS_CONTA_CORRENTE As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents lbl_Movimenta_Limite_Credito As System.Windows.Forms.Label
+    Friend WithEvents txt_FrPagto As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_FrPagto As System.Windows.Forms.Label
+    Friend WithEvents btn_FrPagto As System.Windows.Forms.Button
+End Class

@@ -1,0 +1,50 @@
+Partial Class frm_Notas_Faturamento
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btn_ImprimirEtiquetaMateriais As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txt_VlFrete_FOB As System.Windows.Forms.TextBox
+    Friend WithEvents Label49 As System.Windows.Forms.Label
+    Friend WithEvents txt_Lacres As System.Windows.Forms.TextBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents btn_Ajustar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Label44 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlRetencoes As System.Windows.Forms.TextBox
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Mivorio As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents txt_NrOrdemCompra As System.Windows.Forms.TextBox
+    Friend WithEvents lab_NrOrdemCompra As System.Windows.Forms.Label
+    Friend WithEvents txt_Transportador_Redespacho As TextBox
+    Friend WithEvents Label45 As Label
+    Friend WithEvents btn_Transportador_Redespacho As Button
+    Friend WithEvents lbl_Transportador_Redespacho As Label
+    Friend WithEvents ed_NrPeso_Destino As TextBox
+    Friend WithEvents Label46 As Label
+    Friend WithEvents stb_Usuarios As StatusStrip
+    Friend WithEvents ed_DtCadastro As ToolStripStatusLabel
+    Friend WithEvents lbl_DtCadastro As ToolStripStatusLabel
+    Friend WithEvents ed_Usuario_Cadastro As ToolStripStatusLabel
+    Friend WithEvents lbl_Usuario As ToolStripStatusLabel
+    Friend WithEvents ed_DtAtualizacao As ToolStripStatusLabel
+    Friend WithEvents lbl_DtAtualizacao As ToolStripStatusLabel
+    Friend WithEvents ed_Usuario_Atualizou As ToolStripStatusLabel
+    Friend WithEvents lbl_UsuarioAt As ToolStripStatusLabel
+    Friend WithEvents btn_Copiar As ToolStripButton
+    Friend WithEvents txt_Codigo As TextBox
+    Friend WithEvents lbl_Cod As Label
+    Friend WithEvents ToolStripMenuItem2 As ToolStripSeparator
+    Friend WithEvents btn_Historico_Alteracoes As ToolStripButton
+    Friend WithEvents btn_ImprimirFatura As ToolStripMenuItem
+    Friend WithEvents lbl_Moeda As Label
+    Friend WithEvents btn_Moeda As Button
+    Friend WithEvents txt_Moeda As TextBox
+    Friend WithEvents Label5 As Label
+    Friend WithEvents txt_VlCotacao As TextBox
+    Friend WithEvents lab_UF_Embarque As Label
+    Friend WithEvents txt_UF_Embarque As TextBox
+    Friend WithEvents lab_Local_Embarque As Label
+    Friend WithEvents txt_Local_Embarque As TextBox
+    Friend WithEvents lbl_UF_Embarque As Label
+    Friend WithEvents btn_ImprimirLaudo As ToolStripMenuItem
+    Friend WithEvents btn_InformacoesDeExportacao As ToolStripMenuItem
+End Class

@@ -1,0 +1,51 @@
+Partial Class frm_Notas_Faturamento_Itens
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Menu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_Novo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Editar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Imprimir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Salvar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Cancelar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Ajuda As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Informacao As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Sair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents ed_Documento As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Cliente As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents ed_Cliente As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents ed_Item As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents txt_NrQuantidade As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_CME As System.Windows.Forms.Label
+    Friend WithEvents btn_CME As System.Windows.Forms.Button
+    Friend WithEvents txt_CME As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Produto As System.Windows.Forms.Label
+    Friend WithEvents btn_Produto As System.Windows.Forms.Button
+    Friend WithEvents txt_Produto As System.Windows.Forms.TextBox
+    Friend WithEvents txt_PrReducao As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents txt_AliquotaIPI As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlTotal As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents txt_VlUnitario As System.Windows.Forms.TextBox
+    Friend WithEvents ed_Lancamento As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_ID As System.Windows.Forms.Label
+    Friend WithEvents st_Status As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents Loading As MRG.Controls.UI.LoadingCircleToolStripMenuItem
+    Friend WithEvents lbl_Vendedor As System.Windows.Forms.Label
+    Friend WithEvents btn_Vendedor As System.Windows.Forms.Button
+    Friend WithEvents txt_Vendedor As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Unidade As System.Windows.Forms.Label
+    Friend WithEvents txt_PrComissao As System.Windows.Forms.TextBox
+End Class

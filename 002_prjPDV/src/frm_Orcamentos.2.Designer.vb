@@ -1,0 +1,52 @@
+Partial Class frm_Orcamentos
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Menu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_Novo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Editar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Excluir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Pesquisar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Salvar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Cancelar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Ajuda As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Informacao As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Sair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents btn_Detalhamento As ToolStripDropDownButton
+    Friend WithEvents btn_Cliente As Button
+    Friend WithEvents txt_Cliente As TextBox
+    Friend WithEvents Label10 As Label
+    Friend WithEvents lbl_Filial As Label
+    Friend WithEvents btn_Filial As Button
+    Friend WithEvents ed_Filial As TextBox
+    Friend WithEvents lbl_Carteira As Label
+    Friend WithEvents btn_Carteira As Button
+    Friend WithEvents txt_Carteira As TextBox
+    Friend WithEvents lbl_FrPagto As Label
+    Friend WithEvents btn_FrPagto As Button
+    Friend WithEvents txt_FrPagto As TextBox
+    Friend WithEvents lbl_Transportador As Label
+    Friend WithEvents btn_Transportador As Button
+    Friend WithEvents txt_Transportador As TextBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlTotal As System.Windows.Forms.TextBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlIPI As System.Windows.Forms.TextBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlProdutos As System.Windows.Forms.TextBox
+    Friend WithEvents ed_NrItens As System.Windows.Forms.TextBox
+    Friend WithEvents ed_VlICMS As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Detalhamento_Itens As ToolStripMenuItem
+    Friend WithEvents btn_Detalhamento_Parcelas As ToolStripMenuItem
+    Friend WithEvents txt_OBS As TextBox
+    Friend WithEvents Label35 As Label
+    Friend WithEvents txt_VlFrete_NF As TextBox
+End Class

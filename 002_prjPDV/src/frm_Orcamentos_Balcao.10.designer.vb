@@ -1,0 +1,55 @@
+Partial Class frm_Orcamentos_Balcao
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents lbl_FrPagto As System.Windows.Forms.Label
+    Friend WithEvents btn_FrPagto As System.Windows.Forms.Button
+    Friend WithEvents pnl_Vendedor As System.Windows.Forms.Panel
+    Friend WithEvents btn_Vendedor As System.Windows.Forms.Button
+    Friend WithEvents lbl_Vendedor As System.Windows.Forms.Label
+    Friend WithEvents txt_Vendedor As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Tipo_Orcamento As System.Windows.Forms.Panel
+    Friend WithEvents txt_Tipo_Orcamento As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Tipo_Orcamento As System.Windows.Forms.Label
+    Friend WithEvents btn_Tipo_Orcamento As System.Windows.Forms.Button
+    Friend WithEvents pnl_Cliente As System.Windows.Forms.Panel
+    Friend WithEvents lbl_Cliente_Fantasia As System.Windows.Forms.Label
+    Friend WithEvents lbl_Cliente_Nome As System.Windows.Forms.Label
+    Friend WithEvents txt_Cliente As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Cliente As System.Windows.Forms.Label
+    Friend WithEvents btn_Cliente As System.Windows.Forms.Button
+    Friend WithEvents pnl_Status As System.Windows.Forms.Panel
+    Friend WithEvents lbl_Status As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents ed_Status As System.Windows.Forms.TextBox
+    Friend WithEvents stb_Usuarios As System.Windows.Forms.StatusStrip
+    Friend WithEvents ed_DtCadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_DtCadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_Usuario_Cadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_Usuario As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_DtAtualizacao As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_DtAtualizacao As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_Usuario_Atualizou As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_UsuarioAt As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ToolStripStatusLabel1 As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_Usuarios_Autorizacoes As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lab_UsuarioAutorizou_Credito As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_UsuarioAutorizou_Credito As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_UsuarioAutorizou_Credito As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents pnl_Principal_Item As System.Windows.Forms.Panel
+    Friend WithEvents pnl_Dados_Item_Direita As System.Windows.Forms.Panel
+    Friend WithEvents pnl_VlDescontoItem_PrComissaoItem_Dimensoes As System.Windows.Forms.Panel
+    Friend WithEvents pnl_VlDesconto_PrDesconto_Item As System.Windows.Forms.Panel
+    Friend WithEvents pnl_Item As System.Windows.Forms.Panel
+    Friend WithEvents ed_Item As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents pnl_VlTotal_Item As System.Windows.Forms.Panel
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlTotal As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_PrDesconto_Item As System.Windows.Forms.Panel
+    Friend WithEvents lab_PrDesconto_Item As System.Windows.Forms.Label
+    Friend WithEvents txt_PrDesconto_Item As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_VlDesconto_Item As System.Windows.Forms.Panel
+    Friend WithEvents lab_VlDesconto_Item As System.Windows.Forms.Label
+    Friend WithEvents txt_VlDesconto_Item As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Un_Estoque_Motivo_Preco As System.Windows.Forms.Panel
+End Class

@@ -1,0 +1,51 @@
+Partial Class frm_Orcamentos_Balcao
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents pnl_Motivo As System.Windows.Forms.Panel
+    Friend WithEvents lbl_Tabela_Preco As System.Windows.Forms.Label
+    Friend WithEvents txt_Motivo_VlUnitario As System.Windows.Forms.TextBox
+    Friend WithEvents lab_Motivo_VlUnitario As System.Windows.Forms.Label
+    Friend WithEvents pnl_Unidade_Estoque_DescontoCascata As System.Windows.Forms.Panel
+    Friend WithEvents lbl_PrDesconto_Cascata_Item As System.Windows.Forms.Label
+    Friend WithEvents lbl_Estoque As System.Windows.Forms.Label
+    Friend WithEvents lbl_Unidade As System.Windows.Forms.Label
+    Friend WithEvents pnl_Dados_Esquerda_Itens As System.Windows.Forms.Panel
+    Friend WithEvents pnl_TipoEmbalagem_Item As System.Windows.Forms.Panel
+    Friend WithEvents txt_Tipo_Embalagem As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Tipo_Embalagem As System.Windows.Forms.Button
+    Friend WithEvents lbl_Tipo_Embalagem As System.Windows.Forms.Label
+    Friend WithEvents lab_Tipo_Embalagem As System.Windows.Forms.Label
+    Friend WithEvents pnl_Quantidade_VlUnitario_Item As System.Windows.Forms.Panel
+    Friend WithEvents pnl_VlUnitario As System.Windows.Forms.Panel
+    Friend WithEvents txt_VlUnitario As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents pnl_Quantidade_Item As System.Windows.Forms.Panel
+    Friend WithEvents txt_NrQuantidade As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents pnl_Produto_Item As System.Windows.Forms.Panel
+    Friend WithEvents txt_Produto As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Produto As System.Windows.Forms.Button
+    Friend WithEvents lbl_Produto As System.Windows.Forms.Label
+    Friend WithEvents dgv_Detalhamento As System.Windows.Forms.DataGridView
+    Friend WithEvents pnl_Lancamento_DtEmissao As System.Windows.Forms.Panel
+    Friend WithEvents pnl_DtEmissao As System.Windows.Forms.Panel
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents txt_DtEmissao As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Cod As System.Windows.Forms.Label
+    Friend WithEvents pnl_Lancamento As System.Windows.Forms.Panel
+    Friend WithEvents txt_Codigo As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents pnl_VlOutros As System.Windows.Forms.Panel
+    Friend WithEvents lab_VlOutros As System.Windows.Forms.Label
+    Friend WithEvents txt_VlOutras As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Validade As System.Windows.Forms.Panel
+    Friend WithEvents txt_Validade As System.Windows.Forms.TextBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents pnl_Impostos As System.Windows.Forms.Panel
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents txt_Impostos As System.Windows.Forms.TextBox
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+End Class

@@ -1,0 +1,56 @@
+Partial Class frm_Orcamentos_Balcao
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Menu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_Novo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Editar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Pesquisar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Salvar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Cancelar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Ajuda As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Informacao As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Sair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents ed_NrItens As System.Windows.Forms.TextBox
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ImprimirRomaneioToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlProdutos As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Nota As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlIPI As System.Windows.Forms.TextBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlServicos As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Historico_Alteracoes As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Pedidos As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Detalhamento As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Detalhamento_Parcelas As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Copiar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Imprimir As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents btn_ImprimirPedido As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_ImprimirPedido_Modelo2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_ImprimirPedido_Modelo3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_ImprimirPedido_Modelo4 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Imprimir_DAV As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Solicitacao_Transferencia_Produtos_Estoque As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Voltar_Status As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Atualiza_Status As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlTotal_Desconto As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlICMS_Subst As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlTotal_Qtde As System.Windows.Forms.TextBox
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Detalhamento_Atualizar_Valor_Unitario_Custo_Medio As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Detalhamento_Atualizar_Valor_Unitario_Valor_Venda_Cad_Produto As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_CancelaNF As System.Windows.Forms.ToolStripButton
+End Class

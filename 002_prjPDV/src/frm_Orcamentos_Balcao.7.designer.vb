@@ -1,0 +1,51 @@
+Partial Class frm_Orcamentos_Balcao
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btn_Finalizar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Rastreamento As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Consulta_Estoque As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Atualizar_Observacoes As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Atualizar_Observacoes_Item As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Solicitacao_Transferencia_Produtos_Sem_Estoque As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Imprimir_Romaneio As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Abrir_Ordem_Servico As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Solicitacao_Transferencia_Produtos_Diferenca_Estoque As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ed_VlTotalNF As System.Windows.Forms.TextBox
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents btn_Imprimir_PreVisualizar_Comissoes As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Importar_Lancamentos_Anteriores As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pnl_Media_Valores As System.Windows.Forms.Panel
+    Friend WithEvents ed_PrTotal_Media_Margem As System.Windows.Forms.TextBox
+    Friend WithEvents lab_VlTotal_Media_Margem As System.Windows.Forms.Label
+    Friend WithEvents lab_PrTotal_Media_Margem As System.Windows.Forms.Label
+    Friend WithEvents ed_VlTotal_Media_Margem As System.Windows.Forms.TextBox
+    Friend WithEvents ed_VlTotal_Media_Lucro As System.Windows.Forms.TextBox
+    Friend WithEvents lab_VlTotal_Media_Lucro As System.Windows.Forms.Label
+    Friend WithEvents btn_Importar_Doc As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Detalhamento_Atualizar_Valor_Custo_Item_Selecionado As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Consulta_Estoque_Produtos As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Historico As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Gerar_Ordem_Servico As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Excluir As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents pnl_Principal As System.Windows.Forms.Panel
+    Friend WithEvents pnl_Dados_Direita As System.Windows.Forms.Panel
+    Friend WithEvents pnl_Obs As System.Windows.Forms.Panel
+    Friend WithEvents txt_OBS As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents pnl_Tabela_Preco As System.Windows.Forms.Panel
+    Friend WithEvents txt_Tabela_Preco As System.Windows.Forms.TextBox
+    Friend WithEvents lab_Tabela_Preco As System.Windows.Forms.Label
+    Friend WithEvents btn_Tabela_Preco As System.Windows.Forms.Button
+    Friend WithEvents lbl_Tabela_Preco_Cabecalho As System.Windows.Forms.Label
+    Friend WithEvents pnl_Volume_PesoL_PesoB As System.Windows.Forms.Panel
+    Friend WithEvents txt_Atencao As System.Windows.Forms.TextBox
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents pnl_VlFrete_Impostos_Validade As System.Windows.Forms.Panel
+    Friend WithEvents pnl_VlFrete As System.Windows.Forms.Panel
+End Class

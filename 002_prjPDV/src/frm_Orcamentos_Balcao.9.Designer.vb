@@ -1,0 +1,62 @@
+Partial Class frm_Orcamentos_Balcao
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents DT_VENCIMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NR_PARCELA As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NR_DOCUMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_PARCELA As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_SALDO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents CD_NOTA_FATURAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents tab_Credito As System.Windows.Forms.TabPage
+    Friend WithEvents ed_VlSaldo_Limite_Credito As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlLimite_Credito As System.Windows.Forms.TextBox
+    Friend WithEvents Label75 As System.Windows.Forms.Label
+    Friend WithEvents dgv_Historico_Alteracoes As System.Windows.Forms.DataGridView
+    Friend WithEvents DT_CADASTRO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DS_LOGIN As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_LIMITE_ANTERIOR As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_LIMITE_ATUAL As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents tab_Observacoes As System.Windows.Forms.TabPage
+    Friend WithEvents ed_Comentarios As System.Windows.Forms.TextBox
+    Friend WithEvents Label62 As System.Windows.Forms.Label
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents ed_OBSCliente As System.Windows.Forms.TextBox
+    Friend WithEvents tab_Pedidos_Cliente As System.Windows.Forms.TabPage
+    Friend WithEvents dgv_Orcamentos_Clientes As System.Windows.Forms.DataGridView
+    Friend WithEvents CD_ORCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DT_EMISSAO_ORCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DS_STATUS_ORCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_TOTAL_ORCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents dgv_Pedidos_Itens As System.Windows.Forms.DataGridView
+    Friend WithEvents CD_ITEM_ORCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents CD_MATERIAL_ITEM_ORCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DS_MATERIAL_ITEM_ORCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NR_QUANTIDADE_ITEM_ORCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_UNITARIO_ITEM_ORCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_TOTAL_ITEM_ORCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents tab_Ultimas_NF As System.Windows.Forms.TabPage
+    Friend WithEvents dgv_UltimaVenda As System.Windows.Forms.DataGridView
+    Friend WithEvents DS_ENTIDADE_ULTIMA_NF As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DT_EMISSAO_ULTIMA_NF As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NR_QUANTIDADE_ULTIMA_NF As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_UNITARIO_ULTIMA_NF As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DS_MATERIAL_ULTIMA_NF As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents pnl_Dados_Esquerda As System.Windows.Forms.Panel
+    Friend WithEvents pnl_DtEntrega As System.Windows.Forms.Panel
+    Friend WithEvents lbl_Dav_Impresso_PDV As System.Windows.Forms.Label
+    Friend WithEvents txt_DtEntrega As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents pnl_Frete As System.Windows.Forms.Panel
+    Friend WithEvents txt_Frete As System.Windows.Forms.TextBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents btn_Frete As System.Windows.Forms.Button
+    Friend WithEvents lbl_Frete As System.Windows.Forms.Label
+    Friend WithEvents pnl_Carteira As System.Windows.Forms.Panel
+    Friend WithEvents lbl_Carteira As System.Windows.Forms.Label
+    Friend WithEvents btn_Carteira As System.Windows.Forms.Button
+    Friend WithEvents txt_Carteira As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Forma_Pagamento As System.Windows.Forms.Panel
+    Friend WithEvents txt_FrPagto As System.Windows.Forms.TextBox
+
+End Class

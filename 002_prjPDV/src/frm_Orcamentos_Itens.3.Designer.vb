@@ -1,0 +1,55 @@
+Partial Class frm_Orcamentos_Itens
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents lbl_Unidade As System.Windows.Forms.Label
+    Friend WithEvents lab_Motivo_VlUnitario As System.Windows.Forms.Label
+    Friend WithEvents txt_Motivo_VlUnitario As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Lote As System.Windows.Forms.Label
+    Friend WithEvents btn_Lote As System.Windows.Forms.Button
+    Friend WithEvents txt_Lote As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents ed_TotalVl_Desconto As System.Windows.Forms.TextBox
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents txt_VlDesconto As System.Windows.Forms.TextBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents txt_PrDesconto As System.Windows.Forms.TextBox
+    Friend WithEvents txt_OBS As System.Windows.Forms.TextBox
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents btn_Historico_Alteracoes As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_TabelaPreco As System.Windows.Forms.Button
+    Friend WithEvents lbl_Tabela_Preco_Nome As System.Windows.Forms.Label
+    Friend WithEvents lbl_Tabela_Preco As System.Windows.Forms.Label
+    Friend WithEvents Label33 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlTotal_Liquido As System.Windows.Forms.TextBox
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlTotal_Liquido_Item As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Estoque As System.Windows.Forms.Label
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents stb_Usuarios As System.Windows.Forms.StatusStrip
+    Friend WithEvents ed_DtCadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_DtCadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_Usuario_Cadastro As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_Usuario As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_DtAtualizacao As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_DtAtualizacao As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents ed_Usuario_Atualizou As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_UsuarioAt As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents dgv_Detalhamento As System.Windows.Forms.DataGridView
+    Friend WithEvents btn_Detalhamento As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents btn_Detalhamento_Atualizar_Valor_Unitario_Valor_Venda_Cad_Produto As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Detalhamento_Atualizar_Valor_Unitario_Custo_Medio As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lbl_Almoxarifado As System.Windows.Forms.Label
+    Friend WithEvents btn_Almoxarifado As System.Windows.Forms.Button
+    Friend WithEvents lab_Almoxarifado As System.Windows.Forms.Label
+    Friend WithEvents txt_Almoxarifado As System.Windows.Forms.TextBox
+    Friend WithEvents tab_Principal As System.Windows.Forms.TabControl
+    Friend WithEvents tab_UltimosPedidos As System.Windows.Forms.TabPage
+    Friend WithEvents dgv_Ultimos_Orcamentos As System.Windows.Forms.DataGridView
+    Friend WithEvents tb_ContasReceber As System.Windows.Forms.TabPage
+    Friend WithEvents dgv_Contas_AReceber As System.Windows.Forms.DataGridView
+    Friend WithEvents CD_LANCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DT_EMISSAO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DT_VENCIMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NR_PARCELA As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NR_DOCUMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+End Class

@@ -1,0 +1,52 @@
+Partial Class frm_Ordem_Servico
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ed_Usuario_Autorizou_Credito As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_Usuario_Autorizou_Credito As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents btn_Cancelar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Detalhamento_Equipamentos As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txt_VlFrete_NF As System.Windows.Forms.TextBox
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents btn_Gerar_Nota_Fiscal_Entrada_Outras_NF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Gerar_Nota_Fiscal_Devolucao_Outras_NF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txt_DtLancamento As System.Windows.Forms.TextBox
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents txt_NrBloco As System.Windows.Forms.TextBox
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents txt_HrChegada As System.Windows.Forms.TextBox
+    Friend WithEvents Label40 As System.Windows.Forms.Label
+    Friend WithEvents txt_HrSaida As System.Windows.Forms.TextBox
+    Friend WithEvents Label39 As System.Windows.Forms.Label
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Nova_Anotacao_Agenda As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Abrir_Agenda_Compromissos As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Imprimir_Romaneio As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_ImprimirOrdemDeServico_Mod2 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_ImprimirOrdemDeServico_Mod3 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txt_Tipo_Atendimento As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents btn_Tipo_Atendimento As System.Windows.Forms.Button
+    Friend WithEvents lbl_Tipo_Atendimento As System.Windows.Forms.Label
+    Friend WithEvents btn_Detalhamento_Materia_Prima As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Gerar_Requisicao_Produtos As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Rastreamento As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Panel22 As System.Windows.Forms.Panel
+    Friend WithEvents Panel21 As System.Windows.Forms.Panel
+    Friend WithEvents Panel20 As System.Windows.Forms.Panel
+    Friend WithEvents Panel19 As System.Windows.Forms.Panel
+    Friend WithEvents Panel18 As System.Windows.Forms.Panel
+    Friend WithEvents Panel17 As System.Windows.Forms.Panel
+    Friend WithEvents Panel16 As System.Windows.Forms.Panel
+    Friend WithEvents Panel15 As System.Windows.Forms.Panel
+    Friend WithEvents Panel14 As System.Windows.Forms.Panel
+    Friend WithEvents Panel13 As System.Windows.Forms.Panel
+    Friend WithEvents Panel12 As System.Windows.Forms.Panel
+    Friend WithEvents Panel11 As System.Windows.Forms.Panel
+    Friend WithEvents Panel10 As System.Windows.Forms.Panel
+    Friend WithEvents Panel9 As System.Windows.Forms.Panel
+    Friend WithEvents Panel8 As System.Windows.Forms.Panel
+    Friend WithEvents Panel7 As System.Windows.Forms.Panel
+    Friend WithEvents Panel6 As System.Windows.Forms.Panel
+End Class

@@ -1,0 +1,51 @@
+Partial Class frm_Ordem_Servico
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents lay_Produto As System.Windows.Forms.Panel
+    Friend WithEvents pnl_Obra As System.Windows.Forms.Panel
+    Friend WithEvents lbl_Obra As System.Windows.Forms.Label
+    Friend WithEvents txt_Obra As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Obra As System.Windows.Forms.Button
+    Friend WithEvents btn_Itens_NF_Entrada_Vinculados As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Panel24 As System.Windows.Forms.Panel
+    Friend WithEvents txt_Terceiro As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Terceiro As System.Windows.Forms.Button
+    Friend WithEvents lbl_Terceiro As System.Windows.Forms.Label
+    Friend WithEvents pnl_Tabela_Preco As System.Windows.Forms.Panel
+    Friend WithEvents txt_Tabela_Preco As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Tabela_Preco As System.Windows.Forms.Button
+    Friend WithEvents lbl_Tabela_Preco As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlDesconto_Servicos As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Descarregado As System.Windows.Forms.Panel
+    Friend WithEvents label_Descarregado As System.Windows.Forms.Label
+    Friend WithEvents txt_Descarregado As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Carregado As System.Windows.Forms.Panel
+    Friend WithEvents label_Carregado As System.Windows.Forms.Label
+    Friend WithEvents txt_Carregado As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Material_Da_Carga As System.Windows.Forms.Panel
+    Friend WithEvents label_Material_Da_Carga As System.Windows.Forms.Label
+    Friend WithEvents txt_Material_Da_Carga As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Tipo_De_Carga As System.Windows.Forms.Panel
+    Friend WithEvents label_Tipo_De_Carga As System.Windows.Forms.Label
+    Friend WithEvents txt_Tipo_De_Carga As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Navegacao As System.Windows.Forms.Panel
+    Friend WithEvents label_Navegacao As System.Windows.Forms.Label
+    Friend WithEvents txt_Navegacao As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Nacionalidade As System.Windows.Forms.Panel
+    Friend WithEvents label_Nacionalidade As System.Windows.Forms.Label
+    Friend WithEvents txt_Nacionalidade As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_LOA As System.Windows.Forms.Panel
+    Friend WithEvents label_LOA As System.Windows.Forms.Label
+    Friend WithEvents txt_LOA As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Porto_De_Destino As System.Windows.Forms.Panel
+    Friend WithEvents label_Porto_De_Destino As System.Windows.Forms.Label
+    Friend WithEvents txt_Porto_De_Destino As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Pais_De_Destino As System.Windows.Forms.Panel
+    Friend WithEvents label_Pais_De_Destino As System.Windows.Forms.Label
+End Class

@@ -1,0 +1,51 @@
+Partial Class frm_Ordem_Servico_Equipamentos
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txt_DtGarantia As System.Windows.Forms.TextBox
+    Friend WithEvents Panel11 As System.Windows.Forms.Panel
+    Friend WithEvents txt_Quilometragem As System.Windows.Forms.TextBox
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents Panel10 As System.Windows.Forms.Panel
+    Friend WithEvents txt_NrRenavam As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Panel9 As System.Windows.Forms.Panel
+    Friend WithEvents txt_NrPlaca As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Panel8 As System.Windows.Forms.Panel
+    Friend WithEvents txt_Ano_Modelo As System.Windows.Forms.TextBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Panel7 As System.Windows.Forms.Panel
+    Friend WithEvents txt_Ano_Fabricacao As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Panel6 As System.Windows.Forms.Panel
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents txt_NrSerie As System.Windows.Forms.TextBox
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents btn_Modelo As System.Windows.Forms.Button
+    Friend WithEvents lbl_Modelo As System.Windows.Forms.Label
+    Friend WithEvents txt_Modelo As System.Windows.Forms.TextBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents btn_Marca As System.Windows.Forms.Button
+    Friend WithEvents lbl_Marca As System.Windows.Forms.Label
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents txt_Marca As System.Windows.Forms.TextBox
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents txt_Veiculo As System.Windows.Forms.TextBox
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents btn_Veiculo As System.Windows.Forms.Button
+    Friend WithEvents lbl_Veiculo As System.Windows.Forms.Label
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents btn_Equipamento As System.Windows.Forms.Button
+    Friend WithEvents txt_Equipamento As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Equipamento As System.Windows.Forms.TextBox
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents ed_Item As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Panel16 As System.Windows.Forms.Panel
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents txt_OBS As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Transbordo_Na_Carga As Panel
+    Friend WithEvents label_Transbordo_Na_Carga As Label
+End Class

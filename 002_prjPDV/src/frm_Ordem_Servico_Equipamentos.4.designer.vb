@@ -1,0 +1,49 @@
+Partial Class frm_Ordem_Servico_Equipamentos
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txt_Transbordo_Na_Carga As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Remocoes As System.Windows.Forms.Panel
+    Friend WithEvents label_Remocoes As System.Windows.Forms.Label
+    Friend WithEvents txt_Remocoes As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Armador As System.Windows.Forms.Panel
+    Friend WithEvents label_Armador As System.Windows.Forms.Label
+    Friend WithEvents txt_Armador As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Armazem_Destimo As System.Windows.Forms.Panel
+    Friend WithEvents label_Armazem_Destimo As System.Windows.Forms.Label
+    Friend WithEvents txt_Armazem_Destimo As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Armazem_Origem As System.Windows.Forms.Panel
+    Friend WithEvents label_Armazem_Origem As System.Windows.Forms.Label
+    Friend WithEvents txt_Armazem_Origem As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Peso As System.Windows.Forms.Panel
+    Friend WithEvents label_Peso As System.Windows.Forms.Label
+    Friend WithEvents txt_Peso As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Nr_Qtd_Pesagem As System.Windows.Forms.Panel
+    Friend WithEvents label_Nr_Qtd_Pesagem As System.Windows.Forms.Label
+    Friend WithEvents txt_Nr_Qtd_Pesagem As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Hr_Desatracacao As System.Windows.Forms.Panel
+    Friend WithEvents label_Hr_Desatracacao As System.Windows.Forms.Label
+    Friend WithEvents txt_Hr_Desatracacao As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Dt_Desatracacao As System.Windows.Forms.Panel
+    Friend WithEvents label_Dt_Desatracacao As System.Windows.Forms.Label
+    Friend WithEvents txt_Dt_Desatracacao As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Hr_Atracacao As System.Windows.Forms.Panel
+    Friend WithEvents label_Hr_Atracacao As System.Windows.Forms.Label
+    Friend WithEvents txt_Hr_Atracacao As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Dt_Atracacao As System.Windows.Forms.Panel
+    Friend WithEvents label_Dt_Atracacao As System.Windows.Forms.Label
+    Friend WithEvents txt_Dt_Atracacao As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Hr_Chegada As System.Windows.Forms.Panel
+    Friend WithEvents label_Hr_Chegada As System.Windows.Forms.Label
+    Friend WithEvents txt_Hr_Chegada As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Calado_Saida As System.Windows.Forms.Panel
+    Friend WithEvents label_Calado_Saida As System.Windows.Forms.Label
+    Friend WithEvents txt_Calado_Saida As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Calado_Chegada As System.Windows.Forms.Panel
+    Friend WithEvents label_Obra As Label
+    Friend WithEvents txt_Calado_Chegada As System.Windows.Forms.TextBox
+    Friend WithEvents Panel17 As System.Windows.Forms.Panel
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents txt_Eletronico_Marca As System.Windows.Forms.TextBox
+    Friend WithEvents Panel18 As System.Windows.Forms.Panel
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+End Class

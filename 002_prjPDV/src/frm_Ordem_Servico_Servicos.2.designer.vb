@@ -1,0 +1,54 @@
+Partial Class frm_Ordem_Servico_Servicos
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Menu As ToolStrip
+    Friend WithEvents btn_Novo As ToolStripButton
+    Friend WithEvents btn_Editar As ToolStripButton
+    Friend WithEvents separador1 As ToolStripSeparator
+    Friend WithEvents btn_Imprimir As ToolStripButton
+    Friend WithEvents btn_Salvar As ToolStripButton
+    Friend WithEvents btn_Cancelar As ToolStripButton
+    Friend WithEvents separador3 As ToolStripSeparator
+    Friend WithEvents btn_Ajuda As ToolStripButton
+    Friend WithEvents btn_Informacao As ToolStripButton
+    Friend WithEvents separador4 As ToolStripSeparator
+    Friend WithEvents btn_Sair As ToolStripButton
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents lbl_Fornecedor As Label
+    Friend WithEvents Label7 As Label
+    Friend WithEvents ed_Fornecedor As TextBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents ed_Item As TextBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents Label4 As Label
+    Friend WithEvents txt_NrQuantidade As TextBox
+    Friend WithEvents lbl_Servico As Label
+    Friend WithEvents btn_Servico As Button
+    Friend WithEvents txt_Servico As TextBox
+    Friend WithEvents ed_VlTotal As TextBox
+    Friend WithEvents Label12 As Label
+    Friend WithEvents Label10 As Label
+    Friend WithEvents txt_VlUnitario As TextBox
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents Label18 As Label
+    Friend WithEvents ed_TotalQuantidade As TextBox
+    Friend WithEvents Label25 As Label
+    Friend WithEvents ed_TotalVl_Produtos As TextBox
+    Friend WithEvents ed_Pedido As TextBox
+    Friend WithEvents lbl_ID As Label
+    Friend WithEvents StatusStrip1 As StatusStrip
+    Friend WithEvents st_Status As ToolStripStatusLabel
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents btn_Serie As ToolStripButton
+    Friend WithEvents Loading As MRG.Controls.UI.LoadingCircleToolStripMenuItem
+    Friend WithEvents lbl_Tecnico As Label
+    Friend WithEvents btn_Tecnico As Button
+    Friend WithEvents txt_Tecnico As TextBox
+    Friend WithEvents CD_MATERIAL As DataGridViewTextBoxColumn
+    Friend WithEvents DS_MATERIAL As DataGridViewTextBoxColumn
+    Friend WithEvents txt_OBS As TextBox
+    Friend WithEvents Label24 As Label
+    Friend WithEvents btn_Historico_Alteracoes As ToolStripButton
+    Friend WithEvents txt_PrComissao As TextBox
+    Friend WithEvents Label5 As Label
+End Class

@@ -1,0 +1,50 @@
+Partial Class frm_Outras_Notas
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label34 As System.Windows.Forms.Label
+    Friend WithEvents Label35 As System.Windows.Forms.Label
+    Friend WithEvents txt_VlFrete_NF As System.Windows.Forms.TextBox
+    Friend WithEvents Label30 As System.Windows.Forms.Label
+    Friend WithEvents txt_VlSeguro As System.Windows.Forms.TextBox
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents lab_Hora_Saida As System.Windows.Forms.Label
+    Friend WithEvents txt_Hora_Saida As System.Windows.Forms.TextBox
+    Friend WithEvents txt_Especie As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents txt_Marca As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents btn_Detalhamento_Servicos As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Nota As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbl_Status As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents ed_Status As System.Windows.Forms.TextBox
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_CancelaNF As System.Windows.Forms.ToolStripButton
+    Friend WithEvents txt_DtEmissao As System.Windows.Forms.TextBox
+    Friend WithEvents txt_DtLancamento As System.Windows.Forms.TextBox
+    Friend WithEvents Label31 As System.Windows.Forms.Label
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents lbl_TipoDoc As System.Windows.Forms.Label
+    Friend WithEvents btn_TipoDoc As System.Windows.Forms.Button
+    Friend WithEvents txt_TipoDoc As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Operacao As System.Windows.Forms.Label
+    Friend WithEvents ed_Lancamento_Faturamento As System.Windows.Forms.TextBox
+    Friend WithEvents ToolStripSeparator5 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_NFE As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents ed_Status_NFE As System.Windows.Forms.TextBox
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents ed_NFE As System.Windows.Forms.TextBox
+    Friend WithEvents txt_DtSaida As System.Windows.Forms.TextBox
+    Friend WithEvents lab_DtSaida As System.Windows.Forms.Label
+    Friend WithEvents Label38 As System.Windows.Forms.Label
+    Friend WithEvents ed_NrProtocoloNFE As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Nfe_Detalhes As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents btn_ConsultaNFE As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Consulta_ReciboNFE As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txt_Veiculo As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Veiculo As System.Windows.Forms.Button
+    Friend WithEvents lbl_Veiculo As System.Windows.Forms.Label
+    Friend WithEvents Label40 As System.Windows.Forms.Label
+End Class

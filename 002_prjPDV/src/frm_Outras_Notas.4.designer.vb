@@ -1,0 +1,54 @@
+Partial Class frm_Outras_Notas
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txt_NrPeso_Liquido As System.Windows.Forms.TextBox
+    Friend WithEvents txt_NrPeso_Bruto As System.Windows.Forms.TextBox
+    Friend WithEvents Label41 As System.Windows.Forms.Label
+    Friend WithEvents Label42 As System.Windows.Forms.Label
+    Friend WithEvents txt_QtdeVolumes As System.Windows.Forms.TextBox
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Importar_Doc As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Visualiza As System.Windows.Forms.ToolStripDropDownButton
+    Friend WithEvents btn_VisualizarNF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_VisualizarDanfe As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents ed_VlICMS As System.Windows.Forms.TextBox
+    Friend WithEvents Label29 As System.Windows.Forms.Label
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlTotalNF As System.Windows.Forms.TextBox
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlFunrural As System.Windows.Forms.TextBox
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlIPI As System.Windows.Forms.TextBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlICMS_Subst As System.Windows.Forms.TextBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlBase_ICMS As System.Windows.Forms.TextBox
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlBase_ICMS_Subst As System.Windows.Forms.TextBox
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlProdutos As System.Windows.Forms.TextBox
+    Friend WithEvents ed_NrItens As System.Windows.Forms.TextBox
+    Friend WithEvents pnl_Principal As System.Windows.Forms.Panel
+    Friend WithEvents Label44 As System.Windows.Forms.Label
+    Friend WithEvents ed_VlII As System.Windows.Forms.TextBox
+    Friend WithEvents txt_Tipo_NFe As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Tipo_NFe As System.Windows.Forms.Button
+    Friend WithEvents lbl_Tipo_NFe As System.Windows.Forms.Label
+    Friend WithEvents txt_Finalidade_NFe As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Finalidade_NFe As System.Windows.Forms.Button
+    Friend WithEvents lbl_Finalidade_NFe As System.Windows.Forms.Label
+    Friend WithEvents Label43 As System.Windows.Forms.Label
+    Friend WithEvents Label46 As System.Windows.Forms.Label
+    Friend WithEvents Label45 As System.Windows.Forms.Label
+    Friend WithEvents txt_VlFrete_Conhecimento As System.Windows.Forms.TextBox
+    Friend WithEvents btn_NFe_VisualizarXML As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Receituario As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbl_Frete As System.Windows.Forms.Label
+    Friend WithEvents btn_Frete As System.Windows.Forms.Button
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents txt_Frete As System.Windows.Forms.TextBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+End Class

@@ -1,0 +1,56 @@
+Partial Class frm_Outras_Notas_Itens
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents btn_Historico_Alteracoes As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbl_VlUnitario_Convertido As System.Windows.Forms.Label
+    Friend WithEvents lbl_NrQuantidade_Convertida As System.Windows.Forms.Label
+    Friend WithEvents txt_Unidade_Conversao As System.Windows.Forms.TextBox
+    Friend WithEvents lab_Unidade_Conversao As System.Windows.Forms.Label
+    Friend WithEvents btn_Unidade_Conversao As System.Windows.Forms.Button
+    Friend WithEvents lbl_Unidade_Conversao As System.Windows.Forms.Label
+    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_ImportarPreCalculo As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lbl_VlCusto_Unitario_PreCalculo As System.Windows.Forms.Label
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Dados_Importacao_DI_Copiar As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents btn_Dados_Importacao_Adicao_Copiar As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents txt_AliquotaICMS_ST As System.Windows.Forms.TextBox
+    Friend WithEvents lab_AliquotaICMS_ST As System.Windows.Forms.Label
+    Friend WithEvents lab_PrMargem_ST As System.Windows.Forms.Label
+    Friend WithEvents txt_PrMargem_ST As System.Windows.Forms.TextBox
+    Friend WithEvents btn_NumerosDeSerie As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label26 As System.Windows.Forms.Label
+    Friend WithEvents txt_PrReducaoST As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Detalhamento_Informacao_Adicional As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lbl_Almoxarifado As System.Windows.Forms.Label
+    Friend WithEvents btn_Almoxarifado As System.Windows.Forms.Button
+    Friend WithEvents lab_Almoxarifado As System.Windows.Forms.Label
+    Friend WithEvents txt_Almoxarifado As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Atualizar_Natureza_Estoque As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents ed_TotalVl_Custo_Operacao As System.Windows.Forms.TextBox
+    Friend WithEvents txt_NrFCI As System.Windows.Forms.TextBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Panel22 As System.Windows.Forms.Panel
+    Friend WithEvents Panel21 As System.Windows.Forms.Panel
+    Friend WithEvents Panel20 As System.Windows.Forms.Panel
+    Friend WithEvents Panel19 As System.Windows.Forms.Panel
+    Friend WithEvents Panel18 As System.Windows.Forms.Panel
+    Friend WithEvents Panel17 As System.Windows.Forms.Panel
+    Friend WithEvents Panel16 As System.Windows.Forms.Panel
+    Friend WithEvents Panel15 As System.Windows.Forms.Panel
+    Friend WithEvents Panel14 As System.Windows.Forms.Panel
+    Friend WithEvents Panel13 As System.Windows.Forms.Panel
+    Friend WithEvents Panel12 As System.Windows.Forms.Panel
+    Friend WithEvents Panel11 As System.Windows.Forms.Panel
+    Friend WithEvents Panel10 As System.Windows.Forms.Panel
+    Friend WithEvents Panel9 As System.Windows.Forms.Panel
+    Friend WithEvents Panel8 As System.Windows.Forms.Panel
+    Friend WithEvents Panel7 As System.Windows.Forms.Panel
+    Friend WithEvents Panel6 As System.Windows.Forms.Panel
+    Friend WithEvents Panel5 As System.Windows.Forms.Panel
+    Friend WithEvents Panel4 As System.Windows.Forms.Panel
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+End Class

@@ -1,0 +1,324 @@
+Partial Public Class frm_Outras_Notas_Itens
+    Inherits System.Windows.Forms.Form
+
+    'Chamado 1473
+    Private Sub Carrega_Totais_Itens()
+        ' Loads the tax and value totals of the current item on the current note into the total
+        ' fields, then reloads the grid and reformats every field.
+        Try
+
+            If IsNumeric(ed_Item.Text) Then
+
+                st_Status.Text = "Aguarde... Atualizando Totais dos Itens."
+                ' DoEvents lets the status text repaint before the blocking query runs.
+                Application.DoEvents()
+
+                Dim SQL As String
+                With TbNotaEmitida_Total
+                    ' An open ADODB recordset cannot be opened again, so the previous result is
+                    ' closed first.
+                    If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
+
+                    ' The GROUP BY on every value column makes NR_QUANTIDADE the number of item
+                    ' rows sharing those exact values, not a sum of quantities. If the item has
+                    ' rows with different values, several groups come back and only the first one
+                    ' is read. No matching row returns no group at all.
+                    SQL = "SELECT ISNULL(COUNT(*),0) AS NR_QUANTIDADE, " _
+                        & "VL_CUSTO_OPERACAO, VL_PIS, VL_COFINS, VL_TOTAL AS VL_PRODUTOS, VL_BASE_ICMS, " _
+                        & "VL_BASE_ICMS_SUBST, VL_ICMS, VL_IPI, VL_ICMS_SUBST, VL_DESCONTO_ITEM AS VL_DESCONTO " _
+                        & "FROM DBO.TBL_NOTAS_EMITIDAS_ITENS " _
+                        & "WHERE (CD_NOTA = " & CLng(ed_Nota.Text) & ") AND (CD_ITEM  = " & ed_Item.Text & ") " _
+                        & "GROUP BY VL_CUSTO_OPERACAO, VL_PIS, VL_COFINS, VL_TOTAL, VL_BASE_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS, VL_IPI, VL_ICMS_SUBST, VL_DESCONTO_ITEM"
+
+
+                    Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbNotaEmitida_Total, SQL)
+
+                    SQL = String.Empty
+                End With
+
+                With TbNotaEmitida_Total
+
+                    .Requery()
+                    If .RecordCount > 0 Then
+
+                        ' Only the first returned group is shown. If no row came back, the fields
+                        ' keep the totals from the previous load. A Null column value cannot
+                        ' become text and ends in the Catch, so the grid and formatting steps are
+                        ' skipped.
+                        ed_TotalQuantidade.Text = .Fields("NR_QUANTIDADE").Value
+                        ed_TotalVlBase_ICMS.Text = .Fields("Vl_BASE_ICMS").Value
+                        ed_TotalVlBase_ICMSSubst.Text = .Fields("Vl_BASE_ICMS_SUBST").Value
+                        ed_TotalVl_ICMS.Text = .Fields("VL_ICMS").Value
+                        ed_TotalVl_ICMSSubst.Text = .Fields("VL_ICMS_SUBST").Value
+                        ed_TotalVl_IPI.Text = .Fields("Vl_IPI").Value
+                        ed_TotalVl_Produtos.Text = .Fields("VL_PRODUTOS").Value
+                        ed_TotalVl_PIS.Text = .Fields("VL_PIS").Value
+                        ed_TotalVl_Cofins.Text = .Fields("VL_COFINS").Value
+                        ed_TotalVl_Custo_Operacao.Text = .Fields("VL_CUSTO_OPERACAO").Value
+                    End If
+                End With
+            End If
+
+            ' Runs even when the item code is not numeric, so the grid and formatting are
+            ' refreshed without reloading the totals.
+            Carrega_Grid_Itens()
+            Formata_Campos()
+
+        Catch ex As Exception
+
+            ' The method name is appended so the error report shows where it came from.
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Non-numeric fields are first reset to a default so that the CDbl and Format calls below
+    ''' cannot throw. The module-level strings Nr_Fator_Conversao and Pr_Maximo_Desconto_Usuario are
+    ''' reset the same way.
+    ''' </summary>
+    Private Sub Formata_Campos()
+        Try
+
+            st_Status.Text = "Aguarde... Formatando Campos."
+            Application.DoEvents()
+
+            If IsNumeric(txt_VlUnitario.Text) = False Then
+                txt_VlUnitario.Text = 0
+            End If
+
+            If IsNumeric(ed_VlTotal.Text) = False Then
+                ed_VlTotal.Text = 0
+            End If
+            ' The quantity defaults to 1, not 0, so quantity times price still yields the unit
+            ' price.
+            If IsNumeric(txt_NrQuantidade.Text) = False Then
+                txt_NrQuantidade.Text = 1
+            End If
+
+            If IsNumeric(txt_AliquotaIPI.Text) = False Then
+                txt_AliquotaIPI.Text = 0
+            End If
+
+            If IsNumeric(txt_PrReducao.Text) = False Then
+                txt_PrReducao.Text = 0
+            End If
+
+            If IsNumeric(txt_PrReducaoST.Text) = False Then
+                txt_PrReducaoST.Text = 0
+            End If
+
+            If IsNumeric(txt_VlAduaneiro.Text) = False Then
+                txt_VlAduaneiro.Text = 0
+            End If
+
+            If IsNumeric(txt_IOF.Text) = False Then
+                txt_IOF.Text = 0
+            End If
+
+            If IsNumeric(txt_Aliquota_ICMS.Text) = False Then
+                txt_Aliquota_ICMS.Text = 0
+            End If
+            If IsNumeric(txt_AliquotaFunrural.Text) = False Then
+                txt_AliquotaFunrural.Text = 0
+            End If
+
+            If IsNumeric(txt_VlDesconto.Text) = False Then
+                txt_VlDesconto.Text = 0
+            End If
+
+            If IsNumeric(txt_PrDesconto.Text) = False Then
+                txt_PrDesconto.Text = 0
+            End If
+
+            If IsNumeric(lbl_VlUnitario_Convertido.Text) = False Then
+                lbl_VlUnitario_Convertido.Text = 0
+            End If
+            If IsNumeric(lbl_NrQuantidade_Convertida.Text) = False Then
+                lbl_NrQuantidade_Convertida.Text = 0
+            End If
+            If IsNumeric(Nr_Fator_Conversao) = False Then
+                Nr_Fator_Conversao = 0
+            End If
+            If IsNumeric(lbl_VlCusto_Unitario_PreCalculo.Text) = False Then
+                lbl_VlCusto_Unitario_PreCalculo.Text = 0
+            End If
+            If IsNumeric(txt_PrMargem_ST.Text) = False Then
+                txt_PrMargem_ST.Text = 0
+            End If
+            If IsNumeric(txt_AliquotaICMS_ST.Text) = False Then
+                txt_AliquotaICMS_ST.Text = 0
+            End If
+            If IsNumeric(Pr_Maximo_Desconto_Usuario) = False Then
+                Pr_Maximo_Desconto_Usuario = 0
+            End If
+
+            If IsNumeric(ed_TotalQuantidade.Text) = False Then
+                ed_TotalQuantidade.Text = 0
+            End If
+
+            If IsNumeric(ed_TotalVl_ICMS.Text) = False Then
+                ed_TotalVl_ICMS.Text = 0
+            End If
+            If IsNumeric(ed_TotalVl_ICMSSubst.Text) = False Then
+                ed_TotalVl_ICMSSubst.Text = 0
+            End If
+
+            If IsNumeric(ed_TotalVl_IPI.Text) = False Then
+                ed_TotalVl_IPI.Text = 0
+            End If
+            If IsNumeric(ed_TotalVl_Produtos.Text) = False Then
+                ed_TotalVl_Produtos.Text = 0
+            End If
+            If IsNumeric(ed_TotalVlBase_ICMS.Text) = False Then
+                ed_TotalVlBase_ICMS.Text = 0
+            End If
+
+            If IsNumeric(ed_TotalVlBase_ICMSSubst.Text) = False Then
+                ed_TotalVlBase_ICMSSubst.Text = 0
+            End If
+
+            If IsNumeric(ed_TotalVl_Cofins.Text) = False Then
+                ed_TotalVl_Cofins.Text = 0
+            End If
+
+            If IsNumeric(ed_TotalVl_PIS.Text) = False Then
+                ed_TotalVl_PIS.Text = 0
+            End If
+
+            ' Only 0 to 7 places are handled. Any other value leaves the quantity text as typed.
+            ' With 3 places, 1234.5 shows as "1,234.500", using the current culture's separators.
+            Select Case Numero_Casas_Decimais_Quantidade
+                Case 0
+                    txt_NrQuantidade.Text = Format(CDbl(txt_NrQuantidade.Text), "#0")
+                    lbl_NrQuantidade_Convertida.Text = Format(CDbl(lbl_NrQuantidade_Convertida.Text), "#0")
+                Case 1
+                    txt_NrQuantidade.Text = Format(CDbl(txt_NrQuantidade.Text), "#,#0.0")
+                    lbl_NrQuantidade_Convertida.Text = Format(CDbl(lbl_NrQuantidade_Convertida.Text), "#,#0.0")
+                Case 2
+                    txt_NrQuantidade.Text = Format(CDbl(txt_NrQuantidade.Text), "#,##0.00")
+                    lbl_NrQuantidade_Convertida.Text = Format(CDbl(lbl_NrQuantidade_Convertida.Text), "#,##0.00")
+                Case 3
+                    txt_NrQuantidade.Text = Format(CDbl(txt_NrQuantidade.Text), "#,###0.000")
+                    lbl_NrQuantidade_Convertida.Text = Format(CDbl(lbl_NrQuantidade_Convertida.Text), "#,###0.000")
+                Case 4
+                    txt_NrQuantidade.Text = Format(CDbl(txt_NrQuantidade.Text), "#,####0.0000")
+                    lbl_NrQuantidade_Convertida.Text = Format(CDbl(lbl_NrQuantidade_Convertida.Text), "#,####0.0000")
+                Case 5
+                    txt_NrQuantidade.Text = Format(CDbl(txt_NrQuantidade.Text), "#,#####0.00000")
+                    lbl_NrQuantidade_Convertida.Text = Format(CDbl(lbl_NrQuantidade_Convertida.Text), "#,#####0.00000")
+                Case 6
+                    txt_NrQuantidade.Text = Format(CDbl(txt_NrQuantidade.Text), "#,######0.000000")
+                    lbl_NrQuantidade_Convertida.Text = Format(CDbl(lbl_NrQuantidade_Convertida.Text), "#,######0.000000")
+                Case 7
+                    txt_NrQuantidade.Text = Format(CDbl(txt_NrQuantidade.Text), "#,#######0.0000000")
+                    lbl_NrQuantidade_Convertida.Text = Format(CDbl(lbl_NrQuantidade_Convertida.Text), "#,#######0.0000000")
+            End Select
+
+            ' Whole-unit items override the decimal formatting above, and "#0" rounds, so 2.6
+            ' becomes "3".
+            If X_Unidade_Inteira Then
+                txt_NrQuantidade.Text = Format(CDbl(txt_NrQuantidade.Text), "#0")
+                If Me.ActiveControl.Name = txt_NrQuantidade.Name Then
+                    ' Shift+End selects from the caret to the end, so the next keystroke replaces
+                    ' the rounded quantity.
+                    SendKeys.Send("+{END}")
+                End If
+            End If
+
+            If X_Unidade_Inteira Then
+                lbl_NrQuantidade_Convertida.Text = Format(CDbl(lbl_NrQuantidade_Convertida.Text), "#0")
+            End If
+
+            ' Same 0 to 7 rule as the quantity. The unit price, the converted price and the
+            ' pre-calculated cost always share one precision.
+            Select Case Numero_Casas_Decimais_Vl_Unitario
+                Case 0
+                    txt_VlUnitario.Text = Format(CDbl(txt_VlUnitario.Text), "#0")
+                    lbl_VlUnitario_Convertido.Text = Format(CDbl(lbl_VlUnitario_Convertido.Text), "#0")
+                    lbl_VlCusto_Unitario_PreCalculo.Text = Format(CDbl(lbl_VlCusto_Unitario_PreCalculo.Text), "#0")
+                Case 1
+                    txt_VlUnitario.Text = Format(CDbl(txt_VlUnitario.Text), "#,#0.0")
+                    lbl_VlUnitario_Convertido.Text = Format(CDbl(lbl_VlUnitario_Convertido.Text), "#,#0.0")
+                    lbl_VlCusto_Unitario_PreCalculo.Text = Format(CDbl(lbl_VlCusto_Unitario_PreCalculo.Text), "#,#0.0")
+                Case 2
+                    txt_VlUnitario.Text = Format(CDbl(txt_VlUnitario.Text), "#,##0.00")
+                    lbl_VlUnitario_Convertido.Text = Format(CDbl(lbl_VlUnitario_Convertido.Text), "#,##0.00")
+                    lbl_VlCusto_Unitario_PreCalculo.Text = Format(CDbl(lbl_VlCusto_Unitario_PreCalculo.Text), "#,##0.00")
+                Case 3
+                    txt_VlUnitario.Text = Format(CDbl(txt_VlUnitario.Text), "#,###0.000")
+                    lbl_VlUnitario_Convertido.Text = Format(CDbl(lbl_VlUnitario_Convertido.Text), "#,###0.000")
+                    lbl_VlCusto_Unitario_PreCalculo.Text = Format(CDbl(lbl_VlCusto_Unitario_PreCalculo.Text), "#,###0.000")
+                Case 4
+                    txt_VlUnitario.Text = Format(CDbl(txt_VlUnitario.Text), "#,####0.0000")
+                    lbl_VlUnitario_Convertido.Text = Format(CDbl(lbl_VlUnitario_Convertido.Text), "#,####0.0000")
+                    lbl_VlCusto_Unitario_PreCalculo.Text = Format(CDbl(lbl_VlCusto_Unitario_PreCalculo.Text), "#,####0.0000")
+                Case 5
+                    txt_VlUnitario.Text = Format(CDbl(txt_VlUnitario.Text), "#,#####0.00000")
+                    lbl_VlUnitario_Convertido.Text = Format(CDbl(lbl_VlUnitario_Convertido.Text), "#,#####0.00000")
+                    lbl_VlCusto_Unitario_PreCalculo.Text = Format(CDbl(lbl_VlCusto_Unitario_PreCalculo.Text), "#,#####0.00000")
+                Case 6
+                    txt_VlUnitario.Text = Format(CDbl(txt_VlUnitario.Text), "#,######0.000000")
+                    lbl_VlUnitario_Convertido.Text = Format(CDbl(lbl_VlUnitario_Convertido.Text), "#,######0.000000")
+                    lbl_VlCusto_Unitario_PreCalculo.Text = Format(CDbl(lbl_VlCusto_Unitario_PreCalculo.Text), "#,######0.000000")
+                Case 7
+                    txt_VlUnitario.Text = Format(CDbl(txt_VlUnitario.Text), "#,#######0.0000000")
+                    lbl_VlUnitario_Convertido.Text = Format(CDbl(lbl_VlUnitario_Convertido.Text), "#,#######0.0000000")
+                    lbl_VlCusto_Unitario_PreCalculo.Text = Format(CDbl(lbl_VlCusto_Unitario_PreCalculo.Text), "#,#######0.0000000")
+            End Select
+
+            ' "Standard" gives thousands separators and two decimals, for example 1234.5 becomes
+            ' "1,234.50".
+            txt_PrMargem_ST.Text = Format(txt_PrMargem_ST.Text, "Standard")
+            txt_AliquotaICMS_ST.Text = Format(txt_AliquotaICMS_ST.Text, "Standard")
+
+            txt_AliquotaIPI.Text = Format(txt_AliquotaIPI.Text, "Standard")
+
+            ' Reduction percentages keep three decimals, unlike the other rates.
+            txt_PrReducao.Text = Format(CDbl(txt_PrReducao.Text), "#,###0.000")
+            txt_PrReducaoST.Text = Format(CDbl(txt_PrReducaoST.Text), "#,###0.000")
+
+            txt_VlAduaneiro.Text = Format(txt_VlAduaneiro.Text, "Standard")
+            txt_IOF.Text = Format(txt_IOF.Text, "Standard")
+
+            txt_Aliquota_ICMS.Text = Format(txt_Aliquota_ICMS.Text, "Standard")
+            txt_AliquotaFunrural.Text = Format(txt_AliquotaFunrural.Text, "Standard")
+
+            txt_VlDesconto.Text = Format(txt_VlDesconto.Text, "Standard")
+            txt_PrDesconto.Text = Format(txt_PrDesconto.Text, "Standard")
+
+            ' The row count is shown with two decimals, like the value totals.
+            ed_TotalQuantidade.Text = Format(ed_TotalQuantidade.Text, "Standard")
+            ed_TotalVl_ICMS.Text = Format(ed_TotalVl_ICMS.Text, "Standard")
+            ed_TotalVl_ICMSSubst.Text = Format(ed_TotalVl_ICMSSubst.Text, "Standard")
+
+            ed_TotalVl_IPI.Text = Format(ed_TotalVl_IPI.Text, "Standard")
+
+            ed_TotalVl_Produtos.Text = Format(ed_TotalVl_Produtos.Text, "Standard")
+            ed_TotalVlBase_ICMS.Text = Format(ed_TotalVlBase_ICMS.Text, "Standard")
+            ed_TotalVlBase_ICMSSubst.Text = Format(ed_TotalVlBase_ICMSSubst.Text, "Standard")
+            ed_TotalVl_PIS.Text = Format(ed_TotalVl_PIS.Text, "Standard")
+            ed_TotalVl_Cofins.Text = Format(ed_TotalVl_Cofins.Text, "Standard")
+
+            ' Finalidade codes 1 and 4 are the only ones where the total is recomputed, and only
+            ' while X_Altera_Valor_Total_Item is False. It runs after the quantity and price
+            ' fields were rounded, so it multiplies the displayed values: quantity "2.500" and
+            ' price "10.00" give 25, shown as "25.00". A non-numeric finalidade text throws and
+            ' lands in the Catch.
+            If ((frm_Outras_Notas.txt_Finalidade_NFe.Text = 1) Or (frm_Outras_Notas.txt_Finalidade_NFe.Text = 4)) And (X_Altera_Valor_Total_Item = False) Then
+                ed_VlTotal.Text = CDbl(txt_NrQuantidade.Text) * CDbl(txt_VlUnitario.Text)
+            End If
+
+            ' The total always shows two decimals, whatever Numero_Casas_Decimais_Vl_Unitario is.
+            ed_VlTotal.Text = Format(ed_VlTotal.Text, "Standard")
+
+            ' This is reached only on success. After an error the status keeps its "Aguarde..."
+            ' text.
+            st_Status.Text = "Pronto."
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+End Class

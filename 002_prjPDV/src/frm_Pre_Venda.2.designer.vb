@@ -1,0 +1,52 @@
+Partial Class frm_Pre_Venda
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Menu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_Novo As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Editar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Excluir As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Pesquisar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Salvar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Cancelar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Ajuda As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Informacao As System.Windows.Forms.ToolStripButton
+    Friend WithEvents separador4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Sair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents Label1 As Label
+    Friend WithEvents btn_Detalhamento As ToolStripDropDownButton
+    Friend WithEvents lbl_Carteira As Label
+    Friend WithEvents btn_Carteira As Button
+    Friend WithEvents txt_Carteira As TextBox
+    Friend WithEvents lbl_FrPagto As Label
+    Friend WithEvents btn_FrPagto As Button
+    Friend WithEvents txt_FrPagto As TextBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents Label25 As Label
+    Friend WithEvents ed_VlTotalNF As TextBox
+    Friend WithEvents Label27 As Label
+    Friend WithEvents ed_NrItens As TextBox
+    Friend WithEvents btn_Detalhamento_Itens As ToolStripMenuItem
+    Friend WithEvents txt_OBS As TextBox
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents pnl_Principal As Panel
+    Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
+    Friend WithEvents btn_Importar_Doc As ToolStripButton
+    Friend WithEvents lbl_Vendedor As Label
+    Friend WithEvents btn_Vendedor As Button
+    Friend WithEvents txt_Vendedor As TextBox
+    Friend WithEvents lbl_Status As Label
+    Friend WithEvents ed_Status As TextBox
+    Friend WithEvents txt_Cliente As TextBox
+    Friend WithEvents btn_Cliente As Button
+    Friend WithEvents lbl_Cliente As Label
+    Friend WithEvents ImprimirRomaneioToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents txt_DtEmissao As TextBox
+    Friend WithEvents Label15 As Label
+    Friend WithEvents btn_Imprimir As ToolStripButton
+    Friend WithEvents Label3 As Label
+    Friend WithEvents ed_VlDesconto_Itens As TextBox
+End Class

@@ -1,0 +1,51 @@
+Partial Class frm_Principal
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents ErrorProvider As System.Windows.Forms.ErrorProvider
+    Friend WithEvents sta_Menu As System.Windows.Forms.StatusStrip
+    Friend WithEvents sta_Menu_Adicional As System.Windows.Forms.StatusStrip
+    Friend WithEvents st_Status As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents st_Usuario As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents st_Versao As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents st_Periodo As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents st_UF As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents rhtCupom As System.Windows.Forms.RichTextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents txt_NrQuantidade As System.Windows.Forms.TextBox
+    Friend WithEvents txt_Codigo_Barra As System.Windows.Forms.TextBox
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents timErros As System.Windows.Forms.Timer
+    Friend WithEvents mnu_Fiscal As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents lbl_VlSubTotal_Venda As System.Windows.Forms.Label
+    Friend WithEvents lab_VlSubTotal_Venda As System.Windows.Forms.Label
+    Friend WithEvents st_PDV As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_Troco As System.Windows.Forms.Label
+    Friend WithEvents mnu_Fiscal_ReducaoZ As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_TEF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_IdentificacaoPAF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_ArqMFD As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_MovRedZ As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_ImprimirCarne As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Cadastros As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Cadastros_Clientes As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pb_Produto As System.Windows.Forms.PictureBox
+    Friend WithEvents mnu_Programar_ECF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_DefinirNomeAplicacaoECF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_Formas_Pagamento As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_LeituraX As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_ProgramarFormaDePagamento As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lbl_Menu_Fiscal As System.Windows.Forms.Label
+    Friend WithEvents mnu_Programar_ECF_StatusDaImpressora As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_TEF_CancelamentoCNC As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Financeiro As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Financeiro_BaixaDeTitulos As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents st_Logoff As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents mnu_Programar_ECF_ProgramarAliquotaDeICMS As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_TabIndiceTecnicoProducao As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pb_Logo As System.Windows.Forms.PictureBox
+    Friend WithEvents pnl_Dados_Produto As System.Windows.Forms.Panel
+    Friend WithEvents mnu_Outras_Funcoes As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Outras_Funcoes_IniciarVenda As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Outras_Funcoes_AdministracaoTEF As System.Windows.Forms.ToolStripMenuItem
+End Class

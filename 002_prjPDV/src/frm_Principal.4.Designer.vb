@@ -1,0 +1,50 @@
+Partial Class frm_Principal
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents lbl_VlSubTotal_Produto As System.Windows.Forms.Label
+    Friend WithEvents pnl_Logo_Mivorio As System.Windows.Forms.Panel
+    Friend WithEvents mnu_Outras_Funcoes_Configurar_Grid As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tim_LeitorBalanca As System.Windows.Forms.Timer
+    Friend WithEvents lab_VlTotal_Venda As System.Windows.Forms.Label
+    Friend WithEvents lbl_VlTotal_Venda As System.Windows.Forms.Label
+    Friend WithEvents mnu_Programar_ECF_Programar_Totalizador_Nao_Fiscal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_ObterDadosUltimaRZ As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pnl_Descricao_Produto As System.Windows.Forms.Panel
+    Friend WithEvents lbl_Produto As System.Windows.Forms.Label
+    Friend WithEvents pnl_Funcoes As System.Windows.Forms.Panel
+    Friend WithEvents st_Serie As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents st_Caixa As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents st_Cod_Empresa As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents st_Cod_Filial As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents lbl_Altera_Quantidade As System.Windows.Forms.Label
+    Friend WithEvents lbl_Cancela_Item As System.Windows.Forms.Label
+    Friend WithEvents lbl_Fechar_Venda As System.Windows.Forms.Label
+    Friend WithEvents lbl_Cancelar_Cupom As System.Windows.Forms.Label
+    Friend WithEvents st_Ultimo_Cupom As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents st_Itens_Cupom As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents mnu_Programar_ECF_ImprimeConfiguracaoImpressora As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_VerificaReducaoZPendente As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_Horario_Verao As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_Flags_ECF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_Flags_Estado_ECF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_Data_Ultimo_Movimento_RZ As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_Verifica_Horario_Verao As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pb_Importacao As System.Windows.Forms.ProgressBar
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_Outras_Funcoes_Cancela_Desconto_Item As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Outras_Funcoes_Cancela_Acréscimo_Item As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Outras_Funcoes_Cancela_Desconto_Total As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Outras_Funcoes_Cancela_Acrescimo_Total As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_Outras_Funcoes_Cancela_Fechamento_Cupom As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator4 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_Outras_Funcoes_Cancela_Recebimento_Nao_Fiscal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Programar_ECF_ObterNumeroFabricacaoECF As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_ImprimirComprovanteEntrega As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_NFCe As ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_NFCe_Gerenciar As ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_NFCe_Inutilizar As ToolStripMenuItem
+    Friend WithEvents st_NrDocumeto As ToolStripStatusLabel
+End Class

@@ -1,0 +1,53 @@
+Partial Class frm_Principal
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnu_Fiscal_SATCFe_Consulta_Ultima_Sessao As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Bloquear_SAT As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Desbloquear_SAT As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_SATCFe_Separador_1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_SAT_Gerenciar_XML As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents img_Registro_Bloqueado As System.Windows.Forms.ImageList
+    Friend WithEvents mnu_Fiscal_Envio_FISCO_ESTOQUE As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_Envio_FISCO_REDUCAOZ As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Cadastros_WebServices_Estoque_RZ As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_EspelhoMFD As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_Arq_AC_1704 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Fiscal_Vendas_Identificadas_CPF_CNPJ As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator6 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator9 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator8 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents ToolStripSeparator7 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CD_ID As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents CD_ITEM As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents CD_MATERIAL As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents CD_CODBARRA As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DS_MATERIAL As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DS_UNIDADE As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NR_SITTRIBUTARIA_ECF As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents AL_ICMS As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NR_QUANTIDADE As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_UNITARIO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_DESCONTO_ITEM As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_DESCONTO_RATEADO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_ACRESCIMO_ITEM As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_ACRESCIMO_RATEADO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents VL_TOTAL_ITEM As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents X_CANCELADO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents X_PROMOCAO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents mnu_Outras_Funcoes_Informar_NF_Emitida_Manualmente As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator10 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents cr_MenuFiscal As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents cr_DemaisFuncoes As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnu_Outras_Funcoes_Leitura_Memoria_Total As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripSeparator11 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnu_Fiscal_ImprimirTrocaMercadoria As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblSucessoTransmissao As System.Windows.Forms.Label
+    Friend WithEvents mnuMFE As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuConsultaStatus As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuGerenciarMFE As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuCadastroPos As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuExportarArquivosXml As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents pnl_Pagamento As System.Windows.Forms.Panel
+    Friend WithEvents pnlNFPafSC As System.Windows.Forms.Panel
+    Friend WithEvents txtSerieNota As TextBox
+End Class

@@ -1,0 +1,398 @@
+Imports System.Drawing
+Imports System.Drawing.Printing
+Imports System.Drawing.Imaging
+Imports System.Windows.Forms
+Imports System.ComponentModel
+Imports System.Text
+Imports CrystalDecisions.CrystalReports.Engine
+Imports System.Resources
+Imports Mivorio.Empresarial.Negocios
+Imports nMivorio.Utils.Extensoes
+Imports Mivorio.Empresarial.Entities
+Imports Mivorio.Empresarial.Entities.Constantes
+Imports Mivorio.Empresarial.Repositorio
+Imports Mivorio.Empresarial.Repositorio.BD
+
+Partial Public Class Boleto
+
+    Private Function VerificarGerarChaveArquivoRemessa(convenio As String) As Byte
+        Return retornarValorConsulta(Of Byte)(String.Format("SELECT X_GERAR_CHAVE_NFE_ARQUIVO_REMESSA FROM TBL_FINANCEIRO_BOLETOS_CONVENIOS WHERE CD_CONVENIO = {0}", convenio), 0, False)
+    End Function
+
+    Public Function BuscarBancoCorrespondente(banco As String) As String
+        Dim strSql As New StringBuilder
+
+        strSql.AppendLine("SELECT TBL_FINANCEIRO_CONTA_CORRENTE_BACEN.CD_BACEN FROM TBL_FINANCEIRO_BOLETOS_CONVENIOS ")
+        strSql.AppendLine("INNER JOIN TBL_FINANCEIRO_CONTA_CORRENTE_BACEN ")
+        strSql.AppendLine("ON TBL_FINANCEIRO_CONTA_CORRENTE_BACEN.CD_BACEN = TBL_FINANCEIRO_BOLETOS_CONVENIOS.CD_BANCO_CORRESPONDENTE")
+        strSql.AppendLine(String.Format("WHERE TBL_FINANCEIRO_BOLETOS_CONVENIOS.CD_CARTEIRA = {0}", banco))
+
+        Return retornarValorConsulta(Of String)(strSql.ToString, Nothing, False)
+    End Function
+
+    Private Function VerificarOrigem(Tag As String, CdLancamento As Long, Optional NrParcela As Integer = 0, Optional Filtro As String = "") As String
+
+        Try
+
+            Dim strSql As String = ""
+
+            Select Case Tag
+                Case "frm_Notas_Faturamento_Dinamico_Fatura"
+                    'Notas baixadas pela fatura (Agrupamento - Relatório Dinâmico)
+                    strSql = "SELECT * FROM DBO.SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_NOTA_FATURAMENTO = " & CdLancamento & Filtro
+
+                Case "frm_Pedidos_Faturamento_Agrupado" 'Tela de Agrupamento de Pedidos (Faturamento)
+                    strSql = "SELECT * FROM DBO.SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_NOTA_FATURAMENTO = " & CdLancamento & Filtro
+
+                Case "frm_Notas_Faturamento"
+                    strSql = "SELECT * FROM DBO.SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_NOTA_FATURAMENTO = " & CdLancamento & Filtro & " ORDER BY NR_PARCELA ASC"
+
+                Case "frm_Notas_Faturamento_NFSe"
+                    strSql = "SELECT * FROM DBO.SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_NOTA_FATURAMENTO = " & CdLancamento & Filtro
+
+                Case "frm_Financeiro_Titulos_AReceber"
+                    strSql = "SELECT * FROM DBO.SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_LANCAMENTO = " & CdLancamento & Filtro & " ORDER BY NR_PARCELA ASC"
+
+                Case "frm_Financeiro_GNRE"
+                    strSql = "SELECT * FROM DBO.SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_LANCAMENTO = " & CdLancamento & Filtro
+
+                Case "frm_Financeiro_Boletos_Impressao_Coletiva",
+                        "frm_Notas_Faturamento_Dinamico",
+                        "frm_Email"
+                    strSql = "SELECT * FROM DBO.SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_LANCAMENTO = " & CdLancamento & " AND NR_PARCELA = " & NrParcela & Filtro
+
+                Case "frm_Financeiro_Agrupamento_Fatura"
+                    strSql = "SELECT * FROM DBO.SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_LANCAMENTO = " & CdLancamento & " AND NR_PARCELA = " & NrParcela & Filtro
+
+                Case "frm_Financeiro_Renegociacao"
+                    strSql = "SELECT * FROM DBO.SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_LANCAMENTO = " & CdLancamento & " AND NR_PARCELA = " & NrParcela & Filtro
+
+                Case "frm_CTe", "frmCteDinamico"
+                    strSql = "SELECT * FROM SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_LANCAMENTO = " & CdLancamento & " AND NR_PARCELA = " & NrParcela & Filtro
+
+                Case "frm_Outras_Notas"
+                    strSql = "SELECT * FROM DBO.SRE_FINANCEIRO_BOLETOS_PARCELAS WHERE CD_NOTA_EMITIDA = " & CdLancamento & Filtro & " ORDER BY NR_PARCELA ASC"
+            End Select
+
+            Return strSql
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+            Return ""
+        End Try
+
+    End Function
+
+    Public Function GetOcorrenciaBancoNordeste(NumeroServico As String) As String
+
+        Dim Ocorrencias As New Dictionary(Of String, String)
+        Dim Ocorrencia As String = ""
+
+        NumeroServico = NumeroServico.Trim
+
+        'banco do nordeste
+        'Retorno CNAB – Registro de Detalhes:
+        Ocorrencias.Add("02", "Entrada Confirmada")
+        Ocorrencias.Add("04", "Alteração")
+        Ocorrencias.Add("06", "Liquidação Normal")
+        Ocorrencias.Add("07", "Pagamento por Conta")
+        Ocorrencias.Add("08", "Pagamento por Cartório")
+        Ocorrencias.Add("09", "Baixa Simples")
+        Ocorrencias.Add("10", "Devolvido - Protestado")
+        Ocorrencias.Add("11", "Em ser")
+        Ocorrencias.Add("12", "Abatimento Concedido")
+        Ocorrencias.Add("13", "Abatimento Cancelado.")
+        Ocorrencias.Add("14", "Vencimento Alterado")
+        Ocorrencias.Add("15", "Baixa Automática")
+        Ocorrencias.Add("18", "Alteração Depositária")
+        Ocorrencias.Add("19", "Confirmação de Protesto")
+        Ocorrencias.Add("20", "Confirmação de Sustar-Protesto")
+        Ocorrencias.Add("21", "Alteração Informações de Controle da Empresa ")
+        Ocorrencias.Add("22", "Alteração ""Seu Número""")
+        Ocorrencias.Add("51", "Entrada Rejeitada")
+
+
+        If ToLong(NumeroServico, 0L) > 51L Then NumeroServico = (ToLong(NumeroServico, 0L) - 50L).ToString.PadLeft(2, "0")
+
+
+        If Ocorrencias.TryGetValue(NumeroServico, Ocorrencia) Then
+            Return Ocorrencia
+        Else
+            Return ""
+        End If
+
+    End Function
+
+
+    Private Sub LimparTemporaria(Tag As String, Codigo_Usuario As Long)
+
+        Try
+
+            Select Case Tag
+                Case "frm_CTe" 'Conhecimento de Transporte Eletrônico
+                    'Limpando Tabela Temporária
+                    st_Status.Text = "Aguarde... Limpando Tabelas Temporárias."
+                    Application.DoEvents()
+
+                    CnBanco.Execute("DELETE FROM DBO.TMP_BOLETOS WHERE CD_USUARIO = " & Codigo_Usuario)
+
+
+                Case "frm_Notas_Faturamento_Dinamico_Fatura", 'Notas baixadas pela fatura (Agrupamento - Relatório Dinâmico)
+                        "frm_Pedidos_Faturamento_Agrupado" 'Tela de Agrupamento de Pedidos (Faturamento)
+                    'Limpando Tabela Temporária
+                    st_Status.Text = "Aguarde... Limpando Tabelas Temporárias."
+                    Application.DoEvents()
+
+                    CnBanco.Execute("DELETE FROM DBO.TMP_BOLETOS WHERE CD_USUARIO = " & Codigo_Usuario)
+
+
+                Case "frm_Notas_Faturamento"
+                    'Limpando Tabela Temporária
+                    st_Status.Text = "Aguarde... Limpando Tabelas Temporárias."
+                    Application.DoEvents()
+
+                    CnBanco.Execute("DELETE FROM DBO.TMP_BOLETOS WHERE CD_USUARIO = " & Codigo_Usuario)
+
+
+                Case "frm_Notas_Faturamento_NFSe"
+                    'Limpando Tabela Temporária
+                    st_Status.Text = "Aguarde... Limpando Tabelas Temporárias."
+                    Application.DoEvents()
+
+                    CnBanco.Execute("DELETE FROM DBO.TMP_BOLETOS WHERE CD_USUARIO = " & Codigo_Usuario)
+
+
+                Case "frm_Financeiro_Titulos_AReceber"
+                    'Limpando Tabela Temporária
+                    st_Status.Text = "Aguarde... Limpando Tabelas Temporárias."
+                    Application.DoEvents()
+
+                    CnBanco.Execute("DELETE FROM DBO.TMP_BOLETOS WHERE CD_USUARIO = " & Codigo_Usuario)
+
+
+                Case "frm_Financeiro_GNRE"
+                    'Limpando Tabela Temporária
+                    st_Status.Text = "Aguarde... Limpando Tabelas Temporárias."
+                    Application.DoEvents()
+
+                    CnBanco.Execute("DELETE FROM DBO.TMP_BOLETOS WHERE CD_USUARIO = " & Codigo_Usuario)
+
+
+                Case "frm_Financeiro_Boletos_Impressao_Coletiva",
+                        "frm_Notas_Faturamento_Dinamico",
+                        "frm_Email",
+                        "frm_Financeiro_Agrupamento_Fatura"
+            End Select
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+        End Try
+
+    End Sub
+
+
+#Region " Objetivo: Calcular a Linha Digitável e Código de Barras "
+
+    'Objetivo: Calcular a Linha Digitável e Código de Barras 
+    'Prepara os dados para montar o código de barras
+    Public Function CodigoBarrasBRB(Banco As String, Moeda As String, FatorVencimento As String, Valor As String, Chave As String) As String
+        Try
+
+            Dim DsCodBarras As String = Banco & Moeda & CalcularFatorVencimento(FatorVencimento) & Valor & Chave.Trim.Replace("-", "").Replace(" ", "")
+            Dim DV As String = CN_DV(DsCodBarras, "070", True, 9)
+
+            DsCodBarras = DsCodBarras.Insert(4, DV)
+
+            Return DsCodBarras
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+            Return ""
+        End Try
+    End Function
+
+    'Calcula a linha digitável
+    Public Function LinhaDigitavelBRB(Banco As String, Moeda As String, FatorVencimento As String, Valor As String, DsCodBarras As String) As String
+        Try
+
+            Dim StrCodBarra As String
+
+            Dim Campo1 As String = Banco & Moeda & Mid$(DsCodBarras, 20, 5)
+            Dim DV1 As String = DV_Linha_Digitavel(Campo1)
+            Campo1 = Campo1 + DV1
+
+            Dim Campo2 As String = Mid$(DsCodBarras, 25, 10)
+            Dim DV2 As String = DV_Linha_Digitavel(Campo2)
+            Campo2 = Campo2 + DV2
+
+            Dim Campo3 As String = Mid$(DsCodBarras, 35, 10)
+            Dim DV3 As String = DV_Linha_Digitavel(Campo3)
+            Campo3 = Campo3 + DV3
+
+            Dim Campo4 As String = Mid$(DsCodBarras, 5, 1)
+            Campo4 = Campo4
+
+            Dim Campo5 As String = CalcularFatorVencimento(FatorVencimento)
+            Campo5 = Campo5 & Valor
+
+            StrCodBarra = Campo1 + Campo2 + Campo3 + Campo4 + Campo5
+
+            Dim mskLinhaDigitavel As New MaskedTextProvider("99999\.99999 99999\.999999 99999\.999999 9 99999999999999")
+            mskLinhaDigitavel.[Set](StrCodBarra)
+
+            StrCodBarra = mskLinhaDigitavel.ToString
+
+            Return StrCodBarra
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+            Return ""
+        End Try
+    End Function
+
+#End Region
+
+#Region "NR Chave Bancária"
+
+    'Número da Chave para BRB
+    Public Function ChaveBRB(CodigoConvenio As String, NossoNumero As String)
+
+        Dim StrChave As String
+        Dim DV As String
+        Dim DVGeral As String
+
+        Dim CodContaCorrente As Integer = retornarValorConsulta(Of Integer)(String.Format("SELECT CD_CONTA_CORRENTE FROM TBL_FINANCEIRO_BOLETOS_CONVENIOS WHERE CD_CONVENIO = {0}", CodigoConvenio), 0, False)
+
+        Dim ADORecordset As New ADODB.Recordset
+        Try
+
+            Dim SQL As New StringBuilder
+
+            With ADORecordset
+                .ActiveConnection = CnBanco
+                .CursorLocation = ADODB.CursorLocationEnum.adUseClient
+
+                SQL.Append("SELECT NR_AGENCIA, NR_CONTACORRENTE, NR_CONTACORRENTE_DV FROM TBL_FINANCEIRO_CONTA_CORRENTE ")
+                SQL.Append(String.Format("WHERE CD_CONTA_CORRENTE = {0}", CodContaCorrente))
+                .Open(SQL.ToString, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
+                SQL.Clear()
+
+                StrChave = String.Format("000 - {0}- {1}{2}070", CType(.Fields("NR_AGENCIA").Value, Object).ToString.PadLeft(3, "0"), (CType(.Fields("NR_CONTACORRENTE").Value, Object).ToString + CType(.Fields("NR_CONTACORRENTE_DV").Value, Object).ToString).PadLeft(7, "0"), NossoNumeroBRB(CodigoConvenio, NossoNumero))
+
+                DV = Modulo_10(StrChave.Trim.Replace("-", "").Replace(" ", ""))
+                StrChave = String.Format("{0}{1}", StrChave, DV)
+
+                DVGeral = Modulo11BRB(StrChave.Trim.Replace("-", "").Replace(" ", ""), "")
+                StrChave = String.Format("{0}{1}", StrChave, DVGeral)
+
+                Return StrChave
+
+            End With
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+            Return ""
+        Finally
+            If ADORecordset.State = ADODB.ObjectStateEnum.adStateOpen Then ADORecordset.Close()
+            ADORecordset = Nothing
+        End Try
+    End Function
+
+    Private Function NossoNumeroBRB(CodigoConvenio As String, NossoNumeroOriginal As String)
+        Dim ADORecordset As New ADODB.Recordset
+        Try
+
+            Dim SQL As New StringBuilder
+
+            With ADORecordset
+                .ActiveConnection = CnBanco
+                .CursorLocation = ADODB.CursorLocationEnum.adUseClient
+
+                SQL.Append("SELECT ISNULL(NR_MODALIDADE_COBRANCA,1) AS NR_MODALIDADE_COBRANCA FROM TBL_FINANCEIRO_BOLETOS_CONVENIOS ")
+                SQL.Append(String.Format("WHERE CD_CONVENIO = {0}", CodigoConvenio))
+                .Open(SQL.ToString, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
+                SQL.Clear()
+
+                Return String.Format("{0}{1}", .Fields("NR_MODALIDADE_COBRANCA").Value, nMivorio.Tools.Utilidades.Preencher(NossoNumeroOriginal, 6, False, False))
+
+            End With
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+            Return ""
+        Finally
+            If ADORecordset.State = ADODB.ObjectStateEnum.adStateOpen Then ADORecordset.Close()
+            ADORecordset = Nothing
+        End Try
+    End Function
+
+#End Region
+
+#Region "NR Chave Bancária "
+
+
+    'Número da Chave para JPMorgan
+    Public Function ChaveJPMorgan(CodigoConvenio As String, NossoNumero As String)
+        Dim StrChave As New StringBuilder
+
+        Dim CodContaCorrente As Integer = retornarValorConsulta(Of Integer)(String.Format("SELECT CD_CONTA_CORRENTE FROM TBL_FINANCEIRO_BOLETOS_CONVENIOS WHERE CD_CONVENIO = {0}", CodigoConvenio), 0, False)
+        Dim ADORecordset As New ADODB.Recordset
+
+        Try
+
+            Dim SQL As New StringBuilder
+
+            With ADORecordset
+                .ActiveConnection = CnBanco
+                .CursorLocation = ADODB.CursorLocationEnum.adUseClient
+
+                SQL.Append("SELECT NR_AGENCIA, NR_CONTACORRENTE, NR_CONTACORRENTE_DV FROM TBL_FINANCEIRO_CONTA_CORRENTE ")
+                SQL.Append(String.Format("WHERE CD_CONTA_CORRENTE = {0}", CodContaCorrente))
+                .Open(SQL.ToString, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
+                SQL.Clear()
+
+                StrChave.Append(CType(.Fields("NR_AGENCIA").Value, Object).ToString.PadLeft(4, CChar("0")))
+                StrChave.Append((CType(.Fields("NR_CONTACORRENTE").Value, Object).ToString + CType(.Fields("NR_CONTACORRENTE_DV").Value, Object).ToString).PadLeft(10, CChar("0")))
+                StrChave.Append(NossoNumero.PadLeft(11, CChar("0")))
+
+                Return StrChave.ToString
+
+            End With
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+            Return ""
+        Finally
+            If ADORecordset.State = ADODB.ObjectStateEnum.adStateOpen Then ADORecordset.Close()
+            ADORecordset = Nothing
+        End Try
+    End Function
+
+#End Region
+
+#Region " Objetivo: Calcular a Linha Digitável e Código de Barras "
+
+
+    'Objetivo: Calcular a Linha Digitável e Código de Barras 
+    'Prepara os dados para montar o código de barras
+    Public Function CodigoBarrasJPMorgan(Banco As String, Moeda As String, FatorVencimento As String, Valor As String, Chave As String) As String
+
+        Try
+
+            Dim DsCodBarras As String = Banco & Moeda & Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(FatorVencimento)), "0000") & Valor & Chave.Trim.Replace("-", "").Replace(" ", "")
+            Dim DV As String = CN_DV(DsCodBarras, Banco, True, 9)
+
+            DsCodBarras = DsCodBarras.Insert(4, DV)
+
+            Return DsCodBarras
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+            Return ""
+        End Try
+
+    End Function
+
+#End Region
+
+End Class

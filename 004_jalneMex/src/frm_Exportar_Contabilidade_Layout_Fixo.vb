@@ -1,0 +1,393 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
+    Inherits System.Windows.Forms.Form
+
+    Private X_Contabiliza_Outra_Filial As Boolean = False
+
+    ''' <summary>
+    ''' Every control is created inside InitializeComponent, so any setup that touches controls must
+    ''' come after this call.
+    ''' </summary>
+    Public Sub New()
+
+        ' Esta chamada é exigida pelo Windows Form Designer.
+        InitializeComponent()
+
+        ' Adicione qualquer inicialização depois da chamada InitializeComponent().
+
+    End Sub
+
+    'Descartar substituições de formulário para limpar a lista de componentes.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            ' The designer code never assigns components, so it stays Nothing here, and this check
+            ' keeps Dispose from failing on it.
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            ' This runs in Finally so the base form is released even when disposing the components
+            ' throws.
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Exigido pelo Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'OBSERVAÇÃO: o procedimento a seguir é exigido pelo Windows Form Designer
+    'Pode ser modificado usando o Windows Form Designer.  
+    'Não o modifique usando o editor de códigos.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frm_Exportar_Contabilidade_Layout_Fixo))
+        Me.bar_Menu = New System.Windows.Forms.ToolStrip()
+        Me.btn_Ajuda = New System.Windows.Forms.ToolStripButton()
+        Me.btn_Executar = New System.Windows.Forms.ToolStripButton()
+        Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
+        Me.btn_Sair = New System.Windows.Forms.ToolStripButton()
+        Me.ProgressBar = New System.Windows.Forms.ToolStripProgressBar()
+        Me.fdb_DestinoArquivo = New System.Windows.Forms.FolderBrowserDialog()
+        Me.Panel = New System.Windows.Forms.Panel()
+        Me.grp_Lancamentos_Contabeis = New System.Windows.Forms.GroupBox()
+        Me.ckd_SelecionarTodas = New System.Windows.Forms.CheckBox()
+        Me.ckd_Opcoes_LctoContabil = New System.Windows.Forms.CheckedListBox()
+        Me.btn_PesqArquivo = New System.Windows.Forms.Button()
+        Me.txt_Caminho_Arquivo = New System.Windows.Forms.TextBox()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.txt_DtInicial = New System.Windows.Forms.TextBox()
+        Me.txt_DtFinal = New System.Windows.Forms.TextBox()
+        Me.lbl_Filial = New System.Windows.Forms.Label()
+        Me.btn_Filial = New System.Windows.Forms.Button()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.txt_Filial = New System.Windows.Forms.TextBox()
+        Me.lbl_Empresa = New System.Windows.Forms.Label()
+        Me.btn_Empresa = New System.Windows.Forms.Button()
+        Me.Label6 = New System.Windows.Forms.Label()
+        Me.txt_Empresa = New System.Windows.Forms.TextBox()
+        Me.Label15 = New System.Windows.Forms.Label()
+        Me.Label14 = New System.Windows.Forms.Label()
+        Me.TreeView = New System.Windows.Forms.TreeView()
+        Me.bar_Menu.SuspendLayout()
+        Me.Panel.SuspendLayout()
+        Me.grp_Lancamentos_Contabeis.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'bar_Menu
+        '
+        Me.bar_Menu.BackColor = System.Drawing.SystemColors.ButtonFace
+        Me.bar_Menu.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btn_Ajuda, Me.btn_Executar, Me.ToolStripSeparator1, Me.btn_Sair, Me.ProgressBar})
+        Me.bar_Menu.LayoutStyle = System.Windows.Forms.ToolStripLayoutStyle.HorizontalStackWithOverflow
+        Me.bar_Menu.Location = New System.Drawing.Point(0, 0)
+        Me.bar_Menu.Name = "bar_Menu"
+        Me.bar_Menu.RenderMode = System.Windows.Forms.ToolStripRenderMode.System
+        Me.bar_Menu.Size = New System.Drawing.Size(799, 25)
+        Me.bar_Menu.TabIndex = 0
+        '
+        'btn_Ajuda
+        '
+        Me.btn_Ajuda.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Ajuda.Image = CType(resources.GetObject("btn_Ajuda.Image"), System.Drawing.Image)
+        Me.btn_Ajuda.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Ajuda.Name = "btn_Ajuda"
+        Me.btn_Ajuda.Size = New System.Drawing.Size(23, 22)
+        '
+        'btn_Executar
+        '
+        Me.btn_Executar.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Executar.Image = CType(resources.GetObject("btn_Executar.Image"), System.Drawing.Image)
+        Me.btn_Executar.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Executar.Name = "btn_Executar"
+        Me.btn_Executar.Size = New System.Drawing.Size(23, 22)
+        '
+        'ToolStripSeparator1
+        '
+        Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
+        Me.ToolStripSeparator1.Size = New System.Drawing.Size(6, 25)
+        '
+        'btn_Sair
+        '
+        Me.btn_Sair.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
+        Me.btn_Sair.Image = CType(resources.GetObject("btn_Sair.Image"), System.Drawing.Image)
+        Me.btn_Sair.ImageTransparentColor = System.Drawing.Color.Magenta
+        Me.btn_Sair.Name = "btn_Sair"
+        Me.btn_Sair.Size = New System.Drawing.Size(23, 22)
+        '
+        'ProgressBar
+        '
+        Me.ProgressBar.Alignment = System.Windows.Forms.ToolStripItemAlignment.Right
+        Me.ProgressBar.AutoSize = False
+        Me.ProgressBar.Name = "ProgressBar"
+        Me.ProgressBar.Size = New System.Drawing.Size(300, 22)
+        Me.ProgressBar.Visible = False
+        '
+        'Panel
+        '
+        Me.Panel.Controls.Add(Me.grp_Lancamentos_Contabeis)
+        Me.Panel.Controls.Add(Me.btn_PesqArquivo)
+        Me.Panel.Controls.Add(Me.txt_Caminho_Arquivo)
+        Me.Panel.Controls.Add(Me.Label1)
+        Me.Panel.Controls.Add(Me.txt_DtInicial)
+        Me.Panel.Controls.Add(Me.txt_DtFinal)
+        Me.Panel.Controls.Add(Me.lbl_Filial)
+        Me.Panel.Controls.Add(Me.btn_Filial)
+        Me.Panel.Controls.Add(Me.Label4)
+        Me.Panel.Controls.Add(Me.txt_Filial)
+        Me.Panel.Controls.Add(Me.lbl_Empresa)
+        Me.Panel.Controls.Add(Me.btn_Empresa)
+        Me.Panel.Controls.Add(Me.Label6)
+        Me.Panel.Controls.Add(Me.txt_Empresa)
+        Me.Panel.Controls.Add(Me.Label15)
+        Me.Panel.Controls.Add(Me.Label14)
+        Me.Panel.Dock = System.Windows.Forms.DockStyle.Top
+        Me.Panel.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Panel.Location = New System.Drawing.Point(0, 25)
+        Me.Panel.Name = "Panel"
+        Me.Panel.Size = New System.Drawing.Size(799, 390)
+        Me.Panel.TabIndex = 1
+        '
+        'grp_Lancamentos_Contabeis
+        '
+        Me.grp_Lancamentos_Contabeis.Controls.Add(Me.ckd_SelecionarTodas)
+        Me.grp_Lancamentos_Contabeis.Controls.Add(Me.ckd_Opcoes_LctoContabil)
+        Me.grp_Lancamentos_Contabeis.Location = New System.Drawing.Point(4, 160)
+        Me.grp_Lancamentos_Contabeis.Name = "grp_Lancamentos_Contabeis"
+        Me.grp_Lancamentos_Contabeis.Size = New System.Drawing.Size(792, 213)
+        Me.grp_Lancamentos_Contabeis.TabIndex = 11
+        Me.grp_Lancamentos_Contabeis.TabStop = False
+        Me.grp_Lancamentos_Contabeis.Text = "Origem Lançamentos Contábeis"
+        '
+        'ckd_SelecionarTodas
+        '
+        Me.ckd_SelecionarTodas.AutoSize = True
+        Me.ckd_SelecionarTodas.Location = New System.Drawing.Point(146, 190)
+        Me.ckd_SelecionarTodas.Name = "ckd_SelecionarTodas"
+        Me.ckd_SelecionarTodas.Size = New System.Drawing.Size(107, 17)
+        Me.ckd_SelecionarTodas.TabIndex = 1
+        Me.ckd_SelecionarTodas.Text = "Selecionar Todas"
+        Me.ckd_SelecionarTodas.UseVisualStyleBackColor = True
+        '
+        'ckd_Opcoes_LctoContabil
+        '
+        Me.ckd_Opcoes_LctoContabil.CheckOnClick = True
+        Me.ckd_Opcoes_LctoContabil.FormattingEnabled = True
+        Me.ckd_Opcoes_LctoContabil.Items.AddRange(New Object() {"Transferencias Entre Contas Correntes", "Saidas Lancamento Diario", "Saidas Via Contas A Pagar", "Entradas Via Contas A Receber", "Entradas Lancamentos Diarios", "Movimentacoes Cheques Recebidos", "Notas de Venda", "Notas de Compra", "Requisições", "Outras Notas"})
+        Me.ckd_Opcoes_LctoContabil.Location = New System.Drawing.Point(147, 20)
+        Me.ckd_Opcoes_LctoContabil.Name = "ckd_Opcoes_LctoContabil"
+        Me.ckd_Opcoes_LctoContabil.Size = New System.Drawing.Size(523, 164)
+        Me.ckd_Opcoes_LctoContabil.TabIndex = 0
+        '
+        'btn_PesqArquivo
+        '
+        Me.btn_PesqArquivo.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_PesqArquivo.Location = New System.Drawing.Point(648, 108)
+        Me.btn_PesqArquivo.Name = "btn_PesqArquivo"
+        Me.btn_PesqArquivo.Size = New System.Drawing.Size(25, 23)
+        Me.btn_PesqArquivo.TabIndex = 101
+        Me.btn_PesqArquivo.TabStop = False
+        Me.btn_PesqArquivo.Text = "..."
+        Me.btn_PesqArquivo.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.btn_PesqArquivo.UseVisualStyleBackColor = True
+        '
+        'txt_Caminho_Arquivo
+        '
+        Me.txt_Caminho_Arquivo.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txt_Caminho_Arquivo.Location = New System.Drawing.Point(150, 109)
+        Me.txt_Caminho_Arquivo.Name = "txt_Caminho_Arquivo"
+        Me.txt_Caminho_Arquivo.Size = New System.Drawing.Size(495, 21)
+        Me.txt_Caminho_Arquivo.TabIndex = 9
+        Me.txt_Caminho_Arquivo.Text = "c:\"
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label1.Location = New System.Drawing.Point(13, 112)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(120, 13)
+        Me.Label1.TabIndex = 100
+        Me.Label1.Text = "Caminho do Arquivo"
+        '
+        'txt_DtInicial
+        '
+        Me.txt_DtInicial.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txt_DtInicial.Location = New System.Drawing.Point(150, 13)
+        Me.txt_DtInicial.Name = "txt_DtInicial"
+        Me.txt_DtInicial.Size = New System.Drawing.Size(86, 21)
+        Me.txt_DtInicial.TabIndex = 1
+        Me.txt_DtInicial.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'txt_DtFinal
+        '
+        Me.txt_DtFinal.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txt_DtFinal.Location = New System.Drawing.Point(150, 37)
+        Me.txt_DtFinal.Name = "txt_DtFinal"
+        Me.txt_DtFinal.Size = New System.Drawing.Size(86, 21)
+        Me.txt_DtFinal.TabIndex = 2
+        Me.txt_DtFinal.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lbl_Filial
+        '
+        Me.lbl_Filial.AutoSize = True
+        Me.lbl_Filial.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_Filial.Location = New System.Drawing.Point(242, 89)
+        Me.lbl_Filial.Name = "lbl_Filial"
+        Me.lbl_Filial.Size = New System.Drawing.Size(43, 13)
+        Me.lbl_Filial.TabIndex = 98
+        Me.lbl_Filial.Text = "FILIAL"
+        '
+        'btn_Filial
+        '
+        Me.btn_Filial.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_Filial.Location = New System.Drawing.Point(211, 84)
+        Me.btn_Filial.Name = "btn_Filial"
+        Me.btn_Filial.Size = New System.Drawing.Size(25, 23)
+        Me.btn_Filial.TabIndex = 6
+        Me.btn_Filial.TabStop = False
+        Me.btn_Filial.Text = "..."
+        Me.btn_Filial.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.btn_Filial.UseVisualStyleBackColor = True
+        '
+        'Label4
+        '
+        Me.Label4.AutoSize = True
+        Me.Label4.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label4.Location = New System.Drawing.Point(101, 89)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Size = New System.Drawing.Size(32, 13)
+        Me.Label4.TabIndex = 97
+        Me.Label4.Text = "Filial"
+        '
+        'txt_Filial
+        '
+        Me.txt_Filial.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txt_Filial.Location = New System.Drawing.Point(150, 85)
+        Me.txt_Filial.Name = "txt_Filial"
+        Me.txt_Filial.Size = New System.Drawing.Size(60, 21)
+        Me.txt_Filial.TabIndex = 5
+        Me.txt_Filial.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'lbl_Empresa
+        '
+        Me.lbl_Empresa.AutoSize = True
+        Me.lbl_Empresa.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lbl_Empresa.Location = New System.Drawing.Point(242, 65)
+        Me.lbl_Empresa.Name = "lbl_Empresa"
+        Me.lbl_Empresa.Size = New System.Drawing.Size(59, 13)
+        Me.lbl_Empresa.TabIndex = 96
+        Me.lbl_Empresa.Text = "EMPRESA"
+        '
+        'btn_Empresa
+        '
+        Me.btn_Empresa.Font = New System.Drawing.Font("Tahoma", 6.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btn_Empresa.Location = New System.Drawing.Point(211, 60)
+        Me.btn_Empresa.Name = "btn_Empresa"
+        Me.btn_Empresa.Size = New System.Drawing.Size(25, 23)
+        Me.btn_Empresa.TabIndex = 4
+        Me.btn_Empresa.Text = "..."
+        Me.btn_Empresa.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.btn_Empresa.UseVisualStyleBackColor = True
+        '
+        'Label6
+        '
+        Me.Label6.AutoSize = True
+        Me.Label6.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label6.Location = New System.Drawing.Point(77, 65)
+        Me.Label6.Name = "Label6"
+        Me.Label6.Size = New System.Drawing.Size(56, 13)
+        Me.Label6.TabIndex = 95
+        Me.Label6.Text = "Empresa"
+        '
+        'txt_Empresa
+        '
+        Me.txt_Empresa.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txt_Empresa.Location = New System.Drawing.Point(150, 61)
+        Me.txt_Empresa.Name = "txt_Empresa"
+        Me.txt_Empresa.Size = New System.Drawing.Size(60, 21)
+        Me.txt_Empresa.TabIndex = 3
+        Me.txt_Empresa.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
+        '
+        'Label15
+        '
+        Me.Label15.AutoSize = True
+        Me.Label15.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label15.Location = New System.Drawing.Point(70, 41)
+        Me.Label15.Name = "Label15"
+        Me.Label15.Size = New System.Drawing.Size(63, 13)
+        Me.Label15.TabIndex = 94
+        Me.Label15.Text = "Data Final"
+        '
+        'Label14
+        '
+        Me.Label14.AutoSize = True
+        Me.Label14.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Label14.Location = New System.Drawing.Point(62, 17)
+        Me.Label14.Name = "Label14"
+        Me.Label14.Size = New System.Drawing.Size(71, 13)
+        Me.Label14.TabIndex = 93
+        Me.Label14.Text = "Data Inicial"
+        '
+        'TreeView
+        '
+        Me.TreeView.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.TreeView.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.TreeView.Location = New System.Drawing.Point(0, 415)
+        Me.TreeView.Name = "TreeView"
+        Me.TreeView.Size = New System.Drawing.Size(799, 277)
+        Me.TreeView.TabIndex = 11
+        '
+        'frm_Exportar_Contabilidade_Layout_Fixo
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(799, 692)
+        Me.Controls.Add(Me.TreeView)
+        Me.Controls.Add(Me.Panel)
+        Me.Controls.Add(Me.bar_Menu)
+        Me.KeyPreview = True
+        Me.Name = "frm_Exportar_Contabilidade_Layout_Fixo"
+        Me.Tag = "9"
+        Me.Text = "Gerar Arquivos Contábeis"
+        Me.bar_Menu.ResumeLayout(False)
+        Me.bar_Menu.PerformLayout()
+        Me.Panel.ResumeLayout(False)
+        Me.Panel.PerformLayout()
+        Me.grp_Lancamentos_Contabeis.ResumeLayout(False)
+        Me.grp_Lancamentos_Contabeis.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents bar_Menu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_Ajuda As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Executar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Sair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ProgressBar As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents fdb_DestinoArquivo As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents Panel As System.Windows.Forms.Panel
+    Friend WithEvents txt_DtInicial As System.Windows.Forms.TextBox
+    Friend WithEvents txt_DtFinal As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Filial As Label
+    Friend WithEvents btn_Filial As Button
+    Friend WithEvents Label4 As Label
+    Friend WithEvents txt_Filial As TextBox
+    Friend WithEvents lbl_Empresa As Label
+    Friend WithEvents btn_Empresa As Button
+    Friend WithEvents Label6 As Label
+    Friend WithEvents txt_Empresa As TextBox
+    Friend WithEvents Label15 As Label
+    Friend WithEvents Label14 As Label
+    Friend WithEvents TreeView As TreeView
+    Friend WithEvents grp_Lancamentos_Contabeis As GroupBox
+    ''' <summary>
+    ''' An item's index comes from its position in the AddRange list, so reordering the items
+    ''' changes which index each entry source has.
+    ''' </summary>
+    Friend WithEvents ckd_Opcoes_LctoContabil As CheckedListBox
+    Friend WithEvents ckd_SelecionarTodas As CheckBox
+    Friend WithEvents btn_PesqArquivo As Button
+    Friend WithEvents txt_Caminho_Arquivo As TextBox
+    Friend WithEvents Label1 As Label
+End Class

@@ -1,0 +1,55 @@
+Partial Public Class frm_Exportar_Nota_Paulista
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Menu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_Ajuda As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Executar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Sair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ProgressBar As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents fdb_DestinoArquivo As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents Panel As System.Windows.Forms.Panel
+    Friend WithEvents txt_DtInicial As System.Windows.Forms.TextBox
+    Friend WithEvents txt_DtFinal As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Filial As System.Windows.Forms.Label
+    Friend WithEvents btn_Filial As System.Windows.Forms.Button
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents txt_Filial As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Empresa As System.Windows.Forms.Label
+    Friend WithEvents btn_Empresa As System.Windows.Forms.Button
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txt_Empresa As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents txt_NrDocumento_Inicial As System.Windows.Forms.TextBox
+    Friend WithEvents txt_NrDocumento_Final As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txt_SerieNF As System.Windows.Forms.TextBox
+    Friend WithEvents btn_SerieNF As System.Windows.Forms.Button
+    Friend WithEvents lbl_SerieNF As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents grb_Filtros As System.Windows.Forms.GroupBox
+    Friend WithEvents tab_Principal As System.Windows.Forms.TabControl
+    Friend WithEvents tab_Notas As System.Windows.Forms.TabPage
+    Friend WithEvents dgv_Nota As System.Windows.Forms.DataGridView
+    Friend WithEvents btn_Todos As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Nenhum As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Pesquisar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents txt_Entidade As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Entidade As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents btn_Entidade As System.Windows.Forms.Button
+    Friend WithEvents grp_Arquivo As System.Windows.Forms.GroupBox
+    Friend WithEvents btn_PesqArquivo As System.Windows.Forms.Button
+    Friend WithEvents txt_Caminho_Arquivo As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents CD_LANCAMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DS_ORIGEM As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DT_EMISSAO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents CD_STATUS As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents NR_DOCUMENTO As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents CD_CLIENTE As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DS_CLIENTE As System.Windows.Forms.DataGridViewTextBoxColumn
+End Class

@@ -1,0 +1,51 @@
+Partial Class frm_Exportar_Outros
+	Inherits System.Windows.Forms.Form
+
+	Friend WithEvents bar_Menu As ToolStrip
+	Friend WithEvents btn_Ajuda As ToolStripButton
+	Friend WithEvents btn_Executar As ToolStripButton
+	Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+	Friend WithEvents btn_Sair As ToolStripButton
+	Friend WithEvents ProgressBar As ToolStripProgressBar
+	Friend WithEvents fdb_DestinoArquivo As FolderBrowserDialog
+	Friend WithEvents Panel As System.Windows.Forms.Panel
+	Friend WithEvents Label2 As Label
+	Friend WithEvents btn_PesqArquivo As Button
+	Friend WithEvents txt_Caminho_Arquivo As TextBox
+	Friend WithEvents Label1 As Label
+	Friend WithEvents txt_DtInicial As TextBox
+	Friend WithEvents txt_DtFinal As TextBox
+	Friend WithEvents lbl_Filial As Label
+	Friend WithEvents btn_Filial As Button
+	Friend WithEvents lab_Filial As Label
+	Friend WithEvents txt_Filial As TextBox
+	Friend WithEvents lbl_Empresa As Label
+	Friend WithEvents btn_Empresa As Button
+	Friend WithEvents lab_Empresa As Label
+	Friend WithEvents txt_Empresa As TextBox
+	Friend WithEvents lbDataFinal As Label
+	Friend WithEvents lbDataInicial As Label
+	Friend WithEvents ckd_Opcoes As CheckedListBox
+	Friend WithEvents lbl_Entidade As Label
+	Friend WithEvents btn_Entidade As Button
+	Friend WithEvents lab_Entidade As Label
+	Friend WithEvents txt_Entidade As TextBox
+	Friend WithEvents txt_Marca As TextBox
+	Friend WithEvents lab_Marca As Label
+	Friend WithEvents btn_Marca As Button
+	Friend WithEvents lbl_Marca As Label
+	Friend WithEvents lbl_Produto As Label
+	Friend WithEvents btn_Produto As Button
+	Friend WithEvents lab_Produto As Label
+	Friend WithEvents txt_Produto As TextBox
+	Friend WithEvents lbl_SubGrupo As Label
+	Friend WithEvents btn_SubGrupo As Button
+	Friend WithEvents lab_SubGrupo As Label
+	Friend WithEvents txt_SubGrupo As TextBox
+	Friend WithEvents Label24 As Label
+	Friend WithEvents cmb_TipoArquivo As ComboBox
+	Friend WithEvents TreeView As System.Windows.Forms.TreeView
+	Friend WithEvents cmb_UsarTabelaPreco As ComboBox
+	Friend WithEvents lbDataMovimentacao As Label
+	Friend WithEvents lab_Unidade As Label
+End Class

@@ -1,0 +1,50 @@
+Partial Class frm_Importar_Arquivo_MFD_PDV_Cotepe
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Menu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_Ajuda As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Executar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Sair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ProgressBar As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents fdb_DestinoArquivo As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents Panel As System.Windows.Forms.Panel
+    Friend WithEvents btn_PesqArquivo As System.Windows.Forms.Button
+    Friend WithEvents txt_Caminho_Arquivo As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txt_Filial As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Filial As System.Windows.Forms.Button
+    Friend WithEvents lbl_Filial As System.Windows.Forms.Label
+    Friend WithEvents lbl_Empresa As System.Windows.Forms.Label
+    Friend WithEvents btn_Empresa As System.Windows.Forms.Button
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txt_Empresa As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents txt_Natureza As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Natureza As System.Windows.Forms.Button
+    Friend WithEvents lbl_Natureza As System.Windows.Forms.Label
+    Friend WithEvents txt_SubGrupo As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents btn_SubGrupo As System.Windows.Forms.Button
+    Friend WithEvents lbl_SubGrupo As System.Windows.Forms.Label
+    Friend WithEvents txt_Tipo_Item As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents btn_Tipo_Item As System.Windows.Forms.Button
+    Friend WithEvents lbl_Tipo_Item As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents cmb_GeraFinanceiro_TEF As System.Windows.Forms.ComboBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents txt_Natureza_ST As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Natureza_ST As System.Windows.Forms.Button
+    Friend WithEvents lbl_Natureza_ST As System.Windows.Forms.Label
+    Friend WithEvents cmb_GeraFinanceiro As System.Windows.Forms.ComboBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents btn_Historico_Alteracoes As System.Windows.Forms.ToolStripButton
+    Friend WithEvents gb_ExcluirDados As System.Windows.Forms.GroupBox
+    Friend WithEvents Label9 As Label
+    Friend WithEvents txt_Impressora As TextBox
+    Friend WithEvents btn_Impressora As Button
+    Friend WithEvents lbl_Impressora As Label
+    Friend WithEvents Label11 As Label
+End Class

@@ -1,0 +1,50 @@
+Partial Class frm_Importar_NFCeSAT
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Menu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_Ajuda As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Executar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Sair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ProgressBar As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents fdb_DestinoArquivo As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents Panel As System.Windows.Forms.Panel
+    Friend WithEvents btn_PesqArquivo As System.Windows.Forms.Button
+    Friend WithEvents txt_Caminho_Arquivo As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents txt_Natureza As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Natureza As System.Windows.Forms.Button
+    Friend WithEvents lbl_Natureza As System.Windows.Forms.Label
+    Friend WithEvents txt_SubGrupo As System.Windows.Forms.TextBox
+    Friend WithEvents label_SubGrupo As System.Windows.Forms.Label
+    Friend WithEvents btn_SubGrupo As System.Windows.Forms.Button
+    Friend WithEvents lbl_SubGrupo As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents txt_Natureza_ST As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Natureza_ST As System.Windows.Forms.Button
+    Friend WithEvents lbl_Natureza_ST As System.Windows.Forms.Label
+    Friend WithEvents cmb_GeraFinanceiro As System.Windows.Forms.ComboBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents btn_Historico_Alteracoes As System.Windows.Forms.ToolStripButton
+    Friend WithEvents TreeView As System.Windows.Forms.TreeView
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_SalvarTreeView As System.Windows.Forms.ToolStripButton
+    Friend WithEvents lbl_Entidade As System.Windows.Forms.Label
+    Friend WithEvents btn_Entidade As System.Windows.Forms.Button
+    Friend WithEvents lab_Entidade As System.Windows.Forms.Label
+    Friend WithEvents txt_Entidade As System.Windows.Forms.TextBox
+    Friend WithEvents cmb_TipoArquivoImportar As System.Windows.Forms.ComboBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents lbl_FormaPagamento As System.Windows.Forms.Label
+    Friend WithEvents btn_FormaPagamento As System.Windows.Forms.Button
+    Friend WithEvents label_FormaPagamento As System.Windows.Forms.Label
+    Friend WithEvents txt_FormaPagamento As System.Windows.Forms.TextBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents txt_Impressora As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Impressora As System.Windows.Forms.Button
+    Friend WithEvents lbl_Impressora As System.Windows.Forms.Label
+    Friend WithEvents cmb_CadastraProduto As System.Windows.Forms.ComboBox
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txt_Tipo_Item As System.Windows.Forms.TextBox
+End Class

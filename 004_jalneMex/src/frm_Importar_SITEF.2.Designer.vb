@@ -1,0 +1,49 @@
+Partial Class frm_Importar_SITEF
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Menu As ToolStrip
+    Friend WithEvents btn_Ajuda As ToolStripButton
+    Friend WithEvents btn_Executar As ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
+    Friend WithEvents btn_Sair As ToolStripButton
+    Friend WithEvents ProgressBar As ToolStripProgressBar
+    Friend WithEvents fdb_DestinoArquivo As FolderBrowserDialog
+    Friend WithEvents Panel As System.Windows.Forms.Panel
+    Friend WithEvents btn_PesqArquivo As Button
+    Friend WithEvents txt_Caminho_Arquivo As TextBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents Label5 As Label
+    Friend WithEvents txt_Filial As TextBox
+    Friend WithEvents btn_Filial As Button
+    Friend WithEvents lbl_Filial As Label
+    Friend WithEvents lbl_Empresa As Label
+    Friend WithEvents btn_Empresa As Button
+    Friend WithEvents Label6 As Label
+    Friend WithEvents txt_Empresa As TextBox
+    Friend WithEvents txt_Cliente As TextBox
+    Friend WithEvents Label2 As Label
+    Friend WithEvents btn_Cliente As Button
+    Friend WithEvents lbl_Cliente As Label
+    Friend WithEvents txt_Carteira As TextBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents btn_Carteira As Button
+    Friend WithEvents lbl_Carteira As Label
+    Friend WithEvents txt_FormaPagamento As TextBox
+    Friend WithEvents Label3 As Label
+    Friend WithEvents btn_FormaPagamento As Button
+    Friend WithEvents lbl_FormaPagamento As Label
+    Friend WithEvents gb_Taxas As GroupBox
+    Friend WithEvents cmb_GeraTaxasCaixaDiario As ComboBox
+    Friend WithEvents Label8 As Label
+    Friend WithEvents txt_Conta_Contabil As TextBox
+    Friend WithEvents Label10 As Label
+    Friend WithEvents btn_Conta_Contabil As Button
+    Friend WithEvents lbl_Conta_Contabil As Label
+    Friend WithEvents txt_Conta_Corrente As TextBox
+    Friend WithEvents Label4 As Label
+    Friend WithEvents btn_Conta_Corrente As Button
+    Friend WithEvents lbl_Conta_Corrente As Label
+    Friend WithEvents txt_Historico_Contabil As TextBox
+    Friend WithEvents Label9 As Label
+    Friend WithEvents btn_Historico_Contabil As Button
+End Class

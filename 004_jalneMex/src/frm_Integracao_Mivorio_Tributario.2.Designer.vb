@@ -1,0 +1,51 @@
+Partial Class frm_Integracao_Mivorio_Tributario
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents bar_Menu As System.Windows.Forms.ToolStrip
+    Friend WithEvents btn_Ajuda As System.Windows.Forms.ToolStripButton
+    Friend WithEvents btn_Executar As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents btn_Sair As System.Windows.Forms.ToolStripButton
+    Friend WithEvents ProgressBar As System.Windows.Forms.ToolStripProgressBar
+    Friend WithEvents fdb_DestinoArquivo As System.Windows.Forms.FolderBrowserDialog
+    Friend WithEvents Panel As System.Windows.Forms.Panel
+    Friend WithEvents txt_DtInicial As System.Windows.Forms.TextBox
+    Friend WithEvents txt_DtFinal As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Filial As System.Windows.Forms.Label
+    Friend WithEvents btn_Filial As System.Windows.Forms.Button
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents txt_Filial As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Empresa As System.Windows.Forms.Label
+    Friend WithEvents btn_Empresa As System.Windows.Forms.Button
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txt_Empresa As System.Windows.Forms.TextBox
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents TreeView As System.Windows.Forms.TreeView
+    Friend WithEvents txt_NrDocumento_Inicial As System.Windows.Forms.TextBox
+    Friend WithEvents txt_NrDocumento_Final As System.Windows.Forms.TextBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents txt_Processados As System.Windows.Forms.TextBox
+    Friend WithEvents txt_SerieNF As System.Windows.Forms.TextBox
+    Friend WithEvents btn_SerieNF As System.Windows.Forms.Button
+    Friend WithEvents lbl_SerieNF As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents lab_Cupom_Agrupado As System.Windows.Forms.Label
+    Friend WithEvents cmb_Agrupar_Saidas_Cupom_Fiscal As System.Windows.Forms.ComboBox
+    Friend WithEvents lbl_Entidade As System.Windows.Forms.Label
+    Friend WithEvents btn_Entidade As System.Windows.Forms.Button
+    Friend WithEvents lab_Entidade As System.Windows.Forms.Label
+    Friend WithEvents txt_Entidade As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents grp_Lcto_Contabil As System.Windows.Forms.GroupBox
+    Friend WithEvents ckb_Selecionar_Todos As System.Windows.Forms.CheckBox
+    Friend WithEvents ckd_Origem_Lcto_Contabil As System.Windows.Forms.CheckedListBox
+    Friend WithEvents grp_Opcoes_Exportacao As System.Windows.Forms.GroupBox
+    Friend WithEvents ckd_Opcoes As System.Windows.Forms.CheckedListBox
+    Friend WithEvents pnl_Log As System.Windows.Forms.Panel
+    Friend WithEvents grb_Log As System.Windows.Forms.GroupBox
+    Friend WithEvents grp_Opcoes_Importacao As System.Windows.Forms.GroupBox
+    Friend WithEvents ckd_Importacao As CheckedListBox
+End Class
