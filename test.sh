@@ -1,0 +1,27 @@
+#!/usr/bin/env bash
+# Builds the whole solution, starts the database (db/setup.sh) and a display,
+# and runs every test project under Mono. Ends with "N passed, N failed".
+set -uo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build PDV.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
+[ -x db/setup.sh ] && { db/setup.sh || { echo "0 passed, 1 failed"; exit 1; }; }
+if [ -z "${DISPLAY:-}" ]; then
+  Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &
+  export DISPLAY=:99
+  sleep 1
+fi
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+passed=0; failed=0
+for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
+  [ -f "$dll" ] || continue
+  xml=$(mktemp)
+  mono "$runner" "$dll" -noshadow -xml "$xml" || true
+  p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+  e=$(grep -o 'errors="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+  [ -n "$p" ] || { p=0; f=1; }
+  passed=$((passed + p)); failed=$((failed + ${f:-0} + ${e:-0}))
+  rm -f "$xml"
+done
+echo "$passed passed, $failed failed"
+[ "$failed" = 0 ] && [ "$passed" -gt 0 ]
