@@ -1,7 +1,6 @@
 #region Using Directives
 
 using System;
-using Pririro.ComunicacaoSerial;
 using System.Xml;
 using System.IO;
 using Pririro.Util;

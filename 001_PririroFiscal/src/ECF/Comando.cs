@@ -17,6 +17,8 @@ namespace Pririro.Fiscal.ECF
         {
             Inicio = 0x00,
             Fim = 0x01,
+            PrimeiraPosicao = Inicio,
+            posicao1 = Inicio,
         }
         #endregion
 
@@ -40,7 +42,7 @@ namespace Pririro.Fiscal.ECF
         /// </summary>
         private int numeroBytesRetornoSerial;
 
-        private Pririro.Fiscal.PririroException.OrigemException origem;
+        private PririroException.OrigemException origem;
 
         /// <summary>
         /// Parâmetros de entrada, no formato de bytes, para o comando
@@ -76,7 +78,7 @@ namespace Pririro.Fiscal.ECF
             this.timeOut = TIMEOUT_DEFAULT;
             // Starting as true makes the first read of NumeroBytesRetornoSerial compute the count.
             this.refreshCounterRetorno = true;
-            this.origem = (Pririro.Fiscal.PririroException.OrigemException) 0x30;
+            this.origem = (PririroException.OrigemException) 0x30;
             this.codigo = codigo;
         }
 
@@ -85,7 +87,7 @@ namespace Pririro.Fiscal.ECF
             this.posicaoStatus = PosicaoST1.Fim;
             this.timeOut = TIMEOUT_DEFAULT;
             this.refreshCounterRetorno = true;
-            this.origem = (Pririro.Fiscal.PririroException.OrigemException) 0x30;
+            this.origem = (PririroException.OrigemException) 0x30;
             this.codigo = new byte[] {codigo};
         }
 
@@ -173,7 +175,7 @@ namespace Pririro.Fiscal.ECF
             set { this.logField = value; }
         }
 
-        public Pririro.Fiscal.PririroException.OrigemException Origem
+        public PririroException.OrigemException Origem
         {
             get { return this.origem; }
             set { this.origem = value; }

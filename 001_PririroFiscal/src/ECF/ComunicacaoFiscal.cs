@@ -2,7 +2,6 @@ using System;
 using System.Collections;
 using System.IO.Ports;
 
-using Pririro.Hardware;
 
 namespace Pririro.Fiscal.ECF
 {

@@ -56,6 +56,10 @@ namespace Pririro.Fiscal.ECF
             /// </summary>
             PoucoPapel = 0x40,
             /// <summary>
+            /// O mesmo que PoucoPapel.
+            /// </summary>
+            PouoPapel = PoucoPapel,
+            /// <summary>
             /// Tampa Aberta
             /// </summary>
             TampaAberta = 0x20,

@@ -14,6 +14,11 @@ namespace Pririro.Fiscal.ECF
 		/// Quantidade do tipo fracionária.
 		/// </summary>
 		Fracionaria,
+
+		/// <summary>
+		/// Quantidade ainda não definida: o item a torna fracionária ao validar.
+		/// </summary>
+		Indefinido,
 	}
 
 	/// <summary>
@@ -30,6 +35,21 @@ namespace Pririro.Fiscal.ECF
 		/// Valor do acréscimo ou desconto.
 		/// </summary>
 		Valor,
+
+		/// <summary>
+		/// Tipo ainda não definido: o item o toma como percentual e o converte em valor.
+		/// </summary>
+		Indefinido,
+
+		/// <summary>
+		/// O mesmo que Percentual.
+		/// </summary>
+		Porcentagem = Percentual,
+
+		/// <summary>
+		/// O mesmo que Valor.
+		/// </summary>
+		ValorMonetario = Valor,
 	}
 
 	/// <summary>
@@ -97,5 +117,19 @@ namespace Pririro.Fiscal.ECF
 		AquaviarioInternacional = 8
 
 		
+	}
+}
+
+namespace Pririro.Fiscal.ECF
+{
+	/// <summary>
+	/// Estados da impressora, com os valores de <see cref="StatusImpressora.InfoStatus"/>.
+	/// </summary>
+	public enum PossiveisEstados
+	{
+		/// <summary>
+		/// Fim de Papel
+		/// </summary>
+		FimDePapel = StatusImpressora.InfoStatus.FimDePapel,
 	}
 }

@@ -3,8 +3,6 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Data.OleDb;
 using System.Data.Odbc;
-using Pririro.Fiscal.Base;
-using Pririro.Fiscal.Base.Resources;
 
 namespace Pririro.Fiscal.GerenciamentoDados
 {

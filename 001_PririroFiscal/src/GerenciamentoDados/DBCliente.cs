@@ -1,8 +1,6 @@
 using System;
 using System.Data;
 using Pririro.Fiscal.ECF;
-using Pririro.Fiscal.Base;
-using Pririro.Fiscal.Base.Resources;
 using System.Data.Odbc;
 using System.Data.SqlClient;
 using Pririro.Util;

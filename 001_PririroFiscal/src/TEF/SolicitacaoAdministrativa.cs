@@ -1,5 +1,3 @@
-using Pririro.Fiscal.Base;
-using Pririro.Fiscal.Base.Resources;
 using Pririro.Fiscal.ECF;
 
 namespace Pririro.Fiscal.TEF

@@ -1,4 +1,3 @@
-using Pririro.CommomClass.RCS;
 using System;
 using System.Runtime.CompilerServices;
 

@@ -251,7 +251,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
                     // When the fiscal memory is not initialized, the stored COO range is checked
                     // instead, and the initial COO is not saved by this open. Other
                     // FiscalException codes are swallowed here and the open goes ahead.
-                    if (fse.Codigo == Pririro.Fiscal.PririroException.CodigoErro.FISCAL_NAO_INICIALIZADO)
+                    if (fse.Codigo == PririroException.CodigoErro.FISCAL_NAO_INICIALIZADO)
                     {
                         VerificaCOOs();
                         salvaCooInicial = false;
@@ -262,7 +262,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
             // Command 0 opens the receipt. With an empty identification string, the printer
             // receives no customer data.
             Comando comando = new Comando((byte)0, cpfCnpj);
-            comando.Origem = Pririro.Fiscal.PririroException.OrigemException.CUPOM_FISCAL;
+            comando.Origem = PririroException.OrigemException.CUPOM_FISCAL;
 
             StatusImpressora status = this.comunicacao.Envia(comando);
 
@@ -600,7 +600,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
                 }
                 catch (FiscalException fse)
                 {
-                    if (fse.Codigo == Pririro.Fiscal.PririroException.CodigoErro.FISCAL_NAO_INICIALIZADO)
+                    if (fse.Codigo == PririroException.CodigoErro.FISCAL_NAO_INICIALIZADO)
                     {
                         VerificaCOOs();
                         salvaCooInicial = false;
@@ -609,7 +609,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
             }
 
             Comando comando = new Comando((byte)37, bilheteFormatado);
-            comando.Origem = Pririro.Fiscal.PririroException.OrigemException.CUPOM_FISCAL;
+            comando.Origem = PririroException.OrigemException.CUPOM_FISCAL;
 
             StatusImpressora status = this.comunicacao.Envia(comando);
 

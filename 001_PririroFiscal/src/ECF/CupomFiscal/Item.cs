@@ -161,6 +161,14 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
             get { return m_numeroSequencial; }
 		}
 
+		/// <summary>
+		/// O item lido como número: seu número sequencial no cupom, 0 quando não há item.
+		/// </summary>
+		public static implicit operator int(Item item)
+		{
+			return item == null ? 0 : item.m_numeroSequencial;
+		}
+
 		public decimal PercentualAliquota
 		{
             get { return m_percentualAliquota; }

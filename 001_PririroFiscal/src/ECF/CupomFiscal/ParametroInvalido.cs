@@ -1,4 +1,3 @@
-using ImpressoraFiscal;
 using System;
 
 namespace Pririro.Fiscal.ECF.CupomFiscal

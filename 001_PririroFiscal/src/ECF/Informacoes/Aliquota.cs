@@ -225,7 +225,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		{
 			get 
 			{
-				Fiscal.ImpressoraFiscal.Logger.LogProperty(this, "Indice", this.indice);
+				ImpressoraFiscal.Logger.LogProperty(this, "Indice", this.indice);
 				return this.indice;
 			}
 		}
@@ -237,7 +237,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		{
 			get 
 			{
-				Fiscal.ImpressoraFiscal.Logger.LogProperty(this, "Tipo", this.tipo);
+				ImpressoraFiscal.Logger.LogProperty(this, "Tipo", this.tipo);
 				return this.tipo;
 			}
 		}
@@ -249,7 +249,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		{
 			get 
 			{
-				Fiscal.ImpressoraFiscal.Logger.LogProperty(this, "Valor", this.valor);
+				ImpressoraFiscal.Logger.LogProperty(this, "Valor", this.valor);
 				return this.valor;
 			}
 		}
@@ -261,7 +261,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		{
 			get 
 			{
-				Fiscal.ImpressoraFiscal.Logger.LogProperty(this, "ValorAcumulado", this.valorAcumulado);
+				ImpressoraFiscal.Logger.LogProperty(this, "ValorAcumulado", this.valorAcumulado);
 				return this.valorAcumulado;
 			}
 		}

@@ -1,4 +1,3 @@
-using ImpressoraFiscal;
 using System;
 using System.Collections;
 using System.Text;

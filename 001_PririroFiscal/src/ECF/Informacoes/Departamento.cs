@@ -1,5 +1,4 @@
 using Pririro.Fiscal.ECF;
-using ImpressoraFiscal;
 using System.Text;
 
 namespace Pririro.Fiscal.ECF.Informacoes

@@ -107,7 +107,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		
 			get 
 			{
-				Fiscal.ImpressoraFiscal.Logger.LogProperty(this, "Descricao", this.descricao);
+				ImpressoraFiscal.Logger.LogProperty(this, "Descricao", this.descricao);
 				return this.descricao;
 			}
 		}
@@ -120,7 +120,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		
 			get 
 			{
-				Fiscal.ImpressoraFiscal.Logger.LogProperty(this, "FazTEF", this.flagTEF);
+				ImpressoraFiscal.Logger.LogProperty(this, "FazTEF", this.flagTEF);
 				return this.flagTEF;
 			}
 		}
@@ -133,7 +133,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		
 			get 
 			{
-				Fiscal.ImpressoraFiscal.Logger.LogProperty(this, "Indice", this.indice);
+				ImpressoraFiscal.Logger.LogProperty(this, "Indice", this.indice);
 				return this.indice;
 			}
 		}
@@ -146,7 +146,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		
 			get 
 			{
-				Fiscal.ImpressoraFiscal.Logger.LogProperty(this, "ValorAcumulado", this.valorAcumulado);
+				ImpressoraFiscal.Logger.LogProperty(this, "ValorAcumulado", this.valorAcumulado);
 				return this.valorAcumulado;
 			}
 		}
@@ -159,7 +159,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		
 			get 
 			{
-				Fiscal.ImpressoraFiscal.Logger.LogProperty(this, "ValorUltimoCupom", this.valorUltimoCupom);
+				ImpressoraFiscal.Logger.LogProperty(this, "ValorUltimoCupom", this.valorUltimoCupom);
 				return this.valorUltimoCupom;
 			}
 		}

@@ -3,8 +3,6 @@ using System.Collections;
 using System.Text;
 
 using Pririro.Fiscal.ECF;
-using Pririro.Fiscal.Base;
-using Pririro.Fiscal.Base.Resources;
 using Pririro.Util;
 
 namespace Pririro.Fiscal.ECF.Informacoes

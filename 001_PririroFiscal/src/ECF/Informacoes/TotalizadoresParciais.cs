@@ -1,5 +1,4 @@
 using Pririro.Fiscal.ECF;
-using ImpressoraFiscal;
 using System;
 using System.Text;
 

@@ -54,6 +54,14 @@ namespace Pririro.Fiscal.ECF.OperacoesNaoFiscais
         public enum StatusNaoFiscal
         {
             /// <summary>
+            /// Nenhum relatório aberto.
+            /// </summary>
+            Nenhum = 0,
+            /// <summary>
+            /// Os relatórios foram encerrados (nenhum aberto).
+            /// </summary>
+            Encerrado = Nenhum,
+            /// <summary>
             /// O relatório gerencial está aberto.
             /// </summary>
             GerencialAberto = 2,

@@ -1,8 +1,6 @@
 using System;
 
 using Pririro.Fiscal.ECF;
-using Pririro.Fiscal.ECF.DAO;
-using Pririro.Fiscal.ECF.TotalizadorNaoFiscal;
 
 namespace Pririro.Fiscal.ECF.OperacoesNaoFiscais
 {

@@ -2,7 +2,6 @@ using System;
 using Pririro;
 using Pririro.Util;
 using Pririro.Texto;
-using Pririro.ComunicacaoSerial;
 using Pririro.Fiscal;
 
 namespace Pririro.Fiscal.ECF.OperacoesNaoFiscais

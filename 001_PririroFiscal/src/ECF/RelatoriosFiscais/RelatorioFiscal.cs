@@ -1,7 +1,6 @@
 namespace Pririro.Fiscal.ECF.RelatoriosFiscais {
     using System;
     using System.Threading;
-    using Pririro.Fiscal.ECF.GerenciadorRecuperacaoMFD;
     using Pririro.Fiscal.TEF;
 
 

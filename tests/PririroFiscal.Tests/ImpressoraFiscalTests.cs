@@ -1,0 +1,169 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Threading.Tasks;
+using Pririro;
+using Pririro.Fiscal.ECF;
+using Pririro.Fiscal.ECF.Informacoes;
+using Pririro.Fiscal.TEF;
+using Xunit;
+
+namespace PririroFiscal.Tests
+{
+    /// <summary>
+    /// The library's jobs as 002 and 003 call them, through ImpressoraFiscal.Construir() and the
+    /// fiscal-printer stand-in on a pseudo-terminal.
+    /// </summary>
+    public class ImpressoraFiscalTests : IClassFixture<ImpressoraStandIn>
+    {
+        private readonly ImpressoraStandIn ecf;
+
+        public ImpressoraFiscalTests(ImpressoraStandIn ecf)
+        {
+            this.ecf = ecf;
+        }
+
+        private static string[] Codigos(string[] comandos)
+        {
+            return comandos.Select(c => c.Split(' ')[0]).ToArray();
+        }
+
+        [Fact]
+        public void CupomFiscalVendeDoisItensComDescontoEDoisPagamentos()
+        {
+            var cupom = ecf.Impressora.Cupom;
+            int inicio = ecf.Comandos().Length;
+
+            cupom.Abrir();
+            cupom.Vender("123", "ARROZ", "01", 2, 5.50m);
+            cupom.Vender("456", "FEIJAO", "02", 1, 8.00m);
+            cupom.DescontarItem(1, TipoAcrescimoDesconto.Valor, 1.00m);
+            Assert.Equal(18.00m, cupom.SubTotal);
+            cupom.Totalizar();
+            Assert.Equal(8.00m, cupom.EfetuarPagamento("Dinheiro", 10.00m));
+            Assert.Equal(0m, cupom.EfetuarPagamento("Cartao", 8.00m));
+            cupom.Fechar();
+
+            Assert.False(cupom.Status.Aberto);
+            Assert.Equal(2, cupom.ItensVendidos.Count);
+            var comandos = ecf.ComandosDesde(inicio);
+            var vendas = comandos.Where(c => c.StartsWith("09 ")).ToArray();
+            Assert.Equal(2, vendas.Length);
+            Assert.Contains("ARROZ", vendas[0]);
+            Assert.Contains("FEIJAO", vendas[1]);
+            // Payment forms are sent by index: Dinheiro is form 01 and Cartao form 02 on the printer.
+            Assert.Equal(new[] { "48 0100000000001000", "48 0200000000000800" }, comandos.Where(c => c.StartsWith("48 ")).ToArray());
+            Assert.Equal("00", Codigos(comandos).First(c => c != "2300" && !c.StartsWith("23")));
+        }
+
+        [Fact]
+        public void CupomNaoFiscalEGerencial()
+        {
+            var operacao = ecf.Impressora.OperacaoNaoFiscal;
+            int inicio = ecf.Comandos().Length;
+
+            var naoFiscal = operacao.Cupom;
+            naoFiscal.Abrir();
+            naoFiscal.Receber((short)1, 25.00m);
+            naoFiscal.SubTotalizar();
+            naoFiscal.Totalizar();
+            naoFiscal.EfetuarPagamento("Dinheiro", 25.00m);
+            naoFiscal.Fechar();
+
+            var relatorio = operacao.AbrirGerencial();
+            relatorio.Imprimir("FECHAMENTO DO CAIXA\n");
+            relatorio.Fechar();
+
+            var comandos = ecf.ComandosDesde(inicio);
+            Assert.Contains("4e 0100000000002500", comandos);
+            Assert.Contains("14 FECHAMENTO DO CAIXA\\n", comandos);
+            Assert.True(Array.IndexOf(comandos, "14 FECHAMENTO DO CAIXA\\n") < Array.LastIndexOf(Codigos(comandos), "15"));
+        }
+
+        [Fact]
+        public void LeituraXEReducaoZ()
+        {
+            int inicio = ecf.Comandos().Length;
+
+            ecf.Impressora.RelatoriosFiscais.ImprimirLeituraX();
+            ecf.Impressora.RelatoriosFiscais.ImprimirReducaoZ();
+
+            var codigos = Codigos(ecf.ComandosDesde(inicio));
+            Assert.True(Array.IndexOf(codigos, "06") >= 0 && Array.IndexOf(codigos, "06") < Array.IndexOf(codigos, "05"));
+            Assert.True(File.Exists(Path.Combine(ecf.Pasta, "PririroFiscal.xml")));
+            Assert.Contains("<DadosReducao>", File.ReadAllText(Path.Combine(ecf.Pasta, "PririroFiscal.xml")));
+        }
+
+        [Fact]
+        public void InformacoesDaImpressora()
+        {
+            var informacao = ecf.Impressora.Informacao;
+
+            Assert.Equal(ModeloImpressora.MP4000, ecf.Impressora.Modelo);
+            var aliquotas = informacao.Aliquotas.Cast<Aliquota>().ToArray();
+            Assert.Equal(new[] { 18.00m, 7.00m }, aliquotas.Select(a => a.Valor).ToArray());
+            Assert.All(aliquotas, a => Assert.Equal(Aliquota.TipoAliquota.ICMS, a.Tipo));
+            var formas = informacao.FormasPagamento.Cast<FormaPagamento>().ToArray();
+            Assert.Equal(new[] { "Dinheiro", "Cartao" }, formas.Select(f => f.Descricao.Trim()).ToArray());
+            Assert.Equal(new[] { 1, 2 }, formas.Select(f => f.Indice).ToArray());
+        }
+
+        [Fact]
+        public async Task TefDiscadoTrocaArquivosComOGerenciador()
+        {
+            var tef = ecf.Impressora.TEF;
+            string req = Path.Combine(ecf.Pasta, "req"), resp = Path.Combine(ecf.Pasta, "resp");
+            Directory.CreateDirectory(req);
+            Directory.CreateDirectory(resp);
+            tef.PathSolicitacao = req;
+            tef.PathResposta = resp;
+            var solicitacao = tef.CriarSolicitacaoCartao("Cartao", 50.00m, 123);
+            string pedido = null;
+
+            // The TEF manager: takes the request file, acknowledges it and answers it.
+            var gerenciador = Task.Run(() =>
+            {
+                string arquivo = Path.Combine(req, "intpos.001");
+                DateTime limite = DateTime.Now.AddSeconds(20);
+                while (!File.Exists(arquivo) && DateTime.Now < limite)
+                    System.Threading.Thread.Sleep(20);
+                System.Threading.Thread.Sleep(100);
+                pedido = File.ReadAllText(arquivo);
+                string id = "001-000 = " + solicitacao.Identificacao + "\r\n";
+                File.WriteAllText(Path.Combine(resp, "intpos.sts"), "000-000 = CRT\r\n" + id + "999-999 = 0\r\n");
+                File.WriteAllText(Path.Combine(resp, "intpos.001"), "000-000 = CRT\r\n" + id +
+                    "003-000 = 5000\r\n009-000 = 0\r\n010-000 = REDE\r\n012-000 = 987654\r\n" +
+                    "028-000 = 2\r\n029-001 = \"COMPROVANTE\"\r\n029-002 = \"VALOR 50,00\"\r\n999-999 = 0\r\n");
+            });
+
+            Transacao transacao = tef.EnviarSolicitacao(solicitacao);
+            await gerenciador;
+
+            Assert.Contains("000-000 = CRT", pedido);
+            Assert.Contains("002-000 = 123", pedido);
+            Assert.Contains("003-000 = 5000", pedido);
+            Assert.Equal("5000", transacao.Valor);
+            Assert.Equal("987654", transacao.NSU);
+            Assert.Equal(2, transacao.LinhasComprovante.Count);
+            Assert.True(tef.TransacaoNaoConfirmada);
+            Assert.Equal(transacao.NSU, tef.Transacoes[tef.Transacoes.Count - 1].NSU);
+        }
+
+        [Fact]
+        public void PagamentoSemFormaERecusadoAntesDeChegarAImpressora()
+        {
+            var cupom = ecf.Impressora.Cupom;
+            cupom.Abrir();
+            cupom.Vender("123", "ARROZ", "01", 1, 5.50m);
+            cupom.Totalizar();
+            int inicio = ecf.Comandos().Length;
+
+            var erro = Assert.Throws<ParametroInvalidoException>(() => cupom.EfetuarPagamento("", 5.50m));
+
+            Assert.Equal(PririroException.CodigoErro.PARAMETRO_INVALIDO, erro.Codigo);
+            Assert.DoesNotContain(ecf.ComandosDesde(inicio), c => c.StartsWith("48 "));
+            cupom.EfetuarPagamento("Dinheiro", 5.50m);
+            cupom.Fechar();
+        }
+    }
+}
