@@ -21,15 +21,14 @@ Public Class frm_Programa_Forma_Pagamento
                 Exit Sub
             Else
 
-                With Variaveis
-                    Select Case .Codigo_Modelo_Impressora
+                    Select Case Variaveis.Codigo_Modelo_Impressora
                         Case 1
                             ' The TEF flag goes to the driver as the string "1" or "0", not as a
                             ' Boolean.
                             If X_Tef.Checked = True Then
-                                .iRetorno = Pririro_ECF.Pririro_FI_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "1")
+                                Variaveis.iRetorno = Pririro_ECF.Pririro_FI_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "1")
                             Else
-                                .iRetorno = Pririro_ECF.Pririro_FI_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "0")
+                                Variaveis.iRetorno = Pririro_ECF.Pririro_FI_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "0")
 
                             End If
                             If Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Programa Forma De Pagamento - Pririro_FI_ProgramaFormaPagamentoMFD") = False Then
@@ -42,7 +41,7 @@ Public Class frm_Programa_Forma_Pagamento
                             End If
                         Case 2
                         Case 3
-                            .iRetorno = Daruma_ECF_FrameWork.confCadastrarPadrao_ECF_Daruma("FPGTO", txt_Forma_Pagamento.Text)
+                            Variaveis.iRetorno = Daruma_ECF_FrameWork.confCadastrarPadrao_ECF_Daruma("FPGTO", txt_Forma_Pagamento.Text)
                             ' For this driver a return of 1 is success. Any other value goes to
                             ' DarumaFramework_Mostrar_Retorno_ECF, and registration counts as
                             ' failed only if that returns False.
@@ -79,9 +78,9 @@ Public Class frm_Programa_Forma_Pagamento
                                 ' first 15 characters, so a 20-character name keeps characters 1
                                 ' to 15. The load warning gives 15 as the limit for every model,
                                 ' but the other branches send the full text.
-                                .iRetorno = Epson_ECF.EPSON_Config_Forma_Pagamento(True, txt_NrFrPagto.Text, Mid(txt_Forma_Pagamento.Text, 1, 15))
+                                Variaveis.iRetorno = Epson_ECF.EPSON_Config_Forma_Pagamento(True, txt_NrFrPagto.Text, Mid(txt_Forma_Pagamento.Text, 1, 15))
                             Else
-                                .iRetorno = Epson_ECF.EPSON_Config_Forma_Pagamento(False, txt_NrFrPagto.Text, Mid(txt_Forma_Pagamento.Text, 1, 15))
+                                Variaveis.iRetorno = Epson_ECF.EPSON_Config_Forma_Pagamento(False, txt_NrFrPagto.Text, Mid(txt_Forma_Pagamento.Text, 1, 15))
                             End If
 
                             ' Here 0 is success, unlike the 1 expected for model 3.
@@ -95,9 +94,9 @@ Public Class frm_Programa_Forma_Pagamento
                         Case 6  'Contudo classe 70 pode acusar erro pois foi escrito tb para função com 4 parametros
 
                             If X_Tef.Checked = True Then
-                                .iRetorno = Elgin_ECF.Elgin_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "1")
+                                Variaveis.iRetorno = Elgin_ECF.Elgin_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "1")
                             Else
-                                .iRetorno = Elgin_ECF.Elgin_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "0")
+                                Variaveis.iRetorno = Elgin_ECF.Elgin_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "0")
                             End If
 
                             If Elgin_ECF.Elgin_Verifica_iRetorno_Impressora("Programa Forma De Pagamento - Elgin_ProgramaFormaPagamentoMFD") = False Then
@@ -107,7 +106,7 @@ Public Class frm_Programa_Forma_Pagamento
                             End If
                         Case 7 'SWEDA
 
-                            .iRetorno = ECF_ECF.ECF_ProgramaFormasPagamento(txt_Forma_Pagamento.Text)
+                            Variaveis.iRetorno = ECF_ECF.ECF_ProgramaFormasPagamento(txt_Forma_Pagamento.Text)
 
                             If ECF_ECF.Sweda_Verifica_iRetorno_Impressora("Programa Forma De Pagamento - ECF_ProgramaFormasPagamento") = False Then
                                 ECF_ECF.Sweda_Verifica_ST("ECF_ProgramaFormasPagamento")
@@ -119,9 +118,9 @@ Public Class frm_Programa_Forma_Pagamento
                             ' X_Tef is disabled at load for model 10, so unless code checks the
                             ' box this branch always sends "0".
                             If X_Tef.Checked = True Then
-                                .iRetorno = Pririro_ECF.Pririro_FI_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "1")
+                                Variaveis.iRetorno = Pririro_ECF.Pririro_FI_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "1")
                             Else
-                                .iRetorno = Pririro_ECF.Pririro_FI_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "0")
+                                Variaveis.iRetorno = Pririro_ECF.Pririro_FI_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "0")
                             End If
                             If Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Programa Forma De Pagamento - Pririro_FI_ProgramaFormaPagamentoMFD") = False Then
                                 MsgBox("Forma De Pagamento Não Cadastrada!", MsgBoxStyle.Information, My.Application.Info.Title)
@@ -130,7 +129,6 @@ Public Class frm_Programa_Forma_Pagamento
                             End If
                         Case 11
                     End Select
-                End With
             End If
 
             frm_ECF_Teste.st_Status.Text = "Nova Forma De Pagamento Cadastrada Com Sucesso"

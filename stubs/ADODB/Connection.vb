@@ -1,0 +1,117 @@
+' Stand-in for ADODB.Connection (Microsoft ActiveX Data Objects): the program's SQL Server
+' connection, here a PostgreSQL connection through Npgsql. The SQLOLEDB connection string's
+' Data Source (host[,port]), Initial Catalog, User ID and Password pick the server; every command
+' passes through TSql.Rewrite.
+Imports System.Runtime.InteropServices
+Imports Npgsql
+
+Namespace ADODB
+    <ProgId("ADODB.Connection")>
+    Public Class Connection
+        Public Property ConnectionString As String = ""
+        Public Property ConnectionTimeout As Integer = 15
+        Public Property CommandTimeout As Integer = 30
+        Public Property CursorLocation As CursorLocationEnum = CursorLocationEnum.adUseServer
+        Friend Npg As NpgsqlConnection
+        Friend Tx As NpgsqlTransaction
+        Private _database As String
+
+        Public ReadOnly Property State As Integer
+            Get
+                Return If(Npg IsNot Nothing AndAlso Npg.State = ConnectionState.Open, ObjectStateEnum.adStateOpen, ObjectStateEnum.adStateClosed)
+            End Get
+        End Property
+
+        ''' <summary>The Initial Catalog of the connection string (PostgreSQL cannot switch databases on a connection).</summary>
+        Public Property DefaultDatabase As String
+            Get
+                Return If(_database, If(Npg IsNot Nothing, Npg.Database, ""))
+            End Get
+            Set(value As String)
+                _database = value
+            End Set
+        End Property
+
+        Public Sub Open(Optional ConnectionString As String = "", Optional UserID As String = "", Optional Password As String = "", Optional Options As Integer = -1)
+            If State = ObjectStateEnum.adStateOpen Then Throw Ado.Failure("Operation is not allowed when the object is open.")
+            If ConnectionString <> "" Then Me.ConnectionString = ConnectionString
+            Dim cs = Me.ConnectionString
+            If UserID <> "" Then cs &= ";User ID=" & UserID
+            If Password <> "" Then cs &= ";Password=" & Password
+            Dim c As New NpgsqlConnection(TSql.MapConnectionString(cs, ConnectionTimeout))
+            Try
+                c.Open()
+            Catch ex As Exception
+                c.Dispose()
+                Throw Ado.Failure(ex.Message, ex)
+            End Try
+            Npg = c
+            _database = Nothing
+        End Sub
+
+        Public Sub Close()
+            If State <> ObjectStateEnum.adStateOpen Then Throw Ado.Failure("Operation is not allowed when the object is closed.")
+            Tx = Nothing
+            Npg.Dispose()
+            Npg = Nothing
+        End Sub
+
+        ''' <summary>Runs a command; a query's rows come back as an open client-side Recordset.</summary>
+        Public Function Execute(CommandText As String, Optional ByRef RecordsAffected As Object = Nothing, Optional Options As Integer = -1) As Recordset
+            Dim rs As New Recordset
+            RecordsAffected = rs.Load(Me, CommandText, Nothing)
+            Return rs
+        End Function
+
+        Public Function BeginTrans() As Integer
+            If State <> ObjectStateEnum.adStateOpen Then Throw Ado.Failure("Operation is not allowed when the object is closed.")
+            Tx = Npg.BeginTransaction()
+            Return 1
+        End Function
+
+        Public Sub CommitTrans()
+            If Tx Is Nothing Then Throw Ado.Failure("No transaction is active.")
+            Tx.Commit() : Tx = Nothing
+        End Sub
+
+        Public Sub RollbackTrans()
+            If Tx Is Nothing Then Throw Ado.Failure("No transaction is active.")
+            Tx.Rollback() : Tx = Nothing
+        End Sub
+
+        ''' <summary>A command on this connection. Inside a transaction each command runs under a
+        ''' savepoint, so that a failed one leaves the transaction usable, as SQL Server does.</summary>
+        Friend Function Run(Of T)(sql As String, params As IEnumerable(Of NpgsqlParameter), timeout As Integer, work As Func(Of NpgsqlCommand, T)) As T
+            If State <> ObjectStateEnum.adStateOpen Then Throw Ado.Failure("Operation is not allowed when the object is closed.")
+            Using cmd As New NpgsqlCommand(sql, Npg, Tx)
+                cmd.CommandTimeout = timeout
+                If params IsNot Nothing Then
+                    For Each p In params : cmd.Parameters.Add(p) : Next
+                End If
+                If Tx Is Nothing Then
+                    Try
+                        Return work(cmd)
+                    Catch ex As PostgresException
+                        Throw Ado.Failure(ex.MessageText, ex)
+                    End Try
+                End If
+                Tx.Save("ado")
+                Try
+                    Dim r = work(cmd)
+                    Tx.Release("ado")
+                    Return r
+                Catch ex As PostgresException
+                    Tx.Rollback("ado")
+                    Throw Ado.Failure(ex.MessageText, ex)
+                End Try
+            End Using
+        End Function
+    End Class
+
+    ''' <summary>ADO's errors reach the program as COM exceptions carrying the provider's text.</summary>
+    Friend Module Ado
+        Friend Function Failure(message As String, Optional inner As Exception = Nothing) As COMException
+            Return New COMException(message, inner)
+        End Function
+    End Module
+End Namespace
