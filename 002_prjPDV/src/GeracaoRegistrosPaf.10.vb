@@ -6,8 +6,6 @@ Imports Mivorio.Empresarial.Entities.PDV
 Imports Resources
 
 Partial Public Class GeracaoRegistrosPaf
-    Private _evidenciasECFs, _evidenciasNotas, _evidenciasItensNotas,
-        _evidenciasOutrasNotas, _evidenciasItensOutrasNotas As List(Of Integer)
 
 #Region "J1"
     Private Sub Gerar_Registros_J1()

@@ -95,6 +95,25 @@ Module Variaveis
     Public Nr_Dias_Logar_Sistema As Long = -1
     Public Nr_Copias_Danfe As Long = 1
     Public Codigo_Modelo_Impressora As Long
+    ' Model codes of Codigo_Modelo_Impressora (ModeloImpressora) under the names the ECF code reads.
+    Public Const Codigo_Pririro As Integer = ModeloImpressora.Pririro
+    Public Const Codigo_Daruma As Integer = ModeloImpressora.Daruma
+    Public Const Codigo_Urano As Integer = ModeloImpressora.Urano
+    Public Const Codigo_Epson As Integer = ModeloImpressora.Epson
+    Public Const Codigo_Elgin As Integer = ModeloImpressora.ElginX5
+    Public Const Codigo_Sweda As Integer = ModeloImpressora.Sweda
+    Public Const Codigo_SID As Integer = ModeloImpressora.ElginFitPadraoFiscnet
+    Public Const Codigo_IBM As Integer = ModeloImpressora.PririroUsb
+    Public Const CdModeloECFPririro_MP2100 As Integer = ModeloImpressora.Pririro
+    Public Const CdModeloECFDaruma_Daruma As Integer = ModeloImpressora.Daruma
+    Public Const CdModeloECFUrano_Fiscnet As Integer = ModeloImpressora.Urano
+    Public Const CdModeloECFEpson As Integer = ModeloImpressora.Epson
+    Public Const CdModeloECFElginX5 As Integer = ModeloImpressora.ElginX5
+    Public Const CdModeloECFSweda As Integer = ModeloImpressora.Sweda
+    Public Const CdModeloECFElgin As Integer = ModeloImpressora.ElginFitPadraoFiscnet
+    Public Const CdModeloECFNFCe As Integer = ModeloImpressora.Nfce
+    Public Const CdModeloECFPririroUSB As Integer = ModeloImpressora.PririroUsb
+    Public Const CdModeloSAT As Integer = ModeloImpressora.SatCfe
     Public iRetorno_FiscNet As Long
     ''' <summary>
     ''' Two decimal places: 3 × 0.335 = 1.005 becomes 1.01 when rounded half up and 1.00 when

@@ -16,4 +16,21 @@ Partial Public Class frm_Busca_Dados_SEFAZ
         Gerar_Captcha()
     End Sub
 
+    Private Sub txt_CNPJ_GotFocus(sender As Object, e As EventArgs) Handles txt_CNPJ.GotFocus
+        ComFocus(txt_CNPJ, "CNPJ a Consultar.", 0)
+    End Sub
+
+    Private Sub txt_Captcha_GotFocus(sender As Object, e As EventArgs) Handles txt_Captcha.GotFocus
+        ComFocus(txt_Captcha, "Digite os Caracteres da Imagem.", 0)
+    End Sub
+
+    Private Sub txt_Captcha_LostFocus(sender As Object, e As EventArgs) Handles txt_Captcha.LostFocus
+        SemFocus(txt_Captcha, 1)
+    End Sub
+
+    Private Sub btn_Gerar_Nova_Imagem_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles btn_Gerar_Nova_Imagem.LinkClicked
+        ' Reloads the state's page, which brings a new captcha image.
+        Gerar_Captcha()
+    End Sub
+
 End Class

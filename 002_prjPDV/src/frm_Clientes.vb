@@ -123,15 +123,6 @@ Partial Public Class frm_Clientes
     ''' </summary>
     Public X_ESTRANGEIRA As Boolean
 
-    Dim Ds_UF As String
-    Dim CEP_Cobranca As String
-    Dim Ds_UF_Cobranca As String
-    Dim CEP_Entrega As String
-    Dim Ds_UF_Entrega As String
-    Dim CEP_Trabalho_Conjuge As String
-    Dim Ds_UF_Trabalho_Conjuge As String
-    Dim CEP_Trabalho As String
-    Dim Ds_UF_Trabalho As String
     ''' <summary>
     ''' This is a String, not a Form, despite the frm_ prefix. It holds a value and not a window
     ''' reference.

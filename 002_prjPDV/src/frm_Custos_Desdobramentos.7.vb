@@ -408,4 +408,117 @@ Partial Public Class frm_Custos_Desdobramentos
         e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 
+    Private Sub btn_Conta_Gerencial_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Conta_Gerencial.Click
+        Try
+            ' The search fills txt_Conta_Gerencial back when frm_Chamou names this form.
+            frm_Chamou = Me.Name
+            Call Centra_Pesquisa(frm_PesqContabil_Plano_Contas_Gerencial, "frm_Plano_Contas_Gerencial")
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Splits the origin document that Pesquisa found (Codigo_Pesquisado) automatically, then
+    ''' shows the split.
+    ''' </summary>
+    Private Sub btn_GerarDesdobramentoOrigem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_GerarDesdobramentoOrigem.Click
+        Try
+            If Codigo_Pesquisado = 0 Then Exit Sub
+            Call Gera_Desdobramento_Automatico(Me, Codigo_Pesquisado)
+            Call Localizar()
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The competence month is typed as MM/yyyy; an empty one is accepted.
+    ''' </summary>
+    Private Sub ed_DtCompetencia_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ed_DtCompetencia.Validating
+        Try
+            If Trim(ed_DtCompetencia.Text) = "" Then Exit Sub
+            If Len(ed_DtCompetencia.Text) = 6 AndAlso IsNumeric(ed_DtCompetencia.Text) Then ed_DtCompetencia.Text = Mid(ed_DtCompetencia.Text, 1, 2) & "/" & Mid(ed_DtCompetencia.Text, 3, 4)
+            If Not IsDate("01/" & ed_DtCompetencia.Text) Then
+                Provider_Erro(frm_Principal.ErrorProvider, ed_DtCompetencia, "Mês de Competência Inválido.")
+                e.Cancel = True
+            Else
+                Provider_Erro(frm_Principal.ErrorProvider, ed_DtCompetencia, "")
+            End If
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_Conta_Gerencial_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Conta_Gerencial.GotFocus
+        ComFocus(txt_Conta_Gerencial, "Código da Conta Gerencial.", 1)
+    End Sub
+
+    Private Sub txt_Conta_Gerencial_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_Conta_Gerencial.KeyDown
+        Try
+            If e.KeyCode = Cd_Campo_Pesq Then btn_Conta_Gerencial_Click(sender, e)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_Conta_Gerencial_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Conta_Gerencial.KeyPress
+        e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
+    End Sub
+
+    Private Sub txt_Conta_Gerencial_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Conta_Gerencial.LostFocus
+        SemFocus(txt_Conta_Gerencial, 1)
+    End Sub
+
+    Private Sub txt_Conta_Gerencial_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Conta_Gerencial.Validating
+        Try
+            If txt_Conta_Gerencial.Text = txt_DescCampo Then Exit Sub
+
+            If IsNumeric(txt_Conta_Gerencial.Text) Then
+                Dim Ds_Conta As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, "DS_CONTA_GERENCIAL", "DBO.SEL_CONTABIL_PLANO_CONTAS_GERENCIAL", "CD_CONTA_GERENCIAL = " & CLng(txt_Conta_Gerencial.Text))
+                If Ds_Conta = "" Then
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Conta_Gerencial, "Nenhuma Conta Gerencial com este Código.")
+                    e.Cancel = True
+                Else
+                    lbl_Conta_Gerencial.Text = Ds_Conta
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Conta_Gerencial, "")
+                End If
+            Else
+                lbl_Conta_Gerencial.Text = ""
+                Provider_Erro(frm_Principal.ErrorProvider, txt_Conta_Gerencial, "")
+            End If
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_DtPagamento_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_DtPagamento.GotFocus
+        ComFocus(txt_DtPagamento, "Data de Pagamento.", 0)
+    End Sub
+
+    Private Sub txt_DtPagamento_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_DtPagamento.KeyPress
+        e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
+    End Sub
+
+    Private Sub txt_DtPagamento_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_DtPagamento.LostFocus
+        SemFocus(txt_DtPagamento, 1)
+    End Sub
+
+    ''' <summary>
+    ''' An empty date is accepted. An invalid one keeps the focus in the field.
+    ''' </summary>
+    Private Sub txt_DtPagamento_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_DtPagamento.Validating
+        Try
+            If Trim(txt_DtPagamento.Text) <> "" Then
+                If Not Format_Data(txt_DtPagamento, txt_DtPagamento.Text) Then
+                    e.Cancel = True
+                Else
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_DtPagamento, "")
+                End If
+            End If
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
 End Class

@@ -5,16 +5,16 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
 
 #Region "Campos"
 
-    Private Sub txt_NrDocumento_Inicial_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txt_NrDocumento_Inicial_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_NrDocumento_Inicial.KeyPress
         ' Each typed character is replaced by what NumerosP returns for its code.
         e.KeyChar = Convert.ToChar(NumerosP(Convert.ToInt32(e.KeyChar)))
     End Sub
 
-    Private Sub txt_NrDocumento_Inicial_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_NrDocumento_Inicial_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_NrDocumento_Inicial.LostFocus
         SemFocus(txt_NrDocumento_Inicial, 1)
     End Sub
 
-    Private Sub txt_NrDocumento_Inicial_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_NrDocumento_Inicial_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_NrDocumento_Inicial.Validating
         Try
             ' Copies the start number into the end number, so a single document is the default
             ' range. The error markers on both fields are cleared together.
@@ -26,15 +26,15 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Try
     End Sub
 
-    Private Sub txt_NrDocumento_Final_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_NrDocumento_Final_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_NrDocumento_Final.GotFocus
         ComFocus(txt_NrDocumento_Final, "Número do Documento Final.", 0)
     End Sub
 
-    Private Sub txt_NrDocumento_Final_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txt_NrDocumento_Final_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_NrDocumento_Final.KeyPress
         e.KeyChar = Convert.ToChar(NumerosP(Convert.ToInt32(e.KeyChar)))
     End Sub
 
-    Private Sub txt_NrDocumento_Final_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_NrDocumento_Final_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_NrDocumento_Final.LostFocus
         SemFocus(txt_NrDocumento_Final, 1)
     End Sub
 
@@ -42,10 +42,10 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
 
 #End Region
 
-    Private Sub frm_Financeiro_Baixa_Titulos_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub frm_Financeiro_Baixa_Titulos_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
     End Sub
 
-    Private Sub frm_Financeiro_Baixa_Titulos_Shown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frm_Financeiro_Baixa_Titulos_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
         Try
             Call Get_Permissao_User()
             Call Dicas_BarraMenu(Me, nav_Bar)
@@ -96,7 +96,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Try
     End Sub
 
-    Private Sub btn_Baixar_Click(sender As Object, e As EventArgs)
+    Private Sub btn_Baixar_Click(sender As Object, e As EventArgs) Handles btn_Baixar.Click
         Try
             ' The tab is matched by its caption text. Renaming the tab stops the settlement.
             Dim Tab_Ativa As String = tab_Titulos.SelectedTab.Text
@@ -127,7 +127,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
-    Private Sub btn_Pesquisar_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btn_Pesquisar_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_Pesquisar.Click
         Try
             ' Sends the configured shortcut key, so the button runs the same key handling as the
             ' keyboard.
@@ -137,7 +137,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Try
     End Sub
 
-    Private Sub btn_Sair_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_Sair_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Sair.Click
         Try
             SendKeys.Send("{" & Busca_Descricao_Tecla(Cd_Sair) & "}")
         Catch ex As Exception
@@ -145,7 +145,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Try
     End Sub
 
-    Private Sub dgv_Contas_AReceber_DoubleClick(sender As Object, e As EventArgs)
+    Private Sub dgv_Contas_AReceber_DoubleClick(sender As Object, e As EventArgs) Handles dgv_Contas_AReceber.DoubleClick
         Try
             If dgv_Contas_AReceber.RowCount <= 0 Then Exit Sub
             frm_Chamou = Me.Name & "_Contas_AReceber"
@@ -164,7 +164,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Try
     End Sub
 
-    Private Sub dgv_Contas_AReceber_CellContentClick(sender As Object, e As DataGridViewCellEventArgs)
+    Private Sub dgv_Contas_AReceber_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgv_Contas_AReceber.CellContentClick
         Try
             ' With no rows there is nothing to sum, so all four totals are reset to zero.
             If dgv_Contas_AReceber.RowCount <= 0 Then
@@ -216,7 +216,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Try
     End Sub
 
-    Private Sub dgv_Contas_AReceber_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs)
+    Private Sub dgv_Contas_AReceber_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles dgv_Contas_AReceber.CellFormatting
         Try
             If dgv_Contas_AReceber.Columns(e.ColumnIndex).Name = "VL_SALDO" Then
                 ' The money columns show two decimals, using the current culture's separators.
@@ -271,7 +271,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Try
     End Function
 
-    Private Sub btn_Limpar_Click(sender As Object, e As EventArgs)
+    Private Sub btn_Limpar_Click(sender As Object, e As EventArgs) Handles btn_Limpar.Click
         Try
             ' The defaults below are assigned after Type_Cast(Me), so they are the values the
             ' fields end up with.
@@ -294,13 +294,13 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Try
     End Sub
 
-    Private Sub txt_Conta_Corrente_GotFocus(sender As Object, e As EventArgs)
+    Private Sub txt_Conta_Corrente_GotFocus(sender As Object, e As EventArgs) Handles txt_Conta_Corrente.GotFocus
         ComFocus(txt_Conta_Corrente, "Código da Conta Corrente.", 0)
     End Sub
-    Private Sub txt_Conta_Corrente_LostFocus(sender As Object, e As EventArgs)
+    Private Sub txt_Conta_Corrente_LostFocus(sender As Object, e As EventArgs) Handles txt_Conta_Corrente.LostFocus
         SemFocus(txt_Conta_Corrente, 1)
     End Sub
-    Private Sub txt_Conta_Corrente_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub txt_Conta_Corrente_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_Conta_Corrente.KeyDown
         Try
             ' The search key opens the account lookup, the same as the button.
             If e.KeyCode = Cd_Campo_Pesq Then Call btn_Conta_Corrente_Click(sender, e)
@@ -308,11 +308,11 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
-    Private Sub txt_Conta_Corrente_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txt_Conta_Corrente_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Conta_Corrente.KeyPress
         ' This field uses Numeros, not NumerosP, to filter keys.
         e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
-    Private Sub txt_Conta_Corrente_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_Conta_Corrente_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Conta_Corrente.Validating
         Try
             ' Validation is skipped while the field still holds the text in txt_DescCampo.
             If txt_Conta_Corrente.Text = txt_DescCampo Then Exit Sub
@@ -356,7 +356,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
-    Private Sub btn_Conta_Corrente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_Conta_Corrente_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Conta_Corrente.Click
         Try
             frm_Nome = Me.Name
             Call Centra_Pesquisa(frm_PesqFinanceiro_Conta_Corrente, "frm_Financeiro_Conta_Corrente")
@@ -365,7 +365,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Try
     End Sub
 
-    Private Sub X_EmAberto_Click(sender As Object, e As EventArgs)
+    Private Sub X_EmAberto_Click(sender As Object, e As EventArgs) Handles X_EmAberto.Click
         ' Each status filter reloads the titles only while the "Contas a Receber" tab is active.
         ' On any other tab the click does nothing.
         Dim Tab_Ativa As String = tab_Titulos.SelectedTab.Text
@@ -376,7 +376,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Select
     End Sub
 
-    Private Sub X_AVencer_Click(sender As Object, e As EventArgs)
+    Private Sub X_AVencer_Click(sender As Object, e As EventArgs) Handles X_AVencer.Click
         Dim Tab_Ativa As String = tab_Titulos.SelectedTab.Text
         Select Case Tab_Ativa
             Case "Contas a Receber"
@@ -385,7 +385,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Select
     End Sub
 
-    Private Sub X_Baixados_Click(sender As Object, e As EventArgs)
+    Private Sub X_Baixados_Click(sender As Object, e As EventArgs) Handles X_Baixados.Click
         Dim Tab_Ativa As String = tab_Titulos.SelectedTab.Text
         Select Case Tab_Ativa
             Case "Contas a Receber"
@@ -394,7 +394,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Select
     End Sub
 
-    Private Sub X_Todos_Click(sender As Object, e As EventArgs)
+    Private Sub X_Todos_Click(sender As Object, e As EventArgs) Handles X_Todos.Click
         Dim Tab_Ativa As String = tab_Titulos.SelectedTab.Text
         Select Case Tab_Ativa
             Case "Contas a Receber"
@@ -404,13 +404,39 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
     End Sub
 
 
-    Private Sub X_Vencidos_Click(sender As Object, e As EventArgs)
+    Private Sub X_Vencidos_Click(sender As Object, e As EventArgs) Handles X_Vencidos.Click
         Dim Tab_Ativa As String = tab_Titulos.SelectedTab.Text
         Select Case Tab_Ativa
             Case "Contas a Receber"
                 Call Contas_AReceber()
             Case Else
         End Select
+    End Sub
+
+    Private Sub btn_Todos_Click(sender As Object, e As EventArgs) Handles btn_Todos.Click
+        Marcar_Titulos(1)
+    End Sub
+
+    Private Sub btn_Nenhum_Click(sender As Object, e As EventArgs) Handles btn_Nenhum.Click
+        Marcar_Titulos(0)
+    End Sub
+
+    ''' <summary>
+    ''' Ticks (1) or unticks (0) every title of the grid for settlement (X_BAIXAR).
+    ''' </summary>
+    Private Sub Marcar_Titulos(ByVal Marcar As Integer)
+        Try
+            For I As Integer = 0 To dgv_Contas_AReceber.RowCount - 1
+                dgv_Contas_AReceber.Rows(I).Cells("X_BAIXAR").Value = Marcar
+            Next
+            dgv_Contas_AReceber.EndEdit()
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub cmb_Situacao_Filtro_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmb_Situacao_Filtro.SelectedIndexChanged
+        SendKeys.Send("{TAB}")
     End Sub
 
 End Class

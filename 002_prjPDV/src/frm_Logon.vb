@@ -175,7 +175,7 @@ Public Class frm_Logon
 
                     If Not IsDBNull(.Fields("CD_TIPO_EMPRESA").Value) Then
 
-                        Nr_Tipo_Empresa = Right(Criptografia.clsCrypto(.Fields("CD_TIPO_EMPRESA").Value, False), 1)
+                        Nr_Tipo_Empresa = Strings.Right(Criptografia.clsCrypto(.Fields("CD_TIPO_EMPRESA").Value, False), 1)
 
                     Else
 

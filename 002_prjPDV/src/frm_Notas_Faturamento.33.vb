@@ -27,7 +27,7 @@ Partial Public Class frm_Notas_Faturamento
                 Exit Sub
             End If
 
-            If Trim(Variaveis.Ds_Software_NFSE) = "" Then
+            If Trim(Ds_Software_NFSE) = "" Then
                 MsgBox("Software Validador da NFS-e não Configurado!" & vbNewLine &
                        "Verifique o Cadastro da Filial.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 Exit Sub
@@ -202,7 +202,7 @@ Partial Public Class frm_Notas_Faturamento
 
             ' Only "NÃO CONFIGURADO" and an empty value stop here. A value missing from every list
             ' passes through with no message.
-            Select Case Variaveis.Ds_Software_NFSE
+            Select Case Ds_Software_NFSE
                 Case "CONSIST e.ISS", "ABASE", "AGILI", "AGILI BLUE", "BOA-NOTA", "DBSELLER", "DSFNET", "DUETO", "EQUIPLANO", "E-TRANSPARENCIA", "FINTELISS", "FLY-NOTA", "GINFES", "GOVBR", "GOVERNA", "INFISC", "IPM WS", "ISISS", "ISSINTEL", "ISSNET", "MODERNA", "NOTACONTROL", "NOTA LEGAL", "PUBLICA", "SIMPLISS", "WEBISS", "PRÓPRIO DO MUNICÍPIO"
 
                 Case "NÃO CONFIGURADO"
@@ -246,7 +246,7 @@ Partial Public Class frm_Notas_Faturamento
                 Exit Sub
             End If
 
-            NFSE.WS_Consulta_Situacao(Variaveis.Ds_Nome_Certificado, Variaveis.Ds_Software_NFSE, ed_Documento.Text, ErroNaRotina, 0)
+            NFSE.WS_Consulta_Situacao(Variaveis.Ds_Nome_Certificado, Ds_Software_NFSE, ed_Documento.Text, ErroNaRotina, 0)
 
             ' For these providers the record is reloaded so the form shows the result of the
             ' query.

@@ -180,4 +180,377 @@ Partial Public Class frm_Notas_Faturamento
     '------------------------------------------------------------------------------
     '------------------------------------------------------------------------------
     '------------------------------------------------------------------------------
+#Region "Eventos dos campos e botões"
+
+    Private Sub btn_CancelaNF_Click(sender As Object, e As EventArgs) Handles btn_CancelaNF.Click
+        Try
+            Call Documento_Cancela()
+        Catch ex As Exception
+            Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub btn_Copiar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Copiar.Click
+        Copiar_Registro()
+    End Sub
+
+    Private Sub btn_DisponibilizarArquivoXMLNFeViaFTP_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_DisponibilizarArquivoXMLNFeViaFTP.Click
+        ' Only a billed note (status 2) whose NF-e was authorised (status "100") is sent.
+        If ed_Status.Text = 2 And Mid(ed_Status_NFE.Text, 1, 3) = "100" Then
+            frm_Chamou = Me.Name & "_Danfe"
+            Arquivo_XML_FTP(True)
+        End If
+    End Sub
+
+    Private Sub btn_Historico_Alteracoes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Historico_Alteracoes.Click
+    End Sub
+
+    Private Sub btn_ImprimirFatura_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_ImprimirFatura.Click
+        Relatorio_Fatura()
+    End Sub
+
+    Private Sub btn_ImprimirLancamentoAtual_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_ImprimirLancamentoAtual.Click
+        ' The check report is not printed for a cancelled note (status 4).
+        If ed_Status.Text <> 4 Then
+            Relatorio_Conferencia()
+        End If
+    End Sub
+
+    Private Sub btn_ImprimirLaudo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_ImprimirLaudo.Click
+        Relatorio_Laudo()
+    End Sub
+
+    Private Sub btn_InformacoesDeExportacao_Click(sender As Object, e As EventArgs) Handles btn_InformacoesDeExportacao.Click
+        Try
+            ' A new note is saved first; one the user may change is saved on request.
+            If Not IsNumeric(lbl_Cod.Text) Then
+                Gravar(0)
+                If Not IsNumeric(lbl_Cod.Text) Then Exit Sub
+            ElseIf TbPermissoes.Fields("X_ALTERAR").Value = True AndAlso btn_Editar.Enabled = False Then
+                If MsgBox("Salvar Registro?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, My.Application.Info.Title) = MsgBoxResult.Yes Then
+                    Gravar(0)
+                End If
+            End If
+
+            Codigo_Pesquisado = lbl_Cod.Text
+            Localizar()
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub btn_Moeda_Click(sender As System.Object, e As System.EventArgs) Handles btn_Moeda.Click
+        Try
+            frm_Nome = Me.Name & "_Moeda"
+            Call Centra_Pesquisa(frm_PesqPadrao, "frm_Financeiro_Moedas")
+            If IsNumeric(txt_Moeda.Text) Then Call Get_Cotacao_Moeda()
+        Catch ex As Exception
+            Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub btn_Transportador_Redespacho_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Transportador_Redespacho.Click
+        Try
+            frm_Nome = Me.Name & "_Transportador_Redespacho"
+            Call Centra_Pesquisa(frm_PesqEntidades, "frm_Transportador")
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub ed_Status_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles ed_Status.Validating
+        Try
+            If IsNumeric(ed_Status.Text) Then
+                Dim Ds_Status As String = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "DS_STATUS", "DBO.TBL_STATUS", "CD_STATUS = " & CLng(ed_Status.Text))
+                If Ds_Status = "" Then
+                    Call Provider_Erro(frm_Principal.ErrorProvider, ed_Status, "Nenhum Status com este Código")
+                Else
+                    lbl_Status.Text = Ds_Status
+                    Call Provider_Erro(frm_Principal.ErrorProvider, ed_Status, "")
+                End If
+            Else
+                lbl_Status.Text = ""
+                Call Provider_Erro(frm_Principal.ErrorProvider, ed_Status, "")
+            End If
+        Catch ex As Exception
+            Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_Codigo_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Codigo.GotFocus
+        ComFocus(txt_Codigo, "Código para Pesquisar.", 0)
+    End Sub
+
+    Private Sub txt_Codigo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Codigo.KeyPress
+        e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
+    End Sub
+
+    Private Sub txt_Codigo_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Codigo.LostFocus
+        SemFocus(txt_Codigo, 1)
+    End Sub
+
+    Private Sub txt_Codigo_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Codigo.Validating
+        Try
+            If txt_Codigo.Text = txt_DescCampo Then Exit Sub
+
+            If IsNumeric(txt_Codigo.Text) Then
+                ' Only notes of the current company and branch are found.
+                If Busca_Count("DBO.TBL_NOTAS_FATURAMENTO", "(CD_LANCAMENTO = " & CLng(txt_Codigo.Text) & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & Codigo_Filial & ")") > 0 Then
+                    Codigo_Pesquisado = CLng(txt_Codigo.Text)
+                    Call Localizar()
+                Else
+                    MsgBox("Nenhum Registro Localizado!" & vbNewLine &
+                           "O Código Digitado é Utilizado Apenas para Pesquisa.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                    If txt_Codigo.Enabled = True Then txt_Codigo.Focus()
+                    txt_Codigo.Text = ""
+                    Call Novo(0)
+                End If
+            End If
+
+            frm_Principal.st_Status.Text = "Pronto."
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_Especie_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Especie.GotFocus
+        Call ComFocus(txt_Especie, "Espécie do Documento.", 0)
+    End Sub
+
+    Private Sub txt_Especie_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Especie.LostFocus
+        Call SemFocus(txt_Especie, 1)
+    End Sub
+
+    Private Sub txt_Lacres_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Lacres.GotFocus
+        ComFocus(txt_Lacres, "Número dos Lacres.", 0)
+    End Sub
+
+    Private Sub txt_Lacres_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Lacres.LostFocus
+        SemFocus(txt_Lacres, 1)
+    End Sub
+
+    Private Sub txt_Lacres_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Lacres.Validating
+        Try
+            If Trim(txt_Lacres.Text) = txt_DescCampo Then Exit Sub
+
+            ' The seal numbers go into the notes, on a new line when there are notes already.
+            If Trim(txt_OBS.Text) = "" Then
+                txt_OBS.Text = txt_Lacres.Text
+            Else
+                txt_OBS.Text = txt_OBS.Text & vbNewLine & txt_Lacres.Text
+            End If
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_Local_Embarque_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Local_Embarque.GotFocus
+        ComFocus(txt_Local_Embarque, "Local do Embarque.", 0)
+    End Sub
+
+    Private Sub txt_Local_Embarque_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Local_Embarque.KeyPress
+        e.KeyChar = Letras(e.KeyChar)
+    End Sub
+
+    Private Sub txt_Local_Embarque_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Local_Embarque.LostFocus
+        SemFocus(txt_Local_Embarque, 1)
+    End Sub
+
+    Private Sub txt_Marca_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Marca.GotFocus
+        Call ComFocus(txt_Marca, "Informe a Marca.", 0)
+    End Sub
+
+    Private Sub txt_Marca_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Marca.LostFocus
+        Call SemFocus(txt_Marca, 1)
+    End Sub
+
+    Private Sub txt_Moeda_GotFocus(sender As System.Object, e As System.EventArgs) Handles txt_Moeda.GotFocus
+        Call ComFocus(txt_Moeda, "Código da Moeda.", 1)
+    End Sub
+
+    Private Sub txt_Moeda_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_Moeda.KeyDown
+        Try
+            If e.KeyCode = Cd_Campo_Pesq Then Call btn_Moeda_Click(sender, e)
+        Catch ex As Exception
+            Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_Moeda_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Moeda.KeyPress
+        e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
+    End Sub
+
+    Private Sub txt_Moeda_LostFocus(sender As System.Object, e As System.EventArgs) Handles txt_Moeda.LostFocus
+        Call SemFocus(txt_Moeda, 1)
+    End Sub
+
+    Private Sub txt_Moeda_Validating(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles txt_Moeda.Validating
+        Try
+            If txt_Moeda.Text = txt_DescCampo Then Exit Sub
+
+            If IsNumeric(txt_Moeda.Text) Then
+                Dim Ds_Moeda As String = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "DS_MOEDA_SINGULAR", "DBO.SEL_FINANCEIRO_MOEDAS", "CD_MOEDA = " & CLng(txt_Moeda.Text))
+                If Ds_Moeda = "" Then
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Moeda, "Nenhum Registro com este Código.")
+                    e.Cancel = True
+                Else
+                    lbl_Moeda.Text = Ds_Moeda
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Moeda, "")
+                    Call Get_Cotacao_Moeda()
+                End If
+            Else
+                lbl_Moeda.Text = ""
+                Provider_Erro(frm_Principal.ErrorProvider, txt_Moeda, "")
+            End If
+        Catch ex As Exception
+            Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_NrOrdemCompra_GotFocus(sender As Object, e As EventArgs) Handles txt_NrOrdemCompra.GotFocus
+        Call ComFocus(txt_NrOrdemCompra, "Número da Ordem de Compra.", 0)
+    End Sub
+
+    Private Sub txt_NrOrdemCompra_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_NrOrdemCompra.KeyPress
+        e.KeyChar = Letras(e.KeyChar)
+    End Sub
+
+    Private Sub txt_NrOrdemCompra_LostFocus(sender As Object, e As EventArgs) Handles txt_NrOrdemCompra.LostFocus
+        Call SemFocus(txt_NrOrdemCompra, 1)
+    End Sub
+
+    Private Sub txt_NrOrdemCompra_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_NrOrdemCompra.Validating
+        If txt_NrOrdemCompra.Text = txt_DescCampo Then Exit Sub
+        If Trim(txt_NrOrdemCompra.Text) <> "" Then
+            ' A repeated order number is only a warning.
+            Call Verifica_Ordem_Compra()
+            Call Provider_Erro(frm_Principal.ErrorProvider, txt_NrOrdemCompra, "")
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Warns when the purchase order number already stands on another note of the same customer.
+    ''' </summary>
+    Private Sub Verifica_Ordem_Compra()
+        Try
+            If Trim(txt_NrOrdemCompra.Text) = "" OrElse Not IsNumeric(txt_Cliente.Text) Then Exit Sub
+
+            frm_Principal.st_Status.Text = "Aguarde... Pesquisando OC Outros Lançamentos."
+            Application.DoEvents()
+
+            Dim Filtro As String = "(NR_ORDEM_COMPRA = '" & Replace(txt_NrOrdemCompra.Text, "'", "''") & "') AND (CD_ENTIDADE = " & CLng(txt_Cliente.Text) & ")"
+            If IsNumeric(lbl_Cod.Text) Then Filtro &= " AND (CD_LANCAMENTO <> " & CLng(lbl_Cod.Text) & ")"
+
+            Dim OC As String = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "CD_LANCAMENTO", "TBL_NOTAS_FATURAMENTO", Filtro)
+            If IsNumeric(OC) Then
+                MsgBox("Ordem de Compra já Informado em Outro Lançamento!" & vbNewLine & "Código Lançamento: " & OC, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+            End If
+
+            frm_Principal.st_Status.Text = "Pronto."
+        Catch ex As Exception
+            Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_Transportador_Redespacho_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Transportador_Redespacho.GotFocus
+        ComFocus(txt_Transportador_Redespacho, "Código do Transportador de Redespacho.", 1)
+    End Sub
+
+    Private Sub txt_Transportador_Redespacho_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_Transportador_Redespacho.KeyDown
+        Try
+            If e.KeyCode = Cd_Campo_Pesq Then btn_Transportador_Redespacho_Click(sender, e)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_Transportador_Redespacho_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Transportador_Redespacho.KeyPress
+        e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
+    End Sub
+
+    Private Sub txt_Transportador_Redespacho_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Transportador_Redespacho.LostFocus
+        SemFocus(txt_Transportador_Redespacho, 1)
+    End Sub
+
+    Private Sub txt_Transportador_Redespacho_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Transportador_Redespacho.Validating
+        Try
+            If txt_Transportador_Redespacho.Text = txt_DescCampo Then Exit Sub
+
+            If IsNumeric(txt_Transportador_Redespacho.Text) Then
+                ' Only entities flagged as carriers count.
+                Dim Ds_Entidade As String = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "DS_ENTIDADE", "DBO.TBL_ENTIDADES", "CD_ENTIDADE = " & CLng(txt_Transportador_Redespacho.Text) & " AND X_Transportador = 1")
+                If Ds_Entidade = "" Then
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Transportador_Redespacho, "Nenhum Transportador com este Código")
+                    e.Cancel = True
+                Else
+                    lbl_Transportador_Redespacho.Text = Ds_Entidade
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Transportador_Redespacho, "")
+                    Call Atualiza_Observacoes_Transportador_Redespacho()
+                End If
+            Else
+                lbl_Transportador_Redespacho.Text = ""
+                Provider_Erro(frm_Principal.ErrorProvider, txt_Transportador_Redespacho, "")
+            End If
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_UF_Embarque_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_UF_Embarque.GotFocus
+        ComFocus(txt_UF_Embarque, "UF do Embarque.", 0)
+    End Sub
+
+    Private Sub txt_UF_Embarque_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_UF_Embarque.KeyPress
+        e.KeyChar = Letras(e.KeyChar)
+    End Sub
+
+    Private Sub txt_UF_Embarque_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_UF_Embarque.LostFocus
+        SemFocus(txt_UF_Embarque, 1)
+    End Sub
+
+    Private Sub txt_UF_Embarque_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_UF_Embarque.Validating
+        Try
+            If txt_UF_Embarque.Text = txt_DescCampo Then Exit Sub
+
+            If Trim(txt_UF_Embarque.Text) <> "" Then
+                Dim Ds_Estado As String = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "DS_ESTADO", "DBO.TBL_ENDERECO_ESTADOS", "DS_UF = '" & Replace(txt_UF_Embarque.Text, "'", "''") & "'")
+                If Ds_Estado = "" Then
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_UF_Embarque, "Nenhum Registro com este Código.")
+                    e.Cancel = True
+                Else
+                    lbl_UF_Embarque.Text = Ds_Estado
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_UF_Embarque, "")
+                End If
+            Else
+                lbl_UF_Embarque.Text = ""
+                Provider_Erro(frm_Principal.ErrorProvider, txt_UF_Embarque, "")
+            End If
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    Private Sub txt_VlCotacao_GotFocus(sender As Object, e As System.EventArgs) Handles txt_VlCotacao.GotFocus
+        Call ComFocus(txt_VlCotacao, "Valor da Cotação da Moeda.", 0)
+    End Sub
+
+    Private Sub txt_VlCotacao_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles txt_VlCotacao.KeyPress
+        e.KeyChar = Convert.ToChar(NumerosD(Convert.ToInt32(e.KeyChar), Me.ActiveControl.Text))
+    End Sub
+
+    Private Sub txt_VlCotacao_LostFocus(sender As Object, e As System.EventArgs) Handles txt_VlCotacao.LostFocus
+        Call SemFocus(txt_VlCotacao, 1)
+    End Sub
+
+    Private Sub txt_VlCotacao_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_VlCotacao.Validating
+        Try
+            If txt_VlCotacao.Text = txt_DescCampo Then Exit Sub
+            Call Formata_Campos()
+        Catch ex As Exception
+            Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+#End Region
+
 End Class

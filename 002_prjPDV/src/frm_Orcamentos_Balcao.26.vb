@@ -192,7 +192,7 @@ Partial Public Class frm_Orcamentos_Balcao
                         Dim Ds_Natureza As String = ""
                         ' The last two characters of lbl_Cliente are compared with st_UF to choose
                         ' between the _DUF and _FUF natures.
-                        Dim Uf_Empresa As String = Right(lbl_Cliente.Text, 2)
+                        Dim Uf_Empresa As String = Strings.Right(lbl_Cliente.Text, 2)
                         Dim Uf As String = frm_Principal.st_UF.Text
                         While Not .EOF
                             If Rst_Auxiliar!X_SERVICO = True Then

@@ -3,10 +3,7 @@ Imports Mivorio.Empresarial.Design.ViewModels
 Partial Public Class frm_Orcamentos_Balcao
     Inherits System.Windows.Forms.Form
 
-    Private TbCabecalho,
-            TbPermissoes As ADODB.Recordset
-
-    Private Sub txt_VlDesconto_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_VlDesconto_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_VlDesconto.Validating
         Try
             ' An unchanged value that still matches txt_DescCampo skips every check below.
             If txt_VlDesconto.Text = txt_DescCampo Then Exit Sub
@@ -82,10 +79,10 @@ Partial Public Class frm_Orcamentos_Balcao
         End Try
     End Sub
 
-    Private Sub txt_PrDesconto_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_PrDesconto_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_PrDesconto.GotFocus
         Call Procedures.ComFocus(txt_PrDesconto, "Percentual de Desconto.", 0)
     End Sub
-    Private Sub txt_PrDesconto_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txt_PrDesconto_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_PrDesconto.KeyPress
         ' Any key clears the cascade label, so a typed percentage replaces a cascade discount.
         e.Handled = Verifica_Itens() : lbl_PrDesconto_Cascata.Text = ""
         ' "+" opens the cascade discount window with "_Cabecalho" as caller instead of typing a
@@ -101,10 +98,10 @@ Partial Public Class frm_Orcamentos_Balcao
         ' typed.
         e.KeyChar = Convert.ToChar(Funcoes.NumerosD(Convert.ToInt32(e.KeyChar), Me.ActiveControl.Text))
     End Sub
-    Private Sub txt_PrDesconto_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_PrDesconto_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_PrDesconto.LostFocus
         Call Procedures.SemFocus(txt_PrDesconto, 1)
     End Sub
-    Private Sub txt_PrDesconto_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_PrDesconto_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_PrDesconto.Validating
         Try
             ' An unchanged value that still matches txt_DescCampo skips every check below.
             If txt_PrDesconto.Text = txt_DescCampo Then Exit Sub
@@ -172,16 +169,16 @@ Partial Public Class frm_Orcamentos_Balcao
         End Try
     End Sub
 
-    Private Sub txt_Codigo_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_Codigo_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Codigo.GotFocus
         Call Procedures.ComFocus(txt_Codigo, "Código para Pesquisar.", 0)
     End Sub
-    Private Sub txt_Codigo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txt_Codigo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Codigo.KeyPress
         e.KeyChar = Convert.ToChar(Funcoes.Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
-    Private Sub txt_Codigo_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_Codigo_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Codigo.LostFocus
         Call Procedures.SemFocus(txt_Codigo, 1)
     End Sub
-    Private Sub txt_Codigo_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_Codigo_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Codigo.Validating
         Try
             ' Searching again is skipped while the code still matches txt_DescCampo.
             If txt_Codigo.Text = txt_DescCampo Then Exit Sub
@@ -233,7 +230,7 @@ Partial Public Class frm_Orcamentos_Balcao
         ' The fiscal document check runs only when the non-fiscal check returns False.
         If Funcoes.Verifica_Documento_ImpressoECF_NaoFiscal(Me.Name, lbl_Cod.Text, True) = False Then Funcoes.Verifica_Documento_ImpressoECF_Fiscal(Me.Name, lbl_Cod.Text, True)
     End Sub
-    Private Sub btn_Detalhamento_Parcelas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_Detalhamento_Parcelas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Detalhamento_Parcelas.Click
         Try
             ' Nothing is done while the record is locked.
             If Set_Registro_Bloqueado(True, 1, TbCabecalho, Me) = True Then Exit Sub
@@ -256,10 +253,10 @@ Partial Public Class frm_Orcamentos_Balcao
             Call Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
-    Private Sub txt_Motivo_VlUnitario_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_Motivo_VlUnitario_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Motivo_VlUnitario.GotFocus
         Call Procedures.ComFocus(txt_Motivo_VlUnitario, "Motivo Valor Unitário Abaixo Valor Mínimo Permitido", 0)
     End Sub
-    Private Sub txt_Motivo_VlUnitario_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub txt_Motivo_VlUnitario_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_Motivo_VlUnitario.KeyDown
         ' Enter saves the item only when none of these other item fields is still active.
         If txt_Tipo_Embalagem.Enabled = True OrElse txt_VlCusto.Visible = True OrElse (txt_PrComissao.Visible = True And txt_PrComissao.Enabled = True) Then Exit Sub
         If e.KeyCode = Keys.Enter Then
@@ -283,10 +280,10 @@ Partial Public Class frm_Orcamentos_Balcao
             End If
         End If
     End Sub
-    Private Sub txt_Motivo_VlUnitario_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_Motivo_VlUnitario_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Motivo_VlUnitario.LostFocus
         Call Procedures.SemFocus(txt_Motivo_VlUnitario, 1)
     End Sub
-    Private Sub txt_Motivo_VlUnitario_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_Motivo_VlUnitario_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Motivo_VlUnitario.Validating
         If txt_Motivo_VlUnitario.Text = txt_DescCampo Then Exit Sub
         If Trim(txt_Motivo_VlUnitario.Text) = "" Then
             Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_Motivo_VlUnitario, "Motivo Valor Unitário é Obrigatório.")
@@ -295,10 +292,10 @@ Partial Public Class frm_Orcamentos_Balcao
         End If
     End Sub
 
-    Private Sub btn_Copiar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_Copiar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Copiar.Click
         Call Copiar_Registro()
     End Sub
-    Private Sub btn_ImprimirPedido_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_ImprimirPedido_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_ImprimirPedido.Click
         Try
             ' The configured print key is sent, so this button goes through the same key handling
             ' as pressing that key.
@@ -307,22 +304,22 @@ Partial Public Class frm_Orcamentos_Balcao
             Call Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
-    Private Sub btn_ImprimirPedido_Modelo2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_ImprimirPedido_Modelo2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_ImprimirPedido_Modelo2.Click
         Call Relatorio(1)
     End Sub
-    Private Sub btn_ImprimirPedido_Modelo3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_ImprimirPedido_Modelo3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_ImprimirPedido_Modelo3.Click
         Call Relatorio(2)
     End Sub
-    Private Sub txt_Impostos_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_Impostos_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Impostos.GotFocus
         Call Procedures.ComFocus(txt_Impostos, "Descrição dos Impostos do Orçamento.", 0)
     End Sub
-    Private Sub txt_Impostos_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txt_Impostos_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Impostos.KeyPress
         e.KeyChar = Funcoes.Letras(e.KeyChar)
     End Sub
-    Private Sub txt_Impostos_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_Impostos_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Impostos.LostFocus
         Call Procedures.SemFocus(txt_Impostos, 1)
     End Sub
-    Private Sub txt_Impostos_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_Impostos_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Impostos.Validating
         Try
             If txt_Impostos.Text = txt_DescCampo Then Exit Sub
             If Trim(txt_Impostos.Text) = "" Then
@@ -334,24 +331,24 @@ Partial Public Class frm_Orcamentos_Balcao
             Call Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
-    Private Sub txt_Validade_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_Validade_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Validade.GotFocus
         Try
             Call Procedures.ComFocus(txt_Validade, "Prazo de Validade do Orçamento.", 0)
         Catch ex As Exception
             Call Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
-    Private Sub txt_Validade_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txt_Validade_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Validade.KeyPress
         e.KeyChar = Funcoes.Letras(e.KeyChar)
     End Sub
-    Private Sub txt_Validade_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_Validade_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Validade.LostFocus
         Try
             Call Procedures.SemFocus(txt_Validade, 1)
         Catch ex As Exception
             Call Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
-    Private Sub txt_Validade_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_Validade_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Validade.Validating
         Try
             If txt_Validade.Text = txt_DescCampo Then Exit Sub
             If Trim(txt_Validade.Text) = "" Then
@@ -363,22 +360,22 @@ Partial Public Class frm_Orcamentos_Balcao
             Call Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
-    Private Sub btn_ImprimirPedido_Modelo4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_ImprimirPedido_Modelo4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_ImprimirPedido_Modelo4.Click
         Call Relatorio(4)
     End Sub
-    Private Sub btn_Imprimir_DAV_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_Imprimir_DAV_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Imprimir_DAV.Click
         ' The DAV prints only when neither the non-fiscal nor the fiscal check returns True.
         If Funcoes.Verifica_Documento_ImpressoECF_NaoFiscal(Me.Name, lbl_Cod.Text, True) = True Then Exit Sub
         If Funcoes.Verifica_Documento_ImpressoECF_Fiscal(Me.Name, lbl_Cod.Text, True) = True Then Exit Sub
         Call Relatorio_DAV()
     End Sub
-    Private Sub txt_Status_Situacao_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_Status_Situacao_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Status_Situacao.GotFocus
         Call Procedures.ComFocus(txt_Status_Situacao, "Código da Carteira.", 1)
     End Sub
-    Private Sub txt_Status_Situacao_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txt_Status_Situacao_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Status_Situacao.LostFocus
         Call Procedures.SemFocus(txt_Status_Situacao, 1)
     End Sub
-    Private Sub txt_Status_Situacao_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txt_Status_Situacao_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Status_Situacao.KeyPress
         e.KeyChar = Convert.ToChar(Funcoes.Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 

@@ -481,16 +481,4 @@ Partial Public Class frm_Outras_Notas
 
 #End Region
 
-#Region "Utilidades"
-
-    ''' <summary>
-    ''' Used to build SQL, so ids go in as integer literals. CLng throws on empty or non-numeric
-    ''' text and on values beyond the Long range.
-    ''' </summary>
-    Private Function Codigo_Numerico(Valor As String) As String
-        Return CLng(Valor).ToString()
-    End Function
-
-#End Region
-
 End Class

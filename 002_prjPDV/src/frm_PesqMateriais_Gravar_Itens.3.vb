@@ -263,4 +263,8 @@ Partial Public Class frm_PesqMateriais_Gravar_Itens
         End Select
     End Sub
 
+    Private Sub txt_Texto_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Texto.GotFocus
+        ComFocus(txt_Texto, "Texto para Pesquisar.", 0)
+    End Sub
+
 End Class

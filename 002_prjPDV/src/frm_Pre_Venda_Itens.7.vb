@@ -5,8 +5,7 @@ Imports Mivorio.Empresarial.Repositorio.PDV
 Partial Public Class frm_Pre_Venda_Itens
     Inherits System.Windows.Forms.Form
 
-    Private Numero_Casas_Decimais_Quantidade As Integer,
-            Numero_Casas_Decimais_Vl_Unitario As Integer
+    Private Numero_Casas_Decimais_Quantidade As Integer
 
     Private Sub Get_Tabela_Preco()
         Try

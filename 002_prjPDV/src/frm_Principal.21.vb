@@ -23,8 +23,6 @@ Partial Public Class frm_Principal
 
 #Region "Funções"
 
-    Public Property numeroSerieImpressora As String
-
     ''' <summary>
     ''' Fills the Variaveis tax values and the two notice lines for sale Cd_PDV, following
     ''' Nr_Padrao_Lei_Transparencia: 0 gives no notice, 1 splits it into federal, state and

@@ -64,18 +64,18 @@ Public Class frm_Registros_PAF_ECF
 
         Try
 
-            If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt") = True Then
+            If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Strings.Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt") = True Then
 
                 Dim sRet As String = Space(256)
 
-                iRetorno = generateEAD(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt",
+                iRetorno = generateEAD(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Strings.Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt",
                                             Ds_Chave_Publica, Ds_Chave_Privada, sRet, 1)
 
                 If iRetorno = 0 Then
                     MsgBox("ERRO DE EXECUÇÃO!", 64 + 0, "ATENÇÃO")
                 End If
 
-                Process.Start(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt")
+                Process.Start(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Strings.Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt")
 
             End If
 

@@ -73,20 +73,20 @@ Public Class frm_Registros_PAF_NFCe_SC
             ' The same path is built three times and all three must stay identical. The name joins
             ' Nr_Codigo_Nacional_ECF, the last 14 characters of Nr_Fabricacao and the final date
             ' text with "/", ":" and spaces removed, so "dd/mm/yyyy" becomes "ddmmyyyy".
-            If File.Exists(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt") Then
+            If File.Exists(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Strings.Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt") Then
                 Dim Ds_Arquivo As String
                 ' The buffer is pre-filled with 256 spaces so that generateEAD has room to write
                 ' its output into Ds_Arquivo.
                 Ds_Arquivo = Space(256)
 
-                iRetorno = Pririro_ECF.generateEAD(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt", Ds_Chave_Publica, Ds_Chave_Privada, Ds_Arquivo, 1)
+                iRetorno = Pririro_ECF.generateEAD(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Strings.Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt", Ds_Chave_Publica, Ds_Chave_Privada, Ds_Arquivo, 1)
 
                 ' A return of 0 is treated as failure, but the file is still opened afterwards.
                 If iRetorno = 0 Then
                     MsgBox("ERRO DE EXECUÇÃO!", MsgBoxStyle.Information, "ATENÇÃO")
                 End If
 
-                System.Diagnostics.Process.Start(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt")
+                System.Diagnostics.Process.Start(My.Application.Info.DirectoryPath & "\PafEcf\" & Nr_Codigo_Nacional_ECF & Strings.Right(Nr_Fabricacao, 14) & Replace(Replace(Replace(txt_DtFinal.Text, "/", ""), ":", ""), " ", "") & ".txt")
             End If
 
         Catch ex As Exception

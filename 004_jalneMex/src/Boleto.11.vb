@@ -248,6 +248,97 @@ Partial Public Class Boleto
 
 
     ''' <summary>
+    ''' Remainder by 11 of the digits weighted from the rightmost one: Nr_Pesos 9 cycles 2 to 9, 7
+    ''' cycles 2 to 7 and 4 cycles 3, 7, 9, 1, as in Modulo_11.
+    ''' </summary>
+    Private Shared Function Resto_Modulo_11(ByVal intNumero As String, ByVal Nr_Pesos As Long) As Integer
+        Dim Pesos As Integer()
+        Select Case Nr_Pesos
+            Case 7 : Pesos = {2, 3, 4, 5, 6, 7}
+            Case 4 : Pesos = {3, 7, 9, 1}
+            Case Else : Pesos = {2, 3, 4, 5, 6, 7, 8, 9}
+        End Select
+
+        Dim Total As Integer = 0
+        Dim Posicao As Integer = 0
+        For i As Integer = intNumero.Length - 1 To 0 Step -1
+            Total += Convert.ToInt32(intNumero(i).ToString()) * Pesos(Posicao Mod Pesos.Length)
+            Posicao += 1
+        Next
+        Return Total Mod 11
+    End Function
+
+    ''' <summary>
+    ''' The barcode digit of these banks: 11 minus the remainder, where 10 and 11 become 1.
+    ''' </summary>
+    Private Shared Function Digito_Modulo_11_Barras(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Dim DV As Integer = 11 - Resto_Modulo_11(intNumero, Nr_Pesos)
+        Return If(DV > 9, 1, DV).ToString()
+    End Function
+
+    Public Shared Function Modulo_11_Santander(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Return Digito_Modulo_11_Barras(intNumero, Nr_Pesos)
+    End Function
+
+    Public Shared Function Modulo_11_Sicoob(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Return Digito_Modulo_11_Barras(intNumero, Nr_Pesos)
+    End Function
+
+    Public Shared Function Modulo_11_Itau(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Return Digito_Modulo_11_Barras(intNumero, Nr_Pesos)
+    End Function
+
+    Public Shared Function Modulo_11_Mercantil(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Return Digito_Modulo_11_Barras(intNumero, Nr_Pesos)
+    End Function
+
+    Public Shared Function Modulo_11_Safra(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Return Digito_Modulo_11_Barras(intNumero, Nr_Pesos)
+    End Function
+
+    Public Shared Function Modulo_11_Citibank(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Return Digito_Modulo_11_Barras(intNumero, Nr_Pesos)
+    End Function
+
+    Public Shared Function Modulo_11_AutBank(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Return Digito_Modulo_11_Barras(intNumero, Nr_Pesos)
+    End Function
+
+    Public Shared Function Modulo_11_Daycoval(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Return Digito_Modulo_11_Barras(intNumero, Nr_Pesos)
+    End Function
+
+    Public Shared Function Modulo_11_Sofisa(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Return Digito_Modulo_11_Barras(intNumero, Nr_Pesos)
+    End Function
+
+    ''' <summary>
+    ''' Sicredi's free-field and barcode digit: 11 minus the remainder, where 10 and 11 become 0
+    ''' (CN_DV turns the barcode's 0 into 1).
+    ''' </summary>
+    Public Shared Function Modulo_11_Sicredi(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Dim DV As Integer = 11 - Resto_Modulo_11(intNumero, Nr_Pesos)
+        Return If(DV > 9, 0, DV).ToString()
+    End Function
+
+    ''' <summary>
+    ''' HSBC's slip-number and barcode digit: 11 minus the remainder, where 10 and 11 become 0.
+    ''' </summary>
+    Public Shared Function Modulo_11_HSBC(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Dim DV As Integer = 11 - Resto_Modulo_11(intNumero, Nr_Pesos)
+        Return If(DV > 9, 0, DV).ToString()
+    End Function
+
+    ''' <summary>
+    ''' Banrisul's second control digit: remainder 0 gives 0, any other 11 minus the remainder, so a
+    ''' remainder of 1 gives 10, which the caller resolves by raising the first digit.
+    ''' </summary>
+    Public Shared Function Modulo_11_Banrisul(ByVal intNumero As String, ByVal Nr_Pesos As Long) As String
+        Dim Resto As Integer = Resto_Modulo_11(intNumero, Nr_Pesos)
+        Return If(Resto = 0, 0, 11 - Resto).ToString()
+    End Function
+
+    ''' <summary>
     ''' Runs in two phases. The first Select picks the bank's modulo-11 routine. The second remaps
     ''' that result per bank, where X_Barras separates the barcode digit from the slip-number digit.
     ''' Banks absent from the second Select keep the raw result.

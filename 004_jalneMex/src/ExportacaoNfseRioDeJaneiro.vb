@@ -100,7 +100,7 @@ Public Class ExportacaoNfseRioDeJaneiro
         textoDetalheTipo20.Append(If(objDetalhe.TelefoneCliente IsNot Nothing, objDetalhe.TelefoneCliente.Replace(" ", "").Replace("-", ""), "").ToString.PadRight(11, "0"))    '(Fone do TOMADOR)
         textoDetalheTipo20.Append(IIf(objDetalhe.EmailTomador IsNot Nothing, objDetalhe.EmailTomador, "").ToString.PadRight(80, " "))                       '(EMail do TOMADOR)
         ' Only the last two characters are kept. For example, 101 gives "01" and 5 gives "05".
-        textoDetalheTipo20.Append(Right(objDetalhe.TributacaoISSQN.ToString, 2).PadLeft(2, "0"))                                                                                                    '(Forma de Tributação)
+        textoDetalheTipo20.Append(Strings.Right(objDetalhe.TributacaoISSQN.ToString, 2).PadLeft(2, "0"))                                                                                                    '(Forma de Tributação)
         textoDetalheTipo20.Append(ObterDadosPrestacaoServico(objDetalhe.CodigoLancamento, "CIDADE.DS_CIDADE").ToString.PadRight(50, " "))                                                           '(Cidade da Prestacao de Servico)
         textoDetalheTipo20.Append(ObterDadosPrestacaoServico(objDetalhe.CodigoLancamento, "UF.DS_UF").ToString.PadRight(2, " "))                                                                    '(UF da prestação de serviço)
         textoDetalheTipo20.Append(regimeTributacao.ToString.PadLeft(2, "0"))                                                                                                                        '(Regime de Tributacao)

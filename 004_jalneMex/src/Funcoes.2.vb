@@ -444,4 +444,17 @@ Partial Public Module Funcoes
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
         End Try
     End Function
+    ''' <summary>
+    ''' Returns the text with its accented letters in plain form: "Ação" becomes "Acao".
+    ''' </summary>
+    Public Function TirarAcento(ByVal Texto As String) As String
+        If String.IsNullOrEmpty(Texto) Then Return Texto
+        Dim Resultado As New System.Text.StringBuilder
+        For Each Caractere As Char In Texto.Normalize(System.Text.NormalizationForm.FormD)
+            If Globalization.CharUnicodeInfo.GetUnicodeCategory(Caractere) <> Globalization.UnicodeCategory.NonSpacingMark Then
+                Resultado.Append(Caractere)
+            End If
+        Next
+        Return Resultado.ToString().Normalize(System.Text.NormalizationForm.FormC)
+    End Function
 End Module

@@ -257,16 +257,16 @@ Partial Public Module Funcoes
 
 #Region "Funções para Contains"
 
-    Public Function Contains(ByVal Value As Long, ByVal ListValue As Long()) As Boolean
+    Public Function Contains(ByVal Value As Long, ParamArray ListValue As Long()) As Boolean
         Return ContainsValue(Of Long)(Value, ListValue)
     End Function
 
-    Public Function Contains(ByVal Value As String, ByVal ListValue As Long()) As Boolean
+    Public Function Contains(ByVal Value As String, ParamArray ListValue As Long()) As Boolean
         ' Non-numeric text becomes -999, so it matches only when the list contains -999.
         Return ContainsValue(Of Long)(ToLong(Value, -999), ListValue)
     End Function
 
-    Public Function Contains(ByVal Value As String, ByVal ListValue As String()) As Boolean
+    Public Function Contains(ByVal Value As String, ParamArray ListValue As String()) As Boolean
         Return ContainsValue(Of String)(Value, ListValue)
     End Function
 

@@ -467,6 +467,14 @@ Abrir:
 
     End Sub
 
+    ''' <summary>
+    ''' Named values of Busca_DataHora_Servidor's Comando: Completa (5) is the server's full date
+    ''' and time.
+    ''' </summary>
+    Public Enum Enum_tipo_busca_DataHora_Servidor As Byte
+        Completa = 5
+    End Enum
+
     Public Function Busca_DataHora_Servidor(ByVal Comando As Byte) As Date
 
         Try

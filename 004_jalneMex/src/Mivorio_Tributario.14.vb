@@ -723,20 +723,6 @@ Partial Public Class Mivorio_Tributario
 
     End Sub
 
-    ''' <summary>
-    ''' Adds a named parameter to the adapter's select command. It must be called before Fill, and
-    ''' the name must match a placeholder in the select text. The provider infers the parameter type
-    ''' from the value passed, so a string and a number may be compared differently.
-    ''' </summary>
-    Private Shared Sub AdicionarParametroConsulta(ByVal oAdapter As System.Data.Common.DbDataAdapter,
-                                                  ByVal sNome As String,
-                                                  ByVal oValor As Object)
-        Dim oParametro As System.Data.Common.DbParameter = oAdapter.SelectCommand.CreateParameter()
-        oParametro.ParameterName = sNome
-        oParametro.Value = oValor
-        oAdapter.SelectCommand.Parameters.Add(oParametro)
-    End Sub
-
 #End Region
 
 End Class

@@ -3,8 +3,6 @@ Imports ADODB
 
 Partial Module Procedures
 #Region " Forms "
-    Private Property btn_Configura_Campos As ToolStripButton
-    Private Property btn_Adiciona_Filtro As ToolStripButton
 
     ''' <summary>
     ''' Loads the permission row for this form into a new Recordset that replaces the caller's,

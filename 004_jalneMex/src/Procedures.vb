@@ -40,6 +40,128 @@ Partial Public Module Procedures
 #End Region
 
     ''' <summary>
+    ''' Asks the system to trim this process's working set after a long export or import. Where
+    ''' the call is not available, nothing happens.
+    ''' </summary>
+    Public Sub Libera_Memoria()
+        Try
+            st_Status.Text = "Aguarde... Liberando Dados da Memória"
+            Application.DoEvents()
+
+            SetProcessWorkingSetSize(Process.GetCurrentProcess().Handle, -1, -1)
+
+            st_Status.Text = "Pronto."
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes one entry of an export's log, in Log_Exportacao beside the program. X_Inicio
+    ''' starts the file anew with the time of the run; otherwise the message, the method and the
+    ''' times are appended, and an error (X_Erro) is also shown in the TreeView.
+    ''' </summary>
+    Public Sub Gravar_Log_Exportacao(ByVal X_Erro As Boolean, ByVal Ds_Arquivo As String, ByVal TreeView As TreeView, ByVal Ds_Mensagem As String,
+                                     ByVal Ds_Metodo As String, ByVal Ds_Tempo As String, ByVal X_Inicio As Boolean)
+        Try
+            Dim Pasta As String = My.Application.Info.DirectoryPath & "\Log_Exportacao\"
+            System.IO.Directory.CreateDirectory(Pasta)
+
+            If X_Inicio Then
+                System.IO.File.WriteAllText(Pasta & Ds_Arquivo, "Início: " & Now.ToString & vbCrLf)
+            Else
+                System.IO.File.AppendAllText(Pasta & Ds_Arquivo, If(X_Erro, "Erro: ", "") & Ds_Mensagem & vbCrLf &
+                                             "Natureza do Evento: " & Ds_Metodo & vbCrLf & Ds_Tempo & vbCrLf)
+            End If
+
+            If X_Erro AndAlso TreeView IsNot Nothing Then
+                Gravar_Mensagem_TreeView(TreeView, "Erro: " & Ds_Mensagem, False, "Natureza do Evento: " & Ds_Metodo, Ds_Tempo,
+                                         "Local do Arquivo de Log: " & Pasta & Ds_Arquivo, True)
+            End If
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Applies this user's stored column visibility (TBL_CONFIGURACOES_GRID, which
+    ''' frm_Usuarios_Configuracao_Grid edits) to each grid placed on the form. A grid with no stored
+    ''' rows first gets its visible columns recorded, all visible.
+    ''' </summary>
+    Private Sub Configura_Colunas_Grid_Normal(ByVal Formulario As System.Windows.Forms.Form)
+        Try
+            Formulario_Pesquisa = Formulario
+            For Each Grid As DataGridView In Formulario.Controls.OfType(Of DataGridView)()
+                Dim Consulta As New ADODB.Command
+                Consulta.ActiveConnection = CnBanco
+                Consulta.CommandText = "SELECT CD_INDICE_COLUNA, X_VISIVEL FROM DBO.TBL_CONFIGURACOES_GRID WHERE (DS_FORM_PESQUISA = ?) AND (DS_NOME_GRID = ?) AND (CD_CODUSUARIO = ?)"
+                Consulta.Parameters.Append(Consulta.CreateParameter("DS_FORM_PESQUISA", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, Formulario.Name))
+                Consulta.Parameters.Append(Consulta.CreateParameter("DS_NOME_GRID", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, Grid.Name))
+                Consulta.Parameters.Append(Consulta.CreateParameter("CD_CODUSUARIO", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CInt(Codigo_Usuario)))
+
+                Dim Rs As New ADODB.Recordset
+                Rs.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+                Rs.Open(Consulta, CursorType:=ADODB.CursorTypeEnum.adOpenStatic, LockType:=ADODB.LockTypeEnum.adLockReadOnly)
+
+                If Rs.RecordCount = 0 Then
+                    For Each Coluna As DataGridViewColumn In Grid.Columns
+                        If Coluna.Visible Then
+                            Dim Inclusao As New ADODB.Command
+                            Inclusao.ActiveConnection = CnBanco
+                            Inclusao.CommandText = "INSERT INTO DBO.TBL_CONFIGURACOES_GRID (CD_CODUSUARIO, CD_INDICE_COLUNA, DS_FORM_PESQUISA, DS_COLUNA, DS_COLUNA_DATA_PROPERTY, X_VISIVEL, NR_COLUNAS, DS_COLUNA_HEADER, DS_NOME_GRID) VALUES (?, ?, ?, ?, ?, 1, ?, ?, ?)"
+                            For Each Valor As Object In New Object() {CInt(Codigo_Usuario), Coluna.Index, Formulario.Name, Coluna.Name, Coluna.DataPropertyName, Grid.ColumnCount, Coluna.HeaderText, Grid.Name}
+                                Inclusao.Parameters.Append(Inclusao.CreateParameter("", If(TypeOf Valor Is Integer, ADODB.DataTypeEnum.adInteger, ADODB.DataTypeEnum.adVarChar), ADODB.ParameterDirectionEnum.adParamInput, 255, Valor))
+                            Next
+                            Inclusao.Execute()
+                        End If
+                    Next
+                Else
+                    Do While Not Rs.EOF
+                        Dim Indice As Integer = CInt(Rs.Fields("CD_INDICE_COLUNA").Value)
+                        If Indice < Grid.Columns.Count Then Grid.Columns(Indice).Visible = CBool(Rs.Fields("X_VISIVEL").Value)
+                        Rs.MoveNext()
+                    Loop
+                End If
+                Rs.Close()
+            Next
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+        End Try
+    End Sub
+
+    Private Ds_Filtro_Anterior As String = ""
+
+    ''' <summary>
+    ''' The filter a search screen runs: while "Filtro Múltiplo" (btn_Adiciona_Filtro) is checked,
+    ''' the new filter is added to the previous one, so each search narrows the last; otherwise
+    ''' it stands alone.
+    ''' </summary>
+    Public Function Filtro_Binding_Source_Pesquisa(ByVal Filtro As String) As String
+        If btn_Adiciona_Filtro IsNot Nothing AndAlso btn_Adiciona_Filtro.Checked AndAlso Ds_Filtro_Anterior <> "" Then
+            Filtro = "(" & Ds_Filtro_Anterior & ") AND (" & Filtro & ")"
+        End If
+        Ds_Filtro_Anterior = Filtro
+        Return Filtro
+    End Function
+
+    ''' <summary>
+    ''' Adds a message to an export's TreeView, with up to three detail lines under it; empty
+    ''' lines are left out. X_Limpar clears the tree first.
+    ''' </summary>
+    Public Sub Gravar_Mensagem_TreeView(ByVal TreeView As TreeView, ByVal Ds_Mensagem As String, ByVal X_Limpar As Boolean,
+                                        ByVal Ds_Linha1 As String, ByVal Ds_Linha2 As String, ByVal Ds_Linha3 As String, ByVal X_Expandir As Boolean)
+        If X_Limpar Then TreeView.Nodes.Clear()
+
+        Dim No As TreeNode = TreeView.Nodes.Add(Ds_Mensagem)
+        For Each Linha As String In {Ds_Linha1, Ds_Linha2, Ds_Linha3}
+            If Not String.IsNullOrEmpty(Linha) Then No.Nodes.Add(Linha)
+        Next
+        If X_Expandir Then No.Expand()
+        Application.DoEvents()
+    End Sub
+
+
+    ''' <summary>
     ''' Formats every control of F and clears ErrorProvider. On failure, Trata_Erros resets the
     ''' cursor.
     ''' </summary>

@@ -2,6 +2,7 @@ Imports System.IO
 
 Partial Public Class frm_Exportar_Inventario
     Inherits Form
+    Private dy As DateTime
 
     ''' <summary>
     ''' Rotina responsável por exportar o arquivo de RESSARCIMENTO ICMS.

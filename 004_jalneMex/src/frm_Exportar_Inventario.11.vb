@@ -10,6 +10,7 @@ Imports Microsoft.VisualBasic.FileIO
 Imports nMivorio.Utils
 Partial Public Class frm_Exportar_Inventario
     Inherits System.Windows.Forms.Form
+    Private Dt_Hora_Inicial As DateTime
 
 #Region "Rotina Exportar"
 

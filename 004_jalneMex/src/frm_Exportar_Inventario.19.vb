@@ -475,7 +475,7 @@ Partial Public Class frm_Exportar_Inventario
             ' --------------------------------------------------------------------------------- '
             ' --- A Validação Somente Se Procede Caso o Seu Conteúdo Tenha Sido Modificado  --- '
             ' --------------------------------------------------------------------------------- '
-            If txt_Empresa.Text = Me.txt_DescCampo Then
+            If txt_Empresa.Text = txt_DescCampo Then
                 Exit Sub
             End If
 

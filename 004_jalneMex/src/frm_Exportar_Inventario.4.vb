@@ -6,6 +6,7 @@ Imports ADODB
 
 Partial Public Class frm_Exportar_Inventario
     Inherits System.Windows.Forms.Form
+    Private Dt_Inicio As DateTime
 
 #Region " Estoque "
 

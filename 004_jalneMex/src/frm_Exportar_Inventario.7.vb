@@ -8,6 +8,7 @@ Imports System.IO.File
 Partial Public Class frm_Exportar_Inventario
 
     Inherits System.Windows.Forms.Form
+    Private dg As DateTime
 
     Public Sub Extrato_Conta_Corrente()
 
@@ -154,7 +155,7 @@ Partial Public Class frm_Exportar_Inventario
                     rs_Filiais = Nothing
 
                     'preparo os itens a serem processados
-                    str_Filiais = Replace(str_Filiais, ";", " OR CD_FILIAL_CONTA_CORRENTE = ") & ")"
+                    str_Filiais = Strings.Replace(str_Filiais, ";", " OR CD_FILIAL_CONTA_CORRENTE = ") & ")"
 
                     ' After the Replace, branches 1;2;3 become "1 OR CD_FILIAL_CONTA_CORRENTE = 2
                     ' OR CD_FILIAL_CONTA_CORRENTE = 3)". Adding the "AND (CD_FILIAL_CONTA_CORRENTE
@@ -430,7 +431,7 @@ Partial Public Class frm_Exportar_Inventario
             ' Only "/" is replaced. Any other character Windows forbids in file names that
             ' Busca_DataHora_Servidor(1) returns would make CreateText fail.
             st_Data_Hora_Inicio_Geracao_Arquivo = Busca_DataHora_Servidor(1)
-            st_Data_Hora_Inicio_Geracao_Arquivo = Replace(st_Data_Hora_Inicio_Geracao_Arquivo, "/", "_")
+            st_Data_Hora_Inicio_Geracao_Arquivo = Strings.Replace(st_Data_Hora_Inicio_Geracao_Arquivo, "/", "_")
 
             ' The server timestamp in the name keeps separate runs from writing to the same file.
             ' The delete below only matters when two runs produce the same stamp.

@@ -11,6 +11,7 @@ Imports nMivorio.Tools
 
 Partial Public Class frm_Exportar_Inventario
     Inherits System.Windows.Forms.Form
+    Private Dv_Data_Inicial As DateTime
 
     Public Sub Relatorio_Fiscal_Entradas_Saidas()
         Dim Txt As StreamWriter

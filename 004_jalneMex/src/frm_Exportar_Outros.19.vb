@@ -12,6 +12,7 @@ Imports Mivorio.GeradorArquivoTexto.Arquivo
 
 Partial Public Class frm_Exportar_Outros
     Inherits System.Windows.Forms.Form
+    Private HoraFinal As Date
 
     ''' <summary>
     ''' Exports one day's net sales per customer and product for one company and branch. The file is

@@ -8,6 +8,7 @@ Imports Mivorio.Empresarial.Repositorio.Materiais
 Imports Mivorio.Empresarial.Repositorio.Exportacoes.ISimp
 
 Partial Public Class frm_Exportar_Outros
+    Private dHoraFinal As DateTime
     ''' <summary>
     ''' Builds ISimp.txt in one pass: a header, then purchases, other entries, entry subtotals and
     ''' totals, invoices, other exits, exit subtotals and totals, then opening and closing stock per

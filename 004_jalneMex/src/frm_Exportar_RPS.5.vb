@@ -38,7 +38,7 @@ Partial Public Class frm_Exportar_RPS
             TbServicos = Nothing
         End Try
 
-        Return frm_Exportar_RPS.ObterDiscriminacaoServicos(servicos.ToString(), 100, 13, 1000)
+        Return Me.ObterDiscriminacaoServicos(servicos.ToString(), 100, 13, 1000)
     End Function
 
     ''' <summary>
@@ -77,7 +77,7 @@ Partial Public Class frm_Exportar_RPS
             TbServicos = Nothing
         End Try
 
-        Return frm_Exportar_RPS.ObterDiscriminacaoServicos(servicos.ToString(), 95, 0, 0)
+        Return Me.ObterDiscriminacaoServicos(servicos.ToString(), 95, 0, 0)
     End Function
 
     Private Function AdicionarInformacoesEntidadeEstrangeira(ByRef xml_RPS As XmlTextWriter, TbExportarItemNFse As ADODB.Recordset)

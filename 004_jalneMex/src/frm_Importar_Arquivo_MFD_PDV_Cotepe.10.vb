@@ -88,7 +88,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
     Private Sub txt_Empresa_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Empresa.KeyPress
         ' The typed character is replaced by whatever NumerosP returns for it.
-        e.KeyChar = CChar(NumerosP(CInt(e.KeyChar)))
+        e.KeyChar = Convert.ToChar(NumerosP(Convert.ToInt32(e.KeyChar)))
     End Sub
 
     Private Sub txt_Empresa_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_Empresa.KeyDown
@@ -169,7 +169,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
     End Sub
 
     Private Sub txt_Filial_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Filial.KeyPress
-        e.KeyChar = CChar(NumerosP(CInt(e.KeyChar)))
+        e.KeyChar = Convert.ToChar(NumerosP(Convert.ToInt32(e.KeyChar)))
     End Sub
 
     Private Sub txt_Filial_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_Filial.KeyDown
@@ -250,7 +250,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
     Private Sub txt_Tipo_Item_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Tipo_Item.KeyPress
         ' Tipo de Item filters keys through Numeros, while Empresa and Filial use NumerosP.
-        e.KeyChar = CChar(Numeros(CInt(e.KeyChar)))
+        e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 
     Private Sub txt_Tipo_Item_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Tipo_Item.Validating
@@ -308,7 +308,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
     End Sub
 
     Private Sub txt_SubGrupo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_SubGrupo.KeyPress
-        e.KeyChar = CChar(Numeros(CInt(e.KeyChar)))
+        e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 
     Private Sub txt_SubGrupo_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_SubGrupo.KeyDown
@@ -435,7 +435,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
     End Sub
 
     Private Sub txt_Natureza_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Natureza.KeyPress
-        e.KeyChar = CChar(Numeros(CInt(e.KeyChar)))
+        e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 
     Private Sub btn_Natureza_ST_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Natureza_ST.Click
@@ -466,7 +466,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
     End Sub
 
     Private Sub txt_Natureza_ST_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Natureza_ST.KeyPress
-        e.KeyChar = CChar(Numeros(CInt(e.KeyChar)))
+        e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 
     Private Sub txt_Natureza_ST_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Natureza_ST.Validating

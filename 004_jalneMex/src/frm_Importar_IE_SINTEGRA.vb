@@ -1163,7 +1163,7 @@ Public Class frm_Importar_IE_SINTEGRA
                         ' there are kept and written with it changed to "1", which is the status
                         ' atualiza_banco receives.
                         If DS_Linha_OK.Length > 34 Then
-                            If teste.Item(34) = "0" Then
+                            If teste.Chars(34) = "0" Then
                                 teste.Remove(34, 1)
                                 teste.Insert(34, "1")
                                 sw.WriteLine(teste.ToString)
@@ -1309,17 +1309,17 @@ Public Class frm_Importar_IE_SINTEGRA
                         ' afterwards are kept. So the kept lines are those that held "0", and they
                         ' are written with "1". A line shorter than 29 characters throws here and
                         ' ends the filter.
-                        If teste.Item(28) = "0" Then
+                        If teste.Chars(28) = "0" Then
                             teste.Remove(28, 1)
                             teste.Insert(28, "1")
 
-                        ElseIf teste.Item(28) = "1" Then
+                        ElseIf teste.Chars(28) = "1" Then
                             teste.Remove(28, 1)
                             teste.Insert(28, "0")
 
                         End If
 
-                        If teste.Item(28) = "1" Then
+                        If teste.Chars(28) = "1" Then
                             sw.WriteLine(teste.ToString)
                             Nr_Linha_Arquivo_Novo = Nr_Linha_Arquivo_Novo + 1
                         End If

@@ -62,6 +62,28 @@ Partial Public Class frm_Importar_NFCeSAT
         End Try
     End Sub
 
+    Private Sub txt_Empresa_GotFocus(sender As Object, e As EventArgs) Handles txt_Empresa.GotFocus
+        ComFocus(txt_Empresa, "Código da Empresa.", 1)
+    End Sub
+
+    Private Sub txt_Empresa_LostFocus(sender As Object, e As EventArgs) Handles txt_Empresa.LostFocus
+        SemFocus(txt_Empresa, 1)
+    End Sub
+
+    Private Sub txt_Empresa_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Empresa.KeyPress
+        e.KeyChar = Convert.ToChar(NumerosP(Convert.ToInt32(e.KeyChar)))
+    End Sub
+
+    Private Sub txt_Empresa_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txt_Empresa.KeyDown
+        Try
+            If e.KeyCode = Variaveis.Cd_Campo_Pesq Then
+                btn_Empresa_Click(sender, e)
+            End If
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+        End Try
+    End Sub
+
     Private Sub btn_Empresa_Click(sender As Object, e As EventArgs) Handles btn_Empresa.Click
         Try
             ' Each lookup button assigns frm_Nome, with its own suffix, just before calling

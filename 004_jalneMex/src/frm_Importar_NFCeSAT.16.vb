@@ -119,26 +119,6 @@ Partial Public Class frm_Importar_NFCeSAT
         Public digValStr As String
     End Class
 
-    ''' <summary>
-    ''' SAT and NFCe are independent flags. Nothing here stops both being true or both false.
-    ''' </summary>
-    Private Class Impressora
-        Public Codigo As Integer
-        Public Empresa As Integer
-        Public Filial As Integer
-        Public FilialEntidade As Integer
-        Public SerieCodigo As Integer
-        Public SerieNumero As String
-        Public SAT As Boolean
-        Public NFCe As Boolean
-        Public Vendedor As String
-        Public Transportador As String
-        Public Caixa As String
-        Public ContaCorrente As String
-        Public ContaContabil As String
-        Public Historico As String
-    End Class
-
     Private Class Cliente
         ''' <summary>
         ''' Text here, while Produto.Codigo is an Integer, so the two codes are not handled alike.

@@ -46,6 +46,15 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
         End Try
     End Function
 
+    ''' <summary>
+    ''' Registers the connections listed in Conexoes.ini, beside the program, that are not yet in
+    ''' TBL_EMPRESAS_INTEGRACAO_CONEXAO_TRIBUTARIO, so Configura_Conexao can find them.
+    ''' </summary>
+    Private Sub CarregarCaminhoArquivoConexoes()
+        Dim leitura As New LeituraConexoes(My.Application.Info.DirectoryPath & "\Conexoes.ini")
+        leitura.LerArquivo()
+    End Sub
+
     Private Function RetornarSqlPesquisaConexao(Optional codigoConexao As Integer = 0) As String
         Dim sql As StringBuilder = New StringBuilder()
         sql.AppendLine("SELECT CD_CONEXAO as Codigo, ")

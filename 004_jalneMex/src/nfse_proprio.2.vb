@@ -3,8 +3,6 @@ Imports jalneMex.Procedures
 
 Partial Public Class nfse_proprio
 
-    Public Ds_Chave_Acesso_NFSE As String
-    Public Ds_URL_NFSE As String
 
 
     ''' <summary>

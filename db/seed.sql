@@ -1,0 +1,95 @@
+-- The plainest data a first start needs: one company and branch, one user, one PDV (cash
+-- register) with its printer model, and the settings rows the login reads.
+-- Passwords are stored as the program compares them: Cryptografia.clsCrypto(text, True)
+-- (frm_Logon.Conectar; 005's CriptografiaServico.Cifra is the same cipher). The values below
+-- were produced by running the program's own 002_prjPDV/src/Cryptografia.vb.
+-- User ADMIN, password admin.
+
+INSERT INTO TBL_ENDERECO_ESTADOS (CD_ESTADO, DS_ESTADO, DS_UF, CD_PAIS) VALUES (1, 'SAO PAULO', 'SP', 1058);
+INSERT INTO TBL_ENDERECO_CIDADES (CD_CIDADE, CD_ESTADO, DS_CIDADE, DS_UF, NR_CEP) VALUES (3550308, 1, 'SAO PAULO', 'SP', '01001000');
+
+INSERT INTO TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO,
+                           NR_CEP, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR)
+VALUES (1, 'EMPRESA PADRAO LTDA', 'EMPRESA PADRAO', '11.222.333/0001-81', 'ISENTO', 'PRACA DA SE', '1', 'SE', '01001000', 3550308, 1, 0, 0, 0, 0, 0),
+       (2, 'CONSUMIDOR FINAL', 'CONSUMIDOR FINAL', NULL, NULL, NULL, NULL, NULL, NULL, 3550308, 1, 1, 0, 0, 0, 0),
+       (3, 'VENDEDOR PADRAO', 'VENDEDOR PADRAO', NULL, NULL, NULL, NULL, NULL, NULL, 3550308, 1, 0, 0, 1, 1, 0);
+
+INSERT INTO TBL_EMPRESAS (CD_EMPRESA, DS_EMPRESA, NR_CNPJ, NR_CNPJCPF, CD_ENTIDADE, NR_REGIME_TRIBUTACAO, NR_TIPO_EMPRESA)
+VALUES (1, 'EMPRESA PADRAO LTDA', '11222333000181', '11222333000181', 1, 1, '1');
+INSERT INTO TBL_EMPRESAS_FILIAIS (CD_EMPRESA, CD_FILIAL, DS_FILIAL, CD_ENTIDADE, NR_CASAS_DECIMAIS_QUANTIDADES,
+                                  NR_CASAS_DECIMAIS_VALOR_UNITARIO)
+VALUES (1, 1, 'MATRIZ', 1, 3, 2);
+
+INSERT INTO TBL_USUARIOS (CD_CODUSUARIO, DS_LOGIN, DS_SENHA, DS_USUARIO, CD_ENTIDADE, X_ATIVO, X_ATUALIZACAO, X_ADMINISTRADOR,
+                          X_VENDEDOR, NR_MINIMO_CARACTER_PESQUISAS, NR_DIAS_ALTERAR_LANCAMENTOS, NR_ESTILO_IMPRESSAO,
+                          NR_DESTINO_IMPRESSAO, NR_PERMISSAO_GERAR_MARKUP, VL_MAXIMO_AVANCAR_SITUACAO_ORCAMENTOS)
+VALUES (1, 'ADMIN', 'mVN787kh3h4=', 'ADMINISTRADOR', 3, 1, 0, 1, 0, 3, 0, 0, 0, 0, 0);
+INSERT INTO TBL_USUARIOS_ACESSOS_EMPRESAS (CD_USUARIO, CD_EMPRESA) VALUES (1, 1);
+INSERT INTO TBL_USUARIOS_ACESSOS_FILIAIS (CD_USUARIO, CD_FILIAL) VALUES (1, 1);
+
+-- Licence/personalisation row: the CNPJ ciphered as the licence check reads it, and no
+-- CHECKSUM (no licence key), so frm_Logon.Verifica_Licenca refuses.
+INSERT INTO TBL_CONFIGURACOES_PERSONALIZACAO (CD_ID, NR_CNPJCPF, DS_DATABASE, CHECKSUM)
+VALUES (1, '8AjsK56sC1e5ad1SxHPdGQ==', 'pdv', NULL);
+INSERT INTO TBL_CONFIGURACOES_SERVER_APP (DS_VERSAO, NR_SEGUNDOS, X_CONTROLA_APENAS_LICENCA) VALUES ('1.0.0.0', 60, 0);
+INSERT INTO TBL_CONFIGURACOES_PADRAO_SISTEMA (NR_FORMATO_LETRAS) VALUES (0);
+
+-- The PDV: printer 1 of branch 1, model 11 (NFC-e: no fiscal printer device).
+INSERT INTO TBL_PDV_IMPRESSORAS_MODELOS (CD_MODELO, DS_MODELO) VALUES (11, 'NFC-E');
+INSERT INTO TBL_PDV_IMPRESSORAS (CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DS_IMPRESSORA, CD_MODELO, NR_SERIE, NR_CAIXA, X_NFCE,
+                                 X_SAT_CFE, X_CANCELADO, NR_ARREDONDAR_TRUNCAR, NR_CASAS_DECIMAIS_QUANTIDADE,
+                                 NR_CASAS_DECIMAIS_VALOR_UNITARIO, CD_USUARIO)
+VALUES (1, 1, 1, 'CAIXA 01', 11, 'EMULADOR', 1, 1, 0, 0, 0, 3, 2, 1);
+INSERT INTO TBL_PDV_CONFIGURACOES (CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, CD_CLIENTE_PADRAO, CD_FORMA_PAGAMENTO_PADRAO,
+                                   NR_TIPO_EMISSAO_NFCE, NR_IMPRESSAO_NFCESAT, CD_FRETE, NR_MODO_CONTINGENCIA, CD_USUARIO)
+VALUES (1, 1, 1, 2, 1, 1, 0, 9, 0, 1);
+INSERT INTO TBL_FINANCEIRO_CARTEIRA (CD_CARTEIRA, DS_CARTEIRA, X_ATIVO) VALUES (1, 'CARTEIRA', 1);
+INSERT INTO TBL_FINANCEIRO_FORMAS_PAGAMENTO (CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO_ECF, DS_ABREVIACAO,
+                                             CD_TIPO_PAGAMENTO, X_PDV, X_ATIVO)
+VALUES (1, 'DINHEIRO', 'Dinheiro', 'DIN', 1, 1, 1);
+
+-- One product to sell, in unit UN, shown on the PDV of every branch.
+INSERT INTO TBL_MATERIAIS_UNIDADE (CD_UNIDADE, DS_UNIDADE, DS_ABREVIATURA) VALUES (1, 'UNIDADE', 'UN');
+INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, NR_SITTRIBUTARIA_ECF,
+                           AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO)
+VALUES (1, 'PRODUTO PADRAO', 'PRODUTO PADRAO', '7891234567895', 1, '21069090', 'F', 0, 10.00, 100, 1, 1, 0);
+
+-- The company's and branch's settings rows (all options off) that the main window reads.
+INSERT INTO TBL_CONFIGURACOES_ORDEM_SERVICO (CD_EMPRESA, CD_FILIAL) VALUES (1, 1);
+INSERT INTO TBL_CONFIGURACOES_ORCAMENTOS (CD_EMPRESA, CD_FILIAL) VALUES (1, 1);
+INSERT INTO TBL_CONFIGURACOES_PDV_PRE_VENDA (CD_EMPRESA, CD_FILIAL) VALUES (1, 1);
+INSERT INTO TBL_NOTAS_FATURAMENTO_CONFIGURACOES (CD_EMPRESA, CD_FILIAL) VALUES (1, 1);
+INSERT INTO TBL_FINANCEIRO_CONFIGURACOES (CD_EMPRESA, CD_FILIAL) VALUES (1, 1);
+INSERT INTO TBL_NFCE_CONFIGURACOES (CD_EMPRESA, CD_FILIAL) VALUES (1, 1);
+INSERT INTO TBL_NFE_CONFIGURACOES (CD_EMPRESA, CD_FILIAL) VALUES (1, 1);
+INSERT INTO TBL_IMPOSTOS (CD_EMPRESA) VALUES (1);
+INSERT INTO TBL_CONFIGURACOES_FATURAMENTO (CD_EMPRESA, CD_FILIAL) VALUES (1, 1);
+INSERT INTO TBL_CONFIGURACOES_FINANCEIRO (CD_EMPRESA, CD_FILIAL) VALUES (1, 1);
+
+-- Flags the rows above leave unset are off (SQL Server bit columns default to 0), and the
+-- system settings' numbers are 0.
+DO $$
+DECLARE c record;
+BEGIN
+  FOR c IN SELECT table_name, column_name, data_type FROM information_schema.columns
+            WHERE table_schema = 'dbo' AND (data_type = 'boolean' OR table_name = 'tbl_configuracoes_padrao_sistema')
+              AND table_name IN (SELECT table_name FROM information_schema.tables WHERE table_schema = 'dbo' AND table_type = 'BASE TABLE')
+  LOOP
+    IF c.data_type IN ('boolean', 'numeric', 'integer', 'bigint', 'smallint') THEN
+      EXECUTE format('UPDATE %I SET %I = %s WHERE %I IS NULL', c.table_name, c.column_name,
+                     CASE WHEN c.data_type = 'boolean' THEN 'false' ELSE '0' END, c.column_name);
+    END IF;
+  END LOOP;
+END $$;
+
+-- Identity counters continue after the codes given above.
+DO $$
+DECLARE c record;
+BEGIN
+  FOR c IN SELECT table_name, column_name FROM information_schema.columns
+            WHERE table_schema = 'dbo' AND is_identity = 'YES'
+  LOOP
+    EXECUTE format('SELECT setval(pg_get_serial_sequence(%L, %L), GREATEST(1, (SELECT COALESCE(MAX(%I), 0) FROM %I)), (SELECT COUNT(*) > 0 FROM %I))',
+                   'dbo.' || c.table_name, c.column_name, c.column_name, c.table_name, c.table_name);
+  END LOOP;
+END $$;

@@ -1,0 +1,29 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' Closes the message boxes a screen opens while a test drives it, counting them, so a modal
+''' MsgBox does not stop the run.
+''' </summary>
+Friend NotInheritable Class FechaMensagens
+    Implements IDisposable
+
+    Private ReadOnly _timer As New Timer With {.Interval = 50}
+    Public Property Fechadas As Integer
+
+    Public Sub New()
+        AddHandler _timer.Tick, Sub()
+                                    For Each janela As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                        If janela.Modal Then
+                                            Fechadas += 1
+                                            janela.Close()
+                                        End If
+                                    Next
+                                End Sub
+        _timer.Start()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _timer.Dispose()
+    End Sub
+
+End Class

@@ -1,0 +1,84 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports jalneMex
+
+' The Sintegra export of company 1, branch 1 (db/seed.sql), run on PostgreSQL through the ADODB
+' stand-in, as frm_Exportar_Sintegra's Executar button runs it.
+Public Class SintegraTests
+
+    Private Const Conexao As String = "Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost"
+
+    Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
+        Dim comando As New ADODB.Command
+        comando.ActiveConnection = Variaveis.CnBanco
+        comando.CommandText = sql
+        For Each valor In valores
+            comando.Parameters.Append(comando.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, valor))
+        Next
+        comando.Execute()
+    End Sub
+
+    Private Shared Function AbrirTela(pasta As String) As frm_Exportar_Sintegra
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Empresa = 1
+        Variaveis.Codigo_Filial = 1
+
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA (CD_EMPRESA, CD_FILIAL, X_REGISTRO_74) VALUES (?, ?, 0)", 1, 1)
+        Executar("UPDATE DBO.TBL_ENTIDADES SET NR_TELEFONE = ? WHERE CD_ENTIDADE = ?", "11-3333-4444", 1)
+
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Dim tela As New frm_Exportar_Sintegra
+        tela.txt_Caminho_Arquivo.Text = pasta
+        tela.txt_Empresa.Text = "1"
+        tela.lbl_Empresa.Text = "EMPRESA"
+        tela.txt_Filial.Text = "1"
+        tela.cmb_Tipo_Movimento.SelectedIndex = 0
+        tela.cmb_Finalidade_Apresentacao.SelectedIndex = 0
+        Return tela
+    End Function
+
+    ' A month without movements gives the header records 10 and 11 and the closing 90, each of the
+    ' layout's 126 characters, 90 counting three records in all.
+    <Fact>
+    Public Sub Exportacao_PeriodoSemMovimento_GravaRegistros10_11_90()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra")
+        Using New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            tela.txt_DtInicial.Text = "01/01/2024"
+            tela.txt_DtFinal.Text = "31/01/2024"
+            tela.Gera_Arquivo_Sintegra()
+        End Using
+
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt"))
+        Assert.Equal(3, linhas.Length)
+        Assert.All(linhas, Sub(linha) Assert.Equal(126, linha.Length))
+        Assert.StartsWith("1011222333000181ISENTO", linhas(0))
+        Assert.Contains("2024010120240131", linhas(0))
+        Assert.StartsWith("11PRACA DA SE", linhas(1))
+        Assert.StartsWith("9011222333000181ISENTO        99" & "00000003", linhas(2))
+        Assert.EndsWith("1", linhas(2))
+    End Sub
+
+    ' An empty period is refused: the dates are flagged, the warning is shown and no file is
+    ' written.
+    <Fact>
+    Public Sub Exportacao_SemPeriodo_NaoGravaArquivo()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_vazio")
+        Using mensagens As New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            tela.txt_DtInicial.Text = ""
+            tela.txt_DtFinal.Text = ""
+            tela.Gera_Arquivo_Sintegra()
+
+            Assert.Equal("A Data Inicial é Obrigatória.", Variaveis.ErrorProvider.GetError(tela.txt_DtInicial))
+            Assert.Equal("A Data Final é Obrigatória.", Variaveis.ErrorProvider.GetError(tela.txt_DtFinal))
+            Assert.Equal(1, mensagens.Fechadas)
+        End Using
+        Assert.Empty(Directory.GetFiles(pasta))
+    End Sub
+
+End Class
