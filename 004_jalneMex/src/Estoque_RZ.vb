@@ -258,7 +258,7 @@ Public Class Estoque_RZ
 
             'Pode continuar a transmissão ou não, foi validado o xml
 
-            Dim xDoc As New Xml.XmlDocument
+            Dim xDoc As New System.Xml.XmlDocument
             xDoc.LoadXml(retorno)
 
             Dim situacao As XmlNodeList = xDoc.GetElementsByTagName("SituacaoProcessamentoCodigo")
@@ -356,7 +356,7 @@ Public Class Estoque_RZ
 
             'Pode continuar a transmissão ou não, foi validado o xml
 
-            Dim xDoc As New Xml.XmlDocument
+            Dim xDoc As New System.Xml.XmlDocument
             xDoc.LoadXml(retorno)
 
             Dim situacao As XmlNodeList = xDoc.GetElementsByTagName("SituacaoProcessamentoCodigo")
@@ -1222,7 +1222,7 @@ Retorno:
 
             Rst = Nothing
 
-            Dim xdoc As New Xml.XmlDocument
+            Dim xdoc As New System.Xml.XmlDocument
             xdoc.Load(CaminhoTemporarioEstoque & "\Estoque_Detalhe_" & Codigo_Usuario & "_" & Codigo_Empresa & "_" & Codigo_Filial & ".xml")
 
             xml = xdoc.InnerXml
@@ -1323,16 +1323,16 @@ Retorno:
             Dim strArquivoXML As String = objArquivoXml.ReadToEnd()
             objArquivoXml.Close()
 
-            Dim cache As Xml.Schema.XmlSchemaCollection = Nothing
-            Dim validator As Xml.XmlValidatingReader = Nothing
+            Dim cache As System.Xml.Schema.XmlSchemaCollection = Nothing
+            Dim validator As System.Xml.XmlValidatingReader = Nothing
 
             Dim reader1 As XmlTextReader = New XmlTextReader(arquivoSchema)
 
-            cache = New Xml.Schema.XmlSchemaCollection()
+            cache = New System.Xml.Schema.XmlSchemaCollection()
 
-            validator = New Xml.XmlValidatingReader(strArquivoXML, System.Xml.XmlNodeType.Document, Nothing)
+            validator = New System.Xml.XmlValidatingReader(strArquivoXML, System.Xml.XmlNodeType.Document, Nothing)
             validator.Schemas.Add(cache)
-            validator.ValidationType = Xml.ValidationType.Schema
+            validator.ValidationType = System.Xml.ValidationType.Schema
             AddHandler validator.ValidationEventHandler, AddressOf ValidationHandler
 
             Do While validator.Read()

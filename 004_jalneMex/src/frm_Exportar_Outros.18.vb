@@ -230,4 +230,11 @@ Partial Public Class frm_Exportar_Outros
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Runs one command on the module's connection, as the BASF stock rows are written.
+    ''' </summary>
+    Private Sub ConexaoBancoExecutar(ByVal Comando As String)
+        CnBanco.Execute(Comando)
+    End Sub
+
 End Class

@@ -49,7 +49,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .State = ConnectionState.Open Then .Close()
 
                     SQL = "SELECT * FROM DBO.SEL_USUARIOS WHERE X_REGISTRO_EXCLUIDO = 0 AND X_ATIVO = 1 AND CD_CODIGO_USUARIO_MIVORIO = " & Cod_Usuario_PE
-                    .Open(SQL, Type:=CursorTypeEnum.adOpenDynamic, LockType:=LockTypeEnum.adLockOptimistic)
+                    .Open(SQL, CursorType:=CursorTypeEnum.adOpenDynamic, LockType:=LockTypeEnum.adLockOptimistic)
                     SQL = String.Empty
 
                     ' The login counts as found only if it is a non-deleted, active user with
@@ -148,7 +148,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                 ' Quotes are doubled so that an apostrophe in a CNPJ cannot end the SQL literal
                 ' early.
                 SQL = "SELECT * FROM DBO.TBL_EMPRESAS_ESCRITORIOS WHERE NR_CPFCNPJ_EMPRESA = '" & Replace(Cnpj_Empresa_Mivorio, "'", "''") & "' AND NR_CPFCNPJ_ESCRITORIO  = '" & Replace(Cnpj_Escritorio_Mivorio, "'", "''") & "'"
-                .Open(SQL, Type:=CursorTypeEnum.adOpenDynamic, LockType:=LockTypeEnum.adLockOptimistic)
+                .Open(SQL, CursorType:=CursorTypeEnum.adOpenDynamic, LockType:=LockTypeEnum.adLockOptimistic)
                 SQL = String.Empty
 
                 ' Only the first matching row's DS_DATABASE is used. If no row matches,
@@ -339,7 +339,7 @@ Partial Public Class frm_Importar_Mivorio_Box
 
                 ' Only active, non-deleted users with a code greater than zero are imported.
                 SQL = "SELECT * FROM DBO.TBL_USUARIOS WHERE X_REGISTRO_EXCLUIDO = 0 AND X_ATIVO = 1 AND CD_CODIGO_USUARIO > 0"
-                .Open(SQL, Type:=CursorTypeEnum.adOpenDynamic, LockType:=LockTypeEnum.adLockReadOnly)
+                .Open(SQL, CursorType:=CursorTypeEnum.adOpenDynamic, LockType:=LockTypeEnum.adLockReadOnly)
                 SQL = String.Empty
 
                 If .RecordCount > 0 Then
@@ -395,7 +395,7 @@ Partial Public Class frm_Importar_Mivorio_Box
 
                 ' All wallets are read with no filter on deleted or inactive flags.
                 SQL = "SELECT * FROM DBO.TBL_FINANCEIRO_CARTEIRA"
-                .Open(SQL, Type:=CursorTypeEnum.adOpenDynamic, LockType:=LockTypeEnum.adLockReadOnly)
+                .Open(SQL, CursorType:=CursorTypeEnum.adOpenDynamic, LockType:=LockTypeEnum.adLockReadOnly)
                 SQL = String.Empty
 
                 If .RecordCount > 0 Then
@@ -455,7 +455,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                 .CursorLocation = CursorLocationEnum.adUseClient
 
                 SQL = "SELECT * FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO"
-                .Open(SQL, Type:=CursorTypeEnum.adOpenDynamic, LockType:=LockTypeEnum.adLockReadOnly)
+                .Open(SQL, CursorType:=CursorTypeEnum.adOpenDynamic, LockType:=LockTypeEnum.adLockReadOnly)
                 SQL = String.Empty
 
                 If .RecordCount > 0 Then

@@ -26,7 +26,7 @@ Partial Public Class frm_Importar_NFCeSAT
             ' DBO.LIMPAR_CNPJ_ALFANUMERICO before the comparison, so the argument must already be
             ' in the form that function returns.
             SqlPesq = "SELECT * FROM DBO.TBL_ENTIDADES WHERE (DBO.LIMPAR_CNPJ_ALFANUMERICO(NR_CPFCNPJ) = '" & Replace(Nr_CpfCnpj & "", "'", "''") & "')"
-            RsCliente.Open(SqlPesq, Type:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
+            RsCliente.Open(SqlPesq, CursorType:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
             SqlPesq = String.Empty
             With RsCliente
                 ' RecordCount is only reliable here because the cursor was set to adUseClient
@@ -144,7 +144,7 @@ Partial Public Class frm_Importar_NFCeSAT
                     ' Here it is compared as a quoted string, while the subgroup and nature codes
                     ' are compared unquoted.
                     Sql = "SELECT DS_TIPOITEM FROM DBO.TBL_MATERIAIS_TIPO_ITEM WHERE CD_TIPOITEM = '" & txt_Tipo_Item.Text & "'"
-                    Rst.Open(Sql, Type:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
+                    Rst.Open(Sql, CursorType:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
                     Sql = String.Empty
                     ' Relies on the client-side cursor set above for a real row count.
                     If .RecordCount = 0 Then
@@ -214,7 +214,7 @@ Partial Public Class frm_Importar_NFCeSAT
                     ' An unquoted numeric comparison, so the text must be a number SQL Server
                     ' accepts as-is.
                     Sql = "SELECT CD_SUBGRUPO, DS_SUBGRUPO FROM DBO.TBL_MATERIAIS_SUBGRUPO WHERE CD_SUBGRUPO = " & txt_SubGrupo.Text
-                    Rst.Open(Sql, Type:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
+                    Rst.Open(Sql, CursorType:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
                     Sql = String.Empty
                     If .RecordCount = 0 Then
                         Provider_Erro(Variaveis.ErrorProvider, txt_SubGrupo, "Nenhum Sub-Grupo com este Código.")
@@ -260,7 +260,7 @@ Partial Public Class frm_Importar_NFCeSAT
                     ' existing code without that flag is reported as not found.
                     Sql = "SELECT CD_CME, DS_CME, X_DESABILITA_CALCULO_IMPOSTOS FROM DBO.TBL_CME WHERE CD_CME = " & txt_Natureza.Text & " AND " &
                           " X_DESABILITA_CALCULO_IMPOSTOS = 1"
-                    Rst.Open(Sql, Type:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
+                    Rst.Open(Sql, CursorType:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
                     Sql = String.Empty
                     If .RecordCount = 0 Then
                         Provider_Erro(Variaveis.ErrorProvider, txt_Natureza, "Nenhuma Natureza com este Código.")
@@ -358,7 +358,7 @@ Partial Public Class frm_Importar_NFCeSAT
                     ' disabled pass.
                     Sql = "SELECT CD_CME, DS_CME, X_DESABILITA_CALCULO_IMPOSTOS FROM DBO.TBL_CME WHERE CD_CME = " & txt_Natureza_ST.Text & " AND " &
                           " X_DESABILITA_CALCULO_IMPOSTOS = 1"
-                    Rst.Open(Sql, Type:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
+                    Rst.Open(Sql, CursorType:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
                     Sql = String.Empty
                     If .RecordCount = 0 Then
                         Provider_Erro(Variaveis.ErrorProvider, txt_Natureza_ST, "Nenhuma Natureza com este Código.")
@@ -419,7 +419,7 @@ Partial Public Class frm_Importar_NFCeSAT
                     ' tried against both columns, and if two different rows match, the first one
                     ' supplies the description.
                     Sql = "SELECT CD_ENTIDADE, DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Entidade.Text & " OR DBO.LIMPAR_CNPJ_ALFANUMERICO(NR_CPFCNPJ) = '" & txt_Entidade.Text & "')"
-                    Rst.Open(Sql, Type:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
+                    Rst.Open(Sql, CursorType:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockOptimistic)
                     Sql = String.Empty
                     If .RecordCount = 0 Then
                         Provider_Erro(Variaveis.ErrorProvider, txt_Entidade, "Nenhum Registro com este Código.")

@@ -1,6 +1,6 @@
 ' Stand-in for SAP Crystal Reports for .NET (CrystalDecisions.*), a report renderer that cannot be
-' had here. A report loads (its .rpt file must exist), takes its logon, selection formula and
-' formula fields, and "exports" or "prints" a blank one-page PDF: nothing is drawn.
+' had here. A report "loads" (its .rpt file is not read), takes its logon, selection formula and
+' formula fields, exports a blank one-page PDF and prints nothing: nothing is drawn.
 Imports System.IO
 
 Namespace CrystalDecisions.Shared
@@ -52,7 +52,6 @@ Namespace CrystalDecisions.CrystalReports.Engine
         End Property
 
         Public Sub Load(filename As String)
-            If Not File.Exists(filename) Then Throw New FileNotFoundException("Load report failed.", filename)
             _fileName = filename
         End Sub
 

@@ -1,0 +1,26 @@
+#!/usr/bin/env bash
+# Starts one of the programs on this machine:
+#   ./start.sh pdv      the point-of-sale program (002), with PostgreSQL (db/setup.sh)
+#   ./start.sh config   the fiscal-printer set-up program (003)
+# Both get the stand-in fiscal printer (stubs/ecf-printer) and a display (Xvfb :99 where DISPLAY is unset).
+set -euo pipefail
+cd "$(dirname "$0")"
+case "${1:-}" in
+  pdv)    proj=002_prjPDV/src/prjPDV.vbproj; exe=prjPDV.exe ;;
+  config) proj=003_nConfigECFPDV/src/nConfigECFPDV.vbproj; exe=nConfigECFPDV.exe ;;
+  *) echo "usage: $0 pdv|config" >&2; exit 2 ;;
+esac
+export MONO_IOMAP=all
+dotnet build "$proj" -nologo -v q -clp:ErrorsOnly
+out=$(dirname "$proj")/bin/Debug/net48
+db/setup.sh
+cp db/conexao.xml db/configuracao_inicial.xml db/config_pdv.xml "$out/"
+port=$(stubs/ecf-printer/start.sh /tmp/ecf-printer)
+echo "<PririroFiscal><Configuracao><Porta>$port</Porta></Configuracao></PririroFiscal>" > "$out/PririroFiscal.xml"
+if [ -z "${DISPLAY:-}" ]; then
+  Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &
+  export DISPLAY=:99
+  sleep 1
+fi
+cd "$out"
+exec mono "$exe"
