@@ -12,7 +12,6 @@ Namespace ADODB
         Private _cn As Connection
         Public Property CommandText As String = ""
         Public Property CommandType As CommandTypeEnum = CommandTypeEnum.adCmdText
-        Public Property CommandTimeout As Integer = 30
         Public ReadOnly Property Parameters As New Parameters
 
         Public Property ActiveConnection As Object
@@ -39,14 +38,14 @@ Namespace ADODB
         ''' <summary>Runs the command; Parameters, when given as an array, replace the appended values in order.</summary>
         Public Function Execute(Optional ByRef RecordsAffected As Object = Nothing, Optional ByRef Parameters As Object = Nothing, Optional Options As Integer = -1) As Recordset
             If _cn Is Nothing Then Throw Ado.Failure("The connection cannot be used to perform this operation. It is either closed or invalid in this context.")
-            Dim values = Me.Parameters.Select(Function(p) p.Value).ToList()
+            Dim values = Me.Parameters.List.Select(Function(p) p.Value).ToList()
             If TypeOf Parameters Is Array Then values = DirectCast(Parameters, Array).Cast(Of Object)().ToList()
             Dim ps As New List(Of NpgsqlParameter)
             For i = 0 To values.Count - 1
                 ps.Add(New NpgsqlParameter("p" & i, NpgsqlDbType.Unknown) With {.Value = AsText(values(i))})
             Next
             Dim rs As New Recordset
-            RecordsAffected = rs.Load(_cn, CommandText, ps, CommandTimeout)
+            RecordsAffected = rs.Load(_cn, CommandText, ps)
             Return rs
         End Function
 
@@ -60,34 +59,11 @@ Namespace ADODB
     End Class
 
     Public Class Parameters
-        Implements IEnumerable(Of Parameter)
-
-        Private ReadOnly _list As New List(Of Parameter)
+        Friend ReadOnly List As New List(Of Parameter)
 
         Public Sub Append(Item As Parameter)
-            _list.Add(Item)
+            List.Add(Item)
         End Sub
-
-        Default Public ReadOnly Property Item(Index As Object) As Parameter
-            Get
-                If TypeOf Index Is String Then Return _list.First(Function(p) String.Equals(p.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-                Return _list(CInt(Index))
-            End Get
-        End Property
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return _list.Count
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator(Of Parameter) Implements IEnumerable(Of Parameter).GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
-
-        Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _list.GetEnumerator()
-        End Function
     End Class
 
     Public Class Parameter

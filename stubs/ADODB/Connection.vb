@@ -14,7 +14,6 @@ Namespace ADODB
         Public Property CursorLocation As CursorLocationEnum = CursorLocationEnum.adUseServer
         Friend Npg As NpgsqlConnection
         Friend Tx As NpgsqlTransaction
-        Private _database As String
 
         Public ReadOnly Property State As Integer
             Get
@@ -22,14 +21,11 @@ Namespace ADODB
             End Get
         End Property
 
-        ''' <summary>The Initial Catalog of the connection string (PostgreSQL cannot switch databases on a connection).</summary>
-        Public Property DefaultDatabase As String
+        ''' <summary>The database the connection opened (the connection string's Initial Catalog).</summary>
+        Public ReadOnly Property DefaultDatabase As String
             Get
-                Return If(_database, If(Npg IsNot Nothing, Npg.Database, ""))
+                Return If(Npg IsNot Nothing, Npg.Database, "")
             End Get
-            Set(value As String)
-                _database = value
-            End Set
         End Property
 
         Public Sub Open(Optional ConnectionString As String = "", Optional UserID As String = "", Optional Password As String = "", Optional Options As Integer = -1)
@@ -45,8 +41,9 @@ Namespace ADODB
                 c.Dispose()
                 Throw Ado.Failure(ex.Message, ex)
             End Try
+            If Npg IsNot Nothing Then Npg.Dispose()
+            Tx = Nothing
             Npg = c
-            _database = Nothing
         End Sub
 
         Public Sub Close()
@@ -91,8 +88,8 @@ Namespace ADODB
                 If Tx Is Nothing Then
                     Try
                         Return work(cmd)
-                    Catch ex As PostgresException
-                        Throw Ado.Failure(ex.MessageText, ex)
+                    Catch ex As NpgsqlException
+                        Throw Failure(ex)
                     End Try
                 End If
                 Tx.Save("ado")
@@ -100,11 +97,20 @@ Namespace ADODB
                     Dim r = work(cmd)
                     Tx.Release("ado")
                     Return r
-                Catch ex As PostgresException
+                Catch ex As PostgresException When State = ObjectStateEnum.adStateOpen
                     Tx.Rollback("ado")
-                    Throw Ado.Failure(ex.MessageText, ex)
+                    Throw Failure(ex)
+                Catch ex As NpgsqlException
+                    Throw Failure(ex)
                 End Try
             End Using
+        End Function
+
+        ''' <summary>The server's message; where the link to the server broke, SQLOLEDB's text, which
+        ''' the program's error handling answers by reopening the connection.</summary>
+        Private Function Failure(ex As NpgsqlException) As COMException
+            If State <> ObjectStateEnum.adStateOpen Then Return Ado.Failure("Erro geral de rede. Verifique a documentação da rede.", ex)
+            Return Ado.Failure(If(TryCast(ex, PostgresException)?.MessageText, ex.Message), ex)
         End Function
     End Class
 

@@ -34,8 +34,6 @@ Namespace ADODB
         Private _beforeAdd As Integer
 
         Public Property CursorLocation As CursorLocationEnum = CursorLocationEnum.adUseServer
-        Public Property CursorType As CursorTypeEnum = CursorTypeEnum.adOpenForwardOnly
-        Public Property LockType As LockTypeEnum = LockTypeEnum.adLockReadOnly
 
         Public Property ActiveConnection As Object
             Get
@@ -54,13 +52,10 @@ Namespace ADODB
             Return c
         End Function
 
-        Public Property Source As String
+        Public ReadOnly Property Source As String
             Get
                 Return _source
             End Get
-            Set(value As String)
-                _source = value
-            End Set
         End Property
 
         Public ReadOnly Property State As Integer
@@ -98,25 +93,14 @@ Namespace ADODB
             End Get
         End Property
 
-        Public ReadOnly Property BOF As Boolean
-            Get
-                MustBeOpen()
-                Return _pos < 0 OrElse _view.Count = 0
-            End Get
-        End Property
-
         ''' <summary>1-based position of the current record (-2 before the first, -3 after the last).</summary>
-        Public Property AbsolutePosition As Integer
+        Public ReadOnly Property AbsolutePosition As Integer
             Get
                 MustBeOpen()
                 If _view.Count = 0 OrElse _pos < 0 Then Return -2
                 If _pos >= _view.Count Then Return -3
                 Return _pos + 1
             End Get
-            Set(value As Integer)
-                Flush()
-                _pos = value - 1
-            End Set
         End Property
 
         Public Sub Open(Optional Source As Object = Nothing, Optional ActiveConnection As Object = Nothing, Optional CursorType As CursorTypeEnum = CursorTypeEnum.adOpenUnspecified,
@@ -125,8 +109,6 @@ Namespace ADODB
             Dim cn = ToConnection(ActiveConnection)
             If cn IsNot Nothing Then _cn = cn
             If _cn Is Nothing OrElse _cn.State <> ObjectStateEnum.adStateOpen Then Throw Ado.Failure("The connection cannot be used to perform this operation. It is either closed or invalid in this context.")
-            If CursorType <> CursorTypeEnum.adOpenUnspecified Then Me.CursorType = CursorType
-            If LockType <> LockTypeEnum.adLockUnspecified Then Me.LockType = LockType
             Dim sql As String = _source
             If TypeOf Source Is Command Then
                 sql = DirectCast(Source, Command).CommandText
@@ -137,14 +119,14 @@ Namespace ADODB
         End Sub
 
         ''' <summary>Runs sql on cn; rows, if the command returns any, open this recordset. Returns the records affected.</summary>
-        Friend Function Load(cn As Connection, sql As String, params As List(Of NpgsqlParameter), Optional timeout As Integer = -1) As Integer
+        Friend Function Load(cn As Connection, sql As String, params As List(Of NpgsqlParameter)) As Integer
             _cn = cn
             _source = sql
             Dim spelled As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             For Each m As Match In Regex.Matches(sql, "[A-Za-z_][A-Za-z0-9_]*")
                 If Not spelled.ContainsKey(m.Value) Then spelled(m.Value) = m.Value
             Next
-            Return cn.Run(TSql.Rewrite(sql), params, If(timeout < 0, cn.CommandTimeout, timeout),
+            Return cn.Run(TSql.Rewrite(sql), params, cn.CommandTimeout,
                 Function(cmd)
                     Using r = cmd.ExecuteReader()
                         While r.FieldCount = 0 AndAlso r.NextResult()
@@ -219,18 +201,6 @@ Namespace ADODB
             If _pos >= _view.Count Then Throw Ado.Failure(NoRecord)
             Flush()
             _pos += 1
-        End Sub
-
-        Public Sub MovePrevious()
-            MustBeOpen()
-            If _pos < 0 Then Throw Ado.Failure(NoRecord)
-            Flush()
-            _pos -= 1
-        End Sub
-
-        Public Sub Move(NumRecords As Integer, Optional Start As Object = Nothing)
-            MustBeOpen() : Flush()
-            _pos = Math.Max(-1, Math.Min(_view.Count, _pos + NumRecords))
         End Sub
 
         ''' <summary>Rows whose values satisfy ADO criteria ("CD_X = 5 AND DS_Y LIKE 'A*'"), as DataTable.Select reads them.</summary>

@@ -52,7 +52,7 @@ Namespace ADODB
             s = Regex.Replace(s, "^(\s*)INSERT\s+(?!INTO\b)", "$1INSERT INTO ", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "@@IDENTITY", "lastval()", RegexOptions.IgnoreCase)
             ' T-SQL's default collation compares text without case.
-            s = Regex.Replace(s, "\bLIKE\b", "ILIKEX", RegexOptions.IgnoreCase)
+            s = Regex.Replace(s, "\bLIKE\b", "ILIKE", RegexOptions.IgnoreCase)
             ' AS 'alias' -> AS "alias".
             s = Regex.Replace(s, "\bAS(\s+)" & LitOpen & "(\d+)" & LitClose, Function(m) "AS" & m.Groups(1).Value & """" &
                                   lits(CInt(m.Groups(2).Value)).Trim("'"c).Replace("''", "'") & """", RegexOptions.IgnoreCase)
