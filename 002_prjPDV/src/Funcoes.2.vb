@@ -74,7 +74,7 @@ Partial Module Funcoes
                                 ' past due date plus grace days. Due the 10th with 5 grace days
                                 ' gives a limit of the 15th: login on the 16th gives 1 (pending),
                                 ' login on the 15th gives 0 (not pending).
-                                If DateDiff(DateInterval.Day, CDate(.Fields(Ds_Campo).Value).AddDays(Ds_Dias_Liberar_Vendas), Variaveis.Dt_Servidor_Login) > 0 Then
+                                If DateDiff(DateInterval.Day, CDate(.Fields(Ds_Campo).Value).AddDays(Ds_Dias_Liberar_Vendas), CDate(Variaveis.Dt_Servidor_Login)) > 0 Then
                                     Bo_Possui_Pendencia_Financeira = True
                                     Exit Do
                                 End If
@@ -104,7 +104,7 @@ Partial Module Funcoes
                                 If .RecordCount > 0 Then
                                     .MoveFirst()
                                     Do While Not .EOF
-                                        If DateDiff(DateInterval.Day, CDate(.Fields(Ds_Campo).Value).AddDays(Ds_Dias_Liberar_Vendas), Variaveis.Dt_Servidor_Login) > 0 Then
+                                        If DateDiff(DateInterval.Day, CDate(.Fields(Ds_Campo).Value).AddDays(Ds_Dias_Liberar_Vendas), CDate(Variaveis.Dt_Servidor_Login)) > 0 Then
                                             Bo_Possui_Pendencia_Financeira = True
                                             Exit Do
                                         End If
@@ -134,7 +134,7 @@ Partial Module Funcoes
                             .MoveFirst()
                             Lista_Pendencias_Financeiras = New List(Of Pendencias_Financeiras)
                             Do While Not .EOF
-                                If DateDiff(DateInterval.Day, CDate(.Fields(Ds_Campo).Value).AddDays(Ds_Dias_Liberar_Vendas), Variaveis.Dt_Servidor_Login) > 0 Then
+                                If DateDiff(DateInterval.Day, CDate(.Fields(Ds_Campo).Value).AddDays(Ds_Dias_Liberar_Vendas), CDate(Variaveis.Dt_Servidor_Login)) > 0 Then
                                     ' Document numbers are zero-padded to nine digits, so 1234
                                     ' becomes "000001234".
                                     Ds_Sql_Pendencia &= "Documento: " & Format(CDbl(.Fields("NR_DOCUMENTO").Value), "000000000") & "   Parcela: " & .Fields("NR_PARCELA").Value & "   " & "Data de Vencimento: " & .Fields("DT_VENCIMENTO").Value & "   " & "Valor: " & .Fields("VL_SALDO").Value & vbNewLine
@@ -179,7 +179,7 @@ Partial Module Funcoes
                                 Lista_Pendencias_Financeiras = New List(Of Pendencias_Financeiras)
                             End If
                             Do While Not .EOF
-                                If DateDiff(DateInterval.Day, CDate(.Fields(Ds_Campo).Value).AddDays(Ds_Dias_Liberar_Vendas), Variaveis.Dt_Servidor_Login) > 0 Then
+                                If DateDiff(DateInterval.Day, CDate(.Fields(Ds_Campo).Value).AddDays(Ds_Dias_Liberar_Vendas), CDate(Variaveis.Dt_Servidor_Login)) > 0 Then
                                     Ds_Sql_Pendencia &= "Documento: " & Format(CDbl(.Fields("NR_DOCUMENTO").Value), "000000000") & "   Parcela: " & .Fields("NR_PARCELA").Value & "   " & "Data de Vencimento: " & .Fields("DT_VENCIMENTO").Value & "   " & "Valor: " & .Fields("VL_SALDO").Value & vbNewLine
 
                                     If .Fields("CD_CLIENTE").Value = Cod_Entidade Then

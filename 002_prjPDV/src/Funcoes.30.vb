@@ -122,15 +122,15 @@ Partial Module Funcoes
 
 #Region "LINQ:"
 
-    Public Function Contains(ByVal Value As Long, ByVal ListValue() As Long) As Boolean
+    Public Function Contains(ByVal Value As Long, ByVal ParamArray ListValue() As Long) As Boolean
         Return ContainsValue(Of Long)(Value, ListValue)
     End Function
 
-    Public Function Contains(ByVal Value As String, ByVal ListValue() As Long) As Boolean
+    Public Function Contains(ByVal Value As String, ByVal ParamArray ListValue() As Long) As Boolean
         Return ContainsValue(Of Long)(ToLong(Value, -999), ListValue)
     End Function
 
-    Public Function Contains(ByVal Value As String, ByVal ListValue() As String) As Boolean
+    Public Function Contains(ByVal Value As String, ByVal ParamArray ListValue() As String) As Boolean
         Return ContainsValue(Of String)(Value, ListValue)
     End Function
 

@@ -24,7 +24,7 @@ Partial Module Procedures
 
     End Sub
 
-    Public Sub Trata_Erros(ByVal Erro As String, ByVal Ds_Formulario As String, Optional ByVal exception As Exception = Nothing)
+    Public Sub Trata_Erros(ByVal Erro As String, Optional ByVal Ds_Formulario As String = "", Optional ByVal exception As Exception = Nothing)
         Try
             Loading_Fim()
             System.Windows.Forms.Cursor.Current = Cursors.Default

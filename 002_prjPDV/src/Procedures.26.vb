@@ -67,7 +67,6 @@ Partial Module Procedures
 
                     Else
 
-                        CStr(CDbl(Vl_Venda) * CDbl(Nr_Quantidade))
 
                         ' A negative index leaves Vl_Venda as it is and reports the reduction as a
                         ' discount. For 100 with -10, Vl_Desconto becomes "10" and Pr_Desconto

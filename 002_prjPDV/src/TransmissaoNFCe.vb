@@ -276,7 +276,7 @@ Public Class TransmissaoNFCe
 
         Try
 
-            Dim parametros As ParametrosPesquisa = New ParametrosPesquisa()
+            Dim parametros As jalneMex.ParametrosPesquisa = New jalneMex.ParametrosPesquisa()
             parametros.tituloFormulario = "Pesquisa de Produto"
             parametros.AdicionarColunaGrid("Código", "CD_MATERIAL", False, 80, True, False, DataGridViewContentAlignment.NotSet)
             parametros.AdicionarColunaGrid("Descrição", "DS_MATERIAL", True, 400, True, True, DataGridViewContentAlignment.NotSet)

@@ -528,7 +528,7 @@ Module Variaveis
     ''' Has no initializer, unlike the lists around it. It is Nothing until assigned, so For Each or
     ''' Count on it throws NullReferenceException before then.
     ''' </summary>
-    Public Lista_Inscricao_Substituto_Tributario_Filial As List(Of Inscricao_Substituto_Tributario_Filial)
+    Public Lista_Inscricao_Substituto_Tributario_Filial As List(Of Mivorio.Empresarial.Entities.Inscricao_Substituto_Tributario_Filial)
     Public ConfiguracoesDoOrcamento As OrcamentoConfiguracao = New OrcamentoConfiguracao
     Public Lista_Forma_Pagamento As List(Of Forma_Pagamentos) = New List(Of Forma_Pagamentos)
     Public Lista_Forma_Pagamento_Vinculadas As List(Of Forma_Pagamentos_Vinculadas) = New List(Of Forma_Pagamentos_Vinculadas)

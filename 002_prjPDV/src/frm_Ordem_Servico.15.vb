@@ -39,6 +39,7 @@ Partial Public Class frm_Ordem_Servico
             ' The status is written unquoted into the SQL, so only a numeric value is used. Any
             ' other value falls back to status 1.
             Dim Status_Padrao As String = ""
+            Dim strSql As String
             If IsNumeric(Cod_Status_Padrao) Then
                 Status_Padrao = Cod_Status_Padrao
             Else

@@ -5,6 +5,18 @@ Partial Public Class frm_Ordem_Servico_Produtos
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
+    ' Field kinds handed to ComFocus/SemFocus: 0 shows the status text only, 1 adds the search key.
+    Private Enum eTpCampo As Byte
+        Informa_Descricao = 0
+        Numerico_Positivo = 1
+    End Enum
+
+    ' Commands of Controla_Botoes (the values of Gerenciador_de_botoes).
+    Private Enum TytoControleBotao As Byte
+        Alterar = 3
+        Cancelar = 4
+    End Enum
+
     Friend WithEvents lbl_Produto As System.Windows.Forms.Label
     Friend WithEvents Panel3 As System.Windows.Forms.Panel
     Friend WithEvents lbl_Estoque As System.Windows.Forms.Label

@@ -9,6 +9,33 @@ Partial Public Class frm_Ordem_Servico_Servicos
     'Necessário pelo Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
+    ' Habilita_Campo commands: 1 opens the fields, 2 locks them.
+    Private Enum TpCampo
+        Cabecalho = 1
+        TabGrid = 2
+    End Enum
+
+    ' Positions of the icons in frm_Principal.img_Menus.
+    Private Enum Tipo_Icon_Menu
+        Novo = 0
+        Editar = 1
+        Excluir = 2
+        Imprimir = 4
+        Salvar = 5
+        Cancelar = 6
+        Ajuda = 7
+        Informacoes = 8
+        Sair = 9
+        Serie = 10
+        Historico_de_Alteracoes = 96
+    End Enum
+
+    ' Kinds of change handed to Gravar, Novo and Atualiza_Registro_D4.
+    Private Enum Of_TipoGravacao As Byte
+        Inclusao = 0
+        Exclusao = 2
+    End Enum
+
     Friend WithEvents txt_Horimetro_Inicial As TextBox
     Friend WithEvents Label14 As Label
     Friend WithEvents Panel19 As Panel

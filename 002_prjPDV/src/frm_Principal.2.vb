@@ -354,7 +354,7 @@ Partial Public Class frm_Principal
 
         Try
 
-            lbl_Produto.Text = If(Contains(Variaveis.Codigo_Modelo_Impressora, 9, 11, 12),
+            lbl_Produto.Text = If(Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, 9, 11, 12),
                                   "Aguarde... Verificando Cupom Aberto.",
                                   "Aguarde... Verificando Estado Da Impressora.")
 

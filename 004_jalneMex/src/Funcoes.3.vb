@@ -200,7 +200,7 @@ Partial Public Module Funcoes
         End Try
 
     End Function
-    Public Function Busca_MaxItem(ByVal Campo As String, ByVal Tabela As String, ByVal Filtro As String) As Long
+    Public Function Busca_MaxItem(ByVal Campo As String, ByVal Tabela As String, Optional ByVal Filtro As String = "") As Long
         Dim Tbl As New ADODB.Recordset
         Dim Ln_Sql As String
         Dim Ln_Item As Long

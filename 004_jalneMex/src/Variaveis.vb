@@ -2,7 +2,7 @@
 ''' The module's session state. Conexao.Conectar copies the host's values in here; every screen and
 ''' module of this library reads them by these names.
 ''' </summary>
-Partial Public Module Variaveis
+Public Module Variaveis
 
     'Conexões, copiadas da aplicação principal por Conexao.Conectar
     Public CnBanco As ADODB.Connection
@@ -17,6 +17,7 @@ Partial Public Module Variaveis
     Public Cod_Empresa_Pedido_Web As Long
 
     'Conexão com o banco Firebird/PostgreSQL do Mivorio Tributário
+    Public ConexaoBancoDadosFireBird As Mivorio.Empresarial.IntegracaoTributario.GerenciadorFirebirdPostgreSql
     Public Ds_Conexao_FB As String = String.Empty
     Public RepositorioFirebird As Mivorio.Empresarial.Repositorio.RepositorioBase
     Public cFirebird As FirebirdSql.Data.FirebirdClient.FbConnection

@@ -34,7 +34,7 @@ Partial Public Class frm_Importar_NFCeSAT
 
             currentXDoc = XDocument.Load(arquivo)
 
-            Dim xNamespace = XNamespace.Get("http://www.portalfiscal.inf.br/nfe")
+            Dim xNamespace = System.Xml.Linq.XNamespace.Get("http://www.portalfiscal.inf.br/nfe")
 
             ' DADOS PRODUTO '
             Dim listaProduto As List(Of prod) = New List(Of prod)

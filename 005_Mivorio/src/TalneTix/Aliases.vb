@@ -178,15 +178,6 @@ Namespace TalneTix.Utilitarios
 
 End Namespace
 
-Namespace TalneTix.Repositorio
-
-    ''' <summary>The base repository on the program's connection, under its older name.</summary>
-    Public Class RepositorioBase
-        Inherits Global.Mivorio.Empresarial.Repositorio.RepositorioBase
-    End Class
-
-End Namespace
-
 Namespace TalneTix.BD.Tabelas
 
     ''' <summary>The system-wide default settings, under their older name.</summary>
@@ -214,5 +205,54 @@ Namespace TalneTix.Entities.Faturamento.Enumeradores
         Prazo = Global.Mivorio.Empresarial.Entities.Faturamento.Enumeradores.TipoPagamento.Prazo
         Outros = Global.Mivorio.Empresarial.Entities.Faturamento.Enumeradores.TipoPagamento.Outros
     End Enum
+
+End Namespace
+
+Namespace TalneTix.Dominio.ObjetosDeValor.ImportacaoDados
+
+    ''' <summary>The records of the data import, under their older names.</summary>
+    Public Class ImportacaoEntidade
+        Inherits Global.Mivorio.Empresarial.Dominio.ObjetosDeValor.ImportacaoDados.ImportacaoEntidade
+    End Class
+
+    Public Class ImportacaoLancamentoParcelas
+        Inherits Global.Mivorio.Empresarial.Dominio.ObjetosDeValor.ImportacaoDados.ImportacaoLancamentoParcelas
+    End Class
+
+    Public Class ImportacaoDesdobramentoCustos
+        Inherits Global.Mivorio.Empresarial.Dominio.ObjetosDeValor.ImportacaoDados.ImportacaoDesdobramentoCustos
+    End Class
+
+End Namespace
+
+Namespace TalneTix.Servico.ImportacaoDados
+
+    ''' <summary>The writer of the imported data, under its older name.</summary>
+    Public Class ImportarDados
+        Inherits Global.Mivorio.Empresarial.Servico.ImportacaoDados.ImportarDados
+    End Class
+
+End Namespace
+
+Namespace TalneTix.DBO
+
+    ''' <summary>The connection data of the tax system's database, under its older name.</summary>
+    Public Class GerenciadorFirebirdPostgreSql
+        Inherits Global.Mivorio.Empresarial.IntegracaoTributario.GerenciadorFirebirdPostgreSql
+    End Class
+
+End Namespace
+
+Namespace TalneTix.Negocios.Fcp
+
+    ''' <summary>The FCP (poverty fund) rates and values, under their older name.</summary>
+    Public Class FcpServico
+        Inherits Global.Mivorio.Empresarial.Negocios.Fcp.FcpServico
+
+        Public Sub New(ByVal contexto As Global.Mivorio.Empresarial.BD.BancoContexto, ByVal codigoFilial As Long, ByVal codigoEmpresa As Long)
+            MyBase.New(contexto, codigoFilial, codigoEmpresa)
+        End Sub
+
+    End Class
 
 End Namespace

@@ -6,27 +6,12 @@ Imports TalneTix.Negocios.Interfaces
 
 Namespace TalneTix.Negocios
 
-    ''' <summary>An error a service reports back to the screen.</summary>
-    Public Class ServicoErro
-        Public Property MensagemErro As String
-
-        Public Sub New(ByVal mensagem As String)
-            MensagemErro = mensagem
-        End Sub
-    End Class
-
-    ''' <summary>The outcome of a service call: success, or the errors that stopped it.</summary>
+    ''' <summary>The outcome of a service call that returns no data: success, or the errors that stopped it.</summary>
     Public Class ServicoResposta
-        Public ReadOnly Property Erros As New List(Of ServicoErro)
-
-        Public ReadOnly Property IsSucesso As Boolean
-            Get
-                Return Erros.Count = 0
-            End Get
-        End Property
+        Inherits Global.Mivorio.Empresarial.Negocios.Dtos.ServicoResposta(Of Object)
 
         Public Sub AdicionarErro(ByVal mensagem As String)
-            Erros.Add(New ServicoErro(mensagem))
+            Erros.Add(New Global.Mivorio.Empresarial.Negocios.Dtos.ServicoErro With {.MensagemErro = mensagem})
         End Sub
     End Class
 

@@ -44,8 +44,12 @@ End Namespace
 
 Namespace TalneTix.Negocios.TratamentoErros
 
-    ''' <summary>The message of an integration error, from its innermost exception, explained by the tax system's error handler.</summary>
+    ''' <summary>
+    ''' The message of an integration error as the program explains it, with the tax system's
+    ''' explanation of its database errors.
+    ''' </summary>
     Public Class TrataMensagensErroServico
+        Inherits Global.Mivorio.Empresarial.Negocios.TratamentoErros.TrataMensagensErroServico
 
         Private ReadOnly _tratador As ITratadorErroTributarioServico
 
@@ -53,12 +57,9 @@ Namespace TalneTix.Negocios.TratamentoErros
             _tratador = tratador
         End Sub
 
-        Public Function TratarMensagens(ByVal ex As Exception) As String
-            Dim erro = ex
-            Do While erro.InnerException IsNot Nothing
-                erro = erro.InnerException
-            Loop
-            Return If(_tratador Is Nothing, erro.Message, _tratador.TratarErro(erro.Message))
+        Public Shadows Function TratarMensagens(ByVal ex As Exception) As String
+            Dim mensagem = MyBase.TratarMensagens(ex)
+            Return If(_tratador Is Nothing, mensagem, _tratador.TratarErro(mensagem))
         End Function
 
     End Class

@@ -48,10 +48,13 @@ Namespace nMivorio_NFe
     End Enum
 
     Public Class TProtNFeInfProt
+        Public Property Id As String
         Public Property tpAmb As TAmb
+        Public Property verAplic As String
         Public Property chNFe As String
         Public Property cStat As String
         Public Property dhRecbto As String
+        Public Property nProt As String
         Public Property xMotivo As String
     End Class
 

@@ -91,3 +91,39 @@ Namespace Mivorio.Empresarial.BD.Tabelas.Finaceiro
     End Class
 
 End Namespace
+
+Namespace Mivorio.Empresarial.BD
+
+    ''' <summary>An entity as the data imports register it (TBL_ENTIDADES with its audit columns).</summary>
+    Public Class Entidade
+        Inherits Entities.Entidades.Entidade
+        <Column("X_CLIENTE")> Public Property Cliente As Boolean
+        <Column("NR_INSCMUNICIPAL")> Public Property InscricaoMunicipal As String
+        <Column("CD_FILIAL")> Public Property CodigoFilial As Integer?
+        <Column("CD_USUARIO")> Public Property CodigoUsuario As Integer?
+        <Column("CD_USUARIOAT")> Public Property CodigoUsuarioAtualizou As Integer?
+        <Column("DT_CADASTRO")> Public Property DataCadastro As Date?
+        <Column("DT_ATUALIZACAO")> Public Property DataAtualizacao As Date?
+    End Class
+
+    ''' <summary>A city (TBL_ENDERECO_CIDADES), found by its IBGE code.</summary>
+    Public Class Cidade
+        Inherits Entities.Entidades.Cidade
+    End Class
+
+End Namespace
+
+Namespace Mivorio.Empresarial.BD.Tabelas.Finaceiro
+
+    ''' <summary>A transfer between two accounts with the document, currency and accounting table the imports give it.</summary>
+    Public Class ContaCorrenteTransferencia
+        Inherits Entities.Financeiro.ContaCorrenteTransferencia
+        <Column("CD_MOEDA")> Public Property CodigoMoeda As Integer?
+        <Column("VL_MOEDA")> Public Property ValorMoeda As Decimal
+        <Column("DS_REFERENTE")> Public Property Referente As String
+        <Column("NR_DOCUMENTO")> Public Property NumeroDocumento As String
+        <Column("NR_CHEQUE")> Public Property NumeroCheque As String
+        <Column("CD_TABELA_CONTABIL")> Public Property TabelaContabil As Integer?
+    End Class
+
+End Namespace

@@ -14,8 +14,16 @@ Namespace Mivorio.Empresaria.DBO.Repositorios
 
         Private _conexao As ADODB.Connection
 
+        ''' <summary>Set when the repository runs on an ADO.NET connection (another database than the program's) instead of ADODB.</summary>
+        Private _conexaoAdoNet As Common.DbConnection
+
         Public Sub New(ByVal conexao As ADODB.Connection)
             _conexao = conexao
+        End Sub
+
+        ''' <summary>A repository on an ADO.NET connection; its commands take "?" placeholders too.</summary>
+        Protected Sub New(ByVal conexaoAdoNet As Common.DbConnection)
+            _conexaoAdoNet = conexaoAdoNet
         End Sub
 
         Protected Sub New()
@@ -25,6 +33,13 @@ Namespace Mivorio.Empresaria.DBO.Repositorios
         Public Overridable ReadOnly Property Conexao As ADODB.Connection
             Get
                 Return _conexao
+            End Get
+        End Property
+
+        ''' <summary>What the commands of one connection lock on.</summary>
+        Private ReadOnly Property Trava As Object
+            Get
+                Return If(CObj(_conexaoAdoNet), Conexao)
             End Get
         End Property
 
@@ -40,7 +55,8 @@ Namespace Mivorio.Empresaria.DBO.Repositorios
         ''' </summary>
         Public Function ExecutarComando(ByVal sql As String, ByVal ParamArray parametros() As Object) As Integer
             Dim afetados As Object = 0
-            SyncLock Conexao
+            SyncLock Trava
+                If _conexaoAdoNet IsNot Nothing Then Return ComandoAdoNet(sql, parametros).ExecuteNonQuery()
                 If parametros Is Nothing OrElse parametros.Length = 0 Then
                     ConexaoAberta().Execute(sql, afetados)
                 Else
@@ -56,7 +72,7 @@ Namespace Mivorio.Empresaria.DBO.Repositorios
 
         ''' <summary>Runs an INSERT and returns the identity it generated.</summary>
         Public Function Inserir(ByVal sql As String) As Integer
-            SyncLock Conexao
+            SyncLock Trava
                 ExecutarComando(sql)
                 Return BuscarPorQuery(Of Integer)("SELECT @@IDENTITY")
             End SyncLock
@@ -134,13 +150,40 @@ Namespace Mivorio.Empresaria.DBO.Repositorios
         End Function
 
         Private Function Ler(Of T)(ByVal sql As String, ByVal parametros() As Object, ByVal maximo As Integer) As List(Of T)
-            SyncLock Conexao
+            SyncLock Trava
                 Return LerRegistros(Of T)(sql, parametros, maximo)
             End SyncLock
         End Function
 
+        Private Function ComandoAdoNet(ByVal sql As String, ByVal parametros() As Object) As Common.DbCommand
+            If _conexaoAdoNet.State <> ConnectionState.Open Then _conexaoAdoNet.Open()
+            Dim comando = _conexaoAdoNet.CreateCommand()
+            Dim partes = sql.Split("?"c)
+            Dim texto As New Text.StringBuilder(partes(0))
+            For i As Integer = 1 To partes.Length - 1
+                Dim parametro = comando.CreateParameter()
+                parametro.ParameterName = "@p" & i
+                parametro.Value = If(parametros(i - 1), DBNull.Value)
+                comando.Parameters.Add(parametro)
+                texto.Append("@p" & i).Append(partes(i))
+            Next
+            comando.CommandText = If(parametros Is Nothing OrElse parametros.Length = 0, sql, texto.ToString())
+            Return comando
+        End Function
+
         Private Function LerRegistros(Of T)(ByVal sql As String, ByVal parametros() As Object, ByVal maximo As Integer) As List(Of T)
             Dim resultado As New List(Of T)
+            If _conexaoAdoNet IsNot Nothing Then
+                Using leitor = ComandoAdoNet(sql, parametros).ExecuteReader()
+                    Dim nomes = Enumerable.Range(0, leitor.FieldCount).Select(Function(i) leitor.GetName(i)).ToArray()
+                    Do While resultado.Count < maximo AndAlso leitor.Read()
+                        Dim valores(leitor.FieldCount - 1) As Object
+                        leitor.GetValues(valores)
+                        resultado.Add(CType(Mapear(nomes, valores, GetType(T)), T))
+                    Loop
+                End Using
+                Return resultado
+            End If
             Dim rs As ADODB.Recordset
             If parametros Is Nothing OrElse parametros.Length = 0 Then
                 rs = New ADODB.Recordset
@@ -151,8 +194,9 @@ Namespace Mivorio.Empresaria.DBO.Repositorios
             End If
             Try
                 If rs.State = 0 Then Return resultado
+                Dim nomes = Enumerable.Range(0, rs.Fields.Count).Select(Function(i) CStr(rs.Fields(i).Name)).ToArray()
                 Do While Not rs.EOF AndAlso resultado.Count < maximo
-                    resultado.Add(CType(Mapear(rs, GetType(T)), T))
+                    resultado.Add(CType(Mapear(nomes, Enumerable.Range(0, nomes.Length).Select(Function(i) rs.Fields(i).Value).ToArray(), GetType(T)), T))
                     rs.MoveNext()
                 Loop
             Finally
@@ -161,26 +205,25 @@ Namespace Mivorio.Empresaria.DBO.Repositorios
             Return resultado
         End Function
 
-        Private Shared Function Mapear(ByVal rs As ADODB.Recordset, ByVal tipo As Type) As Object
+        Private Shared Function Mapear(ByVal nomes() As String, ByVal valores() As Object, ByVal tipo As Type) As Object
             If tipo Is GetType(Object) Then
                 Dim linha As IDictionary(Of String, Object) = New ExpandoObject()
-                For i As Integer = 0 To rs.Fields.Count - 1
-                    Dim valor = rs.Fields(i).Value
-                    linha(rs.Fields(i).Name) = If(IsDBNull(valor), Nothing, valor)
+                For i As Integer = 0 To nomes.Length - 1
+                    linha(nomes(i)) = If(IsDBNull(valores(i)), Nothing, valores(i))
                 Next
                 Return linha
             End If
             If EhValorSimples(tipo) Then
-                Return Converter(rs.Fields(0).Value, tipo)
+                Return Converter(valores(0), tipo)
             End If
             Dim objeto = Activator.CreateInstance(tipo)
-            For i As Integer = 0 To rs.Fields.Count - 1
-                Dim prop = tipo.GetProperty(rs.Fields(i).Name, BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
+            For i As Integer = 0 To nomes.Length - 1
+                Dim prop = tipo.GetProperty(nomes(i), BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
                 If prop IsNot Nothing AndAlso prop.CanWrite Then
-                    prop.SetValue(objeto, Converter(rs.Fields(i).Value, prop.PropertyType), Nothing)
+                    prop.SetValue(objeto, Converter(valores(i), prop.PropertyType), Nothing)
                 Else
-                    Dim campo = tipo.GetField(rs.Fields(i).Name, BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
-                    If campo IsNot Nothing Then campo.SetValue(objeto, Converter(rs.Fields(i).Value, campo.FieldType))
+                    Dim campo = tipo.GetField(nomes(i), BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.IgnoreCase)
+                    If campo IsNot Nothing Then campo.SetValue(objeto, Converter(valores(i), campo.FieldType))
                 End If
             Next
             Return objeto

@@ -63,3 +63,24 @@ Namespace Mivorio.Empresarial.DBO
     End Class
 
 End Namespace
+
+Namespace Mivorio.Empresarial.Bibliotecas.Utilitarios
+
+    ''' <summary>
+    ''' The program's shared repository (Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial) for the
+    ''' screens that reach it through this namespace.
+    ''' </summary>
+    Public NotInheritable Class RepositorioBaseEmpresarial
+
+        Private Sub New()
+        End Sub
+
+        Public Shared ReadOnly Property ObterInstancia As DBO.RepositorioBaseEmpresarial
+            Get
+                Return DBO.RepositorioBaseEmpresarial.ObterInstancia
+            End Get
+        End Property
+
+    End Class
+
+End Namespace

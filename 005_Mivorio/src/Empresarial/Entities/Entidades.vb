@@ -25,11 +25,17 @@ Namespace Mivorio.Empresarial.Entities.Entidades
         <Column("X_TRANSPORTADOR")> Public Property Transportador As Boolean
         <Column("X_ATIVO")> Public Property Ativo As Boolean
 
-        ''' <summary>The CPF/CNPJ with its digits only.</summary>
-        <NotMapped> Public ReadOnly Property NumeroCPFCNPJSemFormatacao As String
+        Private _numeroCPFCNPJSemFormatacao As String
+
+        ''' <summary>The CPF/CNPJ with its digits only (the one given, else the digits of NumeroCPFCNPJ).</summary>
+        <NotMapped> Public Property NumeroCPFCNPJSemFormatacao As String
             Get
+                If _numeroCPFCNPJSemFormatacao IsNot Nothing Then Return _numeroCPFCNPJSemFormatacao
                 Return New String(If(NumeroCPFCNPJ, "").Where(Function(c) Char.IsDigit(c)).ToArray())
             End Get
+            Set(value As String)
+                _numeroCPFCNPJSemFormatacao = value
+            End Set
         End Property
     End Class
 
@@ -40,6 +46,13 @@ Namespace Mivorio.Empresarial.Entities.Entidades
         <Column("DS_CIDADE")> Public Property Descricao As String
         <Column("DS_UF")> Public Property Uf As String
         <Column("CD_RAIS")> Public Property CodigoIbge As String
+
+        ''' <summary>The city's IBGE (RAIS) code as a number.</summary>
+        <NotMapped> Public ReadOnly Property CodigoRais As Double
+            Get
+                Return Val(CodigoIbge)
+            End Get
+        End Property
     End Class
 
     ''' <summary>A customer classification (TBL_ENTIDADES_CLASSIFICACAO).</summary>

@@ -4,7 +4,7 @@ Imports Ninject
 
 Namespace Mivorio.Empresarial.Negocios
 
-    ''' <summary>The services' container: the data context and the certificate centre.</summary>
+    ''' <summary>The services' container: the data context, the certificate centre and the SIGA integration.</summary>
     Public NotInheritable Class IoC
 
         Private Shared ReadOnly _kernel As New Lazy(Of IKernel)(AddressOf CriarKernel)
@@ -22,6 +22,7 @@ Namespace Mivorio.Empresarial.Negocios
             Dim k As New StandardKernel()
             k.Bind(Of BancoContexto)().ToMethod(Function(c) New BancoContexto())
             k.Bind(Of ICentralCertificadosServico)().To(Of CentralCertificadosServico)()
+            k.Bind(Of Servicos.Interfaces.IIntegracaoSigaServico)().To(Of Servicos.IntegracaoSigaServico)()
             Return k
         End Function
 

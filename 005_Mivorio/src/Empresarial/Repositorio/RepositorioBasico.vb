@@ -83,7 +83,7 @@ Namespace Mivorio.Empresarial.Repositorio
     End Class
 
     ''' <summary>A base repository on the program's shared connection.</summary>
-    Public Class RepositorioBase
+    Partial Public Class RepositorioBase
         Inherits RepositorioBaseAdodb
 
         Public Sub New()

@@ -1,0 +1,125 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmLogEstoque
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.lbl_Material = New System.Windows.Forms.Label()
+        Me.txt_Material = New System.Windows.Forms.TextBox()
+        Me.lbl_Periodo = New System.Windows.Forms.Label()
+        Me.txt_DtInicial = New System.Windows.Forms.TextBox()
+        Me.txt_DtFinal = New System.Windows.Forms.TextBox()
+        Me.btn_Pesquisar = New System.Windows.Forms.Button()
+        Me.btn_Sair = New System.Windows.Forms.Button()
+        Me.dgv_Pesquisa = New System.Windows.Forms.DataGridView()
+        CType(Me.dgv_Pesquisa, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'lbl_Material
+        '
+        Me.lbl_Material.Location = New System.Drawing.Point(12, 12)
+        Me.lbl_Material.Name = "lbl_Material"
+        Me.lbl_Material.Size = New System.Drawing.Size(60, 24)
+        Me.lbl_Material.TabIndex = 0
+        Me.lbl_Material.Text = "Produto:"
+        '
+        'txt_Material
+        '
+        Me.txt_Material.Location = New System.Drawing.Point(78, 12)
+        Me.txt_Material.Name = "txt_Material"
+        Me.txt_Material.Size = New System.Drawing.Size(80, 24)
+        Me.txt_Material.TabIndex = 1
+        '
+        'lbl_Periodo
+        '
+        Me.lbl_Periodo.Location = New System.Drawing.Point(164, 12)
+        Me.lbl_Periodo.Name = "lbl_Periodo"
+        Me.lbl_Periodo.Size = New System.Drawing.Size(60, 24)
+        Me.lbl_Periodo.TabIndex = 2
+        Me.lbl_Periodo.Text = "Período:"
+        '
+        'txt_DtInicial
+        '
+        Me.txt_DtInicial.Location = New System.Drawing.Point(230, 12)
+        Me.txt_DtInicial.Name = "txt_DtInicial"
+        Me.txt_DtInicial.Size = New System.Drawing.Size(90, 24)
+        Me.txt_DtInicial.TabIndex = 3
+        '
+        'txt_DtFinal
+        '
+        Me.txt_DtFinal.Location = New System.Drawing.Point(326, 12)
+        Me.txt_DtFinal.Name = "txt_DtFinal"
+        Me.txt_DtFinal.Size = New System.Drawing.Size(90, 24)
+        Me.txt_DtFinal.TabIndex = 4
+        '
+        'btn_Pesquisar
+        '
+        Me.btn_Pesquisar.Location = New System.Drawing.Point(422, 12)
+        Me.btn_Pesquisar.Name = "btn_Pesquisar"
+        Me.btn_Pesquisar.Size = New System.Drawing.Size(100, 24)
+        Me.btn_Pesquisar.TabIndex = 5
+        Me.btn_Pesquisar.Text = "Pesquisar"
+        '
+        'btn_Sair
+        '
+        Me.btn_Sair.Location = New System.Drawing.Point(528, 12)
+        Me.btn_Sair.Name = "btn_Sair"
+        Me.btn_Sair.Size = New System.Drawing.Size(100, 24)
+        Me.btn_Sair.TabIndex = 6
+        Me.btn_Sair.Text = "Sair"
+        '
+        'dgv_Pesquisa
+        '
+        Me.dgv_Pesquisa.Location = New System.Drawing.Point(12, 44)
+        Me.dgv_Pesquisa.Name = "dgv_Pesquisa"
+        Me.dgv_Pesquisa.Size = New System.Drawing.Size(760, 400)
+        Me.dgv_Pesquisa.TabIndex = 7
+        Me.dgv_Pesquisa.AllowUserToAddRows = False
+        Me.dgv_Pesquisa.ReadOnly = True
+        Me.dgv_Pesquisa.SelectionMode = System.Windows.Forms.DataGridViewSelectionMode.FullRowSelect
+        '
+        'frmLogEstoque
+        '
+        Me.ClientSize = New System.Drawing.Size(784, 456)
+        Me.Controls.Add(Me.dgv_Pesquisa)
+        Me.Controls.Add(Me.btn_Sair)
+        Me.Controls.Add(Me.btn_Pesquisar)
+        Me.Controls.Add(Me.txt_DtFinal)
+        Me.Controls.Add(Me.txt_DtInicial)
+        Me.Controls.Add(Me.lbl_Periodo)
+        Me.Controls.Add(Me.txt_Material)
+        Me.Controls.Add(Me.lbl_Material)
+        Me.KeyPreview = True
+        Me.Name = "frmLogEstoque"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Log de Estoque"
+        CType(Me.dgv_Pesquisa, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+
+    Friend WithEvents lbl_Material As System.Windows.Forms.Label
+    Friend WithEvents txt_Material As System.Windows.Forms.TextBox
+    Friend WithEvents lbl_Periodo As System.Windows.Forms.Label
+    Friend WithEvents txt_DtInicial As System.Windows.Forms.TextBox
+    Friend WithEvents txt_DtFinal As System.Windows.Forms.TextBox
+    Friend WithEvents btn_Pesquisar As System.Windows.Forms.Button
+    Friend WithEvents btn_Sair As System.Windows.Forms.Button
+    Friend WithEvents dgv_Pesquisa As System.Windows.Forms.DataGridView
+End Class
