@@ -22,7 +22,7 @@ Public Class frm_Cancelar_Item
             Select Case Variaveis.Codigo_Modelo_Impressora
                 Case 1 ' Pririro
                     ImpressoraECF.Cupom.CancelarItem(CShort(txt_NrItem.Text))
-                    If ImpressoraECF.Cupom.UltimoItemCancelado = 0 Then
+                    If ImpressoraECF.Cupom.UltimoItemCancelado Is Nothing Then
                     End If
                     frm_Principal.Atualiza_SubTotal()
                 Case 3 ' Daruma

@@ -301,7 +301,7 @@ Partial Public Class frm_Notas_Faturamento
                                         ' Cutoff from Diferenca_Dias: with 20 and an invoice
                                         ' emitted on day 25, the first due date moves to the
                                         ' following month.
-                                        If Day(CDate(txt_DtEmissao.Text)) > Convert.ToInt32(Diferenca_Dias) Then
+                                        If DateAndTime.Day(CDate(txt_DtEmissao.Text)) > Convert.ToInt32(Diferenca_Dias) Then
                                             Dt_Parcela_Lo = Dia_Fixo_Mes & "/" & DatePart(DateInterval.Month, CDate(Dt_Parcela_Lo).AddMonths(1)) & "/" & DatePart(DateInterval.Year, CDate(Dt_Parcela_Lo).AddMonths(1))
 
                                         ElseIf Month(CDate(Dt_Parcela_Lo)) <= Month(CDate(txt_DtEmissao.Text)) Then

@@ -13,7 +13,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
     ''' Once the row is updated, later failures no longer undo it, because no transaction wraps
     ''' these steps.
     ''' </summary>
-    Private Sub Gravar(ByVal Comando As Byte)
+    Private Sub Gravar(Optional ByVal Comando As Byte = 0)
         Dim Ds_SQL As String
 
         Try

@@ -173,7 +173,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
     ''' Starts a blank item. Comando 0 is the button path and may offer to save first. Comando 2
     ''' also closes the open item recordset.
     ''' </summary>
-    Private Sub Novo(ByVal Comando As Byte)
+    Private Sub Novo(Optional ByVal Comando As Byte = 0)
 
         Try
 

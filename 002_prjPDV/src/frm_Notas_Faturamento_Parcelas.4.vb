@@ -1,6 +1,5 @@
 Imports System.ComponentModel
 Imports System.Reflection
-Imports System.Windows.Forms.ComboBox
 Imports ADODB
 Imports Microsoft
 Imports jalneMex

@@ -399,7 +399,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                                             ' the first due date moves to the following month.
                                             ' Example: cut-off 15, issued on day 20, best day 10,
                                             ' base month March gives day 10 of April.
-                                            If Day(CDate(Dados_Cabecalho.Dt_Emissao.Text)) > Convert.ToInt32(Data_Parcela) Then
+                                            If DateAndTime.Day(CDate(Dados_Cabecalho.Dt_Emissao.Text)) > Convert.ToInt32(Data_Parcela) Then
 
                                                 Ultima_Dt = Dia_Melhor_Data & "/" & DatePart(DateInterval.Month, CDate(Ultima_Dt).AddMonths(1)) & "/" & DatePart(DateInterval.Year, CDate(Ultima_Dt))
 

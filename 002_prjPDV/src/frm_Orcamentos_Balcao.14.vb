@@ -16,7 +16,7 @@ Imports Mivorio.SATCFe
 Partial Public Class frm_Orcamentos_Balcao
     Inherits System.Windows.Forms.Form
 
-    Private Sub Gravar_Itens(ByVal Comando As Byte)
+    Private Sub Gravar_Itens(Optional ByVal Comando As Byte = 0)
 
         Try
             ''# se não existir orçamento comanda a gravação do cabeçalho

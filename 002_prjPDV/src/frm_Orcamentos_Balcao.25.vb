@@ -54,7 +54,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
             frm_Principal.st_Status.Text = "Aguarde... Verificando Validade do Orçamento."
             Application.DoEvents()
-            If TbCabecalho.Fields("NR_DIAS_VALIDADE_ORCAMENTO").Value > 0 AndAlso DateDiff(DateInterval.Day, txt_DtEmissao.Text, Dt_Servidor) > TbCabecalho.Fields("NR_DIAS_VALIDADE_ORCAMENTO").Value Then
+            If TbCabecalho.Fields("NR_DIAS_VALIDADE_ORCAMENTO").Value > 0 AndAlso DateDiff(DateInterval.Day, CDate(txt_DtEmissao.Text), CDate(Dt_Servidor)) > TbCabecalho.Fields("NR_DIAS_VALIDADE_ORCAMENTO").Value Then
                 MsgBox("VALIDADE DO ORÇAMENTO EXPIROU PARA O CLIENTE ATUAL!", vbExclamation + vbOKOnly, My.Application.Info.Title)
                 Exit Sub
             End If

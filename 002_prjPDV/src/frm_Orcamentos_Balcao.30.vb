@@ -33,7 +33,7 @@ Partial Public Class frm_Orcamentos_Balcao
                 Dim Rst_Consulta As New ADODB.Recordset
 
                 With Rst_Consulta
-                    .ActiveConnection = Cn_Banco
+                    .ActiveConnection = CnBanco
                     .CursorLocation = CursorLocationEnum.adUseClient
                 End With
 
@@ -156,7 +156,7 @@ Partial Public Class frm_Orcamentos_Balcao
                 Dim Rst_Consulta As New ADODB.Recordset
 
                 With Rst_Consulta
-                    .ActiveConnection = Cn_Banco
+                    .ActiveConnection = CnBanco
                     .CursorLocation = CursorLocationEnum.adUseClient
                 End With
 
@@ -330,7 +330,7 @@ DeadLock:
             Application.DoEvents()
 
             With Rst_Cad
-                .ActiveConnection = Cn_Banco
+                .ActiveConnection = CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
 
                 ' The filter is used only to get the table's columns; the header row is added only
@@ -400,7 +400,7 @@ DeadLock:
             Application.DoEvents()
 
             With Rst_Itens_Origem
-                .ActiveConnection = Cn_Banco
+                .ActiveConnection = CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
             End With
 
@@ -416,7 +416,7 @@ DeadLock:
                     Dim Rst_Cad_Solicitacao_Itens As New ADODB.Recordset
 
                     With Rst_Cad_Solicitacao_Itens
-                        .ActiveConnection = Cn_Banco
+                        .ActiveConnection = CnBanco
                         .CursorLocation = CursorLocationEnum.adUseClient
                     End With
 

@@ -1,6 +1,5 @@
 Imports System.ComponentModel
 Imports ADODB
-Imports Microsoft.VisualBasic.CallType
 
 Partial Public Class frm_Ordem_Servico
     Inherits System.Windows.Forms.Form

@@ -11,7 +11,7 @@ Partial Public Class frm_Outras_Notas
             frm_Principal.st_Status.Text = "Aguarde... Adicionando Novo Registro."
             ' Lets the status text repaint before the work runs. Other queued events can also run
             ' at this point.
-            DoEvents()
+            Application.DoEvents()
 
             If Comando = 0 Then
                 If btn_Novo.Enabled = False Then
@@ -56,7 +56,7 @@ Partial Public Class frm_Outras_Notas
     Private Sub Formata_Campos()
         Try
             frm_Principal.st_Status.Text = "Aguarde... Formatando Campos."
-            DoEvents()
+            Application.DoEvents()
 
             ' Pr_Cota_Capital is a String, so this stores "0". That keeps the CDbl in the Funrural
             ' step valid.

@@ -140,4 +140,67 @@ Partial Public Class frm_PesqPadrao_Tres_Colunas
         End Try
     End Sub
 #End Region
+    ''' <summary>
+    ''' Column headers are centred and the grid keeps only its designer columns
+    ''' (DS_CAMPO_HUM, DS_CAMPO_DOIS, DS_CAMPO_TRES).
+    ''' </summary>
+    Private Sub Alinha_Header()
+        Try
+            For Each Coluna As DataGridViewColumn In dgv_Pesquisa.Columns
+                Coluna.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
+            Next
+            dgv_Pesquisa.AutoGenerateColumns = False
+        Catch ex As Exception
+            Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Hands the current row back to the caller named in frm_Chamou: code (DS_CAMPO_HUM) and
+    ''' description (DS_CAMPO_DOIS) to its text box and label; callers without a field here
+    ''' (the registration forms) read the code from Codigo_Pesquisado.
+    ''' </summary>
+    Private Sub Selecionar()
+        Try
+            If dgv_Pesquisa.CurrentRow Is Nothing Then Exit Sub
+
+            Dim Codigo As String = dgv_Pesquisa.CurrentRow.Cells("DS_CAMPO_HUM").Value & ""
+            Dim Descricao As String = dgv_Pesquisa.CurrentRow.Cells("DS_CAMPO_DOIS").Value & ""
+            Dim Campo As TextBox = Nothing
+            Dim Rotulo As Label = Nothing
+
+            Select Case frm_Chamou
+                Case "frm_Outras_Notas_Itens_Almoxarifado"
+                    Campo = frm_Outras_Notas_Itens.txt_Almoxarifado : Rotulo = frm_Outras_Notas_Itens.lbl_Almoxarifado
+                Case "frm_Orcamentos_Itens_Almoxarifado"
+                    Campo = frm_Orcamentos_Itens.txt_Almoxarifado : Rotulo = frm_Orcamentos_Itens.lbl_Almoxarifado
+                Case "frm_Notas_Faturamento_Itens_Almoxarifado"
+                    Campo = frm_Notas_Faturamento_Itens.txt_Almoxarifado : Rotulo = frm_Notas_Faturamento_Itens.lbl_Almoxarifado
+                Case "frm_Ordem_Servico_Pais_Origem"
+                    Campo = frm_Ordem_Servico.txt_Pais_De_Orgiem : Rotulo = frm_Ordem_Servico.lbl_Pais_De_Orgiem
+                Case "frm_Ordem_Servico_Pais_Destino"
+                    Campo = frm_Ordem_Servico.txt_Pais_De_Destino : Rotulo = frm_Ordem_Servico.lbl_Pais_De_Destino
+                Case "frm_Ordem_Servico_Pais_Origem_Carga"
+                    Campo = frm_Ordem_Servico.txt_Pais_Origem_Carga : Rotulo = frm_Ordem_Servico.lbl_Pais_Origem_Carga
+                Case "frm_Ordem_Servico_Pais_Destino_Carga"
+                    Campo = frm_Ordem_Servico.txt_Pais_Destino_Carga : Rotulo = frm_Ordem_Servico.lbl_Pais_Destino_Carga
+                Case "frm_Clientes_Atividade_Federal"
+                    Campo = frm_Clientes.txt_Atividade : Rotulo = frm_Clientes.lbl_Atividade
+                Case Else
+                    If IsNumeric(Codigo) Then Codigo_Pesquisado = CLng(Codigo)
+            End Select
+
+            If Campo IsNot Nothing Then
+                Campo.Text = Codigo
+                Rotulo.Text = Descricao
+                Provider_Erro(frm_Principal.ErrorProvider, Campo, "")
+                SendKeys.Send("{TAB}")
+            End If
+
+            Me.Close()
+        Catch ex As Exception
+            Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
 End Class

@@ -318,7 +318,7 @@ Namespace SATCFe
             ' The result starts as True, so an exception inside Validar leaves it True.
             ValidarDados = True
             Try
-                Eventos = Validar(Obj)
+                Eventos = Validacao.Validar(Obj)
                 ' Any validation result at all blocks the save. The message does not say which
                 ' field failed.
                 If Eventos.Count > 0 Then
@@ -343,7 +343,7 @@ Namespace SATCFe
             Dim Eventos As IEnumerable(Of ValidationResult)
             ValidarCampo = String.Empty
             Try
-                Eventos = Validar(Obj)
+                Eventos = Validacao.Validar(Obj)
                 If Eventos.Count > 0 Then
                     Dim props As System.Reflection.PropertyInfo() = GetType(AtivacaoSAT).GetProperties()
                     For Each prop As System.Reflection.PropertyInfo In props

@@ -213,7 +213,7 @@ Public Class CertificadosSAT
 
         Try
             'Verifica se exitem campos não Validados.
-            If Validar(Obj).Count > 0 Then
+            If Validacao.Validar(Obj).Count > 0 Then
                 Resultado = False
                 MsgBox("Existem Campos que ainda não Foram Validados. Favor Corrigir!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
             End If
@@ -252,7 +252,7 @@ Public Class CertificadosSAT
         Dim Resultado As String = String.Empty
 
         Try
-            Dim Erros = Validar(Obj)
+            Dim Erros = Validacao.Validar(Obj)
             If Erros.Count > 0 Then
                 For Each pi As System.Reflection.PropertyInfo In GetType(AtivacaoSAT).GetProperties()
                     If pi.Name.Equals(Campo) AndAlso Not IsNothing(Erros.Where(Function(err) Enumerable.Contains(err.MemberNames, pi.Name.ToString)).FirstOrDefault) Then

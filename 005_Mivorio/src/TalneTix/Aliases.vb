@@ -135,7 +135,7 @@ Namespace TalneTix.Negocios
 
     ''' <summary>
     ''' The services' container, under its older name: the program's one kernel, with the
-    ''' services that only TalneTix callers ask for.
+    ''' services that only TalneTix callers ask for (their BancoContexto binds itself).
     ''' </summary>
     Public NotInheritable Class IoC
 
@@ -152,9 +152,12 @@ Namespace TalneTix.Negocios
 
         Private Shared Function Registrar() As Ninject.IKernel
             Dim k = Global.Mivorio.Empresarial.Negocios.IoC.Kernel
-            k.Bind(Of TalneTix.BD.BancoContexto)().ToMethod(Function(c) New TalneTix.BD.BancoContexto())
-            k.Bind(Of Interfaces.IEnvioEmailServico)().To(Of EnvioEmailServico)()
-            k.Bind(Of Servicos.Interfaces.ITratadorErroTributarioServico)().To(Of Servicos.TratadorErroTributarioServico)()
+            If Not k.GetBindings(GetType(Interfaces.IEnvioEmailServico)).Any() Then
+                k.Bind(Of Interfaces.IEnvioEmailServico)().To(Of EnvioEmailServico)()
+            End If
+            If Not k.GetBindings(GetType(Servicos.Interfaces.ITratadorErroTributarioServico)).Any() Then
+                k.Bind(Of Servicos.Interfaces.ITratadorErroTributarioServico)().To(Of Servicos.TratadorErroTributarioServico)()
+            End If
             Return k
         End Function
 
@@ -253,6 +256,17 @@ Namespace TalneTix.Negocios.Fcp
             MyBase.New(contexto, codigoFilial, codigoEmpresa)
         End Sub
 
+    End Class
+
+End Namespace
+
+Namespace TalneTix.BD.Tabelas
+
+    ''' <summary>A daily entry of a cash account, with the amount it takes out.</summary>
+    Public Class ContaCorrenteLancamentoDiario
+        Inherits Global.Mivorio.Empresarial.Entities.Financeiro.LancamentoDiario
+
+        <System.ComponentModel.DataAnnotations.Schema.Column("VL_SAIDA")> Public Property ValorSaida As Decimal?
     End Class
 
 End Namespace
