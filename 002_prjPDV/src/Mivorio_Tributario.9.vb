@@ -11,11 +11,11 @@ Partial Public Class Mivorio_Tributario
     ''' Builds inventario.xml for one material, then sends its root element to the web service.
     ''' </summary>
     Public Sub Inventario(Cod_Material As Integer, Cod_Empresa As String, Cod_Filial As String, Cod_Filial_Mivorio As String, X_Exportacao_Unica As Boolean)
-        Dim xmlw As New Xml.XmlTextWriter(My.Application.Info.DirectoryPath & "\WsMivorio\inventario.xml", System.Text.Encoding.UTF8)
+        Dim xmlw As New System.Xml.XmlTextWriter(My.Application.Info.DirectoryPath & "\WsMivorio\inventario.xml", System.Text.Encoding.UTF8)
         Dim R_Retorno As String = ""
 
         Try
-            Dim oXMLDoc As Xml.XmlDocument = New Xml.XmlDocument()
+            Dim oXMLDoc As System.Xml.XmlDocument = New System.Xml.XmlDocument()
             Dim Rst_Itens_Produto As New ADODB.Recordset
             Dim Rst_Material_Movimento As New ADODB.Recordset
             Dim SQL As String

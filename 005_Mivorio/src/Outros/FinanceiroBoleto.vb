@@ -1,0 +1,70 @@
+Imports Mivorio.Empresaria.DBO.Repositorios
+Imports Mivorio.Empresarial.BD
+
+Namespace Mivorio.Empresarial.Entities.Financeiro
+
+    ''' <summary>
+    ''' A bank slip's PDF and the receivable installments it belongs to: those of the entry
+    ''' (CodigoLancamento) or, by installment, the numbers in listaIdsParcelas.
+    ''' </summary>
+    Public Class DadosBoleto
+        Public Property CaminhoPdf As String
+        Public Property CodigoEmpresa As Integer
+        Public Property CodigoFilial As Integer
+        Public Property CodigoLancamento As Integer
+        Public Property listaIdsParcelas As List(Of Integer)
+        Public Property TipoCodigoBuscaParcela As TipoCodigoBuscaParcela
+    End Class
+
+End Namespace
+
+Namespace Mivorio.Empresarial.Negocios.Financeiro
+
+    ''' <summary>The finance jobs on bank slips.</summary>
+    Public Class FinanceiroServico
+
+        Private ReadOnly _repositorio As RepositorioBaseAdodb
+        Private ReadOnly _contexto As BancoContexto
+
+        Public Sub New(ByVal repositorio As RepositorioBaseAdodb, ByVal contexto As BancoContexto)
+            _repositorio = repositorio
+            _contexto = contexto
+        End Sub
+
+        ''' <summary>
+        ''' Stores the slip's PDF in IM_PDF_BOLETO of the receivable installments it belongs to, those
+        ''' of the company and branch given; returns how many were written. Without the file, none.
+        ''' </summary>
+        Public Function SalvarPdfBoletoBancoDados(ByVal dadosBoleto As Entities.Financeiro.DadosBoleto) As Integer
+            If String.IsNullOrWhiteSpace(dadosBoleto.CaminhoPdf) OrElse Not IO.File.Exists(dadosBoleto.CaminhoPdf) Then Return 0
+            Dim pdf = IO.File.ReadAllBytes(dadosBoleto.CaminhoPdf)
+            Dim sql = "SELECT P.CD_ID FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS P " &
+                      "INNER JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER T ON T.CD_LANCAMENTO = P.CD_LANCAMENTO " &
+                      "WHERE P.CD_LANCAMENTO = ? AND T.CD_EMPRESA = ? AND T.CD_FILIAL = ?"
+            Dim parametros As New List(Of Object) From {dadosBoleto.CodigoLancamento, dadosBoleto.CodigoEmpresa, dadosBoleto.CodigoFilial}
+            If dadosBoleto.TipoCodigoBuscaParcela = Entities.Financeiro.TipoCodigoBuscaParcela.Parcela Then
+                Dim parcelas = If(dadosBoleto.listaIdsParcelas, New List(Of Integer))
+                If parcelas.Count = 0 Then Return 0
+                sql &= " AND P.NR_PARCELA IN (" & String.Join(", ", parcelas.Select(Function(p) "?")) & ")"
+                parametros.AddRange(parcelas.Cast(Of Object)())
+            End If
+            Dim ids = _repositorio.BuscarTodosPorQuery(Of Integer)(sql, parametros.ToArray())
+            If _repositorio.Conexao.State = 0 Then _repositorio.Conexao.Open()
+            For Each id In ids
+                ' The binary goes through an updatable recordset, as the program stores its other images.
+                Dim parcela As New ADODB.Recordset
+                parcela.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+                parcela.Open("SELECT CD_ID, IM_PDF_BOLETO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_ID = " & CInt(id),
+                             _repositorio.Conexao, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
+                If parcela.RecordCount > 0 Then
+                    parcela.Fields("IM_PDF_BOLETO").Value = pdf
+                    parcela.Update()
+                End If
+                parcela.Close()
+            Next
+            Return ids.Count
+        End Function
+
+    End Class
+
+End Namespace
