@@ -295,9 +295,11 @@ Partial Module Funcoes
         ' Nr_IE is used.
         Dim objRet As Object = System.DBNull.Value
         Try
+            ' The list holds the branch's ST registrations, one per state: the entity's state picks one.
+            Dim Ds_UF_Entidade As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Formulario.Name, "DS_UF", "SEL_ENTIDADES", "CD_ENTIDADE = " & Cd_Entidade, "", "", False)
             Dim objRetorno = _
                 From c In Lista_Inscricao_Substituto_Tributario_Filial _
-                Where c.CD_ENTIDADE = Cd_Entidade _
+                Where c.Ds_UF = Ds_UF_Entidade _
                     And c.CD_EMPRESA = Cd_Empresa _
                     And c.CD_FILIAL = Cd_Filial
             ' The deferred query is enumerated twice, once for Count and once for the index.

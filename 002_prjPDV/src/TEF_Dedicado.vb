@@ -26,6 +26,8 @@ Public Class TEF_Dedicado
         Public Ds_Forma_Pagamento As String = String.Empty
         Public Vl_Pagamento As String = String.Empty
         Public Nr_NSU As String = String.Empty
+        ' Installments of the card payment; one unless the payment says otherwise.
+        Public Nr_Parcelas As String = "1"
     End Class
 
     ' CliSiTef: 10000 asks for the next ContinuaFuncaoSiTefInterativo call.

@@ -3,7 +3,6 @@ Imports System.Math
 Imports System.Data.SqlClient
 Imports System.Windows.Forms
 Imports MRG.Controls.UI
-Imports nMivorio = nMivorio.Funcoes
 Imports Microsoft.VisualBasic.FileIO
 Imports Mivorio.Empresarial.Bibliotecas
 Imports Mivorio.Empresarial.Utilitarios

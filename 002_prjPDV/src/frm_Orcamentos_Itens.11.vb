@@ -112,7 +112,7 @@ Partial Public Class frm_Orcamentos_Itens
                                            " AND CD_MATERIAL = " & .Fields("CD_MATERIAL").Value)
 
                         ' This runs once per item and only after both updates of that item.
-                        Atualiza_Registro_D4(ed_Orcamento.Text, RsOrcamentoItens("CD_ITEM").Value, "ORCAMENTO_ITEM")
+                        Atualiza_Registro_D4(ed_Orcamento.Text, RsOrcamentoItens("CD_ITEM").Value, "ORCAMENTO_ITEM", True, 1)
 
                         .MoveNext()
 

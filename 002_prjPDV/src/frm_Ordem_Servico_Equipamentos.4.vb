@@ -27,7 +27,7 @@ Partial Public Class frm_Ordem_Servico_Equipamentos
 
             ' The filter limits the report to the equipment items of the order shown in ed_Pedido.
             Ds_Formula_Relatorio = "{SEL_ORDEM_SERVICO_EQUIPAMENTOS.CD_ORDEM} = " & ed_Pedido.Text
-            Call Centra_Relatorio("rel_OrdemServico_Equipamentos.lay", "DADOS DA ORDEM DE SERVIÇO EQUIPAMENTOS.", "Relatório de Ordem de Serviço Equipamentos")
+            Call Centra_Relatorio("rel_OrdemServico_Equipamentos.lay", "DADOS DA ORDEM DE SERVIÇO EQUIPAMENTOS.", "Relatório de Ordem de Serviço Equipamentos", False, 0)
 
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)

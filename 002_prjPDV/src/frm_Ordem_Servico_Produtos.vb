@@ -17,6 +17,11 @@ Partial Public Class frm_Ordem_Servico_Produtos
         Cancelar = 4
     End Enum
 
+    ' Kind of change handed to Atualiza_Registro_D4 (2: the item was cancelled).
+    Private Enum TipoAcao
+        Cancelamento = 2
+    End Enum
+
     Friend WithEvents lbl_Produto As System.Windows.Forms.Label
     Friend WithEvents Panel3 As System.Windows.Forms.Panel
     Friend WithEvents lbl_Estoque As System.Windows.Forms.Label

@@ -321,4 +321,154 @@ Partial Public Class frm_Outras_Notas_Itens
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Loads item Codigo_Pesquisado of the note in ed_Nota into the screen (the fields Gravar
+    ''' writes, with their descriptions from SEL_NOTAS_EMITIDAS_ITENS), then the header and totals.
+    ''' Zero means no item was chosen, and nothing changes.
+    ''' </summary>
+    Private Sub Localizar()
+        Try
+            If Codigo_Pesquisado = 0 Then Exit Sub
+
+            Type_Cast(Me)
+            Carrega_Dados_Cabecalho()
+
+            frm_Principal.st_Status.Text = "Aguarde... Buscando Registro."
+            Application.DoEvents()
+            Loading_Inicia()
+
+            Dim Rst_Item As New ADODB.Recordset
+            With Rst_Item
+                .ActiveConnection = CnBanco
+                .CursorLocation = ADODB.CursorLocationEnum.adUseClient
+                Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Item,
+                                "SELECT * FROM DBO.SEL_NOTAS_EMITIDAS_ITENS WHERE (CD_NOTA = " & CLng(Val(ed_Nota.Text)) & ") AND (CD_ITEM = " & Codigo_Pesquisado & ")")
+                Codigo_Pesquisado = 0
+
+                If .RecordCount > 0 Then
+                    If IsNumeric(.Fields("CD_ID").Value) Then lbl_ID.Text = CStr(.Fields("CD_ID").Value)
+                    If IsNumeric(.Fields("CD_ITEM").Value) Then ed_Item.Text = CStr(.Fields("CD_ITEM").Value)
+                    If IsNumeric(.Fields("CD_MATERIAL").Value) Then txt_Produto.Text = CStr(.Fields("CD_MATERIAL").Value)
+                    If IsNumeric(.Fields("CD_CME").Value) Then txt_CME.Text = CStr(.Fields("CD_CME").Value)
+                    If IsNumeric(.Fields("CD_VENDEDOR").Value) Then txt_Vendedor.Text = CStr(.Fields("CD_VENDEDOR").Value)
+                    If IsNumeric(.Fields("NR_QUANTIDADE").Value) Then txt_NrQuantidade.Text = CStr(.Fields("NR_QUANTIDADE").Value)
+                    If IsNumeric(.Fields("VL_UNITARIO").Value) Then txt_VlUnitario.Text = CStr(.Fields("VL_UNITARIO").Value)
+                    If IsNumeric(.Fields("NR_QUANTIDADE_CONVERTIDA").Value) Then lbl_NrQuantidade_Convertida.Text = CStr(.Fields("NR_QUANTIDADE_CONVERTIDA").Value)
+                    If IsNumeric(.Fields("VL_UNITARIO_CONVERTIDO").Value) Then lbl_VlUnitario_Convertido.Text = CStr(.Fields("VL_UNITARIO_CONVERTIDO").Value)
+                    If IsNumeric(.Fields("VL_TOTAL").Value) Then ed_VlTotal.Text = CStr(.Fields("VL_TOTAL").Value)
+                    If IsNumeric(.Fields("AL_IPI").Value) Then txt_AliquotaIPI.Text = CStr(.Fields("AL_IPI").Value)
+                    If IsNumeric(.Fields("PR_REDUCAO").Value) Then txt_PrReducao.Text = CStr(.Fields("PR_REDUCAO").Value)
+                    If IsNumeric(.Fields("PR_REDUCAO_ST").Value) Then txt_PrReducaoST.Text = CStr(.Fields("PR_REDUCAO_ST").Value)
+                    If IsNumeric(.Fields("VL_ADUANEIRO").Value) Then txt_VlAduaneiro.Text = CStr(.Fields("VL_ADUANEIRO").Value)
+                    If IsNumeric(.Fields("VL_IOF").Value) Then txt_IOF.Text = CStr(.Fields("VL_IOF").Value)
+                    If IsNumeric(.Fields("AL_ICMS").Value) Then txt_Aliquota_ICMS.Text = CStr(.Fields("AL_ICMS").Value)
+                    If IsNumeric(.Fields("AL_ICMS_SUBST").Value) Then txt_AliquotaICMS_ST.Text = CStr(.Fields("AL_ICMS_SUBST").Value)
+                    If IsNumeric(.Fields("AL_MARGEM_SUBST").Value) Then txt_PrMargem_ST.Text = CStr(.Fields("AL_MARGEM_SUBST").Value)
+                    If IsNumeric(.Fields("AL_FUNRURAL").Value) Then txt_AliquotaFunrural.Text = CStr(.Fields("AL_FUNRURAL").Value)
+                    If IsNumeric(.Fields("VL_DESCONTO_ITEM").Value) Then txt_VlDesconto.Text = CStr(.Fields("VL_DESCONTO_ITEM").Value)
+                    If IsNumeric(.Fields("PR_DESCONTO").Value) Then txt_PrDesconto.Text = CStr(.Fields("PR_DESCONTO").Value)
+                    If IsNumeric(.Fields("VL_CUSTO_UNITARIO_PRE_CALCULO").Value) Then lbl_VlCusto_Unitario_PreCalculo.Text = CStr(.Fields("VL_CUSTO_UNITARIO_PRE_CALCULO").Value)
+                    If IsNumeric(.Fields("CD_UNIDADE_CONVERSAO").Value) Then txt_Unidade_Conversao.Text = CStr(.Fields("CD_UNIDADE_CONVERSAO").Value)
+                    If IsNumeric(.Fields("CD_LOTE").Value) Then txt_Lote.Text = CStr(.Fields("CD_LOTE").Value)
+                    If IsNumeric(.Fields("CD_ALMOXARIFADO").Value) Then txt_Almoxarifado.Text = CStr(.Fields("CD_ALMOXARIFADO").Value)
+                    If IsNumeric(.Fields("CD_OBRA").Value) Then txt_Obra.Text = CStr(.Fields("CD_OBRA").Value)
+                    If Not IsDBNull(.Fields("DS_INFO_ADICIONAL_NFE").Value) Then txt_OBS.Text = CStr(.Fields("DS_INFO_ADICIONAL_NFE").Value)
+                    If Not IsDBNull(.Fields("NR_FICHA_IMPORTACAO").Value) Then txt_NrFCI.Text = CStr(.Fields("NR_FICHA_IMPORTACAO").Value)
+                    If Not IsDBNull(.Fields("DS_MATERIAL").Value) Then lbl_Produto.Text = CStr(.Fields("DS_MATERIAL").Value)
+                    If Not IsDBNull(.Fields("DS_UNIDADE").Value) Then lbl_Unidade.Text = CStr(.Fields("DS_UNIDADE").Value)
+                    If Not IsDBNull(.Fields("DS_CME").Value) Then lbl_CME.Text = CStr(.Fields("DS_CME").Value)
+                    If Not IsDBNull(.Fields("DS_VENDEDOR").Value) Then lbl_Vendedor.Text = CStr(.Fields("DS_VENDEDOR").Value)
+                    If Not IsDBNull(.Fields("DS_LOTE").Value) Then lbl_Lote.Text = CStr(.Fields("DS_LOTE").Value)
+                    If Not IsDBNull(.Fields("DS_ALMOXARIFADO").Value) Then lbl_Almoxarifado.Text = CStr(.Fields("DS_ALMOXARIFADO").Value)
+                    If Not IsDBNull(.Fields("DS_OBRA").Value) Then lbl_Obra.Text = CStr(.Fields("DS_OBRA").Value)
+                    If Not IsDBNull(.Fields("DS_LOGIN").Value) Then lbl_Usuario.Text = CStr(.Fields("DS_LOGIN").Value)
+                    If Not IsDBNull(.Fields("DS_LOGINAT").Value) Then lbl_UsuarioAt.Text = CStr(.Fields("DS_LOGINAT").Value)
+                    If IsDate(.Fields("DT_CADASTRO").Value) Then lbl_DtCadastro.Text = CStr(.Fields("DT_CADASTRO").Value)
+                    If IsDate(.Fields("DT_ATUALIZACAO").Value) Then lbl_DtAtualizacao.Text = CStr(.Fields("DT_ATUALIZACAO").Value)
+                    Al_PIS = CStr(.Fields("AL_PIS").Value)
+                    Al_COFINS = CStr(.Fields("AL_COFINS").Value)
+
+                    txt_Motivo_VlUnitario.Text = If(IsDBNull(.Fields("DS_MOTIVO_VL_UNITARIO").Value), "", CStr(.Fields("DS_MOTIVO_VL_UNITARIO").Value))
+                    txt_Motivo_VlUnitario.Visible = txt_Motivo_VlUnitario.Text <> ""
+                    lab_Motivo_VlUnitario.Visible = txt_Motivo_VlUnitario.Visible
+                End If
+                .Close()
+            End With
+
+            Carrega_Totais_Itens()
+            Controla_Botoes(4)
+            Loading_Fim()
+            frm_Principal.st_Status.Text = "Pronto."
+        Catch ex As Exception
+            Loading_Fim()
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Clears the screen for a new item of the note. Comando 0 is the Novo key (asks to save an item
+    ''' being edited first); 2 also closes the item recordset. Nothing happens on a cancelled note.
+    ''' The seller and the work site carry over to the next item.
+    ''' </summary>
+    Private Sub Novo(Optional ByVal Comando As Byte = 0)
+        Try
+            If frm_Outras_Notas.ed_Status.Text = "2" Then Exit Sub
+
+            st_Status.Text = "Aguarde... Adicionando Novo Registro."
+            Application.DoEvents()
+
+            If Comando = 0 Then
+                If btn_Novo.Enabled = False Then Exit Sub
+                If btn_Editar.Enabled = False Then
+                    If MsgBox("Salvar Registro?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.Yes Then
+                        Gravar(0)
+                    End If
+                End If
+            End If
+            If Comando = 2 AndAlso TbNotaEmitidaItens.State = ADODB.ObjectStateEnum.adStateOpen Then TbNotaEmitidaItens.Close()
+
+            Dim codVend As String = txt_Vendedor.Text
+            Dim nomeVend As String = lbl_Vendedor.Text
+            Dim codObra As String = txt_Obra.Text
+            Dim nomeObra As String = lbl_Obra.Text
+
+            Type_Cast(Me)
+            Carrega_Dados_Cabecalho()
+            Formata_Campos()
+            Controla_Botoes(1)
+
+            txt_Vendedor.Text = codVend
+            lbl_Vendedor.Text = nomeVend
+            txt_Obra.Text = codObra
+            lbl_Obra.Text = nomeObra
+            txt_DescCampo = ""
+            st_Status.Text = "Pronto."
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>Copies the note's header from frm_Outras_Notas into the item screen.</summary>
+    Private Sub Carrega_Dados_Cabecalho()
+        Try
+            ed_Nota.Text = frm_Outras_Notas.lbl_Cod.Text
+            ed_Entidade.Text = frm_Outras_Notas.txt_Entidade.Text
+            lbl_Entidade.Text = frm_Outras_Notas.lbl_Entidade.Text
+            ed_Documento.Text = frm_Outras_Notas.ed_Documento.Text
+            ed_DtEmissao.Text = frm_Outras_Notas.txt_DtEmissao.Text
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>True when the note already carries freight, other costs, insurance or a discount to share out.</summary>
+    Private Function Verifica_Frete() As Boolean
+        Try
+            Verifica_Frete = CDbl(frm_Outras_Notas.txt_VlOutras.Text) > 0 OrElse CDbl(frm_Outras_Notas.txt_VlSeguro.Text) > 0 OrElse
+                             CDbl(frm_Outras_Notas.txt_VlFrete_NF.Text) > 0 OrElse CDbl(frm_Outras_Notas.txt_VlDesconto.Text) > 0
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
+    End Function
+
 End Class

@@ -384,4 +384,140 @@ Partial Public Class frm_PesqMateriais_Gravar_Itens
                         Me.Name, Nothing)
         End Try
     End Function
+    ''' <summary>Centres the headers of the product grid and keeps it to its designer columns.</summary>
+    Private Sub Alinha_Header()
+        Try
+            For Each Coluna As DataGridViewColumn In dgv_Pesquisa.Columns
+                Coluna.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
+            Next
+            dgv_Pesquisa.AutoGenerateColumns = False
+            dgv_Estoque.AutoGenerateColumns = False
+            dgv_Estoque_Totais.AutoGenerateColumns = False
+            dgv_Tabela_Preco.AutoGenerateColumns = False
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Takes a product name typed in the report form that called (frm_Chamou "frm_Rel_..."): the
+    ''' box named in txt_Relatorio becomes a "contains" search on the name.
+    ''' </summary>
+    Private Sub Get_Campo_Digitado_Relatorios()
+        Try
+            Dim Relatorio As Form = Application.OpenForms(frm_Chamou)
+            If Relatorio Is Nothing Then Exit Sub
+            Dim Campo() As Control = Relatorio.Controls.Find(txt_Relatorio, True)
+            If Campo.Length = 0 Then Exit Sub
+            If Not IsNumeric(Campo(0).Text) AndAlso Trim(Campo(0).Text) <> "" Then
+                X_Pesquisa_Nome_Digitado = True
+                cmb_Campos.SelectedIndex = 1
+                cmb_Metodo.SelectedIndex = 1
+                txt_Texto.Text = Campo(0).Text
+            End If
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>Stock of the current product in every branch of the company, with the totals.</summary>
+    Private Sub Get_Estoque()
+        Try
+            If dgv_Pesquisa.CurrentRow Is Nothing Then Exit Sub
+            Dim Material As String = dgv_Pesquisa.CurrentRow.Cells("CD_MATERIAL").Value & ""
+            If Not IsNumeric(Material) Then Exit Sub
+
+            Dim Campos As String = "SUM(NR_QUANTIDADE_ORDEM_COMPRA) AS NR_QUANTIDADE_ORDEM_COMPRA, SUM(NR_QUANTIDADE_ORDEM_PRODUCAO_CONSUMO) AS NR_QUANTIDADE_ORDEM_PRODUCAO_CONSUMO, " &
+                                   "SUM(NR_QUANTIDADE_ORDEM_PRODUCAO_PRODUZIDO) AS NR_QUANTIDADE_ORDEM_PRODUCAO_PRODUZIDO, SUM(NR_QUANTIDADE_ORCAMENTO) AS NR_QUANTIDADE_ORCAMENTO, " &
+                                   "SUM(NR_QUANTIDADE_ORDEM_SERVICO) AS NR_QUANTIDADE_ORDEM_SERVICO, SUM(NR_QUANTIDADE_PEDIDOS) AS NR_QUANTIDADE_PEDIDOS, " &
+                                   "SUM(NR_QUANTIDADE_REQUISICAO) AS NR_QUANTIDADE_REQUISICAO, SUM(NR_ESTOQUE) AS NR_ESTOQUE, SUM(NR_ESTOQUE_DISPONIVEL) AS NR_ESTOQUE_DISPONIVEL"
+            Dim Filtro As String = " FROM DBO.SEL_CONSULTA_ESTOQUE_KARDEX WHERE (CD_MATERIAL = " & CLng(Material) & ") AND (CD_EMPRESA = " & Codigo_Empresa & ")"
+
+            Dim Ds_Estoque As New DataSet
+            Set_Data_Pesquisa("SELECT CD_FILIAL, DS_FILIAL, CD_IDENTIFICACAO, " & Campos & Filtro & " GROUP BY CD_FILIAL, DS_FILIAL, CD_IDENTIFICACAO ORDER BY CD_FILIAL", Ds_Estoque, "ESTOQUE", 0L)
+            Set_Data_Pesquisa("SELECT " & Campos & Filtro, Ds_Estoque, "ESTOQUE_TOTAIS", 0L)
+            dgv_Estoque.DataSource = Ds_Estoque.Tables("ESTOQUE")
+            dgv_Estoque_Totais.DataSource = Ds_Estoque.Tables("ESTOQUE_TOTAIS")
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>The price-table entries of the current product.</summary>
+    Private Sub Get_Tabela_Preco()
+        Try
+            If dgv_Pesquisa.CurrentRow Is Nothing Then Exit Sub
+            Dim Material As String = dgv_Pesquisa.CurrentRow.Cells("CD_MATERIAL").Value & ""
+            If Not IsNumeric(Material) Then Exit Sub
+
+            Dim Ds_Tabela As New DataSet
+            Set_Data_Pesquisa("SELECT CD_TABELA_PRECO, DS_TABELA_PRECO, CD_ITEM, DS_FORMA_PAGAMENTO, DS_UNIDADE, VL_UNITARIO, PR_COMISSAO FROM DBO.SEL_TABELA_PRECOS_ITENS " &
+                              "WHERE (CD_MATERIAL = " & CLng(Material) & ") ORDER BY CD_TABELA_PRECO, CD_ITEM", Ds_Tabela, "SEL_TABELA_PRECOS_ITENS", 0L)
+            dgv_Tabela_Preco.DataSource = Ds_Tabela.Tables("SEL_TABELA_PRECOS_ITENS")
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes every product whose quantity was typed in NR_QUANTIDADE_VENDA as an item of the
+    ''' quote of the calling form (frm_Orcamentos_Balcao, frm_Orcamentos_Itens), at its sale price
+    ''' and with the CME of Busca_Cme; the caller reloads its items and totals once this window
+    ''' closes. The stock consult ("_Estoque") only closes the window.
+    ''' </summary>
+    Private Sub Selecionar()
+        Try
+            dgv_Pesquisa.EndEdit()
+
+            Dim Orcamento As String = ""
+            Dim Cliente As String = ""
+            Select Case frm_Chamou
+                Case "frm_Orcamentos_Balcao"
+                    Orcamento = frm_Orcamentos_Balcao.lbl_Cod.Text
+                    Cliente = frm_Orcamentos_Balcao.txt_Cliente.Text
+                Case "frm_Orcamentos_Itens"
+                    Orcamento = frm_Orcamentos_Itens.ed_Orcamento.Text
+                    Cliente = frm_Orcamentos.txt_Cliente.Text
+            End Select
+
+            If IsNumeric(Orcamento) Then
+                st_Pesquisa.Text = "Aguarde... Gravando Itens."
+                Application.DoEvents()
+
+                For Each Linha As DataGridViewRow In dgv_Pesquisa.Rows
+                    Dim Quantidade As String = Linha.Cells("NR_QUANTIDADE_VENDA").Value & ""
+                    If Not IsNumeric(Quantidade) OrElse CDbl(Quantidade) <= 0 Then Continue For
+
+                    Dim Material As String = Linha.Cells("CD_MATERIAL").Value & ""
+                    Dim Unitario As Double = If(IsNumeric(Linha.Cells("VL_VENDA").Value), CDbl(Linha.Cells("VL_VENDA").Value), 0)
+                    Dim Item As Long = Busca_MaxItem("CD_ITEM", "TBL_ORCAMENTOS_ITENS", "CD_ORCAMENTO = " & CLng(Orcamento))
+
+                    Dim Cmd As New ADODB.Command
+                    Cmd.ActiveConnection = CnBanco
+                    Cmd.CommandText = "INSERT INTO DBO.TBL_ORCAMENTOS_ITENS (CD_ORCAMENTO, CD_ITEM, CD_USUARIO, CD_USUARIOAT, CD_MATERIAL, DS_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, CD_CME, DT_CADASTRO, DT_ATUALIZACAO) " &
+                                      "VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, GETDATE(), GETDATE())"
+                    Cmd.Parameters.Append(Cmd.CreateParameter("CD_ORCAMENTO", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CLng(Orcamento)))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("CD_ITEM", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , Item))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("CD_USUARIO", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CLng(Codigo_Usuario)))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("CD_USUARIOAT", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CLng(Codigo_Usuario)))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("CD_MATERIAL", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CLng(Material)))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("DS_MATERIAL", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 250, Linha.Cells("DS_MATERIAL").Value & ""))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("NR_QUANTIDADE", ADODB.DataTypeEnum.adDouble, ADODB.ParameterDirectionEnum.adParamInput, , CDbl(Quantidade)))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("VL_UNITARIO", ADODB.DataTypeEnum.adDouble, ADODB.ParameterDirectionEnum.adParamInput, , Unitario))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("VL_TOTAL", ADODB.DataTypeEnum.adDouble, ADODB.ParameterDirectionEnum.adParamInput, , Math.Round(Unitario * CDbl(Quantidade), 2)))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("CD_CME", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , Busca_Cme(Material, Cliente)))
+                    Cmd.Execute()
+
+                    Atualiza_Registro_D4(Orcamento, CStr(Item), "ORCAMENTO_ITEM", False, 0)
+                Next
+
+                GravarMD5(String.Format("CD_ORCAMENTO = {0}", CLng(Orcamento)), "TBL_ORCAMENTOS_ITENS", "")
+            End If
+
+            Me.Close()
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
 End Class

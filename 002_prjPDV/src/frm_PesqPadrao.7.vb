@@ -85,4 +85,18 @@ Partial Public Class frm_PesqPadrao
         Call Alinha_Header()
     End Sub
 
+    ''' <summary>
+    ''' Centres the headers of the designer columns (CD_CODIGO, DS_NOME) and keeps the grid to
+    ''' them, as the other search windows do.
+    ''' </summary>
+    Private Sub Alinha_Header()
+        Try
+            dgv_Pesquisa.Columns("CD_CODIGO").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
+            dgv_Pesquisa.Columns("DS_NOME").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
+            dgv_Pesquisa.AutoGenerateColumns = False
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
 End Class

@@ -1,4 +1,9 @@
 Public Class frm_PesqTabela_Precos_Itens
+
+    ' Focus kinds handed to ComFocus (0: the status text only).
+    Private Enum Campos
+        Outros = 0
+    End Enum
     Private Sub Carrega_Imagens()
         Try
 

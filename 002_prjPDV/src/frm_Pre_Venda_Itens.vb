@@ -83,7 +83,7 @@ Partial Public Class frm_Pre_Venda_Itens
     ''' <summary>
     ''' No promotion is held until one is assigned, so code reading it must allow for Nothing.
     ''' </summary>
-    Dim Promocao As Classes.Promocao = Nothing
+    Dim Promocao As Promocao = Nothing
     Dim Ds_Mensagem_Promocao As String
     ''' <summary>
     ''' This percentage is kept as text and starts at "0". The user limit below starts empty

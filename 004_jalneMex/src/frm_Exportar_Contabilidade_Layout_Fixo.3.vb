@@ -1,6 +1,6 @@
 Imports System.IO
 Imports ADODB
-Imports Core = TalneTix
+Imports Core = jalneMex
 
 Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
     Inherits System.Windows.Forms.Form

@@ -62,11 +62,11 @@ Partial Public Class frm_Importar_NFCeSAT
 
         ' Built outside the Try, so a failure creating a repository is not reported through
         ' Trata_Erros.
-        _financeiroRepositorio = New Financeiro.FinanceiroRepositorio(RepositorioBaseEmpresarial.ObterInstancia)
-        _faturamentoRepositorio = New Faturamentos.FaturamentoRepositorio(RepositorioBaseEmpresarial.ObterInstancia)
-        _materialRepositorio = New Materiais.MaterialRepositorio(RepositorioBaseEmpresarial.ObterInstancia)
-        _repositorioPadrao = New Padroes.PadroesRepositorio(RepositorioBaseEmpresarial.ObterInstancia)
-        _pdvRepositorio = New PdvRepositorio(RepositorioBaseEmpresarial.ObterInstancia)
+        _financeiroRepositorio = New TalneTix.Repositorio.Financeiro.FinanceiroRepositorio(RepositorioBaseEmpresarial.ObterInstancia)
+        _faturamentoRepositorio = New TalneTix.Repositorio.Faturamentos.FaturamentoRepositorio(RepositorioBaseEmpresarial.ObterInstancia)
+        _materialRepositorio = New TalneTix.Repositorio.Materiais.MaterialRepositorio(RepositorioBaseEmpresarial.ObterInstancia)
+        _repositorioPadrao = New TalneTix.Repositorio.Padroes.PadroesRepositorio(RepositorioBaseEmpresarial.ObterInstancia)
+        _pdvRepositorio = New TalneTix.Repositorio.PDV.PdvRepositorio(RepositorioBaseEmpresarial.ObterInstancia)
 
         Try
 

@@ -83,7 +83,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
                 ' A single entity instance is reused for every row. Any field the callee reads
                 ' must be assigned on each row, or it keeps the previous row's value.
-                Dim IntegracaoConsumoEspecifico As New TalneTix.Entities.IntegracaoBlocoKConsumo
+                Dim IntegracaoConsumoEspecifico As New IntegracaoBlocoKConsumo
 
                 Nr_Registro = rs.RecordCount
                 Nr_Registro_Atual = 1
@@ -283,7 +283,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             If rs.RecordCount > 0 Then
 
-                Dim IntegracaoConsumoEspecifico As New TalneTix.Entities.IntegracaoBlocoKConsumo
+                Dim IntegracaoConsumoEspecifico As New IntegracaoBlocoKConsumo
 
                 Nr_Registro = rs.RecordCount
                 Nr_Registro_Atual = 1
@@ -405,7 +405,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             If rs.RecordCount > 0 Then
 
-                Dim IntegracaoConsumoEspecifico As New TalneTix.Entities.IntegracaoBlocoKConsumo
+                Dim IntegracaoConsumoEspecifico As New IntegracaoBlocoKConsumo
 
                 Nr_Registro = rs.RecordCount
                 Nr_Registro_Atual = 1

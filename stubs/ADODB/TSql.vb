@@ -1,6 +1,7 @@
 ' Part of the ADODB stand-in: maps the program's SQLOLEDB connection strings to Npgsql ones and
 ' rewrites the T-SQL syntax PostgreSQL cannot parse (TOP n, [names], table hints, CONVERT, CAST
-' types, DATEADD/DATEDIFF/DATEPART units, CHAR(n), EXEC, @@IDENTITY, 'alias', ? markers).
+' types, DATEADD/DATEDIFF/DATEPART units, CHAR(n), FORMAT, EXEC and bare procedure calls, @@IDENTITY,
+' 'alias', ? markers, MASTER.DBO. names, DBCC USEROPTIONS).
 ' T-SQL functions and operators (ISNULL, GETDATE, LEN, text + text, ...) come from db/schema.sql.
 Imports System.Text
 Imports System.Text.RegularExpressions
@@ -11,7 +12,7 @@ Namespace ADODB
 
         ''' <summary>Npgsql connection string from "Data Source=host[,port];Initial Catalog=db;User ID=u;Password=p".</summary>
         Friend Function MapConnectionString(ado As String, timeout As Integer) As String
-            Dim host = "localhost", port = 5432, db = "", user = "", pwd = ""
+            Dim host = "localhost", port = 5432, db = "", user = "", pwd = "", app = ""
             For Each part In If(ado, "").Split(";"c)
                 Dim eq = part.IndexOf("="c)
                 If eq < 0 Then Continue For
@@ -26,10 +27,17 @@ Namespace ADODB
                     Case "initial catalog", "database" : db = val
                     Case "user id", "uid", "user" : user = val
                     Case "password", "pwd" : pwd = val
+                    Case "application name", "app" : app = val
                 End Select
             Next
+            ' SQL Server's PROGRAM_NAME (SYSPROCESSES) is the client program's title.
+            If app = "" Then
+                Dim exe = Reflection.Assembly.GetEntryAssembly()
+                If exe IsNot Nothing Then app = If(exe.GetCustomAttributes(GetType(Reflection.AssemblyTitleAttribute), False).
+                    Cast(Of Reflection.AssemblyTitleAttribute)().Select(Function(t) t.Title).FirstOrDefault(Function(t) t <> ""), exe.GetName().Name)
+            End If
             Dim b As New Npgsql.NpgsqlConnectionStringBuilder With {
-                .Host = host, .Port = port, .Database = db, .Username = user, .Password = pwd,
+                .Host = host, .Port = port, .Database = db, .Username = user, .Password = pwd, .ApplicationName = app,
                 .SearchPath = "dbo,public", .Timeout = Math.Max(1, Math.Min(timeout, 1024))}
             Return b.ConnectionString
         End Function
@@ -45,9 +53,14 @@ Namespace ADODB
             s = Regex.Replace(s, "\[([^\]]*)\]", Function(m) If(Regex.IsMatch(m.Groups(1).Value, "^\w+$"), m.Groups(1).Value, """" & m.Groups(1).Value & """"))
             ' Table hints.
             s = Regex.Replace(s, "\bWITH\s*\(\s*(NOLOCK|ROWLOCK|UPDLOCK|HOLDLOCK|READPAST|NOWAIT|READUNCOMMITTED)(\s*,\s*\w+)*\s*\)|\(\s*NOLOCK\s*\)", "", RegexOptions.IgnoreCase)
-            ' EXEC proc args -> SELECT * FROM proc(args); @name = value -> name => value.
-            s = Regex.Replace(s, "(^|;)\s*EXEC(?:UTE)?\s+([\w.]+)([^;]*)", Function(m) m.Groups(1).Value & " SELECT * FROM " & m.Groups(2).Value & "(" &
-                                  Regex.Replace(m.Groups(3).Value, "@(\w+)\s*=", "$1 =>").Trim() & ")", RegexOptions.IgnoreCase)
+            ' MASTER.DBO.SYSPROCESSES -> DBO.SYSPROCESSES (no cross-database names in PostgreSQL; db/ has the views).
+            s = Regex.Replace(s, "\bMASTER\s*\.\s*(?=DBO\s*\.)", "", RegexOptions.IgnoreCase)
+            ' DBCC USEROPTIONS -> the useroptions view of db/.
+            s = Regex.Replace(s, "^\s*DBCC\s+USEROPTIONS\s*;?\s*$", "SELECT * FROM useroptions", RegexOptions.IgnoreCase)
+            ' EXEC proc args -> SELECT * FROM proc(args); @name = value -> name => value. The program's
+            ' procedures (SP_*, PROCEDURE_*) are also called bare, "SP_X a, b", which T-SQL runs as EXEC.
+            s = Regex.Replace(s, "(^|;)\s*(?:EXEC(?:UTE)?\s+([\w.]+)|((?:DBO\.)?(?:SP|PROCEDURE)_\w+)(?=\s|;|$))([^;]*)", Function(m) m.Groups(1).Value & " SELECT * FROM " &
+                                  m.Groups(2).Value & m.Groups(3).Value & "(" & Regex.Replace(m.Groups(4).Value, "@(\w+)\s*=", "$1 =>").Trim() & ")", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "^(\s*)DELETE\s+(?!FROM\b)", "$1DELETE FROM ", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "^(\s*)INSERT\s+(?!INTO\b)", "$1INSERT INTO ", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "@@IDENTITY", "lastval()", RegexOptions.IgnoreCase)
@@ -56,6 +69,7 @@ Namespace ADODB
             ' AS 'alias' -> AS "alias".
             s = Regex.Replace(s, "\bAS(\s+)" & LitOpen & "(\d+)" & LitClose, Function(m) "AS" & m.Groups(1).Value & """" &
                                   lits(CInt(m.Groups(2).Value)).Trim("'"c).Replace("''", "'") & """", RegexOptions.IgnoreCase)
+            s = FormatDate(s, lits)
             s = Functions(s)
             s = Top(s)
             ' ? -> @p0, @p1, ... (only outside literals, which are hidden here).
@@ -83,6 +97,26 @@ Namespace ADODB
                 s = s.Substring(0, m.Index) & "SELECT" & m.Groups(1).Value & " " & s.Substring(m.Index + m.Length, i - m.Index - m.Length).TrimEnd() &
                     " LIMIT " & m.Groups(2).Value & s.Substring(i)
                 m = rx.Match(s)
+            End While
+            Return s
+        End Function
+
+        ''' <summary>FORMAT(date, 'MMyyyy'[, culture]) -> to_char(date, 'MMYYYY'); 'd' is pt-BR's short date.</summary>
+        Private Function FormatDate(s As String, lits As List(Of String)) As String
+            Dim rx As New Regex("(?<![\w.])FORMAT\s*\(", RegexOptions.IgnoreCase)
+            Dim m = rx.Match(s)
+            While m.Success
+                Dim args = Arguments(s, m.Index + m.Length)
+                Dim lit = If(args Is Nothing OrElse args.Item1.Count < 2, Nothing, Regex.Match(args.Item1(1).Trim(), "^" & LitOpen & "(\d+)" & LitClose & "$"))
+                If lit Is Nothing OrElse Not lit.Success Then
+                    m = rx.Match(s, m.Index + m.Length)
+                    Continue While
+                End If
+                Dim f = lits(CInt(lit.Groups(1).Value)).Trim("'"c)
+                If f = "d" Then f = "dd/MM/yyyy"
+                lits.Add("'" & Regex.Replace(f, "yyyy|yy|MM|dd|HH|mm|ss", Function(x) If(x.Value = "HH", "HH24", If(x.Value = "mm", "MI", x.Value.ToUpperInvariant()))) & "'")
+                s = s.Substring(0, m.Index) & "to_char(" & args.Item1(0).Trim() & ", " & LitOpen & (lits.Count - 1) & LitClose & ")" & s.Substring(args.Item2 + 1)
+                m = rx.Match(s, m.Index + 8)
             End While
             Return s
         End Function

@@ -1,10 +1,12 @@
 /*
- * Stand-in for the fiscal-printer vendor DLLs (Windows drivers of devices that cannot be had here).
+ * Stand-in for the vendor device DLLs (Windows drivers of fiscal printers, the SAT device, cash
+ * drawer, scales and the card-payment client, none of which can be had here).
  * Every exported function ignores its arguments, prints nothing, talks to no device and returns
- * the code the vendor documents as success, so that the program's own code runs on past the call.
- * Output buffers are left as the caller passed them. Texts returned by value are heap copies,
- * which the Mono marshaller frees. Built by nConfigECFPDV.vbproj (target VendorDlls) into
- * libvendordlls.so; the exe's .config maps each DLL name onto it with <dllmap>.
+ * the code the vendor documents as success, so that the program's own code runs on past the call
+ * (the exceptions are noted at their section). Output buffers are left as the caller passed them.
+ * Texts returned by value are heap copies, which the Mono marshaller frees. Built by
+ * nConfigECFPDV.vbproj and prjPDV.vbproj (target VendorDlls) into libvendordlls.so; the exe's
+ * .config maps each DLL name onto it with <dllmap>, and Mivorio.dll.config does so for dllsat.dll.
  */
 #include <stdlib.h>
 #include <string.h>
@@ -323,6 +325,62 @@ R(1, Elgin_NomeiaTotalizadorNaoSujeitoIcms)
 R(1, Elgin_VerificaEstadoImpressoraMFD)
 R(1, Elgin_LeituraX)
 R(1, Elgin_ReducaoZ)
+R(1, Elgin_AbreComprovanteNaoFiscalVinculadoMFD)
+R(1, Elgin_AbreCupom)
+R(1, Elgin_AbreCupomMFD)
+R(1, Elgin_AbrePortaSerial)
+R(1, Elgin_AbreRelatorioGerencial)
+R(1, Elgin_AcionaGaveta)
+R(1, Elgin_AcrescimoDescontoItemMFD)
+R(1, Elgin_CGC_IE)
+R(1, Elgin_CancelaAcrescimoDescontoItemMFD)
+R(1, Elgin_CancelaCupom)
+R(1, Elgin_CancelaItemGenerico)
+R(1, Elgin_CancelaRecebimentoNaoFiscalMFD)
+R(1, Elgin_ClicheProprietario)
+R(1, Elgin_ContadorCupomFiscalMFD)
+R(1, Elgin_DadosUltimaReducao)
+R(1, Elgin_DadosUltimaReducaoMFD)
+R(1, Elgin_DataHoraImpressora)
+R(1, Elgin_DataHoraReducao)
+R(1, Elgin_DataHoraSoftwareBasico)
+R(1, Elgin_DataHoraUltimoDocumentoMFD)
+R(1, Elgin_DataMovimentoUltimaReducaoMFD)
+R(1, Elgin_DownloadMFD)
+R(1, Elgin_FechaComprovanteNaoFiscalVinculado)
+R(1, Elgin_FechaPortaSerial)
+R(1, Elgin_FechaRelatorioGerencial)
+R(1, Elgin_FlagsFiscais)
+R(1, Elgin_FormatoDadosMFD)
+R(1, Elgin_GeraRFDBinario)
+R(1, Elgin_GrandeTotal)
+R(1, Elgin_HabilitaDesabilitaRetornoEstendidoMFD)
+R(1, Elgin_ImprimeConfiguracoesImpressora)
+R(1, Elgin_LeBalanca)
+R(1, Elgin_LeituraMemoriaFiscalData)
+R(1, Elgin_LeituraMemoriaFiscalReducao)
+R(1, Elgin_LeituraMemoriaFiscalSerialData)
+R(1, Elgin_LeituraMemoriaFiscalSerialReducao)
+R(1, Elgin_MarcaModeloTipoImpressoraMFD)
+R(1, Elgin_NumeroCupom)
+R(1, Elgin_NumeroSerie)
+R(1, Elgin_ProgramaArredondamento)
+R(1, Elgin_ProgramaHorarioVerao)
+R(1, Elgin_ProgramaIdAplicativoMFD)
+R(1, Elgin_ProgramaTruncamento)
+R(1, Elgin_RecebimentoNaoFiscal)
+R(1, Elgin_RelatorioGerencial)
+R(1, Elgin_RetornoImpressora)
+R(1, Elgin_Sangria)
+R(1, Elgin_StatusEstendidoMFD)
+R(1, Elgin_SubTotal)
+R(1, Elgin_Suprimento)
+R(1, Elgin_UsaComprovanteNaoFiscalVinculado)
+R(1, Elgin_VerificaFormasPagamento)
+R(1, Elgin_VerificaImpressoraLigada)
+R(1, Elgin_VerificaTotalizadoresNaoFiscais)
+R(1, Elgin_VerificaZPendente)
+R(1, Elgin_VersaoFirmware)
 
 /* InterfaceEpson.dll: 0 is success */
 R(0, EPSON_Config_Aliquota)
@@ -332,6 +390,54 @@ R(0, EPSON_Config_Totalizador_NaoFiscal)
 R(0, EPSON_Obter_Estado_Cupom)
 R(0, EPSON_RelatorioFiscal_LeituraX)
 R(0, EPSON_RelatorioFiscal_RZ)
+R(0, EPSON_Config_Horario_Verao)
+R(0, EPSON_Config_Mensagem_Aplicacao_Auto)
+R(0, EPSON_Fiscal_Abrir_Cupom)
+R(0, EPSON_Fiscal_Cancelar_Cupom)
+R(0, EPSON_Fiscal_Cancelar_Desconto_Acrescimo_Item)
+R(0, EPSON_Fiscal_Cancelar_Item)
+R(0, EPSON_Fiscal_Desconto_Acrescimo_Item)
+R(0, EPSON_Fiscal_Obter_SubTotal)
+R(0, EPSON_Impressora_Abrir_Gaveta)
+R(0, EPSON_Impressora_Cortar_Papel)
+R(0, EPSON_NaoFiscal_Abrir_CCD)
+R(0, EPSON_NaoFiscal_Abrir_Comprovante)
+R(0, EPSON_NaoFiscal_Abrir_Relatorio_Gerencial)
+R(0, EPSON_NaoFiscal_Cancelar_Comprovante)
+R(0, EPSON_NaoFiscal_Fechar_CCD)
+R(0, EPSON_NaoFiscal_Fechar_Comprovante)
+R(0, EPSON_NaoFiscal_Fechar_Relatorio_Gerencial)
+R(0, EPSON_NaoFiscal_Fundo_Troco)
+R(0, EPSON_NaoFiscal_Imprimir_Codigo_Barras)
+R(0, EPSON_NaoFiscal_Imprimir_Linha)
+R(0, EPSON_NaoFiscal_Imprimir_LinhaEX)
+R(0, EPSON_NaoFiscal_Pagamento)
+R(0, EPSON_NaoFiscal_Sangria)
+R(0, EPSON_NaoFiscal_Vender_Item)
+R(0, EPSON_Obter_Cliche_Usuario)
+R(0, EPSON_Obter_Contadores)
+R(0, EPSON_Obter_Dados_Impressora)
+R(0, EPSON_Obter_Dados_Jornada)
+R(0, EPSON_Obter_Dados_MF_MFD)
+R(0, EPSON_Obter_Dados_Ultima_RZ)
+R(0, EPSON_Obter_Dados_Usuario)
+R(0, EPSON_Obter_Data_Hora_Jornada)
+R(0, EPSON_Obter_Estado_Horario_Verao)
+R(0, EPSON_Obter_GT)
+R(0, EPSON_Obter_Hora_Relogio)
+R(0, EPSON_Obter_Informacao_Ultimo_Documento)
+R(0, EPSON_Obter_Tabela_NaoFiscais)
+R(0, EPSON_Obter_Tabela_Pagamentos)
+R(0, EPSON_Obter_Tabela_Relatorios_Gerenciais)
+R(0, EPSON_Obter_Total_Acrescimos)
+R(0, EPSON_Obter_Total_Bruto)
+R(0, EPSON_Obter_Total_Cancelado)
+R(0, EPSON_Obter_Total_Descontos)
+R(0, EPSON_Obter_Versao_SWBasico)
+R(0, EPSON_RelatorioFiscal_Abrir_Dia)
+R(0, EPSON_RelatorioFiscal_Leitura_MF)
+R(0, EPSON_Serial_Abrir_Porta)
+R(0, EPSON_Serial_Fechar_Porta)
 
 /* DLLG2.dll (Urano/FiscNet): 0 is "no error"; the error name is "OK" and a reply is an empty quoted value */
 S("", DLLG2_Versao)
@@ -360,3 +466,119 @@ R(0, DLLReadDefineBaudRate)
 
 /* ATO17.dll (Urano file converter): 0 */
 R(0, DLLATO17GeraArquivo)
+
+/* BEMAMFD2.DLL (Pririro MFD file generator): 1 is success */
+R(1, BemaGeraRegistrosTipoE)
+
+/* mp2032.dll (Pririro non-fiscal printer): 1 is success */
+R(1, ComandoTX)
+R(1, ConfiguraModeloImpressora)
+R(1, ConfiguraTaxaSerial)
+R(1, IniciaPorta)
+
+/* Ghdl32 (cash drawer driver): Long results; the state query answers 1, closed */
+long GavetaConfigura(void) { return 1; }
+long DriverGaveta(int porta, int funcao) { return 1; }
+
+/* PcScale.dll (scales): Boolean results are true; the weight read is 0, nothing on the scale */
+R(1, ConfiguraBalanca)
+R(1, InicializaLeitura)
+R(1, FinalizaLeitura)
+R(1, EnviaPrecoCS)
+R(1, ObtemParametrosBalanca)
+double ObtemInformacao(void) { return 0; }
+void ExibeMsgErro(void) { }
+void ObtemNomeBalanca(void) { }
+
+/* CliSitef32I.dll (card payments through a SiTef server): no server and no pin pad here, so the
+ * configuration succeeds (0), the pin pad is absent (0) and every transaction ends at once with
+ * an error (negative), no payment being made; nothing is pending. */
+R(0, ConfiguraIntSiTefInterativo)
+R(0, ConfiguraIntSiTefInterativoEx)
+R(0, VerificaPresencaPinPad)
+R(0, EscreveMensagemPermanentePinPad)
+R(-1, LeCartaoSeguro)
+R(-1, IniciaFuncaoSiTefInterativo)
+R(-1, ContinuaFuncaoSiTefInterativo)
+R(0, ObtemQuantidadeTransacoesPendentes)
+void FinalizaTransacaoSiTefInterativo(void) { }
+
+/* dllsat.dll (SAT CF-e fiscal device): each function answers as a device in operation does, with
+ * the text "session|code|message|..." that nMivorio.SATCFe splits at "|". There is no device:
+ * nothing is signed, numbered or sent to SEFAZ. A sale or a cancellation comes back as the data
+ * sent, in Base64 where the signed CF-e would stand; the device-made fields (access key of a sale,
+ * total, QR code) are empty. The last replies are kept for ConsultarNumeroSessao.
+ * A reply is the library's own text, kept for the next 100 calls; the caller copies it at once. */
+#include <stdio.h>
+#include <time.h>
+
+#define SAT_KEPT 100
+static struct { int sessao; char *texto; } sat_kept[SAT_KEPT];
+static int sat_next;
+
+static char *sat_reply(int sessao, const char *fields)
+{
+    size_t n = strlen(fields) + 16;
+    char *t = malloc(n);
+    snprintf(t, n, "%d|%s", sessao, fields);
+    free(sat_kept[sat_next].texto);
+    sat_kept[sat_next].sessao = sessao;
+    sat_kept[sat_next].texto = t;
+    sat_next = (sat_next + 1) % SAT_KEPT;
+    return t;
+}
+
+static char *sat_base64(const char *s)
+{
+    static const char a[] = "ABCDEFGHIJKLMNOPQRSTUVWXYZabcdefghijklmnopqrstuvwxyz0123456789+/";
+    size_t n = s ? strlen(s) : 0, i, j = 0;
+    char *o = malloc(4 * ((n + 2) / 3) + 1);
+    for (i = 0; i < n; i += 3) {
+        unsigned v = (unsigned char)s[i] << 16 | (i + 1 < n ? (unsigned char)s[i + 1] << 8 : 0) | (i + 2 < n ? (unsigned char)s[i + 2] : 0);
+        o[j++] = a[v >> 18 & 63];
+        o[j++] = a[v >> 12 & 63];
+        o[j++] = i + 1 < n ? a[v >> 6 & 63] : '=';
+        o[j++] = i + 2 < n ? a[v & 63] : '=';
+    }
+    o[j] = 0;
+    return o;
+}
+
+/* code|warning|message|SEFAZ code|SEFAZ message|CF-e in Base64|yyyyMMddHHmmss|key|total|CPF/CNPJ|QR code */
+static char *sat_document(int sessao, const char *codigo, const char *mensagem, const char *dados, const char *chave)
+{
+    char quando[16], *b64 = sat_base64(dados), *campos, *r;
+    time_t t = time(NULL);
+    size_t n = strlen(b64) + strlen(mensagem) + strlen(chave) + 64;
+    strftime(quando, sizeof quando, "%Y%m%d%H%M%S", localtime(&t));
+    campos = malloc(n);
+    snprintf(campos, n, "%s|0000|%s|||%s|%s|%s|||", codigo, mensagem, b64, quando, chave);
+    r = sat_reply(sessao, campos);
+    free(campos);
+    free(b64);
+    return r;
+}
+
+char *AtivarSAT(int s) { return sat_reply(s, "04000|Ativado corretamente|||"); }
+char *ComunicarCertificadoICPBRASIL(int s) { return sat_reply(s, "05000|Certificado transmitido com sucesso|||"); }
+char *EnviarDadosVenda(int s, const char *ativacao, const char *dados) { return sat_document(s, "06000", "Emitido com sucesso", dados, ""); }
+char *CancelarUltimaVenda(int s, const char *ativacao, const char *chave, const char *dados) { return sat_document(s, "07000", "Cupom cancelado com sucesso", dados, chave ? chave : ""); }
+char *ConsultarSAT(int s) { return sat_reply(s, "08000|SAT em operação|||"); }
+char *TesteFimAFim(int s, const char *ativacao, const char *dados) { return sat_document(s, "09000", "Emitido em modo de teste", dados, ""); }
+char *ConsultarStatusOperacional(int s) { return sat_reply(s, "10000|Resposta com sucesso|||"); }
+char *ConfigurarInterfaceDeRede(int s) { return sat_reply(s, "12000|Rede configurada com sucesso|||"); }
+char *AssociarAssinatura(int s) { return sat_reply(s, "13000|Assinatura do AC registrada|||"); }
+char *AtualizarSoftwareSAT(int s) { return sat_reply(s, "14000|Software atualizado com sucesso|||"); }
+char *BloquearSAT(int s) { return sat_reply(s, "16000|Equipamento SAT bloqueado com sucesso|||"); }
+char *DesbloquearSAT(int s) { return sat_reply(s, "17000|Equipamento SAT desbloqueado com sucesso|||"); }
+char *TrocarCodigoDeAtivacao(int s) { return sat_reply(s, "18000|Código de ativação alterado com sucesso|||"); }
+
+/* The reply the device gave to an earlier session, as it was given. */
+char *ConsultarNumeroSessao(int s, const char *ativacao, int consultada)
+{
+    int i;
+    for (i = 0; i < SAT_KEPT; i++)
+        if (sat_kept[i].texto && sat_kept[i].sessao == consultada)
+            return sat_kept[i].texto;
+    return sat_reply(s, "11003|Sessão não existe|||");
+}

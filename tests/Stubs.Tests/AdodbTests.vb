@@ -44,4 +44,15 @@ Public Class AdodbTests
         Assert.Equal("", Funcoes.Busca_Campo_Tabela("Teste", "DS_NOME", "TBL_QUE_NAO_EXISTE", "CD_TESTE = 1"))
         Assert.Equal("CAIO", Funcoes.Busca_Campo_Tabela("Teste", "DS_NOME", "TBL_TESTE_STUBS", "CD_TESTE = 3"))
     End Sub
+
+    ''' <summary>The login's date-format check sends SQL Server's "dbcc useroptions".</summary>
+    <Fact>
+    Public Sub Verifica_DateFormat_reads_the_session_date_format()
+        Variaveis.Ds_Dateformat = ""
+        Returned(Function()
+                     Funcoes.Verifica_DateFormat()
+                     Return True
+                 End Function)
+        Assert.Equal("dmy", Variaveis.Ds_Dateformat)
+    End Sub
 End Class

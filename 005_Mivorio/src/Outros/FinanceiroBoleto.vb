@@ -24,11 +24,9 @@ Namespace Mivorio.Empresarial.Negocios.Financeiro
     Public Class FinanceiroServico
 
         Private ReadOnly _repositorio As RepositorioBaseAdodb
-        Private ReadOnly _contexto As BancoContexto
 
         Public Sub New(ByVal repositorio As RepositorioBaseAdodb, ByVal contexto As BancoContexto)
             _repositorio = repositorio
-            _contexto = contexto
         End Sub
 
         ''' <summary>
@@ -49,19 +47,22 @@ Namespace Mivorio.Empresarial.Negocios.Financeiro
                 parametros.AddRange(parcelas.Cast(Of Object)())
             End If
             Dim ids = _repositorio.BuscarTodosPorQuery(Of Integer)(sql, parametros.ToArray())
-            If _repositorio.Conexao.State = 0 Then _repositorio.Conexao.Open()
-            For Each id In ids
-                ' The binary goes through an updatable recordset, as the program stores its other images.
-                Dim parcela As New ADODB.Recordset
-                parcela.CursorLocation = ADODB.CursorLocationEnum.adUseClient
-                parcela.Open("SELECT CD_ID, IM_PDF_BOLETO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_ID = " & CInt(id),
-                             _repositorio.Conexao, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
-                If parcela.RecordCount > 0 Then
-                    parcela.Fields("IM_PDF_BOLETO").Value = pdf
-                    parcela.Update()
-                End If
-                parcela.Close()
-            Next
+            ' The binary goes through an updatable recordset, as the program stores its other images,
+            ' holding the connection as the repository's own commands do.
+            SyncLock _repositorio.Conexao
+                If _repositorio.Conexao.State = 0 Then _repositorio.Conexao.Open()
+                For Each id In ids
+                    Dim parcela As New ADODB.Recordset
+                    parcela.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+                    parcela.Open("SELECT CD_ID, IM_PDF_BOLETO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_ID = " & CInt(id),
+                                 _repositorio.Conexao, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
+                    If parcela.RecordCount > 0 Then
+                        parcela.Fields("IM_PDF_BOLETO").Value = pdf
+                        parcela.Update()
+                    End If
+                    parcela.Close()
+                Next
+            End SyncLock
             Return ids.Count
         End Function
 

@@ -26,6 +26,29 @@ Namespace nMivorio.Utils
 
     End Module
 
+    ''' <summary>Conversions of the texts typed on the screens and read from settings.</summary>
+    Public Module StringExtensions
+
+        ''' <summary>The text as a date in the given format (e.g. "dd/MM/yyyy").</summary>
+        <Extension()>
+        Public Function ToDateTime(ByVal texto As String, ByVal formato As String) As Date
+            Return Date.ParseExact(texto.Trim(), formato, Globalization.CultureInfo.InvariantCulture)
+        End Function
+
+        ''' <summary>A Brazilian date text ("31/01/2024") as SQL writes it ("2024-01-31").</summary>
+        <Extension()>
+        Public Function DataBrFormatoSql(ByVal texto As String) As String
+            Return nMivorio.Tools.DateMivorio.FormatarDataUniversal(texto)
+        End Function
+
+        ''' <summary>The items of a separated list, trimmed, without empty ones ("1; 2;" gives {"1", "2"}).</summary>
+        <Extension()>
+        Public Function StringToArrayOfString(ByVal texto As String, ByVal separador As Char) As String()
+            Return If(texto, "").Split(separador).Select(Function(t) t.Trim()).Where(Function(t) t <> "").ToArray()
+        End Function
+
+    End Module
+
 End Namespace
 
 Namespace nMivorio.Tools.MetodosExtensao
@@ -77,7 +100,33 @@ Namespace nMivorio.Tools
             Return MetodosExtensao.ExtensoesTexto.RemoverPontosTracosParentesesBarra(valor)
         End Function
 
+        ''' <summary>The text as a whole number; 0 when it is empty or not a number.</summary>
+        <Extension()>
+        Public Function ToInt(ByVal texto As String) As Integer
+            Dim valor As Integer
+            Return If(Integer.TryParse(If(texto, "").Trim(), valor), valor, 0)
+        End Function
+
+        ''' <summary>Only the digits of the text ("123.456-7" gives "1234567").</summary>
+        <Extension()>
+        Public Function RemoveCaracteresDeNumeros(ByVal texto As String) As String
+            Return New String(If(texto, "").Where(Function(c) Char.IsDigit(c)).ToArray())
+        End Function
+
     End Module
+
+    ''' <summary>Dates typed on the screens (dd/MM/yyyy) in the forms the SQL takes.</summary>
+    Public NotInheritable Class DateMivorio
+
+        Private Sub New()
+        End Sub
+
+        ''' <summary>The typed date in the universal form yyyy-MM-dd, which every database reads alike.</summary>
+        Public Shared Function FormatarDataUniversal(ByVal data As String) As String
+            Return Date.Parse(data, Globalization.CultureInfo.GetCultureInfo("pt-BR")).ToString("yyyy-MM-dd")
+        End Function
+
+    End Class
 
 End Namespace
 

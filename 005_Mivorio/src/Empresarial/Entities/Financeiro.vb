@@ -33,14 +33,6 @@ Namespace Mivorio.Empresarial.Entities.Faturamento
         <Column("DS_CHAVE_STONE")> Public Property CodigoChaveStone As String
     End Class
 
-    ''' <summary>One interval (days to due date) of a payment method (TBL_FINANCEIRO_FORMAS_PAGAMENTO_DIAS).</summary>
-    <Table("TBL_FINANCEIRO_FORMAS_PAGAMENTO_DIAS", Schema:="DBO")>
-    Public Class IntervaloFormaPagamento
-        <Column("CD_FORMA_PAGAMENTO")> Public Property CodigoFormaPagamento As Integer
-        <Column("CD_ITEM")> Public Property Item As Integer
-        <Column("NR_DIAS")> Public Property Dias As Integer
-    End Class
-
 End Namespace
 
 Namespace Mivorio.Empresarial.Entities.Faturamento.Enumeradores
@@ -60,6 +52,14 @@ Namespace Mivorio.Empresarial.Entities.Faturamento.Enumeradores
 End Namespace
 
 Namespace Mivorio.Empresarial.Entities.Financeiro
+
+    ''' <summary>One interval (days to due date) of a payment method (TBL_FINANCEIRO_FORMAS_PAGAMENTO_DIAS).</summary>
+    <Table("TBL_FINANCEIRO_FORMAS_PAGAMENTO_DIAS", Schema:="DBO")>
+    Public Class IntervaloFormaPagamento
+        <Column("CD_FORMA_PAGAMENTO")> Public Property CodigoFormaPagamento As Integer
+        <Column("CD_ITEM")> Public Property Item As Integer
+        <Column("NR_DIAS")> Public Property Dias As Integer
+    End Class
 
     ''' <summary>A bank or cash account (TBL_FINANCEIRO_CONTA_CORRENTE).</summary>
     <Table("TBL_FINANCEIRO_CONTA_CORRENTE", Schema:="DBO")>
