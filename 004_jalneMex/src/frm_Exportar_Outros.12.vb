@@ -308,7 +308,7 @@ Partial Public Class frm_Exportar_Outros
                     Dim objCryptografia As Cryptografia = New Cryptografia
                     ' CStr on a Null NR_CNPJCPF throws. The run then ends through the Catch, which
                     ' also closes the loading indicator.
-                    Dim cpfCnpjEmpresa As String = objCryptografia.clsCrypto(CStr(RsEmpresas.Fields("NR_CNPJCPF").Value), False).ToString
+                    Dim cpfCnpjEmpresa As String = objCryptografia.Decifra(CStr(RsEmpresas.Fields("NR_CNPJCPF").Value)).ToString
 
                     geradorAccera.GerarArquivos(cpfCnpjEmpresa, txt_Empresa.Text, CDate(txt_DtInicial.Text), CDate(txt_DtFinal.Text))
 

@@ -270,3 +270,12 @@ Namespace TalneTix.BD.Tabelas
     End Class
 
 End Namespace
+
+Namespace TalneTix.Bibliotecas.Criptografias
+
+    ''' <summary>The cipher of the stored passwords, under its older name.</summary>
+    Public Class CriptografiaServico
+        Inherits Global.Mivorio.Empresarial.Bibliotecas.Criptografias.CriptografiaServico
+    End Class
+
+End Namespace

@@ -1,0 +1,50 @@
+' Copied from 002's Procedures.17.vb (Transacao_Iniciar/_Cancelar/_Finalizar): 004's imports call
+' them, 004 cannot reference 002, and no routine of this part opens a transaction on CnBanco.
+Partial Public Module Procedures
+
+    Public Function Transacao_Iniciar(ByVal Formulario As Form) As Boolean
+        Try
+            ' True means a transaction is open on CnBanco. The caller must end it with
+            ' Transacao_Finalizar or Transacao_Cancelar on the same connection.
+            CnBanco.BeginTrans()
+            Return True
+        Catch Erro As Exception
+            Try
+                CnBanco.RollbackTrans()
+            Catch
+            End Try
+            Trata_Erros(Erro.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, "")
+        End Try
+        Return False
+    End Function
+
+    Public Function Transacao_Cancelar(ByVal Formulario As Form) As Boolean
+        Try
+            CnBanco.RollbackTrans()
+            Return True
+        Catch Erro As Exception
+            Try
+                CnBanco.RollbackTrans()
+            Catch
+            End Try
+            Trata_Erros(Erro.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, "")
+        End Try
+        Return False
+    End Function
+
+    Public Function Transacao_Finalizar(ByVal Formulario As Form) As Boolean
+        Try
+            CnBanco.CommitTrans()
+            Return True
+        Catch Erro As Exception
+            Try
+                ' A failed commit is followed by a rollback so the pending work is discarded.
+                CnBanco.RollbackTrans()
+            Catch
+            End Try
+            Trata_Erros(Erro.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, "")
+        End Try
+        Return False
+    End Function
+
+End Module
