@@ -133,7 +133,7 @@ Public Class TEF_Dedicado_FiscNet
                         If i = 0 Then
 
                             frm_Principal.lbl_Produto.Text = "Aguarde... Abrindo Gerencial TEF."
-                            My.Application.DoEvents()
+                            Application.DoEvents()
                             FiscNet_Limpa_Parametros()
                             DLLG2_ExecutaComando(iRetorno_FiscNet, "EncerraDocumento")
                             FiscNet_Limpa_Parametros()
@@ -142,7 +142,7 @@ Public Class TEF_Dedicado_FiscNet
                         End If
                     Else
                         frm_Principal.lbl_Produto.Text = "Aguarde... Abrindo Relatório TEF."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         FiscNet_Limpa_Parametros()
                         DLLG2_AdicionaParam(iRetorno_FiscNet, "Valor", TEF.Pagamentos_TEF.Item(i).Vl_Pagamento, 6)
                         DLLG2_AdicionaParam(iRetorno_FiscNet, "NomeMeioPagamento", TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento, 7)
@@ -152,7 +152,7 @@ Public Class TEF_Dedicado_FiscNet
                     ArqTexto1 = New IO.StreamReader(My.Application.Info.DirectoryPath & "\Sitef\" & i.ToString & ".tef")
                     Do
                         frm_Principal.lbl_Produto.Text = "Aguarde... Imprimindo Comprovante TEF."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         ' ReadLine returns Nothing at end of file. That last pass still sends
                         ' ImprimeTexto before the loop ends.
                         Texto = ArqTexto1.ReadLine
@@ -163,20 +163,20 @@ Public Class TEF_Dedicado_FiscNet
                         If FiscNet_Verifica_iRetorno_Impressora("Imprimir TEF - DLLG2_ExecutaComando: ImprimeTexto", False) = False Then
                             Err.Raise(1)
                         End If
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                     Loop Until Texto Is Nothing
                     ArqTexto1.Close()
                     ArqTexto1 = Nothing
 
                     If IO.File.Exists(My.Application.Info.DirectoryPath & "\Sitef\" & i.ToString & "_Segundo.tef") = True Then
                         frm_Principal.lbl_Produto.Text = "Aguarde... RETIRE A 1ª VIA DO TEF."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         ' Gives the operator 2 seconds to remove the first copy.
                         System.Threading.Thread.Sleep(2000)
 
                         ArqTexto2 = New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\Sitef\" & i.ToString & "_Segundo.tef")
                         frm_Principal.lbl_Produto.Text = "Aguarde... Imprimindo Comprovante TEF."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         FiscNet_Limpa_Parametros()
                         ' A blank line separates the two copies.
                         DLLG2_AdicionaParam(iRetorno_FiscNet, "TextoLivre", vbNewLine, 7)
@@ -184,7 +184,7 @@ Public Class TEF_Dedicado_FiscNet
                         If FiscNet_Verifica_iRetorno_Impressora("Imprimir TEF - DLLG2_ExecutaComando: ImprimeTexto", False) = False Then
                             Err.Raise(1)
                         End If
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         Do
                             Texto = ArqTexto2.ReadLine
                             FiscNet_Limpa_Parametros()
@@ -193,7 +193,7 @@ Public Class TEF_Dedicado_FiscNet
                             If FiscNet_Verifica_iRetorno_Impressora("Imprimir TEF - DLLG2_ExecutaComando: ImprimeTexto", False) = False Then
                                 Err.Raise(1)
                             End If
-                            My.Application.DoEvents()
+                            Application.DoEvents()
 
                             ' The second copy stops at the line reading "(SiTef)". Lines after it
                             ' are not printed.
@@ -204,7 +204,7 @@ Public Class TEF_Dedicado_FiscNet
                                 If FiscNet_Verifica_iRetorno_Impressora("Imprimir TEF - DLLG2_ExecutaComando: ImprimeTexto", False) = False Then
                                     Err.Raise(1)
                                 End If
-                                My.Application.DoEvents()
+                                Application.DoEvents()
                                 Exit Do
                             End If
                         Loop Until Texto Is Nothing
@@ -216,7 +216,7 @@ Public Class TEF_Dedicado_FiscNet
                     ' files.
                     If X_Gerencial = False Then
                         frm_Principal.lbl_Produto.Text = "Aguarde... Fechando Relatório TEF."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         FiscNet_Limpa_Parametros()
                         DLLG2_ExecutaComando(iRetorno_FiscNet, "EncerraDocumento")
                     End If
@@ -232,7 +232,7 @@ Public Class TEF_Dedicado_FiscNet
                     ' Closes the management report even when 9.tef does not exist.
                     If i = 9 Then
                         frm_Principal.lbl_Produto.Text = "Aguarde... Fechando Relatório TEF - Gerencial."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         FiscNet_Limpa_Parametros()
                         DLLG2_ExecutaComando(iRetorno_FiscNet, "EncerraDocumento")
                     End If

@@ -113,7 +113,7 @@ Public Class TEF_Dedicado_Sweda
                         If i = 0 Then
 
                             frm_Principal.lbl_Produto.Text = "Aguarde... Abrindo Gerencial TEF."
-                            My.Application.DoEvents()
+                            Application.DoEvents()
                             ' Two-character buffer filled by ECF_StatusRelatorioGerencial. A
                             ' report reported open is closed before a new one is opened.
                             Dim Status As String = Space(2)
@@ -126,7 +126,7 @@ Public Class TEF_Dedicado_Sweda
                         End If
                     Else
                         frm_Principal.lbl_Produto.Text = "Aguarde... Abrindo Relatório TEF."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         iRetorno = ECF_AbreComprovanteNaoFiscalVinculadoMFD(TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento, TEF.Pagamentos_TEF.Item(i).Vl_Pagamento, TEF.Cupom_Fiscal, "", "", "")
                     End If
                     ' Runs in both modes. In management mode nothing is opened after 0.tef, so it
@@ -138,7 +138,7 @@ Public Class TEF_Dedicado_Sweda
                     ArqTexto1 = New IO.StreamReader(My.Application.Info.DirectoryPath & "\Sitef\" & i.ToString & ".tef")
                     Do
                         frm_Principal.lbl_Produto.Text = "Aguarde... Imprimindo Comprovante TEF."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         Texto = ArqTexto1.ReadLine
                         ' Nothing & vbNewLine is just a newline, so the end-of-file pass prints a
                         ' blank line.
@@ -152,13 +152,13 @@ Public Class TEF_Dedicado_Sweda
 
                     If IO.File.Exists(My.Application.Info.DirectoryPath & "\Sitef\" & i.ToString & "_Segundo.tef") = True Then
                         frm_Principal.lbl_Produto.Text = "Aguarde... RETIRE A 1ª VIA DO TEF."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         ' Gives the operator 2 seconds to remove the first copy.
                         System.Threading.Thread.Sleep(2000)
 
                         ArqTexto2 = New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\Sitef\" & i.ToString & "_Segundo.tef")
                         frm_Principal.lbl_Produto.Text = "Aguarde... Imprimindo Comprovante TEF."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         iRetorno = ECF_UsaComprovanteNaoFiscalVinculado(vbNewLine)
                         Do
                             Texto = ArqTexto2.ReadLine
@@ -181,7 +181,7 @@ Public Class TEF_Dedicado_Sweda
 
                     If X_Gerencial = False Then
                         frm_Principal.lbl_Produto.Text = "Aguarde... Fechando Relatório TEF."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         ' The linked voucher is closed with ECF_FechaRelatorioGerencial.
                         iRetorno = ECF_FechaRelatorioGerencial()
                     End If
@@ -199,7 +199,7 @@ Public Class TEF_Dedicado_Sweda
                     ' Closes the management report even without 9.tef.
                     If i = 9 Then
                         frm_Principal.lbl_Produto.Text = "Aguarde... Fechando Relatório TEF - Gerencial."
-                        My.Application.DoEvents()
+                        Application.DoEvents()
                         iRetorno = ECF_FechaRelatorioGerencial()
                     End If
                 End If

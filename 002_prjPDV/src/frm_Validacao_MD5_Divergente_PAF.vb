@@ -4,6 +4,9 @@
 ''' </summary>
 Public Class frm_Validacao_MD5_Divergente_PAF
 
+    ''' <summary>The divergent files to list; the validation that opens this window fills it.</summary>
+    Public ArquivosMd5Divergentes As New List(Of DadosMd5Arquivo)
+
     Private Sub Carrega_Grid_Divergencias_PAF_TXT()
         Try
             ''

@@ -5,7 +5,7 @@ Namespace Mivorio.Empresarial.Entities.Financeiro
 
     ''' <summary>
     ''' A bank slip's PDF and the receivable installments it belongs to: those of the entry
-    ''' (CodigoLancamento) or, by installment, the numbers in listaIdsParcelas.
+    ''' (CodigoLancamento) or, looked up by installment, those whose ids are in listaIdsParcelas.
     ''' </summary>
     Public Class DadosBoleto
         Public Property CaminhoPdf As String
@@ -38,13 +38,16 @@ Namespace Mivorio.Empresarial.Negocios.Financeiro
             Dim pdf = IO.File.ReadAllBytes(dadosBoleto.CaminhoPdf)
             Dim sql = "SELECT P.CD_ID FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS P " &
                       "INNER JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER T ON T.CD_LANCAMENTO = P.CD_LANCAMENTO " &
-                      "WHERE P.CD_LANCAMENTO = ? AND T.CD_EMPRESA = ? AND T.CD_FILIAL = ?"
-            Dim parametros As New List(Of Object) From {dadosBoleto.CodigoLancamento, dadosBoleto.CodigoEmpresa, dadosBoleto.CodigoFilial}
+                      "WHERE T.CD_EMPRESA = ? AND T.CD_FILIAL = ? AND "
+            Dim parametros As New List(Of Object) From {dadosBoleto.CodigoEmpresa, dadosBoleto.CodigoFilial}
             If dadosBoleto.TipoCodigoBuscaParcela = Entities.Financeiro.TipoCodigoBuscaParcela.Parcela Then
                 Dim parcelas = If(dadosBoleto.listaIdsParcelas, New List(Of Integer))
                 If parcelas.Count = 0 Then Return 0
-                sql &= " AND P.NR_PARCELA IN (" & String.Join(", ", parcelas.Select(Function(p) "?")) & ")"
+                sql &= "P.CD_ID IN (" & String.Join(", ", parcelas.Select(Function(p) "?")) & ")"
                 parametros.AddRange(parcelas.Cast(Of Object)())
+            Else
+                sql &= "P.CD_LANCAMENTO = ?"
+                parametros.Add(dadosBoleto.CodigoLancamento)
             End If
             Dim ids = _repositorio.BuscarTodosPorQuery(Of Integer)(sql, parametros.ToArray())
             ' The binary goes through an updatable recordset, as the program stores its other images,

@@ -7,9 +7,9 @@ Namespace TalneTix.Negocios.Exportacoes.Prosoft
 
     ''' <summary>
     ''' The accounting entries of a company, branch and period (TBL_CONTABIL_LANCAMENTOS_CTB) in the
-    ''' fixed layout of the accounting import (lines ended by CR LF): one CTA record per account the entries use, then one
-    ''' LC1 record per entry, in the record widths of frm_Exportar_Contabilidade_Layout_Fixo's
-    ''' older export. The origins chosen are the positions of the screen's list, whose flags stand
+    ''' fixed layout of the accounting import, lines ended by CR LF: one CTA record per account the
+    ''' entries use, then one LC1 record per entry, in the record widths of
+    ''' frm_Exportar_Contabilidade_Layout_Fixo's older export. The origins chosen are the positions of the screen's list, whose flags stand
     ''' for: transfers (Manual), daily outflows (Vendas), payables (Compras), receivables
     ''' (Bancario), daily inflows (SPEDFiscal), cheques (EntradasNFSe), sales notes (FluxoDeCaixa),
     ''' purchase notes (RecuperaCheques), requisitions (Folha) and other notes (Viagens).
