@@ -67,7 +67,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
             If IsNumeric(txt_Produto.Text) Then Get_NroFCI()
             If X_Exibir_Dados_Estoque Then
                 Dim Ds_Produto As New DataSet()
-                Ds_Produto = Funcoes.Get_Estoque_Produto(txt_Produto.Text, Codigo_Filial)
+                Ds_Produto = Funcoes.Get_Estoque_Produto(txt_Produto.Text, Codigo_Filial, "")
                 ' The stock label is updated only when a row comes back; otherwise it keeps the
                 ' previous product's text.
                 If Ds_Produto.Tables.Count > 0 Then
@@ -102,7 +102,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
             ' exit before this point and keep the earlier rates.
             Al_PIS = 0
             Al_COFINS = 0
-            Ds_Grade_Tributaria = Funcoes.Get_Grade_Tributaria(Me, "", ed_Cliente.Text, txt_Produto.Text, Ds_UF_Entidade)
+            Ds_Grade_Tributaria = Funcoes.Get_Grade_Tributaria(Me, "", ed_Cliente.Text, txt_Produto.Text, Ds_UF_Entidade, False, 0, 0)
 
             'Preenchimento do Campo DS_OBS-Grade Tributaria
             'Limpando da variavel

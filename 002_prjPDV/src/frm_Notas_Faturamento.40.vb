@@ -143,13 +143,13 @@ Partial Public Class frm_Notas_Faturamento
             End If
 
             ' Existing observations get the rule text appended after a space; an empty or blank
-            ' field is filled from the two-argument call instead.
+            ' field is filled from the call that passes the current text.
             If Trim(txt_OBS.Text) <> "" Then
                 'adicionar
-                txt_OBS.Text = txt_OBS.Text & " " & Funcoes.Get_Regra_OBS_NF(lbl_Cod.Text)
+                txt_OBS.Text = txt_OBS.Text & " " & Funcoes.Get_Regra_OBS_NF(lbl_Cod.Text, "", 1)
             Else
                 'substituir
-                txt_OBS.Text = Funcoes.Get_Regra_OBS_NF(lbl_Cod.Text, txt_OBS.Text)
+                txt_OBS.Text = Funcoes.Get_Regra_OBS_NF(lbl_Cod.Text, txt_OBS.Text, 1)
             End If
 
             'GRAVAR

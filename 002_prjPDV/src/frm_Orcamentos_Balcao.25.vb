@@ -700,7 +700,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
                                 Call GravarMD5(String.Format("CD_LANCAMENTO = {0} AND CD_ITEM = {1}", CD_CTO_LANCTO, Tb_Itens_Orca.Fields("CD_ITEM").Value), "TBL_NOTAS_FATURAMENTO_ITENS")
 
-                                Call Regra_Calculo_Impostos(Me, CD_CTO_LANCTO, CD_ITEM_NF)
+                                Call Regra_Calculo_Impostos(Me, CD_CTO_LANCTO, CD_ITEM_NF, 1)
                                 Call Lei_Transparencia_Itens(Me, "", CD_CTO_LANCTO, CD_ITEM_NF)
                                 CD_ITEM_NF = CD_ITEM_NF + 1
                                 'IMPORTA SOMENTE SERVIÇOS
@@ -805,7 +805,7 @@ Partial Public Class frm_Orcamentos_Balcao
                             'REGRA DE OBSERVAÇÃO ITEM NF
                             If Tb_Itens_Orca.Fields("X_SERVICO").Value = False Then
                                 If X_Regra_OBS_Gerar_NF Then
-                                    DS_MENSAGEM_ITEM = Get_Regra_OBS_NF_Item(CD_CTO_LANCTO, CD_ITEM_OBS)
+                                    DS_MENSAGEM_ITEM = Get_Regra_OBS_NF_Item(CD_CTO_LANCTO, CD_ITEM_OBS, "", 1)
                                     If Trim(DS_MENSAGEM_ITEM) <> "" Then
                                         If Not .Fields("DS_OBS").Value.ToString.IndexOf(DS_MENSAGEM_ITEM) >= 0 Then
                                             frm_Principal.st_Status.Text = "Aguarde... Atualizando Observações."
@@ -960,7 +960,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
             If Not X_Faturamento_Rapido Then MsgBox(Msg1, vbInformation + vbOKOnly, My.Application.Info.Title)
 
-            Call Verifica_Regra_Impostos(Me, CD_CTO_LANCTO)
+            Call Verifica_Regra_Impostos(Me, CD_CTO_LANCTO, 1)
 
             Codigo_Pesquisado = lbl_Cod.Text
             Localizar()

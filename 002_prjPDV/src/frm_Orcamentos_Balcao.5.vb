@@ -242,7 +242,7 @@ Partial Public Class frm_Orcamentos_Balcao
             End If
 
             'Valida Percentual de Desconto do Vendedor
-            If Not Funcoes.Verifica_Desconto_Vendedor(txt_FrPagto.Text, txt_Vendedor.Text, txt_PrDesconto) Then
+            If Not Funcoes.Verifica_Desconto_Vendedor(txt_FrPagto.Text, txt_Vendedor.Text, txt_PrDesconto, 0) Then
                 ' A rejected seller discount resets both discount fields to zero and stops; the
                 ' user has to save again with the new values.
                 txt_PrDesconto.Text = 0
@@ -299,7 +299,7 @@ Partial Public Class frm_Orcamentos_Balcao
                     If X_Atualizar_Valores_Tabela_Preco Then
                         If IsNumeric(TbCabecalho.Fields("CD_FORMA_PAGAMENTO").Value) Then
                             If TbCabecalho.Fields("CD_FORMA_PAGAMENTO").Value <> txt_FrPagto.Text Then
-                                Call Funcoes.Atualizar_Valores_Tabela_Preco(Me.Name)
+                                Call Funcoes.Atualizar_Valores_Tabela_Preco(Me.Name, True, "")
                                 txt_VlDesconto.Text = 0
                                 txt_PrDesconto.Text = 0
                             End If

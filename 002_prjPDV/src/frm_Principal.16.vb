@@ -242,7 +242,7 @@ Partial Public Class frm_Principal
                         cmb_FormaPagamento.SelectedIndex = cmb_FormaPagamento.FindString(rs.Fields("CD_FORMA_PAGAMENTO").Value & " - " & rs.Fields("DS_FORMA_PAGAMENTO").Value)
                         If Not Variaveis.X_Permite_Alterar_FrPagto_Orcamento Then
                             Dim frmPgtos As IEnumerable(Of Forma_Pagamentos) = Lista_Forma_Pagamento.Where(Function(x) x.Codigo = rs.Fields("CD_FORMA_PAGAMENTO").Value AndAlso x.X_Ativo = 1 AndAlso x.X_PDV = 1)
-                            Dim frmPgtoVinculada As IEnumerable(Of Forma_Pagamentos_Vinculadas) = Lista_Forma_Pagamento_Vinculadas.Where(Function(x) x.Codigo_Principal = rs.Fields("CD_FORMA_PAGAMENTO").Value AndAlso x.X_Ativo = 1 AndAlso x.X_PDV = 1)
+                            Dim frmPgtoVinculada As IEnumerable(Of Forma_Pagamentos_Vinculadas) = Lista_Forma_Pagamento_Vinculadas.Where(Function(x) x.Codigo = rs.Fields("CD_FORMA_PAGAMENTO").Value AndAlso x.X_Ativo = 1 AndAlso x.X_PDV = 1)
                             If frmPgtos.Count > 0 Then
                                 If frmPgtoVinculada.Count > 0 Then
                                     Dim Contador As Integer = 0

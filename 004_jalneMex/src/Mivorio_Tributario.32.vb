@@ -109,7 +109,7 @@ Partial Public Class Mivorio_Tributario
 
         ' With a concurrent tax database, open transactions there stop the integration before
         ' anything is written.
-        If Variaveis.ConexaoBancoDadosFireBird.ObterTipoBanco = Empresarial.DBO.Enumeradoes.TipoBanco.Concomitante Then
+        If Variaveis.ConexaoBancoDadosFireBird.ObterTipoBanco = Mivorio.Empresarial.DBO.Enumeradoes.TipoBanco.Concomitante Then
 
             If VerificarTransacoesAbertasMivorioTributarioOutrasEntradas() = True Then
                 MsgBox("Integração do registro C113 - Referência da nota, não integrado, devido à existência de uma transação no banco do tributário.", MsgBoxStyle.Exclamation, My.Application.Info.Title)

@@ -72,7 +72,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             Dim e_Cancel As New System.ComponentModel.CancelEventArgs
             Dim ds As New DataSet
 
-            ds = Mivorio.Empresarial.Funcoes.Get_Configuracoes_Pedidos()
+            ds = Funcoes.Get_Configuracoes_Pedidos()
 
             ' Both checks are needed because the query may return no table or an empty table; in
             ' either case X_Gerar_Requisicao_Pedido keeps whatever value it held before.

@@ -340,7 +340,7 @@ Partial Public Class frm_Importar_Dados
             Dim oContabilizacao As Contabilizacao.Contabilizacao
             If (codigoLancamento > 0) Then
 
-                oContabilizacao = New Contabilizacao.Contabilizacao(CnBanco, Contabilizacao.OrigemContabilizacao.ContasPagar, codigoLancamento)
+                oContabilizacao = New Contabilizacao.Contabilizacao(CnBanco, Mivorio.Empresarial.Enumerador.OrigemContabilizacao.ContasPagar, codigoLancamento)
                 oContabilizacao.ProcessarLancamento()
 
             End If

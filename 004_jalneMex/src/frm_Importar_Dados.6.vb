@@ -435,6 +435,28 @@ Partial Public Class frm_Importar_Dados
         Return True
     End Function
 
+    ''' <summary>
+    ''' Record E closes the file: field 1 holds the number of services the file carries, which the
+    ''' import compares with the count it wrote. Both fields are mandatory.
+    ''' </summary>
+    Private Function ArquivoServicoVariavelBlocoEValido(ByVal Bloco As Array) As Boolean
+        Dim nomeRegistro As String = "E"
+        If Bloco.Length < 2 Then
+            MsgBox("Falha na importação! O arquivo importado não corresponde ao layout informado.", MsgBoxStyle.Critical, My.Application.Info.Title)
+
+            Return False
+        End If
+
+        For posicao As Integer = 0 To 1
+            If Bloco(posicao) = "" Then
+                MsgBox(String.Format("Falha na importação! A posição {0} do Registro {1} Não Foi Informada.", posicao, nomeRegistro), MsgBoxStyle.Critical, My.Application.Info.Title)
+                Return False
+            End If
+        Next
+
+        Return True
+    End Function
+
 #End Region
 
 

@@ -92,6 +92,14 @@ Partial Public Class frm_Importar_NFCeSAT
         ''' Also Nothing until created, like MPComTroco.
         ''' </summary>
         Public det_ As List(Of CFeInfCFeDet_)
+        Public infAdic As CFeInfCFeInfAdic_
+    End Class
+
+    ''' <summary>
+    ''' The receipt's additional information (infAdic/infCpl).
+    ''' </summary>
+    Public Class CFeInfCFeInfAdic_
+        Public infCpl As String
     End Class
 
     Public Class CFeInfCFeMP_

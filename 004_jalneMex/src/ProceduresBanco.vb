@@ -1,5 +1,6 @@
-' Copied from 002's Procedures.17.vb (Transacao_Iniciar/_Cancelar/_Finalizar): 004's imports call
-' them, 004 cannot reference 002, and no routine of this part opens a transaction on CnBanco.
+' Routines on CnBanco that 004's imports call and no file of this part holds.
+' Transacao_Iniciar/_Cancelar/_Finalizar are copied from 002's Procedures.17.vb: 004 cannot
+' reference 002, and no routine of this part opens a transaction on CnBanco.
 Partial Public Module Procedures
 
     Public Function Transacao_Iniciar(ByVal Formulario As Form) As Boolean
@@ -46,5 +47,17 @@ Partial Public Module Procedures
         End Try
         Return False
     End Function
+
+    ''' <summary>
+    ''' Called before each MFD file import: asks the server to drop its cached query plans, so the
+    ''' long run of inserts that follows does not keep stale plans in memory. A server that does not
+    ''' know the command (the PostgreSQL stand-in) keeps its cache, and the import goes on.
+    ''' </summary>
+    Public Sub Libera_Memoria_SqlServer()
+        Try
+            CnBanco.Execute("DBCC FREEPROCCACHE")
+        Catch
+        End Try
+    End Sub
 
 End Module

@@ -1,0 +1,49 @@
+Imports System.IO
+Imports jalneMex
+
+' Reading a SAT CF-e batch file as frm_Importar_NFCeSAT's import does (Ler_XML_CFe) before the
+' receipts are written to the sales tables.
+Public Class NFCeSATTests
+
+    Private Const Chave As String = "35240111222333000181590000123450000123456789"
+
+    <Fact>
+    Public Sub Ler_XML_CFe_LoteComUmCupom_LeIdentificacaoDestinatarioItensTotaisEPagamentos()
+        Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_cfe.xml")
+        File.WriteAllText(arquivo,
+            "<envCFe><LoteCFe><CFe><infCFe Id=""CFe" & Chave & """ versao=""0.07"">" &
+            "<ide><cUF>35</cUF><mod>59</mod><nserieSAT>900001234</nserieSAT><nCFe>000123</nCFe><dEmi>20240115</dEmi><hEmi>101500</hEmi></ide>" &
+            "<emit><CNPJ>11222333000181</CNPJ><xNome>EMPRESA PADRAO LTDA</xNome><enderEmit><xMun>SAO PAULO</xMun></enderEmit><IE>ISENTO</IE></emit>" &
+            "<dest><CPF>12345678909</CPF><xNome>JOAO</xNome></dest>" &
+            "<det nItem=""1""><prod><cProd>7</cProd><xProd>ARROZ</xProd><CFOP>5102</CFOP><qCom>2.0000</qCom><vUnCom>5.00</vUnCom><vProd>10.00</vProd><vItem>10.00</vItem></prod>" &
+            "<imposto><ICMS><ICMS00><Orig>0</Orig><CST>00</CST><pICMS>18.00</pICMS></ICMS00></ICMS><PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>" &
+            "<total><ICMSTot><vICMS>1.80</vICMS><vProd>10.00</vProd><vDesc>0.00</vDesc></ICMSTot><vCFe>10.00</vCFe><vCFeLei12741>1.50</vCFeLei12741></total>" &
+            "<pgto><MP><cMP>01</cMP><vMP>20.00</vMP></MP><vTroco>10.00</vTroco></pgto>" &
+            "<infAdic><infCpl>VOLTE SEMPRE</infCpl></infAdic></infCFe></CFe></LoteCFe></envCFe>")
+
+        Dim cupons = New frm_Importar_NFCeSAT().Ler_XML_CFe(arquivo).cupomFiscalEletronico
+
+        Dim cupom = Assert.Single(cupons)
+        Assert.Equal(Chave, cupom.chCFe)
+        Dim infCFe = cupom.infCFe_
+        Assert.Equal("6000", infCFe.status)
+        Dim ide = DirectCast(infCFe.ide, frm_Importar_NFCeSAT.CFeInfCFeIde_)
+        Assert.Equal("000123", ide.nCFe)
+        Assert.Equal("20240115", ide.dEmi)
+        Assert.Equal("EMPRESA PADRAO LTDA", DirectCast(infCFe.emit, frm_Importar_NFCeSAT.CFeInfCFeEmit_).xNome)
+        Assert.Equal("12345678909", infCFe.dest.numDoc)
+        Dim item = Assert.Single(infCFe.det_)
+        Assert.Equal("5102", item.produto_.CFOP)
+        Assert.Equal("10.00", item.produto_.vItem)
+        Dim icms = Assert.IsType(Of nMivorio.SATCFe.CFe.CFeInfCFeDetImpostoICMS)(item.imposto.Item)
+        Assert.Equal("18.00", Assert.IsType(Of nMivorio.SATCFe.CFe.CFeInfCFeDetImpostoICMSICMS00)(icms.IcmsNormaleST).pICMS)
+        Dim total = DirectCast(infCFe.total, frm_Importar_NFCeSAT.CFeInfCFeTotal_)
+        Assert.Equal("1.80", total.icmsTot.vICMS)
+        Assert.Equal("1.50", total.vCFeLei12741)
+        Dim pagamento = Assert.Single(infCFe.MPComTroco)
+        Assert.Equal("20.00", pagamento.vMP)
+        Assert.Equal("10.00", pagamento.vTroco)
+        Assert.Equal("VOLTE SEMPRE", infCFe.infAdic.infCpl)
+    End Sub
+
+End Class
