@@ -16,7 +16,7 @@ passed=0; failed=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
   [ -f "$dll" ] || continue
   xml=$(mktemp)
-  mono "$runner" "$dll" -noshadow -xml "$xml" || true
+  timeout 900 mono "$runner" "$dll" -noshadow -xml "$xml" || true
   p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   e=$(grep -o 'errors="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   [ -n "$p" ] || { p=0; f=1; }

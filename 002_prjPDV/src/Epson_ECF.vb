@@ -60,6 +60,11 @@ Module Epson_ECF
     Declare Function EPSON_Serial_Abrir_Porta Lib "InterfaceEpson.dll" (ByRef Nr_Bits As Integer, ByVal Nr_Porta As String) As Integer
     Declare Function EPSON_Serial_Fechar_Porta Lib "InterfaceEpson.dll" () As Integer
 
+    ''' <summary>Return codes of InterfaceEpson.dll: 0 is success.</summary>
+    Public Enum Epson_RETORNO_STATUS
+        EpsonOK = 0
+    End Enum
+
     ''' <summary>
     ''' Checks the code the caller left in iRetorno after an InterfaceEpson.dll call. 0 is
     ''' success; any other code is shown to the operator with the name of the function.

@@ -5,8 +5,8 @@ Public Class Fechamento_Periodo_Contabil
     Public Cd_Empresa As Integer
     Public Cd_Filial As Integer
     Public X_Periodo_Fechado As Boolean
-    Public Dt_Inicio As Date
-    Public Dt_Fim As Date
+    Public Dt_Inicial As Date
+    Public Dt_Final As Date
 
     Public Sub New()
     End Sub

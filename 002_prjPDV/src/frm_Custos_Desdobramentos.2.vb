@@ -195,4 +195,9 @@ Partial Public Class frm_Custos_Desdobramentos
 
 #End Region
 
+    ''' <summary>The split's launch date is the origin launch's date (ed_DtEmissao, its DT_LANCAMENTO).</summary>
+    Private Sub Sugerir_Data_Origem()
+        If IsDate(ed_DtEmissao.Text) Then txt_DtLancamento.Text = Format(CDate(ed_DtEmissao.Text), "dd/MM/yyyy")
+    End Sub
+
 End Class

@@ -10,6 +10,14 @@ Imports jalneMex
 
 Partial Public Class frm_Notas_Faturamento
 
+    ''' <summary>Cancels the sales invoice Cod_Lancamento for another screen (the quote's linked invoice) with its reason.</summary>
+    Friend Sub Documento_Cancela_Nota_Faturamento(ByVal Cod_Lancamento As String, ByVal Motivo As String)
+        Codigo_Pesquisado = CLng(Cod_Lancamento)
+        Call Localizar()
+        Ds_Motivo_Cancelamento = Motivo
+        Call Documento_Cancela()
+    End Sub
+
     ''' <summary>
     ''' Cancels the invoice shown in the form. It checks the period, the user's permission and the
     ''' status, then cancels the NF-e or NFS-e with the tax authority. After that, inside one

@@ -88,7 +88,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
       Carrega_Imagens()
 
-      Carrega_Configuracoes_Formulario_Orcamento_Balcao(Me)
+      Carrega_Configuracoes_Formulario(Me)
       Carrega_Configuracoes_Empresa()
       Carrega_Configuracoes_Filial()
       Carrega_Configuracoes_Usuario()

@@ -159,7 +159,7 @@ Partial Public Class frm_Orcamentos_Balcao
                         If IsNumeric(x_CD_LANCAMENTO) Then
                             ' This runs before Transacao_Iniciar below, so it is not inside the
                             ' transaction that cancels the quote.
-                            Documento_Cancela_Nota_Faturamento(x_CD_LANCAMENTO, X_Motivo_Cancelamento)
+                            frm_Notas_Faturamento.Documento_Cancela_Nota_Faturamento(x_CD_LANCAMENTO, X_Motivo_Cancelamento)
                         End If
 
                     End If
@@ -213,7 +213,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
                     Dim x_CD_LANCAMENTO As String = Funcoes.Busca_Campo_Tabela(MethodBase.GetCurrentMethod().Name, "", "CD_LANCAMENTO", "SEL_ORCAMENTOS_NOTA_FISCAL_VENDA_VINCULADA", "CD_ORCAMENTO = " & lbl_Cod.Text, "", "", False)
                     If IsNumeric(x_CD_LANCAMENTO) Then
-                        Documento_Cancela_Nota_Faturamento(x_CD_LANCAMENTO, X_Motivo_Cancelamento)
+                        frm_Notas_Faturamento.Documento_Cancela_Nota_Faturamento(x_CD_LANCAMENTO, X_Motivo_Cancelamento)
                     End If
 
                 End If

@@ -330,7 +330,7 @@ SemCredito:
 
                 Call Localizar()
             Else
-                Call Type_Cast_Orcamento_Balcao(Me)
+                Call Type_Cast(Me)
                 Call Controla_Botoes(1)
             End If
 

@@ -18,7 +18,7 @@ Partial Public Class frm_Orcamentos_Balcao
             If Codigo_Pesquisado = 0 Then Exit Sub
             ' This prepares TbCabecalho for this form. If it is still Nothing afterwards, the load
             ' is abandoned.
-            Type_Cast_Orcamento_Balcao(Me)
+            Type_Cast(Me)
             If TbCabecalho Is Nothing Then Exit Sub
             frm_Principal.st_Status.Text = "Aguarde... Buscando Registro."
             ' This lets the status text repaint before the query blocks the UI thread.

@@ -42,7 +42,7 @@ Partial Public Class frm_Orcamentos_Balcao
                 If TbCabecalho.State = 1 Then TbCabecalho.Close()
             End If
 
-            Type_Cast_Orcamento_Balcao(Me)
+            Type_Cast(Me)
 
             Formata_Campos()
             Controla_Botoes_Itens(1)

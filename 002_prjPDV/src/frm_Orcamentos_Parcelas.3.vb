@@ -105,7 +105,7 @@ Partial Public Class frm_Orcamentos_Parcelas
                     .Fields("DT_VENCIMENTO").Value = txt_DtVencimento.Text
                     .Fields("NR_PARCELA").Value = ed_NrParcela.Text
                     .Fields("VL_PARCELA").Value = CDbl(txt_VlParcela.Text)
-                    .Fields("DT_ATUALIZACAO").Value = Busca_DataHora_Servidor(Busca_DataHora.DateTime)
+                    .Fields("DT_ATUALIZACAO").Value = Busca_DataHora_Servidor(Mivorio.Empresarial.Negocios.ValidationManager.TpBusca.DataHora)
                     .Update()
 
                 End With

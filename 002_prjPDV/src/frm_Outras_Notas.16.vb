@@ -718,4 +718,9 @@ Partial Public Class frm_Outras_Notas
 
     End Sub
 
+    ''' <summary>The markup value rounded to the configured number of decimals (NR_ARREDONDAMENTO_MARKUP; none set keeps two).</summary>
+    Private Function Arredonda_Valor(ByVal Valor As Double, ByVal Casas_Decimais As String) As Double
+        Return Math.Round(Valor, If(IsNumeric(Casas_Decimais), CInt(Casas_Decimais), 2), MidpointRounding.AwayFromZero)
+    End Function
+
 End Class

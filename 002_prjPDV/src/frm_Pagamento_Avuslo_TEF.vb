@@ -344,4 +344,15 @@ Public Class frm_Pagamento_Avuslo_TEF
 
     End Sub
 
+    ''' <summary>
+    ''' A TEF payment above the amount due (change) passes only when the payment method allows
+    ''' change on TEF (X_PERMITIR_TROCO_TEF); otherwise the cashier is warned and False returned.
+    ''' </summary>
+    Private Function VerificarValorTroco(ByVal Cod_Forma_Pagamento As Integer, ByVal Vl_Pagamento As String, ByVal Vl_Restante As String) As Boolean
+        If CDbl(Vl_Pagamento) <= CDbl(Vl_Restante) Then Return True
+        If New FormaDePagamento(Cod_Forma_Pagamento).X_Permitir_Troco_Tef Then Return True
+        MsgBox("Forma de Pagamento não Permite Troco. O Valor do Pagamento não pode ser Maior que o Valor Restante.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+        Return False
+    End Function
+
 End Class

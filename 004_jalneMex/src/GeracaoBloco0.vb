@@ -22,7 +22,7 @@ Partial Public Class GeracaoBloco0
         If Config.Gerar1601 = False Then Exit Sub
 
         Try
-            Dim Lista As List(Of NotaFiscal) = New FaturamentoServicoBusca(IoC.Kernel.Get(Of BancoContexto)()).ObterNotaFiscalPeriodoBaixadas(ParametroPesquisa.DataInicio, ParametroPesquisa.DataFinal).Where(Function(x) x.CodigoEmpresa = ParametroPesquisa.CodigoEmpresa AndAlso x.CodigoFilial = ParametroPesquisa.CodigoFilial AndAlso x.Status = EStatusLancamento.Baixado).ToList()
+            Dim Lista As List(Of Mivorio.Empresarial.Entities.Faturamento.NotaFiscal.NotaFiscal) = New FaturamentoServicoBusca(IoC.Kernel.Get(Of BancoContexto)()).ObterNotaFiscalPeriodoBaixadas(ParametroPesquisa.DataInicio, ParametroPesquisa.DataFinal).Where(Function(x) x.CodigoEmpresa = ParametroPesquisa.CodigoEmpresa AndAlso x.CodigoFilial = ParametroPesquisa.CodigoFilial AndAlso x.Status = EStatusLancamento.Baixado).ToList()
             ' One 0150 record is written per participant code, and its fields come from the
             ' group's first invoice. GroupBy never yields an empty group, so index 0 always
             ' exists.

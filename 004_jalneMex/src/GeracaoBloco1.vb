@@ -311,7 +311,7 @@ Public Class GeracaoBloco1
 
         ' One 1601 record per customer code, with the amounts of all that customer's invoices
         ' summed.
-        Dim agrupados As IEnumerable(Of IGrouping(Of Integer, NotaFiscal)) = vendas.GroupBy(Function(x) _
+        Dim agrupados As IEnumerable(Of IGrouping(Of Integer, Mivorio.Empresarial.Entities.Faturamento.NotaFiscal.NotaFiscal)) = vendas.GroupBy(Function(x) _
                                                                                                x.Entidade.Codigo)
 
         ' A period with no matching invoices writes no 1601 record.

@@ -1,10 +1,16 @@
 ' Search form that FrmLocalidade, FrmTransmitirReceituarios and frm_Integracao_Mivorio_Tributario
 ' open with the ParametrosPesquisa they fill (title, grid columns, searchable fields, SQL and
 ' filter); no file of the first commit holds it. Written from those callers in the manner of
-' frm_PesqMateriais_Grupo: the chosen row's first column goes back in Codigo_Pesquisado.
+' frm_PesqMateriais_Grupo: the chosen row's first column goes back in Codigo_Pesquisado, and, for
+' callers that keep the form (002's TransmissaoNFCe), in CodigosPesquisados with
+' SelecionouRegistroPesquisa set (with multiple selection, the codes of every selected row joined by
+' commas).
 Public Class frmPesquisaPadraoPraticagem
 
     Private ReadOnly parametros As ParametrosPesquisa
+
+    Public Property CodigosPesquisados As String = ""
+    Public Property SelecionouRegistroPesquisa As Boolean
 
     Public Sub New(ByVal parametrosPesquisa As ParametrosPesquisa)
         InitializeComponent()
@@ -91,6 +97,17 @@ Public Class frmPesquisaPadraoPraticagem
 
             ' The callers read the code of the chosen row once the dialog closes.
             Codigo_Pesquisado = dgv_Pesquisa.CurrentRow.Cells(0).Value
+
+            Dim Codigos As New List(Of String)
+            If parametros.habilitaMultSelecao Then
+                For Each Linha As DataGridViewRow In dgv_Pesquisa.SelectedRows
+                    Codigos.Add(Linha.Cells(0).Value & "")
+                Next
+            Else
+                Codigos.Add(dgv_Pesquisa.CurrentRow.Cells(0).Value & "")
+            End If
+            CodigosPesquisados = String.Join(",", Codigos)
+            SelecionouRegistroPesquisa = True
 
             Me.Close()
         Catch ex As Exception

@@ -83,16 +83,7 @@ Public Class frm_PesqMateriais_SubGrupo
                     ' This caller takes several subgroups at once (Centra_Pesquisa allows it the
                     ' multiple selection), joined by ";" as frm_PesqMateriais_Grupo does for groups.
                     If dgv_Pesquisa.SelectedRows.Count > 1 Then
-                        Dim Codigos As String = ""
-                        For i As Integer = 0 To dgv_Pesquisa.RowCount - 1
-                            If dgv_Pesquisa.Rows(i).Selected Then
-                                Codigos = Codigos & dgv_Pesquisa.Rows(i).Cells("CD_SUBGRUPO").Value & ";"
-                            End If
-                        Next
-                        frm_Exportar_Outros.txt_SubGrupo.Text = Mid(Codigos, 1, Len(Codigos) - 1)
-                        frm_Exportar_Outros.lbl_SubGrupo.Text = "SELEÇÃO MULTIPLA"
-                        Call Provider_Erro(ErrorProvider, frm_Exportar_Outros.txt_SubGrupo, "")
-                        SendKeys.Send("{TAB}")
+                        Call Retornar_Varios("frm_Exportar_Outros", "txt_SubGrupo", "lbl_SubGrupo")
                     ElseIf dgv_Pesquisa.SelectedRows.Count = 1 Then
                         Call Retornar("frm_Exportar_Outros", "txt_SubGrupo", "lbl_SubGrupo")
                     End If
@@ -130,6 +121,26 @@ Public Class frm_PesqMateriais_SubGrupo
         Next
         For Each Campo As Control In Tela.Controls.Find(Campo_Descricao, True)
             Campo.Text = dgv_Pesquisa.CurrentRow.Cells("DS_SUBGRUPO").Value.ToString
+        Next
+        SendKeys.Send("{TAB}")
+    End Sub
+
+    Private Sub Retornar_Varios(Formulario As String, Campo_Codigo As String, Campo_Descricao As String)
+        Dim Tela As Form = Application.OpenForms(Formulario)
+        If Tela Is Nothing Then Exit Sub
+
+        Dim Codigos As String = ""
+        For i As Integer = 0 To dgv_Pesquisa.RowCount - 1
+            If dgv_Pesquisa.Rows(i).Selected Then
+                Codigos = Codigos & dgv_Pesquisa.Rows(i).Cells("CD_SUBGRUPO").Value & ";"
+            End If
+        Next
+        For Each Campo As Control In Tela.Controls.Find(Campo_Codigo, True)
+            Campo.Text = Mid(Codigos, 1, Len(Codigos) - 1)
+            Call Provider_Erro(ErrorProvider, Campo, "")
+        Next
+        For Each Campo As Control In Tela.Controls.Find(Campo_Descricao, True)
+            Campo.Text = "SELEÇÃO MULTIPLA"
         Next
         SendKeys.Send("{TAB}")
     End Sub

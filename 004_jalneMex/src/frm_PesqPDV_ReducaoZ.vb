@@ -29,8 +29,11 @@ Public Class frm_PesqPDV_ReducaoZ
             End If
 
             ' The caller asks for a printer first: only the reductions of that printer are listed.
-            If frm_Chamou = "frm_Importar_Arquivo_MFD_PDV_Cotepe" Then
-                Filtro = Filtro + " AND (CD_IMPRESSORA = " & CLng(Val(frm_Importar_Arquivo_MFD_PDV_Cotepe.txt_Impressora.Text)) & ")"
+            Dim Tela As Form = Application.OpenForms(frm_Chamou)
+            If Tela IsNot Nothing Then
+                For Each Impressora As Control In Tela.Controls.Find("txt_Impressora", True)
+                    Filtro = Filtro + " AND (CD_IMPRESSORA = " & CLng(Val(Impressora.Text)) & ")"
+                Next
             End If
 
             If cmb_Metodo.SelectedIndex = 1 Then

@@ -14,13 +14,17 @@ Imports prj_PDV
 ''' </summary>
 Public Class BancoTests
 
+    ' The program runs with the Brazilian users' settings (dates dd/MM/yyyy, decimal comma).
+    Public Sub New()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+    End Sub
+
     ''' <summary>Logs in as the seed's user ADMIN / admin on conexao.xml's connection.</summary>
-    Private Shared Function Entrar() As LoginViewModel
+    Private Shared Sub Entrar()
         Dim tela As New LoginViewModel(Sistema.PDV, "1.0.0.0") With {.Usuario = "ADMIN", .Senha = "admin"}
         Assert.True(tela.Entrar(), tela.MensagemErro)
         Call New IntegracaoLogin().IntegrarDados(tela.DadosLoginRealizado)
-        Return tela
-    End Function
+    End Sub
 
     ''' <summary>The program's connection (ConexaoBd.CnBanco), opened by the login.</summary>
     Private Shared ReadOnly Property CnBanco As ADODB.Connection
@@ -58,7 +62,7 @@ Public Class BancoTests
     End Sub
 
     ' A receipt written as frm_Principal.CadastrarCupom writes it (the Cupom row through GeradorSql)
-    ' with two lines written as TransmissaoNFCe writes them (PdvRepositorio), its discount spread
+    ' with three lines written as TransmissaoNFCe writes them (PdvRepositorio), its discount spread
     ' as CalcularImpostos does (SP_RATEIO_DESCONTOS_PVD), read back through SEL_PDV with the names
     ' of its codes and through SEL_PDV_ITENS with the receipt's data on each line.
     <Fact>
@@ -80,7 +84,7 @@ Public Class BancoTests
             Next
             repositorio.Query($"SP_RATEIO_DESCONTOS_PVD {codigo}")
 
-            Dim venda = Ler("SELECT DS_ENTIDADE, DS_VENDEDOR, DS_FORMA_PAGAMENTO, DS_IMPRESSORA, NR_FABRICACAO, DS_FILIAL, VL_DESCONTO FROM DBO.SEL_PDV WHERE CD_PDV = " & codigo)
+            Dim venda = Ler("SELECT DS_ENTIDADE, DS_VENDEDOR, DS_FORMA_PAGAMENTO, DS_IMPRESSORA, DS_FILIAL, VL_DESCONTO FROM DBO.SEL_PDV WHERE CD_PDV = " & codigo)
             Assert.Equal(1, venda.RecordCount)
             Assert.Equal("CONSUMIDOR FINAL", venda.Fields("DS_ENTIDADE").Value)
             Assert.Equal("VENDEDOR PADRAO", venda.Fields("DS_VENDEDOR").Value)
@@ -105,20 +109,20 @@ Public Class BancoTests
         End Try
     End Sub
 
-    ' The currency quote lookup of the invoice and quote screens (Busca_Campo_Tabela with
-    ' "TOP 1 VL_COTACAO" and " ORDER BY DT_COTACAO DESC"): T-SQL's TOP, rewritten by the ADODB
-    ' stand-in, gives the newest quote, not the first one written.
+    ' The latest quote of a currency (Funcoes.Get_Cotacao_Moeda_Tabela_Preco, the price-table
+    ' conversion of the sale screens): its "SELECT TOP 1 VL_COTACAO ... ORDER BY DT_COTACAO DESC",
+    ' T-SQL that the ADODB stand-in rewrites, gives the newest quote, not the first one written.
     <Fact>
-    Public Sub CotacaoMoeda_TopComOrderBy_DaACotacaoMaisRecente()
+    Public Sub CotacaoMoeda_TopComOrderBy_UsaACotacaoMaisRecente()
         Entrar()
         Dim repositorio = TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia
         repositorio.Query("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS_COTACAO (CD_MOEDA, CD_ITEM, DT_COTACAO, VL_COTACAO) VALUES (901, 1, '2026-01-10', 5.25)")
         repositorio.Query("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS_COTACAO (CD_MOEDA, CD_ITEM, DT_COTACAO, VL_COTACAO) VALUES (901, 2, '2026-03-10', 5.75)")
         repositorio.Query("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS_COTACAO (CD_MOEDA, CD_ITEM, DT_COTACAO, VL_COTACAO) VALUES (901, 3, '2026-02-10', 5.5)")
         Try
-            Dim cotacao = Chamar("Funcoes", "Busca_Campo_Tabela", "Teste", "", "VL_COTACAO", "TBL_FINANCEIRO_MOEDAS_COTACAO", "VL_COTACAO > 0 AND CD_MOEDA = 901",
-                                                     "TOP 1 VL_COTACAO", " ORDER BY DT_COTACAO DESC", False)
-            Assert.Equal(5.75D, CDec(cotacao))
+            Dim argumentos() As Object = {"901", "14/12/2026", "10"}
+            Chamar("Funcoes", "Get_Cotacao_Moeda_Tabela_Preco", argumentos)
+            Assert.Equal(57.5, CDbl(argumentos(2)))
         Finally
             repositorio.Query("DELETE FROM DBO.TBL_FINANCEIRO_MOEDAS_COTACAO WHERE CD_MOEDA = 901")
         End Try

@@ -53,7 +53,7 @@ Public Class SintegraTests
 
     ' A month without movements gives the header records 10 and 11 and the closing 90, each of the
     ' layout's 126 characters, 90 counting three records in all.
-    <Fact(Skip:="db/schema.sql's SEL_EXPORTAR_SINTEGRA_REGISTRO_75_VENDAS, _75_PDV, _75_COMPRAS and _75_NOTAS_EMITIDAS lack DT_MOVIMENTO, which the record 75 query filters on, so the export stops before record 90.")>
+    <Fact>
     Public Sub Exportacao_PeriodoSemMovimento_GravaRegistros10_11_90()
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra")
         Using New FechaMensagens

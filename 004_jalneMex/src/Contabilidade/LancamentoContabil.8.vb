@@ -126,7 +126,7 @@ Namespace Contabilidade
                     Return Nothing
                 Case ORIGEM_NOTAFISCAL_SAIDA
                     If repositorio.ObterHistoricoContabilPorCodigo(lctoCtb.Cd_Historico).ComplementoNotaFiscal Then
-                        Dim nota As NotaFiscal = repositorio.ObterEntidade(Of NotaFiscal)(Convert.ToInt32(lctoCtb.Cd_Lancamento))
+                        Dim nota As Mivorio.Empresarial.Entities.Faturamento.NotaFiscal.NotaFiscal = repositorio.ObterEntidade(Of Mivorio.Empresarial.Entities.Faturamento.NotaFiscal.NotaFiscal)(Convert.ToInt32(lctoCtb.Cd_Lancamento))
                         Return nota.Observacao.Trim
                     End If
                     Return Nothing

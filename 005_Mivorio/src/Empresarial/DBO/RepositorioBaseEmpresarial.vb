@@ -34,8 +34,8 @@ Namespace Mivorio.Empresarial.DBO
         Public Shared ReadOnly Property ObterInstancia As RepositorioBaseEmpresarial
             Get
                 SyncLock _trava
-                    ConfigurationManager.RefreshSection("connectionStrings")
-                    Dim configuracao = ConfigurationManager.ConnectionStrings("Empresarial")
+                    ' Read from the file itself: the login saves the string there while the program runs.
+                    Dim configuracao = ConfigurationManager.OpenExeConfiguration(ConfigurationUserLevel.None).ConnectionStrings.ConnectionStrings("Empresarial")
                     If configuracao Is Nothing Then
                         Throw New ConfigurationErrorsException("A conexão ""Empresarial"" não foi configurada: faça o login no sistema.")
                     End If

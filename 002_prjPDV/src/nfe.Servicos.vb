@@ -1,0 +1,731 @@
+Imports System.IO
+Imports System.Net
+Imports System.Security.Cryptography.X509Certificates
+Imports System.Security.Cryptography.Xml
+Imports System.Xml
+
+''' <summary>
+''' The NF-e engine of the program (class nfe), second half: access key, certificate, signing,
+''' schema validation, the event XMLs (cancelamento, carta de correção, inutilização), the
+''' requests to the SEFAZ web services and the storage of the XML files. The SEFAZ services are
+''' outside servers: a request goes to the URL the branch configured (TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE)
+''' with the certificate the caller names; nothing is sent where none is configured.
+''' Tipo (Nr_Origem) of the callers: 0 outras notas, 1 notas de faturamento, 3/4 arquivos XML, 5 NFC-e.
+''' </summary>
+Partial Public Class nfe
+
+    Private Shared ReadOnly Codigos_UF As New Dictionary(Of String, String) From {
+        {"RO", "11"}, {"AC", "12"}, {"AM", "13"}, {"RR", "14"}, {"PA", "15"}, {"AP", "16"}, {"TO", "17"},
+        {"MA", "21"}, {"PI", "22"}, {"CE", "23"}, {"RN", "24"}, {"PB", "25"}, {"PE", "26"}, {"AL", "27"}, {"SE", "28"}, {"BA", "29"},
+        {"MG", "31"}, {"ES", "32"}, {"RJ", "33"}, {"SP", "35"}, {"PR", "41"}, {"SC", "42"}, {"RS", "43"},
+        {"MS", "50"}, {"MT", "51"}, {"GO", "52"}, {"DF", "53"}}
+
+    Private Const NS_NFE As String = "http://www.portalfiscal.inf.br/nfe"
+
+    Private ReadOnly Property Pasta As String
+        Get
+            Return My.Application.Info.DirectoryPath
+        End Get
+    End Property
+
+    ''' <summary>IBGE code of a state (UF): "SP" gives "35".</summary>
+    Public Function UF_N(ByVal UF As String) As String
+        Dim Codigo As String = ""
+        Codigos_UF.TryGetValue(UCase(Trim(UF & "")), Codigo)
+        Return Codigo
+    End Function
+
+    ''' <summary>
+    ''' The 44-digit access key: cUF, AAMM, CNPJ, modelo, série, número, tpEmis, cNF and the check digit
+    ''' (module 11). cNF and cDV come back through their arguments.
+    ''' </summary>
+    Public Function ChaveAcesso_NFE_3_10(ByVal cUF As String, ByVal Ano As String, ByVal Mes As String, ByVal CNPJ As String, ByVal Modelo As String, ByVal Serie As String, ByVal Numero As String, ByVal Tipo_Emissao As String, ByRef cNF As String, ByRef cDV As String, ByVal Codigo As Long) As String
+        If Trim(cNF) = "" Then cNF = Format(Codigo Mod 100000000, "00000000")
+        Dim Digitos As Func(Of String, String) = Function(s) New String((s & "").Where(AddressOf Char.IsDigit).ToArray())
+        Dim Chave As String = Digitos(cUF).PadLeft(2, "0"c) & Digitos(Ano).PadLeft(2, "0"c) & Digitos(Mes).PadLeft(2, "0"c) &
+                              Digitos(CNPJ).PadLeft(14, "0"c) & Digitos(Modelo).PadLeft(2, "0"c) & Digitos(Serie).PadLeft(3, "0"c) &
+                              Digitos(Numero).PadLeft(9, "0"c) & Digitos(Tipo_Emissao).PadLeft(1, "0"c) & Digitos(cNF).PadLeft(8, "0"c)
+        cDV = Digito_Modulo11(Chave)
+        Return Chave & cDV
+    End Function
+
+    Private Shared Function Digito_Modulo11(ByVal Numero As String) As String
+        Dim Soma As Integer = 0, Peso As Integer = 2
+        For i As Integer = Numero.Length - 1 To 0 Step -1
+            Soma += Val(Numero(i)) * Peso
+            Peso = If(Peso = 9, 2, Peso + 1)
+        Next
+        Dim Resto As Integer = Soma Mod 11
+        Return If(Resto < 2, "0", CStr(11 - Resto))
+    End Function
+
+    '***** Certificado Digital *****
+
+    ''' <summary>The certificate of the current user's store whose subject holds Nome (or the only valid one).</summary>
+    Private Shared Function Certificado(ByVal Nome As String) As X509Certificate2
+        Dim Loja As New X509Store(StoreName.My, StoreLocation.CurrentUser)
+        Loja.Open(OpenFlags.ReadOnly)
+        Try
+            For Each Cert As X509Certificate2 In Loja.Certificates
+                If Cert.HasPrivateKey AndAlso (Trim(Nome & "") = "" OrElse Cert.Subject = Nome OrElse Cert.Subject.Contains(Nome)) Then Return Cert
+            Next
+        Finally
+            Loja.Close()
+        End Try
+        Throw New Exception("Certificado Digital não Encontrado: " & Nome)
+    End Function
+
+    ''' <summary>Subject of the valid certificate with a private key in the user's store; "" and a message when there is none.</summary>
+    Public Function Busca_Nome_X509() As String
+        Try
+            Dim Loja As New X509Store(StoreName.My, StoreLocation.CurrentUser)
+            Loja.Open(OpenFlags.ReadOnly)
+            Dim Validos = Loja.Certificates.Find(X509FindType.FindByTimeValid, Now, False)
+            Loja.Close()
+            For Each Cert As X509Certificate2 In Validos
+                If Cert.HasPrivateKey Then Return Cert.Subject
+            Next
+            MsgBox("Nenhum Certificado Digital Válido Encontrado.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+        Return ""
+    End Function
+
+    ''' <summary>Looks up the NFC-e certificate into Ds_Nome_Certificado; False when there is none.</summary>
+    Public Function Get_Certificado_NFCe() As Boolean
+        If Trim(Ds_Nome_Certificado) = "" Then Ds_Nome_Certificado = Busca_Nome_X509()
+        Return Trim(Ds_Nome_Certificado) <> ""
+    End Function
+
+    '***** Arquivos *****
+
+    ''' <summary>The unsigned XML file Assinar reads for a kind (0 NF-e, 1/5 cancelamento, 4 CC-e) and name.</summary>
+    Private Function Arquivo_Origem(ByVal Nome As String, ByVal Tipo As String) As String
+        Select Case Tipo
+            Case "1", "5" : Return Pasta & "\NFe\Canceladas\" & Nome & "-ped-can.xml"
+            Case "4" : Return Pasta & "\CCe\ID110110" & Nome & ".xml"
+            Case Else : Return Pasta & "\NFe\" & Nome & "-nfe.xml"
+        End Select
+    End Function
+
+    Private Function Arquivo_Assinado(ByVal Nome As String, ByVal Tipo As String, ByVal Destino As String) As String
+        Select Case Tipo
+            Case "1", "5" : Return Pasta & "\NFe\Canceladas\" & Nome & "-ped-can.xml"
+            Case "4" : Return Pasta & "\CCe\" & Destino & "\ID110110" & Nome & ".xml"
+            Case Else : Return Pasta & "\NFe\" & Destino & "\" & Nome & "-nfe_sign.xml"
+        End Select
+    End Function
+
+    Private Shared Sub Salvar(ByVal Documento As XmlDocument, ByVal Caminho As String)
+        Directory.CreateDirectory(Path.GetDirectoryName(Caminho))
+        Documento.Save(Caminho)
+    End Sub
+
+    '***** Assinatura e Validação *****
+
+    ''' <summary>
+    ''' Signs the XML of Nome (enveloped, C14N, on the element that holds the Id: infNFe, infEvento,
+    ''' infCanc, infInut) with the named certificate and saves it into the folder Destino.
+    ''' Returns the signed file, or "" after showing the error.
+    ''' </summary>
+    Public Function Assinar(ByVal Nome As String, ByVal Tipo As String, ByVal Nome_Certificado As String, ByVal Destino As String) As String
+        Try
+            Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
+            Documento.Load(Arquivo_Origem(Nome, Tipo))
+            Assinar_Documento(Documento, Certificado(Nome_Certificado))
+            Dim Saida As String = Arquivo_Assinado(Nome, Tipo, Destino)
+            Salvar(Documento, Saida)
+            Return Saida
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+            Return ""
+        End Try
+    End Function
+
+    Private Shared Sub Assinar_Documento(ByVal Documento As XmlDocument, ByVal Cert As X509Certificate2)
+        For Each Nome As String In {"infNFe", "infEvento", "infCanc", "infInut"}
+            Dim Lista As XmlNodeList = Documento.GetElementsByTagName(Nome)
+            For Each No As XmlElement In Lista
+                Dim Assinatura As New SignedXml(Documento) With {.SigningKey = Cert.PrivateKey}
+                Dim Referencia As New Reference("#" & No.GetAttribute("Id"))
+                Referencia.AddTransform(New XmlDsigEnvelopedSignatureTransform())
+                Referencia.AddTransform(New XmlDsigC14NTransform())
+                Assinatura.AddReference(Referencia)
+                Dim Info As New KeyInfo()
+                Info.AddClause(New KeyInfoX509Data(Cert))
+                Assinatura.KeyInfo = Info
+                Assinatura.ComputeSignature()
+                No.ParentNode.AppendChild(Documento.ImportNode(Assinatura.GetXml(), True))
+            Next
+            If Lista.Count > 0 Then Exit For
+        Next
+    End Sub
+
+    ''' <summary>Schema file of an NF-e document kind ("nfe" → NFe\Schemas\nfe_v&lt;versão&gt;.xsd).</summary>
+    Public Function GetSchemaNFe(ByVal Tipo As String) As String
+        Dim Versao As String = Strings.Right(frm_Principal.st_Versao_NFE.Text, 4)
+        Return Pasta & "\NFe\Schemas\" & Tipo & "_v" & Versao & ".xsd"
+    End Function
+
+    ''' <summary>Validates a file against a schema (and the schemas it includes from its folder); False with the message on the first error.</summary>
+    Public Function ValidaXml(ByVal Arquivo As String, ByVal Schema As String) As Boolean
+        Try
+            Dim Config As New XmlReaderSettings With {.ValidationType = ValidationType.Schema}
+            Config.Schemas.Add(NS_NFE, Schema)
+            Using Leitor As XmlReader = XmlReader.Create(Arquivo, Config)
+                While Leitor.Read()
+                End While
+            End Using
+            Return True
+        Catch ex As Exception
+            MsgBox("Erro na Validação do Arquivo XML:" & vbNewLine & ex.Message, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+            Return False
+        End Try
+    End Function
+
+    '***** Gravação e Leitura dos Arquivos no Banco (TBL_ARMAZENAMENTO_ARQUIVOS, por chave de acesso) *****
+
+    Private Shared Sub Gravar_Arquivo(ByVal Chave As String, ByVal Caminho As String, ByVal Campo As String)
+        If Not File.Exists(Caminho) Then Exit Sub
+        Dim Rs As New ADODB.Recordset
+        Rs.Open("SELECT * FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE (NR_CHAVE_ACESSO = '" & Replace(Chave, "'", "''") & "')", CnBanco, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
+        If Rs.EOF Then
+            Rs.AddNew()
+            Rs.Fields("NR_CHAVE_ACESSO").Value = Chave
+        End If
+        Rs.Fields(Campo).Value = File.ReadAllBytes(Caminho)
+        Rs.Fields("DT_ATUALIZACAO").Value = Now
+        Rs.Update()
+        Rs.Close()
+    End Sub
+
+    Private Shared Function Ler_Arquivo(ByVal Chave As String, ByVal Campo As String, ByVal Caminho As String) As Boolean
+        Dim Rs As New ADODB.Recordset
+        Rs.Open("SELECT " & Campo & " FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE (NR_CHAVE_ACESSO = '" & Replace(Chave, "'", "''") & "')", CnBanco)
+        Dim Achou As Boolean = Not Rs.EOF AndAlso Not IsDBNull(Rs.Fields(Campo).Value)
+        If Achou Then
+            Directory.CreateDirectory(Path.GetDirectoryName(Caminho))
+            File.WriteAllBytes(Caminho, Rs.Fields(Campo).Value)
+        End If
+        Rs.Close()
+        Return Achou
+    End Function
+
+    ''' <summary>Stores the XML file of the document (key Chave) in the database.</summary>
+    Public Sub Grava_XML_DataBase(ByVal Codigo As Long, ByVal Chave As String, ByVal Caminho As String, ByVal Tipo As Integer)
+        Try
+            Gravar_Arquivo(Chave, Caminho, "IM_XML")
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>Stores the cancellation XML of the document (key Chave) in the database.</summary>
+    Public Sub Grava_XML_Cancelamento_Database(ByVal Codigo As Long, ByVal Chave As String, ByVal Caminho As String, Optional ByVal Tipo As Integer = 0)
+        Try
+            Gravar_Arquivo(Chave, Caminho, "IM_XML_CANCELAMENTO")
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes the stored XML of the key into Diretorio\Arquivos\&lt;chave&gt;-nfe_sign.xml (the application
+    ''' folder when Diretorio is empty), where the DANFE reads it; Visualizar opens it.
+    ''' </summary>
+    Public Sub Abrir_XML(ByVal Codigo As Long, ByVal Chave As String, ByVal Tipo As Integer, ByVal Visualizar As Boolean, ByVal Diretorio As String)
+        Try
+            Dim Caminho As String = If(Trim(Diretorio) = "", Pasta, Diretorio) & "\Arquivos\" & Chave & "-nfe_sign.xml"
+            If Ler_Arquivo(Chave, "IM_XML", Caminho) AndAlso Visualizar Then Process.Start(Caminho)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>Writes the stored cancellation XML of the key into NFe\Canceladas\&lt;chave&gt;-ped-can.xml.</summary>
+    Public Sub Abrir_XML_Cancelamento(ByVal Codigo As Long, ByVal Chave As String, ByVal Tipo As Integer, ByVal Visualizar As Boolean)
+        Try
+            Dim Caminho As String = Pasta & "\NFe\Canceladas\" & Chave & "-ped-can.xml"
+            If Ler_Arquivo(Chave, "IM_XML_CANCELAMENTO", Caminho) AndAlso Visualizar Then Process.Start(Caminho)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>The stored XML of the NFC-e of sale Cod_Pdv (key from TBL_PDV).</summary>
+    Public Sub Abrir_XML_NFCe(ByVal Cod_Pdv As Long, ByVal Tipo As Integer, ByVal Visualizar As Boolean)
+        Dim Chave As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "NR_CHAVE_NFE", "TBL_PDV", "CD_PDV = " & Cod_Pdv, "", "", False) & ""
+        Abrir_XML(Cod_Pdv, Chave, 5, Visualizar, "")
+    End Sub
+
+    '***** Imagens do DANFE *****
+
+    ''' <summary>Code 128 barcode of the 44-digit NF-e key.</summary>
+    Public Sub Gera_Codigo_BarraNFE(ByVal Chave As String, ByVal Caminho As String)
+        Gera_Codigo_Barra_SAT(Chave, Caminho)
+    End Sub
+
+    ''' <summary>QR code of an authorised NFC-e: the query text with its key.</summary>
+    Public Sub GerarQrCodeNormal(ByVal Chave As String, ByVal Caminho As String)
+        Try
+            Gravar_Imagem(ZXing.BarcodeFormat.QR_CODE, Chave, 300, 300, Caminho)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>QR code of an NFC-e in contingency (no key yet): the key stored for the sale, or its code.</summary>
+    Public Sub GerarQrCodeContingencia(ByVal Cod_Pdv As Long, ByVal Caminho As String)
+        Dim Chave As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "NR_CHAVE_NFE", "TBL_PDV", "CD_PDV = " & Cod_Pdv, "", "", False) & ""
+        GerarQrCodeNormal(If(Trim(Chave) = "", CStr(Cod_Pdv), Chave), Caminho)
+    End Sub
+
+    '***** XML dos Eventos *****
+
+    ''' <summary>Table, key and status-text column of the document kind.</summary>
+    Private Function Documento_Origem(ByVal Tipo As Integer) As String()
+        Select Case Tipo
+            Case 1 : Return {"TBL_NOTAS_FATURAMENTO", "CD_LANCAMENTO", "DS_STATUS_NFE_RETORNO"}
+            Case 5 : Return {"TBL_PDV", "CD_PDV", "DS_STATUS_RETORNO_NFE"}
+            Case Else : Return {"TBL_NOTAS_EMITIDAS", "CD_NOTA", "DS_STATUS_NFE_RETORNO"}
+        End Select
+    End Function
+
+    Private Function Campo_Documento(ByVal Tipo As Integer, ByVal Campo As String, ByVal Chave As String) As String
+        Dim Origem() As String = Documento_Origem(Tipo)
+        Return Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", Campo, Origem(0), "NR_CHAVE_NFE = '" & Replace(Chave, "'", "''") & "'", "", "", False) & ""
+    End Function
+
+    Private Shared Function Ambiente() As String
+        Return If(Trim(Busca_Campo_Tabela("Ambiente", "", "NR_AMBIENTE_NFE", "TBL_NFE_CONFIGURACOES", "CD_EMPRESA = " & Codigo_Empresa, "", "", False) & "") = "1", "1", "2")
+    End Function
+
+    ''' <summary>The envEvento of one event of the key (110111 cancelamento, 110110 carta de correção).</summary>
+    Private Function XML_Evento(ByVal Chave As String, ByVal Tipo_Evento As String, ByVal Sequencia As Integer, ByVal Detalhe As String, ByVal Caminho As String) As XmlDocument
+        Dim Id As String = "ID" & Tipo_Evento & Chave & Format(Sequencia, "00")
+        Dim CNPJ As String = Mid(Chave, 7, 14)
+        Dim Texto As String = "<envEvento xmlns=""" & NS_NFE & """ versao=""1.00""><idLote>1</idLote><evento versao=""1.00""><infEvento Id=""" & Id & """>" &
+            "<cOrgao>" & Mid(Chave, 1, 2) & "</cOrgao><tpAmb>" & Ambiente() & "</tpAmb><CNPJ>" & CNPJ & "</CNPJ><chNFe>" & Chave & "</chNFe>" &
+            "<dhEvento>" & Now.ToString("yyyy-MM-ddTHH:mm:sszzz") & "</dhEvento><tpEvento>" & Tipo_Evento & "</tpEvento><nSeqEvento>" & Sequencia & "</nSeqEvento>" &
+            "<verEvento>1.00</verEvento><detEvento versao=""1.00"">" & Detalhe & "</detEvento></infEvento></evento></envEvento>"
+        Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
+        Documento.LoadXml(Texto)
+        Salvar(Documento, Caminho)
+        Return Documento
+    End Function
+
+    Private Shared Function Texto_Xml(ByVal Valor As String) As String
+        Return System.Security.SecurityElement.Escape(Trim(Valor & ""))
+    End Function
+
+    ''' <summary>The cancellation event of the key with the authorisation protocol and the reason stored for the document.</summary>
+    Public Sub XML_Cancelamento_Evento(ByVal Codigo As Long, ByVal Chave As String, ByVal Tipo As Integer)
+        Try
+            Dim Protocolo As String = Campo_Documento(Tipo, "NR_PROTOCOLO_NFE", Chave)
+            Dim Motivo As String = Campo_Documento(Tipo, "DS_MOTIVO_CANCELAMENTO", Chave)
+            If Trim(Motivo).Length < 15 Then Motivo = "Cancelamento do documento fiscal a pedido do emitente"
+            XML_Evento(Chave, "110111", 1, "<descEvento>Cancelamento</descEvento><nProt>" & Texto_Xml(Protocolo) & "</nProt><xJust>" & Texto_Xml(Motivo) & "</xJust>",
+                       Pasta & "\NFe\Canceladas\" & Chave & "-ped-can.xml")
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>The cancellation request of the key as the older layout (cancNFe) asked it.</summary>
+    Public Sub XML_Cancelamento(ByVal Chave As String, ByVal Tipo As Integer)
+        Try
+            Dim Protocolo As String = Campo_Documento(Tipo, "NR_PROTOCOLO_NFE", Chave)
+            Dim Motivo As String = Campo_Documento(Tipo, "DS_MOTIVO_CANCELAMENTO", Chave)
+            Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
+            Documento.LoadXml("<cancNFe xmlns=""" & NS_NFE & """ versao=""2.00""><infCanc Id=""ID" & Chave & """><tpAmb>" & Ambiente() & "</tpAmb><xServ>CANCELAR</xServ>" &
+                              "<chNFe>" & Chave & "</chNFe><nProt>" & Texto_Xml(Protocolo) & "</nProt><xJust>" & Texto_Xml(Motivo) & "</xJust></infCanc></cancNFe>")
+            Salvar(Documento, Pasta & "\NFe\Canceladas\" & Chave & "-ped-can.xml")
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    Public Sub XML_Cancelamento_2(ByVal Chave As String, ByVal Tipo As Integer)
+        XML_Cancelamento(Chave, Tipo)
+    End Sub
+
+    Private Sub XML_Carta_Correcao(ByVal Tabela As String, ByVal Lancamento As String, ByVal Chave As String, ByVal Item As String)
+        Try
+            Dim Correcao As String = Busca_Campo_Tabela("XML_Carta_Correcao", "", "DS_CORRECAO", Tabela, "CD_LANCAMENTO = " & Val(Lancamento) & " AND NR_ITEM = " & Val(Item), "", "", False) & ""
+            XML_Evento(Chave, "110110", Math.Max(1, CInt(Val(Item))),
+                       "<descEvento>Carta de Correcao</descEvento><xCorrecao>" & Texto_Xml(Correcao) & "</xCorrecao><xCondUso>A Carta de Correcao e disciplinada pelo paragrafo 1o-A do art. 7o do Convenio S/N, de 15 de dezembro de 1970 e pode ser utilizada para regularizacao de erro ocorrido na emissao de documento fiscal, desde que o erro nao esteja relacionado com: I - as variaveis que determinam o valor do imposto tais como: base de calculo, aliquota, diferenca de preco, quantidade, valor da operacao ou da prestacao; II - a correcao de dados cadastrais que implique mudanca do remetente ou do destinatario; III - a data de emissao ou de saida.</xCondUso>",
+                       Pasta & "\CCe\ID110110" & Chave & ".xml")
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    Public Sub XML_Carta_Correcao_Faturamento(ByVal Lancamento As String, ByVal Chave As String, ByVal Item As String)
+        XML_Carta_Correcao("TBL_NOTAS_FATURAMENTO_CARTA_CORRECAO", Lancamento, Chave, Item)
+    End Sub
+
+    Public Sub XML_Carta_Correcao_Outras_Notas(ByVal Lancamento As String, ByVal Chave As String, ByVal Item As String)
+        XML_Carta_Correcao("TBL_NOTAS_EMITIDAS_CARTA_CORRECAO", Lancamento, Chave, Item)
+    End Sub
+
+    '***** Web Services da SEFAZ *****
+
+    ''' <summary>URL of a SEFAZ service configured for the branch (the row whose URL names the service, else the branch's URL).</summary>
+    Public Function WS_Endereco(ByVal Servico As String) As String
+        Dim Filtro As String = "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Val(Codigo_Filial)
+        Dim Url As String = Busca_Campo_Tabela("WS_Endereco", "", "DS_URL", "TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE", Filtro & " AND DS_URL LIKE '%" & Replace(Servico, "'", "''") & "%'", "", "", False) & ""
+        If Trim(Url) = "" Then Url = Busca_Campo_Tabela("WS_Endereco", "", "DS_URL", "TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE", Filtro, "", "", False) & ""
+        Return Trim(Url)
+    End Function
+
+    ''' <summary>URL of the service in contingency (SCAN/SVC, tpEmis 3, 6 or 7): the configured row that names both.</summary>
+    Public Function WS_Endereco_SCAN(ByVal Tipo_Emissao As String, ByVal Servico As String) As String
+        Dim Contingencia As String = If(Tipo_Emissao = "6", "SVC-AN", If(Tipo_Emissao = "7", "SVC-RS", "SCAN"))
+        Dim Url As String = Busca_Campo_Tabela("WS_Endereco_SCAN", "", "DS_URL", "TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE", "CD_EMPRESA = " & Codigo_Empresa & " AND DS_URL LIKE '%" & Contingencia & "%' AND DS_URL LIKE '%" & Replace(Servico, "'", "''") & "%'", "", "", False) & ""
+        Return If(Trim(Url) = "", WS_Endereco(Servico), Trim(Url))
+    End Function
+
+    ''' <summary>
+    ''' Posts the message inside a SOAP 1.2 envelope to the service with the client certificate and
+    ''' returns the body of the answer; saves it beside the request (NFe\Retorno\&lt;nome&gt;-&lt;servico&gt;.xml).
+    ''' </summary>
+    Private Function Enviar(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Servico As String, ByVal Mensagem As String, ByVal Nome As String) As XmlDocument
+        If Trim(Url) = "" Then Throw New Exception("Endereço do Web Service " & Servico & " não Configurado.")
+        Dim Envelope As String = "<?xml version=""1.0"" encoding=""utf-8""?><soap12:Envelope xmlns:soap12=""http://www.w3.org/2003/05/soap-envelope""><soap12:Body>" &
+                                 "<nfeDadosMsg xmlns=""http://www.portalfiscal.inf.br/nfe/wsdl/" & Servico & """>" & Mensagem & "</nfeDadosMsg></soap12:Body></soap12:Envelope>"
+        ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
+        Dim Pedido As HttpWebRequest = CType(WebRequest.Create(Url), HttpWebRequest)
+        Pedido.Method = "POST"
+        Pedido.ContentType = "application/soap+xml; charset=utf-8"
+        Pedido.ClientCertificates.Add(Certificado(Nome_Certificado))
+        Dim Bytes() As Byte = Text.Encoding.UTF8.GetBytes(Envelope)
+        Using Corpo As Stream = Pedido.GetRequestStream()
+            Corpo.Write(Bytes, 0, Bytes.Length)
+        End Using
+        Dim Resposta As New XmlDocument
+        Using Retorno As WebResponse = Pedido.GetResponse(), Leitor As New StreamReader(Retorno.GetResponseStream())
+            Resposta.LoadXml(Leitor.ReadToEnd())
+        End Using
+        Dim Resultado As New XmlDocument
+        Dim No As XmlNode = Resposta.GetElementsByTagName("nfeResultMsg").Cast(Of XmlNode).FirstOrDefault()
+        Resultado.LoadXml(If(No Is Nothing, Resposta.OuterXml, No.InnerXml))
+        Salvar(Resultado, Pasta & "\NFe\Retorno\" & Nome & "-" & Servico & ".xml")
+        Return Resultado
+    End Function
+
+    Private Shared Function Valor(ByVal Documento As XmlDocument, ByVal Tag As String) As String
+        Dim Lista As XmlNodeList = Documento.GetElementsByTagName(Tag)
+        Return If(Lista.Count = 0, "", Lista(Lista.Count - 1).InnerText)
+    End Function
+
+    Private Shared Function Corpo_Sem_Declaracao(ByVal Caminho As String) As String
+        Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
+        Documento.Load(Caminho)
+        Return Documento.DocumentElement.OuterXml
+    End Function
+
+    ''' <summary>Writes the answer's status (cStat : xMotivo), protocol and date into the document row of the key.</summary>
+    Private Sub Atualizar_Status(ByVal Chave As String, ByVal Tipo As Integer, ByVal Resultado As XmlDocument, ByVal Campo_Protocolo As String)
+        Dim Origem() As String = Documento_Origem(Tipo)
+        Dim Comando As New ADODB.Command With {.ActiveConnection = CnBanco,
+            .CommandText = "UPDATE DBO." & Origem(0) & " SET CD_STATUS_NFE_RETORNO = ?, " & Origem(2) & " = ?" &
+                           If(Valor(Resultado, "nProt") = "" OrElse Tipo = 5, "", ", " & Campo_Protocolo & " = ?") & " WHERE NR_CHAVE_NFE = ?"}
+        Comando.Parameters.Append(Comando.CreateParameter("cStat", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 10, Valor(Resultado, "cStat")))
+        Comando.Parameters.Append(Comando.CreateParameter("xMotivo", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, Valor(Resultado, "xMotivo")))
+        If Valor(Resultado, "nProt") <> "" AndAlso Tipo <> 5 Then Comando.Parameters.Append(Comando.CreateParameter("nProt", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 20, Valor(Resultado, "nProt")))
+        Comando.Parameters.Append(Comando.CreateParameter("chave", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 44, Chave))
+        Comando.Execute()
+        frm_Principal.st_Status.Text = Valor(Resultado, "cStat") & " - " & Valor(Resultado, "xMotivo")
+    End Sub
+
+    Private Sub Executar(ByVal Acao As Action)
+        Try
+            Acao()
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: Web Service NF-e", "", Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>Sends the signed NF-e of the key (NFe\Assinadas) in a lot (NFeAutorizacao4) and keeps the receipt number.</summary>
+    Public Sub WsEnviarNfe(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer)
+        Executar(Sub()
+                     Dim Lote As String = "<enviNFe xmlns=""" & NS_NFE & """ versao=""4.00""><idLote>" & Now.ToString("yyMMddHHmmss") & "</idLote><indSinc>0</indSinc>" &
+                                          Corpo_Sem_Declaracao(Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml") & "</enviNFe>"
+                     Dim Resultado As XmlDocument = Enviar(Nome_Certificado, Url, "NFeAutorizacao4", Lote, Chave)
+                     Atualizar_Status(Chave, Tipo, Resultado, "NR_PROTOCOLO_NFE")
+                     If Valor(Resultado, "nRec") <> "" Then CnBanco.Execute("UPDATE DBO." & Documento_Origem(Tipo)(0) & " SET NR_RECIBO_NFE = '" & Replace(Valor(Resultado, "nRec"), "'", "") & "' WHERE NR_CHAVE_NFE = '" & Replace(Chave, "'", "''") & "'")
+                 End Sub)
+    End Sub
+
+    ''' <summary>Asks the result of the lot sent for the key (NFeRetAutorizacao4) and stores the status and protocol.</summary>
+    Public Sub WsRetornoEnvioNfe(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer, Optional ByVal Recepcao_Eventos As Object = Nothing)
+        Executar(Sub()
+                     Dim Recibo As String = Campo_Documento(Tipo, "NR_RECIBO_NFE", Chave)
+                     Dim Resultado As XmlDocument = Enviar(Nome_Certificado, Url, "NFeRetAutorizacao4",
+                         "<consReciNFe xmlns=""" & NS_NFE & """ versao=""4.00""><tpAmb>" & Ambiente() & "</tpAmb><nRec>" & Texto_Xml(Recibo) & "</nRec></consReciNFe>", Chave)
+                     Atualizar_Status(Chave, Tipo, Resultado, "NR_PROTOCOLO_NFE")
+                 End Sub)
+    End Sub
+
+    ''' <summary>Asks the situation of the key (NFeConsultaProtocolo4) and stores it.</summary>
+    Public Sub WsConsultaRetornoEnvioNfe(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer, Optional ByVal Recepcao_Eventos As Object = Nothing)
+        Executar(Sub()
+                     Dim Resultado As XmlDocument = Enviar(Nome_Certificado, Url, "NFeConsultaProtocolo4",
+                         "<consSitNFe xmlns=""" & NS_NFE & """ versao=""4.00""><tpAmb>" & Ambiente() & "</tpAmb><xServ>CONSULTAR</xServ><chNFe>" & Chave & "</chNFe></consSitNFe>", Chave)
+                     Atualizar_Status(Chave, Tipo, Resultado, "NR_PROTOCOLO_NFE")
+                 End Sub)
+    End Sub
+
+    Public Sub WS_Consulta_Rapida(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer)
+        WsConsultaRetornoEnvioNfe(Nome_Certificado, Url, Chave, Tipo)
+    End Sub
+
+    Private Sub Enviar_Evento(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer, ByVal Caminho As String, ByVal Campo_Protocolo As String)
+        Executar(Sub()
+                     Dim Resultado As XmlDocument = Enviar(Nome_Certificado, Url, "NFeRecepcaoEvento4", Corpo_Sem_Declaracao(Caminho), Chave)
+                     Atualizar_Status(Chave, Tipo, Resultado, Campo_Protocolo)
+                 End Sub)
+    End Sub
+
+    ''' <summary>Sends the signed cancellation event of the key (NFe\Canceladas).</summary>
+    Public Sub WS_Cancelamento_NFE_Evento(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer)
+        Enviar_Evento(Nome_Certificado, Url, Chave, Tipo, Pasta & "\NFe\Canceladas\" & Chave & "-ped-can.xml", "NR_PROTOCOLO_NFE_CANCELAMENTO")
+    End Sub
+
+    Public Sub WS_Cancelamento_NFE(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer)
+        Enviar_Evento(Nome_Certificado, Url, Chave, Tipo, Pasta & "\NFe\Canceladas\" & Chave & "-ped-can.xml", "NR_PROTOCOLO_NFE_CANCELAMENTO")
+    End Sub
+
+    Public Sub WS_Cancelamento_NFE_2(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer)
+        WS_Cancelamento_NFE(Nome_Certificado, Url, Chave, Tipo)
+    End Sub
+
+    ''' <summary>Sends the signed correction letter of the key (CCe\Assinadas).</summary>
+    Public Sub WS_EnviarCCE(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer)
+        Enviar_Evento(Nome_Certificado, Url, Chave, Tipo, Pasta & "\CCe\Assinadas\ID110110" & Chave & ".xml", "NR_PROTOCOLO_CCE")
+    End Sub
+
+    '***** NFC-e *****
+
+    ''' <summary>
+    ''' Voids the NFC-e number range of TBL_NFCE_INUTILIZADAS row Codigo: builds inutNFe, signs it with
+    ''' the NFC-e certificate, sends it (NFeInutilizacao4) and leaves the answer in Servico.Util.Validacoes.
+    ''' </summary>
+    Public Sub XML_NFCe_Inutilizacao(ByVal Servico As nMivorio_NFe.nMivorio_NFe, ByVal Codigo As Long)
+        Try
+            Dim Rs As New ADODB.Recordset
+            Rs.Open("SELECT DS_JUSTIFICATIVA, DS_MODELO, DS_SERIE, NR_ANO, NR_INICIAL, NR_FINAL FROM DBO.TBL_NFCE_INUTILIZADAS WHERE (CD_INUTILIZACAO = " & Codigo & ")", CnBanco)
+            If Rs.EOF Then Rs.Close() : Exit Sub
+            Dim CNPJ As String = New String((Busca_Campo_Tabela("XML_NFCe_Inutilizacao", "", "NR_CNPJCPF", "TBL_EMPRESAS", "CD_EMPRESA = " & Codigo_Empresa, "", "", False) & "").Where(AddressOf Char.IsDigit).ToArray())
+            Dim cUF As String = UF_N(frm_Principal.st_UF.Text)
+            Dim Ano As String = Strings.Right(Rs.Fields("NR_ANO").Value & "", 2)
+            Dim Modelo As String = If(Trim(Rs.Fields("DS_MODELO").Value & "") = "", "65", Trim(Rs.Fields("DS_MODELO").Value & ""))
+            Dim Serie As String = CStr(Val(Rs.Fields("DS_SERIE").Value & ""))
+            Dim Inicial As String = CStr(Val(Rs.Fields("NR_INICIAL").Value & "")), Final As String = CStr(Val(Rs.Fields("NR_FINAL").Value & ""))
+            Dim Id As String = "ID" & cUF & Ano & CNPJ.PadLeft(14, "0"c) & Modelo & Serie.PadLeft(3, "0"c) & Inicial.PadLeft(9, "0"c) & Final.PadLeft(9, "0"c)
+            Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
+            Documento.LoadXml("<inutNFe xmlns=""" & NS_NFE & """ versao=""4.00""><infInut Id=""" & Id & """><tpAmb>" & Ambiente() & "</tpAmb><xServ>INUTILIZAR</xServ>" &
+                              "<cUF>" & cUF & "</cUF><ano>" & Ano & "</ano><CNPJ>" & CNPJ & "</CNPJ><mod>" & Modelo & "</mod><serie>" & Serie & "</serie>" &
+                              "<nNFIni>" & Inicial & "</nNFIni><nNFFin>" & Final & "</nNFFin><xJust>" & Texto_Xml(Rs.Fields("DS_JUSTIFICATIVA").Value & "") & "</xJust></infInut></inutNFe>")
+            Rs.Close()
+            If Not Get_Certificado_NFCe() Then Exit Sub
+            Assinar_Documento(Documento, Certificado(Ds_Nome_Certificado))
+            Salvar(Documento, Pasta & "\NFe\Inutilizadas\" & Id & "-ped-inu.xml")
+            Dim Resultado As XmlDocument = Enviar(Ds_Nome_Certificado, WS_Endereco("NfeInutilizacao"), "NFeInutilizacao4", Documento.DocumentElement.OuterXml, Id)
+            With Servico.Util.Validacoes
+                .Retorno_Protocolo.cStat = Valor(Resultado, "cStat")
+                .Retorno_Protocolo.Mensagem_Retorno = Valor(Resultado, "xMotivo")
+                .Sucesso_Solicitacao = .Retorno_Protocolo.cStat = "102"
+            End With
+            If Servico.Util.Validacoes.Sucesso_Solicitacao Then
+                CnBanco.Execute("UPDATE DBO.TBL_NFCE_INUTILIZADAS SET NR_PROTOCOLO = '" & Replace(Valor(Resultado, "nProt"), "'", "") & "' WHERE (CD_INUTILIZACAO = " & Codigo & ")")
+            End If
+            MsgBox(Valor(Resultado, "cStat") & " - " & Valor(Resultado, "xMotivo"), MsgBoxStyle.Information, My.Application.Info.Title)
+        Catch ex As Exception
+            Servico.Util.Validacoes.Sucesso_Solicitacao = False
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    Private Shared Function Digitos(ByVal Valor As Object) As String
+        Return New String(CStr(Valor & "").Where(AddressOf Char.IsDigit).ToArray())
+    End Function
+
+    Private Shared Function Decimal_Xml(ByVal Valor As Object, ByVal Casas As Integer) As String
+        Return CDec(Val(Replace(Valor & "", ",", "."))).ToString("F" & Casas, Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    Private Shared Function CNPJ_Emitente() As String
+        Return Digitos(Busca_Campo_Tabela("CNPJ_Emitente", "", "NR_CPFCNPJ", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False))
+    End Function
+
+    ''' <summary>
+    ''' The unsigned NFe element (layout 4.00) of a model 55 or 65 document: the branch as issuer,
+    ''' the buyer's CPF/CNPJ when there is one, one det per row of Itens (CD_MATERIAL, DS_MATERIAL,
+    ''' DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ICMS, CFOP), the
+    ''' totals and the payments (tPag, value; none gives 90 for model 55, cash for model 65).
+    ''' </summary>
+    Private Function Montar_NFe(ByVal Modelo As String, ByVal Chave As String, ByVal cNF As String, ByVal cDV As String, ByVal Serie As String, ByVal Numero As String, ByVal Emissao As Date,
+                                ByVal tpEmis As String, ByVal tpAmb As String, ByVal Natureza As String, ByVal Documento_Destinatario As String, ByVal Nome_Destinatario As String,
+                                ByVal Itens As ADODB.Recordset, ByVal Pagamentos As List(Of KeyValuePair(Of String, Decimal)), ByVal Contingencia As Boolean) As String
+        Dim Filial As New ADODB.Recordset
+        Filial.Open("SELECT * FROM DBO.SEL_EMPRESAS_FILIAIS WHERE CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, CnBanco)
+        Dim X As New Text.StringBuilder
+        X.Append("<NFe xmlns=""" & NS_NFE & """><infNFe versao=""4.00"" Id=""NFe" & Chave & """>")
+        X.Append("<ide><cUF>" & Mid(Chave, 1, 2) & "</cUF><cNF>" & cNF & "</cNF><natOp>" & Texto_Xml(Natureza) & "</natOp><mod>" & Modelo & "</mod><serie>" & Serie & "</serie><nNF>" & Numero & "</nNF>")
+        X.Append("<dhEmi>" & Emissao.ToString("yyyy-MM-ddTHH:mm:sszzz") & "</dhEmi><tpNF>1</tpNF><idDest>1</idDest><cMunFG>" & Digitos(Busca_Campo_Tabela("Montar_NFe", "", "CD_IBGE", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False)) & "</cMunFG>")
+        X.Append("<tpImp>" & If(Modelo = "65", "4", "1") & "</tpImp><tpEmis>" & tpEmis & "</tpEmis><cDV>" & cDV & "</cDV><tpAmb>" & tpAmb & "</tpAmb><finNFe>1</finNFe><indFinal>1</indFinal><indPres>1</indPres><procEmi>0</procEmi><verProc>" & Texto_Xml(My.Application.Info.Version.ToString) & "</verProc>")
+        If Contingencia Then X.Append("<dhCont>" & Now.ToString("yyyy-MM-ddTHH:mm:sszzz") & "</dhCont><xJust>Sem comunicacao com a SEFAZ no momento da emissao</xJust>")
+        X.Append("</ide><emit><CNPJ>" & Digitos(Filial.Fields("NR_CPFCNPJ").Value) & "</CNPJ><xNome>" & Texto_Xml(Filial.Fields("DS_FILIAL").Value) & "</xNome><enderEmit><xLgr>" & Texto_Xml(Filial.Fields("DS_ENDERECO").Value) & "</xLgr><UF>" & UCase(frm_Principal.st_UF.Text) & "</UF></enderEmit>")
+        X.Append("<IE>" & Digitos(Filial.Fields("NR_IE").Value) & "</IE><CRT>3</CRT></emit>")
+        Filial.Close()
+        Dim Documento As String = Digitos(Documento_Destinatario)
+        If Documento.Length = 11 OrElse Documento.Length = 14 Then
+            X.Append("<dest><" & If(Documento.Length = 11, "CPF", "CNPJ") & ">" & Documento & "</" & If(Documento.Length = 11, "CPF", "CNPJ") & ">")
+            If Trim(Nome_Destinatario) <> "" Then X.Append("<xNome>" & Texto_Xml(Nome_Destinatario) & "</xNome>")
+            X.Append("<indIEDest>9</indIEDest></dest>")
+        End If
+        Dim vProd As Decimal = 0, vDesc As Decimal = 0, vBC As Decimal = 0, vICMS As Decimal = 0, nItem As Integer = 0
+        While Not Itens.EOF
+            nItem += 1
+            Dim Total As Decimal = CDec(Val(Itens.Fields("VL_TOTAL").Value & "")), Desconto As Decimal = CDec(Val(Itens.Fields("VL_DESCONTO_ITEM").Value & ""))
+            Dim Aliquota As Decimal = CDec(Val(Itens.Fields("AL_ICMS").Value & "")), Liquido As Decimal = Total - Desconto
+            Dim CFOP As String = Mid(Digitos(Itens.Fields("DS_CFOP").Value), 1, 4)
+            X.Append("<det nItem=""" & nItem & """><prod><cProd>" & Itens.Fields("CD_MATERIAL").Value & "</cProd><cEAN>SEM GTIN</cEAN><xProd>" & Texto_Xml(Itens.Fields("DS_MATERIAL").Value) & "</xProd>")
+            X.Append("<NCM>00000000</NCM><CFOP>" & If(CFOP = "", "5102", CFOP) & "</CFOP><uCom>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uCom><qCom>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qCom>")
+            X.Append("<vUnCom>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnCom><vProd>" & Decimal_Xml(Total, 2) & "</vProd><cEANTrib>SEM GTIN</cEANTrib><uTrib>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uTrib><qTrib>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qTrib><vUnTrib>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnTrib>")
+            If Desconto > 0 Then X.Append("<vDesc>" & Decimal_Xml(Desconto, 2) & "</vDesc>")
+            X.Append("<indTot>1</indTot></prod><imposto><ICMS>")
+            If Aliquota > 0 Then
+                X.Append("<ICMS00><orig>0</orig><CST>00</CST><modBC>3</modBC><vBC>" & Decimal_Xml(Liquido, 2) & "</vBC><pICMS>" & Decimal_Xml(Aliquota, 2) & "</pICMS><vICMS>" & Decimal_Xml(Math.Round(Liquido * Aliquota / 100, 2), 2) & "</vICMS></ICMS00>")
+                vBC += Liquido : vICMS += Math.Round(Liquido * Aliquota / 100, 2)
+            Else
+                X.Append("<ICMS40><orig>0</orig><CST>40</CST></ICMS40>")
+            End If
+            X.Append("</ICMS><PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>")
+            vProd += Total : vDesc += Desconto
+            Itens.MoveNext()
+        End While
+        Dim vNF As Decimal = vProd - vDesc
+        X.Append("<total><ICMSTot><vBC>" & Decimal_Xml(vBC, 2) & "</vBC><vICMS>" & Decimal_Xml(vICMS, 2) & "</vICMS><vICMSDeson>0.00</vICMSDeson><vFCP>0.00</vFCP><vBCST>0.00</vBCST><vST>0.00</vST><vFCPST>0.00</vFCPST><vFCPSTRet>0.00</vFCPSTRet>")
+        X.Append("<vProd>" & Decimal_Xml(vProd, 2) & "</vProd><vFrete>0.00</vFrete><vSeg>0.00</vSeg><vDesc>" & Decimal_Xml(vDesc, 2) & "</vDesc><vII>0.00</vII><vIPI>0.00</vIPI><vIPIDevol>0.00</vIPIDevol><vPIS>0.00</vPIS><vCOFINS>0.00</vCOFINS><vOutro>0.00</vOutro><vNF>" & Decimal_Xml(vNF, 2) & "</vNF></ICMSTot></total>")
+        X.Append("<transp><modFrete>9</modFrete></transp><pag>")
+        Dim vPago As Decimal = Pagamentos.Sum(Function(p) p.Value)
+        For Each Pagamento In Pagamentos
+            X.Append("<detPag><tPag>" & Pagamento.Key & "</tPag><vPag>" & Decimal_Xml(Pagamento.Value, 2) & "</vPag></detPag>")
+        Next
+        If Pagamentos.Count = 0 Then X.Append(If(Modelo = "65", "<detPag><tPag>01</tPag><vPag>" & Decimal_Xml(vNF, 2) & "</vPag></detPag>", "<detPag><tPag>90</tPag><vPag>0.00</vPag></detPag>"))
+        If vPago > vNF Then X.Append("<vTroco>" & Decimal_Xml(vPago - vNF, 2) & "</vTroco>")
+        X.Append("</pag></infNFe></NFe>")
+        Return X.ToString
+    End Function
+
+    ''' <summary>
+    ''' The NFC-e (model 65) of sale Cod_Pdv: builds the XML from the sale, its items and payments
+    ''' and the branch, signs it with the NFC-e certificate, adds the QR code (CSC token), sends it
+    ''' in synchronous mode (NFeAutorizacao4) and leaves the answer in Servico.Util.Validacoes and
+    ''' in the sale (key, status). Contingencia issues it offline (tpEmis 9) without sending.
+    ''' </summary>
+    Public Sub XML_NFCe(ByVal Servico As nMivorio_NFe.nMivorio_NFe, ByVal Cod_Pdv As Long, ByVal Contingencia As Boolean, ByVal Token As String, ByVal CSC As String, ByVal Tipo As Integer, ByVal Reenvio As Boolean)
+        Servico.Util.Validacoes.Sucesso_Solicitacao = False
+        Try
+            Dim Venda As New ADODB.Recordset
+            Venda.Open("SELECT * FROM DBO.SEL_PDV WHERE CD_PDV = " & Cod_Pdv, CnBanco)
+            If Venda.EOF Then Venda.Close() : Exit Sub
+            Dim cUF As String = UF_N(frm_Principal.st_UF.Text)
+            Dim Emissao As Date = If(IsDate(Venda.Fields("DT_CUPOM_FISCAL").Value), CDate(Venda.Fields("DT_CUPOM_FISCAL").Value), Now)
+            Dim Serie As String = CStr(Val(Venda.Fields("CD_SERIE_NF").Value & ""))
+            Dim Numero As String = If(Val(Venda.Fields("NR_CUPOM_FISCAL").Value & "") > 0, CStr(Val(Venda.Fields("NR_CUPOM_FISCAL").Value & "")), CStr(Cod_Pdv))
+            Dim tpEmis As String = If(Contingencia, "9", "1"), cNF As String = "", cDV As String = ""
+            Dim Chave As String = ChaveAcesso_NFE_3_10(cUF, Emissao.ToString("yy"), Emissao.ToString("MM"), CNPJ_Emitente(), "65", Serie, Numero, tpEmis, cNF, cDV, Cod_Pdv)
+            Dim tpAmb As String = If(Val(Venda.Fields("NR_AMBIENTE_NFE").Value & "") = 1, "1", Ambiente())
+            Dim Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
+            Dim Rs As New ADODB.Recordset
+            Rs.Open("SELECT * FROM DBO.SEL_PDV_MEIOS_DE_PAGAMENTO WHERE CD_LANCAMENTO = " & Cod_Pdv, CnBanco)
+            While Not Rs.EOF
+                Pagamentos.Add(New KeyValuePair(Of String, Decimal)(If(UCase(Rs.Fields("DS_FORMA_PAGAMENTO").Value & "").Contains("DINHEIRO"), "01", "99"), CDec(Val(Rs.Fields("VL_LANCAMENTO").Value & ""))))
+                Rs.MoveNext()
+            End While
+            Rs.Close()
+            Dim Itens As New ADODB.Recordset
+            Itens.Open("SELECT * FROM DBO.SEL_PDV_ITENS WHERE CD_PDV = " & Cod_Pdv & " AND ISNULL(X_CANCELADO, 0) = 0 ORDER BY CD_ITEM", CnBanco)
+            Dim Texto As String = Montar_NFe("65", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, tpAmb, "VENDA", Venda.Fields("NR_CPFCNPJ").Value & "", "", Itens, Pagamentos, Contingencia)
+            Itens.Close()
+            Venda.Close()
+            '***** Assina, acrescenta o QR Code e envia *****
+            Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
+            Documento.LoadXml(Texto)
+            If Not Get_Certificado_NFCe() Then Exit Sub
+            Assinar_Documento(Documento, Certificado(Ds_Nome_Certificado))
+            Dim Parametros As String = Chave & "|2|" & tpAmb & "|" & CStr(Val(Token))
+            Dim Hash As String = BitConverter.ToString(System.Security.Cryptography.SHA1.Create().ComputeHash(Text.Encoding.UTF8.GetBytes(Parametros & CSC))).Replace("-", "")
+            Dim Suplementar As XmlElement = Documento.CreateElement("infNFeSupl", NS_NFE)
+            Suplementar.AppendChild(Documento.CreateElement("qrCode", NS_NFE)).AppendChild(Documento.CreateCDataSection(WS_Endereco("QRCode") & "?p=" & Parametros & "|" & Hash))
+            Suplementar.AppendChild(Documento.CreateElement("urlChave", NS_NFE)).InnerText = WS_Endereco("ConsultaNFCe")
+            Documento.DocumentElement.InsertBefore(Suplementar, Documento.DocumentElement.LastChild)
+            Salvar(Documento, Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml")
+            CnBanco.Execute("UPDATE DBO.TBL_PDV SET NR_CHAVE_NFE = '" & Chave & "', NR_TIPO_NFE = " & tpEmis & " WHERE CD_PDV = " & Cod_Pdv)
+            With Servico.Util.Validacoes.Retorno_Protocolo
+                .chNFe = Chave
+                If Contingencia Then
+                    .cStat = "108" : .Mensagem_Retorno = "NFC-e emitida em contingência off-line."
+                Else
+                    Dim Resultado As XmlDocument = Enviar(Ds_Nome_Certificado, WS_Endereco("NFeAutorizacao"), "NFeAutorizacao4",
+                        "<enviNFe xmlns=""" & NS_NFE & """ versao=""4.00""><idLote>" & Cod_Pdv & "</idLote><indSinc>1</indSinc>" & Documento.DocumentElement.OuterXml & "</enviNFe>", Chave)
+                    .cStat = Valor(Resultado, "cStat") : .Mensagem_Retorno = Valor(Resultado, "xMotivo")
+                    Atualizar_Status(Chave, 5, Resultado, "NR_PROTOCOLO_NFE")
+                End If
+            End With
+            Grava_XML_DataBase(Cod_Pdv, Chave, Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml", 5)
+            Servico.Util.Validacoes.Sucesso_Solicitacao = True
+        Catch ex As Exception
+            Servico.Util.Validacoes.Retorno_Protocolo.Mensagem_Retorno = ex.Message
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The unsigned NF-e (model 55) of an invoice of Tabela (key Campo = Codigo) and its items, saved
+    ''' as NFe\&lt;chave&gt;-nfe.xml for Assinar; Chave comes back with the key (the stored one, else a
+    ''' new one that is stored).
+    ''' </summary>
+    Private Sub XML_NFE_55(ByRef Chave As String, ByVal Tabela As String, ByVal Campo As String, ByVal Codigo As Long)
+        Try
+            Dim Nota As New ADODB.Recordset
+            Nota.Open("SELECT N.*, E.NR_CPFCNPJ AS NR_CPFCNPJ_DESTINATARIO, E.DS_ENTIDADE AS DS_DESTINATARIO FROM DBO." & Tabela & " N LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = N.CD_ENTIDADE WHERE N." & Campo & " = " & Codigo, CnBanco)
+            If Nota.EOF Then Nota.Close() : Exit Sub
+            Dim Emissao As Date = If(IsDate(Nota.Fields("DT_EMISSAO").Value), CDate(Nota.Fields("DT_EMISSAO").Value), Now)
+            Dim Serie As String = CStr(Val(Nota.Fields("CD_SERIE_NF").Value & "")), Numero As String = CStr(Val(Nota.Fields("NR_DOCUMENTO").Value & ""))
+            Dim tpEmis As String = If(Val(Nota.Fields("NR_TIPO_NFE").Value & "") > 0, CStr(Val(Nota.Fields("NR_TIPO_NFE").Value & "")), "1")
+            Dim cNF As String = "", cDV As String = ""
+            Chave = Digitos(Nota.Fields("NR_CHAVE_NFE").Value)
+            If Chave.Length = 44 Then
+                cNF = Mid(Chave, 36, 8) : cDV = Mid(Chave, 44, 1)
+            Else
+                Chave = ChaveAcesso_NFE_3_10(UF_N(frm_Principal.st_UF.Text), Emissao.ToString("yy"), Emissao.ToString("MM"), CNPJ_Emitente(), "55", Serie, Numero, tpEmis, cNF, cDV, Codigo)
+                CnBanco.Execute("UPDATE DBO." & Tabela & " SET NR_CHAVE_NFE = '" & Chave & "' WHERE " & Campo & " = " & Codigo)
+            End If
+            Dim Itens As New ADODB.Recordset
+            Itens.Open("SELECT * FROM DBO." & Tabela & "_ITENS WHERE " & Campo & " = " & Codigo & " ORDER BY CD_ITEM", CnBanco)
+            Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
+            Documento.LoadXml(Montar_NFe("55", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, Ambiente(), "VENDA", Nota.Fields("NR_CPFCNPJ_DESTINATARIO").Value & "", Nota.Fields("DS_DESTINATARIO").Value & "",
+                                         Itens, New List(Of KeyValuePair(Of String, Decimal)), False))
+            Itens.Close()
+            Nota.Close()
+            Salvar(Documento, Arquivo_Origem(Chave, "0"))
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    Public Sub XML_NFE_Faturamento(ByRef Chave As String, ByVal Lancamento As Long)
+        XML_NFE_55(Chave, "TBL_NOTAS_FATURAMENTO", "CD_LANCAMENTO", Lancamento)
+    End Sub
+
+    Public Sub XML_NFE_Outras_Notas_3_10(ByRef Chave As String, ByVal Codigo As Integer)
+        XML_NFE_55(Chave, "TBL_NOTAS_EMITIDAS", "CD_NOTA", Codigo)
+    End Sub
+
+
+End Class

@@ -1,0 +1,82 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+' The program's windows, its message loop and its domain are one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Runs prjPDV.exe's Sub Main in a domain of its own, where the program is the entry assembly, so
+''' My.Application.Info.DirectoryPath is the folder of the program and of conexao.xml, as when
+''' ./start.sh starts it. Acao runs on the program's message loop once frm_Logon is shown, with the
+''' login window; every message box the program shows is closed and its text returned.
+''' </summary>
+Public NotInheritable Class Programa
+    Inherits MarshalByRefObject
+
+    Public Delegate Sub AcaoLogon(Logon As Form)
+
+    Private Shared Acao As AcaoLogon
+    Private Shared Relogio As Timer
+    Private Shared ReadOnly Textos As New List(Of String)
+    Private Shared Feito As Boolean
+    Private Shared Rodando As Boolean
+
+    ''' <summary>Adds a line of the action's own to the texts returned.</summary>
+    Public Shared Sub Anotar(Texto As String)
+        Textos.Add(Texto)
+    End Sub
+
+    Public Shared Function Executar(Acao As AcaoLogon) As List(Of String)
+        Dim Pasta As String = Path.GetDirectoryName(New Uri(GetType(Programa).Assembly.CodeBase).LocalPath)
+        Dim Dominio As AppDomain = AppDomain.CreateDomain("prjPDV", Nothing, New AppDomainSetup With {.ApplicationBase = Pasta})
+        Try
+            Dim Remoto = CType(Dominio.CreateInstanceAndUnwrap(GetType(Programa).Assembly.FullName, GetType(Programa).FullName), Programa)
+            Return Remoto.Rodar(Path.Combine(Pasta, "prjPDV.exe"), Acao)
+        Finally
+            AppDomain.Unload(Dominio)
+        End Try
+    End Function
+
+    Public Function Rodar(Exe As String, Acao As AcaoLogon) As List(Of String)
+        Programa.Acao = Acao
+        Relogio = New Timer With {.Interval = 100}
+        AddHandler Relogio.Tick, AddressOf Relogio_Tick
+        Relogio.Start()
+        AddHandler Application.ThreadException, Sub(s, e) Textos.Add("Exceção: " & e.Exception.ToString())
+        AppDomain.CurrentDomain.ExecuteAssembly(Exe)
+        Relogio.Dispose()
+        Return New List(Of String)(Textos)
+    End Function
+
+    Private Shared Sub Relogio_Tick(sender As Object, e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            If f.Name = "frm_Erros" AndAlso f.Visible Then
+                Textos.Add("Erro: " & f.Controls.Find("txt_Erro", True).Single().Text)
+                f.Close()
+                Return
+            End If
+            If f.GetType().Name = "MessageBoxForm" Then
+                Textos.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                f.Close()
+                Return
+            End If
+        Next
+        Dim Logon As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "frm_Logon" AndAlso f.Visible)
+        If Not Feito AndAlso Logon IsNot Nothing Then
+            Feito = True
+            Rodando = True
+            ' Posted, not run here, so that the timer keeps ticking in the message boxes the login shows.
+            Logon.BeginInvoke(New MethodInvoker(Sub()
+                                                    Try
+                                                        Acao(Logon)
+                                                    Finally
+                                                        Rodando = False
+                                                    End Try
+                                                End Sub))
+        ElseIf Feito AndAlso Not Rodando Then
+            Relogio.Stop()
+            Application.Exit()
+        End If
+    End Sub
+End Class
