@@ -72,11 +72,15 @@ Namespace ADODB
         End Property
 
         ''' <summary>rs("name") and rs!name: the field, as Fields("name"), typed Object as in ADO's
-        ''' interop so that rs!name also stands for its value (see Field's IConvertible).</summary>
-        Default Public ReadOnly Property Item(Index As Object) As Object
+        ''' interop so that rs!name also stands for its value (see Field's IConvertible);
+        ''' rs!name = x sets the field's value, as ADO's default member does under late binding.</summary>
+        Default Public Property Item(Index As Object) As Object
             Get
                 Return Fields(Index)
             End Get
+            Set(value As Object)
+                Fields(Index).Value = If(TypeOf value Is Field, DirectCast(value, Field).Value, value)
+            End Set
         End Property
 
         Public ReadOnly Property RecordCount As Integer

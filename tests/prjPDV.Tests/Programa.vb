@@ -21,29 +21,41 @@ Public NotInheritable Class Programa
     Private Shared ReadOnly Textos As New List(Of String)
     Private Shared Feito As Boolean
     Private Shared Rodando As Boolean
+    Private Shared Observando As Boolean
+    Private Shared Esperas As Integer
+
+    ' The window is given a few ticks to settle before the program is closed.
+    Private Shared Function Incrementar() As Integer
+        Esperas += 1
+        Return Esperas
+    End Function
 
     ''' <summary>Adds a line of the action's own to the texts returned.</summary>
     Public Shared Sub Anotar(Texto As String)
         Textos.Add(Texto)
     End Sub
 
+    Private Shared Dominio As AppDomain
+
     Public Shared Function Executar(Acao As AcaoLogon) As List(Of String)
         Dim Pasta As String = Path.GetDirectoryName(New Uri(GetType(Programa).Assembly.CodeBase).LocalPath)
-        Dim Dominio As AppDomain = AppDomain.CreateDomain("prjPDV", Nothing, New AppDomainSetup With {.ApplicationBase = Pasta})
-        Try
-            Dim Remoto = CType(Dominio.CreateInstanceAndUnwrap(GetType(Programa).Assembly.FullName, GetType(Programa).FullName), Programa)
-            Return Remoto.Rodar(Path.Combine(Pasta, "prjPDV.exe"), Acao)
-        Finally
-            AppDomain.Unload(Dominio)
-        End Try
+        ' One domain for every run: WinForms under Mono does not come back in a second one.
+        If Dominio Is Nothing Then Dominio = AppDomain.CreateDomain("prjPDV", Nothing, New AppDomainSetup With {.ApplicationBase = Pasta})
+        Dim Remoto = CType(Dominio.CreateInstanceAndUnwrap(GetType(Programa).Assembly.FullName, GetType(Programa).FullName), Programa)
+        Return Remoto.Rodar(Path.Combine(Pasta, "prjPDV.exe"), Acao)
     End Function
 
     Public Function Rodar(Exe As String, Acao As AcaoLogon) As List(Of String)
         Programa.Acao = Acao
+        Textos.Clear()
+        Feito = False
+        Rodando = False
+        Esperas = 0
         Relogio = New Timer With {.Interval = 100}
         AddHandler Relogio.Tick, AddressOf Relogio_Tick
         Relogio.Start()
-        AddHandler Application.ThreadException, Sub(s, e) Textos.Add("Exceção: " & e.Exception.ToString())
+        If Not Observando Then AddHandler Application.ThreadException, Sub(s, e) Textos.Add("Exceção: " & e.Exception.ToString())
+        Observando = True
         AppDomain.CurrentDomain.ExecuteAssembly(Exe)
         Relogio.Dispose()
         Return New List(Of String)(Textos)
@@ -74,9 +86,12 @@ Public NotInheritable Class Programa
                                                         Rodando = False
                                                     End Try
                                                 End Sub))
-        ElseIf Feito AndAlso Not Rodando Then
+        ElseIf Feito AndAlso Not Rodando AndAlso Incrementar() > 3 Then
             Relogio.Stop()
-            Application.Exit()
+            For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                f.Close()
+            Next
+            Application.ExitThread()
         End If
     End Sub
 End Class

@@ -66,7 +66,47 @@ namespace Pririro.Fiscal.ECF
             /// <summary>
             /// Vinculado a CFD-Vinc. Aberto
             /// </summary>
-            VinculadoAberto = 0x10
+            VinculadoAberto = 0x10,
+            /// <summary>
+            /// O mesmo que CupomFiscalAberto.
+            /// </summary>
+            CUPOM_ABERTO = CupomFiscalAberto,
+            /// <summary>
+            /// O mesmo que CupomNaoFiscalAberto.
+            /// </summary>
+            CUPOM_NAO_FISCAL = CupomNaoFiscalAberto,
+            /// <summary>
+            /// O mesmo que EmHorarioDeVerao.
+            /// </summary>
+            HORARIO_VERAO = EmHorarioDeVerao,
+            /// <summary>
+            /// O mesmo que FimDePapel.
+            /// </summary>
+            SEM_PAPEL = FimDePapel,
+            /// <summary>
+            /// O mesmo que GerencialAberto.
+            /// </summary>
+            CUPOM_GERENCIAL = GerencialAberto,
+            /// <summary>
+            /// O mesmo que JaHouveReducaoZ.
+            /// </summary>
+            REDUCAO_Z = JaHouveReducaoZ,
+            /// <summary>
+            /// O mesmo que MemoriaFiscalLotada.
+            /// </summary>
+            MEMORIA_FISCAL_LOTADA = MemoriaFiscalLotada,
+            /// <summary>
+            /// O mesmo que PoucoPapel.
+            /// </summary>
+            POUCO_PAPEL = PoucoPapel,
+            /// <summary>
+            /// O mesmo que TampaAberta.
+            /// </summary>
+            TAMPA_ABERTA = TampaAberta,
+            /// <summary>
+            /// O mesmo que VinculadoAberto.
+            /// </summary>
+            CUPOM_VINCULADO = VinculadoAberto
         }
         #endregion
 

@@ -74,11 +74,11 @@ Namespace Mivorio.Empresarial.Entities.PDV
         <Column("NR_NSU")> Public Property Nsu As String
     End Class
 
-    ''' <summary>A fiscal printer / NFC-e terminal (TBL_PDV_IMPRESSORAS).</summary>
-    <Table("TBL_PDV_IMPRESSORAS", Schema:="DBO")>
+    ''' <summary>A fiscal printer / NFC-e terminal, read from SEL_PDV_IMPRESSORAS (TBL_PDV_IMPRESSORAS with its model's name).</summary>
+    <Table("SEL_PDV_IMPRESSORAS", Schema:="DBO")>
     Public Class Impressora
         <Key><Column("CD_IMPRESSORA")> Public Property Codigo As Integer
-        <Column("CD_MODELO")> Public Property Modelo As Integer?
+        <Column("DS_MODELO")> Public Property Modelo As String
         <Column("NR_SERIE")> Public Property Serie As String
         <Column("CD_SERIE_NFCE")> Public Property SerieNFCE As Integer
         <Column("NR_TIPO")> Public Property Tipo As Integer?
