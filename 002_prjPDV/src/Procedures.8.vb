@@ -186,4 +186,68 @@ Partial Module Procedures
             End Try
         End If
     End Sub
+
+    ''' <summary>
+    ''' After the configurable fields of a form were written again (GravarCampos), brings back what
+    ''' was set for them before: each stored field keeps its X_ENABLE and TabIndex, a TabIndex never
+    ''' set takes the control's own, and every row gets the current version and date.
+    ''' </summary>
+    Private Sub AtualizarCampos(ByVal NomeFormulario As String, ByVal DadosAnteriores As IList(Of ConfiguracaoCampo), ByVal ControlesDoFormulario As IList(Of Control),
+                                ByVal DtAtualizacao As DateTime, ByVal Versao As String, ByVal NomesCampos As IList(Of String))
+        For Each CT In ControlesDoFormulario
+            If NomesCampos IsNot Nothing AndAlso Not NomesCampos.Contains(CT.Name) Then Continue For
+            Dim Anterior = DadosAnteriores.FirstOrDefault(Function(x) x.Ds_Campo_Name = CT.Name)
+            Dim TabIndex As Integer = If(Anterior Is Nothing OrElse Not IsNumeric(Anterior.Nr_TabIndex) OrElse CInt(Anterior.Nr_TabIndex) = 0, CT.TabIndex, CInt(Anterior.Nr_TabIndex))
+            Dim X_Enable As Boolean = If(Anterior Is Nothing, CT.Visible, Anterior.X_Enable)
+            RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
+                "UPDATE DBO.TBL_CONFIGURACOES_CAMPOS SET X_ENABLE = ?, NR_TABINDEX = ?, NR_VERSAO = ?, DT_ATUALIZACAO = ? WHERE CD_EMPRESA = ? AND DS_FORM_PESQUISA = ? AND DS_CAMPO_NAME = ?",
+                X_Enable, TabIndex, Versao, DtAtualizacao, CInt(Variaveis.Codigo_Empresa), NomeFormulario, CT.Name)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Deletes the stored field settings of the form whose control no longer exists on it.
+    ''' </summary>
+    Private Sub RemoverCamposSemReferencia(ByVal Formulario As Form)
+        Dim Nomes = New nMivorio.Configuracoes.ConfiguracaoDosCampos.ConfigurarCampos(Formulario).CamposDoFormulario.Select(Function(c) c.Name).ToList()
+        For Each Campo In New ConfiguracaoCampo().CarregarCampos(CStr(Variaveis.Codigo_Empresa), Formulario.Name)
+            If Not Nomes.Contains(Campo.Ds_Campo_Name) Then
+                RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
+                    "DELETE FROM DBO.TBL_CONFIGURACOES_CAMPOS WHERE CD_EMPRESA = ? AND DS_FORM_PESQUISA = ? AND DS_CAMPO_NAME = ?",
+                    CInt(Variaveis.Codigo_Empresa), Formulario.Name, Campo.Ds_Campo_Name)
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Applies the stored settings to the form's controls: a field switched off (X_ENABLE 0) is
+    ''' hidden, and each field takes its stored TabIndex. Dados comes ordered by TabIndex.
+    ''' </summary>
+    Private Sub ControlarCampos(ByVal Dados As IList(Of ConfiguracaoCampo), ByVal CamposDoFormulario As IList(Of Control))
+        For Each Campo In Dados
+            Dim CT = CamposDoFormulario.FirstOrDefault(Function(c) c.Name = Campo.Ds_Campo_Name)
+            If CT Is Nothing Then Continue For
+            CT.Visible = Campo.X_Enable
+            If IsNumeric(Campo.Nr_TabIndex) AndAlso CInt(Campo.Nr_TabIndex) > 0 Then CT.TabIndex = CInt(Campo.Nr_TabIndex)
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Loads this branch's defaults used when a sale or document starts: the stock location
+    ''' (CD_ALMOXARIFADO_PADRAO of the branch) and the CPF/CNPJ of the till's default customer
+    ''' (CD_CLIENTE_PADRAO of TBL_PDV_CONFIGURACOES), which stands when no other is given.
+    ''' </summary>
+    Public Sub Get_Dados_Padrao()
+        Try
+            Variaveis.Codigo_Almoxarifado_Padrao = retornarValorConsulta(Of Long)(
+                "SELECT CD_ALMOXARIFADO_PADRAO FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_EMPRESA = " & CLng(Variaveis.Codigo_Empresa) & " AND CD_FILIAL = " & CLng(Variaveis.Codigo_Filial), 0, False)
+            Dim Cd_Cliente_Padrao As Long = retornarValorConsulta(Of Long)(
+                "SELECT CD_CLIENTE_PADRAO FROM DBO.TBL_PDV_CONFIGURACOES WHERE CD_EMPRESA = " & CLng(Variaveis.Codigo_Empresa) & " AND CD_FILIAL = " & CLng(Variaveis.Codigo_Filial), 0, False)
+            Variaveis.Nr_CNPJ_Cliente_Padrao = If(Cd_Cliente_Padrao > 0,
+                retornarValorConsulta(Of String)("SELECT NR_CPFCNPJ FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & Cd_Cliente_Padrao, String.Empty, False), String.Empty)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
 End Module

@@ -272,4 +272,12 @@ Module Urano_ECF
 
 #End Region
 
+    ''' <summary>
+    ''' Type of a FiscNet command parameter (TipoParam of DLLG2_AdicionaParam): a decimal value goes
+    ''' as 9, the code the other FiscNet calls pass for amounts.
+    ''' </summary>
+    Public Enum PhpType
+        TpFloat = 9
+    End Enum
+
 End Module

@@ -8,8 +8,8 @@ Partial Public Class frm_Principal
     Private Sub AdministrativoTEF(ByVal rede As String)
         ' Runs a TEF administrative request for the configured network and shows the manager's
         ' operator text.
-        Dim solicitacao As TEF.SolicitacaoAdministrativa
-        Dim retorno As TEF.Transacao = Nothing
+        Dim solicitacao As Pririro.Fiscal.TEF.SolicitacaoAdministrativa
+        Dim retorno As Pririro.Fiscal.TEF.Transacao = Nothing
 
         Procedures.Loading_Inicia()
 
@@ -117,7 +117,7 @@ Partial Public Class frm_Principal
                 Me.st_Status.Text = "Pronto."
                 Me.lbl_Produto.Text = "Pronto."
 
-            Catch Ex As TEF.GerenciadorInativoException
+            Catch Ex As Pririro.Fiscal.TEF.GerenciadorInativoException
                 Me.lbl_Produto.Text = Ex.Message
             Catch Ex As Exception
                 Me.lbl_Produto.Text = Ex.Message

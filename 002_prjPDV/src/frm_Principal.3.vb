@@ -64,7 +64,7 @@ Partial Public Class frm_Principal
             st_Status.Text = "Aguarde... Importando Documento Auxiliar De Venda - DAV."
             ' Integer.Parse fails with an overflow for codes above 2,147,483,647. That error ends
             ' in the Catch below.
-            Dim _orcamentoRepositorio As Orcamento = RepositorioBaseEmpresarial.ObterInstancia().BuscarPorQueryGerador(Of Orcamento)(Integer.Parse(codigoDav))
+            Dim _orcamentoRepositorio As Faturamento.Orcamento.Orcamento = RepositorioBaseEmpresarial.ObterInstancia().BuscarPorQueryGerador(Of Faturamento.Orcamento.Orcamento)(Integer.Parse(codigoDav))
             If IsNothing(_orcamentoRepositorio) Then
                 MsgBox("DAV NÃO IMPORTADA!", vbExclamation, My.Application.Info.Title)
             Else

@@ -96,9 +96,9 @@ Partial Public Class frm_Principal
                 Case 5
                     'Impressora Epson
                     DadosECF = Space(1167)
-                    Variaveis.iRetorno = ECFEpson.Epson_ECF.EPSON_Obter_Dados_Ultima_RZ(DadosECF)
+                    Variaveis.iRetorno = Epson_ECF.EPSON_Obter_Dados_Ultima_RZ(DadosECF)
                     If Variaveis.iRetorno <> 0 Then
-                        ECFEpson.Epson_ECF.Epson_Verifica_iRetorno_Impressora("Atualiza Nr. RZ Cupom - ECF_DadosUltimaReducao")
+                        Epson_ECF.Epson_Verifica_iRetorno_Impressora("Atualiza Nr. RZ Cupom - ECF_DadosUltimaReducao")
                         Exit Sub
                     End If
 

@@ -53,4 +53,342 @@ Partial Public Class frm_Principal
         MsgBox(Mensagem, Choose(Math.Min(Math.Max(Tipo, 1), 3), MsgBoxStyle.Information, MsgBoxStyle.Exclamation, MsgBoxStyle.Critical), My.Application.Info.Title)
     End Sub
 
+
+    ''' <summary>
+    ''' One payment of the receipt being closed: the payment method (the code before " - " in
+    ''' cmb_FormaPagamento), its name on the fiscal printer and the amount paid with it.
+    ''' </summary>
+    Private Class Pagamentos_Terminar_Venda
+        Public Cd_Forma_Pagamento As Integer
+        Public Ds_Forma_Pagamento_ECF As String
+        Public Vl_Pagamento As Double
+    End Class
+
+    ''' <summary>
+    ''' Sells the item in the entry boxes (txt_Codigo_Barra, txt_NrQuantidade, txt_VlUnitario) on
+    ''' the open sale st_PDV: the product is found by the caption of lbl_Codigo_Pesquisa, a price
+    ''' left empty (or X_Preco_Bloqueado) takes the product's sale price, the item goes to the
+    ''' fiscal printer (model 1) and to TBL_PDV_ITENS, and the grid and subtotal are reloaded.
+    ''' X_Preco_Digitado comes from Enter in the price box; Vl_Desconto_Item is taken off the line;
+    ''' X_Item_Servico looks the code up as a product code; Ds_Complemento is added to the name.
+    ''' </summary>
+    Public Sub Vender_Item_Global(ByVal X_Cancelar_Pre_Venda As Boolean, ByVal X_Preco_Bloqueado As Boolean, ByVal X_Preco_Digitado As Boolean,
+                                  ByVal Vl_Desconto_Item As Double, ByVal X_Item_Servico As Boolean, ByVal Ds_Complemento As String)
+        Try
+            If Not IsNumeric(st_PDV.Text) OrElse CLng(st_PDV.Text) <= 0 Then Exit Sub
+            If txt_Codigo_Barra.Text.Trim = String.Empty Then Exit Sub
+
+            st_Status.Text = "Aguarde... Vendendo Item."
+            Application.DoEvents()
+
+            Dim Ds_Campo As String = If(lbl_Codigo_Pesquisa.Text = "CÓDIGO PRODUTO" OrElse X_Item_Servico, "CAST(CD_MATERIAL AS VARCHAR)", "CD_CODBARRA")
+            Dim Produto As Object = TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)(
+                "SELECT CD_MATERIAL, DS_MATERIAL, NR_SITTRIBUTARIA_ECF, AL_ICMS_DENTRO_UF, AL_ISS, VL_VENDA, X_SERVICO FROM DBO.TBL_MATERIAIS WHERE " & Ds_Campo & " = ?", txt_Codigo_Barra.Text.Trim)
+
+            If Produto Is Nothing Then
+                If Not X_Cancelar_Pre_Venda Then MsgBox("PRODUTO NÃO ENCONTRADO!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                txt_Codigo_Barra.SelectAll()
+                st_Status.Text = "Pronto."
+                Exit Sub
+            End If
+
+            Dim Nr_Quantidade As Double = If(IsNumeric(txt_NrQuantidade.Text) AndAlso CDbl(txt_NrQuantidade.Text) > 0, CDbl(txt_NrQuantidade.Text), 1)
+            Dim Vl_Unitario As Double = If(Not X_Preco_Bloqueado AndAlso IsNumeric(txt_VlUnitario.Text) AndAlso CDbl(txt_VlUnitario.Text) > 0, CDbl(txt_VlUnitario.Text), Valor_Campo(Produto.VL_VENDA))
+            If X_Preco_Digitado AndAlso Vl_Unitario <= 0 Then
+                MsgBox("VALOR UNITÁRIO INVÁLIDO!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                Exit Sub
+            End If
+
+            Dim Vl_Total As Double = CDbl(Set_Total_Item(CStr(Nr_Quantidade), CStr(Vl_Unitario)))
+            Dim X_Servico As Boolean = X_Item_Servico OrElse Valor_Campo(Produto.X_SERVICO) <> 0
+            Dim Ds_Material As String = CStr(Produto.DS_MATERIAL) & If(Ds_Complemento = String.Empty, "", " " & Ds_Complemento)
+            Dim Nr_Sittributaria As String = If(IsDBNull(Produto.NR_SITTRIBUTARIA_ECF), "", Produto.NR_SITTRIBUTARIA_ECF & "")
+
+            Nr_Item = retornarValorConsulta(Of Integer)("SELECT COALESCE(MAX(CD_ITEM), 0) FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & CLng(st_PDV.Text), 0, False) + 1
+
+            If Variaveis.Codigo_Modelo_Impressora = 1 Then
+                Variaveis.ImpressoraECF.Cupom.Vender(CStr(Produto.CD_MATERIAL), Ds_Material, Nr_Sittributaria, Pririro.Fiscal.ECF.TipoQuantidade.Fracionaria, CDec(Nr_Quantidade), 2, CDec(Vl_Unitario), Pririro.Fiscal.ECF.TipoAcrescimoDesconto.Valor, CDec(Vl_Desconto_Item))
+            End If
+
+            TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
+                "INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_SITTRIBUTARIA_ECF, AL_ICMS, AL_ISS, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, PR_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO_ITEM, VL_ACRESCIMO_RATEADO, X_CANCELADO, X_PROMOCAO, X_SERVICO, CD_USUARIO, CD_USUARIOAT, DT_CADASTRO, DT_ATUALIZACAO) " &
+                "VALUES (?, ?, ?, ?, 'UN', ?, ?, ?, ?, ?, ?, ?, ?, 0, 0, 0, FALSE, ?, ?, ?, ?, GETDATE(), GETDATE())",
+                CInt(st_PDV.Text), Nr_Item, CLng(Produto.CD_MATERIAL), Ds_Material, Nr_Sittributaria,
+                CDec(Valor_Campo(Produto.AL_ICMS_DENTRO_UF)), CDec(Valor_Campo(Produto.AL_ISS)),
+                CDec(Nr_Quantidade), CDec(Vl_Unitario), CDec(Vl_Total), CDec(Vl_Desconto_Item), If(Vl_Total > 0, CDec(Vl_Desconto_Item / Vl_Total * 100), 0D),
+                X_Produto_Promocao, X_Servico, CInt(Variaveis.Codigo_Usuario), CInt(Variaveis.Codigo_Usuario))
+
+            GravarMD5("CD_PDV = " & CLng(st_PDV.Text) & " AND CD_ITEM = " & Nr_Item, "TBL_PDV_ITENS", "")
+
+            Carrega_Grid()
+            Atualiza_SubTotal()
+
+            lbl_Produto.Text = Ds_Material
+            txt_Codigo_Barra.Text = String.Empty
+            txt_NrQuantidade.Text = "1"
+            txt_VlUnitario.Text = String.Empty
+            X_Produto_Promocao = False
+            st_Status.Text = "Pronto."
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, ex)
+        End Try
+    End Sub
+
+    ''' <summary>A numeric column of a query row; NULL reads as 0.</summary>
+    Private Shared Function Valor_Campo(ByVal Valor As Object) As Double
+        If Valor Is Nothing OrElse IsDBNull(Valor) Then Return 0
+        If TypeOf Valor Is Boolean Then Return If(CBool(Valor), 1, 0)
+        Return CDbl(Valor)
+    End Function
+
+    ''' <summary>
+    ''' Takes the amount in txt_VlPagar with the method in cmb_FormaPagamento as one payment of the
+    ''' receipt. With X_Pagar_Total (closing a receipt only to cancel it) the whole balance is paid
+    ''' at once. Once the payments reach the total, the change is shown, the payments are written to
+    ''' TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS, the sale is finished (CD_STATUS 2) and the till is set for
+    ''' the next sale. X_Adiantamento marks a payment made from the customer's advance.
+    ''' </summary>
+    Public Sub Terminar_Venda_Global(ByVal X_Pagar_Total As Boolean, ByVal X_Adiantamento As Boolean)
+        Try
+            If Not IsNumeric(st_PDV.Text) OrElse CLng(st_PDV.Text) <= 0 Then Exit Sub
+
+            Dim Vl_Total_Venda As Double = If(IsNumeric(lbl_VlSubTotal_Venda.Text), CDbl(lbl_VlSubTotal_Venda.Text), 0)
+            Dim Vl_Pago As Double = Pagamentos_Cupom.Sum(Function(p) p.Vl_Pagamento)
+            Dim Vl_Pagamento As Double = If(X_Pagar_Total, Vl_Total_Venda - Vl_Pago, If(IsNumeric(txt_VlPagar.Text), CDbl(txt_VlPagar.Text), 0))
+            If Vl_Pagamento <= 0 AndAlso Vl_Total_Venda - Vl_Pago > 0 Then
+                txt_VlPagar.Enabled = True
+                Exit Sub
+            End If
+
+            Dim Ds_Forma As String() = Split(cmb_FormaPagamento.Text, " - ", 2)
+            Dim Pagamento As New Pagamentos_Terminar_Venda With {
+                .Cd_Forma_Pagamento = CInt(Val(Ds_Forma(0))),
+                .Ds_Forma_Pagamento_ECF = If(Ds_Forma.Length > 1, Ds_Forma(1).Trim, cmb_FormaPagamento.Text),
+                .Vl_Pagamento = Vl_Pagamento}
+
+            st_Status.Text = "Aguarde... Registrando Pagamento."
+            If Variaveis.Codigo_Modelo_Impressora = 1 Then
+                Variaveis.ImpressoraECF.Cupom.EfetuarPagamento(Pagamento.Ds_Forma_Pagamento_ECF, CDec(Vl_Pagamento))
+            End If
+
+            Pagamentos_Cupom.Add(Pagamento)
+            Nr_Pagamento_Utilizados += 1
+            Vl_Pago += Vl_Pagamento
+            Vl_Pago_Financeiro = CStr(Vl_Pago)
+
+            If Vl_Pago < Vl_Total_Venda Then
+                ' Part of the total is still open: the next payment is asked for.
+                txt_VlPagar.Text = Format(Vl_Total_Venda - Vl_Pago, "#,##0.00")
+                txt_VlPagar.Enabled = True
+                st_Status.Text = "Pronto."
+                Exit Sub
+            End If
+
+            Dim Vl_Troco As Double = Vl_Pago - Vl_Total_Venda
+            lbl_Troco.Text = Format(Vl_Troco, "#,##0.00")
+
+            For Each Item In Pagamentos_Cupom
+                TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
+                    "INSERT INTO DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS (CD_PDV, CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO) VALUES (?, ?, ?, ?)",
+                    CInt(st_PDV.Text), Item.Cd_Forma_Pagamento, CDec(Item.Vl_Pagamento), If(Item Is Pagamento, CDec(Vl_Troco), 0D))
+            Next
+
+            If Variaveis.Codigo_Modelo_Impressora = 1 Then Variaveis.ImpressoraECF.Cupom.Fechar()
+
+            TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
+                "UPDATE DBO.TBL_PDV SET CD_STATUS = 2, CD_FORMA_PAGAMENTO = ?, VL_TOTAL_CUPOM = ?, VL_TROCO = ?, NR_ITENS = ?, CD_USUARIOAT = ?, DT_ATUALIZACAO = GETDATE() WHERE CD_PDV = ?",
+                Pagamentos_Cupom(0).Cd_Forma_Pagamento, CDec(Vl_Total_Venda), CDec(Vl_Troco), dgv_Produtos.RowCount, CInt(Variaveis.Codigo_Usuario), CInt(st_PDV.Text))
+
+            Call GravarMD5CupomFiscal()
+
+            If X_Adiantamento Then _pagoComAdiantamento = False
+            Pagamentos_Cupom.Clear()
+            Nr_Pagamento_Utilizados = 0
+            Vl_Pago_Financeiro = "0"
+
+            Montar_Caixa_Aberto_Global(True)
+            st_Status.Text = "Pronto."
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Applies the quantity discount (TBL_MATERIAIS_DESCONTO_QUANTIDADE) to every item of the
+    ''' sale that is not cancelled: an item whose quantity falls in a range gets that percentage as
+    ''' its discount, others get none. Items sold on promotion keep their price. The total given
+    ''' goes to valorDescontoItemQuantidade and each item's part to listaProdutosDescontoDicionario.
+    ''' </summary>
+    Private Sub RecalcularDescontosQuantidade()
+        valorDescontoItemQuantidade = 0
+        listaProdutosDescontoDicionario.Clear()
+        For Each Linha As DataGridViewRow In dgv_Produtos.Rows
+            If CStr(Linha.Cells("X_CANCELADO").Value) <> "NÃO" OrElse Valor_Campo(Linha.Cells("X_PROMOCAO").Value) <> 0 Then Continue For
+            Dim Pr_Desconto As Double = retornarValorConsulta(Of Double)(
+                "SELECT PR_DESCONTO FROM DBO.TBL_MATERIAIS_DESCONTO_QUANTIDADE WHERE CD_MATERIAL = " & CLng(Linha.Cells("CD_MATERIAL").Value) &
+                " AND " & Replace(CDbl(Linha.Cells("NR_QUANTIDADE").Value), ",", ".") & " BETWEEN NR_QUANTIDADE AND NR_QUANTIDADE_FINAL", 0, False)
+            Dim Vl_Desconto_Item As Double = Math.Round(CDbl(Linha.Cells("VL_TOTAL").Value) * Pr_Desconto / 100, 2)
+            TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
+                "UPDATE DBO.TBL_PDV_ITENS SET VL_DESCONTO_ITEM = ?, PR_DESCONTO = ? WHERE CD_PDV = ? AND CD_ITEM = ?",
+                CDec(Vl_Desconto_Item), CDec(Pr_Desconto), CInt(st_PDV.Text), CInt(Linha.Cells("CD_ITEM").Value))
+            If Vl_Desconto_Item > 0 Then
+                listaProdutosDescontoDicionario(CInt(Linha.Cells("CD_ITEM").Value)) = Vl_Desconto_Item
+                valorDescontoItemQuantidade += Vl_Desconto_Item
+            End If
+        Next
+        Carrega_Grid()
+        Atualiza_SubTotal()
+    End Sub
+
+    ''' <summary>
+    ''' Lists in listaProdutosDescontoQuantidade the items on promotion (X_PROMOCAO) whose quantity
+    ''' lies outside every quantity-discount range of their product, so that the operator is asked
+    ''' before the sale is closed with them.
+    ''' </summary>
+    Private Sub RecalcularProdutosPromocaoQuantidade()
+        listaProdutosDescontoQuantidade.Clear()
+        For Each Linha As DataGridViewRow In dgv_Produtos.Rows
+            If CStr(Linha.Cells("X_CANCELADO").Value) <> "NÃO" OrElse Valor_Campo(Linha.Cells("X_PROMOCAO").Value) = 0 Then Continue For
+            Dim Cd_Material As Long = CLng(Linha.Cells("CD_MATERIAL").Value)
+            Dim Nr_Faixas As Integer = retornarValorConsulta(Of Integer)("SELECT COUNT(*) FROM DBO.TBL_MATERIAIS_DESCONTO_QUANTIDADE WHERE CD_MATERIAL = " & Cd_Material, 0, False)
+            Dim Nr_Na_Faixa As Integer = retornarValorConsulta(Of Integer)("SELECT COUNT(*) FROM DBO.TBL_MATERIAIS_DESCONTO_QUANTIDADE WHERE CD_MATERIAL = " & Cd_Material &
+                " AND " & Replace(CDbl(Linha.Cells("NR_QUANTIDADE").Value), ",", ".") & " BETWEEN NR_QUANTIDADE AND NR_QUANTIDADE_FINAL", 0, False)
+            If Nr_Faixas > 0 AndAlso Nr_Na_Faixa = 0 Then
+                listaProdutosDescontoQuantidade.AppendLine(Cd_Material & " - " & CStr(Linha.Cells("DS_MATERIAL").Value))
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' After a DAV or pre-sale was imported: with items on the receipt the sale goes on to its
+    ''' closing, otherwise the till is reset for a new sale.
+    ''' </summary>
+    Private Sub FechamentoImportacao()
+        If dgv_Produtos.RowCount > 0 AndAlso IsNumeric(lbl_VlSubTotal_Venda.Text) AndAlso CDbl(lbl_VlSubTotal_Venda.Text) > 0 Then
+            Iniciar_Fechamento_Global()
+        Else
+            Montar_Caixa_Aberto_Global()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' The caption of the code box follows the product search set for this till
+    ''' (Variaveis.Ds_Pesquisa_Produto), as frm_PesqMateriais does.
+    ''' </summary>
+    Private Sub DefinirLabelPesquisa()
+        Select Case Variaveis.Ds_Pesquisa_Produto
+            Case "2"
+                lbl_Codigo_Pesquisa.Text = "CÓDIGO PRODUTO"
+            Case "3"
+                lbl_Codigo_Pesquisa.Text = "CÓDIGO BALANÇA"
+            Case "4"
+                lbl_Codigo_Pesquisa.Text = "CÓDIGO MÚLTIPLO"
+            Case Else
+                lbl_Codigo_Pesquisa.Text = "CÓDIGO BARRAS"
+        End Select
+    End Sub
+
+    ''' <summary>
+    ''' Sells the items of the DAV Cd_DAV (TBL_ORCAMENTOS_ITENS) on the open receipt, as
+    ''' Localiza_Pre_Venda does for a pre-sale, with each item's discount and cancellation.
+    ''' </summary>
+    Private Sub LocalizarDav(ByVal X_Cancelar_Pre_Venda As Boolean)
+        Try
+            If Cd_DAV <= 0 Then Exit Sub
+            st_Status.Text = "Aguarde... Pesquisando Itens Do DAV."
+            Dim Itens As List(Of Object) = TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(
+                "SELECT CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_DESCONTO, X_CANCELADO FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = ? ORDER BY CD_ITEM", CLng(Cd_DAV))
+            Dim Contador As Integer = 1
+            For Each Item As Object In Itens
+                lbl_Codigo_Pesquisa.Text = "CÓDIGO PRODUTO"
+                txt_Codigo_Barra.Text = CStr(Item.CD_MATERIAL)
+                txt_NrQuantidade.Text = CStr(Item.NR_QUANTIDADE)
+                txt_VlUnitario.Text = CStr(Item.VL_UNITARIO)
+                Vender_Item_Global(X_Cancelar_Pre_Venda, False, False, Valor_Campo(Item.VL_DESCONTO), False, "")
+                If Valor_Campo(Item.X_CANCELADO) <> 0 Then Cancelar_Item_Importado(CStr(Contador))
+                Contador += 1
+            Next
+            DefinirLabelPesquisa()
+            Carrega_Grid()
+            Atualiza_SubTotal()
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Writes the integrity hash of the sale just closed or cancelled and of its items.
+    ''' </summary>
+    Private Sub GravarMD5CupomFiscal()
+        If Not IsNumeric(st_PDV.Text) OrElse CLng(st_PDV.Text) <= 0 Then Exit Sub
+        GravarMD5("CD_PDV = " & CLng(st_PDV.Text), "TBL_PDV", "")
+        GravarMD5("CD_PDV = " & CLng(st_PDV.Text), "TBL_PDV_ITENS", "")
+    End Sub
+
+    ''' <summary>
+    ''' Saves the receipt st_PDV, header and items, as an XML file under the program folder
+    ''' (XML_CUPOM\CUPOM_{CD_PDV}.xml); X_Cancelado marks a cancelled receipt.
+    ''' </summary>
+    Private Sub Gera_XML_Cupom_StandAlone(ByVal X_Cancelado As Boolean)
+        Try
+            If Not IsNumeric(st_PDV.Text) OrElse CLng(st_PDV.Text) <= 0 Then Exit Sub
+            Dim Linha_Xml = Function(Nome As String, Linha As IDictionary(Of String, Object)) _
+                New XElement(Nome, Linha.Select(Function(c) New XElement(c.Key.ToUpper, If(c.Value Is Nothing OrElse IsDBNull(c.Value), "", c.Value.ToString))))
+            Dim Cabecalho = TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)("SELECT * FROM DBO.TBL_PDV WHERE CD_PDV = ?", CInt(st_PDV.Text))
+            Dim Itens = TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)("SELECT * FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ? ORDER BY CD_ITEM", CInt(st_PDV.Text))
+            Dim Xml As New XElement("CUPOM", New XAttribute("CANCELADO", X_Cancelado),
+                                    Cabecalho.Select(Function(l) Linha_Xml("TBL_PDV", DirectCast(l, IDictionary(Of String, Object)))),
+                                    Itens.Select(Function(l) Linha_Xml("TBL_PDV_ITENS", DirectCast(l, IDictionary(Of String, Object)))))
+            Dim Ds_Pasta As String = IO.Path.Combine(My.Application.Info.DirectoryPath, "XML_CUPOM")
+            IO.Directory.CreateDirectory(Ds_Pasta)
+            Xml.Save(IO.Path.Combine(Ds_Pasta, "CUPOM_" & CLng(st_PDV.Text) & If(X_Cancelado, "_CANCELADO", "") & ".xml"))
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The payment of valorPagar with the method in use, for the Stone POS integration.
+    ''' </summary>
+    Private Function PopularPdvFormasPagamentoMultiplas(ByVal valorPagar As Decimal) As Mivorio.Empresarial.Entities.PDV.PdvFormasPagamentoMultiplas
+        Return New Mivorio.Empresarial.Entities.PDV.PdvFormasPagamentoMultiplas With {
+            .CodigoPdv = CInt(Val(st_PDV.Text)),
+            .CodigoFormaPagamento = CInt(Val(Split(cmb_FormaPagamento.Text, " - ")(0))),
+            .CodigoEntidadePdvFormasPagamentoMultiplas = If(IsNumeric(txt_Cliente.Text), CInt(txt_Cliente.Text), CType(Nothing, Integer?)),
+            .ValorPagamento = valorPagar}
+    End Function
+
+    ''' <summary>
+    ''' The sale header for the NFC-e issued from a receivable settled with dedicated TEF: this
+    ''' till's company, branch, printer and user, the customer and amount of the transmission
+    ''' form, paid (PAGAMENTODADO).
+    ''' </summary>
+    Private Function PopularDadosPdv(ByVal transmissao As TransmissaoNFCe, ByVal codigoFormaPagamento As Object) As Mivorio.Empresarial.Entities.PDV.Pdv
+        Dim Agora As Date = Date.Now
+        Return New Mivorio.Empresarial.Entities.PDV.Pdv With {
+            .CodigoEmpresa = CInt(Variaveis.Codigo_Empresa), .CodigoFilial = CInt(Variaveis.Codigo_Filial),
+            .CodigoEntidade = transmissao.CodigoCliente, .CodigoFormaPagamento = CInt(codigoFormaPagamento),
+            .CodigoImpressora = CInt(Val(Variaveis.Nr_Codigo_Impressora_PDV)), .CodigoUsuario = CInt(Variaveis.Codigo_Usuario),
+            .CodigoUsuarioAtualizou = CInt(Variaveis.Codigo_Usuario), .Status = Mivorio.Empresarial.Utilitarios.Enums.Faturamento.EStatusLancamento.PAGAMENTODADO,
+            .Valor = Decimal.Parse(transmissao.txtValorNFCe.Text), .QuantidadeItens = 1, .TipoNfe = 1,
+            .DataLancamento = Agora, .HoraLancamento = Agora, .DataCadastro = Agora, .DataAtualizacao = Agora}
+    End Function
+
+    ''' <summary>
+    ''' Whether the TEF integration run by the form Ds_Formulario is on for this till: the
+    ''' dedicated TEF (frm_TEF_Dedicado) when the setting X_TEF_Dedicado holds "True".
+    ''' </summary>
+    Private Function VerificarIntegracaoDTef(ByVal Ds_Formulario As String) As Boolean
+        Return Ds_Formulario = "frm_TEF_Dedicado" AndAlso CStr(Variaveis.X_TEF_Dedicado) = "True"
+    End Function
+
+    ''' <summary>
+    ''' Shows a menu item as active or not: "(Ativo)" is added to or taken from its caption.
+    ''' </summary>
+    Private Sub AtualizarStatusMenu(ByVal Menu As ToolStripMenuItem, ByVal X_Ativo As Boolean)
+        Menu.Text = Menu.Text.Replace(" (Ativo)", "").Replace("(Ativo)", "").TrimEnd() & If(X_Ativo, " (Ativo)", "")
+    End Sub
+
 End Class

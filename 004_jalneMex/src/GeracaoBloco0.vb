@@ -16,6 +16,7 @@ Partial Public Class GeracaoBloco0
 
     Private _TotalLinhasRegistro0150 As Integer
     Private _TotalLinhasRegistro0175 As Integer
+    Public Property TotalLinhasRegistro0190 As Integer
 
     Private Sub GerarBloco16010150()
         Dim Config As ConfiguracaoEmpresaSped = New BuscaFilialServico(IoC.Kernel.Get(Of BancoContexto)()).BuscarConfiguracaoEmpresaSped(Codigo_Filial, Codigo_Empresa)

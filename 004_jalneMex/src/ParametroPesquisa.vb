@@ -14,3 +14,9 @@ Public Class ParametroPesquisa
     Public Property VersaoLayout As Integer
 
 End Class
+
+''' <summary>The SPED file's purpose, in the order of frm_Exportar_SPED_Fiscal's cmb_Finalidade.</summary>
+Public Enum TipoDeclaracao
+    Original = 0
+    Retificadora = 1
+End Enum

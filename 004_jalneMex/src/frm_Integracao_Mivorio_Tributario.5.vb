@@ -469,4 +469,18 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
     End Function
 
+    ''' <summary>Starts the inventory export's log file.</summary>
+    Private Sub CriarLogExportacaoInventario(ByVal Ds_Arquivo As String)
+        Gravar_Log_Exportacao(False, Ds_Arquivo, Nothing, "", "", "", True)
+    End Sub
+
+    ''' <summary>Logs each integration error, then the failure itself, and shows them in the TreeView.</summary>
+    Private Sub GravarLogExportacaoInventario(ByVal Ds_Arquivo As String, ByVal TreeView As TreeView, ByVal Ds_Mensagem As String,
+                                              ByVal Ds_Metodo As String, ByVal Ds_Tempo As String, ByVal erros As List(Of String))
+        For Each erro As String In erros
+            Gravar_Log_Exportacao(True, Ds_Arquivo, TreeView, erro, Ds_Metodo, "", False)
+        Next
+        Gravar_Log_Exportacao(True, Ds_Arquivo, TreeView, Ds_Mensagem, Ds_Metodo, Ds_Tempo, False)
+    End Sub
+
 End Class

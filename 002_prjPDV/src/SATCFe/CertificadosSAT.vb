@@ -441,7 +441,7 @@ Public Class CertificadosSAT
                 If Variaveis.CentralCertificadosServico.ObterUsoCentralCertificados.GetValueOrDefault Then
                     Certificado_Digital = Variaveis.CentralCertificadosServico.ObterCertificadoParaAssinatura()
                 Else
-                    Dim CertificadoDigital As New nMivorio_NFe.Certificado
+                    Dim CertificadoDigital As New Certificado
                     Certificado_Digital = CertificadoDigital.Get_X509
                 End If
 
