@@ -73,7 +73,7 @@ Partial Public Class frm_Principal
                 DadosDesenvolvedor.NumeroCredenciamento = numCredenciamento
             End If
 
-            DadosDesenvolvedor.Versao = jalneMex.Variaveis.VersaoPaf
+            DadosDesenvolvedor.Versao = Variaveis.VersaoPaf
 
             If numeroSerieImpressora = ""
                 LerSerieImpressora()
@@ -159,7 +159,7 @@ Partial Public Class frm_Principal
                         If executarReducaoZFuncoes = True
                             ' This is overwritten on every row, so only the last transmitted row's
                             ' reply survives.
-                            estoqueTransmitidoWS = estoque.TransmitirEstoque(pastaEstoque, jalneMex.Variaveis.AmbientePaf.GetHashCode, rsMovimentacao.Fields("CD_ID").Value, x509Collection)
+                            estoqueTransmitidoWS = estoque.TransmitirEstoque(pastaEstoque, Variaveis.AmbientePaf.GetHashCode, rsMovimentacao.Fields("CD_ID").Value, x509Collection)
                         End If
                     End If
                     rsMovimentacao.MoveNext()
