@@ -13,6 +13,7 @@ Public Class InicioTests
     Public Sub SubMain_AbreJanelaDeLogin()
         Dim Textos = Programa.Executar(AddressOf AnotarTitulo)
         Assert.Contains("Janela: Logon do Usuário", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro:") OrElse t.StartsWith("Exceção:"))
     End Sub
 
 End Class
