@@ -299,7 +299,7 @@ Partial Module Procedures
         End Try
     End Function
 
-    Public Sub Atualiza_Chave_Status_Lancamento_Serie(ByVal Serie As String, ByVal Documento As String, ByVal ChaveNFe As String, ByVal StatusNFe As String)
+    Public Sub Atualiza_Chave_Lancamento_Serie(ByVal Serie As String, ByVal Documento As String, ByVal ChaveNFe As String, ByVal StatusNFe As String)
 
         Try
             frm_Principal.st_Status.Text = "Aguarde... Atualizando Chave de Acesso."
