@@ -191,6 +191,103 @@ Partial Public Class Boleto
     End Sub
 
 
+    ''' <summary>
+    ''' Issues the convênio's slips for the installments that Tag's screen names (VerificarOrigem):
+    ''' from Nr_Nosso_Numero on, each installment takes the next nosso número, its bank's barcode
+    ''' and typeable line (Banco Inter here, the others through BoletoFactory), a row of the user's
+    ''' TMP_BOLETOS and the barcode in its installment. Installments without balance are skipped
+    ''' unless the financial settings generate them. With X_Atualizar_Nosso_Numero the convênio
+    ''' keeps the next free number. The slip report then runs for the calling screen (frm_Chamou)
+    ''' through Centra_Relatorio_Adicional. Nr_Vias, X_Reimpressao, X_Email and X_Remessa are the
+    ''' caller's options that this path does not read.
+    ''' </summary>
+    Public Sub Gerar_Boleto_Bancario(ByVal Cod_Convenio As String, ByVal Nr_Nosso_Numero As String, ByVal Nr_Vias As Integer,
+                                     ByVal X_Atualizar_Nosso_Numero As Boolean, ByVal X_Reimpressao As Boolean, ByVal Tag As String,
+                                     ByVal CdLancamento As Long, ByVal NrParcela As Integer, ByVal X_Email As Boolean,
+                                     ByVal X_Remessa As Boolean, ByVal Filtro As String)
+        Dim TbBoleto As New ADODB.Recordset
+        Dim TbParcelas As New ADODB.Recordset
+        Try
+            LimparTemporaria(Tag, Codigo_Usuario)
+
+            st_Status.Text = "Aguarde... Buscando Dados do Convênio."
+            Application.DoEvents()
+            TbBoleto = Executar_Comando_Boleto("SELECT * FROM DBO.TBL_FINANCEIRO_BOLETOS_CONVENIOS WHERE CD_CONVENIO = ?", Cod_Convenio)
+            If TbBoleto.RecordCount <= 0 Then
+                MsgBox("Convênio do Boleto não Localizado.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                Exit Sub
+            End If
+
+            TbParcelas.ActiveConnection = CnBanco
+            TbParcelas.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+            TbParcelas.Open(VerificarOrigem(Tag, CdLancamento, NrParcela, Filtro), , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
+
+            Dim Nr_Banco As String = Format(CDbl(TbBoleto.Fields("NR_BANCO").Value), "000")
+            Dim Nr_Atual As Long = CLng(Nr_Nosso_Numero)
+            Dim Nr_Gerados As Integer = 0
+
+            Do While Not TbParcelas.EOF
+                If CDbl(TbParcelas.Fields("VL_SALDO").Value) > 0 OrElse X_Gera_Boleto_Saldo_Zero Then
+                    st_Status.Text = "Aguarde... Gerando Boleto da Parcela " & CStr(TbParcelas.Fields("NR_PARCELA").Value) & "."
+                    Application.DoEvents()
+
+                    Dim Ds_CodBarras As String = "", Nr_CabNumerico As String = "", Nr_Nosso_Numero_DV As String = ""
+                    If Nr_Banco = "077" Then
+                        GerarDadosBancoInter(Ds_CodBarras, Nr_CabNumerico, Nr_Nosso_Numero_DV, Cod_Convenio, CStr(Nr_Atual), TbBoleto, TbParcelas)
+                    Else
+                        Dim Banco As Boletos.IBanco = Boletos.BoletoFactory.ObterBanco(Nr_Banco, TbBoleto.Fields("NR_COOPERATIVA").Value)
+                        Banco.Boleto.NossoNumero = CStr(Nr_Atual)
+                        Banco.Boleto.NrAgencia = CStr(TbBoleto.Fields("NR_AGENCIA").Value)
+                        Banco.Boleto.ContaCorrente = CStr(TbBoleto.Fields("NR_CONTA_CORRENTE").Value)
+                        Banco.Boleto.NrConvenio = Cod_Convenio
+                        Banco.Boleto.DataVencimento = CDate(TbParcelas.Fields("DT_VENCIMENTO").Value).ToString("yyyy-MM-dd")
+                        Banco.Boleto.ValorTitulo = CDec(TbParcelas.Fields("VL_SALDO").Value)
+                        Banco.ProcessarBoleto()
+                        Ds_CodBarras = Banco.Boleto.CodigoDeBarras
+                        Nr_CabNumerico = Banco.Boleto.LinhaDigitavel
+                        Nr_Nosso_Numero_DV = Banco.Boleto.DvNossoNumero
+                    End If
+
+                    Executar_Comando_Boleto("INSERT INTO DBO.TMP_BOLETOS (CD_USUARIO, CD_CONVENIO, CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_SALDO, NR_NOSSO_NUMERO, NR_NOSSO_NUMERO_DV, DS_CODBARRAS, NR_CABNUMERICO) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?)",
+                                            Codigo_Usuario, Cod_Convenio, TbParcelas.Fields("CD_LANCAMENTO").Value, TbParcelas.Fields("NR_PARCELA").Value,
+                                            TbParcelas.Fields("DT_VENCIMENTO").Value, TbParcelas.Fields("VL_SALDO").Value, Nr_Atual, Nr_Nosso_Numero_DV, Ds_CodBarras, Nr_CabNumerico)
+                    Executar_Comando_Boleto("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS SET NR_CODIGO_BARRAS = ? WHERE CD_LANCAMENTO = ? AND NR_PARCELA = ?",
+                                            Ds_CodBarras, TbParcelas.Fields("CD_LANCAMENTO").Value, TbParcelas.Fields("NR_PARCELA").Value)
+                    Nr_Atual += 1
+                    Nr_Gerados += 1
+                End If
+                TbParcelas.MoveNext()
+            Loop
+
+            If Nr_Gerados = 0 Then
+                MsgBox("Nenhuma Parcela Encontrada para Geração do Boleto.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                Exit Sub
+            End If
+
+            If X_Atualizar_Nosso_Numero Then
+                Executar_Comando_Boleto("UPDATE DBO.TBL_FINANCEIRO_BOLETOS_CONVENIOS SET NR_NOSSO_NUMERO_INI = ? WHERE CD_CONVENIO = ?", Nr_Atual, Cod_Convenio)
+            End If
+
+            Ds_Formula_Relatorio = "{TMP_BOLETOS.CD_USUARIO} = " & Codigo_Usuario
+            Cod_Faturamento = CdLancamento
+            Centra_Relatorio_Adicional("rpt_Financeiro_Boletos.rpt", "Boleto Bancário", "Boleto Bancário")
+
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+        Finally
+            If TbParcelas.State = ADODB.ObjectStateEnum.adStateOpen Then TbParcelas.Close()
+        End Try
+    End Sub
+
+    ''' <summary>Runs sql with its ? markers bound to valores, in order, on the open connection.</summary>
+    Private Function Executar_Comando_Boleto(ByVal sql As String, ByVal ParamArray valores() As Object) As ADODB.Recordset
+        Dim Comando As New ADODB.Command
+        Comando.ActiveConnection = CnBanco
+        Comando.CommandText = sql
+        Return Comando.Execute(, valores)
+    End Function
+
+
 #Region " Objetivo: Calcular a Linha Digitável e Código de Barras "
 
     'Objetivo: Calcular a Linha Digitável e Código de Barras 

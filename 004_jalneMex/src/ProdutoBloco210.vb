@@ -8,6 +8,9 @@ Public Class ProdutoBloco210
     ''' Decimal keeps fractional loss rates exact.
     ''' </summary>
     Public PorcentagemPerda As Decimal
-    Public CodigoProdutoProduzido As Integer
+    ''' <summary>
+    ''' The product made, whose 0200 line the 0210 stands under.
+    ''' </summary>
+    Public CD_MATERIAL As Integer
 
 End Class

@@ -5,7 +5,7 @@ Public Class ProdutoBloco220
     ''' Decimal keeps conversion factors such as 0.001 exact, which Double cannot.
     ''' </summary>
     Public FatorConversao As Decimal
-    Public CodigoProduto As Integer
+    Public CD_MATERIAL As Integer
     Public CodigoBarra As String
 
 End Class

@@ -245,7 +245,7 @@ Partial Public Class frm_Exportar_Outros
                 For I = 0 To ckd_Opcoes.Items.Count - 1
                     If ckd_Opcoes.GetItemChecked(I) = True Then
                         If I = 0 Then
-                            Call Gerar_Arquivo_Farmacia_Sesi()
+                            Call Gerar_Arquivo_Farmacia_Caltavex()
                         End If
                     End If
                 Next

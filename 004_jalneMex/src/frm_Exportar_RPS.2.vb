@@ -234,6 +234,66 @@ Partial Public Class frm_Exportar_RPS
         Gerar_Arquivo_RPS()
     End Sub
 
+    ''' <summary>
+    ''' Checks the period, company, branch and folder, then writes the RPS file of the branch's
+    ''' municipality (its IBGE code, read at load): Rio de Janeiro and Franco da Rocha, through
+    ''' their export classes, which list the file in the TreeView.
+    ''' </summary>
+    Private Sub Gerar_Arquivo_RPS()
+        Try
+            ' The fields sit in panels of a flow panel, deeper than Verifica_ErrorProvider looks, so
+            ' these checks are counted here too.
+            Dim X_Erro As Boolean = False
+
+            If Not IsDate(txt_DtInicial.Text) Then
+                Provider_Erro(ErrorProvider, txt_DtInicial, "A Data Inicial é Obrigatória.") : X_Erro = True
+            End If
+
+            If Not IsDate(txt_DtFinal.Text) Then
+                Provider_Erro(ErrorProvider, txt_DtFinal, "A Data Final é Obrigatória.") : X_Erro = True
+            End If
+
+            If Not IsNumeric(txt_Empresa.Text) Then
+                Provider_Erro(ErrorProvider, txt_Empresa, "O Código da Empresa é Obrigatório.") : X_Erro = True
+            End If
+
+            If Not IsNumeric(txt_Filial.Text) Then
+                Provider_Erro(ErrorProvider, txt_Filial, "O Código da Filial é Obrigatório.") : X_Erro = True
+            End If
+
+            If Trim(txt_Caminho_Arquivo.Text) = "" Then
+                Provider_Erro(ErrorProvider, txt_Caminho_Arquivo, "O Caminho do Arquivo é Obrigatório.") : X_Erro = True
+            End If
+
+            If X_Erro OrElse Verifica_ErrorProvider(Me, ErrorProvider) Then
+                MsgBox("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                Seta_Foco_Erro(ErrorProvider, Me)
+                Exit Sub
+            End If
+
+            If Not IO.Directory.Exists(txt_Caminho_Arquivo.Text) Then IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+
+            TreeView.Nodes.Clear()
+            st_Status.Text = "Aguarde... Gerando Arquivo RPS."
+            Application.DoEvents()
+
+            Select Case Cod_Rais_Municipio
+                Case "3304557" ' Rio de Janeiro - RJ
+                    GerarNFSeRioDeJaneiro()
+                Case "3516408" ' Franco da Rocha - SP
+                    GerarNFSeFrancoDaRocha()
+                Case Else
+                    MsgBox("Layout do Arquivo RPS não disponível para o Município da Filial.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                    Exit Sub
+            End Select
+
+            st_Status.Text = "Pronto."
+            MsgBox("Arquivo RPS Gerado com Sucesso!", MsgBoxStyle.Information, My.Application.Info.Title)
+        Catch ex As Exception
+            Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
+        End Try
+    End Sub
+
     Private Sub GerarNFSeFrancoDaRocha()
         Dim filtros As New FiltrosGerarNFSe()
         filtros.CaminhoArquivo = txt_Caminho_Arquivo.Text

@@ -234,7 +234,7 @@ Partial Public Class frm_Exportar_SPED_Fiscal
         Return sb.ToString()
     End Function
 
-    Private Function GerarLinhasBloco205(ByRef logAlteracao As ProdutoLog, gerarBlocoAuxiliar As Boolean, ByRef contadorLinhas As Integer) As String
+    Friend Shared Function GerarLinhasBloco205(ByRef logAlteracao As ProdutoLog, gerarBlocoAuxiliar As Boolean, ByRef contadorLinhas As Integer) As String
 
         ' With no log, the result is empty and the counter is left unchanged.
         If logAlteracao IsNot Nothing Then
@@ -267,7 +267,7 @@ Partial Public Class frm_Exportar_SPED_Fiscal
     ''' DataLog fills both the start and end dates. The old value moves to field 05 and the
     ''' description field stays empty.
     ''' </summary>
-    Private Function GerarLinhasBloco205Auxiliar(ByRef logAlteracao As ProdutoLog)
+    Private Shared Function GerarLinhasBloco205Auxiliar(ByRef logAlteracao As ProdutoLog)
 
         Dim sb As New StringBuilder
 
@@ -288,7 +288,7 @@ Partial Public Class frm_Exportar_SPED_Fiscal
 
     End Function
 
-    Private Function GerarLinhasBloco210(ByRef produtos As List(Of ProdutoBloco210), ByRef contadorLinhas As Integer)
+    Friend Shared Function GerarLinhasBloco210(ByRef produtos As List(Of ProdutoBloco210), ByRef contadorLinhas As Integer, Optional utilizarCodigoIdentificacao As Boolean = False)
 
         Dim sb As New StringBuilder
         ' The counter is raised by the list size before the loop, one line per product. An empty
@@ -300,7 +300,9 @@ Partial Public Class frm_Exportar_SPED_Fiscal
             sb.Append("|")
             sb.Append("0210")
             sb.Append("|")
-            sb.Append(r.CodigoProduto)
+            ' The component is named as its 0200 line names it: by CD_IDENTIFICACAO when the
+            ' company codes its items that way.
+            sb.Append(If(utilizarCodigoIdentificacao, r.CodigoIdentificacao, CStr(r.CodigoProduto)))
             sb.Append("|")
             sb.Append(Format(CDbl(r.Quantidade), "F6"))
             sb.Append("|")
@@ -345,7 +347,7 @@ Partial Public Class frm_Exportar_SPED_Fiscal
 
     End Function
 
-    Private Function GerarLinhasBloco220(ByRef produtos As List(Of ProdutoBloco220), ByRef contadorLinhas As Integer)
+    Friend Shared Function GerarLinhasBloco220(ByRef produtos As List(Of ProdutoBloco220), ByRef contadorLinhas As Integer, Optional versaoLayout As String = "")
 
         Dim sb As New StringBuilder
         ' The count is added up front, one line per unit conversion.
@@ -360,6 +362,11 @@ Partial Public Class frm_Exportar_SPED_Fiscal
             sb.Append("|")
             sb.Append(Format(r.FatorConversao, "F6"))
             sb.Append("|")
+            ' Layout 017 (2023) on adds the barcode of the converted unit.
+            If versaoLayout >= "017" Then
+                sb.Append(r.CodigoBarra)
+                sb.Append("|")
+            End If
             sb.AppendLine()
 
         Next

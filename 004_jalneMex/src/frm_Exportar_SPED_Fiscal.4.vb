@@ -391,7 +391,7 @@ Partial Public Class frm_Exportar_SPED_Fiscal
     ''' include DT_EMISSAO, CD_FILIAL and CD_EMPRESA, even though the outer SELECT does not return
     ''' them.
     ''' </summary>
-    Private Function ObterSQLRegistros0200OrdemProducao(filtro As String) As Object
+    Friend Shared Function ObterSQLRegistros0200OrdemProducao(filtro As String) As Object
 
         Dim strSql As StringBuilder = New StringBuilder
 

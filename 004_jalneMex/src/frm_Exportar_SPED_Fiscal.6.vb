@@ -241,4 +241,131 @@ Partial Public Class frm_Exportar_SPED_Fiscal
         End Try
     End Sub
 
+
+    ''' <summary>
+    ''' Writes the branch's SPED Fiscal (EFD ICMS/IPI) file for the period: block 0 (GeracaoBloco0),
+    ''' H (GeracaoBlocoH), K (GeracaoBlocoK), 1 (GeracaoBloco1) and block 9 with the count of every
+    ''' record written. With X_PDV the host's company, branch, period and file stand in for the
+    ''' screen's, as in frm_Exportar_Sintegra.
+    ''' </summary>
+    Private Sub btn_Executar_Click(sender As Object, e As EventArgs) Handles btn_Executar.Click
+        TreeView.Nodes.Clear()
+
+        Dim Arquivo_Executar As String = "SPED_Fiscal_" & lbl_Empresa.Text & "_Filial_" & txt_Filial.Text & ".txt"
+        If X_PDV Then
+            txt_Caminho_Arquivo.Text = Ds_Caminho_Arquivo
+            txt_DtInicial.Text = Dt_Inicial
+            txt_DtFinal.Text = Dt_Final
+            txt_Empresa.Text = CStr(Codigo_Empresa)
+            txt_Filial.Text = CStr(Codigo_Filial)
+            Arquivo_Executar = Ds_Nome_Arquivo
+        End If
+
+        If Not IsDate(txt_DtInicial.Text) Then Provider_Erro(ErrorProvider, txt_DtInicial, "A Data Inicial é Obrigatória.")
+        If Not IsDate(txt_DtFinal.Text) Then Provider_Erro(ErrorProvider, txt_DtFinal, "A Data Final é Obrigatória.")
+        If Not IsNumeric(txt_Empresa.Text) Then Provider_Erro(ErrorProvider, txt_Empresa, "O Código da Empresa é Obrigatório.")
+        If Not IsNumeric(txt_Filial.Text) Then Provider_Erro(ErrorProvider, txt_Filial, "O Código da Filial é Obrigatório.")
+        If cmb_Gerar_Registro_Inventario.SelectedIndex = 1 AndAlso Not IsDate(txt_DtInventario.Text) Then
+            Provider_Erro(ErrorProvider, txt_DtInventario, "A Data do Inventário é Obrigatória.")
+        End If
+
+        If Verifica_ErrorProvider(Me, ErrorProvider) Then
+            MsgBox("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+            Seta_Foco_Erro(ErrorProvider, Me)
+            Exit Sub
+        End If
+
+        Dim tbConfiguracoes As New ADODB.Recordset
+        Try
+            Dim Inicio As DateTime = Now
+            Dim cmd As New ADODB.Command
+            cmd.ActiveConnection = CnBanco
+            cmd.CommandText = "SELECT * FROM DBO.SEL_EXPORTA_SPED_FISCAL_ABERTURA_ARQUIVO_DIGITAL WHERE (CD_FILIAL = ?) AND (CD_EMPRESA = ?)"
+            cmd.Parameters.Append(cmd.CreateParameter("CD_FILIAL", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, CInt(txt_Filial.Text)))
+            cmd.Parameters.Append(cmd.CreateParameter("CD_EMPRESA", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, CInt(txt_Empresa.Text)))
+            tbConfiguracoes = cmd.Execute()
+
+            If tbConfiguracoes.RecordCount = 0 Then
+                MsgBox("Atenção! Filial não Configurada para Geração do SPED Fiscal.", MsgBoxStyle.Critical, My.Application.Info.Title)
+                Exit Sub
+            End If
+
+            Call Loading_Inicia()
+
+            Dim parametros As New ParametroPesquisa With {
+                .DataInicio = CDate(txt_DtInicial.Text),
+                .DataFinal = CDate(txt_DtFinal.Text),
+                .CodigoEmpresa = CInt(txt_Empresa.Text),
+                .CodigoFilial = CInt(txt_Filial.Text),
+                .GerarRegistroInventario = cmb_Gerar_Registro_Inventario.SelectedIndex = 1,
+                .GerarInventarioEstoqueTerceiros = cmb_Gerar_Inventario_Estoque_Terceiros.SelectedIndex = 1,
+                .MotivoApresentacaoInventario = cmb_MotivoApresentacaoInventario.SelectedIndex + 1,
+                .Finalidade = CType(Math.Max(cmb_Finalidade.SelectedIndex, 0), TipoDeclaracao),
+                .VersaoLayout = CInt(Val(cmb_Versao_Layout.Text))}
+            If parametros.GerarRegistroInventario Then parametros.DataInventario = CDate(txt_DtInventario.Text)
+
+            Dim arquivo As New System.Text.StringBuilder
+            Dim bloco0 = New GeracaoBloco0(parametros, ProgressBar, st_Status, tbConfiguracoes).GerarBloco0(ObterVersaoLayout())
+            arquivo.Append(bloco0)
+
+            tbConfiguracoes.MoveFirst()
+            arquivo.Append(New GeracaoBlocoH(parametros, ProgressBar, st_Status, tbConfiguracoes).GerarBlocoH())
+
+            ' Without block K (setting X_BLOCO_K) GeracaoBlocoK writes nothing: the block opens
+            ' with no data and closes counting its two lines.
+            Dim blocoK = New GeracaoBlocoK(parametros, ProgressBar, st_Status, CBool(tbConfiguracoes.Fields("X_BLOCO_K").Value)).GerarBlocoK()
+            If blocoK = "" Then
+                blocoK = "|K001|1|" & Environment.NewLine & "|K990|2|" & Environment.NewLine
+            End If
+            arquivo.Append(blocoK)
+
+            arquivo.Append(New GeracaoBloco1(parametros, ProgressBar, st_Status).GerarBloco1(bloco0))
+            arquivo.Append(GerarBloco9(arquivo.ToString()))
+
+            If Not System.IO.Directory.Exists(txt_Caminho_Arquivo.Text) Then System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            Dim Arquivo_Atual As String = System.IO.Path.Combine(txt_Caminho_Arquivo.Text, Arquivo_Executar)
+            System.IO.File.WriteAllText(Arquivo_Atual, arquivo.ToString(), System.Text.Encoding.GetEncoding("ISO-8859-1"))
+
+            Dim Tempo As TimeSpan = Now.Subtract(Inicio)
+            TreeView.Nodes.Add("Informações Arquivo SPED Fiscal.")
+            TreeView.Nodes.Add("Arquivo Gerado: " & Arquivo_Atual)
+            TreeView.Nodes.Add("Tempo decorrido: " & Tempo.TotalMinutes.ToString("0.000000") & " minutos e " & Tempo.TotalSeconds.ToString("0.000000") & " segundos")
+            TreeView.Nodes.Add("Operação Concluída com Sucesso.")
+            For i As Integer = 0 To TreeView.Nodes.Count - 1
+                If Mid(TreeView.Nodes.Item(i).Text, 1, 16) = "Arquivo Gerado: " Then TreeView.Nodes.Item(i).BackColor = Color.Lavender
+            Next
+
+            ProgressBar.Visible = False
+            st_Status.Text = "Pronto."
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Name)
+        Finally
+            Call Loading_Fim()
+            If tbConfiguracoes.State = 1 Then tbConfiguracoes.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Block 9, the file's closing: one 9900 per record type with its count (block 9's own
+    ''' records included), 9990 with the lines of the block and 9999 with the lines of the file.
+    ''' </summary>
+    Private Shared Function GerarBloco9(ByVal arquivo As String) As String
+        Dim registros = arquivo.Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(linha) linha.Split("|"c)(1)).ToList()
+        Dim grupos = registros.GroupBy(Function(registro) registro).ToList()
+        ' 9001, 9990 and 9999 once each; 9900 once per record type of the file and of block 9.
+        Dim linhas9900 As Integer = grupos.Count + 4
+        Dim bloco9 As New System.Text.StringBuilder
+        bloco9.AppendLine("|9001|0|")
+        For Each grupo In grupos
+            bloco9.AppendLine("|9900|" & grupo.Key & "|" & grupo.Count() & "|")
+        Next
+        bloco9.AppendLine("|9900|9001|1|")
+        bloco9.AppendLine("|9900|9900|" & linhas9900 & "|")
+        bloco9.AppendLine("|9900|9990|1|")
+        bloco9.AppendLine("|9900|9999|1|")
+        bloco9.AppendLine("|9990|" & (linhas9900 + 3) & "|")
+        bloco9.AppendLine("|9999|" & (registros.Count + linhas9900 + 3) & "|")
+        Return bloco9.ToString()
+    End Function
+
 End Class

@@ -121,7 +121,7 @@ Partial Public Class frm_Importar_Dados
             Case 5
                 Call Importar_Arquivo_Lcto_Diario()
             Case 6
-                Call Importar_Miderix_Dados()
+                Call Importar_Bluelynx_Dados()
             Case 7
                 Call ImportarArquivoContasReceberReembolsoDespesas()
             Case 8

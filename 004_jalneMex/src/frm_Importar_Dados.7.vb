@@ -755,6 +755,33 @@ Partial Public Class frm_Importar_Dados
     Private Shared Function LiteralNumerico(valor As String) As String
         Return Decimal.Parse(Trim(valor), NumberStyles.Integer Or NumberStyles.AllowDecimalPoint, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture)
     End Function
+
+    ''' <summary>
+    ''' The product that holds the file's code among its identification codes
+    ''' (TBL_MATERIAIS_CODIGOS_IDENTIFICACAO); 0 when none does.
+    ''' </summary>
+    Private Function BuscarCodigoMaterial(identificacao As String) As Integer
+        Return RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT CD_MATERIAL FROM DBO.TBL_MATERIAIS_CODIGOS_IDENTIFICACAO WHERE CD_IDENTIFICACAO = ?", identificacao)
+    End Function
+
+    ''' <summary>
+    ''' Records the code of a product just registered from the file among its identification codes,
+    ''' so BuscarCodigoMaterial finds it on the next import.
+    ''' </summary>
+    ''' <summary>
+    ''' ORDEM DE COMPRA (index 10). No file in this checkout holds the layout of a purchase-order
+    ''' file or the purchase-order tables, so the import says so and reads nothing.
+    ''' </summary>
+    Private Sub ImportarArquivoOrdemCompra()
+        MsgBox("O Layout de Importação de Ordem de Compra não está disponível.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+    End Sub
+
+    Private Sub CadastrarIdentificacaoFilial(identificacao As Short)
+        Dim codigo As String = identificacao.ToString(CultureInfo.InvariantCulture)
+        Dim repositorio = RepositorioBaseEmpresarial.ObterInstancia
+        If BuscarCodigoMaterial(codigo) > 0 Then Exit Sub
+        repositorio.ExecutarComando("INSERT INTO DBO.TBL_MATERIAIS_CODIGOS_IDENTIFICACAO (CD_IDENTIFICACAO, CD_MATERIAL) SELECT CD_IDENTIFICACAO, CD_MATERIAL FROM DBO.TBL_MATERIAIS WHERE CD_IDENTIFICACAO = ?", codigo)
+    End Sub
 #End Region
 
 End Class

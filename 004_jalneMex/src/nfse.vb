@@ -26,7 +26,7 @@ Public Class nfse
         Try
             _Conexao.Conectar(True)
 
-            For Each Pasta In {"Canceladas", "Enviadas", "Geradas", "Lotes", "Schemas", "Validacao"}
+            For Each Pasta In {"Assinadas", "Canceladas", "Enviadas", "Geradas", "Lotes", "Schemas", "Validacao"}
                 If Not System.IO.Directory.Exists(My.Application.Info.DirectoryPath & "\NFSe\" & Pasta) Then
                     System.IO.Directory.CreateDirectory(My.Application.Info.DirectoryPath & "\NFSe\" & Pasta)
                 End If

@@ -1,6 +1,4 @@
-Imports Mivorio.Empresarial.Design.ViewModels.Login
 Imports Mivorio.Empresarial.Entities.PDV
-Imports Mivorio.Empresarial.Entities.Padroes.Enum
 Imports Mivorio.Empresarial.Repositorio.PDV
 Imports prj_PDV
 
@@ -8,8 +6,8 @@ Imports prj_PDV
 
 ''' <summary>
 ''' The point-of-sale program (002) on the database of db/ (schema.sql and seed.sql loaded by
-''' db/setup.sh on localhost:5432): the login as frm_Principal.ChamarTelaLogin joins it
-''' (LoginViewModel.Entrar, then IntegracaoLogin.IntegrarDados), a sale written as the program
+''' db/setup.sh on localhost:5432): the login through frm_Principal.ChamarTelaLogin (the login view,
+''' then IntegracaoLogin.IntegrarDados), a sale written as the program
 ''' writes it, and the program's own T-SQL through the ADODB stand-in.
 ''' </summary>
 Public Class BancoTests
@@ -19,11 +17,9 @@ Public Class BancoTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    ''' <summary>Logs in as the seed's user ADMIN / admin on conexao.xml's connection.</summary>
+    ''' <summary>Logs in as the seed's user ADMIN / admin on conexao.xml's connection, through frm_Principal's login view.</summary>
     Private Shared Sub Entrar()
-        Dim tela As New LoginViewModel(Sistema.PDV, "1.0.0.0") With {.Usuario = "ADMIN", .Senha = "admin"}
-        Assert.True(tela.Entrar(), tela.MensagemErro)
-        Call New IntegracaoLogin().IntegrarDados(tela.DadosLoginRealizado)
+        Principal()
     End Sub
 
     ''' <summary>The program's connection (ConexaoBd.CnBanco), opened by the login.</summary>

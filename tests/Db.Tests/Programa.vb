@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Windows.Forms
 
 ''' <summary>
 ''' 002's modules (Variaveis, ConexaoBd, Funcoes) are Friend to prjPDV.exe: the tests read their
@@ -14,6 +15,31 @@ Friend Module Programa
 
     Public Function Valor(nomeModulo As String, campo As String) As Object
         Return Modulo(nomeModulo).GetField(campo, Todos).GetValue(Nothing)
+    End Function
+
+    ''' <summary>
+    ''' The program's main window, built as the login builds it: frm_Principal's constructor shows the
+    ''' login view (ChamarTelaLogin), where the seed's user ADMIN / admin is typed in and Entrar
+    ''' clicked, as a user does; IntegracaoLogin then loads the user's settings. Built once.
+    ''' </summary>
+    Public Function Principal() As Form
+        Dim formularios = Modulo("My.MyProject").GetProperty("Forms", Todos).GetValue(Nothing)
+        Dim relogio As New Timer With {.Interval = 100}
+        AddHandler relogio.Tick, Sub()
+                                     Dim tela = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "LoginView")
+                                     If tela Is Nothing Then Return
+                                     relogio.Stop()
+                                     Dim campos = tela.Controls.OfType(Of TextBox)().OrderBy(Function(c) c.Top).ToArray()
+                                     campos(0).Text = "ADMIN"
+                                     campos(1).Text = "admin"
+                                     tela.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Entrar").PerformClick()
+                                 End Sub
+        relogio.Start()
+        Try
+            Return CType(formularios.GetType().GetProperty("frm_Principal").GetValue(formularios), Form)
+        Finally
+            relogio.Dispose()
+        End Try
     End Function
 
     Public Function Chamar(nomeModulo As String, funcao As String, ParamArray argumentos() As Object) As Object

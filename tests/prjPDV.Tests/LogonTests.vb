@@ -2,7 +2,8 @@ Imports Xunit
 
 ''' <summary>
 ''' The login (frm_Logon.Conectar) through Sub Main, against the database of db/setup.sh, with
-''' conexao.xml and configuracao_inicial.xml beside the program as ./start.sh puts them.
+''' conexao.xml and configuracao_inicial.xml beside the program as ./start.sh puts them, once the
+''' login view of frm_Principal's constructor was passed (Programa) with the seed's ADMIN / admin.
 ''' </summary>
 Public Class LogonTests
 
@@ -10,7 +11,7 @@ Public Class LogonTests
         Dim Campo = Function(Nome As String) Logon.Controls.Find(Nome, True).Single()
         Campo("cmb_Conexao").Text = "PDV"
         Campo("txt_Usuario").Text = Usuario
-        Campo("txt_Senha").Text = "qualquer"
+        Campo("txt_Senha").Text = "admin"
         CType(Campo("cmd_Conectar"), Button).PerformClick()
         If Application.OpenForms.Cast(Of Form).Any(Function(f) f.Name = "frm_Principal" AndAlso f.Visible) Then Programa.Anotar("frm_Principal aberta")
     End Sub

@@ -8,8 +8,9 @@ Imports Xunit
 ''' <summary>
 ''' Runs prjPDV.exe's Sub Main in a domain of its own, where the program is the entry assembly, so
 ''' My.Application.Info.DirectoryPath is the folder of the program and of conexao.xml, as when
-''' ./start.sh starts it. Acao runs on the program's message loop once frm_Logon is shown, with the
-''' login window; every message box the program shows is closed and its text returned.
+''' ./start.sh starts it. The login view that frm_Principal's constructor shows while frm_Logon loads
+''' is passed with the seed's user; Acao then runs on the program's message loop once frm_Logon is
+''' shown, with the login window; every message box the program shows is closed and its text returned.
 ''' </summary>
 Public NotInheritable Class Programa
     Inherits MarshalByRefObject
@@ -19,6 +20,7 @@ Public NotInheritable Class Programa
     Private Shared Acao As AcaoLogon
     Private Shared Relogio As Timer
     Private Shared ReadOnly Textos As New List(Of String)
+    Private Shared ReadOnly Vistas As New List(Of Form)
     Private Shared Feito As Boolean
     Private Shared Rodando As Boolean
     Private Shared Observando As Boolean
@@ -40,7 +42,7 @@ Public NotInheritable Class Programa
     Public Shared Function Executar(Acao As AcaoLogon) As List(Of String)
         Dim Pasta As String = Path.GetDirectoryName(New Uri(GetType(Programa).Assembly.CodeBase).LocalPath)
         ' One domain for every run: WinForms under Mono does not come back in a second one.
-        If Dominio Is Nothing Then Dominio = AppDomain.CreateDomain("prjPDV", Nothing, New AppDomainSetup With {.ApplicationBase = Pasta})
+        If Dominio Is Nothing Then Dominio = AppDomain.CreateDomain("prjPDV", Nothing, New AppDomainSetup With {.ApplicationBase = Pasta, .ConfigurationFile = Path.Combine(Pasta, "prjPDV.exe.config")})
         Dim Remoto = CType(Dominio.CreateInstanceAndUnwrap(GetType(Programa).Assembly.FullName, GetType(Programa).FullName), Programa)
         Return Remoto.Rodar(Path.Combine(Pasta, "prjPDV.exe"), Acao)
     End Function
@@ -58,14 +60,49 @@ Public NotInheritable Class Programa
         Observando = True
         AppDomain.CurrentDomain.ExecuteAssembly(Exe)
         Relogio.Dispose()
+        ' frm_Principal, built by the login and never shown, is dropped, so that the next run builds
+        ' it again as a new start of the program does.
+        Dim Formularios = Assembly.LoadFrom(Exe).GetType("prj_PDV.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Dim Principal = Formularios.GetType().GetField("m_frm_Principal", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance)
+        CType(Principal.GetValue(Formularios), Form)?.Dispose()
+        Principal.SetValue(Formularios, Nothing)
         Return New List(Of String)(Textos)
+    End Function
+
+    ''' <summary>frm_Principal, the program's main window (the default instance the login builds).</summary>
+    Public Shared Function Principal() As Form
+        Dim Formularios = Assembly.GetEntryAssembly().GetType("prj_PDV.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Return CType(Formularios.GetType().GetProperty("frm_Principal").GetValue(Formularios), Form)
     End Function
 
     Private Shared Sub Relogio_Tick(sender As Object, e As EventArgs)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            ' frm_Logon's load reaches frm_Principal, whose constructor shows the login view first
+            ' (ChamarTelaLogin): the seed's user is typed in and Entrar clicked, as a user does. It
+            ' must succeed, as closing it without a login ends the process (End).
+            If f.GetType().Name = "LoginView" AndAlso f.Visible AndAlso Not Vistas.Contains(f) Then
+                Vistas.Add(f)
+                Textos.Add("Janela: " & f.Text)
+                Dim Campos = f.Controls.OfType(Of TextBox)().OrderBy(Function(c) c.Top).ToArray()
+                Campos(0).Text = "ADMIN"
+                Campos(1).Text = "admin"
+                f.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Entrar").PerformClick()
+                Dim Mensagem = f.Controls.OfType(Of Label)().Last().Text
+                If Mensagem <> "" Then Textos.Add("Erro: " & Mensagem)
+                Return
+            End If
             If f.Name = "frm_Erros" AndAlso f.Visible Then
                 Textos.Add("Erro: " & f.Controls.Find("txt_Erro", True).Single().Text)
                 f.Close()
+                Return
+            End If
+            ' The company and branch choice frm_Principal opens as it loads: the seed's company 1 and
+            ' branch 1 are typed in and confirmed.
+            If f.Name = "frm_Empresa_Selecao" AndAlso f.Visible Then
+                Textos.Add("Janela: " & f.Text)
+                f.Controls.Find("txt_Empresa", True).Single().Text = "1"
+                f.Controls.Find("txt_Filial", True).Single().Text = "1"
+                CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
                 Return
             End If
             If f.GetType().Name = "MessageBoxForm" Then

@@ -40,6 +40,11 @@ Namespace Mivorio.Empresarial.Repositorio.Faturamentos
             Return Repositorio.BuscarPorQuery(Of Integer)("SELECT COUNT(*) FROM DBO.TBL_PEDIDOS_TIPOS WHERE CD_TIPO_PEDIDO = ?", codigoTipoPedido)
         End Function
 
+        ''' <summary>The fiscal document of type T (its [Table]) with that key.</summary>
+        Public Function ObterLancamentoFiscal(Of T)(ByVal codigoLancamento As Integer) As T
+            Return ObterEntidade(Of T)(codigoLancamento)
+        End Function
+
         Public Function AdicionarParcela(ByVal parcela As TituloReceberParcela) As Integer
             Return InserirEntidade(parcela)
         End Function

@@ -1,0 +1,111 @@
+Imports System.Threading.Tasks
+
+Namespace Global.Mivorio.Empresarial.Entities
+
+''' <summary>
+''' The Z reductions of a fiscal printer in TBL_PDV_REDUCAO_Z. ProcessarReducoes records the last
+''' reduction the printer holds, read through Pririro's ImpressoraFiscal (model 1); the other models'
+''' vendor DLLs give it as text in their own layouts, which this class does not read, and nothing is
+''' recorded for them. ChamarProcessamentoParalelo sends the reductions of the date range that are
+''' not yet transmitted, one by one, through frm_Principal.EnviarReducaoZFisco, and returns at once.
+''' It stands in the namespace frm_Principal imports for it, beside the entity of the same name in
+''' Mivorio.Empresarial.Entities.PDV.
+''' </summary>
+Public Class ReducaoZ
+
+    Private ReadOnly _codigoImpressora As Integer
+    Private ReadOnly _modeloImpressora As Integer
+    Private ReadOnly _reducaoPendente As Boolean
+    Private ReadOnly _dataInicial As String
+    Private ReadOnly _dataFinal As String
+
+    ''' <param name="reducaoPendente">True right after the reduction was issued: it is recorded once;
+    ''' False records it again over the row already there (a copy of the day's movement).</param>
+    Public Sub New(codigoImpressora As Integer, modeloImpressora As Integer, reducaoPendente As Boolean)
+        _codigoImpressora = codigoImpressora
+        _modeloImpressora = modeloImpressora
+        _reducaoPendente = reducaoPendente
+    End Sub
+
+    ''' <param name="dataInicial">yyyyMMdd, as FormatarDataUniversal gives it.</param>
+    Public Sub New(codigoImpressora As Integer, modeloImpressora As Integer, dataInicial As String, dataFinal As String)
+        _codigoImpressora = codigoImpressora
+        _modeloImpressora = modeloImpressora
+        _dataInicial = dataInicial
+        _dataFinal = dataFinal
+    End Sub
+
+    Public Sub ProcessarReducoes()
+        If _modeloImpressora <> 1 OrElse prj_PDV.Variaveis.ImpressoraECF Is Nothing Then Exit Sub
+
+        Dim dados = prj_PDV.Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao
+        Dim lancamento As Integer = prj_PDV.Funcoes.retornarValorConsulta(Of Integer)(
+            $"SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = {_codigoImpressora} AND NR_CONTADOR_REDUCAO_Z = {dados.NumeroReducoes}", 0, False)
+        If lancamento > 0 AndAlso _reducaoPendente Then Exit Sub
+
+        Dim valores As New List(Of Object) From {
+            dados.DataMovimento, prj_PDV.Funcoes.Busca_DataHora_Servidor(1), dados.NumeroReducoes, dados.ContadorReinicioOperacao,
+            dados.NumeroCupomReducao, dados.CupomInicial, dados.CupomFinal, dados.NumeroCuponsEmitidos,
+            dados.NumeroOperacoesNaoFiscais, dados.NumeroRelatoriosGerenciais, dados.NumeroImpressoesFitaDetalhe,
+            dados.VendaBruta, dados.GrandeTotal, dados.VendaBruta - dados.CancelamentoTotal - dados.DescontoTotal + dados.AcrescimoTotal,
+            dados.AcrescimoICMS, dados.CancelamentoICMS, dados.DescontoICMS, dados.IsencaoICMS, dados.NaoIncidenciaICMS, dados.SubstituicaoICMS,
+            dados.AcrescimoISSQN, dados.CancelamentoISSQN, dados.DescontoISSQN, dados.IsencaoISSQN, dados.NaoIncidenciaISSQN, dados.SubstituicaoISSQN}
+
+        Dim colunas As String = "DT_MOVIMENTO, DT_REDUCAO_Z, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_REINICIO, " &
+                                "NR_CONTADOR_ORDEM_OPERACAO, NR_DOCUMENTO_INICIAL, NR_DOCUMENTO_FINAL, NR_CONTADOR_CUPOM_FISCAL, " &
+                                "NR_CONTADOR_CUPOM_NAO_FISCAL, NR_CONTADOR_RELATORIO_GERENCIAL, NR_CONTADOR_FITA_DETALHE, " &
+                                "VL_TOTAL_BRUTO, VL_TOTAL_GERAL, VL_VENDA_LIQUIDA, " &
+                                "VL_ICMS_ACRESCIMO, VL_ICMS_CANCELADO, VL_ICMS_DESCONTO, VL_ICMS_ISENTO, VL_ICMS_NAO_INCIDENCIA, VL_ICMS_SUBSTITUICAO_TRIBUTARIA, " &
+                                "VL_ISSQN_ACRESCIMO, VL_ISSQN_CANCELADO, VL_ISSQN_DESCONTO, VL_ISSQN_ISENTO, VL_ISSQN_NAO_ICIDENCIA, VL_ISSQN_SUBSTITUICAO_TRIBUTARIA"
+        Dim nomes() As String = colunas.Split(","c).Select(Function(c) c.Trim()).ToArray()
+
+        Dim sql As String
+        If lancamento > 0 Then
+            sql = "UPDATE DBO.TBL_PDV_REDUCAO_Z SET " & String.Join(", ", nomes.Select(Function(c) c & " = ?")) &
+                  ", CD_USUARIOAT = ?, DT_ATUALIZACAO = ? WHERE CD_LANCAMENTO = " & lancamento
+            valores.Add(prj_PDV.Variaveis.Codigo_Usuario)
+            valores.Add(Now)
+        Else
+            sql = "INSERT INTO DBO.TBL_PDV_REDUCAO_Z (" & colunas & ", CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
+                  "VALUES (" & String.Join(", ", nomes.Select(Function(c) "?")) & ", ?, ?, ?, ?, 0, ?, ?)"
+            valores.AddRange({prj_PDV.Variaveis.Codigo_Empresa, prj_PDV.Variaveis.Codigo_Filial, _codigoImpressora, prj_PDV.Variaveis.Nr_Fabricacao_ECF, prj_PDV.Variaveis.Codigo_Usuario, Now})
+        End If
+
+        Dim cmd As New ADODB.Command
+        cmd.ActiveConnection = prj_PDV.ConexaoBd.CnBanco
+        cmd.CommandText = sql
+        For Each valor In valores
+            cmd.Parameters.Append(cmd.CreateParameter("", Tipo(valor), ADODB.ParameterDirectionEnum.adParamInput, 0, valor))
+        Next
+        cmd.Execute()
+    End Sub
+
+    Private Shared Function Tipo(valor As Object) As ADODB.DataTypeEnum
+        If TypeOf valor Is Date Then Return ADODB.DataTypeEnum.adDate
+        If TypeOf valor Is Decimal Then Return ADODB.DataTypeEnum.adNumeric
+        If TypeOf valor Is String Then Return ADODB.DataTypeEnum.adVarWChar
+        Return ADODB.DataTypeEnum.adInteger
+    End Function
+
+    Public Sub ChamarProcessamentoParalelo()
+        Dim lancamentos As New List(Of Integer)
+        Dim rs As New ADODB.Recordset
+        rs.Open($"SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = {_codigoImpressora} AND X_TRANSMITIDA = 0 " &
+                $"AND DT_CADASTRO >= '{_dataInicial}' AND DT_CADASTRO < '{Date.ParseExact(_dataFinal, "yyyyMMdd", Nothing).AddDays(1):yyyyMMdd}' ORDER BY CD_LANCAMENTO", prj_PDV.ConexaoBd.CnBanco)
+        Do Until rs.EOF
+            lancamentos.Add(CInt(rs.Fields("CD_LANCAMENTO").Value))
+            rs.MoveNext()
+        Loop
+        rs.Close()
+
+        Dim principal = prj_PDV.My.MyProject.Forms.frm_Principal
+        Task.Run(Sub()
+                     For Each lancamento In lancamentos
+                         principal.Invoke(Sub() principal.EnviarReducaoZFisco(False, lancamento))
+                     Next
+                 End Sub)
+    End Sub
+
+End Class
+
+End Namespace

@@ -1,0 +1,154 @@
+Imports System.Diagnostics
+Imports System.IO
+Imports System.Security.Cryptography.X509Certificates
+Imports System.Windows.Forms
+Imports System.Xml
+Imports jalneMex
+
+' The RPS of a service note as frm_Notas_Faturamento's NFS-e sending builds it (XML_RPS, then
+' Assinar_XML into Assinadas, then Grava_XML_DataBase), on rows in PostgreSQL and with a
+' self-made certificate in the user's certificate store.
+Public Class NfseTests
+
+    Private Const Conexao As String = "Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost"
+    Private Const Lancamento As Integer = 9101
+    Private Const Cnpj_Filial As String = "11222333000181"
+
+    Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
+        Dim comando As New ADODB.Command
+        comando.ActiveConnection = Variaveis.CnBanco
+        comando.CommandText = sql
+        For Each valor In valores
+            comando.Parameters.Append(comando.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, valor))
+        Next
+        comando.Execute()
+    End Sub
+
+    ' Note 9101 of branch 1: one consulting service of 1000.00 at 5% ISS for customer 4, lot 7.
+    Private Shared Function Preparar() As nfse
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.Codigo_Empresa = 1
+        Variaveis.Codigo_Filial = 1
+
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = ?", Lancamento)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", Lancamento)
+        Executar("DELETE FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO = ?", "rps_" & Cnpj_Filial & "_15_")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, NR_DOCUMENTO, NR_SERIE_NF, DT_EMISSAO, NR_LOTE_NFSE, VL_SERVICOS) " &
+                 "VALUES (?, 1, 1, 4, 15, '1', '2024-03-05 10:20:00', 7, 1000)", Lancamento)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_SERVICOS (CD_LANCAMENTO, CD_ITEM, DS_SERVICO, VL_TOTAL, AL_ISS, VL_BASE_ISS, VL_ISS) " &
+                 "VALUES (?, 1, 'CONSULTORIA', 1000, 5, 1000, 50)", Lancamento)
+        Return New nfse
+    End Function
+
+    Private Shared Function Arquivo(pasta As String) As String
+        Return Path.GetDirectoryName(GetType(nfse).Assembly.Location) & "\NFSe\" & pasta & "\rps_" & Cnpj_Filial & "_15_.xml"
+    End Function
+
+    Private Shared Sub Rodar(programa As String, argumentos As String, pasta As String)
+        Using processo = Process.Start(New ProcessStartInfo(programa, argumentos) With {.WorkingDirectory = pasta, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            processo.StandardOutput.ReadToEnd()
+            processo.StandardError.ReadToEnd()
+            processo.WaitForExit()
+            Assert.Equal(0, processo.ExitCode)
+        End Using
+    End Sub
+
+    Private Shared ReadOnly Chaves As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono", "keypairs")
+    Private Shared Chaves_Antes As String() = {}
+
+    ' A self-signed signing certificate made with openssl; Mono's certmgr puts its key in the
+    ' user's key store, where the certificate store finds it again.
+    Private Shared Function Certificado_Teste() As X509Certificate2
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_nfse_certificado")
+        Directory.CreateDirectory(pasta)
+        Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFSE TESTE jalneMex/O=PDV"" -addext keyUsage=digitalSignature", pasta)
+        Rodar("openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1", pasta)
+        If Directory.Exists(Chaves) Then Chaves_Antes = Directory.GetFiles(Chaves)
+        Rodar("certmgr", "-importKey -c -p teste My cert.pfx", pasta)
+        Dim certificado As New X509Certificate2(Path.Combine(pasta, "cert.pfx"), "teste")
+        Dim loja As New X509Store("MY", StoreLocation.CurrentUser)
+        loja.Open(OpenFlags.ReadWrite)
+        loja.Add(certificado)
+        loja.Close()
+        Return certificado
+    End Function
+
+    Private Shared Sub Remover(certificado As X509Certificate2)
+        Dim loja As New X509Store("MY", StoreLocation.CurrentUser)
+        loja.Open(OpenFlags.ReadWrite)
+        loja.Remove(certificado)
+        loja.Close()
+        For Each chave In Directory.GetFiles(Chaves).Except(Chaves_Antes)
+            File.Delete(chave)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub RPS_GeradoDaNota_AssinadoComOCertificado_VerificaEFicaGravado()
+        Dim nfse = Preparar()
+        Dim certificado = Certificado_Teste()
+        Try
+          Using New FechaMensagens
+            Assert.True(nfse.XML_RPS(CStr(Lancamento), "15", "GINFES", Cnpj_Filial, certificado.Subject, "3550308"))
+
+            Dim gerado As New XmlDocument
+            gerado.Load(Arquivo("Geradas"))
+            Dim ns As New XmlNamespaceManager(gerado.NameTable)
+            ns.AddNamespace("n", "http://www.abrasf.org.br/ABRASF/arquivos/nfse.xsd")
+            Dim lote = gerado.SelectSingleNode("/n:EnviarLoteRpsEnvio/n:LoteRps", ns)
+            Assert.Equal("L7", lote.Attributes("Id").Value)
+            Assert.Equal("7", lote.SelectSingleNode("n:NumeroLote", ns).InnerText)
+            Assert.Equal(Cnpj_Filial, lote.SelectSingleNode("n:Cnpj", ns).InnerText)
+            Dim rps = lote.SelectSingleNode("n:ListaRps/n:Rps/n:InfRps", ns)
+            Assert.Equal("15", rps.SelectSingleNode("n:IdentificacaoRps/n:Numero", ns).InnerText)
+            Assert.Equal("2024-03-05T10:20:00", rps.SelectSingleNode("n:DataEmissao", ns).InnerText)
+            Assert.Equal("1000.00", rps.SelectSingleNode("n:Servico/n:Valores/n:ValorServicos", ns).InnerText)
+            Assert.Equal("50.00", rps.SelectSingleNode("n:Servico/n:Valores/n:ValorIss", ns).InnerText)
+            Assert.Equal("2", rps.SelectSingleNode("n:Servico/n:Valores/n:IssRetido", ns).InnerText)
+            Assert.Equal("0.0500", rps.SelectSingleNode("n:Servico/n:Valores/n:Aliquota", ns).InnerText)
+            Assert.Equal("CONSULTORIA", rps.SelectSingleNode("n:Servico/n:Discriminacao", ns).InnerText)
+            Assert.Equal("22333444000105", rps.SelectSingleNode("n:Tomador/n:IdentificacaoTomador/n:CpfCnpj/n:Cnpj", ns).InnerText)
+            Assert.Equal("3550308", rps.SelectSingleNode("n:Tomador/n:Endereco/n:CodigoMunicipio", ns).InnerText)
+
+            Assert.NotEqual("", nfse.Assinar_XML("15", Arquivo("Geradas"), certificado.Subject, "Assinadas", "Id", 0, Cnpj_Filial))
+
+            Dim assinado As New XmlDocument With {.PreserveWhitespace = True}
+            assinado.Load(Arquivo("Assinadas"))
+            Dim assinatura = DirectCast(assinado.GetElementsByTagName("Signature", "http://www.w3.org/2000/09/xmldsig#")(0), XmlElement)
+            Assert.Same(assinado.DocumentElement, assinatura.ParentNode)
+            ' SignedXml (System.Security) late-bound, as the test project references no System.Security.
+            Dim verificacao As Object = Activator.CreateInstance(Type.GetType("System.Security.Cryptography.Xml.SignedXml, System.Security, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a"), assinado)
+            verificacao.LoadXml(assinatura)
+            Assert.Equal("#L7", CStr(verificacao.SignedInfo.References(0).Uri))
+            Assert.True(CBool(verificacao.CheckSignature(certificado, True)))
+
+            nfse.Grava_XML_DataBase(CStr(Lancamento), "15", Arquivo("Assinadas"))
+            Dim rs As New ADODB.Recordset
+            rs.Open("SELECT IM_XML, NR_DOCUMENTO FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO = 'rps_" & Cnpj_Filial & "_15_'", Variaveis.CnBanco)
+            Assert.False(rs.EOF)
+            Assert.Equal(File.ReadAllBytes(Arquivo("Assinadas")), DirectCast(rs.Fields("IM_XML").Value, Byte()))
+            Assert.Equal(15, CInt(rs.Fields("NR_DOCUMENTO").Value))
+          End Using
+        Finally
+            Remover(certificado)
+        End Try
+    End Sub
+
+    ' A certificate that is not in the store signs nothing: the warning is shown, "" comes back
+    ' and no file reaches Assinadas.
+    <Fact>
+    Public Sub Assinar_XML_SemCertificadoNaLoja_NaoAssina()
+        Dim nfse = Preparar()
+        Assert.True(nfse.XML_RPS(CStr(Lancamento), "15", "GINFES", Cnpj_Filial, "", "3550308"))
+        If File.Exists(Arquivo("Assinadas")) Then File.Delete(Arquivo("Assinadas"))
+
+        Using mensagens As New FechaMensagens
+            Assert.Equal("", nfse.Assinar_XML("15", Arquivo("Geradas"), "CN=CERTIFICADO AUSENTE", "Assinadas", "Id", 0, Cnpj_Filial))
+            Assert.Equal(1, mensagens.Fechadas)
+        End Using
+        Assert.False(File.Exists(Arquivo("Assinadas")))
+    End Sub
+
+End Class

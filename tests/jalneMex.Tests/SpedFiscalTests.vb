@@ -1,0 +1,88 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports jalneMex
+
+' The SPED Fiscal export of company 1, branch 1 (db/seed.sql), run on PostgreSQL through the ADODB
+' stand-in, as a user runs it with frm_Exportar_SPED_Fiscal's Executar button.
+Public Class SpedFiscalTests
+
+    Public Sub New()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+    End Sub
+
+    Private Const Conexao As String = "Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost"
+
+    Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
+        Dim comando As New ADODB.Command
+        comando.ActiveConnection = Variaveis.CnBanco
+        comando.CommandText = sql
+        For Each valor In valores
+            comando.Parameters.Append(comando.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, valor))
+        Next
+        comando.Execute()
+    End Sub
+
+    Private Shared Function Campo(Of T As Control)(tela As Form, nome As String) As T
+        Return DirectCast(tela.Controls.Find(nome, True)(0), T)
+    End Function
+
+    ' One PDV sale of the seed's product in January 2024: the product and its unit are the file's
+    ' 0200 and 0190. The branch's SPED settings: profile A, activity 1 (other), no block K.
+    <Fact>
+    Public Sub Exportacao_VendaNoPeriodo_GravaBlocos0_H_K_1_9ComTotais()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Empresa = 1
+        Variaveis.Codigo_Filial = 1
+        Variaveis.Codigo_Usuario = 1
+
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SPED SET DS_PERFIL = ?, NR_INDICADOR_ATIVIDADE = ? WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", "A", 1, 1, 1)
+        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 900)
+        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 900)
+        Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, DT_EMISSAO, CD_STATUS) VALUES (?, ?, ?, ?, ?)", 900, 1, 1, "2024-01-15", 2)
+        Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_TOTAL) VALUES (?, ?, ?, ?, ?, ?, ?)", 900, 1, 1, "PRODUTO PADRAO", "UN", 2, 20)
+
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sped")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Using New FechaMensagens
+            Dim tela As New frm_Exportar_SPED_Fiscal
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of Label)(tela, "lbl_Empresa").Text = "EMPRESA"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/01/2024"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/01/2024"
+            Campo(Of ComboBox)(tela, "cmb_Versao_Layout").SelectedIndex = 4
+            Campo(Of ComboBox)(tela, "cmb_Finalidade").SelectedIndex = 0
+            Campo(Of ComboBox)(tela, "cmb_MotivoApresentacaoInventario").SelectedIndex = 0
+            Campo(Of ComboBox)(tela, "cmb_Gerar_Registro_Inventario").SelectedIndex = 0
+            Campo(Of ComboBox)(tela, "cmb_Gerar_Inventario_Estoque_Terceiros").SelectedIndex = 0
+            Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+        End Using
+        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 900)
+        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 900)
+
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
+        Assert.Equal("|0000|018|0|01012024|31012024|EMPRESA PADRAO LTDA|11222333000181||SP||3550308|||A|1|", linhas(0))
+        Assert.Equal("|0001|0|", linhas(1))
+        Assert.Equal("|0005|EMPRESA PADRAO|01001000|PRACA DA SE|1||SE|1133334444|||", linhas(2))
+        Assert.Equal("|0100|ESCRITORIO CONTABIL PADRAO|||22333444000105|01002000|RUA DIREITA|10||SE|1133335555|||3550308|", linhas(3))
+        Assert.Equal("|0190|UN|UN|", linhas(4))
+        Assert.Equal("|0200|1|PRODUTO PADRAO|7891234567895||UN|0|21069090|0|00||0,0000||", linhas(5))
+        Assert.Equal("|0990|7|", linhas(6))
+        Assert.Equal({"|H001|1|", "|H990|2|", "|K001|1|", "|K990|2|", "|1001|0|"}, linhas.Skip(7).Take(5))
+        Assert.StartsWith("|1010|", linhas(12))
+        Assert.Equal({"|1990|3|", "|9001|0|"}, linhas.Skip(13).Take(2))
+
+        ' Block 9 counts each record type of the file, its own included, and the file's lines.
+        Dim registros = linhas.Select(Function(linha) linha.Split("|"c)(1)).ToList()
+        Dim contagens = linhas.Where(Function(linha) linha.StartsWith("|9900|")).ToDictionary(Function(linha) linha.Split("|"c)(2), Function(linha) CInt(linha.Split("|"c)(3)))
+        Assert.Equal(registros.Distinct().OrderBy(Function(r) r), contagens.Keys.OrderBy(Function(r) r))
+        Assert.All(contagens, Sub(c) Assert.Equal(registros.Where(Function(r) r = c.Key).Count(), c.Value))
+        Assert.Equal("|9990|" & registros.Where(Function(r) r.StartsWith("9")).Count() & "|", linhas(linhas.Length - 2))
+        Assert.Equal("|9999|" & linhas.Length & "|", linhas.Last())
+    End Sub
+
+End Class
