@@ -56,9 +56,9 @@ VALUES (1, 'DINHEIRO', 'Dinheiro', 'DIN', 1, 1, 1);
 
 -- One product to sell, in unit UN, shown on the PDV of every branch.
 INSERT INTO TBL_MATERIAIS_UNIDADE (CD_UNIDADE, DS_UNIDADE, DS_ABREVIATURA) VALUES (1, 'UNIDADE', 'UN');
-INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, NR_SITTRIBUTARIA_ECF,
+INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_GENERO, NR_SITTRIBUTARIA_ECF,
                            AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO)
-VALUES (1, 'PRODUTO PADRAO', 'PRODUTO PADRAO', '7891234567895', 1, '21069090', 'F', 0, 10.00, 100, 1, 1, 0);
+VALUES (1, 'PRODUTO PADRAO', 'PRODUTO PADRAO', '7891234567895', 1, '21069090', '00', '21', 'F', 0, 10.00, 100, 1, 1, 0);
 
 -- The company's and branch's settings rows (all options off) that the main window reads.
 INSERT INTO TBL_CONFIGURACOES_ORDEM_SERVICO (CD_EMPRESA, CD_FILIAL) VALUES (1, 1);
@@ -100,3 +100,21 @@ BEGIN
                    'dbo.' || c.table_name, c.column_name, c.column_name, c.table_name, c.table_name);
   END LOOP;
 END $$;
+
+-- The branch's NFS-e settings: homologation environment (nfse_proprio.Ambiente_NFSE).
+INSERT INTO TBL_NFSE_CONFIGURACOES (CD_EMPRESA, CD_FILIAL, NR_AMBIENTE) VALUES (1, 1, 2);
+
+-- The till's cash account, accounting accounts and history, which frm_Principal.Abrir_Cupom_Global
+-- asks of the PDV's printer before it opens a receipt (Buscas.ObterContasPDV reads them), the
+-- printer's NFC-e series and the settings frm_Principal.Busca_Impressora reads.
+INSERT INTO TBL_FINANCEIRO_CONTA_CORRENTE (CD_CONTA_CORRENTE, DS_CONTA_CORRENTE) VALUES (1, 'CAIXA');
+INSERT INTO TBL_CONTABIL_PLANO_CONTAS (CD_CONTA, CD_EMPRESA, DS_CLASSIFICACAO, DS_CONTA, X_ATIVO)
+VALUES (1, 1, '1.1.01', 'CAIXA', 1), (2, 1, '1.1.02', 'SUPRIMENTO DE CAIXA', 1);
+INSERT INTO TBL_CONTABIL_HISTORICO (CD_HISTORICO, DS_HISTORICO, X_ATIVO) VALUES (1, 'VENDA NO PDV', 1);
+SELECT setval(pg_get_serial_sequence('dbo.' || t, c), 10) FROM (VALUES ('tbl_financeiro_conta_corrente', 'cd_conta_corrente'),
+  ('tbl_contabil_plano_contas', 'cd_conta'), ('tbl_contabil_historico', 'cd_historico')) AS s(t, c);
+UPDATE TBL_PDV_IMPRESSORAS SET CD_CONTA_CORRENTE = 1, CD_CONTA_CONTABIL = 1, CD_CONTA_CONTABIL_SUPRIMENTO = 2, CD_HISTORICO = 1,
+  CD_SERIE_NFCE = 1, CD_PESQUISA_PRODUTO = 0, DS_CODIGO_NACIONAL_ECF = '', DS_TECLA_ATALHO_PESQUISA_PRODUTO = '',
+  DS_TEXTO_PROMOCIONAL = '', VL_SALDO_VENDA_DIA = 0, VL_SOLICITAR_CPF_CONSUMIDOR = 0,
+  X_MOSTRA_LIMITE_CREDITO = 0, X_SOLICITA_CPF_ABERTURA_CUPOM = 0, X_SOLICITA_CPF_FECHAMENTO_CUPOM = 0
+WHERE CD_IMPRESSORA = 1;

@@ -21,7 +21,8 @@ if ! pg_lsclusters -h | awk -v v="$ver" '$1 == v && $2 == "main"' | grep -q .; t
   $SUDO pg_createcluster "$ver" main --port 5432 >/dev/null
 fi
 if ! pg_lsclusters -h | awk -v v="$ver" '$1 == v && $2 == "main" && $4 ~ /online/' | grep -q .; then
-  $SUDO pg_ctlcluster "$ver" main start
+  # The server must not inherit the lock (fd 9), or every later run waits on it forever.
+  $SUDO pg_ctlcluster "$ver" main start 9>&-
 fi
 for i in $(seq 1 30); do pg_isready -q -h localhost -p 5432 && break; sleep 1; done
 pg_isready -q -h localhost -p 5432

@@ -234,8 +234,9 @@ Partial Module Procedures
 
     ''' <summary>
     ''' Loads this branch's defaults used when a sale or document starts: the stock location
-    ''' (CD_ALMOXARIFADO_PADRAO of the branch) and the CPF/CNPJ of the till's default customer
-    ''' (CD_CLIENTE_PADRAO of TBL_PDV_CONFIGURACOES), which stands when no other is given.
+    ''' (CD_ALMOXARIFADO_PADRAO of the branch), and the till's default customer (CD_CLIENTE_PADRAO of
+    ''' TBL_PDV_CONFIGURACOES: code, name and CPF/CNPJ) and payment method (CD_FORMA_PAGAMENTO_PADRAO),
+    ''' which stand when no other is given; Abrir_Cupom_Global refuses a sale without the customer.
     ''' </summary>
     Public Sub Get_Dados_Padrao()
         Try
@@ -245,6 +246,11 @@ Partial Module Procedures
                 "SELECT CD_CLIENTE_PADRAO FROM DBO.TBL_PDV_CONFIGURACOES WHERE CD_EMPRESA = " & CLng(Variaveis.Codigo_Empresa) & " AND CD_FILIAL = " & CLng(Variaveis.Codigo_Filial), 0, False)
             Variaveis.Nr_CNPJ_Cliente_Padrao = If(Cd_Cliente_Padrao > 0,
                 retornarValorConsulta(Of String)("SELECT NR_CPFCNPJ FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & Cd_Cliente_Padrao, String.Empty, False), String.Empty)
+            Variaveis.Cd_Cliente = Cd_Cliente_Padrao
+            Variaveis.Ds_Cliente = If(Cd_Cliente_Padrao > 0,
+                retornarValorConsulta(Of String)("SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & Cd_Cliente_Padrao, String.Empty, False), String.Empty)
+            Variaveis.Cd_Forma_Pagamento = retornarValorConsulta(Of Long)(
+                "SELECT CD_FORMA_PAGAMENTO_PADRAO FROM DBO.TBL_PDV_CONFIGURACOES WHERE CD_EMPRESA = " & CLng(Variaveis.Codigo_Empresa) & " AND CD_FILIAL = " & CLng(Variaveis.Codigo_Filial), 0, False)
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try

@@ -445,9 +445,11 @@ Partial Public Class nfse
         If IsNumeric(Situacao) Then
             Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_STATUS_NFSE = ? WHERE CD_LANCAMENTO = ?", CInt(Situacao), CLng(Cod_Lancamento))
         End If
-        If Gravar_NFSe(Retorno) Then Return True
-        Exibir_Retorno(Retorno, Ds_Software_NFSE, Nr_Tela_NFSe)
-        Return IsNumeric(Situacao)
+        Dim X_Nfse As Boolean = Gravar_NFSe(Retorno)
+        If Not (X_Nfse OrElse IsNumeric(Situacao)) OrElse Retorno.Descendants().Any(Function(e) e.Name.LocalName = "MensagemRetorno") Then
+            Exibir_Retorno(Retorno, Ds_Software_NFSE, Nr_Tela_NFSe)
+        End If
+        Return X_Nfse OrElse IsNumeric(Situacao)
     End Function
 
     ''' <summary>

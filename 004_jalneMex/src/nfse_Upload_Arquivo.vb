@@ -81,8 +81,10 @@ Public Class nfse_Upload_Arquivo
 
         ' Only reading the reply is inside this Try; failures while building or writing the
         ' request reach the caller as exceptions.
+        Dim resposta As WebResponse = Nothing
         Try
-            Dim resSR As Stream = wr.GetResponse().GetResponseStream()
+            resposta = wr.GetResponse()
+            Dim resSR As Stream = resposta.GetResponseStream()
             Dim firstAttempt As String = String.Empty
 
             If resSR IsNot Nothing AndAlso resSR.CanRead Then
@@ -116,6 +118,9 @@ Public Class nfse_Upload_Arquivo
                                 New XElement("codigo", EX.Message))))
             resultado = doc.Document.ToString
         Finally
+            ' The answer is closed, or its connection stays taken and later uploads to the same
+            ' host wait for a free one until they time out.
+            If resposta IsNot Nothing Then resposta.Close()
             wr = Nothing
         End Try
         Return resultado

@@ -40,13 +40,19 @@ Namespace ADODB
             If _cn Is Nothing Then Throw Ado.Failure("The connection cannot be used to perform this operation. It is either closed or invalid in this context.")
             Dim values = Me.Parameters.List.Select(Function(p) p.Value).ToList()
             If TypeOf Parameters Is Array Then values = DirectCast(Parameters, Array).Cast(Of Object)().ToList()
+            Dim rs As New Recordset
+            RecordsAffected = rs.Load(_cn, CommandText, Bound(values))
+            Return rs
+        End Function
+
+        ''' <summary>The values bound to the ? markers in order (Execute, and Recordset.Open of a command).</summary>
+        Friend Function Bound(Optional values As List(Of Object) = Nothing) As List(Of NpgsqlParameter)
+            If values Is Nothing Then values = Me.Parameters.List.Select(Function(p) p.Value).ToList()
             Dim ps As New List(Of NpgsqlParameter)
             For i = 0 To values.Count - 1
                 ps.Add(New NpgsqlParameter("p" & i, NpgsqlDbType.Unknown) With {.Value = AsText(values(i))})
             Next
-            Dim rs As New Recordset
-            RecordsAffected = rs.Load(_cn, CommandText, ps)
-            Return rs
+            Return ps
         End Function
 
         Private Shared Function AsText(v As Object) As Object

@@ -111,15 +111,18 @@ Namespace ADODB
                         Optional LockType As LockTypeEnum = LockTypeEnum.adLockUnspecified, Optional Options As Integer = -1)
             If _open Then Throw Ado.Failure("Operation is not allowed when the object is open.")
             Dim cn = ToConnection(ActiveConnection)
+            If cn Is Nothing AndAlso TypeOf Source Is Command Then cn = TryCast(DirectCast(Source, Command).ActiveConnection, Connection)
             If cn IsNot Nothing Then _cn = cn
             If _cn Is Nothing OrElse _cn.State <> ObjectStateEnum.adStateOpen Then Throw Ado.Failure("The connection cannot be used to perform this operation. It is either closed or invalid in this context.")
             Dim sql As String = _source
+            Dim params As List(Of NpgsqlParameter) = Nothing
             If TypeOf Source Is Command Then
                 sql = DirectCast(Source, Command).CommandText
+                params = DirectCast(Source, Command).Bound()
             ElseIf Source IsNot Nothing AndAlso Not TypeOf Source Is System.Reflection.Missing Then
                 sql = CStr(Source)
             End If
-            Load(_cn, sql, Nothing)
+            Load(_cn, sql, params)
         End Sub
 
         ''' <summary>Runs sql on cn; rows, if the command returns any, open this recordset. Returns the records affected.</summary>

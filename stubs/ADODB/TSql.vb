@@ -1,7 +1,7 @@
 ' Part of the ADODB stand-in: maps the program's SQLOLEDB connection strings to Npgsql ones and
 ' rewrites the T-SQL syntax PostgreSQL cannot parse (TOP n, [names], table hints, CONVERT, CAST
 ' types, DATEADD/DATEDIFF/DATEPART units, CHAR(n), FORMAT, EXEC and bare procedure calls, @@IDENTITY,
-' 'alias', ? markers, MASTER.DBO. names, DBCC USEROPTIONS).
+' 'alias', ? markers, MASTER.DBO. names, DBCC USEROPTIONS, SET DATEFORMAT).
 ' T-SQL functions and operators (ISNULL, GETDATE, LEN, text + text, ...) come from db/schema.sql.
 Imports System.Text
 Imports System.Text.RegularExpressions
@@ -55,6 +55,8 @@ Namespace ADODB
             s = Regex.Replace(s, "\bWITH\s*\(\s*(NOLOCK|ROWLOCK|UPDLOCK|HOLDLOCK|READPAST|NOWAIT|READUNCOMMITTED)(\s*,\s*\w+)*\s*\)|\(\s*NOLOCK\s*\)", "", RegexOptions.IgnoreCase)
             ' MASTER.DBO.SYSPROCESSES -> DBO.SYSPROCESSES (no cross-database names in PostgreSQL; db/ has the views).
             s = Regex.Replace(s, "\bMASTER\s*\.\s*(?=DBO\s*\.)", "", RegexOptions.IgnoreCase)
+            ' SET DATEFORMAT ymd -> the session's datestyle in the same order.
+            s = Regex.Replace(s, "\bSET\s+DATEFORMAT\s+(DMY|MDY|YMD)\b", "SET datestyle = 'ISO, $1'", RegexOptions.IgnoreCase)
             ' DBCC USEROPTIONS -> the useroptions view of db/.
             s = Regex.Replace(s, "^\s*DBCC\s+USEROPTIONS\s*;?\s*$", "SELECT * FROM useroptions", RegexOptions.IgnoreCase)
             ' EXEC proc args -> SELECT * FROM proc(args); @name = value -> name => value. The program's

@@ -5,6 +5,10 @@ Imports System.Windows.Forms
 Imports System.Xml
 Imports jalneMex
 
+' The test classes of this assembly share jalneMex's one connection (Variaveis.CnBanco): they run
+' one after another.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ' The RPS of a service note as frm_Notas_Faturamento's NFS-e sending builds it (XML_RPS, then
 ' Assinar_XML into Assinadas, then Grava_XML_DataBase), on rows in PostgreSQL and with a
 ' self-made certificate in the user's certificate store.

@@ -38,6 +38,7 @@ Public Class SpedFiscalTests
         Variaveis.Codigo_Filial = 1
         Variaveis.Codigo_Usuario = 1
 
+        Executar("UPDATE DBO.TBL_ENTIDADES SET NR_INSCMUNICIPAL = ?, NR_TELEFONE = ? WHERE CD_ENTIDADE = ?", "1234567", "11-3333-4444", 1)
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SPED SET DS_PERFIL = ?, NR_INDICADOR_ATIVIDADE = ? WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", "A", 1, 1, 1)
         Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 900)
         Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 900)
@@ -65,12 +66,12 @@ Public Class SpedFiscalTests
         Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 900)
 
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
-        Assert.Equal("|0000|018|0|01012024|31012024|EMPRESA PADRAO LTDA|11222333000181||SP||3550308|||A|1|", linhas(0))
+        Assert.Equal("|0000|018|0|01012024|31012024|EMPRESA PADRAO LTDA|11222333000181||SP||3550308|1234567||A|1|", linhas(0))
         Assert.Equal("|0001|0|", linhas(1))
         Assert.Equal("|0005|EMPRESA PADRAO|01001000|PRACA DA SE|1||SE|1133334444|||", linhas(2))
         Assert.Equal("|0100|ESCRITORIO CONTABIL PADRAO|||22333444000105|01002000|RUA DIREITA|10||SE|1133335555|||3550308|", linhas(3))
         Assert.Equal("|0190|UN|UN|", linhas(4))
-        Assert.Equal("|0200|1|PRODUTO PADRAO|7891234567895||UN|0|21069090|0|00||0,0000||", linhas(5))
+        Assert.Equal("|0200|1|PRODUTO PADRAO|7891234567895||UN|00|21069090|0|21||0,0000||", linhas(5))
         Assert.Equal("|0990|7|", linhas(6))
         Assert.Equal({"|H001|1|", "|H990|2|", "|K001|1|", "|K990|2|", "|1001|0|"}, linhas.Skip(7).Take(5))
         Assert.StartsWith("|1010|", linhas(12))

@@ -23,6 +23,7 @@ Public NotInheritable Class Programa
     Private Shared ReadOnly Vistas As New List(Of Form)
     Private Shared Feito As Boolean
     Private Shared Rodando As Boolean
+    Private Shared Fechando As Boolean
     Private Shared Observando As Boolean
     Private Shared Esperas As Integer
 
@@ -49,9 +50,12 @@ Public NotInheritable Class Programa
 
     Public Function Rodar(Exe As String, Acao As AcaoLogon) As List(Of String)
         Programa.Acao = Acao
+        ' The program runs with its Brazilian users' settings (dates dd/MM/yyyy, decimal comma).
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
         Textos.Clear()
         Feito = False
         Rodando = False
+        Fechando = False
         Esperas = 0
         Relogio = New Timer With {.Interval = 100}
         AddHandler Relogio.Tick, AddressOf Relogio_Tick
@@ -123,11 +127,14 @@ Public NotInheritable Class Programa
                                                         Rodando = False
                                                     End Try
                                                 End Sub))
-        ElseIf Feito AndAlso Not Rodando AndAlso Incrementar() > 3 Then
-            Relogio.Stop()
+        ElseIf Feito AndAlso Not Rodando AndAlso Not Fechando AndAlso Incrementar() > 3 Then
+            ' The timer keeps ticking while the windows close, for the messages they show then
+            ' (an open receipt keeps frm_Principal open: the loop ends all the same).
+            Fechando = True
             For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
                 f.Close()
             Next
+            Relogio.Stop()
             Application.ExitThread()
         End If
     End Sub

@@ -39,21 +39,35 @@ Public Class VendaTests
         Return GetType(prj_PDV.frm_Principal).GetProperty(Nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Principal)
     End Function
 
+    ' The program's connection (ConexaoBd.CnBanco), opened by the login.
+    Private Shared Function Banco() As ADODB.Connection
+        Return CType(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.ConexaoBd").GetField("CnBanco").GetValue(Nothing), ADODB.Connection)
+    End Function
+
+    ' The seed's product is read by its bar code and Enter pressed in the code box, as the operator
+    ' does; the receipt opens on the first item.
     Private Shared Sub Vender(Logon As Form)
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
-        Try
-            Dim r = Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery("SELECT DS_LOGOMARCA FROM DBO.TBL_EMPRESAS_FILIAIS WITH (NOLOCK) WHERE (CD_FILIAL = 1)")
-            Programa.Anotar("R: " & If(r Is Nothing, "nada", r.GetType().FullName))
-            Dim a = GetType(prj_PDV.frm_Principal).Assembly
-            Dim f = a.GetType("prj_PDV.Funcoes").GetMethods(Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).First(Function(m) m.Name = "Busca_Campo_Tabela" AndAlso m.GetParameters().Length = 8)
-            Programa.Anotar("B: [" & CStr(f.Invoke(Nothing, New Object() {"x", "y", "X_VALIDAR_MELHOR_DIA_FORMA_PAGAMENTO", "TBL_PDV_CONFIGURACOES", "CD_FILIAL = 1", "", "", False})) & "]")
-            Programa.Anotar("F: " & CStr(a.GetType("prj_PDV.Variaveis").GetField("Codigo_Filial").GetValue(Nothing)))
-        Catch ex As Exception
-            Programa.Anotar("X: " & ex.ToString())
-        End Try
         Principal.Show()
-        Programa.Anotar("Abrir: " & Principal.Abrir_Cupom_Global(False))
-        Programa.Anotar("PDV: " & Membro(Principal, "st_PDV").Text)
+        CType(Membro(Principal, "txt_Codigo_Barra"), TextBox).Text = "7891234567895"
+        GetType(prj_PDV.frm_Principal).GetMethod("txt_Codigo_Barra_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(Principal, {Membro(Principal, "txt_Codigo_Barra"), New KeyPressEventArgs(ChrW(Keys.Enter))})
+        Dim Cupom As String = Membro(Principal, "st_PDV").Text
+        Programa.Anotar("Cupom: " & Cupom)
+        If Not IsNumeric(Cupom) Then Return
+        Try
+            Dim Itens As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+            Itens.Open("SELECT P.CD_CLIENTE, P.CD_STATUS, I.CD_MATERIAL, I.DS_MATERIAL, I.NR_QUANTIDADE, I.VL_TOTAL FROM DBO.TBL_PDV P INNER JOIN DBO.TBL_PDV_ITENS I ON I.CD_PDV = P.CD_PDV WHERE P.CD_PDV = " & Cupom, Banco())
+            Do Until Itens.EOF
+                Programa.Anotar(String.Format("Item: {0} {1} {2} {3:0.00} {4:0.00} cliente {5} status {6}", Itens.Fields("CD_MATERIAL").Value, Itens.Fields("DS_MATERIAL").Value,
+                                              "x", CDec(Itens.Fields("NR_QUANTIDADE").Value), CDec(Itens.Fields("VL_TOTAL").Value), Itens.Fields("CD_CLIENTE").Value, Itens.Fields("CD_STATUS").Value))
+                Itens.MoveNext()
+            Loop
+            Itens.Close()
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom)
+            Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        End Try
     End Sub
 
     <Fact>
