@@ -23,4 +23,6 @@ if [ -z "${DISPLAY:-}" ]; then
   sleep 1
 fi
 cd "$out"
+# The programs read and write dates and numbers as a Brazilian machine does (dd/MM/yyyy).
+export LANG=pt_BR.UTF-8
 exec mono "$exe"

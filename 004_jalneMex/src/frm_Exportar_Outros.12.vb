@@ -273,7 +273,7 @@ Partial Public Class frm_Exportar_Outros
             Dim RsEmpresas As New Recordset
             Dim SQL As String = ""
 
-            Dim geradorAccera As New GeradorAccera
+            Dim geradorAccera As New GeradorAccera With {.CaminhoArquivos = txt_Caminho_Arquivo.Text}
 
             Static DtInicio As Date = Now
 

@@ -22,8 +22,6 @@ Partial Public Class frm_Exportar_Outros
         Dim arquivo_txt As String = "ISimp"
         ' The file name is fixed, and each run overwrites the previous file in the chosen folder.
         Dim strNomeArquivo As String = txt_Caminho_Arquivo.Text & "\" & arquivo_txt & ".txt"
-        Dim objArquivoTexto As StreamWriter
-        Dim contador As Long
         Dim sSql As String
         Dim sWhere As String
         Dim sTotalizador As String

@@ -117,6 +117,89 @@ Partial Public Class frm_Exportar_Outros
         Call registrosMovimentacoes.ToList.ForEach(Sub(client As Mivorio.Empresarial.Entities.Exportacoes.ISimp.RegistroMovimentacao) Call Me.InserirMovimentacaoTmpTotalizadores(client, Operacao))
     End Sub
 
+    ''' <summary>
+    ''' One production-order movement in TMP_ISIMP, for the subtotals, totals and closing stock:
+    ''' entries under class 1021002, exits under class 1022015, with the quantities of its line.
+    ''' </summary>
+    Private Sub InserirMovimentacaoTmpTotalizadores(ByVal registro As RegistroMovimentacao, ByVal Operacao As OperacaoMovimentacao)
+        Dim entrada As Boolean = (Operacao = OperacaoMovimentacao.Entrada)
+        Call New Mivorio.Empresarial.Repositorio.RepositorioBase().ExecutarComando("INSERT INTO DBO.TMP_ISIMP(CD_USUARIO, NR_REGISTRO_ANP, NR_INSTALACAO_ANP, NR_OPERACAO_ANP, NR_CLASSE, CD_MATERIAL_ANP, NR_QUANTIDADE, NR_QUANTIDADE_ANP, CD_OPERACAO, X_ENTRADA) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?)",
+                                                                                   CInt(Codigo_Usuario), Format(CDbl(registro.NR_REGISTRO_ANP_FILIAL), "0000000000"), Format(CDbl(registro.NR_INSTALACAO_FILIAL), "0000000"), ObterOperacaoAnp(registro),
+                                                                                   If(entrada, 1021002, 1022015), CInt(registro.CD_MATERIAL_ANP), CDbl(ObterQuantidadeMovimentada(registro)), CDbl(ObterQuantidadeAnp(registro)), If(entrada, 5, 6), If(entrada, 1, 0))
+    End Sub
+
+    ''' <summary>The line of a production-order entry, laid out as the other entries' lines.</summary>
+    Private Sub InserirMovimentacaoTmpOutrasEntradasOrdemProducao(ByVal registro As RegistroMovimentacao, ByVal Operacao As OperacaoMovimentacao)
+        Call EscreverMovimentacaoOrdemProducao(registro, Operacao)
+    End Sub
+
+    ''' <summary>The line of a production-order exit, laid out as the other exits' lines.</summary>
+    Private Sub InserirMovimentacaoTmpOutrasSaidasOrdemProducao(ByVal registro As RegistroMovimentacao, ByVal Operacao As OperacaoMovimentacao)
+        Call EscreverMovimentacaoOrdemProducao(registro, Operacao)
+    End Sub
+
+    ' Gerar_Arquivo_ISimp's file and line counter, which the production-order lines continue.
+    Private objArquivoTexto As System.IO.StreamWriter
+    Private contador As Long
+
+    Private Function ObterOperacaoAnp(ByVal registro As RegistroMovimentacao) As String
+        Return Format(CDbl(If(registro.NR_INSTALACAO_ENTIDADE Is Nothing, registro.NR_OPERACAO_ANP_NAO_REGULADO, registro.NR_OPERACAO_ANP)), "0000000")
+    End Function
+
+    Private Function ObterQuantidadeMovimentada(ByVal registro As RegistroMovimentacao) As String
+        Return Format(CDbl(registro.NR_QUANTIDADE * If(registro.VL_CONVERSAO_UNIDADE_ISIMP > 0, registro.VL_CONVERSAO_UNIDADE_ISIMP, 1)), "000000000000000")
+    End Function
+
+    Private Function ObterQuantidadeAnp(ByVal registro As RegistroMovimentacao) As String
+        Return Format(CDbl(registro.NR_QUANTIDADE * If(registro.NR_MASSA_ANP > 0, registro.NR_MASSA_ANP, 1) * If(registro.VL_CONVERSAO_UNIDADE_ISIMP > 0, registro.VL_CONVERSAO_UNIDADE_ISIMP, 1)), "000000000000000")
+    End Function
+
+    Private Sub EscreverMovimentacaoOrdemProducao(ByVal registro As RegistroMovimentacao, ByVal Operacao As OperacaoMovimentacao)
+        With registro
+            objArquivoTexto.Write(Format(contador, "0000000000"))                                       'Contador Sequencial
+            objArquivoTexto.Write(Format(CDbl(.NR_REGISTRO_ANP_FILIAL), "0000000000"))                  'código de registro da instituição
+            objArquivoTexto.Write(Format(Month(CDate(txt_DtInicial.Text)), "00") & Year(CDate(txt_DtInicial.Text)))  'MES E ANO DE REFERENCIA
+            objArquivoTexto.Write(ObterOperacaoAnp(registro))                                           'Codigo da Operação
+            objArquivoTexto.Write(Format(CDbl(.NR_INSTALACAO_FILIAL), "0000000"))                       'Instalação da Filial
+            objArquivoTexto.Write(Format(CDbl(If(.NR_INSTALACAO_ENTIDADE, "0")), "0000000"))            'Instalação da Entidade
+            objArquivoTexto.Write(Format(CDbl(.CD_MATERIAL_ANP), "000000000"))                          'código de produto ANP
+            objArquivoTexto.Write(ObterQuantidadeMovimentada(registro))                                 'Quantidade de produto movimentada
+            objArquivoTexto.Write(ObterQuantidadeAnp(registro))                                         'quantidade de produto no padrão ANP
+            objArquivoTexto.Write("1")                                                                  'Indicador do Tipo de entrada (CLASSE 1 = 1)
+            objArquivoTexto.Write("0000000")                                                            'Zeros nao Significativos
+            If .NR_OPERACAO_ANP = "1011001" Then
+                objArquivoTexto.Write("00000000000000000000000000")                                     'Codigo CNPJ, RAIS e CNAE
+            Else
+                objArquivoTexto.Write(If(.NR_INSTALACAO_ENTIDADE IsNot Nothing, "00000000000000", Format(Replace(Replace(Replace(.NR_CPFCNPJ_ENTIDADE, ".", ""), "/", ""), "-", ""), "00000000000000")))  'código CNPJ
+                objArquivoTexto.Write(Format(CDbl(If(.CD_RAIS_ANP, "0")), "0000000"))                   'código rais/ANP
+                objArquivoTexto.Write(Format(CDbl(Replace(Replace(Replace(If(.NR_CNAE, "0"), ".", ""), "/", ""), "-", "")), "00000"))  'código CNAE
+            End If
+            objArquivoTexto.Write("1554")                                                               'informação ANP ou insumo
+            objArquivoTexto.Write("0000000000")                                                         'Registro Simp
+            objArquivoTexto.Write("0000000000")                                                         'Empresa Produtora
+            If Trim(.NR_CHAVE_NFE) <> "" OrElse .NR_DOCUMENTO Is Nothing Then
+                objArquivoTexto.Write("000000000")                                                      'Nr. Nota Fiscal e Serie
+            Else
+                objArquivoTexto.Write(Format(CDbl(.NR_DOCUMENTO), "0000000"))                           'Nr. Nota Fiscal
+                objArquivoTexto.Write(If(IsNumeric(.DS_SERIE), Format(CDbl(.DS_SERIE), "00"), String.Format("{0,-2}", Mid(.DS_SERIE, 1, 2))))  'Nr. Serie NF-e
+            End If
+            objArquivoTexto.Write(Format(CDate(.DT_EMISSAO), "ddMMyyyy"))                               'Data de Emissão
+            objArquivoTexto.Write("0000000")                                                            'Origem, Refinaria e Batelada
+            objArquivoTexto.Write(Format(ObterCodigoFrete(If(.CD_FRETE, 0)), "00"))                     'Frete Contratado
+            ' Entries carry the unit price of the listed ANP products, as the other entries do;
+            ' exits carry none, as the other exits.
+            Dim precoUnitario As Decimal = 0
+            If ObterValorEncontradoCaracteristica(.CD_MATERIAL_ANP, 1) <> "0000000000" Then precoUnitario = .VL_UNITARIO / If(.VL_CONVERSAO_UNIDADE_ISIMP = 0, 1, .VL_CONVERSAO_UNIDADE_ISIMP)
+            objArquivoTexto.Write(If(Operacao = OperacaoMovimentacao.Entrada, FormatNumber(precoUnitario, 5).Replace(",", "").PadLeft(10, "0"c), "0000000000"))  'Custo do Produto (Media)
+            objArquivoTexto.Write("000000000")                                                          'Media Densidade na Refinaria
+            objArquivoTexto.Write(Replace(Format(CDbl(.NR_MASSA_ANP), "0000.000"), ",", ""))            'Media Massa Sistema Nacional
+            objArquivoTexto.Write("00")                                                                 'Indicador MTR-CIOT
+            objArquivoTexto.Write(.NR_CHAVE_NFE)
+            objArquivoTexto.WriteLine()
+        End With
+        contador += 1
+    End Sub
+
     Private Function ObterValorEncontradoCaracteristica(ByVal CodigoAnpIsimp As String, ByVal ValorUnitarioItem As Decimal) As String
         Dim codigosProdutosCaracteristica As String() = {"530102001", "530101002", "530202003", "530202004", "530202002", "530202001", "530101001", "530201004", "530201001",
                                                          "530201002", "530201003", "530101020", "530101018", "530203009", "530203006", "530203007", "530203008", "530205004",

@@ -52,7 +52,7 @@ Public Class BancoTests
         Assert.Equal("pdv", CStr(Valor("ConexaoBd", "DataBase")))
         Assert.Equal(1L, CLng(Valor("Variaveis", "Codigo_Usuario")))
         Assert.True(CBool(Valor("Variaveis", "X_Usuario_Administrador")))
-        Assert.Equal(11L, CLng(Valor("Variaveis", "Codigo_Modelo_Impressora")))
+        Assert.Equal(9L, CLng(Valor("Variaveis", "Codigo_Modelo_Impressora")))
         Assert.Equal(112L, CLng(Valor("Variaveis", "Cd_Novo")))
         Assert.Equal(Today, CDate(Valor("Variaveis", "Dt_Servidor_Login")))
     End Sub

@@ -3,13 +3,12 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports jalneMex
 Imports Mivorio.Empresarial.DBO
-Imports Mivorio.Empresarial.Dominio.ObjetosDeValor
 Imports Mivorio.Empresarial.Entities.Exportacoes.Sicofa
 
 ' The exports of 004's frm_Exportar_Outros that 005 writes (SICCA, SIGA, SIPROQUIM 2, SICOFA,
 ' ACCERA, ACODE), run on one purchase and one sales invoice of a pesticide that is also a
-' controlled product, in March 2019, of company 1 branch 1 (db/seed.sql), as the screen's
-' Executar button runs them.
+' controlled product, in March 2019, of company 1 branch 1 (db/seed.sql), through the screen's
+' own routines as its Executar button runs them.
 Public Class ExportacoesTests
     Implements IDisposable
 
@@ -157,19 +156,13 @@ Public Class ExportacoesTests
         Assert.Contains("11222333000181;9101;HERBICIDA TESTE;8.00", File.ReadAllLines(Path.Combine(_pasta, "Estoque_11222333000181_20190331.txt")))
     End Sub
 
-    ' The ACODE export as frm_Exportar_Outros.GerarArquivoAcode runs it (that part of the screen
-    ' is not yet in the build): billed sales and other notes, then the branch's file.
+    ' The branch's billed notes (sales and other notes) in ACODE_<branch>_<last emission>.txt.
     <Fact>
     Public Sub Acode_ArquivoDaFilialComAsNotasFaturadas()
-        Dim filtro As New FiltrosAcode With {.DataInicial = New Date(2019, 3, 1), .DataFinal = New Date(2019, 3, 31), .CodigoEmpresa = 1, .CodigoFilial = 1}
-        Dim servico As New Mivorio.Empresarial.Servico.Acode()
-        Dim notas = servico.BuscarVendasFaturadas(filtro)
-        notas.AddRange(servico.BuscarOutrasNotasFaturadas(filtro))
-        Dim filial = New Mivorio.Empresarial.Servico.EmpresaFilial(Funcoes.GetConnectionString).BuscarDescricaoFilial(1)
-        Dim arquivo = servico.GerarArquivoComNotas(_pasta, notas, filial.dsFilial)
+        Executar(AbrirTela(23), "GerarArquivoAcode")
 
-        Assert.Equal(Path.Combine(_pasta, "ACODE_MATRIZ_20190305.txt"), arquivo)
-        Assert.Equal({"123;05/03/2019;22333444000105;ESCRITORIO CONTABIL PADRAO;9101;HERBICIDA TESTE;2.00;15.50;31.00"}, File.ReadAllLines(arquivo))
+        Assert.Equal({"123;05/03/2019;22333444000105;ESCRITORIO CONTABIL PADRAO;9101;HERBICIDA TESTE;2.00;15.50;31.00"},
+                     File.ReadAllLines(Path.Combine(_pasta, "ACODE_MATRIZ_20190305.txt")))
     End Sub
 
 End Class

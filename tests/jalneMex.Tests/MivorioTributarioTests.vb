@@ -56,4 +56,55 @@ Public Class MivorioTributarioTests
         Assert.False(String.IsNullOrEmpty(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)))
     End Sub
 
+    ' An outgoing other note (TBL_NOTAS_EMITIDAS, NR_TIPO_NFE 1) of two items in one CFOP and rate,
+    ' through LctoFisSai_Outras_Notas_Saidas as frm_Integracao_Mivorio_Tributario runs it: the header
+    ' read from SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_SAIDAS goes to LCTOFISSAI, the items summed per CFOP
+    ' (SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_SAIDAS_CFOP) to LCTOFISSAICFOP, and the note keeps the key.
+    <Fact>
+    Public Sub ExportarOutrasNotasSaidas_GravaCabecalhoECfop()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open("Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost")
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1 : Variaveis.Codigo_Usuario = 5
+        Variaveis.Codigo_Empresa_Mivorio_Tributario = 1
+        Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "pdv", .Usuario = "pdv", .Senha = "pdv"}
+        Variaveis.ConexaoBancoDadosFireBird = banco
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAI (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOESTAB integer, CODIGOPESSOA integer, CONTRIBUINTE varchar(1), " &
+            "ACRESCIMOFINANCEIRO numeric(18,2), NUMERONF integer, NUMERONFFINAL integer, ESPECIENF varchar(5), SERIENF varchar(3), SUBSERIENF varchar(2), DATALCTOFIS date, " &
+            "VALORCONTABIL numeric(18,2), BASECALCULOIPI numeric(18,2), VALORIPI numeric(18,2), ISENTASIPI numeric(18,2), OUTRASIPI numeric(18,2), SIGLAESTADOORIGEM varchar(2), " &
+            "CODIGOHISTFIS integer, COMPLHIST varchar(100), CODIGOTIPODCTOSINTEGRA varchar(2), CDMODELO varchar(2), VLRDESC numeric(18,2), VLRABATNTRIB numeric(18,2), " &
+            "VLRFRETE numeric(18,2), VLRSEGURO numeric(18,2), VLROUTRDESP numeric(18,2), EMITENTENF varchar(1), CHAVENFESAI varchar(44), CHAVENFESAIREF varchar(44), " &
+            "MODALIDADEFRETE integer, INDPAGTO varchar(1), CDSITUACAO varchar(2), CANCELADA varchar(1), CONCILIADA varchar(1), ADICIONALISS varchar(50), CODIGOUSUARIO integer, " &
+            "DATAHORALCTOFIS timestamp, CHAVEORIGEM varchar(40), ORIGEMDADO integer, FINALIDADEOPERACAO integer, MEIOPAGAMENTO integer, DATAPRESTACAOSERVICO date)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAICFOP (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOCFOP varchar(10), ALIQIMPOSTO numeric(6,2), TIPOIMPOSTO integer, " &
+            "DATALCTOFIS date, CODIGOESTAB integer, VALORCONTABILIMPOSTO numeric(18,2), BASECALCULOIMPOSTO numeric(18,2), VALORIMPOSTO numeric(18,2), ISENTASIMPOSTO numeric(18,2), " &
+            "OUTRASIMPOSTO numeric(18,2), VALOREXVALORADICIONAL numeric(18,2), CODIGOTABCTBFIS integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20), SEQUENCIA integer, SIGLAESTADO varchar(2))"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE CFOP (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOCFOP integer, CODIGOTABCTBFISVLRCONTABIL integer)"))
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, X_WEBSERVICE_ATUALIZA_CLIENTE, " &
+                 "X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_SAIDA_PRODUTO, X_WEBSERVICE_SAIDA_COBRANCA, X_WEBSERVICE_SAIDA_ITENS, X_WEBSERVICE_SAIDA_PIS_COFINS, X_WEBSERVICE_SAIDA_ST, " &
+                 "X_WEBSERVICE_SAIDA_CENTRO_CUSTO) VALUES (1, false, false, false, false, false, false, false, false, false, false)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9601)
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601)
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, CD_SERIE_NF, CD_SINTEGRA, " &
+                 "CD_FRETE, CD_FORMA_PAGAMENTO, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_IPI, VL_TOTAL) VALUES (9601, 1, 1, 4, 2, 1, '2026-12-11', 654, 'NF/NFE', 1, 55, 9, 1, 0, 0, 0, 0, 150)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, VL_BASE_IPI) VALUES " &
+                 "(9601, 1, '5.949', 12, 100, 100, 12, 0), (9601, 2, '5.949', 12, 50, 25, 3, 0)")
+
+        Using f As New FechaMensagens
+            Dim tributario As New Mivorio_Tributario
+            AddHandler Application.Idle, Sub() Console.WriteLine("DBG " & Variaveis.st_Status.Text & " " & f.Fechadas) 'DEBUG
+            AddHandler AppDomain.CurrentDomain.FirstChanceException, Sub(o, ev) Console.WriteLine("DBGX " & ev.Exception.GetType().Name & ": " & ev.Exception.Message & " @ " & New Diagnostics.StackTrace(1, False).ToString().Split(CChar(vbLf)).Take(6).Aggregate(Function(a, b) a & " | " & b.Trim())) 'DEBUG
+            tributario.LctoFisSai_Outras_Notas_Saidas(9601, False, False)
+            Console.WriteLine("DBG end " & Variaveis.st_Status.Text & " " & f.Fechadas) 'DEBUG
+        End Using
+
+        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, CODIGOTIPODCTOSINTEGRA, SIGLAESTADOORIGEM, CONTRIBUINTE, CDSITUACAO, MODALIDADEFRETE, CHAVEORIGEM FROM LCTOFISSAI")
+        Assert.Equal({"654|NF|55|SP|0|0|9|QEMP_SAI_OUT_9601"}, cabecalhos)
+        Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP")
+        Assert.Equal({"5949|12.00|150.00|125.00|15.00"}, cfops)
+        Assert.Equal(CStr(Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI")(0)), RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601))
+    End Sub
+
 End Class

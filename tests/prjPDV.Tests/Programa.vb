@@ -128,12 +128,13 @@ Public NotInheritable Class Programa
                                                     End Try
                                                 End Sub))
         ElseIf Feito AndAlso Not Rodando AndAlso Not Fechando AndAlso Incrementar() > 3 Then
-            ' The timer keeps ticking while the windows close, for the messages they show then
-            ' (an open receipt keeps frm_Principal open: the loop ends all the same).
+            ' The windows are closed by posted calls, so that the timer keeps closing the messages
+            ' they show then (an open receipt keeps frm_Principal open: the loop ends all the same).
             Fechando = True
             For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                f.Close()
+                f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
             Next
+        ElseIf Fechando AndAlso Incrementar() > 6 Then
             Relogio.Stop()
             Application.ExitThread()
         End If

@@ -28,8 +28,9 @@ End Class
 
 ''' <summary>
 ''' A sale through frm_Principal's own routines, begun behind the licence check: the main window
-''' shown as frm_Logon shows it once the licence is granted, a receipt opened (Abrir_Cupom_Global)
-''' and an item sold (Vender_Item_Global), then read back from the database.
+''' shown as frm_Logon shows it once the licence is granted, on an NFC-e till (config_pdv.xml model
+''' 9, register 1 in conexao.xml); a bar code read opens the receipt (Abrir_Cupom_Global) and sells
+''' the item (Vender_Item_Global), which is read back from the database and then deleted.
 ''' </summary>
 Public Class VendaTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
@@ -59,8 +60,9 @@ Public Class VendaTests
             Dim Itens As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
             Itens.Open("SELECT P.CD_CLIENTE, P.CD_STATUS, I.CD_MATERIAL, I.DS_MATERIAL, I.NR_QUANTIDADE, I.VL_TOTAL FROM DBO.TBL_PDV P INNER JOIN DBO.TBL_PDV_ITENS I ON I.CD_PDV = P.CD_PDV WHERE P.CD_PDV = " & Cupom, Banco())
             Do Until Itens.EOF
-                Programa.Anotar(String.Format("Item: {0} {1} {2} {3:0.00} {4:0.00} cliente {5} status {6}", Itens.Fields("CD_MATERIAL").Value, Itens.Fields("DS_MATERIAL").Value,
-                                              "x", CDec(Itens.Fields("NR_QUANTIDADE").Value), CDec(Itens.Fields("VL_TOTAL").Value), Itens.Fields("CD_CLIENTE").Value, Itens.Fields("CD_STATUS").Value))
+                Programa.Anotar(String.Format("Item: material {0} {1}, quantidade {2:0.###}, total {3:0.00}, cliente {4}, status {5}",
+                                              Itens.Fields("CD_MATERIAL").Value, Itens.Fields("DS_MATERIAL").Value, CDec(Itens.Fields("NR_QUANTIDADE").Value),
+                                              CDec(Itens.Fields("VL_TOTAL").Value), Itens.Fields("CD_CLIENTE").Value, Itens.Fields("CD_STATUS").Value))
                 Itens.MoveNext()
             Loop
             Itens.Close()
@@ -70,10 +72,14 @@ Public Class VendaTests
         End Try
     End Sub
 
+    ' The receipt is open (status 1) for the till's default customer (2, CONSUMIDOR FINAL), with the
+    ' product at its sale price; while it is open the main window refuses to close.
     <Fact>
-    Public Sub Venda_ItemGravadoELido()
+    Public Sub CodigoDeBarras_AbreCupomEVendeItem()
         Dim Textos = Programa.Executar(AddressOf Vender)
-        Assert.True(False, String.Join(vbLf, Textos))
+        Assert.Contains(Textos, Function(t) t.StartsWith("Cupom: ") AndAlso IsNumeric(t.Substring(7)) AndAlso CLng(t.Substring(7)) > 0)
+        Assert.Equal({"Item: material 1 PRODUTO PADRAO, quantidade 1, total 10,00, cliente 2, status 1"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Contains("CUPOM FISCAL ABERTO! FINALIZE OU CANCELE O CUPOM", Textos)
     End Sub
 
 End Class

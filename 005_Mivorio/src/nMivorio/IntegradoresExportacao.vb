@@ -1,4 +1,3 @@
-Imports System.Configuration
 Imports System.Globalization
 Imports System.IO
 Imports Mivorio.Empresarial.DBO
@@ -12,10 +11,9 @@ Namespace nMivorio.IntegradorAccera
     Public Class GeradorAccera
 
         ''' <summary>
-        ''' The folder of the files: the "CaminhoArquivosAccera" setting, else the export screen's
-        ''' default folder.
+        ''' The folder of the files: the export screen's folder.
         ''' </summary>
-        Public Property CaminhoArquivos As String = If(ConfigurationManager.AppSettings("CaminhoArquivosAccera"), "C:\Exp")
+        Public Property CaminhoArquivos As String
 
         ''' <summary>
         ''' Writes Estoque_cnpj_date.txt (CNPJ; product code; product; available stock, of every
