@@ -170,7 +170,7 @@ Partial Public Class frm_Exportar_Outros
             If .NR_OPERACAO_ANP = "1011001" Then
                 objArquivoTexto.Write("00000000000000000000000000")                                     'Codigo CNPJ, RAIS e CNAE
             Else
-                objArquivoTexto.Write(If(.NR_INSTALACAO_ENTIDADE IsNot Nothing, "00000000000000", Format(Replace(Replace(Replace(.NR_CPFCNPJ_ENTIDADE, ".", ""), "/", ""), "-", ""), "00000000000000")))  'código CNPJ
+                objArquivoTexto.Write(If(.NR_INSTALACAO_ENTIDADE IsNot Nothing, "00000000000000", Format(CDbl(Replace(Replace(Replace(.NR_CPFCNPJ_ENTIDADE, ".", ""), "/", ""), "-", "")), "00000000000000")))  'código CNPJ
                 objArquivoTexto.Write(Format(CDbl(If(.CD_RAIS_ANP, "0")), "0000000"))                   'código rais/ANP
                 objArquivoTexto.Write(Format(CDbl(Replace(Replace(Replace(If(.NR_CNAE, "0"), ".", ""), "/", ""), "-", "")), "00000"))  'código CNAE
             End If

@@ -26,14 +26,15 @@ Public Class ISimpTests
         Return DirectCast(tela.Controls.Find(nome, True)(0), T)
     End Function
 
-    Private Const Movimento As String = "INSERT INTO DBO.{0} (CD_EMPRESA, CD_FILIAL, NR_REGISTRO_ANP_FILIAL, NR_INSTALACAO_FILIAL, NR_OPERACAO_ANP, NR_OPERACAO_ANP_NAO_REGULADO, CD_MATERIAL_ANP, NR_QUANTIDADE, VL_CONVERSAO_UNIDADE_ISIMP, NR_MASSA_ANP, NR_CPFCNPJ_ENTIDADE, NR_CNAE, NR_DOCUMENTO, DS_SERIE, DT_EMISSAO, CD_FRETE, VL_UNITARIO, VL_TOTAL) " &
-                                              "VALUES (1, 1, '1234567890', '7654321', ?, ?, 530101001, ?, 1000, 0, '11.222.333/0001-81', '4731-8/00', ?, '1', ?, 9, ?, 0)"
+    Private Const Movimento As String = "INSERT INTO DBO.{0} (CD_EMPRESA, CD_FILIAL, NR_REGISTRO_ANP_FILIAL, NR_INSTALACAO_FILIAL, NR_INSTALACAO_ENTIDADE, NR_OPERACAO_ANP, NR_OPERACAO_ANP_NAO_REGULADO, CD_MATERIAL_ANP, NR_QUANTIDADE, VL_CONVERSAO_UNIDADE_ISIMP, NR_MASSA_ANP, NR_CPFCNPJ_ENTIDADE, NR_CNAE, NR_DOCUMENTO, DS_SERIE, DT_EMISSAO, CD_FRETE, VL_UNITARIO, VL_TOTAL) " &
+                                              "VALUES (1, 1, '1234567890', '7654321', ?, ?, ?, 530101001, ?, 1000, 0, '11.222.333/0001-81', '4731-8', ?, '1', ?, 9, ?, 0)"
 
-    ' March 2024 of a fuel (ANP 530101001, 1000 ANP units a unit, 1.5 in stock on 29/02): one
-    ' purchase of 2, a production order making 0.5 of it and one consuming 0.3. Each movement is
-    ' a line, the production-order lines among the entries' and exits' own; each operation group
-    ' gets its subtotal (…998) and each direction its total; the stock lines close the file, and
-    ' the header counts its lines.
+    ' March 2024 of a fuel (ANP 530101001, 1000 ANP units a unit, 1.5 in stock before the
+    ' period): a purchase of 2 from a supplier with an ANP installation, a production order making
+    ' 0.5 and one consuming 0.3 (no installation: the unregulated operation and the CNPJ). Each
+    ' movement is a line, the orders' lines among the entries' and exits' own; each operation
+    ' group gets its subtotal (...998) and each direction its total; the stock lines close the
+    ' file, and the header counts its lines.
     <Fact>
     Public Sub Exportacao_CompraEOrdensDeProducao_GravaMovimentosTotaisEEstoques()
         Variaveis.CnBanco = New ADODB.Connection
@@ -44,7 +45,8 @@ Public Class ISimpTests
         Variaveis.Codigo_Filial = 1
         Variaveis.Codigo_Usuario = 7
 
-        For Each tabela In {"TBL_MATERIAIS", "TBL_MATERIAIS_DADOS_ADICIONAIS", "TBL_MATERIAIS_ESTOQUE", "TBL_MATERIAIS_KARDEX_ESTOQUE"}
+        Dim tabelasMaterial = {"TBL_MATERIAIS", "TBL_MATERIAIS_DADOS_ADICIONAIS", "TBL_MATERIAIS_ESTOQUE", "TBL_MATERIAIS_KARDEX_ESTOQUE"}
+        For Each tabela In tabelasMaterial
             Executar("DELETE FROM DBO." & tabela & " WHERE CD_MATERIAL = ?", 9101)
         Next
         Executar("DELETE FROM DBO.TBL_MATERIAIS_DADOS_ADICIONAIS WHERE CD_MATERIAL_ANP = ?", 530101001)
@@ -56,9 +58,9 @@ Public Class ISimpTests
             Executar("DELETE FROM DBO.SEL_EXPORTA_ISIMP_REGISTRO_" & tabela & " WHERE CD_EMPRESA = ?", 1)
         Next
         Executar("INSERT INTO DBO.SEL_EXPORTA_ISIMP_REGISTRO_CONTROLE (CD_EMPRESA, CD_FILIAL, NR_REGISTRO_ANP) VALUES (?, ?, ?)", 1, 1, "1234567890")
-        Executar(String.Format(Movimento, "SEL_EXPORTA_ISIMP_REGISTRO_MOVIMENTACAO_ENTRADAS"), "1011002", "1011002", "2", 123, "2024-03-05", "5")
-        Executar(String.Format(Movimento, "SEL_EXPORTA_ISIMP_REGISTRO_MOVIMENTACAO_ORDEM_PRODUCAO_ENTRADAS"), "1021002", "1021002", "0.5", 45, "2024-03-10", "4")
-        Executar(String.Format(Movimento, "SEL_EXPORTA_ISIMP_REGISTRO_MOVIMENTACAO_ORDEM_PRODUCAO_SAIDAS"), "1022015", "1022015", "0.3", 46, "2024-03-12", "4")
+        Executar(String.Format(Movimento, "SEL_EXPORTA_ISIMP_REGISTRO_MOVIMENTACAO_ENTRADAS"), "1234", "1011002", "9011002", "2", 123, "2024-03-05", "5")
+        Executar(String.Format(Movimento, "SEL_EXPORTA_ISIMP_REGISTRO_MOVIMENTACAO_ORDEM_PRODUCAO_ENTRADAS"), Nothing, "9021002", "1021002", "0.5", 45, "2024-03-10", "4")
+        Executar(String.Format(Movimento, "SEL_EXPORTA_ISIMP_REGISTRO_MOVIMENTACAO_ORDEM_PRODUCAO_SAIDAS"), Nothing, "9022015", "1022015", "0.3", 46, "2024-03-12", "4")
 
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_isimp")
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
@@ -78,6 +80,10 @@ Public Class ISimpTests
             ' kardex's balance on the day before the period).
             Assert.Equal(abertas + 1, mensagens.Fechadas)
         End Using
+        ' The other exports of company 1 don't see the fuel.
+        For Each tabela In tabelasMaterial
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_MATERIAL = ?", 9101)
+        Next
 
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, "ISimp.txt"))
         Assert.Equal(11, linhas.Length)
@@ -89,7 +95,8 @@ Public Class ISimpTests
         ' with five decimals), density, mass and MTR.
         Dim meio = "1" & "0000000" & "11222333000181" & "0000000" & "47318" & "1554" & "0000000000" & "0000000000"
         Dim fim = "000000000" & "0000000" & "00"
-        Assert.Equal("0000000001" & "1234567890032024" & "1011002" & "7654321" & "0000000" & "530101001" & "000000000002000" & "000000000002000" & meio & "0000123" & "01" & "05032024" & "0000000" & "19" & "0000000500" & fim, linhas(1))
+        ' The purchase's supplier has an ANP installation: its regulated operation, no CNPJ.
+        Assert.Equal("0000000001" & "1234567890032024" & "1011002" & "7654321" & "0001234" & "530101001" & "000000000002000" & "000000000002000" & meio.Replace("11222333000181", "00000000000000") & "0000123" & "01" & "05032024" & "0000000" & "19" & "0000000500" & fim, linhas(1))
         Assert.Equal("0000000002" & "1234567890032024" & "1021002" & "7654321" & "0000000" & "530101001" & "000000000000500" & "000000000000500" & meio & "0000045" & "01" & "10032024" & "0000000" & "19" & "0000000400" & fim, linhas(2))
         ' Subtotal (per operation group), total and stock lines: the sums, zeros, the period's end.
         Dim resto = "0" & "0000000" & "00000000000000" & "0000000" & "00000" & "0000" & "0000000000" & "0000000000" & "0000000" & "00" & "31032024" & "0000000" & "00" & "0000000000" & fim
