@@ -85,23 +85,21 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, X_WEBSERVICE_ATUALIZA_CLIENTE, " &
                  "X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_SAIDA_PRODUTO, X_WEBSERVICE_SAIDA_COBRANCA, X_WEBSERVICE_SAIDA_ITENS, X_WEBSERVICE_SAIDA_PIS_COFINS, X_WEBSERVICE_SAIDA_ST, " &
                  "X_WEBSERVICE_SAIDA_CENTRO_CUSTO) VALUES (1, false, false, false, false, false, false, false, false, false, false)")
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9601)
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_SEQUENCIAL, NR_IE, CD_CIDADE) VALUES (9601, 'DESTINATARIO', '33.444.555/0001-06', 1, 'ISENTO', 3550308)")
         Executar("DELETE FROM DBO.TBL_CME WHERE CD_CME = ?", 9601)
         Executar("INSERT INTO DBO.TBL_CME (CD_CME, CD_CFOP_CONTRIBUINTE, CD_SITTRIBUTARIA_IPI_SAIDA) VALUES (9601, 5949, 53)")
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9601)
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601)
-        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, CD_SERIE_NF, CD_SINTEGRA, " &
-                 "CD_FRETE, CD_FORMA_PAGAMENTO, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_IPI, VL_TOTAL) VALUES (9601, 1, 1, 9601, 2, 1, '2026-12-11', 654, 'NF/NFE', 1, 55, 9, 1, 0, 0, 0, 0, 150)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, CD_STATUS_NFE_RETORNO, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, CD_SERIE_NF, CD_SINTEGRA, " &
+                 "CD_FRETE, CD_FORMA_PAGAMENTO, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_IPI, VL_TOTAL) VALUES (9601, 1, 1, 9601, 2, 100, 1, '2026-12-11', 654, 'NF/NFE', 1, 55, 9, 1, 0, 0, 0, 0, 150)")
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, VL_BASE_IPI) VALUES " &
                  "(9601, 1, 9601, '5.949', 12, 100, 100, 12, 0), (9601, 2, 9601, '5.949', 12, 50, 25, 3, 0)")
 
-        Using f As New FechaMensagens
+        Using New FechaMensagens
             Dim tributario As New Mivorio_Tributario
-            AddHandler Application.Idle, Sub() Console.WriteLine("DBG " & Variaveis.st_Status.Text & " " & f.Fechadas) 'DEBUG
-            AddHandler AppDomain.CurrentDomain.FirstChanceException, Sub(o, ev) Console.WriteLine("DBGX " & ev.Exception.GetType().Name & ": " & ev.Exception.Message & " @ " & New Diagnostics.StackTrace(1, False).ToString().Split(CChar(vbLf)).Take(6).Aggregate(Function(a, b) a & " | " & b.Trim())) 'DEBUG
             tributario.LctoFisSai_Outras_Notas_Saidas(9601, False, False)
-            Console.WriteLine("DBG end " & Variaveis.st_Status.Text & " " & f.Fechadas) 'DEBUG
         End Using
 
         Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, CODIGOTIPODCTOSINTEGRA, SIGLAESTADOORIGEM, CONTRIBUINTE, CDSITUACAO, MODALIDADEFRETE, CHAVEORIGEM FROM LCTOFISSAI")
