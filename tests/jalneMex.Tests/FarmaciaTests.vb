@@ -1,0 +1,101 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports jalneMex
+
+' The pharmacy export (FARMACIAS SESI, option Saidas) of company 1, branch 1, run on PostgreSQL
+' through the ADODB stand-in, as a user runs it: frm_Exportar_Outros, the file type, Executar.
+Public Class FarmaciaTests
+
+    Public Sub New()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+    End Sub
+
+    Private Const Conexao As String = "Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost"
+
+    Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
+        Dim comando As New ADODB.Command
+        comando.ActiveConnection = Variaveis.CnBanco
+        comando.CommandText = sql
+        For Each valor In valores
+            comando.Parameters.Append(comando.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, valor))
+        Next
+        comando.Execute()
+    End Sub
+
+    Private Shared Function Campo(Of T As Control)(tela As Form, nome As String) As T
+        Return DirectCast(tela.Controls.Find(nome, True)(0), T)
+    End Function
+
+    Private Shared Sub Limpar()
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS WHERE CD_LANCAMENTO = ?", 9701)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9701)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9701)
+        Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = ?", 9701)
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9701)
+        Executar("UPDATE DBO.TBL_EMPRESAS SET CD_MODELO = NULL WHERE CD_EMPRESA = ?", 1)
+    End Sub
+
+    ' April 2023: note 4321 to a CPF customer, 2 x 619.78 with a discount of 5 (18% ICMS), one
+    ' installment. Header 01 (the branch's CNPJ, the server's date), the note 02 and its discount
+    ' 03, the item 04 and its discount 05, the installment 06, the trailer 99 with the total and
+    ' the counts; values are rounded to whole numbers.
+    <Fact>
+    Public Sub Exportacao_NotaComItemEParcela_GravaRegistrosDoArquivoSaidas()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Empresa = 1
+        Variaveis.Codigo_Filial = 1
+
+        Limpar()
+        Executar("UPDATE DBO.TBL_EMPRESAS SET CD_MODELO = ? WHERE CD_EMPRESA = ?", 55, 1)
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ) VALUES (?, ?, ?)", 9701, "CLIENTE FARMACIA", "123.456.789-09")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_CODBARRA) VALUES (?, ?, ?)", 9701, "DIPIRONA 500MG", "7891234567895")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, NR_DOCUMENTO, DT_EMISSAO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, " &
+                 "VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI, VL_PRODUTOS, VL_DESCONTO) VALUES (9701, 1, 1, 9701, 4321, '2023-04-12', 1234.56, 1000, 180, 0, 0, 0, 1239.56, 5)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, AL_ICMS, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_ICMS_SUBST, DS_CFOP, " &
+                 "AL_MARGEM_SUBST, VL_BASE_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS, AL_IPI, VL_IPI, VL_DESCONTO_RATEADO) VALUES (9701, 1, 9701, 18, 2, 619.78, 1239.56, 0, '5.102', 0, 1000, 0, 180, 0, 0, 5)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_PARCELAS (CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (9701, 1, '2023-05-12', 1234.56)")
+
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_farmacia")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Directory.CreateDirectory(pasta)
+        Try
+            Using mensagens As New FechaMensagens
+                Dim tela As New frm_Exportar_Outros
+                tela.Show()
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+                Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+                Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/04/2023"
+                Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/04/2023"
+                Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 1
+                Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(0, True)
+                Dim abertas = mensagens.Fechadas
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                tela.Close()
+                ' The confirmation only (an error would add its own box).
+                Assert.Equal(abertas + 1, mensagens.Fechadas)
+            End Using
+        Finally
+            Limpar()
+        End Try
+
+        Dim nota = "004321" & "12042023"
+        Dim cliente = "00012345678909"
+        Dim zero = "00000000000000000"
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "Saidas.txt"))
+        Assert.Equal({"000001" & "01" & "11222333000181" & Format(Date.Today, "ddMMyyyy"),
+                      "000002" & "02" & nota & cliente & Space(6) & "00000000000001235" & "00000000000001000" & "00000000000000180" & zero & zero & zero &
+                          "00000000000001240" & "00000000000001235" & "00000000000000005" & zero & "055",
+                      "000003" & "03" & nota & cliente & "D" & "DESCONTO       " & "00000000000000005",
+                      "000004" & "04" & nota & "00000000009701" & "07891234567895" & "T" & "00018" & "0000000002" & "00000000000000620" & zero & zero &
+                          "00000000000000620" & "00000000000001240" & "00000000000000620" & zero & "5102" & "000000000000" &
+                          "00000000000001000" & zero & "00000000000000180" & "0000000" & zero,
+                      "000005" & "05" & nota & "00000000009701" & "07891234567895" & "D" & "DESCONTO       " & "00000000000000005",
+                      "000006" & "06" & nota & "01" & "12052023" & "00000000000001235",
+                      "000007" & "99" & "00000000000001235" & "000001" & "000001" & "000001" & "000001"}, linhas)
+    End Sub
+
+End Class
