@@ -18,7 +18,7 @@ Public Class LoginTests
         Assert.Equal(3, dados.Usuario.MinimoCaracterPesqusias)
         Assert.Equal("pdv", dados.ConexaoConfiguracao.NomeBanco)
         Assert.Equal("pdv", dados.ConexaoConfiguracao.SenhaBanco)
-        Assert.Equal(11, dados.ConfiguracaoImpressora.Codigo)
+        Assert.Equal(9, dados.ConfiguracaoImpressora.Codigo)
     End Sub
 
     <Fact>

@@ -10,22 +10,6 @@ Public Class FarmaciaTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    Private Const Conexao As String = "Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost"
-
-    Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
-        Dim comando As New ADODB.Command
-        comando.ActiveConnection = Variaveis.CnBanco
-        comando.CommandText = sql
-        For Each valor In valores
-            comando.Parameters.Append(comando.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, valor))
-        Next
-        comando.Execute()
-    End Sub
-
-    Private Shared Function Campo(Of T As Control)(tela As Form, nome As String) As T
-        Return DirectCast(tela.Controls.Find(nome, True)(0), T)
-    End Function
-
     Private Shared Sub Limpar()
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS WHERE CD_LANCAMENTO = ?", 9701)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9701)

@@ -10,22 +10,6 @@ Public Class ISimpTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    Private Const Conexao As String = "Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost"
-
-    Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
-        Dim comando As New ADODB.Command
-        comando.ActiveConnection = Variaveis.CnBanco
-        comando.CommandText = sql
-        For Each valor In valores
-            comando.Parameters.Append(comando.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, valor))
-        Next
-        comando.Execute()
-    End Sub
-
-    Private Shared Function Campo(Of T As Control)(tela As Form, nome As String) As T
-        Return DirectCast(tela.Controls.Find(nome, True)(0), T)
-    End Function
-
     Private Const Movimento As String = "INSERT INTO DBO.{0} (CD_EMPRESA, CD_FILIAL, NR_REGISTRO_ANP_FILIAL, NR_INSTALACAO_FILIAL, NR_INSTALACAO_ENTIDADE, NR_OPERACAO_ANP, NR_OPERACAO_ANP_NAO_REGULADO, CD_MATERIAL_ANP, NR_QUANTIDADE, VL_CONVERSAO_UNIDADE_ISIMP, NR_MASSA_ANP, NR_CPFCNPJ_ENTIDADE, NR_CNAE, NR_DOCUMENTO, DS_SERIE, DT_EMISSAO, CD_FRETE, VL_UNITARIO, VL_TOTAL) " &
                                               "VALUES (1, 1, '1234567890', '7654321', ?, ?, ?, 530101001, ?, 1000, 0, '11.222.333/0001-81', '4731-8', ?, '1', ?, 9, ?, 0)"
 

@@ -22,6 +22,28 @@ Public Class MivorioTributarioTests
         Return dados.Tables(0).Rows.Cast(Of Data.DataRow).Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)))).ToList()
     End Function
 
+    ' The tax database's outgoing-document tables the exports write (header, CFOP totals, people, CFOP register).
+    Private Shared Sub CriarTabelasSaida(banco As GerenciadorFirebirdPostgreSql)
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAI (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOESTAB integer, CODIGOPESSOA integer, CONTRIBUINTE varchar(1), " &
+            "ACRESCIMOFINANCEIRO numeric(18,2), NUMERONF integer, NUMERONFFINAL integer, ESPECIENF varchar(5), SERIENF varchar(3), SUBSERIENF varchar(2), DATALCTOFIS date, " &
+            "VALORCONTABIL numeric(18,2), BASECALCULOIPI numeric(18,2), VALORIPI numeric(18,2), ISENTASIPI numeric(18,2), OUTRASIPI numeric(18,2), SIGLAESTADOORIGEM varchar(2), " &
+            "CODIGOHISTFIS integer, COMPLHIST varchar(100), CODIGOTIPODCTOSINTEGRA varchar(2), CDMODELO varchar(2), VLRDESC numeric(18,2), VLRABATNTRIB numeric(18,2), " &
+            "VLRFRETE numeric(18,2), VLRSEGURO numeric(18,2), VLROUTRDESP numeric(18,2), EMITENTENF varchar(1), CHAVENFESAI varchar(44), CHAVENFESAIREF varchar(44), " &
+            "MODALIDADEFRETE integer, INDPAGTO varchar(1), CDSITUACAO varchar(2), CANCELADA varchar(1), CONCILIADA varchar(1), ADICIONALISS varchar(50), CODIGOUSUARIO integer, " &
+            "DATAHORALCTOFIS timestamp, CHAVEORIGEM varchar(40), ORIGEMDADO integer, FINALIDADEOPERACAO integer, MEIOPAGAMENTO integer, DATAPRESTACAOSERVICO date, " &
+            "CODIGOREDUCAOZ integer, CODIGOSAT integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAICFOP (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOCFOP varchar(10), ALIQIMPOSTO numeric(6,2), TIPOIMPOSTO integer, " &
+            "DATALCTOFIS date, CODIGOESTAB integer, VALORCONTABILIMPOSTO numeric(18,2), BASECALCULOIMPOSTO numeric(18,2), VALORIMPOSTO numeric(18,2), ISENTASIMPOSTO numeric(18,2), " &
+            "OUTRASIMPOSTO numeric(18,2), VALOREXVALORADICIONAL numeric(18,2), CODIGOTABCTBFIS integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, NOMEPESSOA varchar(50), INSCRFEDERAL varchar(20), SEQUENCIA integer, CODIGOMUNIC integer, " &
+            "CODIGOATIVFEDERAL integer, FORMADUPLICATAPARCELA integer, CODIGOUSUARIO integer, DATAHORALCTO timestamp, ENDERECOPESSOA varchar(40), BAIRROENDERPESSOA varchar(30), " &
+            "SIGLAESTADO varchar(2), CEPENDERPESSOA varchar(10), INSCRMUNIC varchar(25), SUFRAMA varchar(9), EMAIL varchar(100), PAGINAINTERNET varchar(100), LOGRADPESSOA varchar(15), " &
+            "COMPLENDERPESSOA varchar(20), NUMENDERPESSOA integer, DDDFONE varchar(3), NUMEROFONE varchar(8), TIPOINSCR integer, PRODUTRURAL integer, INSCRPROD varchar(25), " &
+            "INSCRESTAD varchar(25), TIPOFORNECEDOR integer, ALIQSIMPLESNACIONAL numeric(6,2))"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE MUNICIPIO (CODIGOMUNIC integer, CODIGORAIS integer, SIGLAESTADO varchar(2))"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE CFOP (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOCFOP integer, CODIGOTABCTBFISVLRCONTABIL integer)"))
+    End Sub
+
     ' A note of three items in two CFOPs gives one header and one total per CFOP; a second run
     ' updates them instead of writing them again, and the note keeps the tax system's key.
     <Fact>
@@ -57,9 +79,10 @@ Public Class MivorioTributarioTests
     End Sub
 
     ' An outgoing other note (TBL_NOTAS_EMITIDAS, NR_TIPO_NFE 1) of two items in one CFOP and rate,
-    ' through LctoFisSai_Outras_Notas_Saidas as frm_Integracao_Mivorio_Tributario runs it: the header
-    ' read from SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_SAIDAS goes to LCTOFISSAI, the items summed per CFOP
-    ' (SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_SAIDAS_CFOP) to LCTOFISSAICFOP, and the note keeps the key.
+    ' through LctoFisSai_Outras_Notas_Saidas as frm_Integracao_Mivorio_Tributario runs it, with the
+    ' people, tax-substitution and cost-centre sections on: the participant (..._NOTAS_EMITIDAS_PESSOAS)
+    ' goes to PESSOA, the header (..._NOTAS_EMITIDAS_SAIDAS) to LCTOFISSAI, the items summed per CFOP
+    ' (..._NOTAS_EMITIDAS_SAIDAS_CFOP) to LCTOFISSAICFOP, and the note keeps the header's key.
     <Fact>
     Public Sub ExportarOutrasNotasSaidas_GravaCabecalhoECfop()
         Variaveis.CnBanco = New ADODB.Connection
@@ -69,22 +92,11 @@ Public Class MivorioTributarioTests
         Variaveis.Codigo_Empresa_Mivorio_Tributario = 1
         Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "pdv", .Usuario = "pdv", .Senha = "pdv"}
         Variaveis.ConexaoBancoDadosFireBird = banco
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAI (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOESTAB integer, CODIGOPESSOA integer, CONTRIBUINTE varchar(1), " &
-            "ACRESCIMOFINANCEIRO numeric(18,2), NUMERONF integer, NUMERONFFINAL integer, ESPECIENF varchar(5), SERIENF varchar(3), SUBSERIENF varchar(2), DATALCTOFIS date, " &
-            "VALORCONTABIL numeric(18,2), BASECALCULOIPI numeric(18,2), VALORIPI numeric(18,2), ISENTASIPI numeric(18,2), OUTRASIPI numeric(18,2), SIGLAESTADOORIGEM varchar(2), " &
-            "CODIGOHISTFIS integer, COMPLHIST varchar(100), CODIGOTIPODCTOSINTEGRA varchar(2), CDMODELO varchar(2), VLRDESC numeric(18,2), VLRABATNTRIB numeric(18,2), " &
-            "VLRFRETE numeric(18,2), VLRSEGURO numeric(18,2), VLROUTRDESP numeric(18,2), EMITENTENF varchar(1), CHAVENFESAI varchar(44), CHAVENFESAIREF varchar(44), " &
-            "MODALIDADEFRETE integer, INDPAGTO varchar(1), CDSITUACAO varchar(2), CANCELADA varchar(1), CONCILIADA varchar(1), ADICIONALISS varchar(50), CODIGOUSUARIO integer, " &
-            "DATAHORALCTOFIS timestamp, CHAVEORIGEM varchar(40), ORIGEMDADO integer, FINALIDADEOPERACAO integer, MEIOPAGAMENTO integer, DATAPRESTACAOSERVICO date)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAICFOP (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOCFOP varchar(10), ALIQIMPOSTO numeric(6,2), TIPOIMPOSTO integer, " &
-            "DATALCTOFIS date, CODIGOESTAB integer, VALORCONTABILIMPOSTO numeric(18,2), BASECALCULOIMPOSTO numeric(18,2), VALORIMPOSTO numeric(18,2), ISENTASIMPOSTO numeric(18,2), " &
-            "OUTRASIMPOSTO numeric(18,2), VALOREXVALORADICIONAL numeric(18,2), CODIGOTABCTBFIS integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20), SEQUENCIA integer, SIGLAESTADO varchar(2))"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE CFOP (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOCFOP integer, CODIGOTABCTBFISVLRCONTABIL integer)"))
+        CriarTabelasSaida(banco)
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, X_WEBSERVICE_ATUALIZA_CLIENTE, " &
                  "X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_SAIDA_PRODUTO, X_WEBSERVICE_SAIDA_COBRANCA, X_WEBSERVICE_SAIDA_ITENS, X_WEBSERVICE_SAIDA_PIS_COFINS, X_WEBSERVICE_SAIDA_ST, " &
-                 "X_WEBSERVICE_SAIDA_CENTRO_CUSTO) VALUES (1, false, false, false, false, false, false, false, false, false, false)")
+                 "X_WEBSERVICE_SAIDA_CENTRO_CUSTO) VALUES (1, false, false, true, true, false, false, false, false, true, true)")
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9601)
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_SEQUENCIAL, NR_IE, CD_CIDADE) VALUES (9601, 'DESTINATARIO', '33.444.555/0001-06', 1, 'ISENTO', 3550308)")
@@ -106,7 +118,49 @@ Public Class MivorioTributarioTests
         Assert.Equal({"654|NF|55|SP|0|0|9|QEMP_SAI_OUT_9601"}, cabecalhos)
         Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP")
         Assert.Equal({"5949|12.00|150.00|125.00|15.00"}, cfops)
+        Assert.Equal({"DESTINATARIO|33.444.555/0001-06|1|SP|2"}, Linhas(banco, "SELECT NOMEPESSOA, INSCRFEDERAL, SEQUENCIA, SIGLAESTADO, TIPOINSCR FROM PESSOA"))
         Assert.Equal(CStr(Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI")(0)), RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601))
+    End Sub
+
+    ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item, through
+    ' LctoFisSai_NFCe as frm_Integracao_Mivorio_Tributario runs it: the receipt read from
+    ' SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_NFCE goes to LCTOFISSAI and its live items, summed per CFOP
+    ' (SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_CFOP), to LCTOFISSAICFOP.
+    <Fact>
+    Public Sub ExportarNFCe_GravaCabecalhoECfopSemItemCancelado()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open("Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost")
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1 : Variaveis.Codigo_Usuario = 5
+        Variaveis.Codigo_Empresa_Mivorio_Tributario = 1
+        Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "pdv", .Usuario = "pdv", .Senha = "pdv"}
+        Variaveis.ConexaoBancoDadosFireBird = banco
+        CriarTabelasSaida(banco)
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE IMPRESSORAFISCAL (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOIMPRESSORAFISCAL integer, DESCRIMPRESSORAFISCAL varchar(50), " &
+            "NUMEROSERIE varchar(30), NRCAIXA integer)"))
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, NR_EXPORTACAO_SERVICOS_DETALHAMENTO_ICMS, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, " &
+                 "X_WEBSERVICE_ATUALIZA_CLIENTE, X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_SAIDA_PRODUTO, X_WEBSERVICE_SAIDA_COBRANCA, X_WEBSERVICE_SAIDA_ITENS, X_WEBSERVICE_SAIDA_PIS_COFINS, " &
+                 "X_WEBSERVICE_SAIDA_ST, X_WEBSERVICE_SAIDA_CENTRO_CUSTO) VALUES (1, 0, false, false, false, false, false, false, false, false, false, false)")
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9701)
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_SEQUENCIAL, NR_IE, CD_CIDADE) VALUES (9701, 'CONSUMIDOR', '123.456.789-09', 1, 'ISENTO', 3550308)")
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9701)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_SERIE, CD_EMPRESA, CD_FILIAL, DS_ESPECIE_NF, DS_SERIE, CD_SINTEGRA) VALUES (9701, 1, 1, 'NFCE', '1', 65)")
+        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9701)
+        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9701)
+        Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_SERIE_NF, CD_IMPRESSORA, CD_FORMA_PAGAMENTO, CD_STATUS, CD_STATUS_NFE_RETORNO, NR_CUPOM_FISCAL, DT_EMISSAO, DT_CUPOM_FISCAL) " &
+                 "VALUES (9701, 1, 1, 9701, 9701, 1, 1, 2, 100, 777, '2026-12-12', '2026-12-12')")
+        Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_DESCONTO_RATEADO, VL_BASE_ICMS, VL_ICMS, X_SERVICO, X_CANCELADO) VALUES " &
+                 "(9701, 1, '5.102', 18, 60, 10, 50, 9, false, false), (9701, 2, '5.102', 18, 40, 0, 40, 7.2, false, false), (9701, 3, '5.102', 18, 25, 0, 25, 4.5, false, true)")
+
+        Using New FechaMensagens
+            Dim tributario As New Mivorio_Tributario
+            tributario.LctoFisSai_NFCe(9701, False, False, "", False)
+        End Using
+
+        Assert.Equal({"777|QEMP_ECF_9701"}, Linhas(banco, "SELECT NUMERONF, CHAVEORIGEM FROM LCTOFISSAI"))
+        Assert.Equal({"5102|18.00|90.00|90.00|16.20"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP"))
     End Sub
 
 End Class

@@ -11,23 +11,6 @@ Public Class SintegraTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    Private Const Conexao As String = "Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost"
-
-    Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
-        Dim comando As New ADODB.Command
-        comando.ActiveConnection = Variaveis.CnBanco
-        comando.CommandText = sql
-        For Each valor In valores
-            comando.Parameters.Append(comando.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, valor))
-        Next
-        comando.Execute()
-    End Sub
-
-    ' The screen's controls are Friend to jalneMex, so the test reaches them by name.
-    Private Shared Function Campo(Of T As Control)(tela As Form, nome As String) As T
-        Return DirectCast(tela.Controls.Find(nome, True)(0), T)
-    End Function
-
     Private Shared Function AbrirTela(pasta As String) As frm_Exportar_Sintegra
         Variaveis.CnBanco = New ADODB.Connection
         Variaveis.CnBanco.Open(Conexao)

@@ -10,22 +10,6 @@ Public Class SpedFiscalTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    Private Const Conexao As String = "Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost"
-
-    Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
-        Dim comando As New ADODB.Command
-        comando.ActiveConnection = Variaveis.CnBanco
-        comando.CommandText = sql
-        For Each valor In valores
-            comando.Parameters.Append(comando.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, valor))
-        Next
-        comando.Execute()
-    End Sub
-
-    Private Shared Function Campo(Of T As Control)(tela As Form, nome As String) As T
-        Return DirectCast(tela.Controls.Find(nome, True)(0), T)
-    End Function
-
     ' One PDV sale of the seed's product in January 2024: the product and its unit are the file's
     ' 0200 and 0190. The branch's SPED settings: profile A, activity 1 (other), no block K.
     <Fact>
