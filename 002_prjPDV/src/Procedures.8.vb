@@ -247,10 +247,10 @@ Partial Module Procedures
             Variaveis.Nr_CNPJ_Cliente_Padrao = If(Cd_Cliente_Padrao > 0,
                 retornarValorConsulta(Of String)("SELECT NR_CPFCNPJ FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & Cd_Cliente_Padrao, String.Empty, False), String.Empty)
             Variaveis.Cd_Cliente = Cd_Cliente_Padrao
-            Variaveis.Ds_Cliente = If(Cd_Cliente_Padrao > 0,
-                retornarValorConsulta(Of String)("SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & Cd_Cliente_Padrao, String.Empty, False), String.Empty)
-            Variaveis.Cd_Forma_Pagamento = retornarValorConsulta(Of Long)(
-                "SELECT CD_FORMA_PAGAMENTO_PADRAO FROM DBO.TBL_PDV_CONFIGURACOES WHERE CD_EMPRESA = " & CLng(Variaveis.Codigo_Empresa) & " AND CD_FILIAL = " & CLng(Variaveis.Codigo_Filial), 0, False)
+            Variaveis.Ds_Cliente = If(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)(
+                "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", Cd_Cliente_Padrao), String.Empty)
+            Variaveis.Cd_Forma_Pagamento = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Long)(
+                "SELECT CD_FORMA_PAGAMENTO_PADRAO FROM DBO.TBL_PDV_CONFIGURACOES WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", CLng(Variaveis.Codigo_Empresa), CLng(Variaveis.Codigo_Filial))
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try

@@ -39,8 +39,8 @@ Public Class ReducaoZ
         If _modeloImpressora <> 1 OrElse prj_PDV.Variaveis.ImpressoraECF Is Nothing Then Exit Sub
 
         Dim dados = prj_PDV.Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao
-        Dim lancamento As Integer = prj_PDV.Funcoes.retornarValorConsulta(Of Integer)(
-            $"SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = {_codigoImpressora} AND NR_CONTADOR_REDUCAO_Z = {dados.NumeroReducoes}", 0, False)
+        Dim lancamento As Integer = Global.Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(
+            "SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = ? AND NR_CONTADOR_REDUCAO_Z = ?", _codigoImpressora, dados.NumeroReducoes)
         If lancamento > 0 AndAlso _reducaoPendente Then Exit Sub
 
         Dim valores As New List(Of Object) From {
@@ -62,9 +62,8 @@ Public Class ReducaoZ
         Dim sql As String
         If lancamento > 0 Then
             sql = "UPDATE DBO.TBL_PDV_REDUCAO_Z SET " & String.Join(", ", nomes.Select(Function(c) c & " = ?")) &
-                  ", CD_USUARIOAT = ?, DT_ATUALIZACAO = ? WHERE CD_LANCAMENTO = " & lancamento
-            valores.Add(prj_PDV.Variaveis.Codigo_Usuario)
-            valores.Add(Now)
+                  ", CD_USUARIOAT = ?, DT_ATUALIZACAO = ? WHERE CD_LANCAMENTO = ?"
+            valores.AddRange({prj_PDV.Variaveis.Codigo_Usuario, Now, lancamento})
         Else
             sql = "INSERT INTO DBO.TBL_PDV_REDUCAO_Z (" & colunas & ", CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
                   "VALUES (" & String.Join(", ", nomes.Select(Function(c) "?")) & ", ?, ?, ?, ?, 0, ?, ?)"
@@ -88,15 +87,9 @@ Public Class ReducaoZ
     End Function
 
     Public Sub ChamarProcessamentoParalelo()
-        Dim lancamentos As New List(Of Integer)
-        Dim rs As New ADODB.Recordset
-        rs.Open($"SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = {_codigoImpressora} AND X_TRANSMITIDA = 0 " &
-                $"AND DT_CADASTRO >= '{_dataInicial}' AND DT_CADASTRO < '{Date.ParseExact(_dataFinal, "yyyyMMdd", Nothing).AddDays(1):yyyyMMdd}' ORDER BY CD_LANCAMENTO", prj_PDV.ConexaoBd.CnBanco)
-        Do Until rs.EOF
-            lancamentos.Add(CInt(rs.Fields("CD_LANCAMENTO").Value))
-            rs.MoveNext()
-        Loop
-        rs.Close()
+        Dim lancamentos = Global.Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Integer)(
+            "SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = ? AND X_TRANSMITIDA = 0 AND DT_CADASTRO >= ? AND DT_CADASTRO < ? ORDER BY CD_LANCAMENTO",
+            _codigoImpressora, Date.ParseExact(_dataInicial, "yyyyMMdd", Nothing), Date.ParseExact(_dataFinal, "yyyyMMdd", Nothing).AddDays(1))
 
         Dim principal = prj_PDV.My.MyProject.Forms.frm_Principal
         Task.Run(Sub()

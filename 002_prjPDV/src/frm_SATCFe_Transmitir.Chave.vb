@@ -25,8 +25,8 @@ Partial Public Class frm_SATCFe_Transmitir
 
     ''' <summary>Stores the CF-e file in TBL_PDV of the sale: tipo 0 the sale's XML, 1 the cancellation's.</summary>
     Private Sub Grava_XML_DataBase(codCupom As Long, caminho As String, tipo As Integer)
-        ExecutarComando("UPDATE dbo.TBL_PDV SET " & If(tipo = 1, "IM_XML_CANCELAMENTO", "IM_XML") & " = ? WHERE CD_PDV = " & codCupom,
-                        File.ReadAllText(caminho))
+        ExecutarComando("UPDATE dbo.TBL_PDV SET " & If(tipo = 1, "IM_XML_CANCELAMENTO", "IM_XML") & " = ? WHERE CD_PDV = ?",
+                        File.ReadAllText(caminho), codCupom)
     End Sub
 
 End Class

@@ -765,17 +765,17 @@ Partial Public Class frm_Importar_Dados
     End Function
 
     ''' <summary>
-    ''' Records the code of a product just registered from the file among its identification codes,
-    ''' so BuscarCodigoMaterial finds it on the next import.
-    ''' </summary>
-    ''' <summary>
-    ''' ORDEM DE COMPRA (index 10). No file in this checkout holds the layout of a purchase-order
-    ''' file or the purchase-order tables, so the import says so and reads nothing.
+    ''' ORDEM DE COMPRA (index 10). The layout of a purchase-order file is not known, so the import
+    ''' says so and reads nothing.
     ''' </summary>
     Private Sub ImportarArquivoOrdemCompra()
         MsgBox("O Layout de Importação de Ordem de Compra não está disponível.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
     End Sub
 
+    ''' <summary>
+    ''' Records the code of a product just registered from the file among its identification codes,
+    ''' so BuscarCodigoMaterial finds it on the next import.
+    ''' </summary>
     Private Sub CadastrarIdentificacaoFilial(identificacao As Short)
         Dim codigo As String = identificacao.ToString(CultureInfo.InvariantCulture)
         Dim repositorio = RepositorioBaseEmpresarial.ObterInstancia

@@ -1,6 +1,5 @@
 Imports System.Globalization
 Imports System.IO
-Imports System.Text.RegularExpressions
 Imports Mivorio.Empresaria.DBO.Repositorios
 Imports Mivorio.Empresarial.Dominio.ObjetosDeValor
 
@@ -94,7 +93,6 @@ Namespace Mivorio.Empresarial.Servico
         ''' the branch's registration that the caller names by its column (e.g. NR_SEAPA).
         ''' </summary>
         Public Function BuscarComResponsavelTecnico(ByVal codigoEmpresa As Integer, ByVal codigoFilial As Integer, ByVal colunaRegistro As String) As EmpresaFilialDTO
-            If Not Regex.IsMatch(If(colunaRegistro, ""), "^[A-Za-z_][A-Za-z0-9_]*$") Then Throw New ArgumentException("Coluna de registro inválida: " & colunaRegistro)
             Dim filial = _repositorio.BuscarPorQuery(Of EmpresaFilialDTO)(
                 String.Format(Selecao, ", R.DS_ENTIDADE AS dsResponsavelTecnico, R.NR_CPFCNPJ AS nrCpfResponsavelTecnico, F." & colunaRegistro & " AS nrRegistro",
                               " LEFT JOIN DBO.TBL_ENTIDADES R ON R.CD_ENTIDADE = F.CD_RESPONSAVEL_TECNICO") &
