@@ -362,7 +362,7 @@ Namespace nMivorio.IntegracaoContabil
 
     ''' <summary>One entry as it is written to the accounting system.</summary>
     Public Class IntegracaoCtb
-        Public Property DadosDoLancamento As LancamentoCtbQE
+        Public Property DadosDoLancamento As New LancamentoCtbQE
         Public Property OrigemDoLancamento As New OrigemLctoCtbQE
         Public Property ChaveOrigem As String
         Public Property CodigoLancamento As Long
