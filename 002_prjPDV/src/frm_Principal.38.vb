@@ -16,7 +16,7 @@ Partial Public Class frm_Principal
 
 #Region "TextBox"
 
-    Private Sub txt_VlPagar_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txt_VlPagar_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_VlPagar.KeyPress
         Try
             Dim continuar As Boolean = True
 

@@ -390,7 +390,7 @@ Partial Public Class frm_Principal
 
 #Region "Formas de Pagamentos"
 
-    Private Sub cmb_FormaPagamento_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmb_FormaPagamento_SelectedValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmb_FormaPagamento.SelectedValueChanged
 
         Try
 

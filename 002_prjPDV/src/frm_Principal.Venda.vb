@@ -153,7 +153,8 @@ Partial Public Class frm_Principal
         Try
             If Not IsNumeric(st_PDV.Text) OrElse CLng(st_PDV.Text) <= 0 Then Exit Sub
 
-            Dim Vl_Total_Venda As Double = If(IsNumeric(lbl_VlSubTotal_Venda.Text), CDbl(lbl_VlSubTotal_Venda.Text), 0)
+            ' The total to pay: the items less the sale's discounts, plus its surcharges and freight.
+            Dim Vl_Total_Venda As Double = CalcularTotalCupom(False)
             Dim Vl_Pago As Double = Pagamentos_Cupom.Sum(Function(p) p.Vl_Pagamento)
             Dim Vl_Pagamento As Double = If(X_Pagar_Total, Vl_Total_Venda - Vl_Pago, If(IsNumeric(txt_VlPagar.Text), CDbl(txt_VlPagar.Text), 0))
             If Vl_Pagamento <= 0 AndAlso Vl_Total_Venda - Vl_Pago > 0 Then
@@ -201,6 +202,11 @@ Partial Public Class frm_Principal
                 Pagamentos_Cupom(0).Cd_Forma_Pagamento, CDec(Vl_Total_Venda), CDec(Vl_Troco), dgv_Produtos.RowCount, CInt(Variaveis.Codigo_Usuario), CInt(st_PDV.Text))
 
             Call GravarMD5CupomFiscal()
+            ' The NFC-e/SAT receipt is no longer open: the window may close again.
+            Variaveis.X_Cupom_Aberto_NFCE_SAT = False
+
+            ' On an NFC-e till the note of the sale is issued now: sent to SEFAZ or kept in contingency.
+            If Variaveis.Codigo_Modelo_Impressora = 9 Then TransmitirNfceAutomaticamente()
 
             If X_Adiantamento Then _pagoComAdiantamento = False
             Pagamentos_Cupom.Clear()

@@ -30,7 +30,8 @@ End Class
 ''' A sale through frm_Principal's own routines, begun behind the licence check: the main window
 ''' shown as frm_Logon shows it once the licence is granted, on an NFC-e till (config_pdv.xml model
 ''' 9, register 1 in conexao.xml); a bar code read opens the receipt (Abrir_Cupom_Global) and sells
-''' the item (Vender_Item_Global), which is read back from the database and then deleted.
+''' the item (Vender_Item_Global); F5 and Enter on the amount pay it in cash and close it
+''' (Terminar_Venda_Global); what was written is read back from the database and then deleted.
 ''' </summary>
 Public Class VendaTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
@@ -45,8 +46,25 @@ Public Class VendaTests
         Return CType(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.ConexaoBd").GetField("CnBanco").GetValue(Nothing), ADODB.Connection)
     End Function
 
+    ' A key pressed on a control of the window, raised through the control's own event.
+    Private Shared Sub Tecla(Controle As Control, Argumentos As EventArgs)
+        GetType(Control).GetMethod(If(TypeOf Argumentos Is KeyEventArgs, "OnKeyDown", "OnKeyPress"), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Controle, {Argumentos})
+    End Sub
+
+    ' One line per row of a query on the program's connection.
+    Private Shared Sub AnotarLinhas(Rotulo As String, Sql As String)
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open(Sql, Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(Rotulo & String.Join(", ", Enumerable.Range(0, Linhas.Fields.Count).Select(Function(i) Linhas.Fields(i).Name & " " & String.Format("{0:0.00}", Linhas.Fields(i).Value))))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+    End Sub
+
     ' The seed's product is read by its bar code and Enter pressed in the code box, as the operator
-    ' does; the receipt opens on the first item.
+    ' does; the receipt opens on the first item. F5 totals it, the payment panel offers the seed's
+    ' cash method with the total as amount; 20,00 is typed and Enter pays and closes the receipt.
     Private Shared Sub Vender(Logon As Form)
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
         Principal.Show()
@@ -66,20 +84,32 @@ Public Class VendaTests
                 Itens.MoveNext()
             Loop
             Itens.Close()
+            Tecla(Principal, New KeyEventArgs(Keys.F5))
+            Programa.Anotar("Pagamento: " & CType(Membro(Principal, "cmb_FormaPagamento"), ComboBox).Text & " " & CType(Membro(Principal, "txt_VlPagar"), TextBox).Text)
+            CType(Membro(Principal, "txt_VlPagar"), TextBox).Text = "20,00"
+            Tecla(CType(Membro(Principal, "txt_VlPagar"), TextBox), New KeyPressEventArgs(ChrW(Keys.Enter)))
+            AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, VL_TROCO, CD_FORMA_PAGAMENTO, NR_TIPO_NFE, X_CUPOM_CONTINGENCIA, NR_CHAVE_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            AnotarLinhas("Pago: ", "SELECT CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
         Finally
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
             Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom)
             Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
         End Try
     End Sub
 
-    ' The receipt is open (status 1) for the till's default customer (2, CONSUMIDOR FINAL), with the
-    ' product at its sale price; while it is open the main window refuses to close.
+    ' The receipt opens (status 1) for the till's default customer (2, CONSUMIDOR FINAL), with the
+    ' product at its sale price. Paid with 20,00 in cash it is finished (status 2) with its total,
+    ' the change and the payment row; with no SEFAZ address the NFC-e goes into contingency
+    ' (NR_TIPO_NFE 9), pending, with no key yet; the window then closes with no open receipt.
     <Fact>
-    Public Sub CodigoDeBarras_AbreCupomEVendeItem()
+    Public Sub CodigoDeBarras_VendeItemEFechaCupomEmDinheiro()
         Dim Textos = Programa.Executar(AddressOf Vender)
         Assert.Contains(Textos, Function(t) t.StartsWith("Cupom: ") AndAlso IsNumeric(t.Substring(7)) AndAlso CLng(t.Substring(7)) > 0)
         Assert.Equal({"Item: material 1 PRODUTO PADRAO, quantidade 1, total 10,00, cliente 2, status 1"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
-        Assert.Contains("CUPOM FISCAL ABERTO! FINALIZE OU CANCELE O CUPOM", Textos)
+        Assert.Contains("Pagamento: 1 - DINHEIRO 10,00", Textos)
+        Assert.Equal({"Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 10,00, VL_TROCO 10,00, CD_FORMA_PAGAMENTO 1,00, NR_TIPO_NFE 9,00, X_CUPOM_CONTINGENCIA True, NR_CHAVE_NFE ",
+                      "Pago: CD_FORMA_PAGAMENTO 1,00, VL_PAGAMENTO 20,00, VL_TROCO 10,00"}, Textos.Where(Function(t) t.StartsWith("Fechado: ") OrElse t.StartsWith("Pago: ")))
+        Assert.DoesNotContain("CUPOM FISCAL ABERTO! FINALIZE OU CANCELE O CUPOM", Textos)
     End Sub
 
 End Class

@@ -247,6 +247,8 @@ Namespace Mivorio.Empresaria.DBO.Repositorios
                 Return valor.ToString() = "1" OrElse String.Equals(valor.ToString(), "true", StringComparison.OrdinalIgnoreCase)
             End If
             If baseTipo Is GetType(Guid) Then Return New Guid(valor.ToString())
+            ' Text properties take numbers and dates as the program shows them (the current culture).
+            If baseTipo Is GetType(String) Then Return Convert.ToString(valor)
             Return Convert.ChangeType(valor, baseTipo, Globalization.CultureInfo.InvariantCulture)
         End Function
 
