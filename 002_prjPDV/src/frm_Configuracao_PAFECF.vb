@@ -600,15 +600,15 @@ Public Class frm_Configuracao_PAFECF
 
 #Region "Componentes"
 
-    Private Sub txt_Nro_Laudo_GotFocus(sender As Object, e As EventArgs)
+    Private Sub txt_Nro_Laudo_GotFocus(sender As Object, e As EventArgs) Handles txt_Nro_Laudo.GotFocus
         Call ComFocus(txt_Nro_Laudo, "Número do Laudo.", 0)
     End Sub
 
-    Private Sub txt_Nro_Laudo_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txt_Nro_Laudo_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_Nro_Laudo.KeyPress
         e.KeyChar = Letras(e.KeyChar)
     End Sub
 
-    Private Sub txt_Nro_Laudo_LostFocus(sender As Object, e As EventArgs)
+    Private Sub txt_Nro_Laudo_LostFocus(sender As Object, e As EventArgs) Handles txt_Nro_Laudo.LostFocus
         Call SemFocus(txt_Nro_Laudo, 1)
     End Sub
 
@@ -628,15 +628,15 @@ Public Class frm_Configuracao_PAFECF
         End Try
     End Sub
 
-    Private Sub txt_VersaoER_GotFocus(sender As Object, e As EventArgs)
+    Private Sub txt_VersaoER_GotFocus(sender As Object, e As EventArgs) Handles txt_VersaoER.GotFocus
         Call ComFocus(txt_VersaoER, "Número da Versão da ER.", 0)
     End Sub
 
-    Private Sub txt_VersaoER_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txt_VersaoER_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_VersaoER.KeyPress
         e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 
-    Private Sub txt_VersaoER_LostFocus(sender As Object, e As EventArgs)
+    Private Sub txt_VersaoER_LostFocus(sender As Object, e As EventArgs) Handles txt_VersaoER.LostFocus
         Call SemFocus(txt_VersaoER, 1)
     End Sub
 
@@ -652,15 +652,15 @@ Public Class frm_Configuracao_PAFECF
         End Try
     End Sub
 
-    Private Sub txt_Nro_Arquivos_GotFocus(sender As Object, e As EventArgs)
+    Private Sub txt_Nro_Arquivos_GotFocus(sender As Object, e As EventArgs) Handles txt_Nro_Arquivos.GotFocus
         Call ComFocus(txt_Nro_Arquivos, "Número de Arquivos.", 0)
     End Sub
 
-    Private Sub txt_Nro_Arquivos_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txt_Nro_Arquivos_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_Nro_Arquivos.KeyPress
         e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 
-    Private Sub txt_Nro_Arquivos_LostFocus(sender As Object, e As EventArgs)
+    Private Sub txt_Nro_Arquivos_LostFocus(sender As Object, e As EventArgs) Handles txt_Nro_Arquivos.LostFocus
         Call SemFocus(txt_Nro_Arquivos, 1)
     End Sub
 
@@ -676,15 +676,15 @@ Public Class frm_Configuracao_PAFECF
         End Try
     End Sub
 
-    Private Sub txt_Cod_MD5_Executavel_GotFocus(sender As Object, e As EventArgs)
+    Private Sub txt_Cod_MD5_Executavel_GotFocus(sender As Object, e As EventArgs) Handles txt_Cod_MD5_Executavel.GotFocus
         Call ComFocus(txt_Cod_MD5_Executavel, "Código MD5 do Principal Arquivo Executável.", 0)
     End Sub
 
-    Private Sub txt_Cod_MD5_Executavel_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txt_Cod_MD5_Executavel_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_Cod_MD5_Executavel.KeyPress
         e.KeyChar = Letras(e.KeyChar)
     End Sub
 
-    Private Sub txt_Cod_MD5_Executavel_LostFocus(sender As Object, e As EventArgs)
+    Private Sub txt_Cod_MD5_Executavel_LostFocus(sender As Object, e As EventArgs) Handles txt_Cod_MD5_Executavel.LostFocus
         Call SemFocus(txt_Cod_MD5_Executavel, 1)
     End Sub
 
@@ -700,15 +700,15 @@ Public Class frm_Configuracao_PAFECF
         End Try
     End Sub
 
-    Private Sub txt_Cod_MD5_Executaveis_PAF_ECF_GotFocus(sender As Object, e As EventArgs)
+    Private Sub txt_Cod_MD5_Executaveis_PAF_ECF_GotFocus(sender As Object, e As EventArgs) Handles txt_Cod_MD5_Executaveis_PAF_ECF.GotFocus
         Call ComFocus(txt_Cod_MD5_Executaveis_PAF_ECF, "Código MD5 da Lista dos Arquivos.", 0)
     End Sub
 
-    Private Sub txt_Cod_MD5_Executaveis_PAF_ECF_KeyPress(sender As Object, e As KeyPressEventArgs)
+    Private Sub txt_Cod_MD5_Executaveis_PAF_ECF_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_Cod_MD5_Executaveis_PAF_ECF.KeyPress
         e.KeyChar = Letras(e.KeyChar)
     End Sub
 
-    Private Sub txt_Cod_MD5_Executaveis_PAF_ECF_LostFocus(sender As Object, e As EventArgs)
+    Private Sub txt_Cod_MD5_Executaveis_PAF_ECF_LostFocus(sender As Object, e As EventArgs) Handles txt_Cod_MD5_Executaveis_PAF_ECF.LostFocus
         Call SemFocus(txt_Cod_MD5_Executaveis_PAF_ECF, 1)
     End Sub
 

@@ -138,7 +138,7 @@ Partial Public Class frm_Principal
     ''' <summary>
     ''' Sends Tab so the control passes focus on instead of keeping it.
     ''' </summary>
-    Private Sub cbxGerarNFPafSC_GotFocus(sender As Object, e As EventArgs)
+    Private Sub cbxGerarNFPafSC_GotFocus(sender As Object, e As EventArgs) Handles cbxGerarNFPafSC.GotFocus
         SendKeys.Send("{TAB}")
     End Sub
     Private Sub txt_Codigo_Barra_LostFocus(sender As Object, e As EventArgs) Handles txt_Codigo_Barra.LostFocus
@@ -772,11 +772,11 @@ Partial Public Class frm_Principal
         Formata_Campos()
     End Sub
 
-    Private Sub txt_VlPagar_GotFocus(sender As Object, e As EventArgs)
+    Private Sub txt_VlPagar_GotFocus(sender As Object, e As EventArgs) Handles txt_VlPagar.GotFocus
         ComFocus(txt_VlPagar, "Valor do Pagamento.", 2)
     End Sub
 
-    Private Sub txt_VlPagar_LostFocus(sender As Object, e As EventArgs)
+    Private Sub txt_VlPagar_LostFocus(sender As Object, e As EventArgs) Handles txt_VlPagar.LostFocus
         SemFocus(txt_VlPagar, 3)
     End Sub
 

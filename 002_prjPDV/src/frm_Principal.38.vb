@@ -398,7 +398,7 @@ Partial Public Class frm_Principal
         Call SemFocus(cmb_FormaPagamento, 3)
     End Sub
 
-    Private Sub cmb_FormaPagamento_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub cmb_FormaPagamento_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles cmb_FormaPagamento.KeyPress
         If e.KeyChar = Chr(13) Then
             ' Enter moves focus to the next control, as Tab does.
             SendKeys.Send("{TAB}")

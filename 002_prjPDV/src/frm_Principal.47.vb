@@ -428,7 +428,7 @@ Partial Public Class frm_Principal
 
     End Sub
 
-    Private Sub btn_Forma_Pagamento_Parcelas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btn_Forma_Pagamento_Parcelas_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Forma_Pagamento_Parcelas.Click
 
         Try
 

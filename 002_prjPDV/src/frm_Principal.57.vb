@@ -428,7 +428,7 @@ Partial Public Class frm_Principal
                                       "'" & Replace(Tabela, "'", "''") & "')")
     End Sub
 
-    Private Sub AtivaçãoDoEquipamentoToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub AtivaçãoDoEquipamentoToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles AtivaçãoDoEquipamentoToolStripMenuItem.Click
         Try
             If Get_Cupom_Aberto(True) Then Exit Sub
             Variaveis.frm_Chamou = Me.Name
@@ -468,25 +468,25 @@ Partial Public Class frm_Principal
         IO.File.AppendAllText($"{System.AppDomain.CurrentDomain.BaseDirectory}Logs\GUASCA.TXT", log & Environment.NewLine)
     End Sub
 
-    Private Sub LogReduçaoZToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub LogReduçaoZToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LogReduçaoZToolStripMenuItem.Click
         If Get_Cupom_Aberto(True) = False Then
             Dim logReducaoZ As New frmLogReducaoZ(Variaveis.Codigo_Empresa, Variaveis.Codigo_Filial, jalneMex.Variaveis.Codigo_Impressora)
             logReducaoZ.ShowDialog()
         End If
     End Sub
 
-    Private Sub LogEstoqueToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub LogEstoqueToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LogEstoqueToolStripMenuItem.Click
         If Get_Cupom_Aberto(True) = False Then
             Dim logEstoque As New frmLogEstoque(Variaveis.Codigo_Empresa, Variaveis.Codigo_Filial)
             logEstoque.ShowDialog()
         End If
     End Sub
 
-    Private Sub txt_VlPagar_KeyUp(sender As Object, e As KeyEventArgs)
+    Private Sub txt_VlPagar_KeyUp(sender As Object, e As KeyEventArgs) Handles txt_VlPagar.KeyUp
         CalcularTroco()
     End Sub
 
-    Private Sub txt_VlPagar_TextChanged(sender As Object, e As EventArgs)
+    Private Sub txt_VlPagar_TextChanged(sender As Object, e As EventArgs) Handles txt_VlPagar.TextChanged
         AtualizarValorJuroComposto()
     End Sub
 
@@ -520,7 +520,7 @@ Partial Public Class frm_Principal
         End Try
     End Sub
 
-    Private Sub mnu_Fiscal_Registros_PafNfceSc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnu_Fiscal_Registros_PafNfceSc_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Fiscal_Registros_PafNfceSc.Click
         Try
             If Get_Cupom_Aberto(True) Then Exit Sub
 
@@ -531,7 +531,7 @@ Partial Public Class frm_Principal
     End Sub
 
 
-    Private Sub mnu_Registros_Meios_Pagamento_PAFNFCe_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnu_Registros_Meios_Pagamento_PAFNFCe_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_Registros_Meios_Pagamento_PAFNFCe.Click
         Try
             If (Get_Cupom_Aberto(True)) = False Then
                 Procedures.Centra_Pesquisa_Sem_Maximizar(frm_Registros_Meios_Pagamento_PAF_NFCe)
@@ -541,7 +541,7 @@ Partial Public Class frm_Principal
         End Try
     End Sub
 
-    Private Sub SHIFTIIdentificarCupomCPFCNPJToolStripMenuItem_Click(sender As Object, e As EventArgs)
+    Private Sub SHIFTIIdentificarCupomCPFCNPJToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SHIFTIIdentificarCupomCPFCNPJToolStripMenuItem.Click
         Procedures.Centra_Pesquisa_Sem_Maximizar(frm_Informar_CPF)
         ' Client data is loaded from txt_Cliente after the CPF form returns.
         Procedures.Get_Dados_Cliente_Terminar_Venda(txt_Cliente.Text)
@@ -552,7 +552,7 @@ Partial Public Class frm_Principal
         fechamentoCaixaViewModel.AbrirCaixaPDV()
     End Sub
 
-    Private Sub cmb_FormaPagamento_Validated(sender As Object, e As EventArgs)
+    Private Sub cmb_FormaPagamento_Validated(sender As Object, e As EventArgs) Handles cmb_FormaPagamento.Validated
         Try
             If cmb_FormaPagamento.Text <> "" Then
                 VerificarSaldoAdiantamentoCliente(True, False)

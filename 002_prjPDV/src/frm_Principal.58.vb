@@ -107,7 +107,7 @@ Partial Public Class frm_Principal
     End Function
 #End Region
 #End Region
-    Private Sub mnuCentralCertificado_Click(sender As Object, e As EventArgs)
+    Private Sub mnuCentralCertificado_Click(sender As Object, e As EventArgs) Handles mnuCentralCertificado.Click
         Try
             'altera o texto do menu para "Ativo" para manter nomeado e fica mais visivel para o usuario
             If mnuCentralCertificado.Text.Contains("(Ativo)") Then
