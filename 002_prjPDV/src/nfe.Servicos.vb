@@ -189,7 +189,7 @@ Partial Public Class nfe
     Private Shared Sub Gravar_Arquivo(ByVal Chave As String, ByVal Caminho As String, ByVal Campo As String)
         If Not File.Exists(Caminho) Then Exit Sub
         Dim Rs As New ADODB.Recordset
-        Rs.Open("SELECT * FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE (NR_CHAVE_ACESSO = '" & Replace(Chave, "'", "''") & "')", CnBanco, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
+        Rs.Open(Comando("SELECT * FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE (NR_CHAVE_ACESSO = ?)", Chave), , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
         If Rs.EOF Then
             Rs.AddNew()
             Rs.Fields("NR_CHAVE_ACESSO").Value = Chave
@@ -202,7 +202,7 @@ Partial Public Class nfe
 
     Private Shared Function Ler_Arquivo(ByVal Chave As String, ByVal Campo As String, ByVal Caminho As String) As Boolean
         Dim Rs As New ADODB.Recordset
-        Rs.Open("SELECT " & Campo & " FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE (NR_CHAVE_ACESSO = '" & Replace(Chave, "'", "''") & "')", CnBanco)
+        Rs.Open(Comando("SELECT " & Campo & " FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE (NR_CHAVE_ACESSO = ?)", Chave))
         Dim Achou As Boolean = Not Rs.EOF AndAlso Not IsDBNull(Rs.Fields(Campo).Value)
         If Achou Then
             Directory.CreateDirectory(Path.GetDirectoryName(Caminho))
@@ -454,7 +454,7 @@ Partial Public Class nfe
                                           Corpo_Sem_Declaracao(Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml") & "</enviNFe>"
                      Dim Resultado As XmlDocument = Enviar(Nome_Certificado, Url, "NFeAutorizacao4", Lote, Chave)
                      Atualizar_Status(Chave, Tipo, Resultado, "NR_PROTOCOLO_NFE")
-                     If Valor(Resultado, "nRec") <> "" Then CnBanco.Execute("UPDATE DBO." & Documento_Origem(Tipo)(0) & " SET NR_RECIBO_NFE = '" & Replace(Valor(Resultado, "nRec"), "'", "") & "' WHERE NR_CHAVE_NFE = '" & Replace(Chave, "'", "''") & "'")
+                     If Valor(Resultado, "nRec") <> "" Then Comando("UPDATE DBO." & Documento_Origem(Tipo)(0) & " SET NR_RECIBO_NFE = ? WHERE NR_CHAVE_NFE = ?", Valor(Resultado, "nRec"), Chave).Execute()
                  End Sub)
     End Sub
 
@@ -515,7 +515,7 @@ Partial Public Class nfe
     Public Sub XML_NFCe_Inutilizacao(ByVal Servico As nMivorio_NFe.nMivorio_NFe, ByVal Codigo As Long)
         Try
             Dim Rs As New ADODB.Recordset
-            Rs.Open("SELECT DS_JUSTIFICATIVA, DS_MODELO, DS_SERIE, NR_ANO, NR_INICIAL, NR_FINAL FROM DBO.TBL_NFCE_INUTILIZADAS WHERE (CD_INUTILIZACAO = " & Codigo & ")", CnBanco)
+            Rs.Open(Comando("SELECT DS_JUSTIFICATIVA, DS_MODELO, DS_SERIE, NR_ANO, NR_INICIAL, NR_FINAL FROM DBO.TBL_NFCE_INUTILIZADAS WHERE (CD_INUTILIZACAO = ?)", Codigo))
             If Rs.EOF Then Rs.Close() : Exit Sub
             Dim CNPJ As String = New String((Busca_Campo_Tabela("XML_NFCe_Inutilizacao", "", "NR_CNPJCPF", "TBL_EMPRESAS", "CD_EMPRESA = " & Codigo_Empresa, "", "", False) & "").Where(AddressOf Char.IsDigit).ToArray())
             Dim cUF As String = UF_N(frm_Principal.st_UF.Text)
@@ -539,7 +539,7 @@ Partial Public Class nfe
                 .Sucesso_Solicitacao = .Retorno_Protocolo.cStat = "102"
             End With
             If Servico.Util.Validacoes.Sucesso_Solicitacao Then
-                CnBanco.Execute("UPDATE DBO.TBL_NFCE_INUTILIZADAS SET NR_PROTOCOLO = '" & Replace(Valor(Resultado, "nProt"), "'", "") & "' WHERE (CD_INUTILIZACAO = " & Codigo & ")")
+                Comando("UPDATE DBO.TBL_NFCE_INUTILIZADAS SET NR_PROTOCOLO = ? WHERE (CD_INUTILIZACAO = ?)", Valor(Resultado, "nProt"), Codigo).Execute()
             End If
             MsgBox(Valor(Resultado, "cStat") & " - " & Valor(Resultado, "xMotivo"), MsgBoxStyle.Information, My.Application.Info.Title)
         Catch ex As Exception
@@ -547,6 +547,15 @@ Partial Public Class nfe
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try
     End Sub
+
+    ''' <summary>A command on CnBanco for Sql with its "?" marks taken, in order, from Valores.</summary>
+    Private Shared Function Comando(ByVal Sql As String, ByVal ParamArray Valores() As Object) As ADODB.Command
+        Dim Cmd As New ADODB.Command With {.ActiveConnection = CnBanco, .CommandText = Sql}
+        For Each Valor As Object In Valores
+            Cmd.Parameters.Append(Cmd.CreateParameter("", If(TypeOf Valor Is String, ADODB.DataTypeEnum.adVarChar, ADODB.DataTypeEnum.adBigInt), ADODB.ParameterDirectionEnum.adParamInput, 255, Valor))
+        Next
+        Return Cmd
+    End Function
 
     Private Shared Function Digitos(ByVal Valor As Object) As String
         Return New String(CStr(Valor & "").Where(AddressOf Char.IsDigit).ToArray())
@@ -563,14 +572,14 @@ Partial Public Class nfe
     ''' <summary>
     ''' The unsigned NFe element (layout 4.00) of a model 55 or 65 document: the branch as issuer,
     ''' the buyer's CPF/CNPJ when there is one, one det per row of Itens (CD_MATERIAL, DS_MATERIAL,
-    ''' DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ICMS, CFOP), the
+    ''' DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ICMS, DS_CFOP, CD_NCM, CD_CODBARRA), the
     ''' totals and the payments (tPag, value; none gives 90 for model 55, cash for model 65).
     ''' </summary>
     Private Function Montar_NFe(ByVal Modelo As String, ByVal Chave As String, ByVal cNF As String, ByVal cDV As String, ByVal Serie As String, ByVal Numero As String, ByVal Emissao As Date,
                                 ByVal tpEmis As String, ByVal tpAmb As String, ByVal Natureza As String, ByVal Documento_Destinatario As String, ByVal Nome_Destinatario As String,
                                 ByVal Itens As ADODB.Recordset, ByVal Pagamentos As List(Of KeyValuePair(Of String, Decimal)), ByVal Contingencia As Boolean) As String
         Dim Filial As New ADODB.Recordset
-        Filial.Open("SELECT * FROM DBO.SEL_EMPRESAS_FILIAIS WHERE CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, CnBanco)
+        Filial.Open(Comando("SELECT * FROM DBO.SEL_EMPRESAS_FILIAIS WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", Codigo_Empresa, Codigo_Filial))
         Dim X As New Text.StringBuilder
         X.Append("<NFe xmlns=""" & NS_NFE & """><infNFe versao=""4.00"" Id=""NFe" & Chave & """>")
         X.Append("<ide><cUF>" & Mid(Chave, 1, 2) & "</cUF><cNF>" & cNF & "</cNF><natOp>" & Texto_Xml(Natureza) & "</natOp><mod>" & Modelo & "</mod><serie>" & Serie & "</serie><nNF>" & Numero & "</nNF>")
@@ -591,10 +600,10 @@ Partial Public Class nfe
             nItem += 1
             Dim Total As Decimal = CDec(Val(Itens.Fields("VL_TOTAL").Value & "")), Desconto As Decimal = CDec(Val(Itens.Fields("VL_DESCONTO_ITEM").Value & ""))
             Dim Aliquota As Decimal = CDec(Val(Itens.Fields("AL_ICMS").Value & "")), Liquido As Decimal = Total - Desconto
-            Dim CFOP As String = Mid(Digitos(Itens.Fields("DS_CFOP").Value), 1, 4)
-            X.Append("<det nItem=""" & nItem & """><prod><cProd>" & Itens.Fields("CD_MATERIAL").Value & "</cProd><cEAN>SEM GTIN</cEAN><xProd>" & Texto_Xml(Itens.Fields("DS_MATERIAL").Value) & "</xProd>")
-            X.Append("<NCM>00000000</NCM><CFOP>" & If(CFOP = "", "5102", CFOP) & "</CFOP><uCom>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uCom><qCom>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qCom>")
-            X.Append("<vUnCom>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnCom><vProd>" & Decimal_Xml(Total, 2) & "</vProd><cEANTrib>SEM GTIN</cEANTrib><uTrib>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uTrib><qTrib>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qTrib><vUnTrib>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnTrib>")
+            Dim CFOP As String = Mid(Digitos(Itens.Fields("DS_CFOP").Value), 1, 4), EAN As String = If(Digitos(Itens.Fields("CD_CODBARRA").Value) = "", "SEM GTIN", Digitos(Itens.Fields("CD_CODBARRA").Value))
+            X.Append("<det nItem=""" & nItem & """><prod><cProd>" & Itens.Fields("CD_MATERIAL").Value & "</cProd><cEAN>" & EAN & "</cEAN><xProd>" & Texto_Xml(Itens.Fields("DS_MATERIAL").Value) & "</xProd>")
+            X.Append("<NCM>" & Digitos(Itens.Fields("CD_NCM").Value) & "</NCM><CFOP>" & If(CFOP = "", "5102", CFOP) & "</CFOP><uCom>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uCom><qCom>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qCom>")
+            X.Append("<vUnCom>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnCom><vProd>" & Decimal_Xml(Total, 2) & "</vProd><cEANTrib>" & EAN & "</cEANTrib><uTrib>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uTrib><qTrib>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qTrib><vUnTrib>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnTrib>")
             If Desconto > 0 Then X.Append("<vDesc>" & Decimal_Xml(Desconto, 2) & "</vDesc>")
             X.Append("<indTot>1</indTot></prod><imposto><ICMS>")
             If Aliquota > 0 Then
@@ -631,7 +640,7 @@ Partial Public Class nfe
         Servico.Util.Validacoes.Sucesso_Solicitacao = False
         Try
             Dim Venda As New ADODB.Recordset
-            Venda.Open("SELECT * FROM DBO.SEL_PDV WHERE CD_PDV = " & Cod_Pdv, CnBanco)
+            Venda.Open(Comando("SELECT * FROM DBO.SEL_PDV WHERE CD_PDV = ?", Cod_Pdv))
             If Venda.EOF Then Venda.Close() : Exit Sub
             Dim cUF As String = UF_N(frm_Principal.st_UF.Text)
             Dim Emissao As Date = If(IsDate(Venda.Fields("DT_CUPOM_FISCAL").Value), CDate(Venda.Fields("DT_CUPOM_FISCAL").Value), Now)
@@ -642,14 +651,14 @@ Partial Public Class nfe
             Dim tpAmb As String = If(Val(Venda.Fields("NR_AMBIENTE_NFE").Value & "") = 1, "1", Ambiente())
             Dim Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
             Dim Rs As New ADODB.Recordset
-            Rs.Open("SELECT * FROM DBO.SEL_PDV_MEIOS_DE_PAGAMENTO WHERE CD_LANCAMENTO = " & Cod_Pdv, CnBanco)
+            Rs.Open(Comando("SELECT * FROM DBO.SEL_PDV_MEIOS_DE_PAGAMENTO WHERE CD_LANCAMENTO = ?", Cod_Pdv))
             While Not Rs.EOF
                 Pagamentos.Add(New KeyValuePair(Of String, Decimal)(If(UCase(Rs.Fields("DS_FORMA_PAGAMENTO").Value & "").Contains("DINHEIRO"), "01", "99"), CDec(Val(Rs.Fields("VL_LANCAMENTO").Value & ""))))
                 Rs.MoveNext()
             End While
             Rs.Close()
             Dim Itens As New ADODB.Recordset
-            Itens.Open("SELECT * FROM DBO.SEL_PDV_ITENS WHERE CD_PDV = " & Cod_Pdv & " AND ISNULL(X_CANCELADO, 0) = 0 ORDER BY CD_ITEM", CnBanco)
+            Itens.Open(Comando("SELECT * FROM DBO.SEL_PDV_ITENS WHERE CD_PDV = ? AND ISNULL(X_CANCELADO, 0) = 0 ORDER BY CD_ITEM", Cod_Pdv))
             Dim Texto As String = Montar_NFe("65", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, tpAmb, "VENDA", Venda.Fields("NR_CPFCNPJ").Value & "", "", Itens, Pagamentos, Contingencia)
             Itens.Close()
             Venda.Close()
@@ -665,7 +674,7 @@ Partial Public Class nfe
             Suplementar.AppendChild(Documento.CreateElement("urlChave", NS_NFE)).InnerText = WS_Endereco("ConsultaNFCe")
             Documento.DocumentElement.InsertBefore(Suplementar, Documento.DocumentElement.LastChild)
             Salvar(Documento, Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml")
-            CnBanco.Execute("UPDATE DBO.TBL_PDV SET NR_CHAVE_NFE = '" & Chave & "', NR_TIPO_NFE = " & tpEmis & " WHERE CD_PDV = " & Cod_Pdv)
+            Comando("UPDATE DBO.TBL_PDV SET NR_CHAVE_NFE = ?, NR_TIPO_NFE = ? WHERE CD_PDV = ?", Chave, CLng(tpEmis), Cod_Pdv).Execute()
             With Servico.Util.Validacoes.Retorno_Protocolo
                 .chNFe = Chave
                 If Contingencia Then
@@ -693,7 +702,7 @@ Partial Public Class nfe
     Private Sub XML_NFE_55(ByRef Chave As String, ByVal Tabela As String, ByVal Campo As String, ByVal Codigo As Long)
         Try
             Dim Nota As New ADODB.Recordset
-            Nota.Open("SELECT N.*, E.NR_CPFCNPJ AS NR_CPFCNPJ_DESTINATARIO, E.DS_ENTIDADE AS DS_DESTINATARIO FROM DBO." & Tabela & " N LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = N.CD_ENTIDADE WHERE N." & Campo & " = " & Codigo, CnBanco)
+            Nota.Open(Comando("SELECT N.*, E.NR_CPFCNPJ AS NR_CPFCNPJ_DESTINATARIO, E.DS_ENTIDADE AS DS_DESTINATARIO FROM DBO." & Tabela & " N LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = N.CD_ENTIDADE WHERE N." & Campo & " = ?", Codigo))
             If Nota.EOF Then Nota.Close() : Exit Sub
             Dim Emissao As Date = If(IsDate(Nota.Fields("DT_EMISSAO").Value), CDate(Nota.Fields("DT_EMISSAO").Value), Now)
             Dim Serie As String = CStr(Val(Nota.Fields("CD_SERIE_NF").Value & "")), Numero As String = CStr(Val(Nota.Fields("NR_DOCUMENTO").Value & ""))
@@ -704,10 +713,10 @@ Partial Public Class nfe
                 cNF = Mid(Chave, 36, 8) : cDV = Mid(Chave, 44, 1)
             Else
                 Chave = ChaveAcesso_NFE_3_10(UF_N(frm_Principal.st_UF.Text), Emissao.ToString("yy"), Emissao.ToString("MM"), CNPJ_Emitente(), "55", Serie, Numero, tpEmis, cNF, cDV, Codigo)
-                CnBanco.Execute("UPDATE DBO." & Tabela & " SET NR_CHAVE_NFE = '" & Chave & "' WHERE " & Campo & " = " & Codigo)
+                Comando("UPDATE DBO." & Tabela & " SET NR_CHAVE_NFE = ? WHERE " & Campo & " = ?", Chave, Codigo).Execute()
             End If
             Dim Itens As New ADODB.Recordset
-            Itens.Open("SELECT * FROM DBO." & Tabela & "_ITENS WHERE " & Campo & " = " & Codigo & " ORDER BY CD_ITEM", CnBanco)
+            Itens.Open(Comando("SELECT I.*, M.CD_NCM, M.CD_CODBARRA FROM DBO." & Tabela & "_ITENS I LEFT JOIN DBO.TBL_MATERIAIS M ON M.CD_MATERIAL = I.CD_MATERIAL WHERE I." & Campo & " = ? ORDER BY I.CD_ITEM", Codigo))
             Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
             Documento.LoadXml(Montar_NFe("55", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, Ambiente(), "VENDA", Nota.Fields("NR_CPFCNPJ_DESTINATARIO").Value & "", Nota.Fields("DS_DESTINATARIO").Value & "",
                                          Itens, New List(Of KeyValuePair(Of String, Decimal)), False))
