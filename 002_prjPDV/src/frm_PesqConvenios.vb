@@ -4,13 +4,17 @@
 ''' description and hands the chosen row back to the form named in frm_Chamou.
 ''' </summary>
 Public Class frm_PesqConvenios
+    Inherits frm_PesqBase
 
-    Private Sub Pesquisar()
+    Public Sub New()
+        Me.Name = "frm_PesqConvenios"
+        Me.Text = "Pesquisa de Convênios"
+    End Sub
+
+    Protected Overrides Sub Pesquisar()
         Try
             If frm_Chamou = "" Then frm_Chamou = frm_Nome
 
-            Dim Ds_Pesquisa As New DataSet
-            Dim Bs_Pesquisa As New BindingSource
             Dim _Sql As String = "(1 = 1)"
 
             If Trim(txt_Texto.Text) <> "" Then
@@ -21,25 +25,13 @@ Public Class frm_PesqConvenios
                 End If
             End If
 
-            Loading_Inicia()
-            Set_Data_Pesquisa("SELECT CD_CONVENIO, DS_CONVENIO FROM DBO.TBL_CONVENIOS WHERE " & _Sql & " ORDER BY DS_CONVENIO", Ds_Pesquisa, "TBL_CONVENIOS", 0L)
-            Bs_Pesquisa.DataSource = Ds_Pesquisa
-            Bs_Pesquisa.DataMember = "TBL_CONVENIOS"
-            dgv_Pesquisa.DataSource = Bs_Pesquisa
-            Loading_Fim()
-
-            If dgv_Pesquisa.RowCount = 0 Then
-                MsgBox("Nenhum Registro Localizado." & vbCr & "Verifique seus Critérios de Pesquisa.", vbInformation + vbOKOnly, My.Application.Info.Title)
-                txt_Texto.Focus()
-            Else
-                dgv_Pesquisa.Focus()
-            End If
+            Listar("SELECT CD_CONVENIO, DS_CONVENIO FROM DBO.TBL_CONVENIOS WHERE " & _Sql & " ORDER BY DS_CONVENIO", "TBL_CONVENIOS")
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
 
-    Private Sub Selecionar()
+    Protected Overrides Sub Selecionar()
         Try
             If dgv_Pesquisa.CurrentRow Is Nothing Then Exit Sub
 
@@ -51,83 +43,6 @@ Public Class frm_PesqConvenios
                     SendKeys.Send("{TAB}")
             End Select
 
-            Me.Close()
-        Catch ex As Exception
-            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
-        End Try
-    End Sub
-
-    Private Sub frm_PesqConvenios_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        Try
-            If frm_Chamou = "" Then frm_Chamou = frm_Nome
-            Pesquisar()
-        Catch ex As Exception
-            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
-        End Try
-    End Sub
-
-    Private Sub frm_PesqConvenios_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        Try
-            frm_Nome = String.Empty
-            frm_Chamou = String.Empty
-        Catch ex As Exception
-            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
-        End Try
-    End Sub
-
-    Private Sub frm_PesqConvenios_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        Try
-            If e.KeyCode = Keys.Escape Then Me.Close()
-        Catch ex As Exception
-            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
-        End Try
-    End Sub
-
-    Private Sub txt_Texto_KeyDown(sender As Object, e As KeyEventArgs) Handles txt_Texto.KeyDown
-        Try
-            If e.KeyCode = Keys.Enter Then Pesquisar()
-        Catch ex As Exception
-            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
-        End Try
-    End Sub
-
-    Private Sub dgv_Pesquisa_KeyDown(sender As Object, e As KeyEventArgs) Handles dgv_Pesquisa.KeyDown
-        Try
-            If e.KeyCode = Keys.Enter Then
-                e.Handled = True
-                Selecionar()
-            End If
-        Catch ex As Exception
-            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
-        End Try
-    End Sub
-
-    Private Sub dgv_Pesquisa_DoubleClick(sender As Object, e As EventArgs) Handles dgv_Pesquisa.DoubleClick
-        Try
-            Selecionar()
-        Catch ex As Exception
-            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
-        End Try
-    End Sub
-
-    Private Sub btn_Pesquisar_Click(sender As Object, e As EventArgs) Handles btn_Pesquisar.Click
-        Try
-            Pesquisar()
-        Catch ex As Exception
-            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
-        End Try
-    End Sub
-
-    Private Sub btn_Selecionar_Click(sender As Object, e As EventArgs) Handles btn_Selecionar.Click
-        Try
-            Selecionar()
-        Catch ex As Exception
-            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
-        End Try
-    End Sub
-
-    Private Sub btn_Sair_Click(sender As Object, e As EventArgs) Handles btn_Sair.Click
-        Try
             Me.Close()
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
