@@ -1,229 +1,79 @@
 ' Search form of this part that its callers open (Centra_Pesquisa) and no file of the first commit
 ' holds; written from those callers in the manner of frm_PesqMateriais_Grupo.
 Public Class frm_PesqLog_Alteracoes
+    Inherits frm_PesqBase
 
-    Private Sub Pesquisar()
-        Try
-            Dim Filtro As String
-            Dim Comando As String
-            Dim Dt_Pesquisa As DataSet = New DataSet
-            Dim Bs_Pesquisa As BindingSource = New BindingSource
+    Protected Overrides ReadOnly Property Visao As String
+        Get
+            Return "TBL_LOG"
+        End Get
+    End Property
 
-            If frm_Chamou = "" Then
-                frm_Chamou = frm_Nome
-            End If
+    Protected Overrides ReadOnly Property Tabela As String
+        Get
+            Return "TBL_LOG"
+        End Get
+    End Property
 
-            If Get_Texto_Pesquisa(txt_Texto, True) = False Then
-                Exit Sub
-            End If
+    Protected Overrides ReadOnly Property Coluna_Codigo As String
+        Get
+            Return "DT_LOG"
+        End Get
+    End Property
 
-            Filtro = "(DT_LOG IS NOT NULL)"
+    Protected Overrides Function Comando_Pesquisa() As String
+        Dim Filtro As String
+        Dim Comando As String
 
-            If Trim(txt_Texto.Text) <> "" Then
-                Select Case cmb_Campos.SelectedIndex
-                    Case 0
-                        If cmb_Metodo.SelectedIndex = 0 Then
-                            Filtro = Filtro + " AND (DS_LOGIN Like '" + Replace(txt_Texto.Text, "'", "''") + "%')"
-                        Else
-                            Filtro = Filtro + " AND (DS_LOGIN Like '%" + Replace(txt_Texto.Text, "'", "''") + "%')"
-                        End If
-                    Case 1
-                        If cmb_Metodo.SelectedIndex = 0 Then
-                            Filtro = Filtro + " AND (DS_CAMPO Like '" + Replace(txt_Texto.Text, "'", "''") + "%')"
-                        Else
-                            Filtro = Filtro + " AND (DS_CAMPO Like '%" + Replace(txt_Texto.Text, "'", "''") + "%')"
-                        End If
-                End Select
-            End If
+        Filtro = "(DT_LOG IS NOT NULL)"
 
-            ' The history listed is the one TBL_LOG keeps for the screen that opened the search
-            ' (DS_NOMEFORM is the screen's Name, which the caller leaves in frm_Nome).
-            Filtro = Filtro + " AND (DS_NOMEFORM = '" + Replace(frm_Chamou, "'", "''") + "')"
-
-            If cmb_Metodo.SelectedIndex = 1 Then
-                Filtro = Monta_Filtro_Like(Filtro, txt_Texto)
-            End If
-
-            Filtro = Filtro_Binding_Source_Pesquisa(Filtro)
-
-            Comando = "SELECT * FROM DBO.TBL_LOG WHERE (" + Filtro + ") ORDER BY DT_LOG DESC"
-
-            st_Pesquisa.Text = "Aguarde... Pesquisando Dados."
-            Application.DoEvents()
-
-            Call Loading_Inicia()
-            Call Set_Data_Pesquisa(Comando, Dt_Pesquisa, "TBL_LOG", 0)
-
-            Bs_Pesquisa.DataSource = Dt_Pesquisa
-            Bs_Pesquisa.DataMember = Dt_Pesquisa.Tables("TBL_LOG").TableName
-            Ordenar_Dados_Configuracao_Usuario(Bs_Pesquisa)
-
-            Nav_Bar.BindingSource = Bs_Pesquisa
-            dgv_Pesquisa.DataSource = Bs_Pesquisa
-
-            If dgv_Pesquisa.RowCount = 0 Then
-                MsgBox("Nenhum Registro Localizado." & Chr(13) & "Verifique seus Critérios de Pesquisa.", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, My.Application.Info.Title)
-            Else
-                dgv_Pesquisa.Focus()
-            End If
-            Call Loading_Fim()
-
-            st_Pesquisa.Text = "Pronto."
-        Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
-        End Try
-    End Sub
-
-    Private Sub Selecionar()
-        Try
-            If dgv_Pesquisa.RowCount <= 0 Then Exit Sub
-
-            st_Pesquisa.Text = "Aguarde... Selecionando Dados."
-
-            Select Case frm_Chamou
-            End Select
-
-            Me.Close()
-        Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
-        End Try
-    End Sub
-
-    Private Sub Carrega_Imagens()
-        Try
-            Nav_Bar.ImageList = img_Menus
-            btn_Pesquisar.Image = img_Menus.Images(3)
-            btn_Ajuda.Image = img_Menus.Images(7)
-            btn_MultiSelecao.Image = img_Menus.Images(11)
-            btn_Informacao.Image = img_Menus.Images(8)
-            btn_Sair.Image = img_Menus.Images(9)
-        Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
-        End Try
-    End Sub
-
-    Private Sub Alinha_Header()
-        Try
-            dgv_Pesquisa.Columns("DT_LOG").HeaderCell.Style.Alignment = Windows.Forms.DataGridViewContentAlignment.MiddleCenter
-            dgv_Pesquisa.AutoGenerateColumns = False
-        Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
-        End Try
-    End Sub
-
-    Private Sub txt_Texto_GotFocus(sender As Object, e As EventArgs) Handles txt_Texto.GotFocus
-        Try
-            Call ComFocus(txt_Texto, "", 0)
+        If Trim(txt_Texto.Text) <> "" Then
             Select Case cmb_Campos.SelectedIndex
                 Case 0
-                    st_Pesquisa.Text = "Login do Usuário."
+                    If cmb_Metodo.SelectedIndex = 0 Then
+                        Filtro = Filtro + " AND (DS_LOGIN Like '" + Replace(txt_Texto.Text, "'", "''") + "%')"
+                    Else
+                        Filtro = Filtro + " AND (DS_LOGIN Like '%" + Replace(txt_Texto.Text, "'", "''") + "%')"
+                    End If
                 Case 1
-                    st_Pesquisa.Text = "Campo Alterado."
+                    If cmb_Metodo.SelectedIndex = 0 Then
+                        Filtro = Filtro + " AND (DS_CAMPO Like '" + Replace(txt_Texto.Text, "'", "''") + "%')"
+                    Else
+                        Filtro = Filtro + " AND (DS_CAMPO Like '%" + Replace(txt_Texto.Text, "'", "''") + "%')"
+                    End If
             End Select
-        Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
-        End Try
-    End Sub
+        End If
 
-    Private Sub txt_Texto_LostFocus(sender As Object, e As EventArgs) Handles txt_Texto.LostFocus
-        Call SemFocus(txt_Texto, 1)
-    End Sub
+        ' The history listed is the one TBL_LOG keeps for the screen that opened the search
+        ' (DS_NOMEFORM is the screen's Name, which the caller leaves in frm_Nome).
+        Filtro = Filtro + " AND (DS_NOMEFORM = '" + Replace(frm_Chamou, "'", "''") + "')"
 
-    Private Sub frm_PesqLog_Alteracoes_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        frm_Nome = String.Empty
-        frm_Chamou = String.Empty
-    End Sub
+        If cmb_Metodo.SelectedIndex = 1 Then
+            Filtro = Monta_Filtro_Like(Filtro, txt_Texto)
+        End If
 
-    Private Sub frm_PesqLog_Alteracoes_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        Try
-            If e.KeyCode = Cd_Pesquisar And e.Shift = False Then
-                e.Handled = False
-                Call Pesquisar()
-            End If
-        Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
-        End Try
-    End Sub
+        Filtro = Filtro_Binding_Source_Pesquisa(Filtro)
 
-    Private Sub frm_PesqLog_Alteracoes_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
-        Select Case Asc(e.KeyChar)
-            Case 13
-                e.Handled = True
-            Case 27
-                Me.Close()
+        Comando = "SELECT * FROM DBO.TBL_LOG WHERE (" + Filtro + ") ORDER BY DT_LOG DESC"
+
+        Return Comando
+    End Function
+
+    Protected Overrides Sub Mostra_Dica_Campo()
+        Select Case cmb_Campos.SelectedIndex
+            Case 0
+                st_Pesquisa.Text = "Login do Usuário."
+            Case 1
+                st_Pesquisa.Text = "Campo Alterado."
         End Select
     End Sub
 
-    Private Sub txt_Texto_KeyDown(sender As Object, e As KeyEventArgs) Handles txt_Texto.KeyDown
-        If e.KeyCode = Keys.Enter Then Call Pesquisar()
+    Protected Overrides Sub Filtra_Tecla(e As KeyPressEventArgs)
+        e.KeyChar = Letras(e.KeyChar, False)
     End Sub
 
-    Private Sub txt_Texto_KeyPress(sender As Object, e As KeyPressEventArgs) Handles txt_Texto.KeyPress
-        Try
-            e.KeyChar = Letras(e.KeyChar, False)
-        Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
-        End Try
-    End Sub
-
-    Private Sub cmb_Metodo_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmb_Metodo.SelectedIndexChanged
-        If Trim(txt_Texto.Text) <> "" Then Call Pesquisar()
-    End Sub
-
-    Private Sub cmb_Campos_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmb_Campos.SelectedIndexChanged
-        Try
-            txt_Texto.Text = ""
-            txt_Texto.Focus()
-        Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
-        End Try
-    End Sub
-
-    Private Sub frm_PesqLog_Alteracoes_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Call Alinha_Header()
-    End Sub
-
-    Private Sub frm_PesqLog_Alteracoes_Shown(sender As Object, e As EventArgs) Handles Me.Shown
-        Try
-            Call Carrega_Imagens()
-            Call Dicas_BarraMenu(Me, Nav_Bar)
-            Call Carrega_Configuracoes_Formulario(Me)
-            If frm_Chamou = "" Then
-                frm_Chamou = frm_Nome
-            End If
-            cmb_Campos.SelectedIndex = Codigo_Campo
-            cmb_Metodo.SelectedIndex = Convert.ToInt32(X_Metodo)
-        Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
-        End Try
-    End Sub
-
-    Private Sub btn_Pesquisar_Click(sender As Object, e As EventArgs) Handles btn_Pesquisar.Click
-        SendKeys.Send("{" + Busca_Descricao_Tecla(Cd_Pesquisar) + "}")
-    End Sub
-
-    Private Sub btn_MultiSelecao_Click(sender As Object, e As EventArgs) Handles btn_MultiSelecao.Click
-        Call Selecionar()
-    End Sub
-
-    Private Sub btn_Sair_Click(sender As Object, e As EventArgs) Handles btn_Sair.Click
-        Me.Close()
-    End Sub
-
-    Private Sub dgv_Pesquisa_DoubleClick(sender As Object, e As EventArgs) Handles dgv_Pesquisa.DoubleClick
-        Call Selecionar()
-    End Sub
-
-    Private Sub dgv_Pesquisa_KeyDown(sender As Object, e As KeyEventArgs) Handles dgv_Pesquisa.KeyDown
-        If e.KeyCode = Keys.Enter Then Call Selecionar()
-    End Sub
-
-    Private Sub btn_Informacao_Click(sender As Object, e As EventArgs) Handles btn_Informacao.Click
-        Try
-            Call Informacao_Tabelas(Me, "TBL_LOG", "TBL_LOG")
-        Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
-        End Try
+    ' Every field here is text, so the starts-with or contains choice always applies.
+    Protected Overrides Sub Habilita_Metodo()
     End Sub
 
 End Class
