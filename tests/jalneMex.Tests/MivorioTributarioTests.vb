@@ -16,6 +16,19 @@ Public Class MivorioTributarioTests
         RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(sql, valores)
     End Sub
 
+    ' The program's connection for company 1, branch 1, and the tax system's database (the same
+    ' PostgreSQL database, where the tests make its tables as temporary tables).
+    Private Shared Function Conectar() As GerenciadorFirebirdPostgreSql
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open("Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost")
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1 : Variaveis.Codigo_Usuario = 5
+        Variaveis.Codigo_Empresa_Mivorio_Tributario = 1
+        Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "pdv", .Usuario = "pdv", .Senha = "pdv"}
+        Variaveis.ConexaoBancoDadosFireBird = banco
+        Return banco
+    End Function
+
     Private Shared Function Linhas(banco As GerenciadorFirebirdPostgreSql, sql As String) As List(Of String)
         Dim dados As New Data.DataSet
         banco.ObterAdapter(sql).Fill(dados)
@@ -48,13 +61,7 @@ Public Class MivorioTributarioTests
     ' updates them instead of writing them again, and the note keeps the tax system's key.
     <Fact>
     Public Sub ExportarFaturamento_DuasVezes_GravaUmCabecalhoETotaisPorCfop()
-        Variaveis.CnBanco = New ADODB.Connection
-        Variaveis.CnBanco.Open("Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost")
-        Variaveis.st_Status = New ToolStripStatusLabel
-        Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1 : Variaveis.Codigo_Usuario = 5
-        Variaveis.Codigo_Empresa_Mivorio_Tributario = 1
-        Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "pdv", .Usuario = "pdv", .Senha = "pdv"}
-        Variaveis.ConexaoBancoDadosFireBird = banco
+        Dim banco = Conectar()
         banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAI (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOESTAB integer, CODIGOPESSOA integer, NUMERONF integer, ESPECIENF varchar(5), SERIENF varchar(3), DATALCTOFIS date, VALORCONTABIL numeric(18,2), CODIGOUSUARIO integer, DATAHORALCTOFIS timestamp, CHAVEORIGEM varchar(40), ORIGEMDADO integer)"))
         banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAICFOP (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOCFOP varchar(10), ALIQIMPOSTO numeric(6,2), DATALCTOFIS date, CODIGOESTAB integer, VALORCONTABILIMPOSTO numeric(18,2), BASECALCULOIMPOSTO numeric(18,2), VALORIMPOSTO numeric(18,2), ISENTASIMPOSTO numeric(18,2), OUTRASIMPOSTO numeric(18,2))"))
         banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20), SEQUENCIA integer, SIGLAESTADO varchar(2))"))
@@ -85,13 +92,7 @@ Public Class MivorioTributarioTests
     ' (..._NOTAS_EMITIDAS_SAIDAS_CFOP) to LCTOFISSAICFOP, and the note keeps the header's key.
     <Fact>
     Public Sub ExportarOutrasNotasSaidas_GravaCabecalhoECfop()
-        Variaveis.CnBanco = New ADODB.Connection
-        Variaveis.CnBanco.Open("Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost")
-        Variaveis.st_Status = New ToolStripStatusLabel
-        Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1 : Variaveis.Codigo_Usuario = 5
-        Variaveis.Codigo_Empresa_Mivorio_Tributario = 1
-        Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "pdv", .Usuario = "pdv", .Senha = "pdv"}
-        Variaveis.ConexaoBancoDadosFireBird = banco
+        Dim banco = Conectar()
         CriarTabelasSaida(banco)
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, X_WEBSERVICE_ATUALIZA_CLIENTE, " &
@@ -128,13 +129,7 @@ Public Class MivorioTributarioTests
     ' (SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_CFOP), to LCTOFISSAICFOP.
     <Fact>
     Public Sub ExportarNFCe_GravaCabecalhoECfopSemItemCancelado()
-        Variaveis.CnBanco = New ADODB.Connection
-        Variaveis.CnBanco.Open("Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost")
-        Variaveis.st_Status = New ToolStripStatusLabel
-        Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1 : Variaveis.Codigo_Usuario = 5
-        Variaveis.Codigo_Empresa_Mivorio_Tributario = 1
-        Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "pdv", .Usuario = "pdv", .Senha = "pdv"}
-        Variaveis.ConexaoBancoDadosFireBird = banco
+        Dim banco = Conectar()
         CriarTabelasSaida(banco)
         banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE IMPRESSORAFISCAL (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOIMPRESSORAFISCAL integer, DESCRIMPRESSORAFISCAL varchar(50), " &
             "NUMEROSERIE varchar(30), NRCAIXA integer)"))

@@ -14,19 +14,8 @@ Imports jalneMex
 ' self-made certificate in the user's certificate store.
 Public Class NfseTests
 
-    Private Const Conexao As String = "Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost"
     Private Const Lancamento As Integer = 9101
     Private Const Cnpj_Filial As String = "11222333000181"
-
-    Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
-        Dim comando As New ADODB.Command
-        comando.ActiveConnection = Variaveis.CnBanco
-        comando.CommandText = sql
-        For Each valor In valores
-            comando.Parameters.Append(comando.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, valor))
-        Next
-        comando.Execute()
-    End Sub
 
     ' Note 9101 of branch 1: one consulting service of 1000.00 at 5% ISS for customer 4, lot 7.
     Private Shared Function Preparar() As nfse
