@@ -1,8 +1,9 @@
 #!/usr/bin/env bash
 # Installs Debian's postgresql where it is missing, creates and starts a cluster on
 # localhost:5432 (run by the postgres user), creates the role pdv (password pdv) and the
-# database pdv, and loads db/schema.sql and db/seed.sql into it (schema dbo).
-# A second run on a running server leaves the data alone unless schema.sql or seed.sql
+# database pdv, and loads db/schema.sql, db/seed.sql and then each area's db/*.sql (its
+# objects and rows, in name order) into it (schema dbo).
+# A second run on a running server leaves the data alone unless one of those files
 # changed since the last load, or --reload is given.
 set -euo pipefail
 export PGCLIENTENCODING=UTF8
@@ -47,12 +48,13 @@ psql_pg -d pdv -c "UPDATE pg_cast SET castcontext = 'a' WHERE castsource = 'inte
     END LOOP;
   END LOOP; END \$\$;"
 
-sum=$(cat schema.sql seed.sql | md5sum | cut -d' ' -f1)
+files="schema.sql seed.sql $(ls *.sql | { grep -vx 'schema.sql\|seed.sql' || true; } | sort | tr '\n' ' ')"
+sum=$(cat $files | md5sum | cut -d' ' -f1)
 loaded=$(PGPASSWORD=pdv psql -X -h localhost -p 5432 -U pdv -d pdv -tAc \
   "SELECT obj_description(oid, 'pg_namespace') FROM pg_namespace WHERE nspname = 'dbo'" 2>/dev/null || true)
 if [ "${1:-}" = "--reload" ] || [ "$loaded" != "$sum" ]; then
   { echo "SET client_min_messages = warning; DROP SCHEMA IF EXISTS dbo CASCADE; CREATE SCHEMA dbo; SET search_path = dbo, public;"
-    cat schema.sql seed.sql
+    cat $files
     echo "COMMENT ON SCHEMA dbo IS '$sum';"
   } | PGPASSWORD=pdv psql -X -q -v ON_ERROR_STOP=1 -h localhost -p 5432 -U pdv -d pdv --single-transaction >/dev/null
   echo "db/setup.sh: database pdv loaded on localhost:5432"
