@@ -165,7 +165,7 @@ Partial Module Funcoes
 
 #Region "Format Data"
 
-    Public Function Format_Data(ByVal CP_Data As System.Windows.Forms.Control, ByVal Data As String) As String
+    Public Function Format_Data(ByVal CP_Data As System.Windows.Forms.Control, ByVal Data As String) As Boolean
 
         Try
             Dim Conteudo As Integer = Len(Data)
