@@ -1,0 +1,142 @@
+Imports System.ComponentModel
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' The customer window (frm_Clientes) as the seed's ADMIN opens it from the main window, behind
+''' the licence check (Programa): its rights (Get_Permissao_Usuario), a new customer saved with the
+''' window's own keys, found again by its code, edited, and one refused for a bad CPF. What was
+''' written is read back from the database and then deleted.
+''' </summary>
+Public Class ClientesTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    Private Shared ReadOnly Programa_PDV As Assembly = GetType(prj_PDV.frm_Principal).Assembly
+
+    ' The program's connection (ConexaoBd.CnBanco), opened by the login.
+    Friend Shared Function Banco() As ADODB.Connection
+        Return CType(Programa_PDV.GetType("prj_PDV.ConexaoBd").GetField("CnBanco").GetValue(Nothing), ADODB.Connection)
+    End Function
+
+    ' The default instance of a window (My.Forms), as the program's own code reaches it.
+    Friend Shared Function Janela(Nome As String) As Form
+        Dim Formularios = Programa_PDV.GetType("prj_PDV.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Return CType(Formularios.GetType().GetProperty(Nome).GetValue(Formularios), Form)
+    End Function
+
+    ' Opens a window as the menus do (Procedures.CentraMDIFilho checks the user's rights first).
+    Friend Shared Sub Abrir(Formulario As Form)
+        Programa_PDV.GetType("prj_PDV.Procedures").GetMethod("CentraMDIFilho").Invoke(Nothing, {Programa.Principal(), Formulario, 1L})
+    End Sub
+
+    ' One of the user's keys (Variaveis.Cd_Novo, Cd_Salvar…) pressed on the window.
+    Friend Shared Sub Tecla(Formulario As Form, Nome As String)
+        Dim Codigo = CType(CInt(Programa_PDV.GetType("prj_PDV.Variaveis").GetField(Nome).GetValue(Nothing)), Keys)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Formulario, {New KeyEventArgs(Codigo)})
+    End Sub
+
+    ' A box typed into and left: its text set and its Validating raised.
+    Friend Shared Sub Digitar(Formulario As Form, Nome As String, Texto As String)
+        Dim Caixa = Formulario.Controls.Find(Nome, True).Single()
+        Caixa.Text = Texto
+        GetType(Control).GetMethod("OnValidating", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Caixa, {New CancelEventArgs()})
+    End Sub
+
+    Friend Shared Function Texto(Formulario As Form, Nome As String) As String
+        Return Formulario.Controls.Find(Nome, True).Single().Text
+    End Function
+
+
+
+    Private Shared Sub Novo(Clientes As Form, Nome As String, Cpf As String, Ie As String)
+        Tecla(Clientes, "Cd_Novo")
+        Digitar(Clientes, "txt_Entidade", Nome)
+        Digitar(Clientes, "txt_Fantasia", Nome)
+        Digitar(Clientes, "txt_Cidade", "3550308")
+        Digitar(Clientes, "txt_NrCNPJ", Cpf)
+        Digitar(Clientes, "txt_CEP", "01001000")
+        Digitar(Clientes, "txt_Endereco", "RUA DIREITA")
+        Digitar(Clientes, "txt_Numero", "10")
+        Digitar(Clientes, "txt_Bairro", "CENTRO")
+        Digitar(Clientes, "txt_IE", Ie)
+        Tecla(Clientes, "Cd_Salvar")
+        Programa.Anotar(String.Format("Gravado: {0} código {1}", Nome, Texto(Clientes, "lbl_Cod")))
+    End Sub
+
+    ' The CEP service (an outside server, Mivorio.ViaCep at the setting ViaCep.Url) answered here
+    ' for the seed's city.
+    Private Shared Function ServicoCep() As Net.HttpListener
+        Dim Servico As New Net.HttpListener()
+        Servico.Prefixes.Add("http://localhost:18765/")
+        Servico.Start()
+        Servico.BeginGetContext(AddressOf Responder, Servico)
+        Configurar("http://localhost:18765/")
+        Return Servico
+    End Function
+
+    ' ViaCep.Url set in the program's loaded settings (Mono's client configuration, whose
+    ' appSettings every read copies), or taken out.
+    Private Shared Sub Configurar(Url As String)
+        Dim Sistema = GetType(Configuration.ConfigurationManager).GetProperty("ConfigurationSystem", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
+        Dim Arquivo = CType(Sistema.GetType().GetProperty("Configuration", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Sistema), Configuration.Configuration)
+        Arquivo.AppSettings.Settings.Remove("ViaCep.Url")
+        If Url <> "" Then Arquivo.AppSettings.Settings.Add("ViaCep.Url", Url)
+    End Sub
+
+    Private Shared Sub Responder(Resultado As IAsyncResult)
+        Dim Servico = CType(Resultado.AsyncState, Net.HttpListener)
+        If Not Servico.IsListening Then Return
+        Dim Contexto = Servico.EndGetContext(Resultado)
+        Servico.BeginGetContext(AddressOf Responder, Servico)
+        Dim Corpo = Text.Encoding.UTF8.GetBytes("{""cep"":""01001-000"",""logradouro"":""Praça da Sé"",""bairro"":""Sé"",""localidade"":""São Paulo"",""uf"":""SP"",""ibge"":""3550308""}")
+        Contexto.Response.OutputStream.Write(Corpo, 0, Corpo.Length)
+        Contexto.Response.Close()
+    End Sub
+
+    Private Shared Sub Cadastrar(Logon As Form)
+        Dim Cep = ServicoCep()
+        Programa.Principal().Show()
+        Dim Clientes = Janela("frm_Clientes")
+        Try
+            Abrir(Clientes)
+            Programa.Anotar("Aberta: " & Clientes.Visible & " " & Clientes.Text)
+            Novo(Clientes, "CLIENTE UM", "12345678000195", "110042490114")
+            Dim Primeiro = Texto(Clientes, "lbl_Cod")
+            Novo(Clientes, "CLIENTE DOIS", "11444777000161", "")
+            Novo(Clientes, "CLIENTE RUIM", "11144477700", "")
+            ' The first one found again by its code, edited and saved.
+            Tecla(Clientes, "Cd_Cancelar")
+            Digitar(Clientes, "txt_Codigo", Primeiro)
+            Programa.Anotar(String.Format("Achado: {0}, {1}, {2}, {3}", Texto(Clientes, "txt_Entidade"), Texto(Clientes, "txt_NrCNPJ"), Texto(Clientes, "txt_IE"), Texto(Clientes, "lbl_Cidade")))
+            Tecla(Clientes, "Cd_Editar")
+            Digitar(Clientes, "txt_Fantasia", "PRIMEIRO")
+            Tecla(Clientes, "Cd_Salvar")
+            Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+            Linhas.Open("SELECT DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_UF FROM DBO.SEL_CLIENTES WHERE NR_CPFCNPJ_SEM_FORMATO IN ('12345678000195', '11444777000161', '11144477700') ORDER BY CD_ENTIDADE", Banco())
+            Do Until Linhas.EOF
+                Programa.Anotar(String.Format("Linha: {0}, {1}, {2}, {3}, {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
+                Linhas.MoveNext()
+            Loop
+            Linhas.Close()
+        Finally
+            Cep.Stop()
+            Configurar("")
+            Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ_SEM_FORMATO IN ('12345678000195', '11444777000161', '11144477700')")
+        End Try
+    End Sub
+
+    ' ADMIN opens the window with every right (no read-only title, no refusal); two customers are
+    ' saved (the SP IE masked by the state's mask, a blank IE kept as ISENTO), the bad CPF is refused
+    ' with the window's message, and the first one, found by its code, takes the edit.
+    <Fact>
+    Public Sub Clientes_GravaLocalizaAlteraERecusaCpfInvalido()
+        Dim Textos = Programa.Executar(AddressOf Cadastrar)
+        Assert.Contains("Aberta: True Cadastro de Clientes", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.Contains("PROGRAMA NÃO CADASTRADO") OrElse t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", Textos)
+        Assert.Contains("Achado: CLIENTE UM, 111.444.777-35, 110.042.490.114, SAO PAULO/SP", Textos)
+        Assert.Equal({"Linha: CLIENTE UM, PRIMEIRO, 111.444.777-35, 110.042.490.114, SP",
+                      "Linha: CLIENTE DOIS, CLIENTE DOIS, 529.982.247-25, ISENTO, SP"}, Textos.Where(Function(t) t.StartsWith("Linha: ")))
+    End Sub
+
+End Class
