@@ -398,7 +398,7 @@ Partial Module Funcoes
 
             Sql = String.Empty
 
-            Dim da13 As New System.Data.OleDb.OleDbDataAdapter
+            Dim da13 As New OleDb.OleDbDataAdapter
 
             da13.Fill(Ds_Cf, Rst13, "TBL_NFE_CONFIGURACOES")
 

@@ -370,7 +370,7 @@ Try_Produto_Promocao_Novamente5:
 
             Ds_Comando = "SELECT SUM(VL_SALDO) AS VL_SALDO FROM DBO.SEL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE (" & Ds_Filtro & ")"
 
-            Dim X_Odbc As New Data.OleDb.OleDbDataAdapter(Ds_Comando, ConexaoBd.CnBanco.ConnectionString)
+            Dim X_Odbc As New OleDb.OleDbDataAdapter(Ds_Comando, ConexaoBd.CnBanco.ConnectionString)
             ' Callers read each result by its table name. SUM returns one row with a null value
             ' when nothing matches.
             X_Odbc.Fill(ds, "SEL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS")
@@ -384,7 +384,7 @@ Try_Produto_Promocao_Novamente5:
             ' name.
             Ds_Comando = "SELECT SUM(VL_CHEQUE) AS VL_SALDO FROM DBO.SEL_FINANCEIRO_CHEQUES_RECEBIDOS WHERE (" & Ds_Filtro & ")"
 
-            Dim X_Odbc10 As New Data.OleDb.OleDbDataAdapter(Ds_Comando, ConexaoBd.CnBanco.ConnectionString)
+            Dim X_Odbc10 As New OleDb.OleDbDataAdapter(Ds_Comando, ConexaoBd.CnBanco.ConnectionString)
             X_Odbc10.Fill(ds, "SEL_FINANCEIRO_CHEQUES_RECEBIDOS")
 
             Ds_Comando = String.Empty
@@ -392,7 +392,7 @@ Try_Produto_Promocao_Novamente5:
             ' This table has no rows when the entity has no credit analysis record.
             Ds_Comando = "SELECT VL_LIMITE FROM DBO.TBL_ANALISE_CREDITO WHERE (CD_ENTIDADE = " & Cod_Entidade & ")"
 
-            Dim X_Odbc1 As New Data.OleDb.OleDbDataAdapter(Ds_Comando, ConexaoBd.CnBanco.ConnectionString)
+            Dim X_Odbc1 As New OleDb.OleDbDataAdapter(Ds_Comando, ConexaoBd.CnBanco.ConnectionString)
             X_Odbc1.Fill(ds, "TBL_ANALISE_CREDITO")
 
             Ds_Comando = String.Empty

@@ -18,7 +18,7 @@ Public Class frm_AssociacaoACSAT
     Dim TbPermissoes As New ADODB.Recordset
     Dim Ds_Pesquisa As New Data.DataSet
     Dim Bs_Pesquisa As New BindingSource
-    Dim Dt_Adapter As System.Data.OleDb.OleDbDataAdapter
+    Dim Dt_Adapter As OleDb.OleDbDataAdapter
     Private myDA As System.Data.SqlClient.SqlDataAdapter
     Private myDataSet As System.Data.DataSet
     Dim frm_Chamou_Local As String

@@ -93,7 +93,7 @@ Partial Public Class frm_Contatos
     Private TbPermissoes As New ADODB.Recordset
     Private Ds_Pesquisa As New DataSet
     Private Bs_Pesquisa As New BindingSource
-    Private Dt_Adapter As System.Data.OleDb.OleDbDataAdapter
+    Private Dt_Adapter As OleDb.OleDbDataAdapter
     Private myDA As SqlDataAdapter
     Private myDataSet As DataSet
     Private Nr_Umidade As String

@@ -383,7 +383,7 @@ Partial Public Class frm_Custos_Desdobramentos
             Dim Sql As String
             Dim DsCusto As New DataSet
             Dim BsCusto As New BindingSource
-            Dim AdpCusto As System.Data.OleDb.OleDbDataAdapter
+            Dim AdpCusto As OleDb.OleDbDataAdapter
 
             ' Unlike the totals query, this one has no parcel filter for origins 10 and 11.
             Sql = "SELECT * FROM DBO.SEL_CUSTOS_DESDOBRADOS WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ") AND CD_ORIGEM = (" & Me.Tag & ") ORDER BY CD_ITEM"
@@ -396,7 +396,7 @@ Partial Public Class frm_Custos_Desdobramentos
 
             ' The adapter opens its own connection from the connection string, separate from the
             ' ADO recordsets above.
-            AdpCusto = New System.Data.OleDb.OleDbDataAdapter(Sql, ConexaoBd.CnBanco.ConnectionString)
+            AdpCusto = New OleDb.OleDbDataAdapter(Sql, ConexaoBd.CnBanco.ConnectionString)
             AdpCusto.Fill(DsCusto, "SEL_CUSTOS_DESDOBRADOS")
 
             BsCusto.DataSource = DsCusto

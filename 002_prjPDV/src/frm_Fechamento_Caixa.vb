@@ -11,11 +11,11 @@ Public Class frm_Fechamento_Caixa
 
     Dim Ds_Caixa_Moeda As New DataSet
     Dim Bs_Caixa_Moeda As New BindingSource
-    Dim Dt_Adapter_Caixa_Moeda As System.Data.OleDb.OleDbDataAdapter
+    Dim Dt_Adapter_Caixa_Moeda As OleDb.OleDbDataAdapter
 
     Dim Ds_Caixa_Forma_Pagamento As New DataSet
     Dim Bs_Caixa_Forma_Pagamento As New BindingSource
-    Dim Dt_Adapter_Caixa_Forma_Pagamento As System.Data.OleDb.OleDbDataAdapter
+    Dim Dt_Adapter_Caixa_Forma_Pagamento As OleDb.OleDbDataAdapter
     ''' <summary>
     ''' True while a new closing can be generated for the chosen movement date. False when one is
     ''' already saved and the screen only shows it. It selects either the work view or the saved
@@ -165,7 +165,7 @@ Public Class frm_Fechamento_Caixa
                          "FROM DBO.SRE_TMP_PDV_FECHAMENTO_CAIXA " & _
                          "WHERE X_MOEDA = 1 AND CD_USUARIO = " & Codigo_Usuario
             End If
-            Dt_Adapter_Caixa_Moeda = New System.Data.OleDb.OleDbDataAdapter(strSQL, ConexaoBd.CnBanco.ConnectionString)
+            Dt_Adapter_Caixa_Moeda = New OleDb.OleDbDataAdapter(strSQL, ConexaoBd.CnBanco.ConnectionString)
             ' Both queries fill a DataTable with this same name, and DataMember below must use it.
             Dt_Adapter_Caixa_Moeda.Fill(Ds_Caixa_Moeda, "DBO.SRE_TMP_PDV_FECHAMENTO_CAIXA")
 
@@ -235,7 +235,7 @@ Public Class frm_Fechamento_Caixa
                          " GROUP BY CD_TIPO_PAGAMENTO, DS_FORMA_PAGAMENTO, VL_TOTAL_DIGITADO ORDER BY DS_FORMA_PAGAMENTO"
             End If
 
-            Dt_Adapter_Caixa_Forma_Pagamento = New System.Data.OleDb.OleDbDataAdapter(strSQL, ConexaoBd.CnBanco.ConnectionString)
+            Dt_Adapter_Caixa_Forma_Pagamento = New OleDb.OleDbDataAdapter(strSQL, ConexaoBd.CnBanco.ConnectionString)
             Dt_Adapter_Caixa_Forma_Pagamento.Fill(Ds_Caixa_Forma_Pagamento, "DBO.SRE_TMP_PDV_FECHAMENTO_CAIXA")
 
             Bs_Caixa_Forma_Pagamento.DataSource = Ds_Caixa_Forma_Pagamento

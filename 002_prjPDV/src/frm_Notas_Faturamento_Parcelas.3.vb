@@ -396,7 +396,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
 
             Loading_Inicia()
 
-            Dim DBCommand As New System.Data.OleDb.OleDbDataAdapter(SQL, CnBanco.ConnectionString)
+            Dim DBCommand As New OleDb.OleDbDataAdapter(SQL, CnBanco.ConnectionString)
             DBCommand.SelectCommand.Parameters.AddWithValue("@CD_LANCAMENTO", ed_Lancamento.Text)
 
             DBCommand.Fill(RS, "SEL_NOTAS_FATURAMENTO_PARCELAS")

@@ -63,7 +63,7 @@ Partial Public Class frm_Ordem_Servico_Equipamentos
     End Sub
     Private Sub Carrega_Grid_Itens()
         Try
-            Dim SdaTabela As System.Data.OleDb.OleDbDataAdapter
+            Dim SdaTabela As OleDb.OleDbDataAdapter
             Dim StrSQL As String
             Dim DsGrid As New DataSet
             Dim BdGrid As New BindingSource
@@ -77,7 +77,7 @@ Partial Public Class frm_Ordem_Servico_Equipamentos
 
             Call Loading_Inicia()
 
-            SdaTabela = New System.Data.OleDb.OleDbDataAdapter(StrSQL, CnBanco.ConnectionString)
+            SdaTabela = New OleDb.OleDbDataAdapter(StrSQL, CnBanco.ConnectionString)
             ' OleDb binds "?" by position, so the parameter name is ignored and the order of
             ' AddWithValue calls must match the placeholders.
             SdaTabela.SelectCommand.Parameters.AddWithValue("CD_ORDEM", ed_Pedido.Text)

@@ -28,7 +28,7 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
 
                 dgv_Contas_AReceber.EndEdit()
 
-                Dim cmdBuilder As New System.Data.OleDb.OleDbCommandBuilder
+                Dim cmdBuilder As New OleDb.OleDbCommandBuilder
 
                 Ds_Contas_AReceber.Tables(0).GetChanges()
 

@@ -11,7 +11,7 @@ Public Class frm_SATCFe_Gerenciamento
     Dim TbPermissoes As New ADODB.RecordSet
     Dim Ds_Pesquisa As New DataSet
     Dim Bs_Pesquisa As New BindingSource
-    Dim Dt_Adapter As System.Data.OleDb.OleDbDataAdapter
+    Dim Dt_Adapter As OleDb.OleDbDataAdapter
     Dim img_Xml As Image
 
     ''' <summary>
@@ -239,7 +239,7 @@ Public Class frm_SATCFe_Gerenciamento
 
             ' A new OleDb adapter is built from CnBanco's connection string, so the query runs on
             ' a connection separate from the ADODB one.
-            Dt_Adapter = New System.Data.OleDb.OleDbDataAdapter(X_Sql, CnBanco.ConnectionString)
+            Dt_Adapter = New OleDb.OleDbDataAdapter(X_Sql, CnBanco.ConnectionString)
             Dt_Adapter.Fill(Ds_Pesquisa, "DBO.SEL_PDV_PESQUISA_NFCE")
 
             Bs_Pesquisa.DataSource = Ds_Pesquisa

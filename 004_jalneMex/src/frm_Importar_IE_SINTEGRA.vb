@@ -46,7 +46,7 @@ Public Class frm_Importar_IE_SINTEGRA
     ''' </summary>
     Dim diretorio_arquivos As String = My.Application.Info.DirectoryPath & "\Arquivos_IE\"
     Dim sqlPesq As String = ""
-    Dim var_comando_oledb As New System.Data.OleDb.OleDbCommand
+    Dim var_comando_oledb As New OleDb.OleDbCommand
     Dim X As String = ""
     ''' <summary>
     ''' Body of the SQL IN list of matched CD_ENTIDADE values. It becomes "(" once a state is
@@ -382,7 +382,7 @@ Public Class frm_Importar_IE_SINTEGRA
                                                           "')" _
                                                           )
 
-                            Dim da As System.Data.OleDb.OleDbDataAdapter
+                            Dim da As OleDb.OleDbDataAdapter
                             Dim ds As System.Data.DataTable
                             Dim vMivorio As String
 
@@ -390,7 +390,7 @@ Public Class frm_Importar_IE_SINTEGRA
                             ' server actually stored after truncation. It takes the first row the
                             ' server returns for this CNPJ, which is the same entity only while
                             ' the CNPJ is unique in TBL_ENTIDADES.
-                            da = New System.Data.OleDb.OleDbDataAdapter("Select DS_COMENTARIO FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ = '" & Nr_CNPJ_Grid & "'", Variaveis.CnBanco.ConnectionString)
+                            da = New OleDb.OleDbDataAdapter("Select DS_COMENTARIO FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ = '" & Nr_CNPJ_Grid & "'", Variaveis.CnBanco.ConnectionString)
                             ds = New System.Data.DataTable
                             da.Fill(ds)
                             vMivorio = ds.Rows(0)("DS_COMENTARIO").ToString()
@@ -440,11 +440,11 @@ Public Class frm_Importar_IE_SINTEGRA
                             Variaveis.CnBanco.Execute("UPDATE TBL_ENTIDADES SET DS_COMENTARIO = '||||||" & Ds_Comentario_Validacao & "' " & _
                                                   "WHERE DS_COMENTARIO IS NULL AND CD_ENTIDADE = " & Rows(0)("CD_ENTIDADE") & "")
 
-                            Dim da As System.Data.OleDb.OleDbDataAdapter
+                            Dim da As OleDb.OleDbDataAdapter
                             Dim ds As System.Data.DataTable
                             Dim vMivorio As String
 
-                            da = New System.Data.OleDb.OleDbDataAdapter("Select DS_COMENTARIO FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ = '" & Nr_CNPJ_Grid & "'", Variaveis.CnBanco.ConnectionString)
+                            da = New OleDb.OleDbDataAdapter("Select DS_COMENTARIO FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ = '" & Nr_CNPJ_Grid & "'", Variaveis.CnBanco.ConnectionString)
                             ds = New System.Data.DataTable
                             da.Fill(ds)
                             vMivorio = ds.Rows(0)("DS_COMENTARIO").ToString()
@@ -592,13 +592,13 @@ Public Class frm_Importar_IE_SINTEGRA
 
         Procedures.Loading_Inicia()
 
-        Dim da As System.Data.OleDb.OleDbDataAdapter
+        Dim da As OleDb.OleDbDataAdapter
         Dim ds As System.Data.DataTable
 
         ' Loads every entity whose city is in the chosen UF, once per run. CD_ENTIDADE must stay
         ' the first column, because atualiza_banco builds the found list from Rows(0)(0). The
         ' table is not refreshed during the run.
-        da = New System.Data.OleDb.OleDbDataAdapter("SELECT CD_ENTIDADE, NR_CPFCNPJ, X_ATIVO, NR_IE, DS_COMENTARIO FROM DBO.TBL_ENTIDADES " & _
+        da = New OleDb.OleDbDataAdapter("SELECT CD_ENTIDADE, NR_CPFCNPJ, X_ATIVO, NR_IE, DS_COMENTARIO FROM DBO.TBL_ENTIDADES " & _
                                                     "WHERE CD_CIDADE IN (SELECT CD_CIDADE FROM TBL_ENDERECO_CIDADES WHERE DS_UF = '" & UF & "')" _
                                                     , Variaveis.CnBanco.ConnectionString)
 
@@ -1445,12 +1445,12 @@ Public Class frm_Importar_IE_SINTEGRA
     ''' </summary>
     Public Function Mascara_IE(ByVal Ds_UF As String) As String
 
-        Dim da As System.Data.OleDb.OleDbDataAdapter
+        Dim da As OleDb.OleDbDataAdapter
         Dim ds As System.Data.DataTable
         Dim DS_IE As String
 
         Try
-            da = New System.Data.OleDb.OleDbDataAdapter("SELECT DS_UF, DS_MARCARA_INSCRICAO FROM DBO.TBL_ENDERECO_ESTADOS " & _
+            da = New OleDb.OleDbDataAdapter("SELECT DS_UF, DS_MARCARA_INSCRICAO FROM DBO.TBL_ENDERECO_ESTADOS " & _
                                                         "WHERE DS_UF = '" & Ds_UF & "'", Variaveis.CnBanco.ConnectionString)
 
             ds = New System.Data.DataTable
@@ -1502,12 +1502,12 @@ Public Class frm_Importar_IE_SINTEGRA
         Try
             Ds_CD_Encontradas = Ds_CD_Encontradas & ")"
             Definir_nao_encontrados(Cod_Form, UF)
-            Dim da As System.Data.OleDb.OleDbDataAdapter
+            Dim da As OleDb.OleDbDataAdapter
             Dim ds As System.Data.DataTable
 
             ' With no match, the user can ask to see all entities of the UF instead.
             If Not Ds_CD_Encontradas = "()" Then
-                da = New System.Data.OleDb.OleDbDataAdapter("SELECT CD_ENTIDADE, " & _
+                da = New OleDb.OleDbDataAdapter("SELECT CD_ENTIDADE, " & _
                                                             "DS_UF, " & _
                                                             "DS_CIDADE, " & _
                                                             "NR_CPFCNPJ, " & _
@@ -1529,7 +1529,7 @@ Public Class frm_Importar_IE_SINTEGRA
 
             Else
                 If MsgBox("Nenhum Registro Da Base De Dados Foi Encontrado No Arquivo. Clique em 'Sim' Para Exibir Todos os Registros de " & UF & ".", MsgBoxStyle.YesNo, My.Application.Info.Title) = vbYes Then
-                    da = New System.Data.OleDb.OleDbDataAdapter("SELECT CD_ENTIDADE, " & _
+                    da = New OleDb.OleDbDataAdapter("SELECT CD_ENTIDADE, " & _
                                                            "DS_UF, " & _
                                                            "DS_CIDADE, " & _
                                                            "NR_CPFCNPJ, " & _
@@ -1575,7 +1575,7 @@ Public Class frm_Importar_IE_SINTEGRA
             Dim Ds_Nome_Usuario As String = "Rotina Validadora"
             Dim Cd_Entidade As Integer = 0
             Dim DS_COMENTARIO_ANT As String = String.Empty
-            Dim da As System.Data.OleDb.OleDbDataAdapter
+            Dim da As OleDb.OleDbDataAdapter
             Dim ds As System.Data.DataTable
 
             If Ds_CD_Encontradas.Length > 2 Then
@@ -1601,7 +1601,7 @@ Public Class frm_Importar_IE_SINTEGRA
 
             End If
 
-            da = New System.Data.OleDb.OleDbDataAdapter(Ds_String_Auxiliar, Variaveis.CnBanco.ConnectionString)
+            da = New OleDb.OleDbDataAdapter(Ds_String_Auxiliar, Variaveis.CnBanco.ConnectionString)
             ds = New System.Data.DataTable
 
             ' The OLE DB default timeout is 30 seconds; this query gets 120.
