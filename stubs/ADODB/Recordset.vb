@@ -432,9 +432,9 @@ Namespace ADODB
                         Case TypeCode.Int16 : value = CShort(value)
                         Case TypeCode.Int32 : value = CInt(value)
                         Case TypeCode.Int64 : value = CLng(value)
-                        Case TypeCode.Decimal : value = CDec(value)
-                        Case TypeCode.Double : value = CDbl(value)
-                        Case TypeCode.Single : value = CSng(value)
+                        Case TypeCode.Decimal : value = CDec(Number(value))
+                        Case TypeCode.Double : value = CDbl(Number(value))
+                        Case TypeCode.Single : value = CSng(Number(value))
                         Case TypeCode.DateTime : value = CDate(value)
                         Case TypeCode.String : value = CStr(value)
                     End Select
@@ -445,6 +445,15 @@ Namespace ADODB
             r.Values(i) = value
             r.Changed(i) = True
         End Sub
+
+        ''' <summary>A text such as "150.25", which the program writes with '.' as the decimal mark,
+        ''' is the number it spells; any other value converts under the current culture.</summary>
+        Private Shared Function Number(value As Object) As Object
+            Dim d As Decimal
+            If TypeOf value Is String AndAlso Decimal.TryParse(CStr(value).Trim(), Globalization.NumberStyles.AllowLeadingSign Or Globalization.NumberStyles.AllowDecimalPoint,
+                                                                Globalization.CultureInfo.InvariantCulture, d) Then Return d
+            Return value
+        End Function
     End Class
 
     Public Class RecordsetClass
