@@ -6,29 +6,284 @@ its serial port) and answers every command frame the way PririroFiscal's Comunic
 reads a reply:
   frame in : STX, length (2 bytes, LSB first), protocol byte, command, parameters,
              checksum (2 bytes, LSB first) = sum of protocol, command and parameter bytes
-  reply    : ACK (0x06), then zero bytes and a closing ETX (0x03).
-A fixed-length read takes its data and the status bytes ST1, ST2 (ST3) from the zeros, an
-ETX read ends on the ETX with ST1 = ST2 = 0: every command succeeds with a no-error status
-and zero data. The few reads below start with the stand-in's own set-up instead (serial
-number of an MP-4000 TH FI, tax rates 18,00 % and 7,00 %, payment forms Dinheiro and Cartao).
-A frame with a wrong checksum gets NAK (0x15). The stand-in prints nothing and keeps no
-fiscal memory; each command received is appended to LOG as
-"<command bytes hex> <parameters as latin-1 text>".
+  reply    : ACK (0x06), the read's data, zero bytes and a closing ETX (0x03).
+A fixed-length read takes its data from the front and the status bytes ST1, ST2 (ST3) from the
+zeros after it: every command succeeds with a no-error status. A frame with a wrong checksum
+gets NAK (0x15).
+
+The stand-in prints nothing. It keeps the state a printer keeps from the commands it receives
+(MEMORIA, saved beside LOG as memoria.json): the counters (COO, CCF, GNF, CER, CDC, CRZ), the
+grand total, the day's totals per tax rate, exemption, non-incidence, substitution, discounts,
+surcharges, cancellations, non-fiscal receipts, cash withdrawals and supplies, the programmed
+tax rates and the last Z reduction. Reads answer from that state, from its own settings
+(SETTINGS: serial number of an MP-4000 TH FI, CNPJ, IE, payment forms) and from the clock.
+Commands it does not know change nothing and read zeros. Each command received is appended to
+LOG as "<command bytes hex> <parameters as latin-1 text>".
 
 usage: ecf_printer.py PORT LOG
 """
+import datetime
+import json
 import os
 import sys
 import tty
+from decimal import Decimal, ROUND_DOWN
 
 STX, ETX, ACK, NAK = 0x02, 0x03, 0x06, 0x15
-# Longest fixed reply the library reads (1550 data bytes and 4 status bytes), rounded up.
+# Longest fixed reply the library reads (1925 data bytes and 4 status bytes), rounded up.
 ZEROS = 2048
-SETUP = {
-    "2300": b"BE0301234567890",                                  # serial number (model 03)
-    "1a": bytes([2, 0x18, 0x00, 0x07, 0x00]),                    # tax rates, BCD
-    "2331": b"Dinheiro".ljust(16) + b"Cartao".ljust(16),        # payment forms
+SETTINGS = {
+    "serie": "BE030123456789012345",          # 20 characters; "BE03" is read as an MP-4000
+    "cnpj": "11.222.333/0001-81",
+    "ie": "123.456.789.110",
+    "formas": ["Dinheiro", "Cartao"],
 }
+MEMORIA = {
+    "cro": 1, "crz": 0, "coo": 0, "ccf": 0, "gnf": 0, "cer": 0, "cdc": 0, "cancelados": 0,
+    "gt": 0, "aliquotas": [[1800, 0], [700, 0]],  # [rate in hundredths, 1 for ISS]
+    "movimento": None, "ultimo_documento": None, "cupom": None, "ultima_reducao": None,
+}
+DIA = {  # the day's totals, in cents, emptied by each Z reduction
+    "slots": [0] * 16, "I": 0, "N": 0, "F": 0, "SI": 0, "SN": 0, "SF": 0,
+    "desconto": [0, 0], "acrescimo": [0, 0], "cancelamento": [0, 0],
+    "naofiscais": [0] * 28, "sangria": 0, "suprimento": 0,
+}
+
+
+def bcd(value, size):
+    """A number or digit string as `size` BCD bytes, zero-padded on the left."""
+    return bytes.fromhex(str(value).rjust(size * 2, "0")[-size * 2:])
+
+
+def agora():
+    return datetime.datetime.now()
+
+
+def data_hora(texto):
+    return bcd(texto, 6) if texto else bytes(6)
+
+
+class Impressora:
+    def __init__(self, arquivo):
+        self.arquivo = arquivo
+        self.m = json.loads(json.dumps(MEMORIA))
+        self.m["dia"] = json.loads(json.dumps(DIA))
+        if os.path.exists(arquivo):
+            with open(arquivo) as entrada:
+                self.m.update(json.load(entrada))
+
+    def salvar(self):
+        with open(self.arquivo, "w") as saida:
+            json.dump(self.m, saida)
+
+    # -- documents -------------------------------------------------------------------------
+    def documento(self, contador=None):
+        """Every document the printer issues takes the next COO; its counter goes up too."""
+        m = self.m
+        m["coo"] += 1
+        if contador:
+            m[contador] += 1
+        m["ultimo_documento"] = agora().strftime("%d%m%y%H%M%S")
+        if m["movimento"] is None:
+            m["movimento"] = agora().strftime("%d%m%y")
+
+    def chave(self, aliquota):
+        """Where an item's rate ("01".."16", "FF", "II", "NN", "SF", "SI", "SN") is totalled."""
+        if aliquota.isdigit():
+            return int(aliquota) - 1 if 0 < int(aliquota) <= 16 else None
+        chave = ("S" + aliquota[1:2]) if aliquota[:1] == "S" else aliquota[:1]
+        return chave if chave in ("I", "N", "F", "SI", "SN", "SF") else None
+
+    def iss(self, chave):
+        if isinstance(chave, int):
+            return self.m["aliquotas"][chave][1] if chave < len(self.m["aliquotas"]) else 0
+        return 1 if chave and chave.startswith("S") else 0
+
+    def somar(self, chave, valor):
+        dia = self.m["dia"]
+        if chave is None:
+            return
+        if isinstance(chave, int):
+            dia["slots"][chave] += valor
+        else:
+            dia[chave] += valor
+
+    def vender(self, comando, p):
+        """Commands 09 (unit price with 2 decimals) and 38 (3 decimals): code 13, description
+        29, rate 2, quantity 4 (whole) or 7 (3 decimals), unit price 8, then the discount as a
+        percentage of 4 digits or a value of 8."""
+        cupom = self.m["cupom"]
+        if cupom is None or not cupom["aberto"]:
+            return
+        resto = p[44:].decode("latin-1")
+        q, d = {16: (4, 4), 20: (4, 8), 19: (7, 4), 23: (7, 8)}.get(len(resto), (4, len(resto) - 12))
+        quantidade = Decimal(resto[:q]) / (1 if q == 4 else 1000)
+        preco = Decimal(resto[q:q + 8]) / (100 if comando == "09" else 1000)
+        bruto = int((quantidade * preco * 100).quantize(Decimal(1), ROUND_DOWN))
+        desconto = int(resto[q + 8:q + 8 + d] or 0)
+        if d == 4:
+            desconto = int(Decimal(bruto * desconto) / 10000)
+        chave = self.chave(p[42:44].decode("latin-1"))
+        self.m["gt"] += bruto
+        self.somar(chave, bruto - desconto)
+        self.m["dia"]["desconto"][self.iss(chave)] += desconto
+        cupom["itens"].append([chave, bruto - desconto, True])
+
+    def cancelar_item(self, indice):
+        itens = self.m["cupom"]["itens"] if self.m["cupom"] else []
+        if 0 <= indice < len(itens) and itens[indice][2]:
+            chave, valor, _ = itens[indice]
+            itens[indice][2] = False
+            self.somar(chave, -valor)
+            self.m["dia"]["cancelamento"][self.iss(chave)] += valor
+
+    def subtotal(self):
+        cupom = self.m["cupom"]
+        if cupom is None or not cupom["aberto"]:
+            return 0
+        return sum(v for _, v, valido in cupom["itens"] if valido) - cupom["desconto"] + cupom["acrescimo"]
+
+    def fechamento(self, p):
+        """Command 20 (32): discount or surcharge on the subtotal, spread over the items' rates."""
+        cupom = self.m["cupom"]
+        texto = p.decode("latin-1")
+        if cupom is None or not texto:
+            return
+        base = self.subtotal()
+        opcao, valores = texto[0], texto[1:]
+        if opcao in "Tt":
+            largura = len(valores) // 2
+            partes = [("a", valores[:largura]), ("d", valores[largura:])]
+        else:
+            partes = [(opcao.lower(), valores)]
+        for tipo, numero in partes:
+            valor = int(numero or 0)
+            if opcao.isupper():
+                valor = int(Decimal(base * valor) / 10000)
+            validos = [i for i in cupom["itens"] if i[2] and i[1]]
+            total = sum(i[1] for i in validos)
+            resto = valor
+            for n, (chave, liquido, _) in enumerate(validos):
+                parte = resto if n == len(validos) - 1 else valor * liquido // total
+                resto -= parte
+                sinal = -1 if tipo == "d" else 1
+                self.somar(chave, sinal * parte)
+                campo = "desconto" if tipo == "d" else "acrescimo"
+                self.m["dia"][campo][self.iss(chave)] += parte
+            if tipo == "a":
+                self.m["gt"] += valor
+            cupom["acrescimo" if tipo == "a" else "desconto"] += valor
+
+    def reducao_z(self):
+        m, dia = self.m, self.m["dia"]
+        if m["cupom"] is not None:
+            m["cupom"]["aberto"] = False
+        self.documento()
+        m["crz"] += 1
+        movimento = m["movimento"] or agora().strftime("%d%m%y")
+        digitos = ("%04d%04d%06d%06d%06d%06d%06d%04d%04d" % (
+            m["cro"], m["crz"], m["coo"], m["gnf"], m["ccf"], m["cer"], 0, 0, m["cancelados"]))
+        digitos = digitos.ljust(286, "0") + "%04d00000000" % m["cdc"]
+        registro = bytes([0x00]) + bcd(digitos, 149) + bcd(m["gt"], 9)
+        registro += b"".join(bcd(v, 7) for v in dia["slots"])
+        registro += b"".join(bcd(dia[c], 7) for c in ("I", "N", "F", "SI", "SN", "SF"))
+        for campo in ("desconto", "acrescimo", "cancelamento"):
+            registro += bcd(dia[campo][0], 7) + bcd(dia[campo][1], 7)
+        registro += b"".join(bcd(v, 7) for v in dia["naofiscais"])
+        registro += bcd(dia["sangria"], 7) + bcd(dia["suprimento"], 7) + bytes(21)
+        registro += self.tabela_aliquotas()[1:] + bcd(movimento, 3)
+        m["ultima_reducao"] = {"registro": registro.hex(), "data_hora": agora().strftime("%d%m%y%H%M%S"),
+                               "movimento": movimento}
+        m["movimento"] = None
+        m["dia"] = json.loads(json.dumps(DIA))
+
+    def tabela_aliquotas(self):
+        aliquotas = self.m["aliquotas"]
+        return bytes([len(aliquotas)]) + b"".join(bcd(a, 2) for a, _ in aliquotas).ljust(32, b"\0")
+
+    def flags_iss(self):
+        bits = 0
+        for n, (_, iss) in enumerate(self.m["aliquotas"]):
+            bits |= iss << (15 - n)
+        return bits.to_bytes(2, "big")
+
+    # -- one command ------------------------------------------------------------------------
+    def executar(self, codigo, p):
+        """Changes the state as the command asks and returns the data of its reply."""
+        m, dia = self.m, self.m["dia"]
+        texto = p.decode("latin-1")
+        if codigo == "00":                                   # open the fiscal receipt
+            self.documento("ccf")
+            m["cupom"] = {"aberto": True, "itens": [], "desconto": 0, "acrescimo": 0}
+        elif codigo in ("09", "38"):
+            self.vender(codigo, p)
+        elif codigo == "0d":                                 # cancel the last item
+            itens = m["cupom"]["itens"] if m["cupom"] else []
+            validos = [n for n, i in enumerate(itens) if i[2]]
+            if validos:
+                self.cancelar_item(validos[-1])
+        elif codigo == "1f":                                 # cancel item N
+            self.cancelar_item(int(texto[:4] or 0) - 1)
+        elif codigo == "20":
+            self.fechamento(p)
+        elif codigo == "22" and m["cupom"]:                  # close the receipt
+            m["cupom"]["aberto"] = False
+        elif codigo == "0e" and m["cupom"]:                  # cancel the open or the last receipt
+            if not m["cupom"]["aberto"]:
+                self.documento()
+            for n in range(len(m["cupom"]["itens"])):
+                self.cancelar_item(n)
+            m["cancelados"] += 1
+            m["cupom"] = None
+        elif codigo in ("4d", "19", "06", "42") or codigo == "53" or (codigo == "14" and not p):
+            # non-fiscal receipt, withdrawal/supply, X reading, card slip, management report
+            self.documento({"42": "cdc", "53": "cer", "14": "cer"}.get(codigo))
+            m["gnf"] += 1
+            if codigo == "19" and texto[:2] in ("SA", "SU"):
+                dia["sangria" if texto[:2] == "SA" else "suprimento"] += int(texto[2:16] or 0)
+        elif codigo == "4e":                                 # non-fiscal receipt on totalizer N
+            indice = int(texto[:2] or 0) - 1
+            if 0 <= indice < 28:
+                dia["naofiscais"][indice] += int(texto[2:16] or 0)
+        elif codigo == "05":
+            self.reducao_z()
+        elif codigo == "07" and len(m["aliquotas"]) < 16:   # program a tax rate
+            m["aliquotas"].append([int(texto[:4]), int(texto[4:5] or 0)])
+        else:
+            return self.ler(codigo)
+        self.salvar()
+        return b""
+
+    def ler(self, codigo):
+        m = self.m
+        ultima = m["ultima_reducao"] or {}
+        serie = SETTINGS["serie"]
+        respostas = {
+            "2300": lambda: serie[:15].encode(),
+            "2328": lambda: serie.encode(),
+            "232a": lambda: SETTINGS["cnpj"].ljust(20).encode(),
+            "232b": lambda: SETTINGS["ie"].ljust(20).encode(),
+            "2302": lambda: (SETTINGS["cnpj"].ljust(18) + SETTINGS["ie"].ljust(15)).encode(),
+            "2317": lambda: data_hora(agora().strftime("%d%m%y%H%M%S")),
+            "231a": lambda: data_hora(ultima.get("data_hora")),
+            "231b": lambda: bcd(ultima.get("movimento") or 0, 3),
+            "2340": lambda: data_hora(m["ultimo_documento"]),
+            "2303": lambda: bcd(m["gt"], 9),
+            "1e": lambda: bcd(m["coo"], 3),
+            "2337": lambda: bcd(m["ccf"], 3),
+            "2307": lambda: bcd(m["gnf"], 3),
+            "2336": lambda: bcd(m["cer"], 3),
+            "2309": lambda: bcd(m["crz"], 2),
+            "230a": lambda: bcd(m["cro"], 2),
+            "2308": lambda: bcd(m["cancelados"], 2),
+            "2334": lambda: bcd(m["cdc"], 2),
+            "1d": lambda: bcd(self.subtotal(), 7),
+            "58": lambda: bytes.fromhex(ultima.get("registro", "")),
+            "1a": self.tabela_aliquotas,
+            "231d": self.flags_iss,
+            "2331": lambda: b"".join(f.ljust(16).encode() for f in SETTINGS["formas"]),
+        }
+        return respostas[codigo]() if codigo in respostas else b""
 
 
 def read_exact(fd, n):
@@ -43,6 +298,7 @@ def read_exact(fd, n):
 
 def main():
     port, log = sys.argv[1], sys.argv[2]
+    impressora = Impressora(os.path.join(os.path.dirname(os.path.abspath(log)), "memoria.json"))
     master, slave = os.openpty()
     tty.setraw(slave)  # no echo or line editing until the library sets the port up itself
     if os.path.lexists(port):
@@ -63,7 +319,7 @@ def main():
         params = content[1 + len(code):]
         with open(log, "a", encoding="latin-1") as out:
             out.write("%s %s\n" % (code.hex(), params.decode("latin-1").replace("\n", "\\n")))
-        data = SETUP.get(code.hex(), b"")
+        data = impressora.executar(code.hex(), params)
         os.write(master, bytes([ACK]) + data + bytes(ZEROS - len(data)) + bytes([ETX]))
 
 

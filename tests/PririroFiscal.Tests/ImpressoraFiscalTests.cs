@@ -95,6 +95,37 @@ namespace PririroFiscal.Tests
         }
 
         [Fact]
+        public void LeiturasCalculadasDoQueAImpressoraRecebeu()
+        {
+            var informacao = ecf.Impressora.Informacao;
+            ecf.Impressora.RelatoriosFiscais.ImprimirReducaoZ();
+            decimal gt = informacao.GrandeTotal;
+            int reducoes = informacao.NumeroReducoes;
+
+            var cupom = ecf.Impressora.Cupom;
+            cupom.Abrir();
+            cupom.Vender("123", "ARROZ", "01", 2, 5.50m);
+            cupom.Vender("456", "FEIJAO", "02", 1, 8.00m);
+            cupom.CancelarItem();
+            cupom.Totalizar();
+            cupom.EfetuarPagamento("Dinheiro", 11.00m);
+            cupom.Fechar();
+            ecf.Impressora.RelatoriosFiscais.ImprimirReducaoZ();
+
+            Assert.Equal(gt + 19.00m, informacao.GrandeTotal);
+            Assert.Equal(reducoes + 1, informacao.NumeroReducoes);
+            var z = informacao.DadosUltimaReducao;
+            Assert.Equal(informacao.NumeroCupom, z.NumeroCupomReducao);
+            Assert.Equal(DateTime.Today, z.DataMovimento);
+            Assert.Equal(gt + 19.00m, z.GrandeTotal);
+            Assert.Equal(8.00m, z.CancelamentoTotal);
+            Assert.Equal(19.00m, z.VendaBruta);
+            Assert.Equal(11.00m, z.TotalizadoresTributados.Cast<Aliquota>().First().ValorAcumulado);
+            Assert.Equal(DateTime.Today, informacao.DataHoraAtual.Date);
+            Assert.Equal("BE030123456789012345", informacao.NumeroSerie);
+        }
+
+        [Fact]
         public void InformacoesDaImpressora()
         {
             var informacao = ecf.Impressora.Informacao;
