@@ -15,6 +15,8 @@ dotnet build "$proj" -nologo -v q -clp:ErrorsOnly
 out=$(dirname "$proj")/bin/Debug/net48
 db/setup.sh
 cp db/conexao.xml db/configuracao_inicial.xml db/config_pdv.xml "$out/"
+# 003 sets up and tests the fiscal printer (ECF): there config_pdv.xml names model 1, the PririroFiscal printer.
+if [ "$1" = config ]; then sed -i 's|<modelo>[0-9]*</modelo>|<modelo>1</modelo>|' "$out/config_pdv.xml"; fi
 port=$(stubs/ecf-printer/start.sh /tmp/ecf-printer)
 echo "<PririroFiscal><Configuracao><Porta>$port</Porta></Configuracao></PririroFiscal>" > "$out/PririroFiscal.xml"
 if [ -z "${DISPLAY:-}" ]; then

@@ -7,6 +7,25 @@ Public Class frm_ConfigECF_PDV
     Private Sub frm_ConfigECF_PDV_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Carrega_XML_Login()
         Abre_Link()
+        Get_Impressora()
+    End Sub
+
+    ''' <summary>
+    ''' Reads the printer model as 002's login does (the first child of pdv in config_pdv.xml,
+    ''' beside the exe) and, for model 1, builds the PririroFiscal printer the forms use.
+    ''' </summary>
+    Private Sub Get_Impressora()
+        Try
+            Dim Arquivo As String = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "config_pdv.xml")
+            If Not System.IO.File.Exists(Arquivo) Then Exit Sub
+            Dim XmlDoc As New System.Xml.XmlDocument()
+            XmlDoc.Load(Arquivo)
+            Dim Nodo As System.Xml.XmlNode = XmlDoc.SelectSingleNode("//pdv")
+            If Nodo IsNot Nothing AndAlso Nodo.HasChildNodes Then Codigo_Modelo_Impressora = CLng(Nodo.ChildNodes.Item(0).InnerText)
+            If Codigo_Modelo_Impressora = 1 Then ImpressoraECF = Pririro.Fiscal.ECF.ImpressoraFiscal.Construir()
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name)
+        End Try
     End Sub
 
     Private Sub frm_ConfigECF_PDV_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed

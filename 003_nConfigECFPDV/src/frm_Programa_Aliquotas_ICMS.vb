@@ -166,6 +166,8 @@ Public Class frm_Programa_Aliquotas_ICMS
                         End If
                     End If
 
+                Case Else
+                    MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
             End Select
 
             MsgBox("ALÍQUOTA PROGRAMADA COM SUCESSO!", MsgBoxStyle.Information, My.Application.Info.Title)

@@ -128,6 +128,8 @@ Public Class frm_Programa_Forma_Pagamento
                                 Exit Sub
                             End If
                         Case 11
+                        Case Else
+                            MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
                     End Select
             End If
 

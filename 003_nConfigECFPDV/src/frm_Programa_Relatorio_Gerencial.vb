@@ -78,6 +78,8 @@ Public Class frm_Programa_Relatorio_Gerencial
                         Exit Sub
                     End If
 
+                Case Else
+                    MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
             End Select
 
             ' Reached only when no branch above exits early.

@@ -109,6 +109,8 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
 
                 Case 11
 
+                Case Else
+                    MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
             End Select
 
             ' Also shown for model codes whose branch sends nothing.

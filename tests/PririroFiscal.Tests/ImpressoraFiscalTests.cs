@@ -126,6 +126,27 @@ namespace PririroFiscal.Tests
         }
 
         [Fact]
+        public void ChequeImpressoNaImpressora()
+        {
+            File.WriteAllText(Path.Combine(ecf.Pasta, "bancos.xml"),
+                "<Bancos><ModeloImpressora modelo=\"MP20FI\"> <Cheque banco=\"001\"> " +
+                "<Colunas a=\"1\" b=\"2\" c=\"3\" d=\"4\" e=\"5\" f=\"6\" g=\"7\" h=\"8\"/> " +
+                "<Linhas><Linha a=\"1\" b=\"2\" c=\"3\" d=\"4\" e=\"5\"/></Linhas></Cheque></ModeloImpressora></Bancos>");
+            var modelo = ecf.Impressora.Modelo;
+            ecf.Impressora.Modelo = ModeloImpressora.MP20FI;
+            try
+            {
+                ecf.Impressora.Cheque.Imprimir(1, 150.00m, "FULANO DE TAL", "SAO PAULO", new DateTime(2024, 5, 10), "");
+            }
+            finally
+            {
+                ecf.Impressora.Modelo = modelo;
+            }
+
+            Assert.StartsWith("39 00000000015000FULANO DE TAL", ecf.Comandos().Last());
+        }
+
+        [Fact]
         public void InformacoesDaImpressora()
         {
             var informacao = ecf.Impressora.Informacao;

@@ -35,6 +35,7 @@ namespace Pririro.Fiscal.ECF
         private static bool skipEvent;
 
         private readonly ComunicacaoFiscal comunicacao;
+        private Cheque cheque;
         private CupomFiscal.CupomFiscal cupom;
         private Informacao informacao;
         private Inicia inicializacao;
@@ -102,6 +103,16 @@ namespace Pririro.Fiscal.ECF
             {
                 modelo = value;
                 comunicacao.ModeloImpressora = value;
+            }
+        }
+
+        public Cheque Cheque
+        {
+            get
+            {
+                if (cheque == null)
+                    cheque = new Cheque(comunicacao);
+                return cheque;
             }
         }
 
