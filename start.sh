@@ -14,7 +14,7 @@ export MONO_IOMAP=all
 dotnet build "$proj" -nologo -v q -clp:ErrorsOnly
 out=$(dirname "$proj")/bin/Debug/net48
 db/setup.sh
-cp db/conexao.xml db/configuracao_inicial.xml db/config_pdv.xml "$out/"
+cp db/conexao.xml db/configuracao_inicial.xml db/config_pdv.xml db/ConfigECF.txt "$out/"
 port=$(stubs/ecf-printer/start.sh /tmp/ecf-printer)
 echo "<PririroFiscal><Configuracao><Porta>$port</Porta></Configuracao></PririroFiscal>" > "$out/PririroFiscal.xml"
 if [ -z "${DISPLAY:-}" ]; then

@@ -222,6 +222,9 @@ Partial Module Procedures
             Formulario.ShowDialog()
             Formulario.Dispose()
 
+        Catch ex As ObjectDisposedException When Formulario.IsDisposed
+            ' A window that closes itself as it loads (frm_Configuracoes_Impressao, when the
+            ' user's profile already chose) is done; Mono's ShowDialog then throws.
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try
