@@ -121,6 +121,7 @@ Partial Public Class frm_Principal
             If Get_Cupom_Aberto(True) Then Exit Sub
 
             Centra_Pesquisa_Sem_Maximizar(frm_Importar_DAV)
+            ImportarDav(0)
 
             FechamentoImportacao()
 

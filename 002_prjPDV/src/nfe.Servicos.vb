@@ -561,8 +561,15 @@ Partial Public Class nfe
         Return New String(CStr(Valor & "").Where(AddressOf Char.IsDigit).ToArray())
     End Function
 
+    ' A field's value as the program reads it (Valor_Campo): the number itself, not its text, whose
+    ' decimal comma Val would stop at.
+    Private Shared Function Valor_Campo(ByVal Valor As Object) As Decimal
+        If Valor Is Nothing OrElse IsDBNull(Valor) OrElse Trim(Valor & "") = "" Then Return 0
+        Return CDec(Valor)
+    End Function
+
     Private Shared Function Decimal_Xml(ByVal Valor As Object, ByVal Casas As Integer) As String
-        Return CDec(Val(Replace(Valor & "", ",", "."))).ToString("F" & Casas, Globalization.CultureInfo.InvariantCulture)
+        Return Valor_Campo(Valor).ToString("F" & Casas, Globalization.CultureInfo.InvariantCulture)
     End Function
 
     Private Shared Function CNPJ_Emitente() As String
@@ -598,8 +605,8 @@ Partial Public Class nfe
         Dim vProd As Decimal = 0, vDesc As Decimal = 0, vBC As Decimal = 0, vICMS As Decimal = 0, nItem As Integer = 0
         While Not Itens.EOF
             nItem += 1
-            Dim Total As Decimal = CDec(Val(Itens.Fields("VL_TOTAL").Value & "")), Desconto As Decimal = CDec(Val(Itens.Fields("VL_DESCONTO_ITEM").Value & ""))
-            Dim Aliquota As Decimal = CDec(Val(Itens.Fields("AL_ICMS").Value & "")), Liquido As Decimal = Total - Desconto
+            Dim Total As Decimal = Valor_Campo(Itens.Fields("VL_TOTAL").Value), Desconto As Decimal = Valor_Campo(Itens.Fields("VL_DESCONTO_ITEM").Value)
+            Dim Aliquota As Decimal = Valor_Campo(Itens.Fields("AL_ICMS").Value), Liquido As Decimal = Total - Desconto
             Dim CFOP As String = Mid(Digitos(Itens.Fields("DS_CFOP").Value), 1, 4), EAN As String = If(Digitos(Itens.Fields("CD_CODBARRA").Value) = "", "SEM GTIN", Digitos(Itens.Fields("CD_CODBARRA").Value))
             X.Append("<det nItem=""" & nItem & """><prod><cProd>" & Itens.Fields("CD_MATERIAL").Value & "</cProd><cEAN>" & EAN & "</cEAN><xProd>" & Texto_Xml(Itens.Fields("DS_MATERIAL").Value) & "</xProd>")
             X.Append("<NCM>" & Digitos(Itens.Fields("CD_NCM").Value) & "</NCM><CFOP>" & If(CFOP = "", "5102", CFOP) & "</CFOP><uCom>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uCom><qCom>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qCom>")
@@ -653,7 +660,7 @@ Partial Public Class nfe
             Dim Rs As New ADODB.Recordset
             Rs.Open(Comando("SELECT * FROM DBO.SEL_PDV_MEIOS_DE_PAGAMENTO WHERE CD_LANCAMENTO = ?", Cod_Pdv))
             While Not Rs.EOF
-                Pagamentos.Add(New KeyValuePair(Of String, Decimal)(If(UCase(Rs.Fields("DS_FORMA_PAGAMENTO").Value & "").Contains("DINHEIRO"), "01", "99"), CDec(Val(Rs.Fields("VL_LANCAMENTO").Value & ""))))
+                Pagamentos.Add(New KeyValuePair(Of String, Decimal)(If(UCase(Rs.Fields("DS_FORMA_PAGAMENTO").Value & "").Contains("DINHEIRO"), "01", "99"), Valor_Campo(Rs.Fields("VL_LANCAMENTO").Value)))
                 Rs.MoveNext()
             End While
             Rs.Close()
