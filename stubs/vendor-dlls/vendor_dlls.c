@@ -3,13 +3,15 @@
  * drawer, scales and the card-payment client, none of which can be had here).
  * Every exported function ignores its arguments, prints nothing, talks to no device and returns
  * the code the vendor documents as success, so that the program's own code runs on past the call
- * (the exceptions are noted at their section). Output buffers are left as the caller passed them.
+ * (the exceptions are noted at their section). The output buffers that the program parses are filled
+ * in the layout it reads (BEMAFI32 below); the others are left as the caller passed them.
  * Texts returned by value are heap copies, which the Mono marshaller frees. Built by
  * nConfigECFPDV.vbproj and prjPDV.vbproj (target VendorDlls) into libvendordlls.so; the exe's
  * .config maps each DLL name onto it with <dllmap>, and Mivorio.dll.config does so for dllsat.dll.
  */
 #include <stdlib.h>
 #include <string.h>
+#include <time.h>
 
 #define R(code, name) int name(void) { return code; }
 #define S(text, name) char *name(void) { return strdup(text); }
@@ -17,33 +19,20 @@
 
 /* BEMAFI32.DLL (Pririro_FI_*): 1 is success */
 R(1, Pririro_FI_EspelhoMFD)
-R(1, Pririro_FI_ModeloImpressora)
 R(1, Pririro_FI_AcionaGuilhotinaMFD)
-R(1, Pririro_FI_VersaoFirmwareCV0909)
-R(1, Pririro_FI_RetornoImpressora)
-R(1, Pririro_FI_RetornoImpressoraMFD)
-R(1, Pririro_FI_DataMovimentoUltimaReducaoMFD)
-R(1, Pririro_FI_VerificaZPendente)
 R(1, Pririro_FI_ProgramaIdAplicativoMFD)
 R(1, Pririro_FI_ImprimeConfiguracoesImpressora)
-R(1, Pririro_FI_InicioFimGTsMFD)
 R(1, Pririro_FI_ArquivoMFDPath)
 R(1, Pririro_FI_DownloadMF)
 R(1, Pririro_FI_DownloadMFD)
 R(1, Pririro_FI_ConfiguraCodigoBarrasMFD)
 R(1, Pririro_FI_CodigoBarrasEAN13MFD)
-R(1, Pririro_FI_DataHoraGravacaoUsuarioSWBasicoMFAdicional)
 R(1, Pririro_FI_FormatoDadosMFD)
 R(1, Pririro_FI_UsaComprovanteNaoFiscalVinculado)
 R(1, Pririro_FI_UsaComprovanteNaoFiscalVinculadoTEF)
 R(1, Pririro_FI_RelatorioSintegraMFD)
-R(1, Pririro_FI_VendaBruta)
 R(1, Pririro_FI_GeraRegistrosSpedCompletoMFD)
 R(1, Pririro_FI_CancelaCupomCV0909)
-R(1, Pririro_FI_NumeroSerieMFD)
-R(1, Pririro_FI_DataHoraUltimoDocumentoMFD)
-R(1, Pririro_FI_NumeroReducoes)
-R(1, Pririro_FI_DadosUltimaReducaoCV0909)
 R(1, Pririro_FI_ProgramaAliquota)
 R(1, Pririro_FI_ProgramaHorarioVerao)
 R(1, Pririro_FI_NomeiaTotalizadorNaoSujeitoIcms)
@@ -65,19 +54,11 @@ R(1, Pririro_FI_AbreComprovanteNaoFiscalVinculado)
 R(1, Pririro_FI_FechaComprovanteNaoFiscalVinculado)
 R(1, Pririro_FI_Sangria)
 R(1, Pririro_FI_Suprimento)
-R(1, Pririro_FI_SubTotal)
-R(1, Pririro_FI_NumeroCupom)
 R(1, Pririro_FI_CGC_IE)
-R(1, Pririro_FI_GrandeTotal)
-R(1, Pririro_FI_NumeroOperacoesNaoFiscais)
 R(1, Pririro_FI_ClicheProprietario)
 R(1, Pririro_FI_FlagsFiscais)
-R(1, Pririro_FI_DataHoraImpressora)
 R(1, Pririro_FI_VerificaTotalizadoresNaoFiscais)
 R(1, Pririro_FI_VerificaAliquotasIss)
-R(1, Pririro_FI_VerificaFormasPagamento)
-R(1, Pririro_FI_RetornoAliquotas)
-R(1, Pririro_FI_VersaoFirmware)
 R(1, Pririro_FI_AcionaGaveta)
 R(1, Pririro_FI_FechaPortaSerial)
 R(1, Pririro_FI_VerificaImpressoraLigada)
@@ -91,12 +72,6 @@ R(1, Pririro_FI_CancelaRecebimentoNaoFiscalMFD)
 R(1, Pririro_FI_AbreRelatorioGerencialMFD)
 R(1, Pririro_FI_VerificaTotalizadoresNaoFiscaisMFD)
 R(1, Pririro_FI_VerificaRelatorioGerencialMFD)
-R(1, Pririro_FI_ContadorComprovantesCreditoMFD)
-R(1, Pririro_FI_ContadorRelatoriosGerenciaisMFD)
-R(1, Pririro_FI_ContadorCupomFiscalMFD)
-R(1, Pririro_FI_DadosUltimaReducaoMFD)
-R(1, Pririro_FI_DadosUltimaReducao)
-R(1, Pririro_FI_DataHoraReducao)
 R(1, Pririro_FI_LeituraMemoriaFiscalDataMFD)
 R(1, Pririro_FI_LeituraMemoriaFiscalReducaoMFD)
 R(1, Pririro_FI_LeituraMemoriaFiscalSerialDataMFD)
@@ -104,9 +79,82 @@ R(1, Pririro_FI_LeituraMemoriaFiscalSerialReducaoMFD)
 R(1, Pririro_FI_CancelaAcrescimoDescontoItemMFD)
 R(1, Pririro_FI_SubTotalizaCupomMFD)
 R(1, Pririro_FI_TotalizaCupomMFD)
-R(1, Pririro_FI_MarcaModeloTipoImpressoraMFD)
-R(1, Pririro_FI_VerificaEstadoImpressoraMFD)
-R(1, Pririro_FI_VerificaEstadoImpressora)
+
+/* BEMAFI32.DLL answers that the program parses. A VB Declare passes a ByVal String as a buffer
+ * the caller filled with blanks (Space(n)); the answer is copied over its start, cut to its length
+ * and never NUL-terminated, so that the caller's blanks stay behind it as a device's padding does.
+ * The device is plain: serial PRIRIRO0000000000001, no receipt open, no reduction pending, the
+ * last reduction (CRZ 1, CRO 1, COO 1) dated today, all totals zero. */
+static void put(char *b, const char *s)
+{
+    size_t n, m;
+    if (!b) return;
+    n = strlen(b); m = strlen(s);
+    memcpy(b, s, m < n ? m : n);
+}
+
+static const char *hoje(const char *formato)
+{
+    static char t[32];
+    time_t agora = time(NULL);
+    strftime(t, sizeof t, formato, localtime(&agora));
+    return t;
+}
+
+#define SERIE "PRIRIRO0000000000001"
+#define ZEROS18 "000000000000000000"
+
+int Pririro_FI_NumeroSerieMFD(char *s) { put(s, SERIE); return 1; }
+int Pririro_FI_VerificaZPendente(char *s) { put(s, "0"); return 1; }
+int Pririro_FI_ModeloImpressora(char *s) { put(s, "PRIRIRO MP-4000 TH FI"); return 1; }
+int Pririro_FI_MarcaModeloTipoImpressoraMFD(char *marca, char *modelo, char *tipo)
+{ put(marca, "PRIRIRO"); put(modelo, "MP-4000 TH FI"); put(tipo, "ECF-IF"); return 1; }
+int Pririro_FI_VersaoFirmware(char *s) { put(s, "010000"); return 1; }
+int Pririro_FI_VersaoFirmwareCV0909(char *s) { put(s, "010000"); return 1; }
+/* dataUsuario and dataSWBasico: ddMMyyyyHHmmss; MFAdicional: blank, none */
+int Pririro_FI_DataHoraGravacaoUsuarioSWBasicoMFAdicional(char *usuario, char *sb, char *mf)
+{ put(usuario, "01012020000000"); put(sb, "01012020000000"); put(mf, " "); return 1; }
+/* ACK 6, no status bits set */
+static int estado(int *ack, int *st1, int *st2, int *st3)
+{ if (ack) *ack = 6; if (st1) *st1 = 0; if (st2) *st2 = 0; if (st3) *st3 = 0; return 1; }
+int Pririro_FI_RetornoImpressora(int *a, int *s1, int *s2) { return estado(a, s1, s2, NULL); }
+int Pririro_FI_RetornoImpressoraMFD(int *a, int *s1, int *s2, int *s3) { return estado(a, s1, s2, s3); }
+int Pririro_FI_VerificaEstadoImpressora(int *a, int *s1, int *s2) { return estado(a, s1, s2, NULL); }
+int Pririro_FI_VerificaEstadoImpressoraMFD(int *a, int *s1, int *s2, int *s3) { return estado(a, s1, s2, s3); }
+int Pririro_FI_DataHoraImpressora(char *d, char *h) { put(d, hoje("%d%m%y")); put(h, hoje("%H%M%S")); return 1; }
+int Pririro_FI_DataHoraReducao(char *d, char *h) { put(d, hoje("%d%m%y")); put(h, "000000"); return 1; }
+int Pririro_FI_DataMovimentoUltimaReducaoMFD(char *d) { put(d, hoje("%d%m%y")); return 1; }
+int Pririro_FI_DataHoraUltimoDocumentoMFD(char *s) { put(s, hoje("%d%m%y%H%M%S")); return 1; }
+int Pririro_FI_NumeroCupom(char *s) { put(s, "000001"); return 1; }
+int Pririro_FI_ContadorCupomFiscalMFD(char *s) { put(s, "000001"); return 1; }
+int Pririro_FI_ContadorRelatoriosGerenciaisMFD(char *s) { put(s, "000000"); return 1; }
+int Pririro_FI_ContadorComprovantesCreditoMFD(char *s) { put(s, "0000"); return 1; }
+int Pririro_FI_NumeroOperacoesNaoFiscais(char *s) { put(s, "000000"); return 1; }
+int Pririro_FI_NumeroReducoes(char *s) { put(s, "0001"); return 1; }
+int Pririro_FI_GrandeTotal(char *s) { put(s, ZEROS18); return 1; }
+int Pririro_FI_VendaBruta(char *s) { put(s, ZEROS18); return 1; }
+int Pririro_FI_SubTotal(char *s) { put(s, "00000000000000"); return 1; }
+int Pririro_FI_InicioFimGTsMFD(char *i, char *f) { put(i, ZEROS18); put(f, ZEROS18); return 1; }
+/* 16 aliquots of four digits (hundredths of a percent), the first one 17% */
+int Pririro_FI_RetornoAliquotas(char *s) { put(s, "1700"); return 1; }
+/* one record of 58 characters per form: its name in the first 16; the first form is cash */
+int Pririro_FI_VerificaFormasPagamento(char *s) { put(s, "Dinheiro        "); return 1; }
+/* The last reduction as a comma list: field 0 mode, 1 CRZ, 2 COO, 3 CRO (CV0909) */
+int Pririro_FI_DadosUltimaReducaoCV0909(char *s) { put(s, "00,0001,000001,0001,"); return 1; }
+/* The last reduction as a comma list: field 3 the COO of the reduction, field 36 the movement
+ * date ddMMyy, the fields between them counters and totals, all zero. */
+static int dados_reducao(char *s)
+{
+    char t[256];
+    int i;
+    strcpy(t, "00,0001,0001,000001");
+    for (i = 4; i < 36; i++) strcat(t, ",0");
+    strcat(t, ","); strcat(t, hoje("%d%m%y")); strcat(t, ",");
+    put(s, t);
+    return 1;
+}
+int Pririro_FI_DadosUltimaReducaoMFD(char *s) { return dados_reducao(s); }
+int Pririro_FI_DadosUltimaReducao(char *s) { return dados_reducao(s); }
 
 /* CONVECF.DLL (ECF_*, Sweda): 1 is success */
 R(1, ECF_AbrePortaSerial)
@@ -582,3 +630,15 @@ char *ConsultarNumeroSessao(int s, const char *ativacao, int consultada)
             return sat_kept[i].texto;
     return sat_reply(s, "11003|Sessão não existe|||");
 }
+
+/* user32.dll (Windows' window manager), for the two calls that reach it: no Windows window is
+ * found here, and input is not blocked (a copy named user32 beside the exe comes before Mono's own
+ * stand-in, libMonoSupportW, which has neither) */
+long FindWindowA(const char *classe, const char *titulo) { return 0; }
+int BlockInput(int bloquear) { return 1; }
+
+/* sign_bema.dll (the PAF-ECF files' digital signature, EAD): no key or signing library here, so
+ * the file is left as written, unsigned, and the call answers 1, done */
+R(1, generateEAD)
+R(1, validateFile)
+R(1, genkkey)
