@@ -2,13 +2,15 @@
 # Starts one of the programs on this machine:
 #   ./start.sh pdv      the point-of-sale program (002), with PostgreSQL (db/setup.sh)
 #   ./start.sh config   the fiscal-printer set-up program (003)
-# Both get the stand-in fiscal printer (stubs/ecf-printer) and a display (Xvfb :99 where DISPLAY is unset).
+#   ./start.sh modulos TAG   004's screen TAG, opened by the host's stand-in (examples/jalneMexHost)
+# Each gets the stand-in fiscal printer (stubs/ecf-printer) and a display (Xvfb :99 where DISPLAY is unset).
 set -euo pipefail
 cd "$(dirname "$0")"
 case "${1:-}" in
   pdv)    proj=002_prjPDV/src/prjPDV.vbproj; exe=prjPDV.exe ;;
   config) proj=003_nConfigECFPDV/src/nConfigECFPDV.vbproj; exe=nConfigECFPDV.exe ;;
-  *) echo "usage: $0 pdv|config" >&2; exit 2 ;;
+  modulos) proj=examples/jalneMexHost/jalneMexHost.vbproj; exe=jalneMexHost.exe ;;
+  *) echo "usage: $0 pdv|config|modulos TAG" >&2; exit 2 ;;
 esac
 export MONO_IOMAP=all
 dotnet build "$proj" -nologo -v q -clp:ErrorsOnly
@@ -25,4 +27,4 @@ fi
 cd "$out"
 # The programs read and write dates and numbers as a Brazilian machine does (dd/MM/yyyy).
 export LANG=pt_BR.UTF-8
-exec mono "$exe"
+exec mono "$exe" "${@:2}"

@@ -275,14 +275,17 @@ Public Class Conexao
                         CentraMDIFilho(frm_Pai_Principal, frm_Exportar_Contabilidade_Layout_Fixo, 9)
 
                     Case "frm_Integracao_Contabil_CTE"
-                        ' CT-e accounting mode: option item 14 is forced on, and the export,
+                        ' CT-e accounting mode: option item 15 (Saídas - Conhecimento de Transporte) is forced on, and the export,
                         ' accounting entry and import groups are disabled so the user cannot
                         ' change them.
                         frm_Integracao_Mivorio_Tributario.grp_Opcoes_Exportacao.Enabled = False
-                        frm_Integracao_Mivorio_Tributario.ckd_Opcoes.SetItemChecked(14, True)
+                        frm_Integracao_Mivorio_Tributario.ckd_Opcoes.SetItemChecked(15, True)
                         frm_Integracao_Mivorio_Tributario.grp_Lcto_Contabil.Enabled = False
                         frm_Integracao_Mivorio_Tributario.grp_Opcoes_Importacao.Enabled = False
                         CentraMDIFilho(frm_Pai_Principal, frm_Integracao_Mivorio_Tributario, 9)
+
+                    Case "frm_Importar_Mivorio_Box"
+                        CentraMDIFilho(frm_Pai_Principal, frm_Importar_Mivorio_Box, 9)
 
                     Case "frm_Exportar_FCI"
                         CentraMDIFilho(frm_Pai_Principal, frm_Exportar_FCI, 9)

@@ -1,0 +1,67 @@
+' Stand-in for the maker's ERP program, which loads jalneMex and is not in this repository. It does
+' the host's part and no more: opens the connection the settings files name (configuracao_inicial.xml's
+' last connection, read from conexao.xml), shows an MDI parent with a status bar, fills
+' jalneMex.Conexao with the session of configuracao_inicial.xml's company, branch, period and user,
+' and calls Conectar() with the screen's tag named on the command line.
+Imports System.Xml
+Imports Mivorio.Empresarial.Bibliotecas.Criptografias
+
+Module Programa
+
+    Sub Main(ByVal args() As String)
+        Dim pasta = AppDomain.CurrentDomain.BaseDirectory
+        Dim inicial As New XmlDocument, conexoes As New XmlDocument
+        inicial.Load(IO.Path.Combine(pasta, "configuracao_inicial.xml"))
+        conexoes.Load(IO.Path.Combine(pasta, "conexao.xml"))
+        Dim padrao = inicial.SelectSingleNode("//config_padrao").ChildNodes
+        Dim banco = conexoes.SelectSingleNode("//conection_" & inicial.SelectSingleNode("//UConexao/Nome").InnerText).ChildNodes
+
+        Dim sessao As New jalneMex.Conexao
+        With sessao
+            .Ds_Server_Name_Principal = banco(0).InnerText
+            .Ds_Database_Name_Principal = banco(1).InnerText
+            .User_DB_Principal = banco(2).InnerText
+            .Senha_DB_Principal = New CriptografiaServico().Decifra(banco(3).InnerText)
+            .CnBanco_Principal.Open("Provider=SQLOLEDB.1;Password=" & .Senha_DB_Principal & ";User ID=" & .User_DB_Principal &
+                                    ";Initial Catalog=" & .Ds_Database_Name_Principal & ";Data Source=" & .Ds_Server_Name_Principal)
+            .CnBanco_Log_Principal = .CnBanco_Principal
+
+            Dim usuario As New ADODB.Command
+            usuario.ActiveConnection = .CnBanco_Principal
+            usuario.CommandText = "SELECT CD_CODUSUARIO, DS_USUARIO, CD_GRUPO FROM DBO.TBL_USUARIOS WHERE DS_LOGIN = ?"
+            usuario.Parameters.Append(usuario.CreateParameter("", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 50, padrao(4).InnerText))
+            Dim rs = usuario.Execute()
+            .Codigo_Usuario_Principal = rs.Fields("CD_CODUSUARIO").Value
+            .Ds_Usuario = rs.Fields("DS_USUARIO").Value
+            .Cod_Grupo_Usuario_Principal = If(IsDBNull(rs.Fields("CD_GRUPO").Value), "", CStr(rs.Fields("CD_GRUPO").Value))
+            .Codigo_Empresa_Principal = CLng(padrao(0).InnerText)
+            .Codigo_Filial_Principal = CLng(padrao(1).InnerText)
+            .Dt_Incio = padrao(2).InnerText
+            .Dt_Fim = padrao(3).InnerText
+            .Ds_Periodo = .Dt_Incio & " a " & .Dt_Fim
+            .Tag_Exportacao = If(args.Length > 0, args(0), "")
+        End With
+
+        ' The MDI parent: the host's status bar, progress bar, spinner, error provider and menu images
+        ' (blank here: the host's own images are not in this repository).
+        Dim pai As New Form With {.IsMdiContainer = True, .Text = "jalneMex - " & sessao.Tag_Exportacao, .WindowState = FormWindowState.Maximized}
+        Dim status As New ToolStripStatusLabel("Pronto.")
+        sessao.Loading_Principal = New MRG.Controls.UI.LoadingCircleToolStripMenuItem
+        sessao.sta_Menu_Principal.Items.AddRange({status, sessao.Loading_Principal})
+        pai.Controls.Add(sessao.sta_Menu_Principal)
+        pai.Controls.Add(sessao.Menu_Principal)
+        pai.MainMenuStrip = sessao.Menu_Principal
+        sessao.st_Status_Principal = status
+        sessao.ProgressBar_Principal = New ProgressBar
+        sessao.ErrorProvider_Principal = New ErrorProvider
+        sessao.img_Menus_Principal = New ImageList
+        For i = 0 To 164
+            sessao.img_Menus_Principal.Images.Add(New Drawing.Bitmap(16, 16))
+        Next
+        sessao.frm_Pai_Principal = pai
+
+        AddHandler pai.Shown, Sub() sessao.Conectar()
+        Application.Run(pai)
+    End Sub
+
+End Module
