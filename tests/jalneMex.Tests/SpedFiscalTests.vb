@@ -3,7 +3,9 @@ Imports System.Windows.Forms
 Imports jalneMex
 
 ' The SPED Fiscal export of company 1, branch 1 (db/seed.sql), run on PostgreSQL through the ADODB
-' stand-in, as a user runs it with frm_Exportar_SPED_Fiscal's Executar button.
+' stand-in, as a user runs it: the host (examples/jalneMexHost) hands its session to Conexao and
+' calls Conectar with the screen's tag; the screen opens in the host's MDI window, takes the
+' company, branch and period from the session, and the user picks the folder and clicks Executar.
 Public Class SpedFiscalTests
 
     Public Sub New()
@@ -14,42 +16,49 @@ Public Class SpedFiscalTests
     ' 0200 and 0190. The branch's SPED settings: profile A, activity 1 (other), no block K.
     <Fact>
     Public Sub Exportacao_VendaNoPeriodo_GravaBlocos0_H_K_1_9ComTotais()
-        Variaveis.CnBanco = New ADODB.Connection
-        Variaveis.CnBanco.Open(Conexao)
-        Variaveis.st_Status = New ToolStripStatusLabel
-        Variaveis.ErrorProvider = New ErrorProvider
-        Variaveis.Codigo_Empresa = 1
-        Variaveis.Codigo_Filial = 1
-        Variaveis.Codigo_Usuario = 1
-
-        Executar("UPDATE DBO.TBL_ENTIDADES SET NR_INSCMUNICIPAL = ?, NR_TELEFONE = ? WHERE CD_ENTIDADE = ?", "1234567", "11-3333-4444", 1)
-        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SPED SET DS_PERFIL = ?, NR_INDICADOR_ATIVIDADE = ? WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", "A", 1, 1, 1)
-        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 900)
-        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 900)
-        Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, DT_EMISSAO, CD_STATUS) VALUES (?, ?, ?, ?, ?)", 900, 1, 1, "2024-01-15", 2)
-        Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_TOTAL) VALUES (?, ?, ?, ?, ?, ?, ?)", 900, 1, 1, "PRODUTO PADRAO", "UN", 2, 20)
+        Dim sessao As New jalneMex.Conexao
+        sessao.CnBanco_Principal.Open(Conexao)
+        sessao.CnBanco_Log_Principal = sessao.CnBanco_Principal
+        sessao.Codigo_Empresa_Principal = 1
+        sessao.Codigo_Filial_Principal = 1
+        sessao.Codigo_Usuario_Principal = 1
+        sessao.Ds_Periodo = "01/01/2024 a 31/01/2024"
+        sessao.st_Status_Principal = New ToolStripStatusLabel
+        sessao.ErrorProvider_Principal = New ErrorProvider
+        sessao.ProgressBar_Principal = New ProgressBar
+        sessao.Loading_Principal = New MRG.Controls.UI.LoadingCircleToolStripMenuItem
+        sessao.img_Menus_Principal = New ImageList
+        For i = 0 To 164
+            sessao.img_Menus_Principal.Images.Add(New Drawing.Bitmap(16, 16))
+        Next
+        sessao.frm_Pai_Principal = New Form With {.IsMdiContainer = True}
+        sessao.frm_Pai_Principal.Show()
+        sessao.Tag_Exportacao = "frm_Exportar_SPED_Fiscal"
 
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sped")
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
         Using New FechaMensagens
-            Dim tela As New frm_Exportar_SPED_Fiscal
+            sessao.Conectar()
+            Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+            Assert.Equal("frm_Exportar_SPED_Fiscal", tela.Name)
+            Assert.True(tela.Enabled)
+
+            Executar("UPDATE DBO.TBL_ENTIDADES SET NR_INSCMUNICIPAL = ?, NR_TELEFONE = ? WHERE CD_ENTIDADE = ?", "1234567", "11-3333-4444", 1)
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SPED SET DS_PERFIL = ?, NR_INDICADOR_ATIVIDADE = ? WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", "A", 1, 1, 1)
+            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 900)
+            Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 900)
+            Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, DT_EMISSAO, CD_STATUS) VALUES (?, ?, ?, ?, ?)", 900, 1, 1, "2024-01-15", 2)
+            Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_TOTAL) VALUES (?, ?, ?, ?, ?, ?, ?)", 900, 1, 1, "PRODUTO PADRAO", "UN", 2, 20)
+
             Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
-            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
-            Campo(Of Label)(tela, "lbl_Empresa").Text = "EMPRESA"
-            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
-            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/01/2024"
-            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/01/2024"
-            Campo(Of ComboBox)(tela, "cmb_Versao_Layout").SelectedIndex = 4
-            Campo(Of ComboBox)(tela, "cmb_Finalidade").SelectedIndex = 0
-            Campo(Of ComboBox)(tela, "cmb_MotivoApresentacaoInventario").SelectedIndex = 0
-            Campo(Of ComboBox)(tela, "cmb_Gerar_Registro_Inventario").SelectedIndex = 0
-            Campo(Of ComboBox)(tela, "cmb_Gerar_Inventario_Estoque_Terceiros").SelectedIndex = 0
             Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+            tela.Close()
+            sessao.frm_Pai_Principal.Close()
         End Using
         Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 900)
         Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 900)
 
-        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA PADRAO LTDA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
         Assert.Equal("|0000|018|0|01012024|31012024|EMPRESA PADRAO LTDA|11222333000181||SP||3550308|1234567||A|1|", linhas(0))
         Assert.Equal("|0001|0|", linhas(1))
         Assert.Equal("|0005|EMPRESA PADRAO|01001000|PRACA DA SE|1||SE|1133334444|||", linhas(2))
