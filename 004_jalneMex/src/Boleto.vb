@@ -18,6 +18,10 @@ Partial Public Class Boleto
         End Set
     End Property
 
+    ''' <summary>The slip rules alone (bar code, typeable line, check digits), for the bank classes of Boletos.Bancos.</summary>
+    Friend Sub New()
+    End Sub
+
     ''' <summary>
     ''' Reads the form code, the server date and the zero-balance setting once, at creation. The
     ''' connection must be opened first, because every later step queries through it.

@@ -37,12 +37,17 @@ Public Class BancoUniprime
 
 #Region "Métodos"
 
+    ''' <summary>The bar code's digit: Boleto's Uniprime module 11 (0, 10 and 11 give 1).</summary>
     Public Function CalcularDAC(Valor As String) As Object Implements IBanco.CalcularDAC
-
+        Return jalneMex.Boleto.Modulo_9_Uniprime(Valor)
     End Function
 
+    ''' <summary>
+    ''' The nosso número's digit over carteira 09 and the nosso número (11): the same module 11 rule
+    ''' as BluCredi's slip, whose "P" the Uniprime bar code and line count as 1.
+    ''' </summary>
     Public Function CalcularDVNossoNumero(Valor As String) As Object Implements IBanco.CalcularDVNossoNumero
-
+        Return Cooperativa.BluCredi.Inicializar().CalcularDVNossoNumero(Carteira & NossoNumero(Valor))
     End Function
 
     ''' <summary>
@@ -56,12 +61,26 @@ Public Class BancoUniprime
         Return nMivorio.Tools.Utilidades.Mod11(Valor)
     End Function
 
+    ''' <summary>Boleto's Uniprime layout; the free field is agency (4), carteira 09, nosso número (11), account (7) and 0.</summary>
     Public Function FormatarCodigoDeBarras() As String Implements IBanco.FormatarCodigoDeBarras
-
+        Dim CampoLivre As String = nMivorio.Tools.Utilidades.Preencher(Me.Boleto.NrAgencia, 4, False, False) & Carteira & NossoNumero(Me.Boleto.NossoNumero) &
+                                   nMivorio.Tools.Utilidades.Preencher(Me.Boleto.ContaCorrente, 7, False, False) & "0"
+        Return Regras.Codigo_Barras_Uniprime(Me.NrBanco, "9", Me.Boleto.DataVencimento, Valor(), CampoLivre)
     End Function
 
     Public Function FormatarLinhaDigitavel() As String Implements IBanco.FormatarLinhaDigitavel
+        Return Regras.Linha_Digitavel_Uniprime(Me.NrBanco, "9", Me.Boleto.DataVencimento, Valor(), Me.Boleto.CodigoDeBarras, Me.Boleto.ContaCorrente)
+    End Function
 
+    Private Const Carteira As String = "09"
+    Private ReadOnly Regras As New jalneMex.Boleto
+
+    Private Function Valor() As String
+        Return nMivorio.Tools.Utilidades.Preencher(Me.Boleto.ValorTitulo, 10, False, False)
+    End Function
+
+    Private Shared Function NossoNumero(Valor As String) As String
+        Return nMivorio.Tools.Utilidades.Preencher(Valor, 11, False, False)
     End Function
 
     Public Shared Function Inicializar() As IBanco
@@ -76,8 +95,11 @@ Public Class BancoUniprime
 
     End Function
 
+    ''' <summary>The line reads the stored bar code, so the bar code is stored first.</summary>
     Public Sub ProcessarBoleto() Implements IBanco.ProcessarBoleto
-
+        Me.Boleto.DvNossoNumero = CStr(Me.CalcularDVNossoNumero(Me.Boleto.NossoNumero))
+        Me.Boleto.CodigoDeBarras = Me.FormatarCodigoDeBarras
+        Me.Boleto.LinhaDigitavel = Me.FormatarLinhaDigitavel
     End Sub
 
 #End Region
