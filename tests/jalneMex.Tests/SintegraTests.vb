@@ -56,6 +56,36 @@ Public Class SintegraTests
         Assert.EndsWith("1", linhas(2))
     End Sub
 
+    ' Two sales notes of October 2025 (CFOP 5.102, 18 %, series 1) each give a record 50 with the
+    ' client's UF, series, CFOP and rate taken from the note, its item and the client's city.
+    <Fact>
+    Public Sub Exportacao_NotasDeVenda_GravaRegistro50DeCadaNota()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_50")
+        Using New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+            Executar("UPDATE DBO.TBL_EMPRESAS SET CD_MODELO = ? WHERE CD_EMPRESA = ?", 55, 1)
+            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
+            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
+            For Each nota In {9001, 9002}
+                Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_LANCAMENTO, NR_DOCUMENTO, NR_SERIE_NF, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, CD_STATUS) " &
+                         "VALUES (?, 1, 1, 4, '2025-10-10', ?, '1', 100, 100, 18, 2)", nota, nota - 8900)
+                Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, DS_CFOP, AL_ICMS, VL_TOTAL) VALUES (?, 1, 1, '5.102', 18, 100)", nota)
+            Next
+            Campo(Of ComboBox)(tela, "cmb_Tipo_Movimento").SelectedIndex = 2
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
+            tela.Gera_Arquivo_Sintegra()
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+        End Using
+
+        Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("50")).ToList()
+        Assert.Equal(2, registros.Count)
+        Assert.StartsWith("5022333444000105ISENTO        20251010SP551  000101" & "5102P", registros(0))
+        Assert.EndsWith("5102P" & "0000000010000" & "0000000010000" & "0000000001800" & "0000000000000" & "0000000000000" & "1800N", registros(0))
+        Assert.Contains("000102" & "5102P", registros(1))
+    End Sub
+
     ' An empty period is refused: the dates are flagged, the warning is shown and no file is
     ' written.
     <Fact>
