@@ -228,7 +228,7 @@ Namespace Mivorio.Empresarial.Servico.Cidasc
             If dados Is Nothing Then Throw New InvalidOperationException("Movimentação de agrotóxico não encontrada.")
             Dim resposta = _api.Enviar("POST", "movimentacoes", dados)
             If Not String.IsNullOrEmpty(resposta.Codigo) Then
-                Repositorio.ExecutarComando("INSERT INTO DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDAS (CD_EMPRESA, CD_FILIAL, CD_LANCAMENTO, CD_ITEM, DS_TIPO_OPERACAO, DS_PROTOCOLO, CD_USUARIO, DT_TRANSMISSAO) VALUES (?, ?, ?, ?, ?, ?, ?, ?)",
+                Repositorio.ExecutarComando("INSERT INTO DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDOS (CD_EMPRESA, CD_FILIAL, CD_LANCAMENTO, CD_ITEM, DS_TIPO_OPERACAO, DS_PROTOCOLO, CD_USUARIO, DT_TRANSMISSAO) VALUES (?, ?, ?, ?, ?, ?, ?, ?)",
                                             CInt(codigoEmpresa), CInt(codigoFilial), codigoLancamento, item, tipoOperacao, resposta.Codigo, CInt(codigoUsuario), Now)
             End If
             Return resposta
@@ -236,10 +236,10 @@ Namespace Mivorio.Empresarial.Servico.Cidasc
 
         Public Function CancelarMovimentacaoAgrotoxico(ByVal codigoEmpresa As Long, ByVal codigoFilial As Long, ByVal codigoLancamento As Integer, ByVal item As Integer, ByVal tipoOperacao As String, ByVal codigoUsuario As Long) As ResponseCidasc
             Dim condicao = "CD_EMPRESA = ? AND CD_FILIAL = ? AND CD_LANCAMENTO = ? AND CD_ITEM = ? AND DS_TIPO_OPERACAO = ?"
-            Dim protocolo = Repositorio.BuscarPorQuery(Of String)("SELECT DS_PROTOCOLO FROM DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDAS WHERE " & condicao, CInt(codigoEmpresa), CInt(codigoFilial), codigoLancamento, item, tipoOperacao)
+            Dim protocolo = Repositorio.BuscarPorQuery(Of String)("SELECT DS_PROTOCOLO FROM DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDOS WHERE " & condicao, CInt(codigoEmpresa), CInt(codigoFilial), codigoLancamento, item, tipoOperacao)
             Dim resposta = _api.Enviar("DELETE", "movimentacoes/" & Uri.EscapeDataString(If(protocolo, "")), Nothing)
             If String.IsNullOrEmpty(resposta.Codigo) AndAlso resposta.Mensagem.FirstOrDefault() = "Movimentação de agrotóxico cancelada com sucesso" Then
-                Repositorio.ExecutarComando("DELETE FROM DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDAS WHERE " & condicao, CInt(codigoEmpresa), CInt(codigoFilial), codigoLancamento, item, tipoOperacao)
+                Repositorio.ExecutarComando("DELETE FROM DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDOS WHERE " & condicao, CInt(codigoEmpresa), CInt(codigoFilial), codigoLancamento, item, tipoOperacao)
             End If
             Return resposta
         End Function

@@ -154,7 +154,7 @@ Namespace Mivorio.Empresarial.Negocios.Servicos
     ''' <summary>
     ''' Sends the selected prescriptions and pesticide movements to SIGA one by one, with the
     ''' branch's token, records the protocol of each one taken (TBL_RECEITUARIOS_TRANSMITIDOS,
-    ''' TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDAS) and answers per record.
+    ''' TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDOS) and answers per record.
     ''' </summary>
     Public Class IntegracaoSigaServico
         Implements Interfaces.IIntegracaoSigaServico
@@ -200,7 +200,7 @@ Namespace Mivorio.Empresarial.Negocios.Servicos
                                                                            dto.CodigoEmpresa, dto.CodigoFilial, m.CodigoLancamento, m.CodigoItem, m.TipoOperacao),
                              Function(m) New IntegracaoSigaRetornoDto With {.CodigoLancamento = m.CodigoLancamento, .CodigoItem = m.CodigoItem},
                              HttpMethod.Post, Function(m) "movimentacoes",
-                             Sub(m, protocolo) Repositorio.ExecutarComando("INSERT INTO DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDAS (CD_EMPRESA, CD_FILIAL, CD_LANCAMENTO, CD_ITEM, DS_TIPO_OPERACAO, DS_PROTOCOLO, CD_USUARIO, DT_TRANSMISSAO) VALUES (?, ?, ?, ?, ?, ?, ?, ?)",
+                             Sub(m, protocolo) Repositorio.ExecutarComando("INSERT INTO DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDOS (CD_EMPRESA, CD_FILIAL, CD_LANCAMENTO, CD_ITEM, DS_TIPO_OPERACAO, DS_PROTOCOLO, CD_USUARIO, DT_TRANSMISSAO) VALUES (?, ?, ?, ?, ?, ?, ?, ?)",
                                                                            dto.CodigoEmpresa, dto.CodigoFilial, m.CodigoLancamento, m.CodigoItem, m.TipoOperacao, protocolo, dto.CodigoUsuario, Now))
         End Function
 
@@ -209,8 +209,8 @@ Namespace Mivorio.Empresarial.Negocios.Servicos
             Dim chave = Function(m As MovimentacaoAgrotoxicoSigaEnvioNotaFiscalDto) New Object() {dto.CodigoEmpresa, dto.CodigoFilial, m.CodigoLancamento, m.CodigoItem, m.TipoOperacao}
             Return Processar(dto.CodigoFilial, dto.Movimentacoes, Function(m) Nothing,
                              Function(m) New IntegracaoSigaRetornoDto With {.CodigoLancamento = m.CodigoLancamento, .CodigoItem = m.CodigoItem},
-                             HttpMethod.Delete, Function(m) "movimentacoes/" & Uri.EscapeDataString(If(Repositorio.BuscarPorQuery(Of String)("SELECT DS_PROTOCOLO FROM DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDAS WHERE " & condicao, chave(m)), "")),
-                             Sub(m, protocolo) Repositorio.ExecutarComando("DELETE FROM DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDAS WHERE " & condicao, chave(m)))
+                             HttpMethod.Delete, Function(m) "movimentacoes/" & Uri.EscapeDataString(If(Repositorio.BuscarPorQuery(Of String)("SELECT DS_PROTOCOLO FROM DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDOS WHERE " & condicao, chave(m)), "")),
+                             Sub(m, protocolo) Repositorio.ExecutarComando("DELETE FROM DBO.TBL_MOVIMENTACOES_AGROTOXICOS_TRANSMITIDOS WHERE " & condicao, chave(m)))
         End Function
 
         ''' <summary>
