@@ -1,0 +1,46 @@
+Imports System.Windows.Forms
+Imports jalneMex
+
+' 004's product search window, opened as its callers open it (Centra_Pesquisa), on the seed's
+' product through the OLE DB stand-in.
+Public Class PesquisaTests
+
+    ' Opening stores the user's visible grid columns (TBL_CONFIGURACOES_PESQUISAS); "PROD" typed with
+    ' "contains" on the description lists the seed's PRODUTO PADRAO of branch 1.
+    <Fact>
+    Public Sub PesqMateriais_GuardaColunasEListaProdutoDigitado()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1 : Variaveis.Codigo_Usuario = 1
+        Variaveis.img_Menus = New ImageList
+        For i = 0 To 164
+            Variaveis.img_Menus.Images.Add(New Drawing.Bitmap(16, 16))
+        Next
+        Executar("DELETE FROM DBO.TBL_CONFIGURACOES_PESQUISAS WHERE DS_FORM_PESQUISA = ? AND CD_CODUSUARIO = ?", "frm_PesqMateriais", 1)
+        Dim tela As New frm_PesqMateriais
+        Dim produtos As New List(Of String)
+        ' The window is modal: the search runs once it shows, then it is closed.
+        Dim relogio As New Timer With {.Interval = 100}
+        AddHandler relogio.Tick, Sub()
+                                     If Not tela.Visible OrElse produtos.Count > 0 Then Return
+                                     Campo(Of ComboBox)(tela, "cmb_Campos").SelectedIndex = 1
+                                     Campo(Of ComboBox)(tela, "cmb_Metodo").SelectedIndex = 1
+                                     Campo(Of TextBox)(tela, "txt_Texto").Text = "PROD"
+                                     tela.GetType().GetMethod("Pesquisar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, Nothing)
+                                     produtos.AddRange(Campo(Of DataGridView)(tela, "dgv_Pesquisa").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("DS_MATERIAL").Value)))
+                                     produtos.Add("fim")
+                                     tela.Close()
+                                 End Sub
+        relogio.Start()
+        Procedures.Centra_Pesquisa(tela, "frm_Materiais")
+        relogio.Dispose()
+
+        Assert.Equal({"PRODUTO PADRAO", "fim"}, produtos)
+        Dim colunas As New ADODB.Recordset
+        colunas.Open("SELECT COUNT(*) AS N FROM DBO.TBL_CONFIGURACOES_PESQUISAS WHERE DS_FORM_PESQUISA = 'frm_PesqMateriais' AND CD_CODUSUARIO = 1 AND X_VISIVEL = 1", Variaveis.CnBanco)
+        Assert.True(CInt(colunas.Fields("N").Value) > 0)
+    End Sub
+
+End Class
