@@ -16,24 +16,7 @@ Public Class SpedFiscalTests
     ' 0200 and 0190. The branch's SPED settings: profile A, activity 1 (other), no block K.
     <Fact>
     Public Sub Exportacao_VendaNoPeriodo_GravaBlocos0_H_K_1_9ComTotais()
-        Dim sessao As New jalneMex.Conexao
-        sessao.CnBanco_Principal.Open(Conexao)
-        sessao.CnBanco_Log_Principal = sessao.CnBanco_Principal
-        sessao.Codigo_Empresa_Principal = 1
-        sessao.Codigo_Filial_Principal = 1
-        sessao.Codigo_Usuario_Principal = 1
-        sessao.Ds_Periodo = "01/01/2024 a 31/01/2024"
-        sessao.st_Status_Principal = New ToolStripStatusLabel
-        sessao.ErrorProvider_Principal = New ErrorProvider
-        sessao.ProgressBar_Principal = New ProgressBar
-        sessao.Loading_Principal = New MRG.Controls.UI.LoadingCircleToolStripMenuItem
-        sessao.img_Menus_Principal = New ImageList
-        For i = 0 To 164
-            sessao.img_Menus_Principal.Images.Add(New Drawing.Bitmap(16, 16))
-        Next
-        sessao.frm_Pai_Principal = New Form With {.IsMdiContainer = True}
-        sessao.frm_Pai_Principal.Show()
-        sessao.Tag_Exportacao = "frm_Exportar_SPED_Fiscal"
+        Dim sessao = ConexaoTests.Sessao("frm_Exportar_SPED_Fiscal", "01/01/2024 a 31/01/2024")
 
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sped")
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
