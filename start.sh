@@ -2,19 +2,23 @@
 # Starts one of the programs on this machine:
 #   ./start.sh pdv      the point-of-sale program (002), with PostgreSQL (db/setup.sh)
 #   ./start.sh config   the fiscal-printer set-up program (003)
-# Both get the stand-in fiscal printer (stubs/ecf-printer) and a display (Xvfb :99 where DISPLAY is unset).
+#   ./start.sh modulos TAG   004's screen TAG, opened by the host's stand-in (examples/jalneMexHost)
+# Each gets the stand-in fiscal printer (stubs/ecf-printer) and a display (Xvfb :99 where DISPLAY is unset).
 set -euo pipefail
 cd "$(dirname "$0")"
 case "${1:-}" in
   pdv)    proj=002_prjPDV/src/prjPDV.vbproj; exe=prjPDV.exe ;;
   config) proj=003_nConfigECFPDV/src/nConfigECFPDV.vbproj; exe=nConfigECFPDV.exe ;;
-  *) echo "usage: $0 pdv|config" >&2; exit 2 ;;
+  modulos) proj=examples/jalneMexHost/jalneMexHost.vbproj; exe=jalneMexHost.exe ;;
+  *) echo "usage: $0 pdv|config|modulos TAG" >&2; exit 2 ;;
 esac
 export MONO_IOMAP=all
 dotnet build "$proj" -nologo -v q -clp:ErrorsOnly
 out=$(dirname "$proj")/bin/Debug/net48
 db/setup.sh
-cp db/conexao.xml db/configuracao_inicial.xml db/config_pdv.xml "$out/"
+cp db/conexao.xml db/configuracao_inicial.xml db/config_pdv.xml db/ConfigECF.txt "$out/"
+# 003 sets up and tests the fiscal printer (ECF): there config_pdv.xml names model 1, the PririroFiscal printer.
+if [ "$1" = config ]; then sed -i 's|<modelo>[0-9]*</modelo>|<modelo>1</modelo>|' "$out/config_pdv.xml"; fi
 port=$(stubs/ecf-printer/start.sh /tmp/ecf-printer)
 echo "<PririroFiscal><Configuracao><Porta>$port</Porta></Configuracao></PririroFiscal>" > "$out/PririroFiscal.xml"
 if [ -z "${DISPLAY:-}" ]; then
@@ -25,4 +29,4 @@ fi
 cd "$out"
 # The programs read and write dates and numbers as a Brazilian machine does (dd/MM/yyyy).
 export LANG=pt_BR.UTF-8
-exec mono "$exe"
+exec mono "$exe" "${@:2}"
