@@ -134,9 +134,9 @@ Public Class ClientesTests
         Assert.Contains("Aberta: True Cadastro de Clientes", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.Contains("PROGRAMA NÃO CADASTRADO") OrElse t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", Textos)
-        Assert.Contains("Achado: CLIENTE UM, 111.444.777-35, 110.042.490.114, SAO PAULO/SP", Textos)
-        Assert.Equal({"Linha: CLIENTE UM, PRIMEIRO, 111.444.777-35, 110.042.490.114, SP",
-                      "Linha: CLIENTE DOIS, CLIENTE DOIS, 529.982.247-25, ISENTO, SP"}, Textos.Where(Function(t) t.StartsWith("Linha: ")))
+        Assert.Contains("Achado: CLIENTE UM, 12.345.678/0001-95, 110.042.490.114, SAO PAULO/SP", Textos)
+        Assert.Equal({"Linha: CLIENTE UM, PRIMEIRO, 12.345.678/0001-95, 110.042.490.114, SP",
+                      "Linha: CLIENTE DOIS, CLIENTE DOIS, 11.444.777/0001-61, ISENTO, SP"}, Textos.Where(Function(t) t.StartsWith("Linha: ")))
     End Sub
 
 End Class
