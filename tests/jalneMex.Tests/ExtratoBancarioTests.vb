@@ -1,0 +1,56 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports jalneMex
+
+' frm_Importar_Extrato_Bancario's OFX import into TBL_FINANCEIRO_EXTRATO_BANCARIO, run as its Executar
+' button runs it, for the seed's company 1, branch 1 and cash account 1.
+Public Class ExtratoBancarioTests
+
+    Public Sub New()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+    End Sub
+
+    ' Two movements of October 2025 whose FITIDs are text: each is kept with its date, nature,
+    ' document (CHECKNUM) and FITID.
+    <Fact>
+    Public Sub ImportacaoOFX_GravaCadaMovimentoComSeuFITID()
+        Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_extrato.ofx")
+        File.WriteAllLines(arquivo, {"OFXHEADER:100", "<OFX>", "<BANKMSGSRSV1>", "<STMTTRNRS>", "<STMTRS>", "<BANKACCTFROM>",
+            "<BANKID>0341", "<ACCTID>12345-6", "</BANKACCTFROM>", "<BANKTRANLIST>", "<DTSTART>20251001", "<DTEND>20251031",
+            "<STMTTRN>", "<TRNTYPE>CREDIT", "<DTPOSTED>20251010", "<TRNAMT>150.25", "<FITID>ABC-2025-0001", "<CHECKNUM>0001001", "<MEMO>DEPOSITO", "</STMTTRN>",
+            "<STMTTRN>", "<TRNTYPE>DEBIT", "<DTPOSTED>20251015", "<TRNAMT>-40.10", "<FITID>ABC-2025-0002", "<CHECKNUM>0001002", "<MEMO>TARIFA", "</STMTTRN>",
+            "</BANKTRANLIST>", "</STMTRS>", "</STMTTRNRS>", "</BANKMSGSRSV1>", "</OFX>"})
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Usuario = 1
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_EXTRATO_BANCARIO WHERE CD_CONTA_CORRENTE = ?", 1)
+
+        Using mensagens As New FechaMensagens
+            Dim tela As New frm_Importar_Extrato_Bancario
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Conta_Corrente").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+            Campo(Of ComboBox)(tela, "cmb_Tipo_Arquivo").SelectedIndex = 0
+            Campo(Of ComboBox)(tela, "cmb_Verificar_ContaCorrente").SelectedIndex = 0
+            Campo(Of ComboBox)(tela, "cmb_Importar_Reg_Duplicados").SelectedIndex = 0
+            tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
+            Assert.Equal(1, mensagens.Fechadas)
+        End Using
+
+        Dim extrato As New ADODB.Recordset
+        extrato.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+        extrato.Open("SELECT DT_LANCAMENTO, NR_DOCUMENTO, NR_IDENTIFICADOR, DS_NATUREZA_OPERACAO FROM DBO.TBL_FINANCEIRO_EXTRATO_BANCARIO WHERE CD_CONTA_CORRENTE = 1 ORDER BY DT_LANCAMENTO", Variaveis.CnBanco)
+        Assert.Equal(2, extrato.RecordCount)
+        Assert.Equal(New Date(2025, 10, 10), CDate(extrato.Fields("DT_LANCAMENTO").Value))
+        Assert.Equal(1001, CInt(extrato.Fields("NR_DOCUMENTO").Value))
+        Assert.Equal("ABC-2025-0001", extrato.Fields("NR_IDENTIFICADOR").Value)
+        Assert.Equal("C", extrato.Fields("DS_NATUREZA_OPERACAO").Value)
+        extrato.MoveNext()
+        Assert.Equal("ABC-2025-0002", extrato.Fields("NR_IDENTIFICADOR").Value)
+        Assert.Equal("D", extrato.Fields("DS_NATUREZA_OPERACAO").Value)
+    End Sub
+
+End Class
