@@ -10,8 +10,8 @@ Public Class ExtratoBancarioTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    ' Two movements of October 2025 whose FITIDs are text: each is kept with its date, nature,
-    ' document (CHECKNUM) and FITID.
+    ' Two movements of October 2025 whose FITIDs are text: each is kept with its date, value,
+    ' nature, document (CHECKNUM) and FITID.
     <Fact>
     Public Sub ImportacaoOFX_GravaCadaMovimentoComSeuFITID()
         Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_extrato.ofx")
@@ -42,15 +42,17 @@ Public Class ExtratoBancarioTests
 
         Dim extrato As New ADODB.Recordset
         extrato.CursorLocation = ADODB.CursorLocationEnum.adUseClient
-        extrato.Open("SELECT DT_LANCAMENTO, NR_DOCUMENTO, NR_IDENTIFICADOR, DS_NATUREZA_OPERACAO FROM DBO.TBL_FINANCEIRO_EXTRATO_BANCARIO WHERE CD_CONTA_CORRENTE = 1 ORDER BY DT_LANCAMENTO", Variaveis.CnBanco)
+        extrato.Open("SELECT DT_LANCAMENTO, NR_DOCUMENTO, NR_IDENTIFICADOR, DS_NATUREZA_OPERACAO, VL_LANCAMENTO FROM DBO.TBL_FINANCEIRO_EXTRATO_BANCARIO WHERE CD_CONTA_CORRENTE = 1 ORDER BY DT_LANCAMENTO", Variaveis.CnBanco)
         Assert.Equal(2, extrato.RecordCount)
         Assert.Equal(New Date(2025, 10, 10), CDate(extrato.Fields("DT_LANCAMENTO").Value))
         Assert.Equal(1001, CInt(extrato.Fields("NR_DOCUMENTO").Value))
         Assert.Equal("ABC-2025-0001", extrato.Fields("NR_IDENTIFICADOR").Value)
         Assert.Equal("C", extrato.Fields("DS_NATUREZA_OPERACAO").Value)
+        Assert.Equal(150.25D, CDec(extrato.Fields("VL_LANCAMENTO").Value))
         extrato.MoveNext()
         Assert.Equal("ABC-2025-0002", extrato.Fields("NR_IDENTIFICADOR").Value)
         Assert.Equal("D", extrato.Fields("DS_NATUREZA_OPERACAO").Value)
+        Assert.Equal(40.1D, CDec(extrato.Fields("VL_LANCAMENTO").Value))
     End Sub
 
 End Class
