@@ -3,6 +3,8 @@
 ' (localhost:5432, database pdv, role pdv).
 Imports jalneMex
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Public Class AdodbTests
     Implements IDisposable
 
