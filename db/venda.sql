@@ -75,3 +75,50 @@ VALUES (0, 'SEM VENDEDOR', 'SEM VENDEDOR', 3550308, 1, 0, 0, 1, 0, 0);
 
 -- The product code the company's DANFEs print (0: the material's own code).
 UPDATE TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = 0 WHERE CD_EMPRESA = 1;
+
+-- PROCEDURE_CALCULA_ESTOQUE empresa, origem, lançamento, item, data (yyMMdd), filial, material, as the
+-- till calls it after an item is sold or cancelled (origin 44, a PDV receipt item): the material's
+-- available stock at the branch becomes the stock registered on the product less what the branch's
+-- receipts sold of it (items not cancelled, on receipts not cancelled: CD_STATUS 4), and the kardex
+-- keeps one line per document item with the balance after it.
+CREATE FUNCTION PROCEDURE_CALCULA_ESTOQUE(p_empresa integer, p_origem integer, p_lancamento integer, p_item integer,
+                                          p_data text, p_filial integer, p_material bigint) RETURNS void LANGUAGE plpgsql AS $$
+DECLARE v_saldo numeric(18,4);
+BEGIN
+  SELECT COALESCE(MAX(M.NR_ESTOQUE_DISPONIVEL), 0) - COALESCE((SELECT SUM(I.NR_QUANTIDADE) FROM TBL_PDV_ITENS I
+           INNER JOIN TBL_PDV P ON P.CD_PDV = I.CD_PDV
+           WHERE I.CD_MATERIAL = p_material AND P.CD_EMPRESA = p_empresa AND P.CD_FILIAL = p_filial
+             AND NOT COALESCE(I.X_CANCELADO, false) AND COALESCE(P.CD_STATUS, 0) <> 4), 0)
+    INTO v_saldo FROM TBL_MATERIAIS M WHERE M.CD_MATERIAL = p_material;
+  UPDATE TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = v_saldo
+   WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material;
+  IF NOT FOUND THEN
+    INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (p_empresa, p_filial, p_material, v_saldo);
+  END IF;
+  DELETE FROM TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
+  INSERT INTO TBL_MATERIAIS_KARDEX_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, DT_HORA_LCTO, NR_SALDO)
+  VALUES (p_empresa, p_filial, p_material, p_origem, p_lancamento, p_item, to_timestamp(p_data, 'YYMMDD'), LOCALTIMESTAMP(3), v_saldo);
+END $$;
+
+-- Two products in a subgroup (the item discount looks promotions up by subgroup).
+INSERT INTO TBL_MATERIAIS_GRUPO (CD_GRUPO, DS_GRUPO) VALUES (1, 'GERAL');
+INSERT INTO TBL_MATERIAIS_SUBGRUPO (CD_SUBGRUPO, CD_GRUPO, DS_SUBGRUPO) VALUES (1, 1, 'GERAL');
+UPDATE TBL_MATERIAIS SET CD_SUBGRUPO = 1 WHERE CD_MATERIAL = 1;
+INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_GENERO, NR_SITTRIBUTARIA_ECF,
+                           AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO, CD_SUBGRUPO)
+VALUES (2, 'PRODUTO DOIS', 'PRODUTO DOIS', '7891234567901', 1, '21069090', '00', '21', 'F', 0, 5.00, 100, 1, 1, 0, 1);
+SELECT setval(pg_get_serial_sequence('dbo.' || t, c), 10) FROM (VALUES ('tbl_materiais', 'cd_material'),
+  ('tbl_materiais_grupo', 'cd_grupo'), ('tbl_materiais_subgrupo', 'cd_subgrupo')) AS s(t, c);
+
+-- A card payment method paid through the TEF, with the card network's entity.
+INSERT INTO TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR)
+VALUES (5, 'REDE DE CARTOES', 'REDE DE CARTOES', 3550308, 1, 0, 1, 0, 0, 0);
+INSERT INTO TBL_FINANCEIRO_FORMAS_PAGAMENTO (CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO_ECF, DS_ABREVIACAO,
+                                             CD_TIPO_PAGAMENTO, X_PDV, X_ATIVO, X_TEF, CD_ENTIDADE_TEF)
+VALUES (2, 'CARTAO', 'Cartao', 'CAR', 3, 1, 1, 1, 5);
+SELECT setval(pg_get_serial_sequence('dbo.' || t, c), 10) FROM (VALUES ('tbl_entidades', 'cd_entidade'),
+  ('tbl_financeiro_formas_pagamento', 'cd_forma_pagamento')) AS s(t, c);
+
+-- The administrator may give discounts, cancel items and move cash at the till.
+UPDATE TBL_USUARIOS SET X_PERMITE_DESCONTO_PDV = 1, X_PERMITE_DESCONTO_ITEM_PDV = 1, X_PERMITE_SUPRIMENTO = 1, X_PERMITE_SANGRIA = 1,
+  X_CANCELA_ITEM_CUPOM_FISCAL = 1 WHERE CD_CODUSUARIO = 1;

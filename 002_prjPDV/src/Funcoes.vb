@@ -450,7 +450,7 @@ Partial Module Funcoes
 
     Public Function CPF_VALIDO(ByVal parVALCPF As String) As Boolean
 
-        Dim strnnumcpf As String, strnverific As String
+        Dim strnnumcpf As String, strnverific As String, strndigito As String
         Dim intnvalcpf As Long, intndigi2 As Long, intndigi1 As Long, intncont As Long
 
         parVALCPF = Trim(parVALCPF)
@@ -471,8 +471,8 @@ Partial Module Funcoes
                     intndigi2 = intndigi2 + 1
                 Next
                 intnvalcpf = 11 - (intnsomacpf Mod 11)
-                strnverific = Left(Trim(Str(IIf((intnvalcpf >= 10), 0, intnvalcpf))), 1)
-                strnnumcpf = strnnumcpf & strnverific
+                strndigito = Left(Trim(Str(IIf((intnvalcpf >= 10), 0, intnvalcpf))), 1)
+                strnnumcpf = strnnumcpf & strndigito
             Next intncont
 
             If Right(strnnumcpf, 2) = strnverific Then

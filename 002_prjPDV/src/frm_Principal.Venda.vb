@@ -119,6 +119,10 @@ Partial Public Class frm_Principal
                 X_Produto_Promocao, X_Servico, CInt(Variaveis.Codigo_Usuario), CInt(Variaveis.Codigo_Usuario))
 
             GravarMD5("CD_PDV = " & CLng(st_PDV.Text) & " AND CD_ITEM = " & Nr_Item, "TBL_PDV_ITENS", "")
+            ' The open receipt keeps its running total, on which frm_Descontos bases a total discount.
+            TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
+                "UPDATE DBO.TBL_PDV SET VL_TOTAL_CUPOM = (SELECT SUM(VL_TOTAL) FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ? AND X_CANCELADO = 0) WHERE CD_PDV = ?",
+                CInt(st_PDV.Text), CInt(st_PDV.Text))
 
             Carrega_Grid()
             Atualiza_SubTotal()
@@ -168,6 +172,16 @@ Partial Public Class frm_Principal
                 .Ds_Forma_Pagamento_ECF = If(Ds_Forma.Length > 1, Ds_Forma(1).Trim, cmb_FormaPagamento.Text),
                 .Vl_Pagamento = Vl_Pagamento}
 
+            ' A card payment (a method with X_TEF) counts only once the TEF approved it: a refused
+            ' transaction leaves the amount payable.
+            If Not X_Pagar_Total AndAlso Pesquisa_Cartao(cmb_FormaPagamento.Text) Then
+                If Not Verifica_Configuracoes_TEF(CStr(Pagamento.Cd_Forma_Pagamento)) OrElse Not Pagar_Cartao_TEF(Pagamento, Vl_Total_Venda) Then
+                    txt_VlPagar.Enabled = True
+                    st_Status.Text = "Pronto."
+                    Exit Sub
+                End If
+            End If
+
             st_Status.Text = "Aguarde... Registrando Pagamento."
             If Variaveis.Codigo_Modelo_Impressora = 1 Then
                 Variaveis.ImpressoraECF.Cupom.EfetuarPagamento(Pagamento.Ds_Forma_Pagamento_ECF, CDec(Vl_Pagamento))
@@ -197,16 +211,27 @@ Partial Public Class frm_Principal
 
             If Variaveis.Codigo_Modelo_Impressora = 1 Then Variaveis.ImpressoraECF.Cupom.Fechar()
 
+            ' The CPF/CNPJ the customer gave (Shift+I, or as the receipt opened) stays on the receipt.
+            Dim Ds_CpfCnpj As String = If(Informou_Nr_CNPJ_Termina_Venda_Cupom <> "", Informou_Nr_CNPJ_Termina_Venda_Cupom, Informou_Nr_CNPJ_Inicio_Venda_Cupom)
             TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
-                "UPDATE DBO.TBL_PDV SET CD_STATUS = 2, CD_FORMA_PAGAMENTO = ?, VL_TOTAL_CUPOM = ?, VL_TROCO = ?, NR_ITENS = ?, CD_USUARIOAT = ?, DT_ATUALIZACAO = GETDATE() WHERE CD_PDV = ?",
-                Pagamentos_Cupom(0).Cd_Forma_Pagamento, CDec(Vl_Total_Venda), CDec(Vl_Troco), dgv_Produtos.RowCount, CInt(Variaveis.Codigo_Usuario), CInt(st_PDV.Text))
+                "UPDATE DBO.TBL_PDV SET CD_STATUS = 2, CD_FORMA_PAGAMENTO = ?, VL_TOTAL_CUPOM = ?, VL_TROCO = ?, NR_ITENS = (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ? AND X_CANCELADO = 0), CD_USUARIOAT = ?, DT_ATUALIZACAO = GETDATE() WHERE CD_PDV = ?",
+                Pagamentos_Cupom(0).Cd_Forma_Pagamento, CDec(Vl_Total_Venda), CDec(Vl_Troco), CInt(st_PDV.Text), CInt(Variaveis.Codigo_Usuario), CInt(st_PDV.Text))
+            If Ds_CpfCnpj <> "" Then
+                TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
+                    "UPDATE DBO.TBL_PDV SET NR_CPFCNPJ = ?, X_INFORMOU_CPFCNPJ_CUPOM = 1 WHERE CD_PDV = ?", Ds_CpfCnpj, CInt(st_PDV.Text))
+            End If
 
             Call GravarMD5CupomFiscal()
             ' The NFC-e/SAT receipt is no longer open: the window may close again.
             Variaveis.X_Cupom_Aberto_NFCE_SAT = False
 
-            ' On an NFC-e till the note of the sale is issued now: sent to SEFAZ or kept in contingency.
+            ' On an NFC-e till the note of the sale is issued now: sent to SEFAZ or kept in contingency;
+            ' on a SAT till the CF-e goes to the SAT device through frm_SATCFe_Transmitir.
             If Variaveis.Codigo_Modelo_Impressora = 9 Then TransmitirNfceAutomaticamente()
+            If Variaveis.Codigo_Modelo_Impressora = 11 Then
+                Variaveis.frm_Nome = Me.Name & "_Transmitir"
+                Centra_Pesquisa_Sem_Maximizar(frm_SATCFe_Transmitir)
+            End If
 
             If X_Adiantamento Then _pagoComAdiantamento = False
             Pagamentos_Cupom.Clear()
@@ -222,6 +247,40 @@ Partial Public Class frm_Principal
     End Sub
 
     ''' <summary>
+    ''' Takes the card payment Pagamento of the receipt (Vl_Total_Venda in all) through the TEF the
+    ''' licence grants: dedicated (CliSiTef, frm_TEF_Dedicado) or dial-up (frm_TEF_Discado chooses the
+    ''' network, 001's TEF sends the request). True once the transaction was approved.
+    ''' </summary>
+    Private Function Pagar_Cartao_TEF(ByVal Pagamento As Pagamentos_Terminar_Venda, ByVal Vl_Total_Venda As Double) As Boolean
+        If CStr(X_TEF_Dedicado) = "True" Then
+            TefDedicado = New TEF_Dedicado(ImpressoraECF, CInt(st_PDV.Text), False)
+            TefDedicado.Funcao = pdv_Transacao_Atual.Pagamento
+            TefDedicado.Valor = Format(Pagamento.Vl_Pagamento, "#,##0.00")
+            TefDedicado.Valor_Total_Cupom = Format(Vl_Total_Venda, "#,##0.00")
+            TefDedicado.Ds_Forma_Pagamento = Pagamento.Ds_Forma_Pagamento_ECF
+            TefDedicado.Cod_Forma_Pagamento = CStr(Pagamento.Cd_Forma_Pagamento)
+            Centra_Pesquisa_Sem_Maximizar(frm_TEF_Dedicado)
+            If TefDedicado.X_Transacao_Efetivada Then Return True
+            MsgBox("OPERAÇÃO NÃO FOI REALIZADA! (TEF: " & TefDedicado.Cod_Retorno_Sitef & ")", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
+            Return False
+        ElseIf CStr(X_TEF) = "True" Then
+            Centra_Pesquisa_Sem_Maximizar(frm_TEF_Discado)
+            If Rede_TEF = "" Then Return False
+            If Not ImpressoraECF.TEF.GerenciadorAtivo() Then
+                MsgBox("O GERENCIADOR PADRÃO NÃO ESTÁ ATIVO.", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, My.Application.Info.Title)
+                Return False
+            End If
+            Dim Resposta As Pririro.Fiscal.TEF.Transacao = ImpressoraECF.TEF.EnviarSolicitacao(
+                ImpressoraECF.TEF.CriarSolicitacaoCartao(Pagamento.Ds_Forma_Pagamento_ECF, CDec(Pagamento.Vl_Pagamento), CInt(st_PDV.Text)))
+            If Resposta.Status = "0" Then Return True
+            MsgBox(Resposta.TextoOperador.ToUpper(), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
+            Return False
+        End If
+        MsgBox("MÓDULO TEF NÃO LIBERADO NA LICENÇA DO SISTEMA." & vbCrLf & "CONTATE O ADMINISTRADOR DO SISTEMA.", vbExclamation + vbOKOnly, My.Application.Info.Title)
+        Return False
+    End Function
+
+    ''' <summary>
     ''' Applies the quantity discount (TBL_MATERIAIS_DESCONTO_QUANTIDADE) to every item of the
     ''' sale that is not cancelled: an item whose quantity falls in a range gets that percentage as
     ''' its discount, others get none. Items sold on promotion keep their price. The total given
@@ -235,7 +294,7 @@ Partial Public Class frm_Principal
             Dim Pr_Desconto As Double = retornarValorConsulta(Of Double)(
                 "SELECT PR_DESCONTO FROM DBO.TBL_MATERIAIS_DESCONTO_QUANTIDADE WHERE CD_MATERIAL = " & CLng(Linha.Cells("CD_MATERIAL").Value) &
                 " AND " & Replace(CDbl(Linha.Cells("NR_QUANTIDADE").Value), ",", ".") & " BETWEEN NR_QUANTIDADE AND NR_QUANTIDADE_FINAL", 0, False)
-            Dim Vl_Desconto_Item As Double = Math.Round(CDbl(Linha.Cells("VL_TOTAL").Value) * Pr_Desconto / 100, 2)
+            Dim Vl_Desconto_Item As Double = Math.Round(CDbl(Linha.Cells("VL_TOTAL_ITEM").Value) * Pr_Desconto / 100, 2)
             TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
                 "UPDATE DBO.TBL_PDV_ITENS SET VL_DESCONTO_ITEM = ?, PR_DESCONTO = ? WHERE CD_PDV = ? AND CD_ITEM = ?",
                 CDec(Vl_Desconto_Item), CDec(Pr_Desconto), CInt(st_PDV.Text), CInt(Linha.Cells("CD_ITEM").Value))
