@@ -188,7 +188,7 @@ Public Class frm_Cancelar_Item
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
                 Consulta_Sql = "SELECT * " & _
                                "FROM DBO.TBL_PDV_ITENS " & _
-                               "WHERE (CD_PDV = " & frm_Principal.st_PDV.Text & ")"
+                               "WHERE (CD_PDV = " & frm_Principal.st_PDV.Text & ") ORDER BY CD_ITEM"
 
                 Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, RST_PDV, Consulta_Sql)
                 Consulta_Sql = String.Empty

@@ -37,22 +37,22 @@ Public Class VendaTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
 
     ' The window's controls are Friend to prjPDV.exe.
-    Private Shared Function Membro(Principal As Form, Nome As String) As Object
+    Friend Shared Function Membro(Principal As Form, Nome As String) As Object
         Return GetType(prj_PDV.frm_Principal).GetProperty(Nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Principal)
     End Function
 
     ' The program's connection (ConexaoBd.CnBanco), opened by the login.
-    Private Shared Function Banco() As ADODB.Connection
+    Friend Shared Function Banco() As ADODB.Connection
         Return CType(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.ConexaoBd").GetField("CnBanco").GetValue(Nothing), ADODB.Connection)
     End Function
 
     ' A key pressed on a control of the window, raised through the control's own event.
-    Private Shared Sub Tecla(Controle As Control, Argumentos As EventArgs)
+    Friend Shared Sub Tecla(Controle As Control, Argumentos As EventArgs)
         GetType(Control).GetMethod(If(TypeOf Argumentos Is KeyEventArgs, "OnKeyDown", "OnKeyPress"), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Controle, {Argumentos})
     End Sub
 
     ' One line per row of a query on the program's connection.
-    Private Shared Sub AnotarLinhas(Rotulo As String, Sql As String)
+    Friend Shared Sub AnotarLinhas(Rotulo As String, Sql As String)
         Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
         Linhas.Open(Sql, Banco())
         Do Until Linhas.EOF
@@ -104,6 +104,9 @@ Public Class VendaTests
     <Fact>
     Public Sub CodigoDeBarras_VendeItemEFechaCupomEmDinheiro()
         Dim Textos = Programa.Executar(AddressOf Vender)
+        ' Neither the load nor the sale nor its DANFE reported an error.
+        Dim Erros = Textos.Where(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.True(Not Erros.Any(), String.Join(vbLf, Erros))
         Assert.Contains(Textos, Function(t) t.StartsWith("Cupom: ") AndAlso IsNumeric(t.Substring(7)) AndAlso CLng(t.Substring(7)) > 0)
         Assert.Equal({"Item: material 1 PRODUTO PADRAO, quantidade 1, total 10,00, cliente 2, status 1"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
         Assert.Contains("Pagamento: 1 - DINHEIRO 10,00", Textos)

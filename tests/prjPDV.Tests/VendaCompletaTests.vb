@@ -1,0 +1,147 @@
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' The whole sale on the NFC-e till, begun behind the licence check as VendaTests does, with the
+''' keys and dialogs the operator uses: three items read by bar code (the second with quantity 2),
+''' an item discount (Ctrl+D), the third item cancelled (F4), the customer's CPF (Shift+I), the
+''' closing (F5) with a total discount (Ctrl+F4), a card payment the TEF refuses (the dedicated TEF
+''' set as a granted licence sets it) and then cash. The dialogs are answered as they open.
+''' </summary>
+Public Class VendaCompletaTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    Private Shared ReadOnly Respostas As New Dictionary(Of String, Action(Of Form))
+    Private Shared Relogio As Timer
+    Private Shared ReadOnly Respondidas As New Dictionary(Of Form, Integer)
+
+    ' A dialog the program opens modally is answered on the message loop it runs.
+    Private Shared Sub Responder(Nome As String, Resposta As Action(Of Form))
+        Respostas(Nome) = Resposta
+        If Relogio IsNot Nothing Then Return
+        Relogio = New Timer With {.Interval = 50}
+        AddHandler Relogio.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                         Dim r As Action(Of Form) = Nothing
+                                         If f.Visible AndAlso Respostas.TryGetValue(f.Name, r) Then
+                                             Respostas.Remove(f.Name)
+                                             Respondidas(f) = 0
+                                             r(f)
+                                         ElseIf f.Visible AndAlso Respondidas.ContainsKey(f) Then
+                                             ' A dialog that stays open once answered refused the answer.
+                                             Respondidas(f) += 1
+                                             If Respondidas(f) > 40 Then
+                                                 Respondidas.Remove(f)
+                                                 Programa.Anotar("Ficou aberta: " & f.Name)
+                                                 f.Close()
+                                             End If
+                                         End If
+                                     Next
+                                 End Sub
+        Relogio.Start()
+    End Sub
+
+    Private Shared Function Campo(Of T As Control)(f As Form, Nome As String) As T
+        Return CType(f.Controls.Find(Nome, True).Single(), T)
+    End Function
+
+    ' The main window, shown here while frm_Logon is still the modal window of the run, is the
+    ' operator's window: Mono leaves it disabled after each dialog closes.
+    Private Shared Sub Pressionar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
+        Principal.Enabled = True
+        VendaTests.Tecla(Principal, New KeyEventArgs(Tecla))
+    End Sub
+
+    Private Shared Sub Ler(Principal As prj_PDV.frm_Principal, Codigo As String, Optional Quantidade As String = "1")
+        Principal.Enabled = True
+        CType(VendaTests.Membro(Principal, "txt_NrQuantidade"), TextBox).Text = Quantidade
+        CType(VendaTests.Membro(Principal, "txt_Codigo_Barra"), TextBox).Text = Codigo
+        GetType(prj_PDV.frm_Principal).GetMethod("txt_Codigo_Barra_KeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(Principal, {VendaTests.Membro(Principal, "txt_Codigo_Barra"), New KeyPressEventArgs(ChrW(Keys.Enter))})
+    End Sub
+
+    Private Shared Sub Pagar(Principal As prj_PDV.frm_Principal, Forma As String, Valor As String)
+        Dim Formas = CType(VendaTests.Membro(Principal, "cmb_FormaPagamento"), ComboBox)
+        Formas.SelectedIndex = Formas.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(i).StartsWith(Forma))
+        Principal.Enabled = True
+        Dim Valor_Pagar = CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox)
+        Valor_Pagar.Text = Valor
+        VendaTests.Tecla(Valor_Pagar, New KeyPressEventArgs(ChrW(Keys.Enter)))
+    End Sub
+
+    Private Shared Sub VenderNaNFCe(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Ler(Principal, "7891234567895")
+        Ler(Principal, "7891234567901", "2")
+        Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Programa.Anotar("Cupom: " & Cupom)
+        If Not IsNumeric(Cupom) Then Return
+        Try
+            Responder("frm_Descontos_Acrescimo_Item", Sub(f)
+                                                         Campo(Of TextBox)(f, "txt_NrItem").Text = "1"
+                                                         Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                                         Campo(Of TextBox)(f, "txt_Desconto").Text = "1,00"
+                                                         Campo(Of Button)(f, "Cmd_Confirmar").PerformClick()
+                                                     End Sub)
+            Pressionar(Principal, (Keys.Control Or Keys.D))
+            Responder("frm_Cancelar_Item", Sub(f)
+                                              Campo(Of TextBox)(f, "txt_NrItem").Text = "3"
+                                              Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                          End Sub)
+            Pressionar(Principal, (Keys.F4))
+            Responder("frm_Informar_CPF", Sub(f)
+                                             Campo(Of TextBox)(f, "txt_NrCNPJ").Text = "52998224725"
+                                             Campo(Of TextBox)(f, "txt_Nome").Text = "JOSE DA SILVA"
+                                             Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                         End Sub)
+            Pressionar(Principal, (Keys.Shift Or Keys.I))
+            Pressionar(Principal, (Keys.F5))
+            Responder("frm_Descontos", Sub(f)
+                                          Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                          Campo(Of TextBox)(f, "txt_Desconto").Text = "2,00"
+                                          Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                      End Sub)
+            Pressionar(Principal, (Keys.Control Or Keys.F4))
+            Programa.Anotar("A pagar: " & CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text)
+            ' The dedicated TEF module, as a granted licence sets it.
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_TEF_Dedicado").SetValue(Nothing, "True")
+            Pagar(Principal, "2 - ", CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text)
+            VendaTests.AnotarLinhas("Após cartão: ", "SELECT CD_STATUS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            Pagar(Principal, "1 - ", "50,00")
+            VendaTests.AnotarLinhas("Item: ", "SELECT CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL, VL_DESCONTO_ITEM, X_CANCELADO FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & " ORDER BY CD_ITEM")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_DESCONTO, VL_TOTAL_CUPOM, VL_TROCO, NR_ITENS, NR_CPFCNPJ, X_INFORMOU_CPFCNPJ_CUPOM, NR_TIPO_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            VendaTests.AnotarLinhas("Pago: ", "SELECT CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
+            VendaTests.AnotarLinhas("DANFE: ", "SELECT COUNT(*) AS ITENS, SUM(VL_TOTAL) AS TOTAL FROM DBO.TMP_NFE_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Cupom)
+        Finally
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_TEF_Dedicado").SetValue(Nothing, "")
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_DescontosCancelamentoCpfCartaoRecusadoEDinheiro()
+        Dim Textos = Programa.Executar(AddressOf VenderNaNFCe)
+        Respondidas.Clear()
+        Dim Erros = Textos.Where(Function(t) t.StartsWith("Erro: "))
+        Assert.True(Not Erros.Any(), String.Join(vbLf, Erros))
+        ' The item discount (1,00 on item 1) and the cancelled item 3 (deleted on an NFC-e till, the
+        ' others renumbered); the CPF kept; 19,00 less the total discount of 2,00 is 17,00.
+        Assert.Equal({"Item: CD_ITEM 1,00, CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 1,00, X_CANCELADO False",
+                      "Item: CD_ITEM 2,00, CD_MATERIAL 2,00, NR_QUANTIDADE 2,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 0,00, X_CANCELADO False"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Contains("Confirma Cancelamento do Item 3 ?", Textos)
+        Assert.Contains("A pagar: 17,00", Textos)
+        ' The card the TEF refused leaves the receipt open (status 1); cash then closes it.
+        Assert.Contains("Após cartão: CD_STATUS 1,00", Textos)
+        Assert.Equal({"Fechado: CD_STATUS 2,00, VL_DESCONTO 2,00, VL_TOTAL_CUPOM 17,00, VL_TROCO 33,00, NR_ITENS 2,00, NR_CPFCNPJ 529.982.247-25, X_INFORMOU_CPFCNPJ_CUPOM True, NR_TIPO_NFE 9,00",
+                      "Pago: CD_FORMA_PAGAMENTO 1,00, VL_PAGAMENTO 50,00, VL_TROCO 33,00",
+                      "DANFE: ITENS 2,00, TOTAL 20,00"}, Textos.Where(Function(t) t.StartsWith("Fechado: ") OrElse t.StartsWith("Pago: ") OrElse t.StartsWith("DANFE: ")))
+    End Sub
+
+End Class
