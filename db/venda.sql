@@ -122,3 +122,10 @@ SELECT setval(pg_get_serial_sequence('dbo.' || t, c), 10) FROM (VALUES ('tbl_ent
 -- The administrator may give discounts, cancel items and move cash at the till.
 UPDATE TBL_USUARIOS SET X_PERMITE_DESCONTO_PDV = 1, X_PERMITE_DESCONTO_ITEM_PDV = 1, X_PERMITE_SUPRIMENTO = 1, X_PERMITE_SANGRIA = 1,
   X_CANCELA_ITEM_CUPOM_FISCAL = 1 WHERE CD_CODUSUARIO = 1;
+
+-- The till books its withdrawals (sangria) as transfers from its cash account to the safe, and
+-- its top-ups (suprimento) as transfers from the safe into the operator's cash account.
+INSERT INTO TBL_FINANCEIRO_CONTA_CORRENTE (CD_CONTA_CORRENTE, DS_CONTA_CORRENTE) VALUES (2, 'COFRE');
+INSERT INTO TBL_CONTABIL_HISTORICO (CD_HISTORICO, DS_HISTORICO, X_ATIVO) VALUES (2, 'SANGRIA DE CAIXA', 1);
+UPDATE TBL_PDV_IMPRESSORAS SET X_CONTABILIZA_SANGRIA = 1, X_CONTABILIZA_SUPRIMENTO = 1, CD_CONTA_CORRENTE_SANGRIA = 2, CD_HISTORICO_SANGRIA = 2
+WHERE CD_IMPRESSORA = 1;

@@ -109,6 +109,12 @@ Public NotInheritable Class Programa
                 CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
                 Return
             End If
+            ' A report shown on screen (Procedures.Centra_Relatorio's preview) is noted and closed.
+            If f.Text.StartsWith("Impressão - ") AndAlso f.Visible Then
+                Textos.Add("Relatório: " & f.Text.Substring(12))
+                f.Close()
+                Return
+            End If
             If f.GetType().Name = "MessageBoxForm" Then
                 Textos.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                 f.Close()

@@ -14,6 +14,12 @@ Public Class VendaCompletaTests
     Private Shared ReadOnly Respostas As New Dictionary(Of String, Action(Of Form))
     Private Shared Relogio As Timer
     Private Shared ReadOnly Respondidas As New Dictionary(Of Form, Integer)
+    Private Shared ReadOnly Vistas As New Dictionary(Of Form, Integer)
+
+    Private Shared Function Incrementar(f As Form) As Integer
+        Vistas(f) += 1
+        Return Vistas(f)
+    End Function
 
     ' A dialog the program opens modally is answered on the message loop it runs.
     Private Shared Sub Responder(Nome As String, Resposta As Action(Of Form))
@@ -23,17 +29,28 @@ Public Class VendaCompletaTests
         AddHandler Relogio.Tick, Sub()
                                      For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                          Dim r As Action(Of Form) = Nothing
-                                         If f.Visible AndAlso Respostas.TryGetValue(f.Name, r) Then
+                                         If f.Visible AndAlso Respostas.TryGetValue(f.Name, r) AndAlso Vistas.ContainsKey(f) AndAlso Incrementar(f) > 10 Then
+                                             ' Answered once its load (which lets messages through) is over.
                                              Respostas.Remove(f.Name)
                                              Respondidas(f) = 0
-                                             r(f)
+                                             ' Posted, so that the answer runs on the dialog's loop and not inside the timer.
+                                             Dim Dialogo = f
+                                             f.BeginInvoke(New MethodInvoker(Sub()
+                                                                                 Try
+                                                                                     r(Dialogo)
+                                                                                 Catch ex As Exception
+                                                                                     Programa.Anotar("Exceção: " & ex.ToString())
+                                                                                 End Try
+                                                                             End Sub))
+                                         ElseIf f.Visible AndAlso Respostas.ContainsKey(f.Name) AndAlso Not Vistas.ContainsKey(f) Then
+                                             Vistas(f) = 0
                                          ElseIf f.Visible AndAlso Respondidas.ContainsKey(f) Then
                                              ' A dialog that stays open once answered refused the answer.
                                              Respondidas(f) += 1
                                              If Respondidas(f) > 40 Then
                                                  Respondidas.Remove(f)
                                                  Programa.Anotar("Ficou aberta: " & f.Name)
-                                                 f.Close()
+                                                 f.Dispose()
                                              End If
                                          End If
                                      Next
@@ -129,6 +146,7 @@ Public Class VendaCompletaTests
     Public Sub NFCe_DescontosCancelamentoCpfCartaoRecusadoEDinheiro()
         Dim Textos = Programa.Executar(AddressOf VenderNaNFCe)
         Respondidas.Clear()
+        Vistas.Clear()
         Dim Erros = Textos.Where(Function(t) t.StartsWith("Erro: "))
         Assert.True(Not Erros.Any(), String.Join(vbLf, Erros))
         ' The item discount (1,00 on item 1) and the cancelled item 3 (deleted on an NFC-e till, the
@@ -142,6 +160,82 @@ Public Class VendaCompletaTests
         Assert.Equal({"Fechado: CD_STATUS 2,00, VL_DESCONTO 2,00, VL_TOTAL_CUPOM 17,00, VL_TROCO 33,00, NR_ITENS 2,00, NR_CPFCNPJ 529.982.247-25, X_INFORMOU_CPFCNPJ_CUPOM True, NR_TIPO_NFE 9,00",
                       "Pago: CD_FORMA_PAGAMENTO 1,00, VL_PAGAMENTO 50,00, VL_TROCO 33,00",
                       "DANFE: ITENS 2,00, TOTAL 20,00"}, Textos.Where(Function(t) t.StartsWith("Fechado: ") OrElse t.StartsWith("Pago: ") OrElse t.StartsWith("DANFE: ")))
+    End Sub
+
+    ' A message box of the program answered Yes: the run's own closer (Programa) is held meanwhile.
+    Private Shared Sub Confirmar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
+        Dim Fechador = CType(GetType(Programa).GetField("Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Timer)
+        Fechador.Stop()
+        Try
+            Responder("", Sub(f)
+                              Programa.Anotar(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                              f.DialogResult = DialogResult.Yes
+                          End Sub)
+            Pressionar(Principal, Tecla)
+        Finally
+            Respostas.Remove("")
+            Fechador.Start()
+        End Try
+    End Sub
+
+    ' The cash session of a user with a cash account: opened (Ctrl+F11), a cash sale of 10,00, a
+    ' top-up of 50,00 (F8), a withdrawal of 20,00 (F9), the till's closing withdrawal of 40,00
+    ' (F11), each typed in frm_Sangria_Suprimento, and the session closed (Ctrl+F11) with its totals.
+    Private Shared Sub MovimentarCaixa(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Dim Cupom As String = "0"
+        For Each Tabela In {"TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", "TBL_FINANCEIRO_CAIXA"}
+            VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela)
+        Next
+        ' The user works on the cash account 1 (the till's), so the till asks for an open cash session.
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET CD_CONTA_CORRENTE = 1 WHERE CD_CODUSUARIO = 1")
+        Try
+            Confirmar(Principal, Keys.Control Or Keys.F11)
+            Ler(Principal, "7891234567895")
+            Cupom = VendaTests.Membro(Principal, "st_PDV").Text
+            Pressionar(Principal, Keys.F5)
+            Pagar(Principal, "1 - ", "10,00")
+            For Each Passo In {Tuple.Create(Keys.F8, "50,00"), Tuple.Create(Keys.F9, "20,00"), Tuple.Create(Keys.F11, "40,00")}
+                Dim Valor = Passo.Item2
+                Responder("frm_Sangria_Suprimento", Sub(f)
+                                                       Campo(Of TextBox)(f, "txt_Valor").Text = Valor
+                                                       Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                                   End Sub)
+                Pressionar(Principal, Passo.Item1)
+            Next
+            VendaTests.AnotarLinhas("Transferência: ", "SELECT CD_CONTA_CORRENTE_SAIDA, CD_CONTA_CORRENTE_ENTRADA, VL_TRANSFERENCIA FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS ORDER BY VL_TRANSFERENCIA")
+            VendaTests.AnotarLinhas("Lançamento: ", "SELECT CD_CONTA_CORRENTE, VL_ENTRADA FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS")
+            Confirmar(Principal, Keys.Control Or Keys.F11)
+            VendaTests.AnotarLinhas("Caixa: ", "SELECT COUNT(*) AS FECHADOS FROM DBO.TBL_FINANCEIRO_CAIXA WHERE DT_FECHAMENTO IS NOT NULL")
+        Finally
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            Next
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET CD_CONTA_CORRENTE = NULL WHERE CD_CODUSUARIO = 1")
+            For Each Tabela In {"TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", "TBL_FINANCEIRO_CAIXA", "TBL_PDV_DEMAIS_DOCUMENTOS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Caixa_AberturaVendaSuprimentoSangriaEFechamento()
+        Dim Textos = Programa.Executar(AddressOf MovimentarCaixa)
+        Respondidas.Clear()
+        Vistas.Clear()
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        ' The top-up comes from the safe (2) into the till's cash (1); the withdrawal and the
+        ' closing withdrawal go back to the safe.
+        Assert.Equal({"Transferência: CD_CONTA_CORRENTE_SAIDA 1,00, CD_CONTA_CORRENTE_ENTRADA 2,00, VL_TRANSFERENCIA 20,00",
+                      "Transferência: CD_CONTA_CORRENTE_SAIDA 1,00, CD_CONTA_CORRENTE_ENTRADA 2,00, VL_TRANSFERENCIA 40,00",
+                      "Transferência: CD_CONTA_CORRENTE_SAIDA 2,00, CD_CONTA_CORRENTE_ENTRADA 1,00, VL_TRANSFERENCIA 50,00"}, Textos.Where(Function(t) t.StartsWith("Transferência: ")))
+        ' The closing shows the day's cash sale, the top-up and the withdrawals, and closes.
+        Assert.Contains(Textos, Function(t) t.StartsWith("Caixa ") AndAlso t.Contains("Vendas DINHEIRO: 10,00" & vbCrLf & "Suprimentos: 50,00" & vbCrLf & "Sangrias: 60,00" & vbCrLf & "Saldo em dinheiro: 0,00"))
+        Assert.Contains("Caixa: FECHADOS 1,00", Textos)
     End Sub
 
 End Class

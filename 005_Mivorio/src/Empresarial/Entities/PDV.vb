@@ -106,12 +106,13 @@ Namespace Mivorio.Empresarial.Entities.PDV
         <Column("DT_ATUALIZACAO")> Public Property DataAtualizacao As Date?
     End Class
 
-    ''' <summary>The accounts a cash top-up (suprimento) of a terminal posts to (TBL_PDV_IMPRESSORAS).</summary>
+    ''' <summary>The accounts a cash top-up (suprimento) of a terminal posts to (TBL_PDV_IMPRESSORAS): the money
+    ''' comes from the account the till's withdrawals (sangria) go to.</summary>
     <Table("TBL_PDV_IMPRESSORAS", Schema:="DBO")>
     Public Class DadosConfiguracaoSuprimento
         <Key><Column("CD_IMPRESSORA")> Public Property CodigoImpressora As Integer
         <Column("X_CONTABILIZA_SUPRIMENTO")> Public Property ContabilizaSuprimento As Boolean
-        <Column("CD_CONTA_CORRENTE")> Public Property CodigoContaCorrenteSuprimento As Integer?
+        <Column("CD_CONTA_CORRENTE_SANGRIA")> Public Property CodigoContaCorrenteSuprimento As Integer?
         <Column("CD_CONTA_CONTABIL_SUPRIMENTO")> Public Property CodigoContaContabilSuprimento As Integer?
         <Column("CD_HISTORICO")> Public Property CodigoHistorico As Integer?
     End Class
