@@ -107,7 +107,11 @@ Partial Public Class frm_Principal
             Nr_Item = retornarValorConsulta(Of Integer)("SELECT COALESCE(MAX(CD_ITEM), 0) FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & CLng(st_PDV.Text), 0, False) + 1
 
             If Variaveis.Codigo_Modelo_Impressora = 1 Then
-                Variaveis.ImpressoraECF.Cupom.Vender(CStr(Produto.CD_MATERIAL), Ds_Material, Nr_Sittributaria, Pririro.Fiscal.ECF.TipoQuantidade.Fracionaria, CDec(Nr_Quantidade), 2, CDec(Vl_Unitario), Pririro.Fiscal.ECF.TipoAcrescimoDesconto.Valor, CDec(Vl_Desconto_Item))
+                ' The printer takes substitution, exemption and non-incidence as FF, II and NN, and a
+                ' taxed item by its ICMS rate (1800 for 18,00 %).
+                Dim Aliquota_ECF As String = If(Nr_Sittributaria.Length = 1 AndAlso "FIN".Contains(Nr_Sittributaria), Nr_Sittributaria & Nr_Sittributaria,
+                                                Format(Valor_Campo(Produto.AL_ICMS_DENTRO_UF) * 100, "0000"))
+                Variaveis.ImpressoraECF.Cupom.Vender(CStr(Produto.CD_MATERIAL), Ds_Material, Aliquota_ECF, Pririro.Fiscal.ECF.TipoQuantidade.Fracionaria, CDec(Nr_Quantidade), 2, CDec(Vl_Unitario), Pririro.Fiscal.ECF.TipoAcrescimoDesconto.Valor, CDec(Vl_Desconto_Item))
             End If
 
             TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(

@@ -238,4 +238,69 @@ Public Class VendaCompletaTests
         Assert.Contains("Caixa: FECHADOS 1,00", Textos)
     End Sub
 
+    ' A cash sale of one item on another till model: the fiscal printer (1) prints the receipt on
+    ' the stand-in printer of stubs/ecf-printer; a SAT till (11) would send the CF-e in
+    ' frm_SATCFe_Transmitir.
+    Private Shared Sub VenderNoModelo(Logon As Form)
+        ' A fiscal printer's day begins with the cash opening (Abrir_Caixa_Global) as the window loads.
+        Responder("frm_Sangria_Suprimento", Sub(f)
+                                               Programa.Anotar("Abertura: " & f.Text)
+                                               Campo(Of TextBox)(f, "txt_Valor").Text = "100,00"
+                                               Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                           End Sub)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Programa.Anotar("Cupom: " & Cupom)
+        If Not IsNumeric(Cupom) Then Return
+        Try
+            Responder("frm_SATCFe_Transmitir", Sub(f) Campo(Of Button)(f, "btn_Transmitir").PerformClick())
+            Pressionar(Principal, Keys.F5)
+            Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, VL_TROCO, NR_CUPOM_FISCAL, DS_CHAVE_CONSULTA_SAT, CD_STATUS_NFE_RETORNO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Finally
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    ' The till's model is the one config_pdv.xml beside the program names.
+    Private Shared Function VenderComModelo(Modelo As Integer) As List(Of String)
+        Dim Arquivo As String = IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(Programa).Assembly.CodeBase).LocalPath), "config_pdv.xml")
+        Dim Original As String = IO.File.ReadAllText(Arquivo)
+        IO.File.WriteAllText(Arquivo, Original.Replace("<modelo>9</modelo>", "<modelo>" & Modelo & "</modelo>"))
+        ' The printer's configuration file as installed: the run writes the printer's serial and GT into it.
+        Dim Configuracao As String = IO.Path.Combine(IO.Path.GetDirectoryName(Arquivo), "ConfigECF.txt")
+        Dim Instalada As String = IO.File.ReadAllText(Configuracao)
+        Try
+            Return Programa.Executar(AddressOf VenderNoModelo)
+        Finally
+            IO.File.WriteAllText(Configuracao, Instalada)
+            IO.File.WriteAllText(Arquivo, Original)
+            Respondidas.Clear()
+            Vistas.Clear()
+        End Try
+    End Function
+
+    ' The day opens with 100,00 (a supply, 19 "SU"), the item goes to the printer as substitution
+    ' (FF), the cash payment (48, form 01, 20,00) and the closing follow; the receipt keeps the
+    ' printer's number.
+    <Fact>
+    Public Sub ECF_VendeEImprimeCupom()
+        Dim Log As String = IO.Path.Combine(IO.Path.GetTempPath(), "prjPDV.Tests", "comandos.log")
+        IO.File.WriteAllText(Log, "")
+        Dim Textos = VenderComModelo(1)
+        Dim Comandos = IO.File.ReadAllLines(Log)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Contains("19 SU00000000010000", Comandos)
+        Assert.True(Comandos.Any(Function(c) c.StartsWith("09 ") AndAlso c.Contains("PRODUTO PADRAO") AndAlso c.Contains("FF0001000000010000")), String.Join(vbLf, Textos) & vbLf & String.Join(vbLf, Comandos))
+        Assert.Contains("48 0100000000002000", Comandos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 10,00, VL_TROCO 10,00, NR_CUPOM_FISCAL ") AndAlso Not t.Contains("NR_CUPOM_FISCAL 0,00"))
+    End Sub
+
 End Class

@@ -14,6 +14,10 @@ Public NotInheritable Class ImpressoraNoStandIn
 
     Public Sub New()
         Dim Raiz As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../.."))
+        ' A new printer: no fiscal memory of earlier runs, and no receipt 001 kept open.
+        For Each Arquivo In {"memoria.json", "cupomFiscal.bin"}
+            File.Delete(Path.Combine(Pasta, Arquivo))
+        Next
         Dim Inicio As Process = Process.Start(New ProcessStartInfo("bash", """" & Path.Combine(Raiz, "stubs/ecf-printer/start.sh") & """ """ & Pasta & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Dim Porta As String = Inicio.StandardOutput.ReadLine()
         Inicio.WaitForExit()
