@@ -75,3 +75,76 @@ VALUES (0, 'SEM VENDEDOR', 'SEM VENDEDOR', 3550308, 1, 0, 0, 1, 0, 0);
 
 -- The product code the company's DANFEs print (0: the material's own code).
 UPDATE TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = 0 WHERE CD_EMPRESA = 1;
+
+-- PROCEDURE_CALCULA_ESTOQUE empresa, origem, lançamento, item, data (yyMMdd), filial, material, as the
+-- till calls it after an item is sold or cancelled (origin 44, a PDV receipt item): the material's
+-- available stock at the branch becomes the stock registered on the product less what the branch's
+-- receipts sold of it (items not cancelled, on receipts not cancelled: CD_STATUS 4), and the kardex
+-- keeps one line per document item with the balance after it.
+CREATE FUNCTION PROCEDURE_CALCULA_ESTOQUE(p_empresa integer, p_origem integer, p_lancamento integer, p_item integer,
+                                          p_data text, p_filial integer, p_material bigint) RETURNS void LANGUAGE plpgsql AS $$
+DECLARE v_saldo numeric(18,4);
+BEGIN
+  SELECT COALESCE(MAX(M.NR_ESTOQUE_DISPONIVEL), 0) - COALESCE((SELECT SUM(I.NR_QUANTIDADE) FROM TBL_PDV_ITENS I
+           INNER JOIN TBL_PDV P ON P.CD_PDV = I.CD_PDV
+           WHERE I.CD_MATERIAL = p_material AND P.CD_EMPRESA = p_empresa AND P.CD_FILIAL = p_filial
+             AND NOT COALESCE(I.X_CANCELADO, false) AND COALESCE(P.CD_STATUS, 0) <> 4), 0)
+    INTO v_saldo FROM TBL_MATERIAIS M WHERE M.CD_MATERIAL = p_material;
+  UPDATE TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = v_saldo
+   WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material;
+  IF NOT FOUND THEN
+    INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (p_empresa, p_filial, p_material, v_saldo);
+  END IF;
+  DELETE FROM TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
+  INSERT INTO TBL_MATERIAIS_KARDEX_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, DT_HORA_LCTO, NR_SALDO)
+  VALUES (p_empresa, p_filial, p_material, p_origem, p_lancamento, p_item, to_timestamp(p_data, 'YYMMDD'), LOCALTIMESTAMP(3), v_saldo);
+END $$;
+
+-- Two products in a subgroup (the item discount looks promotions up by subgroup).
+INSERT INTO TBL_MATERIAIS_GRUPO (CD_GRUPO, DS_GRUPO) VALUES (1, 'GERAL');
+INSERT INTO TBL_MATERIAIS_SUBGRUPO (CD_SUBGRUPO, CD_GRUPO, DS_SUBGRUPO) VALUES (1, 1, 'GERAL');
+UPDATE TBL_MATERIAIS SET CD_SUBGRUPO = 1 WHERE CD_MATERIAL = 1;
+INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_GENERO, NR_SITTRIBUTARIA_ECF,
+                           AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO, CD_SUBGRUPO)
+VALUES (2, 'PRODUTO DOIS', 'PRODUTO DOIS', '7891234567901', 1, '21069090', '00', '21', 'F', 0, 5.00, 100, 1, 1, 0, 1);
+SELECT setval(pg_get_serial_sequence('dbo.' || t, c), 10) FROM (VALUES ('tbl_materiais', 'cd_material'),
+  ('tbl_materiais_grupo', 'cd_grupo'), ('tbl_materiais_subgrupo', 'cd_subgrupo')) AS s(t, c);
+
+-- A card payment method paid through the TEF, with the card network's entity.
+INSERT INTO TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR)
+VALUES (5, 'REDE DE CARTOES', 'REDE DE CARTOES', 3550308, 1, 0, 1, 0, 0, 0);
+INSERT INTO TBL_FINANCEIRO_FORMAS_PAGAMENTO (CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO_ECF, DS_ABREVIACAO,
+                                             CD_TIPO_PAGAMENTO, X_PDV, X_ATIVO, X_TEF, CD_ENTIDADE_TEF)
+VALUES (2, 'CARTAO', 'Cartao', 'CAR', 3, 1, 1, 1, 5);
+SELECT setval(pg_get_serial_sequence('dbo.' || t, c), 10) FROM (VALUES ('tbl_entidades', 'cd_entidade'),
+  ('tbl_financeiro_formas_pagamento', 'cd_forma_pagamento')) AS s(t, c);
+
+-- The administrator may give discounts, cancel items and move cash at the till.
+UPDATE TBL_USUARIOS SET X_PERMITE_DESCONTO_PDV = 1, X_PERMITE_DESCONTO_ITEM_PDV = 1, X_PERMITE_SUPRIMENTO = 1, X_PERMITE_SANGRIA = 1,
+  X_CANCELA_ITEM_CUPOM_FISCAL = 1 WHERE CD_CODUSUARIO = 1;
+
+-- The till books its withdrawals (sangria) as transfers from its cash account to the safe, and
+-- its top-ups (suprimento) as transfers from the safe into the operator's cash account.
+INSERT INTO TBL_FINANCEIRO_CONTA_CORRENTE (CD_CONTA_CORRENTE, DS_CONTA_CORRENTE) VALUES (2, 'COFRE');
+INSERT INTO TBL_CONTABIL_HISTORICO (CD_HISTORICO, DS_HISTORICO, X_ATIVO) VALUES (2, 'SANGRIA DE CAIXA', 1);
+UPDATE TBL_PDV_IMPRESSORAS SET X_CONTABILIZA_SANGRIA = 1, X_CONTABILIZA_SUPRIMENTO = 1, CD_CONTA_CORRENTE_SANGRIA = 2, CD_HISTORICO_SANGRIA = 2
+WHERE CD_IMPRESSORA = 1;
+
+-- The till's SAT CF-e series and the branch's activated SAT device (0, the SEFAZ emulator; its
+-- activation key),
+-- for a till set to model 11.
+UPDATE TBL_PDV_IMPRESSORAS SET CD_SERIE_SAT_CFE = 1 WHERE CD_IMPRESSORA = 1;
+-- NR_CNPJCPF is the branch's CNPJ ciphered as the licence row holds it; the software house is
+-- the company itself; the signature is the AC's (sign-ac) text the CF-e carries.
+INSERT INTO TBL_SAT_ATIVACAO (CD_EMPRESA, CD_FILIAL, CD_EQUIPAMENTO, CD_ATIVACAO, CD_UF_IBGE, X_ATIVADO, DS_LAYOUT, X_ATIVO_MFE,
+                              NR_CNPJCPF, NR_CPFCNPJ_ENTIDADE)
+VALUES (1, 1, 0, '12345678', '35', 1, '0.07', 0, '8AjsK56sC1e5ad1SxHPdGQ==', '11.222.333/0001-81');
+INSERT INTO TBL_SAT_ASSINATURA (CD_EMPRESA, CD_FILIAL, DS_ASSINATURA) VALUES (1, 1, 'SGR-SAT SISTEMA DE GESTAO E RETAGUARDA DO SAT');
+
+-- A fiscal-printer till (model 1) of the branch: printer 2, the stand-in printer of stubs/ecf-printer
+-- (its serial number), with printer 1's settings and accounts; ConfigECF.txt authorises it.
+INSERT INTO TBL_PDV_IMPRESSORAS_MODELOS (CD_MODELO, DS_MODELO) VALUES (1, 'ECF');
+CREATE TEMP TABLE IMPRESSORA_ECF AS SELECT * FROM TBL_PDV_IMPRESSORAS WHERE CD_IMPRESSORA = 1;
+UPDATE IMPRESSORA_ECF SET CD_IMPRESSORA = 2, DS_IMPRESSORA = 'ECF 01', CD_MODELO = 1, NR_SERIE = 'BE030123456789012345', X_NFCE = 0;
+INSERT INTO TBL_PDV_IMPRESSORAS SELECT * FROM IMPRESSORA_ECF;
+DROP TABLE IMPRESSORA_ECF;

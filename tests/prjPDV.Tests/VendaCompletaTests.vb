@@ -1,0 +1,306 @@
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' The whole sale on the NFC-e till, begun behind the licence check as VendaTests does, with the
+''' keys and dialogs the operator uses: three items read by bar code (the second with quantity 2),
+''' an item discount (Ctrl+D), the third item cancelled (F4), the customer's CPF (Shift+I), the
+''' closing (F5) with a total discount (Ctrl+F4), a card payment the TEF refuses (the dedicated TEF
+''' set as a granted licence sets it) and then cash. The dialogs are answered as they open.
+''' </summary>
+Public Class VendaCompletaTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    Private Shared ReadOnly Respostas As New Dictionary(Of String, Action(Of Form))
+    Private Shared Relogio As Timer
+    Private Shared ReadOnly Respondidas As New Dictionary(Of Form, Integer)
+    Private Shared ReadOnly Vistas As New Dictionary(Of Form, Integer)
+
+    Private Shared Function Incrementar(f As Form) As Integer
+        Vistas(f) += 1
+        Return Vistas(f)
+    End Function
+
+    ' A dialog the program opens modally is answered on the message loop it runs.
+    Private Shared Sub Responder(Nome As String, Resposta As Action(Of Form))
+        Respostas(Nome) = Resposta
+        If Relogio IsNot Nothing Then Return
+        Relogio = New Timer With {.Interval = 50}
+        AddHandler Relogio.Tick, Sub()
+                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                         Dim r As Action(Of Form) = Nothing
+                                         If f.Visible AndAlso Respostas.TryGetValue(f.Name, r) AndAlso Vistas.ContainsKey(f) AndAlso Incrementar(f) > 10 Then
+                                             ' Answered once its load (which lets messages through) is over.
+                                             Respostas.Remove(f.Name)
+                                             Respondidas(f) = 0
+                                             ' Posted, so that the answer runs on the dialog's loop and not inside the timer.
+                                             Dim Dialogo = f
+                                             f.BeginInvoke(New MethodInvoker(Sub()
+                                                                                 Try
+                                                                                     r(Dialogo)
+                                                                                 Catch ex As Exception
+                                                                                     Programa.Anotar("Exceção: " & ex.ToString())
+                                                                                 End Try
+                                                                             End Sub))
+                                         ElseIf f.Visible AndAlso Respostas.ContainsKey(f.Name) AndAlso Not Vistas.ContainsKey(f) Then
+                                             Vistas(f) = 0
+                                         ElseIf f.Visible AndAlso Respondidas.ContainsKey(f) Then
+                                             ' A dialog that stays open once answered refused the answer.
+                                             Respondidas(f) += 1
+                                             If Respondidas(f) > 40 Then
+                                                 Respondidas.Remove(f)
+                                                 Programa.Anotar("Ficou aberta: " & f.Name)
+                                                 f.Dispose()
+                                             End If
+                                         End If
+                                     Next
+                                 End Sub
+        Relogio.Start()
+    End Sub
+
+    Private Shared Function Campo(Of T As Control)(f As Form, Nome As String) As T
+        Return CType(f.Controls.Find(Nome, True).Single(), T)
+    End Function
+
+    ' The main window, shown here while frm_Logon is still the modal window of the run, is the
+    ' operator's window: Mono leaves it disabled after each dialog closes.
+    Private Shared Sub Pressionar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
+        Principal.Enabled = True
+        VendaTests.Tecla(Principal, New KeyEventArgs(Tecla))
+    End Sub
+
+    Private Shared Sub Ler(Principal As prj_PDV.frm_Principal, Codigo As String, Optional Quantidade As String = "1")
+        Principal.Enabled = True
+        CType(VendaTests.Membro(Principal, "txt_NrQuantidade"), TextBox).Text = Quantidade
+        CType(VendaTests.Membro(Principal, "txt_Codigo_Barra"), TextBox).Text = Codigo
+        GetType(prj_PDV.frm_Principal).GetMethod("txt_Codigo_Barra_KeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).
+            Invoke(Principal, {VendaTests.Membro(Principal, "txt_Codigo_Barra"), New KeyPressEventArgs(ChrW(Keys.Enter))})
+    End Sub
+
+    Private Shared Sub Pagar(Principal As prj_PDV.frm_Principal, Forma As String, Valor As String)
+        Dim Formas = CType(VendaTests.Membro(Principal, "cmb_FormaPagamento"), ComboBox)
+        Formas.SelectedIndex = Formas.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(i).StartsWith(Forma))
+        Principal.Enabled = True
+        Dim Valor_Pagar = CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox)
+        Valor_Pagar.Text = Valor
+        VendaTests.Tecla(Valor_Pagar, New KeyPressEventArgs(ChrW(Keys.Enter)))
+    End Sub
+
+    Private Shared Sub VenderNaNFCe(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Ler(Principal, "7891234567895")
+        Ler(Principal, "7891234567901", "2")
+        Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Programa.Anotar("Cupom: " & Cupom)
+        If Not IsNumeric(Cupom) Then Return
+        Try
+            Responder("frm_Descontos_Acrescimo_Item", Sub(f)
+                                                         Campo(Of TextBox)(f, "txt_NrItem").Text = "1"
+                                                         Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                                         Campo(Of TextBox)(f, "txt_Desconto").Text = "1,00"
+                                                         Campo(Of Button)(f, "Cmd_Confirmar").PerformClick()
+                                                     End Sub)
+            Pressionar(Principal, (Keys.Control Or Keys.D))
+            Responder("frm_Cancelar_Item", Sub(f)
+                                              Campo(Of TextBox)(f, "txt_NrItem").Text = "3"
+                                              Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                          End Sub)
+            Pressionar(Principal, (Keys.F4))
+            Responder("frm_Informar_CPF", Sub(f)
+                                             Campo(Of TextBox)(f, "txt_NrCNPJ").Text = "52998224725"
+                                             Campo(Of TextBox)(f, "txt_Nome").Text = "JOSE DA SILVA"
+                                             Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                         End Sub)
+            Pressionar(Principal, (Keys.Shift Or Keys.I))
+            Pressionar(Principal, (Keys.F5))
+            Responder("frm_Descontos", Sub(f)
+                                          Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                          Campo(Of TextBox)(f, "txt_Desconto").Text = "2,00"
+                                          Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                      End Sub)
+            Pressionar(Principal, (Keys.Control Or Keys.F4))
+            Programa.Anotar("A pagar: " & CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text)
+            ' The dedicated TEF module, as a granted licence sets it.
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_TEF_Dedicado").SetValue(Nothing, "True")
+            Pagar(Principal, "2 - ", CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text)
+            VendaTests.AnotarLinhas("Após cartão: ", "SELECT CD_STATUS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            Pagar(Principal, "1 - ", "50,00")
+            VendaTests.AnotarLinhas("Item: ", "SELECT CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL, VL_DESCONTO_ITEM, X_CANCELADO FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & " ORDER BY CD_ITEM")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_DESCONTO, VL_TOTAL_CUPOM, VL_TROCO, NR_ITENS, NR_CPFCNPJ, X_INFORMOU_CPFCNPJ_CUPOM, NR_TIPO_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            VendaTests.AnotarLinhas("Pago: ", "SELECT CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
+            VendaTests.AnotarLinhas("DANFE: ", "SELECT COUNT(*) AS ITENS, SUM(VL_TOTAL) AS TOTAL FROM DBO.TMP_NFE_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Cupom)
+        Finally
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_TEF_Dedicado").SetValue(Nothing, "")
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_DescontosCancelamentoCpfCartaoRecusadoEDinheiro()
+        Dim Textos = Programa.Executar(AddressOf VenderNaNFCe)
+        Respondidas.Clear()
+        Vistas.Clear()
+        Dim Erros = Textos.Where(Function(t) t.StartsWith("Erro: "))
+        Assert.True(Not Erros.Any(), String.Join(vbLf, Erros))
+        ' The item discount (1,00 on item 1) and the cancelled item 3 (deleted on an NFC-e till, the
+        ' others renumbered); the CPF kept; 19,00 less the total discount of 2,00 is 17,00.
+        Assert.Equal({"Item: CD_ITEM 1,00, CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 1,00, X_CANCELADO False",
+                      "Item: CD_ITEM 2,00, CD_MATERIAL 2,00, NR_QUANTIDADE 2,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 0,00, X_CANCELADO False"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Contains("Confirma Cancelamento do Item 3 ?", Textos)
+        Assert.Contains("A pagar: 17,00", Textos)
+        ' The card the TEF refused leaves the receipt open (status 1); cash then closes it.
+        Assert.Contains("Após cartão: CD_STATUS 1,00", Textos)
+        Assert.Equal({"Fechado: CD_STATUS 2,00, VL_DESCONTO 2,00, VL_TOTAL_CUPOM 17,00, VL_TROCO 33,00, NR_ITENS 2,00, NR_CPFCNPJ 529.982.247-25, X_INFORMOU_CPFCNPJ_CUPOM True, NR_TIPO_NFE 9,00",
+                      "Pago: CD_FORMA_PAGAMENTO 1,00, VL_PAGAMENTO 50,00, VL_TROCO 33,00",
+                      "DANFE: ITENS 2,00, TOTAL 20,00"}, Textos.Where(Function(t) t.StartsWith("Fechado: ") OrElse t.StartsWith("Pago: ") OrElse t.StartsWith("DANFE: ")))
+    End Sub
+
+    ' A message box of the program answered Yes: the run's own closer (Programa) is held meanwhile.
+    Private Shared Sub Confirmar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
+        Dim Fechador = CType(GetType(Programa).GetField("Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Timer)
+        Fechador.Stop()
+        Try
+            Responder("", Sub(f)
+                              Programa.Anotar(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                              f.DialogResult = DialogResult.Yes
+                          End Sub)
+            Pressionar(Principal, Tecla)
+        Finally
+            Respostas.Remove("")
+            Fechador.Start()
+        End Try
+    End Sub
+
+    ' The cash session of a user with a cash account: opened (Ctrl+F11), a cash sale of 10,00, a
+    ' top-up of 50,00 (F8), a withdrawal of 20,00 (F9), the till's closing withdrawal of 40,00
+    ' (F11), each typed in frm_Sangria_Suprimento, and the session closed (Ctrl+F11) with its totals.
+    Private Shared Sub MovimentarCaixa(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Dim Cupom As String = "0"
+        For Each Tabela In {"TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", "TBL_FINANCEIRO_CAIXA"}
+            VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela)
+        Next
+        ' The user works on the cash account 1 (the till's), so the till asks for an open cash session.
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET CD_CONTA_CORRENTE = 1 WHERE CD_CODUSUARIO = 1")
+        Try
+            Confirmar(Principal, Keys.Control Or Keys.F11)
+            Ler(Principal, "7891234567895")
+            Cupom = VendaTests.Membro(Principal, "st_PDV").Text
+            Pressionar(Principal, Keys.F5)
+            Pagar(Principal, "1 - ", "10,00")
+            For Each Passo In {Tuple.Create(Keys.F8, "50,00"), Tuple.Create(Keys.F9, "20,00"), Tuple.Create(Keys.F11, "40,00")}
+                Dim Valor = Passo.Item2
+                Responder("frm_Sangria_Suprimento", Sub(f)
+                                                       Campo(Of TextBox)(f, "txt_Valor").Text = Valor
+                                                       Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                                   End Sub)
+                Pressionar(Principal, Passo.Item1)
+            Next
+            VendaTests.AnotarLinhas("Transferência: ", "SELECT CD_CONTA_CORRENTE_SAIDA, CD_CONTA_CORRENTE_ENTRADA, VL_TRANSFERENCIA FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS ORDER BY VL_TRANSFERENCIA")
+            VendaTests.AnotarLinhas("Lançamento: ", "SELECT CD_CONTA_CORRENTE, VL_ENTRADA FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS")
+            Confirmar(Principal, Keys.Control Or Keys.F11)
+            VendaTests.AnotarLinhas("Caixa: ", "SELECT COUNT(*) AS FECHADOS FROM DBO.TBL_FINANCEIRO_CAIXA WHERE DT_FECHAMENTO IS NOT NULL")
+        Finally
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            Next
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET CD_CONTA_CORRENTE = NULL WHERE CD_CODUSUARIO = 1")
+            For Each Tabela In {"TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", "TBL_FINANCEIRO_CAIXA", "TBL_PDV_DEMAIS_DOCUMENTOS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Caixa_AberturaVendaSuprimentoSangriaEFechamento()
+        Dim Textos = Programa.Executar(AddressOf MovimentarCaixa)
+        Respondidas.Clear()
+        Vistas.Clear()
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        ' The top-up comes from the safe (2) into the till's cash (1); the withdrawal and the
+        ' closing withdrawal go back to the safe.
+        Assert.Equal({"Transferência: CD_CONTA_CORRENTE_SAIDA 1,00, CD_CONTA_CORRENTE_ENTRADA 2,00, VL_TRANSFERENCIA 20,00",
+                      "Transferência: CD_CONTA_CORRENTE_SAIDA 1,00, CD_CONTA_CORRENTE_ENTRADA 2,00, VL_TRANSFERENCIA 40,00",
+                      "Transferência: CD_CONTA_CORRENTE_SAIDA 2,00, CD_CONTA_CORRENTE_ENTRADA 1,00, VL_TRANSFERENCIA 50,00"}, Textos.Where(Function(t) t.StartsWith("Transferência: ")))
+        ' The closing shows the day's cash sale, the top-up and the withdrawals, and closes.
+        Assert.Contains(Textos, Function(t) t.StartsWith("Caixa ") AndAlso t.Contains("Vendas DINHEIRO: 10,00" & vbCrLf & "Suprimentos: 50,00" & vbCrLf & "Sangrias: 60,00" & vbCrLf & "Saldo em dinheiro: 0,00"))
+        Assert.Contains("Caixa: FECHADOS 1,00", Textos)
+    End Sub
+
+    ' A cash sale of one item on another till model: the fiscal printer (1) prints the receipt on
+    ' the stand-in printer of stubs/ecf-printer; a SAT till (11) would send the CF-e in
+    ' frm_SATCFe_Transmitir.
+    Private Shared Sub VenderNoModelo(Logon As Form)
+        ' A fiscal printer's day begins with the cash opening (Abrir_Caixa_Global) as the window loads.
+        Responder("frm_Sangria_Suprimento", Sub(f)
+                                               Programa.Anotar("Abertura: " & f.Text)
+                                               Campo(Of TextBox)(f, "txt_Valor").Text = "100,00"
+                                               Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                           End Sub)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Programa.Anotar("Cupom: " & Cupom)
+        If Not IsNumeric(Cupom) Then Return
+        Try
+            Responder("frm_SATCFe_Transmitir", Sub(f) Campo(Of Button)(f, "btn_Transmitir").PerformClick())
+            Pressionar(Principal, Keys.F5)
+            Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, VL_TROCO, NR_CUPOM_FISCAL, DS_CHAVE_CONSULTA_SAT, CD_STATUS_NFE_RETORNO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Finally
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    ' The till's model is the one config_pdv.xml beside the program names.
+    Private Shared Function VenderComModelo(Modelo As Integer) As List(Of String)
+        Dim Arquivo As String = IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(Programa).Assembly.CodeBase).LocalPath), "config_pdv.xml")
+        Dim Original As String = IO.File.ReadAllText(Arquivo)
+        IO.File.WriteAllText(Arquivo, Original.Replace("<modelo>9</modelo>", "<modelo>" & Modelo & "</modelo>"))
+        ' The printer's configuration file as installed: the run writes the printer's serial and GT into it.
+        Dim Configuracao As String = IO.Path.Combine(IO.Path.GetDirectoryName(Arquivo), "ConfigECF.txt")
+        Dim Instalada As String = IO.File.ReadAllText(Configuracao)
+        Try
+            Return Programa.Executar(AddressOf VenderNoModelo)
+        Finally
+            IO.File.WriteAllText(Configuracao, Instalada)
+            IO.File.WriteAllText(Arquivo, Original)
+            Respondidas.Clear()
+            Vistas.Clear()
+        End Try
+    End Function
+
+    ' The day opens with 100,00 (a supply, 19 "SU"), the item goes to the printer as substitution
+    ' (FF), the cash payment (48, form 01, 20,00) and the closing follow; the receipt keeps the
+    ' printer's number.
+    <Fact>
+    Public Sub ECF_VendeEImprimeCupom()
+        Dim Log As String = IO.Path.Combine(IO.Path.GetTempPath(), "prjPDV.Tests", "comandos.log")
+        IO.File.WriteAllText(Log, "")
+        Dim Textos = VenderComModelo(1)
+        Dim Comandos = IO.File.ReadAllLines(Log)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Contains("19 SU00000000010000", Comandos)
+        Assert.True(Comandos.Any(Function(c) c.StartsWith("09 ") AndAlso c.Contains("PRODUTO PADRAO") AndAlso c.Contains("FF0001000000010000")), String.Join(vbLf, Textos) & vbLf & String.Join(vbLf, Comandos))
+        Assert.Contains("48 0100000000002000", Comandos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 10,00, VL_TROCO 10,00, NR_CUPOM_FISCAL ") AndAlso Not t.Contains("NR_CUPOM_FISCAL 0,00"))
+    End Sub
+
+End Class
