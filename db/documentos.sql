@@ -107,3 +107,10 @@ CREATE TABLE TMP_PDV_PRE_VENDA_MESCLADA (
   VL_ACRESCIMO numeric(18,4),
   X_CANCELADO boolean
 );
+
+-- A pre-sale is saved unmerged: frm_Pre_Venda writes no merge flag, and frm_Importar_Pre_Venda
+-- and frm_Mesclar_PreVenda read it as a flag (X_PRE_VENDA_MESCLADA = 0).
+ALTER TABLE TBL_PDV_PRE_VENDA ALTER X_PRE_VENDA_MESCLADA SET DEFAULT false;
+-- A receipt is opened out of contingency until its NFC-e is kept offline (Verificar_Status_NFCe_SAT_CFe
+-- reads the flag of a receipt just opened by an import).
+ALTER TABLE TBL_PDV ALTER X_CUPOM_CONTINGENCIA SET DEFAULT false;

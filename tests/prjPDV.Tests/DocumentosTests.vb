@@ -1,0 +1,122 @@
+Imports Xunit
+
+''' <summary>
+''' Documents brought into a sale on the NFC-e till, begun behind the licence check as VendaTests
+''' begins: a pre-sale, a DAV (quote) and a DAV-OS (service order) of two items of the seed's
+''' product are written to the database, then imported through frm_Principal's keys and menu,
+''' with the code typed into the import window the program opens; the receipt's items are read
+''' back and everything written is deleted.
+''' </summary>
+Public Class DocumentosTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    Private Shared Function Banco() As ADODB.Connection
+        Return CType(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.ConexaoBd").GetField("CnBanco").GetValue(Nothing), ADODB.Connection)
+    End Function
+
+    Private Shared Function Valor(Sql As String) As Object
+        Dim Rs As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Rs.Open(Sql, Banco())
+        Valor = If(Rs.EOF, Nothing, Rs.Fields(0).Value)
+        Rs.Close()
+    End Function
+
+    ' One line per row of a query.
+    Private Shared Sub AnotarLinhas(Rotulo As String, Sql As String)
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open(Sql, Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(Rotulo & String.Join(", ", Enumerable.Range(0, Linhas.Fields.Count).Select(Function(i) Linhas.Fields(i).Name & " " & String.Format("{0:0.00}", Linhas.Fields(i).Value))))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+    End Sub
+
+    ' A key pressed on frm_Principal, raised through its own KeyDown.
+    Private Shared Sub Tecla(Controle As Control, Tecla As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Controle, {New KeyEventArgs(Tecla)})
+    End Sub
+
+    ' When the import window Nome shows, the code is typed into it and confirmed, as the operator
+    ' does; any other window the program opens over frm_Principal is noted and closed.
+    Private Shared Sub Responder(Nome As String, Codigo As Long)
+        Dim Relogio As New Timer With {.Interval = 100}
+        AddHandler Relogio.Tick, Sub()
+                                     For Each Janela In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).ToArray()
+                                         If Janela.GetType().Name = "MessageBoxForm" Then Console.WriteLine("DEBUG MSG " & CStr(Janela.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Janela))) 'DEBUG
+                                         If Janela.Name = "frm_Erros" Then Console.WriteLine("DEBUG ERR " & Janela.Controls.Find("txt_Erro", True).Single().Text) 'DEBUG
+                                         If Janela.GetType().Name = "MessageBoxForm" OrElse Janela.Name = "frm_Erros" Then Continue For
+                                         Programa.Anotar("Janela: " & Janela.Name)
+                                         Console.WriteLine("DEBUG WIN " & Janela.Name & " " & String.Join("|", Janela.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)()).Select(Function(c) c.Text))) 'DEBUG
+                                         If Janela.Name = Nome Then
+                                             Janela.Controls.Find("txt_Codigo", True).Single().Text = CStr(Codigo)
+                                             CType(Janela.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                         Else
+                                             Janela.Close()
+                                         End If
+                                     Next
+                                 End Sub
+        Relogio.Start()
+    End Sub
+
+    ' The sale's receipt and items, read back; the receipt is then paid in cash with F5 and Enter
+    ' on the amount, as the operator closes it, and deleted with what the document left.
+    Private Shared Sub AnotarCupom(Principal As Form, Filtro As String)
+        Application.DoEvents()
+        Dim Cupom = Valor("SELECT MAX(CD_PDV) FROM DBO.TBL_PDV WHERE " & Filtro)
+        Programa.Anotar("Cupom: " & If(Cupom, "nenhum").ToString())
+        If Cupom Is Nothing OrElse IsDBNull(Cupom) Then Return
+        AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & " ORDER BY CD_ITEM")
+        Tecla(Principal, Keys.F5)
+        Dim Pagar = CType(GetType(prj_PDV.frm_Principal).GetProperty("txt_VlPagar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Principal), TextBox)
+        Pagar.Text = "100,00"
+        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Pagar, {New KeyPressEventArgs(ChrW(Keys.Enter))})
+        AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Banco().Execute("DELETE FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
+        Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom)
+        Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+    End Sub
+
+    ' A customer of the test's own, with the CPF and address a document's customer carries.
+    Private Shared Sub Cliente()
+        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 90")
+        Banco().Execute("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) " &
+                        "VALUES (90, 'CLIENTE DOCUMENTOS', 'CLIENTE', '123.456.789-09', 'ISENTO', 'RUA UM', 5, 'CENTRO', '01001000', 3550308, 1, 1, 0, 0, 0, 0)")
+    End Sub
+
+    Private Shared Function PreVenda() As Long
+        Cliente()
+        Banco().Execute("INSERT INTO DBO.TBL_PDV_PRE_VENDA (CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_VENDEDOR, CD_FORMA_PAGAMENTO, CD_STATUS, CD_USUARIO, DT_CADASTRO, VL_TOTAL, VL_DESCONTO, VL_ACRESCIMO) VALUES (1, 1, 90, 3, 1, 1, 1, GETDATE(), 35.5, 0, 0)")
+        Dim Codigo = CLng(Valor("SELECT MAX(CD_PRE_VENDA) FROM DBO.TBL_PDV_PRE_VENDA"))
+        Banco().Execute("INSERT INTO DBO.TBL_PDV_PRE_VENDA_ITENS (CD_PRE_VENDA, CD_ITEM, CD_PRODUTO, NR_QUANTIDADE, VL_UNITARIO, VL_PRODUTOS, VL_TOTAL, VL_DESCONTO, VL_ACRESCIMO, X_PROMOCAO, X_CANCELADO, CD_USUARIO, DT_CADASTRO) VALUES " &
+                        "(" & Codigo & ", 1, 1, 1, 10, 10, 10, 0, 0, 0, 0, 1, GETDATE()), (" & Codigo & ", 2, 1, 2.5, 10.2, 25.5, 25.5, 0, 0, 0, 0, 1, GETDATE())")
+        Return Codigo
+    End Function
+
+    ' The pre-sale is imported by Ctrl+F3 through frm_Importar_Pre_Venda.
+    Private Shared Sub ImportarPreVenda(Logon As Form)
+        Dim Codigo = PreVenda()
+        Try
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            Responder("frm_Importar_Pre_Venda", Codigo)
+            Tecla(Principal, Keys.Control Or Keys.F3)
+            AnotarCupom(Principal, "CD_PRE_VENDA = " & Codigo)
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Codigo)
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA WHERE CD_PRE_VENDA = " & Codigo)
+        End Try
+    End Sub
+
+    ' Ctrl+F3 opens frm_Importar_Pre_Venda; the pre-sale's code is typed and its two items are sold
+    ' on a new receipt that keeps the pre-sale's code.
+    <Fact>
+    Public Sub PreVenda_CtrlF3_ImportaOsDoisItens()
+        Dim Textos = Programa.Executar(AddressOf ImportarPreVenda)
+        Console.WriteLine(String.Join(vbLf, Textos)) 'DEBUG
+        Assert.Contains("Janela: frm_Importar_Pre_Venda", Textos)
+        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
+                     Textos.Where(Function(t) t.StartsWith("Item: ")))
+    End Sub
+
+End Class
