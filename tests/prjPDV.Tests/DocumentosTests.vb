@@ -39,13 +39,15 @@ Public Class DocumentosTests
 
     ' When the import window Nome shows, the code is typed into it and confirmed, as the operator
     ' does; any other window the program opens over frm_Principal is noted and closed.
+    Private Shared Relogio As Timer
+
     Private Shared Sub Responder(Nome As String, Codigo As Long)
-        Dim Relogio As New Timer With {.Interval = 100}
+        Relogio = New Timer With {.Interval = 100}
         AddHandler Relogio.Tick, Sub()
                                      For Each Janela In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).ToArray()
                                          If Janela.GetType().Name = "MessageBoxForm" Then Console.WriteLine("DEBUG MSG " & CStr(Janela.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Janela))) 'DEBUG
                                          If Janela.Name = "frm_Erros" Then Console.WriteLine("DEBUG ERR " & Janela.Controls.Find("txt_Erro", True).Single().Text) 'DEBUG
-                                         If Janela.GetType().Name = "MessageBoxForm" OrElse Janela.Name = "frm_Erros" Then Continue For
+                                         If {"MessageBoxForm", "LoginView"}.Contains(Janela.GetType().Name) OrElse {"frm_Erros", "frm_Empresa_Selecao"}.Contains(Janela.Name) Then Continue For
                                          Programa.Anotar("Janela: " & Janela.Name)
                                          Console.WriteLine("DEBUG WIN " & Janela.Name & " " & String.Join("|", Janela.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)()).Select(Function(c) c.Text))) 'DEBUG
                                          If Janela.Name = Nome Then
@@ -64,6 +66,7 @@ Public Class DocumentosTests
     Private Shared Sub AnotarCupom(Principal As Form, Filtro As String)
         Application.DoEvents()
         Dim Cupom = Valor("SELECT MAX(CD_PDV) FROM DBO.TBL_PDV WHERE " & Filtro)
+        Relogio.Dispose()
         Programa.Anotar("Cupom: " & If(Cupom, "nenhum").ToString())
         If Cupom Is Nothing OrElse IsDBNull(Cupom) Then Return
         AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & " ORDER BY CD_ITEM")
@@ -117,6 +120,56 @@ Public Class DocumentosTests
         Assert.Contains("Janela: frm_Importar_Pre_Venda", Textos)
         Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
                      Textos.Where(Function(t) t.StartsWith("Item: ")))
+    End Sub
+
+    ' A quote (DAV) of the same two items.
+    Private Shared Function Orcamento() As Long
+        Cliente()
+        Banco().Execute("INSERT INTO DBO.TBL_ORCAMENTOS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_VENDEDOR, CD_FORMA_PAGAMENTO, CD_STATUS, CD_USUARIO, DT_CADASTRO, DT_EMISSAO, VL_MATERIAIS, VL_TOTAL, VL_DESCONTO, VL_FRETE, DS_OBS) " &
+                        "VALUES (1, 1, 90, 3, 1, 1, 1, GETDATE(), GETDATE(), 35.5, 35.5, 0, 0, '')")
+        Dim Codigo = CLng(Valor("SELECT MAX(CD_ORCAMENTO) FROM DBO.TBL_ORCAMENTOS"))
+        Banco().Execute("INSERT INTO DBO.TBL_ORCAMENTOS_ITENS (CD_ORCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_PRODUTOS, VL_TOTAL, VL_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO, X_PROMOCAO, X_CANCELADO, CD_USUARIO, DT_CADASTRO) VALUES " &
+                        "(" & Codigo & ", 1, 1, 'PRODUTO PADRAO', 'UN', 1, 10, 10, 10, 0, 0, 0, 0, 0, 1, GETDATE()), (" & Codigo & ", 2, 1, 'PRODUTO PADRAO', 'UN', 2.5, 10.2, 25.5, 25.5, 0, 0, 0, 0, 0, 1, GETDATE())")
+        Return Codigo
+    End Function
+
+    ' The DAV is imported through frm_Importar_DAV, opened by Ctrl+F8 or by the Fiscal menu's item.
+    Private Shared Sub ImportarDav(Pelo_Menu As Boolean)
+        Dim Codigo = Orcamento()
+        Try
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            Responder("frm_Importar_DAV", Codigo)
+            If Pelo_Menu Then
+                CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Fiscal_AbrirDAV", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Principal), ToolStripItem).PerformClick()
+            Else
+                Tecla(Principal, Keys.Control Or Keys.F8)
+            End If
+            AnotarCupom(Principal, "CD_DAV = " & Codigo)
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Codigo)
+            Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Codigo)
+        End Try
+    End Sub
+
+    Private Shared Sub ImportarDavPelaTecla(Logon As Form)
+        ImportarDav(False)
+    End Sub
+
+    Private Shared Sub ImportarDavPeloMenu(Logon As Form)
+        ImportarDav(True)
+    End Sub
+
+    ' Ctrl+F8 and the menu item both sell the DAV's two items on a receipt that keeps its code.
+    <Fact>
+    Public Sub Dav_CtrlF8EMenu_ImportamOsDoisItens()
+        For Each Acao As Programa.AcaoLogon In New Programa.AcaoLogon() {AddressOf ImportarDavPelaTecla, AddressOf ImportarDavPeloMenu}
+            Dim Textos = Programa.Executar(Acao)
+            Console.WriteLine(String.Join(vbLf, Textos)) 'DEBUG
+            Assert.Contains("Janela: frm_Importar_DAV", Textos)
+            Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
+                         Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Next
     End Sub
 
 End Class
