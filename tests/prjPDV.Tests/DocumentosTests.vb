@@ -40,6 +40,7 @@ Public Class DocumentosTests
     ' When the import window Nome shows, the code is typed into it and confirmed, as the operator
     ' does; any other window the program opens over frm_Principal is noted and closed.
     Private Shared Relogio As Timer
+    Private Shared ReadOnly Vistas As New List(Of Form)
 
     Private Shared Sub Responder(Nome As String, Codigo As Long)
         Relogio = New Timer With {.Interval = 100}
@@ -48,6 +49,12 @@ Public Class DocumentosTests
                                          If Janela.GetType().Name = "MessageBoxForm" Then Console.WriteLine("DEBUG MSG " & CStr(Janela.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Janela))) 'DEBUG
                                          If Janela.Name = "frm_Erros" Then Console.WriteLine("DEBUG ERR " & Janela.Controls.Find("txt_Erro", True).Single().Text) 'DEBUG
                                          If {"MessageBoxForm", "LoginView"}.Contains(Janela.GetType().Name) OrElse {"frm_Erros", "frm_Empresa_Selecao"}.Contains(Janela.Name) Then Continue For
+                                         ' A window still open a few seconds after its answer is closed.
+                                         If Vistas.Contains(Janela) Then
+                                             If Vistas.Where(Function(v) v Is Janela).Count() > 30 Then Janela.Close() Else Vistas.Add(Janela)
+                                             Continue For
+                                         End If
+                                         Vistas.Add(Janela)
                                          Programa.Anotar("Janela: " & Janela.Name)
                                          Console.WriteLine("DEBUG WIN " & Janela.Name & " " & String.Join("|", Janela.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)()).Select(Function(c) c.Text))) 'DEBUG
                                          If Janela.Name = Nome Then
@@ -170,6 +177,45 @@ Public Class DocumentosTests
             Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
                          Textos.Where(Function(t) t.StartsWith("Item: ")))
         Next
+    End Sub
+
+    ' A service order (DAV-OS) of the same two items.
+    Private Shared Function OrdemServico() As Long
+        Cliente()
+        Banco().Execute("INSERT INTO DBO.TBL_ORDEM_SERVICO (CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_VENDEDOR, CD_FORMA_PAGAMENTO, CD_STATUS, CD_USUARIO, DT_CADASTRO, DT_EMISSAO, VL_PRODUTOS, VL_SERVICOS, VL_TOTAL, VL_DESCONTO, VL_FRETE, DS_OBS) " &
+                        "VALUES (1, 1, 90, 3, 1, 1, 1, GETDATE(), GETDATE(), 35.5, 0, 35.5, 0, 0, '')")
+        Dim Codigo = CLng(Valor("SELECT MAX(CD_ORDEM) FROM DBO.TBL_ORDEM_SERVICO"))
+        Banco().Execute("INSERT INTO DBO.TBL_ORDEM_SERVICO_ITENS (CD_ORDEM, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_PRODUTOS, VL_TOTAL, VL_LIQUIDO, VL_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO, X_PROMOCAO, X_CANCELADO, CD_USUARIO, DT_CADASTRO) VALUES " &
+                        "(" & Codigo & ", 1, 1, 'PRODUTO PADRAO', 'UN', 1, 10, 10, 10, 10, 0, 0, 0, 0, 0, 1, GETDATE()), (" & Codigo & ", 2, 1, 'PRODUTO PADRAO', 'UN', 2.5, 10.2, 25.5, 25.5, 25.5, 0, 0, 0, 0, 0, 1, GETDATE())")
+        Return Codigo
+    End Function
+
+    Private Shared Sub ImportarDavOs(Logon As Form)
+        Dim Codigo = OrdemServico()
+        Try
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            ' DAV-OS are imported on a till that searches products by their code.
+            Dim Tipo = GetType(prj_PDV.frm_Principal)
+            Tipo.Assembly.GetType("prj_PDV.Variaveis").GetField("Ds_Pesquisa_Produto").SetValue(Nothing, "2")
+            Tipo.GetMethod("DefinirLabelPesquisa", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal, Nothing)
+            Responder("frm_Importar_DAV_OS", Codigo)
+            Tecla(Principal, Keys.Control Or Keys.F9)
+            AnotarCupom(Principal, "CD_DAV_OS = " & Codigo)
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = " & Codigo)
+            Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo)
+        End Try
+    End Sub
+
+    ' Ctrl+F9 opens frm_Importar_DAV_OS; the order's two items are sold on a receipt that keeps its code.
+    <Fact>
+    Public Sub DavOs_CtrlF9_ImportaOsDoisItens()
+        Dim Textos = Programa.Executar(AddressOf ImportarDavOs)
+        Console.WriteLine(String.Join(vbLf, Textos)) 'DEBUG
+        Assert.Contains("Janela: frm_Importar_DAV_OS", Textos)
+        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
+                     Textos.Where(Function(t) t.StartsWith("Item: ")))
     End Sub
 
 End Class
