@@ -95,6 +95,58 @@ namespace PririroFiscal.Tests
         }
 
         [Fact]
+        public void LeiturasCalculadasDoQueAImpressoraRecebeu()
+        {
+            var informacao = ecf.Impressora.Informacao;
+            ecf.Impressora.RelatoriosFiscais.ImprimirReducaoZ();
+            decimal gt = informacao.GrandeTotal;
+            int reducoes = informacao.NumeroReducoes;
+
+            var cupom = ecf.Impressora.Cupom;
+            cupom.Abrir();
+            cupom.Vender("123", "ARROZ", "01", 2, 5.50m);
+            cupom.Vender("456", "FEIJAO", "02", 1, 8.00m);
+            cupom.CancelarItem();
+            cupom.Totalizar();
+            cupom.EfetuarPagamento("Dinheiro", 11.00m);
+            cupom.Fechar();
+            ecf.Impressora.RelatoriosFiscais.ImprimirReducaoZ();
+
+            Assert.Equal(gt + 19.00m, informacao.GrandeTotal);
+            Assert.Equal(reducoes + 1, informacao.NumeroReducoes);
+            var z = informacao.DadosUltimaReducao;
+            Assert.Equal(informacao.NumeroCupom, z.NumeroCupomReducao);
+            Assert.Equal(DateTime.Today, z.DataMovimento);
+            Assert.Equal(gt + 19.00m, z.GrandeTotal);
+            Assert.Equal(8.00m, z.CancelamentoTotal);
+            Assert.Equal(19.00m, z.VendaBruta);
+            Assert.Equal(11.00m, z.TotalizadoresTributados.Cast<Aliquota>().First().ValorAcumulado);
+            Assert.Equal(DateTime.Today, informacao.DataHoraAtual.Date);
+            Assert.Equal("BE030123456789012345", informacao.NumeroSerie);
+        }
+
+        [Fact]
+        public void ChequeImpressoNaImpressora()
+        {
+            File.WriteAllText(Path.Combine(ecf.Pasta, "bancos.xml"),
+                "<Bancos><ModeloImpressora modelo=\"MP20FI\"> <Cheque banco=\"001\"> " +
+                "<Colunas a=\"1\" b=\"2\" c=\"3\" d=\"4\" e=\"5\" f=\"6\" g=\"7\" h=\"8\"/> " +
+                "<Linhas><Linha a=\"1\" b=\"2\" c=\"3\" d=\"4\" e=\"5\"/></Linhas></Cheque></ModeloImpressora></Bancos>");
+            var modelo = ecf.Impressora.Modelo;
+            ecf.Impressora.Modelo = ModeloImpressora.MP20FI;
+            try
+            {
+                ecf.Impressora.Cheque.Imprimir(1, 150.00m, "FULANO DE TAL", "SAO PAULO", new DateTime(2024, 5, 10), "");
+            }
+            finally
+            {
+                ecf.Impressora.Modelo = modelo;
+            }
+
+            Assert.StartsWith("39 00000000015000FULANO DE TAL", ecf.Comandos().Last());
+        }
+
+        [Fact]
         public void InformacoesDaImpressora()
         {
             var informacao = ecf.Impressora.Informacao;
