@@ -470,6 +470,8 @@ Partial Public Class frm_Principal
 
     Private Sub LogReduçaoZToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LogReduçaoZToolStripMenuItem.Click
         If Get_Cupom_Aberto(True) = False Then
+            ' The printer's code reaches jalneMex.Variaveis.Codigo_Impressora through the connection.
+            ArquivosConexao().Conectar(False)
             Dim logReducaoZ As New frmLogReducaoZ(Variaveis.Codigo_Empresa, Variaveis.Codigo_Filial, jalneMex.Variaveis.Codigo_Impressora)
             logReducaoZ.ShowDialog()
         End If

@@ -11,6 +11,7 @@
  */
 #include <stdlib.h>
 #include <string.h>
+#include <stdio.h>
 #include <time.h>
 
 #define R(code, name) int name(void) { return code; }
@@ -46,7 +47,6 @@ R(1, Pririro_FI_IniciaFechamentoCupom)
 R(1, Pririro_FI_EfetuaFormaPagamento)
 R(1, Pririro_FI_TerminaFechamentoCupom)
 R(1, Pririro_FI_LeituraX)
-R(1, Pririro_FI_ReducaoZ)
 R(1, Pririro_FI_RelatorioGerencial)
 R(1, Pririro_FI_FechaRelatorioGerencial)
 R(1, Pririro_FI_RecebimentoNaoFiscal)
@@ -83,8 +83,9 @@ R(1, Pririro_FI_TotalizaCupomMFD)
 /* BEMAFI32.DLL answers that the program parses. A VB Declare passes a ByVal String as a buffer
  * the caller filled with blanks (Space(n)); the answer is copied over its start, cut to its length
  * and never NUL-terminated, so that the caller's blanks stay behind it as a device's padding does.
- * The device is plain: serial PRIRIRO0000000000001, no receipt open, no reduction pending, the
- * last reduction (CRZ 1, CRO 1, COO 1) dated today, all totals zero. */
+ * The device is plain: serial PRIRIRO0000000000001, no receipt open, no reduction pending, all
+ * totals zero; it keeps only its reduction counter (CRZ), its COO and the date of its last
+ * reduction, yesterday at the start, which Pririro_FI_ReducaoZ moves on to now. */
 static void put(char *b, const char *s)
 {
     size_t n, m;
@@ -93,13 +94,18 @@ static void put(char *b, const char *s)
     memcpy(b, s, m < n ? m : n);
 }
 
-static const char *hoje(const char *formato)
+static int crz = 1, coo = 1;
+static time_t ultima_z;
+
+static const char *quando(time_t t, const char *formato)
 {
-    static char t[32];
-    time_t agora = time(NULL);
-    strftime(t, sizeof t, formato, localtime(&agora));
-    return t;
+    static char s[32];
+    strftime(s, sizeof s, formato, localtime(&t));
+    return s;
 }
+static const char *hoje(const char *formato) { return quando(time(NULL), formato); }
+static const char *ultima(const char *formato) { return quando(ultima_z ? ultima_z : time(NULL) - 86400, formato); }
+static const char *numero(const char *formato, int n) { static char s[16]; snprintf(s, sizeof s, formato, n); return s; }
 
 #define SERIE "PRIRIRO0000000000001"
 #define ZEROS18 "000000000000000000"
@@ -122,15 +128,16 @@ int Pririro_FI_RetornoImpressoraMFD(int *a, int *s1, int *s2, int *s3) { return 
 int Pririro_FI_VerificaEstadoImpressora(int *a, int *s1, int *s2) { return estado(a, s1, s2, NULL); }
 int Pririro_FI_VerificaEstadoImpressoraMFD(int *a, int *s1, int *s2, int *s3) { return estado(a, s1, s2, s3); }
 int Pririro_FI_DataHoraImpressora(char *d, char *h) { put(d, hoje("%d%m%y")); put(h, hoje("%H%M%S")); return 1; }
-int Pririro_FI_DataHoraReducao(char *d, char *h) { put(d, hoje("%d%m%y")); put(h, "000000"); return 1; }
-int Pririro_FI_DataMovimentoUltimaReducaoMFD(char *d) { put(d, hoje("%d%m%y")); return 1; }
+int Pririro_FI_DataHoraReducao(char *d, char *h) { put(d, ultima("%d%m%y")); put(h, ultima("%H%M%S")); return 1; }
+int Pririro_FI_DataMovimentoUltimaReducaoMFD(char *d) { put(d, ultima("%d%m%y")); return 1; }
 int Pririro_FI_DataHoraUltimoDocumentoMFD(char *s) { put(s, hoje("%d%m%y%H%M%S")); return 1; }
-int Pririro_FI_NumeroCupom(char *s) { put(s, "000001"); return 1; }
+int Pririro_FI_NumeroCupom(char *s) { put(s, numero("%06d", coo)); return 1; }
 int Pririro_FI_ContadorCupomFiscalMFD(char *s) { put(s, "000001"); return 1; }
 int Pririro_FI_ContadorRelatoriosGerenciaisMFD(char *s) { put(s, "000000"); return 1; }
 int Pririro_FI_ContadorComprovantesCreditoMFD(char *s) { put(s, "0000"); return 1; }
 int Pririro_FI_NumeroOperacoesNaoFiscais(char *s) { put(s, "000000"); return 1; }
-int Pririro_FI_NumeroReducoes(char *s) { put(s, "0001"); return 1; }
+int Pririro_FI_NumeroReducoes(char *s) { put(s, numero("%04d", crz)); return 1; }
+int Pririro_FI_ReducaoZ(char *d, char *h) { crz++; coo++; ultima_z = time(NULL); return 1; }
 int Pririro_FI_GrandeTotal(char *s) { put(s, ZEROS18); return 1; }
 int Pririro_FI_VendaBruta(char *s) { put(s, ZEROS18); return 1; }
 int Pririro_FI_SubTotal(char *s) { put(s, "00000000000000"); return 1; }
@@ -140,16 +147,22 @@ int Pririro_FI_RetornoAliquotas(char *s) { put(s, "1700"); return 1; }
 /* one record of 58 characters per form: its name in the first 16; the first form is cash */
 int Pririro_FI_VerificaFormasPagamento(char *s) { put(s, "Dinheiro        "); return 1; }
 /* The last reduction as a comma list: field 0 mode, 1 CRZ, 2 COO, 3 CRO (CV0909) */
-int Pririro_FI_DadosUltimaReducaoCV0909(char *s) { put(s, "00,0001,000001,0001,"); return 1; }
-/* The last reduction as a comma list: field 3 the COO of the reduction, field 36 the movement
- * date ddMMyy, the fields between them counters and totals, all zero. */
+int Pririro_FI_DadosUltimaReducaoCV0909(char *s)
+{
+    char t[64];
+    snprintf(t, sizeof t, "00,%04d,%06d,0001,", crz, coo);
+    put(s, t);
+    return 1;
+}
+/* The last reduction as a comma list: field 1 CRO, 2 CRZ, 3 the COO of the reduction, field 36
+ * the movement date ddMMyy, the fields between them counters and totals, all zero. */
 static int dados_reducao(char *s)
 {
     char t[256];
     int i;
-    strcpy(t, "00,0001,0001,000001");
+    snprintf(t, sizeof t, "00,0001,%04d,%06d", crz, coo);
     for (i = 4; i < 36; i++) strcat(t, ",0");
-    strcat(t, ","); strcat(t, hoje("%d%m%y")); strcat(t, ",");
+    strcat(t, ","); strcat(t, ultima("%d%m%y")); strcat(t, ",");
     put(s, t);
     return 1;
 }
