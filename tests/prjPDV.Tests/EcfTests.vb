@@ -28,24 +28,22 @@ Public Class EcfTests
         Dim Pasta = Path.GetDirectoryName(New Uri(GetType(EcfTests).Assembly.CodeBase).LocalPath)
         Dim Config = Path.Combine(Pasta, "config_pdv.xml")
         Dim Original = File.ReadAllText(Config)
+        ' The till rewrites ConfigECF.txt with the printer it met; the next run starts from the shipped one.
+        Dim ConfigECF = Path.Combine(Pasta, "ConfigECF.txt")
+        Dim OriginalECF = File.ReadAllText(ConfigECF)
         File.WriteAllText(Config, "<config><pdv><modelo>" & Modelo & "</modelo></pdv></config>")
         Environment.SetEnvironmentVariable("ECF_TESTE", Modelo & "|" & Serie & "|" & Acao)
         Try
             Return Programa.Executar(AddressOf Caixa)
         Finally
             File.WriteAllText(Config, Original)
+            File.WriteAllText(ConfigECF, OriginalECF)
         End Try
     End Function
 
     Private Shared Sub Caixa(Logon As Form)
         Dim Teste = Environment.GetEnvironmentVariable("ECF_TESTE").Split("|"c)
         Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = " & Teste(0) & ", NR_SERIE = '" & Teste(1) & "', X_NFCE = 0 WHERE CD_IMPRESSORA = 1")
-        Dim Espiao As New Threading.Timer(Sub(o)
-                                              Try
-                                                  IO.File.AppendAllText("/work/wt/i17/.out-forms.txt", Now.ToString("HH:mm:ss") & " " & String.Join(" | ", Application.OpenForms.Cast(Of Form).Select(Function(f) f.Name & ":" & f.Text & ":" & f.Visible & ":" & String.Join(",", f.Controls.Cast(Of Control).Select(Function(c) c.Text).Where(Function(t) t <> "").Take(5)))) & vbLf)
-                                              Catch ex As Exception
-                                              End Try
-                                          End Sub, Nothing, 5000, 5000)
         ' The day's first opening asks for the cash float (frm_Sangria_Suprimento): it is cancelled.
         Dim Relogio As New Timer With {.Interval = 200}
         AddHandler Relogio.Tick, Sub()
@@ -68,9 +66,15 @@ Public Class EcfTests
     End Sub
 
     <Fact>
+    Public Sub Modelo1_CaixaIniciaNaImpressoraFiscal()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "")
+        Assert.Contains("Série: BE030123456789012345", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro:") OrElse t.StartsWith("Exceção:"))
+    End Sub
+
+    <Fact>
     Public Sub Modelo10_CaixaIniciaNaDllDoFabricante()
         Dim Textos = NoCaixa(10, "PRIRIRO0000000000001", "")
-        File.WriteAllLines("/work/wt/i17/.out-modelo10.txt", Textos)
         Assert.Contains("Série: PRIRIRO0000000000001", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro:") OrElse t.StartsWith("Exceção:"))
     End Sub
