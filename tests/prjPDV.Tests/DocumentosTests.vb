@@ -1,0 +1,221 @@
+Imports Xunit
+
+''' <summary>
+''' Documents brought into a sale on the NFC-e till, begun behind the licence check as VendaTests
+''' begins: a pre-sale, a DAV (quote) and a DAV-OS (service order) of two items of the seed's
+''' product are written to the database, then imported through frm_Principal's keys and menu,
+''' with the code typed into the import window the program opens; the receipt's items are read
+''' back and everything written is deleted.
+''' </summary>
+Public Class DocumentosTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    Private Shared Function Banco() As ADODB.Connection
+        Return CType(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.ConexaoBd").GetField("CnBanco").GetValue(Nothing), ADODB.Connection)
+    End Function
+
+    Private Shared Function Valor(Sql As String) As Object
+        Dim Rs As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Rs.Open(Sql, Banco())
+        Valor = If(Rs.EOF, Nothing, Rs.Fields(0).Value)
+        Rs.Close()
+    End Function
+
+    ' One line per row of a query.
+    Private Shared Sub AnotarLinhas(Rotulo As String, Sql As String)
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open(Sql, Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(Rotulo & String.Join(", ", Enumerable.Range(0, Linhas.Fields.Count).Select(Function(i) Linhas.Fields(i).Name & " " & String.Format("{0:0.00}", Linhas.Fields(i).Value))))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+    End Sub
+
+    ' A key pressed on frm_Principal, raised through its own KeyDown.
+    Private Shared Sub Tecla(Controle As Control, Tecla As Keys)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Controle, {New KeyEventArgs(Tecla)})
+    End Sub
+
+    ' When the import window Nome shows, the code is typed into it and confirmed, as the operator
+    ' does; any other window the program opens over frm_Principal is noted and closed.
+    Private Shared Relogio As Timer
+    Private Shared ReadOnly Vistas As New List(Of Form)
+
+    Private Shared Sub Responder(Nome As String, Codigo As Long)
+        Relogio = New Timer With {.Interval = 100}
+        AddHandler Relogio.Tick, Sub()
+                                     For Each Janela In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).ToArray()
+                                         If Janela.GetType().Name = "MessageBoxForm" Then Console.WriteLine("DEBUG MSG " & CStr(Janela.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Janela))) 'DEBUG
+                                         If Janela.Name = "frm_Erros" Then Console.WriteLine("DEBUG ERR " & Janela.Controls.Find("txt_Erro", True).Single().Text) 'DEBUG
+                                         If {"MessageBoxForm", "LoginView"}.Contains(Janela.GetType().Name) OrElse {"frm_Erros", "frm_Empresa_Selecao"}.Contains(Janela.Name) Then Continue For
+                                         ' A window still open a few seconds after its answer is closed.
+                                         If Vistas.Contains(Janela) Then
+                                             If Vistas.Where(Function(v) v Is Janela).Count() > 30 Then Janela.Close() Else Vistas.Add(Janela)
+                                             Continue For
+                                         End If
+                                         Vistas.Add(Janela)
+                                         Programa.Anotar("Janela: " & Janela.Name)
+                                         Console.WriteLine("DEBUG WIN " & Janela.Name & " " & String.Join("|", Janela.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)()).Select(Function(c) c.Text))) 'DEBUG
+                                         If Janela.Name = Nome Then
+                                             Janela.Controls.Find("txt_Codigo", True).Single().Text = CStr(Codigo)
+                                             CType(Janela.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                         Else
+                                             Janela.Close()
+                                         End If
+                                     Next
+                                 End Sub
+        Relogio.Start()
+    End Sub
+
+    ' The sale's receipt and items, read back; the receipt is then paid in cash with F5 and Enter
+    ' on the amount, as the operator closes it, and deleted with what the document left.
+    Private Shared Sub AnotarCupom(Principal As Form, Filtro As String)
+        Application.DoEvents()
+        Dim Cupom = Valor("SELECT MAX(CD_PDV) FROM DBO.TBL_PDV WHERE " & Filtro)
+        Relogio.Dispose()
+        Programa.Anotar("Cupom: " & If(Cupom, "nenhum").ToString())
+        If Cupom Is Nothing OrElse IsDBNull(Cupom) Then Return
+        AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & " ORDER BY CD_ITEM")
+        Tecla(Principal, Keys.F5)
+        Dim Pagar = CType(GetType(prj_PDV.frm_Principal).GetProperty("txt_VlPagar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Principal), TextBox)
+        Pagar.Text = "100,00"
+        GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Pagar, {New KeyPressEventArgs(ChrW(Keys.Enter))})
+        AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Banco().Execute("DELETE FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
+        Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom)
+        Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+    End Sub
+
+    ' A customer of the test's own, with the CPF and address a document's customer carries.
+    Private Shared Sub Cliente()
+        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 90")
+        Banco().Execute("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) " &
+                        "VALUES (90, 'CLIENTE DOCUMENTOS', 'CLIENTE', '123.456.789-09', 'ISENTO', 'RUA UM', 5, 'CENTRO', '01001000', 3550308, 1, 1, 0, 0, 0, 0)")
+    End Sub
+
+    Private Shared Function PreVenda() As Long
+        Cliente()
+        Banco().Execute("INSERT INTO DBO.TBL_PDV_PRE_VENDA (CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_VENDEDOR, CD_FORMA_PAGAMENTO, CD_STATUS, CD_USUARIO, DT_CADASTRO, VL_TOTAL, VL_DESCONTO, VL_ACRESCIMO) VALUES (1, 1, 90, 3, 1, 1, 1, GETDATE(), 35.5, 0, 0)")
+        Dim Codigo = CLng(Valor("SELECT MAX(CD_PRE_VENDA) FROM DBO.TBL_PDV_PRE_VENDA"))
+        Banco().Execute("INSERT INTO DBO.TBL_PDV_PRE_VENDA_ITENS (CD_PRE_VENDA, CD_ITEM, CD_PRODUTO, NR_QUANTIDADE, VL_UNITARIO, VL_PRODUTOS, VL_TOTAL, VL_DESCONTO, VL_ACRESCIMO, X_PROMOCAO, X_CANCELADO, CD_USUARIO, DT_CADASTRO) VALUES " &
+                        "(" & Codigo & ", 1, 1, 1, 10, 10, 10, 0, 0, 0, 0, 1, GETDATE()), (" & Codigo & ", 2, 1, 2.5, 10.2, 25.5, 25.5, 0, 0, 0, 0, 1, GETDATE())")
+        Return Codigo
+    End Function
+
+    ' The pre-sale is imported by Ctrl+F3 through frm_Importar_Pre_Venda.
+    Private Shared Sub ImportarPreVenda(Logon As Form)
+        Dim Codigo = PreVenda()
+        Try
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            Responder("frm_Importar_Pre_Venda", Codigo)
+            Tecla(Principal, Keys.Control Or Keys.F3)
+            AnotarCupom(Principal, "CD_PRE_VENDA = " & Codigo)
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Codigo)
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA WHERE CD_PRE_VENDA = " & Codigo)
+        End Try
+    End Sub
+
+    ' Ctrl+F3 opens frm_Importar_Pre_Venda; the pre-sale's code is typed and its two items are sold
+    ' on a new receipt that keeps the pre-sale's code.
+    <Fact>
+    Public Sub PreVenda_CtrlF3_ImportaOsDoisItens()
+        Dim Textos = Programa.Executar(AddressOf ImportarPreVenda)
+        Console.WriteLine(String.Join(vbLf, Textos)) 'DEBUG
+        Assert.Contains("Janela: frm_Importar_Pre_Venda", Textos)
+        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
+                     Textos.Where(Function(t) t.StartsWith("Item: ")))
+    End Sub
+
+    ' A quote (DAV) of the same two items.
+    Private Shared Function Orcamento() As Long
+        Cliente()
+        Banco().Execute("INSERT INTO DBO.TBL_ORCAMENTOS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_VENDEDOR, CD_FORMA_PAGAMENTO, CD_STATUS, CD_USUARIO, DT_CADASTRO, DT_EMISSAO, VL_MATERIAIS, VL_TOTAL, VL_DESCONTO, VL_FRETE, DS_OBS) " &
+                        "VALUES (1, 1, 90, 3, 1, 1, 1, GETDATE(), GETDATE(), 35.5, 35.5, 0, 0, '')")
+        Dim Codigo = CLng(Valor("SELECT MAX(CD_ORCAMENTO) FROM DBO.TBL_ORCAMENTOS"))
+        Banco().Execute("INSERT INTO DBO.TBL_ORCAMENTOS_ITENS (CD_ORCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_PRODUTOS, VL_TOTAL, VL_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO, X_PROMOCAO, X_CANCELADO, CD_USUARIO, DT_CADASTRO) VALUES " &
+                        "(" & Codigo & ", 1, 1, 'PRODUTO PADRAO', 'UN', 1, 10, 10, 10, 0, 0, 0, 0, 0, 1, GETDATE()), (" & Codigo & ", 2, 1, 'PRODUTO PADRAO', 'UN', 2.5, 10.2, 25.5, 25.5, 0, 0, 0, 0, 0, 1, GETDATE())")
+        Return Codigo
+    End Function
+
+    ' The DAV is imported through frm_Importar_DAV, opened by Ctrl+F8 or by the Fiscal menu's item.
+    Private Shared Sub ImportarDav(Pelo_Menu As Boolean)
+        Dim Codigo = Orcamento()
+        Try
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            Responder("frm_Importar_DAV", Codigo)
+            If Pelo_Menu Then
+                CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Fiscal_AbrirDAV", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Principal), ToolStripItem).PerformClick()
+            Else
+                Tecla(Principal, Keys.Control Or Keys.F8)
+            End If
+            AnotarCupom(Principal, "CD_DAV = " & Codigo)
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Codigo)
+            Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Codigo)
+        End Try
+    End Sub
+
+    Private Shared Sub ImportarDavPelaTecla(Logon As Form)
+        ImportarDav(False)
+    End Sub
+
+    Private Shared Sub ImportarDavPeloMenu(Logon As Form)
+        ImportarDav(True)
+    End Sub
+
+    ' Ctrl+F8 and the menu item both sell the DAV's two items on a receipt that keeps its code.
+    <Fact>
+    Public Sub Dav_CtrlF8EMenu_ImportamOsDoisItens()
+        For Each Acao As Programa.AcaoLogon In New Programa.AcaoLogon() {AddressOf ImportarDavPelaTecla, AddressOf ImportarDavPeloMenu}
+            Dim Textos = Programa.Executar(Acao)
+            Console.WriteLine(String.Join(vbLf, Textos)) 'DEBUG
+            Assert.Contains("Janela: frm_Importar_DAV", Textos)
+            Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
+                         Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Next
+    End Sub
+
+    ' A service order (DAV-OS) of the same two items.
+    Private Shared Function OrdemServico() As Long
+        Cliente()
+        Banco().Execute("INSERT INTO DBO.TBL_ORDEM_SERVICO (CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_VENDEDOR, CD_FORMA_PAGAMENTO, CD_STATUS, CD_USUARIO, DT_CADASTRO, DT_EMISSAO, VL_PRODUTOS, VL_SERVICOS, VL_TOTAL, VL_DESCONTO, VL_FRETE, DS_OBS) " &
+                        "VALUES (1, 1, 90, 3, 1, 1, 1, GETDATE(), GETDATE(), 35.5, 0, 35.5, 0, 0, '')")
+        Dim Codigo = CLng(Valor("SELECT MAX(CD_ORDEM) FROM DBO.TBL_ORDEM_SERVICO"))
+        Banco().Execute("INSERT INTO DBO.TBL_ORDEM_SERVICO_ITENS (CD_ORDEM, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_PRODUTOS, VL_TOTAL, VL_LIQUIDO, VL_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO, X_PROMOCAO, X_CANCELADO, CD_USUARIO, DT_CADASTRO) VALUES " &
+                        "(" & Codigo & ", 1, 1, 'PRODUTO PADRAO', 'UN', 1, 10, 10, 10, 10, 0, 0, 0, 0, 0, 1, GETDATE()), (" & Codigo & ", 2, 1, 'PRODUTO PADRAO', 'UN', 2.5, 10.2, 25.5, 25.5, 25.5, 0, 0, 0, 0, 0, 1, GETDATE())")
+        Return Codigo
+    End Function
+
+    Private Shared Sub ImportarDavOs(Logon As Form)
+        Dim Codigo = OrdemServico()
+        Try
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            ' DAV-OS are imported on a till that searches products by their code.
+            Dim Tipo = GetType(prj_PDV.frm_Principal)
+            Tipo.Assembly.GetType("prj_PDV.Variaveis").GetField("Ds_Pesquisa_Produto").SetValue(Nothing, "2")
+            Tipo.GetMethod("DefinirLabelPesquisa", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal, Nothing)
+            Responder("frm_Importar_DAV_OS", Codigo)
+            Tecla(Principal, Keys.Control Or Keys.F9)
+            AnotarCupom(Principal, "CD_DAV_OS = " & Codigo)
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = " & Codigo)
+            Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo)
+        End Try
+    End Sub
+
+    ' Ctrl+F9 opens frm_Importar_DAV_OS; the order's two items are sold on a receipt that keeps its code.
+    <Fact>
+    Public Sub DavOs_CtrlF9_ImportaOsDoisItens()
+        Dim Textos = Programa.Executar(AddressOf ImportarDavOs)
+        Console.WriteLine(String.Join(vbLf, Textos)) 'DEBUG
+        Assert.Contains("Janela: frm_Importar_DAV_OS", Textos)
+        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
+                     Textos.Where(Function(t) t.StartsWith("Item: ")))
+    End Sub
+
+End Class
