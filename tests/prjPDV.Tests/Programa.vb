@@ -109,6 +109,13 @@ Public NotInheritable Class Programa
                 CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
                 Return
             End If
+            ' A report the program shows in its viewer (the Crystal stand-in draws nothing) is noted
+            ' with its title and closed, as the user closes it.
+            If f.Visible AndAlso f.Controls.Cast(Of Control).Any(Function(c) c.GetType().Name = "CrystalReportViewer") Then
+                Textos.Add("Relatório: " & f.Text)
+                f.Close()
+                Return
+            End If
             If f.GetType().Name = "MessageBoxForm" Then
                 Textos.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
                 f.Close()
