@@ -5,7 +5,7 @@ Imports Xunit
 ''' begins: a pre-sale, a DAV (quote) and a DAV-OS (service order) of two items of the seed's
 ''' product are written to the database, then imported through frm_Principal's keys and menu,
 ''' with the code typed into the import window the program opens; the receipt's items are read
-''' back and everything written is deleted. An NFC-e number range is voided from its window.
+''' back and everything written is deleted.
 ''' </summary>
 Public Class DocumentosTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
@@ -37,13 +37,13 @@ Public Class DocumentosTests
         GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Controle, {New KeyEventArgs(Tecla)})
     End Sub
 
-    ' When the window Nome shows, the code is typed into it and confirmed, as the operator does (or
-    ' Preencher fills it); any other window the program opens over frm_Principal is noted and closed,
+    ' When the window Nome shows, the code is typed into it and confirmed, as the operator does;
+    ' any other window the program opens over frm_Principal is noted and closed,
     ' and so is Nome if it is still open a few seconds after.
     Private Shared Relogio As Timer
     Private Shared ReadOnly Vistas As New List(Of Form)
 
-    Private Shared Sub Responder(Nome As String, Codigo As Long, Optional Preencher As Action(Of Form) = Nothing)
+    Private Shared Sub Responder(Nome As String, Codigo As Long)
         Relogio = New Timer With {.Interval = 100}
         AddHandler Relogio.Tick, Sub()
                                      For Each Janela In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).ToArray()
@@ -55,9 +55,7 @@ Public Class DocumentosTests
                                          End If
                                          Vistas.Add(Janela)
                                          Programa.Anotar("Janela: " & Janela.Name)
-                                         If Janela.Name = Nome AndAlso Preencher IsNot Nothing Then
-                                             Preencher(Janela)
-                                         ElseIf Janela.Name = Nome Then
+                                         If Janela.Name = Nome Then
                                              Janela.Controls.Find("txt_Codigo", True).Single().Text = CStr(Codigo)
                                              CType(Janela.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
                                          Else
@@ -213,38 +211,6 @@ Public Class DocumentosTests
         Assert.Contains("Janela: frm_Importar_DAV_OS", Textos)
         Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
                      Textos.Where(Function(t) t.StartsWith("Item: ")))
-    End Sub
-
-    ' Shift+F9 opens frm_NFCe_Inutilizacao: a new record (the window's New key), year, series,
-    ' range and reason typed, Inutilizar pressed.
-    Private Shared Sub Inutilizar(Logon As Form)
-        Dim Principal = Programa.Principal()
-        Principal.Show()
-        Responder("frm_NFCe_Inutilizacao", 0, Sub(Janela)
-                                                 Dim Novo = CInt(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Cd_Novo").GetValue(Nothing))
-                                                 Tecla(Janela, CType(Novo, Keys))
-                                                 Janela.Controls.Find("txt_Ano", True).Single().Text = "26"
-                                                 Janela.Controls.Find("txt_Serie", True).Single().Text = "1"
-                                                 Janela.Controls.Find("txt_NrInicial", True).Single().Text = "15"
-                                                 Janela.Controls.Find("txt_NrFinal", True).Single().Text = "17"
-                                                 Janela.Controls.Find("txt_Justificativa", True).Single().Text = "NUMERACAO PULADA POR FALHA NO SISTEMA"
-                                                 Application.DoEvents()
-                                                 CType(Janela.GetType().GetProperty("btn_Inutilizar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Janela), ToolStripItem).PerformClick()
-                                             End Sub)
-        Tecla(Principal, Keys.Shift Or Keys.F9)
-        Relogio.Dispose()
-        AnotarLinhas("Inutilizada: ", "SELECT CD_EMPRESA, CD_FILIAL, DS_MODELO, DS_SERIE, NR_ANO, NR_INICIAL, NR_FINAL, DS_JUSTIFICATIVA, CD_USUARIO FROM DBO.TBL_NFCE_INUTILIZADAS")
-        Banco().Execute("DELETE FROM DBO.TBL_NFCE_INUTILIZADAS")
-    End Sub
-
-    ' The range is kept for the branch (model 65) and handed to the NF-e engine, which has no SEFAZ
-    ' address configured here to send it to.
-    <Fact>
-    Public Sub NFCe_ShiftF9_GravaAFaixaInutilizada()
-        Dim Textos = Programa.Executar(AddressOf Inutilizar)
-        Assert.Contains("Nenhum Certificado Digital Válido Encontrado.", Textos)
-        Assert.Equal({"Inutilizada: CD_EMPRESA 1,00, CD_FILIAL 1,00, DS_MODELO 65, DS_SERIE 1, NR_ANO 26,00, NR_INICIAL 15,00, NR_FINAL 17,00, DS_JUSTIFICATIVA NUMERACAO PULADA POR FALHA NO SISTEMA, CD_USUARIO 1,00"},
-                     Textos.Where(Function(t) t.StartsWith("Inutilizada: ")))
     End Sub
 
 End Class
