@@ -37,8 +37,9 @@ Public Class DocumentosTests
         GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Controle, {New KeyEventArgs(Tecla)})
     End Sub
 
-    ' When the import window Nome shows, the code is typed into it and confirmed, as the operator
-    ' does; any other window the program opens over frm_Principal is noted and closed.
+    ' When the window Nome shows, the code is typed into it and confirmed, as the operator does;
+    ' any other window the program opens over frm_Principal is noted and closed,
+    ' and so is Nome if it is still open a few seconds after.
     Private Shared Relogio As Timer
     Private Shared ReadOnly Vistas As New List(Of Form)
 
@@ -46,8 +47,6 @@ Public Class DocumentosTests
         Relogio = New Timer With {.Interval = 100}
         AddHandler Relogio.Tick, Sub()
                                      For Each Janela In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).ToArray()
-                                         If Janela.GetType().Name = "MessageBoxForm" Then Console.WriteLine("DEBUG MSG " & CStr(Janela.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Janela))) 'DEBUG
-                                         If Janela.Name = "frm_Erros" Then Console.WriteLine("DEBUG ERR " & Janela.Controls.Find("txt_Erro", True).Single().Text) 'DEBUG
                                          If {"MessageBoxForm", "LoginView"}.Contains(Janela.GetType().Name) OrElse {"frm_Erros", "frm_Empresa_Selecao"}.Contains(Janela.Name) Then Continue For
                                          ' A window still open a few seconds after its answer is closed.
                                          If Vistas.Contains(Janela) Then
@@ -56,7 +55,6 @@ Public Class DocumentosTests
                                          End If
                                          Vistas.Add(Janela)
                                          Programa.Anotar("Janela: " & Janela.Name)
-                                         Console.WriteLine("DEBUG WIN " & Janela.Name & " " & String.Join("|", Janela.Controls.Cast(Of Control).SelectMany(Function(c) c.Controls.Cast(Of Control)()).Select(Function(c) c.Text))) 'DEBUG
                                          If Janela.Name = Nome Then
                                              Janela.Controls.Find("txt_Codigo", True).Single().Text = CStr(Codigo)
                                              CType(Janela.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
@@ -73,14 +71,14 @@ Public Class DocumentosTests
     Private Shared Sub AnotarCupom(Principal As Form, Filtro As String)
         Application.DoEvents()
         Dim Cupom = Valor("SELECT MAX(CD_PDV) FROM DBO.TBL_PDV WHERE " & Filtro)
-        Relogio.Dispose()
         Programa.Anotar("Cupom: " & If(Cupom, "nenhum").ToString())
-        If Cupom Is Nothing OrElse IsDBNull(Cupom) Then Return
+        If Cupom Is Nothing OrElse IsDBNull(Cupom) Then Relogio.Dispose() : Return
         AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & " ORDER BY CD_ITEM")
         Tecla(Principal, Keys.F5)
         Dim Pagar = CType(GetType(prj_PDV.frm_Principal).GetProperty("txt_VlPagar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Principal), TextBox)
         Pagar.Text = "100,00"
         GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Pagar, {New KeyPressEventArgs(ChrW(Keys.Enter))})
+        Relogio.Dispose()
         AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
         Banco().Execute("DELETE FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
         Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom)
@@ -123,7 +121,6 @@ Public Class DocumentosTests
     <Fact>
     Public Sub PreVenda_CtrlF3_ImportaOsDoisItens()
         Dim Textos = Programa.Executar(AddressOf ImportarPreVenda)
-        Console.WriteLine(String.Join(vbLf, Textos)) 'DEBUG
         Assert.Contains("Janela: frm_Importar_Pre_Venda", Textos)
         Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
                      Textos.Where(Function(t) t.StartsWith("Item: ")))
@@ -172,7 +169,6 @@ Public Class DocumentosTests
     Public Sub Dav_CtrlF8EMenu_ImportamOsDoisItens()
         For Each Acao As Programa.AcaoLogon In New Programa.AcaoLogon() {AddressOf ImportarDavPelaTecla, AddressOf ImportarDavPeloMenu}
             Dim Textos = Programa.Executar(Acao)
-            Console.WriteLine(String.Join(vbLf, Textos)) 'DEBUG
             Assert.Contains("Janela: frm_Importar_DAV", Textos)
             Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
                          Textos.Where(Function(t) t.StartsWith("Item: ")))
@@ -212,7 +208,6 @@ Public Class DocumentosTests
     <Fact>
     Public Sub DavOs_CtrlF9_ImportaOsDoisItens()
         Dim Textos = Programa.Executar(AddressOf ImportarDavOs)
-        Console.WriteLine(String.Join(vbLf, Textos)) 'DEBUG
         Assert.Contains("Janela: frm_Importar_DAV_OS", Textos)
         Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
                      Textos.Where(Function(t) t.StartsWith("Item: ")))

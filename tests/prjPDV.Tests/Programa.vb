@@ -109,9 +109,10 @@ Public NotInheritable Class Programa
                 CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
                 Return
             End If
-            ' A report shown on screen (Procedures.Centra_Relatorio's preview) is noted and closed.
-            If f.Text.StartsWith("Impressão - ") AndAlso f.Visible Then
-                Textos.Add("Relatório: " & f.Text.Substring(12))
+            ' A report the program shows in its viewer (Procedures.Centra_Relatorio's preview; the Crystal
+            ' stand-in draws nothing) is noted with its title and closed, as the user closes it.
+            If f.Visible AndAlso (f.Text.StartsWith("Impressão - ") OrElse f.Controls.Cast(Of Control).Any(Function(c) c.GetType().Name = "CrystalReportViewer")) Then
+                Textos.Add("Relatório: " & f.Text)
                 f.Close()
                 Return
             End If
