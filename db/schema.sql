@@ -8872,6 +8872,31 @@ CREATE TABLE TBL_TRANSPORTES_CONHECIMENTO_FRETE_OS (
 -- FORMAT(date, 'd', 'pt-br'): the short date of the Brazilian culture (the pesticide screen's last transmission).
 CREATE FUNCTION format(valor timestamp, formato varchar, cultura varchar) RETURNS varchar
   LANGUAGE sql IMMUTABLE AS $$ SELECT to_char(valor, 'DD/MM/YYYY') $$;
+-- frm_Exportar_Inventario's accounting entries (type 8): each entry with its debit and credit
+-- accounts' names, and the user's copy of them for the file.
+CREATE VIEW SRE_CONTABIL_LANCAMENTOS_CTB AS SELECT l.*,
+  (SELECT c.DS_CONTA FROM TBL_CONTABIL_PLANO_CONTAS c WHERE c.CD_CONTA = l.CD_CONTA_CREDITO) AS DS_CONTA_CREDITO,
+  (SELECT c.DS_CONTA FROM TBL_CONTABIL_PLANO_CONTAS c WHERE c.CD_CONTA = l.CD_CONTA_DEBITO) AS DS_CONTA_DEBITO
+FROM TBL_CONTABIL_LANCAMENTOS_CTB l;
+CREATE TABLE TMP_CONTABIL_LANCAMENTOS_CTB (
+  CD_USUARIO integer,
+  CD_LANCAMENTO integer,
+  CD_FILIAL integer,
+  CD_EMPRESA integer,
+  CD_ORIGEM integer,
+  CD_CONTA_CREDITO integer,
+  CD_CONTA_DEBITO integer,
+  DS_CONTA_CREDITO varchar,
+  DS_CONTA_DEBITO varchar,
+  CD_ENTIDADE integer,
+  DT_LANCAMENTO timestamp,
+  DS_TEXTO varchar,
+  DS_COMPLEMENTO varchar,
+  NR_DOCUMENTO integer,
+  NR_PARCELA integer,
+  CD_ITEM_PARCELA integer,
+  VL_LANCAMENTO numeric(18,4)
+);
 -- search-window columns (issue 13)
 -- Each user's columns of each search window's grids (Configura_Colunas_Pesquisa, the column setup window).
 CREATE TABLE TBL_CONFIGURACOES_PESQUISAS (

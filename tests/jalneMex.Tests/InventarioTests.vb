@@ -64,4 +64,23 @@ Public Class InventarioTests
         Assert.Equal({2D, 6D, 2D, 12D}, produtos(1).Skip(20).Take(4).Select(Function(c) CDec(c)))
     End Sub
 
+    ' Two accounting entries of the day give a day line, one line each with the debit and credit
+    ' accounts' codes and names and the value, and the day's total.
+    <Fact>
+    Public Sub LancamentosContabeis_GravaCadaLancamentoDoDiaComAsContas()
+        Conectar()
+        Executar("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_LANCAMENTO IN (?, ?)", 9701, 9702)
+        Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE CD_CONTA IN (?, ?)", 9701, 9702)
+        Executar("INSERT INTO DBO.TBL_CONTABIL_PLANO_CONTAS (CD_CONTA, CD_EMPRESA, DS_CONTA) VALUES (?, 1, 'CAIXA 97'), (?, 1, 'VENDAS 97')", 9701, 9702)
+        Executar("INSERT INTO DBO.TBL_CONTABIL_LANCAMENTOS_CTB (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CONTA_DEBITO, CD_CONTA_CREDITO, DT_LANCAMENTO, NR_DOCUMENTO, VL_LANCAMENTO) VALUES (?, 1, 1, 9701, 9702, '2025-10-31', 11, 150.25), (?, 1, 1, 9702, 9701, '2025-10-31', 12, 20)", 9701, 9702)
+
+        Dim linhas = Exportar(8, Path.Combine(Path.GetTempPath(), "jalneMex_lancamentos"))
+        Executar("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_LANCAMENTO IN (?, ?)", 9701, 9702)
+        Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE CD_CONTA IN (?, ?)", 9701, 9702)
+
+        Assert.Contains("|1|31/10/2025", linhas)
+        Assert.Equal({"|2|11|9701|CAIXA 97|9702|VENDAS 97|150,2500|", "|2|12|9702|VENDAS 97|9701|CAIXA 97|20,0000|"}, linhas.Where(Function(l) l.StartsWith("|2|")))
+        Assert.Equal("|3|170,2500", linhas.Last())
+    End Sub
+
 End Class
