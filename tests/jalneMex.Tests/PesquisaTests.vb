@@ -27,7 +27,7 @@ Public Class PesquisaTests
                                      If Not tela.Visible OrElse produtos.Count > 0 Then Return
                                      Campo(Of ComboBox)(tela, "cmb_Campos").SelectedIndex = 1
                                      Campo(Of ComboBox)(tela, "cmb_Metodo").SelectedIndex = 1
-                                     Campo(Of TextBox)(tela, "txt_Texto").Text = "PROD"
+                                     Campo(Of TextBox)(tela, "txt_Texto").Text = "PADR"
                                      tela.GetType().GetMethod("Pesquisar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, Nothing)
                                      produtos.AddRange(Campo(Of DataGridView)(tela, "dgv_Pesquisa").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("DS_MATERIAL").Value)))
                                      produtos.Add("fim")
