@@ -100,9 +100,9 @@ Public Class ClientesTests
         Try
             Abrir(Clientes)
             Programa.Anotar("Aberta: " & Clientes.Visible & " " & Clientes.Text)
-            Novo(Clientes, "CLIENTE UM", "12345678000195", "110042490114")
+            Novo(Clientes, "CLIENTE UM", "45997418000153", "110042490114")
             Dim Primeiro = Texto(Clientes, "lbl_Cod")
-            Novo(Clientes, "CLIENTE DOIS", "11444777000161", "")
+            Novo(Clientes, "CLIENTE DOIS", "73152846000110", "")
             Novo(Clientes, "CLIENTE RUIM", "11144477700", "")
             ' The first one found again by its code, edited and saved.
             Tecla(Clientes, "Cd_Cancelar")
@@ -112,7 +112,7 @@ Public Class ClientesTests
             Digitar(Clientes, "txt_Fantasia", "PRIMEIRO")
             Tecla(Clientes, "Cd_Salvar")
             Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-            Linhas.Open("SELECT DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_UF FROM DBO.SEL_CLIENTES WHERE NR_CPFCNPJ_SEM_FORMATO IN ('12345678000195', '11444777000161', '11144477700') ORDER BY CD_ENTIDADE", Banco())
+            Linhas.Open("SELECT DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_UF FROM DBO.SEL_CLIENTES WHERE NR_CPFCNPJ_SEM_FORMATO IN ('45997418000153', '73152846000110', '11144477700') ORDER BY CD_ENTIDADE", Banco())
             Do Until Linhas.EOF
                 Programa.Anotar(String.Format("Linha: {0}, {1}, {2}, {3}, {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
                 Linhas.MoveNext()
@@ -121,7 +121,7 @@ Public Class ClientesTests
         Finally
             Cep.Stop()
             Configurar("")
-            Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ_SEM_FORMATO IN ('12345678000195', '11444777000161', '11144477700')")
+            Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ_SEM_FORMATO IN ('45997418000153', '73152846000110', '11144477700')")
         End Try
     End Sub
 
@@ -134,9 +134,9 @@ Public Class ClientesTests
         Assert.Contains("Aberta: True Cadastro de Clientes", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.Contains("PROGRAMA NÃO CADASTRADO") OrElse t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", Textos)
-        Assert.Contains("Achado: CLIENTE UM, 12.345.678/0001-95, 110.042.490.114, SAO PAULO/SP", Textos)
-        Assert.Equal({"Linha: CLIENTE UM, PRIMEIRO, 12.345.678/0001-95, 110.042.490.114, SP",
-                      "Linha: CLIENTE DOIS, CLIENTE DOIS, 11.444.777/0001-61, ISENTO, SP"}, Textos.Where(Function(t) t.StartsWith("Linha: ")))
+        Assert.Contains("Achado: CLIENTE UM, 45.997.418/0001-53, 110.042.490.114, SAO PAULO/SP", Textos)
+        Assert.Equal({"Linha: CLIENTE UM, PRIMEIRO, 45.997.418/0001-53, 110.042.490.114, SP",
+                      "Linha: CLIENTE DOIS, CLIENTE DOIS, 73.152.846/0001-10, ISENTO, SP"}, Textos.Where(Function(t) t.StartsWith("Linha: ")))
     End Sub
 
 End Class
