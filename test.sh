@@ -13,15 +13,24 @@ if [ -z "${DISPLAY:-}" ]; then
 fi
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 passed=0; failed=0
-for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
-  [ -f "$dll" ] || continue
+run() {
   xml=$(mktemp)
-  timeout 900 mono "$runner" "$dll" -noshadow -xml "$xml" || true
+  timeout 900 mono "$runner" "$@" -noshadow -xml "$xml" || true
   p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   e=$(grep -o 'errors="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   [ -n "$p" ] || { p=0; f=1; }
   passed=$((passed + p)); failed=$((failed + ${f:-0} + ${e:-0}))
   rm -f "$xml"
+}
+for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
+  [ -f "$dll" ] || continue
+  case "$dll" in
+    # Each class of prjPDV.Tests starts the program in a process of its own, as a user starts it:
+    # the program's statics and Mono's WinForms live for the whole process.
+    */prjPDV.Tests.dll)
+      for c in $(sed -n 's/^Public Class \([A-Za-z]*Tests\)$/\1/p' tests/prjPDV.Tests/*.vb); do run "$dll" -class "prjPDV.Tests.$c"; done ;;
+    *) run "$dll" ;;
+  esac
 done
 echo "$passed passed, $failed failed"
 [ "$failed" = 0 ] && [ "$passed" -gt 0 ]
