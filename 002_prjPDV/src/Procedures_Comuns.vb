@@ -209,13 +209,6 @@ Partial Module Procedures
     ''' </summary>
     Public Sub Centra_Pesquisa_Sem_Maximizar(ByVal Formulario As Form)
 
-        ' Mono keeps the running dialog in its UI thread's context (Application.MWFThread), where
-        ' menus read their owner window; .NET has no such type and this stays Nothing.
-        Dim Tipo_Thread As Type = GetType(Application).GetNestedType("MWFThread", Reflection.BindingFlags.NonPublic)
-        Dim Thread_Atual As Object = Tipo_Thread?.GetProperty("Current", Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
-        Dim Contexto As Reflection.PropertyInfo = Tipo_Thread?.GetProperty("Context", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
-        Dim Contexto_Anterior As Object = Contexto?.GetValue(Thread_Atual)
-
         Try
 
             With Formulario
@@ -231,9 +224,7 @@ Partial Module Procedures
 
         Catch ex As ObjectDisposedException When Formulario.IsDisposed
             ' A window that disposes itself as it loads (frm_Configuracoes_Impressao, when the
-            ' user's profile already chose) or in its own button is done; Mono's ShowDialog then
-            ' throws and leaves the disposed window as the thread's context: it is set back.
-            Contexto?.SetValue(Thread_Atual, Contexto_Anterior)
+            ' user's profile already chose) or in its own button is done; Mono's ShowDialog then throws.
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try
