@@ -298,7 +298,7 @@ Partial Public Class GeracaoRegistrosPaf
     ''' <summary>R04: the fiscal receipts of the printer in the period, with the subtotal before and the total after discount/surcharge.</summary>
     Private Function RetornarSqlPesquisaRegistroPAFR04() As String
         Dim sql As New StringBuilder
-        sql.AppendLine("SELECT CD_PDV, CD_STATUS, DS_ENTIDADE, DT_CUPOM_FISCAL, NR_CONTADOR_CUPOM_FISCAL, NR_CUPOM_FISCAL, NR_CPFCNPJ, ")
+        sql.AppendLine("SELECT CD_PDV, CD_STATUS, DS_ENTIDADE, DT_CUPOM_FISCAL, NR_CONTADOR_CUPOM_FISCAL, NR_CUPOM_FISCAL, NR_CPFCNPJ, NR_CPFCNPJ_ENTIDADE, ")
         sql.AppendLine("       ISNULL(VL_DESCONTO, 0) AS VL_DESCONTO, ISNULL(VL_ACRESCIMO, 0) AS VL_ACRESCIMO, ")
         sql.AppendLine("       ISNULL(VL_TOTAL_CUPOM, 0) + ISNULL(VL_DESCONTO, 0) - ISNULL(VL_ACRESCIMO, 0) AS SubTotalReal, ISNULL(VL_TOTAL_CUPOM, 0) AS TotalReal ")
         sql.AppendLine("FROM DBO.SEL_PDV ")

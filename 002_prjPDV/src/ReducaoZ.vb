@@ -4,9 +4,8 @@ Namespace Global.Mivorio.Empresarial.Entities
 
 ''' <summary>
 ''' The Z reductions of a fiscal printer in TBL_PDV_REDUCAO_Z. ProcessarReducoes records the last
-''' reduction the printer holds, read through Pririro's ImpressoraFiscal (model 1); the other models'
-''' vendor DLLs give it as text in their own layouts, which this class does not read, and nothing is
-''' recorded for them. ChamarProcessamentoParalelo sends the reductions of the date range that are
+''' reduction the printer holds, read through Pririro's ImpressoraFiscal (model 1) or the vendor DLL of
+''' model 10; the other models' DLLs give it in layouts no caller reads, and nothing is recorded for them. ChamarProcessamentoParalelo sends the reductions of the date range that are
 ''' not yet transmitted, one by one, through frm_Principal.EnviarReducaoZFisco, and returns at once.
 ''' It stands in the namespace frm_Principal imports for it, beside the entity of the same name in
 ''' Mivorio.Empresarial.Entities.PDV.
@@ -36,28 +35,24 @@ Public Class ReducaoZ
     End Sub
 
     Public Sub ProcessarReducoes()
-        If _modeloImpressora <> 1 OrElse prj_PDV.Variaveis.ImpressoraECF Is Nothing Then Exit Sub
+        Dim campos As List(Of KeyValuePair(Of String, Object))
+        Select Case _modeloImpressora
+            Case prj_PDV.Variaveis.CdModeloECFPririro_MP2100
+                If prj_PDV.Variaveis.ImpressoraECF Is Nothing Then Exit Sub
+                campos = CamposImpressoraFiscal()
+            Case prj_PDV.Variaveis.CdModeloECFPririroUSB
+                campos = CamposPririroUsb()
+            Case Else
+                Exit Sub
+        End Select
 
-        Dim dados = prj_PDV.Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao
         Dim lancamento As Integer = Global.Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(
-            "SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = ? AND NR_CONTADOR_REDUCAO_Z = ?", _codigoImpressora, dados.NumeroReducoes)
+            "SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = ? AND NR_CONTADOR_REDUCAO_Z = ?", _codigoImpressora, campos.Single(Function(c) c.Key = "NR_CONTADOR_REDUCAO_Z").Value)
         If lancamento > 0 AndAlso _reducaoPendente Then Exit Sub
 
-        Dim valores As New List(Of Object) From {
-            dados.DataMovimento, prj_PDV.Funcoes.Busca_DataHora_Servidor(1), dados.NumeroReducoes, dados.ContadorReinicioOperacao,
-            dados.NumeroCupomReducao, dados.CupomInicial, dados.CupomFinal, dados.NumeroCuponsEmitidos,
-            dados.NumeroOperacoesNaoFiscais, dados.NumeroRelatoriosGerenciais, dados.NumeroImpressoesFitaDetalhe,
-            dados.VendaBruta, dados.GrandeTotal, dados.VendaBruta - dados.CancelamentoTotal - dados.DescontoTotal + dados.AcrescimoTotal,
-            dados.AcrescimoICMS, dados.CancelamentoICMS, dados.DescontoICMS, dados.IsencaoICMS, dados.NaoIncidenciaICMS, dados.SubstituicaoICMS,
-            dados.AcrescimoISSQN, dados.CancelamentoISSQN, dados.DescontoISSQN, dados.IsencaoISSQN, dados.NaoIncidenciaISSQN, dados.SubstituicaoISSQN}
-
-        Dim colunas As String = "DT_MOVIMENTO, DT_REDUCAO_Z, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_REINICIO, " &
-                                "NR_CONTADOR_ORDEM_OPERACAO, NR_DOCUMENTO_INICIAL, NR_DOCUMENTO_FINAL, NR_CONTADOR_CUPOM_FISCAL, " &
-                                "NR_CONTADOR_CUPOM_NAO_FISCAL, NR_CONTADOR_RELATORIO_GERENCIAL, NR_CONTADOR_FITA_DETALHE, " &
-                                "VL_TOTAL_BRUTO, VL_TOTAL_GERAL, VL_VENDA_LIQUIDA, " &
-                                "VL_ICMS_ACRESCIMO, VL_ICMS_CANCELADO, VL_ICMS_DESCONTO, VL_ICMS_ISENTO, VL_ICMS_NAO_INCIDENCIA, VL_ICMS_SUBSTITUICAO_TRIBUTARIA, " &
-                                "VL_ISSQN_ACRESCIMO, VL_ISSQN_CANCELADO, VL_ISSQN_DESCONTO, VL_ISSQN_ISENTO, VL_ISSQN_NAO_ICIDENCIA, VL_ISSQN_SUBSTITUICAO_TRIBUTARIA"
-        Dim nomes() As String = colunas.Split(","c).Select(Function(c) c.Trim()).ToArray()
+        Dim valores As List(Of Object) = campos.Select(Function(c) c.Value).ToList()
+        Dim nomes() As String = campos.Select(Function(c) c.Key).ToArray()
+        Dim colunas As String = String.Join(", ", nomes)
 
         Dim sql As String
         If lancamento > 0 Then
@@ -78,6 +73,49 @@ Public Class ReducaoZ
         Next
         cmd.Execute()
     End Sub
+
+    ' The last reduction as 001's ImpressoraFiscal reads it (model 1).
+    Private Shared Function CamposImpressoraFiscal() As List(Of KeyValuePair(Of String, Object))
+        Dim dados = prj_PDV.Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao
+        Dim colunas() As String = {"DT_MOVIMENTO", "DT_REDUCAO_Z", "NR_CONTADOR_REDUCAO_Z", "NR_CONTADOR_REINICIO",
+                                   "NR_CONTADOR_ORDEM_OPERACAO", "NR_DOCUMENTO_INICIAL", "NR_DOCUMENTO_FINAL", "NR_CONTADOR_CUPOM_FISCAL",
+                                   "NR_CONTADOR_CUPOM_NAO_FISCAL", "NR_CONTADOR_RELATORIO_GERENCIAL", "NR_CONTADOR_FITA_DETALHE",
+                                   "VL_TOTAL_BRUTO", "VL_TOTAL_GERAL", "VL_VENDA_LIQUIDA",
+                                   "VL_ICMS_ACRESCIMO", "VL_ICMS_CANCELADO", "VL_ICMS_DESCONTO", "VL_ICMS_ISENTO", "VL_ICMS_NAO_INCIDENCIA", "VL_ICMS_SUBSTITUICAO_TRIBUTARIA",
+                                   "VL_ISSQN_ACRESCIMO", "VL_ISSQN_CANCELADO", "VL_ISSQN_DESCONTO", "VL_ISSQN_ISENTO", "VL_ISSQN_NAO_ICIDENCIA", "VL_ISSQN_SUBSTITUICAO_TRIBUTARIA"}
+        Dim valores() As Object = {
+            dados.DataMovimento, prj_PDV.Funcoes.Busca_DataHora_Servidor(1), dados.NumeroReducoes, dados.ContadorReinicioOperacao,
+            dados.NumeroCupomReducao, dados.CupomInicial, dados.CupomFinal, dados.NumeroCuponsEmitidos,
+            dados.NumeroOperacoesNaoFiscais, dados.NumeroRelatoriosGerenciais, dados.NumeroImpressoesFitaDetalhe,
+            dados.VendaBruta, dados.GrandeTotal, dados.VendaBruta - dados.CancelamentoTotal - dados.DescontoTotal + dados.AcrescimoTotal,
+            dados.AcrescimoICMS, dados.CancelamentoICMS, dados.DescontoICMS, dados.IsencaoICMS, dados.NaoIncidenciaICMS, dados.SubstituicaoICMS,
+            dados.AcrescimoISSQN, dados.CancelamentoISSQN, dados.DescontoISSQN, dados.IsencaoISSQN, dados.NaoIncidenciaISSQN, dados.SubstituicaoISSQN}
+        Return colunas.Select(Function(c, i) New KeyValuePair(Of String, Object)(c, valores(i))).ToList()
+    End Function
+
+    ' The last reduction as the vendor DLL gives it (model 10), in the layouts the program reads
+    ' elsewhere: the comma list of Pririro_FI_DadosUltimaReducaoMFD (field 3 the reduction's COO,
+    ' field 36 the movement date ddMMyy, as Atualiza_Numero_RZ_Cupom reads them), the CRO in field 3
+    ' of Pririro_FI_DadosUltimaReducaoCV0909's list (AjustarCROArquivo), the reduction counter, and
+    ' the grand total and gross sale in cents.
+    Private Shared Function CamposPririroUsb() As List(Of KeyValuePair(Of String, Object))
+        Dim dados As String = Space(1279), cv0909 As String = Space(1279), reducoes As String = Space(4)
+        Dim grandeTotal As String = Space(18), vendaBruta As String = Space(18)
+        prj_PDV.Pririro_ECF.Pririro_FI_DadosUltimaReducaoMFD(dados)
+        prj_PDV.Pririro_ECF.Pririro_FI_DadosUltimaReducaoCV0909(cv0909)
+        prj_PDV.Pririro_ECF.Pririro_FI_NumeroReducoes(reducoes)
+        prj_PDV.Pririro_ECF.Pririro_FI_GrandeTotal(grandeTotal)
+        prj_PDV.Pririro_ECF.Pririro_FI_VendaBruta(vendaBruta)
+        Dim campos() As String = Split(dados, ",")
+        Return New List(Of KeyValuePair(Of String, Object)) From {
+            New KeyValuePair(Of String, Object)("DT_MOVIMENTO", Date.ParseExact(Trim(campos(36)), "ddMMyy", Globalization.CultureInfo.InvariantCulture)),
+            New KeyValuePair(Of String, Object)("DT_REDUCAO_Z", prj_PDV.Funcoes.Busca_DataHora_Servidor(1)),
+            New KeyValuePair(Of String, Object)("NR_CONTADOR_REDUCAO_Z", CInt(reducoes)),
+            New KeyValuePair(Of String, Object)("NR_CONTADOR_REINICIO", CInt(Split(cv0909, ",")(3))),
+            New KeyValuePair(Of String, Object)("NR_CONTADOR_ORDEM_OPERACAO", CInt(campos(3))),
+            New KeyValuePair(Of String, Object)("VL_TOTAL_BRUTO", CDec(vendaBruta) / 100),
+            New KeyValuePair(Of String, Object)("VL_TOTAL_GERAL", CDec(grandeTotal) / 100)}
+    End Function
 
     Private Shared Function Tipo(valor As Object) As ADODB.DataTypeEnum
         If TypeOf valor Is Date Then Return ADODB.DataTypeEnum.adDate

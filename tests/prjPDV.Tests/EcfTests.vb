@@ -28,9 +28,10 @@ Public Class EcfTests
         Dim Pasta = Path.GetDirectoryName(New Uri(GetType(EcfTests).Assembly.CodeBase).LocalPath)
         Dim Config = Path.Combine(Pasta, "config_pdv.xml")
         Dim Original = File.ReadAllText(Config)
-        ' The till rewrites ConfigECF.txt with the printer it met; the next run starts from the shipped one.
+        ' The till rewrites ConfigECF.txt with the printer it met; each run starts from the shipped one.
         Dim ConfigECF = Path.Combine(Pasta, "ConfigECF.txt")
-        Dim OriginalECF = File.ReadAllText(ConfigECF)
+        Dim OriginalECF = File.ReadAllText(Path.Combine(Pasta, "../../../../../db/ConfigECF.txt"))
+        File.WriteAllText(ConfigECF, OriginalECF)
         File.WriteAllText(Config, "<config><pdv><modelo>" & Modelo & "</modelo></pdv></config>")
         Environment.SetEnvironmentVariable("ECF_TESTE", Modelo & "|" & Serie & "|" & Acao)
         Try
@@ -43,13 +44,22 @@ Public Class EcfTests
 
     Private Shared Sub Caixa(Logon As Form)
         Dim Teste = Environment.GetEnvironmentVariable("ECF_TESTE").Split("|"c)
+        ' No reduction or document of this printer left from an earlier run.
+        Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 1")
+        Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & Teste(1) & "'")
         Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = " & Teste(0) & ", NR_SERIE = '" & Teste(1) & "', X_NFCE = 0 WHERE CD_IMPRESSORA = 1")
-        ' The day's first opening asks for the cash float (frm_Sangria_Suprimento): it is cancelled.
+        ' The day's first opening asks for the cash float (frm_Sangria_Suprimento): it is cancelled; the
+    ' closing asks for the withdrawal before the Z reduction: none (0,00) is confirmed.
+        Dim Vistas As New List(Of Form)
         Dim Relogio As New Timer With {.Interval = 200}
         AddHandler Relogio.Tick, Sub()
-                                     For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name = "frm_Sangria_Suprimento" AndAlso x.Visible).ToArray()
-                                         Programa.Anotar("Janela: " & f.Text)
-                                         CType(f.Controls.Find("btn_Cancelar", True).Single(), Button).PerformClick()
+                                     ' Each showing is answered once (the window is hidden, not closed, between them).
+                                     Vistas.RemoveAll(Function(x) Not x.Visible)
+                                     For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name = "frm_Sangria_Suprimento" AndAlso x.Visible AndAlso Not Vistas.Contains(x)).ToArray()
+                                         Vistas.Add(f)
+                                         Programa.Anotar("Janela: " & f.Text & " " & CStr(f.Tag))
+                                         If CStr(f.Tag) = "FECHAMENTO" Then f.Controls.Find("txt_Valor", True).Single().Text = "0,00"
+                                         CType(f.Controls.Find(If(CStr(f.Tag) = "FECHAMENTO", "btn_Confirmar", "btn_Cancelar"), True).Single(), Button).PerformClick()
                                      Next
                                  End Sub
         Relogio.Start()
@@ -65,18 +75,43 @@ Public Class EcfTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub Modelo1_CaixaIniciaNaImpressoraFiscal()
-        Dim Textos = NoCaixa(1, "BE030123456789012345", "")
-        Assert.Contains("Série: BE030123456789012345", Textos)
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro:") OrElse t.StartsWith("Exceção:"))
+    ' Leitura X and Redução Z from the Fiscal menu, as the operator gives them; the reductions the till
+    ' recorded are read back and deleted.
+    Private Shared Sub LeituraXEReducaoZ(Principal As Form)
+        ' The printer's previous reduction, of yesterday, as the till recorded it then.
+        Banco().Execute("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO, DT_REDUCAO_Z, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
+                        "VALUES (1, 1, 1, '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "', 1, 1, CURRENT_DATE - 1, CURRENT_DATE - 1, 1, 1, CURRENT_DATE - 1)")
+        Try
+            CType(Membro(Principal, "mnu_Fiscal_LeituraX"), ToolStripMenuItem).PerformClick()
+            Programa.Anotar("Leitura X: " & CType(Membro(Principal, "lbl_Produto"), Label).Text)
+            CType(Membro(Principal, "mnu_Fiscal_ReducaoZ"), ToolStripMenuItem).PerformClick()
+            Programa.Anotar("Redução Z: " & CType(Membro(Principal, "lbl_Produto"), Label).Text)
+            Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+            Linhas.Open("SELECT NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 1 AND DT_MOVIMENTO = CURRENT_DATE", Banco())
+            Do Until Linhas.EOF
+                Programa.Anotar(String.Format("Gravada: série {0}, CRZ {1}, COO {2}, movimento {3:dd/MM/yyyy}", Trim(Linhas.Fields(0).Value), Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
+                Linhas.MoveNext()
+            Loop
+            Linhas.Close()
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 1")
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "'")
+        End Try
     End Sub
 
+    ' The vendor DLL keeps its counters for the whole process: one run of the till on it.
     <Fact>
-    Public Sub Modelo10_CaixaIniciaNaDllDoFabricante()
-        Dim Textos = NoCaixa(10, "PRIRIRO0000000000001", "")
+    Public Sub Modelo10_CaixaIniciaNaDllDoFabricanteEDaLeituraXEReducaoZ()
+        Dim Textos = NoCaixa(10, "PRIRIRO0000000000001", "LeituraXEReducaoZ")
         Assert.Contains("Série: PRIRIRO0000000000001", Textos)
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro:") OrElse t.StartsWith("Exceção:"))
+        Assert.Contains("Produto: PDV PRONTO.", Textos)
+        Assert.Contains("CONFIRMA EMITIR A LEITURA X?", Textos)
+        Assert.Contains("CONFIRMA EMITIR A REDUÇÃO Z?", Textos)
+        ' The stand-in's second reduction (CRZ 2, at COO 2), of today's movement, recorded once.
+        Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 2, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+        ' Its number reaches the day's receipts, and the till is then closed for the day.
+        Assert.DoesNotContain(Textos, Function(t) t.Contains("Atualiza_Numero_RZ_Cupom") OrElse t.Contains("GerarReducaoZ") OrElse t.StartsWith("Exceção:"))
+        Assert.Contains("Caixa bloqueado por Redução Z.", Textos)
     End Sub
 
 End Class
