@@ -55,6 +55,8 @@ Public Class EcfTests
         AddHandler Relogio.Tick, Sub()
                                      ' Each showing is answered once (the window is hidden, not closed, between them).
                                      Vistas.RemoveAll(Function(x) Not x.Visible)
+                                     ' Not while the window's load, which lets messages through, is still running.
+                                     If New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = "frm_Sangria_Suprimento_Load") Then Return
                                      For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name = "frm_Sangria_Suprimento" AndAlso x.Visible AndAlso Not Vistas.Contains(x)).ToArray()
                                          Vistas.Add(f)
                                          Programa.Anotar("Janela: " & f.Text & " " & CStr(f.Tag))

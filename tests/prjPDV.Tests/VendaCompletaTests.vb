@@ -29,7 +29,8 @@ Public Class VendaCompletaTests
         AddHandler Relogio.Tick, Sub()
                                      For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
                                          Dim r As Action(Of Form) = Nothing
-                                         If f.Visible AndAlso Respostas.TryGetValue(f.Name, r) AndAlso Vistas.ContainsKey(f) AndAlso Incrementar(f) > 10 Then
+                                         If f.Visible AndAlso Respostas.TryGetValue(f.Name, r) AndAlso Vistas.ContainsKey(f) AndAlso Incrementar(f) > 10 AndAlso
+                                             Not New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = f.Name & "_Load") Then
                                              ' Answered once its load (which lets messages through) is over.
                                              Respostas.Remove(f.Name)
                                              Respondidas(f) = 0
