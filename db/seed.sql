@@ -243,3 +243,5 @@ INSERT INTO TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA,
   VL_PARCELA, VL_SALDO, VL_TITULO)
 VALUES (1, 1, 1, '2026-12-01', '101', 100, 100, 100), (2, 1, 1, '2026-12-05', '102', 50, 50, 50), (3, 1, 1, '2026-12-10', '103', 30, 30, 30);
 SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_titulos_areceber', 'cd_lancamento'), 10);
+-- ADMIN may search the receivables (frm_Financeiro_Baixa_Titulos checks it before listing).
+UPDATE TBL_USUARIOS SET X_PESQUISA_TITULOS_CR = true WHERE CD_CODUSUARIO = 1;
