@@ -352,7 +352,8 @@ Partial Public Class nfe
 
     Private Sub XML_Carta_Correcao(ByVal Tabela As String, ByVal Lancamento As String, ByVal Chave As String, ByVal Item As String)
         Try
-            Dim Correcao As String = Busca_Campo_Tabela("XML_Carta_Correcao", "", "DS_CORRECAO", Tabela, "CD_LANCAMENTO = " & Val(Lancamento) & " AND NR_ITEM = " & Val(Item), "", "", False) & ""
+            ' The correction the window saved, by its note's key (CD_NOTA for other notes) and CD_ITEM.
+            Dim Correcao As String = Busca_Campo_Tabela("XML_Carta_Correcao", "", "DS_CORRECAO", Tabela, If(Tabela = "TBL_NOTAS_EMITIDAS_CARTA_CORRECAO", "CD_NOTA", "CD_LANCAMENTO") & " = " & Val(Lancamento) & " AND CD_ITEM = " & Val(Item), "", "", False) & ""
             XML_Evento(Chave, "110110", Math.Max(1, CInt(Val(Item))),
                        "<descEvento>Carta de Correcao</descEvento><xCorrecao>" & Texto_Xml(Correcao) & "</xCorrecao><xCondUso>A Carta de Correcao e disciplinada pelo paragrafo 1o-A do art. 7o do Convenio S/N, de 15 de dezembro de 1970 e pode ser utilizada para regularizacao de erro ocorrido na emissao de documento fiscal, desde que o erro nao esteja relacionado com: I - as variaveis que determinam o valor do imposto tais como: base de calculo, aliquota, diferenca de preco, quantidade, valor da operacao ou da prestacao; II - a correcao de dados cadastrais que implique mudanca do remetente ou do destinatario; III - a data de emissao ou de saida.</xCondUso>",
                        Pasta & "\CCe\ID110110" & Chave & ".xml")
