@@ -243,3 +243,7 @@ INSERT INTO TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA,
   VL_PARCELA, VL_SALDO, VL_TITULO)
 VALUES (1, 1, 1, '2026-12-01', '101', 100, 100, 100), (2, 1, 1, '2026-12-05', '102', 50, 50, 50), (3, 1, 1, '2026-12-10', '103', 30, 30, 30);
 SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_titulos_areceber', 'cd_lancamento'), 10);
+
+-- Documents (issue 16)
+-- The seller's maximum discounts (Verifica_Desconto_Vendedor reads them as numbers; 0: no limit).
+UPDATE TBL_ENTIDADES SET PR_MAXIMO_DESCONTO_AVISTA = 0, PR_MAXIMO_DESCONTO_APRAZO = 0 WHERE CD_ENTIDADE = 3;
