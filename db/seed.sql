@@ -245,3 +245,7 @@ VALUES (1, 1, 1, '2026-12-01', '101', 100, 100, 100), (2, 1, 1, '2026-12-05', '1
 SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_titulos_areceber', 'cd_lancamento'), 10);
 -- ADMIN may search the receivables (frm_Financeiro_Baixa_Titulos checks it before listing).
 UPDATE TBL_USUARIOS SET X_PESQUISA_TITULOS_CR = true WHERE CD_CODUSUARIO = 1;
+
+-- Documents (issue 16)
+-- The seller's maximum discounts (Verifica_Desconto_Vendedor reads them as numbers; 0: no limit).
+UPDATE TBL_ENTIDADES SET PR_MAXIMO_DESCONTO_AVISTA = 0, PR_MAXIMO_DESCONTO_APRAZO = 0 WHERE CD_ENTIDADE = 3;
