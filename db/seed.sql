@@ -233,7 +233,7 @@ INSERT INTO TBL_ENDERECO_ESTADOS (CD_ESTADO, DS_ESTADO, DS_UF, CD_PAIS, DS_MARCA
   (24, 'RORAIMA', 'RR', 1058, '000000000'), (25, 'SANTA CATARINA', 'SC', 1058, '000.000.000'),
   (26, 'SERGIPE', 'SE', 1058, '00000000-0'), (27, 'TOCANTINS', 'TO', 1058, '00000000000');
 SELECT setval(pg_get_serial_sequence('dbo.tbl_endereco_estados', 'cd_estado'), 27);
--- Three open receivable titles of customer 2 (one installment each), for the settling window.
+-- Three open receivable titles (one installment each), for the settling window (their customer: db/financeiro.sql).
 INSERT INTO TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_CARTEIRA, CD_FORMA_PAGAMENTO,
   DS_ESPECIE, DT_EMISSAO, DT_LANCAMENTO, NR_DOCUMENTO, NR_PARCELA, NR_PARCELAS, VL_TITULO, X_BOLETO_AGRUPADO, X_MOVIMENTA_LIMITE_CREDITO)
 VALUES (1, 1, 1, 2, 1, 1, 'DM', '2026-11-01', '2026-11-01', 101, 1, 1, 100, 0, 0),

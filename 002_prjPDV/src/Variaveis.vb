@@ -535,7 +535,7 @@ Module Variaveis
     ''' <summary>
     ''' Also Nothing until assigned.
     ''' </summary>
-    Public Lista_Fechamento_Periodo_Contabil As List(Of Fechamento_Periodo_Contabil)
+    Public Lista_Fechamento_Periodo_Contabil As New List(Of Fechamento_Periodo_Contabil)
     Public Lista_Pagamento_TEF_Avulso As List(Of Titulos_Baixa_TEF_Avulso) = New List(Of Titulos_Baixa_TEF_Avulso)
     Public frm_Pai As Form
     ''' <summary>

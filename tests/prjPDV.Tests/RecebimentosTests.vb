@@ -2,9 +2,9 @@ Imports Xunit
 
 ''' <summary>
 ''' The receivables window (frm_Financeiro_Baixa_Titulos) as the seed's ADMIN opens it from the main
-''' window, behind the licence check (Programa): the seed's open titles of customer 2 listed with the
-''' window's search key, and the titles the search hands to the settling
-''' (TMP_FINANCEIRO_TITULOS_ABAIXAR) read back from the database.
+''' window, behind the licence check (Programa): the seed's open titles of customer 6 listed with the
+''' window's search key, the titles the search hands to the settling (TMP_FINANCEIRO_TITULOS_ABAIXAR),
+''' and what a settlement wrote, read back from the database.
 ''' </summary>
 Public Class RecebimentosTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
@@ -27,14 +27,75 @@ Public Class RecebimentosTests
         Linhas.Close()
     End Sub
 
+    ' Answers the settling windows once their load, which lets messages through, is over: the
+    ' settlement (the amount typed, saved with F-key Salvar, closed) and its non-fiscal receipt
+    ' (the amount due handed over in the first payment form, confirmed).
+    Private Shared Function Responder() As Timer
+        Dim Vistas As New List(Of Form)
+        Dim Relogio As New Timer With {.Interval = 200}
+        AddHandler Relogio.Tick, Sub()
+                                     For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso Not Vistas.Contains(x)).ToArray()
+                                         If New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = f.Name & "_Load") Then Continue For
+                                         If f.Name = "frm_Financeiro_Baixa_Titulos_Baixa" Then
+                                             Vistas.Add(f)
+                                             ClientesTests.Digitar(f, "txt_VlRecebido", ClientesTests.Texto(f, "ed_VlSaldo"))
+                                             ' Posted, so that the timer keeps ticking in the receipt window the saving opens.
+                                             f.BeginInvoke(New MethodInvoker(Sub()
+                                                                                 ClientesTests.Tecla(f, "Cd_Salvar")
+                                                                                 ClientesTests.Tecla(f, "Cd_Sair")
+                                                                             End Sub))
+                                         ElseIf f.Name = "frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal" Then
+                                             Vistas.Add(f)
+                                             Programa.Anotar("Comprovante: " & ClientesTests.Texto(f, "lbl_Cliente") & " " & ClientesTests.Texto(f, "txt_VlPagamento"))
+                                             CType(f.Controls.Find("cmb_FormaPagamento", True).Single(), ComboBox).SelectedIndex = 0
+                                             ClientesTests.Digitar(f, "txt_VlRecebido", ClientesTests.Texto(f, "txt_VlPagamento"))
+                                             f.BeginInvoke(New MethodInvoker(AddressOf CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick))
+                                         End If
+                                     Next
+                                 End Sub
+        Relogio.Start()
+        Return Relogio
+    End Function
+
+    ' The seed's first title ticked and settled in full from the list.
+    Private Shared Sub Baixar(Logon As Form)
+        Listar(Logon)
+        Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
+        Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+        Grade.Rows(0).Cells("X_BAIXAR").Value = 1
+        Grade.CurrentCell = Grade.Rows(0).Cells("CD_LANCAMENTO")
+        Using Respostas = Responder()
+            CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixar").PerformClick()
+        End Using
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        ' The settlement is deleted afterwards (the balance follows), as the other tests expect the seed.
+        Linhas.Open("SELECT p.VL_SALDO, b.VL_PAGAMENTO, b.CD_CONTA_CORRENTE, c.CD_CONTA_DEBITO, c.CD_CONTA_CREDITO, c.VL_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p " &
+                    "LEFT JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_LANCAMENTO = p.CD_LANCAMENTO AND b.NR_PARCELA = p.NR_PARCELA " &
+                    "LEFT JOIN DBO.TBL_CONTABIL_LANCAMENTOS_CTB c ON c.CD_ORIGEM = 6 AND c.CD_LANCAMENTO = p.CD_LANCAMENTO WHERE p.CD_LANCAMENTO = 1", ClientesTests.Banco())
+        Programa.Anotar(String.Format("Baixado: saldo {0:0.00}, recebido {1:0.00} na conta {2}, contabilizado D {3} C {4} {5:0.00}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value, Linhas.Fields(5).Value))
+        Linhas.Close()
+        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO = 1")
+        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO = 1")
+    End Sub
+
+    ' The settlement is written (its row, the installment's balance, its accounting entry) and its
+    ' receipt issued for the amount received.
+    <Fact>
+    Public Sub Recebimentos_BaixaUmTituloPorInteiro()
+        Dim Textos = Programa.Executar(AddressOf Baixar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Comprovante: CLIENTE A PRAZO 100", Textos)
+        Assert.Contains("Baixado: saldo 0,00, recebido 100,00 na conta 1, contabilizado D 1 C 3 100,00", Textos)
+    End Sub
+
     ' The window's search (with ADMIN's right to search receivables) lists the three open titles
     ' with their balances and hands the same three to the settling.
     <Fact>
     Public Sub Recebimentos_ListaOsTitulosEmAberto()
         Dim Textos = Programa.Executar(AddressOf Listar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Usuário sem Permissão"))
-        Assert.Equal({"Título: 1/1 CONSUMIDOR FINAL 100,00", "Título: 2/1 CONSUMIDOR FINAL 50,00", "Título: 3/1 CONSUMIDOR FINAL 30,00"}, Textos.Where(Function(t) t.StartsWith("Título: ")))
-        Assert.Equal({"A baixar: 1/1 cliente 2 100,00", "A baixar: 2/1 cliente 2 50,00", "A baixar: 3/1 cliente 2 30,00"}, Textos.Where(Function(t) t.StartsWith("A baixar: ")))
+        Assert.Equal({"Título: 1/1 CLIENTE A PRAZO 100,00", "Título: 2/1 CLIENTE A PRAZO 50,00", "Título: 3/1 CLIENTE A PRAZO 30,00"}, Textos.Where(Function(t) t.StartsWith("Título: ")))
+        Assert.Equal({"A baixar: 1/1 cliente 6 100,00", "A baixar: 2/1 cliente 6 50,00", "A baixar: 3/1 cliente 6 30,00"}, Textos.Where(Function(t) t.StartsWith("A baixar: ")))
     End Sub
 
 End Class

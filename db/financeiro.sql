@@ -1,0 +1,86 @@
+-- Receivables (issue 14): settling titles (frm_Financeiro_Baixa_Titulos_Baixa), grouping them into one
+-- (frm_Financeiro_Baixa_Titulos' btn_GeraCR_Agrupado) and the customer's pending installments
+-- (frm_Pendencias_Financeiras).
+
+-- An installment's balance is its value less what its settlements received (VL_PAGAMENTO), as the
+-- settling window computes it (Carrega_Dados_Cabecalho); the program writes the settlement and
+-- reads the balance back from the installment (Carrega_Recebimentos).
+CREATE FUNCTION FN_FINANCEIRO_ARECEBER_SALDO() RETURNS trigger LANGUAGE plpgsql AS $$
+DECLARE r record;
+BEGIN
+  FOR r IN SELECT NEW.CD_LANCAMENTO AS l, NEW.NR_PARCELA AS p WHERE TG_OP <> 'DELETE'
+           UNION SELECT OLD.CD_LANCAMENTO, OLD.NR_PARCELA WHERE TG_OP <> 'INSERT' LOOP
+    UPDATE TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p
+      SET VL_SALDO = p.VL_PARCELA - COALESCE((SELECT sum(b.VL_PAGAMENTO) FROM TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b
+                                              WHERE b.CD_LANCAMENTO = r.l AND b.NR_PARCELA = r.p), 0)
+      WHERE p.CD_LANCAMENTO = r.l AND p.NR_PARCELA = r.p;
+  END LOOP;
+  RETURN NULL;
+END $$;
+CREATE TRIGGER TRG_TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS_SALDO AFTER INSERT OR UPDATE OR DELETE ON TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS
+  FOR EACH ROW EXECUTE FUNCTION FN_FINANCEIRO_ARECEBER_SALDO();
+-- A new installment written without its balance (Gerar_Parcelas_CR) owes its whole value.
+CREATE FUNCTION FN_FINANCEIRO_ARECEBER_PARCELA_SALDO() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  NEW.VL_SALDO := COALESCE(NEW.VL_SALDO, NEW.VL_PARCELA);
+  RETURN NEW;
+END $$;
+CREATE TRIGGER TRG_TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS_SALDO BEFORE INSERT ON TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS
+  FOR EACH ROW EXECUTE FUNCTION FN_FINANCEIRO_ARECEBER_PARCELA_SALDO();
+
+-- The settlements of an installment with the names of their account, history, currency,
+-- accounting account, payment form and users.
+CREATE VIEW SEL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS AS SELECT b.*,
+  (SELECT c.DS_CONTA_CORRENTE FROM TBL_FINANCEIRO_CONTA_CORRENTE c WHERE c.CD_CONTA_CORRENTE = b.CD_CONTA_CORRENTE) AS DS_CONTA_CORRENTE,
+  (SELECT h.DS_HISTORICO FROM TBL_CONTABIL_HISTORICO h WHERE h.CD_HISTORICO = b.CD_HISTORICO) AS DS_HISTORICO,
+  (SELECT m.DS_MOEDA FROM TBL_FINANCEIRO_MOEDAS m WHERE m.CD_MOEDA = b.CD_MOEDA) AS DS_MOEDA,
+  (SELECT k.DS_CONTA FROM TBL_CONTABIL_PLANO_CONTAS k WHERE k.CD_CONTA = b.CD_CONTA_CONTABIL) AS DS_CONTA_CONTABIL,
+  (SELECT f.DS_FORMA_PAGAMENTO FROM TBL_FINANCEIRO_FORMAS_PAGAMENTO f WHERE f.CD_FORMA_PAGAMENTO = b.CD_FORMA_PAGAMENTO) AS DS_FORMA_PAGAMENTO,
+  (SELECT u.DS_LOGIN FROM TBL_USUARIOS u WHERE u.CD_CODUSUARIO = b.CD_USUARIO) AS DS_LOGIN,
+  (SELECT u.DS_LOGIN FROM TBL_USUARIOS u WHERE u.CD_CODUSUARIO = b.CD_USUARIOAT) AS DS_LOGINAT
+FROM TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b;
+
+-- SP_CONTABIL_CONTABILIZAR @DOCUMENTO, @ORIGEM, @FILIAL, @PARCELA, @ITEM: the accounting entry of a
+-- receivable's settlement (origin 6: the title's CD_LANCAMENTO; 9: the title's billing note), made
+-- again each time the settling window saves it: debit the account's ledger account, credit the
+-- account the settlement names, for the amount received. Other origins are not posted here.
+CREATE FUNCTION sp_contabil_contabilizar(p_documento integer, p_origem integer, p_filial integer, p_parcela integer, p_item integer)
+RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+  IF p_origem NOT IN (6, 9) THEN
+    RAISE EXCEPTION 'SP_CONTABIL_CONTABILIZAR: origem % não contabilizada', p_origem;
+  END IF;
+  DELETE FROM TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_documento AND CD_FILIAL = p_filial
+    AND NR_PARCELA = p_parcela AND CD_ITEM_PARCELA = p_item AND X_CONTABILIZACAO_MANUAL IS NOT TRUE;
+  INSERT INTO TBL_CONTABIL_LANCAMENTOS_CTB (CD_ORIGEM, CD_LANCAMENTO, CD_NOTA_FATURAMENTO, CD_EMPRESA, CD_FILIAL, NR_PARCELA,
+    CD_ITEM_PARCELA, CD_ENTIDADE, CD_CONTA_DEBITO, CD_CONTA_CREDITO, CD_HISTORICO, DT_LANCAMENTO, NR_DOCUMENTO, VL_LANCAMENTO,
+    CD_USUARIO, DT_CADASTRO, X_CONTABILIZACAO_MANUAL)
+  SELECT p_origem, p_documento, t.CD_NOTA_FATURAMENTO, b.CD_EMPRESA, t.CD_FILIAL, b.NR_PARCELA, b.CD_ITEM, t.CD_CLIENTE,
+    c.CD_CONTA_CONTABIL, b.CD_CONTA_CONTABIL, b.CD_HISTORICO, b.DT_PAGAMENTO, t.NR_DOCUMENTO, b.VL_PAGAMENTO, b.CD_USUARIO, now(), false
+  FROM TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b
+    JOIN TBL_FINANCEIRO_TITULOS_ARECEBER t ON t.CD_LANCAMENTO = b.CD_LANCAMENTO
+    LEFT JOIN TBL_FINANCEIRO_CONTA_CORRENTE c ON c.CD_CONTA_CORRENTE = b.CD_CONTA_CORRENTE
+  WHERE (CASE p_origem WHEN 6 THEN t.CD_LANCAMENTO ELSE t.CD_NOTA_FATURAMENTO END) = p_documento AND t.CD_FILIAL = p_filial
+    AND b.NR_PARCELA = p_parcela AND b.CD_ITEM = p_item;
+END $$;
+
+-- Seed: the three open titles belong to a customer who buys on credit (the settling window shows
+-- the customer's CPF).
+INSERT INTO TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR,
+  X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) VALUES (6, 'CLIENTE A PRAZO', 'CLIENTE A PRAZO', '529.982.247-25', 'ISENTO', 3550308, 1, 1, 0, 0, 0, 0);
+UPDATE TBL_FINANCEIRO_TITULOS_ARECEBER SET CD_CLIENTE = 6 WHERE CD_LANCAMENTO IN (1, 2, 3);
+-- The currency a receipt is made in, and the branch's financial defaults the settling window
+-- fills in (currency, account, history, accounting account).
+INSERT INTO TBL_FINANCEIRO_MOEDAS (CD_MOEDA, DS_MOEDA, X_CHEQUE, X_MOVIMENTA_LIMITE_CREDITO) VALUES (1, 'DINHEIRO', 0, 1);
+SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_moedas', 'cd_moeda'), 10);
+-- The customers' ledger account a receipt credits, and the cash account's, which it debits.
+INSERT INTO TBL_CONTABIL_PLANO_CONTAS (CD_CONTA, CD_EMPRESA, DS_CLASSIFICACAO, DS_CONTA, X_ATIVO) VALUES (3, 1, '1.1.03', 'CLIENTES', 1);
+UPDATE TBL_FINANCEIRO_CONTA_CORRENTE SET CD_CONTA_CONTABIL = 1, X_CONTA_ADIANTAMENTO_CLIENTE = 0 WHERE CD_CONTA_CORRENTE = 1;
+UPDATE TBL_FINANCEIRO_CONFIGURACOES SET CD_MOEDA_PADRAO = 1, CD_CONTA_CORRENTE_PADRAO = 1, CD_HISTORICO_PADRAO = 1,
+  CD_CONTA_CONTABIL_PADRAO = 3 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1;
+-- The company splits no settlement over management accounts.
+UPDATE TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 0 WHERE CD_EMPRESA = 1;
+-- The cash payment form may be given on a sale's receipt (the settling window accepts only those).
+UPDATE TBL_FINANCEIRO_FORMAS_PAGAMENTO SET X_SOMENTE_VENDA = 1 WHERE CD_FORMA_PAGAMENTO = 1;
+-- ADMIN's limit for a receipt (0: none), which the settling checks as a number.
+UPDATE TBL_USUARIOS SET VL_MAXIMO_BAIXA_TITULOS_CR = 0 WHERE CD_CODUSUARIO = 1;
