@@ -134,6 +134,82 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
 
 #Region " BOTÕES DO TOOLSTRIP "
 
+    ''' <summary>
+    ''' One receivable title for the ticked ones of a customer: its balance is theirs, its wallet, payment
+    ''' form and agreement are the financial settings' BOLETO_AGRUPADO ones, its installments follow that
+    ''' payment form's plan, and the grouped titles leave the list (X_BOLETO_AGRUPADO).
+    ''' </summary>
+    Private Sub btn_GeraCR_Agrupado_Click(sender As Object, e As EventArgs) Handles btn_GeraCR_Agrupado.Click
+        Try
+            Dim Titulos As New List(Of Long), Cd_Cliente As Object = Nothing, Vl_Titulo As Double = 0
+            For Each Linha As DataGridViewRow In dgv_Contas_AReceber.Rows
+                If Not IsDBNull(Linha.Cells("X_BAIXAR").Value) AndAlso Linha.Cells("X_BAIXAR").Value = 1 Then
+                    If Cd_Cliente IsNot Nothing AndAlso Cd_Cliente <> Linha.Cells("CD_CLIENTE").Value Then
+                        MsgBox("Selecione Títulos de um Único Cliente!", vbExclamation, My.Application.Info.Title) : Exit Sub
+                    End If
+                    Cd_Cliente = Linha.Cells("CD_CLIENTE").Value
+                    If Not Titulos.Contains(Linha.Cells("CD_LANCAMENTO").Value) Then Titulos.Add(Linha.Cells("CD_LANCAMENTO").Value)
+                    Vl_Titulo += CDbl(Linha.Cells("VL_SALDO").Value)
+                End If
+            Next
+            If Titulos.Count = 0 Then
+                MsgBox("NENHUM TÍTULO SELECIONADO!", vbExclamation, My.Application.Info.Title) : Exit Sub
+            End If
+
+            Dim Configuracao As DataTable = Get_Configuracoes_Financeiras().Tables(0)
+            If Configuracao.Rows.Count = 0 OrElse Not IsNumeric(Configuracao.Rows(0)("CD_CARTEIRA_BOLETO_AGRUPADO").ToString()) OrElse Not IsNumeric(Configuracao.Rows(0)("CD_FORMA_PAGAMENTO_BOLETO_AGRUPADO").ToString()) Then
+                MsgBox("Carteira e Forma de Pagamento do Boleto Agrupado não Configuradas!", vbExclamation, My.Application.Info.Title) : Exit Sub
+            End If
+
+            frm_Principal.st_Status.Text = "Aguarde... Gerando Lançamento Agrupado."
+            Application.DoEvents()
+
+            Dim Data_Servidor As Date = Busca_DataHora_Servidor(1)
+            Dim Rst_Titulo As New Recordset
+            With Rst_Titulo
+                .ActiveConnection = CnBanco
+                .CursorLocation = CursorLocationEnum.adUseClient
+                .Open("SELECT * FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE (CD_LANCAMENTO = 0)", , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+                .AddNew()
+                .Fields("CD_USUARIO").Value = Codigo_Usuario
+                .Fields("CD_USUARIOAT").Value = Codigo_Usuario
+                .Fields("CD_EMPRESA").Value = Codigo_Empresa
+                .Fields("CD_FILIAL").Value = Codigo_Filial
+                .Fields("CD_CLIENTE").Value = Cd_Cliente
+                .Fields("CD_CARTEIRA").Value = Configuracao.Rows(0)("CD_CARTEIRA_BOLETO_AGRUPADO")
+                .Fields("CD_FORMA_PAGAMENTO").Value = Configuracao.Rows(0)("CD_FORMA_PAGAMENTO_BOLETO_AGRUPADO")
+                .Fields("CD_CONVENIO").Value = Configuracao.Rows(0)("CD_CONVENIO_BOLETO_AGRUPADO")
+                .Fields("DT_EMISSAO").Value = Data_Servidor
+                .Fields("DT_LANCAMENTO").Value = Data_Servidor
+                .Fields("DT_CADASTRO").Value = Data_Servidor
+                .Fields("VL_TITULO").Value = Vl_Titulo
+                .Fields("DS_REFERENTE").Value = "TÍTULOS AGRUPADOS: " & String.Join(", ", Titulos)
+                .Fields("X_BOLETO_AGRUPADO").Value = 0
+                .Fields("X_MOVIMENTA_LIMITE_CREDITO").Value = 1
+                .Update()
+            End With
+            Dim Cd_Lancamento As Long = Rst_Titulo.Fields("CD_LANCAMENTO").Value
+            Rst_Titulo.Close()
+
+            ' The installments follow the grouped payment form's plan, the search's own form kept.
+            Dim Filtro_FrPagto As String = txt_FrPagto.Text
+            txt_FrPagto.Text = Configuracao.Rows(0)("CD_FORMA_PAGAMENTO_BOLETO_AGRUPADO").ToString()
+            Gerar_Parcelas_CR(Cd_Lancamento, Vl_Titulo)
+            txt_FrPagto.Text = Filtro_FrPagto
+
+            For Each Titulo As Long In Titulos
+                Dim Cmd As New Command With {.ActiveConnection = CnBanco, .CommandText = "UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET X_BOLETO_AGRUPADO = 1 WHERE CD_LANCAMENTO = ?"}
+                Cmd.Parameters.Append(Cmd.CreateParameter("", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, , Titulo))
+                Cmd.Execute()
+            Next
+
+            MsgBox("Lançamento Agrupado Nr. " & Cd_Lancamento & " Gerado no Contas a Receber!", vbInformation, My.Application.Info.Title)
+            Contas_AReceber()
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
     Private Sub btn_Atualiza_Situacao_Titulo_Click(sender As Object, e As EventArgs) Handles btn_Atualiza_Situacao_Titulo.Click
         Try
             ' DefaultButton2 makes No the default, so pressing Enter does not apply the change.

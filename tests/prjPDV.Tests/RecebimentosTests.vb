@@ -88,6 +88,39 @@ Public Class RecebimentosTests
         Assert.Contains("Baixado: saldo 0,00, recebido 100,00 na conta 1, contabilizado D 1 C 3 100,00", Textos)
     End Sub
 
+    ' The seed's second and third titles ticked and grouped into one; the list searched again.
+    Private Shared Sub Agrupar(Logon As Form)
+        Listar(Logon)
+        Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
+        Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+        Grade.Rows(1).Cells("X_BAIXAR").Value = 1
+        Grade.Rows(2).Cells("X_BAIXAR").Value = 1
+        CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_GeraCR_Agrupado").PerformClick()
+        For Each Linha As DataGridViewRow In Grade.Rows
+            Programa.Anotar(String.Format("Depois: {0}/{1} {2:0.00}", Linha.Cells("CD_LANCAMENTO").Value, Linha.Cells("NR_PARCELA").Value, Linha.Cells("VL_SALDO").Value))
+            If Linha.Cells("CD_LANCAMENTO").Value > 10 Then Programa.Anotar(String.Format("Vence em {0} dias", (CDate(Linha.Cells("DT_VENCIMENTO").Value) - Date.Today).Days))
+        Next
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open("SELECT CD_CLIENTE, CD_FORMA_PAGAMENTO, VL_TITULO, DS_REFERENTE, (SELECT count(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE X_BOLETO_AGRUPADO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO > 10", ClientesTests.Banco())
+        Programa.Anotar(String.Format("Agrupado: cliente {0}, forma {1}, {2:0.00}, {3}; agrupados {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
+        Linhas.Close()
+        ' The seed's titles back as they were, for the other tests.
+        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO > 10")
+        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO > 10")
+        ClientesTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET X_BOLETO_AGRUPADO = false")
+    End Sub
+
+    ' btn_GeraCR_Agrupado: one title of 80,00 for the customer in the grouped payment form, one
+    ' installment at 30 days; the two grouped titles leave the list.
+    <Fact>
+    Public Sub Recebimentos_AgrupaDoisTitulosEmUm()
+        Dim Textos = Programa.Executar(AddressOf Agrupar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Lançamento Agrupado Nr. 11 Gerado no Contas a Receber!", Textos)
+        Assert.Equal({"Depois: 1/1 100,00", "Depois: 11/1 80,00", "Vence em 30 dias"}, Textos.Where(Function(t) t.StartsWith("Depois: ") OrElse t.StartsWith("Vence em ")))
+        Assert.Contains("Agrupado: cliente 6, forma 3, 80,00, TÍTULOS AGRUPADOS: 2, 3; agrupados 2", Textos)
+    End Sub
+
     ' The window's search (with ADMIN's right to search receivables) lists the three open titles
     ' with their balances and hands the same three to the settling.
     <Fact>
