@@ -13,6 +13,9 @@
 #include <string.h>
 #include <stdio.h>
 #include <time.h>
+#include <fcntl.h>
+#include <termios.h>
+#include <unistd.h>
 
 #define R(code, name) int name(void) { return code; }
 #define S(text, name) char *name(void) { return strdup(text); }
@@ -34,9 +37,7 @@ R(1, Pririro_FI_UsaComprovanteNaoFiscalVinculadoTEF)
 R(1, Pririro_FI_RelatorioSintegraMFD)
 R(1, Pririro_FI_GeraRegistrosSpedCompletoMFD)
 R(1, Pririro_FI_CancelaCupomCV0909)
-R(1, Pririro_FI_ProgramaAliquota)
 R(1, Pririro_FI_ProgramaHorarioVerao)
-R(1, Pririro_FI_NomeiaTotalizadorNaoSujeitoIcms)
 R(1, Pririro_FI_ProgramaArredondamento)
 R(1, Pririro_FI_ProgramaTruncamento)
 R(1, Pririro_FI_AbreCupom)
@@ -65,9 +66,7 @@ R(1, Pririro_FI_VerificaImpressoraLigada)
 R(1, Pririro_FI_RelatorioTipo60Mestre)
 R(1, Pririro_FI_AberturaDoDia)
 R(1, Pririro_FI_AbreCupomMFD)
-R(1, Pririro_FI_ProgramaFormaPagamentoMFD)
 R(1, Pririro_FI_AcrescimoDescontoItemMFD)
-R(1, Pririro_FI_NomeiaRelatorioGerencialMFD)
 R(1, Pririro_FI_CancelaRecebimentoNaoFiscalMFD)
 R(1, Pririro_FI_AbreRelatorioGerencialMFD)
 R(1, Pririro_FI_VerificaTotalizadoresNaoFiscaisMFD)
@@ -168,6 +167,51 @@ static int dados_reducao(char *s)
 }
 int Pririro_FI_DadosUltimaReducaoMFD(char *s) { return dados_reducao(s); }
 int Pririro_FI_DadosUltimaReducao(char *s) { return dados_reducao(s); }
+
+/* The programming calls reach the printer: this driver drives the same printer as 001 (model 1),
+ * so it sends each command in the frame 001's ComunicacaoFiscal builds (STX, length, protocol 0x1C,
+ * command and parameters as 001's Inicializacao writes them, checksum) to the port that
+ * PririroFiscal.xml in the working folder names, once the input is flushed, and reads the reply up
+ * to its closing ETX: 1 when the printer acknowledged it, 0 (communication error) when it did not
+ * answer in 5 s, -5 when the port does not open. Without that file no printer is named and the
+ * call answers 1, as above. */
+static int envia(const char *comando)
+{
+    char xml[2048] = "", *porta, *fim;
+    unsigned char quadro[512], c = 0, ack = 0;
+    size_t n = strlen(comando), i;
+    unsigned soma = 0x1C;
+    struct termios t;
+    int fd;
+    FILE *f = fopen("PririroFiscal.xml", "r");
+    if (!f) return 1;
+    xml[fread(xml, 1, sizeof xml - 1, f)] = 0;
+    fclose(f);
+    if (!(porta = strstr(xml, "<Porta>")) || !(fim = strstr(porta, "</Porta>"))) return 1;
+    porta += 7; *fim = 0;
+    if ((fd = open(porta, O_RDWR | O_NOCTTY)) < 0) return -5;
+    tcgetattr(fd, &t); cfmakeraw(&t); t.c_cc[VMIN] = 0; t.c_cc[VTIME] = 50; tcsetattr(fd, TCSANOW, &t);
+    tcflush(fd, TCIFLUSH); /* what an earlier reply left unread */
+    quadro[0] = 0x02; quadro[1] = (n + 3) & 0xFF; quadro[2] = (n + 3) >> 8; quadro[3] = 0x1C;
+    for (i = 0; i < n; i++) soma += (quadro[4 + i] = (unsigned char)comando[i]);
+    quadro[4 + n] = soma & 0xFF; quadro[5 + n] = (soma >> 8) & 0xFF;
+    if (write(fd, quadro, n + 6) == (ssize_t)(n + 6) && read(fd, &ack, 1) == 1)
+        while (c != 0x03 && read(fd, &c, 1) == 1) ;
+    close(fd);
+    return ack == 0x06 ? 1 : 0;
+}
+static int programa(const char *formato, const char *a, const char *b)
+{ char comando[256]; snprintf(comando, sizeof comando, formato, a, b); return envia(comando); }
+/* rate: 0x07, four digits and 0 (ICMS) or 1 (ISS) */
+int Pririro_FI_ProgramaAliquota(const char *aliquota, int iss) { return programa("\x07%s%s", aliquota, iss ? "1" : "0"); }
+/* payment form: 0x47 ('G'), the name in 16 and 1 when it takes TEF */
+int Pririro_FI_ProgramaFormaPagamentoMFD(const char *forma, const char *tef) { return programa("G%-16.16s%.1s", forma, tef); }
+/* management report: 0x52 ('R'), the index in two digits and the name in 17 */
+int Pririro_FI_NomeiaRelatorioGerencialMFD(const char *indice, const char *nome)
+{ char i[8]; snprintf(i, sizeof i, "%02d", atoi(indice)); return programa("R%s%-17.17s", i, nome); }
+/* non-fiscal totalizer: 0x28 ('('), the index in two digits and the name in 19 */
+int Pririro_FI_NomeiaTotalizadorNaoSujeitoIcms(int indice, const char *nome)
+{ char i[8]; snprintf(i, sizeof i, "%02d", indice); return programa("(%s%-19.19s", i, nome); }
 
 /* CONVECF.DLL (ECF_*, Sweda): 1 is success */
 R(1, ECF_AbrePortaSerial)

@@ -83,6 +83,46 @@ Public Class InicioConfigECFTests
     End Sub
 
     <Fact>
+    Public Sub ProgramarAliquota_ChegaAImpressora()
+        Iniciar(1)
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Using Tela As New frm_Programa_Aliquotas_ICMS, Caixas As New Mensagens
+            Tela.Show()
+            Tela.X_ICMS.Checked = True
+            Tela.txt_PrAliquota.Text = "12"
+            Tela.btn_Confirmar.PerformClick()
+            Assert.Equal({"ALÍQUOTA PROGRAMADA COM SUCESSO!"}, Caixas.Textos)
+        End Using
+        Assert.Equal("07 12000", Ecf.Comandos().Last())
+    End Sub
+
+    <Fact>
+    Public Sub ProgramarFormaPagamento_ChegaAImpressora()
+        Iniciar(1)
+        Using Tela As New frm_Programa_Forma_Pagamento, Caixas As New Mensagens
+            Tela.Show()
+            Tela.txt_Forma_Pagamento.Text = "Cheque"
+            Tela.X_Tef.Checked = True
+            Tela.btn_Confirmar.PerformClick()
+            Assert.Equal("Nova Forma De Pagamento Cadastrada Com Sucesso!", Caixas.Textos.Last())
+        End Using
+        Assert.Equal("47 Cheque          1", Ecf.Comandos().Last())
+    End Sub
+
+    <Fact>
+    Public Sub NomearRelatorioGerencial_ChegaAImpressora()
+        Iniciar(1)
+        Using Tela As New frm_Programa_Relatorio_Gerencial, Caixas As New Mensagens
+            Tela.Show()
+            Tela.txt_Numero_Relatorio.Text = "2"
+            Tela.txt_Nome_Relatorio.Text = "CONFERENCIA"
+            Tela.btn_Confirmar.PerformClick()
+            Assert.Equal({"Relatório Gerencial Cadastrado com Sucesso!"}, Caixas.Textos)
+        End Using
+        Assert.Equal("52 02CONFERENCIA      ", Ecf.Comandos().Last())
+    End Sub
+
+    <Fact>
     Public Sub ProgramarAliquota_SemModeloOuVazia_Avisa()
         Iniciar(0)
         Using Tela As New frm_Programa_Aliquotas_ICMS, Caixas As New Mensagens
