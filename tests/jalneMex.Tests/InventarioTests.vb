@@ -9,7 +9,7 @@ Public Class InventarioTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    Private Shared Function Exportar(tipo As Integer, pasta As String) As String()
+    Private Shared Function Exportar(tipo As Integer, pasta As String, Optional inicio As String = "31/10/2025") As String()
         Directory.CreateDirectory(pasta)
         For Each arquivo In Directory.GetFiles(pasta)
             File.Delete(arquivo)
@@ -21,7 +21,7 @@ Public Class InventarioTests
             Campo(Of ComboBox)(tela, "cmb_Tipo").SelectedIndex = tipo
             Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
             Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
-            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "31/10/2025"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = inicio
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
             Campo(Of TextBox)(tela, "txt_Caminho").Text = pasta & Path.DirectorySeparatorChar
             tela.btn_Executar_Click(Nothing, EventArgs.Empty)
@@ -81,6 +81,86 @@ Public Class InventarioTests
         Assert.Contains("|1|31/10/2025", linhas)
         Assert.Equal({"|2|11|9701|CAIXA 97|9702|VENDAS 97|150,2500|", "|2|12|9702|VENDAS 97|9701|CAIXA 97|20,0000|"}, linhas.Where(Function(l) l.StartsWith("|2|")))
         Assert.Equal("|3|170,2500", linhas.Last())
+    End Sub
+
+    ' A purchase of 10 and a sale of 4 of one product in the period give two movement lines, the
+    ' sale's balance following the purchase's, and the product's totals line.
+    <Fact>
+    Public Sub MovimentacaoProduto_GravaEntradaESaidaComSaldo()
+        Conectar()
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9711)
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9711)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9711)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9711)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_ENTRADA, NR_DOCUMENTO) VALUES (?, 1, 1, 5, '2025-10-05', 501)", 9711)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_CUSTO_FINAL) VALUES (?, 1, 9711, 10, 2.5, 3)", 9711)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO) VALUES (?, 1, 1, 6, '2025-10-20', 702)", 9711)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, 1, 9711, 4, 7)", 9711)
+
+        Dim linhas = Exportar(1, Path.Combine(Path.GetTempPath(), "jalneMex_kardex"), "01/10/2025")
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9711)
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9711)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9711)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9711)
+
+        Dim produto = Array.IndexOf(linhas, linhas.First(Function(l) l.StartsWith("|1|1|1|9711|")))
+        Assert.Equal({"|1|1|1|9711|NF ENTRADA||5|501|05/10/2025|2,5000|3,0000|3,0000|10,0000|0,0000|10,0000|",
+                      "|1|1|1|9711|NF VENDA||6|702|20/10/2025|7,0000|7,0000|7,0000|0,0000|4,0000|6,0000|",
+                      "|2|10,0000|4,0000|6,0000|"}, linhas.Skip(produto).Take(3))
+    End Sub
+
+    ' A supplier's two instalments due in the period, one partly paid, give a line each with what
+    ' was paid and what is left, and the supplier's totals.
+    <Fact>
+    Public Sub ContasAPagar_GravaParcelasDoFornecedorComPagamentoESaldo()
+        Conectar()
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_BAIXAS WHERE CD_LANCAMENTO = ?", 9721)
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS WHERE CD_LANCAMENTO = ?", 9721)
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_LANCAMENTO = ?", 9721)
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9721)
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE) VALUES (?, 'FORNECEDOR 97')", 9721)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_APAGAR (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS, DS_REFERENTE) VALUES (?, 1, 1, 9721, '2025-10-01', 97, 2, 'MERCADORIAS')", 9721)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS (CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (?, 1, '2025-10-10', 100), (?, 2, '2025-10-20', 50)", 9721, 9721)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_APAGAR_BAIXAS (CD_LANCAMENTO, NR_PARCELA, CD_ITEM, VL_PAGAMENTO) VALUES (?, 1, 1, 40)", 9721)
+
+        Dim linhas = Exportar(3, Path.Combine(Path.GetTempPath(), "jalneMex_apagar"), "01/10/2025")
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_BAIXAS WHERE CD_LANCAMENTO = ?", 9721)
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS WHERE CD_LANCAMENTO = ?", 9721)
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_LANCAMENTO = ?", 9721)
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9721)
+
+        Dim fornecedor = Array.IndexOf(linhas, "|1|9721|FORNECEDOR 97|")
+        Dim parcelas = linhas.Skip(fornecedor + 1).Take(3).Select(Function(l) l.Split("|"c)).ToArray()
+        Assert.Equal({"9721", "97", "1/2", "MERCADORIAS", "10/10/2025 ", "100,0000", "40,0000", "60,0000"}, parcelas(0).Skip(3).Take(4).Concat(parcelas(0).Skip(9).Take(4)))
+        Assert.Equal({"2/2", "20/10/2025 ", "50,0000", "0,0000", "50,0000"}, parcelas(1).Skip(5).Take(1).Concat(parcelas(1).Skip(9).Take(4)))
+        Assert.Equal("|3|150,0000|40,0000|110,0000|", String.Join("|", parcelas(2)))
+    End Sub
+
+    ' A customer's two instalments due in the period, one partly received, give a line each with
+    ' what was received and what is left, and the customer's totals.
+    <Fact>
+    Public Sub ContasAReceber_GravaParcelasDoClienteComRecebimentoESaldo()
+        Conectar()
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO = ?", 9731)
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = ?", 9731)
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = ?", 9731)
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9731)
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE) VALUES (?, 'CLIENTE 97')", 9731)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS, DS_REFERENTE) VALUES (?, 1, 1, 9731, '2025-10-01', 98, 2, 'VENDA 98')", 9731)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (?, 1, '2025-10-10', 80), (?, 2, '2025-10-25', 20)", 9731, 9731)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS (CD_LANCAMENTO, NR_PARCELA, CD_ITEM, VL_PAGAMENTO) VALUES (?, 1, 1, 30)", 9731)
+
+        Dim linhas = Exportar(4, Path.Combine(Path.GetTempPath(), "jalneMex_areceber"), "01/10/2025")
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO = ?", 9731)
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = ?", 9731)
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = ?", 9731)
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9731)
+
+        Dim cliente = Array.IndexOf(linhas, "|1|9731|CLIENTE 97|")
+        Dim parcelas = linhas.Skip(cliente + 1).Take(3).Select(Function(l) l.Split("|"c)).ToArray()
+        Assert.Equal({"9731", "98", "1/2", "VENDA 98", "10/10/2025 ", "80,0000", "30,0000", "50,0000"}, parcelas(0).Skip(3).Take(4).Concat(parcelas(0).Skip(9).Take(4)))
+        Assert.Equal({"2/2", "25/10/2025 ", "20,0000", "0,0000", "20,0000"}, parcelas(1).Skip(5).Take(1).Concat(parcelas(1).Skip(9).Take(4)))
+        Assert.Equal("|3|100,0000|30,0000|70,0000|", String.Join("|", parcelas(2)))
     End Sub
 
 End Class
