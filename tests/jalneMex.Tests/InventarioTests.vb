@@ -109,6 +109,26 @@ Public Class InventarioTests
                       "|2|10,0000|4,0000|6,0000|"}, linhas.Skip(produto).Take(3))
     End Sub
 
+    ' A sales note of the period with two items gives a line per item with quantity, price, taxes
+    ' and total, and the note's totals line.
+    <Fact>
+    Public Sub FaturamentoDocumentoItem_GravaCadaItemDaNotaEOsTotais()
+        Conectar()
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9741)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9741)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO) VALUES (?, 1, 1, 6, 2, '2025-10-15', 741)", 9741)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_ICMS, AL_ICMS, VL_FRETE) VALUES (?, 1, 9741, 'ARRUELA 97', 2, 10, 20, 3.6, 18, 1), (?, 2, 9742, 'BUCHA 97', 1, 5, 5, 0, 0, 0)", 9741, 9741)
+
+        Dim linhas = Exportar(2, Path.Combine(Path.GetTempPath(), "jalneMex_faturamento"), "01/10/2025")
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9741)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9741)
+
+        Dim nota = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|741|"))
+        Assert.Equal({"|1|741|6|1|9741|ARRUELA 97|NFV||2,0000|10,0000|3,6000|18,0000|0,0000|0,0000|1,0000|21,0000|",
+                      "|1|741|6|1|9742|BUCHA 97|NFV||1,0000|5,0000|0,0000|0,0000|0,0000|0,0000|0,0000|5,0000|",
+                      "|2|3,0000|25,0000|3,6000|0,0000|0,0000|1,0000|26,0000|"}, linhas.Skip(nota).Take(3))
+    End Sub
+
     ' A supplier's two instalments due in the period, one partly paid, give a line each with what
     ' was paid and what is left, and the supplier's totals.
     <Fact>
