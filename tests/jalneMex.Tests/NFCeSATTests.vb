@@ -46,4 +46,25 @@ Public Class NFCeSATTests
         Assert.Equal("VOLTE SEMPRE", infCFe.infAdic.infCpl)
     End Sub
 
+    ' The import screen, opened as the host opens it, reads the orders' and requisitions' settings
+    ' of the company and branch without an error message.
+    <Fact>
+    Public Sub Abrir_LeConfiguracoesDePedidosERequisicoesSemErro()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_NFCeSAT", "01/10/2025 a 31/10/2025")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Executar("INSERT INTO DBO.TBL_CONFIGURACOES_PEDIDOS (CD_EMPRESA, CD_FILIAL, X_GERAR_REQUISICAO_IMPORTAR_COTEPE) VALUES (1, 1, true)")
+        Executar("INSERT INTO DBO.SEL_CONFIGURACOES_REQUISICAO (CD_EMPRESA, CD_FILIAL, NR_GERAR_PRODUTOS_FICHA_TECNICA) VALUES (1, 1, 2)")
+        Dim mensagens As New FechaMensagens
+        Using mensagens
+            sessao.Conectar()
+        End Using
+        Executar("DELETE FROM DBO.TBL_CONFIGURACOES_PEDIDOS WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Executar("DELETE FROM DBO.SEL_CONFIGURACOES_REQUISICAO WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+
+        Assert.Equal("frm_Importar_NFCeSAT", sessao.frm_Pai_Principal.ActiveMdiChild.Name)
+        Assert.Equal(0, mensagens.Fechadas)
+        sessao.frm_Pai_Principal.Close()
+    End Sub
+
 End Class
