@@ -751,6 +751,7 @@ Retorno:
         _sql.AppendLine("	   CodigoProprio,")
         _sql.AppendLine("	   sum(Quantidade) as Quantidade,")
         _sql.AppendLine("	   Unidade,")
+        _sql.AppendLine("	   X_SERVICO,")
         _sql.AppendLine("	   sum(ValorDesconto) as ValorDesconto,")
         _sql.AppendLine("	   sum(ValorAcrescimo) as ValorAcrescimo,")
         _sql.AppendLine("	   sum(ValorCancelamento) as ValorCancelamento,")
@@ -764,7 +765,8 @@ Retorno:
         _sql.AppendLine("	     CodigoCest,")
         _sql.AppendLine("	     CodigoNcmsh,")
         _sql.AppendLine("	     CodigoProprio,")
-        _sql.AppendLine("	     Unidade")
+        _sql.AppendLine("	     Unidade,")
+        _sql.AppendLine("	     X_SERVICO")
 
         Return _sql.ToString
     End Function

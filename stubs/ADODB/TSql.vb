@@ -66,6 +66,8 @@ Namespace ADODB
             s = Regex.Replace(s, "^(\s*)DELETE\s+(?!FROM\b)", "$1DELETE FROM ", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "^(\s*)INSERT\s+(?!INTO\b)", "$1INSERT INTO ", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "@@IDENTITY", "lastval()", RegexOptions.IgnoreCase)
+            ' Binary literals (0x…) are bytea in hex.
+            s = Regex.Replace(s, "\b0x([0-9A-Fa-f]+)\b", "'\x$1'::bytea")
             ' A T-SQL batch of statements on their own lines, without ";" between them.
             s = Regex.Replace(s, "\)[ \t]*(\r?\n\s*)(?=(INSERT|UPDATE|DELETE)\s)", ");$1", RegexOptions.IgnoreCase)
             ' T-SQL's default collation compares text without case.

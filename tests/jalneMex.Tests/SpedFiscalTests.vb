@@ -1,6 +1,7 @@
 Imports System.IO
 Imports System.Windows.Forms
 Imports jalneMex
+Imports Mivorio.Empresarial.DBO
 
 ' The SPED Fiscal export of company 1, branch 1 (db/seed.sql), run on PostgreSQL through the ADODB
 ' stand-in, as a user runs it: the host (examples/jalneMexHost) hands its session to Conexao and
@@ -60,6 +61,57 @@ Public Class SpedFiscalTests
         Assert.All(contagens, Sub(c) Assert.Equal(registros.Where(Function(r) r = c.Key).Count(), c.Value))
         Assert.Equal("|9990|" & registros.Where(Function(r) r.StartsWith("9")).Count() & "|", linhas(linhas.Length - 2))
         Assert.Equal("|9999|" & linhas.Length & "|", linhas.Last())
+    End Sub
+
+End Class
+
+' Bloco X: the reduction Z file the till (002) generates through 004's Estoque_RZ, from the
+' reduction's counters and totalizers and the coupons' items of that reduction.
+Public Class BlocoXTests
+
+    <Fact>
+    Public Sub ReducaoZ_GravaContadoresTotalizadoresEItensDosCupons()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim sessao = ConexaoTests.Sessao("", "01/10/2025 a 31/10/2025")
+        sessao.X_PDV_Principal = True
+        sessao.Codigo_Impressora_Principal = "1"
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9751)
+        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9751)
+        Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS WHERE CD_LANCAMENTO = ?", 9751)
+        Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_LANCAMENTO = ?", 9751)
+        Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_LANCAMENTO, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DT_MOVIMENTO, DT_REDUCAO_Z, HR_REDUCAO_Z, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, NR_CONTADOR_REINICIO, VL_TOTAL_BRUTO, VL_TOTAL_GERAL, VL_ICMS_SUBSTITUICAO_TRIBUTARIA) " &
+                 "VALUES (?, 1, 1, 1, '2025-10-31', '2025-10-31', '2025-10-31 22:15:00', 12, 345, 1, 35, 1035, 5)", 9751)
+        Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS (CD_LANCAMENTO, CD_ITEM, NR_ALIQUOTA, NR_INDICE_ECF, VL_BASE_ICMS) VALUES (?, 1, 18, '01', 30)", 9751)
+        Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_REDUCAO_Z, CD_EMPRESA, CD_FILIAL) VALUES (?, 1, 9751, 1, 1)", 9751)
+        Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, NR_SITTRIBUTARIA_ECF, AL_ICMS, DS_UNIDADE) " &
+                 "VALUES (?, 1, 9751, 'CAFE 97', 2, 15, 30, 'T', 18, 'UN'), (?, 2, 9752, 'GELO 97', 1, 5, 5, 'F', 0, 'KG')", 9751, 9751)
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_blocox")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Directory.CreateDirectory(pasta)
+
+        Dim mensagens As New FechaMensagens
+        Using mensagens
+            Dim gerador As New Estoque_RZ(sessao, New DadosCredenciamentoPAF With {.NumeroCredenciamento = "975"}, "")
+            gerador.GerarArquivoReducaoZ(9751, Nothing, pasta & "\Reducao Z 31102025")
+        End Using
+        Dim gravado = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT LENGTH(IM_XML) FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_LANCAMENTO = ?", 9751)
+        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9751)
+        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9751)
+        Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS WHERE CD_LANCAMENTO = ?", 9751)
+        Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_LANCAMENTO = ?", 9751)
+
+        Dim arquivo = System.Xml.Linq.XDocument.Load(Path.Combine(pasta, "Reducao Z 31102025.xml"))
+        Dim valor = Function(nome As String) arquivo.Descendants(nome).Select(Function(e) e.Value).ToArray()
+        Assert.Equal({"EMULADOR"}, valor("NumeroFabricacao"))
+        Assert.Equal({"0012", "000345", "001", "00000000003500", "000000000000103500"}, {"CRZ", "COO", "CRO", "VendaBrutaDiaria", "GT"}.Select(Function(n) valor(n)(0)))
+        Assert.Equal({"F1", "01T1800"}, valor("Nome"))
+        Assert.Equal({"5,00", "30,00"}, valor("Valor"))
+        Assert.Equal({"GELO 97", "CAFE 97"}, valor("Descricao"))
+        Assert.Equal({"1,000000", "2,000000"}, valor("Quantidade"))
+        Assert.Equal({"5,00", "30,00"}, valor("ValorTotalLiquido"))
+        Assert.Equal(0, mensagens.Fechadas)
+        Assert.True(gravado > 0)
     End Sub
 
 End Class
