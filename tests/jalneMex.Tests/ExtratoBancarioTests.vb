@@ -96,3 +96,66 @@ Public Class ExtratoBancarioTests
     End Sub
 
 End Class
+
+' frm_Importar_SITEF's import of a SITEF file into receivable titles, run as its Executar button
+' runs it, its questions answered Yes.
+Public Class SitefTests
+
+    ' A credit and a debit card sale give a receivable title each with its instalment, in the
+    ' wallet and payment form of its kind, and the closing message counts them.
+    <Fact>
+    Public Sub Importacao_GravaUmTituloPorVendaDoCartao()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_sitef.txt")
+        File.WriteAllLines(arquivo, {"0;SITEF",
+            "1;1;1;20251030;R1;X;97601;976001;15025;0;15025;20251130;1;C;0;0;0;0;0;0;14725",
+            "1;1;1;20251030;R1;X;97602;976002;4010;0;4010;20251031;1;D;0;0;0;0;0;0;3990",
+            "9"})
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Usuario = 1
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (976001, 976002))")
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (976001, 976002)")
+
+        Dim mensagens As New List(Of String)
+        Dim respostas As New Timer With {.Interval = 50}
+        AddHandler respostas.Tick, Sub()
+                                       For Each janela As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                           If janela.Modal Then
+                                               mensagens.Add(CStr(janela.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(janela)))
+                                               janela.DialogResult = DialogResult.Yes
+                                           End If
+                                       Next
+                                   End Sub
+        respostas.Start()
+        Try
+            Dim tela As New frm_Importar_SITEF
+            For Each nome In {"txt_Empresa", "txt_Filial", "txt_Carteira", "txt_FormaPagamento", "txt_Carteira_Debito", "txt_Forma_Pagamento_Debito", "txt_Carteira_Diversos", "txt_Forma_Pagamento_Diversos"}
+                Campo(Of TextBox)(tela, nome).Text = "1"
+            Next
+            Campo(Of TextBox)(tela, "txt_Cliente").Text = "2"
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+            Campo(Of ComboBox)(tela, "cmb_AgruparLcto").SelectedIndex = 0
+            Campo(Of ComboBox)(tela, "cmb_GeraTaxasCaixaDiario").SelectedIndex = 1
+            tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
+        Finally
+            respostas.Stop()
+        End Try
+        Dim titulos As New List(Of String)
+        Dim gravados As New ADODB.Recordset
+        gravados.Open("SELECT t.NR_DOCUMENTO, t.VL_CARTAO_CREDITO, t.VL_CARTAO_DEBITO, p.NR_PARCELA, p.VL_PARCELA, p.DT_VENCIMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER t " &
+                      "JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p ON p.CD_LANCAMENTO = t.CD_LANCAMENTO WHERE t.NR_SITEF_NSU IN (976001, 976002) ORDER BY t.NR_DOCUMENTO", Variaveis.CnBanco)
+        Do Until gravados.EOF
+            titulos.Add(String.Join("|", Enumerable.Range(0, gravados.Fields.Count).Select(Function(i) CStr(gravados.Fields(i).Value & ""))))
+            gravados.MoveNext()
+        Loop
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (976001, 976002))")
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (976001, 976002)")
+
+        Assert.Equal({"97601|150,2500||1|150,2500|30/11/2025", "97602||40,1000|1|40,1000|31/10/2025"}, titulos)
+        Assert.Contains("Quantidade Linhas Crédito: 1" & vbCrLf & "Valor dos Lançamentos de Crédito: 150,25" & vbCrLf & "Quantidade Linhas Débito: 1", mensagens.Last())
+    End Sub
+
+End Class
