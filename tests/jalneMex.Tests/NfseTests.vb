@@ -145,3 +145,55 @@ Public Class NfseTests
     End Sub
 
 End Class
+
+' frm_Exportar_Arquivo_Livro_ISS_Eletronico's Betha book of branch 1, run as its Executar button
+' runs it.
+Public Class LivroIssTests
+
+    ' Two service notes of October 2025 give a taker record each with number, date and total, and
+    ' a service record each with its list code, value, city and rate, under the city hall's and
+    ' the branch's records.
+    <Fact>
+    Public Sub Betha_GravaCadaNotaDeServicoESeuServico()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
+        Executar("UPDATE DBO.TBL_ENDERECO_CIDADES SET NR_CPFCNPJ_PREFEITURA = '12.345.678/0001-95' WHERE CD_CIDADE = 3550308")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, NR_SERIE_NF, VL_TOTAL, CD_MUNICIPIO_SERVICO) " &
+                 "VALUES (?, 1, 1, 4, 2, '2025-10-15', 9761, 1, 100, 3550308), (?, 1, 1, 4, 2, '2025-10-20', 9762, 1, 250.5, 3550308)", 9761, 9762)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_SERVICOS (CD_LANCAMENTO, CD_ITEM, DS_SERVICO, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, AL_ISS) " &
+                 "VALUES (?, 1, 'CONSULTORIA', 1, 100, 100, 5), (?, 1, 'AUDITORIA', 1, 250.5, 250.5, 2)", 9761, 9762)
+        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET DS_CODIGO_LISTA = '1701' WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_livro_iss")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Directory.CreateDirectory(pasta)
+
+        Using New FechaMensagens
+            Dim tela As New frm_Exportar_Arquivo_Livro_ISS_Eletronico
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+            Campo(Of ComboBox)(tela, "cmb_Boleto").SelectedIndex = 0
+            Campo(Of ComboBox)(tela, "cmb_Considerar_Servico_Aliquota_Zero").SelectedIndex = 0
+            Campo(Of ComboBox)(tela, "cmb_GeraLC_CNAE").SelectedIndex = 0
+            tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
+        End Using
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
+        Executar("UPDATE DBO.TBL_ENDERECO_CIDADES SET NR_CPFCNPJ_PREFEITURA = NULL WHERE CD_CIDADE = 3550308")
+
+        Dim tomador = "22333444000105" & "ESCRITORIO CONTABIL PADRAO".PadRight(50) & "1     "
+        Assert.Equal({"012345678000195001", "1P111222333000181" & "MATRIZ".PadRight(50) & "0110202531102025",
+                      "2" & tomador & "000009761" & Space(9) & "15102025NN000000000010000D3550308 ", "31701   00000000001000035503080005",
+                      "2" & tomador & "000009762" & Space(9) & "20102025NN000000000025050D3550308 ", "31701   00000000002505035503080002"},
+                     File.ReadAllLines(Path.Combine(pasta, "Livro_ISS_Betha.txt")))
+    End Sub
+
+End Class
