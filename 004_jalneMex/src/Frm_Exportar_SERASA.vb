@@ -671,7 +671,7 @@ Public Class frm_Exportar_SERASA
 
                                 sDados = sDados & Format(CDate(!DT_EMISSAO), "yyyyMMdd")
 
-                                nQtdeOperacao = Replace(Replace(CDbl(!VL_PARCELA), ",", "."), ".", "")
+                                nQtdeOperacao = Replace(Replace(Format(CDbl(!VL_PARCELA), "0.00"), ",", "."), ".", "")
 
                                 sDados = sDados & nQtdeOperacao.PadLeft(13, "0")
 

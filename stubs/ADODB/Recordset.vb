@@ -498,7 +498,7 @@ Namespace ADODB
     ''' field itself is converted or compared (rs!name = 1), its Value is used, as COM's default
     ''' member is.</summary>
     Public Class Field
-        Implements IConvertible
+        Implements IConvertible, IFormattable
         Private ReadOnly _rs As Recordset
         Private ReadOnly _i As Integer
 
@@ -747,6 +747,12 @@ Namespace ADODB
 
         Public Function ToType(conversionType As Type, provider As IFormatProvider) As Object Implements IConvertible.ToType
             Return Conv.ToType(conversionType, provider)
+        End Function
+
+        ' Format(rs!name, "000"): the value formatted, as the value itself is.
+        Public Overloads Function ToString(format As String, provider As IFormatProvider) As String Implements IFormattable.ToString
+            Dim formatavel = TryCast(Value, IFormattable)
+            Return If(formatavel Is Nothing, Conv.ToString(provider), formatavel.ToString(format, provider))
         End Function
     End Class
 End Namespace
