@@ -95,6 +95,8 @@ Public Class BlocoXTests
             Dim gerador As New Estoque_RZ(sessao, New DadosCredenciamentoPAF With {.NumeroCredenciamento = "975"}, "")
             gerador.GerarArquivoReducaoZ(9751, Nothing, pasta & "\Reducao Z 31102025")
         End Using
+        ' The till's session stays in jalneMex's globals: the screens that follow run as the ERP's.
+        Variaveis.X_PDV = False
         Dim gravado = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT LENGTH(IM_XML) FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_LANCAMENTO = ?", 9751)
         Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9751)
         Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9751)
