@@ -3138,7 +3138,8 @@ CREATE TABLE TBL_PDV_PAF_REQUISITO_LIX (
   DT_FINAL timestamp,
   DT_INICIAL timestamp,
   NR_RECIBO varchar,
-  X_TRANSMITIDO boolean
+  X_TRANSMITIDO boolean,
+  IM_XML bytea
 );
 CREATE TABLE TBL_PDV_PARCELAS (
   CD_ITEM integer,
@@ -8927,8 +8928,8 @@ CREATE TABLE TBL_CONFIGURACOES_PESQUISAS (
   X_VISIVEL boolean
 );
 -- A text column compared with a number converts the text, as SQL Server does ('' is 0): CD_TIPO_ITEM = 00.
-CREATE FUNCTION text_int_eq(text, integer) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT COALESCE(NULLIF(btrim($1), ''''), ''0'')::numeric = $2';
-CREATE FUNCTION text_int_ne(text, integer) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT COALESCE(NULLIF(btrim($1), ''''), ''0'')::numeric <> $2';
+CREATE FUNCTION text_int_eq(text, integer) RETURNS boolean LANGUAGE sql IMMUTABLE STRICT AS 'SELECT COALESCE(NULLIF(btrim($1), ''''), ''0'')::numeric = $2';
+CREATE FUNCTION text_int_ne(text, integer) RETURNS boolean LANGUAGE sql IMMUTABLE STRICT AS 'SELECT COALESCE(NULLIF(btrim($1), ''''), ''0'')::numeric <> $2';
 CREATE OPERATOR = (LEFTARG = text, RIGHTARG = integer, FUNCTION = text_int_eq, NEGATOR = <>);
 CREATE OPERATOR <> (LEFTARG = text, RIGHTARG = integer, FUNCTION = text_int_ne, NEGATOR = =);
 -- FCI (frm_Exportar_FCI): the branch that declares (records 0000 and 0010) and the products that

@@ -380,6 +380,13 @@ Namespace ADODB
             Dim cols = Enumerable.Range(0, Names.Count).Where(Function(i) If(key.Count > 0 AndAlso key.All(Function(k) _pgNames.Contains(k)),
                                                                          key.Contains(_pgNames(i)),
                                                                          Types(i) IsNot GetType(Double) AndAlso Types(i) IsNot GetType(Single) AndAlso Types(i) IsNot GetType(Byte()))).ToList()
+            If cols.Count = 0 Then
+                ' Only a binary column read (SELECT IM_XML ... WHERE CD_ID = n): the row is the one the
+                ' SELECT's own condition finds, as ADO finds it by the key it reads alongside.
+                Dim w = Regex.Match(TSql.Rewrite(_source), "\sWHERE\s(.+?)(\sORDER\s+BY\b|\sGROUP\s+BY\b|;|$)", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+                If Not w.Success OrElse w.Groups(1).Value.Contains("@p") Then Throw Ado.Failure("Insufficient key column information for updating or refreshing.")
+                Return "(" & w.Groups(1).Value & ")"
+            End If
             Return String.Join(" AND ", cols.Select(Function(i)
                                                         If IsDBNull(r.Original(i)) Then Return """" & _pgNames(i) & """ IS NULL"
                                                         ps.Add(New NpgsqlParameter("k" & ps.Count, r.Original(i)))

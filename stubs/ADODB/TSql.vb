@@ -59,6 +59,13 @@ Namespace ADODB
             s = Regex.Replace(s, "\bSET\s+DATEFORMAT\s+(DMY|MDY|YMD)\b", "SET datestyle = 'ISO, $1'", RegexOptions.IgnoreCase)
             ' DBCC USEROPTIONS -> the useroptions view of db/.
             s = Regex.Replace(s, "^\s*DBCC\s+USEROPTIONS\s*;?\s*$", "SELECT * FROM useroptions", RegexOptions.IgnoreCase)
+            ' DECLARE @name [AS] type = value lines: the value stands for @name in the rest of the batch.
+            Dim variaveis As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+            s = Regex.Replace(s, "^\s*DECLARE\s+@(\w+)\s+(?:AS\s+)?[\w(), ]+?\s*=\s*(.+?)\s*;?\s*$", Function(m)
+                                                                                                   variaveis(m.Groups(1).Value) = "(" & m.Groups(2).Value & ")"
+                                                                                                   Return ""
+                                                                                               End Function, RegexOptions.IgnoreCase Or RegexOptions.Multiline)
+            If variaveis.Count > 0 Then s = Regex.Replace(s, "(?<!@)@(\w+)", Function(m) If(variaveis.ContainsKey(m.Groups(1).Value), variaveis(m.Groups(1).Value), m.Value))
             ' EXEC proc args -> SELECT * FROM proc(args); @name = value -> name => value. The program's
             ' procedures (SP_*, PROCEDURE_*) are also called bare, "SP_X a, b", which T-SQL runs as EXEC.
             s = Regex.Replace(s, "(^|;)\s*(?:EXEC(?:UTE)?\s+([\w.]+)|((?:DBO\.)?(?:SP|PROCEDURE)_\w+)(?=\s|;|$))([^;]*)", Function(m) m.Groups(1).Value & " SELECT * FROM " &

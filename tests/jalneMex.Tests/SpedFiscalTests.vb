@@ -116,4 +116,48 @@ Public Class BlocoXTests
         Assert.True(gravado > 0)
     End Sub
 
+    ' The stock file of the month: each product of the till with what its coupons sold in the
+    ' period, its price, unit, tax situation and stock.
+    <Fact>
+    Public Sub Estoque_GravaCadaProdutoComAQuantidadeVendidaNoPeriodo()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim sessao = ConexaoTests.Sessao("", "01/10/2025 a 31/10/2025")
+        sessao.X_PDV_Principal = True
+        sessao.Codigo_Impressora_Principal = "1"
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9753)
+                         Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9753)
+                         Executar("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_MATERIAL IN (?, ?)", 9753, 9754)
+                         Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL IN (?, ?)", 9753, 9754)
+                         Executar("DELETE FROM DBO.TBL_PDV_PAF_REQUISITO_LIX WHERE DT_INICIAL = '2025-10-01'")
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_TIPO_ITEM, CD_UNIDADE, CD_CODBARRA, CD_NCM, VL_VENDA, NR_SITTRIBUTARIA_ECF, AL_ICMS_DENTRO_UF) VALUES (?, 'ACUCAR 97', '00', 1, '7890000097530', '17019900', 4.5, 'T', 18), (?, 'SAL 97', '00', 1, NULL, NULL, 2, 'I', 0)", 9753, 9754)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, ?, 12), (1, 1, ?, -2)", 9753, 9754)
+        Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DT_CUPOM_FISCAL) VALUES (?, 1, 1, 1, '2025-10-20')", 9753)
+        Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_ICMS) VALUES (?, 1, 9753, 'ACUCAR 97', 3, 4.5, 13.5, 2.43)", 9753)
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_blocox_estoque")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Directory.CreateDirectory(pasta)
+
+        Dim mensagens As New FechaMensagens
+        Using mensagens
+            Dim gerador As New Estoque_RZ(sessao, New DadosCredenciamentoPAF With {.NumeroCredenciamento = "975"}, "")
+            gerador.GerarArquivoEstoque(1, pasta & "\Estoque Mensal 102025", "2025-10-01", "2025-10-31", Nothing)
+        End Using
+        Variaveis.X_PDV = False
+        Dim gravado = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT LENGTH(IM_XML) FROM DBO.TBL_PDV_PAF_REQUISITO_LIX WHERE DT_INICIAL = '2025-10-01'")
+        limpar()
+
+        Dim arquivo = System.Xml.Linq.XDocument.Load(Path.Combine(pasta, "Estoque Mensal 102025.xml"))
+        Dim produto = Function(codigo As String) arquivo.Descendants("Produto").Single(Function(p) p.Element("CodigoProprio").Value = codigo)
+        Dim campos = {"Descricao", "CodigoGTIN", "Quantidade", "QuantidadeTotalAquisicao", "Unidade", "ValorUnitario", "SituacaoTributaria", "Aliquota", "SituacaoEstoque"}
+        Assert.Equal("2025-10-31", arquivo.Descendants("DataReferencia").Single().Value)
+        Assert.Equal({"ACUCAR 97", "7890000097530", "3,000", "12,000", "UN", "4,500", "Tributado pelo ICMS", "18,00", "Positivo"}, campos.Select(Function(c) produto("9753").Element(c).Value))
+        Assert.Equal({"SAL 97", "SEM GTIN", "0,000", "2,000", "UN", "2,000", "Isento", "", "Negativo"}, campos.Select(Function(c) produto("9754").Element(c).Value))
+        Assert.Equal(0, mensagens.Fechadas)
+        Assert.True(gravado > 0)
+    End Sub
+
 End Class
