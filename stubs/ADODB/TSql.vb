@@ -1,7 +1,7 @@
 ' Part of the ADODB stand-in: maps the program's SQLOLEDB connection strings to Npgsql ones and
 ' rewrites the T-SQL syntax PostgreSQL cannot parse (TOP n, [names], table hints, CONVERT, CAST
 ' types, DATEADD/DATEDIFF/DATEPART units, CHAR(n), FORMAT, EXEC and bare procedure calls, @@IDENTITY,
-' 'alias', ? markers, MASTER.DBO. names, DBCC USEROPTIONS, SET DATEFORMAT).
+' 'alias', ? markers, MASTER.DBO. names, DBCC USEROPTIONS, SET DATEFORMAT, 0x… literals, DECLARE @name = value).
 ' T-SQL functions and operators (ISNULL, GETDATE, LEN, text + text, ...) come from db/schema.sql.
 Imports System.Text
 Imports System.Text.RegularExpressions
