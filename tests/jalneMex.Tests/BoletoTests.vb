@@ -2,6 +2,7 @@ Imports System.IO
 Imports System.Windows.Forms
 Imports jalneMex
 Imports jalneMex.Boletos
+Imports Mivorio.Empresarial.DBO
 
 Public Class BoletoTests
 
@@ -118,6 +119,63 @@ Public Class SerasaTests
         Assert.Equal({"013344455500018105000977010120251003000000001502520251013", "013344455500018105000977020020251003000000000805020251103"},
                      linhas.Skip(2).Take(2).Select(Function(l) l.Substring(0, 57)))
         Assert.Equal("9900000000001" & Space(44) & "00000000002", linhas(4).Substring(0, 68))
+    End Sub
+
+    ' Two debts of a company customer included in PEFIN, due in October 2025, give the header with
+    ' the branch's contact and the next file number, a record each with the debtor, value and
+    ' contract, and the trailer; the debts and the settings are marked with that number.
+    <Fact>
+    Public Sub Pefin_GravaCadaInclusaoEMarcaARemessa()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Usuario = 1
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_PEFIN_OCORRENCIAS WHERE CD_ENTIDADE = ?", 9791)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_PEFIN_CONFIGURACOES WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = ?", 9791)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = ?", 9791)
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9791)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, DS_ENDERECO, DS_BAIRRO, NR_CEP, CD_CIDADE, NR_DDD, NR_TELEFONE) VALUES (?, 'DEVEDORA 97 LTDA', '33.444.555/0001-81', 'RUA 97', 'CENTRO', '01002-000', 3550308, '11', '3333-4444')", 9791)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS) VALUES (?, 1, 1, 9791, '2025-09-01', 979, 2)", 9791)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (?, 1, '2025-10-01', 150.25), (?, 2, '2025-10-15', 80.5)", 9791, 9791)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_PEFIN_CONFIGURACOES (CD_EMPRESA, CD_FILIAL, NR_SEQUENCIAL, NUMERO_DIAS_VENCIMENTO_TITULO, DS_NOME_CONTATO, DS_RAMAL_CONTATO, DS_LOGON) VALUES (1, 1, 4, 5, 'MARIA', '12', 'LOG97')")
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_PEFIN_OCORRENCIAS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_LANCAMENTO, NR_PARCELA, NR_OPERACAO, DS_NATUREZA, NR_CONTRATO, DT_OCORRENCIA, VL_OCORRENCIA) " &
+                 "VALUES (1, 1, ?, ?, 1, 1, 'DP', 'CT979', '2025-10-01', 150.25), (1, 1, ?, ?, 2, 1, 'DP', 'CT979', '2025-10-15', 80.5)", 9791, 9791, 9791, 9791)
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_pefin")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Directory.CreateDirectory(pasta)
+
+        Using New FechaMensagens
+            Dim tela As New Frm_Exportar_SERASA
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+            Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 1
+            Campo(Of ComboBox)(tela, "cmb_Considerar_Gerados").SelectedIndex = 0
+            tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
+        End Using
+        Dim sequencia = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT NR_SEQUENCIAL FROM DBO.TBL_FINANCEIRO_PEFIN_CONFIGURACOES WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Dim remessas = RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Integer)("SELECT NR_SEQUENCIAL_REMESSA FROM DBO.TBL_FINANCEIRO_PEFIN_OCORRENCIAS WHERE CD_ENTIDADE = ? AND X_GERADO_REMESSA", 9791)
+        limpar()
+
+        Dim linhas = File.ReadAllLines(Directory.GetFiles(pasta).Single())
+        Assert.Equal(4, linhas.Length)
+        Assert.StartsWith("0011222333", linhas(0))
+        Assert.Contains("MARIA".PadRight(70) & "SERASA-CONVEM04000005E" & Space(7) & "LOG97", linhas(0))
+        Assert.Equal({"1I00018120251001" & Space(8) & "DP ", "1I00018120251015" & Space(8) & "DP "}, linhas.Skip(1).Take(2).Select(Function(l) l.Substring(0, 27)))
+        Assert.All(linhas.Skip(1).Take(2), Sub(l) Assert.Contains("J1033444555000181", l))
+        Assert.Contains("CENTRO              SAO PAULO                SP01002000000000000015025CT9791 ", linhas(1))
+        Assert.Contains("SP01002000000000000008050CT9792 ", linhas(2))
+        Assert.Equal("9" & Space(592) & "0000004", linhas(3))
+        Assert.Equal(5, sequencia)
+        Assert.Equal({5, 5}, remessas)
     End Sub
 
 End Class
