@@ -53,13 +53,11 @@ Public Class NFCeSATTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
         Dim sessao = ConexaoTests.Sessao("frm_Importar_NFCeSAT", "01/10/2025 a 31/10/2025")
         Variaveis.CnBanco = sessao.CnBanco_Principal
-        Executar("INSERT INTO DBO.TBL_CONFIGURACOES_PEDIDOS (CD_EMPRESA, CD_FILIAL, X_GERAR_REQUISICAO_IMPORTAR_COTEPE) VALUES (1, 1, true)")
         Executar("INSERT INTO DBO.SEL_CONFIGURACOES_REQUISICAO (CD_EMPRESA, CD_FILIAL, NR_GERAR_PRODUTOS_FICHA_TECNICA) VALUES (1, 1, 2)")
         Dim mensagens As New FechaMensagens
         Using mensagens
             sessao.Conectar()
         End Using
-        Executar("DELETE FROM DBO.TBL_CONFIGURACOES_PEDIDOS WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
         Executar("DELETE FROM DBO.SEL_CONFIGURACOES_REQUISICAO WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
 
         Assert.Equal("frm_Importar_NFCeSAT", sessao.frm_Pai_Principal.ActiveMdiChild.Name)
