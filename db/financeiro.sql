@@ -80,8 +80,6 @@ UPDATE TBL_FINANCEIRO_CONFIGURACOES SET CD_MOEDA_PADRAO = 1, CD_CONTA_CORRENTE_P
   CD_CONTA_CONTABIL_PADRAO = 3 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1;
 -- The company splits no settlement over management accounts.
 UPDATE TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 0 WHERE CD_EMPRESA = 1;
--- The cash payment form may be given on a sale's receipt (the settling window accepts only those).
-UPDATE TBL_FINANCEIRO_FORMAS_PAGAMENTO SET X_SOMENTE_VENDA = 1 WHERE CD_FORMA_PAGAMENTO = 1;
 -- ADMIN's limit for a receipt (0: none), which the settling checks as a number.
 UPDATE TBL_USUARIOS SET VL_MAXIMO_BAIXA_TITULOS_CR = 0 WHERE CD_CODUSUARIO = 1;
 -- The grouped title's payment form (one installment at 30 days) and wallet, which the financial
@@ -91,3 +89,17 @@ VALUES (3, 'BOLETO AGRUPADO', 'BOL', 2, 0, 1);
 INSERT INTO TBL_FINANCEIRO_FORMAS_PAGAMENTO_DIAS (CD_FORMA_PAGAMENTO, CD_ITEM, NR_DIAS) VALUES (3, 1, 30);
 UPDATE TBL_FINANCEIRO_CONFIGURACOES SET CD_CARTEIRA_BOLETO_AGRUPADO = 1, CD_FORMA_PAGAMENTO_BOLETO_AGRUPADO = 3
   WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1;
+
+-- A customer's pending items (Funcoes.Get_Pendencias_Cliente, frm_Pendencias_Financeiras): the
+-- received cheques still to be cleared, beside the open installments, with the customer's group.
+CREATE VIEW SRE_FINANCEIRO_CHEQUES_RECEBIDOS_ARECEBER AS SELECT c.CD_EMPRESA, c.CD_FILIAL, c.CD_CLIENTE,
+  e.DS_ENTIDADE AS DS_CLIENTE, e.CD_GRUPO AS CD_GRUPO_ENTIDADE, c.NR_DOCUMENTO, 1 AS NR_PARCELA, c.DT_EMISSAO,
+  c.DT_BOMPARA AS DT_VENCIMENTO, c.VL_CHEQUE, CASE WHEN c.X_BAIXADO THEN 0 ELSE c.VL_CHEQUE END AS VL_SALDO
+FROM TBL_FINANCEIRO_CHEQUES_RECEBIDOS c LEFT JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = c.CD_CLIENTE;
+-- The credit customer may buy again on the day a title falls due (0 days); cash and the grouped
+-- boleto may be given on sales and receipts (the settling window and the quotes accept only those),
+-- the boleto a credit form, whose sales check the customer's credit, cash not; ADMIN sees a customer's pending
+-- items in the quotes.
+UPDATE TBL_ENTIDADES SET NR_DIAS_LIBERAR_VENDAS = 0 WHERE CD_ENTIDADE = 6;
+UPDATE TBL_FINANCEIRO_FORMAS_PAGAMENTO SET X_VERIFICA_CREDITO = (CD_FORMA_PAGAMENTO = 3), X_SOMENTE_VENDA = 1 WHERE CD_FORMA_PAGAMENTO IN (1, 3);
+UPDATE TBL_USUARIOS SET X_EXIBIR_PENDENCIAS_FINANCEIRAS_ORCAMENTOS = true WHERE CD_CODUSUARIO = 1;
