@@ -95,18 +95,20 @@ Public Class RecebimentosTests
         Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
         Grade.Rows(1).Cells("X_BAIXAR").Value = 1
         Grade.Rows(2).Cells("X_BAIXAR").Value = 1
+        Dim Antes = CLng(ClientesTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER").Fields(0).Value)
         CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_GeraCR_Agrupado").PerformClick()
         For Each Linha As DataGridViewRow In Grade.Rows
-            Programa.Anotar(String.Format("Depois: {0}/{1} {2:0.00}", Linha.Cells("CD_LANCAMENTO").Value, Linha.Cells("NR_PARCELA").Value, Linha.Cells("VL_SALDO").Value))
-            If Linha.Cells("CD_LANCAMENTO").Value > 10 Then Programa.Anotar(String.Format("Vence em {0} dias", (CDate(Linha.Cells("DT_VENCIMENTO").Value) - Date.Today).Days))
+            Dim Novo As Boolean = Linha.Cells("CD_LANCAMENTO").Value > Antes
+            Programa.Anotar(String.Format("Depois: {0}/{1} {2:0.00}", If(Novo, "novo", Linha.Cells("CD_LANCAMENTO").Value), Linha.Cells("NR_PARCELA").Value, Linha.Cells("VL_SALDO").Value))
+            If Novo Then Programa.Anotar(String.Format("Vence em {0} dias", (CDate(Linha.Cells("DT_VENCIMENTO").Value) - Date.Today).Days))
         Next
         Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-        Linhas.Open("SELECT CD_CLIENTE, CD_FORMA_PAGAMENTO, VL_TITULO, DS_REFERENTE, (SELECT count(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE X_BOLETO_AGRUPADO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO > 10", ClientesTests.Banco())
+        Linhas.Open("SELECT CD_CLIENTE, CD_FORMA_PAGAMENTO, VL_TITULO, DS_REFERENTE, (SELECT count(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE X_BOLETO_AGRUPADO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO > " & Antes, ClientesTests.Banco())
         Programa.Anotar(String.Format("Agrupado: cliente {0}, forma {1}, {2:0.00}, {3}; agrupados {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
         Linhas.Close()
         ' The seed's titles back as they were, for the other tests.
-        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO > 10")
-        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO > 10")
+        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO > " & Antes)
+        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO > " & Antes)
         ClientesTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET X_BOLETO_AGRUPADO = false")
     End Sub
 
@@ -116,8 +118,8 @@ Public Class RecebimentosTests
     Public Sub Recebimentos_AgrupaDoisTitulosEmUm()
         Dim Textos = Programa.Executar(AddressOf Agrupar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
-        Assert.Contains("Lançamento Agrupado Nr. 11 Gerado no Contas a Receber!", Textos)
-        Assert.Equal({"Depois: 1/1 100,00", "Depois: 11/1 80,00", "Vence em 30 dias"}, Textos.Where(Function(t) t.StartsWith("Depois: ") OrElse t.StartsWith("Vence em ")))
+        Assert.Contains(Textos, Function(t) t Like "Lançamento Agrupado Nr. *# Gerado no Contas a Receber!")
+        Assert.Equal({"Depois: 1/1 100,00", "Depois: novo/1 80,00", "Vence em 30 dias"}, Textos.Where(Function(t) t.StartsWith("Depois: ") OrElse t.StartsWith("Vence em ")))
         Assert.Contains("Agrupado: cliente 6, forma 3, 80,00, TÍTULOS AGRUPADOS: 2, 3; agrupados 2", Textos)
     End Sub
 
