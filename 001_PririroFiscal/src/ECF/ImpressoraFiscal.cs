@@ -220,7 +220,11 @@ namespace Pririro.Fiscal.ECF
         #region Arquivo de configuração
         internal string ReadXmlField(string secao, string campo)
         {
-            return LerCampo(secao, campo);
+            // A field never written can't be read: the callers then start it at zero.
+            string valor = LerCampo(secao, campo);
+            if (valor == null)
+                throw new FiscalException(PririroException.OrigemException.FISCAL, PririroException.CodigoErro.ArquivoNaoLido);
+            return valor;
         }
 
         internal void WriteXmlField(string secao, string campo, string valor)
