@@ -200,10 +200,12 @@ Partial Public Class GeracaoRegistrosPaf
                 Gerar_Registros_J1()
                 Gerar_Registros_J2()
             End If
+            ' A register that failed closed the file (and told why): then nothing was generated.
+            Dim Gerado As Boolean = _arquivoPAF.BaseStream IsNot Nothing
             _arquivoPAF.Close()
             frm_Principal.lbl_Produto.Text = ""
             frm_Principal.st_Status.Text = "Pronto."
-            Return True
+            Return Gerado
         Catch ex As Exception
             _arquivoPAF.Close()
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)

@@ -34,7 +34,8 @@ Namespace Mivorio.Empresarial.Entities.PDV
         <Column("HR_LANCAMENTO")> Public Property HoraLancamento As Date?
         <Column("DT_CUPOM_FISCAL")> Public Property DataCupomFiscal As Date?
         <Column("HR_CUPOM_FISCAL")> Public Property HoraCupomFiscal As Date?
-        <Column("DT_EMISSAO")> Public Property DataEmissao As Date?
+        ' A receipt is issued when it is printed: TBL_PDV keeps that date in DT_CUPOM_FISCAL alone.
+        <NotMapped> Public Property DataEmissao As Date?
         <Column("DT_CADASTRO")> Public Property DataCadastro As Date?
         <Column("DT_ATUALIZACAO")> Public Property DataAtualizacao As Date?
     End Class
