@@ -45,7 +45,7 @@ Public Class EcfTests
     Private Shared Sub Caixa(Logon As Form)
         Dim Teste = Environment.GetEnvironmentVariable("ECF_TESTE").Split("|"c)
         ' No reduction or document of this printer left from an earlier run.
-        Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 1")
+        Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE NR_SERIE = '" & Teste(1) & "'")
         Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & Teste(1) & "'")
         Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = " & Teste(0) & ", NR_SERIE = '" & Teste(1) & "', X_NFCE = 0 WHERE CD_IMPRESSORA = 1")
         ' The day's first opening asks for the cash float (frm_Sangria_Suprimento): it is cancelled; the
@@ -80,23 +80,27 @@ Public Class EcfTests
     ' Leitura X and Redução Z from the Fiscal menu, as the operator gives them; the reductions the till
     ' recorded are read back and deleted.
     Private Shared Sub LeituraXEReducaoZ(Principal As Form)
-        ' The printer's previous reduction, of yesterday, as the till recorded it then.
+        ' The printer's previous reduction, of yesterday, as the till recorded it then (the vendor
+        ' DLL's stand-in holds one, CRZ 1; the new printer of stubs/ecf-printer none: CRZ 0).
+        Dim Anterior = If(Environment.GetEnvironmentVariable("ECF_TESTE").StartsWith("1|"), 0, 1)
+        ' The till's printer is the row of TBL_PDV_IMPRESSORAS with the printer's serial.
+        Dim Impressora = CInt(Variavel("Cd_Impressora"))
         Banco().Execute("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO, DT_REDUCAO_Z, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
-                        "VALUES (1, 1, 1, '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "', 1, 1, CURRENT_DATE - 1, CURRENT_DATE - 1, 1, 1, CURRENT_DATE - 1)")
+                        "VALUES (1, 1, " & Impressora & ", '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "', " & Anterior & ", 1, CURRENT_DATE - 1, CURRENT_DATE - 1, 1, 1, CURRENT_DATE - 1)")
         Try
             CType(Membro(Principal, "mnu_Fiscal_LeituraX"), ToolStripMenuItem).PerformClick()
             Programa.Anotar("Leitura X: " & CType(Membro(Principal, "lbl_Produto"), Label).Text)
             CType(Membro(Principal, "mnu_Fiscal_ReducaoZ"), ToolStripMenuItem).PerformClick()
             Programa.Anotar("Redução Z: " & CType(Membro(Principal, "lbl_Produto"), Label).Text)
             Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-            Linhas.Open("SELECT NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 1 AND DT_MOVIMENTO = CURRENT_DATE", Banco())
+            Linhas.Open("SELECT NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora & " AND DT_MOVIMENTO = CURRENT_DATE", Banco())
             Do Until Linhas.EOF
                 Programa.Anotar(String.Format("Gravada: série {0}, CRZ {1}, COO {2}, movimento {3:dd/MM/yyyy}", Trim(Linhas.Fields(0).Value), Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
                 Linhas.MoveNext()
             Loop
             Linhas.Close()
         Finally
-            Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 1")
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
             Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "'")
         End Try
     End Sub
@@ -114,6 +118,42 @@ Public Class EcfTests
         ' Its number reaches the day's receipts, and the till is then closed for the day.
         Assert.DoesNotContain(Textos, Function(t) t.Contains("Atualiza_Numero_RZ_Cupom") OrElse t.Contains("GerarReducaoZ") OrElse t.StartsWith("Exceção:"))
         Assert.Contains("Caixa bloqueado por Redução Z.", Textos)
+    End Sub
+
+    ' A day on the fiscal printer of stubs/ecf-printer (001): a receipt of two items paid in cash,
+    ' then Leitura X and Redução Z; the reduction is recorded and the day's PAF-ECF file written.
+    Private Shared Sub VendaEReducaoZ(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        VendaCompletaTests.Ler(Principal, "7891234567901")
+        Dim Cupom As String = Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            LeituraXEReducaoZ(Principal)
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Modelo1_VendaDeDoisItensLeituraXReducaoZEArquivoPaf()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "VendaEReducaoZ")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Fechado: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 15,00, VL_TROCO 5,00", Textos)
+        Assert.Contains("CONFIRMA EMITIR A REDUÇÃO Z?", Textos)
+        ' The printer's first reduction, at COO 3 (receipt, Leitura X, reduction), of today's movement.
+        Assert.Equal({"Gravada: série BE030123456789012345, CRZ 1, COO 3, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+        ' The day's PAF-ECF file: payments, the reduction's totals, the receipt, its two items, the
+        ' X reading and the reduction as documents, and the receipt's payment.
+        Dim Aviso = Textos.Single(Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
+        Dim Caminho = Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")
+        Dim Registros = File.ReadAllLines(Caminho).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
+        Assert.Equal({"A2", "R03", "R04", "R05", "R06", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("A2"), 2, 3))).Distinct())
+        Assert.Equal({"PRODUTO PADRAO", "REFRIGERANTE LATA"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
+        Assert.Equal({"LX", "RZ"}, Registros.Where(Function(l) l.StartsWith("R06")).Select(Function(l) l.Substring(71, 2)))
     End Sub
 
 End Class

@@ -65,12 +65,12 @@ Public Class VendaCompletaTests
 
     ' The main window, shown here while frm_Logon is still the modal window of the run, is the
     ' operator's window: Mono leaves it disabled after each dialog closes.
-    Private Shared Sub Pressionar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
+    Friend Shared Sub Pressionar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
         Principal.Enabled = True
         VendaTests.Tecla(Principal, New KeyEventArgs(Tecla))
     End Sub
 
-    Private Shared Sub Ler(Principal As prj_PDV.frm_Principal, Codigo As String, Optional Quantidade As String = "1")
+    Friend Shared Sub Ler(Principal As prj_PDV.frm_Principal, Codigo As String, Optional Quantidade As String = "1")
         Principal.Enabled = True
         CType(VendaTests.Membro(Principal, "txt_NrQuantidade"), TextBox).Text = Quantidade
         CType(VendaTests.Membro(Principal, "txt_Codigo_Barra"), TextBox).Text = Codigo
@@ -78,7 +78,7 @@ Public Class VendaCompletaTests
             Invoke(Principal, {VendaTests.Membro(Principal, "txt_Codigo_Barra"), New KeyPressEventArgs(ChrW(Keys.Enter))})
     End Sub
 
-    Private Shared Sub Pagar(Principal As prj_PDV.frm_Principal, Forma As String, Valor As String)
+    Friend Shared Sub Pagar(Principal As prj_PDV.frm_Principal, Forma As String, Valor As String)
         Dim Formas = CType(VendaTests.Membro(Principal, "cmb_FormaPagamento"), ComboBox)
         Formas.SelectedIndex = Formas.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(i).StartsWith(Forma))
         Principal.Enabled = True
