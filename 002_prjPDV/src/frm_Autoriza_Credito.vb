@@ -20,7 +20,7 @@ Public Class frm_Autoriza_Credito
                         Exit Sub
                     End If
 
-                    Variaveis.X_Autorizou_Credito = False
+                    Variaveis.X_Autorizou_Credito = True
                     Me.Close()
                 Case Else
                     With _Recordset
