@@ -42,6 +42,14 @@ Public Class EcfTests
         End Try
     End Function
 
+    ' The answers given to the other dialogs, in the order they show.
+    Private Shared ReadOnly Respostas As New Dictionary(Of String, Queue(Of Action(Of Form)))
+
+    Private Shared Sub Responder(Nome As String, Resposta As Action(Of Form))
+        If Not Respostas.ContainsKey(Nome) Then Respostas(Nome) = New Queue(Of Action(Of Form))
+        Respostas(Nome).Enqueue(Resposta)
+    End Sub
+
     Private Shared Sub Caixa(Logon As Form)
         Dim Teste = Environment.GetEnvironmentVariable("ECF_TESTE").Split("|"c)
         ' No reduction or document of this printer left from an earlier run.
@@ -55,11 +63,15 @@ Public Class EcfTests
         AddHandler Relogio.Tick, Sub()
                                      ' Each showing is answered once (the window is hidden, not closed, between them).
                                      Vistas.RemoveAll(Function(x) Not x.Visible)
-                                     ' Not while the window's load, which lets messages through, is still running.
-                                     If New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = "frm_Sangria_Suprimento_Load") Then Return
-                                     For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name = "frm_Sangria_Suprimento" AndAlso x.Visible AndAlso Not Vistas.Contains(x)).ToArray()
+                                     For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso Not Vistas.Contains(x) AndAlso (x.Name = "frm_Sangria_Suprimento" OrElse (Respostas.ContainsKey(x.Name) AndAlso Respostas(x.Name).Count > 0))).ToArray()
+                                         ' Not while the window's load, which lets messages through, is still running.
+                                         If New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = f.Name & "_Load") Then Continue For
                                          Vistas.Add(f)
                                          Programa.Anotar("Janela: " & f.Text & " " & CStr(f.Tag))
+                                         If f.Name <> "frm_Sangria_Suprimento" Then
+                                             Respostas(f.Name).Dequeue()(f)
+                                             Continue For
+                                         End If
                                          If CStr(f.Tag) = "FECHAMENTO" Then f.Controls.Find("txt_Valor", True).Single().Text = "0,00"
                                          CType(f.Controls.Find(If(CStr(f.Tag) = "FECHAMENTO", "btn_Confirmar", "btn_Cancelar"), True).Single(), Button).PerformClick()
                                      Next
@@ -73,6 +85,7 @@ Public Class EcfTests
             If Teste(2) <> "" Then GetType(EcfTests).GetMethod(Teste(2), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {Principal})
         Finally
             Relogio.Dispose()
+            Respostas.Clear()
             Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = 9, NR_SERIE = 'EMULADOR', X_NFCE = 1 WHERE CD_IMPRESSORA = 1")
         End Try
     End Sub
@@ -154,6 +167,45 @@ Public Class EcfTests
         Assert.Equal({"A2", "R03", "R04", "R05", "R06", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("A2"), 2, 3))).Distinct())
         Assert.Equal({"PRODUTO PADRAO", "REFRIGERANTE LATA"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
         Assert.Equal({"LX", "RZ"}, Registros.Where(Function(l) l.StartsWith("R06")).Select(Function(l) l.Substring(71, 2)))
+    End Sub
+
+    ' The PAF-ECF settings (Cadastros, behind the PAF password): the report number changed and
+    ' saved, then the window opened again.
+    Private Shared Sub ConfiguracaoPafEcf(Principal As Form)
+        Dim Senha = Sub(f As Form)
+                        f.Controls.Find("txt_Senha", True).Single().Text = "#ECF!@"
+                        CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                    End Sub
+        Responder("frm_Autoriza_Credito", Senha)
+        Responder("frm_Configuracao_PAFECF", Sub(f)
+                                                 ClientesTests.Tecla(f, "Cd_Editar")
+                                                 ClientesTests.Digitar(f, "txt_Nro_Laudo", "LAUDO0002")
+                                                 ClientesTests.Digitar(f, "txt_Cod_MD5_Executavel", "0123456789ABCDEF0123456789ABCDEF")
+                                                 ClientesTests.Digitar(f, "txt_Cod_MD5_Executaveis_PAF_ECF", "FEDCBA9876543210FEDCBA9876543210")
+                                                 ClientesTests.Tecla(f, "Cd_Salvar")
+                                                 ClientesTests.Tecla(f, "Cd_Sair")
+                                             End Sub)
+        Responder("frm_Autoriza_Credito", Senha)
+        Responder("frm_Configuracao_PAFECF", Sub(f)
+                                                 Programa.Anotar("Laudo: " & ClientesTests.Texto(f, "txt_Nro_Laudo"))
+                                                 ClientesTests.Tecla(f, "Cd_Sair")
+                                             End Sub)
+        Try
+            For Each Vez In {1, 2}
+                CType(Membro(Principal, "mnu_Cadastros_PAF_ECF"), ToolStripMenuItem).PerformClick()
+            Next
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_LAUDO FROM DBO.TBL_CONFIGURACOES_PAF_ECF")
+        Finally
+            Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_PAF_ECF SET DS_LAUDO = 'LAUDO0001', DS_MD5 = NULL, DS_MD5_RETARGUARDA = NULL")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConfiguracaoPafEcf_SalvaEReabreOLaudo()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "ConfiguracaoPafEcf")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
+        Assert.Contains("Gravado: DS_LAUDO LAUDO0002", Textos)
+        Assert.Contains("Laudo: LAUDO0002", Textos)
     End Sub
 
 End Class
