@@ -69,7 +69,15 @@ Public Class EcfTests
                                          Vistas.Add(f)
                                          Programa.Anotar("Janela: " & f.Text & " " & CStr(f.Tag))
                                          If f.Name <> "frm_Sangria_Suprimento" Then
-                                             Respostas(f.Name).Dequeue()(f)
+                                             ' Posted, so that the answer runs on the dialog's loop and not inside the timer.
+                                             Dim Resposta = Respostas(f.Name).Dequeue(), Dialogo = f
+                                             f.BeginInvoke(New MethodInvoker(Sub()
+                                                                                 Try
+                                                                                     Resposta(Dialogo)
+                                                                                 Catch ex As Exception
+                                                                                     Programa.Anotar("Exceção: " & ex.ToString())
+                                                                                 End Try
+                                                                             End Sub))
                                              Continue For
                                          End If
                                          If CStr(f.Tag) = "FECHAMENTO" Then f.Controls.Find("txt_Valor", True).Single().Text = "0,00"
@@ -198,6 +206,127 @@ Public Class EcfTests
         Finally
             Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_PAF_ECF SET DS_LAUDO = 'LAUDO0001', DS_MD5 = NULL, DS_MD5_RETARGUARDA = NULL")
         End Try
+    End Sub
+
+    ' The SAT's network interface (on a SAT till, behind a user's password): the first saving of the
+    ' branch's settings, which go to the SAT, then the window opened again on them.
+    Private Shared Sub InterfaceRede(Principal As Form)
+        Dim Senha = Sub(f As Form)
+                        f.Controls.Find("txt_Usuario", True).Single().Text = "ADMIN"
+                        f.Controls.Find("txt_Senha", True).Single().Text = "admin"
+                        CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                    End Sub
+        Responder("frm_Autoriza_Credito", Senha)
+        Responder("frm_Interface_Rede", Sub(f)
+                                            ClientesTests.Digitar(f, "txt_Empresa", "1")
+                                            ClientesTests.Digitar(f, "txt_Filial", "1")
+                                            ClientesTests.Digitar(f, "txt_EnderecoIP", "192.168.0.10")
+                                            ClientesTests.Tecla(f, "Cd_Salvar")
+                                            ClientesTests.Tecla(f, "Cd_Sair")
+                                        End Sub)
+        Responder("frm_Autoriza_Credito", Senha)
+        Responder("frm_Interface_Rede", Sub(f)
+                                            Programa.Anotar("IP: " & ClientesTests.Texto(f, "txt_EnderecoIP"))
+                                            ClientesTests.Tecla(f, "Cd_Sair")
+                                        End Sub)
+        Try
+            For Each Vez In {1, 2}
+                CType(Membro(Principal, "mnu_ConfiguracaoInterfaceRedeSATCFe"), ToolStripMenuItem).PerformClick()
+            Next
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_EMPRESA, CD_FILIAL, DS_IP_REDE FROM DBO.TBL_SAT_CONFIGURACOES_REDE")
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_SAT_CONFIGURACOES_REDE")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub InterfaceRedeSat_SalvaTransmiteEReabre()
+        Dim Textos = NoCaixa(11, "EMULADOR", "InterfaceRede")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
+        ' Saved, handed to the SAT, and shown again.
+        Assert.Contains("Gravado: CD_EMPRESA 1,00, CD_FILIAL 1,00, DS_IP_REDE 192.168.0.10", Textos)
+        Assert.Contains(Textos, Function(t) t.Contains("Rede configurada com sucesso"))
+        Assert.Contains("IP: 192.168.0.10", Textos)
+    End Sub
+
+    ' A search window (frm_PesqPadrao_Tres_Colunas, frm_PesqFisco_WebServices…): searched, and the
+    ' first row found chosen with Enter.
+    Private Shared Sub PrimeiroAchado(f As Form)
+        Dim Botao = f.GetType().GetProperty("btn_Pesquisar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(f)
+        If TypeOf Botao Is ToolStripItem Then CType(Botao, ToolStripItem).PerformClick() Else CType(Botao, Button).PerformClick()
+        Dim Grade = CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+        Programa.Anotar("Achados: " & Grade.RowCount)
+        Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {New KeyEventArgs(Keys.Return)})
+    End Sub
+
+    ' A POS terminal registered (Cadastros, POS), then found again with the window's search.
+    Private Shared Sub CadastroPos(Principal As Form)
+        Responder("frmCadastroPOS", Sub(f)
+                                        ClientesTests.Digitar(f, "txtNome", "POS CAIXA 1")
+                                        ClientesTests.Digitar(f, "txtSerie", "SN0001")
+                                        ClientesTests.Digitar(f, "txtFilial", "1")
+                                        ClientesTests.Digitar(f, "txtMerchantID", "MERCHANT01")
+                                        Programa.Sim.Add("Salvar Registro?")
+                                        ClientesTests.Tecla(f, "Cd_Salvar")
+                                        Programa.Sim.Clear()
+                                        ClientesTests.Tecla(f, "Cd_Sair")
+                                    End Sub)
+        Responder("frmCadastroPOS", Sub(f)
+                                        ClientesTests.Tecla(f, "Cd_Pesquisar")
+                                        Programa.Anotar("POS: " & ClientesTests.Texto(f, "txtNome") & ", " & ClientesTests.Texto(f, "txtSerie") & ", " & ClientesTests.Texto(f, "txtMerchantID"))
+                                        ClientesTests.Tecla(f, "Cd_Sair")
+                                    End Sub)
+        Responder("frm_PesqPadrao_Tres_Colunas", AddressOf PrimeiroAchado)
+        Try
+            For Each Vez In {1, 2}
+                CType(Membro(Principal, "mnuCadastroPos"), ToolStripMenuItem).PerformClick()
+            Next
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_NOME, DS_SERIE, CD_FILIAL, DS_MERCHANTID, CD_USUARIO FROM DBO.TBL_POS")
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_POS")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CadastroPos_SalvaEReabrePelaPesquisa()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "CadastroPos")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Gravado: DS_NOME POS CAIXA 1, DS_SERIE SN0001, CD_FILIAL 1,00, DS_MERCHANTID MERCHANT01, CD_USUARIO 1,00", Textos)
+        Assert.Contains("POS: POS CAIXA 1, SN0001, MERCHANT01", Textos)
+    End Sub
+
+    ' The branch's tax web-service address (Cadastros, WebServices), then found again with the
+    ' window's search.
+    Private Shared Sub FiscoWebServices(Principal As Form)
+        Responder("frm_Fisco_WebServices", Sub(f)
+                                               ClientesTests.Digitar(f, "ed_Filial", "1")
+                                               ClientesTests.Digitar(f, "txt_Endereco", "https://localhost/ws/reducaoz")
+                                               ClientesTests.Tecla(f, "Cd_Salvar")
+                                               ClientesTests.Tecla(f, "Cd_Sair")
+                                           End Sub)
+        Responder("frm_Fisco_WebServices", Sub(f)
+                                               ClientesTests.Tecla(f, "Cd_Pesquisar")
+                                               Programa.Anotar("WebService: " & ClientesTests.Texto(f, "ed_Filial") & ", " & ClientesTests.Texto(f, "txt_Endereco"))
+                                               ClientesTests.Tecla(f, "Cd_Sair")
+                                           End Sub)
+        Responder("frm_PesqFisco_WebServices", AddressOf PrimeiroAchado)
+        Try
+            For Each Vez In {1, 2}
+                CType(Membro(Principal, "mnu_Cadastros_WebServices_Estoque_RZ"), ToolStripMenuItem).PerformClick()
+            Next
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_EMPRESA, CD_FILIAL, DS_URL FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FiscoWebServices_SalvaEReabrePelaPesquisa()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "FiscoWebServices")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Gravado: CD_EMPRESA 1,00, CD_FILIAL 1,00, DS_URL https://localhost/ws/reducaoz", Textos)
+        Assert.Contains("WebService: 1, https://localhost/ws/reducaoz", Textos)
     End Sub
 
     <Fact>

@@ -33,6 +33,9 @@ Public NotInheritable Class Programa
         Return Esperas
     End Function
 
+    ''' <summary>The message boxes (by their text) answered Yes during the action.</summary>
+    Public Shared ReadOnly Sim As New List(Of String)
+
     ''' <summary>Adds a line of the action's own to the texts returned.</summary>
     Public Shared Sub Anotar(Texto As String)
         Textos.Add(Texto)
@@ -118,7 +121,8 @@ Public NotInheritable Class Programa
             End If
             If f.GetType().Name = "MessageBoxForm" Then
                 Textos.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                f.Close()
+                ' A question the action answers Yes; every other one is closed.
+                If Sim.Contains(Textos.Last()) Then f.DialogResult = DialogResult.Yes Else f.Close()
                 Return
             End If
         Next
