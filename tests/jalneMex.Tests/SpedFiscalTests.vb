@@ -31,7 +31,7 @@ Public Class SpedFiscalTests
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SPED SET DS_PERFIL = ?, NR_INDICADOR_ATIVIDADE = ? WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", "A", 1, 1, 1)
             Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 900)
             Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 900)
-            Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, DT_EMISSAO, CD_STATUS) VALUES (?, ?, ?, ?, ?)", 900, 1, 1, "2024-01-15", 2)
+            Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, DT_CUPOM_FISCAL, CD_STATUS) VALUES (?, ?, ?, ?, ?)", 900, 1, 1, "2024-01-15", 2)
             Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_TOTAL) VALUES (?, ?, ?, ?, ?, ?, ?)", 900, 1, 1, "PRODUTO PADRAO", "UN", 2, 20)
 
             Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
