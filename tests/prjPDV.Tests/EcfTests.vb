@@ -329,6 +329,43 @@ Public Class EcfTests
         Assert.Contains("WebService: 1, https://localhost/ws/reducaoz", Textos)
     End Sub
 
+    ' The columns of the till's item grid (Outras Funções, Configurar Grid): one hidden and saved, then
+    ' the window opened again.
+    Private Shared Sub ConfigurarGrid(Principal As Form)
+        Dim Coluna As String = Nothing
+        Responder("frm_Usuarios_Configuracao_Grid", Sub(f)
+                                                        Dim Grade = CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+                                                        Coluna = CStr(Grade.Rows(0).Cells("CD_ID").Value)
+                                                        ' The box unticked, as the grid commits it to the row it shows.
+                                                        Dim Linha = CType(Grade.Rows(0).DataBoundItem, DataRowView)
+                                                        Linha("X_VISIVEL") = False
+                                                        Linha.EndEdit()
+                                                        CType(f.GetType().GetProperty("btn_Salvar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(f), ToolStripItem).PerformClick()
+                                                    End Sub)
+        Responder("frm_Usuarios_Configuracao_Grid", Sub(f)
+                                                        Dim Grade = CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+                                                        Dim Linha = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("CD_ID").Value) = Coluna)
+                                                        Programa.Anotar("Visível: " & Coluna & " " & CStr(Linha.Cells("X_VISIVEL").Value))
+                                                        f.Close()
+                                                    End Sub)
+        Try
+            For Each Vez In {1, 2}
+                CType(Membro(Principal, "mnu_Outras_Funcoes_Configurar_Grid"), ToolStripMenuItem).PerformClick()
+            Next
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ID, X_VISIVEL FROM DBO.TBL_CONFIGURACOES_GRID WHERE CD_ID = " & Coluna)
+        Finally
+            If Coluna IsNot Nothing Then Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_GRID SET X_VISIVEL = 1 WHERE CD_ID = " & Coluna)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConfigurarGrid_SalvaEReabre()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "ConfigurarGrid")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Nenhum Registro"))
+        Assert.Contains("Gravado: CD_ID 1,00, X_VISIVEL False", Textos)
+        Assert.Contains("Visível: 1 False", Textos)
+    End Sub
+
     <Fact>
     Public Sub ConfiguracaoPafEcf_SalvaEReabreOLaudo()
         Dim Textos = NoCaixa(1, "BE030123456789012345", "ConfiguracaoPafEcf")
