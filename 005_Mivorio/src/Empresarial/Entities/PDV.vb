@@ -82,7 +82,7 @@ Namespace Mivorio.Empresarial.Entities.PDV
         <Column("DS_MODELO")> Public Property Modelo As String
         <Column("NR_SERIE")> Public Property Serie As String
         <Column("CD_SERIE_NFCE")> Public Property SerieNFCE As Integer
-        <Column("NR_TIPO")> Public Property Tipo As Integer?
+        <Column("DS_TIPO_ECF")> Public Property Tipo As String
         <Column("X_SOLICITA_CPFCNPJ_PINPAD")> Public Property SolicitaCpfCnpjPinPad As Boolean
     End Class
 
