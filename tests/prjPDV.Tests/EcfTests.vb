@@ -366,6 +366,39 @@ Public Class EcfTests
         Assert.Contains("Visível: 1 False", Textos)
     End Sub
 
+    ' A receipt, then the day's PAF-ECF file asked for in Fiscal, Registros PAF-ECF.
+    Private Shared Sub RegistrosPaf(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = Membro(Principal, "st_PDV").Text
+        Responder("frm_Registros_PAF_ECF", Sub(f)
+                                               f.Controls.Find("txt_DtFinal", True).Single().Text = Today.ToString("dd/MM/yyyy")
+                                               CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                               f.Close()
+                                           End Sub)
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
+            CType(Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegistrosPafEcf_GeraOArquivoDoDia()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "RegistrosPaf")
+        ' The file is then opened with the program the system gives .txt files (Process.Start): this
+        ' machine has none, which is the one error shown.
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Exceção: ") OrElse (t.StartsWith("Erro: ") AndAlso Not t.StartsWith("Erro: Access denied")))
+        Dim Aviso = Textos.Single(Function(t) t.StartsWith("Arquivo gerado com sucesso."))
+        Dim Registros = File.ReadAllLines(Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
+        ' Payments, the products, the stock's date, the receipt, its item and its payment.
+        Assert.Equal({"A2", "P2", "E3", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
+        Assert.Equal({"PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
+    End Sub
+
     <Fact>
     Public Sub ConfiguracaoPafEcf_SalvaEReabreOLaudo()
         Dim Textos = NoCaixa(1, "BE030123456789012345", "ConfiguracaoPafEcf")
