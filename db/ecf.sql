@@ -1,5 +1,9 @@
 -- ECF till, PAF-ECF files and settings windows (issue 17)
 
+-- The vendor-DLL fiscal printer's model (config_pdv.xml's model 10), whose name the PAF-ECF
+-- registers write.
+INSERT INTO TBL_PDV_IMPRESSORAS_MODELOS (CD_MODELO, DS_MODELO) VALUES (10, 'ECF');
+
 -- Switched off and on around the Z reduction's updates of TBL_PDV (Atualiza_Numero_RZ_Cupom): the
 -- row's last-change date follows each update.
 CREATE FUNCTION FN_TBL_PDV_REGATUALIZAR() RETURNS trigger LANGUAGE plpgsql AS $$
