@@ -137,7 +137,8 @@ Public Class EcfTests
         ' The stand-in's second reduction (CRZ 2, at COO 2), of today's movement, recorded once.
         Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 2, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
         ' Its number reaches the day's receipts, and the till is then closed for the day.
-        Assert.DoesNotContain(Textos, Function(t) t.Contains("Atualiza_Numero_RZ_Cupom") OrElse t.Contains("GerarReducaoZ") OrElse t.StartsWith("Exceção:"))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção:"))
+        Assert.Contains(Textos, Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
         Assert.Contains("Caixa bloqueado por Redução Z.", Textos)
     End Sub
 
