@@ -42,10 +42,18 @@ Public Class EcfTests
         End Try
     End Function
 
+    ' The answers given to the other dialogs, in the order they show.
+    Private Shared ReadOnly Respostas As New Dictionary(Of String, Queue(Of Action(Of Form)))
+
+    Private Shared Sub Responder(Nome As String, Resposta As Action(Of Form))
+        If Not Respostas.ContainsKey(Nome) Then Respostas(Nome) = New Queue(Of Action(Of Form))
+        Respostas(Nome).Enqueue(Resposta)
+    End Sub
+
     Private Shared Sub Caixa(Logon As Form)
         Dim Teste = Environment.GetEnvironmentVariable("ECF_TESTE").Split("|"c)
         ' No reduction or document of this printer left from an earlier run.
-        Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 1")
+        Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE NR_SERIE = '" & Teste(1) & "'")
         Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & Teste(1) & "'")
         Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = " & Teste(0) & ", NR_SERIE = '" & Teste(1) & "', X_NFCE = 0 WHERE CD_IMPRESSORA = 1")
         ' The day's first opening asks for the cash float (frm_Sangria_Suprimento): it is cancelled; the
@@ -55,11 +63,23 @@ Public Class EcfTests
         AddHandler Relogio.Tick, Sub()
                                      ' Each showing is answered once (the window is hidden, not closed, between them).
                                      Vistas.RemoveAll(Function(x) Not x.Visible)
-                                     ' Not while the window's load, which lets messages through, is still running.
-                                     If New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = "frm_Sangria_Suprimento_Load") Then Return
-                                     For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Name = "frm_Sangria_Suprimento" AndAlso x.Visible AndAlso Not Vistas.Contains(x)).ToArray()
+                                     For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso Not Vistas.Contains(x) AndAlso (x.Name = "frm_Sangria_Suprimento" OrElse (Respostas.ContainsKey(x.Name) AndAlso Respostas(x.Name).Count > 0))).ToArray()
+                                         ' Not while the window's load, which lets messages through, is still running.
+                                         If New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = f.Name & "_Load") Then Continue For
                                          Vistas.Add(f)
                                          Programa.Anotar("Janela: " & f.Text & " " & CStr(f.Tag))
+                                         If f.Name <> "frm_Sangria_Suprimento" Then
+                                             ' Posted, so that the answer runs on the dialog's loop and not inside the timer.
+                                             Dim Resposta = Respostas(f.Name).Dequeue(), Dialogo = f
+                                             f.BeginInvoke(New MethodInvoker(Sub()
+                                                                                 Try
+                                                                                     Resposta(Dialogo)
+                                                                                 Catch ex As Exception
+                                                                                     Programa.Anotar("Exceção: " & ex.ToString())
+                                                                                 End Try
+                                                                             End Sub))
+                                             Continue For
+                                         End If
                                          If CStr(f.Tag) = "FECHAMENTO" Then f.Controls.Find("txt_Valor", True).Single().Text = "0,00"
                                          CType(f.Controls.Find(If(CStr(f.Tag) = "FECHAMENTO", "btn_Confirmar", "btn_Cancelar"), True).Single(), Button).PerformClick()
                                      Next
@@ -73,6 +93,7 @@ Public Class EcfTests
             If Teste(2) <> "" Then GetType(EcfTests).GetMethod(Teste(2), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {Principal})
         Finally
             Relogio.Dispose()
+            Respostas.Clear()
             Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = 9, NR_SERIE = 'EMULADOR', X_NFCE = 1 WHERE CD_IMPRESSORA = 1")
         End Try
     End Sub
@@ -80,23 +101,27 @@ Public Class EcfTests
     ' Leitura X and Redução Z from the Fiscal menu, as the operator gives them; the reductions the till
     ' recorded are read back and deleted.
     Private Shared Sub LeituraXEReducaoZ(Principal As Form)
-        ' The printer's previous reduction, of yesterday, as the till recorded it then.
+        ' The printer's previous reduction, of yesterday, as the till recorded it then (the vendor
+        ' DLL's stand-in holds one, CRZ 1; the new printer of stubs/ecf-printer none: CRZ 0).
+        Dim Anterior = If(Environment.GetEnvironmentVariable("ECF_TESTE").StartsWith("1|"), 0, 1)
+        ' The till's printer is the row of TBL_PDV_IMPRESSORAS with the printer's serial.
+        Dim Impressora = CInt(Variavel("Cd_Impressora"))
         Banco().Execute("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO, DT_REDUCAO_Z, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
-                        "VALUES (1, 1, 1, '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "', 1, 1, CURRENT_DATE - 1, CURRENT_DATE - 1, 1, 1, CURRENT_DATE - 1)")
+                        "VALUES (1, 1, " & Impressora & ", '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "', " & Anterior & ", 1, CURRENT_DATE - 1, CURRENT_DATE - 1, 1, 1, CURRENT_DATE - 1)")
         Try
             CType(Membro(Principal, "mnu_Fiscal_LeituraX"), ToolStripMenuItem).PerformClick()
             Programa.Anotar("Leitura X: " & CType(Membro(Principal, "lbl_Produto"), Label).Text)
             CType(Membro(Principal, "mnu_Fiscal_ReducaoZ"), ToolStripMenuItem).PerformClick()
             Programa.Anotar("Redução Z: " & CType(Membro(Principal, "lbl_Produto"), Label).Text)
             Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-            Linhas.Open("SELECT NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 1 AND DT_MOVIMENTO = CURRENT_DATE", Banco())
+            Linhas.Open("SELECT NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora & " AND DT_MOVIMENTO = CURRENT_DATE", Banco())
             Do Until Linhas.EOF
                 Programa.Anotar(String.Format("Gravada: série {0}, CRZ {1}, COO {2}, movimento {3:dd/MM/yyyy}", Trim(Linhas.Fields(0).Value), Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
                 Linhas.MoveNext()
             Loop
             Linhas.Close()
         Finally
-            Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 1")
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
             Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "'")
         End Try
     End Sub
@@ -112,8 +137,275 @@ Public Class EcfTests
         ' The stand-in's second reduction (CRZ 2, at COO 2), of today's movement, recorded once.
         Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 2, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
         ' Its number reaches the day's receipts, and the till is then closed for the day.
-        Assert.DoesNotContain(Textos, Function(t) t.Contains("Atualiza_Numero_RZ_Cupom") OrElse t.Contains("GerarReducaoZ") OrElse t.StartsWith("Exceção:"))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção:"))
+        Assert.Contains(Textos, Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
         Assert.Contains("Caixa bloqueado por Redução Z.", Textos)
+    End Sub
+
+    ' A day on the fiscal printer of stubs/ecf-printer (001): a receipt of two items paid in cash,
+    ' then Leitura X and Redução Z; the reduction is recorded and the day's PAF-ECF file written.
+    Private Shared Sub VendaEReducaoZ(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        VendaCompletaTests.Ler(Principal, "7891234567901")
+        Dim Cupom As String = Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            LeituraXEReducaoZ(Principal)
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Modelo1_VendaDeDoisItensLeituraXReducaoZEArquivoPaf()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "VendaEReducaoZ")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Fechado: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 15,00, VL_TROCO 5,00", Textos)
+        Assert.Contains("CONFIRMA EMITIR A REDUÇÃO Z?", Textos)
+        ' The printer's first reduction, at COO 3 (receipt, Leitura X, reduction), of today's movement.
+        Assert.Equal({"Gravada: série BE030123456789012345, CRZ 1, COO 3, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+        ' The day's PAF-ECF file: payments, the reduction's totals, the receipt, its two items, the
+        ' X reading and the reduction as documents, and the receipt's payment.
+        Dim Aviso = Textos.Single(Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
+        Dim Caminho = Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")
+        Dim Registros = File.ReadAllLines(Caminho).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
+        Assert.Equal({"A2", "R03", "R04", "R05", "R06", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("A2"), 2, 3))).Distinct())
+        Assert.Equal({"PRODUTO PADRAO", "REFRIGERANTE LATA"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
+        Assert.Equal({"LX", "RZ"}, Registros.Where(Function(l) l.StartsWith("R06")).Select(Function(l) l.Substring(71, 2)))
+    End Sub
+
+    ' The PAF-ECF settings (Cadastros, behind the PAF password): the report number changed and
+    ' saved, then the window opened again.
+    Private Shared Sub ConfiguracaoPafEcf(Principal As Form)
+        Dim Senha = Sub(f As Form)
+                        f.Controls.Find("txt_Senha", True).Single().Text = "#ECF!@"
+                        CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                    End Sub
+        Responder("frm_Autoriza_Credito", Senha)
+        Responder("frm_Configuracao_PAFECF", Sub(f)
+                                                 ClientesTests.Tecla(f, "Cd_Editar")
+                                                 ClientesTests.Digitar(f, "txt_Nro_Laudo", "LAUDO0002")
+                                                 ClientesTests.Digitar(f, "txt_Cod_MD5_Executavel", "0123456789ABCDEF0123456789ABCDEF")
+                                                 ClientesTests.Digitar(f, "txt_Cod_MD5_Executaveis_PAF_ECF", "FEDCBA9876543210FEDCBA9876543210")
+                                                 ClientesTests.Tecla(f, "Cd_Salvar")
+                                                 ClientesTests.Tecla(f, "Cd_Sair")
+                                             End Sub)
+        Responder("frm_Autoriza_Credito", Senha)
+        Responder("frm_Configuracao_PAFECF", Sub(f)
+                                                 Programa.Anotar("Laudo: " & ClientesTests.Texto(f, "txt_Nro_Laudo"))
+                                                 ClientesTests.Tecla(f, "Cd_Sair")
+                                             End Sub)
+        Try
+            For Each Vez In {1, 2}
+                CType(Membro(Principal, "mnu_Cadastros_PAF_ECF"), ToolStripMenuItem).PerformClick()
+            Next
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_LAUDO FROM DBO.TBL_CONFIGURACOES_PAF_ECF")
+        Finally
+            Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_PAF_ECF SET DS_LAUDO = 'LAUDO0001', DS_MD5 = NULL, DS_MD5_RETARGUARDA = NULL")
+        End Try
+    End Sub
+
+    ' The SAT's network interface (on a SAT till, behind a user's password): the first saving of the
+    ' branch's settings, which go to the SAT, then the window opened again on them.
+    Private Shared Sub InterfaceRede(Principal As Form)
+        Dim Senha = Sub(f As Form)
+                        f.Controls.Find("txt_Usuario", True).Single().Text = "ADMIN"
+                        f.Controls.Find("txt_Senha", True).Single().Text = "admin"
+                        CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                    End Sub
+        Responder("frm_Autoriza_Credito", Senha)
+        Responder("frm_Interface_Rede", Sub(f)
+                                            ClientesTests.Digitar(f, "txt_Empresa", "1")
+                                            ClientesTests.Digitar(f, "txt_Filial", "1")
+                                            ClientesTests.Digitar(f, "txt_EnderecoIP", "192.168.0.10")
+                                            ClientesTests.Tecla(f, "Cd_Salvar")
+                                            ClientesTests.Tecla(f, "Cd_Sair")
+                                        End Sub)
+        Responder("frm_Autoriza_Credito", Senha)
+        Responder("frm_Interface_Rede", Sub(f)
+                                            Programa.Anotar("IP: " & ClientesTests.Texto(f, "txt_EnderecoIP"))
+                                            ClientesTests.Tecla(f, "Cd_Sair")
+                                        End Sub)
+        Try
+            For Each Vez In {1, 2}
+                CType(Membro(Principal, "mnu_ConfiguracaoInterfaceRedeSATCFe"), ToolStripMenuItem).PerformClick()
+            Next
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_EMPRESA, CD_FILIAL, DS_IP_REDE FROM DBO.TBL_SAT_CONFIGURACOES_REDE")
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_SAT_CONFIGURACOES_REDE")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub InterfaceRedeSat_SalvaTransmiteEReabre()
+        Dim Textos = NoCaixa(11, "EMULADOR", "InterfaceRede")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
+        ' Saved, handed to the SAT, and shown again.
+        Assert.Contains("Gravado: CD_EMPRESA 1,00, CD_FILIAL 1,00, DS_IP_REDE 192.168.0.10", Textos)
+        Assert.Contains(Textos, Function(t) t.Contains("Rede configurada com sucesso"))
+        Assert.Contains("IP: 192.168.0.10", Textos)
+    End Sub
+
+    ' A search window (frm_PesqPadrao_Tres_Colunas, frm_PesqFisco_WebServices…): searched, and the
+    ' first row found chosen with Enter.
+    Private Shared Sub PrimeiroAchado(f As Form)
+        Dim Botao = f.GetType().GetProperty("btn_Pesquisar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(f)
+        If TypeOf Botao Is ToolStripItem Then CType(Botao, ToolStripItem).PerformClick() Else CType(Botao, Button).PerformClick()
+        Dim Grade = CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+        Programa.Anotar("Achados: " & Grade.RowCount)
+        Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+        GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {New KeyEventArgs(Keys.Return)})
+    End Sub
+
+    ' A POS terminal registered (Cadastros, POS), then found again with the window's search.
+    Private Shared Sub CadastroPos(Principal As Form)
+        Responder("frmCadastroPOS", Sub(f)
+                                        ClientesTests.Digitar(f, "txtNome", "POS CAIXA 1")
+                                        ClientesTests.Digitar(f, "txtSerie", "SN0001")
+                                        ClientesTests.Digitar(f, "txtFilial", "1")
+                                        ClientesTests.Digitar(f, "txtMerchantID", "MERCHANT01")
+                                        Programa.Sim.Add("Salvar Registro?")
+                                        ClientesTests.Tecla(f, "Cd_Salvar")
+                                        Programa.Sim.Clear()
+                                        ClientesTests.Tecla(f, "Cd_Sair")
+                                    End Sub)
+        Responder("frmCadastroPOS", Sub(f)
+                                        ClientesTests.Tecla(f, "Cd_Pesquisar")
+                                        Programa.Anotar("POS: " & ClientesTests.Texto(f, "txtNome") & ", " & ClientesTests.Texto(f, "txtSerie") & ", " & ClientesTests.Texto(f, "txtMerchantID"))
+                                        ClientesTests.Tecla(f, "Cd_Sair")
+                                    End Sub)
+        Responder("frm_PesqPadrao_Tres_Colunas", AddressOf PrimeiroAchado)
+        Try
+            For Each Vez In {1, 2}
+                CType(Membro(Principal, "mnuCadastroPos"), ToolStripMenuItem).PerformClick()
+            Next
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_NOME, DS_SERIE, CD_FILIAL, DS_MERCHANTID, CD_USUARIO FROM DBO.TBL_POS")
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_POS")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CadastroPos_SalvaEReabrePelaPesquisa()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "CadastroPos")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Gravado: DS_NOME POS CAIXA 1, DS_SERIE SN0001, CD_FILIAL 1,00, DS_MERCHANTID MERCHANT01, CD_USUARIO 1,00", Textos)
+        Assert.Contains("POS: POS CAIXA 1, SN0001, MERCHANT01", Textos)
+    End Sub
+
+    ' The branch's tax web-service address (Cadastros, WebServices), then found again with the
+    ' window's search.
+    Private Shared Sub FiscoWebServices(Principal As Form)
+        Responder("frm_Fisco_WebServices", Sub(f)
+                                               ClientesTests.Digitar(f, "ed_Filial", "1")
+                                               ClientesTests.Digitar(f, "txt_Endereco", "https://localhost/ws/reducaoz")
+                                               ClientesTests.Tecla(f, "Cd_Salvar")
+                                               ClientesTests.Tecla(f, "Cd_Sair")
+                                           End Sub)
+        Responder("frm_Fisco_WebServices", Sub(f)
+                                               ClientesTests.Tecla(f, "Cd_Pesquisar")
+                                               Programa.Anotar("WebService: " & ClientesTests.Texto(f, "ed_Filial") & ", " & ClientesTests.Texto(f, "txt_Endereco"))
+                                               ClientesTests.Tecla(f, "Cd_Sair")
+                                           End Sub)
+        Responder("frm_PesqFisco_WebServices", AddressOf PrimeiroAchado)
+        Try
+            For Each Vez In {1, 2}
+                CType(Membro(Principal, "mnu_Cadastros_WebServices_Estoque_RZ"), ToolStripMenuItem).PerformClick()
+            Next
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_EMPRESA, CD_FILIAL, DS_URL FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+        Finally
+            Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FiscoWebServices_SalvaEReabrePelaPesquisa()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "FiscoWebServices")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Gravado: CD_EMPRESA 1,00, CD_FILIAL 1,00, DS_URL https://localhost/ws/reducaoz", Textos)
+        Assert.Contains("WebService: 1, https://localhost/ws/reducaoz", Textos)
+    End Sub
+
+    ' The columns of the till's item grid (Outras Funções, Configurar Grid): one hidden and saved, then
+    ' the window opened again.
+    Private Shared Sub ConfigurarGrid(Principal As Form)
+        Dim Coluna As String = Nothing
+        Responder("frm_Usuarios_Configuracao_Grid", Sub(f)
+                                                        Dim Grade = CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+                                                        Coluna = CStr(Grade.Rows(0).Cells("CD_ID").Value)
+                                                        ' The box unticked, as the grid commits it to the row it shows.
+                                                        Dim Linha = CType(Grade.Rows(0).DataBoundItem, DataRowView)
+                                                        Linha("X_VISIVEL") = False
+                                                        Linha.EndEdit()
+                                                        CType(f.GetType().GetProperty("btn_Salvar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(f), ToolStripItem).PerformClick()
+                                                    End Sub)
+        Responder("frm_Usuarios_Configuracao_Grid", Sub(f)
+                                                        Dim Grade = CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+                                                        Dim Linha = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("CD_ID").Value) = Coluna)
+                                                        Programa.Anotar("Visível: " & Coluna & " " & CStr(Linha.Cells("X_VISIVEL").Value))
+                                                        f.Close()
+                                                    End Sub)
+        Try
+            For Each Vez In {1, 2}
+                CType(Membro(Principal, "mnu_Outras_Funcoes_Configurar_Grid"), ToolStripMenuItem).PerformClick()
+            Next
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ID, X_VISIVEL FROM DBO.TBL_CONFIGURACOES_GRID WHERE CD_ID = " & Coluna)
+        Finally
+            If Coluna IsNot Nothing Then Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_GRID SET X_VISIVEL = 1 WHERE CD_ID = " & Coluna)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConfigurarGrid_SalvaEReabre()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "ConfigurarGrid")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Nenhum Registro"))
+        Assert.Contains("Gravado: CD_ID 1,00, X_VISIVEL False", Textos)
+        Assert.Contains("Visível: 1 False", Textos)
+    End Sub
+
+    ' A receipt, then the day's PAF-ECF file asked for in Fiscal, Registros PAF-ECF.
+    Private Shared Sub RegistrosPaf(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = Membro(Principal, "st_PDV").Text
+        Responder("frm_Registros_PAF_ECF", Sub(f)
+                                               f.Controls.Find("txt_DtFinal", True).Single().Text = Today.ToString("dd/MM/yyyy")
+                                               CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                               f.Close()
+                                           End Sub)
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
+            CType(Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegistrosPafEcf_GeraOArquivoDoDia()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "RegistrosPaf")
+        ' The file is then opened with the program the system gives .txt files (Process.Start): this
+        ' machine has none, which is the one error shown.
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Exceção: ") OrElse (t.StartsWith("Erro: ") AndAlso Not t.StartsWith("Erro: Access denied")))
+        Dim Aviso = Textos.Single(Function(t) t.StartsWith("Arquivo gerado com sucesso."))
+        Dim Registros = File.ReadAllLines(Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
+        ' Payments, the products, the stock's date, the receipt, its item and its payment.
+        Assert.Equal({"A2", "P2", "E3", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
+        Assert.Equal({"PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
+    End Sub
+
+    <Fact>
+    Public Sub ConfiguracaoPafEcf_SalvaEReabreOLaudo()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "ConfiguracaoPafEcf")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
+        Assert.Contains("Gravado: DS_LAUDO LAUDO0002", Textos)
+        Assert.Contains("Laudo: LAUDO0002", Textos)
     End Sub
 
 End Class
