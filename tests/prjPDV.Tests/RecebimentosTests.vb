@@ -95,21 +95,23 @@ Public Class RecebimentosTests
         Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
         Grade.Rows(1).Cells("X_BAIXAR").Value = 1
         Grade.Rows(2).Cells("X_BAIXAR").Value = 1
-        Dim Antes = CLng(ClientesTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER").Fields(0).Value)
+        ' The titles there are before, earlier tests' included: the grouped one is the title not among them.
+        Dim Antes = ClientesTests.Banco().Execute("SELECT string_agg(CD_LANCAMENTO::text, ',') FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER").Fields(0).Value
         CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_GeraCR_Agrupado").PerformClick()
+        Dim Agrupado = CLng(ClientesTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO NOT IN (" & Antes & ")").Fields(0).Value)
         For Each Linha As DataGridViewRow In Grade.Rows
-            Dim Novo As Boolean = Linha.Cells("CD_LANCAMENTO").Value > Antes
+            Dim Novo As Boolean = Linha.Cells("CD_LANCAMENTO").Value = Agrupado
             Programa.Anotar(String.Format("Depois: {0}/{1} {2:0.00}", If(Novo, "novo", Linha.Cells("CD_LANCAMENTO").Value), Linha.Cells("NR_PARCELA").Value, Linha.Cells("VL_SALDO").Value))
             If Novo Then Programa.Anotar(String.Format("Vence em {0} dias", (CDate(Linha.Cells("DT_VENCIMENTO").Value) - Date.Today).Days))
         Next
         Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-        Linhas.Open("SELECT CD_CLIENTE, CD_FORMA_PAGAMENTO, VL_TITULO, DS_REFERENTE, (SELECT count(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE X_BOLETO_AGRUPADO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO > " & Antes, ClientesTests.Banco())
+        Linhas.Open("SELECT CD_CLIENTE, CD_FORMA_PAGAMENTO, VL_TITULO, DS_REFERENTE, (SELECT count(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE X_BOLETO_AGRUPADO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = " & Agrupado, ClientesTests.Banco())
         Programa.Anotar(String.Format("Agrupado: cliente {0}, forma {1}, {2:0.00}, {3}; agrupados {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
         Linhas.Close()
         ' The seed's titles back as they were, for the other tests.
-        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO > " & Antes)
-        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO > " & Antes)
-        ClientesTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET X_BOLETO_AGRUPADO = false")
+        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = " & Agrupado)
+        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = " & Agrupado)
+        ClientesTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET X_BOLETO_AGRUPADO = false WHERE CD_LANCAMENTO IN (2, 3)")
     End Sub
 
     ' btn_GeraCR_Agrupado: one title of 80,00 for the customer in the grouped payment form, one
