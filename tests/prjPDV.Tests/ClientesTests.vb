@@ -46,6 +46,78 @@ Public Class ClientesTests
         Return Formulario.Controls.Find(Nome, True).Single().Text
     End Function
 
+    ' A window the program opens modally (ShowDialog) from the customer's menu: worked once its Load
+    ' (which lets messages through) is over, then closed as the user closes it.
+    Friend Shared Sub NaJanela(Nome As String, Acao As Action(Of Form))
+        Dim Relogio As New Timer With {.Interval = 100}
+        AddHandler Relogio.Tick, Sub()
+                                     Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(j) j.Name = Nome AndAlso j.Visible)
+                                     If f Is Nothing OrElse New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = Nome & "_Load") Then Return
+                                     Relogio.Dispose()
+                                     f.BeginInvoke(New MethodInvoker(Sub()
+                                                                         Try
+                                                                             Programa.Anotar("Aberta: " & f.Text)
+                                                                             Acao(f)
+                                                                         Catch ex As Exception
+                                                                             Programa.Anotar("Exceção: " & ex.ToString())
+                                                                         Finally
+                                                                             f.Close()
+                                                                         End Try
+                                                                     End Sub))
+                                 End Sub
+        Relogio.Start()
+    End Sub
+
+    ' An item of the customer window's menus clicked.
+    Friend Shared Sub Menu(Formulario As Form, Nome As String)
+        Dim Campo = Formulario.GetType().GetField("_" & Nome, BindingFlags.NonPublic Or BindingFlags.Instance)
+        CType(Campo.GetValue(Formulario), ToolStripItem).PerformClick()
+    End Sub
+
+    ' frm_Clientes opened from the main window with the seed's customer 2 found by its code.
+    Private Shared Function Cliente() As Form
+        Programa.Principal().Show()
+        Dim Clientes = Janela("frm_Clientes")
+        Abrir(Clientes)
+        Digitar(Clientes, "txt_Codigo", "2")
+        Return Clientes
+    End Function
+
+    Private Shared Sub Contatar(Logon As Form)
+        Dim Clientes = Cliente()
+        NaJanela("frm_Contatos", Sub(Contatos)
+                                     Digitar(Contatos, "txt_Contato", "MARIA COMPRADORA")
+                                     Digitar(Contatos, "txt_Departamento", "1")
+                                     Digitar(Contatos, "txt_DDD", "11")
+                                     Digitar(Contatos, "txt_Telefone", "99999-0000")
+                                     Tecla(Contatos, "Cd_Salvar")
+                                     For Each Linha As DataGridViewRow In CType(Contatos.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView).Rows
+                                         Programa.Anotar(String.Format("Na lista: {0} {1} {2}", Linha.Cells("DS_CONTATO").Value, Linha.Cells("NR_TELEFONE").Value, Linha.Cells("DS_DEPARTAMENTO").Value))
+                                     Next
+                                 End Sub)
+        Menu(Clientes, "btn_Contatos")
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open("SELECT C.DS_CONTATO, C.DS_ENTIDADE, C.DS_DEPARTAMENTO, A.NR_TELEFONE FROM DBO.SEL_ENTIDADES_CONTATOS C LEFT JOIN DBO.TBL_AGENDA_TELEFONICA A ON A.CD_ENTIDADE = C.CD_ENTIDADE", Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(String.Format("Contato: {0}, {1}, {2}, agenda {3}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_CONTATOS")
+        Banco().Execute("DELETE FROM DBO.TBL_AGENDA_TELEFONICA")
+    End Sub
+
+    ' A contact of the seed's customer saved in its contacts window (Detalhamento > Contatos): listed
+    ' there, written with its department and added to the phone book.
+    <Fact>
+    Public Sub Contatos_GravaOContatoDoCliente()
+        Dim Textos = Programa.Executar(AddressOf Contatar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Aberta: Cadastro de Contatos", Textos)
+        Assert.Contains("Na lista: MARIA COMPRADORA 999990000 COMPRAS", Textos)
+        Assert.Equal({"Contato: MARIA COMPRADORA, CONSUMIDOR FINAL, COMPRAS, agenda 999990000"}, Textos.Where(Function(t) t.StartsWith("Contato: ")))
+    End Sub
+
 
 
     Private Shared Sub Novo(Clientes As Form, Nome As String, Cpf As String, Ie As String)
