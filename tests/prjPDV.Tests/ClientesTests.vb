@@ -211,4 +211,37 @@ Public Class ClientesTests
                       "Linha: CLIENTE DOIS, CLIENTE DOIS, 73.152.846/0001-10, ISENTO, SP"}, Textos.Where(Function(t) t.StartsWith("Linha: ")))
     End Sub
 
+    Private Shared Sub Analisar(Logon As Form)
+        Dim Clientes = Cliente()
+        NaJanela("frm_Analise_Credito", Sub(Analise)
+                                            Tecla(Analise, "Cd_Editar")
+                                            Digitar(Analise, "txt_DtFundacao", "01/02/2010")
+                                            Digitar(Analise, "txt_VlFaturamento_Anual", "120000")
+                                            Digitar(Analise, "txt_VlLimite_Credito", "1500")
+                                            Tecla(Analise, "Cd_Salvar")
+                                            Programa.Anotar(String.Format("Na janela: {0}, {1}", Texto(Analise, "lbl_Entidade"), Texto(Analise, "txt_VlLimite_Credito")))
+                                        End Sub)
+        Menu(Clientes, "btn_AnaliseDeCredito")
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open("SELECT A.DT_FUNDACAO, A.VL_FATURAMENTO_ANUAL, A.VL_LIMITE, H.VL_LIMITE_ANTERIOR, H.VL_LIMITE_ATUAL, H.DS_LOGIN FROM DBO.SEL_ANALISE_CREDITO A LEFT JOIN DBO.SEL_ENTIDADES_LIMITE_CREDITO_HISTORICO H ON H.CD_ENTIDADE = A.CD_ENTIDADE WHERE A.CD_ENTIDADE = 2", Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(String.Format("Análise: {0:dd/MM/yyyy}, {1:0.00}, {2:0.00}, limite de {3:0.00} a {4:0.00} por {5}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value, Linhas.Fields(5).Value))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+        Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO")
+        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_LIMITE_CREDITO_HISTORICO")
+    End Sub
+
+    ' The credit analysis of the seed's customer (Detalhamento > Análise de Crédito) edited and
+    ' saved: the founding date, yearly revenue and limit written, and the limit's change kept in
+    ' its history.
+    <Fact>
+    Public Sub AnaliseCredito_GravaOLimiteEOHistorico()
+        Dim Textos = Programa.Executar(AddressOf Analisar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Aberta: Análise de Crédito", Textos)
+        Assert.Equal({"Análise: 01/02/2010, 120000,00, 1500,00, limite de 0,00 a 1500,00 por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Análise: ")))
+    End Sub
+
 End Class
