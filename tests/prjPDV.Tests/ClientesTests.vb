@@ -47,12 +47,15 @@ Public Class ClientesTests
     End Function
 
     ' A window the program opens modally (ShowDialog) from the customer's menu: worked once its Load
-    ' (which lets messages through) is over, then closed as the user closes it.
+    ' (which lets messages through) and its Shown are over, then closed as the user closes it.
     Friend Shared Sub NaJanela(Nome As String, Acao As Action(Of Form))
         Dim Relogio As New Timer With {.Interval = 100}
+        Dim Vista = 0
         AddHandler Relogio.Tick, Sub()
                                      Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(j) j.Name = Nome AndAlso j.Visible)
-                                     If f Is Nothing OrElse New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = Nome & "_Load") Then Return
+                                     If f Is Nothing OrElse New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name.StartsWith(Nome & "_")) Then Return
+                                     Vista += 1
+                                     If Vista < 5 Then Return
                                      Relogio.Dispose()
                                      f.BeginInvoke(New MethodInvoker(Sub()
                                                                          Try
@@ -61,17 +64,39 @@ Public Class ClientesTests
                                                                          Catch ex As Exception
                                                                              Programa.Anotar("Exceção: " & ex.ToString())
                                                                          Finally
-                                                                             f.Close()
+                                                                             Fechar(f)
                                                                          End Try
                                                                      End Sub))
                                  End Sub
         Relogio.Start()
     End Sub
 
-    ' An item of the customer window's menus clicked.
+    ' A window closed, its "not saved" question answered No: the run's own closer (Programa),
+    ' which would cancel it, is held meanwhile.
+    Friend Shared Sub Fechar(Janela As Form)
+        Dim Fechador = CType(GetType(Programa).GetField("Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Timer)
+        Dim Nao As New Timer With {.Interval = 100}
+        AddHandler Nao.Tick, Sub()
+                                 For Each f In Application.OpenForms.Cast(Of Form).Where(Function(j) j.GetType().Name = "MessageBoxForm").ToArray()
+                                     Programa.Anotar(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                     f.DialogResult = DialogResult.No
+                                 Next
+                             End Sub
+        Fechador.Stop()
+        Nao.Start()
+        Try
+            Janela.Close()
+        Finally
+            Nao.Dispose()
+            Fechador.Start()
+        End Try
+    End Sub
+
+    ' An item of a window's menus clicked, its menu opened first as the user opens it.
     Friend Shared Sub Menu(Formulario As Form, Nome As String)
-        Dim Campo = Formulario.GetType().GetField("_" & Nome, BindingFlags.NonPublic Or BindingFlags.Instance)
-        CType(Campo.GetValue(Formulario), ToolStripItem).PerformClick()
+        Dim Item = CType(Formulario.GetType().GetField("_" & Nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Formulario), ToolStripItem)
+        CType(Item.OwnerItem, ToolStripDropDownItem)?.ShowDropDown()
+        Item.PerformClick()
     End Sub
 
     ' frm_Clientes opened from the main window with the seed's customer 2 found by its code.
@@ -242,6 +267,48 @@ Public Class ClientesTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("Aberta: Análise de Crédito", Textos)
         Assert.Equal({"Análise: 01/02/2010, 120000,00, 1500,00, limite de 0,00 a 1500,00 por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Análise: ")))
+    End Sub
+
+    Private Shared Sub Detalhar(Logon As Form)
+        Dim Clientes = Cliente()
+        NaJanela("frm_Clientes_Comentarios", Sub(Comentarios)
+                                                 Digitar(Comentarios, "txt_Comentarios", "PAGA EM DIA")
+                                                 Tecla(Comentarios, "Cd_Salvar")
+                                             End Sub)
+        Menu(Clientes, "btn_Detalhamento_Comentarios")
+        For Each Par In {({"frm_Entidades_Pessoas_Autorizadas", "btn_Pessoas_Autorizadas_Crediario"}), ({"frm_Historico_Clientes_Resumido", "btn_HistoricoResumido"}), ({"frm_Busca_Dados_SEFAZ", "btn_Importar_Cadastro_Sefaz_RS"})}
+            NaJanela(Par(0), Sub(f)
+                                End Sub)
+            Menu(Clientes, Par(1))
+        Next
+        ' Serasa's pending debts are looked up for a customer being typed in, by its CNPJ.
+        Tecla(Clientes, "Cd_Novo")
+        Digitar(Clientes, "txt_Entidade", "CLIENTE NOVO")
+        Digitar(Clientes, "txt_NrCNPJ", "45997418000153")
+        NaJanela("frm_Consulta_Pendencias_Serasa", Sub(f)
+                                                   End Sub)
+        Menu(Clientes, "btn_Serasa_Consulta_Pendencias")
+        Fechar(Clientes)
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open("SELECT CD_ENTIDADE, CD_ITEM, DS_COMENTARIO, DS_LOGIN FROM DBO.SEL_ENTIDADES_COMENTARIOS", Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(String.Format("Comentário: cliente {0}, item {1}, {2}, por {3}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_COMENTARIOS")
+    End Sub
+
+    ' The customer window's other windows, each from its menu: a comment saved, the authorised
+    ' persons, the summary history, the SEFAZ import and Serasa's pending debts opened without an
+    ' error.
+    <Fact>
+    Public Sub Clientes_AbreAsJanelasDoClienteEGravaUmComentario()
+        Dim Textos = Programa.Executar(AddressOf Detalhar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Aberta: Cadastro de Comentários de Clientes", "Aberta: Pessoas Autorizadas para Compra", "Aberta: Histórico Resumido do Cliente",
+                      "Aberta: Importar Dados - SEFAZ", "Aberta: Consulta Pendências Serasa"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
+        Assert.Equal({"Comentário: cliente 2, item 1, PAGA EM DIA, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Comentário: ")))
     End Sub
 
 End Class

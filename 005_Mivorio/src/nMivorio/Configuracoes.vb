@@ -52,6 +52,7 @@ Namespace nMivorio.Configuracoes
     Public NotInheritable Class Configuracao
 
         Public Const PrefixoLabelDados As String = "lbl_"
+        Public Const PrefixoCabecalho As String = "ed_"
 
         Private Sub New()
         End Sub
@@ -68,11 +69,15 @@ Namespace nMivorio.Configuracoes
 
         ''' <summary>
         ''' Empties the input controls of the list for a new record: text boxes, combo boxes,
-        ''' check boxes and the data labels (named lbl_…); caption labels keep their text.
+        ''' check boxes and the data labels (named lbl_…); caption labels keep their text, and so do
+        ''' the header boxes (named ed_…), which hold what the record belongs to (the customer of a
+        ''' comment): the windows read them right after clearing, or empty them themselves.
         ''' </summary>
         Public Shared Sub Formatar_Controles(ByVal controles As List(Of Control))
             For Each controle In controles
-                If TypeOf controle Is TextBoxBase Then
+                If TypeOf controle Is TextBoxBase AndAlso controle.Name.StartsWith(PrefixoCabecalho, StringComparison.OrdinalIgnoreCase) Then
+                    Continue For
+                ElseIf TypeOf controle Is TextBoxBase Then
                     controle.Text = ""
                 ElseIf TypeOf controle Is ComboBox Then
                     Dim combo = CType(controle, ComboBox)
