@@ -77,9 +77,14 @@ Public Class ClientesTests
         Dim Fechador = CType(GetType(Programa).GetField("Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Timer)
         Dim Nao As New Timer With {.Interval = 100}
         AddHandler Nao.Tick, Sub()
-                                 For Each f In Application.OpenForms.Cast(Of Form).Where(Function(j) j.GetType().Name = "MessageBoxForm").ToArray()
-                                     Programa.Anotar(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                                     f.DialogResult = DialogResult.No
+                                 For Each f In Application.OpenForms.Cast(Of Form).Where(Function(j) j.Visible).ToArray()
+                                     If f.GetType().Name = "MessageBoxForm" Then
+                                         Programa.Anotar(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                         f.DialogResult = DialogResult.No
+                                     ElseIf f.Name = "frm_Erros" Then
+                                         Programa.Anotar("Erro: " & Texto(f, "txt_Erro"))
+                                         f.Close()
+                                     End If
                                  Next
                              End Sub
         Fechador.Stop()
@@ -309,6 +314,93 @@ Public Class ClientesTests
         Assert.Equal({"Aberta: Cadastro de Comentários de Clientes", "Aberta: Pessoas Autorizadas para Compra", "Aberta: Histórico Resumido do Cliente",
                       "Aberta: Importar Dados - SEFAZ", "Aberta: Consulta Pendências Serasa"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
         Assert.Equal({"Comentário: cliente 2, item 1, PAGA EM DIA, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Comentário: ")))
+    End Sub
+
+    ' The other customer windows as the program opens them: the simplified customer window (the
+    ' customers' menu opens it for a user whose NR_TELA_CLIENTES_ABRIR is 1), the received cheques
+    ' (as the notes' payment opens them) and the authorisation asked for when a user lacks a right.
+    Private Shared Sub Abrir_Outras(Logon As Form)
+        Programa.Principal().Show()
+        Banco().Execute("UPDATE DBO.TBL_USUARIOS SET NR_TELA_CLIENTES_ABRIR = 1 WHERE CD_CODUSUARIO = 1")
+        Try
+            NaJanela("frm_Clientes_Simplificado", Sub(f)
+                                                  End Sub)
+            Menu(Programa.Principal(), "mnu_Cadastros_Clientes")
+        Finally
+            Banco().Execute("UPDATE DBO.TBL_USUARIOS SET NR_TELA_CLIENTES_ABRIR = NULL WHERE CD_CODUSUARIO = 1")
+        End Try
+        Dim Cheques = Janela("frm_Financeiro_Cheques_Recebidos")
+        Abrir(Cheques)
+        Application.DoEvents()
+        Programa.Anotar("Aberta: " & Cheques.Text)
+        Fechar(Cheques)
+        NaJanela("frm_Autoriza_Credito", Sub(f)
+                                         End Sub)
+        Programa_PDV.GetType("prj_PDV.Procedures").GetMethod("Centra_Pesquisa_Sem_Maximizar").Invoke(Nothing, {Janela("frm_Autoriza_Credito")})
+    End Sub
+
+    <Fact>
+    Public Sub Clientes_AbreAsOutrasJanelas()
+        Dim Textos = Programa.Executar(AddressOf Abrir_Outras)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Aberta: Cadastro Simplificado de Clientes", "Aberta: Digitação de Cheques Recebidos - Terceiros", "Aberta: AUTORIZAÇÃO"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
+    End Sub
+
+End Class
+
+''' <summary>
+''' The instalments of a sale (frm_Financeiro_Forma_Pagamento_Parcelas), which the customers' credit
+''' sales use; a class of its own, as a start of the program after a sale is a process of its own.
+''' </summary>
+Public Class ParcelasTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    ' A sale of 20,00 at the seed's till paid with the payment form sold in instalments: its
+    ' instalments window (the payment panel's button) generates them from the form's 30 and 60
+    ' days, and the sale closes with them.
+    Private Shared Sub Parcelar(Logon As Form)
+        Dim Principal = Programa.Principal()
+        Principal.Show()
+        Principal.Enabled = True
+        Dim Codigo = CType(VendaTests.Membro(Principal, "txt_Codigo_Barra"), TextBox)
+        CType(VendaTests.Membro(Principal, "txt_NrQuantidade"), TextBox).Text = "2"
+        Codigo.Text = "7891234567895"
+        GetType(prj_PDV.frm_Principal).GetMethod("txt_Codigo_Barra_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal, {Codigo, New KeyPressEventArgs(ChrW(Keys.Enter))})
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Principal.Enabled = True
+        VendaTests.Tecla(Principal, New KeyEventArgs(Keys.F5))
+        Dim Formas = CType(VendaTests.Membro(Principal, "cmb_FormaPagamento"), ComboBox)
+        Formas.SelectedIndex = Formas.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(i).StartsWith("3 - "))
+        ClientesTests.NaJanela("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(Parcelas)
+                                                                ClientesTests.Menu(Parcelas, "btn_GerarParcelas")
+                                                                For Each Linha As DataGridViewRow In CType(Parcelas.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView).Rows
+                                                                    Programa.Anotar(String.Format("Na lista: {0}, {1:dd/MM/yyyy}, {2:0.00}", Linha.Cells("NR_PARCELA").Value, Linha.Cells("DT_VENCIMENTO").Value, Linha.Cells("VL_PARCELA").Value))
+                                                                Next
+                                                            End Sub)
+        Try
+            CType(VendaTests.Membro(Principal, "btn_Forma_Pagamento_Parcelas"), Button).PerformClick()
+            Dim Valor_Pagar = CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox)
+            Valor_Pagar.Text = "20,00"
+            VendaTests.Tecla(Valor_Pagar, New KeyPressEventArgs(ChrW(Keys.Enter)))
+            VendaTests.AnotarLinhas("Parcela: ", "SELECT NR_PARCELA, CAST(DT_VENCIMENTO AS date) - CURRENT_DATE AS NR_DIAS, VL_PARCELA FROM DBO.TBL_PDV_PARCELAS WHERE CD_PDV = " & Cupom & " ORDER BY NR_PARCELA")
+            VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Finally
+            For Each Tabela In {"TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                ClientesTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Parcelas_GeradasPelaFormaDePagamentoNaVenda()
+        Dim Textos = Programa.Executar(AddressOf Parcelar)
+        ' Mono's ToolStripDropDown that builds its handle after the print dialog disposed itself is
+        ' no error of the program (as in VendaTests).
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Contains("Aberta: Lançamento Financeiro da Forma de Pagamento", Textos)
+        Assert.Equal({"Na lista: 1, " & Today.AddDays(30).ToString("dd/MM/yyyy") & ", 10,00", "Na lista: 2, " & Today.AddDays(60).ToString("dd/MM/yyyy") & ", 10,00"}, Textos.Where(Function(t) t.StartsWith("Na lista: ")))
+        Assert.Equal({"Parcela: NR_PARCELA 1,00, NR_DIAS 30,00, VL_PARCELA 10,00", "Parcela: NR_PARCELA 2,00, NR_DIAS 60,00, VL_PARCELA 10,00", "Cupom: CD_STATUS 2,00"},
+                     Textos.Where(Function(t) t.StartsWith("Parcela: ") OrElse t.StartsWith("Cupom: ")))
     End Sub
 
 End Class
