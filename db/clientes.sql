@@ -158,6 +158,67 @@ CREATE VIEW SEL_PDV_PARCELAS AS SELECT b.*,
   (SELECT u.DS_LOGIN FROM TBL_USUARIOS u WHERE u.CD_CODUSUARIO = b.CD_USUARIOAT) AS DS_LOGINAT
 FROM TBL_PDV_PARCELAS b;
 
+-- Serasa (an outside server, reached at the address the code names): the branch's Serasa user,
+-- and each consultation with the pending debts, retail, Bacen and alert lines it returned.
+CREATE TABLE TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SERASA (
+  CD_EMPRESA integer,
+  CD_FILIAL integer,
+  DS_EMAIL varchar,
+  DS_EMAIL_SENHA varchar
+);
+CREATE TABLE TBL_ENTIDADES_HISTORICO_CONSULTA_SERASA (
+  CD_ENTIDADE integer,
+  CD_USUARIO integer,
+  DS_TIPO_CONSULTA varchar,
+  VL_SALDO_ANTES_CONSULTA numeric(18,4),
+  VL_CONSULTA numeric(18,4),
+  DT_CONSULTA timestamp DEFAULT now()
+);
+CREATE TABLE TBL_ENTIDADES_HISTORICO_CONSULTA_SERASA_FINANCEIRO (
+  CD_ENTIDADE integer,
+  CD_USUARIO integer,
+  CD_ITEM integer,
+  DT_OCORRENCIA timestamp,
+  DS_MODALIDADE varchar,
+  DS_AVALISTA varchar,
+  DS_VALOR varchar,
+  DS_CONTRATO varchar,
+  DS_ORIGEM varchar,
+  DS_SIGLA varchar,
+  DT_CONSULTA timestamp DEFAULT now()
+);
+CREATE TABLE TBL_ENTIDADES_HISTORICO_CONSULTA_SERASA_VAREJO (
+  CD_ENTIDADE integer,
+  CD_USUARIO integer,
+  CD_ITEM integer,
+  DS_AGENCIA varchar,
+  DS_ORIGEM_OCORRENCIA varchar,
+  DS_SIGLA varchar,
+  DS_NUMERO_LOJA_FILIAL varchar,
+  DT_CONSULTA timestamp DEFAULT now()
+);
+CREATE TABLE TBL_ENTIDADES_HISTORICO_CONSULTA_SERASA_BACEN (
+  CD_ENTIDADE integer,
+  CD_USUARIO integer,
+  CD_ITEM integer,
+  DS_TOTAL_CHEQUE_SEM_FUNDO varchar,
+  DS_AGENCIA varchar,
+  DT_OCORRENCIA_ANTIGA timestamp,
+  DT_OCORRENCIA_RECENTE timestamp,
+  DS_BANCO varchar,
+  DT_CONSULTA timestamp DEFAULT now()
+);
+CREATE TABLE TBL_ENTIDADES_HISTORICO_CONSULTA_SERASA_ALERTAS (
+  CD_ENTIDADE integer,
+  CD_USUARIO integer,
+  CD_ITEM integer,
+  DS_TOTAL_MENSAGEM varchar,
+  DS_MENSAGEM varchar,
+  DS_DDD varchar,
+  DS_FONE varchar,
+  DT_CONSULTA timestamp DEFAULT now()
+);
+
 -- Seed rows: a department for the contacts.
 INSERT INTO TBL_DEPARTAMENTOS (CD_DEPARTAMENTO, DS_DEPARTAMENTO) VALUES (1, 'COMPRAS');
 -- A payment form sold in instalments at the till (its instalments window opens at the sale's
