@@ -281,7 +281,13 @@ Public Class ClientesTests
                                                  Tecla(Comentarios, "Cd_Salvar")
                                              End Sub)
         Menu(Clientes, "btn_Detalhamento_Comentarios")
-        For Each Par In {({"frm_Entidades_Pessoas_Autorizadas", "btn_Pessoas_Autorizadas_Crediario"}), ({"frm_Historico_Clientes_Resumido", "btn_HistoricoResumido"}), ({"frm_Busca_Dados_SEFAZ", "btn_Importar_Cadastro_Sefaz_RS"})}
+        NaJanela("frm_Entidades_Pessoas_Autorizadas", Sub(Pessoas)
+                                                          Digitar(Pessoas, "txt_Pessoa_Autorizada", "2")
+                                                          Digitar(Pessoas, "txt_vlAutorizado", "500,00")
+                                                          Tecla(Pessoas, "Cd_Salvar")
+                                                      End Sub)
+        Menu(Clientes, "btn_Pessoas_Autorizadas_Crediario")
+        For Each Par In {({"frm_Historico_Clientes_Resumido", "btn_HistoricoResumido"}), ({"frm_Busca_Dados_SEFAZ", "btn_Importar_Cadastro_Sefaz_RS"})}
             NaJanela(Par(0), Sub(f)
                                 End Sub)
             Menu(Clientes, Par(1))
@@ -301,19 +307,27 @@ Public Class ClientesTests
             Linhas.MoveNext()
         Loop
         Linhas.Close()
+        Linhas.Open("SELECT CD_ENTIDADE, CD_ITEM, DS_ENTIDADE_AUTORIZADA, VL_PERMITIDO, DS_LOGIN FROM DBO.SEL_ENTIDADES_PESSOAS_AUTORIZADAS", Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(String.Format("Autorizada: cliente {0}, item {1}, {2}, {3:0.00}, por {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
         Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_COMENTARIOS")
+        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS")
     End Sub
 
-    ' The customer window's other windows, each from its menu: a comment saved, the authorised
-    ' persons, the summary history, the SEFAZ import and Serasa's pending debts opened without an
-    ' error.
+    ' The customer window's other windows, each from its menu: a comment and a person authorised to
+    ' buy on the customer's account (up to 500,00) saved, the summary history, the SEFAZ import and
+    ' Serasa's pending debts opened without an error.
     <Fact>
-    Public Sub Clientes_AbreAsJanelasDoClienteEGravaUmComentario()
+    Public Sub Clientes_AbreAsJanelasDoClienteEGravaComentarioEPessoaAutorizada()
         Dim Textos = Programa.Executar(AddressOf Detalhar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Equal({"Aberta: Cadastro de Comentários de Clientes", "Aberta: Pessoas Autorizadas para Compra", "Aberta: Histórico Resumido do Cliente",
                       "Aberta: Importar Dados - SEFAZ", "Aberta: Consulta Pendências Serasa"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
         Assert.Equal({"Comentário: cliente 2, item 1, PAGA EM DIA, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Comentário: ")))
+        Assert.Equal({"Autorizada: cliente 2, item 1, CONSUMIDOR FINAL, 500,00, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Autorizada: ")))
     End Sub
 
     ' The other customer windows as the program opens them: the simplified customer window (the
