@@ -122,7 +122,7 @@ Public Class RecebimentosTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains(Textos, Function(t) t Like "Lançamento Agrupado Nr. *# Gerado no Contas a Receber!")
         Assert.Equal({"Depois: 1/1 100,00", "Depois: novo/1 80,00", "Vence em 30 dias"}, Textos.Where(Function(t) t.StartsWith("Depois: ") OrElse t.StartsWith("Vence em ")))
-        Assert.Contains("Agrupado: cliente 6, forma 3, 80,00, TÍTULOS AGRUPADOS: 2, 3; agrupados 2", Textos)
+        Assert.Contains("Agrupado: cliente 6, forma 4, 80,00, TÍTULOS AGRUPADOS: 2, 3; agrupados 2", Textos)
     End Sub
 
     ' The window's search (with ADMIN's right to search receivables) lists the three open titles
