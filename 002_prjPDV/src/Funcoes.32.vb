@@ -804,6 +804,7 @@ Partial Module Funcoes
                 TotalDescAcrEntr.TotalDescAcrEntr(0) = Replace(Format(CDbl(rst_Total_Produto.Fields("vAcresc").Value) + Tot_Acresc_Servico, "0.00"), ",", ".")
                 TotalDescAcrEntr.ItemElementName(1) = TipoDescAcreEntr.vDesc
                 TotalDescAcrEntr.TotalDescAcrEntr(1) = Replace(Format(CDbl(rst_Total_Produto.Fields("vDesc").Value) + Tot_Desconto_Servico, "0.00"), ",", ".")
+                cfe.infCFe.total.DescAcrEntr = TotalDescAcrEntr
 
                 ' The legal tax total is sent only when it is above zero.
                 If CDbl(rst_Total_Produto.Fields("vTotTrib").Value) > 0 Then

@@ -566,9 +566,12 @@ void FinalizaTransacaoSiTefInterativo(void) { }
 
 /* dllsat.dll (SAT CF-e fiscal device): each function answers as a device in operation does, with
  * the text "session|code|message|..." that nMivorio.SATCFe splits at "|". There is no device:
- * nothing is signed, numbered or sent to SEFAZ. A sale or a cancellation comes back as the data
- * sent, in Base64 where the signed CF-e would stand; the device-made fields (access key of a sale,
- * total, QR code) are empty. The last replies are kept for ConsultarNumeroSessao.
+ * nothing is signed or sent to SEFAZ. A sale is numbered as the device numbers it (nCFe, kept in
+ * dllsat.ncfe in the working folder), given its access key (a device of SP, serial 900000001) and
+ * totalled from its items; it comes back as the data sent with the device's identification added
+ * (ide: cUF, cNF, mod, nserieSAT, nCFe, dEmi, hEmi, cDV), in Base64 where the signed CF-e would
+ * stand, with the key, total and buyer's CPF/CNPJ (the QR code's signature is empty). A cancellation comes
+ * back as the data sent, with the key it cancels. The last replies are kept for ConsultarNumeroSessao.
  * A reply is the library's own text, kept for the next 100 calls; the caller copies it at once. */
 #include <stdio.h>
 #include <time.h>
@@ -622,7 +625,70 @@ static char *sat_document(int sessao, const char *codigo, const char *mensagem, 
 
 char *AtivarSAT(int s) { return sat_reply(s, "04000|Ativado corretamente|||"); }
 char *ComunicarCertificadoICPBRASIL(int s) { return sat_reply(s, "05000|Certificado transmitido com sucesso|||"); }
-char *EnviarDadosVenda(int s, const char *ativacao, const char *dados) { return sat_document(s, "06000", "Emitido com sucesso", dados, ""); }
+/* The text of the first <tag>...</tag> at or after p (empty when there is none). */
+static void sat_tag(const char *p, const char *tag, char *out, size_t n)
+{
+    char a[32], b[32];
+    const char *i, *f;
+    snprintf(a, sizeof a, "<%s>", tag);
+    snprintf(b, sizeof b, "</%s>", tag);
+    out[0] = 0;
+    if (!p || !(i = strstr(p, a)) || !(f = strstr(i, b))) return;
+    i += strlen(a);
+    snprintf(out, n, "%.*s", (int)(f - i < (long)n - 1 ? f - i : (long)n - 1), i);
+}
+
+/* A sale: each item's quantity times unit price (to cents), less its discount, plus its other
+ * charges, then the subtotal's discount and surcharge; numbered, keyed and returned with its ide. */
+char *EnviarDadosVenda(int s, const char *ativacao, const char *dados)
+{
+    char v[64], cnpj[32], doc[32], chave[64], quando[16], total[32], *ide, *campos, *b64, *r;
+    const char *d = dados, *p;
+    double soma = 0;
+    long ncfe = 1, cnf, peso = 2, dv = 0;
+    int i;
+    time_t t = time(NULL);
+    FILE *f = fopen("dllsat.ncfe", "r");
+    if (f) { if (fscanf(f, "%ld", &ncfe) == 1) ncfe++; fclose(f); }
+    if ((f = fopen("dllsat.ncfe", "w"))) { fprintf(f, "%ld\n", ncfe); fclose(f); }
+    while (d && (d = strstr(d, "<det "))) {
+        double q, u, desc, outro;
+        sat_tag(d, "qCom", v, sizeof v); q = atof(v);
+        sat_tag(d, "vUnCom", v, sizeof v); u = atof(v);
+        p = strstr(d, "</prod>");
+        sat_tag(d, "vDesc", v, sizeof v); desc = (p && strstr(d, "<vDesc>") && strstr(d, "<vDesc>") < p) ? atof(v) : 0;
+        sat_tag(d, "vOutro", v, sizeof v); outro = (p && strstr(d, "<vOutro>") && strstr(d, "<vOutro>") < p) ? atof(v) : 0;
+        soma += (long)(q * u * 100 + 0.5) / 100.0 - desc + outro;
+        d += 5;
+    }
+    sat_tag(dados ? strstr(dados, "<total") : NULL, "vDescSubtot", v, sizeof v); soma -= atof(v);
+    sat_tag(dados ? strstr(dados, "<total") : NULL, "vAcresSubtot", v, sizeof v); soma += atof(v);
+    snprintf(total, sizeof total, "%.2f", soma);
+    sat_tag(dados ? strstr(dados, "<emit>") : NULL, "CNPJ", cnpj, sizeof cnpj);
+    sat_tag(dados ? strstr(dados, "<dest>") : NULL, "CPF", doc, sizeof doc);
+    if (!doc[0]) sat_tag(dados ? strstr(dados, "<dest>") : NULL, "CNPJ", doc, sizeof doc);
+    cnf = (long)(t % 1000000);
+    strftime(quando, sizeof quando, "%y%m", localtime(&t));
+    snprintf(chave, sizeof chave, "35%s%014lld59900000001%06ld%06ld", quando, atoll(cnpj), ncfe % 1000000, cnf);
+    for (i = (int)strlen(chave) - 1; i >= 0; i--) { dv += (chave[i] - '0') * peso; peso = peso == 9 ? 2 : peso + 1; }
+    dv = dv % 11 < 2 ? 0 : 11 - dv % 11;
+    snprintf(chave + 43, 2, "%ld", dv);
+    strftime(quando, sizeof quando, "%Y%m%d%H%M%S", localtime(&t));
+    /* the CF-e as the device completes it: its ide gets the device's fields */
+    ide = malloc(strlen(dados ? dados : "") + 256);
+    p = dados ? strstr(dados, "<ide>") : NULL;
+    if (p) sprintf(ide, "%.*s<ide><cUF>35</cUF><cNF>%06ld</cNF><mod>59</mod><nserieSAT>900000001</nserieSAT><nCFe>%06ld</nCFe><dEmi>%.8s</dEmi><hEmi>%s</hEmi><cDV>%ld</cDV>%s",
+                   (int)(p - dados), dados, cnf, ncfe % 1000000, quando, quando + 8, dv, p + 5);
+    else strcpy(ide, dados ? dados : "");
+    b64 = sat_base64(ide);
+    campos = malloc(strlen(b64) + 512);
+    sprintf(campos, "06000|0000|Emitido com sucesso|||%s|%s|CFe%s|%s|%s|", b64, quando, chave, total, doc);
+    r = sat_reply(s, campos);
+    free(campos);
+    free(b64);
+    free(ide);
+    return r;
+}
 char *CancelarUltimaVenda(int s, const char *ativacao, const char *chave, const char *dados) { return sat_document(s, "07000", "Cupom cancelado com sucesso", dados, chave ? chave : ""); }
 char *ConsultarSAT(int s) { return sat_reply(s, "08000|SAT em operação|||"); }
 char *TesteFimAFim(int s, const char *ativacao, const char *dados) { return sat_document(s, "09000", "Emitido em modo de teste", dados, ""); }

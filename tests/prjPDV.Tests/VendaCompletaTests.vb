@@ -127,11 +127,17 @@ Public Class VendaCompletaTests
             GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_TEF_Dedicado").SetValue(Nothing, "True")
             Pagar(Principal, "2 - ", CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text)
             VendaTests.AnotarLinhas("Após cartão: ", "SELECT CD_STATUS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            ' On a SAT till the closed receipt's CF-e is sent, and its DANFE printed as set.
+            Responder("frm_SATCFe_Transmitir", Sub(f) Campo(Of Button)(f, "btn_Transmitir").PerformClick())
+            Responder("frm_Configuracoes_Impressao", Sub(f) Campo(Of Button)(f, "btn_Imprimir").PerformClick())
             Pagar(Principal, "1 - ", "50,00")
             VendaTests.AnotarLinhas("Item: ", "SELECT CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL, VL_DESCONTO_ITEM, X_CANCELADO FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & " ORDER BY CD_ITEM")
             VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_DESCONTO, VL_TOTAL_CUPOM, VL_TROCO, NR_ITENS, NR_CPFCNPJ, X_INFORMOU_CPFCNPJ_CUPOM, NR_TIPO_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
             VendaTests.AnotarLinhas("Pago: ", "SELECT CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
             VendaTests.AnotarLinhas("DANFE: ", "SELECT COUNT(*) AS ITENS, SUM(VL_TOTAL) AS TOTAL FROM DBO.TMP_NFE_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Cupom)
+            VendaTests.AnotarLinhas("SAT: ", "SELECT NR_CUPOM_FISCAL, CD_STATUS_NFE_RETORNO, LEFT(NR_CHAVE_NFE, 5) AS CHAVE, LENGTH(NR_CHAVE_NFE) AS TAMANHO, " &
+                                    "POSITION('<dest><CPF>52998224725</CPF>' IN IM_XML) > 0 AS CPF FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            VendaTests.AnotarLinhas("DANFE SAT: ", "SELECT COUNT(*) AS ITENS, SUM(VL_TOTAL) AS TOTAL FROM DBO.TMP_SAT_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Cupom)
         Finally
             GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_TEF_Dedicado").SetValue(Nothing, "")
             Relogio?.Dispose()
@@ -257,6 +263,8 @@ Public Class VendaCompletaTests
         If Not IsNumeric(Cupom) Then Return
         Try
             Responder("frm_SATCFe_Transmitir", Sub(f) Campo(Of Button)(f, "btn_Transmitir").PerformClick())
+            ' The SAT DANFE's print settings, confirmed as shown.
+            Responder("frm_Configuracoes_Impressao", Sub(f) Campo(Of Button)(f, "btn_Imprimir").PerformClick())
             Pressionar(Principal, Keys.F5)
             Pagar(Principal, "1 - ", "20,00")
             VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, VL_TROCO, NR_CUPOM_FISCAL, DS_CHAVE_CONSULTA_SAT, CD_STATUS_NFE_RETORNO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
@@ -271,7 +279,7 @@ Public Class VendaCompletaTests
     End Sub
 
     ' The till's model is the one config_pdv.xml beside the program names.
-    Private Shared Function VenderComModelo(Modelo As Integer) As List(Of String)
+    Private Shared Function VenderComModelo(Modelo As Integer, Venda As Programa.AcaoLogon) As List(Of String)
         Dim Arquivo As String = IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(Programa).Assembly.CodeBase).LocalPath), "config_pdv.xml")
         Dim Original As String = IO.File.ReadAllText(Arquivo)
         IO.File.WriteAllText(Arquivo, Original.Replace("<modelo>9</modelo>", "<modelo>" & Modelo & "</modelo>"))
@@ -280,7 +288,7 @@ Public Class VendaCompletaTests
         Dim Instalada As String = IO.File.ReadAllText(Configuracao)
         IO.File.Copy(IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(Arquivo), "../../../../../db/ConfigECF.txt")), Configuracao, True)
         Try
-            Return Programa.Executar(AddressOf VenderNoModelo)
+            Return Programa.Executar(Venda)
         Finally
             IO.File.WriteAllText(Configuracao, Instalada)
             IO.File.WriteAllText(Arquivo, Original)
@@ -296,13 +304,28 @@ Public Class VendaCompletaTests
     Public Sub ECF_VendeEImprimeCupom()
         Dim Log As String = IO.Path.Combine(IO.Path.GetTempPath(), "prjPDV.Tests", "comandos.log")
         IO.File.WriteAllText(Log, "")
-        Dim Textos = VenderComModelo(1)
+        Dim Textos = VenderComModelo(1, AddressOf VenderNoModelo)
         Dim Comandos = IO.File.ReadAllLines(Log)
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
         Assert.Contains("19 SU00000000010000", Comandos)
         Assert.True(Comandos.Any(Function(c) c.StartsWith("09 ") AndAlso c.Contains("PRODUTO PADRAO") AndAlso c.Contains("FF0001000000010000")), String.Join(vbLf, Textos) & vbLf & String.Join(vbLf, Comandos))
         Assert.Contains("48 0100000000002000", Comandos)
         Assert.Contains(Textos, Function(t) t.StartsWith("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 10,00, VL_TROCO 10,00, NR_CUPOM_FISCAL ") AndAlso Not t.Contains("NR_CUPOM_FISCAL 0,00"))
+    End Sub
+
+    ' The whole sale of the NFC-e till on a SAT till (11): once paid, frm_SATCFe_Transmitir sends
+    ' the CF-e (with the customer's CPF) to the SAT device (the dllsat stand-in); the receipt keeps
+    ' the device's number, return code and access key, and its DANFE is printed.
+    <Fact>
+    Public Sub SAT_VendaCompletaTransmiteCFe()
+        Dim Textos = VenderComModelo(11, AddressOf VenderNaNFCe)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Contains("Após cartão: CD_STATUS 1,00", Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Fechado: CD_STATUS 2,00, VL_DESCONTO 2,00, VL_TOTAL_CUPOM 17,00, VL_TROCO 33,00, NR_ITENS 2,00, NR_CPFCNPJ 529.982.247-25, X_INFORMOU_CPFCNPJ_CUPOM True"))
+        Assert.Contains("CF-e transmitida com sucesso para SAT.", Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("SAT: NR_CUPOM_FISCAL ") AndAlso Not t.StartsWith("SAT: NR_CUPOM_FISCAL 0,00") AndAlso
+                            t.EndsWith(", CD_STATUS_NFE_RETORNO 6000,00, CHAVE CFe35, TAMANHO 47,00, CPF True"))
+        Assert.Contains("DANFE SAT: ITENS 2,00, TOTAL 20,00", Textos)
     End Sub
 
 End Class
