@@ -119,9 +119,9 @@ VALUES (2, 'CARTAO', 'Cartao', 'CAR', 3, 1, 1, 1, 5);
 SELECT setval(pg_get_serial_sequence('dbo.' || t, c), 10) FROM (VALUES ('tbl_entidades', 'cd_entidade'),
   ('tbl_financeiro_formas_pagamento', 'cd_forma_pagamento')) AS s(t, c);
 
--- The administrator may give discounts, cancel items and move cash at the till.
+-- The administrator may give discounts, cancel items and receipts and move cash at the till.
 UPDATE TBL_USUARIOS SET X_PERMITE_DESCONTO_PDV = 1, X_PERMITE_DESCONTO_ITEM_PDV = 1, X_PERMITE_SUPRIMENTO = 1, X_PERMITE_SANGRIA = 1,
-  X_CANCELA_ITEM_CUPOM_FISCAL = 1 WHERE CD_CODUSUARIO = 1;
+  X_CANCELA_ITEM_CUPOM_FISCAL = 1, X_PERMITE_CANCELAR_CUPOM_FISCAL = 1 WHERE CD_CODUSUARIO = 1;
 
 -- The till books its withdrawals (sangria) as transfers from its cash account to the safe, and
 -- its top-ups (suprimento) as transfers from the safe into the operator's cash account.

@@ -23,6 +23,9 @@ Namespace ADODB
         Private _source As String = ""
         Friend Names As New List(Of String)
         Private _pgNames As New List(Of String)
+        ' The table each column is read from (its OID, 0 for a computed column), and the one a joined row is written to.
+        Private ReadOnly _tables As New List(Of UInteger)
+        Private _table As UInteger
         Friend Types As New List(Of Type)
         Private ReadOnly _index As New Dictionary(Of String, Integer)(StringComparer.OrdinalIgnoreCase)
         Private _all As New List(Of Row)
@@ -139,7 +142,8 @@ Namespace ADODB
                         While r.FieldCount = 0 AndAlso r.NextResult()
                         End While
                         If r.FieldCount > 0 Then
-                            Names.Clear() : _pgNames.Clear() : Types.Clear() : _index.Clear() : _all.Clear()
+                            Names.Clear() : _pgNames.Clear() : Types.Clear() : _index.Clear() : _all.Clear() : _tables.Clear()
+                            _tables.AddRange(DirectCast(r, Npgsql.NpgsqlDataReader).GetColumnSchema().Select(Function(c) c.TableOID))
                             For i = 0 To r.FieldCount - 1
                                 Dim n = r.GetName(i)
                                 _pgNames.Add(n)
@@ -353,8 +357,17 @@ Namespace ADODB
             _pos -= 1
         End Sub
 
-        ''' <summary>The one table a plain SELECT reads, which Update and Delete write to.</summary>
+        ''' <summary>The one table a plain SELECT reads, which Update and Delete write to; of a joined
+        ''' SELECT, the one table the changed columns are read from, as ADO finds each field's base table.</summary>
         Private Function BaseTable() As String
+            _table = 0
+            If Regex.IsMatch(_source, "\bJOIN\b", RegexOptions.IgnoreCase) AndAlso _pos >= 0 AndAlso _pos < _view.Count Then
+                Dim Changed = Enumerable.Range(0, _tables.Count).Where(Function(i) _view(_pos).Changed(i)).Select(Function(i) _tables(i)).Distinct().ToList()
+                If Changed.Count = 1 AndAlso Changed(0) <> 0UI Then
+                    _table = Changed(0)
+                    Return _cn.Run("SELECT @o::oid::regclass::text", {New NpgsqlParameter("o", CLng(_table))}, _cn.CommandTimeout, Function(cmd) CStr(cmd.ExecuteScalar()))
+                End If
+            End If
             Dim m = Regex.Match(TSql.Rewrite(_source), "^\s*SELECT\s.+?\sFROM\s+([\w.""]+)(\s+(AS\s+)?(?!WHERE\b|ORDER\b|GROUP\b)\w+)?\s*(WHERE\b|ORDER\b|GROUP\b|;|$)",
                                 RegexOptions.IgnoreCase Or RegexOptions.Singleline)
             If Not m.Success OrElse Regex.IsMatch(_source, "\bJOIN\b", RegexOptions.IgnoreCase) Then Throw Ado.Failure("Insufficient base table information for updating or refreshing.")
@@ -377,9 +390,10 @@ Namespace ADODB
                               End Function)
                 Keys(table) = key
             End If
-            Dim cols = Enumerable.Range(0, Names.Count).Where(Function(i) If(key.Count > 0 AndAlso key.All(Function(k) _pgNames.Contains(k)),
-                                                                         key.Contains(_pgNames(i)),
-                                                                         Types(i) IsNot GetType(Double) AndAlso Types(i) IsNot GetType(Single) AndAlso Types(i) IsNot GetType(Byte()))).ToList()
+            Dim own = Enumerable.Range(0, Names.Count).Where(Function(i) _table = 0UI OrElse _tables(i) = _table).ToList()
+            Dim cols = own.Where(Function(i) If(key.Count > 0 AndAlso key.All(Function(k) own.Any(Function(j) _pgNames(j) = k)),
+                                               key.Contains(_pgNames(i)),
+                                               Types(i) IsNot GetType(Double) AndAlso Types(i) IsNot GetType(Single) AndAlso Types(i) IsNot GetType(Byte()))).ToList()
             Return String.Join(" AND ", cols.Select(Function(i)
                                                         If IsDBNull(r.Original(i)) Then Return """" & _pgNames(i) & """ IS NULL"
                                                         ps.Add(New NpgsqlParameter("k" & ps.Count, r.Original(i)))

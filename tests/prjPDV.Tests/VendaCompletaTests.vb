@@ -169,6 +169,48 @@ Public Class VendaCompletaTests
                       "DANFE: ITENS 2,00, TOTAL 20,00"}, Textos.Where(Function(t) t.StartsWith("Fechado: ") OrElse t.StartsWith("Pago: ") OrElse t.StartsWith("DANFE: ")))
     End Sub
 
+    ' An open receipt of two items cancelled with F6, the cancelling authorised by a user who may
+    ' (frm_Autoriza_Credito): the receipt is cancelled (status 4), its stock returned and the till is free again.
+    Private Shared Sub CancelarCupom(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Ler(Principal, "7891234567895")
+        Ler(Principal, "7891234567901", "2")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Programa.Anotar("Cupom: " & Cupom)
+        If Not IsNumeric(Cupom) Then Return
+        Try
+            Responder("frm_Autoriza_Credito", Sub(f)
+                                                 Campo(Of TextBox)(f, "txt_Usuario").Text = "ADMIN"
+                                                 Campo(Of TextBox)(f, "txt_Senha").Text = "admin"
+                                                 Campo(Of Button)(f, "cmd_Confirmar").PerformClick()
+                                             End Sub)
+            Pressionar(Principal, Keys.F6)
+            VendaTests.AnotarLinhas("Cancelado: ", "SELECT CD_STATUS, CD_USUARIO_CANCELOU FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_MATERIAL IN (1, 2) ORDER BY CD_MATERIAL")
+            Programa.Anotar("Caixa: " & VendaTests.Membro(Principal, "st_PDV").Text & " " & VendaTests.Membro(Principal, "lbl_Produto").Text)
+        Finally
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_CancelaCupomAbertoComF6()
+        Dim Textos = Programa.Executar(AddressOf CancelarCupom)
+        Respondidas.Clear()
+        Vistas.Clear()
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Contains("Cancelado: CD_STATUS 4,00, CD_USUARIO_CANCELOU 1,00", Textos)
+        Assert.Contains("Caixa: 0 PDV LIVRE", Textos)
+        ' The stock the sale took is back.
+        Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Estoque: CD_MATERIAL 2,00, NR_ESTOQUE_DISPONIVEL 100,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
+    End Sub
+
     ' A message box of the program answered Yes: the run's own closer (Programa) is held meanwhile.
     Private Shared Sub Confirmar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
         Dim Fechador = CType(GetType(Programa).GetField("Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Timer)
