@@ -211,6 +211,45 @@ Public Class VendaCompletaTests
         Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Estoque: CD_MATERIAL 2,00, NR_ESTOQUE_DISPONIVEL 100,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
     End Sub
 
+    ' The payment panel (F5) left with Esc: the till is back at the items, another item is sold on
+    ' the same receipt and the receipt then closes with both.
+    Private Shared Sub VoltarDoPagamento(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Programa.Anotar("Cupom: " & Cupom)
+        If Not IsNumeric(Cupom) Then Return
+        Try
+            Pressionar(Principal, Keys.F5)
+            Programa.Anotar("Pagamento: " & CType(VendaTests.Membro(Principal, "pnl_Dados_Produto"), Control).Enabled)
+            Pressionar(Principal, Keys.Escape)
+            Programa.Anotar("Itens: " & CType(VendaTests.Membro(Principal, "pnl_Dados_Produto"), Control).Enabled)
+            Ler(Principal, "7891234567901", "2")
+            Pressionar(Principal, Keys.F5)
+            Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, VL_TROCO, NR_ITENS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Finally
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_EscVoltaDoPagamentoAosItens()
+        Dim Textos = Programa.Executar(AddressOf VoltarDoPagamento)
+        Respondidas.Clear()
+        Vistas.Clear()
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Contains("Pagamento: False", Textos)
+        Assert.Contains("Itens: True", Textos)
+        Assert.Contains("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 20,00, VL_TROCO 0,00, NR_ITENS 2,00", Textos)
+    End Sub
+
     ' A message box of the program answered Yes: the run's own closer (Programa) is held meanwhile.
     Private Shared Sub Confirmar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
         Dim Fechador = CType(GetType(Programa).GetField("Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Timer)
