@@ -270,7 +270,22 @@ Partial Public Class frm_Principal
         ElseIf CStr(X_TEF) = "True" Then
             Centra_Pesquisa_Sem_Maximizar(frm_TEF_Discado)
             If Rede_TEF = "" Then Return False
-            If Not ImpressoraECF.TEF.GerenciadorAtivo() Then
+            ' Each network's manager reads its own folders, as Recebimento_Avulso_TEF sets them.
+            Select Case Rede_TEF
+                Case "HCARD", "HIPERCARD"
+                    ImpressoraECF.TEF.PathSolicitacao = "C:\HiperTEF\req"
+                    ImpressoraECF.TEF.PathResposta = "C:\HiperTEF\resp"
+                Case "TECBAN", "BANRISUL"
+                    ImpressoraECF.TEF.PathSolicitacao = "C:\Tef_disc\req"
+                    ImpressoraECF.TEF.PathResposta = "C:\Tef_disc\resp"
+                Case Else
+                    ImpressoraECF.TEF.PathSolicitacao = "C:\TEF_DIAL\REQ"
+                    ImpressoraECF.TEF.PathResposta = "C:\TEF_DIAL\RESP"
+            End Select
+            ImpressoraECF.TEF.TravarTeclado(True)
+            Dim X_Gerenciador_Ativo As Boolean = ImpressoraECF.TEF.GerenciadorAtivo()
+            ImpressoraECF.TEF.TravarTeclado(False)
+            If Not X_Gerenciador_Ativo Then
                 MsgBox("O GERENCIADOR PADRÃO NÃO ESTÁ ATIVO.", MsgBoxStyle.OkOnly + MsgBoxStyle.Critical, My.Application.Info.Title)
                 Return False
             End If

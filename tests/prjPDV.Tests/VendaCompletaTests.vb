@@ -169,17 +169,23 @@ Public Class VendaCompletaTests
                       "DANFE: ITENS 2,00, TOTAL 20,00"}, Textos.Where(Function(t) t.StartsWith("Fechado: ") OrElse t.StartsWith("Pago: ") OrElse t.StartsWith("DANFE: ")))
     End Sub
 
-    ' An open receipt of two items cancelled with F6, the cancelling authorised by a user who may
+    ' An open receipt: its payment panel (F5) left with Esc, back at the items, a second item sold on
+    ' it, and the receipt then cancelled with F6, the cancelling authorised by a user who may
     ' (frm_Autoriza_Credito): the receipt is cancelled (status 4), its stock returned and the till is free again.
     Private Shared Sub CancelarCupom(Logon As Form)
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
         Principal.Show()
         Ler(Principal, "7891234567895")
-        Ler(Principal, "7891234567901", "2")
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
         Programa.Anotar("Cupom: " & Cupom)
         If Not IsNumeric(Cupom) Then Return
         Try
+            Pressionar(Principal, Keys.F5)
+            Programa.Anotar("Pagamento: " & CType(VendaTests.Membro(Principal, "pnl_Dados_Produto"), Control).Enabled)
+            Pressionar(Principal, Keys.Escape)
+            Programa.Anotar("Itens: " & CType(VendaTests.Membro(Principal, "pnl_Dados_Produto"), Control).Enabled)
+            Ler(Principal, "7891234567901", "2")
+            VendaTests.AnotarLinhas("Aberto: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) AS ITENS FROM DBO.TBL_PDV P WHERE CD_PDV = " & Cupom)
             Responder("frm_Autoriza_Credito", Sub(f)
                                                  Campo(Of TextBox)(f, "txt_Usuario").Text = "ADMIN"
                                                  Campo(Of TextBox)(f, "txt_Senha").Text = "admin"
@@ -200,54 +206,18 @@ Public Class VendaCompletaTests
     End Sub
 
     <Fact>
-    Public Sub NFCe_CancelaCupomAbertoComF6()
+    Public Sub NFCe_EscVoltaAosItensEF6CancelaCupom()
         Dim Textos = Programa.Executar(AddressOf CancelarCupom)
-        Respondidas.Clear()
-        Vistas.Clear()
-        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
-        Assert.Contains("Cancelado: CD_STATUS 4,00, CD_USUARIO_CANCELOU 1,00", Textos)
-        Assert.Contains("Caixa: 0 PDV LIVRE", Textos)
-        ' The stock the sale took is back.
-        Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Estoque: CD_MATERIAL 2,00, NR_ESTOQUE_DISPONIVEL 100,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
-    End Sub
-
-    ' The payment panel (F5) left with Esc: the till is back at the items, another item is sold on
-    ' the same receipt and the receipt then closes with both.
-    Private Shared Sub VoltarDoPagamento(Logon As Form)
-        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
-        Principal.Show()
-        Ler(Principal, "7891234567895")
-        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
-        Programa.Anotar("Cupom: " & Cupom)
-        If Not IsNumeric(Cupom) Then Return
-        Try
-            Pressionar(Principal, Keys.F5)
-            Programa.Anotar("Pagamento: " & CType(VendaTests.Membro(Principal, "pnl_Dados_Produto"), Control).Enabled)
-            Pressionar(Principal, Keys.Escape)
-            Programa.Anotar("Itens: " & CType(VendaTests.Membro(Principal, "pnl_Dados_Produto"), Control).Enabled)
-            Ler(Principal, "7891234567901", "2")
-            Pressionar(Principal, Keys.F5)
-            Pagar(Principal, "1 - ", "20,00")
-            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, VL_TROCO, NR_ITENS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
-        Finally
-            Relogio?.Dispose()
-            Relogio = Nothing
-            Respostas.Clear()
-            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
-                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
-            Next
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub NFCe_EscVoltaDoPagamentoAosItens()
-        Dim Textos = Programa.Executar(AddressOf VoltarDoPagamento)
         Respondidas.Clear()
         Vistas.Clear()
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
         Assert.Contains("Pagamento: False", Textos)
         Assert.Contains("Itens: True", Textos)
-        Assert.Contains("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 20,00, VL_TROCO 0,00, NR_ITENS 2,00", Textos)
+        Assert.Contains("Aberto: CD_STATUS 1,00, VL_TOTAL_CUPOM 20,00, ITENS 2,00", Textos)
+        Assert.Contains("Cancelado: CD_STATUS 4,00, CD_USUARIO_CANCELOU 1,00", Textos)
+        Assert.Contains("Caixa: 0 PDV LIVRE", Textos)
+        ' The stock the sale took is back.
+        Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Estoque: CD_MATERIAL 2,00, NR_ESTOQUE_DISPONIVEL 100,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
     End Sub
 
     ' A message box of the program answered Yes: the run's own closer (Programa) is held meanwhile.
