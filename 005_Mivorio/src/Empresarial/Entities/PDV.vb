@@ -34,7 +34,8 @@ Namespace Mivorio.Empresarial.Entities.PDV
         <Column("HR_LANCAMENTO")> Public Property HoraLancamento As Date?
         <Column("DT_CUPOM_FISCAL")> Public Property DataCupomFiscal As Date?
         <Column("HR_CUPOM_FISCAL")> Public Property HoraCupomFiscal As Date?
-        <Column("DT_EMISSAO")> Public Property DataEmissao As Date?
+        ' A receipt is issued when it is printed: TBL_PDV keeps that date in DT_CUPOM_FISCAL alone.
+        <NotMapped> Public Property DataEmissao As Date?
         <Column("DT_CADASTRO")> Public Property DataCadastro As Date?
         <Column("DT_ATUALIZACAO")> Public Property DataAtualizacao As Date?
     End Class
@@ -81,7 +82,7 @@ Namespace Mivorio.Empresarial.Entities.PDV
         <Column("DS_MODELO")> Public Property Modelo As String
         <Column("NR_SERIE")> Public Property Serie As String
         <Column("CD_SERIE_NFCE")> Public Property SerieNFCE As Integer
-        <Column("NR_TIPO")> Public Property Tipo As Integer?
+        <Column("DS_TIPO_ECF")> Public Property Tipo As String
         <Column("X_SOLICITA_CPFCNPJ_PINPAD")> Public Property SolicitaCpfCnpjPinPad As Boolean
     End Class
 
