@@ -223,6 +223,9 @@ VALUES (1, 'VENDA CONSUMIDOR SUBST. TRIBUTARIA', 1, '5.405', 5405, '0500', 49, 4
 SELECT setval(pg_get_serial_sequence('dbo.tbl_cme', 'cd_cme'), 10);
 UPDATE TBL_MATERIAIS SET CD_CME_DUF = 1 WHERE CD_MATERIAL IN (1, 2);
 UPDATE TBL_FINANCEIRO_FORMAS_PAGAMENTO SET NR_TIPO_PADRAO_IMPORTACAO = CASE CD_FORMA_PAGAMENTO WHEN 1 THEN 1 ELSE 3 END WHERE CD_FORMA_PAGAMENTO IN (1, 2);
+-- The till lists the methods in the table's order, which SQL Server keeps by its key: the rows an
+-- UPDATE moved go back in key order.
+CLUSTER TBL_FINANCEIRO_FORMAS_PAGAMENTO USING tbl_financeiro_formas_pagamento_pkey;
 
 -- The CF-e cancelled by a SAT till's cancellation: the access key the device gave the sale.
 CREATE VIEW SEL_NFCE_CANCELAMENTO AS SELECT P.CD_PDV, P.NR_CHAVE_NFE FROM TBL_PDV P;
