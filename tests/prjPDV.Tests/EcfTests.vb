@@ -142,8 +142,8 @@ Public Class EcfTests
         Assert.Contains("Caixa bloqueado por Redução Z.", Textos)
     End Sub
 
-    ' A day on the fiscal printer of stubs/ecf-printer (001): a receipt of two items paid in cash,
-    ' then Leitura X and Redução Z; the reduction is recorded and the day's PAF-ECF file written.
+    ' A day on the fiscal printer of stubs/ecf-printer (001): a receipt of two items paid in cash, a
+    ' second one cancelled (F6), then Leitura X and Redução Z; the reduction is recorded and the day's PAF-ECF file written.
     Private Shared Sub VendaEReducaoZ(Principal As prj_PDV.frm_Principal)
         VendaCompletaTests.Ler(Principal, "7891234567895")
         VendaCompletaTests.Ler(Principal, "7891234567901")
@@ -152,11 +152,22 @@ Public Class EcfTests
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
             VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            ' A second receipt, cancelled with F6 on the authorisation of a user who may.
+            VendaCompletaTests.Ler(Principal, "7891234567895")
+            Cupom &= ", " & Membro(Principal, "st_PDV").Text
+            Responder("frm_Autoriza_Credito", Sub(f)
+                                                 f.Controls.Find("txt_Usuario", True).Single().Text = "ADMIN"
+                                                 f.Controls.Find("txt_Senha", True).Single().Text = "admin"
+                                                 CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                                             End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.F6)
             LeituraXEReducaoZ(Principal)
         Finally
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
-                Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+                Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupom & ")")
             Next
+            ' The stock that the cancelling recounted (the seed holds none).
+            Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE")
         End Try
     End Sub
 
@@ -166,16 +177,18 @@ Public Class EcfTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("Fechado: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 15,00, VL_TROCO 5,00", Textos)
         Assert.Contains("CONFIRMA EMITIR A REDUÇÃO Z?", Textos)
-        ' The printer's first reduction, at COO 3 (receipt, Leitura X, reduction), of today's movement.
-        Assert.Equal({"Gravada: série BE030123456789012345, CRZ 1, COO 3, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
-        ' The day's PAF-ECF file: payments, the reduction's totals, the receipt, its two items, the
+        ' The printer's first reduction, at COO 4 (receipt, cancelled receipt, Leitura X, reduction), of today's movement.
+        Assert.Equal({"Gravada: série BE030123456789012345, CRZ 1, COO 4, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+        ' The day's PAF-ECF file: payments, the reduction's totals, the two receipts, their items, the
         ' X reading and the reduction as documents, and the receipt's payment.
         Dim Aviso = Textos.Single(Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
         Dim Caminho = Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")
         Dim Registros = File.ReadAllLines(Caminho).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
         Assert.Equal({"A2", "R03", "R04", "R05", "R06", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("A2"), 2, 3))).Distinct())
-        Assert.Equal({"PRODUTO PADRAO", "REFRIGERANTE LATA"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
+        Assert.Equal({"PRODUTO PADRAO", "REFRIGERANTE LATA", "PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
         Assert.Equal({"LX", "RZ"}, Registros.Where(Function(l) l.StartsWith("R06")).Select(Function(l) l.Substring(71, 2)))
+        ' R04: the receipt sold, then the cancelled one (COO and cancelled flag).
+        Assert.Equal({"000000001 N", "000000002 S"}, Registros.Where(Function(l) l.StartsWith("R04")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(128, 1)))
     End Sub
 
     ' The PAF-ECF settings (Cadastros, behind the PAF password): the report number changed and
