@@ -528,14 +528,14 @@ Module Variaveis
     ''' Has no initializer, unlike the lists around it. It is Nothing until assigned, so For Each or
     ''' Count on it throws NullReferenceException before then.
     ''' </summary>
-    Public Lista_Inscricao_Substituto_Tributario_Filial As List(Of Mivorio.Empresarial.Entities.Inscricao_Substituto_Tributario_Filial)
+    Public Lista_Inscricao_Substituto_Tributario_Filial As New List(Of Mivorio.Empresarial.Entities.Inscricao_Substituto_Tributario_Filial)
     Public ConfiguracoesDoOrcamento As OrcamentoConfiguracao = New OrcamentoConfiguracao
     Public Lista_Forma_Pagamento As List(Of Forma_Pagamentos) = New List(Of Forma_Pagamentos)
     Public Lista_Forma_Pagamento_Vinculadas As List(Of Forma_Pagamentos_Vinculadas) = New List(Of Forma_Pagamentos_Vinculadas)
     ''' <summary>
     ''' Also Nothing until assigned.
     ''' </summary>
-    Public Lista_Fechamento_Periodo_Contabil As List(Of Fechamento_Periodo_Contabil)
+    Public Lista_Fechamento_Periodo_Contabil As New List(Of Fechamento_Periodo_Contabil)
     Public Lista_Pagamento_TEF_Avulso As List(Of Titulos_Baixa_TEF_Avulso) = New List(Of Titulos_Baixa_TEF_Avulso)
     Public frm_Pai As Form
     ''' <summary>

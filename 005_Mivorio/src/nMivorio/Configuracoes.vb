@@ -67,8 +67,8 @@ Namespace nMivorio.Configuracoes
         End Function
 
         ''' <summary>
-        ''' Empties the input controls of the list for a new record: text boxes, combo boxes,
-        ''' check boxes and the data labels (named lbl_…); caption labels keep their text.
+        ''' Empties the input controls of the list for a new record: text boxes, combo boxes (a list
+        ''' to its first choice), check boxes and the data labels (named lbl_…); caption labels keep their text.
         ''' </summary>
         Public Shared Sub Formatar_Controles(ByVal controles As List(Of Control))
             For Each controle In controles
@@ -76,7 +76,9 @@ Namespace nMivorio.Configuracoes
                     controle.Text = ""
                 ElseIf TypeOf controle Is ComboBox Then
                     Dim combo = CType(controle, ComboBox)
-                    combo.SelectedIndex = -1
+                    ' A list (DropDownList) comes back to its first choice, the one a new record
+                    ' starts with (frm_Notas_Faturamento saves its first character as a code).
+                    combo.SelectedIndex = If(combo.DropDownStyle = ComboBoxStyle.DropDownList AndAlso combo.Items.Count > 0, 0, -1)
                     If combo.DropDownStyle <> ComboBoxStyle.DropDownList Then combo.Text = ""
                 ElseIf TypeOf controle Is CheckBox Then
                     CType(controle, CheckBox).Checked = False
