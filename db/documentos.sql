@@ -274,12 +274,12 @@ BEGIN
   END LOOP;
 END $$;
 
--- The nature of operation a note's item is sold under: a sale of goods (CFOP 5102), stock moved,
+-- The nature of operation a note's item is sold under: a sale of goods (an exit, CFOP 5102), stock moved,
 -- ICMS computed for contributors and others alike; its other flags off.
-INSERT INTO TBL_CME (CD_CME, CD_EMPRESA, DS_CME, CD_CFOP_CONTRIBUINTE, CD_CFOP_NAO_CONTRIBUINTE, CD_CFOP_ECF,
+INSERT INTO TBL_CME (CD_CME, CD_EMPRESA, CD_TRANSACAO, DS_CME, CD_CFOP_CONTRIBUINTE, CD_CFOP_NAO_CONTRIBUINTE, CD_CFOP_ECF,
                      CD_SITTRIBUTARIA_PIS_COFINS_SAIDA, CD_SITTRIBUTARIA_COFINS_SAIDA, CD_SITTRIBUTARIA_IPI_SAIDA,
                      X_ATIVO, X_FATURAMENTO, X_ESTOQUE, X_ICMS_CONTRIBUINTE, X_ICMS_NAO_CONTRIBUINTE)
-VALUES (1, 1, 'VENDA DE MERCADORIA', 5102, 5102, '5102', 49, 49, 53, true, true, true, true, true);
+VALUES (1, 1, 2, 'VENDA DE MERCADORIA', 5102, 5102, '5102', 49, 49, 53, true, true, true, true, true);
 DO $$
 DECLARE c record;
 BEGIN
@@ -290,3 +290,132 @@ BEGIN
                    CASE WHEN c.column_name LIKE 'x\_%' THEN 'false' ELSE '0' END, c.column_name);
   END LOOP;
 END $$;
+
+-- The branch as an item of a note reads it (decimal places, default warehouse, ST method 0).
+CREATE VIEW SEL_EMPRESAS_FILIAIS_PESQUISA AS SELECT f.*,
+  (SELECT a.DS_ALMOXARIFADO FROM TBL_MATERIAIS_ALMOXARIFADO a WHERE a.CD_ALMOXARIFADO = f.CD_ALMOXARIFADO_PADRAO) AS DS_ALMOXARIFADO_PADRAO,
+  0 AS NR_METODO_CALCULO_ST,
+  0 AS NR_METODO_CALCULO_ST_BASE
+FROM SEL_EMPRESAS_FILIAIS f;
+
+-- Sellers with their commission and warehouse (a note's item).
+CREATE VIEW SEL_VENDEDORES_PESQUISA_SIMPLIFICADA AS SELECT e.*,
+  (SELECT a.DS_ALMOXARIFADO FROM TBL_MATERIAIS_ALMOXARIFADO a WHERE a.CD_ALMOXARIFADO = e.CD_ALMOXARIFADO) AS DS_ALMOXARIFADO
+FROM TBL_ENTIDADES e WHERE e.X_VENDEDOR;
+
+-- Each product's stock per branch with its prices and costs (stock checks of notes' items):
+-- the stock is the available stock; nothing is reserved or on order here.
+CREATE VIEW SEL_CONSULTA_ESTOQUE_KARDEX AS SELECT e.CD_EMPRESA, e.CD_FILIAL, e.CD_MATERIAL, e.DS_FILIAL, e.DS_MATERIAL, e.DS_MATERIAL_NF,
+  e.DS_UNIDADE, e.CD_CODBARRA, e.CD_MARCA, e.DS_MARCA, e.CD_GRUPO, e.DS_GRUPO, e.CD_SUBGRUPO, e.DS_SUBGRUPO, e.X_ATIVO,
+  e.NR_ESTOQUE_DISPONIVEL AS NR_ESTOQUE, e.NR_ESTOQUE_DISPONIVEL, e.NR_ESTOQUE_DISPONIVEL AS NR_ESTOQUE_DISPONIVEL_OLD,
+  e.NR_ESTOQUE_MINIMO, 0::numeric AS NR_ESTOQUE_RESERVADO, e.VL_CUSTO_MEDIO, e.VL_ULTIMA_COMPRA, e.VL_VENDA, e.VL_VENDA AS VL_VENDA_COM_IPI,
+  e.VL_CUSTO_REPOSICAO, m.VL_CUSTO_FINAL, m.VL_MINIMO_VENDA, m.CD_IDENTIFICACAO, m.CD_INTELIGENTE, m.DS_OBS, m.DT_ULTIMA_COMPRA,
+  NOT COALESCE(e.X_SERVICO, false) AS X_ESTOQUE,
+  0::numeric AS NR_QUANTIDADE_ORDEM_COMPRA, 0::numeric AS NR_QUANTIDADE_ORDEM_PRODUCAO_CONSUMO, 0::numeric AS NR_QUANTIDADE_ORDEM_PRODUCAO_PRODUZIDO,
+  0::numeric AS NR_QUANTIDADE_PEDIDOS, 0::numeric AS NR_QUANTIDADE_ORCAMENTO, 0::numeric AS NR_QUANTIDADE_ORDEM_SERVICO, 0::numeric AS NR_QUANTIDADE_REQUISICAO
+FROM SEL_MATERIAIS_ESTOQUE e JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = e.CD_MATERIAL;
+
+-- ADMIN's maximum discount on exits (0: no limit) and the products' minimum sale price (0: none).
+UPDATE TBL_USUARIOS SET PR_MAXIMO_DESCONTO_SAIDAS = 0 WHERE PR_MAXIMO_DESCONTO_SAIDAS IS NULL;
+UPDATE TBL_MATERIAIS SET VL_MINIMO_VENDA = 0 WHERE VL_MINIMO_VENDA IS NULL;
+-- The sellers' commission (0: none), and the first product's stock in the branch, which a note's
+-- item of a nature that moves stock checks.
+UPDATE TBL_ENTIDADES SET PR_COMISSAO = 0 WHERE X_VENDEDOR AND PR_COMISSAO IS NULL;
+INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100);
+-- A second product for notes (a note takes each product once), in stock in the branch.
+INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_GENERO, NR_SITTRIBUTARIA_ECF,
+                           AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO, CD_SUBGRUPO)
+VALUES (20, 'PARAFUSO SEXTAVADO', 'PARAFUSO SEXTAVADO', '7891234567918', 1, '73181500', '00', '73', 'F', 18, 10.20, 100, true, false, false, 1);
+INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 20, 100);
+DO $$
+DECLARE c record;
+BEGIN
+  FOR c IN SELECT column_name FROM information_schema.columns
+            WHERE table_schema = 'dbo' AND table_name = 'tbl_materiais' AND data_type = 'boolean'
+  LOOP
+    EXECUTE format('UPDATE TBL_MATERIAIS SET %I = false WHERE %I IS NULL AND CD_MATERIAL = 20', c.column_name, c.column_name);
+  END LOOP;
+END $$;
+-- The products' rates, percentages and prices left unset are 0, as a note's item reads them.
+DO $$
+DECLARE c record;
+BEGIN
+  FOR c IN SELECT column_name FROM information_schema.columns
+            WHERE table_schema = 'dbo' AND table_name = 'tbl_materiais' AND data_type IN ('numeric', 'integer')
+              AND (column_name LIKE 'al\_%' OR column_name LIKE 'vl\_%' OR column_name LIKE 'pr\_%' OR column_name LIKE 'nr\_percentual%')
+  LOOP
+    EXECUTE format('UPDATE TBL_MATERIAIS SET %I = 0 WHERE %I IS NULL', c.column_name, c.column_name);
+  END LOOP;
+END $$;
+
+-- A note's item taxes (SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO @CD_LANCAMENTO, @CD_ITEM, @CD_CME, @CD_MATERIAL,
+-- run by frm_Notas_Faturamento_Itens when it reprices the items): the ICMS base is the item's total less
+-- its discount, with its freight, insurance and other costs, when the nature computes ICMS; ICMS, IPI,
+-- PIS and COFINS are their rates on it.
+CREATE FUNCTION sp_calcula_impostos_notas_faturamento(p_lancamento integer, p_item integer, p_cme integer, p_material integer)
+RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_NOTAS_FATURAMENTO_ITENS i SET
+    VL_BASE_ICMS = CASE WHEN c.X_ICMS_CONTRIBUINTE OR c.X_ICMS_NAO_CONTRIBUINTE
+                        THEN COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0) + COALESCE(i.VL_FRETE, 0) + COALESCE(i.VL_SEGURO, 0) + COALESCE(i.VL_OUTRAS, 0)
+                        ELSE 0 END,
+    VL_ICMS = CASE WHEN c.X_ICMS_CONTRIBUINTE OR c.X_ICMS_NAO_CONTRIBUINTE
+                   THEN round((COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0) + COALESCE(i.VL_FRETE, 0) + COALESCE(i.VL_SEGURO, 0) + COALESCE(i.VL_OUTRAS, 0)) * COALESCE(i.AL_ICMS, 0) / 100, 2)
+                   ELSE 0 END,
+    VL_BASE_IPI = COALESCE(i.VL_TOTAL, 0),
+    VL_IPI = round(COALESCE(i.VL_TOTAL, 0) * COALESCE(i.AL_IPI, 0) / 100, 2),
+    VL_PIS = round((COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0)) * COALESCE(i.AL_PIS, 0) / 100, 2),
+    VL_COFINS = round((COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0)) * COALESCE(i.AL_COFINS, 0) / 100, 2)
+  FROM TBL_CME c
+  WHERE i.CD_LANCAMENTO = p_lancamento AND i.CD_ITEM = p_item AND c.CD_CME = p_cme
+$$;
+
+-- A note's totals from its items (SP_TOTAL_NOTAS_FATURAMENTO @CD_LANCAMENTO): products, item discounts
+-- and taxes summed; the note's total adds IPI, ST, freight, insurance and other costs and its services,
+-- less the discounts.
+CREATE FUNCTION sp_total_notas_faturamento(p_lancamento integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_NOTAS_FATURAMENTO n SET
+    NR_ITENS = i.n, VL_PRODUTOS = i.total, VL_MATERIAIS = i.total, VL_DESCONTO_ITENS = i.desconto,
+    VL_BASE_ICMS = i.base, VL_ICMS = i.icms, VL_BASE_ICMS_SUBST = i.base_st, VL_ICMS_SUBST = i.st,
+    VL_IPI = i.ipi, VL_PIS = i.pis, VL_COFINS = i.cofins,
+    VL_TOTAL = i.total - i.desconto + i.ipi + i.st + COALESCE(n.VL_FRETE, 0) + COALESCE(n.VL_SEGURO, 0)
+               + COALESCE(n.VL_OUTRAS, 0) + COALESCE(n.VL_SERVICOS, 0) - COALESCE(n.VL_DESCONTO_SERVICOS, 0) - COALESCE(n.VL_DESCONTO, 0)
+  FROM (SELECT COUNT(*) AS n, COALESCE(SUM(VL_TOTAL), 0) AS total, COALESCE(SUM(VL_DESCONTO_ITEM), 0) AS desconto,
+               COALESCE(SUM(VL_BASE_ICMS), 0) AS base, COALESCE(SUM(VL_ICMS), 0) AS icms,
+               COALESCE(SUM(VL_BASE_ICMS_SUBST), 0) AS base_st, COALESCE(SUM(VL_ICMS_SUBST), 0) AS st,
+               COALESCE(SUM(VL_IPI), 0) AS ipi, COALESCE(SUM(VL_PIS), 0) AS pis, COALESCE(SUM(VL_COFINS), 0) AS cofins
+          FROM TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = p_lancamento) i
+  WHERE n.CD_LANCAMENTO = p_lancamento
+$$;
+
+-- A note's quantity and weights from its items and their products (SP_CALCULA_VOLUMES_NOTAS_FATURAMENTO
+-- @CD_LANCAMENTO, @CD_EMPRESA).
+CREATE FUNCTION sp_calcula_volumes_notas_faturamento(p_lancamento integer, p_empresa integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_NOTAS_FATURAMENTO n SET
+    NR_QUANTIDADE = v.quantidade, NR_PESO_BRUTO = v.bruto, NR_PESO_LIQUIDO = v.liquido
+  FROM (SELECT COALESCE(SUM(i.NR_QUANTIDADE), 0) AS quantidade,
+               COALESCE(SUM(i.NR_QUANTIDADE * COALESCE(m.NR_PESO_BRUTO, 0)), 0) AS bruto,
+               COALESCE(SUM(i.NR_QUANTIDADE * COALESCE(m.NR_PESO_LIQUIDO, 0)), 0) AS liquido
+          FROM TBL_NOTAS_FATURAMENTO_ITENS i LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = i.CD_MATERIAL
+         WHERE i.CD_LANCAMENTO = p_lancamento) v
+  WHERE n.CD_LANCAMENTO = p_lancamento AND n.CD_EMPRESA = p_empresa
+$$;
+
+-- The window saves an item's rates, quantity and prices and reads back its taxes and the note's
+-- totals: the database computes them when an item is written or removed.
+CREATE FUNCTION trg_notas_faturamento_itens_impostos() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM sp_calcula_impostos_notas_faturamento(NEW.CD_LANCAMENTO, NEW.CD_ITEM, NEW.CD_CME, NEW.CD_MATERIAL);
+  RETURN NULL;
+END $$;
+CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_IMPOSTOS AFTER INSERT OR UPDATE OF NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL,
+  VL_DESCONTO_ITEM, VL_FRETE, VL_SEGURO, VL_OUTRAS, AL_ICMS, AL_IPI, AL_PIS, AL_COFINS, CD_CME ON TBL_NOTAS_FATURAMENTO_ITENS
+  FOR EACH ROW EXECUTE FUNCTION trg_notas_faturamento_itens_impostos();
+CREATE FUNCTION trg_notas_faturamento_itens_totais() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM sp_total_notas_faturamento(COALESCE(NEW.CD_LANCAMENTO, OLD.CD_LANCAMENTO));
+  PERFORM sp_calcula_volumes_notas_faturamento(n.CD_LANCAMENTO, n.CD_EMPRESA)
+    FROM TBL_NOTAS_FATURAMENTO n WHERE n.CD_LANCAMENTO = COALESCE(NEW.CD_LANCAMENTO, OLD.CD_LANCAMENTO);
+  RETURN NULL;
+END $$;
+CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_TOTAIS AFTER INSERT OR UPDATE OR DELETE ON TBL_NOTAS_FATURAMENTO_ITENS
+  FOR EACH ROW EXECUTE FUNCTION trg_notas_faturamento_itens_totais();

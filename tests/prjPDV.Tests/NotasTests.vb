@@ -1,0 +1,192 @@
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' Notes (NF-e) typed in frm_Notas_Faturamento behind the licence check, opened from frm_Principal's
+''' menu as a user opens it: the header is typed and saved, two items added through
+''' frm_Notas_Faturamento_Itens, and what the program wrote is read back.
+''' </summary>
+Public Class NotasTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    Private Const Todos As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
+
+    Private Shared Function Banco() As ADODB.Connection
+        Return CType(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.ConexaoBd").GetField("CnBanco").GetValue(Nothing), ADODB.Connection)
+    End Function
+
+    ' One line per row of a query.
+    Private Shared Sub AnotarLinhas(Rotulo As String, Sql As String)
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open(Sql, Banco())
+        Do Until Linhas.EOF
+            Anotar(Rotulo & String.Join(", ", Enumerable.Range(0, Linhas.Fields.Count).Select(Function(i) Linhas.Fields(i).Name & " " & String.Format("{0:0.00}", Linhas.Fields(i).Value))))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+    End Sub
+
+    Private Shared Sub Anotar(Texto As String)
+        Programa.Anotar(Texto)
+    End Sub
+
+    Private Shared Function Campo(Janela As Form, Nome As String) As Control
+        Return Janela.Controls.Find(Nome, True).Single()
+    End Function
+
+    ' A button of the window's tool or menu strip.
+    Private Shared Function Botao(Janela As Form, Nome As String) As ToolStripItem
+        Return CType(Janela.GetType().GetProperty(Nome, Todos).GetValue(Janela), ToolStripItem)
+    End Function
+
+    ' A key of the user's settings (Variaveis.Cd_Novo, Cd_Salvar…) pressed on the window.
+    Private Shared Sub Tecla(Janela As Control, Nome As String)
+        Dim Codigo = CInt(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField(Nome).GetValue(Nothing))
+        GetType(Control).GetMethod("OnKeyDown", Todos).Invoke(Janela, {New KeyEventArgs(CType(Codigo, Keys))})
+    End Sub
+
+    ' A code typed into a field and Enter pressed on it, as the user fills a code field.
+    Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
+        Dim Caixa = Campo(Janela, Nome)
+        Caixa.Focus()
+        Caixa.Text = Texto
+        GetType(Control).GetMethod("OnKeyDown", Todos).Invoke(Caixa, {New KeyEventArgs(Keys.Enter)})
+        Application.DoEvents()
+    End Sub
+
+    ' The fields the main window's error provider flags, with their texts.
+    Private Shared Sub AnotarErros(Janela As Form)
+        Dim Provedor = CType(GetType(prj_PDV.frm_Principal).GetField("ErrorProvider", Todos)?.GetValue(Programa.Principal()) _
+                             , ErrorProvider)
+        If Provedor Is Nothing Then Provedor = CType(GetType(prj_PDV.frm_Principal).GetProperty("ErrorProvider", Todos).GetValue(Programa.Principal()), ErrorProvider)
+        Dim Pilha As New Stack(Of Control)({Janela})
+        Do While Pilha.Count > 0
+            Dim c = Pilha.Pop()
+            If Provedor.GetError(c) <> "" Then Anotar("Campo: " & c.Name & " " & Provedor.GetError(c))
+            For Each f As Control In c.Controls
+                Pilha.Push(f)
+            Next
+        Loop
+    End Sub
+
+    ' The window closed as the user closes it; one left unsaved by a failure is dropped.
+    Private Shared Sub Fechar(Janela As Form)
+        Janela.Close()
+        If Not Janela.IsDisposed AndAlso Janela.Visible Then Janela.Dispose()
+    End Sub
+
+    ' Each step runs once the window it names is shown and its Load is over (Loads let messages
+    ' through), posted so that the timer keeps ticking in the dialogs the step opens.
+    Private Shared Relogio As Timer
+    Private Shared ReadOnly Passos As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
+
+    Private Shared ReadOnly Esperadas As New List(Of String)({"frm_Logon", "frm_Principal", "frm_Empresa_Selecao"})
+
+    Private Shared Sub Quando(Nome As String, Passo As Action(Of Form))
+        Esperadas.Add(Nome)
+        Passos.Enqueue(New KeyValuePair(Of String, Action(Of Form))(Nome, Passo))
+    End Sub
+
+    Private Shared Sub Seguir()
+        Relogio = New Timer With {.Interval = 200}
+        AddHandler Relogio.Tick, Sub()
+                                     ' A window no step expects (a search, an authorisation) is noted and closed.
+                                     For Each Outra In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal AndAlso Not Esperadas.Contains(f.Name) AndAlso f.Name.StartsWith("frm_") AndAlso f.Name <> "frm_Erros").ToArray()
+                                         Anotar("Janela: " & Outra.Name)
+                                         Outra.Close()
+                                     Next
+                                     If Passos.Count = 0 Then Return
+                                     Dim Janela = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = Passos.Peek().Key AndAlso f.Visible)
+                                     If Janela Is Nothing Then Return
+                                     If New Diagnostics.StackTrace().GetFrames().Any(Function(q) {Janela.Name & "_Load", Janela.Name & "_Shown"}.Contains(q.GetMethod().Name)) Then Return
+                                     Dim Passo = Passos.Dequeue().Value
+                                     Janela.BeginInvoke(New MethodInvoker(Sub()
+                                                                                          Try
+                                                                                              Passo(Janela)
+                                                                                          Catch Ex As Exception
+                                                                                              Anotar("Falha: " & Ex.ToString())
+                                                                                              Fechar(Janela)
+                                                                                          End Try
+                                                                                      End Sub))
+                                 End Sub
+        Relogio.Start()
+    End Sub
+
+    ' An item typed in frm_Notas_Faturamento_Itens and saved: product, nature of operation 1,
+    ' the seed's seller, quantity and unit price.
+    Private Shared Sub Item(Itens As Form, Produto As String, Quantidade As String, Unitario As String)
+        Tecla(Itens, "Cd_Novo")
+        Digitar(Itens, "txt_Produto", Produto)
+        Digitar(Itens, "txt_CME", "1")
+        Digitar(Itens, "txt_Vendedor", "3")
+        Digitar(Itens, "txt_NrQuantidade", Quantidade)
+        Digitar(Itens, "txt_VlUnitario", Unitario)
+        Tecla(Itens, "Cd_Salvar")
+        AnotarErros(Itens)
+    End Sub
+
+    ' The note's header typed in a new record (customer 20, wallet 1, cash, NF-e type 1, no freight,
+    ' series 1) and saved, then its two items added through the items window; its code is returned.
+    Private Shared Function NotaComDoisItens(Nota As Form) As String
+        Tecla(Nota, "Cd_Novo")
+        Digitar(Nota, "txt_Cliente", "20")
+        Digitar(Nota, "txt_Carteira", "1")
+        Digitar(Nota, "txt_FrPagto", "1")
+        Digitar(Nota, "txt_Tipo_NFe", "1")
+        Digitar(Nota, "txt_Frete", "9")
+        Digitar(Nota, "txt_SerieNF", "1")
+        Tecla(Nota, "Cd_Salvar")
+        AnotarErros(Nota)
+        Dim Codigo = Campo(Nota, "lbl_Cod").Text
+        Quando("frm_Notas_Faturamento_Itens", Sub(Itens)
+                                                 Item(Itens, "1", "2", "10,00")
+                                                 Item(Itens, "20", "2,5", "10,20")
+                                                 Fechar(Itens)
+                                             End Sub)
+        Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
+        Return Codigo
+    End Function
+
+    ' The note's window opened from the main window's menu (Cadastros, Emissão de NF-e).
+    Private Shared Sub AbrirNotas()
+        Dim Principal = Programa.Principal()
+        Principal.Show()
+        Seguir()
+        CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe", Todos).GetValue(Principal), ToolStripItem).PerformClick()
+    End Sub
+
+    ' A note saved with two items, then reopened in the window by typing its code.
+    Private Shared Sub Salvar(Logon As Form)
+        Dim Codigo As String = ""
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Codigo = NotaComDoisItens(Nota)
+                                             AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Codigo & " ORDER BY CD_ITEM")
+                                             AnotarLinhas("Total: ", "SELECT NR_ITENS, VL_PRODUTOS, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                             Fechar(Nota)
+                                         End Sub)
+        AbrirNotas()
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Digitar(Nota, "txt_Codigo", Codigo)
+                                             Campo(Nota, "txt_Cliente").Focus()
+                                             Application.DoEvents()
+                                             Anotar("Reaberta: " & Campo(Nota, "lbl_Cod").Text & ", cliente " & Campo(Nota, "txt_Cliente").Text & ", total " & Campo(Nota, "ed_VlTotalNF").Text)
+                                             Anotar("Código: " & Codigo)
+                                             Fechar(Nota)
+                                         End Sub)
+        AbrirNotas()
+        Relogio.Dispose()
+    End Sub
+
+    ' frm_Notas_Faturamento saves the header and the items window two items of two products; the
+    ' database gives the note its count and totals, and the note comes back by its code.
+    <Fact>
+    Public Sub Nota_DoisItens_SalvaEReabre()
+        Dim Textos = Programa.Executar(AddressOf Salvar)
+        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,00, VL_UNITARIO 10,00, VL_TOTAL 20,00",
+                      "Item: CD_MATERIAL 20,00, NR_QUANTIDADE 2,50, VL_UNITARIO 10,20, VL_TOTAL 25,50"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Contains("Total: NR_ITENS 2,00, VL_PRODUTOS 45,50, VL_TOTAL 45,50", Textos)
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Contains("Reaberta: " & Codigo & ", cliente 20, total 45,50", Textos)
+    End Sub
+
+End Class
