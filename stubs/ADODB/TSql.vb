@@ -1,7 +1,7 @@
 ' Part of the ADODB stand-in: maps the program's SQLOLEDB connection strings to Npgsql ones and
 ' rewrites the T-SQL syntax PostgreSQL cannot parse (TOP n, [names], table hints, CONVERT, CAST
 ' types, DATEADD/DATEDIFF/DATEPART units, CHAR(n), FORMAT, EXEC and bare procedure calls, @@IDENTITY,
-' 'alias', ? markers, MASTER.DBO. names, DBCC USEROPTIONS, SET DATEFORMAT).
+' 'alias', ? markers, MASTER.DBO. names, DBCC USEROPTIONS, SET DATEFORMAT, 0x… literals, DECLARE @name = value).
 ' T-SQL functions and operators (ISNULL, GETDATE, LEN, text + text, ...) come from db/schema.sql.
 Imports System.Text
 Imports System.Text.RegularExpressions
@@ -59,6 +59,13 @@ Namespace ADODB
             s = Regex.Replace(s, "\bSET\s+DATEFORMAT\s+(DMY|MDY|YMD)\b", "SET datestyle = 'ISO, $1'", RegexOptions.IgnoreCase)
             ' DBCC USEROPTIONS -> the useroptions view of db/.
             s = Regex.Replace(s, "^\s*DBCC\s+USEROPTIONS\s*;?\s*$", "SELECT * FROM useroptions", RegexOptions.IgnoreCase)
+            ' DECLARE @name [AS] type = value lines: the value stands for @name in the rest of the batch.
+            Dim variaveis As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+            s = Regex.Replace(s, "^\s*DECLARE\s+@(\w+)\s+(?:AS\s+)?[\w(), ]+?\s*=\s*(.+?)\s*;?\s*$", Function(m)
+                                                                                                   variaveis(m.Groups(1).Value) = "(" & m.Groups(2).Value & ")"
+                                                                                                   Return ""
+                                                                                               End Function, RegexOptions.IgnoreCase Or RegexOptions.Multiline)
+            If variaveis.Count > 0 Then s = Regex.Replace(s, "(?<!@)@(\w+)", Function(m) If(variaveis.ContainsKey(m.Groups(1).Value), variaveis(m.Groups(1).Value), m.Value))
             ' EXEC proc args -> SELECT * FROM proc(args); @name = value -> name => value. The program's
             ' procedures (SP_*, PROCEDURE_*) are also called bare, "SP_X a, b", which T-SQL runs as EXEC.
             s = Regex.Replace(s, "(^|;)\s*(?:EXEC(?:UTE)?\s+([\w.]+)|((?:DBO\.)?(?:SP|PROCEDURE)_\w+)(?=\s|;|$))([^;]*)", Function(m) m.Groups(1).Value & " SELECT * FROM " &
@@ -66,6 +73,8 @@ Namespace ADODB
             s = Regex.Replace(s, "^(\s*)DELETE\s+(?!FROM\b)", "$1DELETE FROM ", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "^(\s*)INSERT\s+(?!INTO\b)", "$1INSERT INTO ", RegexOptions.IgnoreCase)
             s = Regex.Replace(s, "@@IDENTITY", "lastval()", RegexOptions.IgnoreCase)
+            ' Binary literals (0x…) are bytea in hex.
+            s = Regex.Replace(s, "\b0x([0-9A-Fa-f]+)\b", "'\x$1'::bytea")
             ' A T-SQL batch of statements on their own lines, without ";" between them.
             s = Regex.Replace(s, "\)[ \t]*(\r?\n\s*)(?=(INSERT|UPDATE|DELETE)\s)", ");$1", RegexOptions.IgnoreCase)
             ' T-SQL's default collation compares text without case.
