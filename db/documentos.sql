@@ -348,13 +348,22 @@ BEGIN
   END LOOP;
 END $$;
 
--- A note's item taxes (SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO @CD_LANCAMENTO, @CD_ITEM, @CD_CME, @CD_MATERIAL,
--- run by frm_Notas_Faturamento_Itens when it reprices the items): the ICMS base is the item's total less
+-- A note's item CFOP and taxes (SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO @CD_LANCAMENTO, @CD_ITEM, @CD_CME, @CD_MATERIAL,
+-- run by frm_Notas_Faturamento_Itens when it reprices the items): the nature's CFOP for a contributor
+-- (a customer with an IE) or not, 6xxx when the customer's state is not the branch's; the ICMS base is the item's total less
 -- its discount, with its freight, insurance and other costs, when the nature computes ICMS; ICMS, IPI,
 -- PIS and COFINS are their rates on it.
 CREATE FUNCTION sp_calcula_impostos_notas_faturamento(p_lancamento integer, p_item integer, p_cme integer, p_material integer)
 RETURNS void LANGUAGE sql AS $$
   UPDATE TBL_NOTAS_FATURAMENTO_ITENS i SET
+    DS_CFOP = (SELECT CASE WHEN ce.DS_UF IS DISTINCT FROM cf.DS_UF THEN '6' ELSE '5' END ||
+                      substr((CASE WHEN COALESCE(e.NR_IE, '') NOT IN ('', 'ISENTO') THEN c.CD_CFOP_CONTRIBUINTE ELSE c.CD_CFOP_NAO_CONTRIBUINTE END)::text, 2)
+                 FROM TBL_NOTAS_FATURAMENTO n JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_CLIENTE
+                      LEFT JOIN TBL_ENDERECO_CIDADES ce ON ce.CD_CIDADE = e.CD_CIDADE
+                      LEFT JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_EMPRESA = n.CD_EMPRESA AND f.CD_FILIAL = n.CD_FILIAL
+                      LEFT JOIN TBL_ENTIDADES fe ON fe.CD_ENTIDADE = f.CD_ENTIDADE
+                      LEFT JOIN TBL_ENDERECO_CIDADES cf ON cf.CD_CIDADE = fe.CD_CIDADE
+                WHERE n.CD_LANCAMENTO = i.CD_LANCAMENTO),
     VL_BASE_ICMS = CASE WHEN c.X_ICMS_CONTRIBUINTE OR c.X_ICMS_NAO_CONTRIBUINTE
                         THEN COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0) + COALESCE(i.VL_FRETE, 0) + COALESCE(i.VL_SEGURO, 0) + COALESCE(i.VL_OUTRAS, 0)
                         ELSE 0 END,
@@ -419,3 +428,10 @@ BEGIN
 END $$;
 CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_TOTAIS AFTER INSERT OR UPDATE OR DELETE ON TBL_NOTAS_FATURAMENTO_ITENS
   FOR EACH ROW EXECUTE FUNCTION trg_notas_faturamento_itens_totais();
+
+-- The standard messages of the natures of a note's services (frm_Notas_Faturamento.Gera_Mensagens).
+CREATE VIEW SEL_GERA_NOTAS_FATURAMENTO_MENSAGENS_SERVICOS AS
+SELECT DISTINCT s.CD_LANCAMENTO, m.CD_MENSAGEM, m.DS_MENSAGEM
+FROM TBL_NOTAS_FATURAMENTO_SERVICOS s
+JOIN TBL_CME_MENSAGEM_PADRAO p ON p.CD_CME = s.CD_CME
+JOIN TBL_MENSAGENS m ON m.CD_MENSAGEM = p.CD_MENSAGEM;

@@ -189,4 +189,35 @@ Public Class NotasTests
         Assert.Contains("Reaberta: " & Codigo & ", cliente 20, total 45,50", Textos)
     End Sub
 
+    ' F2's NF-e button invoices the note (its number and access key) and writes its XML; the XML's
+    ' recipient, items and totals are read back.
+    Private Shared Sub Emitir(Logon As Form)
+        Programa.Responder = Function(Texto) If({"Confirma Continuar Emissão da Nota?", "Confirma FATURAR"}.Any(Function(c) Texto.Contains(c)), DialogResult.Yes, DialogResult.None)
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Dim Codigo = NotaComDoisItens(Nota)
+                                             Botao(Nota, "btn_NFE").PerformClick()
+                                             AnotarLinhas("Nfe: ", "SELECT NR_DOCUMENTO, CD_STATUS, LENGTH(NR_CHAVE_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                             Dim Chave = CStr(Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
+                                             Dim Xml As New Xml.XmlDocument
+                                             Xml.Load(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NFe", Chave & "-nfe.xml"))
+                                             Dim Nomes As New Xml.XmlNamespaceManager(Xml.NameTable)
+                                             Nomes.AddNamespace("n", "http://www.portalfiscal.inf.br/nfe")
+                                             For Each Caminho In {"//n:dest/n:CPF", "//n:dest/n:xNome", "//n:ide/n:nNF", "//n:det/n:prod/n:cProd", "//n:det/n:prod/n:CFOP", "//n:det/n:prod/n:qCom", "//n:det/n:prod/n:vProd", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vNF"}
+                                                 Anotar("Xml: " & Caminho.Substring(Caminho.LastIndexOf(":") + 1) & " " & String.Join(" ", Xml.SelectNodes(Caminho, Nomes).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
+                                             Next
+                                             Fechar(Nota)
+                                         End Sub)
+        AbrirNotas()
+        Relogio.Dispose()
+        Programa.Responder = Nothing
+    End Sub
+
+    <Fact>
+    Public Sub Nota_Nfe_FaturaEEscreveOXml()
+        Dim Textos = Programa.Executar(AddressOf Emitir)
+        Assert.Contains("Nfe: NR_DOCUMENTO 1,00, CD_STATUS 2,00, LENGTH 44,00", Textos)
+        Assert.Equal({"Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF 1", "Xml: cProd 1 20", "Xml: CFOP 5102 5102",
+                      "Xml: qCom 2.0000 2.5000", "Xml: vProd 20.00 25.50", "Xml: vProd 45.50", "Xml: vNF 45.50"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
+    End Sub
+
 End Class

@@ -18,6 +18,8 @@ Public NotInheritable Class Programa
     Public Delegate Sub AcaoLogon(Logon As Form)
 
     Private Shared Acao As AcaoLogon
+    ''' <summary>The answer to a message box of the given text; None closes it unanswered.</summary>
+    Public Shared Responder As Func(Of String, DialogResult)
     Private Shared Relogio As Timer
     Private Shared ReadOnly Textos As New List(Of String)
     Private Shared ReadOnly Vistas As New List(Of Form)
@@ -117,8 +119,11 @@ Public NotInheritable Class Programa
                 Return
             End If
             If f.GetType().Name = "MessageBoxForm" Then
-                Textos.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                f.Close()
+                Dim Texto = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                Textos.Add(Texto)
+                ' A question the test answers (Responder) gets its answer; any other message is closed.
+                Dim Resposta = If(Responder Is Nothing, DialogResult.None, Responder(Texto))
+                If Resposta <> DialogResult.None Then f.DialogResult = Resposta Else f.Close()
                 Return
             End If
         Next
