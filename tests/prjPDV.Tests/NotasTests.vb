@@ -192,9 +192,10 @@ Public Class NotasTests
     ' F2's NF-e button invoices the note (its number and access key) and writes its XML; the XML's
     ' recipient, items and totals are read back.
     Private Shared Sub Emitir(Logon As Form)
-        Programa.Responder = Function(Texto) If({"Confirma Continuar Emissão da Nota?", "Confirma FATURAR"}.Any(Function(c) Texto.Contains(c)), DialogResult.Yes, DialogResult.None)
+        Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
         Quando("frm_Notas_Faturamento", Sub(Nota)
                                              Dim Codigo = NotaComDoisItens(Nota)
+                                             Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
                                              Botao(Nota, "btn_NFE").PerformClick()
                                              AnotarLinhas("Nfe: ", "SELECT NR_DOCUMENTO, CD_STATUS, LENGTH(NR_CHAVE_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
                                              Dim Chave = CStr(Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
@@ -209,7 +210,7 @@ Public Class NotasTests
                                          End Sub)
         AbrirNotas()
         Relogio.Dispose()
-        Programa.Responder = Nothing
+        Programa.Sim.Clear()
     End Sub
 
     <Fact>

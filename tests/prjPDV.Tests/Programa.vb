@@ -18,8 +18,6 @@ Public NotInheritable Class Programa
     Public Delegate Sub AcaoLogon(Logon As Form)
 
     Private Shared Acao As AcaoLogon
-    ''' <summary>The answer to a message box of the given text; None closes it unanswered.</summary>
-    Public Shared Responder As Func(Of String, DialogResult)
     Private Shared Relogio As Timer
     Private Shared ReadOnly Textos As New List(Of String)
     Private Shared ReadOnly Vistas As New List(Of Form)
@@ -34,6 +32,9 @@ Public NotInheritable Class Programa
         Esperas += 1
         Return Esperas
     End Function
+
+    ''' <summary>The message boxes (by their text) answered Yes during the action.</summary>
+    Public Shared ReadOnly Sim As New List(Of String)
 
     ''' <summary>Adds a line of the action's own to the texts returned.</summary>
     Public Shared Sub Anotar(Texto As String)
@@ -119,11 +120,9 @@ Public NotInheritable Class Programa
                 Return
             End If
             If f.GetType().Name = "MessageBoxForm" Then
-                Dim Texto = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
-                Textos.Add(Texto)
-                ' A question the test answers (Responder) gets its answer; any other message is closed.
-                Dim Resposta = If(Responder Is Nothing, DialogResult.None, Responder(Texto))
-                If Resposta <> DialogResult.None Then f.DialogResult = Resposta Else f.Close()
+                Textos.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                ' A question the action answers Yes; every other one is closed.
+                If Sim.Contains(Textos.Last()) Then f.DialogResult = DialogResult.Yes Else f.Close()
                 Return
             End If
         Next
