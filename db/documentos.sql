@@ -318,15 +318,12 @@ FROM SEL_MATERIAIS_ESTOQUE e JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = e.CD_MATERI
 -- ADMIN's maximum discount on exits (0: no limit) and the products' minimum sale price (0: none).
 UPDATE TBL_USUARIOS SET PR_MAXIMO_DESCONTO_SAIDAS = 0 WHERE PR_MAXIMO_DESCONTO_SAIDAS IS NULL;
 UPDATE TBL_MATERIAIS SET VL_MINIMO_VENDA = 0 WHERE VL_MINIMO_VENDA IS NULL;
--- The sellers' commission (0: none), and the first product's stock in the branch, which a note's
--- item of a nature that moves stock checks.
+-- The sellers' commission (0: none).
 UPDATE TBL_ENTIDADES SET PR_COMISSAO = 0 WHERE X_VENDEDOR AND PR_COMISSAO IS NULL;
-INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100);
--- A second product for notes (a note takes each product once), in stock in the branch.
+-- A second product for notes (a note takes each product once).
 INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_GENERO, NR_SITTRIBUTARIA_ECF,
                            AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO, CD_SUBGRUPO)
 VALUES (20, 'PARAFUSO SEXTAVADO', 'PARAFUSO SEXTAVADO', '7891234567918', 1, '73181500', '00', '73', 'F', 18, 10.20, 100, true, false, false, 1);
-INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 20, 100);
 DO $$
 DECLARE c record;
 BEGIN
@@ -409,25 +406,27 @@ CREATE FUNCTION sp_calcula_volumes_notas_faturamento(p_lancamento integer, p_emp
   WHERE n.CD_LANCAMENTO = p_lancamento AND n.CD_EMPRESA = p_empresa
 $$;
 
--- The window saves an item's rates, quantity and prices and reads back its taxes and the note's
--- totals: the database computes them when an item is written or removed.
-CREATE FUNCTION trg_notas_faturamento_itens_impostos() RETURNS trigger LANGUAGE plpgsql AS $$
+-- The window saves an item's rates, quantity and prices and reads back its CFOP, its taxes and the
+-- note's totals: the database computes them when an item of a nature comes in without taxes, when
+-- its quantity, prices, rates or nature change, and the totals again when such an item is removed.
+CREATE FUNCTION trg_notas_faturamento_itens_calculo() RETURNS trigger LANGUAGE plpgsql AS $$
 BEGIN
-  PERFORM sp_calcula_impostos_notas_faturamento(NEW.CD_LANCAMENTO, NEW.CD_ITEM, NEW.CD_CME, NEW.CD_MATERIAL);
-  RETURN NULL;
-END $$;
-CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_IMPOSTOS AFTER INSERT OR UPDATE OF NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL,
-  VL_DESCONTO_ITEM, VL_FRETE, VL_SEGURO, VL_OUTRAS, AL_ICMS, AL_IPI, AL_PIS, AL_COFINS, CD_CME ON TBL_NOTAS_FATURAMENTO_ITENS
-  FOR EACH ROW EXECUTE FUNCTION trg_notas_faturamento_itens_impostos();
-CREATE FUNCTION trg_notas_faturamento_itens_totais() RETURNS trigger LANGUAGE plpgsql AS $$
-BEGIN
+  IF TG_OP <> 'DELETE' THEN
+    PERFORM sp_calcula_impostos_notas_faturamento(NEW.CD_LANCAMENTO, NEW.CD_ITEM, NEW.CD_CME, NEW.CD_MATERIAL);
+  END IF;
   PERFORM sp_total_notas_faturamento(COALESCE(NEW.CD_LANCAMENTO, OLD.CD_LANCAMENTO));
   PERFORM sp_calcula_volumes_notas_faturamento(n.CD_LANCAMENTO, n.CD_EMPRESA)
     FROM TBL_NOTAS_FATURAMENTO n WHERE n.CD_LANCAMENTO = COALESCE(NEW.CD_LANCAMENTO, OLD.CD_LANCAMENTO);
   RETURN NULL;
 END $$;
-CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_TOTAIS AFTER INSERT OR UPDATE OR DELETE ON TBL_NOTAS_FATURAMENTO_ITENS
-  FOR EACH ROW EXECUTE FUNCTION trg_notas_faturamento_itens_totais();
+CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_INCLUSAO AFTER INSERT ON TBL_NOTAS_FATURAMENTO_ITENS
+  FOR EACH ROW WHEN (NEW.VL_ICMS IS NULL AND NEW.CD_CME IS NOT NULL) EXECUTE FUNCTION trg_notas_faturamento_itens_calculo();
+CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_ALTERACAO AFTER UPDATE ON TBL_NOTAS_FATURAMENTO_ITENS
+  FOR EACH ROW WHEN (NEW.CD_CME IS NOT NULL AND (OLD.NR_QUANTIDADE, OLD.VL_UNITARIO, OLD.VL_TOTAL, OLD.VL_DESCONTO_ITEM, OLD.AL_ICMS, OLD.AL_IPI, OLD.AL_PIS, OLD.AL_COFINS, OLD.CD_CME)
+                     IS DISTINCT FROM (NEW.NR_QUANTIDADE, NEW.VL_UNITARIO, NEW.VL_TOTAL, NEW.VL_DESCONTO_ITEM, NEW.AL_ICMS, NEW.AL_IPI, NEW.AL_PIS, NEW.AL_COFINS, NEW.CD_CME))
+  EXECUTE FUNCTION trg_notas_faturamento_itens_calculo();
+CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_EXCLUSAO AFTER DELETE ON TBL_NOTAS_FATURAMENTO_ITENS
+  FOR EACH ROW WHEN (OLD.CD_CME IS NOT NULL) EXECUTE FUNCTION trg_notas_faturamento_itens_calculo();
 
 -- The standard messages of the natures of a note's services (frm_Notas_Faturamento.Gera_Mensagens).
 CREATE VIEW SEL_GERA_NOTAS_FATURAMENTO_MENSAGENS_SERVICOS AS

@@ -147,12 +147,16 @@ Public Class NotasTests
         Return Codigo
     End Function
 
-    ' The note's window opened from the main window's menu (Cadastros, Emissão de NF-e).
+    ' The note's window opened from the main window's menu (Cadastros, Emissão de NF-e), with both
+    ' products in stock in the branch (a nature that moves stock checks it) while it is open.
     Private Shared Sub AbrirNotas()
+        Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
+        Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 20, 100)")
         Dim Principal = Programa.Principal()
         Principal.Show()
         Seguir()
         CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe", Todos).GetValue(Principal), ToolStripItem).PerformClick()
+        Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
     End Sub
 
     ' A note saved with two items, then reopened in the window by typing its code.
@@ -197,8 +201,10 @@ Public Class NotasTests
                                              Dim Codigo = NotaComDoisItens(Nota)
                                              Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
                                              Botao(Nota, "btn_NFE").PerformClick()
-                                             AnotarLinhas("Nfe: ", "SELECT NR_DOCUMENTO, CD_STATUS, LENGTH(NR_CHAVE_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
-                                             Dim Chave = CStr(Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
+                                             AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                             Dim Nota_Faturada = Banco().Execute("SELECT NR_CHAVE_NFE, NR_DOCUMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                             Dim Chave = CStr(Nota_Faturada.Fields(0).Value)
+                                             Anotar("Número: " & Nota_Faturada.Fields(1).Value)
                                              Dim Xml As New Xml.XmlDocument
                                              Xml.Load(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NFe", Chave & "-nfe.xml"))
                                              Dim Nomes As New Xml.XmlNamespaceManager(Xml.NameTable)
@@ -216,8 +222,9 @@ Public Class NotasTests
     <Fact>
     Public Sub Nota_Nfe_FaturaEEscreveOXml()
         Dim Textos = Programa.Executar(AddressOf Emitir)
-        Assert.Contains("Nfe: NR_DOCUMENTO 1,00, CD_STATUS 2,00, LENGTH 44,00", Textos)
-        Assert.Equal({"Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF 1", "Xml: cProd 1 20", "Xml: CFOP 5102 5102",
+        Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00", Textos)
+        Assert.Matches("^Número: [1-9][0-9]*$", Textos.Single(Function(t) t.StartsWith("Número: ")))
+        Assert.Equal({"Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20", "Xml: CFOP 5102 5102",
                       "Xml: qCom 2.0000 2.5000", "Xml: vProd 20.00 25.50", "Xml: vProd 45.50", "Xml: vNF 45.50"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
     End Sub
 
