@@ -46,6 +46,108 @@ Public Class ClientesTests
         Return Formulario.Controls.Find(Nome, True).Single().Text
     End Function
 
+    ' A window the program opens modally (ShowDialog) from the customer's menu: worked once its Load
+    ' (which lets messages through) and its Shown are over, then closed as the user closes it.
+    Friend Shared Sub NaJanela(Nome As String, Acao As Action(Of Form))
+        Dim Relogio As New Timer With {.Interval = 100}
+        Dim Vista = 0
+        AddHandler Relogio.Tick, Sub()
+                                     Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(j) j.Name = Nome AndAlso j.Visible)
+                                     If f Is Nothing OrElse New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name.StartsWith(Nome & "_")) Then Return
+                                     Vista += 1
+                                     If Vista < 5 Then Return
+                                     Relogio.Dispose()
+                                     f.BeginInvoke(New MethodInvoker(Sub()
+                                                                         Try
+                                                                             Programa.Anotar("Aberta: " & f.Text)
+                                                                             Acao(f)
+                                                                         Catch ex As Exception
+                                                                             Programa.Anotar("Exceção: " & ex.ToString())
+                                                                         Finally
+                                                                             Fechar(f)
+                                                                         End Try
+                                                                     End Sub))
+                                 End Sub
+        Relogio.Start()
+    End Sub
+
+    ' A window closed, its "not saved" question answered No: the run's own closer (Programa),
+    ' which would cancel it, is held meanwhile.
+    Friend Shared Sub Fechar(Janela As Form)
+        Dim Fechador = CType(GetType(Programa).GetField("Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Timer)
+        Dim Nao As New Timer With {.Interval = 100}
+        AddHandler Nao.Tick, Sub()
+                                 For Each f In Application.OpenForms.Cast(Of Form).Where(Function(j) j.Visible).ToArray()
+                                     If f.GetType().Name = "MessageBoxForm" Then
+                                         Programa.Anotar(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                         f.DialogResult = DialogResult.No
+                                     ElseIf f.Name = "frm_Erros" Then
+                                         Programa.Anotar("Erro: " & Texto(f, "txt_Erro"))
+                                         f.Close()
+                                     End If
+                                 Next
+                             End Sub
+        Fechador.Stop()
+        Nao.Start()
+        Try
+            Janela.Close()
+        Finally
+            Nao.Dispose()
+            Fechador.Start()
+        End Try
+    End Sub
+
+    ' An item of a window's menus clicked, its menu opened first as the user opens it.
+    Friend Shared Sub Menu(Formulario As Form, Nome As String)
+        Dim Item = CType(Formulario.GetType().GetField("_" & Nome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Formulario), ToolStripItem)
+        CType(Item.OwnerItem, ToolStripDropDownItem)?.ShowDropDown()
+        Item.PerformClick()
+    End Sub
+
+    ' frm_Clientes opened from the main window with the seed's customer 2 found by its code.
+    Private Shared Function Cliente() As Form
+        Programa.Principal().Show()
+        Dim Clientes = Janela("frm_Clientes")
+        Abrir(Clientes)
+        Digitar(Clientes, "txt_Codigo", "2")
+        Return Clientes
+    End Function
+
+    Private Shared Sub Contatar(Logon As Form)
+        Dim Clientes = Cliente()
+        NaJanela("frm_Contatos", Sub(Contatos)
+                                     Digitar(Contatos, "txt_Contato", "MARIA COMPRADORA")
+                                     Digitar(Contatos, "txt_Departamento", "1")
+                                     Digitar(Contatos, "txt_DDD", "11")
+                                     Digitar(Contatos, "txt_Telefone", "99999-0000")
+                                     Tecla(Contatos, "Cd_Salvar")
+                                     For Each Linha As DataGridViewRow In CType(Contatos.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView).Rows
+                                         Programa.Anotar(String.Format("Na lista: {0} {1} {2}", Linha.Cells("DS_CONTATO").Value, Linha.Cells("NR_TELEFONE").Value, Linha.Cells("DS_DEPARTAMENTO").Value))
+                                     Next
+                                 End Sub)
+        Menu(Clientes, "btn_Contatos")
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open("SELECT C.DS_CONTATO, C.DS_ENTIDADE, C.DS_DEPARTAMENTO, A.NR_TELEFONE FROM DBO.SEL_ENTIDADES_CONTATOS C LEFT JOIN DBO.TBL_AGENDA_TELEFONICA A ON A.CD_ENTIDADE = C.CD_ENTIDADE", Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(String.Format("Contato: {0}, {1}, {2}, agenda {3}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_CONTATOS")
+        Banco().Execute("DELETE FROM DBO.TBL_AGENDA_TELEFONICA")
+    End Sub
+
+    ' A contact of the seed's customer saved in its contacts window (Detalhamento > Contatos): listed
+    ' there, written with its department and added to the phone book.
+    <Fact>
+    Public Sub Contatos_GravaOContatoDoCliente()
+        Dim Textos = Programa.Executar(AddressOf Contatar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Aberta: Cadastro de Contatos", Textos)
+        Assert.Contains("Na lista: MARIA COMPRADORA 999990000 COMPRAS", Textos)
+        Assert.Equal({"Contato: MARIA COMPRADORA, CONSUMIDOR FINAL, COMPRAS, agenda 999990000"}, Textos.Where(Function(t) t.StartsWith("Contato: ")))
+    End Sub
+
 
 
     Private Shared Sub Novo(Clientes As Form, Nome As String, Cpf As String, Ie As String)
@@ -137,6 +239,182 @@ Public Class ClientesTests
         Assert.Contains("Achado: CLIENTE UM, 45.997.418/0001-53, 110.042.490.114, SAO PAULO/SP", Textos)
         Assert.Equal({"Linha: CLIENTE UM, PRIMEIRO, 45.997.418/0001-53, 110.042.490.114, SP",
                       "Linha: CLIENTE DOIS, CLIENTE DOIS, 73.152.846/0001-10, ISENTO, SP"}, Textos.Where(Function(t) t.StartsWith("Linha: ")))
+    End Sub
+
+    Private Shared Sub Analisar(Logon As Form)
+        Dim Clientes = Cliente()
+        NaJanela("frm_Analise_Credito", Sub(Analise)
+                                            Tecla(Analise, "Cd_Editar")
+                                            Digitar(Analise, "txt_DtFundacao", "01/02/2010")
+                                            Digitar(Analise, "txt_VlFaturamento_Anual", "120000")
+                                            Digitar(Analise, "txt_VlLimite_Credito", "1500")
+                                            Tecla(Analise, "Cd_Salvar")
+                                            Programa.Anotar(String.Format("Na janela: {0}, {1}", Texto(Analise, "lbl_Entidade"), Texto(Analise, "txt_VlLimite_Credito")))
+                                        End Sub)
+        Menu(Clientes, "btn_AnaliseDeCredito")
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open("SELECT A.DT_FUNDACAO, A.VL_FATURAMENTO_ANUAL, A.VL_LIMITE, H.VL_LIMITE_ANTERIOR, H.VL_LIMITE_ATUAL, H.DS_LOGIN FROM DBO.SEL_ANALISE_CREDITO A LEFT JOIN DBO.SEL_ENTIDADES_LIMITE_CREDITO_HISTORICO H ON H.CD_ENTIDADE = A.CD_ENTIDADE WHERE A.CD_ENTIDADE = 2", Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(String.Format("Análise: {0:dd/MM/yyyy}, {1:0.00}, {2:0.00}, limite de {3:0.00} a {4:0.00} por {5}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value, Linhas.Fields(5).Value))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+        Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO")
+        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_LIMITE_CREDITO_HISTORICO")
+    End Sub
+
+    ' The credit analysis of the seed's customer (Detalhamento > Análise de Crédito) edited and
+    ' saved: the founding date, yearly revenue and limit written, and the limit's change kept in
+    ' its history.
+    <Fact>
+    Public Sub AnaliseCredito_GravaOLimiteEOHistorico()
+        Dim Textos = Programa.Executar(AddressOf Analisar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Aberta: Análise de Crédito", Textos)
+        Assert.Equal({"Análise: 01/02/2010, 120000,00, 1500,00, limite de 0,00 a 1500,00 por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Análise: ")))
+    End Sub
+
+    Private Shared Sub Detalhar(Logon As Form)
+        Dim Clientes = Cliente()
+        NaJanela("frm_Clientes_Comentarios", Sub(Comentarios)
+                                                 Digitar(Comentarios, "txt_Comentarios", "PAGA EM DIA")
+                                                 Tecla(Comentarios, "Cd_Salvar")
+                                             End Sub)
+        Menu(Clientes, "btn_Detalhamento_Comentarios")
+        NaJanela("frm_Entidades_Pessoas_Autorizadas", Sub(Pessoas)
+                                                          Digitar(Pessoas, "txt_Pessoa_Autorizada", "2")
+                                                          Digitar(Pessoas, "txt_vlAutorizado", "500,00")
+                                                          Tecla(Pessoas, "Cd_Salvar")
+                                                      End Sub)
+        Menu(Clientes, "btn_Pessoas_Autorizadas_Crediario")
+        For Each Par In {({"frm_Historico_Clientes_Resumido", "btn_HistoricoResumido"}), ({"frm_Busca_Dados_SEFAZ", "btn_Importar_Cadastro_Sefaz_RS"})}
+            NaJanela(Par(0), Sub(f)
+                                End Sub)
+            Menu(Clientes, Par(1))
+        Next
+        ' Serasa's pending debts are looked up for a customer being typed in, by its CNPJ.
+        Tecla(Clientes, "Cd_Novo")
+        Digitar(Clientes, "txt_Entidade", "CLIENTE NOVO")
+        Digitar(Clientes, "txt_NrCNPJ", "45997418000153")
+        NaJanela("frm_Consulta_Pendencias_Serasa", Sub(f)
+                                                   End Sub)
+        Menu(Clientes, "btn_Serasa_Consulta_Pendencias")
+        Fechar(Clientes)
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open("SELECT CD_ENTIDADE, CD_ITEM, DS_COMENTARIO, DS_LOGIN FROM DBO.SEL_ENTIDADES_COMENTARIOS", Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(String.Format("Comentário: cliente {0}, item {1}, {2}, por {3}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+        Linhas.Open("SELECT CD_ENTIDADE, CD_ITEM, DS_ENTIDADE_AUTORIZADA, VL_PERMITIDO, DS_LOGIN FROM DBO.SEL_ENTIDADES_PESSOAS_AUTORIZADAS", Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(String.Format("Autorizada: cliente {0}, item {1}, {2}, {3:0.00}, por {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_COMENTARIOS")
+        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS")
+    End Sub
+
+    ' The customer window's other windows, each from its menu: a comment and a person authorised to
+    ' buy on the customer's account (up to 500,00) saved, the summary history, the SEFAZ import and
+    ' Serasa's pending debts opened without an error.
+    <Fact>
+    Public Sub Clientes_AbreAsJanelasDoClienteEGravaComentarioEPessoaAutorizada()
+        Dim Textos = Programa.Executar(AddressOf Detalhar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Aberta: Cadastro de Comentários de Clientes", "Aberta: Pessoas Autorizadas para Compra", "Aberta: Histórico Resumido do Cliente",
+                      "Aberta: Importar Dados - SEFAZ", "Aberta: Consulta Pendências Serasa"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
+        Assert.Equal({"Comentário: cliente 2, item 1, PAGA EM DIA, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Comentário: ")))
+        Assert.Equal({"Autorizada: cliente 2, item 1, CONSUMIDOR FINAL, 500,00, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Autorizada: ")))
+    End Sub
+
+    ' The other customer windows as the program opens them: the simplified customer window (the
+    ' customers' menu opens it for a user whose NR_TELA_CLIENTES_ABRIR is 1), the received cheques
+    ' (as the notes' payment opens them) and the authorisation asked for when a user lacks a right.
+    Private Shared Sub Abrir_Outras(Logon As Form)
+        Programa.Principal().Show()
+        Banco().Execute("UPDATE DBO.TBL_USUARIOS SET NR_TELA_CLIENTES_ABRIR = 1 WHERE CD_CODUSUARIO = 1")
+        Try
+            NaJanela("frm_Clientes_Simplificado", Sub(f)
+                                                  End Sub)
+            Menu(Programa.Principal(), "mnu_Cadastros_Clientes")
+        Finally
+            Banco().Execute("UPDATE DBO.TBL_USUARIOS SET NR_TELA_CLIENTES_ABRIR = NULL WHERE CD_CODUSUARIO = 1")
+        End Try
+        Dim Cheques = Janela("frm_Financeiro_Cheques_Recebidos")
+        Abrir(Cheques)
+        Application.DoEvents()
+        Programa.Anotar("Aberta: " & Cheques.Text)
+        Fechar(Cheques)
+        NaJanela("frm_Autoriza_Credito", Sub(f)
+                                         End Sub)
+        Programa_PDV.GetType("prj_PDV.Procedures").GetMethod("Centra_Pesquisa_Sem_Maximizar").Invoke(Nothing, {Janela("frm_Autoriza_Credito")})
+    End Sub
+
+    <Fact>
+    Public Sub Clientes_AbreAsOutrasJanelas()
+        Dim Textos = Programa.Executar(AddressOf Abrir_Outras)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Aberta: Cadastro Simplificado de Clientes", "Aberta: Digitação de Cheques Recebidos - Terceiros", "Aberta: AUTORIZAÇÃO"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
+    End Sub
+
+End Class
+
+''' <summary>
+''' The instalments of a sale (frm_Financeiro_Forma_Pagamento_Parcelas), which the customers' credit
+''' sales use; a class of its own, as a start of the program after a sale is a process of its own.
+''' </summary>
+Public Class ParcelasTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    ' A sale of 20,00 at the seed's till paid with the payment form sold in instalments: its
+    ' instalments window (the payment panel's button) generates them from the form's 30 and 60
+    ' days, and the sale closes with them.
+    Private Shared Sub Parcelar(Logon As Form)
+        Dim Principal = Programa.Principal()
+        Principal.Show()
+        Principal.Enabled = True
+        Dim Codigo = CType(VendaTests.Membro(Principal, "txt_Codigo_Barra"), TextBox)
+        CType(VendaTests.Membro(Principal, "txt_NrQuantidade"), TextBox).Text = "2"
+        Codigo.Text = "7891234567895"
+        GetType(prj_PDV.frm_Principal).GetMethod("txt_Codigo_Barra_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal, {Codigo, New KeyPressEventArgs(ChrW(Keys.Enter))})
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Principal.Enabled = True
+        VendaTests.Tecla(Principal, New KeyEventArgs(Keys.F5))
+        Dim Formas = CType(VendaTests.Membro(Principal, "cmb_FormaPagamento"), ComboBox)
+        Formas.SelectedIndex = Formas.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(i).StartsWith("3 - "))
+        ClientesTests.NaJanela("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(Parcelas)
+                                                                ClientesTests.Menu(Parcelas, "btn_GerarParcelas")
+                                                                For Each Linha As DataGridViewRow In CType(Parcelas.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView).Rows
+                                                                    Programa.Anotar(String.Format("Na lista: {0}, {1:dd/MM/yyyy}, {2:0.00}", Linha.Cells("NR_PARCELA").Value, Linha.Cells("DT_VENCIMENTO").Value, Linha.Cells("VL_PARCELA").Value))
+                                                                Next
+                                                            End Sub)
+        Try
+            CType(VendaTests.Membro(Principal, "btn_Forma_Pagamento_Parcelas"), Button).PerformClick()
+            Dim Valor_Pagar = CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox)
+            Valor_Pagar.Text = "20,00"
+            VendaTests.Tecla(Valor_Pagar, New KeyPressEventArgs(ChrW(Keys.Enter)))
+            VendaTests.AnotarLinhas("Parcela: ", "SELECT NR_PARCELA, CAST(DT_VENCIMENTO AS date) - CURRENT_DATE AS NR_DIAS, VL_PARCELA FROM DBO.TBL_PDV_PARCELAS WHERE CD_PDV = " & Cupom & " ORDER BY NR_PARCELA")
+            VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Finally
+            For Each Tabela In {"TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                ClientesTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Parcelas_GeradasPelaFormaDePagamentoNaVenda()
+        Dim Textos = Programa.Executar(AddressOf Parcelar)
+        ' Mono's ToolStripDropDown that builds its handle after the print dialog disposed itself is
+        ' no error of the program (as in VendaTests).
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Contains("Aberta: Lançamento Financeiro da Forma de Pagamento", Textos)
+        Assert.Equal({"Na lista: 1, " & Today.AddDays(30).ToString("dd/MM/yyyy") & ", 10,00", "Na lista: 2, " & Today.AddDays(60).ToString("dd/MM/yyyy") & ", 10,00"}, Textos.Where(Function(t) t.StartsWith("Na lista: ")))
+        Assert.Equal({"Parcela: NR_PARCELA 1,00, NR_DIAS 30,00, VL_PARCELA 10,00", "Parcela: NR_PARCELA 2,00, NR_DIAS 60,00, VL_PARCELA 10,00", "Cupom: CD_STATUS 2,00"},
+                     Textos.Where(Function(t) t.StartsWith("Parcela: ") OrElse t.StartsWith("Cupom: ")))
     End Sub
 
 End Class

@@ -112,12 +112,12 @@ Public Class NotasTests
         Relogio.Start()
     End Sub
 
-    ' An item typed in frm_Notas_Faturamento_Itens and saved: product, nature of operation 1,
+    ' An item typed in frm_Notas_Faturamento_Itens and saved: product, nature of operation 20,
     ' the seed's seller, quantity and unit price.
     Private Shared Sub Item(Itens As Form, Produto As String, Quantidade As String, Unitario As String)
         Tecla(Itens, "Cd_Novo")
         Digitar(Itens, "txt_Produto", Produto)
-        Digitar(Itens, "txt_CME", "1")
+        Digitar(Itens, "txt_CME", "20")
         Digitar(Itens, "txt_Vendedor", "3")
         Digitar(Itens, "txt_NrQuantidade", Quantidade)
         Digitar(Itens, "txt_VlUnitario", Unitario)
