@@ -52,6 +52,7 @@ Namespace nMivorio.Configuracoes
     Public NotInheritable Class Configuracao
 
         Public Const PrefixoLabelDados As String = "lbl_"
+        Public Const PrefixoCampoExibicao As String = "ed_"
 
         Private Sub New()
         End Sub
@@ -68,12 +69,13 @@ Namespace nMivorio.Configuracoes
 
         ''' <summary>
         ''' Empties the input controls of the list for a new record: text boxes, combo boxes,
-        ''' check boxes and the data labels (named lbl_…); caption labels keep their text.
+        ''' check boxes and the data labels (named lbl_…); caption labels keep their text, and so do
+        ''' the display boxes (named ed_…), the header a detail window fills once as it opens.
         ''' </summary>
         Public Shared Sub Formatar_Controles(ByVal controles As List(Of Control))
             For Each controle In controles
                 If TypeOf controle Is TextBoxBase Then
-                    controle.Text = ""
+                    If Not controle.Name.StartsWith(PrefixoCampoExibicao, StringComparison.OrdinalIgnoreCase) Then controle.Text = ""
                 ElseIf TypeOf controle Is ComboBox Then
                     Dim combo = CType(controle, ComboBox)
                     combo.SelectedIndex = -1
