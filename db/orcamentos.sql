@@ -62,11 +62,8 @@ CREATE VIEW SEL_ENTIDADES_CARTEIRA_AUTORIZADAS AS SELECT b.*,
   (SELECT l.DS_CARTEIRA FROM TBL_FINANCEIRO_CARTEIRA l WHERE l.CD_CARTEIRA = b.CD_CARTEIRA) AS DS_CARTEIRA
 FROM TBL_ENTIDADES_CARTEIRA_AUTORIZADAS b;
 
--- The seed's products are sold in its company under the nature of a sale of goods (CFOP 5102),
+-- The seed's products are sold in its company under the sale's nature (CME 1, db/venda.sql),
 -- which a quote's item takes (frm_Orcamentos_Itens.Busca_Natureza).
-INSERT INTO TBL_CME (CD_CME, CD_EMPRESA, DS_CME, CD_CFOP_CONTRIBUINTE, CD_CFOP_NAO_CONTRIBUINTE, CD_CFOP_ECF, X_ATIVO, X_FATURAMENTO, X_ESTOQUE,
-                     X_ICMS_CONTRIBUINTE, X_ICMS_NAO_CONTRIBUINTE)
-VALUES (1, 1, 'VENDA DE MERCADORIA', 5102, 5102, '5102', true, true, true, true, true) ON CONFLICT (CD_CME) DO NOTHING;
 INSERT INTO TBL_MATERIAIS_CME_EMPRESA (CD_EMPRESA, CD_CME_DUF, CD_MATERIAL) VALUES (1, 1, 1), (1, 1, 2);
 
 -- The seed's seller takes no commission of its own.
