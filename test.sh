@@ -6,8 +6,10 @@ cd "$(dirname "$0")"
 export MONO_IOMAP=all
 dotnet build PDV.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
 [ -x db/setup.sh ] && { db/setup.sh || { echo "0 passed, 1 failed"; exit 1; }; }
+# -noreset: the server does not reset when a test process, its last client, exits (a process
+# connecting meanwhile would be refused).
 if [ -z "${DISPLAY:-}" ]; then
-  Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &
+  Xvfb :99 -screen 0 1280x1024x24 -noreset >/dev/null 2>&1 &
   export DISPLAY=:99
   sleep 1
 fi
