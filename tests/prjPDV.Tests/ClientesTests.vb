@@ -13,11 +13,6 @@ Public Class ClientesTests
 
     Private Shared ReadOnly Programa_PDV As Assembly = GetType(prj_PDV.frm_Principal).Assembly
 
-    ' The program's connection (ConexaoBd.CnBanco), opened by the login.
-    Friend Shared Function Banco() As ADODB.Connection
-        Return CType(Programa_PDV.GetType("prj_PDV.ConexaoBd").GetField("CnBanco").GetValue(Nothing), ADODB.Connection)
-    End Function
-
     ' The default instance of a window (My.Forms), as the program's own code reaches it.
     Friend Shared Function Janela(Nome As String) As Form
         Dim Formularios = Programa_PDV.GetType("prj_PDV.My.MyProject").GetProperty("Forms", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing)
@@ -127,14 +122,14 @@ Public Class ClientesTests
                                  End Sub)
         Menu(Clientes, "btn_Contatos")
         Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-        Linhas.Open("SELECT C.DS_CONTATO, C.DS_ENTIDADE, C.DS_DEPARTAMENTO, A.NR_TELEFONE FROM DBO.SEL_ENTIDADES_CONTATOS C LEFT JOIN DBO.TBL_AGENDA_TELEFONICA A ON A.CD_ENTIDADE = C.CD_ENTIDADE", Banco())
+        Linhas.Open("SELECT C.DS_CONTATO, C.DS_ENTIDADE, C.DS_DEPARTAMENTO, A.NR_TELEFONE FROM DBO.SEL_ENTIDADES_CONTATOS C LEFT JOIN DBO.TBL_AGENDA_TELEFONICA A ON A.CD_ENTIDADE = C.CD_ENTIDADE", VendaTests.Banco())
         Do Until Linhas.EOF
             Programa.Anotar(String.Format("Contato: {0}, {1}, {2}, agenda {3}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
             Linhas.MoveNext()
         Loop
         Linhas.Close()
-        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_CONTATOS")
-        Banco().Execute("DELETE FROM DBO.TBL_AGENDA_TELEFONICA")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_CONTATOS")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_AGENDA_TELEFONICA")
     End Sub
 
     ' A contact of the seed's customer saved in its contacts window (Detalhamento > Contatos): listed
@@ -214,7 +209,7 @@ Public Class ClientesTests
             Digitar(Clientes, "txt_Fantasia", "PRIMEIRO")
             Tecla(Clientes, "Cd_Salvar")
             Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-            Linhas.Open("SELECT DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_UF FROM DBO.SEL_CLIENTES WHERE NR_CPFCNPJ_SEM_FORMATO IN ('45997418000153', '73152846000110', '11144477700') ORDER BY CD_ENTIDADE", Banco())
+            Linhas.Open("SELECT DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_UF FROM DBO.SEL_CLIENTES WHERE NR_CPFCNPJ_SEM_FORMATO IN ('45997418000153', '73152846000110', '11144477700') ORDER BY CD_ENTIDADE", VendaTests.Banco())
             Do Until Linhas.EOF
                 Programa.Anotar(String.Format("Linha: {0}, {1}, {2}, {3}, {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
                 Linhas.MoveNext()
@@ -223,7 +218,7 @@ Public Class ClientesTests
         Finally
             Cep.Stop()
             Configurar("")
-            Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ_SEM_FORMATO IN ('45997418000153', '73152846000110', '11144477700')")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ_SEM_FORMATO IN ('45997418000153', '73152846000110', '11144477700')")
         End Try
     End Sub
 
@@ -253,14 +248,14 @@ Public Class ClientesTests
                                         End Sub)
         Menu(Clientes, "btn_AnaliseDeCredito")
         Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-        Linhas.Open("SELECT A.DT_FUNDACAO, A.VL_FATURAMENTO_ANUAL, A.VL_LIMITE, H.VL_LIMITE_ANTERIOR, H.VL_LIMITE_ATUAL, H.DS_LOGIN FROM DBO.SEL_ANALISE_CREDITO A LEFT JOIN DBO.SEL_ENTIDADES_LIMITE_CREDITO_HISTORICO H ON H.CD_ENTIDADE = A.CD_ENTIDADE WHERE A.CD_ENTIDADE = 2", Banco())
+        Linhas.Open("SELECT A.DT_FUNDACAO, A.VL_FATURAMENTO_ANUAL, A.VL_LIMITE, H.VL_LIMITE_ANTERIOR, H.VL_LIMITE_ATUAL, H.DS_LOGIN FROM DBO.SEL_ANALISE_CREDITO A LEFT JOIN DBO.SEL_ENTIDADES_LIMITE_CREDITO_HISTORICO H ON H.CD_ENTIDADE = A.CD_ENTIDADE WHERE A.CD_ENTIDADE = 2", VendaTests.Banco())
         Do Until Linhas.EOF
             Programa.Anotar(String.Format("Análise: {0:dd/MM/yyyy}, {1:0.00}, {2:0.00}, limite de {3:0.00} a {4:0.00} por {5}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value, Linhas.Fields(5).Value))
             Linhas.MoveNext()
         Loop
         Linhas.Close()
-        Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO")
-        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_LIMITE_CREDITO_HISTORICO")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_LIMITE_CREDITO_HISTORICO")
     End Sub
 
     ' The credit analysis of the seed's customer (Detalhamento > Análise de Crédito) edited and
@@ -301,20 +296,20 @@ Public Class ClientesTests
         Menu(Clientes, "btn_Serasa_Consulta_Pendencias")
         Fechar(Clientes)
         Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-        Linhas.Open("SELECT CD_ENTIDADE, CD_ITEM, DS_COMENTARIO, DS_LOGIN FROM DBO.SEL_ENTIDADES_COMENTARIOS", Banco())
+        Linhas.Open("SELECT CD_ENTIDADE, CD_ITEM, DS_COMENTARIO, DS_LOGIN FROM DBO.SEL_ENTIDADES_COMENTARIOS", VendaTests.Banco())
         Do Until Linhas.EOF
             Programa.Anotar(String.Format("Comentário: cliente {0}, item {1}, {2}, por {3}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
             Linhas.MoveNext()
         Loop
         Linhas.Close()
-        Linhas.Open("SELECT CD_ENTIDADE, CD_ITEM, DS_ENTIDADE_AUTORIZADA, VL_PERMITIDO, DS_LOGIN FROM DBO.SEL_ENTIDADES_PESSOAS_AUTORIZADAS", Banco())
+        Linhas.Open("SELECT CD_ENTIDADE, CD_ITEM, DS_ENTIDADE_AUTORIZADA, VL_PERMITIDO, DS_LOGIN FROM DBO.SEL_ENTIDADES_PESSOAS_AUTORIZADAS", VendaTests.Banco())
         Do Until Linhas.EOF
             Programa.Anotar(String.Format("Autorizada: cliente {0}, item {1}, {2}, {3:0.00}, por {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
             Linhas.MoveNext()
         Loop
         Linhas.Close()
-        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_COMENTARIOS")
-        Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_COMENTARIOS")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS")
     End Sub
 
     ' The customer window's other windows, each from its menu: a comment and a person authorised to
@@ -335,13 +330,13 @@ Public Class ClientesTests
     ' (as the notes' payment opens them) and the authorisation asked for when a user lacks a right.
     Private Shared Sub Abrir_Outras(Logon As Form)
         Programa.Principal().Show()
-        Banco().Execute("UPDATE DBO.TBL_USUARIOS SET NR_TELA_CLIENTES_ABRIR = 1 WHERE CD_CODUSUARIO = 1")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET NR_TELA_CLIENTES_ABRIR = 1 WHERE CD_CODUSUARIO = 1")
         Try
             NaJanela("frm_Clientes_Simplificado", Sub(f)
                                                   End Sub)
             Menu(Programa.Principal(), "mnu_Cadastros_Clientes")
         Finally
-            Banco().Execute("UPDATE DBO.TBL_USUARIOS SET NR_TELA_CLIENTES_ABRIR = NULL WHERE CD_CODUSUARIO = 1")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET NR_TELA_CLIENTES_ABRIR = NULL WHERE CD_CODUSUARIO = 1")
         End Try
         Dim Cheques = Janela("frm_Financeiro_Cheques_Recebidos")
         Abrir(Cheques)
@@ -400,7 +395,7 @@ Public Class ParcelasTests
             VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
         Finally
             For Each Tabela In {"TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
-                ClientesTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
             Next
         End Try
     End Sub

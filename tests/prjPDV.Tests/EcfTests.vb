@@ -9,14 +9,6 @@ Imports Xunit
 Public Class EcfTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
 
-    Private Shared Function Membro(Principal As Form, Nome As String) As Object
-        Return GetType(prj_PDV.frm_Principal).GetProperty(Nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Principal)
-    End Function
-
-    Private Shared Function Banco() As ADODB.Connection
-        Return CType(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.ConexaoBd").GetField("CnBanco").GetValue(Nothing), ADODB.Connection)
-    End Function
-
     Private Shared Function Variavel(Nome As String) As Object
         Dim Tipo = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis")
         Return If(CObj(Tipo.GetField(Nome)), Tipo.GetProperty(Nome)).GetValue(Nothing)
@@ -53,9 +45,9 @@ Public Class EcfTests
     Private Shared Sub Caixa(Logon As Form)
         Dim Teste = Environment.GetEnvironmentVariable("ECF_TESTE").Split("|"c)
         ' No reduction or document of this printer left from an earlier run.
-        Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE NR_SERIE = '" & Teste(1) & "'")
-        Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & Teste(1) & "'")
-        Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = " & Teste(0) & ", NR_SERIE = '" & Teste(1) & "', X_NFCE = 0 WHERE CD_IMPRESSORA = 1")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE NR_SERIE = '" & Teste(1) & "'")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & Teste(1) & "'")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = " & Teste(0) & ", NR_SERIE = '" & Teste(1) & "', X_NFCE = 0 WHERE CD_IMPRESSORA = 1")
         ' The day's first opening asks for the cash float (frm_Sangria_Suprimento): it is cancelled; the
     ' closing asks for the withdrawal before the Z reduction: none (0,00) is confirmed.
         Dim Vistas As New List(Of Form)
@@ -89,12 +81,12 @@ Public Class EcfTests
             Dim Principal = Programa.Principal()
             Principal.Show()
             Programa.Anotar("Série: " & CStr(Variavel("Nr_Fabricacao")).Trim())
-            Programa.Anotar("Produto: " & CType(Membro(Principal, "lbl_Produto"), Label).Text)
+            Programa.Anotar("Produto: " & CType(VendaTests.Membro(Principal, "lbl_Produto"), Label).Text)
             If Teste(2) <> "" Then GetType(EcfTests).GetMethod(Teste(2), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {Principal})
         Finally
             Relogio.Dispose()
             Respostas.Clear()
-            Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = 9, NR_SERIE = 'EMULADOR', X_NFCE = 1 WHERE CD_IMPRESSORA = 1")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = 9, NR_SERIE = 'EMULADOR', X_NFCE = 1 WHERE CD_IMPRESSORA = 1")
         End Try
     End Sub
 
@@ -106,23 +98,23 @@ Public Class EcfTests
         Dim Anterior = If(Environment.GetEnvironmentVariable("ECF_TESTE").StartsWith("1|"), 0, 1)
         ' The till's printer is the row of TBL_PDV_IMPRESSORAS with the printer's serial.
         Dim Impressora = CInt(Variavel("Cd_Impressora"))
-        Banco().Execute("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO, DT_REDUCAO_Z, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO, DT_REDUCAO_Z, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
                         "VALUES (1, 1, " & Impressora & ", '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "', " & Anterior & ", 1, CURRENT_DATE - 1, CURRENT_DATE - 1, 1, 1, CURRENT_DATE - 1)")
         Try
-            CType(Membro(Principal, "mnu_Fiscal_LeituraX"), ToolStripMenuItem).PerformClick()
-            Programa.Anotar("Leitura X: " & CType(Membro(Principal, "lbl_Produto"), Label).Text)
-            CType(Membro(Principal, "mnu_Fiscal_ReducaoZ"), ToolStripMenuItem).PerformClick()
-            Programa.Anotar("Redução Z: " & CType(Membro(Principal, "lbl_Produto"), Label).Text)
+            CType(VendaTests.Membro(Principal, "mnu_Fiscal_LeituraX"), ToolStripMenuItem).PerformClick()
+            Programa.Anotar("Leitura X: " & CType(VendaTests.Membro(Principal, "lbl_Produto"), Label).Text)
+            CType(VendaTests.Membro(Principal, "mnu_Fiscal_ReducaoZ"), ToolStripMenuItem).PerformClick()
+            Programa.Anotar("Redução Z: " & CType(VendaTests.Membro(Principal, "lbl_Produto"), Label).Text)
             Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-            Linhas.Open("SELECT NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora & " AND DT_MOVIMENTO = CURRENT_DATE", Banco())
+            Linhas.Open("SELECT NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora & " AND DT_MOVIMENTO = CURRENT_DATE", VendaTests.Banco())
             Do Until Linhas.EOF
                 Programa.Anotar(String.Format("Gravada: série {0}, CRZ {1}, COO {2}, movimento {3:dd/MM/yyyy}", Trim(Linhas.Fields(0).Value), Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
                 Linhas.MoveNext()
             Loop
             Linhas.Close()
         Finally
-            Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
-            Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "'")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "'")
         End Try
     End Sub
 
@@ -147,14 +139,14 @@ Public Class EcfTests
     Private Shared Sub VendaEReducaoZ(Principal As prj_PDV.frm_Principal)
         VendaCompletaTests.Ler(Principal, "7891234567895")
         VendaCompletaTests.Ler(Principal, "7891234567901")
-        Dim Cupom As String = Membro(Principal, "st_PDV").Text
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
         Try
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
             VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
             ' A second receipt, cancelled with F6 on the authorisation of a user who may.
             VendaCompletaTests.Ler(Principal, "7891234567895")
-            Cupom &= ", " & Membro(Principal, "st_PDV").Text
+            Cupom &= ", " & VendaTests.Membro(Principal, "st_PDV").Text
             Responder("frm_Autoriza_Credito", Sub(f)
                                                  f.Controls.Find("txt_Usuario", True).Single().Text = "ADMIN"
                                                  f.Controls.Find("txt_Senha", True).Single().Text = "admin"
@@ -164,10 +156,10 @@ Public Class EcfTests
             LeituraXEReducaoZ(Principal)
         Finally
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
-                Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupom & ")")
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupom & ")")
             Next
             ' The stock that the cancelling recounted (the seed holds none).
-            Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE")
         End Try
     End Sub
 
@@ -214,11 +206,11 @@ Public Class EcfTests
                                              End Sub)
         Try
             For Each Vez In {1, 2}
-                CType(Membro(Principal, "mnu_Cadastros_PAF_ECF"), ToolStripMenuItem).PerformClick()
+                CType(VendaTests.Membro(Principal, "mnu_Cadastros_PAF_ECF"), ToolStripMenuItem).PerformClick()
             Next
             VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_LAUDO FROM DBO.TBL_CONFIGURACOES_PAF_ECF")
         Finally
-            Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_PAF_ECF SET DS_LAUDO = 'LAUDO0001', DS_MD5 = NULL, DS_MD5_RETARGUARDA = NULL")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_PAF_ECF SET DS_LAUDO = 'LAUDO0001', DS_MD5 = NULL, DS_MD5_RETARGUARDA = NULL")
         End Try
     End Sub
 
@@ -245,11 +237,11 @@ Public Class EcfTests
                                         End Sub)
         Try
             For Each Vez In {1, 2}
-                CType(Membro(Principal, "mnu_ConfiguracaoInterfaceRedeSATCFe"), ToolStripMenuItem).PerformClick()
+                CType(VendaTests.Membro(Principal, "mnu_ConfiguracaoInterfaceRedeSATCFe"), ToolStripMenuItem).PerformClick()
             Next
             VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_EMPRESA, CD_FILIAL, DS_IP_REDE FROM DBO.TBL_SAT_CONFIGURACOES_REDE")
         Finally
-            Banco().Execute("DELETE FROM DBO.TBL_SAT_CONFIGURACOES_REDE")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_SAT_CONFIGURACOES_REDE")
         End Try
     End Sub
 
@@ -294,11 +286,11 @@ Public Class EcfTests
         Responder("frm_PesqPadrao_Tres_Colunas", AddressOf PrimeiroAchado)
         Try
             For Each Vez In {1, 2}
-                CType(Membro(Principal, "mnuCadastroPos"), ToolStripMenuItem).PerformClick()
+                CType(VendaTests.Membro(Principal, "mnuCadastroPos"), ToolStripMenuItem).PerformClick()
             Next
             VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_NOME, DS_SERIE, CD_FILIAL, DS_MERCHANTID, CD_USUARIO FROM DBO.TBL_POS")
         Finally
-            Banco().Execute("DELETE FROM DBO.TBL_POS")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_POS")
         End Try
     End Sub
 
@@ -327,11 +319,11 @@ Public Class EcfTests
         Responder("frm_PesqFisco_WebServices", AddressOf PrimeiroAchado)
         Try
             For Each Vez In {1, 2}
-                CType(Membro(Principal, "mnu_Cadastros_WebServices_Estoque_RZ"), ToolStripMenuItem).PerformClick()
+                CType(VendaTests.Membro(Principal, "mnu_Cadastros_WebServices_Estoque_RZ"), ToolStripMenuItem).PerformClick()
             Next
             VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_EMPRESA, CD_FILIAL, DS_URL FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
         Finally
-            Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
         End Try
     End Sub
 
@@ -364,11 +356,11 @@ Public Class EcfTests
                                                     End Sub)
         Try
             For Each Vez In {1, 2}
-                CType(Membro(Principal, "mnu_Outras_Funcoes_Configurar_Grid"), ToolStripMenuItem).PerformClick()
+                CType(VendaTests.Membro(Principal, "mnu_Outras_Funcoes_Configurar_Grid"), ToolStripMenuItem).PerformClick()
             Next
             VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ID, X_VISIVEL FROM DBO.TBL_CONFIGURACOES_GRID WHERE CD_ID = " & Coluna)
         Finally
-            If Coluna IsNot Nothing Then Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_GRID SET X_VISIVEL = 1 WHERE CD_ID = " & Coluna)
+            If Coluna IsNot Nothing Then VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_GRID SET X_VISIVEL = 1 WHERE CD_ID = " & Coluna)
         End Try
     End Sub
 
@@ -383,7 +375,7 @@ Public Class EcfTests
     ' A receipt, then the day's PAF-ECF file asked for in Fiscal, Registros PAF-ECF.
     Private Shared Sub RegistrosPaf(Principal As prj_PDV.frm_Principal)
         VendaCompletaTests.Ler(Principal, "7891234567895")
-        Dim Cupom As String = Membro(Principal, "st_PDV").Text
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
         Responder("frm_Registros_PAF_ECF", Sub(f)
                                                f.Controls.Find("txt_DtFinal", True).Single().Text = Today.ToString("dd/MM/yyyy")
                                                CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
@@ -392,10 +384,10 @@ Public Class EcfTests
         Try
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
-            CType(Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
+            CType(VendaTests.Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
         Finally
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
-                Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
             Next
         End Try
     End Sub

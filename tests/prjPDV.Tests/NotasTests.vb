@@ -11,25 +11,6 @@ Public Class NotasTests
 
     Private Const Todos As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
 
-    Private Shared Function Banco() As ADODB.Connection
-        Return CType(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.ConexaoBd").GetField("CnBanco").GetValue(Nothing), ADODB.Connection)
-    End Function
-
-    ' One line per row of a query.
-    Private Shared Sub AnotarLinhas(Rotulo As String, Sql As String)
-        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-        Linhas.Open(Sql, Banco())
-        Do Until Linhas.EOF
-            Anotar(Rotulo & String.Join(", ", Enumerable.Range(0, Linhas.Fields.Count).Select(Function(i) Linhas.Fields(i).Name & " " & String.Format("{0:0.00}", Linhas.Fields(i).Value))))
-            Linhas.MoveNext()
-        Loop
-        Linhas.Close()
-    End Sub
-
-    Private Shared Sub Anotar(Texto As String)
-        Programa.Anotar(Texto)
-    End Sub
-
     Private Shared Function Campo(Janela As Form, Nome As String) As Control
         Return Janela.Controls.Find(Nome, True).Single()
     End Function
@@ -38,12 +19,6 @@ Public Class NotasTests
     Private Shared Function Botao(Janela As Form, Nome As String) As ToolStripItem
         Return CType(Janela.GetType().GetProperty(Nome, Todos).GetValue(Janela), ToolStripItem)
     End Function
-
-    ' A key of the user's settings (Variaveis.Cd_Novo, Cd_Salvar…) pressed on the window.
-    Private Shared Sub Tecla(Janela As Control, Nome As String)
-        Dim Codigo = CInt(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField(Nome).GetValue(Nothing))
-        GetType(Control).GetMethod("OnKeyDown", Todos).Invoke(Janela, {New KeyEventArgs(CType(Codigo, Keys))})
-    End Sub
 
     ' A code typed into a field and Enter pressed on it, as the user fills a code field.
     Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
@@ -62,7 +37,7 @@ Public Class NotasTests
         Dim Pilha As New Stack(Of Control)({Janela})
         Do While Pilha.Count > 0
             Dim c = Pilha.Pop()
-            If Provedor.GetError(c) <> "" Then Anotar("Campo: " & c.Name & " " & Provedor.GetError(c))
+            If Provedor.GetError(c) <> "" Then Programa.Anotar("Campo: " & c.Name & " " & Provedor.GetError(c))
             For Each f As Control In c.Controls
                 Pilha.Push(f)
             Next
@@ -92,7 +67,7 @@ Public Class NotasTests
         AddHandler Relogio.Tick, Sub()
                                      ' A window no step expects (a search, an authorisation) is noted and closed.
                                      For Each Outra In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal AndAlso Not Esperadas.Contains(f.Name) AndAlso f.Name.StartsWith("frm_") AndAlso f.Name <> "frm_Erros").ToArray()
-                                         Anotar("Janela: " & Outra.Name)
+                                         Programa.Anotar("Janela: " & Outra.Name)
                                          Outra.Close()
                                      Next
                                      If Passos.Count = 0 Then Return
@@ -104,7 +79,7 @@ Public Class NotasTests
                                                                                           Try
                                                                                               Passo(Janela)
                                                                                           Catch Ex As Exception
-                                                                                              Anotar("Falha: " & Ex.ToString())
+                                                                                              Programa.Anotar("Falha: " & Ex.ToString())
                                                                                               Fechar(Janela)
                                                                                           End Try
                                                                                       End Sub))
@@ -115,27 +90,27 @@ Public Class NotasTests
     ' An item typed in frm_Notas_Faturamento_Itens and saved: product, nature of operation 20,
     ' the seed's seller, quantity and unit price.
     Private Shared Sub Item(Itens As Form, Produto As String, Quantidade As String, Unitario As String)
-        Tecla(Itens, "Cd_Novo")
+        ClientesTests.Tecla(Itens, "Cd_Novo")
         Digitar(Itens, "txt_Produto", Produto)
         Digitar(Itens, "txt_CME", "20")
         Digitar(Itens, "txt_Vendedor", "3")
         Digitar(Itens, "txt_NrQuantidade", Quantidade)
         Digitar(Itens, "txt_VlUnitario", Unitario)
-        Tecla(Itens, "Cd_Salvar")
+        ClientesTests.Tecla(Itens, "Cd_Salvar")
         AnotarErros(Itens)
     End Sub
 
     ' The note's header typed in a new record (customer 20, wallet 1, cash, NF-e type 1, no freight,
     ' series 1) and saved, then its two items added through the items window; its code is returned.
     Private Shared Function NotaComDoisItens(Nota As Form) As String
-        Tecla(Nota, "Cd_Novo")
+        ClientesTests.Tecla(Nota, "Cd_Novo")
         Digitar(Nota, "txt_Cliente", "20")
         Digitar(Nota, "txt_Carteira", "1")
         Digitar(Nota, "txt_FrPagto", "1")
         Digitar(Nota, "txt_Tipo_NFe", "1")
         Digitar(Nota, "txt_Frete", "9")
         Digitar(Nota, "txt_SerieNF", "1")
-        Tecla(Nota, "Cd_Salvar")
+        ClientesTests.Tecla(Nota, "Cd_Salvar")
         AnotarErros(Nota)
         Dim Codigo = Campo(Nota, "lbl_Cod").Text
         Quando("frm_Notas_Faturamento_Itens", Sub(Itens)
@@ -150,13 +125,13 @@ Public Class NotasTests
     ' The note's window opened from the main window's menu (Cadastros, Emissão de NF-e), with both
     ' products in stock in the branch (a nature that moves stock checks it) while it is open.
     Private Shared Sub AbrirNotas()
-        Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
-        Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 20, 100)")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 20, 100)")
         Dim Principal = Programa.Principal()
         Principal.Show()
         Seguir()
         CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe", Todos).GetValue(Principal), ToolStripItem).PerformClick()
-        Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
     End Sub
 
     ' A note saved with two items, then reopened in the window by typing its code.
@@ -164,8 +139,8 @@ Public Class NotasTests
         Dim Codigo As String = ""
         Quando("frm_Notas_Faturamento", Sub(Nota)
                                              Codigo = NotaComDoisItens(Nota)
-                                             AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Codigo & " ORDER BY CD_ITEM")
-                                             AnotarLinhas("Total: ", "SELECT NR_ITENS, VL_PRODUTOS, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                             VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Codigo & " ORDER BY CD_ITEM")
+                                             VendaTests.AnotarLinhas("Total: ", "SELECT NR_ITENS, VL_PRODUTOS, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
                                              Fechar(Nota)
                                          End Sub)
         AbrirNotas()
@@ -173,8 +148,8 @@ Public Class NotasTests
                                              Digitar(Nota, "txt_Codigo", Codigo)
                                              Campo(Nota, "txt_Cliente").Focus()
                                              Application.DoEvents()
-                                             Anotar("Reaberta: " & Campo(Nota, "lbl_Cod").Text & ", cliente " & Campo(Nota, "txt_Cliente").Text & ", total " & Campo(Nota, "ed_VlTotalNF").Text)
-                                             Anotar("Código: " & Codigo)
+                                             Programa.Anotar("Reaberta: " & Campo(Nota, "lbl_Cod").Text & ", cliente " & Campo(Nota, "txt_Cliente").Text & ", total " & Campo(Nota, "ed_VlTotalNF").Text)
+                                             Programa.Anotar("Código: " & Codigo)
                                              Fechar(Nota)
                                          End Sub)
         AbrirNotas()
@@ -201,16 +176,16 @@ Public Class NotasTests
                                              Dim Codigo = NotaComDoisItens(Nota)
                                              Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
                                              Botao(Nota, "btn_NFE").PerformClick()
-                                             AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
-                                             Dim Nota_Faturada = Banco().Execute("SELECT NR_CHAVE_NFE, NR_DOCUMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                             VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                             Dim Nota_Faturada = VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE, NR_DOCUMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
                                              Dim Chave = CStr(Nota_Faturada.Fields(0).Value)
-                                             Anotar("Número: " & Nota_Faturada.Fields(1).Value)
+                                             Programa.Anotar("Número: " & Nota_Faturada.Fields(1).Value)
                                              Dim Xml As New Xml.XmlDocument
                                              Xml.Load(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NFe", Chave & "-nfe.xml"))
                                              Dim Nomes As New Xml.XmlNamespaceManager(Xml.NameTable)
                                              Nomes.AddNamespace("n", "http://www.portalfiscal.inf.br/nfe")
                                              For Each Caminho In {"//n:dest/n:CPF", "//n:dest/n:xNome", "//n:ide/n:nNF", "//n:det/n:prod/n:cProd", "//n:det/n:prod/n:CFOP", "//n:det/n:prod/n:qCom", "//n:det/n:prod/n:vProd", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vNF"}
-                                                 Anotar("Xml: " & Caminho.Substring(Caminho.LastIndexOf(":") + 1) & " " & String.Join(" ", Xml.SelectNodes(Caminho, Nomes).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
+                                                 Programa.Anotar("Xml: " & Caminho.Substring(Caminho.LastIndexOf(":") + 1) & " " & String.Join(" ", Xml.SelectNodes(Caminho, Nomes).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
                                              Next
                                              Fechar(Nota)
                                          End Sub)

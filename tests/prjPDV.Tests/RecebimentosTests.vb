@@ -19,7 +19,7 @@ Public Class RecebimentosTests
             Programa.Anotar(String.Format("Título: {0}/{1} {2} {3:0.00}", Linha.Cells("CD_LANCAMENTO").Value, Linha.Cells("NR_PARCELA").Value, Linha.Cells("DS_CLIENTE").Value, Linha.Cells("VL_SALDO").Value))
         Next
         Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-        Linhas.Open("SELECT CD_LANCAMENTO, NR_PARCELA, CD_ENTIDADE, VL_SALDO FROM DBO.TMP_FINANCEIRO_TITULOS_ABAIXAR WHERE CD_USUARIO = 1 AND X_CONTAS_CP = false ORDER BY CD_LANCAMENTO", ClientesTests.Banco())
+        Linhas.Open("SELECT CD_LANCAMENTO, NR_PARCELA, CD_ENTIDADE, VL_SALDO FROM DBO.TMP_FINANCEIRO_TITULOS_ABAIXAR WHERE CD_USUARIO = 1 AND X_CONTAS_CP = false ORDER BY CD_LANCAMENTO", VendaTests.Banco())
         Do Until Linhas.EOF
             Programa.Anotar(String.Format("A baixar: {0}/{1} cliente {2} {3:0.00}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value))
             Linhas.MoveNext()
@@ -71,11 +71,11 @@ Public Class RecebimentosTests
         ' The settlement is deleted afterwards (the balance follows), as the other tests expect the seed.
         Linhas.Open("SELECT p.VL_SALDO, b.VL_PAGAMENTO, b.CD_CONTA_CORRENTE, c.CD_CONTA_DEBITO, c.CD_CONTA_CREDITO, c.VL_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p " &
                     "LEFT JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_LANCAMENTO = p.CD_LANCAMENTO AND b.NR_PARCELA = p.NR_PARCELA " &
-                    "LEFT JOIN DBO.TBL_CONTABIL_LANCAMENTOS_CTB c ON c.CD_ORIGEM = 6 AND c.CD_LANCAMENTO = p.CD_LANCAMENTO WHERE p.CD_LANCAMENTO = 1", ClientesTests.Banco())
+                    "LEFT JOIN DBO.TBL_CONTABIL_LANCAMENTOS_CTB c ON c.CD_ORIGEM = 6 AND c.CD_LANCAMENTO = p.CD_LANCAMENTO WHERE p.CD_LANCAMENTO = 1", VendaTests.Banco())
         Programa.Anotar(String.Format("Baixado: saldo {0:0.00}, recebido {1:0.00} na conta {2}, contabilizado D {3} C {4} {5:0.00}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value, Linhas.Fields(5).Value))
         Linhas.Close()
-        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO = 1")
-        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO = 1")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO = 1")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO = 1")
     End Sub
 
     ' The settlement is written (its row, the installment's balance, its accounting entry) and its
@@ -96,22 +96,22 @@ Public Class RecebimentosTests
         Grade.Rows(1).Cells("X_BAIXAR").Value = 1
         Grade.Rows(2).Cells("X_BAIXAR").Value = 1
         ' The titles there are before, earlier tests' included: the grouped one is the title not among them.
-        Dim Antes = ClientesTests.Banco().Execute("SELECT string_agg(CD_LANCAMENTO::text, ',') FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER").Fields(0).Value
+        Dim Antes = VendaTests.Banco().Execute("SELECT string_agg(CD_LANCAMENTO::text, ',') FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER").Fields(0).Value
         CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_GeraCR_Agrupado").PerformClick()
-        Dim Agrupado = CLng(ClientesTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO NOT IN (" & Antes & ")").Fields(0).Value)
+        Dim Agrupado = CLng(VendaTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO NOT IN (" & Antes & ")").Fields(0).Value)
         For Each Linha As DataGridViewRow In Grade.Rows
             Dim Novo As Boolean = Linha.Cells("CD_LANCAMENTO").Value = Agrupado
             Programa.Anotar(String.Format("Depois: {0}/{1} {2:0.00}", If(Novo, "novo", Linha.Cells("CD_LANCAMENTO").Value), Linha.Cells("NR_PARCELA").Value, Linha.Cells("VL_SALDO").Value))
             If Novo Then Programa.Anotar(String.Format("Vence em {0} dias", (CDate(Linha.Cells("DT_VENCIMENTO").Value) - Date.Today).Days))
         Next
         Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-        Linhas.Open("SELECT CD_CLIENTE, CD_FORMA_PAGAMENTO, VL_TITULO, DS_REFERENTE, (SELECT count(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE X_BOLETO_AGRUPADO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = " & Agrupado, ClientesTests.Banco())
+        Linhas.Open("SELECT CD_CLIENTE, CD_FORMA_PAGAMENTO, VL_TITULO, DS_REFERENTE, (SELECT count(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE X_BOLETO_AGRUPADO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = " & Agrupado, VendaTests.Banco())
         Programa.Anotar(String.Format("Agrupado: cliente {0}, forma {1}, {2:0.00}, {3}; agrupados {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
         Linhas.Close()
         ' The seed's titles back as they were, for the other tests.
-        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = " & Agrupado)
-        ClientesTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = " & Agrupado)
-        ClientesTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET X_BOLETO_AGRUPADO = false WHERE CD_LANCAMENTO IN (2, 3)")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = " & Agrupado)
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = " & Agrupado)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET X_BOLETO_AGRUPADO = false WHERE CD_LANCAMENTO IN (2, 3)")
     End Sub
 
     ' btn_GeraCR_Agrupado: one title of 80,00 for the customer in the grouped payment form, one
