@@ -75,10 +75,8 @@ Namespace nMivorio.Configuracoes
         ''' </summary>
         Public Shared Sub Formatar_Controles(ByVal controles As List(Of Control))
             For Each controle In controles
-                If TypeOf controle Is TextBoxBase AndAlso controle.Name.StartsWith(PrefixoCabecalho, StringComparison.OrdinalIgnoreCase) Then
-                    Continue For
-                ElseIf TypeOf controle Is TextBoxBase Then
-                    controle.Text = ""
+                If TypeOf controle Is TextBoxBase Then
+                    If Not controle.Name.StartsWith(PrefixoCabecalho, StringComparison.OrdinalIgnoreCase) Then controle.Text = ""
                 ElseIf TypeOf controle Is ComboBox Then
                     Dim combo = CType(controle, ComboBox)
                     ' A list (DropDownList) comes back to its first choice, the one a new record
