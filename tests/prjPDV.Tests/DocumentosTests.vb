@@ -198,4 +198,73 @@ Public Class DocumentosTests
                      Textos.Where(Function(t) t.StartsWith("Item: ")))
     End Sub
 
+    ' A window closed as its user closes it. A window shown modally closes under .NET without
+    ' validating its boxes; Mono's Form.Close validates every one, the disabled ones too, whose
+    ' Validating then marks them as missing, and the window's FormClosing refuses to close: its
+    ' boxes are left out of that validation, as under .NET.
+    Private Shared Sub Fechar(Janela As Form)
+        Dim Pilha As New Stack(Of Control)(Janela.Controls.Cast(Of Control))
+        Do While Pilha.Count > 0
+            Dim Controle = Pilha.Pop()
+            Controle.CausesValidation = False
+            For Each Filho As Control In Controle.Controls : Pilha.Push(Filho) : Next
+        Loop
+        ClientesTests.Fechar(Janela)
+    End Sub
+
+    ' Items typed in a document's items window, each with the user's keys New and Save: product,
+    ' quantity and unit price.
+    Private Shared Sub Itens(Nome As String, ParamArray Linhas As String()())
+        ClientesTests.NaJanela(Nome, Sub(Janela)
+                                         For Each Linha In Linhas
+                                             ClientesTests.Tecla(Janela, "Cd_Novo")
+                                             ClientesTests.Digitar(Janela, "txt_Produto", Linha(0))
+                                             ClientesTests.Digitar(Janela, "txt_NrQuantidade", Linha(1))
+                                             ClientesTests.Digitar(Janela, "txt_VlUnitario", Linha(2))
+                                             ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                         Next
+                                         Fechar(Janela)
+                                     End Sub)
+    End Sub
+
+    ' The quote window opened from the Cadastros menu: a new quote for the test's customer saved,
+    ' two items typed in its items window, and the quote found again by its code.
+    Private Shared Sub Orcar(Logon As Form)
+        Cliente()
+        Dim Principal = Programa.Principal()
+        Principal.Show()
+        Dim Codigo = ""
+        ClientesTests.NaJanela("frm_Orcamentos", Sub(Orcamentos)
+                                                     ClientesTests.Tecla(Orcamentos, "Cd_Novo")
+                                                     For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})}
+                                                         ClientesTests.Digitar(Orcamentos, Campo(0), Campo(1))
+                                                     Next
+                                                     ClientesTests.Tecla(Orcamentos, "Cd_Salvar")
+                                                     Codigo = ClientesTests.Texto(Orcamentos, "lbl_Cod")
+                                                     Itens("frm_Orcamentos_Itens", {"1", "1", "10"}, {"2", "2,5", "5"})
+                                                     ClientesTests.Menu(Orcamentos, "btn_Detalhamento_Itens")
+                                                     ClientesTests.Tecla(Orcamentos, "Cd_Cancelar")
+                                                     ClientesTests.Digitar(Orcamentos, "txt_Codigo", Codigo)
+                                                     Programa.Anotar("Reaberto: " & String.Join(" ", {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotal"}.Select(Function(c) ClientesTests.Texto(Orcamentos, c))))
+                                                     Fechar(Orcamentos)
+                                                 End Sub)
+        ClientesTests.Menu(Principal, "mnu_Cadastros_Orcamentos")
+        Programa.Anotar("Código: " & Codigo)
+        VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Codigo) & " ORDER BY CD_ITEM")
+        VendaTests.AnotarLinhas("Orçamento: ", "SELECT CD_ENTIDADE, VL_TOTAL FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+    End Sub
+
+    ' The quote keeps its customer and its two items, whose sum is its total (SP_TOTAL_ORCAMENTOS),
+    ' in the database and in the window when it is found again.
+    <Fact>
+    Public Sub Orcamento_GravadoComDoisItens_Reaberto()
+        Dim Textos = Programa.Executar(AddressOf Orcar)
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Contains("Reaberto: " & Codigo & " 90 2 22,50", Textos)
+        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50", "Orçamento: CD_ENTIDADE 90,00, VL_TOTAL 22,50"},
+                     Textos.Where(Function(t) t.StartsWith("Item: ") OrElse t.StartsWith("Orçamento: ")))
+    End Sub
+
 End Class
