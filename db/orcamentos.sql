@@ -92,3 +92,22 @@ BEGIN
 END $$;
 CREATE TRIGGER TRG_TBL_ORCAMENTOS_ITENS_TOTAL AFTER INSERT OR UPDATE OR DELETE ON TBL_ORCAMENTOS_ITENS
   FOR EACH ROW EXECUTE FUNCTION trg_orcamentos_itens_total();
+
+-- Pre-sales (frm_Pre_Venda): SP_TOTAL_PRE_VENDA @CD_PRE_VENDA: the
+-- items not cancelled counted, their totals (quantity x unit price), discounts and surcharges summed;
+-- the window shows the pre-sale's total less both discounts plus both surcharges. Its items window
+-- reads the totals back and computes none: they follow the items as they are saved or removed.
+CREATE FUNCTION sp_total_pre_venda(p_pre_venda integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_PDV_PRE_VENDA p SET NR_ITENS = i.n, VL_TOTAL = i.total, VL_DESCONTO_ITEM = i.desconto, VL_ACRESCIMO_ITEM = i.acrescimo
+  FROM (SELECT COUNT(*) AS n, COALESCE(SUM(VL_TOTAL), 0) AS total, COALESCE(SUM(VL_DESCONTO), 0) AS desconto,
+               COALESCE(SUM(VL_ACRESCIMO), 0) AS acrescimo
+          FROM TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = p_pre_venda AND X_CANCELADO IS NOT TRUE) i
+  WHERE p.CD_PRE_VENDA = p_pre_venda
+$$;
+CREATE FUNCTION trg_pdv_pre_venda_itens_total() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM sp_total_pre_venda(COALESCE(NEW.CD_PRE_VENDA, OLD.CD_PRE_VENDA));
+  RETURN NULL;
+END $$;
+CREATE TRIGGER TRG_TBL_PDV_PRE_VENDA_ITENS_TOTAL AFTER INSERT OR UPDATE OR DELETE ON TBL_PDV_PRE_VENDA_ITENS
+  FOR EACH ROW EXECUTE FUNCTION trg_pdv_pre_venda_itens_total();

@@ -227,44 +227,71 @@ Public Class DocumentosTests
                                      End Sub)
     End Sub
 
-    ' The quote window opened from the Cadastros menu: a new quote for the test's customer saved,
-    ' two items typed in its items window, and the quote found again by its code.
-    Private Shared Sub Orcar(Logon As Form)
+    ' A document's window, opened by the main window's menu item Menu: a new document for the test's
+    ' customer typed in its boxes Campos (name, text) and saved, two items typed in its items window
+    ' (the window's menu item btn_Detalhamento_Itens), and the document found again by its code;
+    ' the boxes Lidos of the document found are noted, then its items (Itens) and its row (Documento)
+    ' are read from the tables Tabela and Tabela_Itens by their key Chave and deleted.
+    Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String)
         Cliente()
         Dim Principal = Programa.Principal()
         Principal.Show()
         Dim Codigo = ""
-        ClientesTests.NaJanela("frm_Orcamentos", Sub(Orcamentos)
-                                                     ClientesTests.Tecla(Orcamentos, "Cd_Novo")
-                                                     For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})}
-                                                         ClientesTests.Digitar(Orcamentos, Campo(0), Campo(1))
-                                                     Next
-                                                     ClientesTests.Tecla(Orcamentos, "Cd_Salvar")
-                                                     Codigo = ClientesTests.Texto(Orcamentos, "lbl_Cod")
-                                                     Itens("frm_Orcamentos_Itens", {"1", "1", "10"}, {"2", "2,5", "5"})
-                                                     ClientesTests.Menu(Orcamentos, "btn_Detalhamento_Itens")
-                                                     ClientesTests.Tecla(Orcamentos, "Cd_Cancelar")
-                                                     ClientesTests.Digitar(Orcamentos, "txt_Codigo", Codigo)
-                                                     Programa.Anotar("Reaberto: " & String.Join(" ", {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotal"}.Select(Function(c) ClientesTests.Texto(Orcamentos, c))))
-                                                     Fechar(Orcamentos)
-                                                 End Sub)
-        ClientesTests.Menu(Principal, "mnu_Cadastros_Orcamentos")
+        ClientesTests.NaJanela(Nome, Sub(Janela)
+                                         ClientesTests.Tecla(Janela, "Cd_Novo")
+                                         For Each Campo In Campos
+                                             ClientesTests.Digitar(Janela, Campo(0), Campo(1))
+                                         Next
+                                         ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                         Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                         Itens(Nome & "_Itens", {"1", "1", "10"}, {"2", "2,5", "5"})
+                                         ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                                         ClientesTests.Tecla(Janela, "Cd_Cancelar")
+                                         ClientesTests.Digitar(Janela, "txt_Codigo", Codigo)
+                                         Programa.Anotar("Reaberto: " & String.Join(" ", Lidos.Select(Function(c) ClientesTests.Texto(Janela, c))))
+                                         Fechar(Janela)
+                                     End Sub)
+        ClientesTests.Menu(Principal, Menu)
         Programa.Anotar("Código: " & Codigo)
-        VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Codigo) & " ORDER BY CD_ITEM")
-        VendaTests.AnotarLinhas("Orçamento: ", "SELECT CD_ENTIDADE, VL_TOTAL FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
-        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Codigo))
-        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+        VendaTests.AnotarLinhas("Item: ", "SELECT " & Colunas & " FROM DBO." & Tabela & "_ITENS WHERE " & Chave & " = " & Val(Codigo) & " ORDER BY CD_ITEM")
+        VendaTests.AnotarLinhas("Documento: ", "SELECT VL_TOTAL FROM DBO." & Tabela & " WHERE " & Chave & " = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & "_ITENS WHERE " & Chave & " = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE " & Chave & " = " & Val(Codigo))
     End Sub
 
-    ' The quote keeps its customer and its two items, whose sum is its total (SP_TOTAL_ORCAMENTOS),
-    ' in the database and in the window when it is found again.
+    ' What a document saved with the items 1 x 10,00 and 2,5 x 5,00 shows when reopened and holds.
+    Private Shared Sub Conferir(Textos As List(Of String), Reaberto As String)
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Contains(String.Format(Reaberto, Codigo), Textos)
+        Assert.Equal({"Item: 1,00, 1,00, 10,00", "Item: 2,00, 2,50, 12,50", "Documento: 22,50"},
+                     Textos.Where(Function(t) t.StartsWith("Item: ") OrElse t.StartsWith("Documento: ")).Select(Function(t) System.Text.RegularExpressions.Regex.Replace(t, "[A-Z_]+ (?=[0-9])", "")))
+    End Sub
+
+    Private Shared Sub Orcar(Logon As Form)
+        Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotal"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL")
+    End Sub
+
+    ' The quote (Cadastros menu) keeps its customer and its two items, whose sum is its total
+    ' (SP_TOTAL_ORCAMENTOS), in the database and in the window when it is found again.
     <Fact>
     Public Sub Orcamento_GravadoComDoisItens_Reaberto()
-        Dim Textos = Programa.Executar(AddressOf Orcar)
-        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
-        Assert.Contains("Reaberto: " & Codigo & " 90 2 22,50", Textos)
-        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50", "Orçamento: CD_ENTIDADE 90,00, VL_TOTAL 22,50"},
-                     Textos.Where(Function(t) t.StartsWith("Item: ") OrElse t.StartsWith("Orçamento: ")))
+        Conferir(Programa.Executar(AddressOf Orcar), "Reaberto: {0} 90 2 22,50")
+    End Sub
+
+    ' A pre-sale is registered on a machine with no fiscal printer (PAF-ECF, requirement V): the
+    ' till's printer serial is none.
+    Private Shared Sub PreVender(Logon As Form)
+        Programa.Principal().Show()
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Nr_Fabricacao").SetValue(Nothing, "")
+        Documento("mnu_Cadastros_Pre_Venda", "frm_Pre_Venda", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_PDV_PRE_VENDA", "CD_PRE_VENDA", "CD_PRODUTO, NR_QUANTIDADE, VL_TOTAL")
+    End Sub
+
+    ' The pre-sale (Cadastros menu) likewise, its total summed by SP_TOTAL_PRE_VENDA.
+    <Fact>
+    Public Sub PreVenda_GravadaComDoisItens_Reaberta()
+        Conferir(Programa.Executar(AddressOf PreVender), "Reaberto: {0} 90 2 22,50")
     End Sub
 
 End Class
