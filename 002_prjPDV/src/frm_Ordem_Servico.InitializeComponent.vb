@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The layout half of frm_Ordem_Servico's designer, which the sources lack: it creates the
-''' controls the other designer files declare, the toolbar buttons on bar_Menu, the status labels
+''' controls the other designer files and frm_Ordem_Servico.vb declare, the toolbar buttons on bar_Menu, the status labels
 ''' on the status bar, the grid columns on the first grid, and the other fields one under the
 ''' other in columns, in declaration order.
 ''' </summary>
@@ -9,6 +9,31 @@ Partial Class frm_Ordem_Servico
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
+        Me.Label11 = New System.Windows.Forms.Label()
+        Me.Label17 = New System.Windows.Forms.Label()
+        Me.Label19 = New System.Windows.Forms.Label()
+        Me.Label21 = New System.Windows.Forms.Label()
+        Me.Label32 = New System.Windows.Forms.Label()
+        Me.Label37 = New System.Windows.Forms.Label()
+        Me.Label41 = New System.Windows.Forms.Label()
+        Me.Label42 = New System.Windows.Forms.Label()
+        Me.Label43 = New System.Windows.Forms.Label()
+        Me.Label44 = New System.Windows.Forms.Label()
+        Me.Label45 = New System.Windows.Forms.Label()
+        Me.Label46 = New System.Windows.Forms.Label()
+        Me.Label47 = New System.Windows.Forms.Label()
+        Me.Label48 = New System.Windows.Forms.Label()
+        Me.Label49 = New System.Windows.Forms.Label()
+        Me.Panel23 = New System.Windows.Forms.Panel()
+        Me.btn_Indicador_Venda = New System.Windows.Forms.Button()
+        Me.btn_Moeda = New System.Windows.Forms.Button()
+        Me.label_Moeda = New System.Windows.Forms.Label()
+        Me.lbl_Moeda = New System.Windows.Forms.Label()
+        Me.lbl_Vendedor_Indicador_Venda = New System.Windows.Forms.Label()
+        Me.pnlCotacao = New System.Windows.Forms.Panel()
+        Me.txt_Vendedor_Indicador_Venda = New System.Windows.Forms.TextBox()
+        Me.txt_VlCotacao = New System.Windows.Forms.TextBox()
+        Me.btn_Atualizar_Valor_Ultima_Cotacao = New System.Windows.Forms.ToolStripMenuItem()
         Me.txt_NrSerie = New System.Windows.Forms.TextBox()
         Me.Label22 = New System.Windows.Forms.Label()
         Me.txt_Modelo = New System.Windows.Forms.TextBox()
@@ -332,6 +357,8 @@ Partial Class frm_Ordem_Servico
         Me.Label26.Name = "Label26"
         Me.Label26.Location = New System.Drawing.Point(8, 424)
         Me.Controls.Add(Me.Label26)
+        Me.cmb_Enviar.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmb_Enviar.Items.AddRange(New Object() {"Não", "Sim"})
         Me.cmb_Enviar.Name = "cmb_Enviar"
         Me.cmb_Enviar.Location = New System.Drawing.Point(8, 448)
         Me.Controls.Add(Me.cmb_Enviar)
@@ -859,6 +886,80 @@ Partial Class frm_Ordem_Servico
         Me.txt_Moeda.Name = "txt_Moeda"
         Me.txt_Moeda.Location = New System.Drawing.Point(848, 832)
         Me.Controls.Add(Me.txt_Moeda)
+        Me.Label11.Name = "Label11"
+        Me.Label11.Location = New System.Drawing.Point(1064, 8)
+        Me.Controls.Add(Me.Label11)
+        Me.Label17.Name = "Label17"
+        Me.Label17.Location = New System.Drawing.Point(1064, 32)
+        Me.Controls.Add(Me.Label17)
+        Me.Label19.Name = "Label19"
+        Me.Label19.Location = New System.Drawing.Point(1064, 56)
+        Me.Controls.Add(Me.Label19)
+        Me.Label21.Name = "Label21"
+        Me.Label21.Location = New System.Drawing.Point(1064, 80)
+        Me.Controls.Add(Me.Label21)
+        Me.Label32.Name = "Label32"
+        Me.Label32.Location = New System.Drawing.Point(1064, 104)
+        Me.Controls.Add(Me.Label32)
+        Me.Label37.Name = "Label37"
+        Me.Label37.Location = New System.Drawing.Point(1064, 128)
+        Me.Controls.Add(Me.Label37)
+        Me.Label41.Name = "Label41"
+        Me.Label41.Location = New System.Drawing.Point(1064, 152)
+        Me.Controls.Add(Me.Label41)
+        Me.Label42.Name = "Label42"
+        Me.Label42.Location = New System.Drawing.Point(1064, 176)
+        Me.Controls.Add(Me.Label42)
+        Me.Label43.Name = "Label43"
+        Me.Label43.Location = New System.Drawing.Point(1064, 200)
+        Me.Controls.Add(Me.Label43)
+        Me.Label44.Name = "Label44"
+        Me.Label44.Location = New System.Drawing.Point(1064, 224)
+        Me.Controls.Add(Me.Label44)
+        Me.Label45.Name = "Label45"
+        Me.Label45.Location = New System.Drawing.Point(1064, 248)
+        Me.Controls.Add(Me.Label45)
+        Me.Label46.Name = "Label46"
+        Me.Label46.Location = New System.Drawing.Point(1064, 272)
+        Me.Controls.Add(Me.Label46)
+        Me.Label47.Name = "Label47"
+        Me.Label47.Location = New System.Drawing.Point(1064, 296)
+        Me.Controls.Add(Me.Label47)
+        Me.Label48.Name = "Label48"
+        Me.Label48.Location = New System.Drawing.Point(1064, 320)
+        Me.Controls.Add(Me.Label48)
+        Me.Label49.Name = "Label49"
+        Me.Label49.Location = New System.Drawing.Point(1064, 344)
+        Me.Controls.Add(Me.Label49)
+        Me.Panel23.Name = "Panel23"
+        Me.Panel23.Location = New System.Drawing.Point(1064, 368)
+        Me.Controls.Add(Me.Panel23)
+        Me.btn_Indicador_Venda.Name = "btn_Indicador_Venda"
+        Me.btn_Indicador_Venda.Location = New System.Drawing.Point(1064, 392)
+        Me.Controls.Add(Me.btn_Indicador_Venda)
+        Me.btn_Moeda.Name = "btn_Moeda"
+        Me.btn_Moeda.Location = New System.Drawing.Point(1064, 416)
+        Me.Controls.Add(Me.btn_Moeda)
+        Me.label_Moeda.Name = "label_Moeda"
+        Me.label_Moeda.Location = New System.Drawing.Point(1064, 440)
+        Me.Controls.Add(Me.label_Moeda)
+        Me.lbl_Moeda.Name = "lbl_Moeda"
+        Me.lbl_Moeda.Location = New System.Drawing.Point(1064, 464)
+        Me.Controls.Add(Me.lbl_Moeda)
+        Me.lbl_Vendedor_Indicador_Venda.Name = "lbl_Vendedor_Indicador_Venda"
+        Me.lbl_Vendedor_Indicador_Venda.Location = New System.Drawing.Point(1064, 488)
+        Me.Controls.Add(Me.lbl_Vendedor_Indicador_Venda)
+        Me.pnlCotacao.Name = "pnlCotacao"
+        Me.pnlCotacao.Location = New System.Drawing.Point(1064, 512)
+        Me.Controls.Add(Me.pnlCotacao)
+        Me.txt_Vendedor_Indicador_Venda.Name = "txt_Vendedor_Indicador_Venda"
+        Me.txt_Vendedor_Indicador_Venda.Location = New System.Drawing.Point(1064, 536)
+        Me.Controls.Add(Me.txt_Vendedor_Indicador_Venda)
+        Me.txt_VlCotacao.Name = "txt_VlCotacao"
+        Me.txt_VlCotacao.Location = New System.Drawing.Point(1064, 560)
+        Me.Controls.Add(Me.txt_VlCotacao)
+        Me.btn_Atualizar_Valor_Ultima_Cotacao.Name = "btn_Atualizar_Valor_Ultima_Cotacao"
+        Me.btn_Detalhamento.DropDownItems.Add(Me.btn_Atualizar_Valor_Ultima_Cotacao)
         Me.Controls.Add(Me.bar_Menu)
         Me.bar_Menu.Items.Add(Me.btn_Novo)
         Me.bar_Menu.Items.Add(Me.btn_Editar)

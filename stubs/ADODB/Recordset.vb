@@ -135,6 +135,8 @@ Namespace ADODB
             Dim spelled As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
             For Each m As Match In Regex.Matches(sql, "[A-Za-z_][A-Za-z0-9_]*")
                 If Not spelled.ContainsKey(m.Value) Then spelled(m.Value) = m.Value
+                ' PostgreSQL cuts names at 63 characters: a longer one is given back whole.
+                If m.Value.Length > 63 AndAlso Not spelled.ContainsKey(m.Value.Substring(0, 63)) Then spelled(m.Value.Substring(0, 63)) = m.Value
             Next
             Return cn.Run(TSql.Rewrite(sql), params, cn.CommandTimeout,
                 Function(cmd)

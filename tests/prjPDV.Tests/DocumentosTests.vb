@@ -213,14 +213,17 @@ Public Class DocumentosTests
     End Sub
 
     ' Items typed in a document's items window, each with the user's keys New and Save: product,
-    ' quantity and unit price.
-    Private Shared Sub Itens(Nome As String, ParamArray Linhas As String()())
+    ' quantity and unit price, and the boxes Outros (name, text) the window asks of each item.
+    Private Shared Sub Itens(Nome As String, Outros As String()(), ParamArray Linhas As String()())
         ClientesTests.NaJanela(Nome, Sub(Janela)
                                          For Each Linha In Linhas
                                              ClientesTests.Tecla(Janela, "Cd_Novo")
                                              ClientesTests.Digitar(Janela, "txt_Produto", Linha(0))
                                              ClientesTests.Digitar(Janela, "txt_NrQuantidade", Linha(1))
                                              ClientesTests.Digitar(Janela, "txt_VlUnitario", Linha(2))
+                                             For Each Campo In Outros
+                                                 ClientesTests.Digitar(Janela, Campo(0), Campo(1))
+                                             Next
                                              ClientesTests.Tecla(Janela, "Cd_Salvar")
                                          Next
                                          Fechar(Janela)
@@ -232,7 +235,8 @@ Public Class DocumentosTests
     ' (the window's menu item btn_Detalhamento_Itens), and the document found again by its code;
     ' the boxes Lidos of the document found are noted, then its items (Itens) and its row (Documento)
     ' are read from the tables Tabela and Tabela_Itens by their key Chave and deleted.
-    Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String)
+    Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
+                                 Optional Nome_Itens As String = "_Itens", Optional Menu_Itens As String = "btn_Detalhamento_Itens", Optional Outros As String()() = Nothing)
         Cliente()
         Dim Principal = Programa.Principal()
         Principal.Show()
@@ -244,9 +248,11 @@ Public Class DocumentosTests
                                          Next
                                          ClientesTests.Tecla(Janela, "Cd_Salvar")
                                          Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
-                                         Itens(Nome & "_Itens", {"1", "1", "10"}, {"2", "2,5", "5"})
-                                         ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                                         Itens(Nome & Nome_Itens, If(Outros, {}), {"1", "1", "10"}, {"2", "2,5", "5"})
+                                         ClientesTests.Menu(Janela, Menu_Itens)
                                          ClientesTests.Tecla(Janela, "Cd_Cancelar")
+                                         ' The code box is entered (its GotFocus keeps the text it had) and typed in.
+                                         GetType(Control).GetMethod("OnGotFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Janela.Controls.Find("txt_Codigo", True).Single(), {EventArgs.Empty})
                                          ClientesTests.Digitar(Janela, "txt_Codigo", Codigo)
                                          Programa.Anotar("Reaberto: " & String.Join(" ", Lidos.Select(Function(c) ClientesTests.Texto(Janela, c))))
                                          Fechar(Janela)
@@ -292,6 +298,17 @@ Public Class DocumentosTests
     <Fact>
     Public Sub PreVenda_GravadaComDoisItens_Reaberta()
         Conferir(Programa.Executar(AddressOf PreVender), "Reaberto: {0} 90 2 22,50")
+    End Sub
+
+    Private Shared Sub Ordenar(Logon As Form)
+        Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})})
+    End Sub
+
+    ' The service order (Cadastros menu) likewise, each item with its technician (the seed's employee).
+    <Fact>
+    Public Sub OrdemServico_GravadaComDoisItens_Reaberta()
+        Conferir(Programa.Executar(AddressOf Ordenar), "Reaberto: {0} 90 2 22,50")
     End Sub
 
 End Class
