@@ -183,4 +183,35 @@ Public Class InventarioTests
         Assert.Equal("|3|100,0000|30,0000|70,0000|", String.Join("|", parcelas(2)))
     End Sub
 
+    ' A purchase of 10 and a sale of 4 of one lot of a product give the product's line, the lot's
+    ' line with its name, a line per movement and the lot's entries, exits and balance.
+    <Fact>
+    Public Sub KardexLote_GravaMovimentosDoLoteComSaldo()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9761)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9761)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9761)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9761)
+                         Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = ?", 9761)
+                         Executar("DELETE FROM DBO.TBL_LOTES WHERE CD_LOTE = ?", 9761)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_LOTES (CD_LOTE, DS_LOTE) VALUES (?, 'LOTE 97A')", 9761)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, X_ATIVO) VALUES (?, 'VACINA 97', 1)", 9761)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_ENTRADA, NR_DOCUMENTO) VALUES (?, 1, 1, 4, '2025-10-05', 561)", 9761)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, CD_LOTE, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, 1, 9761, 9761, 10, 2.5)", 9761)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO) VALUES (?, 1, 1, 1, '2025-10-20', 762)", 9761)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, CD_LOTE, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, 1, 9761, 9761, 4, 7)", 9761)
+
+        Dim linhas = Exportar(18, Path.Combine(Path.GetTempPath(), "jalneMex_lotes"), "01/10/2025")
+        limpar()
+
+        Dim produto = Array.IndexOf(linhas, "|1|9761|VACINA 97|")
+        Assert.Equal({"|2|9761|LOTE 97A|",
+                      "|3|1|1|NF ENTRADA||561|05/10/2025|N|2,5000|4|ESCRITORIO CONTABIL PADRAO|10,0000|0,0000|",
+                      "|3|1|1|NF VENDA||762|20/10/2025|N|7,0000|1|EMPRESA PADRAO LTDA|0,0000|4,0000|",
+                      "|9|9761|9761|10,0000|4,0000|6,0000|"}, linhas.Skip(produto + 1).Take(4))
+    End Sub
+
 End Class
