@@ -1,6 +1,13 @@
 -- exportacoes (issue 20): what 004's exports and imports read that the schema and seed lack.
 -- Loaded after schema.sql, seed.sql and the earlier area files.
 
+-- A date compared with a date's text (DT_ENTRADA BETWEEN CONVERT(VARCHAR, '2025-10-01', 102) AND ...),
+-- as SQL Server converts the text to the date.
+CREATE FUNCTION timestamp_ge_text(timestamp, text) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT $1 >= $2::timestamp';
+CREATE FUNCTION timestamp_le_text(timestamp, text) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT $1 <= $2::timestamp';
+CREATE OPERATOR >= (LEFTARG = timestamp, RIGHTARG = text, FUNCTION = timestamp_ge_text);
+CREATE OPERATOR <= (LEFTARG = timestamp, RIGHTARG = text, FUNCTION = timestamp_le_text);
+
 -- frm_Exportar_Inventario types 3 and 4 (contas a pagar / a receber): each instalment with what
 -- was paid or received on it, and the entities' advances; the run's rows per user.
 CREATE VIEW SRE_FINANCEIRO_TITULOS_APAGAR AS
@@ -383,6 +390,45 @@ CREATE TABLE TMP_FATURAMENTO_DEVOLUCOES (
 );
 CREATE TABLE TMP_FATURAMENTO_CARTEIRA_FORMA_PAGAMENTO (CD_USUARIO integer);
 CREATE VIEW SRE_TMP_FATURAMENTO AS SELECT * FROM TMP_FATURAMENTO;
+
+-- frm_Exportar_Inventario type 6 (compras por fornecedor): the items of the purchase notes with
+-- their note's supplier, wallet and payment form (CFOP and nature from the item's CME); the run's
+-- rows per user.
+CREATE VIEW SRE_REL_COMPRAS AS
+SELECT e.CD_ENTRADA, e.CD_ENTRADA AS CD_LANCAMENTO, i.CD_ITEM, e.CD_EMPRESA, e.CD_FILIAL, e.CD_STATUS,
+  i.CD_MATERIAL, NULL::varchar AS NR_PLACA, i.CD_CME, i.CD_LOTE, NULL::integer AS CD_CONTA_CONTABIL,
+  e.CD_FORNECEDOR AS CD_ENTIDADE, e.CD_TRANSPORTADOR, e.CD_CARTEIRA, e.CD_FORMA_PAGAMENTO,
+  COALESCE(i.DS_MATERIAL, m.DS_MATERIAL) AS DS_MATERIAL, i.DS_UNIDADE, c.CD_CFOP_CONTRIBUINTE::varchar AS DS_CFOP,
+  NULL::varchar AS DS_EXTENSAO, c.DS_CME AS DS_NATUREZA, e.DT_EMISSAO, e.DT_ENTRADA, e.NR_DOCUMENTO,
+  COALESCE(i.NR_QUANTIDADE, 0) AS NR_QUANTIDADE, 1 AS NR_INDICE, COALESCE(i.VL_UNITARIO, 0) AS VL_UNITARIO,
+  COALESCE(i.VL_TOTAL, 0) AS VL_TOTAL, COALESCE(i.VL_BASE_ICMS, 0) AS VL_BASE_ICMS,
+  COALESCE(i.VL_BASE_ICMS_SUBST, 0) AS VL_BASE_ICMS_SUBST, COALESCE(i.VL_ICMS, 0) AS VL_ICMS,
+  COALESCE(i.VL_ICMS_SUBST, 0) AS VL_ICMS_SUBST, 0::numeric(18,4) AS VL_PIS, 0::numeric(18,4) AS VL_COFINS,
+  COALESCE(i.VL_IPI, 0) AS VL_IPI, COALESCE(i.VL_FRETE, 0) AS VL_FRETEAP, COALESCE(i.VL_FRETENF, 0) AS VL_FRETENF,
+  COALESCE(i.VL_SEGURO, 0) AS VL_SEGURO, COALESCE(i.VL_OUTRAS, 0) AS VL_OUTRAS,
+  COALESCE(i.VL_DESCONTO, 0) AS VL_DESCONTO, 0::numeric(18,4) AS VL_FUNRURAL,
+  NULL::integer AS NR_QUALIFICACAO_FORNECEDOR, NULL::timestamp AS DT_ACEITE_MERCADORIA,
+  NULL::integer AS CD_USUARIO_CONFERENTE, NULL::integer AS CD_USUARIO_COMPRADOR,
+  NULL::varchar AS DS_OBSERVACAO_QUALIFICACAO, NULL::varchar AS DS_LOGIN_CONFERENTE,
+  NULL::varchar AS DS_USUARIO_COMPRADOR
+FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA e JOIN TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS i ON i.CD_ENTRADA = e.CD_ENTRADA
+LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = i.CD_MATERIAL
+LEFT JOIN TBL_CME c ON c.CD_CME = i.CD_CME;
+
+CREATE TABLE TMP_COMPRAS (
+  CD_USUARIO integer, CD_ENTRADA integer, CD_ITEM integer, CD_EMPRESA integer, CD_FILIAL integer,
+  CD_MATERIAL integer, NR_PLACA varchar, CD_CME integer, CD_LOTE integer, CD_CONTA_CONTABIL integer,
+  CD_FORNECEDOR integer, CD_TRANSPORTADOR integer, CD_CARTEIRA integer, CD_FORMA_PAGAMENTO integer,
+  DS_MATERIAL varchar, DS_UNIDADE varchar, DS_CFOP varchar, DS_EXTENSAO varchar, DS_NATUREZA_OPERACAO varchar,
+  DT_EMISSAO timestamp, DT_ENTRADA timestamp, NR_DOCUMENTO integer, NR_QUANTIDADE numeric(18,4),
+  NR_QUANTIDADE_PESO numeric(18,4), VL_UNITARIO numeric(18,4), VL_TOTAL_PRODUTOS numeric(18,4),
+  VL_BASE_ICMS numeric(18,4), VL_BASE_ICMS_SUBST numeric(18,4), VL_ICMS numeric(18,4),
+  VL_ICMS_SUBSTITUICAO numeric(18,4), VL_PIS numeric(18,4), VL_COFINS numeric(18,4), VL_IPI numeric(18,4),
+  VL_FRETEAP numeric(18,4), VL_FRETENF numeric(18,4), VL_SEGURO numeric(18,4), VL_OUTRAS numeric(18,4),
+  VL_DESCONTO numeric(18,4), VL_FUNRURAL numeric(18,4), NR_QUALIFICACAO_FORNECEDOR integer,
+  DT_ACEITE_MERCADORIA timestamp, CD_USUARIO_CONFERENTE integer, CD_USUARIO_COMPRADOR integer,
+  DS_OBSERVACAO_QUALIFICACAO varchar, DS_LOGIN_CONFERENTE varchar, DS_USUARIO_COMPRADOR varchar
+);
 
 -- Company 1's accounting-export settings (frm_Exportar_Contabilidade warns without them): every
 -- record of the export file on, the tax system's web-service options off.

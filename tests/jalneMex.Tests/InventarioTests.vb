@@ -214,4 +214,30 @@ Public Class InventarioTests
                       "|9|9761|9761|10,0000|4,0000|6,0000|"}, linhas.Skip(produto + 1).Take(4))
     End Sub
 
+    ' Two purchase notes of a supplier in the period give the supplier's line, a line per note item
+    ' with its wallet, payment form, dates and quantity, the supplier's totals and the grand total.
+    <Fact>
+    Public Sub ComprasFornecedor_GravaNotasDoFornecedorComTotais()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (?, ?)", 9771, 9772)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA IN (?, ?)", 9771, 9772)
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9771)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE) VALUES (?, 'ATACADISTA 97')", 9771)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_CARTEIRA, CD_FORMA_PAGAMENTO, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO) VALUES " &
+                 "(?, 1, 1, 9771, 1, 1, 2, '2025-10-02', '2025-10-03', 571), (?, 1, 1, 9771, 1, 1, 2, '2025-10-10', '2025-10-11', 572)", 9771, 9772)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (?, 1, 9771, 10, 2.5, 25), (?, 1, 9771, 4, 5, 20)", 9771, 9772)
+
+        Dim linhas = Exportar(6, Path.Combine(Path.GetTempPath(), "jalneMex_compras"), "01/10/2025")
+        limpar()
+
+        Dim fornecedor = Array.IndexOf(linhas, "|1|9771|ATACADISTA 97")
+        Assert.Equal({"|2|1|9771|571|CARTEIRA|DINHEIRO|02/10/2025|03/10/2025|10,0000|",
+                      "|2|1|9772|572|CARTEIRA|DINHEIRO|10/10/2025|11/10/2025|4,0000|",
+                      "|3|14,0000|45,0000"}, linhas.Skip(fornecedor + 1).Take(3))
+        Assert.Equal("|9|45,0000|", linhas.Last())
+    End Sub
+
 End Class
