@@ -51,8 +51,8 @@ Namespace ADODB
                                                                End Function)
             ' [name] -> name, or "name" where it holds spaces.
             s = Regex.Replace(s, "\[([^\]]*)\]", Function(m) If(Regex.IsMatch(m.Groups(1).Value, "^\w+$"), m.Groups(1).Value, """" & m.Groups(1).Value & """"))
-            ' A number run into the next keyword (1AND): T-SQL reads them apart, PostgreSQL refuses.
-            s = Regex.Replace(s, "(?<![\w.])(\d+)(?=(AND|OR)\b)", "$1 ", RegexOptions.IgnoreCase)
+            ' A number run into the next keyword (1AND, 1GROUP): T-SQL reads them apart, PostgreSQL refuses.
+            s = Regex.Replace(s, "(?<![\w.])(\d+)(?=(AND|OR|GROUP|ORDER)\b)", "$1 ", RegexOptions.IgnoreCase)
             ' Table hints.
             s = Regex.Replace(s, "\bWITH\s*\(\s*(NOLOCK|ROWLOCK|UPDLOCK|HOLDLOCK|READPAST|NOWAIT|READUNCOMMITTED)(\s*,\s*\w+)*\s*\)|\(\s*NOLOCK\s*\)", "", RegexOptions.IgnoreCase)
             ' MASTER.DBO.SYSPROCESSES -> DBO.SYSPROCESSES (no cross-database names in PostgreSQL; db/ has the views).

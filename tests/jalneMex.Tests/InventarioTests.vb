@@ -240,4 +240,35 @@ Public Class InventarioTests
         Assert.Equal("|9|45,0000|", linhas.Last())
     End Sub
 
+    ' A purchase of 10 into a warehouse and a sale of 4 from it give the product's line, the
+    ' warehouse's line with its name, a line per movement and the warehouse's entries, exits and balance.
+    <Fact>
+    Public Sub KardexAlmoxarifado_GravaMovimentosDoAlmoxarifadoComSaldo()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9781)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9781)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9781)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9781)
+                         Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = ?", 9781)
+                         Executar("DELETE FROM DBO.TBL_MATERIAIS_ALMOXARIFADO WHERE CD_ALMOXARIFADO = ?", 9781)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ALMOXARIFADO (CD_ALMOXARIFADO, CD_EMPRESA, CD_FILIAL, DS_ALMOXARIFADO) VALUES (?, 1, 1, 'DEPOSITO 97')", 9781)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL) VALUES (?, 'CIMENTO 97')", 9781)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_ENTRADA, NR_DOCUMENTO) VALUES (?, 1, 1, 4, '2025-10-05', 581)", 9781)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, CD_ALMOXARIFADO, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, 1, 9781, 9781, 10, 2.5)", 9781)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO) VALUES (?, 1, 1, 1, '2025-10-20', 782)", 9781)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, CD_ALMOXARIFADO, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, 1, 9781, 9781, 4, 7)", 9781)
+
+        Dim linhas = Exportar(17, Path.Combine(Path.GetTempPath(), "jalneMex_almoxarifado"), "01/10/2025")
+        limpar()
+
+        Dim produto = Array.IndexOf(linhas, "|1|9781|CIMENTO 97")
+        Assert.Equal({"|2|9781|DEPOSITO 97",
+                      "|3|1|1|NF ENTRADA|9781|05/10/2025|10,0000|0,0000|",
+                      "|3|1|1|NF VENDA|9781|20/10/2025|0,0000|4,0000|",
+                      "|9|9781|9781|10,0000|4,0000|6,0000|"}, linhas.Skip(produto + 1).Take(4))
+    End Sub
+
 End Class
