@@ -271,4 +271,30 @@ Public Class InventarioTests
                       "|9|9781|9781|10,0000|4,0000|6,0000|"}, linhas.Skip(produto + 1).Take(4))
     End Sub
 
+    ' A finished production order making 5 of a product from 10 and 2 of two materials gives the
+    ' product's line with its cost, a line per material consumed, and the consumed and produced totals.
+    <Fact>
+    Public Sub OrdemProducao_GravaProdutoEOQueConsumiu()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_ORDEM_PRODUCAO_CONSUMO WHERE CD_ENTRADA = ?", 9791)
+                         Executar("DELETE FROM DBO.TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO WHERE CD_ENTRADA = ?", 9791)
+                         Executar("DELETE FROM DBO.TBL_ORDEM_PRODUCAO WHERE CD_ENTRADA = ?", 9791)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_ENTRADA) VALUES (?, 1, 1, 1, '2025-10-08')", 9791)
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO (CD_ENTRADA, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE_PRODUZIDA) VALUES (?, 1, 9791, 'BOLO 97', 'UN', 5)", 9791)
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO_CONSUMO (CD_ENTRADA, CD_ITEM, CD_ITEM_PRODUZIDO, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE_APONTADA, VL_CUSTO_TOTAL_QUANTIDADE_APONTADA) VALUES " &
+                 "(?, 1, 1, 9792, 'FARINHA 97', 'KG', 10, 30), (?, 2, 1, 9793, 'OVOS 97', 'DZ', 2, 12.5)", 9791, 9791)
+
+        Dim linhas = Exportar(13, Path.Combine(Path.GetTempPath(), "jalneMex_producao"), "01/10/2025")
+        limpar()
+
+        Dim produto = Array.IndexOf(linhas, "|1|9791|BOLO 97|UN|5,0000|42,5000|")
+        Assert.Equal({"|2|9792|FARINHA 97|KG|10,0000|30,0000|",
+                      "|2|9793|OVOS 97|DZ|2,0000|12,5000|",
+                      "|3|12,0000|42,5000|",
+                      "|4|5,0000|42,5000|"}, linhas.Skip(produto + 1).Take(4))
+    End Sub
+
 End Class
