@@ -297,4 +297,38 @@ Public Class InventarioTests
                       "|4|5,0000|42,5000|"}, linhas.Skip(produto + 1).Take(4))
     End Sub
 
+    ' Two coupons of a printer under one reduction Z give the printer's line, the reduction's line
+    ' with its net sale, the product's line, a line per coupon with its values and the totals, and
+    ' what the reduction's net sale differs from the coupons'.
+    <Fact>
+    Public Sub ReducaoZ_GravaCuponsDaReducaoComDiferenca()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9801, 9802)
+                         Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9801, 9802)
+                         Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_LANCAMENTO = ?", 9801)
+                         Executar("DELETE FROM DBO.TBL_PDV_IMPRESSORAS WHERE CD_IMPRESSORA = ?", 98)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_PDV_IMPRESSORAS (CD_IMPRESSORA, DS_IMPRESSORA) VALUES (?, 'ECF 98')", 98)
+        Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, DT_MOVIMENTO, VL_VENDA_LIQUIDA) VALUES (?, 1, 1, 98, '2025-10-15', 31)", 9801)
+        Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_IMPRESSORA, CD_REDUCAO_Z, DT_CUPOM_FISCAL, NR_CUPOM_FISCAL) VALUES " &
+                 "(?, 1, 1, 2, 2, 98, 9801, '2025-10-15', 801), (?, 1, 1, 2, 2, 98, 9801, '2025-10-15', 802)", 9801, 9802)
+        Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, AL_ICMS, VL_ICMS) VALUES " &
+                 "(?, 1, 9801, 'SABAO 98', 2, 10, 20, 18, 3.6), (?, 1, 9801, 'SABAO 98', 1, 10, 10, 18, 1.8)", 9801, 9802)
+
+        Dim linhas = Exportar(15, Path.Combine(Path.GetTempPath(), "jalneMex_reducaoz"), "01/10/2025")
+        limpar()
+
+        Dim impressora = Array.IndexOf(linhas, "|1|98|ECF 98|")
+        Assert.Equal({"|2|9801|15/10/2025|31,0000|",
+                      "|3|9801|SABAO 98",
+                      "|4|1|801|15/10/2025|2-CONSUMIDOR FINAL|2,0000|20,0000|18,0000|3,6000|0,0000|20,0000|",
+                      "|4|1|802|15/10/2025|2-CONSUMIDOR FINAL|1,0000|10,0000|18,0000|1,8000|0,0000|10,0000|",
+                      "|5|3,0000|30,0000|0|5,4000|0,0000|30,0000|",
+                      "|9|3,0000|30,0000|5,4000|0,0000|30,0000|31,0000",
+                      "|10|1,0000",
+                      "|7|18,0000|30,0000|"}, linhas.Skip(impressora + 1).Take(8))
+    End Sub
+
 End Class
