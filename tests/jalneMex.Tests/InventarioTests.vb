@@ -331,4 +331,39 @@ Public Class InventarioTests
                       "|7|18,0000|30,0000|"}, linhas.Skip(impressora + 1).Take(8))
     End Sub
 
+    ' Two coupons of a product in the period give the product's line, a line per coupon with its
+    ' value, ICMS base, rate and tax, and the product's and the file's totals; a return of it on
+    ' another note (document type of return 7) gives the returns' section and what is left.
+    <Fact>
+    Public Sub CupomFiscalConferencia_GravaCuponsEDevolucoesDoProduto()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9811, 9812)
+                         Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9811, 9812)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9811)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9811)
+                         Executar("DELETE FROM DBO.TBL_TIPO_DOCUMENTOS WHERE CD_TIPODOCUMENTO = ?", 98)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_TIPO_DOCUMENTOS (CD_TIPODOCUMENTO, DS_TIPODOCUMENTO, CD_TIPO_DEVOLUCAO, NR_FINALIDADE_NFE) VALUES (?, 'DEVOLUCAO DE VENDA', 7, 4)", 98)
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, CD_TIPODOCUMENTO, NR_FINALIDADE_NFE, DT_EMISSAO, NR_DOCUMENTO) VALUES (?, 1, 1, 2, 2, 98, 4, '2025-10-18', 813)", 9811)
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_CFOP, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_BASE_ICMS, AL_ICMS, VL_ICMS) VALUES (?, 1, 9811, 'DETERGENTE 98', '1.202', 1, 10, 10, 10, 18, 1.8)", 9811)
+        Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, DT_CUPOM_FISCAL, NR_CUPOM_FISCAL) VALUES " &
+                 "(?, 1, 1, 2, 2, '2025-10-16', 811), (?, 1, 1, 2, 2, '2025-10-17', 812)", 9811, 9812)
+        Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_CFOP, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_BASE_ICMS, AL_ICMS, VL_ICMS) VALUES " &
+                 "(?, 1, 9811, 'DETERGENTE 98', '5.102', 2, 10, 20, 20, 18, 3.6), (?, 1, 9811, 'DETERGENTE 98', '5.102', 1, 10, 10, 10, 18, 1.8)", 9811, 9812)
+
+        Dim linhas = Exportar(16, Path.Combine(Path.GetTempPath(), "jalneMex_cupons"), "01/10/2025")
+        limpar()
+
+        Dim produto = Array.IndexOf(linhas, "|1|9811|DETERGENTE 98")
+        Assert.Equal({"|2|9811|16/10/2025|811|2|CONSUMIDOR FINAL|5.102|20,0000|20,0000|18,0000|3,6000|0,0000|0,0000|",
+                      "|2|9812|17/10/2025|812|2|CONSUMIDOR FINAL|5.102|10,0000|10,0000|18,0000|1,8000|0,0000|0,0000|",
+                      "|3|30,0000|30,0000|18,0000|5,4000|0,0000|0,0000|"}, linhas.Skip(produto + 1).Take(3))
+        Dim devolucao = Array.IndexOf(linhas, "|11|9811|DETERGENTE 98")
+        Assert.Equal({"|12|9811|18/10/2025|813|2|CONSUMIDOR FINAL|1.202|10,0000|10,0000|18,0000|1,8000|0,0000|0,0000|",
+                      "|13|10,0000|10,0000|18,0000|1,8000|0,0000|0,0000|"}, linhas.Skip(devolucao + 1).Take(2))
+        Assert.Equal("|20|30,0000|10,0000|20,0000|", linhas.Last())
+    End Sub
+
 End Class
