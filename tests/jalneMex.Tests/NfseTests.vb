@@ -83,7 +83,7 @@ Public Class NfseTests
         Dim nfse = Preparar()
         Dim certificado = Certificado_Teste()
         Try
-          Using New FechaMensagens
+          Using mensagens As New FechaMensagens
             Assert.True(nfse.XML_RPS(CStr(Lancamento), "15", "GINFES", Cnpj_Filial, certificado.Subject, "3550308"))
 
             Dim gerado As New XmlDocument
@@ -105,7 +105,7 @@ Public Class NfseTests
             Assert.Equal("22333444000105", rps.SelectSingleNode("n:Tomador/n:IdentificacaoTomador/n:CpfCnpj/n:Cnpj", ns).InnerText)
             Assert.Equal("3550308", rps.SelectSingleNode("n:Tomador/n:Endereco/n:CodigoMunicipio", ns).InnerText)
 
-            Assert.NotEqual("", nfse.Assinar_XML("15", Arquivo("Geradas"), certificado.Subject, "Assinadas", "Id", 0, Cnpj_Filial))
+            Assert.True(nfse.Assinar_XML("15", Arquivo("Geradas"), certificado.Subject, "Assinadas", "Id", 0, Cnpj_Filial) <> "", String.Join(" | ", mensagens.Textos))
 
             Dim assinado As New XmlDocument With {.PreserveWhitespace = True}
             assinado.Load(Arquivo("Assinadas"))

@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports Xunit
 
 ''' <summary>
@@ -341,9 +341,11 @@ Public Class EcfTests
         Dim Coluna As String = Nothing
         Responder("frm_Usuarios_Configuracao_Grid", Sub(f)
                                                         Dim Grade = CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
-                                                        Coluna = CStr(Grade.Rows(0).Cells("CD_ID").Value)
+                                                        ' Row 1 (the order of the rows follows the updates of earlier loads).
+                                                        Dim Fila = Grade.Rows.Cast(Of DataGridViewRow).First(Function(r) CInt(r.Cells("CD_ID").Value) = 1)
+                                                        Coluna = CStr(Fila.Cells("CD_ID").Value)
                                                         ' The box unticked, as the grid commits it to the row it shows.
-                                                        Dim Linha = CType(Grade.Rows(0).DataBoundItem, DataRowView)
+                                                        Dim Linha = CType(Fila.DataBoundItem, DataRowView)
                                                         Linha("X_VISIVEL") = False
                                                         Linha.EndEdit()
                                                         CType(f.GetType().GetProperty("btn_Salvar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(f), ToolStripItem).PerformClick()
