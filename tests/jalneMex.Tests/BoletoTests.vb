@@ -123,7 +123,9 @@ Public Class SerasaTests
 
     ' Two debts of a company customer included in PEFIN, due in October 2025, give the header with
     ' the branch's contact and the next file number, a record each with the debtor, value and
-    ' contract, and the trailer; the debts and the settings are marked with that number.
+    ' contract, and the trailer; the debts and the settings are marked with that number. The second
+    ' debt's notice carries its slip: a slip record follows it with the bank, the typeable line, the
+    ' assignor, agency and account, due date, document and nosso número the slip was printed with.
     <Fact>
     Public Sub Pefin_GravaCadaInclusaoEMarcaARemessa()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
@@ -138,14 +140,21 @@ Public Class SerasaTests
                          Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = ?", 9791)
                          Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = ?", 9791)
                          Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9791)
+                         Executar("DELETE FROM DBO.TMP_BOLETOS WHERE CD_LANCAMENTO = ?", 9791)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_BOLETOS_CONVENIOS WHERE CD_CONVENIO = ?", 97)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_BACEN WHERE NR_BANCO = '756'")
                      End Sub
         limpar()
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, DS_ENDERECO, DS_BAIRRO, NR_CEP, CD_CIDADE, NR_DDD, NR_TELEFONE) VALUES (?, 'DEVEDORA 97 LTDA', '33.444.555/0001-81', 'RUA 97', 'CENTRO', '01002-000', 3550308, '11', '3333-4444')", 9791)
-        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS) VALUES (?, 1, 1, 9791, '2025-09-01', 979, 2)", 9791)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_CONTA_CORRENTE_BACEN (NR_BANCO, DS_BANCO) VALUES ('756', 'SICOOB')")
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_BOLETOS_CONVENIOS (CD_CONVENIO, NR_BANCO, NR_AGENCIA, NR_CONTA_CORRENTE, NR_CARTEIRA) VALUES (?, 756, '3069-1', '12345-6', '9')", 97)
+        Executar("INSERT INTO DBO.TMP_BOLETOS (CD_USUARIO, CD_CONVENIO, CD_LANCAMENTO, NR_PARCELA, NR_NOSSO_NUMERO, NR_NOSSO_NUMERO_DV, NR_CABNUMERICO) VALUES (1, 97, ?, 2, 97912, '4', '75691306900123456789012345678901234567890123456')", 9791)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_CONVENIO, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS) VALUES (?, 1, 1, 9791, 97, '2025-09-01', 979, 2)", 9791)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (?, 1, '2025-10-01', 150.25), (?, 2, '2025-10-15', 80.5)", 9791, 9791)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_PEFIN_CONFIGURACOES (CD_EMPRESA, CD_FILIAL, NR_SEQUENCIAL, NUMERO_DIAS_VENCIMENTO_TITULO, DS_NOME_CONTATO, DS_RAMAL_CONTATO, DS_LOGON) VALUES (1, 1, 4, 5, 'MARIA', '12', 'LOG97')")
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_PEFIN_OCORRENCIAS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_LANCAMENTO, NR_PARCELA, NR_OPERACAO, DS_NATUREZA, NR_CONTRATO, DT_OCORRENCIA, VL_OCORRENCIA) " &
                  "VALUES (1, 1, ?, ?, 1, 1, 'DP', 'CT979', '2025-10-01', 150.25), (1, 1, ?, ?, 2, 1, 'DP', 'CT979', '2025-10-15', 80.5)", 9791, 9791, 9791, 9791)
+        Executar("UPDATE DBO.TBL_FINANCEIRO_PEFIN_OCORRENCIAS SET NR_TIPO_COMUNICADO = 1 WHERE CD_ENTIDADE = ? AND NR_PARCELA = 2", 9791)
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_pefin")
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
         Directory.CreateDirectory(pasta)
@@ -166,14 +175,21 @@ Public Class SerasaTests
         limpar()
 
         Dim linhas = File.ReadAllLines(Directory.GetFiles(pasta).Single())
-        Assert.Equal(4, linhas.Length)
+        Assert.Equal(6, linhas.Length)
         Assert.StartsWith("0011222333", linhas(0))
         Assert.Contains("MARIA".PadRight(70) & "SERASA-CONVEM04000005E" & Space(7) & "LOG97", linhas(0))
         Assert.Equal({"1I00018120251001" & Space(8) & "DP ", "1I00018120251015" & Space(8) & "DP "}, linhas.Skip(1).Take(2).Select(Function(l) l.Substring(0, 27)))
         Assert.All(linhas.Skip(1).Take(2), Sub(l) Assert.Contains("J1033444555000181", l))
         Assert.Contains("CENTRO              SAO PAULO                SP01002000000000000015025CT9791 ", linhas(1))
         Assert.Contains("SP01002000000000000008050CT9792 ", linhas(2))
-        Assert.Equal("9" & Space(592) & "0000004", linhas(3))
+        Assert.StartsWith("27560" & "SICOOB".PadLeft(15) & "75691306900123456789012345678901234567890123456", linhas(3))
+        Assert.Contains("J1011222333000181EMPRESA PADRAO LTDA" & "30691123456".PadLeft(25 + 21), linhas(3))
+        Assert.Contains("979".PadLeft(25) & Space(5 + 3 + 17 + 3 + 8) & "979124".PadLeft(25) & "9".PadLeft(5), linhas(3))
+        Assert.Contains("000000000008050", linhas(3))
+        Assert.Contains("J1033444555000181DEVEDORA 97 LTDA ", linhas(3))
+        Assert.EndsWith("0000004", linhas(3))
+        Assert.Equal("3" & Space(592) & "0000005", linhas(4))
+        Assert.Equal("9" & Space(592) & "0000006", linhas(5))
         Assert.Equal(5, sequencia)
         Assert.Equal({5, 5}, remessas)
     End Sub
