@@ -188,7 +188,17 @@ Partial Public Class frm_Principal
 
             st_Status.Text = "Aguarde... Registrando Pagamento."
             If Variaveis.Codigo_Modelo_Impressora = 1 Then
-                Variaveis.ImpressoraECF.Cupom.EfetuarPagamento(Pagamento.Ds_Forma_Pagamento_ECF, CDec(Vl_Pagamento))
+                ' The printer takes payments once the receipt is subtotalled, with the sale's
+                ' discount or surcharge (Ctrl+F4), and totalled.
+                With Variaveis.ImpressoraECF.Cupom
+                    If Not .Status.SubTotalizado Then .SubTotalizar()
+                    If Not .Status.Totalizado Then
+                        If IsNumeric(Variaveis.Vl_Desconto) AndAlso CDec(Variaveis.Vl_Desconto) > 0 Then .DescontarSubTotal(Pririro.Fiscal.ECF.TipoAcrescimoDesconto.Valor, CDec(Variaveis.Vl_Desconto))
+                        If IsNumeric(Variaveis.Vl_Acrescimo) AndAlso CDec(Variaveis.Vl_Acrescimo) > 0 Then .AcrescerSubTotal(Pririro.Fiscal.ECF.TipoAcrescimoDesconto.Valor, CDec(Variaveis.Vl_Acrescimo))
+                        .Totalizar()
+                    End If
+                    .EfetuarPagamento(Pagamento.Ds_Forma_Pagamento_ECF, CDec(Vl_Pagamento))
+                End With
             End If
 
             Pagamentos_Cupom.Add(Pagamento)
@@ -213,10 +223,18 @@ Partial Public Class frm_Principal
                     CInt(st_PDV.Text), Item.Cd_Forma_Pagamento, CDec(Item.Vl_Pagamento), If(Item Is Pagamento, CDec(Vl_Troco), 0D))
             Next
 
-            If Variaveis.Codigo_Modelo_Impressora = 1 Then Variaveis.ImpressoraECF.Cupom.Fechar()
-
             ' The CPF/CNPJ the customer gave (Shift+I, or as the receipt opened) stays on the receipt.
             Dim Ds_CpfCnpj As String = If(Informou_Nr_CNPJ_Termina_Venda_Cupom <> "", Informou_Nr_CNPJ_Termina_Venda_Cupom, Informou_Nr_CNPJ_Inicio_Venda_Cupom)
+            If Variaveis.Codigo_Modelo_Impressora = 1 Then
+                ' One given once the receipt was open is printed with the closing's message; one
+                ' given as it opened went to the printer with the opening.
+                Dim Cliente_ECF As Pririro.Fiscal.ECF.Cliente = Variaveis.ImpressoraECF.Cupom.Cliente
+                If Ds_CpfCnpj <> "" AndAlso (Cliente_ECF Is Nothing OrElse Cliente_ECF.CpfCgc = "") Then
+                    Variaveis.ImpressoraECF.Cupom.Fechar(Pagamento.Ds_Forma_Pagamento_ECF, "CPF/CNPJ CONSUMIDOR: " & Ds_CpfCnpj)
+                Else
+                    Variaveis.ImpressoraECF.Cupom.Fechar()
+                End If
+            End If
             TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
                 "UPDATE DBO.TBL_PDV SET CD_STATUS = 2, CD_FORMA_PAGAMENTO = ?, VL_TOTAL_CUPOM = ?, VL_TROCO = ?, NR_ITENS = (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ? AND X_CANCELADO = 0), CD_USUARIOAT = ?, DT_ATUALIZACAO = GETDATE() WHERE CD_PDV = ?",
                 Pagamentos_Cupom(0).Cd_Forma_Pagamento, CDec(Vl_Total_Venda), CDec(Vl_Troco), CInt(st_PDV.Text), CInt(Variaveis.Codigo_Usuario), CInt(st_PDV.Text))

@@ -137,6 +137,24 @@ class Impressora:
             self.somar(chave, -valor)
             self.m["dia"]["cancelamento"][self.iss(chave)] += valor
 
+    def descontar_item(self, texto):
+        """Command 93: "A" (surcharge) or "D" (discount), the item's number (3 digits), then a
+        percentage of 4 digits or a value of 8."""
+        itens = self.m["cupom"]["itens"] if self.m["cupom"] else []
+        indice = int(texto[1:4] or 0) - 1
+        if not 0 <= indice < len(itens) or not itens[indice][2]:
+            return
+        chave, liquido, _ = itens[indice]
+        valor = int(texto[4:] or 0)
+        if len(texto[4:]) == 4:
+            valor = int(Decimal(liquido * valor) / 10000)
+        sinal = 1 if texto[:1] == "A" else -1
+        itens[indice][1] += sinal * valor
+        self.somar(chave, sinal * valor)
+        self.m["dia"]["acrescimo" if sinal > 0 else "desconto"][self.iss(chave)] += valor
+        if sinal > 0:
+            self.m["gt"] += valor
+
     def subtotal(self):
         cupom = self.m["cupom"]
         if cupom is None or not cupom["aberto"]:
@@ -144,7 +162,8 @@ class Impressora:
         return sum(v for _, v, valido in cupom["itens"] if valido) - cupom["desconto"] + cupom["acrescimo"]
 
     def fechamento(self, p):
-        """Command 20 (32): discount or surcharge on the subtotal, spread over the items' rates."""
+        """Command 20 (32), or 68 (104) of the new convention: discount or surcharge on the
+        subtotal, spread over the items' rates."""
         cupom = self.m["cupom"]
         texto = p.decode("latin-1")
         if cupom is None or not texto:
@@ -224,7 +243,9 @@ class Impressora:
                 self.cancelar_item(validos[-1])
         elif codigo == "1f":                                 # cancel item N
             self.cancelar_item(int(texto[:4] or 0) - 1)
-        elif codigo == "20":
+        elif codigo == "5d":
+            self.descontar_item(texto)
+        elif codigo in ("20", "68"):                        # old and new convention
             self.fechamento(p)
         elif codigo == "22" and m["cupom"]:                  # close the receipt
             m["cupom"]["aberto"] = False
@@ -269,6 +290,8 @@ class Impressora:
             "231b": lambda: bcd(ultima.get("movimento") or 0, 3),
             "2340": lambda: data_hora(m["ultimo_documento"]),
             "2303": lambda: bcd(m["gt"], 9),
+            # the day's flags: bit 0x01 while a fiscal receipt is open
+            "2311": lambda: bytes([1 if m["cupom"] and m["cupom"]["aberto"] else 0]),
             "1e": lambda: bcd(m["coo"], 3),
             "2337": lambda: bcd(m["ccf"], 3),
             "2307": lambda: bcd(m["gnf"], 3),

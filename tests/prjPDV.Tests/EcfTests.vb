@@ -134,16 +134,45 @@ Public Class EcfTests
         Assert.Contains("Caixa bloqueado por Redução Z.", Textos)
     End Sub
 
-    ' A day on the fiscal printer of stubs/ecf-printer (001): a receipt of two items paid in cash, a
-    ' second one cancelled (F6), then Leitura X and Redução Z; the reduction is recorded and the day's PAF-ECF file written.
+    ' A day on the fiscal printer of stubs/ecf-printer (001): the whole sale of the NFC-e till (three
+    ' items, an item discount with Ctrl+D, the third item cancelled with F4, the customer's CPF with
+    ' Shift+I, a total discount with Ctrl+F4, paid in cash), a second receipt cancelled (F6), then
+    ' Leitura X and Redução Z; the reduction is recorded and the day's PAF-ECF file written.
     Private Shared Sub VendaEReducaoZ(Principal As prj_PDV.frm_Principal)
         VendaCompletaTests.Ler(Principal, "7891234567895")
-        VendaCompletaTests.Ler(Principal, "7891234567901")
+        VendaCompletaTests.Ler(Principal, "7891234567901", "2")
+        VendaCompletaTests.Ler(Principal, "7891234567895")
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
         Try
+            Responder("frm_Descontos_Acrescimo_Item", Sub(f)
+                                                         f.Controls.Find("txt_NrItem", True).Single().Text = "1"
+                                                         CType(f.Controls.Find("X_DescValor", True).Single(), RadioButton).Checked = True
+                                                         f.Controls.Find("txt_Desconto", True).Single().Text = "1,00"
+                                                         CType(f.Controls.Find("Cmd_Confirmar", True).Single(), Button).PerformClick()
+                                                     End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.D)
+            Responder("frm_Cancelar_Item", Sub(f)
+                                              f.Controls.Find("txt_NrItem", True).Single().Text = "3"
+                                              CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                          End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.F4)
+            Responder("frm_Informar_CPF", Sub(f)
+                                             f.Controls.Find("txt_NrCNPJ", True).Single().Text = "52998224725"
+                                             f.Controls.Find("txt_Nome", True).Single().Text = "JOSE DA SILVA"
+                                             CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                         End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Shift Or Keys.I)
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
-            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
-            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            Responder("frm_Descontos", Sub(f)
+                                          CType(f.Controls.Find("X_DescValor", True).Single(), RadioButton).Checked = True
+                                          f.Controls.Find("txt_Desconto", True).Single().Text = "2,00"
+                                          CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                      End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.F4)
+            Programa.Anotar("A pagar: " & CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
+            VendaTests.AnotarLinhas("Item: ", "SELECT CD_ITEM, NR_QUANTIDADE, VL_TOTAL, VL_DESCONTO_ITEM, X_CANCELADO FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & " ORDER BY CD_ITEM")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, NR_ITENS, VL_DESCONTO, VL_TOTAL_CUPOM, VL_TROCO, NR_CPFCNPJ FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
             ' A second receipt, cancelled with F6 on the authorisation of a user who may.
             VendaCompletaTests.Ler(Principal, "7891234567895")
             Cupom &= ", " & VendaTests.Membro(Principal, "st_PDV").Text
@@ -164,10 +193,28 @@ Public Class EcfTests
     End Sub
 
     <Fact>
-    Public Sub Modelo1_VendaDeDoisItensLeituraXReducaoZEArquivoPaf()
+    Public Sub Modelo1_VendaCompletaLeituraXReducaoZEArquivoPaf()
+        Dim Log As String = Path.Combine(Path.GetTempPath(), "prjPDV.Tests", "comandos.log")
+        File.WriteAllText(Log, "")
         Dim Textos = NoCaixa(1, "BE030123456789012345", "VendaEReducaoZ")
+        Dim Comandos = File.ReadAllLines(Log).Select(Function(c) c.TrimEnd()).ToList()
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
-        Assert.Contains("Fechado: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 15,00, VL_TROCO 5,00", Textos)
+        ' The item discount (1,00 on item 1), the cancelled item 3 (kept, marked cancelled), the
+        ' CPF; 19,00 less the total discount of 2,00 is 17,00.
+        Assert.Contains("A pagar: 17,00", Textos)
+        Assert.Equal({"Item: CD_ITEM 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 1,00, X_CANCELADO False",
+                      "Item: CD_ITEM 2,00, NR_QUANTIDADE 2,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 0,00, X_CANCELADO False",
+                      "Item: CD_ITEM 3,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 0,00, X_CANCELADO True"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Contains("Fechado: CD_STATUS 2,00, NR_ITENS 2,00, VL_DESCONTO 2,00, VL_TOTAL_CUPOM 17,00, VL_TROCO 33,00, NR_CPFCNPJ 529.982.247-25", Textos)
+        ' The printer received them in the receipt's order: the item discount (93), the item
+        ' cancelled (31), the total discount on the subtotal (104) before the cash payment (72) and
+        ' the closing (34) with the customer's CPF.
+        Dim Venda = Comandos.Where(Function(c) {"09", "5d", "1f", "68", "48", "22"}.Contains(c.Substring(0, 2))).Take(8)
+        Assert.Equal({"09 1            PRODUTO PADRAO               FF0001000000010000000",
+                      "09 2            REFRIGERANTE LATA            FF0002000000005000000",
+                      "09 1            PRODUTO PADRAO               FF0001000000010000000",
+                      "5d D00100000100", "1f 0003", "68 d00000000000200", "48 0100000000005000",
+                      "22 CPF/CNPJ CONSUMIDOR: 529.982.247-25"}, Venda)
         Assert.Contains("CONFIRMA EMITIR A REDUÇÃO Z?", Textos)
         ' The printer's first reduction, at COO 4 (receipt, cancelled receipt, Leitura X, reduction), of today's movement.
         Assert.Equal({"Gravada: série BE030123456789012345, CRZ 1, COO 4, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
@@ -177,7 +224,10 @@ Public Class EcfTests
         Dim Caminho = Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")
         Dim Registros = File.ReadAllLines(Caminho).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
         Assert.Equal({"A2", "R03", "R04", "R05", "R06", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("A2"), 2, 3))).Distinct())
-        Assert.Equal({"PRODUTO PADRAO", "REFRIGERANTE LATA", "PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
+        ' The reduction's totals as the printer kept them: 17,00 sold in substitution, 3,00 of
+        ' discounts (item and subtotal), 20,00 cancelled (item 3 and the second receipt).
+        Assert.Equal({"F1 0000000001700", "DT 0000000000300", "Can-T 0000000002000"}, Registros.Where(Function(l) l.StartsWith("R03") AndAlso CLng(l.Substring(59, 13)) > 0).Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
+        Assert.Equal({"PRODUTO PADRAO", "REFRIGERANTE LATA", "PRODUTO PADRAO", "PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
         Assert.Equal({"LX", "RZ"}, Registros.Where(Function(l) l.StartsWith("R06")).Select(Function(l) l.Substring(71, 2)))
         ' R04: the receipt sold, then the cancelled one (COO and cancelled flag).
         Assert.Equal({"000000001 N", "000000002 S"}, Registros.Where(Function(l) l.StartsWith("R04")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(128, 1)))
