@@ -170,6 +170,21 @@ Public Class EcfTests
                                       End Sub)
             VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.F4)
             Programa.Anotar("A pagar: " & CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text)
+            ' The card by dial-up TEF, as a granted licence sets it: the network chosen in
+            ' frm_TEF_Discado; its manager's folders are installed (in the working folder, where Mono
+            ' puts a C:\ path) but the manager, an outside program, does not run.
+            For Each Pasta In {"C:/TEF_DIAL/REQ", "C:/TEF_DIAL/RESP"}
+                Directory.CreateDirectory(Pasta)
+            Next
+            Dim Modulo = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_TEF")
+            Modulo.SetValue(Nothing, "True")
+            Responder("frm_TEF_Discado", Sub(f) CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick())
+            Try
+                VendaCompletaTests.Pagar(Principal, "2 - ", CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text)
+            Finally
+                Modulo.SetValue(Nothing, "")
+            End Try
+            VendaTests.AnotarLinhas("Após cartão: ", "SELECT CD_STATUS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
             VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
             VendaTests.AnotarLinhas("Item: ", "SELECT CD_ITEM, NR_QUANTIDADE, VL_TOTAL, VL_DESCONTO_ITEM, X_CANCELADO FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & " ORDER BY CD_ITEM")
             VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, NR_ITENS, VL_DESCONTO, VL_TOTAL_CUPOM, VL_TROCO, NR_CPFCNPJ FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
@@ -202,6 +217,9 @@ Public Class EcfTests
         ' The item discount (1,00 on item 1), the cancelled item 3 (kept, marked cancelled), the
         ' CPF; 19,00 less the total discount of 2,00 is 17,00.
         Assert.Contains("A pagar: 17,00", Textos)
+        ' The card is refused (the TEF manager is not running) and the receipt stays open; cash closes it.
+        Assert.Contains("O GERENCIADOR PADRÃO NÃO ESTÁ ATIVO.", Textos)
+        Assert.Contains("Após cartão: CD_STATUS 1,00", Textos)
         Assert.Equal({"Item: CD_ITEM 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 1,00, X_CANCELADO False",
                       "Item: CD_ITEM 2,00, NR_QUANTIDADE 2,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 0,00, X_CANCELADO False",
                       "Item: CD_ITEM 3,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 0,00, X_CANCELADO True"}, Textos.Where(Function(t) t.StartsWith("Item: ")))

@@ -186,6 +186,14 @@ namespace Pririro.Fiscal.TEF
             }
         }
 
+        // A file of the manager's folders, on its full path: a drive path (C:\tef_dial\req) is
+        // relative under Mono, whose MONO_IOMAP maps the backslashes of a full path in every file
+        // operation but those of a relative one only when it writes.
+        private static string Arquivo(string pasta, string arquivo)
+        {
+            return Path.GetFullPath(pasta + @"\" + arquivo);
+        }
+
         private void ApagarArquivo(string arquivo)
         {
             try
@@ -464,9 +472,9 @@ namespace Pririro.Fiscal.TEF
 
         private Transacao EnviarSolicitacao(ArrayList bufferSolicitacao)
         {
-            string arquivoSolicitacao = this.pathSolicitacao + @"\" + this.arquivoSolicitacao;
-            string arquivoResposta = this.pathResposta + @"\" + this.arquivoResposta;
-            string arquivoStatus = this.pathResposta + @"\" + this.arquivoStatus;
+            string arquivoSolicitacao = Arquivo(this.pathSolicitacao, this.arquivoSolicitacao);
+            string arquivoResposta = Arquivo(this.pathResposta, this.arquivoResposta);
+            string arquivoStatus = Arquivo(this.pathResposta, this.arquivoStatus);
             this.EnviarArquivoSolicitacao(bufferSolicitacao, arquivoSolicitacao, arquivoResposta, arquivoStatus);
             return this.AguardarResposta(arquivoSolicitacao, arquivoResposta, arquivoStatus);
         }
@@ -478,9 +486,9 @@ namespace Pririro.Fiscal.TEF
 
         public bool GerenciadorAtivo(SolicitacaoAtivo solicitacao)
         {
-            string arquivoSolicitacao = this.pathSolicitacao + @"\" + this.arquivoSolicitacao;
-            string arquivoResposta = this.pathResposta + @"\" + this.arquivoResposta;
-            string arquivoStatus = this.pathResposta + @"\" + this.arquivoStatus;
+            string arquivoSolicitacao = Arquivo(this.pathSolicitacao, this.arquivoSolicitacao);
+            string arquivoResposta = Arquivo(this.pathResposta, this.arquivoResposta);
+            string arquivoStatus = Arquivo(this.pathResposta, this.arquivoStatus);
             try
             {
                 this.EnviarArquivoSolicitacao(solicitacao.Buffer, arquivoSolicitacao, arquivoResposta, arquivoStatus);
