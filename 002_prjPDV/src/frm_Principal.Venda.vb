@@ -1,4 +1,4 @@
-Partial Public Class frm_Principal
+﻿Partial Public Class frm_Principal
 
     ''' <summary>
     ''' Brings back the items of the sale still open at this till (st_PDV) after the program or the
@@ -215,15 +215,19 @@ Partial Public Class frm_Principal
 
             If Variaveis.Codigo_Modelo_Impressora = 1 Then Variaveis.ImpressoraECF.Cupom.Fechar()
 
-            ' The CPF/CNPJ the customer gave (Shift+I, or as the receipt opened) stays on the receipt.
+            ' The CPF/CNPJ the customer gave (Shift+I, or as the receipt opened) stays on the receipt,
+            ' with the name and address typed with it.
             Dim Ds_CpfCnpj As String = If(Informou_Nr_CNPJ_Termina_Venda_Cupom <> "", Informou_Nr_CNPJ_Termina_Venda_Cupom, Informou_Nr_CNPJ_Inicio_Venda_Cupom)
             TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
                 "UPDATE DBO.TBL_PDV SET CD_STATUS = 2, CD_FORMA_PAGAMENTO = ?, VL_TOTAL_CUPOM = ?, VL_TROCO = ?, NR_ITENS = (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ? AND X_CANCELADO = 0), CD_USUARIOAT = ?, DT_ATUALIZACAO = GETDATE() WHERE CD_PDV = ?",
                 Pagamentos_Cupom(0).Cd_Forma_Pagamento, CDec(Vl_Total_Venda), CDec(Vl_Troco), CInt(st_PDV.Text), CInt(Variaveis.Codigo_Usuario), CInt(st_PDV.Text))
             If Ds_CpfCnpj <> "" Then
                 TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
-                    "UPDATE DBO.TBL_PDV SET NR_CPFCNPJ = ?, X_INFORMOU_CPFCNPJ_CUPOM = 1 WHERE CD_PDV = ?", Ds_CpfCnpj, CInt(st_PDV.Text))
+                    "UPDATE DBO.TBL_PDV SET NR_CPFCNPJ = ?, X_INFORMOU_CPFCNPJ_CUPOM = 1, DS_ENTIDADE_PDV = ?, DS_ENDERECO_ENTIDADE_PDV = ? WHERE CD_PDV = ?",
+                    Ds_CpfCnpj, nomeClienteCpf & "", enderecoClienteCpf & "", CInt(st_PDV.Text))
             End If
+            ' The receipt's discount and surcharge spread over its items, and its taxes, as the document issued from it reads them.
+            CalcularImpostos()
 
             Call GravarMD5CupomFiscal()
             ' The NFC-e/SAT receipt is no longer open: the window may close again.

@@ -136,7 +136,8 @@ Public Class VendaCompletaTests
             VendaTests.AnotarLinhas("Pago: ", "SELECT CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
             VendaTests.AnotarLinhas("DANFE: ", "SELECT COUNT(*) AS ITENS, SUM(VL_TOTAL) AS TOTAL FROM DBO.TMP_NFE_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Cupom)
             VendaTests.AnotarLinhas("SAT: ", "SELECT NR_CUPOM_FISCAL, CD_STATUS_NFE_RETORNO, LEFT(NR_CHAVE_NFE, 5) AS CHAVE, LENGTH(NR_CHAVE_NFE) AS TAMANHO, " &
-                                    "POSITION('<dest><CPF>52998224725</CPF>' IN IM_XML) > 0 AS CPF FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+                                    "POSITION('<dest><CPF>52998224725</CPF><xNome>JOSE DA SILVA</xNome></dest>' IN IM_XML) > 0 AS CPF_NOME, " &
+                                    "POSITION('<vDescSubtot>2.00</vDescSubtot>' IN IM_XML) > 0 AS DESCONTO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
             VendaTests.AnotarLinhas("DANFE SAT: ", "SELECT COUNT(*) AS ITENS, SUM(VL_TOTAL) AS TOTAL FROM DBO.TMP_SAT_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Cupom)
         Finally
             GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_TEF_Dedicado").SetValue(Nothing, "")
@@ -365,8 +366,9 @@ Public Class VendaCompletaTests
     End Sub
 
     ' The whole sale of the NFC-e till on a SAT till (11): once paid, frm_SATCFe_Transmitir sends
-    ' the CF-e (with the customer's CPF) to the SAT device (the dllsat stand-in); the receipt keeps
-    ' the device's number, return code and access key, and its DANFE is printed.
+    ' the CF-e (with the CPF and the name typed at the till, and the total discount as the
+    ' subtotal's) to the SAT device (the dllsat stand-in); the receipt keeps the device's number,
+    ' return code and access key, and its DANFE is printed.
     <Fact>
     Public Sub SAT_VendaCompletaTransmiteCFe()
         Dim Textos = VenderComModelo(11, AddressOf VenderNaNFCe)
@@ -375,7 +377,7 @@ Public Class VendaCompletaTests
         Assert.Contains(Textos, Function(t) t.StartsWith("Fechado: CD_STATUS 2,00, VL_DESCONTO 2,00, VL_TOTAL_CUPOM 17,00, VL_TROCO 33,00, NR_ITENS 2,00, NR_CPFCNPJ 529.982.247-25, X_INFORMOU_CPFCNPJ_CUPOM True"))
         Assert.Contains("CF-e transmitida com sucesso para SAT.", Textos)
         Assert.Contains(Textos, Function(t) t.StartsWith("SAT: NR_CUPOM_FISCAL ") AndAlso Not t.StartsWith("SAT: NR_CUPOM_FISCAL 0,00") AndAlso
-                            t.EndsWith(", CD_STATUS_NFE_RETORNO 6000,00, CHAVE CFe35, TAMANHO 47,00, CPF True"))
+                            t.EndsWith(", CD_STATUS_NFE_RETORNO 6000,00, CHAVE CFe35, TAMANHO 47,00, CPF_NOME True, DESCONTO True"))
         Assert.Contains("DANFE SAT: ITENS 2,00, TOTAL 20,00", Textos)
     End Sub
 
