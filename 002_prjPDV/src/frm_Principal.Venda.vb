@@ -1,4 +1,4 @@
-﻿Partial Public Class frm_Principal
+Partial Public Class frm_Principal
 
     ''' <summary>
     ''' Brings back the items of the sale still open at this till (st_PDV) after the program or the
