@@ -223,7 +223,8 @@ Partial Public Class frm_Principal
                     CInt(st_PDV.Text), Item.Cd_Forma_Pagamento, CDec(Item.Vl_Pagamento), If(Item Is Pagamento, CDec(Vl_Troco), 0D))
             Next
 
-            ' The CPF/CNPJ the customer gave (Shift+I, or as the receipt opened) stays on the receipt.
+            ' The CPF/CNPJ the customer gave (Shift+I, or as the receipt opened) stays on the receipt,
+            ' with the name and address typed with it.
             Dim Ds_CpfCnpj As String = If(Informou_Nr_CNPJ_Termina_Venda_Cupom <> "", Informou_Nr_CNPJ_Termina_Venda_Cupom, Informou_Nr_CNPJ_Inicio_Venda_Cupom)
             If Variaveis.Codigo_Modelo_Impressora = 1 Then
                 ' One given once the receipt was open is printed with the closing's message; one
@@ -240,8 +241,11 @@ Partial Public Class frm_Principal
                 Pagamentos_Cupom(0).Cd_Forma_Pagamento, CDec(Vl_Total_Venda), CDec(Vl_Troco), CInt(st_PDV.Text), CInt(Variaveis.Codigo_Usuario), CInt(st_PDV.Text))
             If Ds_CpfCnpj <> "" Then
                 TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
-                    "UPDATE DBO.TBL_PDV SET NR_CPFCNPJ = ?, X_INFORMOU_CPFCNPJ_CUPOM = 1 WHERE CD_PDV = ?", Ds_CpfCnpj, CInt(st_PDV.Text))
+                    "UPDATE DBO.TBL_PDV SET NR_CPFCNPJ = ?, X_INFORMOU_CPFCNPJ_CUPOM = 1, DS_ENTIDADE_PDV = ?, DS_ENDERECO_ENTIDADE_PDV = ? WHERE CD_PDV = ?",
+                    Ds_CpfCnpj, nomeClienteCpf & "", enderecoClienteCpf & "", CInt(st_PDV.Text))
             End If
+            ' The receipt's discount and surcharge spread over its items, and its taxes, as the document issued from it reads them.
+            CalcularImpostos()
 
             Call GravarMD5CupomFiscal()
             ' The NFC-e/SAT receipt is no longer open: the window may close again.
