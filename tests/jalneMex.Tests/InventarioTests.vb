@@ -366,4 +366,36 @@ Public Class InventarioTests
         Assert.Equal("|20|30,0000|10,0000|20,0000|", linhas.Last())
     End Sub
 
+    ' A sales note of two items and a purchase note of the period give a line per document with its
+    ' origin, date and entity, a line per item with its taxes, and the document's totals.
+    <Fact>
+    Public Sub RelatorioFiscal_GravaNotasDeSaidaEEntradaComImpostos()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9821)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9821)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9821)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9821)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO) VALUES (?, 1, 1, 2, 2, '2025-10-21', 821)", 9821)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_ICMS, VL_PIS, VL_COFINS, VL_IPI) VALUES " &
+                 "(?, 1, 9821, 'CANETA 98', 'UN', 4, 5, 20, 3.6, 0.33, 1.52, 1), (?, 2, 9822, 'LAPIS 98', 'UN', 10, 1, 10, 1.8, 0, 0, 0)", 9821, 9821)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO) VALUES (?, 1, 1, 4, 2, '2025-10-02', '2025-10-03', 822)", 9821)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_ICMS, VL_FRETENF) VALUES (?, 1, 9821, 'CANETA 98', 'CX', 2, 30, 60, 7.2, 5)", 9821)
+
+        Dim linhas = Exportar(9, Path.Combine(Path.GetTempPath(), "jalneMex_fiscal"), "01/10/2025")
+        limpar()
+
+        Dim venda = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|821|"))
+        Dim compra = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|822|"))
+        Assert.Equal({"|1|821|NFV|21/10/2025|CONSUMIDOR FINAL|UN|",
+                      "|2||9821|CANETA 98|UN|5,0000|0,0000|3,6000|0,0000|0,3300|1,5200|0,0000|",
+                      "|2||9822|LAPIS 98|UN|1,0000|0,0000|1,8000|0,0000|0,0000|0,0000|0,0000|",
+                      "|3|5,4000|0,0000|0,3300|1,5200|0,0000|0,0000|1,0000|0,0000|0,0000|14,0000|30,0000|0,0000|31,0000|"}, linhas.Skip(venda).Take(4))
+        Assert.Equal({"|1|822|ENC|03/10/2025|ESCRITORIO CONTABIL PADRAO|CX|",
+                      "|2||9821|CANETA 98|CX|30,0000|0,0000|7,2000|0,0000|0,0000|0,0000|0,0000|",
+                      "|3|7,2000|0,0000|0,0000|0,0000|0,0000|5,0000|0,0000|0,0000|0,0000|2,0000|60,0000|0,0000|65,0000|"}, linhas.Skip(compra).Take(3))
+    End Sub
+
 End Class
