@@ -398,4 +398,30 @@ Public Class InventarioTests
                       "|3|7,2000|0,0000|0,0000|0,0000|0,0000|5,0000|0,0000|0,0000|0,0000|2,0000|60,0000|0,0000|65,0000|"}, linhas.Skip(compra).Take(3))
     End Sub
 
+    ' A sale of 3 of a product whose last purchase, before the period, paid ICMS ST on 10 gives the
+    ' customer's state, the sale's line with that purchase and the ST to refund for the 3 sold.
+    <Fact>
+    Public Sub RessarcimentoIcms_GravaVendaComAUltimaCompraEOStARessarcir()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9831)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9831)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9831)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9831)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, NR_SERIE_NF) VALUES (?, 1, 1, 4, 2, '2025-10-22', 831, '1')", 9831)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_ICMS) VALUES (?, 1, 9831, 'TINTA 98', 'GL', 3, 50, 150, 27)", 9831)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO, NR_SERIE_DANFE) VALUES (?, 1, 1, 1, 2, '2025-09-09', '2025-09-10', 832, '2')", 9831)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, DS_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_ICMS, VL_ICMS_SUBST, AL_MARGEM_SUBST, VL_IPI) VALUES (?, 1, 9831, 'TINTA 98', 10, 30, 300, 36, 20, 40, 15)", 9831)
+
+        Dim linhas = Exportar(10, Path.Combine(Path.GetTempPath(), "jalneMex_ressarcimento"), "01/10/2025")
+        limpar()
+
+        Dim venda = Array.FindIndex(linhas, Function(l) l.StartsWith("|2|22/10/2025|831/1|"))
+        Assert.Equal({"|1| ----SP ----",
+                      "|2|22/10/2025|831/1|9831|TINTA 98|3,0000|150,0000|-------|10/09/2025|832/2|11.222.333/0001-81|30,0000|15,0000|40,0000|36,0000|20,0000|6,0000|"},
+                     linhas.Skip(venda - 1).Take(2))
+    End Sub
+
 End Class
