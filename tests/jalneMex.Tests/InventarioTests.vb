@@ -424,4 +424,36 @@ Public Class InventarioTests
                      linhas.Skip(venda - 1).Take(2))
     End Sub
 
+    ' A purchase note's cost split and a receivable's split of the period under one management account
+    ' and cost centre give the account's line, a line per split with its supplier or customer,
+    ' percentage and value (the purchase going out, the receivable coming in), and the account's
+    ' totals; the cost centres' file lists the same splits under the centre (which has no name here).
+    <Fact>
+    Public Sub CustosContaGerencial_GravaDesdobramentosDaConta()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_LANCAMENTO = ? AND CD_ORIGEM IN (1, 4)", 9841)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9841)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = ?", 9841)
+                         Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS_GERENCIAL WHERE CD_CONTA_GERENCIAL = ?", 9841)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_CONTABIL_PLANO_CONTAS_GERENCIAL (CD_CONTA_GERENCIAL, DS_CONTA_GERENCIAL, DS_CLASSIFICACAO) VALUES (?, 'MANUTENCAO 98', '3.1')", 9841)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_ENTRADA, NR_DOCUMENTO) VALUES (?, 1, 1, 4, '2025-10-06', 841)", 9841)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, DS_REFERENTE) VALUES (?, 1, 1, 1, '2025-10-07', 842, 'SERVICO')", 9841)
+        Executar("INSERT INTO DBO.TBL_CUSTOS_DESDOBRADOS (CD_LANCAMENTO, CD_ORIGEM, CD_ITEM, CD_EMPRESA, CD_FILIAL, CD_CONTA_GERENCIAL, DT_LANCAMENTO, NR_DOCUMENTO, NR_PERCENTUAL, VL_CUSTO) VALUES " &
+                 "(?, 1, 1, 1, 1, 9841, '2025-10-06', 841, 60, 120), (?, 4, 1, 1, 1, 9841, '2025-10-07', 842, 100, 75.5)", 9841, 9841)
+        Executar("UPDATE DBO.TBL_CUSTOS_DESDOBRADOS SET CD_CENTRO_CUSTO = 98 WHERE CD_LANCAMENTO = ? AND CD_ORIGEM IN (1, 4)", 9841)
+
+        Dim linhas = Exportar(11, Path.Combine(Path.GetTempPath(), "jalneMex_custos"), "01/10/2025")
+        Dim centros = Exportar(12, Path.Combine(Path.GetTempPath(), "jalneMex_centros"), "01/10/2025")
+        limpar()
+
+        Dim movimentos = {"|2|1|841|06/10/2025||ESCRITORIO CONTABIL PADRAO|60,0000|0,0000|120,0000|",
+                          "|2|1|842|07/10/2025||EMPRESA PADRAO LTDA|100,0000|75,5000|0,0000|",
+                          "|3|75,5000|120,0000|"}
+        Assert.Equal(movimentos, linhas.Skip(Array.IndexOf(linhas, "|1|9841|MANUTENCAO 98") + 1).Take(3))
+        Assert.Equal(movimentos, centros.Skip(Array.IndexOf(centros, "|1|98||") + 1).Take(3))
+    End Sub
+
 End Class
