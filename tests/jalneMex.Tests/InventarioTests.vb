@@ -456,4 +456,35 @@ Public Class InventarioTests
         Assert.Equal(movimentos, centros.Skip(Array.IndexOf(centros, "|1|98||") + 1).Take(3))
     End Sub
 
+    ' An account that held 100 before the period, a receipt of 150,25 on the 10th and a payment of 40
+    ' on the 20th give the account's line, each day's opening balance, its movement with its origin
+    ' and sign, the day's total and closing balance, and the final balance.
+    <Fact>
+    Public Sub ExtratoContaCorrente_GravaMovimentosESaldosDaConta()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO = ?", 9851)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = ?", 9851)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_BAIXAS WHERE CD_LANCAMENTO = ?", 9851)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_LANCAMENTO = ?", 9851)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_LANCAMENTO = ?", 9851)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE WHERE CD_CONTA_CORRENTE = ?", 9851)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_CONTA_CORRENTE (CD_CONTA_CORRENTE, DS_CONTA_CORRENTE) VALUES (?, 'BANCO 98')", 9851)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CONTA_CORRENTE, DT_LANCAMENTO, DS_REFERENTE, VL_ENTRADA, VL_SAIDA) VALUES (?, 1, 1, 9851, '2025-09-15', 'DEPOSITO', 100, 0)", 9851)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS, DS_REFERENTE) VALUES (?, 1, 1, 1, '2025-10-01', 851, 1, 'VENDA 851')", 9851)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS (CD_LANCAMENTO, NR_PARCELA, CD_EMPRESA, CD_CONTA_CORRENTE, CD_CONTA_CONTABIL, DT_PAGAMENTO, VL_PAGAMENTO) VALUES (?, 1, 1, 9851, 11, '2025-10-10', 150.25)", 9851)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_APAGAR (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS, DS_REFERENTE) VALUES (?, 1, 1, 4, '2025-10-02', 852, 1, 'ALUGUEL 852')", 9851)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_APAGAR_BAIXAS (CD_LANCAMENTO, NR_PARCELA, CD_CONTA_CORRENTE, CD_CONTA_CONTABIL, DT_PAGAMENTO, VL_PAGAMENTO) VALUES (?, 1, 9851, 22, '2025-10-20', 40)", 9851)
+
+        Dim linhas = Exportar(5, Path.Combine(Path.GetTempPath(), "jalneMex_extrato"), "01/10/2025")
+        limpar()
+
+        Assert.Equal({"|1|9851|BANCO 98", "|2|100,0000|",
+                      "|3|1|11|CRB|9851|10/10/2025|VENDA 851|150,2500|+|", "|4|150,2500||5|250,2500|",
+                      "|2|250,2500|", "|3|1|22|CPB|9851|20/10/2025|ALUGUEL 852|-40,0000|-|", "|4|-40,0000||5|210,2500|",
+                      "|9|210,2500"}, linhas.Skip(Array.IndexOf(linhas, "|1|9851|BANCO 98")).Take(8))
+    End Sub
+
 End Class
