@@ -487,4 +487,60 @@ Public Class InventarioTests
                       "|9|210,2500"}, linhas.Skip(Array.IndexOf(linhas, "|1|9851|BANCO 98")).Take(8))
     End Sub
 
+    ' Two suppliers' purchase orders of one product in the period give the product's line, a line
+    ' per order with its supplier, quantity and value, and the product's and the file's totals.
+    <Fact>
+    Public Sub OrdemCompra_GravaOrdensDoProdutoPorFornecedor()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_ORDEM_COMPRA_ITENS WHERE CD_ORDEM_COMPRA IN (?, ?)", 9861, 9862)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_ORDEM_COMPRA WHERE CD_ORDEM_COMPRA IN (?, ?)", 9861, 9862)
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (?, ?)", 9861, 9862)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE) VALUES (?, 'FORNECEDOR 9861'), (?, 'FORNECEDOR 9862')", 9861, 9862)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_ORDEM_COMPRA (CD_ORDEM_COMPRA, CD_EMPRESA, CD_FILIAL, CD_STATUS, CD_ENTIDADE, DT_EMISSAO) VALUES " &
+                 "(?, 1, 1, 1, 9861, '2025-10-06'), (?, 1, 1, 1, 9862, '2025-10-31')", 9861, 9862)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_ORDEM_COMPRA_ITENS (CD_ORDEM_COMPRA, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES " &
+                 "(?, 1, 9861, 'CIMENTO 98', 'SC', 10, 30, 300), (?, 1, 9861, 'CIMENTO 98', 'SC', 4, 32.5, 130)", 9861, 9862)
+
+        Dim linhas = Exportar(7, Path.Combine(Path.GetTempPath(), "jalneMex_ordem_compra"), "01/10/2025")
+        limpar()
+
+        Dim produto = Array.IndexOf(linhas, "|1|9861|CIMENTO 98")
+        Assert.Equal({"|2|1|9861|9861|FORNECEDOR 9861|10,0000|300,0000|", "|2|1|9862|9862|FORNECEDOR 9862|4,0000|130,0000|"},
+                     linhas.Skip(produto + 1).Take(2).OrderBy(Function(l) l))
+        Assert.Equal("|3|14,0000|430,0000", linhas(produto + 3))
+    End Sub
+
+    ' Two customers' requisitions of the period, one with a product and a service, give a line
+    ' per customer, its requisition with date, status, quantity and value, the customer's totals
+    ' and the file's.
+    <Fact>
+    Public Sub RequisicaoCliente_GravaRequisicoesDeCadaCliente()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_REQUISICAO_SERVICOS WHERE CD_REQUISICAO IN (?, ?)", 9871, 9872)
+                         Executar("DELETE FROM DBO.TBL_REQUISICAO_ITENS WHERE CD_REQUISICAO IN (?, ?)", 9871, 9872)
+                         Executar("DELETE FROM DBO.TBL_REQUISICAO WHERE CD_REQUISICAO IN (?, ?)", 9871, 9872)
+                         Executar("DELETE FROM DBO.TBL_STATUS_GLOBAL WHERE CD_STATUS = ?", 98)
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (?, ?)", 9871, 9872)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE) VALUES (?, 'CLIENTE 9871'), (?, 'CLIENTE 9872')", 9871, 9872)
+        Executar("INSERT INTO DBO.TBL_STATUS_GLOBAL (CD_STATUS, DS_STATUS) VALUES (?, 'ABERTA')", 98)
+        Executar("INSERT INTO DBO.TBL_REQUISICAO (CD_REQUISICAO, CD_EMPRESA, CD_FILIAL, CD_STATUS, CD_ENTIDADE, DT_EMISSAO, DT_ENTREGA) VALUES " &
+                 "(?, 1, 1, 98, 9871, '2025-10-03', '2025-10-09'), (?, 1, 1, 98, 9872, '2025-10-31', '2025-11-05')", 9871, 9872)
+        Executar("INSERT INTO DBO.TBL_REQUISICAO_ITENS (CD_REQUISICAO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES " &
+                 "(?, 1, 9871, 'TINTA 98', 3, 20, 60), (?, 1, 9871, 'TINTA 98', 1, 20, 20)", 9871, 9872)
+        Executar("INSERT INTO DBO.TBL_REQUISICAO_SERVICOS (CD_REQUISICAO, CD_ITEM, CD_SERVICO, DS_SERVICO, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (?, 1, 9872, 'PINTURA 98', 2, 45, 90)", 9871)
+
+        Dim linhas = Exportar(14, Path.Combine(Path.GetTempPath(), "jalneMex_requisicao"), "01/10/2025")
+        limpar()
+
+        Assert.Equal({"|1|9871|CLIENTE 9871", "|2|1|9871|03/10/2025|09/10/2025|98-ABERTA|5,0000|150,0000|", "|3|5,0000|150,0000|",
+                      "|1|9872|CLIENTE 9872", "|2|1|9872|31/10/2025|05/11/2025|98-ABERTA|1,0000|20,0000|", "|3|1,0000|20,0000|",
+                      "|9|6,0000|170,0000|"}, linhas.Skip(Array.IndexOf(linhas, "|1|9871|CLIENTE 9871")))
+    End Sub
+
 End Class
