@@ -150,3 +150,16 @@ CREATE TABLE TBL_ORDEM_SERVICO_ITENS_LOG (
 CREATE FUNCTION procedure_ordem_servico_item_paf_ecf(p_ordem integer, p_item integer, p_tipo text, p_impressora integer) RETURNS void LANGUAGE sql AS $$
   INSERT INTO TBL_ORDEM_SERVICO_ITENS_LOG (CD_ID_ITEM, CD_ITEM, CD_ORDEM, DT_LANCAMENTO, X_CANCELADO)
   SELECT CD_ID, CD_ITEM, CD_ORDEM, now(), X_CANCELADO FROM TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = p_ordem AND CD_ITEM = p_item $$;
+
+-- A quote's services beside its items (the counter quote's grid lists both): the service's net
+-- price and total after its discount; its cost is the one typed.
+CREATE VIEW SEL_ORCAMENTOS_SERVICOS AS SELECT b.*,
+  NULL::numeric(18,4) AS VL_VENDA,
+  NULL::numeric(18,4) AS PR_LUCRO_CALCULADO,
+  NULL::numeric(18,4) AS PR_MARGEM_CALCULADA,
+  NULL::numeric(18,4) AS VL_MARGEM_CALCULADA,
+  0::numeric(18,4) AS VL_DESCONTO_RATEADO,
+  CASE WHEN COALESCE(b.NR_QUANTIDADE, 0) = 0 THEN b.VL_UNITARIO ELSE round((COALESCE(b.VL_TOTAL, 0) - COALESCE(b.VL_DESCONTO, 0)) / b.NR_QUANTIDADE, 4) END AS VL_UNITARIO_LIQUIDO,
+  COALESCE(b.VL_TOTAL, 0) - COALESCE(b.VL_DESCONTO, 0) AS VL_TOTAL_LIQUIDO,
+  b.VL_CUSTO_DIGITADO AS VL_CUSTO_FINAL
+FROM TBL_ORCAMENTOS_SERVICOS b;

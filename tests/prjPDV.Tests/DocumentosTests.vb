@@ -212,17 +212,24 @@ Public Class DocumentosTests
         ClientesTests.Fechar(Janela)
     End Sub
 
+    ' A box entered, as the user enters it (its GotFocus keeps the text it had, which its Validating
+    ' compares), typed into and left.
+    Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
+        GetType(Control).GetMethod("OnGotFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Janela.Controls.Find(Nome, True).Single(), {EventArgs.Empty})
+        ClientesTests.Digitar(Janela, Nome, Texto)
+    End Sub
+
     ' Items typed in a document's items window, each with the user's keys New and Save: product,
     ' quantity and unit price, and the boxes Outros (name, text) the window asks of each item.
     Private Shared Sub Itens(Nome As String, Outros As String()(), ParamArray Linhas As String()())
         ClientesTests.NaJanela(Nome, Sub(Janela)
                                          For Each Linha In Linhas
                                              ClientesTests.Tecla(Janela, "Cd_Novo")
-                                             ClientesTests.Digitar(Janela, "txt_Produto", Linha(0))
-                                             ClientesTests.Digitar(Janela, "txt_NrQuantidade", Linha(1))
-                                             ClientesTests.Digitar(Janela, "txt_VlUnitario", Linha(2))
+                                             Digitar(Janela, "txt_Produto", Linha(0))
+                                             Digitar(Janela, "txt_NrQuantidade", Linha(1))
+                                             Digitar(Janela, "txt_VlUnitario", Linha(2))
                                              For Each Campo In Outros
-                                                 ClientesTests.Digitar(Janela, Campo(0), Campo(1))
+                                                 Digitar(Janela, Campo(0), Campo(1))
                                              Next
                                              ClientesTests.Tecla(Janela, "Cd_Salvar")
                                          Next
@@ -232,7 +239,8 @@ Public Class DocumentosTests
 
     ' A document's window, opened by the main window's menu item Menu: a new document for the test's
     ' customer typed in its boxes Campos (name, text) and saved, two items typed in its items window
-    ' (the window's menu item btn_Detalhamento_Itens), and the document found again by its code;
+    ' (Nome & Nome_Itens, opened by the window's menu item Menu_Itens, each item with the boxes
+    ' Outros), and the document found again by its code;
     ' the boxes Lidos of the document found are noted, then its items (Itens) and its row (Documento)
     ' are read from the tables Tabela and Tabela_Itens by their key Chave and deleted.
     Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
@@ -244,16 +252,14 @@ Public Class DocumentosTests
         ClientesTests.NaJanela(Nome, Sub(Janela)
                                          ClientesTests.Tecla(Janela, "Cd_Novo")
                                          For Each Campo In Campos
-                                             ClientesTests.Digitar(Janela, Campo(0), Campo(1))
+                                             Digitar(Janela, Campo(0), Campo(1))
                                          Next
                                          ClientesTests.Tecla(Janela, "Cd_Salvar")
                                          Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
                                          Itens(Nome & Nome_Itens, If(Outros, {}), {"1", "1", "10"}, {"2", "2,5", "5"})
                                          ClientesTests.Menu(Janela, Menu_Itens)
                                          ClientesTests.Tecla(Janela, "Cd_Cancelar")
-                                         ' The code box is entered (its GotFocus keeps the text it had) and typed in.
-                                         GetType(Control).GetMethod("OnGotFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Janela.Controls.Find("txt_Codigo", True).Single(), {EventArgs.Empty})
-                                         ClientesTests.Digitar(Janela, "txt_Codigo", Codigo)
+                                         Digitar(Janela, "txt_Codigo", Codigo)
                                          Programa.Anotar("Reaberto: " & String.Join(" ", Lidos.Select(Function(c) ClientesTests.Texto(Janela, c))))
                                          Fechar(Janela)
                                      End Sub)
