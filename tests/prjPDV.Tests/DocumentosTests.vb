@@ -268,6 +268,8 @@ Public Class DocumentosTests
         VendaTests.AnotarLinhas("Item: ", "SELECT " & Colunas & " FROM DBO." & Tabela & "_ITENS WHERE " & Chave & " = " & Val(Codigo) & " ORDER BY CD_ITEM")
         VendaTests.AnotarLinhas("Documento: ", "SELECT VL_TOTAL FROM DBO." & Tabela & " WHERE " & Chave & " = " & Val(Codigo))
         VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & "_ITENS WHERE " & Chave & " = " & Val(Codigo))
+        ' Quotes and service orders log their items for PAF-ECF's register D4.
+        If Tabela <> "TBL_PDV_PRE_VENDA" Then VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS_LOG WHERE CD_ORCAMENTO = " & Val(Codigo))
         VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE " & Chave & " = " & Val(Codigo))
     End Sub
 
