@@ -355,6 +355,141 @@ Public Class ClientesTests
         Assert.Equal({"Aberta: Cadastro Simplificado de Clientes", "Aberta: Digitação de Cheques Recebidos - Terceiros", "Aberta: AUTORIZAÇÃO"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
     End Sub
 
+    ' The file dialog (Mono's CommonDialog form) answered with a file, once it shows.
+    Private Shared Sub Escolher(Arquivo As String)
+        Dim Relogio As New Timer With {.Interval = 300}
+        AddHandler Relogio.Tick, Sub()
+                                     Dim Dialogo = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(j) j.GetType().FullName.Contains("DialogForm") AndAlso j.Visible)
+                                     If Dialogo Is Nothing Then Return
+                                     Relogio.Dispose()
+                                     Dim Todos As New List(Of Control)
+                                     Dim Pilha As New Stack(Of Control)(Dialogo.Controls.Cast(Of Control))
+                                     Do While Pilha.Count > 0
+                                         Todos.Add(Pilha.Pop())
+                                         For Each c As Control In Todos.Last().Controls
+                                             Pilha.Push(c)
+                                         Next
+                                     Loop
+                                     Todos.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Arquivo
+                                     Todos.OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                                 End Sub
+        Relogio.Start()
+    End Sub
+
+    ' The customer's documents (Importar Documento): a folder saved from the import window's folder
+    ' link, then a file chosen, named and saved into it.
+    Private Shared Sub Importar(Logon As Form)
+        Dim Arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "contrato.txt")
+        IO.File.WriteAllText(Arquivo, "CONTRATO DE CREDITO")
+        Dim Clientes = Cliente()
+        NaJanela("frm_Importar_Arquivos", Sub(Documentos)
+                                              NaJanela("frm_Biblioteca_Documentos_Pastas", Sub(Pastas)
+                                                                                               Tecla(Pastas, "Cd_Novo")
+                                                                                               Digitar(Pastas, "txt_Pasta", "CONTRATOS")
+                                                                                               Tecla(Pastas, "Cd_Salvar")
+                                                                                           End Sub)
+                                              Dim Link = Documentos.Controls.Find("lkb_Pasta", True).Single()
+                                              GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Link, {New LinkLabelLinkClickedEventArgs(Nothing)})
+                                              Digitar(Documentos, "txt_Pasta", "1")
+                                              Digitar(Documentos, "txt_Arquivo", "CONTRATO")
+                                              Escolher(Arquivo)
+                                              CType(Documentos.Controls.Find("btn_Buscar", True).Single(), Button).PerformClick()
+                                              Tecla(Documentos, "Cd_Salvar")
+                                              Programa.Anotar(String.Format("Documentos do cliente: {0}, pasta {1}", Texto(Documentos, "ed_NrItens"), Texto(Documentos, "lbl_Pasta")))
+                                          End Sub)
+        Menu(Clientes, "btn_Importar_Doc")
+        VendaTests.AnotarLinhas("Arquivo: ", "SELECT DS_ARQUIVO, DS_EXTENSAO_ARQUIVO, DS_FORM, CD_REFERENCIA, DS_PASTA, convert_from(IM_ARQUIVO, 'UTF8') AS DS_CONTEUDO, DS_LOGIN FROM DBO.SEL_BIBLIOTECA_DOCUMENTOS")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_BIBLIOTECA_DOCUMENTOS")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_BIBLIOTECA_DOCUMENTOS_PASTAS")
+    End Sub
+
+    ' The file is kept whole in the new folder, with the customer it belongs to.
+    <Fact>
+    Public Sub Documentos_ImportaUmArquivoDoClienteNumaPastaNova()
+        Dim Textos = Programa.Executar(AddressOf Importar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Aberta: Importar Documentos / Biblioteca de Documentos", "Aberta: Cadastro de Pastas de Documentos"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
+        Assert.Contains("Documentos do cliente: 1, pasta CONTRATOS", Textos)
+        Assert.Equal({"Arquivo: DS_ARQUIVO CONTRATO, DS_EXTENSAO_ARQUIVO .txt, DS_FORM frm_Clientes, CD_REFERENCIA 2,00, DS_PASTA CONTRATOS, DS_CONTEUDO CONTRATO DE CREDITO, DS_LOGIN ADMIN"},
+                     Textos.Where(Function(t) t.StartsWith("Arquivo: ")))
+    End Sub
+
+    ' A mail server on this machine (SMTP is an outside server; the user's DS_SMTP and NR_PORTA point
+    ' here): it takes one message and notes its sender, recipient and subject.
+    Private Shared Function Correio(Porta As Integer) As Net.Sockets.TcpListener
+        Dim Servidor As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, Porta)
+        Servidor.Start()
+        Dim Tarefa As New Threading.Thread(Sub()
+                                              Try
+                                                  Using Conexao = Servidor.AcceptTcpClient(), Fluxo = Conexao.GetStream(), Leitor As New IO.StreamReader(Fluxo), Escritor As New IO.StreamWriter(Fluxo) With {.AutoFlush = True, .NewLine = vbCrLf}
+                                                      Escritor.WriteLine("220 localhost")
+                                                      Dim Dados = False
+                                                      Do
+                                                          Dim Linha = Leitor.ReadLine()
+                                                          If Linha Is Nothing OrElse Linha.StartsWith("QUIT") Then Exit Do
+                                                          If Dados Then
+                                                              If Linha = "." Then
+                                                                  Dados = False
+                                                                  Escritor.WriteLine("250 OK")
+                                                              ElseIf Linha.StartsWith("Subject:") Then
+                                                                  Programa.Anotar("SMTP " & Linha)
+                                                              End If
+                                                          ElseIf Linha.StartsWith("DATA") Then
+                                                              Dados = True
+                                                              Escritor.WriteLine("354 OK")
+                                                          Else
+                                                              If Linha.StartsWith("MAIL") OrElse Linha.StartsWith("RCPT") Then Programa.Anotar("SMTP " & Linha)
+                                                              Escritor.WriteLine("250 OK")
+                                                          End If
+                                                      Loop
+                                                  End Using
+                                              Catch
+                                              End Try
+                                          End Sub) With {.IsBackground = True}
+        Tarefa.Start()
+        Return Servidor
+    End Function
+
+    ' The NFC-e of the seed's credit customer sent to its e-mail from the NFC-e management window
+    ' (E-mail), with ADMIN's mail account.
+    Private Shared Sub Enviar(Logon As Form)
+        Programa.Principal().Show()
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET DS_EMAIL = 'loja@localhost', DS_SMTP = 'localhost', NR_PORTA = 2525 WHERE CD_CODUSUARIO = 1")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET DS_EMAIL = 'cliente@localhost' WHERE CD_ENTIDADE = 6")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, NR_CUPOM_FISCAL, DT_LANCAMENTO, CD_CLIENTE, NR_CHAVE_NFE) VALUES (990002, 1, 1, 1, 77, '2024-03-05', 6, '35240300000000000000650010000000771000000770')")
+        Dim Servidor = Correio(2525)
+        Try
+            Dim Notas = Janela("frm_NFCe_Gerenciamento")
+            Notas.Show()
+            Digitar(Notas, "txt_DtInicial", "01/03/2024")
+            Digitar(Notas, "txt_DtFinal", "31/03/2024")
+            CType(Notas.Controls.Find("btn_Pesquisar", True).Single(), Button).PerformClick()
+            NaJanela("frm_Email", Sub(Email)
+                                      Programa.Anotar(String.Format("Para {0} de {1}: {2}", Texto(Email, "txt_Destinatario"), Texto(Email, "txt_Rementente"), Texto(Email, "txt_Assunto")))
+                                      CType(Email.Controls.Find("btn_Enviar", True).Single(), Button).PerformClick()
+                                  End Sub)
+            CType(Notas.Controls.Find("btn_Email", True).Single(), Button).PerformClick()
+            VendaTests.AnotarLinhas("Enviado: ", "SELECT DS_EMAIL_DESTINATARIO, DS_EMAIL_REMETENTE, DS_ASSUNTO, X_ENVIADO_SUCESSO FROM DBO.TBL_EMAIL_ENVIADO")
+        Finally
+            Servidor.Stop()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = 990002")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMAIL_ENVIADO")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET DS_EMAIL = NULL, DS_SMTP = NULL, NR_PORTA = NULL WHERE CD_CODUSUARIO = 1")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET DS_EMAIL = NULL WHERE CD_ENTIDADE = 6")
+        End Try
+    End Sub
+
+    ' The window fills in the customer's address, the user's and the receipt's subject; the message
+    ' reaches the server and the send is recorded as successful.
+    <Fact>
+    Public Sub Email_EnviaONFCeAoClienteEGuardaOHistorico()
+        Dim Textos = Programa.Executar(AddressOf Enviar)
+        Assert.Contains("Para cliente@localhost de loja@localhost: Arquivo Cupom Fiscal Nr.: 77", Textos)
+        Assert.Equal({"SMTP MAIL FROM:<loja@localhost>", "SMTP RCPT TO:<cliente@localhost>", "SMTP Subject: Arquivo Cupom Fiscal Nr.: 77"}, Textos.Where(Function(t) t.StartsWith("SMTP ")))
+        Assert.Contains("E-mail Enviado com Sucesso!", Textos)
+        Assert.Equal({"Enviado: DS_EMAIL_DESTINATARIO cliente@localhost, DS_EMAIL_REMETENTE loja@localhost, DS_ASSUNTO Arquivo Cupom Fiscal Nr.: 77, X_ENVIADO_SUCESSO 1,00"}, Textos.Where(Function(t) t.StartsWith("Enviado: ")))
+    End Sub
+
 End Class
 
 ''' <summary>

@@ -135,4 +135,76 @@ Public Class RecebimentosTests
         Assert.Equal({"A baixar: 1/1 cliente 6 100,00", "A baixar: 2/1 cliente 6 50,00", "A baixar: 3/1 cliente 6 30,00"}, Textos.Where(Function(t) t.StartsWith("A baixar: ")))
     End Sub
 
+    ' A quote for the seed's credit customer given the grouped boleto, a credit payment form: its
+    ' validation lists the customer's overdue titles (frm_Pendencias_Financeiras, each time it is
+    ' validated again: the window is closed each time, its rows noted the first).
+    Private Shared Sub Pendencias(Logon As Form)
+        Programa.Principal().Show()
+        Dim Orcamentos = ClientesTests.Janela("frm_Orcamentos")
+        ClientesTests.Abrir(Orcamentos)
+        Application.DoEvents()
+        ClientesTests.Tecla(Orcamentos, "Cd_Novo")
+        Dim Vistas = 0
+        Dim Fechador As New Timer With {.Interval = 300}
+        AddHandler Fechador.Tick, Sub()
+                                      Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(j) j.Name = "frm_Pendencias_Financeiras" AndAlso j.Visible)
+                                      If f Is Nothing Then Return
+                                      Vistas += 1
+                                      If Vistas = 3 Then
+                                          For Each Linha As DataGridViewRow In CType(f.Controls.Find("dgv_Pendencias", True).Single(), DataGridView).Rows
+                                              Programa.Anotar(String.Format("Pendência: {0}/{1} {2:dd/MM/yyyy} {3:0.00} {4}", Linha.Cells(0).Value, Linha.Cells(1).Value, Linha.Cells(2).Value, Linha.Cells(3).Value, Linha.Cells(4).Value))
+                                          Next
+                                      End If
+                                      If Vistas >= 3 Then f.Close()
+                                  End Sub
+        Fechador.Start()
+        ClientesTests.Digitar(Orcamentos, "txt_Cliente", "6")
+        ClientesTests.Digitar(Orcamentos, "txt_FrPagto", "4")
+    End Sub
+
+    ' The three titles, due on the 1st, 5th and 10th of December, are overdue (the customer has no
+    ' days of grace): the message names the limit and the window lists them with their balances.
+    <Fact>
+    Public Sub Pendencias_ListaOsTitulosVencidosDoCliente()
+        Dim Textos = Programa.Executar(AddressOf Pendencias)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("A ENTIDADE POSSUI PENDÊNCIAS FINANCEIRAS." & vbNewLine & "LIMITE DE DIAS APÓS O VENCIMENTO DE DUPLICATAS: 0", Textos)
+        Assert.Equal({"Pendência: 000000101/1 01/12/2026 100,00 CR", "Pendência: 000000102/1 05/12/2026 50,00 CR", "Pendência: 000000103/1 10/12/2026 30,00 CR"},
+                     Textos.Where(Function(t) t.StartsWith("Pendência: ")).OrderBy(Function(t) t))
+    End Sub
+
+    ' A settlement in a company that splits its settlements over cost centres: the split window opens
+    ' on the settled title, one split of the whole amount to the seed's cost centre is saved with
+    ' its payment date typed in.
+    Private Shared Sub Desdobrar(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 1 WHERE CD_EMPRESA = 1")
+        Try
+            ClientesTests.NaJanela("frm_Custos_Desdobramentos", Sub(Custos)
+                                                                   Programa.Anotar(String.Format("Título {0}: cliente {1}, {2}", ClientesTests.Texto(Custos, "ed_Lancamento"), ClientesTests.Texto(Custos, "ed_Entidade"), ClientesTests.Texto(Custos, "ed_VlTotal")))
+                                                                   ClientesTests.Tecla(Custos, "Cd_Novo")
+                                                                   ClientesTests.Digitar(Custos, "txt_Centro_Custo", "1")
+                                                                   ClientesTests.Digitar(Custos, "txt_VlCusto", "100")
+                                                                   ClientesTests.Digitar(Custos, "txt_DtPagamento", "10122026")
+                                                                   ClientesTests.Tecla(Custos, "Cd_Salvar")
+                                                                   For Each Linha As DataGridViewRow In CType(Custos.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView).Rows
+                                                                       Programa.Anotar(String.Format("Na lista: {0} {1:0.00} {2:0.00}%", Linha.Cells("DS_CENTRO_CUSTO").Value, Linha.Cells("VL_CUSTO").Value, Linha.Cells("NR_PERCENTUAL").Value))
+                                                                   Next
+                                                               End Sub)
+            Baixar(Logon)
+            VendaTests.AnotarLinhas("Desdobrado: ", "SELECT CD_LANCAMENTO, CD_ORIGEM, CD_CENTRO_CUSTO, VL_CUSTO, to_char(DT_PAGAMENTO, 'DD/MM/YYYY') AS DT_PAGAMENTO FROM DBO.TBL_CUSTOS_DESDOBRADOS")
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CUSTOS_DESDOBRADOS")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 0 WHERE CD_EMPRESA = 1")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Custos_DesdobraABaixaNoCentroDeCusto()
+        Dim Textos = Programa.Executar(AddressOf Desdobrar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Título 1: cliente 6, 100,0000", Textos)
+        Assert.Contains("Na lista: ADMINISTRATIVO 100,00 100,00%", Textos)
+        Assert.Equal({"Desdobrado: CD_LANCAMENTO 1,00, CD_ORIGEM 4,00, CD_CENTRO_CUSTO 1,00, VL_CUSTO 100,00, DT_PAGAMENTO 10/12/2026"}, Textos.Where(Function(t) t.StartsWith("Desdobrado: ")))
+    End Sub
+
 End Class
