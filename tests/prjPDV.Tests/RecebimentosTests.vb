@@ -207,4 +207,35 @@ Public Class RecebimentosTests
         Assert.Equal({"Desdobrado: CD_LANCAMENTO 1,00, CD_ORIGEM 4,00, CD_CENTRO_CUSTO 1,00, VL_CUSTO 100,00, DT_PAGAMENTO 10/12/2026"}, Textos.Where(Function(t) t.StartsWith("Desdobrado: ")))
     End Sub
 
+    ' The booklet of the seed's first title, sold in the CREDIARIO form (which prints booklets),
+    ' asked for from the main window's Fiscal menu (Imprimir Carnê) by the title's number.
+    Private Shared Sub Carne(Logon As Form)
+        Programa.Principal().Show()
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET CD_FORMA_PAGAMENTO = 3 WHERE CD_LANCAMENTO = 1")
+        Programa.Sim.Add("Confirma Impressão Do Carnê?" & vbCrLf & vbCrLf & "Forma De Pagamento: CREDIARIO" & vbCrLf & "Valor: 100,0000")
+        Try
+            ClientesTests.NaJanela("frm_Carne", Sub(Carnes)
+                                                    Carnes.Controls.Find("ed_Lancamento", True).Single().Text = "1"
+                                                    CType(Carnes.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                                End Sub)
+            ClientesTests.Menu(Programa.Principal(), "mnu_Fiscal_ImprimirCarne")
+        Finally
+            Programa.Sim.Clear()
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET CD_FORMA_PAGAMENTO = 1 WHERE CD_LANCAMENTO = 1")
+        End Try
+    End Sub
+
+    ' The title is found with its form and value, and on the NFC-e till the booklet goes to its
+    ' report (the report stand-in draws nothing).
+    <Fact>
+    Public Sub Carne_ImprimeOCarneDoTitulo()
+        Dim Textos = Programa.Executar(AddressOf Carne)
+        ' Mono's ToolStripDropDown that builds its handle after the print dialog disposed itself is
+        ' no error of the program (as in ParcelasTests).
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Equal({"Aberta: REIMPRESSÃO DE CARNÊ"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
+        Assert.Contains("Confirma Impressão Do Carnê?" & vbCrLf & vbCrLf & "Forma De Pagamento: CREDIARIO" & vbCrLf & "Valor: 100,0000", Textos)
+        Assert.Contains("Relatório: Impressão - Carnê.", Textos)
+    End Sub
+
 End Class
