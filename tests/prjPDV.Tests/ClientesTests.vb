@@ -282,11 +282,9 @@ Public Class ClientesTests
                                                           Tecla(Pessoas, "Cd_Salvar")
                                                       End Sub)
         Menu(Clientes, "btn_Pessoas_Autorizadas_Crediario")
-        For Each Par In {({"frm_Historico_Clientes_Resumido", "btn_HistoricoResumido"}), ({"frm_Busca_Dados_SEFAZ", "btn_Importar_Cadastro_Sefaz_RS"})}
-            NaJanela(Par(0), Sub(f)
-                                End Sub)
-            Menu(Clientes, Par(1))
-        Next
+        NaJanela("frm_Busca_Dados_SEFAZ", Sub(f)
+                                          End Sub)
+        Menu(Clientes, "btn_Importar_Cadastro_Sefaz_RS")
         ' Serasa's pending debts are looked up for a customer being typed in, by its CNPJ.
         Tecla(Clientes, "Cd_Novo")
         Digitar(Clientes, "txt_Entidade", "CLIENTE NOVO")
@@ -313,13 +311,13 @@ Public Class ClientesTests
     End Sub
 
     ' The customer window's other windows, each from its menu: a comment and a person authorised to
-    ' buy on the customer's account (up to 500,00) saved, the summary history, the SEFAZ import and
-    ' Serasa's pending debts opened without an error.
+    ' buy on the customer's account (up to 500,00) saved, the SEFAZ import and Serasa's pending debts
+    ' opened without an error.
     <Fact>
     Public Sub Clientes_AbreAsJanelasDoClienteEGravaComentarioEPessoaAutorizada()
         Dim Textos = Programa.Executar(AddressOf Detalhar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
-        Assert.Equal({"Aberta: Cadastro de Comentários de Clientes", "Aberta: Pessoas Autorizadas para Compra", "Aberta: Histórico Resumido do Cliente",
+        Assert.Equal({"Aberta: Cadastro de Comentários de Clientes", "Aberta: Pessoas Autorizadas para Compra",
                       "Aberta: Importar Dados - SEFAZ", "Aberta: Consulta Pendências Serasa"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
         Assert.Equal({"Comentário: cliente 2, item 1, PAGA EM DIA, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Comentário: ")))
         Assert.Equal({"Autorizada: cliente 2, item 1, CONSUMIDOR FINAL, 500,00, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Autorizada: ")))
@@ -353,6 +351,28 @@ Public Class ClientesTests
         Dim Textos = Programa.Executar(AddressOf Abrir_Outras)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Equal({"Aberta: Cadastro Simplificado de Clientes", "Aberta: Digitação de Cheques Recebidos - Terceiros", "Aberta: AUTORIZAÇÃO"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
+    End Sub
+
+    ' The summary history of the seed's credit customer (Detalhamento > Histórico Resumido).
+    Private Shared Sub Historico(Logon As Form)
+        Programa.Principal().Show()
+        Dim Clientes = Janela("frm_Clientes")
+        Abrir(Clientes)
+        Digitar(Clientes, "txt_Codigo", "6")
+        NaJanela("frm_Historico_Clientes_Resumido", Sub(f)
+                                                        For Each Linha As DataGridViewRow In CType(f.Controls.Find("dgv_Titulos", True).Single(), DataGridView).Rows
+                                                            Programa.Anotar(String.Format("Título: {0}/{1} {2:0.00}", Linha.Cells("NR_DOCUMENTO").Value, Linha.Cells("NR_PARCELA").Value, Linha.Cells("VL_TITULO").Value))
+                                                        Next
+                                                    End Sub)
+        Menu(Clientes, "btn_HistoricoResumido")
+    End Sub
+
+    ' Its titles are listed, the latest first.
+    <Fact>
+    Public Sub Historico_ListaOsTitulosDoCliente()
+        Dim Textos = Programa.Executar(AddressOf Historico)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Título: 103/1 30,00", "Título: 102/1 50,00", "Título: 101/1 100,00"}, Textos.Where(Function(t) t.StartsWith("Título: ")))
     End Sub
 
     ' The file dialog (Mono's CommonDialog form) answered with a file, once it shows.

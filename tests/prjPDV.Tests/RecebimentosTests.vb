@@ -207,21 +207,26 @@ Public Class RecebimentosTests
         Assert.Equal({"Desdobrado: CD_LANCAMENTO 1,00, CD_ORIGEM 4,00, CD_CENTRO_CUSTO 1,00, VL_CUSTO 100,00, DT_PAGAMENTO 10/12/2026"}, Textos.Where(Function(t) t.StartsWith("Desdobrado: ")))
     End Sub
 
-    ' The booklet of the seed's first title, sold in the CREDIARIO form (which prints booklets),
-    ' asked for from the main window's Fiscal menu (Imprimir Carnê) by the title's number.
+    ' A title of the seed's credit customer sold in CREDIARIO (a form that prints booklets), in two
+    ' installments: its booklet asked for from the main window's Fiscal menu (Imprimir Carnê) by its
+    ' number. The title is added here, as updating the seed's titles would reorder the unsorted lists
+    ' the other tests read.
     Private Shared Sub Carne(Logon As Form)
         Programa.Principal().Show()
-        VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET CD_FORMA_PAGAMENTO = 3 WHERE CD_LANCAMENTO = 1")
-        Programa.Sim.Add("Confirma Impressão Do Carnê?" & vbCrLf & vbCrLf & "Forma De Pagamento: CREDIARIO" & vbCrLf & "Valor: 100,0000")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_CARTEIRA, CD_FORMA_PAGAMENTO, DS_ESPECIE, DT_EMISSAO, DT_LANCAMENTO, NR_DOCUMENTO, NR_PARCELA, NR_PARCELAS, VL_TITULO, X_BOLETO_AGRUPADO, X_MOVIMENTA_LIMITE_CREDITO, CD_USUARIO) " &
+                                   "VALUES (9, 1, 1, 6, 1, 3, 'DM', '2026-12-01', '2026-12-01', 109, 1, 2, 60, 0, 0, 1)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, CD_CARTEIRA, DT_VENCIMENTO, NR_DOCUMENTO, VL_PARCELA, VL_TITULO) VALUES (9, 1, 1, '2027-01-01', '109', 30, 60), (9, 2, 1, '2027-02-01', '109', 30, 60)")
+        Programa.Sim.Add("Confirma Impressão Do Carnê?" & vbCrLf & vbCrLf & "Forma De Pagamento: CREDIARIO" & vbCrLf & "Valor: 60,0000")
         Try
             ClientesTests.NaJanela("frm_Carne", Sub(Carnes)
-                                                    Carnes.Controls.Find("ed_Lancamento", True).Single().Text = "1"
+                                                    Carnes.Controls.Find("ed_Lancamento", True).Single().Text = "9"
                                                     CType(Carnes.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
                                                 End Sub)
             ClientesTests.Menu(Programa.Principal(), "mnu_Fiscal_ImprimirCarne")
         Finally
             Programa.Sim.Clear()
-            VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET CD_FORMA_PAGAMENTO = 1 WHERE CD_LANCAMENTO = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = 9")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = 9")
         End Try
     End Sub
 
@@ -234,7 +239,7 @@ Public Class RecebimentosTests
         ' no error of the program (as in ParcelasTests).
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
         Assert.Equal({"Aberta: REIMPRESSÃO DE CARNÊ"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
-        Assert.Contains("Confirma Impressão Do Carnê?" & vbCrLf & vbCrLf & "Forma De Pagamento: CREDIARIO" & vbCrLf & "Valor: 100,0000", Textos)
+        Assert.Contains("Confirma Impressão Do Carnê?" & vbCrLf & vbCrLf & "Forma De Pagamento: CREDIARIO" & vbCrLf & "Valor: 60,0000", Textos)
         Assert.Contains("Relatório: Impressão - Carnê.", Textos)
     End Sub
 
