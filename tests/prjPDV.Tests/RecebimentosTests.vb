@@ -191,9 +191,9 @@ Public Class RecebimentosTests
                                                                    Next
                                                                End Sub)
             Baixar(Logon)
-            VendaTests.AnotarLinhas("Desdobrado: ", "SELECT CD_LANCAMENTO, CD_ORIGEM, CD_CENTRO_CUSTO, VL_CUSTO, to_char(DT_PAGAMENTO, 'DD/MM/YYYY') AS DT_PAGAMENTO FROM DBO.TBL_CUSTOS_DESDOBRADOS")
+            VendaTests.AnotarLinhas("Desdobrado: ", "SELECT CD_LANCAMENTO, CD_ORIGEM, CD_CENTRO_CUSTO, VL_CUSTO, to_char(DT_PAGAMENTO, 'DD/MM/YYYY') AS DT_PAGAMENTO FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
         Finally
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CUSTOS_DESDOBRADOS")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 0 WHERE CD_EMPRESA = 1")
         End Try
     End Sub
