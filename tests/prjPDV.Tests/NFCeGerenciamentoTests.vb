@@ -1,3 +1,4 @@
+Imports System.Security.Cryptography.X509Certificates
 Imports Xunit
 
 ''' <summary>
@@ -5,6 +6,7 @@ Imports Xunit
 ''' of the period typed in, read through Set_Data_Pesquisa and the OLE DB stand-in.
 ''' </summary>
 Public Class NFCeGerenciamentoTests
+    Implements IClassFixture(Of ImpressoraNoStandIn), IClassFixture(Of CertificadoNoUsuario)
 
     Private Shared Sub Listar(Logon As Form)
         Dim Programa_ = GetType(prj_PDV.frm_Principal).Assembly
@@ -36,4 +38,98 @@ Public Class NFCeGerenciamentoTests
         Assert.Equal({"Cupom 77"}, Textos.Where(Function(t) t.StartsWith("Cupom ")))
     End Sub
 
+    ' The SEFAZ web service (an outside server) answered here: the request's body is kept and the
+    ' voiding of the range is granted with a protocol.
+    Private Shared Pedido As String = ""
+
+    Private Shared Function Sefaz(Resposta As String) As Net.HttpListener
+        Dim Servico As New Net.HttpListener()
+        Servico.Prefixes.Add("http://localhost:18791/")
+        Servico.Start()
+        Dim Atender As AsyncCallback = Nothing
+        Atender = Sub(Resultado)
+                      If Not Servico.IsListening Then Return
+                      Dim Contexto = Servico.EndGetContext(Resultado)
+                      Servico.BeginGetContext(Atender, Nothing)
+                      Pedido = New IO.StreamReader(Contexto.Request.InputStream).ReadToEnd()
+                      Dim Corpo = Text.Encoding.UTF8.GetBytes("<soap12:Envelope xmlns:soap12=""http://www.w3.org/2003/05/soap-envelope""><soap12:Body><nfeResultMsg>" & Resposta & "</nfeResultMsg></soap12:Body></soap12:Envelope>")
+                      Contexto.Response.OutputStream.Write(Corpo, 0, Corpo.Length)
+                      Contexto.Response.Close()
+                  End Sub
+        Servico.BeginGetContext(Atender, Nothing)
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE (CD_EMPRESA, CD_FILIAL, DS_URL) VALUES (1, 1, 'http://localhost:18791/NfeInutilizacao')")
+        Return Servico
+    End Function
+
+    ' Fiscal, NFC-e, Inutilizar: the range 10 to 12 of series 1 typed in and sent with the window's
+    ' button; SEFAZ grants it.
+    Private Shared Sub Inutilizar(Logon As Form)
+        Programa.Principal().Show()
+        Dim Servico = Sefaz("<retInutNFe xmlns=""http://www.portalfiscal.inf.br/nfe"" versao=""4.00""><infInut><tpAmb>2</tpAmb><cStat>102</cStat><xMotivo>Inutilizacao de numero homologado</xMotivo><nProt>142240000000017</nProt></infInut></retInutNFe>")
+        ClientesTests.NaJanela("frm_NFCe_Inutilizacao", Sub(f)
+                                                            ClientesTests.Digitar(f, "txt_Serie", "1")
+                                                            ClientesTests.Digitar(f, "txt_NrInicial", "10")
+                                                            ClientesTests.Digitar(f, "txt_NrFinal", "12")
+                                                            ClientesTests.Digitar(f, "txt_Justificativa", "NUMERACAO PULADA PELO SISTEMA")
+                                                            CType(f.Controls.Find("bar_Menu", True).Single(), ToolStrip).Items("btn_Inutilizar").PerformClick()
+                                                            Programa.Anotar("Protocolo: " & ClientesTests.Texto(f, "ed_Protocolo"))
+                                                        End Sub)
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_NFCe_Inutilizar"), ToolStripMenuItem).PerformClick()
+            Programa.Anotar("Pedido: " & Pedido)
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_MODELO, DS_SERIE, NR_INICIAL, NR_FINAL, NR_PROTOCOLO FROM DBO.TBL_NFCE_INUTILIZADAS")
+        Finally
+            Servico.Stop()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_NFCE_INUTILIZADAS")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Inutilizacao_EnviaAFaixaEGravaOProtocolo()
+        Dim Textos = Programa.Executar(AddressOf Inutilizar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains(Textos, Function(t) t.StartsWith("Pedido: ") AndAlso t.Contains("<nNFIni>10</nNFIni><nNFFin>12</nNFFin>") AndAlso t.Contains("<Signature"))
+        Assert.Contains("102 - Inutilizacao de numero homologado", Textos)
+        Assert.Contains("Gravado: DS_MODELO 65, DS_SERIE 1, NR_INICIAL 10,00, NR_FINAL 12,00, NR_PROTOCOLO 142240000000017", Textos)
+        Assert.Contains("Protocolo: 142240000000017", Textos)
+    End Sub
+
+End Class
+
+''' <summary>
+''' The branch's signing certificate, in the user's store for the class's runs: self-signed with
+''' openssl, its key and itself put in Mono's stores by certmgr, where the program finds them
+''' (run without MONO_IOMAP, which would write the store's folder under another case).
+''' </summary>
+Public NotInheritable Class CertificadoNoUsuario
+    Implements IDisposable
+
+    Private ReadOnly Pasta As String = IO.Path.Combine(IO.Path.GetTempPath(), "pdv_nfce_certificado")
+
+    Private Sub Rodar(Comando As String, Argumentos As String)
+        Dim Inicio As New ProcessStartInfo(Comando, Argumentos) With {.WorkingDirectory = Pasta, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        Inicio.EnvironmentVariables.Remove("MONO_IOMAP")
+        Using Processo = Process.Start(Inicio)
+            Processo.StandardOutput.ReadToEnd()
+            Processo.StandardError.ReadToEnd()
+            Processo.WaitForExit()
+        End Using
+    End Sub
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(Pasta)
+        Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFCE TESTE PDV/O=PDV""")
+        Rodar("openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1")
+        Rodar("certmgr", "-importKey -c -p teste My cert.pfx")
+        Rodar("openssl", "x509 -in cert.pem -outform der -out cert.cer")
+        Rodar("certmgr", "-add -c My cert.cer")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Dim Loja As New X509Store(StoreName.My, StoreLocation.CurrentUser)
+        Loja.Open(OpenFlags.ReadWrite)
+        Loja.Remove(New X509Certificate2(IO.Path.Combine(Pasta, "cert.cer")))
+        Loja.Close()
+    End Sub
 End Class
