@@ -431,9 +431,9 @@ Inicio_Gerar_Arquivos:
             root = Directory.GetFiles(My.Application.Info.DirectoryPath & "\NFe\Distribuicao")
 
             For Each arq As String In root
-                ' Splitting on the folder prefix leaves only the file name. For example,
-                ' "...\NFe\Distribuicao\abc-nfe.xml" gives "abc-nfe.xml".
-                Dirs = Split(arq.ToString, My.Application.Info.DirectoryPath & "\NFe\Distribuicao\")(1)
+                ' Only the file name: "...\NFe\Distribuicao\abc-nfe.xml" gives "abc-nfe.xml" (the listing
+                ' may join the folder with another separator).
+                Dirs = Path.GetFileName(arq)
                 ' A file that already exists in the target is never overwritten, so a repeated
                 ' export keeps the older copy.
                 If Not File.Exists((Me.txt_Diretorio.Text & "\" & Dirs).ToString) Then

@@ -212,10 +212,11 @@ Partial Public Class nfe
         Return Achou
     End Function
 
-    ''' <summary>Stores the XML file of the document (key Chave) in the database.</summary>
+    ''' <summary>Stores the XML file of the document (key Chave) in the database; an NFC-e's (Tipo 5) also on its sale, where the management of its files reads it.</summary>
     Public Sub Grava_XML_DataBase(ByVal Codigo As Long, ByVal Chave As String, ByVal Caminho As String, ByVal Tipo As Integer)
         Try
             Gravar_Arquivo(Chave, Caminho, "IM_XML")
+            If Tipo = 5 AndAlso File.Exists(Caminho) Then Comando("UPDATE DBO.TBL_PDV SET IM_XML = ? WHERE CD_PDV = ?", File.ReadAllText(Caminho), Codigo).Execute()
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try

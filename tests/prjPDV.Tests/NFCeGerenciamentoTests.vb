@@ -95,6 +95,64 @@ Public Class NFCeGerenciamentoTests
         Assert.Contains("Protocolo: 142240000000017", Textos)
     End Sub
 
+    ' A button of a window's tool bars clicked.
+    Private Shared Sub Clicar(Janela As Form, Nome As String)
+        CType(Janela.GetType().GetProperty(Nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Janela), ToolStripItem).PerformClick()
+    End Sub
+
+    ' The day's NFC-e authorised by SEFAZ: its receipt on till 1 and its signed XML kept on it and
+    ' by its key, as nfe.XML_NFCe leaves them.
+    Private Const Chave As String = "42261211222333000181650010000000801000000801"
+
+    Private Shared Sub Cupom_Do_Dia()
+        Dim Xml = "<NFe xmlns=""http://www.portalfiscal.inf.br/nfe""><infNFe versao=""4.00"" Id=""NFe" & Chave & """><ide><nNF>80</nNF></ide></infNFe></NFe>"
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, NR_CUPOM_FISCAL, DT_LANCAMENTO, DT_CUPOM_FISCAL, CD_STATUS_NFE_RETORNO, DS_STATUS_RETORNO_NFE, NR_CHAVE_NFE, VL_TOTAL_CUPOM, IM_XML) VALUES (990004, 1, 1, 1, 80, CURRENT_DATE, CURRENT_DATE, 100, 'Autorizado o uso da NF-e', '" & Chave & "', 25.5, '" & Xml & "')")
+        Dim Arquivo As New ADODB.Recordset
+        Arquivo.Open("SELECT * FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO = '" & Chave & "'", VendaTests.Banco(), ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
+        Arquivo.AddNew()
+        Arquivo.Fields("NR_CHAVE_ACESSO").Value = Chave
+        Arquivo.Fields("IM_XML").Value = Text.Encoding.UTF8.GetBytes(Xml)
+        Arquivo.Update()
+        Arquivo.Close()
+    End Sub
+
+    ' Fiscal, NFC-e, Gerenciamento de Arquivos: the day searched, every receipt ticked and their XML
+    ' written to a folder of the user's.
+    Private Shared Sub Exportar(Logon As Form)
+        Programa.Principal().Show()
+        Dim Destino = IO.Path.Combine(IO.Path.GetTempPath(), "pdv_nfce_xml")
+        If IO.Directory.Exists(Destino) Then IO.Directory.Delete(Destino, True)
+        Cupom_Do_Dia()
+        ClientesTests.NaJanela("frm_NFCe_Gerenciamento_Arquivo_XML", Sub(f)
+                                                                         ClientesTests.Digitar(f, "txt_DtInicial", Format(Date.Today, "dd/MM/yyyy"))
+                                                                         ClientesTests.Digitar(f, "txt_DtFinal", Format(Date.Today, "dd/MM/yyyy"))
+                                                                         ClientesTests.Tecla(f, "Cd_Pesquisar")
+                                                                         Clicar(f, "btn_Todos")
+                                                                         f.Controls.Find("txt_Diretorio", True).Single().Text = Destino
+                                                                         CType(f.Controls.Find("ckXML", True).Single(), CheckBox).Checked = True
+                                                                         Programa.Sim.Add("Confirma Geração dos Arquivos?")
+                                                                         Clicar(f, "btn_Executar")
+                                                                         Programa.Sim.Clear()
+                                                                     End Sub)
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_NFCe_Gerenciamento_Arquivo_NFCE"), ToolStripMenuItem).PerformClick()
+            For Each Arquivo In IO.Directory.GetFiles(Destino)
+                Programa.Anotar("Arquivo: " & IO.Path.GetFileName(Arquivo) & " " & IO.File.ReadAllText(Arquivo))
+            Next
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = 990004")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO = '" & Chave & "'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ArquivoXML_ExportaOsCuponsDoDia()
+        Dim Textos = Programa.Executar(AddressOf Exportar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Arquivos Gerados com Sucesso.", Textos)
+        Assert.Equal({"Arquivo: " & Chave & "-procNFe.xml <?xml version=""1.0"" ?><NFe xmlns=""http://www.portalfiscal.inf.br/nfe""><infNFe versao=""4.00"" Id=""NFe" & Chave & """><ide><nNF>80</nNF></ide></infNFe></NFe>"}, Textos.Where(Function(t) t.StartsWith("Arquivo: ")))
+    End Sub
+
 End Class
 
 ''' <summary>
