@@ -238,6 +238,19 @@ Partial Public Class nfe
     Public Sub Abrir_XML(ByVal Codigo As Long, ByVal Chave As String, ByVal Tipo As Integer, ByVal Visualizar As Boolean, ByVal Diretorio As String)
         Try
             Dim Caminho As String = If(Trim(Diretorio) = "", Pasta, Diretorio) & "\Arquivos\" & Chave & "-nfe_sign.xml"
+            ' The files' management windows (Tipo 3 NFC-e, 4 SAT) hand their selection's row (CD_ID), which holds the receipt's XML.
+            If Tipo = 3 OrElse Tipo = 4 Then
+                Dim Rs As New ADODB.Recordset
+                Rs.Open(Comando("SELECT IM_XML FROM DBO." & If(Tipo = 3, "TMP_NFE_DISTRIBUICAO", "TMP_SAT_DISTRIBUICAO") & " WHERE CD_ID = ?", Codigo))
+                If Not Rs.EOF AndAlso Trim(Rs.Fields("IM_XML").Value & "") <> "" Then
+                    Directory.CreateDirectory(Path.GetDirectoryName(Caminho))
+                    File.WriteAllText(Caminho, Rs.Fields("IM_XML").Value)
+                    Rs.Close()
+                    If Visualizar Then Process.Start(Caminho)
+                    Exit Sub
+                End If
+                Rs.Close()
+            End If
             If Ler_Arquivo(Chave, "IM_XML", Caminho) AndAlso Visualizar Then Process.Start(Caminho)
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)

@@ -153,6 +153,84 @@ Public Class NFCeGerenciamentoTests
         Assert.Equal({"Arquivo: " & Chave & "-procNFe.xml <?xml version=""1.0"" ?><NFe xmlns=""http://www.portalfiscal.inf.br/nfe""><infNFe versao=""4.00"" Id=""NFe" & Chave & """><ide><nNF>80</nNF></ide></infNFe></NFe>"}, Textos.Where(Function(t) t.StartsWith("Arquivo: ")))
     End Sub
 
+    ' The day's CF-e of the branch's SAT till (printer 990): one authorised (6000) with the XML the
+    ' SAT gave back kept on the sale, as frm_SATCFe_Transmitir leaves it, and one still pending.
+    Private Const Chave_SAT As String = "CFe42261211222333000181590009900010000810000812"
+
+    Private Shared Sub Cupons_SAT()
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_IMPRESSORAS (CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DS_IMPRESSORA, CD_MODELO, NR_SERIE, NR_CAIXA, X_NFCE, X_SAT_CFE) VALUES (990, 1, 1, 'CAIXA SAT', 11, '900001', 2, 0, 1)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, NR_CUPOM_FISCAL, DT_LANCAMENTO, DT_CUPOM_FISCAL, CD_STATUS, CD_STATUS_NFE_RETORNO, DS_STATUS_RETORNO_NFE, NR_CHAVE_NFE, VL_TOTAL_CUPOM, IM_XML) VALUES " &
+                                   "(990005, 990, 1, 1, 81, CURRENT_DATE, CURRENT_DATE, 2, 6000, 'Emitido com sucesso', '" & Chave_SAT & "', 12, '<CFe><infCFe Id=""" & Chave_SAT & """><ide><nCFe>000081</nCFe></ide></infCFe></CFe>'), " &
+                                   "(990006, 990, 1, 1, 82, CURRENT_DATE, CURRENT_DATE, 2, NULL, NULL, NULL, 7, NULL)")
+    End Sub
+
+    Private Shared Sub Sem_Cupons_SAT()
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (990005, 990006)")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_IMPRESSORAS WHERE CD_IMPRESSORA = 990")
+    End Sub
+
+    ' Fiscal, SAT, Gerenciar: the day's pending receipts (the window's first list), then the
+    ' authorised ones.
+    Private Shared Sub Listar_SAT(Logon As Form)
+        Programa.Principal().Show()
+        Cupons_SAT()
+        ClientesTests.NaJanela("frm_SATCFe_Gerenciamento", Sub(f)
+                                                               Dim Grade = CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+                                                               For Each Filtro In {"x_Pendentes", "x_Autorizadas"}
+                                                                   CType(f.Controls.Find(Filtro, True).Single(), RadioButton).Checked = True
+                                                                   Programa.Anotar(Filtro & ": " & String.Join(", ", Grade.Rows.Cast(Of DataGridViewRow).Select(Function(l) CStr(l.Cells("NR_CUPOM_FISCAL").Value))))
+                                                               Next
+                                                           End Sub)
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_SATCFe_Gerenciar"), ToolStripMenuItem).PerformClick()
+        Finally
+            Sem_Cupons_SAT()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SAT_ListaOsCuponsDoDiaPorSituacao()
+        Dim Textos = Programa.Executar(AddressOf Listar_SAT)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("x_Pendentes: 82", Textos)
+        Assert.Contains("x_Autorizadas: 81", Textos)
+    End Sub
+
+    ' Fiscal, SAT, Gerenciamento de Arquivos: the day searched, every receipt ticked and their XML
+    ' written under a folder of the user's.
+    Private Shared Sub Exportar_SAT(Logon As Form)
+        Programa.Principal().Show()
+        Dim Destino = IO.Path.Combine(IO.Path.GetTempPath(), "pdv_sat_xml")
+        If IO.Directory.Exists(Destino) Then IO.Directory.Delete(Destino, True)
+        Cupons_SAT()
+        ClientesTests.NaJanela("frm_SATCFe_Gerenciamento_Arquivo_XML", Sub(f)
+                                                                           ClientesTests.Digitar(f, "txt_DtInicial", Format(Date.Today, "dd/MM/yyyy"))
+                                                                           ClientesTests.Digitar(f, "txt_DtFinal", Format(Date.Today, "dd/MM/yyyy"))
+                                                                           ClientesTests.Tecla(f, "Cd_Pesquisar")
+                                                                           Clicar(f, "btn_Todos")
+                                                                           f.Controls.Find("txt_Diretorio", True).Single().Text = Destino
+                                                                           Programa.Sim.Add("Confirma Geração dos Arquivos?")
+                                                                           Clicar(f, "btn_Executar")
+                                                                           Programa.Sim.Clear()
+                                                                       End Sub)
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_SAT_Gerenciamento_Arquivo_SATCFE"), ToolStripMenuItem).PerformClick()
+            For Each Arquivo In IO.Directory.GetFiles(Destino, "*", IO.SearchOption.AllDirectories)
+                Programa.Anotar("Arquivo: " & Arquivo.Substring(Destino.Length) & " " & IO.File.ReadAllText(Arquivo))
+            Next
+        Finally
+            Sem_Cupons_SAT()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SAT_ArquivoXML_ExportaOsCuponsDoDia()
+        Dim Textos = Programa.Executar(AddressOf Exportar_SAT)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains(Textos, Function(t) t.StartsWith("Arquivos Gerados com Sucesso no Diretório: "))
+        Assert.Contains("Arquivo: /SAT/Distribuicao/" & Chave_SAT & ".xml <CFe><infCFe Id=""" & Chave_SAT & """><ide><nCFe>000081</nCFe></ide></infCFe></CFe>", Textos)
+    End Sub
+
 End Class
 
 ''' <summary>
