@@ -231,6 +231,141 @@ Public Class NFCeGerenciamentoTests
         Assert.Contains("Arquivo: /SAT/Distribuicao/" & Chave_SAT & ".xml <CFe><infCFe Id=""" & Chave_SAT & """><ide><nCFe>000081</nCFe></ide></infCFe></CFe>", Textos)
     End Sub
 
+    ' The action run on a SAT till (config_pdv.xml's model 11; the action sets the till's printer 1
+    ' so with Caixa_SAT), whose start loads the branch's SAT device.
+    Private Shared Function No_Caixa_SAT(Acao As Programa.AcaoLogon) As List(Of String)
+        Dim Config = IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(NFCeGerenciamentoTests).Assembly.CodeBase).LocalPath), "config_pdv.xml")
+        Dim Original = IO.File.ReadAllText(Config)
+        IO.File.WriteAllText(Config, "<config><pdv><modelo>11</modelo></pdv></config>")
+        Try
+            Return Programa.Executar(Acao)
+        Finally
+            IO.File.WriteAllText(Config, Original)
+        End Try
+    End Function
+
+    Private Shared Sub Caixa_SAT(Modelo As Integer)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = " & Modelo & ", X_NFCE = " & If(Modelo = 9, 1, 0) & " WHERE CD_IMPRESSORA = 1")
+    End Sub
+
+    ' The seed's SAT of the branch (the SEFAZ emulator) back as the sale uses it.
+    Private Shared Sub Restaurar_SAT()
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_SAT_ATIVACAO SET CD_EQUIPAMENTO = 0, CD_ATIVACAO = '12345678', CD_UF_IBGE = 35, NR_SUBCOMANDO = NULL WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+    End Sub
+
+    ' A user's password for the windows behind frm_Autoriza_Credito.
+    Private Shared Sub Autorizar()
+        ClientesTests.NaJanela("frm_Autoriza_Credito", Sub(f)
+                                                           f.Controls.Find("txt_Usuario", True).Single().Text = "ADMIN"
+                                                           f.Controls.Find("txt_Senha", True).Single().Text = "admin"
+                                                           CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                                                       End Sub)
+    End Sub
+
+    ' Fiscal, SAT, Cadastro (behind a password): the branch's SAT shown, edited (the device, the
+    ' certificate type, the state and a new activation code chosen), saved and activated with it.
+    ' The window keeps the state as its position in the list; the branch's row starts with none.
+    Private Shared Sub Cadastrar_SAT(Logon As Form)
+        Programa.Principal().Show()
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_SAT_ATIVACAO SET CD_UF_IBGE = 0 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Autorizar()
+        ClientesTests.NaJanela("frm_Cadastro_SATCFe", Sub(f)
+                                                          Programa.Anotar("SAT: " & ClientesTests.Texto(f, "lbl_Cod") & ", " & ClientesTests.Texto(f, "txt_Codigo_Ativacao"))
+                                                          ClientesTests.Tecla(f, "Cd_Editar")
+                                                          CType(f.Controls.Find("cmb_Equipamentos", True).Single(), ComboBox).SelectedIndex = 1
+                                                          CType(f.Controls.Find("cmb_Nr_SubComando", True).Single(), ComboBox).SelectedIndex = 1
+                                                          Dim Estado = CType(f.Controls.Find("cmb_Cd_UF_IBGE", True).Single(), ComboBox)
+                                                          Estado.SelectedIndex = Estado.FindStringExact("SÃO PAULO")
+                                                          ClientesTests.Digitar(f, "txt_Codigo_Ativacao", "87654321")
+                                                          ClientesTests.Tecla(f, "Cd_Salvar")
+                                                          Programa.Anotar("Salvo: " & ClientesTests.Texto(f, "txt_Codigo_Ativacao") & ", " & Estado.Text)
+                                                      End Sub)
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_SATCFe_Cadastro"), ToolStripMenuItem).PerformClick()
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_EQUIPAMENTO, CD_ATIVACAO, NR_SUBCOMANDO, X_ATIVADO FROM DBO.TBL_SAT_ATIVACAO")
+            VendaTests.AnotarLinhas("Log: ", "SELECT DS_METODO, CD_MENSAGEM, DS_MENSAGEM FROM DBO.TBL_SAT_LOGS_RETORNO WHERE DS_METODO = 'AtivarEquipamentoSAT'")
+        Finally
+            Restaurar_SAT()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_SAT_LOGS_RETORNO WHERE DS_METODO = 'AtivarEquipamentoSAT'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CadastroSAT_GravaEAtivaOEquipamento()
+        Dim Textos = Programa.Executar(AddressOf Cadastrar_SAT)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
+        Assert.Contains("SAT: 1, 12345678", Textos)
+        Assert.Contains(Textos, Function(t) t.Contains("Retorno: 04000") AndAlso t.Contains("Mensagem: Ativado corretamente"))
+        Assert.Contains("Salvo: 87654321, SÃO PAULO", Textos)
+        Assert.Contains("Gravado: CD_EQUIPAMENTO 1,00, CD_ATIVACAO 87654321, NR_SUBCOMANDO 1,00, X_ATIVADO True", Textos)
+        Assert.Contains("Log: DS_METODO AtivarEquipamentoSAT, CD_MENSAGEM 04000, DS_MENSAGEM Ativado corretamente", Textos)
+    End Sub
+
+    ' Fiscal, SAT, Troca do Código de Ativação (behind a password): the current code shown, a new
+    ' one typed with its reason, saved and handed to the SAT. The branch's SAT as the Cadastro
+    ' window saves it (a device, a certificate type, a state).
+    Private Shared Sub Trocar_Codigo(Logon As Form)
+        Caixa_SAT(11)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_SAT_ATIVACAO SET CD_EQUIPAMENTO = 1, NR_SUBCOMANDO = 1, CD_UF_IBGE = 25 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Programa.Principal().Show()
+        Autorizar()
+        ClientesTests.NaJanela("frm_SATCFe_TrocaCodigoAtivacao", Sub(f)
+                                                                     Programa.Anotar("Atual: " & ClientesTests.Texto(f, "txt_Codigo_Ativacao"))
+                                                                     ClientesTests.Tecla(f, "Cd_Editar")
+                                                                     ClientesTests.Digitar(f, "txt_Codigo_Ativacao_novo", "11223344")
+                                                                     CType(f.Controls.Find("cmb_opcaoAtivacao", True).Single(), ComboBox).SelectedIndex = 1
+                                                                     ClientesTests.Tecla(f, "Cd_Salvar")
+                                                                 End Sub)
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_SAT_TrocaCodigoAtivacao"), ToolStripMenuItem).PerformClick()
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ATIVACAO FROM DBO.TBL_SAT_ATIVACAO")
+            VendaTests.AnotarLinhas("Troca: ", "SELECT CD_ATIVACAO_VELHO, CD_ATIVACAO_NOVO, CD_MOTIVO FROM DBO.TBL_SAT_CODIGO_ATIVACAO_HISTORICO")
+        Finally
+            Restaurar_SAT()
+            Caixa_SAT(9)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_SAT_CODIGO_ATIVACAO_HISTORICO")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TrocaCodigoAtivacao_GravaEEnviaAoSAT()
+        Dim Textos = No_Caixa_SAT(AddressOf Trocar_Codigo)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
+        Assert.Contains("Atual: 12345678", Textos)
+        Assert.Contains(Textos, Function(t) t.Contains("Retorno: 18000") AndAlso t.Contains("Mensagem: Código de ativação alterado com sucesso"))
+        Assert.Contains("Gravado: CD_ATIVACAO 11223344", Textos)
+        Assert.Contains("Troca: CD_ATIVACAO_VELHO 12345678, CD_ATIVACAO_NOVO 11223344, CD_MOTIVO 1,00", Textos)
+    End Sub
+
+    ' Fiscal, SAT, Consulta LOG: the day's answers of the branch's SAT listed (yesterday's left out;
+    ' the other windows' answers of the day are listed too).
+    Private Shared Sub Consultar_Log(Logon As Form)
+        Programa.Principal().Show()
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_SAT_LOGS_RETORNO (CD_EMPRESA, CD_FILIAL, CD_USUARIO, CD_SESSAO, DS_METODO, CD_MENSAGEM, DS_MENSAGEM, DT_CADASTRO) VALUES " &
+                                   "(1, 1, 1, 123456, 'ConsultarSAT', '08000', 'SAT em operação', LOCALTIMESTAMP), (1, 1, 1, 654321, 'ConsultarSAT', '08000', 'SAT de ontem', LOCALTIMESTAMP - interval '1 day')")
+        ClientesTests.NaJanela("frm_SATCFe_Consulta_LOG", Sub(f)
+                                                              ClientesTests.Digitar(f, "txt_DtInicial", Format(Date.Today, "dd/MM/yyyy"))
+                                                              ClientesTests.Digitar(f, "txt_DtFinal", Format(Date.Today, "dd/MM/yyyy"))
+                                                              ClientesTests.Tecla(f, "Cd_Pesquisar")
+                                                              For Each Linha As DataGridViewRow In CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView).Rows
+                                                                  Programa.Anotar("Log: " & CStr(Linha.Cells("CD_MENSAGEM").Value) & " " & CStr(Linha.Cells("DS_MENSAGEM").Value))
+                                                              Next
+                                                          End Sub)
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_SAT_ConsultaLOG"), ToolStripMenuItem).PerformClick()
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_SAT_LOGS_RETORNO WHERE CD_SESSAO IN (123456, 654321)")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConsultaLogSAT_ListaAsRespostasDoDia()
+        Dim Textos = Programa.Executar(AddressOf Consultar_Log)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Log: 08000 SAT em operação", Textos)
+        Assert.DoesNotContain("Log: 08000 SAT de ontem", Textos)
+    End Sub
+
 End Class
 
 ''' <summary>
