@@ -366,6 +366,87 @@ Public Class NFCeGerenciamentoTests
         Assert.DoesNotContain("Log: 08000 SAT de ontem", Textos)
     End Sub
 
+    ' Fiscal, SAT, Cadastro, Associar Assinatura (on a SAT till, behind a password): the branch's
+    ' AC signature shown, a new one typed, saved and associated in the SAT.
+    Private Shared Sub Associar_Assinatura(Logon As Form)
+        Caixa_SAT(11)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_SAT_ATIVACAO SET CD_EQUIPAMENTO = 1, NR_SUBCOMANDO = 1, CD_UF_IBGE = 25 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Programa.Principal().Show()
+        Autorizar()
+        ClientesTests.NaJanela("frm_AssociacaoACSAT", Sub(f)
+                                                          Programa.Anotar("Assinatura: " & ClientesTests.Texto(f, "txt_Codigo_Ativacao_Certificado") & ", " & ClientesTests.Texto(f, "txt_Assinatura"))
+                                                          ClientesTests.Tecla(f, "Cd_Editar")
+                                                          ClientesTests.Digitar(f, "txt_Assinatura", "ASSINATURA AC DO CONTRIBUINTE 0001")
+                                                          ClientesTests.Tecla(f, "Cd_Salvar")
+                                                      End Sub)
+        ClientesTests.NaJanela("frm_Cadastro_SATCFe", Sub(f) ClientesTests.Menu(f, "mnu_Associar_Assinatura_SAT"))
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_SATCFe_Cadastro"), ToolStripMenuItem).PerformClick()
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_ASSINATURA FROM DBO.TBL_SAT_ASSINATURA")
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_SAT_ASSINATURA SET DS_ASSINATURA = 'SGR-SAT SISTEMA DE GESTAO E RETAGUARDA DO SAT'")
+            Restaurar_SAT()
+            Caixa_SAT(9)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AssociacaoAssinaturaSAT_GravaEAssociaNoSAT()
+        Dim Textos = No_Caixa_SAT(AddressOf Associar_Assinatura)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
+        Assert.Contains("Assinatura: 12345678, SGR-SAT SISTEMA DE GESTAO E RETAGUARDA DO SAT", Textos)
+        Assert.Contains(Textos, Function(t) t.Contains("Retorno: 13000") AndAlso t.Contains("Mensagem: Assinatura do AC registrada"))
+        Assert.Contains("Gravado: DS_ASSINATURA ASSINATURA AC DO CONTRIBUINTE 0001", Textos)
+    End Sub
+
+    ' Fiscal, SAT, Cadastro, Enviar Certificado (on a SAT till, behind a password): a new
+    ' certificate of the branch read from its .pem file (chosen in the file window), saved and sent
+    ' to the SAT.
+    Private Shared Sub Enviar_Certificado(Logon As Form)
+        Caixa_SAT(11)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_SAT_ATIVACAO SET CD_EQUIPAMENTO = 1, NR_SUBCOMANDO = 1, CD_UF_IBGE = 25 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Dim Arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "pdv_sat_certificado.pem")
+        IO.File.WriteAllText(Arquivo, "-----BEGIN CERTIFICATE-----MIIBCERTIFICADOSAT-----END CERTIFICATE-----")
+        Programa.Principal().Show()
+        Autorizar()
+        ' The file window (Mono's dialog form): the file's path typed as its name and opened.
+        Dim Relogio As New Timer With {.Interval = 200}
+        AddHandler Relogio.Tick, Sub()
+                                     Dim Janela = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(j) j.Visible AndAlso j.Text = "Selecione o Documento")
+                                     If Janela Is Nothing Then Return
+                                     Relogio.Stop()
+                                     Janela.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = Arquivo
+                                     Janela.Controls.OfType(Of Button).First(Function(c) c.Text.Replace("&", "") = "Open" OrElse c.Text.Replace("&", "") = "Abrir").PerformClick()
+                                 End Sub
+        Relogio.Start()
+        ClientesTests.NaJanela("frm_Cadastro_Certificado_SATCFe", Sub(f)
+                                                                      Programa.Anotar("Certificado: " & ClientesTests.Texto(f, "lbl_Cod") & ", " & ClientesTests.Texto(f, "txt_Codigo_Ativacao_Certificado"))
+                                                                      ClientesTests.Tecla(f, "Cd_Editar")
+                                                                      ClientesTests.Digitar(f, "txt_Codigo_Ativacao_Certificado", "12345678")
+                                                                      CType(f.Controls.Find("btn_Adicionar_Certificado", True).Single(), Button).PerformClick()
+                                                                      CType(f.Controls.Find("btn_Enviar_Certificado", True).Single(), Button).PerformClick()
+                                                                  End Sub)
+        ClientesTests.NaJanela("frm_Cadastro_SATCFe", Sub(f) ClientesTests.Menu(f, "mnu_Enviar_Certificado_SAT"))
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_SATCFe_Cadastro"), ToolStripMenuItem).PerformClick()
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ATIVACAO, DS_CERTIFICADO FROM DBO.TBL_SAT_CERTIFICADOS")
+        Finally
+            Relogio.Dispose()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_SAT_CERTIFICADOS")
+            Restaurar_SAT()
+            Caixa_SAT(9)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CertificadoSAT_GravaEEnviaAoSAT()
+        Dim Textos = No_Caixa_SAT(AddressOf Enviar_Certificado)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
+        Assert.Contains("Certificado: 0, ", Textos)
+        Assert.Contains(Textos, Function(t) t.Contains("Retorno: 05000") AndAlso t.Contains("Mensagem: Certificado transmitido com sucesso"))
+        Assert.Contains("Gravado: CD_ATIVACAO 12345678, DS_CERTIFICADO -----BEGIN CERTIFICATE-----MIIBCERTIFICADOSAT-----END CERTIFICATE-----", Textos)
+    End Sub
+
 End Class
 
 ''' <summary>
