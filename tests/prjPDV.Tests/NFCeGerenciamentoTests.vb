@@ -447,6 +447,60 @@ Public Class NFCeGerenciamentoTests
         Assert.Contains("Gravado: CD_ATIVACAO 12345678, DS_CERTIFICADO -----BEGIN CERTIFICATE-----MIIBCERTIFICADOSAT-----END CERTIFICATE-----", Textos)
     End Sub
 
+    ' A code typed into a field of the notes' windows and Enter pressed on it, as the user does.
+    Private Shared Sub Informar(Janela As Form, Nome As String, Texto As String)
+        Dim Caixa = Janela.Controls.Find(Nome, True).Single()
+        Caixa.Focus()
+        Caixa.Text = Texto
+        VendaTests.Tecla(Caixa, New KeyEventArgs(Keys.Enter))
+        Application.DoEvents()
+    End Sub
+
+    ' Cadastros, Emissão de NF-e: a note for the seed's customer 20 (of SP, not an ICMS contributor;
+    ' the branch's state is the main window's, SC) whose item is a product with no ICMS rate of its
+    ' own, of a nature that taxes ICMS: the item takes the customer's state's internal rate (18 %).
+    Private Shared Sub Aliquota_Estado(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_ENDERECO_ESTADOS SET AL_ICMS_DENTRO = 18, AL_ICMS_FORA = 12 WHERE DS_UF = 'SP'")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100)")
+        Dim Ultima = VendaTests.Banco().Execute("SELECT COALESCE(MAX(CD_LANCAMENTO), 0) FROM DBO.TBL_NOTAS_FATURAMENTO").Fields(0).Value
+        Programa.Principal().Show()
+        ClientesTests.NaJanela("frm_Notas_Faturamento_Itens", Sub(Itens)
+                                                                  ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                  Informar(Itens, "txt_Produto", "1")
+                                                                  ClientesTests.Digitar(Itens, "txt_CME", "20")
+                                                                  Programa.Anotar("Alíquota: " & ClientesTests.Texto(Itens, "txt_Aliquota_ICMS"))
+                                                              End Sub)
+        ClientesTests.NaJanela("frm_Notas_Faturamento", Sub(Nota)
+                                                            ClientesTests.Tecla(Nota, "Cd_Novo")
+                                                            For Each Campo In {"txt_Cliente|20", "txt_Carteira|1", "txt_FrPagto|1", "txt_Tipo_NFe|1", "txt_Frete|9", "txt_SerieNF|1"}
+                                                                Informar(Nota, Campo.Split("|"c)(0), Campo.Split("|"c)(1))
+                                                            Next
+                                                            ClientesTests.Tecla(Nota, "Cd_Salvar")
+                                                            Clicar(Nota, "btn_Detalhamento_Itens")
+                                                            Fechar_Nota(Nota)
+                                                        End Sub)
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Cadastros_NFe"), ToolStripItem).PerformClick()
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_ENDERECO_ESTADOS SET AL_ICMS_DENTRO = NULL, AL_ICMS_FORA = NULL WHERE DS_UF = 'SP'")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO > " & Ultima)
+        End Try
+    End Sub
+
+    ' The note's window closed as the user closes it; one its checks keep open is dropped.
+    Private Shared Sub Fechar_Nota(Janela As Form)
+        ClientesTests.Fechar(Janela)
+        If Not Janela.IsDisposed AndAlso Janela.Visible Then Janela.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ItemDaNota_SemAliquotaPropria_TomaADoEstado()
+        Dim Textos = Programa.Executar(AddressOf Aliquota_Estado)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Alíquota: 18,00", Textos)
+    End Sub
+
 End Class
 
 ''' <summary>
