@@ -93,6 +93,10 @@ Partial Public Class frm_Principal
                     End If
                     Cancelar_Cupom_Global(True, False)
 
+                Case 9, 11, 12
+
+                    Cancelar_Cupom_Global(True, False)
+
             End Select
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)

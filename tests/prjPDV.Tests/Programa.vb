@@ -116,6 +116,11 @@ Public NotInheritable Class Programa
             ' stand-in draws nothing) is noted with its title and closed, as the user closes it.
             If f.Visible AndAlso (f.Text.StartsWith("Impressão - ") OrElse f.Controls.Cast(Of Control).Any(Function(c) c.GetType().Name = "CrystalReportViewer")) Then
                 Textos.Add("Relatório: " & f.Text)
+                ' The report the viewer was given: its file, selection formula and logon.
+                Dim Visor = f.Controls.OfType(Of CrystalDecisions.Windows.Forms.CrystalReportViewer)().FirstOrDefault()
+                Dim Documento = TryCast(Visor?.ReportSource, CrystalDecisions.CrystalReports.Engine.ReportDocument)
+                If Documento IsNot Nothing Then Textos.Add(String.Format("Impresso: {0}; {1}; {2}@{3}/{4}", Documento.FileName.Substring(Math.Max(0, Documento.FileName.IndexOf("rpt"))),
+                                                                         Documento.RecordSelectionFormula, Documento.LogOnInfo.UserID, Documento.LogOnInfo.ServerName, Documento.LogOnInfo.DatabaseName))
                 f.Close()
                 Return
             End If
