@@ -4,9 +4,10 @@ Imports Xunit
 ''' <summary>
 ''' Pre-sales, quotes (DAV) and service orders (DAV-OS) of two items of the seed's product, written
 ''' to the database as their windows write them, then, behind the licence check: printed from their
-''' windows into the Crystal stand-in (the report file, selection formula and logon the viewer is
+''' windows into the Crystal stand-in (the report file, selection formula and logon its viewer is
 ''' given, noted by Programa), and two pre-sales merged (frm_Mesclar_PreVenda) into one that is
-''' imported into a sale with Ctrl+F3. Everything written is deleted.
+''' imported into a sale with Ctrl+F3. The pre-sale, DAV and DAV-OS imports by their keys and the
+''' menu are DocumentosTests'. Everything written is deleted.
 ''' </summary>
 Public Class ImportacoesTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
@@ -35,7 +36,7 @@ Public Class ImportacoesTests
                                      If Passos.Count = 0 Then Return
                                      Dim Janela = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = Passos.Peek().Key AndAlso f.Visible)
                                      If Janela Is Nothing Then Return
-                                     If New Diagnostics.StackTrace().GetFrames().Any(Function(q) {Janela.Name & "_Load", Janela.Name & "_Shown"}.Contains(q.GetMethod().Name)) Then Return
+                                     If New Diagnostics.StackTrace().GetFrames().Any(Function(q) {Janela.Name & "_Load", Janela.Name & "_Shown"}.Contains(q.GetMethod()?.Name)) Then Return
                                      Dim Proximo = Passos.Dequeue().Value
                                      Janela.BeginInvoke(New MethodInvoker(Sub()
                                                                               Try
@@ -129,6 +130,108 @@ Public Class ImportacoesTests
         Assert.Contains("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 35,50", Textos)
         ' The merged ones, imported and cancelled as the till registers them, leave no receipt open.
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Aberto: ") OrElse t.StartsWith("CUPOM FISCAL ABERTO"))
+    End Sub
+
+    ' A quote (DAV) and a service order (DAV-OS) of the same two items, as DocumentosTests writes them.
+    Private Shared Function Orcamento() As Long
+        Executar("INSERT INTO DBO.TBL_ORCAMENTOS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_VENDEDOR, CD_FORMA_PAGAMENTO, CD_STATUS, CD_USUARIO, DT_CADASTRO, DT_EMISSAO, VL_MATERIAIS, VL_TOTAL, VL_DESCONTO, VL_FRETE, DS_OBS) " &
+                 "VALUES (1, 1, 20, 3, 1, 1, 1, GETDATE(), GETDATE(), 35.5, 35.5, 0, 0, '')")
+        Dim Codigo = CLng(Valor("SELECT MAX(CD_ORCAMENTO) FROM DBO.TBL_ORCAMENTOS"))
+        Executar("INSERT INTO DBO.TBL_ORCAMENTOS_ITENS (CD_ORCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_PRODUTOS, VL_TOTAL, VL_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO, X_PROMOCAO, X_CANCELADO, CD_USUARIO, DT_CADASTRO) VALUES " &
+                 "(" & Codigo & ", 1, 1, 'PRODUTO PADRAO', 'UN', 1, 10, 10, 10, 0, 0, 0, 0, 0, 1, GETDATE()), (" & Codigo & ", 2, 1, 'PRODUTO PADRAO', 'UN', 2.5, 10.2, 25.5, 25.5, 0, 0, 0, 0, 0, 1, GETDATE())")
+        Return Codigo
+    End Function
+
+    Private Shared Function OrdemServico() As Long
+        Executar("INSERT INTO DBO.TBL_ORDEM_SERVICO (CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_VENDEDOR, CD_FORMA_PAGAMENTO, CD_STATUS, CD_USUARIO, DT_CADASTRO, DT_EMISSAO, VL_PRODUTOS, VL_SERVICOS, VL_TOTAL, VL_DESCONTO, VL_FRETE, DS_OBS) " &
+                 "VALUES (1, 1, 20, 3, 1, 1, 1, GETDATE(), GETDATE(), 35.5, 0, 35.5, 0, 0, '')")
+        Dim Codigo = CLng(Valor("SELECT MAX(CD_ORDEM) FROM DBO.TBL_ORDEM_SERVICO"))
+        Executar("INSERT INTO DBO.TBL_ORDEM_SERVICO_ITENS (CD_ORDEM, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_PRODUTOS, VL_TOTAL, VL_LIQUIDO, VL_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO, X_PROMOCAO, X_CANCELADO, CD_USUARIO, DT_CADASTRO) VALUES " &
+                 "(" & Codigo & ", 1, 1, 'PRODUTO PADRAO', 'UN', 1, 10, 10, 10, 10, 0, 0, 0, 0, 0, 1, GETDATE()), (" & Codigo & ", 2, 1, 'PRODUTO PADRAO', 'UN', 2.5, 10.2, 25.5, 25.5, 25.5, 0, 0, 0, 0, 0, 1, GETDATE())")
+        Return Codigo
+    End Function
+
+    ' The document's window, opened as the user opens it, reopens it by its code; each print runs, its
+    ' print settings answered (graphic layout, on screen), and the window is closed.
+    Private Shared Sub Imprimir(Abrir As Action, Nome As String, Codigo As Long, ParamArray Impressoes As Action(Of Form)())
+        Programa.Anotar("Código: " & Codigo)
+        Try
+            Quando(Nome, Sub(Janela)
+                             ClientesTests.Digitar(Janela, "txt_Codigo", CStr(Codigo))
+                             For Each Impressao In Impressoes
+                                 Quando("frm_Configuracoes_Impressao", Sub(Configuracao)
+                                                                           CType(Configuracao.Controls.Find("X_Grafica", True).Single(), RadioButton).Checked = True
+                                                                           CType(Configuracao.Controls.Find("X_Video", True).Single(), RadioButton).Checked = True
+                                                                           Clicar(Configuracao, "btn_Imprimir")
+                                                                       End Sub)
+                                 Impressao(Janela)
+                             Next
+                             ClientesTests.Fechar(Janela)
+                             ' Closed as the user closes it; one still open is dropped, as NotasTests does.
+                             If Not Janela.IsDisposed AndAlso Janela.Visible Then Janela.Dispose()
+                         End Sub)
+            Programa.Principal().Show()
+            ' The user's profile asks for the print settings (a profile that chooses without asking
+            ' leaves Mono's dialog loop of the document's window unable to end).
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Configurar_Impressao").SetValue(Nothing, True)
+            Abrir()
+        Finally
+            Relogio?.Dispose() : Relogio = Nothing
+            Passos.Clear()
+        End Try
+    End Sub
+
+    ' A pre-sale printed with F11 in frm_Pre_Venda, opened as the menu opens it where PAF-ECF lets
+    ' pre-sales be registered (requirement V: the seed's SC till, with its device, refuses Shift+F4).
+
+    Private Shared Sub Tecla(Tecla As Keys)
+        VendaTests.Tecla(Programa.Principal(), New KeyEventArgs(Tecla))
+    End Sub
+
+    Private Shared Sub ImprimirPreVenda(Logon As Form)
+        Dim Codigo = PreVenda("1", "10")
+        Imprimir(Sub() GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Procedures").GetMethod("CentraMDIFilho_Modal").Invoke(Nothing, {ClientesTests.Janela("frm_Pre_Venda"), 0L}), "frm_Pre_Venda", Codigo, Sub(Janela) ClientesTests.Tecla(Janela, "Cd_Imprimir"))
+        ApagarPreVendas(CStr(Codigo))
+    End Sub
+
+    <Fact>
+    Public Sub PreVenda_F11_ImprimeNoCrystal()
+        Dim Textos = Programa.Executar(AddressOf ImprimirPreVenda)
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Equal({"Impresso: rpt\Grafico\rel_Pre_Venda.lay; {SEL_PDV_PRE_VENDA.CD_PRE_VENDA} = " & Codigo & "; pdv@localhost/pdv"}, Textos.Where(Function(t) t.StartsWith("Impresso: ")))
+        Assert.Contains("Relatório: Impressão - Dados Da Pré-Venda.", Textos)
+    End Sub
+
+    ' A quote printed with F11 in frm_Orcamentos (Shift+F5) and as a DAV with its DAV button.
+    Private Shared Sub ImprimirOrcamento(Logon As Form)
+        Dim Codigo = Orcamento()
+        Imprimir(Sub() Tecla(Keys.Shift Or Keys.F5), "frm_Orcamentos", Codigo, Sub(Janela) ClientesTests.Tecla(Janela, "Cd_Imprimir"), Sub(Janela) Clicar(Janela, "btn_Imprimir_DAV"))
+        Executar("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Codigo)
+        Executar("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Codigo)
+    End Sub
+
+    <Fact>
+    Public Sub Orcamento_F11EDav_ImprimemNoCrystal()
+        Dim Textos = Programa.Executar(AddressOf ImprimirOrcamento)
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Equal({"Impresso: rpt\Grafico\rel_Orcamento.lay; {SEL_ORCAMENTOS.CD_ORCAMENTO} = " & Codigo & "; pdv@localhost/pdv",
+                      "Impresso: rpt\Grafico\rel_DAV.lay; {SEL_ORCAMENTOS.CD_ORCAMENTO} = " & Codigo & "; pdv@localhost/pdv"}, Textos.Where(Function(t) t.StartsWith("Impresso: ")))
+    End Sub
+
+    ' A service order printed in frm_Ordem_Servico (Shift+F6) with its print button and as a DAV-OS.
+    Private Shared Sub ImprimirOrdemServico(Logon As Form)
+        Dim Codigo = OrdemServico()
+        Imprimir(Sub() Tecla(Keys.Shift Or Keys.F6), "frm_Ordem_Servico", Codigo, Sub(Janela) Clicar(Janela, "btn_ImprimirOrdemDeServico"), Sub(Janela) Clicar(Janela, "btn_Imprimir_DAV"))
+        Executar("DELETE FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = " & Codigo)
+        Executar("DELETE FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo)
+    End Sub
+
+    <Fact>
+    Public Sub OrdemServico_EDavOs_ImprimemNoCrystal()
+        Dim Textos = Programa.Executar(AddressOf ImprimirOrdemServico)
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Equal({"Impresso: rpt\Grafico\rel_Ordem_Servico.lay; {SEL_ORDEM_SERVICO.CD_ORDEM} = " & Codigo & "; pdv@localhost/pdv",
+                      "Impresso: rpt\Grafico\rel_DAV_OS.lay; {SEL_ORDEM_SERVICO.CD_ORDEM} = " & Codigo & "; pdv@localhost/pdv"}, Textos.Where(Function(t) t.StartsWith("Impresso: ")))
     End Sub
 
 End Class
