@@ -198,4 +198,125 @@ Public Class DocumentosTests
                      Textos.Where(Function(t) t.StartsWith("Item: ")))
     End Sub
 
+    ' A window closed as its user closes it. A window shown modally closes under .NET without
+    ' validating its boxes; Mono's Form.Close validates every one, the disabled ones too, whose
+    ' Validating then marks them as missing, and the window's FormClosing refuses to close: its
+    ' boxes are left out of that validation, as under .NET.
+    Private Shared Sub Fechar(Janela As Form)
+        Dim Pilha As New Stack(Of Control)(Janela.Controls.Cast(Of Control))
+        Do While Pilha.Count > 0
+            Dim Controle = Pilha.Pop()
+            Controle.CausesValidation = False
+            For Each Filho As Control In Controle.Controls : Pilha.Push(Filho) : Next
+        Loop
+        ClientesTests.Fechar(Janela)
+    End Sub
+
+    ' A box entered, as the user enters it (its GotFocus keeps the text it had, which its Validating
+    ' compares), typed into and left.
+    Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
+        GetType(Control).GetMethod("OnGotFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Janela.Controls.Find(Nome, True).Single(), {EventArgs.Empty})
+        ClientesTests.Digitar(Janela, Nome, Texto)
+    End Sub
+
+    ' Items typed in a document's items window, each with the user's keys New and Save: product,
+    ' quantity and unit price, and the boxes Outros (name, text) the window asks of each item.
+    Private Shared Sub Itens(Nome As String, Outros As String()(), ParamArray Linhas As String()())
+        ClientesTests.NaJanela(Nome, Sub(Janela)
+                                         For Each Linha In Linhas
+                                             ClientesTests.Tecla(Janela, "Cd_Novo")
+                                             Digitar(Janela, "txt_Produto", Linha(0))
+                                             Digitar(Janela, "txt_NrQuantidade", Linha(1))
+                                             Digitar(Janela, "txt_VlUnitario", Linha(2))
+                                             For Each Campo In Outros
+                                                 Digitar(Janela, Campo(0), Campo(1))
+                                             Next
+                                             ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                         Next
+                                         Fechar(Janela)
+                                     End Sub)
+    End Sub
+
+    ' A document's window, opened by the main window's menu item Menu: a new document for the test's
+    ' customer typed in its boxes Campos (name, text) and saved, two items typed in its items window
+    ' (Nome & Nome_Itens, opened by the window's menu item Menu_Itens, each item with the boxes
+    ' Outros), and the document found again by its code;
+    ' the boxes Lidos of the document found are noted, then its items (Itens) and its row (Documento)
+    ' are read from the tables Tabela and Tabela_Itens by their key Chave and deleted.
+    Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
+                                 Optional Nome_Itens As String = "_Itens", Optional Menu_Itens As String = "btn_Detalhamento_Itens", Optional Outros As String()() = Nothing)
+        Cliente()
+        Dim Principal = Programa.Principal()
+        Principal.Show()
+        Dim Codigo = ""
+        ClientesTests.NaJanela(Nome, Sub(Janela)
+                                         ClientesTests.Tecla(Janela, "Cd_Novo")
+                                         For Each Campo In Campos
+                                             Digitar(Janela, Campo(0), Campo(1))
+                                         Next
+                                         ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                         Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                         Itens(Nome & Nome_Itens, If(Outros, {}), {"1", "1", "10"}, {"2", "2,5", "5"})
+                                         ClientesTests.Menu(Janela, Menu_Itens)
+                                         ClientesTests.Tecla(Janela, "Cd_Cancelar")
+                                         Digitar(Janela, "txt_Codigo", Codigo)
+                                         Programa.Anotar("Reaberto: " & String.Join(" ", Lidos.Select(Function(c) ClientesTests.Texto(Janela, c))))
+                                         Fechar(Janela)
+                                     End Sub)
+        ClientesTests.Menu(Principal, Menu)
+        Programa.Anotar("Código: " & Codigo)
+        VendaTests.AnotarLinhas("Item: ", "SELECT " & Colunas & " FROM DBO." & Tabela & "_ITENS WHERE " & Chave & " = " & Val(Codigo) & " ORDER BY CD_ITEM")
+        VendaTests.AnotarLinhas("Documento: ", "SELECT VL_TOTAL FROM DBO." & Tabela & " WHERE " & Chave & " = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & "_ITENS WHERE " & Chave & " = " & Val(Codigo))
+        ' Quotes and service orders log their items for PAF-ECF's register D4.
+        If Tabela <> "TBL_PDV_PRE_VENDA" Then VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS_LOG WHERE CD_ORCAMENTO = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE " & Chave & " = " & Val(Codigo))
+    End Sub
+
+    ' What a document saved with the items 1 x 10,00 and 2,5 x 5,00 shows when reopened and holds.
+    Private Shared Sub Conferir(Textos As List(Of String), Reaberto As String)
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Contains(String.Format(Reaberto, Codigo), Textos)
+        Assert.Equal({"Item: 1,00, 1,00, 10,00", "Item: 2,00, 2,50, 12,50", "Documento: 22,50"},
+                     Textos.Where(Function(t) t.StartsWith("Item: ") OrElse t.StartsWith("Documento: ")).Select(Function(t) System.Text.RegularExpressions.Regex.Replace(t, "[A-Z_]+ (?=[0-9])", "")))
+    End Sub
+
+    Private Shared Sub Orcar(Logon As Form)
+        Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotal"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL")
+    End Sub
+
+    ' The quote (Cadastros menu) keeps its customer and its two items, whose sum is its total
+    ' (SP_TOTAL_ORCAMENTOS), in the database and in the window when it is found again.
+    <Fact>
+    Public Sub Orcamento_GravadoComDoisItens_Reaberto()
+        Conferir(Programa.Executar(AddressOf Orcar), "Reaberto: {0} 90 2 22,50")
+    End Sub
+
+    ' A pre-sale is registered on a machine with no fiscal printer (PAF-ECF, requirement V): the
+    ' till's printer serial is none.
+    Private Shared Sub PreVender(Logon As Form)
+        Programa.Principal().Show()
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Nr_Fabricacao").SetValue(Nothing, "")
+        Documento("mnu_Cadastros_Pre_Venda", "frm_Pre_Venda", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_PDV_PRE_VENDA", "CD_PRE_VENDA", "CD_PRODUTO, NR_QUANTIDADE, VL_TOTAL")
+    End Sub
+
+    ' The pre-sale (Cadastros menu) likewise, its total summed by SP_TOTAL_PRE_VENDA.
+    <Fact>
+    Public Sub PreVenda_GravadaComDoisItens_Reaberta()
+        Conferir(Programa.Executar(AddressOf PreVender), "Reaberto: {0} 90 2 22,50")
+    End Sub
+
+    Private Shared Sub Ordenar(Logon As Form)
+        Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})})
+    End Sub
+
+    ' The service order (Cadastros menu) likewise, each item with its technician (the seed's employee).
+    <Fact>
+    Public Sub OrdemServico_GravadaComDoisItens_Reaberta()
+        Conferir(Programa.Executar(AddressOf Ordenar), "Reaberto: {0} 90 2 22,50")
+    End Sub
+
 End Class
