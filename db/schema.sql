@@ -17,6 +17,15 @@ CREATE FUNCTION isnull(boolean, integer) RETURNS boolean
 -- ISNULL(number, '') is 0, as T-SQL converts '' to a number.
 CREATE FUNCTION isnull(numeric, text) RETURNS numeric
   LANGUAGE sql IMMUTABLE AS 'SELECT COALESCE($1, COALESCE(NULLIF(trim($2), '''')::numeric, 0))';
+-- ISNULL(text, 0) is '0' and ISNULL(date, 0) is 1900-01-01 (day 0), as T-SQL converts the second
+-- argument to the first one's type; the (..., text) forms keep ISNULL(x, '') and ISNULL(x, 'literal')
+-- off the integer ones.
+CREATE FUNCTION isnull(text, integer) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT COALESCE($1, $2::text)';
+CREATE FUNCTION isnull(text, text) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT COALESCE($1, $2)';
+CREATE FUNCTION isnull(timestamp, integer) RETURNS timestamp
+  LANGUAGE sql IMMUTABLE AS 'SELECT COALESCE($1, timestamp ''1900-01-01'' + $2 * interval ''1 day'')';
+CREATE FUNCTION isnull(timestamp, text) RETURNS timestamp
+  LANGUAGE sql IMMUTABLE AS 'SELECT COALESCE($1, COALESCE(NULLIF(trim($2), ''''), ''1900-01-01'')::timestamp)';
 CREATE FUNCTION getdate() RETURNS timestamp LANGUAGE sql STABLE AS 'SELECT LOCALTIMESTAMP(3)';
 CREATE FUNCTION len(text) RETURNS integer LANGUAGE sql IMMUTABLE AS 'SELECT length(rtrim($1))';
 CREATE FUNCTION datalength(text) RETURNS integer LANGUAGE sql IMMUTABLE AS 'SELECT octet_length($1)';

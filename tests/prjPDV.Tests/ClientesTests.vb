@@ -506,6 +506,7 @@ Public Class ClientesTests
     <Fact>
     Public Sub Email_EnviaONFCeAoClienteEGuardaOHistorico()
         Dim Textos = Programa.Executar(AddressOf Enviar)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
         Assert.Contains("Para cliente@localhost de loja@localhost: Arquivo Cupom Fiscal Nr.: 77", Textos)
         Assert.Equal({"SMTP MAIL FROM:<loja@localhost>", "SMTP RCPT TO:<cliente@localhost>", "SMTP Subject: Arquivo Cupom Fiscal Nr.: 77"}, Textos.Where(Function(t) t.StartsWith("SMTP ")))
         Assert.Contains("E-mail Enviado com Sucesso!", Textos)
