@@ -1,7 +1,9 @@
 ''' <summary>
 ''' Company and branch choice that frm_Principal opens while it loads. It starts on the company
 ''' and branch of the login, the searches (frm_PesqEmpresa, frm_PesqFilial) fill the boxes, and
-''' Confirmar makes the pair the current Codigo_Empresa and Codigo_Filial. Written from its callers.
+''' Confirmar makes the pair the current Codigo_Empresa and Codigo_Filial, and puts the branch's state
+''' (its entity's city, as Verifica_UF_Filial_Entidade reads it) in the status bar's st_UF, which the
+''' main window's load reads next. Written from its callers.
 ''' </summary>
 Public Class frm_Empresa_Selecao
 
@@ -53,6 +55,7 @@ Public Class frm_Empresa_Selecao
             End If
             Codigo_Empresa = CLng(txt_Empresa.Text)
             Codigo_Filial = CLng(txt_Filial.Text)
+            frm_Principal.st_UF.Text = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "DS_UF", "SEL_ENTIDADES", "CD_ENTIDADE = (SELECT CD_ENTIDADE FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial & ")", "", "", False) & ""
             Me.Close()
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)

@@ -350,11 +350,15 @@ Partial Public Class nfe
         XML_Cancelamento(Chave, Tipo)
     End Sub
 
+    ''' <summary>
+    ''' The correction letter Item of a note: Chave is the event's name as the windows give it, the
+    ''' note's 44-digit key followed by the item as two digits (the event's sequence).
+    ''' </summary>
     Private Sub XML_Carta_Correcao(ByVal Tabela As String, ByVal Lancamento As String, ByVal Chave As String, ByVal Item As String)
         Try
             ' The correction the window saved, by its note's key (CD_NOTA for other notes) and CD_ITEM.
             Dim Correcao As String = Busca_Campo_Tabela("XML_Carta_Correcao", "", "DS_CORRECAO", Tabela, If(Tabela = "TBL_NOTAS_EMITIDAS_CARTA_CORRECAO", "CD_NOTA", "CD_LANCAMENTO") & " = " & Val(Lancamento) & " AND CD_ITEM = " & Val(Item), "", "", False) & ""
-            XML_Evento(Chave, "110110", Math.Max(1, CInt(Val(Item))),
+            XML_Evento(Strings.Left(Chave, 44), "110110", Math.Max(1, CInt(Val(Item))),
                        "<descEvento>Carta de Correcao</descEvento><xCorrecao>" & Texto_Xml(Correcao) & "</xCorrecao><xCondUso>A Carta de Correcao e disciplinada pelo paragrafo 1o-A do art. 7o do Convenio S/N, de 15 de dezembro de 1970 e pode ser utilizada para regularizacao de erro ocorrido na emissao de documento fiscal, desde que o erro nao esteja relacionado com: I - as variaveis que determinam o valor do imposto tais como: base de calculo, aliquota, diferenca de preco, quantidade, valor da operacao ou da prestacao; II - a correcao de dados cadastrais que implique mudanca do remetente ou do destinatario; III - a data de emissao ou de saida.</xCondUso>",
                        Pasta & "\CCe\ID110110" & Chave & ".xml")
         Catch ex As Exception
@@ -502,9 +506,19 @@ Partial Public Class nfe
         WS_Cancelamento_NFE(Nome_Certificado, Url, Chave, Tipo)
     End Sub
 
-    ''' <summary>Sends the signed correction letter of the key (CCe\Assinadas).</summary>
+    ''' <summary>
+    ''' Sends the signed correction letter Chave (the note's key and the item, CCe\Assinadas); the
+    ''' answer goes to the letter's row (status, text, protocol) and its protocol to the note.
+    ''' </summary>
     Public Sub WS_EnviarCCE(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer)
-        Enviar_Evento(Nome_Certificado, Url, Chave, Tipo, Pasta & "\CCe\Assinadas\ID110110" & Chave & ".xml", "NR_PROTOCOLO_CCE")
+        Executar(Sub()
+                     Dim Resultado As XmlDocument = Enviar(Nome_Certificado, Url, "NFeRecepcaoEvento4", Corpo_Sem_Declaracao(Pasta & "\CCe\Assinadas\ID110110" & Chave & ".xml"), Chave)
+                     Dim Origem() As String = Documento_Origem(Tipo), Nota As String = Strings.Left(Chave, 44)
+                     Comando("UPDATE DBO." & Origem(0) & "_CARTA_CORRECAO SET CD_STATUS_RETORNO_CCE = ?, DS_STATUS_RETORNO_CCE = ?, NR_PROTOCOLO_CCE = ? WHERE CD_ITEM = ? AND " & Origem(1) & " = (SELECT " & Origem(1) & " FROM DBO." & Origem(0) & " WHERE NR_CHAVE_NFE = ?)",
+                             Valor(Resultado, "cStat"), Valor(Resultado, "xMotivo"), Valor(Resultado, "nProt"), CLng(Val(Mid(Chave, 45))), Nota).Execute()
+                     If Valor(Resultado, "nProt") <> "" Then Comando("UPDATE DBO." & Origem(0) & " SET NR_PROTOCOLO_CCE = ? WHERE NR_CHAVE_NFE = ?", Valor(Resultado, "nProt"), Nota).Execute()
+                     frm_Principal.st_Status.Text = Valor(Resultado, "cStat") & " - " & Valor(Resultado, "xMotivo")
+                 End Sub)
     End Sub
 
     '***** NFC-e *****

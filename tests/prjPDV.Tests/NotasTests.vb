@@ -1,4 +1,6 @@
 Imports System.Reflection
+Imports System.Security.Cryptography.X509Certificates
+Imports System.Security.Cryptography.Xml
 Imports Xunit
 
 ''' <summary>
@@ -168,39 +170,187 @@ Public Class NotasTests
         Assert.Contains("Reaberta: " & Codigo & ", cliente 20, total 45,50", Textos)
     End Sub
 
-    ' F2's NF-e button invoices the note (its number and access key) and writes its XML; the XML's
-    ' recipient, items and totals are read back.
-    Private Shared Sub Emitir(Logon As Form)
-        Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
-        Quando("frm_Notas_Faturamento", Sub(Nota)
-                                             Dim Codigo = NotaComDoisItens(Nota)
-                                             Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
-                                             Botao(Nota, "btn_NFE").PerformClick()
-                                             VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
-                                             Dim Nota_Faturada = VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE, NR_DOCUMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
-                                             Dim Chave = CStr(Nota_Faturada.Fields(0).Value)
-                                             Programa.Anotar("Número: " & Nota_Faturada.Fields(1).Value)
-                                             Dim Xml As New Xml.XmlDocument
-                                             Xml.Load(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "NFe", Chave & "-nfe.xml"))
-                                             Dim Nomes As New Xml.XmlNamespaceManager(Xml.NameTable)
-                                             Nomes.AddNamespace("n", "http://www.portalfiscal.inf.br/nfe")
-                                             For Each Caminho In {"//n:dest/n:CPF", "//n:dest/n:xNome", "//n:ide/n:nNF", "//n:det/n:prod/n:cProd", "//n:det/n:prod/n:CFOP", "//n:det/n:prod/n:qCom", "//n:det/n:prod/n:vProd", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vNF"}
-                                                 Programa.Anotar("Xml: " & Caminho.Substring(Caminho.LastIndexOf(":") + 1) & " " & String.Join(" ", Xml.SelectNodes(Caminho, Nomes).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
-                                             Next
-                                             Fechar(Nota)
-                                         End Sub)
-        AbrirNotas()
-        Relogio.Dispose()
-        Programa.Sim.Clear()
+
+    ' ----- The NF-e's outside world, as a user's machine has it: a signing certificate in the
+    ' user's store, the official schemas in NFe\Schemas (not to be had here: the test writes lax
+    ' ones under their names), and SEFAZ's web services at the addresses the branch configured.
+
+    Private Shared ReadOnly Pasta As String = IO.Path.GetDirectoryName(New Uri(GetType(NotasTests).Assembly.CodeBase).LocalPath)
+    Private Shared ReadOnly Chaves As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono", "keypairs")
+
+    ' A tool run in the folder, outside the program's MONO_IOMAP (under it Mono's certificate store
+    ' folder My meets its namesake MY).
+    Private Shared Sub Rodar(Diretorio As String, Programa As String, Argumentos As String)
+        Dim Inicio As New Diagnostics.ProcessStartInfo(Programa, Argumentos) With {.WorkingDirectory = Diretorio, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        Inicio.EnvironmentVariables.Remove("MONO_IOMAP")
+        Using Processo = Diagnostics.Process.Start(Inicio)
+            Processo.StandardOutput.ReadToEnd()
+            Processo.StandardError.ReadToEnd()
+            Processo.WaitForExit()
+            Assert.Equal(0, Processo.ExitCode)
+        End Using
     End Sub
 
+    Private Shared ReadOnly Diretorio_Certificado As String = IO.Path.Combine(IO.Path.GetTempPath(), "pdv_nfe_certificado")
+
+    ' A self-signed certificate made with openssl, put with its key in the user's store by Mono's
+    ' certmgr, where the program finds it.
+    Private Shared Function Certificado() As X509Certificate2
+        IO.Directory.CreateDirectory(Diretorio_Certificado)
+        Rodar(Diretorio_Certificado, "openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFE TESTE PDV/O=PDV"" -addext keyUsage=digitalSignature")
+        Rodar(Diretorio_Certificado, "openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1")
+        Rodar(Diretorio_Certificado, "openssl", "x509 -in cert.pem -outform der -out cert.cer")
+        Rodar(Diretorio_Certificado, "certmgr", "-importKey -c -p teste My cert.pfx")
+        Rodar(Diretorio_Certificado, "certmgr", "-add -c My cert.cer")
+        Return New X509Certificate2(IO.Path.Combine(Diretorio_Certificado, "cert.cer"))
+    End Function
+
+    Private Shared Sub Remover(Cert As X509Certificate2, Chaves_Antes As String())
+        Rodar(Diretorio_Certificado, "certmgr", "-del -c My " & Cert.Thumbprint)
+        For Each Chave In IO.Directory.GetFiles(Chaves).Except(Chaves_Antes)
+            IO.File.Delete(Chave)
+        Next
+    End Sub
+
+    ' A schema of the portal's namespace that takes the named root elements with any content.
+    Private Shared Sub Esquema(Arquivo As String, ParamArray Raizes() As String)
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(Arquivo))
+        IO.File.WriteAllText(Arquivo, "<xs:schema xmlns:xs=""http://www.w3.org/2001/XMLSchema"" targetNamespace=""http://www.portalfiscal.inf.br/nfe"" elementFormDefault=""qualified"">" &
+            String.Concat(Raizes.Select(Function(r) "<xs:element name=""" & r & """><xs:complexType><xs:sequence><xs:any processContents=""lax"" minOccurs=""0"" maxOccurs=""unbounded""/></xs:sequence><xs:anyAttribute processContents=""lax""/></xs:complexType></xs:element>")) & "</xs:schema>")
+    End Sub
+
+    ' SEFAZ's services on this machine: each request is kept, and answered as SEFAZ answers it
+    ' (lot received, then the note authorised with a protocol; events registered with theirs; the
+    ' situation of a key, cancelled once its cancellation is registered).
+    Private Shared ReadOnly Pedidos As New List(Of String)
+    Private Shared Protocolos As Integer
+    Private Shared ReadOnly Canceladas As New HashSet(Of String)
+    Private Shared Ultima_Chave As String = ""
+
+    Private Shared Sub Responder(Resultado As IAsyncResult)
+        Dim Servico = CType(Resultado.AsyncState, Net.HttpListener)
+        If Not Servico.IsListening Then Return
+        Dim Contexto = Servico.EndGetContext(Resultado)
+        Servico.BeginGetContext(AddressOf Responder, Servico)
+        Dim Pedido = New IO.StreamReader(Contexto.Request.InputStream).ReadToEnd()
+        SyncLock Pedidos
+            Pedidos.Add(Pedido)
+        End SyncLock
+        Dim Campo = Function(Tag As String) Text.RegularExpressions.Regex.Match(Pedido, "<" & Tag & "[^>]*>([^<]*)</" & Tag & ">").Groups(1).Value
+        Dim Chave = Text.RegularExpressions.Regex.Match(Pedido, "(?:Id=""NFe|<chNFe>)([0-9]{44})").Groups(1).Value
+        If Chave = "" Then Chave = Ultima_Chave Else Ultima_Chave = Chave
+        Dim Protocolo = Function() "1" & Chave.Substring(0, 2) & Now.ToString("yy") & (Threading.Interlocked.Increment(Protocolos)).ToString("0000000000")
+        Dim Retorno As String
+        If Pedido.Contains("<enviNFe") Then
+            Retorno = "<retEnviNFe versao=""4.00""><tpAmb>2</tpAmb><cStat>103</cStat><xMotivo>Lote recebido com sucesso</xMotivo><infRec><nRec>" & Chave.Substring(0, 2) & "0000000000001</nRec></infRec></retEnviNFe>"
+        ElseIf Pedido.Contains("<consReciNFe") Then
+            Retorno = "<retConsReciNFe versao=""4.00""><tpAmb>2</tpAmb><nRec>" & Campo("nRec") & "</nRec><cStat>104</cStat><xMotivo>Lote processado</xMotivo><protNFe versao=""4.00""><infProt><chNFe>" & Chave & "</chNFe><nProt>" & Protocolo() & "</nProt><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></retConsReciNFe>"
+        ElseIf Pedido.Contains("<envEvento") Then
+            If Campo("tpEvento") = "110111" Then Canceladas.Add(Chave)
+            Retorno = "<retEnvEvento versao=""1.00""><cStat>128</cStat><xMotivo>Lote de Evento Processado</xMotivo><retEvento versao=""1.00""><infEvento><chNFe>" & Chave & "</chNFe><tpEvento>" & Campo("tpEvento") & "</tpEvento><cStat>135</cStat><xMotivo>Evento registrado e vinculado a NF-e</xMotivo><nProt>" & Protocolo() & "</nProt></infEvento></retEvento></retEnvEvento>"
+        Else
+            Retorno = "<retConsSitNFe versao=""4.00""><tpAmb>2</tpAmb><cStat>" & If(Canceladas.Contains(Chave), "101</cStat><xMotivo>Cancelamento de NF-e homologado", "100</cStat><xMotivo>Autorizado o uso da NF-e") & "</xMotivo><chNFe>" & Chave & "</chNFe></retConsSitNFe>"
+        End If
+        Dim Corpo = Text.Encoding.UTF8.GetBytes("<?xml version=""1.0"" encoding=""utf-8""?><soap:Envelope xmlns:soap=""http://www.w3.org/2003/05/soap-envelope""><soap:Body><nfeResultMsg xmlns=""http://www.portalfiscal.inf.br/nfe/wsdl/"">" &
+                                                Retorno.Replace("versao=", "xmlns=""http://www.portalfiscal.inf.br/nfe"" versao=") & "</nfeResultMsg></soap:Body></soap:Envelope>")
+        Contexto.Response.ContentType = "application/soap+xml; charset=utf-8"
+        Contexto.Response.OutputStream.Write(Corpo, 0, Corpo.Length)
+        Contexto.Response.Close()
+    End Sub
+
+    ' The certificate, the schemas and SEFAZ put in place inside the program's domain, with the
+    ' branch's web-service rows pointing at the listener on this machine; Desfazer takes them away.
+    Private Shared Servico As Net.HttpListener
+    Private Shared Cert As X509Certificate2
+    Private Shared Chaves_Antes As String()
+
+    Private Shared Sub Preparar_Sefaz()
+        Chaves_Antes = If(IO.Directory.Exists(Chaves), IO.Directory.GetFiles(Chaves), {})
+        Cert = Certificado()
+        Esquema(IO.Path.Combine(Pasta, "NFe", "Schemas", "nfe_v4.00.xsd"), "NFe")
+        Esquema(IO.Path.Combine(Pasta, "NFe", "Schemas", "eventoCancNFe_v1.00.xsd"), "envEvento")
+        Esquema(IO.Path.Combine(Pasta, "CCe", "Schemas", "CCe_v1.00.xsd"), "envEvento")
+        Servico = New Net.HttpListener()
+        Servico.Prefixes.Add("http://localhost:18766/")
+        Servico.Start()
+        Servico.BeginGetContext(AddressOf Responder, Servico)
+        Pedidos.Clear()
+        Canceladas.Clear()
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE (CD_EMPRESA, CD_FILIAL, DS_URL) VALUES " &
+                                   String.Join(", ", {"NFeAutorizacao4", "NFeRetAutorizacao4", "NFeRecepcaoEvento4", "NFeConsultaProtocolo4"}.Select(Function(w) "(1, 1, 'http://localhost:18766/ws/" & w & ".asmx')")))
+    End Sub
+
+    Private Shared Sub Desfazer_Sefaz()
+        Servico.Stop()
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        For Each Esquemas In {IO.Path.Combine(Pasta, "NFe", "Schemas"), IO.Path.Combine(Pasta, "CCe", "Schemas")}
+            IO.Directory.Delete(Esquemas, True)
+        Next
+        Remover(Cert, Chaves_Antes)
+    End Sub
+
+    ' The signed NF-e of the key as the program keeps it (NFe\Assinadas), its signature checked
+    ' with the certificate's public key.
+    Private Shared Function Assinatura_Confere(Chave As String) As Boolean
+        Dim Assinado As New Xml.XmlDocument With {.PreserveWhitespace = True}
+        Assinado.Load(IO.Path.Combine(Pasta, "NFe", "Assinadas", Chave & "-nfe_sign.xml"))
+        Dim Verificacao As New SignedXml(Assinado)
+        Verificacao.LoadXml(CType(Assinado.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl)(0), Xml.XmlElement))
+        Return Verificacao.SignedInfo.References(0).Uri = "#NFe" & Chave AndAlso Verificacao.CheckSignature()
+    End Function
+
+    ' F2's NF-e button invoices the note (its number and access key), writes its XML, signs it with
+    ' the certificate of the user's store and sends it to SEFAZ, whose protocol the note keeps; the
+    ' XML's issuer, recipient, items and totals are read back.
+    Private Shared Sub Emitir(Logon As Form)
+        Preparar_Sefaz()
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Dim Codigo = Faturar(Nota)
+                                             Dim Chave = CStr(VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
+                                             Dim Xml As New Xml.XmlDocument
+                                             Xml.Load(IO.Path.Combine(Pasta, "NFe", Chave & "-nfe.xml"))
+                                             Dim Nomes As New Xml.XmlNamespaceManager(Xml.NameTable)
+                                             Nomes.AddNamespace("n", "http://www.portalfiscal.inf.br/nfe")
+                                             For Each Caminho In {"//n:ide/n:cUF", "//n:enderEmit/n:UF", "//n:dest/n:CPF", "//n:dest/n:xNome", "//n:ide/n:nNF", "//n:det/n:prod/n:cProd", "//n:det/n:prod/n:CFOP", "//n:det/n:prod/n:qCom", "//n:det/n:prod/n:vProd", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vNF"}
+                                                 Programa.Anotar("Xml: " & Caminho.Substring(Caminho.LastIndexOf(":") + 1) & " " & String.Join(" ", Xml.SelectNodes(Caminho, Nomes).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
+                                             Next
+                                             Programa.Anotar("Assinada: " & Assinatura_Confere(Chave))
+                                             Programa.Anotar("Enviada: " & Pedidos.Any(Function(p) p.Contains("<enviNFe") AndAlso p.Contains("Id=""NFe" & Chave & """") AndAlso p.Contains("<Signature")))
+                                             Programa.Anotar("Tela: " & Campo(Nota, "ed_Status_NFE").Text & " / " & Campo(Nota, "ed_NrProtocoloNFE").Text)
+                                             Fechar(Nota)
+                                         End Sub)
+        Try
+            AbrirNotas()
+        Finally
+            Relogio.Dispose()
+            Programa.Sim.Clear()
+            Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    ' A note with two items saved and invoiced with F2's NF-e button, its code returned; the note's
+    ' number, key length and SEFAZ's answer (status, text, protocol) are noted.
+    Private Shared Function Faturar(Nota As Form) As String
+        Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
+        Dim Codigo = NotaComDoisItens(Nota)
+        Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
+        Botao(Nota, "btn_NFE").PerformClick()
+        VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE), CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+        Programa.Anotar("Número: " & VendaTests.Banco().Execute("SELECT NR_DOCUMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
+        Return Codigo
+    End Function
+
     <Fact>
-    Public Sub Nota_Nfe_FaturaEEscreveOXml()
+    Public Sub Nota_Nfe_FaturaAssinaEEnviaASefaz()
         Dim Textos = Programa.Executar(AddressOf Emitir)
-        Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00", Textos)
+        Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
         Assert.Matches("^Número: [1-9][0-9]*$", Textos.Single(Function(t) t.StartsWith("Número: ")))
-        Assert.Equal({"Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20", "Xml: CFOP 5102 5102",
+        Assert.Equal({"Xml: cUF 35", "Xml: UF SP", "Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20", "Xml: CFOP 5405 5102",
                       "Xml: qCom 2.0000 2.5000", "Xml: vProd 20.00 25.50", "Xml: vProd 45.50", "Xml: vNF 45.50"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
+        Assert.Contains("Assinada: True", Textos)
+        Assert.Contains("Enviada: True", Textos)
+        Assert.Matches("^Tela: 100 : Autorizado o uso da NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
     End Sub
 
 End Class
