@@ -353,4 +353,87 @@ Public Class NotasTests
         Assert.Matches("^Tela: 100 : Autorizado o uso da NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
     End Sub
 
+    ' The authorised note cancelled with the cancel button: the signed cancellation event goes to
+    ' SEFAZ, the note's situation is asked again, and the note keeps the cancellation's protocol.
+    Private Shared Sub Cancelar(Logon As Form)
+        Preparar_Sefaz()
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Dim Codigo = Faturar(Nota)
+                                             Dim Chave = Campo(Nota, "ed_NFE").Text
+                                             Programa.Sim.Add("A NF-e também será Cancelada sendo Impossível Desfazer o Processo! Confirma? " & Campo(Nota, "ed_Documento").Text & "?")
+                                             Botao(Nota, "btn_CancelaNF").PerformClick()
+                                             VendaTests.AnotarLinhas("Cancelada: ", "SELECT CD_STATUS, CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE_CANCELAMENTO), DS_MOTIVO_CANCELAMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                             Programa.Anotar("Evento: " & Pedidos.Any(Function(p) p.Contains("<envEvento") AndAlso p.Contains("<tpEvento>110111</tpEvento>") AndAlso p.Contains("Id=""ID110111" & Chave & "01""") AndAlso p.Contains("<Signature")))
+                                             Programa.Anotar("Tela: " & Campo(Nota, "ed_Status_NFE").Text)
+                                             Fechar(Nota)
+                                         End Sub)
+        Try
+            AbrirNotas()
+        Finally
+            Relogio.Dispose()
+            Programa.Sim.Clear()
+            Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Nota_Nfe_CanceladaNaSefaz()
+        Dim Textos = Programa.Executar(AddressOf Cancelar)
+        Assert.Contains("Evento: True", Textos)
+        Assert.Contains("Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00, DS_STATUS_NFE_RETORNO Cancelamento de NF-e homologado, LENGTH 15,00, DS_MOTIVO_CANCELAMENTO Cancelamento do documento fiscal a pedido do emitente", Textos)
+        Assert.StartsWith("Tela: 101 : Cancelamento de NF-e homologado", Textos.Single(Function(t) t.StartsWith("Tela: ")))
+    End Sub
+
+    ' A correction letter typed for the authorised note in frm_Notas_Faturamento_Carta_Correcao,
+    ' saved and transmitted: its signed event carries the typed text, and SEFAZ's answer is kept.
+    Private Const Correcao As String = "ENDERECO DE ENTREGA: RUA DAS FLORES, 100 - FUNDOS"
+
+    Private Shared Sub Corrigir(Logon As Form)
+        Preparar_Sefaz()
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Dim Codigo = Faturar(Nota)
+                                             Dim Chave = Campo(Nota, "ed_NFE").Text
+                                             Quando("frm_Notas_Faturamento_Carta_Correcao", Sub(Carta)
+                                                                                                 ClientesTests.Tecla(Carta, "Cd_Novo")
+                                                                                                 Campo(Carta, "txt_DtEmissao").Text = Today.ToString("dd/MM/yyyy")
+                                                                                                 Campo(Carta, "txt_Motivo_VlUnitario").Text = Correcao
+                                                                                                 ClientesTests.Tecla(Carta, "Cd_Salvar")
+                                                                                                 AnotarErros(Carta)
+                                                                                                 Programa.Sim.Add("Deseja Transmitir a Carta de Correção Eletrônica CC-e?")
+                                                                                                 Botao(Carta, "btn_Transmitir").PerformClick()
+                                                                                                 Dim Xml As New Xml.XmlDocument With {.PreserveWhitespace = True}
+                                                                                                 Xml.Load(IO.Path.Combine(Pasta, "CCe", "Assinadas", "ID110110" & Chave & "01.xml"))
+                                                                                                 Dim Verificacao As New SignedXml(Xml)
+                                                                                                 Verificacao.LoadXml(CType(Xml.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl)(0), Xml.XmlElement))
+                                                                                                 Programa.Anotar("Assinada: " & Verificacao.SignedInfo.References(0).Uri & " " & Verificacao.CheckSignature())
+                                                                                                 For Each Tag In {"chNFe", "tpEvento", "nSeqEvento", "xCorrecao"}
+                                                                                                     Programa.Anotar("Xml: " & Tag & " " & Xml.GetElementsByTagName(Tag)(0).InnerText.Replace(Chave, "chave"))
+                                                                                                 Next
+                                                                                                 Programa.Anotar("Enviada: " & Pedidos.Any(Function(p) p.Contains("<xCorrecao>" & Correcao & "</xCorrecao>") AndAlso p.Contains("<Signature")))
+                                                                                                 Programa.Anotar("Tela: " & Campo(Carta, "ed_Status_CCE").Text & " / " & Campo(Carta, "ed_NrProtocoloCCE").Text)
+                                                                                                 Fechar(Carta)
+                                                                                             End Sub)
+                                             Botao(Nota, "btn_Carta_Correcao_Eletronica").PerformClick()
+                                             VendaTests.AnotarLinhas("Carta: ", "SELECT C.CD_ITEM, C.DS_CORRECAO, C.CD_STATUS_RETORNO_CCE, C.DS_STATUS_RETORNO_CCE, LENGTH(C.NR_PROTOCOLO_CCE), N.CD_STATUS_NFE_RETORNO, N.NR_PROTOCOLO_CCE = C.NR_PROTOCOLO_CCE AS X_PROTOCOLO_NA_NOTA FROM DBO.TBL_NOTAS_FATURAMENTO_CARTA_CORRECAO C JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = C.CD_LANCAMENTO WHERE C.CD_LANCAMENTO = " & Codigo)
+                                             Fechar(Nota)
+                                         End Sub)
+        Try
+            AbrirNotas()
+        Finally
+            Relogio.Dispose()
+            Programa.Sim.Clear()
+            Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Nota_Nfe_CartaDeCorrecaoEnviada()
+        Dim Textos = Programa.Executar(AddressOf Corrigir)
+        Assert.Matches("^Assinada: #ID110110[0-9]{44}01 True$", Textos.Single(Function(t) t.StartsWith("Assinada: ")))
+        Assert.Equal({"Xml: chNFe chave", "Xml: tpEvento 110110", "Xml: nSeqEvento 1", "Xml: xCorrecao " & Correcao}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
+        Assert.Contains("Enviada: True", Textos)
+        Assert.Contains("Carta: CD_ITEM 1,00, DS_CORRECAO " & Correcao & ", CD_STATUS_RETORNO_CCE 135,00, DS_STATUS_RETORNO_CCE Evento registrado e vinculado a NF-e, LENGTH 15,00, CD_STATUS_NFE_RETORNO 100,00, X_PROTOCOLO_NA_NOTA True", Textos)
+        Assert.Matches("^Tela: 135 : Evento registrado e vinculado a NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
+    End Sub
+
 End Class
