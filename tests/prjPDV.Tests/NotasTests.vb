@@ -436,4 +436,47 @@ Public Class NotasTests
         Assert.Matches("^Tela: 135 : Evento registrado e vinculado a NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
     End Sub
 
+    ' frm_Outras_Notas (Cadastros, NF-e Outras Notas) saves a note's header: document type 1, the
+    ' customer, wallet, cash, NF-e type and purpose 1, no freight, series 1; it comes back by its code.
+    Private Shared Sub Outra_Nota(Logon As Form)
+        Dim Codigo As String = ""
+        Quando("frm_Outras_Notas", Sub(Nota)
+                                        ClientesTests.Tecla(Nota, "Cd_Novo")
+                                        Digitar(Nota, "txt_TipoDoc", "1")
+                                        Digitar(Nota, "txt_Entidade", "20")
+                                        Digitar(Nota, "txt_Carteira", "1")
+                                        Digitar(Nota, "txt_FrPagto", "1")
+                                        Digitar(Nota, "txt_Tipo_NFe", "1")
+                                        Digitar(Nota, "txt_Finalidade_NFe", "1")
+                                        Digitar(Nota, "txt_Frete", "9")
+                                        Digitar(Nota, "txt_SerieNF", "1")
+                                        ClientesTests.Tecla(Nota, "Cd_Salvar")
+                                        AnotarErros(Nota)
+                                        Codigo = Campo(Nota, "lbl_Cod").Text
+                                        VendaTests.AnotarLinhas("Nota: ", "SELECT CD_TIPODOCUMENTO, CD_ENTIDADE, CD_CARTEIRA, CD_FORMA_PAGAMENTO, CD_STATUS, CD_FILIAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
+                                        Fechar(Nota)
+                                    End Sub)
+        Dim Principal = Programa.Principal()
+        Principal.Show()
+        Seguir()
+        Dim Menu = CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe_Outras", Todos).GetValue(Principal), ToolStripItem)
+        Menu.PerformClick()
+        Quando("frm_Outras_Notas", Sub(Nota)
+                                        Digitar(Nota, "txt_Codigo", Codigo)
+                                        Campo(Nota, "txt_Entidade").Focus()
+                                        Application.DoEvents()
+                                        Programa.Anotar("Reaberta: " & (Campo(Nota, "lbl_Cod").Text = Codigo) & ", entidade " & Campo(Nota, "txt_Entidade").Text & ", tipo " & Campo(Nota, "txt_TipoDoc").Text)
+                                        Fechar(Nota)
+                                    End Sub)
+        Menu.PerformClick()
+        Relogio.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub OutraNota_SalvaEReabre()
+        Dim Textos = Programa.Executar(AddressOf Outra_Nota)
+        Assert.Contains("Nota: CD_TIPODOCUMENTO 1,00, CD_ENTIDADE 20,00, CD_CARTEIRA 1,00, CD_FORMA_PAGAMENTO 1,00, CD_STATUS 1,00, CD_FILIAL 1,00", Textos)
+        Assert.Contains("Reaberta: True, entidade 20, tipo 1", Textos)
+    End Sub
+
 End Class
