@@ -264,12 +264,14 @@ Public Class NotasTests
     Private Shared Cert As X509Certificate2
     Private Shared Chaves_Antes As String()
 
-    Private Shared Sub Preparar_Sefaz()
+    Private Shared Sub Preparar_Sefaz(Optional Esquemas As Boolean = True)
         Chaves_Antes = If(IO.Directory.Exists(Chaves), IO.Directory.GetFiles(Chaves), {})
         Cert = Certificado()
-        Esquema(IO.Path.Combine(Pasta, "NFe", "Schemas", "nfe_v4.00.xsd"), "NFe")
-        Esquema(IO.Path.Combine(Pasta, "NFe", "Schemas", "eventoCancNFe_v1.00.xsd"), "envEvento")
-        Esquema(IO.Path.Combine(Pasta, "CCe", "Schemas", "CCe_v1.00.xsd"), "envEvento")
+        If Esquemas Then
+            Esquema(IO.Path.Combine(Pasta, "NFe", "Schemas", "nfe_v4.00.xsd"), "NFe")
+            Esquema(IO.Path.Combine(Pasta, "NFe", "Schemas", "eventoCancNFe_v1.00.xsd"), "envEvento")
+            Esquema(IO.Path.Combine(Pasta, "CCe", "Schemas", "CCe_v1.00.xsd"), "envEvento")
+        End If
         Servico = New Net.HttpListener()
         Servico.Prefixes.Add("http://localhost:18766/")
         Servico.Start()
@@ -285,7 +287,7 @@ Public Class NotasTests
         Servico.Stop()
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
         For Each Esquemas In {IO.Path.Combine(Pasta, "NFe", "Schemas"), IO.Path.Combine(Pasta, "CCe", "Schemas")}
-            IO.Directory.Delete(Esquemas, True)
+            If IO.Directory.Exists(Esquemas) Then IO.Directory.Delete(Esquemas, True)
         Next
         Remover(Cert, Chaves_Antes)
     End Sub
@@ -303,6 +305,8 @@ Public Class NotasTests
     ' F2's NF-e button invoices the note (its number and access key), writes its XML, signs it with
     ' the certificate of the user's store and sends it to SEFAZ, whose protocol the note keeps; the
     ' XML's issuer, recipient, items and totals are read back.
+    ' The branch and the customer are both in SP: product 1 takes its company's in-state nature
+    ' (1, tax substitution: CFOP 5405).
     Private Shared Sub Emitir(Logon As Form)
         Preparar_Sefaz()
         Quando("frm_Notas_Faturamento", Sub(Nota)
@@ -351,6 +355,32 @@ Public Class NotasTests
         Assert.Contains("Assinada: True", Textos)
         Assert.Contains("Enviada: True", Textos)
         Assert.Matches("^Tela: 100 : Autorizado o uso da NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
+    End Sub
+
+    ' Without the NF-e schema in NFe\Schemas the signed XML can't be validated: the program says so
+    ' and sends nothing; the note stays invoiced with no answer from SEFAZ.
+    Private Shared Sub Emitir_Sem_Esquema(Logon As Form)
+        Preparar_Sefaz(False)
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Faturar(Nota)
+                                             Programa.Anotar("Pedidos: " & Pedidos.Count)
+                                             Fechar(Nota)
+                                         End Sub)
+        Try
+            AbrirNotas()
+        Finally
+            Relogio.Dispose()
+            Programa.Sim.Clear()
+            Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Nota_Nfe_SemEsquemaNaoEnvia()
+        Dim Textos = Programa.Executar(AddressOf Emitir_Sem_Esquema)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Erro na Validação do Arquivo XML:"))
+        Assert.Contains("Pedidos: 0", Textos)
+        Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO , DS_STATUS_NFE_RETORNO , LENGTH ", Textos)
     End Sub
 
     ' The authorised note cancelled with the cancel button: the signed cancellation event goes to
