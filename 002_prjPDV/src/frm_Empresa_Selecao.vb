@@ -55,7 +55,7 @@ Public Class frm_Empresa_Selecao
             End If
             Codigo_Empresa = CLng(txt_Empresa.Text)
             Codigo_Filial = CLng(txt_Filial.Text)
-            frm_Principal.st_UF.Text = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "DS_UF", "SEL_ENTIDADES", "CD_ENTIDADE = (SELECT CD_ENTIDADE FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial & ")", "", "", False) & ""
+            frm_Principal.st_UF.Text = Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT E.DS_UF FROM DBO.SEL_ENTIDADES E JOIN DBO.TBL_EMPRESAS_FILIAIS F ON F.CD_ENTIDADE = E.CD_ENTIDADE WHERE F.CD_EMPRESA = ? AND F.CD_FILIAL = ?", CLng(Codigo_Empresa), CLng(Codigo_Filial)) & ""
             Me.Close()
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
