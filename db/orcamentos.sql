@@ -68,12 +68,20 @@ CREATE VIEW SEL_PESQUISA_UF_CLIENTE_PRE_VENDA AS SELECT p.CD_PRE_VENDA, c.DS_UF,
 FROM TBL_PDV_PRE_VENDA p JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = p.CD_CLIENTE JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = e.CD_CIDADE
 LEFT JOIN TBL_ENDERECO_ESTADOS u ON u.CD_ESTADO = c.CD_ESTADO;
 
--- PAF-ECF's register D4: each item saved in a DAV (quote) is logged with its time, as inserted
--- ('I') or altered ('A') (Funcoes.Atualiza_Registro_D4 gives the DAV, the item's CD_ID, the kind
--- and the till).
-CREATE FUNCTION procedure_orcamento_item_paf_ecf(p_orcamento integer, p_id integer, p_tipo text, p_impressora integer) RETURNS void LANGUAGE sql AS $$
-  INSERT INTO TBL_ORCAMENTOS_ITENS_LOG (CD_ID_ITEM, CD_ITEM, CD_ORCAMENTO, DT_LANCAMENTO, X_CANCELADO)
-  SELECT CD_ID, CD_ITEM, CD_ORCAMENTO, now(), X_CANCELADO FROM TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = p_orcamento AND CD_ID = p_id $$;
+-- PAF-ECF's register D4: each item saved in a DAV (quote) is logged with its time and values, as
+-- inserted ('I') or altered ('A'), with the till's decimal places (Funcoes.Atualiza_Registro_D4 gives
+-- the DAV, the item, the kind and the till; the log's columns are in db/ecf.sql).
+CREATE FUNCTION procedure_orcamento_item_paf_ecf(p_orcamento integer, p_item integer, p_tipo text, p_impressora integer) RETURNS void LANGUAGE sql AS $$
+  INSERT INTO TBL_ORCAMENTOS_ITENS_LOG (CD_ID_ITEM, CD_ITEM, CD_ORCAMENTO, DT_LANCAMENTO, HR_LANCAMENTO, X_CANCELADO, CD_MATERIAL,
+    DS_MATERIAL, NR_QUANTIDADE, DS_UNIDADE, VL_UNITARIO, VL_DESCONTO, VL_ACRESCIMO, VL_TOTAL, X_SERVICO, NR_SITTRIBUTARIA_ECF,
+    AL_IMPOSTO, DS_INDICADOR_CANCELAMENTO, NR_CASAS_DECIMAL_QTDE, NR_CASAS_DECIMAL_VALOR, DS_TIPO_ALTERACAO, CD_IMPRESSORA)
+  SELECT i.CD_ID, i.CD_ITEM, i.CD_ORCAMENTO, now(), now(), i.X_CANCELADO, i.CD_MATERIAL, i.DS_MATERIAL, i.NR_QUANTIDADE, i.DS_UNIDADE,
+    i.VL_UNITARIO, COALESCE(i.VL_DESCONTO, 0), COALESCE(i.VL_ACRESCIMO, 0), i.VL_TOTAL, COALESCE(m.X_SERVICO, false), i.NR_SITTRIBUTARIA_ECF,
+    CASE WHEN m.X_SERVICO THEN m.AL_ISS ELSE i.AL_ICMS END, CASE WHEN i.X_CANCELADO THEN 'S' ELSE 'N' END,
+    p.NR_CASAS_DECIMAIS_QUANTIDADE, p.NR_CASAS_DECIMAIS_VALOR_UNITARIO, p_tipo, p_impressora
+  FROM TBL_ORCAMENTOS_ITENS i LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = i.CD_MATERIAL
+    LEFT JOIN TBL_PDV_IMPRESSORAS p ON p.CD_IMPRESSORA = p_impressora
+  WHERE i.CD_ORCAMENTO = p_orcamento AND i.CD_ITEM = p_item $$;
 
 -- A quote's totals follow its items as the items window saves, cancels or removes them: the window
 -- reads them back (Carrega_Totais_NF) and computes none; SP_TOTAL_ORCAMENTOS (db/documentos.sql) does.
@@ -132,7 +140,15 @@ CREATE TRIGGER TRG_TBL_ORDEM_SERVICO_ITENS_TOTAL AFTER INSERT OR UPDATE OR DELET
 -- PAF-ECF's register D4 for DAV-OS: each product saved in a service order is logged with its time,
 -- as inserted ('I') or altered ('A'), in the DAV items' log under the order's number, where the D4
 -- register tells it from a quote's by the order's product (Funcoes.Atualiza_Registro_D4 gives the
--- order, the item and the kind).
+-- order, the item, the kind and the till), with its values as a quote's item.
 CREATE FUNCTION procedure_ordem_servico_item_paf_ecf(p_ordem integer, p_item integer, p_tipo text, p_impressora integer) RETURNS void LANGUAGE sql AS $$
-  INSERT INTO TBL_ORCAMENTOS_ITENS_LOG (CD_ID_ITEM, CD_ITEM, CD_ORCAMENTO, DT_LANCAMENTO, X_CANCELADO)
-  SELECT CD_ID, CD_ITEM, CD_ORDEM, now(), X_CANCELADO FROM TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = p_ordem AND CD_ITEM = p_item $$;
+  INSERT INTO TBL_ORCAMENTOS_ITENS_LOG (CD_ID_ITEM, CD_ITEM, CD_ORCAMENTO, DT_LANCAMENTO, HR_LANCAMENTO, X_CANCELADO, CD_MATERIAL,
+    DS_MATERIAL, NR_QUANTIDADE, DS_UNIDADE, VL_UNITARIO, VL_DESCONTO, VL_ACRESCIMO, VL_TOTAL, X_SERVICO, NR_SITTRIBUTARIA_ECF,
+    AL_IMPOSTO, DS_INDICADOR_CANCELAMENTO, NR_CASAS_DECIMAL_QTDE, NR_CASAS_DECIMAL_VALOR, DS_TIPO_ALTERACAO, CD_IMPRESSORA)
+  SELECT i.CD_ID, i.CD_ITEM, i.CD_ORDEM, now(), now(), i.X_CANCELADO, i.CD_MATERIAL, i.DS_MATERIAL, i.NR_QUANTIDADE, i.DS_UNIDADE,
+    i.VL_UNITARIO, COALESCE(i.VL_DESCONTO, 0), COALESCE(i.VL_ACRESCIMO, 0), i.VL_TOTAL, COALESCE(m.X_SERVICO, false), i.NR_SITTRIBUTARIA_ECF,
+    CASE WHEN m.X_SERVICO THEN m.AL_ISS ELSE m.AL_ICMS_DENTRO_UF END, CASE WHEN i.X_CANCELADO THEN 'S' ELSE 'N' END,
+    p.NR_CASAS_DECIMAIS_QUANTIDADE, p.NR_CASAS_DECIMAIS_VALOR_UNITARIO, p_tipo, p_impressora
+  FROM TBL_ORDEM_SERVICO_ITENS i LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = i.CD_MATERIAL
+    LEFT JOIN TBL_PDV_IMPRESSORAS p ON p.CD_IMPRESSORA = p_impressora
+  WHERE i.CD_ORDEM = p_ordem AND i.CD_ITEM = p_item $$;

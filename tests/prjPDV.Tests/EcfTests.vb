@@ -442,22 +442,30 @@ Public Class EcfTests
         Assert.Contains("Visível: 1 False", Textos)
     End Sub
 
-    ' A receipt, then the day's PAF-ECF file asked for in Fiscal, Registros PAF-ECF.
+    ' A receipt and a DAV's item logged as its window saves it (2 x 12,50 less 1,00), then the day's
+    ' PAF-ECF file asked for in Fiscal, Registros PAF-ECF.
     Private Shared Sub RegistrosPaf(Principal As prj_PDV.frm_Principal)
         VendaCompletaTests.Ler(Principal, "7891234567895")
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ORCAMENTOS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, DT_EMISSAO, CD_STATUS) VALUES (1, 1, 2, CURRENT_DATE, 1)")
+        Dim Dav As Integer = VendaTests.Banco().Execute("SELECT MAX(CD_ORCAMENTO) FROM DBO.TBL_ORCAMENTOS").Fields(0).Value
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ORCAMENTOS_ITENS (CD_ORCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_DESCONTO, VL_TOTAL, NR_SITTRIBUTARIA_ECF, AL_ICMS, X_CANCELADO) VALUES (" & Dav & ", 1, 1, 'PRODUTO PADRAO', 'UN', 2, 12.5, 1, 24, 'T', 7, false)")
         Responder("frm_Registros_PAF_ECF", Sub(f)
                                                f.Controls.Find("txt_DtFinal", True).Single().Text = Today.ToString("dd/MM/yyyy")
                                                CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
                                                f.Close()
                                            End Sub)
         Try
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Funcoes").GetMethod("Atualiza_Registro_D4").Invoke(Nothing, {CStr(Dav), "1", "ORCAMENTO_ITEM", False, 0})
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
             CType(VendaTests.Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
         Finally
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Dav)
             Next
         End Try
     End Sub
@@ -470,8 +478,13 @@ Public Class EcfTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Exceção: ") OrElse (t.StartsWith("Erro: ") AndAlso Not t.StartsWith("Erro: Access denied")))
         Dim Aviso = Textos.Single(Function(t) t.StartsWith("Arquivo gerado com sucesso."))
         Dim Registros = File.ReadAllLines(Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
-        ' Payments, the products, the stock's date, the receipt, its item and its payment.
-        Assert.Equal({"A2", "P2", "E3", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
+        ' Payments, the products, the stock's date, the DAV, its item, the item's log, the receipt,
+        ' its item and its payment.
+        Assert.Equal({"A2", "P2", "E3", "D2", "D3", "D4", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
+        ' The logged item: product 1, 2,000 UN at 12,50, 1,00 off, 24,00, taxed (T) at 7,00 %, not
+        ' cancelled, the till's 3 and 2 decimal places, inserted.
+        Assert.Equal({"1 0002000UN 00001250 00000100 00000000 00000000002400 T0700N32I"}, Registros.Where(Function(l) l.StartsWith("D4")).Select(Function(l) Trim(l.Substring(29, 14)) & " " & l.Substring(143, 18) & " " & l.Substring(161, 8) & " " & l.Substring(169, 8) & " " & l.Substring(177, 14) & " " & l.Substring(191)))
+        Assert.EndsWith("T0700N32", Registros.Single(Function(l) l.StartsWith("D3")))
         Assert.Equal({"PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
     End Sub
 
