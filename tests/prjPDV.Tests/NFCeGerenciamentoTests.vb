@@ -231,6 +231,44 @@ Public Class NFCeGerenciamentoTests
         Assert.Contains("Arquivo: /SAT/Distribuicao/" & Chave_SAT & ".xml <CFe><infCFe Id=""" & Chave_SAT & """><ide><nCFe>000081</nCFe></ide></infCFe></CFe>", Textos)
     End Sub
 
+    ' Fiscal, SAT, Gerenciar: the day's pending receipts, "Transmitir todas" opens
+    ' frm_NFCe_Transmitir, whose button sends each as an NFC-e to the configured address; SEFAZ
+    ' authorises it, and the sale keeps the answer.
+    Private Shared Sub Transmitir_Pendentes(Logon As Form)
+        Programa.Principal().Show()
+        Cupons_SAT()
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (990006, 1, 1, 'PRODUTO PADRAO', 'UN', 1, 7, 7)")
+        Dim Servico = Sefaz("<retEnviNFe xmlns=""http://www.portalfiscal.inf.br/nfe"" versao=""4.00""><cStat>104</cStat><xMotivo>Lote processado</xMotivo><protNFe versao=""4.00""><infProt><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo><nProt>142260000000082</nProt></infProt></protNFe></retEnviNFe>")
+        ClientesTests.NaJanela("frm_NFCe_Transmitir", Sub(f)
+                                                          Programa.Anotar("Transmitir: " & ClientesTests.Texto(f, "lbl_Info"))
+                                                          CType(f.Controls.Find("btn_Transmitir", True).Single(), Button).PerformClick()
+                                                      End Sub)
+        ClientesTests.NaJanela("frm_SATCFe_Gerenciamento", Sub(f)
+                                                               CType(f.Controls.Find("x_Pendentes", True).Single(), RadioButton).Checked = True
+                                                               Clicar(f, "btnTransmitirTodas")
+                                                           End Sub)
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_SATCFe_Gerenciar"), ToolStripMenuItem).PerformClick()
+            Programa.Anotar("Pedido: " & Pedido)
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_STATUS_NFE_RETORNO, DS_STATUS_RETORNO_NFE, NR_TIPO_NFE, LENGTH(NR_CHAVE_NFE) AS NR_CHAVE FROM DBO.TBL_PDV WHERE CD_PDV = 990006")
+        Finally
+            Servico.Stop()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = 990006")
+            Sem_Cupons_SAT()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub TransmitirPendentes_EnviaANFCeEGravaAAutorizacao()
+        Dim Textos = Programa.Executar(AddressOf Transmitir_Pendentes)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Transmitir: 1 NFC-e a Transmitir.", Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Pedido: ") AndAlso t.Contains("<idLote>990006</idLote>") AndAlso t.Contains("<xProd>PRODUTO PADRAO</xProd>") AndAlso t.Contains("<Signature"))
+        Assert.Contains("1 de 1 NFC-e Autorizadas.", Textos)
+        Assert.Contains("Gravado: CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_RETORNO_NFE Autorizado o uso da NF-e, NR_TIPO_NFE 1,00, NR_CHAVE 44,00", Textos)
+    End Sub
+
     ' The action run on a SAT till (config_pdv.xml's model 11; the action sets the till's printer 1
     ' so with Caixa_SAT), whose start loads the branch's SAT device.
     Private Shared Function No_Caixa_SAT(Acao As Programa.AcaoLogon) As List(Of String)
