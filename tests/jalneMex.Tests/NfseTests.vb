@@ -146,15 +146,17 @@ Public Class NfseTests
 
 End Class
 
-' frm_Exportar_Arquivo_Livro_ISS_Eletronico's Betha book of branch 1, run as its Executar button
-' runs it.
+' frm_Exportar_Arquivo_Livro_ISS_Eletronico's Betha and IPM books of branch 1, run as its Executar
+' button runs it.
 Public Class LivroIssTests
 
-    ' Two service notes of October 2025 give a taker record each with number, date and total, and
-    ' a service record each with its list code, value, city and rate, under the city hall's and
-    ' the branch's records.
+    ' Two service notes of October 2025 give, in the Betha book, a taker record each with number,
+    ' date and total, and a service record each with its list code, value, city and rate, under the
+    ' city hall's and the branch's records; in the IPM book, a master record (10) each with number,
+    ' period, branch, taker, date and total, a service record (20) each with list code, rate, value
+    ' and city, and a taker record (30) each.
     <Fact>
-    Public Sub Betha_GravaCadaNotaDeServicoESeuServico()
+    Public Sub BethaEIpm_GravamCadaNotaDeServicoESeuServico()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
         Variaveis.CnBanco = New ADODB.Connection
         Variaveis.CnBanco.Open(Conexao)
@@ -174,16 +176,18 @@ Public Class LivroIssTests
         Directory.CreateDirectory(pasta)
 
         Using New FechaMensagens
-            Dim tela As New frm_Exportar_Arquivo_Livro_ISS_Eletronico
-            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
-            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
-            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
-            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
-            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
-            Campo(Of ComboBox)(tela, "cmb_Boleto").SelectedIndex = 0
-            Campo(Of ComboBox)(tela, "cmb_Considerar_Servico_Aliquota_Zero").SelectedIndex = 0
-            Campo(Of ComboBox)(tela, "cmb_GeraLC_CNAE").SelectedIndex = 0
-            tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
+            For Each modelo In {0, 1}
+                Dim tela As New frm_Exportar_Arquivo_Livro_ISS_Eletronico
+                Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+                Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+                Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
+                Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of ComboBox)(tela, "cmb_Boleto").SelectedIndex = modelo
+                Campo(Of ComboBox)(tela, "cmb_Considerar_Servico_Aliquota_Zero").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_GeraLC_CNAE").SelectedIndex = 0
+                tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
+            Next
         End Using
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
@@ -194,6 +198,15 @@ Public Class LivroIssTests
                       "2" & tomador & "000009761" & Space(9) & "15102025NN000000000010000D3550308 ", "31701   00000000001000035503080005",
                       "2" & tomador & "000009762" & Space(9) & "20102025NN000000000025050D3550308 ", "31701   00000000002505035503080002"},
                      File.ReadAllLines(Path.Combine(pasta, "Livro_ISS_Betha.txt")))
+        Dim prestadorTomador = "10/2025;J;11222333000181;J;22333444000105;"
+        Dim tomadorIpm = "30;J;22333444000105;" & "ESCRITORIO CONTABIL PADRAO".PadRight(40) & ";" & "RUA DIREITA".PadRight(40) & ";10    ;" & Space(20) & ";" & "SE".PadRight(20) & ";" &
+            "SAO PAULO".PadRight(30) & ";SP;01002000;11-3333-5555;" & Space(12)
+        Assert.Equal({"10;1;1;000000000009761   ;" & prestadorTomador & "15/10/2025;000000000000010000;E;" & Space(100),
+                      "10;1;1;000000000009762   ;" & prestadorTomador & "20/10/2025;000000000000025050;E;" & Space(100),
+                      "20;1;1;000000000009761   ;" & prestadorTomador & "0001701;000005 ;000000000000010000;" & Space(18) & ";" & Space(18) & ";3550308;  ",
+                      "20;1;1;000000000009762   ;" & prestadorTomador & "0001701;000002 ;000000000000025050;" & Space(18) & ";" & Space(18) & ";3550308;  ",
+                      tomadorIpm, tomadorIpm},
+                     File.ReadAllLines(Path.Combine(pasta, "Livro_ISS_IPM.txt")))
     End Sub
 
 End Class
