@@ -428,6 +428,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             If Funcoes.Verifica_ErrorProvider(Me, ErrorProvider) = True Then
                 MsgBox("Existem Campos que ainda não Foram Validados. Favor Corrigir!", vbExclamation, My.Application.Info.Title)
                 Call Procedures.Seta_Foco_Erro(ErrorProvider, Me)
+                X_Integrar = False
             End If
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & _
