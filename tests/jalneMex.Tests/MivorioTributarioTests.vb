@@ -22,6 +22,7 @@ Public Class MivorioTributarioTests
         Variaveis.CnBanco = New ADODB.Connection
         Variaveis.CnBanco.Open("Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost")
         Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
         Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1 : Variaveis.Codigo_Usuario = 5
         Variaveis.Codigo_Empresa_Mivorio_Tributario = 1
         Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "pdv", .Usuario = "pdv", .Senha = "pdv"}
@@ -123,16 +124,18 @@ Public Class MivorioTributarioTests
         Assert.Equal(CStr(Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI")(0)), RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601))
     End Sub
 
-    ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item, through
-    ' LctoFisSai_NFCe as frm_Integracao_Mivorio_Tributario runs it: the receipt read from
-    ' SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_NFCE goes to LCTOFISSAI and its live items, summed per CFOP
-    ' (SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_CFOP), to LCTOFISSAICFOP.
+    ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item and a SAT CF-e
+    ' (series of species SAT, its device registered in EQUIPAMENTOSAT), through frm_Integracao_Mivorio_Tributario's NFC-e and SAT/CF-e
+    ' exports, which list them (SEL_PDV_NFCE, SEL_PDV_SAT_CFE) and hand each to LctoFisSai_NFCe:
+    ' each receipt read from SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_NFCE goes to LCTOFISSAI and its live
+    ' items, summed per CFOP (SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_CFOP), to LCTOFISSAICFOP.
     <Fact>
-    Public Sub ExportarNFCe_GravaCabecalhoECfopSemItemCancelado()
+    Public Sub ExportarNFCeESat_GravaCabecalhoECfopSemItemCancelado()
         Dim banco = Conectar()
         CriarTabelasSaida(banco)
         banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE IMPRESSORAFISCAL (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOIMPRESSORAFISCAL integer, DESCRIMPRESSORAFISCAL varchar(50), " &
             "NUMEROSERIE varchar(30), NRCAIXA integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE EQUIPAMENTOSAT (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOSAT integer, NUMEROSERIESAT varchar(30))"))
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, NR_EXPORTACAO_SERVICOS_DETALHAMENTO_ICMS, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, " &
                  "X_WEBSERVICE_ATUALIZA_CLIENTE, X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_SAIDA_PRODUTO, X_WEBSERVICE_SAIDA_COBRANCA, X_WEBSERVICE_SAIDA_ITENS, X_WEBSERVICE_SAIDA_PIS_COFINS, " &
@@ -140,22 +143,31 @@ Public Class MivorioTributarioTests
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9701)
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_SEQUENCIAL, NR_IE, CD_CIDADE) VALUES (9701, 'CONSUMIDOR', '123.456.789-09', 1, 'ISENTO', 3550308)")
-        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9701)
-        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_SERIE, CD_EMPRESA, CD_FILIAL, DS_ESPECIE_NF, DS_SERIE, CD_SINTEGRA) VALUES (9701, 1, 1, 'NFCE', '1', 65)")
-        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9701)
-        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9701)
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE IN (?, ?)", 9701, 9702)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_SERIE, CD_EMPRESA, CD_FILIAL, DS_ESPECIE_NF, DS_SERIE, CD_SINTEGRA) VALUES (9701, 1, 1, 'NFCE', '1', 65), (9702, 1, 1, 'SAT', '2', 59)")
+        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9701, 9702)
+        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9701, 9702)
         Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_SERIE_NF, CD_IMPRESSORA, CD_FORMA_PAGAMENTO, CD_STATUS, CD_STATUS_NFE_RETORNO, NR_CUPOM_FISCAL, DT_CUPOM_FISCAL) " &
-                 "VALUES (9701, 1, 1, 9701, 9701, 1, 1, 2, 100, 777, '2026-12-12')")
+                 "VALUES (9701, 1, 1, 9701, 9701, 1, 1, 2, 100, 777, '2026-12-12'), (9702, 1, 1, 9701, 9702, 1, 1, 2, 100, 778, '2026-12-13')")
         Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_DESCONTO_RATEADO, VL_BASE_ICMS, VL_ICMS, X_SERVICO, X_CANCELADO) VALUES " &
-                 "(9701, 1, '5.102', 18, 60, 10, 50, 9, false, false), (9701, 2, '5.102', 18, 40, 0, 40, 7.2, false, false), (9701, 3, '5.102', 18, 25, 0, 25, 4.5, false, true)")
+                 "(9701, 1, '5.102', 18, 60, 10, 50, 9, false, false), (9701, 2, '5.102', 18, 40, 0, 40, 7.2, false, false), (9701, 3, '5.102', 18, 25, 0, 25, 4.5, false, true), " &
+                 "(9702, 1, '5.405', 0, 30, 0, 0, 0, false, false)")
 
         Using New FechaMensagens
-            Dim tributario As New Mivorio_Tributario
-            tributario.LctoFisSai_NFCe(9701, False, False, "", False)
+            Dim tela As New frm_Integracao_Mivorio_Tributario
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/12/2026"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2026"
+            Campo(Of ComboBox)(tela, "cmb_Agrupar_Saidas_Cupom_Fiscal").SelectedIndex = 0
+            For Each exportacao In {"Gerar_Arquivo_Saidas_NFCe", "Gerar_Arquivo_Saida_SAT_CFe"}
+                GetType(frm_Integracao_Mivorio_Tributario).GetMethod(exportacao, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
+            Next
         End Using
 
-        Assert.Equal({"777|QEMP_ECF_9701"}, Linhas(banco, "SELECT NUMERONF, CHAVEORIGEM FROM LCTOFISSAI"))
-        Assert.Equal({"5102|18.00|90.00|90.00|16.20"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP"))
+        Assert.Equal({"777|QEMP_ECF_9701|", "778|QEMP_ECF_9702|1"}, Linhas(banco, "SELECT NUMERONF, CHAVEORIGEM, CODIGOSAT FROM LCTOFISSAI ORDER BY NUMERONF"))
+        Assert.Equal({"1|EMULADOR"}, Linhas(banco, "SELECT CODIGOSAT, NUMEROSERIESAT FROM EQUIPAMENTOSAT"))
+        Assert.Equal({"5102|18.00|90.00|90.00|16.20", "5405|0.00|30.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP ORDER BY CODIGOCFOP"))
     End Sub
 
 End Class
