@@ -1089,3 +1089,10 @@ FROM TBL_PDV p JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS s ON s.CD_SERIE = p.CD_SERI
 CREATE VIEW SEL_PDV_SAT_CFE AS
 SELECT p.CD_PDV, p.CD_EMPRESA, p.CD_FILIAL, p.NR_CUPOM_FISCAL, p.DT_CUPOM_FISCAL, p.DT_CUPOM_FISCAL AS DT_MOVIMENTO
 FROM TBL_PDV p JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS s ON s.CD_SERIE = p.CD_SERIE_NF WHERE s.DS_ESPECIE_NF = 'SAT';
+
+-- The requisitions' cost splits the accounting integration reads for their entries (origin 51,
+-- "Requisições"; Mivorio_Tributario.DesdobrarCentroDeCusto and the file export): a requisition's
+-- split carries that origin, as no split origin of the splitting screen is a requisition's, and
+-- names no accounting account of its own (the entry's accounts apply).
+CREATE VIEW SEL_EXPORTAR_MIVORIO_REQUISICAO_CENTRO_CUSTOS AS
+SELECT b.*, NULL::bigint AS CD_CONTA_CTB FROM TBL_CUSTOS_DESDOBRADOS b WHERE b.CD_ORIGEM = 51;

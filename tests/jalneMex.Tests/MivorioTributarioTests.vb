@@ -125,8 +125,9 @@ Public Class MivorioTributarioTests
     End Sub
 
     ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item and a SAT CF-e
-    ' (series of species SAT, its device registered in EQUIPAMENTOSAT), through frm_Integracao_Mivorio_Tributario's NFC-e and SAT/CF-e
-    ' exports, which list them (SEL_PDV_NFCE, SEL_PDV_SAT_CFE) and hand each to LctoFisSai_NFCe:
+    ' (series of species SAT, its device registered in EQUIPAMENTOSAT), through
+    ' frm_Integracao_Mivorio_Tributario's NFC-e and SAT/CF-e exports, which list them (SEL_PDV_NFCE,
+    ' SEL_PDV_SAT_CFE) and hand each to LctoFisSai_NFCe:
     ' each receipt read from SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_NFCE goes to LCTOFISSAI and its live
     ' items, summed per CFOP (SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_CFOP), to LCTOFISSAICFOP.
     <Fact>
