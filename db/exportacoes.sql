@@ -1096,3 +1096,11 @@ FROM TBL_PDV p JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS s ON s.CD_SERIE = p.CD_SERI
 -- names no accounting account of its own (the entry's accounts apply).
 CREATE VIEW SEL_EXPORTAR_MIVORIO_REQUISICAO_CENTRO_CUSTOS AS
 SELECT b.*, NULL::bigint AS CD_CONTA_CTB FROM TBL_CUSTOS_DESDOBRADOS b WHERE b.CD_ORIGEM = 51;
+
+-- The purchase notes with their supplier's name and the login of the user who entered them (the
+-- tax-system integration's "Entradas - Compras" lists them, 002's cost split reads them).
+CREATE VIEW SEL_COMPRAS_NOTAFISCAL_ENTRADA AS
+SELECT n.*, e.DS_ENTIDADE AS DS_FORNECEDOR, u.DS_LOGIN
+FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA n
+LEFT JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_FORNECEDOR
+LEFT JOIN TBL_USUARIOS u ON u.CD_CODUSUARIO = n.CD_USUARIO;

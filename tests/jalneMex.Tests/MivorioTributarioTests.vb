@@ -124,6 +124,50 @@ Public Class MivorioTributarioTests
         Assert.Equal(CStr(Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI")(0)), RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601))
     End Sub
 
+    ' A purchase note (TBL_COMPRAS_NOTAFISCAL_ENTRADA, listed by SEL_COMPRAS_NOTAFISCAL_ENTRADA) and an
+    ' incoming other note (TBL_NOTAS_EMITIDAS, NF-e type 0), through frm_Integracao_Mivorio_Tributario's
+    ' "Entradas - Compras" and "Entradas - Outras": each header goes to LCTOFISENT under its supplier
+    ' (PESSOA) and its items, summed per CFOP and rate, to LCTOFISENTCFOP; each document keeps the key.
+    <Fact>
+    Public Sub ExportarEntradasComprasEOutras_GravaCabecalhoECfop()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISENT (CODIGOEMPRESA integer, CHAVELCTOFISENT integer, CODIGOESTAB integer, CODIGOPESSOA integer, NUMERONF integer, " &
+            "ESPECIENF varchar(5), SERIENF varchar(3), DATALCTOFIS date, VALORCONTABIL numeric(18,2), CODIGOUSUARIO integer, DATAHORALCTOFIS timestamp, CHAVEORIGEM varchar(40), ORIGEMDADO integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISENTCFOP (CODIGOEMPRESA integer, CHAVELCTOFISENT integer, CODIGOCFOP varchar(10), ALIQIMPOSTO numeric(6,2), DATALCTOFIS date, " &
+            "CODIGOESTAB integer, VALORCONTABILIMPOSTO numeric(18,2), BASECALCULOIMPOSTO numeric(18,2), VALORIMPOSTO numeric(18,2), ISENTASIMPOSTO numeric(18,2), OUTRASIMPOSTO numeric(18,2))"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20), SEQUENCIA integer, SIGLAESTADO varchar(2))"))
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        Executar("DELETE FROM DBO.TBL_CME WHERE CD_CME = ?", 9901)
+        Executar("INSERT INTO DBO.TBL_CME (CD_CME, CD_CFOP_CONTRIBUINTE) VALUES (9901, 1102)")
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9901)
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9901)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO, DS_ESPECIE, DS_SERIE, VL_TOTAL) " &
+                 "VALUES (9901, 1, 1, 4, 2, '2026-12-04', '2026-12-05', 4321, 'NF/NFE', '1', 200)")
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_CME, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9901, 1, 9901, 12, 150, 150, 18), (9901, 2, 9901, 12, 50, 50, 6)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9902)
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9902)
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, VL_TOTAL) " &
+                 "VALUES (9902, 1, 1, 4, 2, 0, '2026-12-06', 655, 'NF/NFE', 80)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9902, 1, '1.949', 0, 80, 0, 0)")
+
+        Using New FechaMensagens
+            Dim tela As New frm_Integracao_Mivorio_Tributario
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/12/2026"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2026"
+            For Each exportacao In {"Gerar_Arquivo_Entradas_Compras", "Gerar_Arquivo_Entrada_Outras"}
+                GetType(frm_Integracao_Mivorio_Tributario).GetMethod(exportacao, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, {0L})
+            Next
+        End Using
+
+        Assert.Equal({"4321|NF|1|200.00|QEMP_ENT_NFE_9901", "655|NF||80.00|QEMP_ENT_OUT_9902"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISENT ORDER BY CHAVEORIGEM"))
+        Assert.Equal({"1102|12.00|200.00|200.00|24.00|0.00", "1949|0.00|80.00|0.00|0.00|80.00"},
+                     Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP ORDER BY CODIGOCFOP"))
+    End Sub
+
     ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item and a SAT CF-e
     ' (series of species SAT, its device registered in EQUIPAMENTOSAT), through
     ' frm_Integracao_Mivorio_Tributario's NFC-e and SAT/CF-e exports, which list them (SEL_PDV_NFCE,
