@@ -168,6 +168,39 @@ Public Class MivorioTributarioTests
                      Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP ORDER BY CODIGOCFOP"))
     End Sub
 
+    ' Two freight bills of December (TBL_TRANSPORTES_CONHECIMENTO_FRETE) through
+    ' frm_Integracao_Mivorio_Tributario's "Saídas - Conhecimento de Transporte", which lists the bills
+    ' of the period: each goes to LCTOFISSAI and its nature and rate to LCTOFISSAICFOP.
+    <Fact>
+    Public Sub ExportarConhecimentosTransporte_GravaCabecalhoECfop()
+        Dim banco = Conectar()
+        CriarTabelasSaida(banco)
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9911)
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_SEQUENCIAL, NR_IE, CD_CIDADE) VALUES (9911, 'REMETENTE', '01.425.787/0001-04', 1, '110042490114', 3550308)")
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9911)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_SERIE, CD_EMPRESA, CD_FILIAL, DS_ESPECIE_NF, DS_SERIE, CD_SINTEGRA) VALUES (9911, 1, 1, 'CTE', '1', 57)")
+        Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE WHERE CD_CONHECIMENTO IN (?, ?)", 9911, 9912)
+        Executar("INSERT INTO DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE (CD_CONHECIMENTO, CD_EMPRESA, CD_FILIAL, CD_SERIE_NF, CD_STATUS, NR_CONHECIMENTO, NR_SERIE, DT_EMISSAO, " &
+                 "CD_TOMADOR_SERVICO, CD_REMETENTE, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES " &
+                 "(9911, 1, 1, 9911, 2, 331, '1', '2026-12-03', 0, 9911, '5.353', 12, 300, 300, 36), (9912, 1, 1, 9911, 2, 332, '1', '2026-12-04', 0, 9911, '6.353', 7, 80, 80, 5.6)")
+
+        Using New FechaMensagens
+            Dim tela As New frm_Integracao_Mivorio_Tributario
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/12/2026"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2026"
+            Campo(Of ComboBox)(tela, "cmb_Agrupar_Saidas_Cupom_Fiscal").SelectedIndex = 0
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Conhecimento_Transporte", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
+        End Using
+
+        Assert.Equal({"331|CTE|1|300.00|QEMP_SAI_CTE_9911", "332|CTE|1|80.00|QEMP_SAI_CTE_9912"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISSAI ORDER BY NUMERONF"))
+        Assert.Equal({"5353|12.00|300.00|36.00", "6353|7.00|80.00|5.60"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP ORDER BY CODIGOCFOP"))
+    End Sub
+
     ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item and a SAT CF-e
     ' (series of species SAT, its device registered in EQUIPAMENTOSAT), through
     ' frm_Integracao_Mivorio_Tributario's NFC-e and SAT/CF-e exports, which list them (SEL_PDV_NFCE,
