@@ -144,20 +144,20 @@ Public Class MivorioTributarioTests
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9901)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9901)
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO, DS_ESPECIE, DS_SERIE, VL_TOTAL) " &
-                 "VALUES (9901, 1, 1, 4, 2, '2026-12-04', '2026-12-05', 4321, 'NF/NFE', '1', 200)")
+                 "VALUES (9901, 1, 1, 4, 2, '2027-02-04', '2027-02-05', 4321, 'NF/NFE', '1', 200)")
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_CME, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9901, 1, 9901, 12, 150, 150, 18), (9901, 2, 9901, 12, 50, 50, 6)")
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9902)
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9902)
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, VL_TOTAL) " &
-                 "VALUES (9902, 1, 1, 4, 2, 0, '2026-12-06', 655, 'NF/NFE', 80)")
+                 "VALUES (9902, 1, 1, 4, 2, 0, '2027-02-06', 655, 'NF/NFE', 80)")
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9902, 1, '1.949', 0, 80, 0, 0)")
 
         Using New FechaMensagens
             Dim tela As New frm_Integracao_Mivorio_Tributario
             Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
             Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
-            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/12/2026"
-            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2026"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/02/2027"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "28/02/2027"
             For Each exportacao In {"Gerar_Arquivo_Entradas_Compras", "Gerar_Arquivo_Entrada_Outras"}
                 GetType(frm_Integracao_Mivorio_Tributario).GetMethod(exportacao, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, {0L})
             Next
@@ -168,7 +168,7 @@ Public Class MivorioTributarioTests
                      Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP ORDER BY CODIGOCFOP"))
     End Sub
 
-    ' Two freight bills of December (TBL_TRANSPORTES_CONHECIMENTO_FRETE) through
+    ' Two freight bills of February 2027 (TBL_TRANSPORTES_CONHECIMENTO_FRETE) through
     ' frm_Integracao_Mivorio_Tributario's "Saídas - Conhecimento de Transporte", which lists the bills
     ' of the period: each goes to LCTOFISSAI and its nature and rate to LCTOFISSAICFOP.
     <Fact>
@@ -185,14 +185,14 @@ Public Class MivorioTributarioTests
         Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE WHERE CD_CONHECIMENTO IN (?, ?)", 9911, 9912)
         Executar("INSERT INTO DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE (CD_CONHECIMENTO, CD_EMPRESA, CD_FILIAL, CD_SERIE_NF, CD_STATUS, NR_CONHECIMENTO, NR_SERIE, DT_EMISSAO, " &
                  "CD_TOMADOR_SERVICO, CD_REMETENTE, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES " &
-                 "(9911, 1, 1, 9911, 2, 331, '1', '2026-12-03', 0, 9911, '5.353', 12, 300, 300, 36), (9912, 1, 1, 9911, 2, 332, '1', '2026-12-04', 0, 9911, '6.353', 7, 80, 80, 5.6)")
+                 "(9911, 1, 1, 9911, 2, 331, '1', '2027-02-03', 0, 9911, '5.353', 12, 300, 300, 36), (9912, 1, 1, 9911, 2, 332, '1', '2027-02-04', 0, 9911, '6.353', 7, 80, 80, 5.6)")
 
         Using New FechaMensagens
             Dim tela As New frm_Integracao_Mivorio_Tributario
             Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
             Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
-            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/12/2026"
-            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2026"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/02/2027"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "28/02/2027"
             Campo(Of ComboBox)(tela, "cmb_Agrupar_Saidas_Cupom_Fiscal").SelectedIndex = 0
             GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Conhecimento_Transporte", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
         End Using

@@ -83,6 +83,9 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
             tela.Gera_Arquivo_Sintegra()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 0, X_REGISTRO_54 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+            ' The October sales would reach the other exports of that month.
+            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
+            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
         End Using
 
         Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("50")).ToList()
