@@ -135,4 +135,146 @@ Public Class RecebimentosTests
         Assert.Equal({"A baixar: 1/1 cliente 6 100,00", "A baixar: 2/1 cliente 6 50,00", "A baixar: 3/1 cliente 6 30,00"}, Textos.Where(Function(t) t.StartsWith("A baixar: ")))
     End Sub
 
+    ' A quote for the seed's credit customer given the grouped boleto, a credit payment form: its
+    ' validation lists the customer's overdue titles (frm_Pendencias_Financeiras, each time it is
+    ' validated again: the window is closed each time, its rows noted the first).
+    Private Shared Sub Pendencias(Logon As Form)
+        Programa.Principal().Show()
+        Dim Orcamentos = ClientesTests.Janela("frm_Orcamentos")
+        ClientesTests.Abrir(Orcamentos)
+        Application.DoEvents()
+        ClientesTests.Tecla(Orcamentos, "Cd_Novo")
+        Dim Vistas = 0
+        Dim Fechador As New Timer With {.Interval = 300}
+        AddHandler Fechador.Tick, Sub()
+                                      Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(j) j.Name = "frm_Pendencias_Financeiras" AndAlso j.Visible)
+                                      If f Is Nothing Then Return
+                                      Vistas += 1
+                                      If Vistas = 3 Then
+                                          For Each Linha As DataGridViewRow In CType(f.Controls.Find("dgv_Pendencias", True).Single(), DataGridView).Rows
+                                              Programa.Anotar(String.Format("Pendência: {0}/{1} {2:dd/MM/yyyy} {3:0.00} {4}", Linha.Cells(0).Value, Linha.Cells(1).Value, Linha.Cells(2).Value, Linha.Cells(3).Value, Linha.Cells(4).Value))
+                                          Next
+                                      End If
+                                      If Vistas >= 3 Then f.Close()
+                                  End Sub
+        Fechador.Start()
+        ClientesTests.Digitar(Orcamentos, "txt_Cliente", "6")
+        ClientesTests.Digitar(Orcamentos, "txt_FrPagto", "4")
+    End Sub
+
+    ' The three titles, due on the 1st, 5th and 10th of December, are overdue (the customer has no
+    ' days of grace): the message names the limit and the window lists them with their balances.
+    <Fact>
+    Public Sub Pendencias_ListaOsTitulosVencidosDoCliente()
+        Dim Textos = Programa.Executar(AddressOf Pendencias)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("A ENTIDADE POSSUI PENDÊNCIAS FINANCEIRAS." & vbNewLine & "LIMITE DE DIAS APÓS O VENCIMENTO DE DUPLICATAS: 0", Textos)
+        Assert.Equal({"Pendência: 000000101/1 01/12/2026 100,00 CR", "Pendência: 000000102/1 05/12/2026 50,00 CR", "Pendência: 000000103/1 10/12/2026 30,00 CR"},
+                     Textos.Where(Function(t) t.StartsWith("Pendência: ")).OrderBy(Function(t) t))
+    End Sub
+
+    ' A settlement in a company that splits its settlements over cost centres: the split window opens
+    ' on the settled title, one split of the whole amount to the seed's cost centre is saved with
+    ' its payment date typed in.
+    Private Shared Sub Desdobrar(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 1 WHERE CD_EMPRESA = 1")
+        Try
+            ClientesTests.NaJanela("frm_Custos_Desdobramentos", Sub(Custos)
+                                                                   Programa.Anotar(String.Format("Título {0}: cliente {1}, {2}", ClientesTests.Texto(Custos, "ed_Lancamento"), ClientesTests.Texto(Custos, "ed_Entidade"), ClientesTests.Texto(Custos, "ed_VlTotal")))
+                                                                   ClientesTests.Tecla(Custos, "Cd_Novo")
+                                                                   ClientesTests.Digitar(Custos, "txt_Centro_Custo", "1")
+                                                                   ClientesTests.Digitar(Custos, "txt_VlCusto", "100")
+                                                                   ClientesTests.Digitar(Custos, "txt_DtPagamento", "10122026")
+                                                                   ClientesTests.Tecla(Custos, "Cd_Salvar")
+                                                                   For Each Linha As DataGridViewRow In CType(Custos.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView).Rows
+                                                                       Programa.Anotar(String.Format("Na lista: {0} {1:0.00} {2:0.00}%", Linha.Cells("DS_CENTRO_CUSTO").Value, Linha.Cells("VL_CUSTO").Value, Linha.Cells("NR_PERCENTUAL").Value))
+                                                                   Next
+                                                               End Sub)
+            Baixar(Logon)
+            VendaTests.AnotarLinhas("Desdobrado: ", "SELECT CD_LANCAMENTO, CD_ORIGEM, CD_CENTRO_CUSTO, VL_CUSTO, to_char(DT_PAGAMENTO, 'DD/MM/YYYY') AS DT_PAGAMENTO FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 0 WHERE CD_EMPRESA = 1")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Custos_DesdobraABaixaNoCentroDeCusto()
+        Dim Textos = Programa.Executar(AddressOf Desdobrar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Título 1: cliente 6, 100,0000", Textos)
+        Assert.Contains("Na lista: ADMINISTRATIVO 100,00 100,00%", Textos)
+        Assert.Equal({"Desdobrado: CD_LANCAMENTO 1,00, CD_ORIGEM 4,00, CD_CENTRO_CUSTO 1,00, VL_CUSTO 100,00, DT_PAGAMENTO 10/12/2026"}, Textos.Where(Function(t) t.StartsWith("Desdobrado: ")))
+    End Sub
+
+    ' A title of the seed's credit customer sold in CREDIARIO (a form that prints booklets), in two
+    ' installments: its booklet asked for from the main window's Fiscal menu (Imprimir Carnê) by its
+    ' number. The title is added here, as updating the seed's titles would reorder the unsorted lists
+    ' the other tests read.
+    Private Shared Sub Carne(Logon As Form)
+        Programa.Principal().Show()
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_CARTEIRA, CD_FORMA_PAGAMENTO, DS_ESPECIE, DT_EMISSAO, DT_LANCAMENTO, NR_DOCUMENTO, NR_PARCELA, NR_PARCELAS, VL_TITULO, X_BOLETO_AGRUPADO, X_MOVIMENTA_LIMITE_CREDITO, CD_USUARIO) " &
+                                   "VALUES (9, 1, 1, 6, 1, 3, 'DM', '2026-12-01', '2026-12-01', 109, 1, 2, 60, 0, 0, 1)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, CD_CARTEIRA, DT_VENCIMENTO, NR_DOCUMENTO, VL_PARCELA, VL_TITULO) VALUES (9, 1, 1, '2027-01-01', '109', 30, 60), (9, 2, 1, '2027-02-01', '109', 30, 60)")
+        Programa.Sim.Add("Confirma Impressão Do Carnê?" & vbCrLf & vbCrLf & "Forma De Pagamento: CREDIARIO" & vbCrLf & "Valor: 60,0000")
+        Try
+            ClientesTests.NaJanela("frm_Carne", Sub(Carnes)
+                                                    Carnes.Controls.Find("ed_Lancamento", True).Single().Text = "9"
+                                                    CType(Carnes.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                                End Sub)
+            ClientesTests.Menu(Programa.Principal(), "mnu_Fiscal_ImprimirCarne")
+        Finally
+            Programa.Sim.Clear()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = 9")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = 9")
+        End Try
+    End Sub
+
+    ' The title is found with its form and value, and on the NFC-e till the booklet goes to its
+    ' report (the report stand-in draws nothing).
+    <Fact>
+    Public Sub Carne_ImprimeOCarneDoTitulo()
+        Dim Textos = Programa.Executar(AddressOf Carne)
+        ' Mono's ToolStripDropDown that builds its handle after the print dialog disposed itself is
+        ' no error of the program (as in ParcelasTests).
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Equal({"Aberta: REIMPRESSÃO DE CARNÊ"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
+        Assert.Contains("Confirma Impressão Do Carnê?" & vbCrLf & vbCrLf & "Forma De Pagamento: CREDIARIO" & vbCrLf & "Valor: 60,0000", Textos)
+        Assert.Contains("Relatório: Impressão - Carnê.", Textos)
+    End Sub
+
+    ' A receipt of the NFC-e till sold to the seed's credit customer: its exchange voucher (by the
+    ' receipt's code) and its delivery voucher (by the receipt's number) asked for from the Fiscal
+    ' menu.
+    Private Shared Sub Comprovantes(Logon As Form)
+        Programa.Principal().Show()
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, NR_CUPOM_FISCAL, NR_CONTADOR_CUPOM_FISCAL, CD_VENDEDOR, DT_LANCAMENTO, CD_CLIENTE, CD_STATUS, NR_SERIE, CD_FORMA_PAGAMENTO, VL_TOTAL_CUPOM) " &
+                                   "VALUES (990005, 1, 1, 1, 78, 78, 2, now(), 6, 2, 'EMULADOR', 1, 20)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, X_CANCELADO) VALUES (990005, 1, 1, 'PRODUTO PADRAO', 'UN', 2, 10, 20, false)")
+        Programa.Sim.AddRange({"CONFIRMA IMPRESSÃO DO COMPROVANTE DE TROCA DE MERCADORIA?", "CONFIRMA IMPRESSÃO DO COMPROVANTE DE ENTREGA?"})
+        Try
+            For Each Par In {({"frm_Troca_Mercadoria", "mnu_Fiscal_ImprimirTrocaMercadoria", "990005"}), ({"frm_Comprovante_Entrega", "mnu_Fiscal_ImprimirComprovanteEntrega", "78"})}
+                ClientesTests.NaJanela(Par(0), Sub(Comprovante)
+                                                   Comprovante.Controls.Find("ed_Lancamento", True).Single().Text = Par(2)
+                                                   CType(Comprovante.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                               End Sub)
+                ClientesTests.Menu(Programa.Principal(), Par(1))
+            Next
+        Finally
+            Programa.Sim.Clear()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = 990005")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = 990005")
+        End Try
+    End Sub
+
+    ' Each finds the receipt, asks to print and, on the NFC-e till, sends the voucher to its report.
+    <Fact>
+    Public Sub Comprovantes_ImprimemTrocaEEntregaDoCupom()
+        Dim Textos = Programa.Executar(AddressOf Comprovantes)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Equal({"Aberta: REIMPRESSÃO DE TROCA DE MERCADORIA", "CONFIRMA IMPRESSÃO DO COMPROVANTE DE TROCA DE MERCADORIA?", "Relatório: Impressão - Comprovante Troca Mercadoria.",
+                      "Aberta: IMPRESSÃO COMPROVANTE DE ENTREGA", "CONFIRMA IMPRESSÃO DO COMPROVANTE DE ENTREGA?", "Relatório: Impressão - Comprovante Entrega."},
+                     Textos.Where(Function(t) t.StartsWith("Aberta: ") OrElse t.StartsWith("CONFIRMA ") OrElse t.StartsWith("Relatório: ")))
+    End Sub
+
 End Class
