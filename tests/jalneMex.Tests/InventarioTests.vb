@@ -543,4 +543,23 @@ Public Class InventarioTests
                       "|9|6,0000|170,0000|"}, linhas.Skip(Array.IndexOf(linhas, "|1|9871|CLIENTE 9871")))
     End Sub
 
+    ' Type 19 (validar estoque): each product whose stock differs from its kardex's last balance
+    ' gives a line with both and the difference, one with stock and no kardex a line saying so, one
+    ' that agrees no line; the last line counts those that agree and those that do not.
+    <Fact>
+    Public Sub ValidarEstoque_GravaProdutosComEstoqueDiferenteDoKardex()
+        Conectar()
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_MATERIAL IN (?, ?, ?)", 9941, 9942, 9943)
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_MATERIAL IN (?, ?, ?)", 9941, 9942, 9943)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 9941, 5), (1, 1, 9942, 7), (1, 1, 9943, 2)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_ID, CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, NR_SALDO) VALUES " &
+                 "(99411, 1, 1, 1, 9941, '2025-10-10', 5), (99421, 1, 1, 1, 9942, '2025-10-10', 6), (99422, 2, 1, 1, 9942, '2025-10-11', 4)")
+
+        Dim linhas = Exportar(19, Path.Combine(Path.GetTempPath(), "jalneMex_validar_estoque"))
+
+        Assert.Equal({"|1|1|9942|7,0000|4,0000|99422|3,0000|", "|2|9943| MATERIAL NÃO ENCONTRADO NA TABELA DE KARDEX | QUANTIDADE NO ESTOQUE: 2,0000"},
+                     linhas.Where(Function(l) l.Contains("|994")).ToArray())
+        Assert.StartsWith("|3|", linhas.Last())
+    End Sub
+
 End Class
