@@ -55,12 +55,18 @@ CREATE TABLE TBL_ENTIDADES_TABELA_PRECOS (
 );
 CREATE VIEW SEL_ENTIDADES_TABELA_PRECOS AS SELECT b.* FROM TBL_ENTIDADES_TABELA_PRECOS b;
 
--- The state of a quote's branch and of its customer, which its items' taxes depend on.
-CREATE VIEW SEL_PESQUISA_UF_FILIAL_ORCAMENTOS AS SELECT o.CD_ORCAMENTO, c.DS_UF
+-- The state of a document's branch and of its customer, with the state's ICMS rates within it and
+-- to other states, which its items' taxes depend on (quotes, pre-sales; service orders' in nfce.sql).
+CREATE VIEW SEL_PESQUISA_UF_FILIAL_ORCAMENTOS AS SELECT o.CD_ORCAMENTO, c.DS_UF, u.AL_ICMS_DENTRO, u.AL_ICMS_FORA
 FROM TBL_ORCAMENTOS o JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_FILIAL = o.CD_FILIAL
-JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = f.CD_ENTIDADE JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = e.CD_CIDADE;
-CREATE VIEW SEL_PESQUISA_UF_CLIENTE_ORCAMENTOS AS SELECT o.CD_ORCAMENTO, c.DS_UF
-FROM TBL_ORCAMENTOS o JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = o.CD_ENTIDADE JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = e.CD_CIDADE;
+JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = f.CD_ENTIDADE JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = e.CD_CIDADE
+LEFT JOIN TBL_ENDERECO_ESTADOS u ON u.CD_ESTADO = c.CD_ESTADO;
+CREATE VIEW SEL_PESQUISA_UF_CLIENTE_ORCAMENTOS AS SELECT o.CD_ORCAMENTO, c.DS_UF, u.AL_ICMS_DENTRO, u.AL_ICMS_FORA
+FROM TBL_ORCAMENTOS o JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = o.CD_ENTIDADE JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = e.CD_CIDADE
+LEFT JOIN TBL_ENDERECO_ESTADOS u ON u.CD_ESTADO = c.CD_ESTADO;
+CREATE VIEW SEL_PESQUISA_UF_CLIENTE_PRE_VENDA AS SELECT p.CD_PRE_VENDA, c.DS_UF, u.AL_ICMS_DENTRO, u.AL_ICMS_FORA
+FROM TBL_PDV_PRE_VENDA p JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = p.CD_CLIENTE JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = e.CD_CIDADE
+LEFT JOIN TBL_ENDERECO_ESTADOS u ON u.CD_ESTADO = c.CD_ESTADO;
 
 -- PAF-ECF's register D4: each item saved in a DAV (quote) is logged with its time, as inserted
 -- ('I') or altered ('A') (Funcoes.Atualiza_Registro_D4 gives the DAV, the item's CD_ID, the kind
@@ -68,3 +74,65 @@ FROM TBL_ORCAMENTOS o JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = o.CD_ENTIDADE JOIN
 CREATE FUNCTION procedure_orcamento_item_paf_ecf(p_orcamento integer, p_id integer, p_tipo text, p_impressora integer) RETURNS void LANGUAGE sql AS $$
   INSERT INTO TBL_ORCAMENTOS_ITENS_LOG (CD_ID_ITEM, CD_ITEM, CD_ORCAMENTO, DT_LANCAMENTO, X_CANCELADO)
   SELECT CD_ID, CD_ITEM, CD_ORCAMENTO, now(), X_CANCELADO FROM TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = p_orcamento AND CD_ID = p_id $$;
+
+-- A quote's totals follow its items as the items window saves, cancels or removes them: the window
+-- reads them back (Carrega_Totais_NF) and computes none; SP_TOTAL_ORCAMENTOS (db/documentos.sql) does.
+CREATE FUNCTION trg_orcamentos_itens_total() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM sp_total_orcamentos(COALESCE(NEW.CD_ORCAMENTO, OLD.CD_ORCAMENTO));
+  RETURN NULL;
+END $$;
+CREATE TRIGGER TRG_TBL_ORCAMENTOS_ITENS_TOTAL AFTER INSERT OR UPDATE OR DELETE ON TBL_ORCAMENTOS_ITENS
+  FOR EACH ROW EXECUTE FUNCTION trg_orcamentos_itens_total();
+
+-- Pre-sales (frm_Pre_Venda): SP_TOTAL_PRE_VENDA @CD_PRE_VENDA: the
+-- items not cancelled counted, their totals (quantity x unit price), discounts and surcharges summed;
+-- the window shows the pre-sale's total less both discounts plus both surcharges. Its items window
+-- reads the totals back and computes none: they follow the items as they are saved or removed.
+CREATE FUNCTION sp_total_pre_venda(p_pre_venda integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_PDV_PRE_VENDA p SET NR_ITENS = i.n, VL_TOTAL = i.total, VL_DESCONTO_ITEM = i.desconto, VL_ACRESCIMO_ITEM = i.acrescimo
+  FROM (SELECT COUNT(*) AS n, COALESCE(SUM(VL_TOTAL), 0) AS total, COALESCE(SUM(VL_DESCONTO), 0) AS desconto,
+               COALESCE(SUM(VL_ACRESCIMO), 0) AS acrescimo
+          FROM TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = p_pre_venda AND X_CANCELADO IS NOT TRUE) i
+  WHERE p.CD_PRE_VENDA = p_pre_venda
+$$;
+CREATE FUNCTION trg_pdv_pre_venda_itens_total() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM sp_total_pre_venda(COALESCE(NEW.CD_PRE_VENDA, OLD.CD_PRE_VENDA));
+  RETURN NULL;
+END $$;
+CREATE TRIGGER TRG_TBL_PDV_PRE_VENDA_ITENS_TOTAL AFTER INSERT OR UPDATE OR DELETE ON TBL_PDV_PRE_VENDA_ITENS
+  FOR EACH ROW EXECUTE FUNCTION trg_pdv_pre_venda_itens_total();
+
+-- Service orders (frm_Ordem_Servico): SP_TOTAL_ORDEM_SERVICO @CD_ORDEM: the products and services not
+-- cancelled counted and summed with their discounts; the order's total holds its items, the cancelled
+-- ones too (the window takes these off again), its services and its freight. The products window reads
+-- the totals back and computes none: they follow the items as they are saved, cancelled or removed.
+CREATE FUNCTION sp_total_ordem_servico(p_ordem integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_ORDEM_SERVICO o SET NR_ITENS = i.n, VL_PRODUTOS = i.total, VL_DESCONTO_ITEM = i.desconto,
+    VL_SERVICOS = s.total, VL_DESCONTO_SERVICOS = s.desconto,
+    VL_TOTAL = i.total + i.cancelados + s.total + COALESCE(o.VL_FRETE, 0)
+  FROM (SELECT COUNT(*) FILTER (WHERE X_CANCELADO IS NOT TRUE) AS n,
+               COALESCE(SUM(VL_TOTAL) FILTER (WHERE X_CANCELADO IS NOT TRUE), 0) AS total,
+               COALESCE(SUM(VL_TOTAL) FILTER (WHERE X_CANCELADO), 0) AS cancelados,
+               COALESCE(SUM(VL_DESCONTO) FILTER (WHERE X_CANCELADO IS NOT TRUE), 0) AS desconto
+          FROM TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = p_ordem) i,
+       (SELECT COALESCE(SUM(VL_TOTAL), 0) AS total, COALESCE(SUM(VL_DESCONTO), 0) AS desconto
+          FROM TBL_ORDEM_SERVICO_SERVICOS WHERE CD_ORDEM = p_ordem AND X_CANCELADO IS NOT TRUE) s
+  WHERE o.CD_ORDEM = p_ordem
+$$;
+CREATE FUNCTION trg_ordem_servico_itens_total() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM sp_total_ordem_servico(COALESCE(NEW.CD_ORDEM, OLD.CD_ORDEM));
+  RETURN NULL;
+END $$;
+CREATE TRIGGER TRG_TBL_ORDEM_SERVICO_ITENS_TOTAL AFTER INSERT OR UPDATE OR DELETE ON TBL_ORDEM_SERVICO_ITENS
+  FOR EACH ROW EXECUTE FUNCTION trg_ordem_servico_itens_total();
+
+-- PAF-ECF's register D4 for DAV-OS: each product saved in a service order is logged with its time,
+-- as inserted ('I') or altered ('A'), in the DAV items' log under the order's number, where the D4
+-- register tells it from a quote's by the order's product (Funcoes.Atualiza_Registro_D4 gives the
+-- order, the item and the kind).
+CREATE FUNCTION procedure_ordem_servico_item_paf_ecf(p_ordem integer, p_item integer, p_tipo text, p_impressora integer) RETURNS void LANGUAGE sql AS $$
+  INSERT INTO TBL_ORCAMENTOS_ITENS_LOG (CD_ID_ITEM, CD_ITEM, CD_ORCAMENTO, DT_LANCAMENTO, X_CANCELADO)
+  SELECT CD_ID, CD_ITEM, CD_ORDEM, now(), X_CANCELADO FROM TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = p_ordem AND CD_ITEM = p_item $$;
