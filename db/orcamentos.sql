@@ -2,11 +2,12 @@
 
 -- Flags and amounts as SQL Server's bit and numeric columns with their defaults (0): the windows
 -- assign them to Boolean, Double and Long. The flags of the settings rows, payment forms,
--- carteiras, products, units, natures, users and entities, the amounts and rates of all but the entities, and the numbers of
+-- carteiras, products, units, natures, users, entities and quote items, the amounts and rates of all but the entities, and the numbers of
 -- all but the entities and users, default to 0, and the seed's rows take it.
 DO $$ DECLARE t text; c record; BEGIN
   FOREACH t IN ARRAY ARRAY['tbl_configuracoes_orcamentos', 'tbl_configuracoes_ordem_servico', 'tbl_configuracoes_pdv_pre_venda',
-                           'tbl_financeiro_formas_pagamento', 'tbl_materiais', 'tbl_usuarios', 'tbl_entidades', 'tbl_cme', 'tbl_financeiro_carteira', 'tbl_materiais_unidade'] LOOP
+                           'tbl_financeiro_formas_pagamento', 'tbl_materiais', 'tbl_usuarios', 'tbl_entidades', 'tbl_cme', 'tbl_financeiro_carteira', 'tbl_materiais_unidade',
+                           'tbl_orcamentos_itens'] LOOP
     FOR c IN SELECT column_name, data_type FROM information_schema.columns WHERE table_schema = 'dbo' AND table_name = t
              AND (data_type = 'boolean' OR (data_type IN ('numeric', 'integer') AND (column_name ~ '^(vl|pr|al)_' AND t <> 'tbl_entidades' OR column_name ~ '^nr_' AND t NOT IN ('tbl_entidades', 'tbl_usuarios')))) LOOP
       EXECUTE format('ALTER TABLE %I ALTER COLUMN %I SET DEFAULT %s', t, c.column_name, CASE c.data_type WHEN 'boolean' THEN 'false' ELSE '0' END);
@@ -144,3 +145,20 @@ CREATE TRIGGER TRG_TBL_ORDEM_SERVICO_ITENS_TOTAL AFTER INSERT OR UPDATE OR DELET
 CREATE FUNCTION procedure_ordem_servico_item_paf_ecf(p_ordem integer, p_item integer, p_tipo text, p_impressora integer) RETURNS void LANGUAGE sql AS $$
   INSERT INTO TBL_ORCAMENTOS_ITENS_LOG (CD_ID_ITEM, CD_ITEM, CD_ORCAMENTO, DT_LANCAMENTO, X_CANCELADO)
   SELECT CD_ID, CD_ITEM, CD_ORDEM, now(), X_CANCELADO FROM TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = p_ordem AND CD_ITEM = p_item $$;
+
+-- A quote's item is on promotion as 0/1, as SQL Server gives the flag where the counter quote's grid
+-- unions it with its services' 0 (PostgreSQL unions no boolean with an integer); 0 until marked.
+ALTER TABLE TBL_ORCAMENTOS_ITENS ALTER COLUMN X_PROMOCAO SET DEFAULT 0;
+
+-- A quote's services beside its items (the counter quote's grid lists both): the service's net
+-- price and total after its discount; its cost is the one typed.
+CREATE VIEW SEL_ORCAMENTOS_SERVICOS AS SELECT b.*,
+  NULL::numeric(18,4) AS VL_VENDA,
+  NULL::numeric(18,4) AS PR_LUCRO_CALCULADO,
+  NULL::numeric(18,4) AS PR_MARGEM_CALCULADA,
+  NULL::numeric(18,4) AS VL_MARGEM_CALCULADA,
+  0::numeric(18,4) AS VL_DESCONTO_RATEADO,
+  CASE WHEN COALESCE(b.NR_QUANTIDADE, 0) = 0 THEN b.VL_UNITARIO ELSE round((COALESCE(b.VL_TOTAL, 0) - COALESCE(b.VL_DESCONTO, 0)) / b.NR_QUANTIDADE, 4) END AS VL_UNITARIO_LIQUIDO,
+  COALESCE(b.VL_TOTAL, 0) - COALESCE(b.VL_DESCONTO, 0) AS VL_TOTAL_LIQUIDO,
+  b.VL_CUSTO_DIGITADO AS VL_CUSTO_FINAL
+FROM TBL_ORCAMENTOS_SERVICOS b;

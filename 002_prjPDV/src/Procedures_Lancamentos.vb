@@ -503,7 +503,7 @@ Partial Module Funcoes
             Cmd.CommandText = "SELECT (SELECT COUNT(*) FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = ? AND X_PROMOCAO = ?) AS QTD, " &
                               "(SELECT X_PERMITE_DESCONTO_ITEM_EM_PROMOCAO_PDV FROM DBO.TBL_USUARIOS WHERE CD_CODUSUARIO = ?) AS X_PERMITE"
             Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CLng(Cod_Lancamento)))
-            Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adBoolean, ADODB.ParameterDirectionEnum.adParamInput, , True))
+            Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , 1))
             Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CLng(Variaveis.Codigo_Usuario)))
             Dim Rs As ADODB.Recordset = Cmd.Execute()
             Dim Qtd As Long = CLng(Rs.Fields("QTD").Value)

@@ -237,10 +237,23 @@ Public Class DocumentosTests
                                      End Sub)
     End Sub
 
+    ' Items typed in the document's own window (product, quantity, unit price), each saved by Enter
+    ' on its last box, the discount percentage, and Yes to the window's question.
+    Private Shared Sub ItensNaJanela(Janela As Form, ParamArray Linhas As String()())
+        Programa.Sim.Add("Confirma Gravar o Item?")
+        For Each Linha In Linhas
+            Digitar(Janela, "txt_Produto", Linha(0))
+            Digitar(Janela, "txt_NrQuantidade", Linha(1))
+            Digitar(Janela, "txt_VlUnitario", Linha(2))
+            GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), {New KeyEventArgs(Keys.Enter)})
+        Next
+        Programa.Sim.Clear()
+    End Sub
+
     ' A document's window, opened by the main window's menu item Menu: a new document for the test's
     ' customer typed in its boxes Campos (name, text) and saved, two items typed in its items window
     ' (Nome & Nome_Itens, opened by the window's menu item Menu_Itens, each item with the boxes
-    ' Outros), and the document found again by its code;
+    ' Outros; with no Menu_Itens, in the window itself), and the document found again by its code;
     ' the boxes Lidos of the document found are noted, then its items (Itens) and its row (Documento)
     ' are read from the tables Tabela and Tabela_Itens by their key Chave and deleted.
     Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
@@ -256,8 +269,12 @@ Public Class DocumentosTests
                                          Next
                                          ClientesTests.Tecla(Janela, "Cd_Salvar")
                                          Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
-                                         Itens(Nome & Nome_Itens, If(Outros, {}), {"1", "1", "10"}, {"2", "2,5", "5"})
-                                         ClientesTests.Menu(Janela, Menu_Itens)
+                                         If Menu_Itens = "" Then
+                                             ItensNaJanela(Janela, {"1", "1", "10"}, {"2", "2,5", "5"})
+                                         Else
+                                             Itens(Nome & Nome_Itens, If(Outros, {}), {"1", "1", "10"}, {"2", "2,5", "5"})
+                                             ClientesTests.Menu(Janela, Menu_Itens)
+                                         End If
                                          ClientesTests.Tecla(Janela, "Cd_Cancelar")
                                          Digitar(Janela, "txt_Codigo", Codigo)
                                          Programa.Anotar("Reaberto: " & String.Join(" ", Lidos.Select(Function(c) ClientesTests.Texto(Janela, c))))
@@ -291,6 +308,30 @@ Public Class DocumentosTests
     <Fact>
     Public Sub Orcamento_GravadoComDoisItens_Reaberto()
         Conferir(Programa.Executar(AddressOf Orcar), "Reaberto: {0} 90 2 22,50")
+    End Sub
+
+    ' The counter quote, the window the Cadastros menu opens for quotes when the quotes' setting
+    ' NR_TELA_ORCAMENTO_ABRIR is 1, takes its items in its own grid, their price typed by a user
+    ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO).
+    Private Shared Sub OrcarNoBalcao(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
+        ' The branch's stock of the two products, which the window shows as each is typed.
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 2, 100)")
+        Try
+            Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos_Balcao", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                      {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", Menu_Itens:="")
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OrcamentoBalcao_GravadoComDoisItens_Reaberto()
+        Conferir(Programa.Executar(AddressOf OrcarNoBalcao), "Reaberto: {0} 90 2 22,50")
     End Sub
 
     ' A pre-sale is registered on a machine with no fiscal printer (PAF-ECF, requirement V): the
