@@ -15,8 +15,8 @@ The stand-in prints nothing. It keeps the state a printer keeps from the command
 (MEMORIA, saved beside LOG as memoria.json): the counters (COO, CCF, GNF, CER, CDC, CRZ), the
 grand total, the day's totals per tax rate, exemption, non-incidence, substitution, discounts,
 surcharges, cancellations, non-fiscal receipts, cash withdrawals and supplies, the programmed
-tax rates and the last Z reduction. Reads answer from that state, from its own settings
-(SETTINGS: serial number of an MP-4000 TH FI, CNPJ, IE, payment forms) and from the clock.
+tax rates and payment forms and the last Z reduction. Reads answer from that state, from its
+own settings (SETTINGS: serial number of an MP-4000 TH FI, CNPJ, IE) and from the clock.
 Commands it does not know change nothing and read zeros. Each command received is appended to
 LOG as "<command bytes hex> <parameters as latin-1 text>".
 
@@ -36,11 +36,11 @@ SETTINGS = {
     "serie": "BE030123456789012345",          # 20 characters; "BE03" is read as an MP-4000
     "cnpj": "11.222.333/0001-81",
     "ie": "123.456.789.110",
-    "formas": ["Dinheiro", "Cartao"],
 }
 MEMORIA = {
     "cro": 1, "crz": 0, "coo": 0, "ccf": 0, "gnf": 0, "cer": 0, "cdc": 0, "cancelados": 0,
     "gt": 0, "aliquotas": [[1800, 0], [700, 0]],  # [rate in hundredths, 1 for ISS]
+    "formas": [["Dinheiro", 0], ["Cartao", 0]],    # [payment form, 1 when it takes TEF]
     "movimento": None, "ultimo_documento": None, "cupom": None, "ultima_reducao": None,
 }
 DIA = {  # the day's totals, in cents, emptied by each Z reduction
@@ -270,6 +270,15 @@ class Impressora:
             self.reducao_z()
         elif codigo == "07" and len(m["aliquotas"]) < 16:   # program a tax rate
             m["aliquotas"].append([int(texto[:4]), int(texto[4:5] or 0)])
+        elif codigo == "47":                                 # a payment form's index, programmed if new
+            nome, nomes = texto[:16].rstrip(), [f[0] for f in m["formas"]]
+            if nome not in nomes:
+                if len(nomes) == 20:
+                    return bytes([255, 255])
+                m["formas"].append([nome, 1 if texto[16:17] == "1" else 0])
+                nomes.append(nome)
+            self.salvar()
+            return b"%02d" % (nomes.index(nome) + 1)
         else:
             return self.ler(codigo)
         self.salvar()
@@ -304,7 +313,9 @@ class Impressora:
             "58": lambda: bytes.fromhex(ultima.get("registro", "")),
             "1a": self.tabela_aliquotas,
             "231d": self.flags_iss,
-            "2331": lambda: b"".join(f.ljust(16).encode() for f in SETTINGS["formas"]),
+            # names (16 each), totals up to byte 600, then the TEF flags (0x55)
+            "2331": lambda: b"".join(f.ljust(16).encode() for f, _ in m["formas"]).ljust(600, b"\0")
+            + bytes(0x55 if tef else 0 for _, tef in m["formas"]),
         }
         return respostas[codigo]() if codigo in respostas else b""
 

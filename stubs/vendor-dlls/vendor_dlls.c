@@ -1,13 +1,14 @@
 /*
  * Stand-in for the vendor device DLLs (Windows drivers of fiscal printers, the SAT device, cash
- * drawer, scales and the card-payment client, none of which can be had here).
+ * drawer, scales and the card-payment client, none of which can be had here), with the functions
+ * of theirs that the parts call.
  * Every exported function ignores its arguments, prints nothing, talks to no device and returns
  * the code the vendor documents as success, so that the program's own code runs on past the call
  * (the exceptions are noted at their section). The output buffers that the program parses are filled
  * in the layout it reads (BEMAFI32 below); the others are left as the caller passed them.
  * Texts returned by value are heap copies, which the Mono marshaller frees. Built by
- * nConfigECFPDV.vbproj and prjPDV.vbproj (target VendorDlls) into libvendordlls.so; the exe's
- * .config maps each DLL name onto it with <dllmap>, and Mivorio.dll.config does so for dllsat.dll.
+ * vendor-dlls.targets (imported by prjPDV.vbproj and nConfigECFPDV.vbproj) into libvendordlls.so
+ * and copied beside the exe under each DLL name; Mivorio.dll.config maps dllsat.dll onto it.
  */
 #include <stdlib.h>
 #include <string.h>
@@ -32,40 +33,24 @@ R(1, Pririro_FI_DownloadMFD)
 R(1, Pririro_FI_ConfiguraCodigoBarrasMFD)
 R(1, Pririro_FI_CodigoBarrasEAN13MFD)
 R(1, Pririro_FI_FormatoDadosMFD)
-R(1, Pririro_FI_UsaComprovanteNaoFiscalVinculado)
-R(1, Pririro_FI_UsaComprovanteNaoFiscalVinculadoTEF)
-R(1, Pririro_FI_RelatorioSintegraMFD)
-R(1, Pririro_FI_GeraRegistrosSpedCompletoMFD)
 R(1, Pririro_FI_CancelaCupomCV0909)
 R(1, Pririro_FI_ProgramaHorarioVerao)
 R(1, Pririro_FI_ProgramaArredondamento)
 R(1, Pririro_FI_ProgramaTruncamento)
-R(1, Pririro_FI_AbreCupom)
-R(1, Pririro_FI_VendeItem)
 R(1, Pririro_FI_CancelaItemGenerico)
 R(1, Pririro_FI_CancelaCupom)
-R(1, Pririro_FI_IniciaFechamentoCupom)
-R(1, Pririro_FI_EfetuaFormaPagamento)
-R(1, Pririro_FI_TerminaFechamentoCupom)
 R(1, Pririro_FI_LeituraX)
 R(1, Pririro_FI_RelatorioGerencial)
 R(1, Pririro_FI_FechaRelatorioGerencial)
 R(1, Pririro_FI_RecebimentoNaoFiscal)
-R(1, Pririro_FI_AbreComprovanteNaoFiscalVinculado)
-R(1, Pririro_FI_FechaComprovanteNaoFiscalVinculado)
 R(1, Pririro_FI_Sangria)
 R(1, Pririro_FI_Suprimento)
-R(1, Pririro_FI_CGC_IE)
-R(1, Pririro_FI_ClicheProprietario)
 R(1, Pririro_FI_FlagsFiscais)
 R(1, Pririro_FI_VerificaTotalizadoresNaoFiscais)
-R(1, Pririro_FI_VerificaAliquotasIss)
 R(1, Pririro_FI_AcionaGaveta)
 R(1, Pririro_FI_FechaPortaSerial)
 R(1, Pririro_FI_VerificaImpressoraLigada)
-R(1, Pririro_FI_RelatorioTipo60Mestre)
 R(1, Pririro_FI_AberturaDoDia)
-R(1, Pririro_FI_AbreCupomMFD)
 R(1, Pririro_FI_AcrescimoDescontoItemMFD)
 R(1, Pririro_FI_CancelaRecebimentoNaoFiscalMFD)
 R(1, Pririro_FI_AbreRelatorioGerencialMFD)
@@ -77,14 +62,14 @@ R(1, Pririro_FI_LeituraMemoriaFiscalSerialDataMFD)
 R(1, Pririro_FI_LeituraMemoriaFiscalSerialReducaoMFD)
 R(1, Pririro_FI_CancelaAcrescimoDescontoItemMFD)
 R(1, Pririro_FI_SubTotalizaCupomMFD)
-R(1, Pririro_FI_TotalizaCupomMFD)
 
 /* BEMAFI32.DLL answers that the program parses. A VB Declare passes a ByVal String as a buffer
  * the caller filled with blanks (Space(n)); the answer is copied over its start, cut to its length
  * and never NUL-terminated, so that the caller's blanks stay behind it as a device's padding does.
  * The device is plain: serial PRIRIRO0000000000001, no receipt open, no reduction pending, all
- * totals zero; it keeps only its reduction counter (CRZ), its COO and the date of its last
- * reduction, yesterday at the start, which Pririro_FI_ReducaoZ moves on to now. */
+ * totals zero (no item is sold through it); it keeps only its reduction counter (CRZ), its COO and
+ * receipt counter (CCF), which each receipt it opens moves on, and the date of its last reduction,
+ * yesterday at the start, which Pririro_FI_ReducaoZ moves on to now. */
 static void put(char *b, const char *s)
 {
     size_t n, m;
@@ -93,7 +78,7 @@ static void put(char *b, const char *s)
     memcpy(b, s, m < n ? m : n);
 }
 
-static int crz = 1, coo = 1;
+static int crz = 1, coo = 1, ccf;
 static time_t ultima_z;
 
 static const char *quando(time_t t, const char *formato)
@@ -114,7 +99,6 @@ int Pririro_FI_VerificaZPendente(char *s) { put(s, "0"); return 1; }
 int Pririro_FI_ModeloImpressora(char *s) { put(s, "PRIRIRO MP-4000 TH FI"); return 1; }
 int Pririro_FI_MarcaModeloTipoImpressoraMFD(char *marca, char *modelo, char *tipo)
 { put(marca, "PRIRIRO"); put(modelo, "MP-4000 TH FI"); put(tipo, "ECF-IF"); return 1; }
-int Pririro_FI_VersaoFirmware(char *s) { put(s, "010000"); return 1; }
 int Pririro_FI_VersaoFirmwareCV0909(char *s) { put(s, "010000"); return 1; }
 /* dataUsuario and dataSWBasico: ddMMyyyyHHmmss; MFAdicional: blank, none */
 int Pririro_FI_DataHoraGravacaoUsuarioSWBasicoMFAdicional(char *usuario, char *sb, char *mf)
@@ -124,25 +108,20 @@ static int estado(int *ack, int *st1, int *st2, int *st3)
 { if (ack) *ack = 6; if (st1) *st1 = 0; if (st2) *st2 = 0; if (st3) *st3 = 0; return 1; }
 int Pririro_FI_RetornoImpressora(int *a, int *s1, int *s2) { return estado(a, s1, s2, NULL); }
 int Pririro_FI_RetornoImpressoraMFD(int *a, int *s1, int *s2, int *s3) { return estado(a, s1, s2, s3); }
-int Pririro_FI_VerificaEstadoImpressora(int *a, int *s1, int *s2) { return estado(a, s1, s2, NULL); }
 int Pririro_FI_VerificaEstadoImpressoraMFD(int *a, int *s1, int *s2, int *s3) { return estado(a, s1, s2, s3); }
 int Pririro_FI_DataHoraImpressora(char *d, char *h) { put(d, hoje("%d%m%y")); put(h, hoje("%H%M%S")); return 1; }
 int Pririro_FI_DataHoraReducao(char *d, char *h) { put(d, ultima("%d%m%y")); put(h, ultima("%H%M%S")); return 1; }
 int Pririro_FI_DataMovimentoUltimaReducaoMFD(char *d) { put(d, ultima("%d%m%y")); return 1; }
 int Pririro_FI_DataHoraUltimoDocumentoMFD(char *s) { put(s, hoje("%d%m%y%H%M%S")); return 1; }
 int Pririro_FI_NumeroCupom(char *s) { put(s, numero("%06d", coo)); return 1; }
-int Pririro_FI_ContadorCupomFiscalMFD(char *s) { put(s, "000001"); return 1; }
-int Pririro_FI_ContadorRelatoriosGerenciaisMFD(char *s) { put(s, "000000"); return 1; }
-int Pririro_FI_ContadorComprovantesCreditoMFD(char *s) { put(s, "0000"); return 1; }
-int Pririro_FI_NumeroOperacoesNaoFiscais(char *s) { put(s, "000000"); return 1; }
+int Pririro_FI_AbreCupom(void) { coo++; ccf++; return 1; }
+int Pririro_FI_AbreCupomMFD(void) { return Pririro_FI_AbreCupom(); }
+int Pririro_FI_ContadorCupomFiscalMFD(char *s) { put(s, numero("%06d", ccf)); return 1; }
 int Pririro_FI_NumeroReducoes(char *s) { put(s, numero("%04d", crz)); return 1; }
 int Pririro_FI_ReducaoZ(char *d, char *h) { crz++; coo++; ultima_z = time(NULL); return 1; }
 int Pririro_FI_GrandeTotal(char *s) { put(s, ZEROS18); return 1; }
 int Pririro_FI_VendaBruta(char *s) { put(s, ZEROS18); return 1; }
 int Pririro_FI_SubTotal(char *s) { put(s, "00000000000000"); return 1; }
-int Pririro_FI_InicioFimGTsMFD(char *i, char *f) { put(i, ZEROS18); put(f, ZEROS18); return 1; }
-/* 16 aliquots of four digits (hundredths of a percent), the first one 17% */
-int Pririro_FI_RetornoAliquotas(char *s) { put(s, "1700"); return 1; }
 /* one record of 58 characters per form: its name in the first 16; the first form is cash */
 int Pririro_FI_VerificaFormasPagamento(char *s) { put(s, "Dinheiro        "); return 1; }
 /* The last reduction as a comma list: field 0 mode, 1 CRZ, 2 COO, 3 CRO (CV0909) */
@@ -222,7 +201,6 @@ R(1, ECF_VerificaEstadoImpressoraMFD)
 R(1, ECF_RetornoImpressoraMFD)
 R(1, ECF_ProgramaFormasPagamento)
 R(1, ECF_ProgramaAliquota)
-R(1, ECF_RetornoAliquotas)
 R(1, ECF_NumeroSerieMFD)
 R(1, ECF_VerificaTotalizadoresNaoFiscais)
 R(1, ECF_NomeiaTotalizadorNaoSujeitoIcms)
@@ -234,7 +212,6 @@ R(1, ECF_InicioFimCOOsMFD)
 R(1, ECF_DadosUltimaReducao)
 R(1, ECF_DataHoraImpressora)
 R(1, ECF_AbreCupomMFD)
-R(1, ECF_VendeItem)
 R(1, ECF_AcrescimoDescontoItemMFD)
 R(1, ECF_CancelaItemGenerico)
 R(1, ECF_CancelaCupom)
@@ -243,25 +220,17 @@ R(1, ECF_FechaRelatorioGerencial)
 R(1, ECF_CNPJMFD)
 R(1, ECF_InscricaoEstadualMFD)
 R(1, ECF_ClicheProprietario)
-R(1, ECF_VerificaIndiceAliquotasIss)
-R(1, ECF_VerificaAliquotasIss)
 R(1, ECF_SubTotal)
 R(1, ECF_NumeroCupom)
 R(1, ECF_VerificaFormasPagamentoMFD)
 R(1, ECF_AcionaGaveta)
 R(1, ECF_ContadorCupomFiscalMFD)
-R(1, ECF_NumeroOperacoesNaoFiscais)
-R(1, ECF_ContadorComprovantesCreditoMFD)
-R(1, ECF_ContadorRelatoriosGerenciaisMFD)
 R(1, ECF_NumeroReducoes)
 R(1, ECF_ReducaoZ)
 R(1, ECF_LeituraX)
 R(1, ECF_Sangria)
 R(1, ECF_Suprimento)
-R(1, ECF_EfetuaFormaPagamento)
 R(1, ECF_RecebimentoNaoFiscal)
-R(1, ECF_TerminaFechamentoCupom)
-R(1, ECF_IniciaFechamentoCupom)
 R(1, ECF_VerificaZPendente)
 R(1, ECF_AbreComprovanteNaoFiscalVinculadoMFD)
 R(1, ECF_UsaComprovanteNaoFiscalVinculado)
@@ -293,94 +262,22 @@ R(1, ECF_ProgramaTruncamento)
 R(1, ECF_ProgramaArredondamento)
 R(1, ECF_DadosUltimaReducaoMFD)
 R(1, ECF_DataHoraGravacaoUsuarioSWBasicoMFAdicional)
-R(1, ECF_VerificaFlagCorteMFD)
-R(1, ECF_VerificaEstadoImpressora)
-R(1, ECF_StatusEstendidoMFD)
-R(1, ECF_RegistrosTipo60)
-R(1, ECF_VersaoDll)
-R(1, ECF_VersaoFirmwareMFD)
-R(1, ECF_NumeroSerieMemoriaMFD)
-R(1, ECF_Acrescimos)
-R(1, ECF_Descontos)
-R(1, ECF_ValorFormaPagamentoMFD)
-R(1, ECF_ValorTotalizadorNaoFiscalMFD)
-R(1, ECF_VerificaRecebimentoNaoFiscalMFD)
-R(1, ECF_Cancelamentos)
-R(1, ECF_VerificaTotalizadoresParciaisMFD)
-R(1, ECF_InicioFimGTsMFD)
-R(1, ECF_GrandeTotalUltimaReducaoMFD)
-R(1, ECF_MapaResumoMFD)
-R(1, ECF_SubTotalizaCupomMFD)
-R(1, ECF_AcrescimoDescontoSubtotalMFD)
-R(1, ECF_TotalizaCupomMFD)
-R(1, ECF_FechaCupom)
-R(1, ECF_InscricaoMunicipalMFD)
-R(1, ECF_SimboloMoeda)
-R(1, ECF_UltimoItemVendido)
-R(1, ECF_SubTotalComprovanteNaoFiscalMFD)
-R(1, ECF_ValorPagoUltimoCupom)
 R(1, ECF_VerificaEstadoGaveta)
-R(1, ECF_NumeroIntervencoes)
-R(1, ECF_NumeroCuponsCancelados)
-R(1, ECF_ContadoresTotalizadoresNaoFiscaisMFD)
-R(1, ECF_VerificaRelatorioGerencialMFD)
-R(1, ECF_ContadorOperacoesNaoFiscaisCanceladasMFD)
-R(1, ECF_ContadorFitaDetalheMFD)
-R(1, ECF_AbreRecebimentoNaoFiscalMFD)
-R(1, ECF_EfetuaRecebimentoNaoFiscalMFD)
-R(1, ECF_TotalizaRecebimentoMFD)
-R(1, ECF_EfetuaFormaPagamentoMFD)
-R(1, ECF_FechaRecebimentoNaoFiscalMFD)
-R(1, ECF_IniciaModoTEF)
-R(1, ECF_AbreComprovanteNaoFiscalVinculado)
-R(1, ECF_UsaComprovanteNaoFiscalVinculadoTEF)
-R(1, ECF_FinalizaModoTEF)
-R(1, ECF_SegundaViaNaoFiscalVinculadoMFD)
-R(1, ECF_ReimpressaoNaoFiscalVinculadoMFD)
-R(1, ECF_EstornoNaoFiscalVinculadoMFD)
-R(1, ECF_TEF_ImprimirRespostaCartao)
-R(1, ECF_TEF_ImprimirResposta)
-R(1, ECF_TEF_FechaRelatorio)
-R(1, ECF_TEF_EsperarArquivo)
-R(1, ECF_RelatorioGerencialTEF)
-R(1, ECF_NumeroSubstituicoesProprietario)
-R(1, ECF_VersaoFirmware)
-R(1, ECF_NumeroCaixa)
-R(1, ECF_VendaBruta)
-R(1, ECF_Registry_AplMensagem2)
-R(1, ECF_Registry_Path)
-R(1, ECF_Registry_PathMFD)
-R(1, ECF_LeituraMemoriaFiscalSerialData)
-R(1, ECF_LeituraMemoriaFiscalSerialReducao)
-R(1, ECF_Registry_AlteraRegistry)
-R(1, ECF_GeraRegistrosCAT52MFD)
-R(1, ECF_RetornaCNFNV)
-R(1, ECF_RetornaCNFV)
-R(1, ECF_RetornaCRO)
-R(1, ECF_RetornaCRZ)
-R(1, ECF_RetornaGNF)
 
 /* DarumaFrameWork.dll: 1 is success */
 R(1, iCFAbrir_ECF_Daruma)
 R(1, iCFAbrirPadrao_ECF_Daruma)
-R(1, iCFVender_ECF_Daruma)
 R(1, iCFLancarAcrescimoItem_ECF_Daruma)
 R(1, iCFLancarDescontoItem_ECF_Daruma)
 R(1, iCFCancelarItem_ECF_Daruma)
 R(1, iCFCancelarDescontoItem_ECF_Daruma)
 R(1, iCFCancelarAcrescimoItem_ECF_Daruma)
-R(1, iCFTotalizarCupom_ECF_Daruma)
-R(1, iCFEfetuarPagamento_ECF_Daruma)
-R(1, iCFEncerrar_ECF_Daruma)
 R(1, iCFCancelar_ECF_Daruma)
 R(1, rCFSubTotal_ECF_Daruma)
 R(1, rCFVerificarStatus_ECF_Daruma)
 R(1, rRGVerificarStatus_ECF_Daruma)
 R(1, rGerarEspelhoMFD_ECF_Daruma)
-R(1, rGerarMapaResumo_ECF_Daruma)
 R(1, rGerarRelatorio_ECF_Daruma)
-R(1, rEfetuarDownloadMF_ECF_Daruma)
-R(1, rEfetuarDownloadMFD_ECF_Daruma)
 R(1, iImprimirCodigoBarras_ECF_Daruma)
 R(1, iRGAbrir_ECF_Daruma)
 R(1, iRGImprimirTexto_ECF_Daruma)
@@ -545,29 +442,20 @@ R(0, EPSON_Serial_Abrir_Porta)
 R(0, EPSON_Serial_Fechar_Porta)
 
 /* DLLG2.dll (Urano/FiscNet): 0 is "no error"; the error name is "OK" and a reply is an empty quoted value */
-S("", DLLG2_Versao)
 R(0, DLLG2_IniciaDriver)
-R(0, DLLG2_ConfiguraDriver)
 R(0, DLLG2_ObtemCodErro)
 S("OK", DLLG2_ObtemNomeErro)
 S("", DLLG2_ObtemCircunstancia)
 S("\"\"", DLLG2_ObtemRetornos)
 R(0, DLLG2_DefineTimeout)
-R(0, DLLG2_LeTimeout)
 R(0, DLLG2_ExecutaComando)
 R(0, DLLG2_EncerraDriver)
 R(0, DLLG2_SetaArquivoLog)
-S("", DLLG2_ObtemNomeLog)
 R(0, DLLG2_LimpaParams)
-S("", DLLG2_ListaParams)
 R(0, DLLG2_AdicionaParam)
-R(0, DLLG2_TotalRetornos)
-R(0, DLLG2_Retorno)
-R(0, DLLG2_LeRegistrador)
 
 /* Leitura.dll (Urano memory reader): 0 */
 R(0, DLLReadLeMemorias)
-R(0, DLLReadDefineBaudRate)
 
 /* ATO17.dll (Urano file converter): 0 */
 R(0, DLLATO17GeraArquivo)
@@ -589,7 +477,6 @@ long DriverGaveta(int porta, int funcao) { return 1; }
 R(1, ConfiguraBalanca)
 R(1, InicializaLeitura)
 R(1, FinalizaLeitura)
-R(1, EnviaPrecoCS)
 R(1, ObtemParametrosBalanca)
 double ObtemInformacao(void) { return 0; }
 void ExibeMsgErro(void) { }
@@ -598,11 +485,9 @@ void ObtemNomeBalanca(void) { }
 /* CliSitef32I.dll (card payments through a SiTef server): no server and no pin pad here, so the
  * configuration succeeds (0), the pin pad is absent (0) and every transaction ends at once with
  * an error (negative), no payment being made; nothing is pending. */
-R(0, ConfiguraIntSiTefInterativo)
 R(0, ConfiguraIntSiTefInterativoEx)
 R(0, VerificaPresencaPinPad)
 R(0, EscreveMensagemPermanentePinPad)
-R(-1, LeCartaoSeguro)
 R(-1, IniciaFuncaoSiTefInterativo)
 R(-1, ContinuaFuncaoSiTefInterativo)
 R(0, ObtemQuantidadeTransacoesPendentes)
@@ -617,9 +502,6 @@ void FinalizaTransacaoSiTefInterativo(void) { }
  * stand, with the key, total and buyer's CPF/CNPJ (the QR code's signature is empty). A cancellation comes
  * back as the data sent, with the key it cancels. The last replies are kept for ConsultarNumeroSessao.
  * A reply is the library's own text, kept for the next 100 calls; the caller copies it at once. */
-#include <stdio.h>
-#include <time.h>
-
 #define SAT_KEPT 100
 static struct { int sessao; char *texto; } sat_kept[SAT_KEPT];
 static int sat_next;
@@ -763,5 +645,3 @@ int BlockInput(int bloquear) { return 1; }
 /* sign_bema.dll (the PAF-ECF files' digital signature, EAD): no key or signing library here, so
  * the file is left as written, unsigned, and the call answers 1, done */
 R(1, generateEAD)
-R(1, validateFile)
-R(1, genkkey)
