@@ -39,12 +39,6 @@ R(1, Pririro_FI_ProgramaArredondamento)
 R(1, Pririro_FI_ProgramaTruncamento)
 R(1, Pririro_FI_CancelaItemGenerico)
 R(1, Pririro_FI_CancelaCupom)
-R(1, Pririro_FI_LeituraX)
-R(1, Pririro_FI_RelatorioGerencial)
-R(1, Pririro_FI_FechaRelatorioGerencial)
-R(1, Pririro_FI_RecebimentoNaoFiscal)
-R(1, Pririro_FI_Sangria)
-R(1, Pririro_FI_Suprimento)
 R(1, Pririro_FI_FlagsFiscais)
 R(1, Pririro_FI_VerificaTotalizadoresNaoFiscais)
 R(1, Pririro_FI_AcionaGaveta)
@@ -53,7 +47,6 @@ R(1, Pririro_FI_VerificaImpressoraLigada)
 R(1, Pririro_FI_AberturaDoDia)
 R(1, Pririro_FI_AcrescimoDescontoItemMFD)
 R(1, Pririro_FI_CancelaRecebimentoNaoFiscalMFD)
-R(1, Pririro_FI_AbreRelatorioGerencialMFD)
 R(1, Pririro_FI_VerificaTotalizadoresNaoFiscaisMFD)
 R(1, Pririro_FI_VerificaRelatorioGerencialMFD)
 R(1, Pririro_FI_LeituraMemoriaFiscalDataMFD)
@@ -67,9 +60,10 @@ R(1, Pririro_FI_SubTotalizaCupomMFD)
  * the caller filled with blanks (Space(n)); the answer is copied over its start, cut to its length
  * and never NUL-terminated, so that the caller's blanks stay behind it as a device's padding does.
  * The device is plain: serial PRIRIRO0000000000001, no receipt open, no reduction pending, all
- * totals zero (no item is sold through it); it keeps only its reduction counter (CRZ), its COO and
- * receipt counter (CCF), which each receipt it opens moves on, and the date of its last reduction,
- * yesterday at the start, which Pririro_FI_ReducaoZ moves on to now. */
+ * totals zero (no item is sold through it); it keeps only its reduction counter (CRZ), its COO,
+ * which each document it issues takes, its receipt counter (CCF), whether a management report is
+ * open, and the date of its last reduction, yesterday at the start, which Pririro_FI_ReducaoZ moves
+ * on to now. */
 static void put(char *b, const char *s)
 {
     size_t n, m;
@@ -78,7 +72,7 @@ static void put(char *b, const char *s)
     memcpy(b, s, m < n ? m : n);
 }
 
-static int crz = 1, coo = 1, ccf;
+static int crz = 1, coo = 1, ccf, relatorio;
 static time_t ultima_z;
 
 static const char *quando(time_t t, const char *formato)
@@ -114,7 +108,16 @@ int Pririro_FI_DataHoraReducao(char *d, char *h) { put(d, ultima("%d%m%y")); put
 int Pririro_FI_DataMovimentoUltimaReducaoMFD(char *d) { put(d, ultima("%d%m%y")); return 1; }
 int Pririro_FI_DataHoraUltimoDocumentoMFD(char *s) { put(s, hoje("%d%m%y%H%M%S")); return 1; }
 int Pririro_FI_NumeroCupom(char *s) { put(s, numero("%06d", coo)); return 1; }
-int Pririro_FI_AbreCupom(void) { coo++; ccf++; return 1; }
+static int documento(void) { coo++; return 1; }
+int Pririro_FI_AbreCupom(void) { ccf++; return documento(); }
+int Pririro_FI_LeituraX(void) { return documento(); }
+int Pririro_FI_Sangria(void) { return documento(); }
+int Pririro_FI_Suprimento(void) { return documento(); }
+int Pririro_FI_RecebimentoNaoFiscal(void) { return documento(); }
+/* a management report opens with its first line unless it was opened before */
+int Pririro_FI_AbreRelatorioGerencialMFD(void) { if (!relatorio) coo++; relatorio = 1; return 1; }
+int Pririro_FI_RelatorioGerencial(void) { return Pririro_FI_AbreRelatorioGerencialMFD(); }
+int Pririro_FI_FechaRelatorioGerencial(void) { relatorio = 0; return 1; }
 int Pririro_FI_AbreCupomMFD(void) { return Pririro_FI_AbreCupom(); }
 int Pririro_FI_ContadorCupomFiscalMFD(char *s) { put(s, numero("%06d", ccf)); return 1; }
 int Pririro_FI_NumeroReducoes(char *s) { put(s, numero("%04d", crz)); return 1; }

@@ -126,8 +126,9 @@ Public Class EcfTests
         Assert.Contains("Produto: PDV PRONTO.", Textos)
         Assert.Contains("CONFIRMA EMITIR A LEITURA X?", Textos)
         Assert.Contains("CONFIRMA EMITIR A REDUÇÃO Z?", Textos)
-        ' The stand-in's second reduction (CRZ 2, at COO 2), of today's movement, recorded once.
-        Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 2, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+        ' The stand-in's second reduction (CRZ 2, at COO 3: the X reading took COO 2), of today's
+        ' movement, recorded once.
+        Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 3, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
         ' Its number reaches the day's receipts, and the till is then closed for the day.
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção:"))
         Assert.Contains(Textos, Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
