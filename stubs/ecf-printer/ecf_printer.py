@@ -15,8 +15,9 @@ The stand-in prints nothing. It keeps the state a printer keeps from the command
 (MEMORIA, saved beside LOG as memoria.json): the counters (COO, CCF, GNF, CER, CDC, CRZ), the
 grand total, the day's totals per tax rate, exemption, non-incidence, substitution, discounts,
 surcharges, cancellations, non-fiscal receipts, cash withdrawals and supplies, the programmed
-tax rates and payment forms and the last Z reduction. Reads answer from that state, from its
-own settings (SETTINGS: serial number of an MP-4000 TH FI, CNPJ, IE) and from the clock.
+tax rates, payment forms and non-fiscal totalizers, and the last Z reduction. Reads answer from
+that state, from its own settings (SETTINGS: serial number of an MP-4000 TH FI, CNPJ, IE) and
+from the clock.
 Commands it does not know change nothing and read zeros. Each command received is appended to
 LOG as "<command bytes hex> <parameters as latin-1 text>".
 
@@ -41,6 +42,7 @@ MEMORIA = {
     "cro": 1, "crz": 0, "coo": 0, "ccf": 0, "gnf": 0, "cer": 0, "cdc": 0, "cancelados": 0,
     "gt": 0, "aliquotas": [[1800, 0], [700, 0]],  # [rate in hundredths, 1 for ISS]
     "formas": [["Dinheiro", 0], ["Cartao", 0]],    # [payment form, 1 when it takes TEF]
+    "totalizadores": [None] * 30,                   # the non-fiscal totalizers' names
     "movimento": None, "ultimo_documento": None, "cupom": None, "ultima_reducao": None,
 }
 DIA = {  # the day's totals, in cents, emptied by each Z reduction
@@ -270,6 +272,10 @@ class Impressora:
             self.reducao_z()
         elif codigo == "07" and len(m["aliquotas"]) < 16:   # program a tax rate
             m["aliquotas"].append([int(texto[:4]), int(texto[4:5] or 0)])
+        elif codigo == "28":                                 # name non-fiscal totalizer N
+            indice = int(texto[:2] or 0) - 1
+            if 0 <= indice < 30:
+                m["totalizadores"][indice] = texto[2:21]
         elif codigo == "47":                                 # a payment form's index, programmed if new
             nome, nomes = texto[:16].rstrip(), [f[0] for f in m["formas"]]
             if nome not in nomes:
@@ -314,6 +320,9 @@ class Impressora:
             "1a": self.tabela_aliquotas,
             "231d": self.flags_iss,
             # names (16 each), totals up to byte 600, then the TEF flags (0x55)
+            # 30 names of 19 (none: zeros), then the day's 30 totals
+            "2332": lambda: b"".join((n or "").encode("latin-1").ljust(19, b"\0") for n in m["totalizadores"])
+            + b"".join(bcd(v, 7) for v in m["dia"]["naofiscais"]),
             "2331": lambda: b"".join(f.ljust(16).encode() for f, _ in m["formas"]).ljust(600, b"\0")
             + bytes(0x55 if tef else 0 for _, tef in m["formas"]),
         }
