@@ -1080,3 +1080,27 @@ CREATE FUNCTION sp_saldo_extrato_conta_corrente(p_usuario integer) RETURNS void 
     FROM TMP_SALDO_CONTA_CORRENTE s WHERE s.CD_USUARIO = p_usuario AND s.CD_CONTA_CORRENTE = t.CD_CONTA_CORRENTE), 0)
   WHERE t.CD_USUARIO = p_usuario
 $$;
+
+-- frm_Integracao_Mivorio_Tributario's "Saídas - Cupons Fiscais" and "Saídas - SAT/CF-e": the till's
+-- coupons issued on a series of species NFCE, and those of species SAT, dated by the coupon.
+CREATE VIEW SEL_PDV_NFCE AS
+SELECT p.CD_PDV, p.CD_EMPRESA, p.CD_FILIAL, p.NR_CUPOM_FISCAL, p.DT_CUPOM_FISCAL, p.DT_CUPOM_FISCAL AS DT_MOVIMENTO
+FROM TBL_PDV p JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS s ON s.CD_SERIE = p.CD_SERIE_NF WHERE s.DS_ESPECIE_NF = 'NFCE';
+CREATE VIEW SEL_PDV_SAT_CFE AS
+SELECT p.CD_PDV, p.CD_EMPRESA, p.CD_FILIAL, p.NR_CUPOM_FISCAL, p.DT_CUPOM_FISCAL, p.DT_CUPOM_FISCAL AS DT_MOVIMENTO
+FROM TBL_PDV p JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS s ON s.CD_SERIE = p.CD_SERIE_NF WHERE s.DS_ESPECIE_NF = 'SAT';
+
+-- The requisitions' cost splits the accounting integration reads for their entries (origin 51,
+-- "Requisições"; Mivorio_Tributario.DesdobrarCentroDeCusto and the file export): a requisition's
+-- split carries that origin, as no split origin of the splitting screen is a requisition's, and
+-- names no accounting account of its own (the entry's accounts apply).
+CREATE VIEW SEL_EXPORTAR_MIVORIO_REQUISICAO_CENTRO_CUSTOS AS
+SELECT b.*, NULL::bigint AS CD_CONTA_CTB FROM TBL_CUSTOS_DESDOBRADOS b WHERE b.CD_ORIGEM = 51;
+
+-- The purchase notes with their supplier's name and the login of the user who entered them (the
+-- tax-system integration's "Entradas - Compras" lists them, 002's cost split reads them).
+CREATE VIEW SEL_COMPRAS_NOTAFISCAL_ENTRADA AS
+SELECT n.*, e.DS_ENTIDADE AS DS_FORNECEDOR, u.DS_LOGIN
+FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA n
+LEFT JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_FORNECEDOR
+LEFT JOIN TBL_USUARIOS u ON u.CD_CODUSUARIO = n.CD_USUARIO;

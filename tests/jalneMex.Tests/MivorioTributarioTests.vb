@@ -22,6 +22,7 @@ Public Class MivorioTributarioTests
         Variaveis.CnBanco = New ADODB.Connection
         Variaveis.CnBanco.Open("Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost")
         Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
         Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1 : Variaveis.Codigo_Usuario = 5
         Variaveis.Codigo_Empresa_Mivorio_Tributario = 1
         Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "pdv", .Usuario = "pdv", .Senha = "pdv"}
@@ -123,16 +124,96 @@ Public Class MivorioTributarioTests
         Assert.Equal(CStr(Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI")(0)), RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601))
     End Sub
 
-    ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item, through
-    ' LctoFisSai_NFCe as frm_Integracao_Mivorio_Tributario runs it: the receipt read from
-    ' SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_NFCE goes to LCTOFISSAI and its live items, summed per CFOP
-    ' (SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_CFOP), to LCTOFISSAICFOP.
+    ' A purchase note (TBL_COMPRAS_NOTAFISCAL_ENTRADA, listed by SEL_COMPRAS_NOTAFISCAL_ENTRADA) and an
+    ' incoming other note (TBL_NOTAS_EMITIDAS, NF-e type 0), through frm_Integracao_Mivorio_Tributario's
+    ' "Entradas - Compras" and "Entradas - Outras": each header goes to LCTOFISENT under its supplier
+    ' (PESSOA) and its items, summed per CFOP and rate, to LCTOFISENTCFOP; each document keeps the key.
     <Fact>
-    Public Sub ExportarNFCe_GravaCabecalhoECfopSemItemCancelado()
+    Public Sub ExportarEntradasComprasEOutras_GravaCabecalhoECfop()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISENT (CODIGOEMPRESA integer, CHAVELCTOFISENT integer, CODIGOESTAB integer, CODIGOPESSOA integer, NUMERONF integer, " &
+            "ESPECIENF varchar(5), SERIENF varchar(3), DATALCTOFIS date, VALORCONTABIL numeric(18,2), CODIGOUSUARIO integer, DATAHORALCTOFIS timestamp, CHAVEORIGEM varchar(40), ORIGEMDADO integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISENTCFOP (CODIGOEMPRESA integer, CHAVELCTOFISENT integer, CODIGOCFOP varchar(10), ALIQIMPOSTO numeric(6,2), DATALCTOFIS date, " &
+            "CODIGOESTAB integer, VALORCONTABILIMPOSTO numeric(18,2), BASECALCULOIMPOSTO numeric(18,2), VALORIMPOSTO numeric(18,2), ISENTASIMPOSTO numeric(18,2), OUTRASIMPOSTO numeric(18,2))"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20), SEQUENCIA integer, SIGLAESTADO varchar(2))"))
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        Executar("DELETE FROM DBO.TBL_CME WHERE CD_CME = ?", 9901)
+        Executar("INSERT INTO DBO.TBL_CME (CD_CME, CD_CFOP_CONTRIBUINTE) VALUES (9901, 1102)")
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9901)
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9901)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO, DS_ESPECIE, DS_SERIE, VL_TOTAL) " &
+                 "VALUES (9901, 1, 1, 4, 2, '2027-02-04', '2027-02-05', 4321, 'NF/NFE', '1', 200)")
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_CME, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9901, 1, 9901, 12, 150, 150, 18), (9901, 2, 9901, 12, 50, 50, 6)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9902)
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9902)
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, VL_TOTAL) " &
+                 "VALUES (9902, 1, 1, 4, 2, 0, '2027-02-06', 655, 'NF/NFE', 80)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9902, 1, '1.949', 0, 80, 0, 0)")
+
+        Using New FechaMensagens
+            Dim tela As New frm_Integracao_Mivorio_Tributario
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/02/2027"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "28/02/2027"
+            For Each exportacao In {"Gerar_Arquivo_Entradas_Compras", "Gerar_Arquivo_Entrada_Outras"}
+                GetType(frm_Integracao_Mivorio_Tributario).GetMethod(exportacao, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, {0L})
+            Next
+        End Using
+
+        Assert.Equal({"4321|NF|1|200.00|QEMP_ENT_NFE_9901", "655|NF||80.00|QEMP_ENT_OUT_9902"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISENT ORDER BY CHAVEORIGEM"))
+        Assert.Equal({"1102|12.00|200.00|200.00|24.00|0.00", "1949|0.00|80.00|0.00|0.00|80.00"},
+                     Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP ORDER BY CODIGOCFOP"))
+    End Sub
+
+    ' Two freight bills of February 2027 (TBL_TRANSPORTES_CONHECIMENTO_FRETE) through
+    ' frm_Integracao_Mivorio_Tributario's "Saídas - Conhecimento de Transporte", which lists the bills
+    ' of the period: each goes to LCTOFISSAI and its nature and rate to LCTOFISSAICFOP.
+    <Fact>
+    Public Sub ExportarConhecimentosTransporte_GravaCabecalhoECfop()
+        Dim banco = Conectar()
+        CriarTabelasSaida(banco)
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9911)
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_SEQUENCIAL, NR_IE, CD_CIDADE) VALUES (9911, 'REMETENTE', '01.425.787/0001-04', 1, '110042490114', 3550308)")
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9911)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_SERIE, CD_EMPRESA, CD_FILIAL, DS_ESPECIE_NF, DS_SERIE, CD_SINTEGRA) VALUES (9911, 1, 1, 'CTE', '1', 57)")
+        Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE WHERE CD_CONHECIMENTO IN (?, ?)", 9911, 9912)
+        Executar("INSERT INTO DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE (CD_CONHECIMENTO, CD_EMPRESA, CD_FILIAL, CD_SERIE_NF, CD_STATUS, NR_CONHECIMENTO, NR_SERIE, DT_EMISSAO, " &
+                 "CD_TOMADOR_SERVICO, CD_REMETENTE, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES " &
+                 "(9911, 1, 1, 9911, 2, 331, '1', '2027-02-03', 0, 9911, '5.353', 12, 300, 300, 36), (9912, 1, 1, 9911, 2, 332, '1', '2027-02-04', 0, 9911, '6.353', 7, 80, 80, 5.6)")
+
+        Using New FechaMensagens
+            Dim tela As New frm_Integracao_Mivorio_Tributario
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/02/2027"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "28/02/2027"
+            Campo(Of ComboBox)(tela, "cmb_Agrupar_Saidas_Cupom_Fiscal").SelectedIndex = 0
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Conhecimento_Transporte", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
+        End Using
+
+        Assert.Equal({"331|CTE|1|300.00|QEMP_SAI_CTE_9911", "332|CTE|1|80.00|QEMP_SAI_CTE_9912"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISSAI ORDER BY NUMERONF"))
+        Assert.Equal({"5353|12.00|300.00|36.00", "6353|7.00|80.00|5.60"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP ORDER BY CODIGOCFOP"))
+    End Sub
+
+    ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item and a SAT CF-e
+    ' (series of species SAT, its device registered in EQUIPAMENTOSAT), through
+    ' frm_Integracao_Mivorio_Tributario's NFC-e and SAT/CF-e exports, which list them (SEL_PDV_NFCE,
+    ' SEL_PDV_SAT_CFE) and hand each to LctoFisSai_NFCe:
+    ' each receipt read from SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_NFCE goes to LCTOFISSAI and its live
+    ' items, summed per CFOP (SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_CFOP), to LCTOFISSAICFOP.
+    <Fact>
+    Public Sub ExportarNFCeESat_GravaCabecalhoECfopSemItemCancelado()
         Dim banco = Conectar()
         CriarTabelasSaida(banco)
         banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE IMPRESSORAFISCAL (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOIMPRESSORAFISCAL integer, DESCRIMPRESSORAFISCAL varchar(50), " &
             "NUMEROSERIE varchar(30), NRCAIXA integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE EQUIPAMENTOSAT (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOSAT integer, NUMEROSERIESAT varchar(30))"))
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, NR_EXPORTACAO_SERVICOS_DETALHAMENTO_ICMS, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, " &
                  "X_WEBSERVICE_ATUALIZA_CLIENTE, X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_SAIDA_PRODUTO, X_WEBSERVICE_SAIDA_COBRANCA, X_WEBSERVICE_SAIDA_ITENS, X_WEBSERVICE_SAIDA_PIS_COFINS, " &
@@ -140,22 +221,31 @@ Public Class MivorioTributarioTests
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9701)
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_SEQUENCIAL, NR_IE, CD_CIDADE) VALUES (9701, 'CONSUMIDOR', '123.456.789-09', 1, 'ISENTO', 3550308)")
-        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9701)
-        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_SERIE, CD_EMPRESA, CD_FILIAL, DS_ESPECIE_NF, DS_SERIE, CD_SINTEGRA) VALUES (9701, 1, 1, 'NFCE', '1', 65)")
-        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9701)
-        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9701)
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE IN (?, ?)", 9701, 9702)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_SERIE, CD_EMPRESA, CD_FILIAL, DS_ESPECIE_NF, DS_SERIE, CD_SINTEGRA) VALUES (9701, 1, 1, 'NFCE', '1', 65), (9702, 1, 1, 'SAT', '2', 59)")
+        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9701, 9702)
+        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9701, 9702)
         Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_SERIE_NF, CD_IMPRESSORA, CD_FORMA_PAGAMENTO, CD_STATUS, CD_STATUS_NFE_RETORNO, NR_CUPOM_FISCAL, DT_CUPOM_FISCAL) " &
-                 "VALUES (9701, 1, 1, 9701, 9701, 1, 1, 2, 100, 777, '2026-12-12')")
+                 "VALUES (9701, 1, 1, 9701, 9701, 1, 1, 2, 100, 777, '2026-12-12'), (9702, 1, 1, 9701, 9702, 1, 1, 2, 100, 778, '2026-12-13')")
         Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_DESCONTO_RATEADO, VL_BASE_ICMS, VL_ICMS, X_SERVICO, X_CANCELADO) VALUES " &
-                 "(9701, 1, '5.102', 18, 60, 10, 50, 9, false, false), (9701, 2, '5.102', 18, 40, 0, 40, 7.2, false, false), (9701, 3, '5.102', 18, 25, 0, 25, 4.5, false, true)")
+                 "(9701, 1, '5.102', 18, 60, 10, 50, 9, false, false), (9701, 2, '5.102', 18, 40, 0, 40, 7.2, false, false), (9701, 3, '5.102', 18, 25, 0, 25, 4.5, false, true), " &
+                 "(9702, 1, '5.405', 0, 30, 0, 0, 0, false, false)")
 
         Using New FechaMensagens
-            Dim tributario As New Mivorio_Tributario
-            tributario.LctoFisSai_NFCe(9701, False, False, "", False)
+            Dim tela As New frm_Integracao_Mivorio_Tributario
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/12/2026"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2026"
+            Campo(Of ComboBox)(tela, "cmb_Agrupar_Saidas_Cupom_Fiscal").SelectedIndex = 0
+            For Each exportacao In {"Gerar_Arquivo_Saidas_NFCe", "Gerar_Arquivo_Saida_SAT_CFe"}
+                GetType(frm_Integracao_Mivorio_Tributario).GetMethod(exportacao, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
+            Next
         End Using
 
-        Assert.Equal({"777|QEMP_ECF_9701"}, Linhas(banco, "SELECT NUMERONF, CHAVEORIGEM FROM LCTOFISSAI"))
-        Assert.Equal({"5102|18.00|90.00|90.00|16.20"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP"))
+        Assert.Equal({"777|QEMP_ECF_9701|", "778|QEMP_ECF_9702|1"}, Linhas(banco, "SELECT NUMERONF, CHAVEORIGEM, CODIGOSAT FROM LCTOFISSAI ORDER BY NUMERONF"))
+        Assert.Equal({"1|EMULADOR"}, Linhas(banco, "SELECT CODIGOSAT, NUMEROSERIESAT FROM EQUIPAMENTOSAT"))
+        Assert.Equal({"5102|18.00|90.00|90.00|16.20", "5405|0.00|30.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP ORDER BY CODIGOCFOP"))
     End Sub
 
 End Class
