@@ -59,6 +59,7 @@ Public Class FarmaciaTests
                 Dim abertas = mensagens.Fechadas
                 Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
                 tela.Close()
+                tela.Dispose()
                 ' The confirmation only (an error would add its own box).
                 Assert.Equal(abertas + 1, mensagens.Fechadas)
             End Using

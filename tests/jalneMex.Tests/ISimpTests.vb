@@ -60,6 +60,7 @@ Public Class ISimpTests
             Dim abertas = mensagens.Fechadas
             Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
             tela.Close()
+            tela.Dispose()
             ' The export's one question: whether to type the material's opening stock (no: the
             ' kardex's balance on the day before the period).
             Assert.Equal(abertas + 1, mensagens.Fechadas)

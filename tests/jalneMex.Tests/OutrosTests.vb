@@ -46,6 +46,7 @@ Public Class OutrosTests
                 Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
             Next
             tela.Close()
+            tela.Dispose()
         End Using
 
         ' The files follow no order of their own: their lines are compared sorted.
@@ -97,6 +98,7 @@ Public Class OutrosTests
                 Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
             Next
             tela.Close()
+            tela.Dispose()
         End Using
 
         Assert.Equal({"A;9931;MERCADO 993;2;44555666000107; ;RUA UM;10;;CENTRO;SP;SAO PAULO;01001-000;11;33334444;N; ;111222333444;mercado@exemplo.com;;3550308;",
