@@ -17,7 +17,7 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.cons
 passed=0; failed=0
 run() {
   xml=$(mktemp)
-  timeout 900 mono "$runner" "$@" -noshadow -xml "$xml" || true
+  timeout -k 30 900 mono "$runner" "$@" -noshadow -xml "$xml" || true
   p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   e=$(grep -o 'errors="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   [ -n "$p" ] || { p=0; f=1; }
