@@ -450,6 +450,7 @@ Public Class EcfTests
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ORCAMENTOS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, DT_EMISSAO, CD_STATUS) VALUES (1, 1, 2, CURRENT_DATE, 1)")
         Dim Dav As Integer = VendaTests.Banco().Execute("SELECT MAX(CD_ORCAMENTO) FROM DBO.TBL_ORCAMENTOS").Fields(0).Value
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ORCAMENTOS_ITENS (CD_ORCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_DESCONTO, VL_TOTAL, NR_SITTRIBUTARIA_ECF, AL_ICMS, X_CANCELADO) VALUES (" & Dav & ", 1, 1, 'PRODUTO PADRAO', 'UN', 2, 12.5, 1, 24, 'T', 7, false)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ORCAMENTOS_SERVICOS (CD_ORCAMENTO, CD_ITEM, CD_SERVICO, DS_SERVICO, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_DESCONTO, VL_TOTAL, AL_ISS, X_CANCELADO) VALUES (" & Dav & ", 2, 9, 'INSTALACAO', 'UN', 1, 30, 0, 30, 5, false)")
         Responder("frm_Registros_PAF_ECF", Sub(f)
                                                f.Controls.Find("txt_DtFinal", True).Single().Text = Today.ToString("dd/MM/yyyy")
                                                CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
@@ -457,6 +458,7 @@ Public Class EcfTests
                                            End Sub)
         Try
             GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Funcoes").GetMethod("Atualiza_Registro_D4").Invoke(Nothing, {CStr(Dav), "1", "ORCAMENTO_ITEM", False, 0})
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Funcoes").GetMethod("Atualiza_Registro_D4").Invoke(Nothing, {CStr(Dav), "2", "ORCAMENTO_SERVICO", False, 0})
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
             CType(VendaTests.Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
@@ -464,7 +466,7 @@ Public Class EcfTests
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
             Next
-            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS_SERVICOS", "TBL_ORCAMENTOS"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Dav)
             Next
         End Try
@@ -482,9 +484,10 @@ Public Class EcfTests
         ' its item and its payment.
         Assert.Equal({"A2", "P2", "E3", "D2", "D3", "D4", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
         ' The logged item: product 1, 2,000 UN at 12,50, 1,00 off, 24,00, taxed (T) at 7,00 %, not
-        ' cancelled, the till's 3 and 2 decimal places, inserted.
-        Assert.Equal({"1 0002000UN 00001250 00000100 00000000 00000000002400 T0700N32I"}, Registros.Where(Function(l) l.StartsWith("D4")).Select(Function(l) Trim(l.Substring(29, 14)) & " " & l.Substring(143, 18) & " " & l.Substring(161, 8) & " " & l.Substring(169, 8) & " " & l.Substring(177, 14) & " " & l.Substring(191)))
-        Assert.EndsWith("T0700N32", Registros.Single(Function(l) l.StartsWith("D3")))
+        ' cancelled, the till's 3 and 2 decimal places, inserted; then the logged service 9, a service
+        ' (S) at the ISS rate of 5,00 %.
+        Assert.Equal({"1 0002000UN 00001250 00000100 00000000 00000000002400 T0700N32I", "9 0001000UN 00003000 00000000 00000000 00000000003000 S0500N32I"}, Registros.Where(Function(l) l.StartsWith("D4")).Select(Function(l) Trim(l.Substring(29, 14)) & " " & l.Substring(143, 18) & " " & l.Substring(161, 8) & " " & l.Substring(169, 8) & " " & l.Substring(177, 14) & " " & l.Substring(191)).OrderBy(Function(t) t))
+        Assert.Equal({"T0700N32", "S0500N32"}, Registros.Where(Function(l) l.StartsWith("D3")).Select(Function(l) Right(l, 8)))
         Assert.Equal({"PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
     End Sub
 
