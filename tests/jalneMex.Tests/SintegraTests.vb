@@ -108,6 +108,47 @@ Public Class SintegraTests
                       "7520251001202510310000000000900217019900" & "ACUCAR 90".PadRight(53) & "UN    005001800010000000000000400"}, itens)
     End Sub
 
+    ' A Z reduction of 05/11/2025 on till 1 (serial EMULADOR, till number 1) and its two coupons: 60M
+    ' with its counters and totals, 60A with the 18 % total and the ST total, 60D each product's day,
+    ' 60I each coupon item and 60R each product's month, all of the layout's 126 characters.
+    <Fact>
+    Public Sub Exportacao_CuponsEReducaoZ_GravaRegistros60()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_60")
+        Using New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_60 = 1, X_REGISTRO_60D = 1, X_REGISTRO_60I = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9101, 9102)
+            Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9101, 9102)
+            Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS WHERE CD_LANCAMENTO = ?", 9101)
+            Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_LANCAMENTO = ?", 9101)
+            Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_LANCAMENTO, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DT_MOVIMENTO, NR_SERIE, NR_DOCUMENTO_INICIAL, NR_DOCUMENTO_FINAL, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_REINICIO, " &
+                     "VL_TOTAL_BRUTO, VL_TOTAL_GERAL, VL_ICMS_SUBSTITUICAO_TRIBUTARIA, VL_ICMS_ISENTO, VL_ICMS_NAO_INCIDENCIA, VL_ICMS_CANCELADO, VL_ISSQN_CANCELADO, VL_ICMS_DESCONTO, VL_ISSQN_DESCONTO) " &
+                     "VALUES (?, 1, 1, 1, '2025-11-05', 'EMULADOR', 10, 11, 25, 1, 42.5, 5042.5, 5, 0, 0, 0, 0, 0, 0)", 9101)
+            Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS (CD_LANCAMENTO, CD_ITEM, NR_ALIQUOTA, VL_BASE_ICMS, VL_ICMS) VALUES (?, 1, 18, 37.5, 6.75)", 9101)
+            Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_REDUCAO_Z, CD_EMPRESA, CD_FILIAL, DT_LANCAMENTO, NR_CUPOM_FISCAL) VALUES (?, 1, 9101, 1, 1, '2025-11-05', 10), (?, 1, 9101, 1, 1, '2025-11-05', 11)", 9101, 9102)
+            Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, NR_SITTRIBUTARIA_ECF, AL_ICMS, X_CANCELADO, X_SERVICO) " &
+                     "VALUES (?, 1, 9001, 2, 12.5, 25, 'T', 18, false, false), (?, 1, 9001, 1, 12.5, 12.5, 'T', 18, false, false), (?, 2, 9002, 1, 5, 5, 'F', 0, false, false)", 9101, 9102, 9102)
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/11/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/11/2025"
+            tela.Gera_Arquivo_Sintegra()
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_60 = 0, X_REGISTRO_60D = 0, X_REGISTRO_60I = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+        End Using
+
+        Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("60")).ToList()
+        Assert.All(registros, Sub(linha) Assert.Equal(126, linha.Length))
+        Dim serie = "EMULADOR".PadRight(20)
+        Assert.Equal({"60M20251105" & serie & "0012D000010000011000025001" & "0000000000004250" & "0000000000504250" & Space(37),
+                      "60A20251105" & serie & "1800" & "000000003750" & Space(79),
+                      "60A20251105" & serie & "F   " & "000000000500" & Space(79),
+                      "60D20251105" & serie & "9001".PadRight(14) & "0000000003000" & "0000000000003750" & "0000000000003750" & "1800" & "0000000006750" & Space(19),
+                      "60D20251105" & serie & "9002".PadRight(14) & "0000000001000" & "0000000000000500" & "0000000000000000" & "F   " & "0000000000000" & Space(19),
+                      "60I20251105" & serie & "2D" & "10    " & "1  " & "9001".PadRight(14) & "0000000002000" & "0000000012500" & "000000002500" & "1800" & "000000004500" & Space(16),
+                      "60I20251105" & serie & "2D" & "11    " & "1  " & "9001".PadRight(14) & "0000000001000" & "0000000012500" & "000000001250" & "1800" & "000000002250" & Space(16),
+                      "60I20251105" & serie & "2D" & "11    " & "2  " & "9002".PadRight(14) & "0000000001000" & "0000000005000" & "000000000000" & "F   " & "000000000000" & Space(16),
+                      "60R112025" & "00000000009001" & "0000000003000" & "0000000000003750" & "0000000000003750" & "1800" & Space(54),
+                      "60R112025" & "00000000009002" & "0000000001000" & "0000000000000500" & "0000000000000500" & "F   " & Space(54)}, registros)
+    End Sub
+
     ' An empty period is refused: the dates are flagged, the warning is shown and no file is
     ' written.
     <Fact>
