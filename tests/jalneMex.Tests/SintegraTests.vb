@@ -149,6 +149,44 @@ Public Class SintegraTests
                       "60R112025" & "00000000009002" & "0000000001000" & "0000000000000500" & "0000000000000500" & "F   " & Space(54)}, registros)
     End Sub
 
+    ' Record 74 on: the products moved in December 2019 (a coupon of two items) give each its stock
+    ' and its value at the period's end from the kardex (the last balance and average cost up to
+    ' that day), with the owner code 1 and the branch's UF; a product without stock gives none.
+    <Fact>
+    Public Sub Exportacao_Inventario_GravaRegistro74()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_74")
+        Using New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_74 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+            Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
+            Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, AL_IPI, AL_ICMS_DENTRO_UF, NR_PERCENTUAL_RED_ICMS, VL_VENDA) VALUES " &
+                     "(?, 'CAFE 94', 1, 0, 18, 0, 12.5), (?, 'ACUCAR 94', 1, 0, 18, 0, 4), (?, 'SAL 94', 1, 0, 18, 0, 2)", 9401, 9402, 9403)
+            Executar("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
+            Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, ?, 8, 7), (1, 1, ?, 3, 2.5), (1, 1, ?, 0, 1)", 9401, 9402, 9403)
+            Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
+            Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_CUSTO WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
+            Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_CONTADOR, DT_LANCAMENTO, NR_SALDO) VALUES " &
+                     "(1, 1, ?, 1, '2019-12-02', 12), (1, 1, ?, 2, '2019-12-20', 10), (1, 1, ?, 3, '2020-01-10', 8), (1, 1, ?, 1, '2019-12-02', 4), (1, 1, ?, 1, '2019-12-02', 0)", 9401, 9401, 9401, 9402, 9403)
+            Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_CUSTO (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_CONTADOR, DT_LANCAMENTO, VL_CUSTO_MEDIO) VALUES " &
+                     "(1, 1, ?, 1, '2019-12-02', 6), (1, 1, ?, 2, '2019-12-20', 6.25), (1, 1, ?, 1, '2019-12-02', 2.5), (1, 1, ?, 1, '2019-12-02', 1)", 9401, 9401, 9402, 9403)
+            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9401)
+            Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9401)
+            Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DT_LANCAMENTO, NR_CUPOM_FISCAL) VALUES (?, 1, 1, 1, '2019-12-20', 40)", 9401)
+            Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, NR_SITTRIBUTARIA_ECF, AL_ICMS) " &
+                     "VALUES (?, 1, ?, 2, 12.5, 25, 'T', 18), (?, 2, ?, 1, 4, 4, 'T', 18), (?, 3, ?, 1, 2, 2, 'T', 18)", 9401, 9401, 9401, 9402, 9401, 9403)
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/12/2019"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2019"
+            Campo(Of TextBox)(tela, "txt_DtInventario").Text = "31/12/2019"
+            tela.Gera_Arquivo_Sintegra()
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_74 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+        End Using
+
+        Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("74")).ToList()
+        Assert.All(registros, Sub(linha) Assert.Equal(126, linha.Length))
+        Assert.Equal({"7420191231" & "00000000009401" & "0000000010000" & "0000000006250" & "1" & "00000000000000" & Space(14) & "SP" & Space(45),
+                      "7420191231" & "00000000009402" & "0000000004000" & "0000000001000" & "1" & "00000000000000" & Space(14) & "SP" & Space(45)}, registros)
+    End Sub
+
     ' An empty period is refused: the dates are flagged, the warning is shown and no file is
     ' written.
     <Fact>
