@@ -187,6 +187,39 @@ Public Class SintegraTests
                       "7420191231" & "00000000009402" & "0000000004000" & "0000000001000" & "1" & "00000000000000" & Space(14) & "SP" & Space(45)}, registros)
     End Sub
 
+    ' Records 61 and 61R on: two NFC-e coupons of 10/09/2025 on a till whose NFC-e series is model
+    ' 65, series 1, give a 61 for each rate of that day (first and last coupon, totals, base, ICMS,
+    ' the F item under other values) and a 61R for each product of the month.
+    <Fact>
+    Public Sub Exportacao_CuponsNFCe_GravaRegistros61_61R()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_61")
+        Using New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_61 = 1, X_REGISTRO_61R = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+            Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9061)
+            Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, DS_ESPECIE_NF, NR_SERIE_DANFE) VALUES (1, 1, ?, 65, 'NFC-E 1', 'NFCE', '1')", 9061)
+            Executar("DELETE FROM DBO.TBL_PDV_IMPRESSORAS WHERE CD_IMPRESSORA = ?", 9061)
+            Executar("INSERT INTO DBO.TBL_PDV_IMPRESSORAS (CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DS_IMPRESSORA, NR_CAIXA, CD_SERIE_NFCE) VALUES (?, 1, 1, 'CAIXA 61', 61, ?)", 9061, 9061)
+            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9611, 9612)
+            Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9611, 9612)
+            Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_CUPOM_FISCAL, NR_CUPOM_FISCAL) VALUES " &
+                     "(?, ?, 1, 1, 2, '2025-09-10 10:00:00', 501), (?, ?, 1, 1, 2, '2025-09-10 18:30:00', 502)", 9611, 9061, 9612, 9061)
+            Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, NR_SITTRIBUTARIA_ECF, AL_ICMS) VALUES " &
+                     "(?, 1, 9611, 2, 20, 20, 3.6, 'T', 18), (?, 1, 9611, 1, 10, 10, 1.8, 'T', 18), (?, 2, 9612, 1, 5, 0, 0, 'F', 0)", 9611, 9612, 9612)
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/09/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/09/2025"
+            tela.Gera_Arquivo_Sintegra()
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_61 = 0, X_REGISTRO_61R = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+        End Using
+
+        Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("61")).OrderBy(Function(l) l).ToList()
+        Assert.All(registros, Sub(linha) Assert.Equal(126, linha.Length))
+        Assert.Equal({"61" & Space(28) & "20250910" & "65" & "001" & "  " & "000501" & "000502" & "0000000003000" & "0000000003000" & "000000000540" & "0000000000000" & "0000000000000" & "1800" & " ",
+                      "61" & Space(28) & "20250910" & "65" & "001" & "  " & "000502" & "000502" & "0000000000500" & "0000000000000" & "000000000000" & "0000000000000" & "0000000000500" & "0000" & " ",
+                      "61R092025" & "00000000009611" & "0000000003000" & "0000000000003000" & "0000000000003000" & "1800" & Space(54),
+                      "61R092025" & "00000000009612" & "0000000001000" & "0000000000000500" & "0000000000000000" & "0000" & Space(54)}.OrderBy(Function(l) l).ToList(), registros)
+    End Sub
+
     ' An empty period is refused: the dates are flagged, the warning is shown and no file is
     ' written.
     <Fact>
