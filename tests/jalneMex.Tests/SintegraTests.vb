@@ -220,6 +220,41 @@ Public Class SintegraTests
                       "61R092025" & "00000000009612" & "0000000001000" & "0000000000000500" & "0000000000000000" & "0000" & Space(54)}.OrderBy(Function(l) l).ToList(), registros)
     End Sub
 
+    ' Record 70 on: a CT-e bought (model 57; the goods note of the same supplier is no transport
+    ' document and stays out) and a CT-e issued give each a 70 with the sender, model, series,
+    ' number, CFOP, values, freight type and cancel flag; the two invoices the issued CT-e carries
+    ' give each a 71 with the service taker and the invoice's sender, model, series, number and total.
+    <Fact>
+    Public Sub Exportacao_Conhecimentos_GravaRegistros70_71()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_70")
+        Using New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_70 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (?, ?)", 9701, 9702)
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA IN (?, ?)", 9701, 9702)
+            Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_ENTRADA, CD_SINTEGRA, DS_SERIE, NR_DOCUMENTO, VL_TOTAL, VL_BASE_ICMS, CD_FRETE, CD_STATUS) VALUES " &
+                     "(?, 1, 1, 4, '2025-08-12', 57, '1', 1234567, 150, 150, 1, 1), (?, 1, 1, 4, '2025-08-12', 55, '1', 4321, 900, 900, 1, 1)", 9701, 9702)
+            Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (?, 1, 150, 150, 18)", 9701)
+            Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE_NOTAS_FISCAIS WHERE CD_CONHECIMENTO = ?", 9703)
+            Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE WHERE CD_CONHECIMENTO = ?", 9703)
+            Executar("INSERT INTO DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE (CD_CONHECIMENTO, CD_EMPRESA, CD_FILIAL, DT_EMISSAO, CD_REMETENTE, CD_DESTINATARIO, NR_SERIE, NR_CONHECIMENTO, DS_CFOP, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, CD_FRETE, CD_STATUS) " &
+                     "VALUES (?, 1, 1, '2025-08-20', 6, 4, '1', 77, '5.353', 80, 80, 9.6, 2, 4)", 9703)
+            Executar("INSERT INTO DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE_NOTAS_FISCAIS (CD_CONHECIMENTO, CD_ITEM, NR_CPFCNPJ, NR_IE, DS_UF, DT_EMISSAO, CD_SINTEGRA, DS_SERIE, NR_DOCUMENTO, VL_TOTAL) VALUES " &
+                     "(?, 1, '529.982.247-25', '', 'RJ', '2025-08-19', 55, '2', 311, 1000), (?, 2, '529.982.247-25', '', 'RJ', '2025-08-19', 55, '2', 312, 250.5)", 9703, 9703)
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/08/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/08/2025"
+            tela.Gera_Arquivo_Sintegra()
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_70 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+        End Using
+
+        Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("70") OrElse l.StartsWith("71")).ToList()
+        Assert.All(registros, Sub(linha) Assert.Equal(126, linha.Length))
+        Assert.Equal({"7022333444000105ISENTO        20250812SP571  234567" & "0000" & "0000000015000" & "00000000015000" & "00000000001800" & "00000000000000" & "00000000000000" & "1N",
+                      "7000052998224725ISENTO        20250820SP571  000077" & "5353" & "0000000008000" & "00000000008000" & "00000000000960" & "00000000000000" & "00000000000000" & "2S",
+                      "7122333444000105ISENTO        20250820SP571  000077" & "RJ" & "00052998224725" & Space(14) & "20250819" & "55" & "2  " & "000311" & "00000000100000" & Space(12),
+                      "7122333444000105ISENTO        20250820SP571  000077" & "RJ" & "00052998224725" & Space(14) & "20250819" & "55" & "2  " & "000312" & "00000000025050" & Space(12)}, registros)
+    End Sub
+
     ' An empty period is refused: the dates are flagged, the warning is shown and no file is
     ' written.
     <Fact>
