@@ -117,10 +117,13 @@ Public Class SintegraTests
         Using New FechaMensagens
             Dim tela = AbrirTela(pasta)
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_60 = 1, X_REGISTRO_60D = 1, X_REGISTRO_60I = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
-            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9101, 9102)
-            Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9101, 9102)
-            Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS WHERE CD_LANCAMENTO = ?", 9101)
-            Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_LANCAMENTO = ?", 9101)
+            Dim apagar = Sub()
+                Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9101, 9102)
+                Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9101, 9102)
+                Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS WHERE CD_LANCAMENTO = ?", 9101)
+                Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_LANCAMENTO = ?", 9101)
+            End Sub
+            apagar()
             Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_LANCAMENTO, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DT_MOVIMENTO, NR_SERIE, NR_DOCUMENTO_INICIAL, NR_DOCUMENTO_FINAL, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_REINICIO, " &
                      "VL_TOTAL_BRUTO, VL_TOTAL_GERAL, VL_ICMS_SUBSTITUICAO_TRIBUTARIA, VL_ICMS_ISENTO, VL_ICMS_NAO_INCIDENCIA, VL_ICMS_CANCELADO, VL_ISSQN_CANCELADO, VL_ICMS_DESCONTO, VL_ISSQN_DESCONTO) " &
                      "VALUES (?, 1, 1, 1, '2025-11-05', 'EMULADOR', 10, 11, 25, 1, 42.5, 5042.5, 5, 0, 0, 0, 0, 0, 0)", 9101)
@@ -131,6 +134,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/11/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/11/2025"
             tela.Gera_Arquivo_Sintegra()
+            apagar()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_60 = 0, X_REGISTRO_60D = 0, X_REGISTRO_60I = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
         End Using
 
@@ -158,19 +162,22 @@ Public Class SintegraTests
         Using New FechaMensagens
             Dim tela = AbrirTela(pasta)
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_74 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
-            Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
+            Dim apagar = Sub()
+                Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
+                Executar("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
+                Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
+                Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_CUSTO WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
+                Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9401)
+                Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9401)
+            End Sub
+            apagar()
             Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, AL_IPI, AL_ICMS_DENTRO_UF, NR_PERCENTUAL_RED_ICMS, VL_VENDA) VALUES " &
                      "(?, 'CAFE 94', 1, 0, 18, 0, 12.5), (?, 'ACUCAR 94', 1, 0, 18, 0, 4), (?, 'SAL 94', 1, 0, 18, 0, 2)", 9401, 9402, 9403)
-            Executar("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
             Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, ?, 8, 7), (1, 1, ?, 3, 2.5), (1, 1, ?, 0, 1)", 9401, 9402, 9403)
-            Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
-            Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_CUSTO WHERE CD_MATERIAL IN (?, ?, ?)", 9401, 9402, 9403)
             Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_CONTADOR, DT_LANCAMENTO, NR_SALDO) VALUES " &
                      "(1, 1, ?, 1, '2019-12-02', 12), (1, 1, ?, 2, '2019-12-20', 10), (1, 1, ?, 3, '2020-01-10', 8), (1, 1, ?, 1, '2019-12-02', 4), (1, 1, ?, 1, '2019-12-02', 0)", 9401, 9401, 9401, 9402, 9403)
             Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_CUSTO (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_CONTADOR, DT_LANCAMENTO, VL_CUSTO_MEDIO) VALUES " &
                      "(1, 1, ?, 1, '2019-12-02', 6), (1, 1, ?, 2, '2019-12-20', 6.25), (1, 1, ?, 1, '2019-12-02', 2.5), (1, 1, ?, 1, '2019-12-02', 1)", 9401, 9401, 9402, 9403)
-            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9401)
-            Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9401)
             Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DT_LANCAMENTO, NR_CUPOM_FISCAL) VALUES (?, 1, 1, 1, '2019-12-20', 40)", 9401)
             Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, NR_SITTRIBUTARIA_ECF, AL_ICMS) " &
                      "VALUES (?, 1, ?, 2, 12.5, 25, 'T', 18), (?, 2, ?, 1, 4, 4, 'T', 18), (?, 3, ?, 1, 2, 2, 'T', 18)", 9401, 9401, 9401, 9402, 9401, 9403)
@@ -178,6 +185,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2019"
             Campo(Of TextBox)(tela, "txt_DtInventario").Text = "31/12/2019"
             tela.Gera_Arquivo_Sintegra()
+            apagar()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_74 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
         End Using
 
@@ -196,12 +204,15 @@ Public Class SintegraTests
         Using New FechaMensagens
             Dim tela = AbrirTela(pasta)
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_61 = 1, X_REGISTRO_61R = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
-            Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9061)
+            Dim apagar = Sub()
+                Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9061)
+                Executar("DELETE FROM DBO.TBL_PDV_IMPRESSORAS WHERE CD_IMPRESSORA = ?", 9061)
+                Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9611, 9612)
+                Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9611, 9612)
+            End Sub
+            apagar()
             Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, DS_ESPECIE_NF, NR_SERIE_DANFE) VALUES (1, 1, ?, 65, 'NFC-E 1', 'NFCE', '1')", 9061)
-            Executar("DELETE FROM DBO.TBL_PDV_IMPRESSORAS WHERE CD_IMPRESSORA = ?", 9061)
             Executar("INSERT INTO DBO.TBL_PDV_IMPRESSORAS (CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DS_IMPRESSORA, NR_CAIXA, CD_SERIE_NFCE) VALUES (?, 1, 1, 'CAIXA 61', 61, ?)", 9061, 9061)
-            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9611, 9612)
-            Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9611, 9612)
             Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_CUPOM_FISCAL, NR_CUPOM_FISCAL) VALUES " &
                      "(?, ?, 1, 1, 2, '2025-09-10 10:00:00', 501), (?, ?, 1, 1, 2, '2025-09-10 18:30:00', 502)", 9611, 9061, 9612, 9061)
             Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, NR_SITTRIBUTARIA_ECF, AL_ICMS) VALUES " &
@@ -209,6 +220,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/09/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/09/2025"
             tela.Gera_Arquivo_Sintegra()
+            apagar()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_61 = 0, X_REGISTRO_61R = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
         End Using
 
@@ -230,13 +242,16 @@ Public Class SintegraTests
         Using New FechaMensagens
             Dim tela = AbrirTela(pasta)
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_70 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
-            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (?, ?)", 9701, 9702)
-            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA IN (?, ?)", 9701, 9702)
+            Dim apagar = Sub()
+                Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (?, ?)", 9701, 9702)
+                Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA IN (?, ?)", 9701, 9702)
+                Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE_NOTAS_FISCAIS WHERE CD_CONHECIMENTO = ?", 9703)
+                Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE WHERE CD_CONHECIMENTO = ?", 9703)
+            End Sub
+            apagar()
             Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_ENTRADA, CD_SINTEGRA, DS_SERIE, NR_DOCUMENTO, VL_TOTAL, VL_BASE_ICMS, CD_FRETE, CD_STATUS) VALUES " &
                      "(?, 1, 1, 4, '2025-08-12', 57, '1', 1234567, 150, 150, 1, 1), (?, 1, 1, 4, '2025-08-12', 55, '1', 4321, 900, 900, 1, 1)", 9701, 9702)
             Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (?, 1, 150, 150, 18)", 9701)
-            Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE_NOTAS_FISCAIS WHERE CD_CONHECIMENTO = ?", 9703)
-            Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE WHERE CD_CONHECIMENTO = ?", 9703)
             Executar("INSERT INTO DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE (CD_CONHECIMENTO, CD_EMPRESA, CD_FILIAL, DT_EMISSAO, CD_REMETENTE, CD_DESTINATARIO, NR_SERIE, NR_CONHECIMENTO, DS_CFOP, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, CD_FRETE, CD_STATUS) " &
                      "VALUES (?, 1, 1, '2025-08-20', 6, 4, '1', 77, '5.353', 80, 80, 9.6, 2, 4)", 9703)
             Executar("INSERT INTO DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE_NOTAS_FISCAIS (CD_CONHECIMENTO, CD_ITEM, NR_CPFCNPJ, NR_IE, DS_UF, DT_EMISSAO, CD_SINTEGRA, DS_SERIE, NR_DOCUMENTO, VL_TOTAL) VALUES " &
@@ -244,6 +259,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/08/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/08/2025"
             tela.Gera_Arquivo_Sintegra()
+            apagar()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_70 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
         End Using
 
@@ -253,6 +269,47 @@ Public Class SintegraTests
                       "7000052998224725ISENTO        20250820SP571  000077" & "5353" & "0000000008000" & "00000000008000" & "00000000000960" & "00000000000000" & "00000000000000" & "2S",
                       "7122333444000105ISENTO        20250820SP571  000077" & "RJ" & "00052998224725" & Space(14) & "20250819" & "55" & "2  " & "000311" & "00000000100000" & Space(12),
                       "7122333444000105ISENTO        20250820SP571  000077" & "RJ" & "00052998224725" & Space(14) & "20250819" & "55" & "2  " & "000312" & "00000000025050" & Space(12)}, registros)
+    End Sub
+
+    ' Records 85 and 86 on: two export sales notes of July 2025 (model 55, series 1), each with its
+    ' export declaration, give each an 85 with the declaration, export registration, bill of lading,
+    ' country and the note, and their exported items each an 86 with the client, product, quantity
+    ' and values.
+    <Fact>
+    Public Sub Exportacao_NotasDeExportacao_GravaRegistros85_86()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_85")
+        Using New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_85 = 1, X_REGISTRO_86 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+            Dim apagar = Sub()
+                For Each tabela In {"TBL_NOTAS_FATURAMENTO_ITENS_EXPORTACAO", "TBL_NOTAS_FATURAMENTO_EXPORTACAO", "TBL_NOTAS_FATURAMENTO_ITENS", "TBL_NOTAS_FATURAMENTO"}
+                    Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (?, ?)", 9851, 9852)
+                Next
+            End Sub
+            apagar()
+            For Each nota In {9851, 9852}
+                Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_LANCAMENTO, DT_EMISSAO, NR_DOCUMENTO, NR_SERIE_NF, CD_SINTEGRA, VL_TOTAL, CD_STATUS) " &
+                         "VALUES (?, 1, 1, 6, '2025-07-15', '2025-07-15', ?, '1', 55, 25, 2)", nota, nota - 8900)
+                Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, DS_CFOP) VALUES (?, 1, 1, 1, ?, ?, 12.5, ?, '7.101')",
+                         nota, nota, nota - 9849, (nota - 9849) * 12.5)
+                Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_EXPORTACAO (CD_LANCAMENTO, NR_DECLARACAO, DT_DECLARACAO, DS_NATUREZA_EXPORTACAO, NR_REGISTRO_EXPORTACAO, DT_REGISTRO_EXPORTACAO, NR_CONHECIMENTO_EMBARQUE, " &
+                         "DT_CONHECIMENTO_EMBARQUE, DS_TIPO_CONHECIMENTO_EMBARQUE, CD_PAIS_DESTINO, DT_AVERBACAO_DECLARACAO_EXPORTACAO) VALUES (?, ?, '2025-07-14', ?, ?, '2025-07-13', 'BL2025071', '2025-07-16', '01', 249, '2025-07-20')",
+                         nota, "25" & nota, nota - 9851, "2512345" & nota)
+                Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS_EXPORTACAO (CD_LANCAMENTO, CD_ITEM_NF, NR_REGISTRO_EXPORTACAO, DT_REGISTRO_EXPORTACAO) VALUES (?, 1, ?, '2025-07-13')", nota, "2512345" & nota)
+            Next
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/07/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/07/2025"
+            tela.Gera_Arquivo_Sintegra()
+            apagar()
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_85 = 0, X_REGISTRO_86 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+        End Using
+
+        Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("85") OrElse l.StartsWith("86")).ToList()
+        Assert.All(registros, Sub(linha) Assert.Equal(126, linha.Length))
+        Assert.Equal({"85" & "00000259851" & "20250714" & "1" & "025123459851" & "20250713" & "BL2025071".PadRight(16) & "20250716" & "01" & "0249" & "00000000" & "20250720" & "000951" & "20250715" & "55" & "001" & Space(19),
+                      "85" & "00000259852" & "20250714" & "2" & "025123459852" & "20250713" & "BL2025071".PadRight(16) & "20250716" & "01" & "0249" & "00000000" & "20250720" & "000952" & "20250715" & "55" & "001" & Space(19),
+                      "86" & "025123459851" & "20250713" & "00052998224725" & "ISENTO        " & "SP" & "000951" & "20250715" & "55" & "001" & "00000000009851" & "00000002000" & "000000001250" & "000000002500" & "0" & Space(5),
+                      "86" & "025123459852" & "20250713" & "00052998224725" & "ISENTO        " & "SP" & "000952" & "20250715" & "55" & "001" & "00000000009852" & "00000003000" & "000000001250" & "000000003750" & "0" & Space(5)}, registros)
     End Sub
 
     ' An empty period is refused: the dates are flagged, the warning is shown and no file is
