@@ -44,6 +44,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/01/2024"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/01/2024"
             tela.Gera_Arquivo_Sintegra()
+            tela.Dispose()
         End Using
 
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt"))
@@ -83,6 +84,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
             tela.Gera_Arquivo_Sintegra()
+            tela.Dispose()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 0, X_REGISTRO_51 = 0, X_REGISTRO_53 = 0, X_REGISTRO_54 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
             ' The October sales would reach the other exports of that month.
             Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
@@ -134,6 +136,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/11/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/11/2025"
             tela.Gera_Arquivo_Sintegra()
+            tela.Dispose()
             apagar()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_60 = 0, X_REGISTRO_60D = 0, X_REGISTRO_60I = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
         End Using
@@ -185,6 +188,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2019"
             Campo(Of TextBox)(tela, "txt_DtInventario").Text = "31/12/2019"
             tela.Gera_Arquivo_Sintegra()
+            tela.Dispose()
             apagar()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_74 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
         End Using
@@ -220,6 +224,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/09/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/09/2025"
             tela.Gera_Arquivo_Sintegra()
+            tela.Dispose()
             apagar()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_61 = 0, X_REGISTRO_61R = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
         End Using
@@ -259,6 +264,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/08/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/08/2025"
             tela.Gera_Arquivo_Sintegra()
+            tela.Dispose()
             apagar()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_70 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
         End Using
@@ -300,6 +306,7 @@ Public Class SintegraTests
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/07/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/07/2025"
             tela.Gera_Arquivo_Sintegra()
+            tela.Dispose()
             apagar()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_85 = 0, X_REGISTRO_86 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
         End Using
@@ -326,6 +333,7 @@ Public Class SintegraTests
             Assert.Equal("A Data Inicial é Obrigatória.", Variaveis.ErrorProvider.GetError(Campo(Of TextBox)(tela, "txt_DtInicial")))
             Assert.Equal("A Data Final é Obrigatória.", Variaveis.ErrorProvider.GetError(Campo(Of TextBox)(tela, "txt_DtFinal")))
             Assert.Equal(1, mensagens.Fechadas)
+            tela.Dispose()
         End Using
         Assert.Empty(Directory.GetFiles(pasta))
     End Sub
