@@ -151,6 +151,15 @@ Public Class ImportacoesTests
         Return Codigo
     End Function
 
+    ' The print settings answered: graphic layout, on screen.
+    Private Shared Sub Configurar()
+        Quando("frm_Configuracoes_Impressao", Sub(Configuracao)
+                                                  CType(Configuracao.Controls.Find("X_Grafica", True).Single(), RadioButton).Checked = True
+                                                  CType(Configuracao.Controls.Find("X_Video", True).Single(), RadioButton).Checked = True
+                                                  Clicar(Configuracao, "btn_Imprimir")
+                                              End Sub)
+    End Sub
+
     ' The document's window, opened as the user opens it, reopens it by its code; each print runs, its
     ' print settings answered (graphic layout, on screen), and the window is closed.
     Private Shared Sub Imprimir(Abrir As Action, Nome As String, Codigo As Long, ParamArray Impressoes As Action(Of Form)())
@@ -159,11 +168,7 @@ Public Class ImportacoesTests
             Quando(Nome, Sub(Janela)
                              ClientesTests.Digitar(Janela, "txt_Codigo", CStr(Codigo))
                              For Each Impressao In Impressoes
-                                 Quando("frm_Configuracoes_Impressao", Sub(Configuracao)
-                                                                           CType(Configuracao.Controls.Find("X_Grafica", True).Single(), RadioButton).Checked = True
-                                                                           CType(Configuracao.Controls.Find("X_Video", True).Single(), RadioButton).Checked = True
-                                                                           Clicar(Configuracao, "btn_Imprimir")
-                                                                       End Sub)
+                                 Configurar()
                                  Impressao(Janela)
                              Next
                              ClientesTests.Fechar(Janela)
@@ -171,8 +176,9 @@ Public Class ImportacoesTests
                              If Not Janela.IsDisposed AndAlso Janela.Visible Then Janela.Dispose()
                          End Sub)
             Programa.Principal().Show()
-            ' The user's profile asks for the print settings (a profile that chooses without asking
-            ' leaves Mono's dialog loop of the document's window unable to end).
+            ' The user's profile asks for the print settings: with the seed's, which chooses without
+            ' asking, Mono keeps the settings window that disposed itself as the thread's dialog
+            ' context, and the document's window, dropped above, never ends its dialog (README).
             GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Configurar_Impressao").SetValue(Nothing, True)
             Abrir()
         Finally
@@ -232,6 +238,50 @@ Public Class ImportacoesTests
         Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
         Assert.Equal({"Impresso: rpt\Grafico\rel_Ordem_Servico.lay; {SEL_ORDEM_SERVICO.CD_ORDEM} = " & Codigo & "; pdv@localhost/pdv",
                       "Impresso: rpt\Grafico\rel_DAV_OS.lay; {SEL_ORDEM_SERVICO.CD_ORDEM} = " & Codigo & "; pdv@localhost/pdv"}, Textos.Where(Function(t) t.StartsWith("Impresso: ")))
+    End Sub
+
+    ' A note's header saved in frm_Notas_Faturamento (Cadastros, Emissão de NF-e) as NotasTests
+    ' types it, then printed from its print menu: the check copy and the bill.
+    Private Shared Sub ImprimirNota(Logon As Form)
+        Dim Codigo As String = ""
+        Try
+            Quando("frm_Notas_Faturamento", Sub(Nota)
+                                                 ClientesTests.Tecla(Nota, "Cd_Novo")
+                                                 For Each Campo In {"txt_Cliente=20", "txt_Carteira=1", "txt_FrPagto=1", "txt_Tipo_NFe=1", "txt_Frete=9", "txt_SerieNF=1"}
+                                                     Dim Caixa = Nota.Controls.Find(Campo.Split("="c)(0), True).Single()
+                                                     Caixa.Focus()
+                                                     Caixa.Text = Campo.Split("="c)(1)
+                                                     VendaTests.Tecla(Caixa, New KeyEventArgs(Keys.Enter))
+                                                     Application.DoEvents()
+                                                 Next
+                                                 ClientesTests.Tecla(Nota, "Cd_Salvar")
+                                                 Codigo = ClientesTests.Texto(Nota, "lbl_Cod")
+                                                 Programa.Anotar("Código: " & Codigo)
+                                                 For Each Botao In {"btn_ImprimirLancamentoAtual", "btn_ImprimirFatura"}
+                                                     Configurar()
+                                                     Clicar(Nota, Botao)
+                                                 Next
+                                                 ClientesTests.Fechar(Nota)
+                                                 If Not Nota.IsDisposed AndAlso Nota.Visible Then Nota.Dispose()
+                                             End Sub)
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            ' The profile asks for the print settings, as in Imprimir.
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Configurar_Impressao").SetValue(Nothing, True)
+            CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe", BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Principal), ToolStripItem).PerformClick()
+        Finally
+            Relogio?.Dispose() : Relogio = Nothing
+            Passos.Clear()
+            If IsNumeric(Codigo) Then Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Nota_ImpressoesNoCrystal()
+        Dim Textos = Programa.Executar(AddressOf ImprimirNota)
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Equal({"Impresso: rpt\Grafico\rel_Notas_Faturamento_Conferencia.lay; {SEL_NOTAS_FATURAMENTO.CD_LANCAMENTO} = " & Codigo & "; pdv@localhost/pdv",
+                      "Impresso: rpt\Grafico\rel_Notas_Faturamento_Fatura.lay; {SEL_NOTAS_FATURAMENTO.CD_LANCAMENTO} = " & Codigo & "; pdv@localhost/pdv"}, Textos.Where(Function(t) t.StartsWith("Impresso: ")))
     End Sub
 
 End Class
