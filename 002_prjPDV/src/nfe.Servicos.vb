@@ -212,7 +212,7 @@ Partial Public Class nfe
         Return Achou
     End Function
 
-    ''' <summary>Stores the XML file of the document (key Chave) in the database; an NFC-e's (Tipo 5) also on its sale, where the management of its files reads it; a note's correction letter's (Tipo 4) on the letter's row Codigo, where its e-mail reads it.</summary>
+    ''' <summary>Stores the XML file of the document (key Chave) in the database; a note's correction letter's (Tipo 4) on the letter's row Codigo, where its e-mail reads it.</summary>
     Public Sub Grava_XML_DataBase(ByVal Codigo As Long, ByVal Chave As String, ByVal Caminho As String, ByVal Tipo As Integer)
         Try
             If Tipo = 4 Then
@@ -227,7 +227,6 @@ Partial Public Class nfe
                 Exit Sub
             End If
             Gravar_Arquivo(Chave, Caminho, "IM_XML")
-            If Tipo = 5 AndAlso File.Exists(Caminho) Then Comando("UPDATE DBO.TBL_PDV SET IM_XML = ? WHERE CD_PDV = ?", File.ReadAllText(Caminho), Codigo).Execute()
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try
@@ -735,6 +734,9 @@ Partial Public Class nfe
                 End If
             End With
             Grava_XML_DataBase(Cod_Pdv, Chave, Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml", 5)
+            ' Also on the sale, where the management of its files reads it (Grava_XML_DataBase's Tipo 5 is
+            ' the other notes' correction letter).
+            If File.Exists(Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml") Then Comando("UPDATE DBO.TBL_PDV SET IM_XML = ? WHERE CD_PDV = ?", File.ReadAllText(Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml"), Cod_Pdv).Execute()
             Servico.Util.Validacoes.Sucesso_Solicitacao = True
         Catch ex As Exception
             Servico.Util.Validacoes.Retorno_Protocolo.Mensagem_Retorno = ex.Message
