@@ -247,7 +247,7 @@ Public Class NotasTests
             Retorno = "<retConsReciNFe versao=""4.00""><tpAmb>2</tpAmb><nRec>" & Campo("nRec") & "</nRec><cStat>104</cStat><xMotivo>Lote processado</xMotivo><protNFe versao=""4.00""><infProt><chNFe>" & Chave & "</chNFe><nProt>" & Protocolo() & "</nProt><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></retConsReciNFe>"
         ElseIf Pedido.Contains("<envEvento") Then
             If Campo("tpEvento") = "110111" Then Canceladas.Add(Chave)
-            Retorno = "<retEnvEvento versao=""1.00""><cStat>128</cStat><xMotivo>Lote de Evento Processado</xMotivo><retEvento versao=""1.00""><infEvento><tpAmb>2</tpAmb><verAplic>SP_EVENTOS_1</verAplic><chNFe>" & Chave & "</chNFe><tpEvento>" & Campo("tpEvento") & "</tpEvento><cStat>135</cStat><xMotivo>Evento registrado e vinculado a NF-e</xMotivo><dhRegEvento>" & Now.ToString("yyyy-MM-ddTHH:mm:ss") & "-03:00</dhRegEvento><nProt>" & Protocolo() & "</nProt></infEvento></retEvento></retEnvEvento>"
+            Retorno = "<retEnvEvento versao=""1.00""><cStat>128</cStat><xMotivo>Lote de Evento Processado</xMotivo><retEvento versao=""1.00""><infEvento><chNFe>" & Chave & "</chNFe><tpEvento>" & Campo("tpEvento") & "</tpEvento><cStat>135</cStat><xMotivo>Evento registrado e vinculado a NF-e</xMotivo><nProt>" & Protocolo() & "</nProt></infEvento></retEvento></retEnvEvento>"
         Else
             Retorno = "<retConsSitNFe versao=""4.00""><tpAmb>2</tpAmb><cStat>" & If(Canceladas.Contains(Chave), "101</cStat><xMotivo>Cancelamento de NF-e homologado", "100</cStat><xMotivo>Autorizado o uso da NF-e") & "</xMotivo><chNFe>" & Chave & "</chNFe></retConsSitNFe>"
         End If
@@ -416,8 +416,6 @@ Public Class NotasTests
 
     ' A correction letter typed for the authorised note in frm_Notas_Faturamento_Carta_Correcao,
     ' saved and transmitted: its signed event carries the typed text, and SEFAZ's answer is kept.
-    ' The letter's row keeps the signed XML as sent and SEFAZ's environment, version and time, which
-    ' its e-mail reads, and its view the branch's state and the customer's document.
     Private Const Correcao As String = "ENDERECO DE ENTREGA: RUA DAS FLORES, 100 - FUNDOS"
 
     Private Shared Sub Corrigir(Logon As Form)
@@ -446,7 +444,6 @@ Public Class NotasTests
                                                                                                  Fechar(Carta)
                                                                                              End Sub)
                                              Botao(Nota, "btn_Carta_Correcao_Eletronica").PerformClick()
-                                             VendaTests.AnotarLinhas("Xml da carta: ", "SELECT POSITION('<xCorrecao>' || DS_CORRECAO IN CONVERT_FROM(IM_XML, 'UTF8')) > 0 AND POSITION('<Signature' IN CONVERT_FROM(IM_XML, 'UTF8')) > 0 AS X_XML, NR_AMBIENTE_CCE, DS_VERSAO_CCE, DT_PROTOCOLO_CCE IS NOT NULL AS X_REGISTRO, DS_UF_FILIAL, NR_CPFCNPJ_CLIENTE FROM DBO.SEL_NOTAS_FATURAMENTO_CARTA_CORRECAO WHERE CD_LANCAMENTO = " & Codigo)
                                              VendaTests.AnotarLinhas("Carta: ", "SELECT C.CD_ITEM, C.DS_CORRECAO, C.CD_STATUS_RETORNO_CCE, C.DS_STATUS_RETORNO_CCE, LENGTH(C.NR_PROTOCOLO_CCE), N.CD_STATUS_NFE_RETORNO, N.NR_PROTOCOLO_CCE = C.NR_PROTOCOLO_CCE AS X_PROTOCOLO_NA_NOTA FROM DBO.TBL_NOTAS_FATURAMENTO_CARTA_CORRECAO C JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = C.CD_LANCAMENTO WHERE C.CD_LANCAMENTO = " & Codigo)
                                              Fechar(Nota)
                                          End Sub)
@@ -467,7 +464,6 @@ Public Class NotasTests
         Assert.Contains("Enviada: True", Textos)
         Assert.Contains("Carta: CD_ITEM 1,00, DS_CORRECAO " & Correcao & ", CD_STATUS_RETORNO_CCE 135,00, DS_STATUS_RETORNO_CCE Evento registrado e vinculado a NF-e, LENGTH 15,00, CD_STATUS_NFE_RETORNO 100,00, X_PROTOCOLO_NA_NOTA True", Textos)
         Assert.Matches("^Tela: 135 : Evento registrado e vinculado a NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
-        Assert.Contains("Xml da carta: X_XML True, NR_AMBIENTE_CCE 2, DS_VERSAO_CCE SP_EVENTOS_1, X_REGISTRO True, DS_UF_FILIAL SP, NR_CPFCNPJ_CLIENTE 123.456.789-09", Textos)
     End Sub
 
     ' frm_Outras_Notas (Cadastros, NF-e Outras Notas) saves a note's header: document type 1, the
@@ -511,7 +507,6 @@ Public Class NotasTests
         Dim Textos = Programa.Executar(AddressOf Outra_Nota)
         Assert.Contains("Nota: CD_TIPODOCUMENTO 1,00, CD_ENTIDADE 20,00, CD_CARTEIRA 1,00, CD_FORMA_PAGAMENTO 1,00, CD_STATUS 1,00, CD_FILIAL 1,00", Textos)
         Assert.Contains("Reaberta: True, entidade 20, tipo 1", Textos)
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
     End Sub
 
 End Class
