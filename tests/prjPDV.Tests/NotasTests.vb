@@ -507,6 +507,7 @@ Public Class NotasTests
         Dim Textos = Programa.Executar(AddressOf Outra_Nota)
         Assert.Contains("Nota: CD_TIPODOCUMENTO 1,00, CD_ENTIDADE 20,00, CD_CARTEIRA 1,00, CD_FORMA_PAGAMENTO 1,00, CD_STATUS 1,00, CD_FILIAL 1,00", Textos)
         Assert.Contains("Reaberta: True, entidade 20, tipo 1", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
     End Sub
 
 End Class
