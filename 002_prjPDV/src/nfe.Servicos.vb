@@ -721,10 +721,11 @@ Partial Public Class nfe
                     Atualizar_Status(Chave, 5, Resultado, "NR_PROTOCOLO_NFE")
                 End If
             End With
-            Grava_XML_DataBase(Cod_Pdv, Chave, Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml", 5)
+            Dim Assinado As String = Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml"
+            Grava_XML_DataBase(Cod_Pdv, Chave, Assinado, 5)
             ' Also on the sale, where the management of its files reads it (Grava_XML_DataBase's Tipo 5 is
             ' the other notes' correction letter).
-            If File.Exists(Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml") Then Comando("UPDATE DBO.TBL_PDV SET IM_XML = ? WHERE CD_PDV = ?", File.ReadAllText(Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml"), Cod_Pdv).Execute()
+            If File.Exists(Assinado) Then Comando("UPDATE DBO.TBL_PDV SET IM_XML = ? WHERE CD_PDV = ?", File.ReadAllText(Assinado), Cod_Pdv).Execute()
             Servico.Util.Validacoes.Sucesso_Solicitacao = True
         Catch ex As Exception
             Servico.Util.Validacoes.Retorno_Protocolo.Mensagem_Retorno = ex.Message
