@@ -65,8 +65,18 @@ Public Class NotasTests
     End Sub
 
     Private Shared Sub Seguir()
+        Relogio?.Dispose()
         Relogio = New Timer With {.Interval = 200}
         AddHandler Relogio.Tick, Sub()
+                                     ' The print settings a print asks for answered: graphic layout, on screen.
+                                     Dim Impressao = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "frm_Configuracoes_Impressao" AndAlso f.Visible)
+                                     If Impressao IsNot Nothing AndAlso Not New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = "frm_Configuracoes_Impressao_Load") Then
+                                         Relogio.Stop()
+                                         CType(Campo(Impressao, "X_Grafica"), RadioButton).Checked = True
+                                         CType(Campo(Impressao, "X_Video"), RadioButton).Checked = True
+                                         CType(Campo(Impressao, "btn_Imprimir"), Button).PerformClick()
+                                         Relogio.Start()
+                                     End If
                                      ' A window no step expects (a search, an authorisation) is noted and closed.
                                      For Each Outra In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal AndAlso Not Esperadas.Contains(f.Name) AndAlso f.Name.StartsWith("frm_") AndAlso f.Name <> "frm_Erros").ToArray()
                                          Programa.Anotar("Janela: " & Outra.Name)
@@ -131,6 +141,9 @@ Public Class NotasTests
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 20, 100)")
         Dim Principal = Programa.Principal()
         Principal.Show()
+        ' The user's profile asks for the print settings (with the seed's, Mono's dialog of the note's
+        ' window can't end after a print: README).
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Configurar_Impressao").SetValue(Nothing, True)
         Seguir()
         CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe", Todos).GetValue(Principal), ToolStripItem).PerformClick()
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
@@ -322,6 +335,8 @@ Public Class NotasTests
                                              Programa.Anotar("Assinada: " & Assinatura_Confere(Chave))
                                              Programa.Anotar("Enviada: " & Pedidos.Any(Function(p) p.Contains("<enviNFe") AndAlso p.Contains("Id=""NFe" & Chave & """") AndAlso p.Contains("<Signature")))
                                              Programa.Anotar("Tela: " & Campo(Nota, "ed_Status_NFE").Text & " / " & Campo(Nota, "ed_NrProtocoloNFE").Text)
+                                             VendaTests.AnotarLinhas("Danfe: ", "SELECT D.NR_DOCUMENTO, D.DS_CLIENTE, D.NR_CPFCNPJ_CLIENTE, D.DS_UF_EMITENTE, D.NR_CHAVE_NFE = N.NR_CHAVE_NFE AS X_CHAVE, D.NR_PROTOCOLO_NFE = N.NR_PROTOCOLO_NFE AS X_PROTOCOLO, D.VL_PRODUTOS, D.VL_TOTAL FROM DBO.TMP_NFE_DANFE D JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = D.CD_LANCAMENTO WHERE D.CD_LANCAMENTO = " & Codigo)
+                                             VendaTests.AnotarLinhas("Danfe: ", "SELECT CD_MATERIAL, DS_CFOP, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL FROM DBO.TMP_NFE_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Codigo & " ORDER BY CD_ITEM")
                                              Fechar(Nota)
                                          End Sub)
         Try
@@ -355,6 +370,11 @@ Public Class NotasTests
         Assert.Contains("Assinada: True", Textos)
         Assert.Contains("Enviada: True", Textos)
         Assert.Matches("^Tela: 100 : Autorizado o uso da NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
+        ' The authorised note's DANFE, printed into the Crystal stand-in from what the program copied.
+        Assert.Matches("^Impresso: rpt\\Grafico\\rel_DanfeRetrato\.lay; \{TMP_NFE_DANFE\.CD_LANCAMENTO\} = [0-9]+ AND \{TMP_NFE_DANFE\.CD_USUARIO\} = 1; pdv@localhost/pdv$", Textos.Single(Function(t) t.StartsWith("Impresso: ")))
+        Assert.Equal({"Danfe: NR_DOCUMENTO " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8) & ",00, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, DS_UF_EMITENTE SP, X_CHAVE True, X_PROTOCOLO True, VL_PRODUTOS 45,50, VL_TOTAL 45,50",
+                      "Danfe: CD_MATERIAL 1,00, DS_CFOP 5405, NR_QUANTIDADE 2,00, VL_UNITARIO 10,00, VL_TOTAL 20,00",
+                      "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 2,50, VL_UNITARIO 10,20, VL_TOTAL 25,50"}, Textos.Where(Function(t) t.StartsWith("Danfe: ")))
     End Sub
 
     ' Without the NF-e schema in NFe\Schemas the signed XML can't be validated: the program says so
