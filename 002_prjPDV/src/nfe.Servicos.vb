@@ -212,9 +212,15 @@ Partial Public Class nfe
         Return Achou
     End Function
 
-    ''' <summary>Stores the XML file of the document (key Chave) in the database.</summary>
+    ''' <summary>Stores the XML file of the document (key Chave) in the database; a note's correction letter's (Tipo 4) on the letter's row Codigo, where its e-mail reads it.</summary>
     Public Sub Grava_XML_DataBase(ByVal Codigo As Long, ByVal Chave As String, ByVal Caminho As String, ByVal Tipo As Integer)
         Try
+            If Tipo = 4 Then
+                Dim Rs As New ADODB.Recordset
+                Rs.Open(Comando("SELECT CD_ID, IM_XML FROM DBO.TBL_NOTAS_FATURAMENTO_CARTA_CORRECAO WHERE (CD_ID = ?)", Codigo), , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+                If Not Rs.EOF AndAlso File.Exists(Caminho) Then Rs.Fields("IM_XML").Value = File.ReadAllBytes(Caminho) : Rs.Update()
+                Rs.Close() : Exit Sub
+            End If
             Gravar_Arquivo(Chave, Caminho, "IM_XML")
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
@@ -521,14 +527,15 @@ Partial Public Class nfe
 
     ''' <summary>
     ''' Sends the signed correction letter Chave (the note's key and the item, CCe\Assinadas); the
-    ''' answer goes to the letter's row (status, text, protocol) and its protocol to the note.
+    ''' answer goes to the letter's row (status, text, protocol, environment, version, time registered) and its protocol to the note.
     ''' </summary>
     Public Sub WS_EnviarCCE(ByVal Nome_Certificado As String, ByVal Url As String, ByVal Chave As String, ByVal Tipo As Integer)
         Executar(Sub()
                      Dim Resultado As XmlDocument = Enviar(Nome_Certificado, Url, "NFeRecepcaoEvento4", Corpo_Sem_Declaracao(Pasta & "\CCe\Assinadas\ID110110" & Chave & ".xml"), Chave)
                      Dim Origem() As String = Documento_Origem(Tipo), Nota As String = Strings.Left(Chave, 44)
-                     Comando("UPDATE DBO." & Origem(0) & "_CARTA_CORRECAO SET CD_STATUS_RETORNO_CCE = ?, DS_STATUS_RETORNO_CCE = ?, NR_PROTOCOLO_CCE = ? WHERE CD_ITEM = ? AND " & Origem(1) & " = (SELECT " & Origem(1) & " FROM DBO." & Origem(0) & " WHERE NR_CHAVE_NFE = ?)",
-                             Valor(Resultado, "cStat"), Valor(Resultado, "xMotivo"), Valor(Resultado, "nProt"), CLng(Val(Mid(Chave, 45))), Nota).Execute()
+                     Comando("UPDATE DBO." & Origem(0) & "_CARTA_CORRECAO SET CD_STATUS_RETORNO_CCE = ?, DS_STATUS_RETORNO_CCE = ?, NR_PROTOCOLO_CCE = ?, NR_AMBIENTE_CCE = ?, DS_VERSAO_CCE = ?, DT_PROTOCOLO_CCE = ? WHERE CD_ITEM = ? AND " & Origem(1) & " = (SELECT " & Origem(1) & " FROM DBO." & Origem(0) & " WHERE NR_CHAVE_NFE = ?)",
+                             Valor(Resultado, "cStat"), Valor(Resultado, "xMotivo"), Valor(Resultado, "nProt"), Valor(Resultado, "tpAmb"), Valor(Resultado, "verAplic"),
+                             If(Valor(Resultado, "dhRegEvento") = "", DBNull.Value, CObj(Valor(Resultado, "dhRegEvento"))), CLng(Val(Mid(Chave, 45))), Nota).Execute()
                      If Valor(Resultado, "nProt") <> "" Then Comando("UPDATE DBO." & Origem(0) & " SET NR_PROTOCOLO_CCE = ? WHERE NR_CHAVE_NFE = ?", Valor(Resultado, "nProt"), Nota).Execute()
                      frm_Principal.st_Status.Text = Valor(Resultado, "cStat") & " - " & Valor(Resultado, "xMotivo")
                  End Sub)

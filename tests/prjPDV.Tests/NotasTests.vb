@@ -77,8 +77,10 @@ Public Class NotasTests
                                          CType(Campo(Impressao, "btn_Imprimir"), Button).PerformClick()
                                          Relogio.Start()
                                      End If
-                                     ' A window no step expects (a search, an authorisation) is noted and closed.
-                                     For Each Outra In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal AndAlso Not Esperadas.Contains(f.Name) AndAlso f.Name.StartsWith("frm_") AndAlso f.Name <> "frm_Erros").ToArray()
+                                     ' A window no step expects (a search, an authorisation, the e-mail) is noted and closed once
+                                     ' its Load is over (closed inside it, Mono's dialog of the window never ends).
+                                     Dim Pilha = New Diagnostics.StackTrace().GetFrames().Select(Function(q) q.GetMethod().Name).ToList()
+                                     For Each Outra In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal AndAlso Not Esperadas.Contains(f.Name) AndAlso f.Name.StartsWith("frm_") AndAlso f.Name <> "frm_Erros" AndAlso Not Pilha.Contains(f.Name & "_Load")).ToArray()
                                          Programa.Anotar("Janela: " & Outra.Name)
                                          Outra.Close()
                                      Next
@@ -260,7 +262,7 @@ Public Class NotasTests
             Retorno = "<retConsReciNFe versao=""4.00""><tpAmb>2</tpAmb><nRec>" & Campo("nRec") & "</nRec><cStat>104</cStat><xMotivo>Lote processado</xMotivo><protNFe versao=""4.00""><infProt><chNFe>" & Chave & "</chNFe><nProt>" & Protocolo() & "</nProt><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></retConsReciNFe>"
         ElseIf Pedido.Contains("<envEvento") Then
             If Campo("tpEvento") = "110111" Then Canceladas.Add(Chave)
-            Retorno = "<retEnvEvento versao=""1.00""><cStat>128</cStat><xMotivo>Lote de Evento Processado</xMotivo><retEvento versao=""1.00""><infEvento><chNFe>" & Chave & "</chNFe><tpEvento>" & Campo("tpEvento") & "</tpEvento><cStat>135</cStat><xMotivo>Evento registrado e vinculado a NF-e</xMotivo><nProt>" & Protocolo() & "</nProt></infEvento></retEvento></retEnvEvento>"
+            Retorno = "<retEnvEvento versao=""1.00""><cStat>128</cStat><xMotivo>Lote de Evento Processado</xMotivo><retEvento versao=""1.00""><infEvento><tpAmb>2</tpAmb><verAplic>SP_EVENTOS_1</verAplic><chNFe>" & Chave & "</chNFe><tpEvento>" & Campo("tpEvento") & "</tpEvento><cStat>135</cStat><xMotivo>Evento registrado e vinculado a NF-e</xMotivo><dhRegEvento>" & Now.ToString("yyyy-MM-ddTHH:mm:ss") & "-03:00</dhRegEvento><nProt>" & Protocolo() & "</nProt></infEvento></retEvento></retEnvEvento>"
         Else
             Retorno = "<retConsSitNFe versao=""4.00""><tpAmb>2</tpAmb><cStat>" & If(Canceladas.Contains(Chave), "101</cStat><xMotivo>Cancelamento de NF-e homologado", "100</cStat><xMotivo>Autorizado o uso da NF-e") & "</xMotivo><chNFe>" & Chave & "</chNFe></retConsSitNFe>"
         End If
@@ -436,6 +438,9 @@ Public Class NotasTests
 
     ' A correction letter typed for the authorised note in frm_Notas_Faturamento_Carta_Correcao,
     ' saved and transmitted: its signed event carries the typed text, and SEFAZ's answer is kept.
+    ' Its e-mail then rebuilds SEFAZ's answer around the signed XML from what the letter's row keeps
+    ' (the XML as sent, environment, version, time, the branch's state, the customer's document) and
+    ' attaches it.
     Private Const Correcao As String = "ENDERECO DE ENTREGA: RUA DAS FLORES, 100 - FUNDOS"
 
     Private Shared Sub Corrigir(Logon As Form)
@@ -450,6 +455,11 @@ Public Class NotasTests
                                                                                                  ClientesTests.Tecla(Carta, "Cd_Salvar")
                                                                                                  AnotarErros(Carta)
                                                                                                  Programa.Sim.Add("Deseja Transmitir a Carta de Correção Eletrônica CC-e?")
+                                                                                                 Programa.Sim.Add("Enviar Informações Carta Correção para o Destinatário/Cliente?")
+                                                                                                 Quando("frm_Email", Sub(Email)
+                                                                                                                         Programa.Anotar("Anexos: " & String.Join(" ", CType(Campo(Email, "lst_Anexos"), ListBox).Items.Cast(Of Object).Select(Function(a) a.ToString().Replace(Chave, "chave").Substring(a.ToString().IndexOf("CCe")))) & "; " & Campo(Email, "txt_Assunto").Text)
+                                                                                                                         Fechar(Email)
+                                                                                                                     End Sub)
                                                                                                  Botao(Carta, "btn_Transmitir").PerformClick()
                                                                                                  Dim Xml As New Xml.XmlDocument With {.PreserveWhitespace = True}
                                                                                                  Xml.Load(IO.Path.Combine(Pasta, "CCe", "Assinadas", "ID110110" & Chave & "01.xml"))
@@ -460,6 +470,8 @@ Public Class NotasTests
                                                                                                      Programa.Anotar("Xml: " & Tag & " " & Xml.GetElementsByTagName(Tag)(0).InnerText.Replace(Chave, "chave"))
                                                                                                  Next
                                                                                                  Programa.Anotar("Enviada: " & Pedidos.Any(Function(p) p.Contains("<xCorrecao>" & Correcao & "</xCorrecao>") AndAlso p.Contains("<Signature")))
+                                                                                                 ' The e-mail's file: the stored event with SEFAZ's answer rebuilt from the letter's row.
+                                                                                                 Programa.Anotar("E-mail: " & Xml.DocumentElement.Name & String.Concat({"tpAmb", "verAplic", "cOrgao", "cStat", "CNPJDest", "dhRegEvento", "nProt"}.Select(Function(Tag) " " & Xml.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).LastOrDefault()?.InnerText)))
                                                                                                  Programa.Anotar("Tela: " & Campo(Carta, "ed_Status_CCE").Text & " / " & Campo(Carta, "ed_NrProtocoloCCE").Text)
                                                                                                  Fechar(Carta)
                                                                                              End Sub)
@@ -484,6 +496,8 @@ Public Class NotasTests
         Assert.Contains("Enviada: True", Textos)
         Assert.Contains("Carta: CD_ITEM 1,00, DS_CORRECAO " & Correcao & ", CD_STATUS_RETORNO_CCE 135,00, DS_STATUS_RETORNO_CCE Evento registrado e vinculado a NF-e, LENGTH 15,00, CD_STATUS_NFE_RETORNO 100,00, X_PROTOCOLO_NA_NOTA True", Textos)
         Assert.Matches("^Tela: 135 : Evento registrado e vinculado a NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
+        Assert.Contains("Anexos: CCe\Assinadas\ID110110chave01.xml; Arquivo XML da Carta de Correção NF-e / Nota Fiscal Nr.: " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), Textos)
+        Assert.Matches("^E-mail: procEventoNFe 2 SP_EVENTOS_1 35 135 12345678909 [0-9-]{10}T[0-9:]{8}-03:00 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("E-mail: ")))
     End Sub
 
     ' frm_Outras_Notas (Cadastros, NF-e Outras Notas) saves a note's header: document type 1, the
