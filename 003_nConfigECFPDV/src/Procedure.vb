@@ -107,6 +107,10 @@ Module Procedure
 
             Formulario.Dispose()
 
+            ' Mono enables the windows ShowDialog disabled only when the dialog closes, which one
+            ' that ends with Me.Dispose (the programming windows) never does.
+            For Each Janela As Form In Application.OpenForms : Janela.Enabled = True : Next
+
         Catch ex As Exception
 
             Trata_Erros(ex.Message + ControlChars.CrLf + _

@@ -69,15 +69,25 @@ Public Class InicioConfigECFTests
         Assert.Equal({"2328", "16", "00"}, Codigos.Where(Function(c) c = "2328" Or c = "16" Or c = "00").ToArray())
     End Sub
 
+    ''' <summary>Opened from the main window's menu, as a user does, programmed and closed.</summary>
     <Fact>
     Public Sub ProgramarTotalizadorNaoFiscal_ChegaAImpressora()
-        Iniciar(1)
-        Using Tela As New frm_Programa_Totalizador_Nao_Fiscal, Caixas As New Mensagens
-            Tela.Show()
-            Tela.txt_NrTotalizador.Text = "5"
-            Tela.txt_Totalizador.Text = "TROCO"
-            Tela.btn_Confirmar.PerformClick()
+        File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "config_pdv.xml"), "<config><pdv><modelo>1</modelo></pdv></config>")
+        Using Principal As New frm_ConfigECF_PDV, Caixas As New Mensagens, Relogio As New Timer With {.Interval = 100}
+            Principal.Show()
+            AddHandler Relogio.Tick, Sub()
+                                         Dim Tela = Application.OpenForms.OfType(Of frm_Programa_Totalizador_Nao_Fiscal).FirstOrDefault()
+                                         If Tela Is Nothing OrElse Not Tela.Visible Then Exit Sub
+                                         Relogio.Stop()
+                                         Tela.txt_NrTotalizador.Text = "5"
+                                         Tela.txt_Totalizador.Text = "TROCO"
+                                         Tela.btn_Confirmar.PerformClick()
+                                         Tela.btn_Cancelar.PerformClick()
+                                     End Sub
+            Relogio.Start()
+            Principal.mnu_Programa_Totalizador_Nao_Fiscal.PerformClick()
             Assert.Equal({"Totalizador Cadastrado Com Sucesso!"}, Caixas.Textos)
+            Assert.True(Principal.Enabled)
         End Using
         Assert.Equal("28 05TROCO              ", Ecf.Comandos().Last())
     End Sub
