@@ -257,7 +257,8 @@ Public Class DocumentosTests
     ' the boxes Lidos of the document found are noted, then its items (Itens) and its row (Documento)
     ' are read from the tables Tabela and Tabela_Itens by their key Chave and deleted.
     Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
-                                 Optional Nome_Itens As String = "_Itens", Optional Menu_Itens As String = "btn_Detalhamento_Itens", Optional Outros As String()() = Nothing)
+                                 Optional Nome_Itens As String = "_Itens", Optional Menu_Itens As String = "btn_Detalhamento_Itens", Optional Outros As String()() = Nothing,
+                                 Optional Depois As Action(Of Long) = Nothing)
         Cliente()
         Dim Principal = Programa.Principal()
         Principal.Show()
@@ -282,6 +283,7 @@ Public Class DocumentosTests
                                      End Sub)
         ClientesTests.Menu(Principal, Menu)
         Programa.Anotar("Código: " & Codigo)
+        If Depois IsNot Nothing AndAlso IsNumeric(Codigo) Then Depois(CLng(Codigo))
         VendaTests.AnotarLinhas("Item: ", "SELECT " & Colunas & " FROM DBO." & Tabela & "_ITENS WHERE " & Chave & " = " & Val(Codigo) & " ORDER BY CD_ITEM")
         VendaTests.AnotarLinhas("Documento: ", "SELECT VL_TOTAL FROM DBO." & Tabela & " WHERE " & Chave & " = " & Val(Codigo))
         VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & "_ITENS WHERE " & Chave & " = " & Val(Codigo))
@@ -312,7 +314,7 @@ Public Class DocumentosTests
 
     ' The counter quote, the window the Cadastros menu opens for quotes when the quotes' setting
     ' NR_TELA_ORCAMENTO_ABRIR is 1, takes its items in its own grid, their price typed by a user
-    ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO).
+    ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO); it is then imported into a sale with Ctrl+F8.
     Private Shared Sub OrcarNoBalcao(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
@@ -321,7 +323,12 @@ Public Class DocumentosTests
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 2, 100)")
         Try
             Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos_Balcao", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
-                      {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", Menu_Itens:="")
+                      {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", Menu_Itens:="",
+                      Depois:=Sub(Codigo)
+                                  Responder("frm_Importar_DAV", Codigo)
+                                  Tecla(Programa.Principal(), Keys.Control Or Keys.F8)
+                                  AnotarCupom(Programa.Principal(), "CD_DAV = " & Codigo)
+                              End Sub)
         Finally
             VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
@@ -331,7 +338,13 @@ Public Class DocumentosTests
 
     <Fact>
     Public Sub OrcamentoBalcao_GravadoComDoisItens_Reaberto()
-        Conferir(Programa.Executar(AddressOf OrcarNoBalcao), "Reaberto: {0} 90 2 22,50")
+        Dim Textos = Programa.Executar(AddressOf OrcarNoBalcao)
+        ' Imported as a DAV with Ctrl+F8, its items are sold and the receipt closed with its total.
+        Dim Inicio = Textos.FindIndex(Function(t) t.StartsWith("Cupom: ")), Fim = Textos.FindIndex(Function(t) t.StartsWith("Fechado: "))
+        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.GetRange(Inicio, Fim - Inicio).Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Equal("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 22,50", Textos(Fim))
+        Textos.RemoveRange(Inicio, Fim - Inicio + 1)
+        Conferir(Textos, "Reaberto: {0} 90 2 22,50")
     End Sub
 
     ' A pre-sale is registered on a machine with no fiscal printer (PAF-ECF, requirement V): the

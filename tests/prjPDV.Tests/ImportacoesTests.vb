@@ -134,8 +134,8 @@ Public Class ImportacoesTests
 
     ' A quote (DAV) and a service order (DAV-OS) of the same two items, as DocumentosTests writes them.
     Private Shared Function Orcamento() As Long
-        Executar("INSERT INTO DBO.TBL_ORCAMENTOS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_VENDEDOR, CD_FORMA_PAGAMENTO, CD_STATUS, CD_USUARIO, DT_CADASTRO, DT_EMISSAO, VL_MATERIAIS, VL_TOTAL, VL_DESCONTO, VL_FRETE, DS_OBS) " &
-                 "VALUES (1, 1, 20, 3, 1, 1, 1, GETDATE(), GETDATE(), 35.5, 35.5, 0, 0, '')")
+        Executar("INSERT INTO DBO.TBL_ORCAMENTOS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_VENDEDOR, CD_CARTEIRA, CD_FORMA_PAGAMENTO, CD_STATUS, CD_USUARIO, DT_CADASTRO, DT_EMISSAO, VL_MATERIAIS, VL_TOTAL, VL_DESCONTO, VL_FRETE, DS_OBS) " &
+                 "VALUES (1, 1, 20, 3, 1, 1, 1, 1, GETDATE(), GETDATE(), 35.5, 35.5, 0, 0, '')")
         Dim Codigo = CLng(Valor("SELECT MAX(CD_ORCAMENTO) FROM DBO.TBL_ORCAMENTOS"))
         Executar("INSERT INTO DBO.TBL_ORCAMENTOS_ITENS (CD_ORCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_PRODUTOS, VL_TOTAL, VL_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO, X_PROMOCAO, X_CANCELADO, CD_USUARIO, DT_CADASTRO) VALUES " &
                  "(" & Codigo & ", 1, 1, 'PRODUTO PADRAO', 'UN', 1, 10, 10, 10, 0, 0, 0, 0, 0, 1, GETDATE()), (" & Codigo & ", 2, 1, 'PRODUTO PADRAO', 'UN', 2.5, 10.2, 25.5, 25.5, 0, 0, 0, 0, 0, 1, GETDATE())")
@@ -219,6 +219,28 @@ Public Class ImportacoesTests
     <Fact>
     Public Sub Orcamento_F11EDav_ImprimemNoCrystal()
         Dim Textos = Programa.Executar(AddressOf ImprimirOrcamento)
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Equal({"Impresso: rpt\Grafico\rel_Orcamento.lay; {SEL_ORCAMENTOS.CD_ORCAMENTO} = " & Codigo & "; pdv@localhost/pdv",
+                      "Impresso: rpt\Grafico\rel_DAV.lay; {SEL_ORCAMENTOS.CD_ORCAMENTO} = " & Codigo & "; pdv@localhost/pdv"}, Textos.Where(Function(t) t.StartsWith("Impresso: ")))
+    End Sub
+
+    ' A quote printed likewise in the counter quote's window (frm_Orcamentos_Balcao, what the Cadastros
+    ' menu opens for quotes when NR_TELA_ORCAMENTO_ABRIR is 1).
+    Private Shared Sub ImprimirOrcamentoBalcao(Logon As Form)
+        Dim Codigo = Orcamento()
+        Executar("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
+        Try
+            Imprimir(Sub() ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos"), "frm_Orcamentos_Balcao", Codigo, Sub(Janela) ClientesTests.Tecla(Janela, "Cd_Imprimir"), Sub(Janela) Clicar(Janela, "btn_Imprimir_DAV"))
+        Finally
+            Executar("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+            Executar("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Codigo)
+            Executar("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Codigo)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OrcamentoBalcao_F11EDav_ImprimemNoCrystal()
+        Dim Textos = Programa.Executar(AddressOf ImprimirOrcamentoBalcao)
         Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
         Assert.Equal({"Impresso: rpt\Grafico\rel_Orcamento.lay; {SEL_ORCAMENTOS.CD_ORCAMENTO} = " & Codigo & "; pdv@localhost/pdv",
                       "Impresso: rpt\Grafico\rel_DAV.lay; {SEL_ORCAMENTOS.CD_ORCAMENTO} = " & Codigo & "; pdv@localhost/pdv"}, Textos.Where(Function(t) t.StartsWith("Impresso: ")))
