@@ -99,6 +99,8 @@ Partial Module Funcoes
             Dim Visao As String, Tabela As String, Chave As String
             Select Case Nr_Origem
                 Case 0 To 3
+                    ' The library works on the connection its host hands it.
+                    jalneMex.Variaveis.CnBanco = CnBanco
                     jalneMex.Funcoes.Regra_Calculo_Impostos(Cod_Lancamento, Cod_Item, Nr_Origem)
                     Exit Sub
                 Case 4

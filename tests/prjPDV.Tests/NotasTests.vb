@@ -365,6 +365,8 @@ Public Class NotasTests
     <Fact>
     Public Sub Nota_Nfe_FaturaAssinaEEnviaASefaz()
         Dim Textos = Programa.Executar(AddressOf Emitir)
+        ' Saving the items (their taxes' rules, commissions, margin) and invoicing shows no error.
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("ERRO DESCONHECIDO"))
         Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
         Assert.Matches("^Número: [1-9][0-9]*$", Textos.Single(Function(t) t.StartsWith("Número: ")))
         Assert.Equal({"Xml: cUF 35", "Xml: UF SP", "Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20", "Xml: CFOP 5405 5102",
