@@ -86,14 +86,27 @@ Public Class DocumentosTests
         Return Codigo
     End Function
 
-    ' The pre-sale is imported by Ctrl+F3 through frm_Importar_Pre_Venda.
+    ' A menu item of the main window clicked.
+    Private Shared Sub Menu(Principal As Form, Nome As String)
+        CType(GetType(prj_PDV.frm_Principal).GetProperty(Nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Principal), ToolStripItem).PerformClick()
+    End Sub
+
+    ' The pre-sale is imported through frm_Importar_Pre_Venda, opened by Ctrl+F3 or the Fiscal menu's item.
+    Private Shared Sub ImportarPreVendaPeloMenu(Logon As Form)
+        ImportarPreVenda(Logon, True)
+    End Sub
+
     Private Shared Sub ImportarPreVenda(Logon As Form)
+        ImportarPreVenda(Logon, False)
+    End Sub
+
+    Private Shared Sub ImportarPreVenda(Logon As Form, Pelo_Menu As Boolean)
         Dim Codigo = PreVenda()
         Try
             Dim Principal = Programa.Principal()
             Principal.Show()
             Responder("frm_Importar_Pre_Venda", Codigo)
-            Tecla(Principal, Keys.Control Or Keys.F3)
+            If Pelo_Menu Then Menu(Principal, "mnu_Fiscal_PreVenda") Else Tecla(Principal, Keys.Control Or Keys.F3)
             AnotarCupom(Principal, "CD_PRE_VENDA = " & Codigo)
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Codigo)
@@ -101,14 +114,16 @@ Public Class DocumentosTests
         End Try
     End Sub
 
-    ' Ctrl+F3 opens frm_Importar_Pre_Venda; the pre-sale's code is typed and its two items are sold
-    ' on a new receipt that keeps the pre-sale's code.
+    ' Ctrl+F3 and the menu item open frm_Importar_Pre_Venda; the pre-sale's code is typed and its two
+    ' items are sold on a new receipt that keeps the pre-sale's code.
     <Fact>
-    Public Sub PreVenda_CtrlF3_ImportaOsDoisItens()
-        Dim Textos = Programa.Executar(AddressOf ImportarPreVenda)
-        Assert.Contains("Janela: frm_Importar_Pre_Venda", Textos)
-        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
-                     Textos.Where(Function(t) t.StartsWith("Item: ")))
+    Public Sub PreVenda_CtrlF3EMenu_ImportamOsDoisItens()
+        For Each Acao As Programa.AcaoLogon In New Programa.AcaoLogon() {AddressOf ImportarPreVenda, AddressOf ImportarPreVendaPeloMenu}
+            Dim Textos = Programa.Executar(Acao)
+            Assert.Contains("Janela: frm_Importar_Pre_Venda", Textos)
+            Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
+                         Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Next
     End Sub
 
     ' A quote (DAV) of the same two items.
@@ -171,7 +186,15 @@ Public Class DocumentosTests
         Return Codigo
     End Function
 
+    Private Shared Sub ImportarDavOsPeloMenu(Logon As Form)
+        ImportarDavOs(Logon, True)
+    End Sub
+
     Private Shared Sub ImportarDavOs(Logon As Form)
+        ImportarDavOs(Logon, False)
+    End Sub
+
+    Private Shared Sub ImportarDavOs(Logon As Form, Pelo_Menu As Boolean)
         Dim Codigo = OrdemServico()
         Try
             Dim Principal = Programa.Principal()
@@ -181,7 +204,7 @@ Public Class DocumentosTests
             Tipo.Assembly.GetType("prj_PDV.Variaveis").GetField("Ds_Pesquisa_Produto").SetValue(Nothing, "2")
             Tipo.GetMethod("DefinirLabelPesquisa", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal, Nothing)
             Responder("frm_Importar_DAV_OS", Codigo)
-            Tecla(Principal, Keys.Control Or Keys.F9)
+            If Pelo_Menu Then Menu(Principal, "mnu_Fiscal_AbrirDAVOS") Else Tecla(Principal, Keys.Control Or Keys.F9)
             AnotarCupom(Principal, "CD_DAV_OS = " & Codigo)
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = " & Codigo)
@@ -189,13 +212,16 @@ Public Class DocumentosTests
         End Try
     End Sub
 
-    ' Ctrl+F9 opens frm_Importar_DAV_OS; the order's two items are sold on a receipt that keeps its code.
+    ' Ctrl+F9 and the menu item open frm_Importar_DAV_OS; the order's two items are sold on a receipt
+    ' that keeps its code.
     <Fact>
-    Public Sub DavOs_CtrlF9_ImportaOsDoisItens()
-        Dim Textos = Programa.Executar(AddressOf ImportarDavOs)
-        Assert.Contains("Janela: frm_Importar_DAV_OS", Textos)
-        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
-                     Textos.Where(Function(t) t.StartsWith("Item: ")))
+    Public Sub DavOs_CtrlF9EMenu_ImportamOsDoisItens()
+        For Each Acao As Programa.AcaoLogon In New Programa.AcaoLogon() {AddressOf ImportarDavOs, AddressOf ImportarDavOsPeloMenu}
+            Dim Textos = Programa.Executar(Acao)
+            Assert.Contains("Janela: frm_Importar_DAV_OS", Textos)
+            Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
+                         Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Next
     End Sub
 
     ' A window closed as its user closes it. A window shown modally closes under .NET without
