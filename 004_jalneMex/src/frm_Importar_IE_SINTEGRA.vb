@@ -64,7 +64,7 @@ Public Class frm_Importar_IE_SINTEGRA
         Try
 
             Carrega_Imagens()
-            dgv_Pesquisa.DataSource = ""
+            dgv_Pesquisa.DataSource = Nothing
             Alinha_Header()
 
         Catch ex As Exception
@@ -536,7 +536,7 @@ Public Class frm_Importar_IE_SINTEGRA
         Ds_CD_Encontradas = "("
         Nr_Quantidade_CD_Encontradas = 0
         txt_out.Clear()
-        dgv_Pesquisa.DataSource = ""
+        dgv_Pesquisa.DataSource = Nothing
         UF = cmb_UF.SelectedItem.ToString
         ProgressBar.Value = 0
 
@@ -1774,10 +1774,10 @@ Public Class frm_Importar_IE_SINTEGRA
 
             dgv_Pesquisa.Columns("CD_ENTIDADE").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
             dgv_Pesquisa.Columns("X_ATIVO").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
-            dgv_Pesquisa.Columns("NR_CPFCNPJ").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
+            dgv_Pesquisa.Columns("Nr_CPFCNPJ").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
             dgv_Pesquisa.Columns("DS_CIDADE").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
             dgv_Pesquisa.Columns("DS_UF").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
-            dgv_Pesquisa.Columns("NR_IE").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
+            dgv_Pesquisa.Columns("Nr_IE").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
             dgv_Pesquisa.Columns("DS_COMENTARIO").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
             dgv_Pesquisa.Columns("DS_ENTIDADE").HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
             dgv_Pesquisa.AutoGenerateColumns = False
