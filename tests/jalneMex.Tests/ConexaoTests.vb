@@ -85,4 +85,29 @@ Public Class ConexaoTests
         Executar("DELETE FROM DBO.TBL_ENDERECO_CIDADES WHERE CD_CIDADE = ?", 1100205)
     End Sub
 
+    ' The IBPT table: each NCM line (tipo 0) sets the approximate tax rate of the products of that
+    ' NCM to its national federal, state and municipal rates summed; a service line (tipo 1) of the
+    ' same code changes nothing.
+    <Fact>
+    Public Sub ImportarIbpt_SomaAsAliquotasNosProdutosDoNcm()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_IBPT", "01/11/2026 a 30/11/2026")
+        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_ibpt.csv")
+        IO.File.WriteAllLines(arquivo, {"codigo;ex;tipo;descricao;nacionalfederal;importadosfederal;estadual;municipal;vigenciainicio",
+                                        "21069090;;0;PREPARACOES ALIMENTICIAS;13,45;15,00;18,00;0,00;01/01/2026",
+                                        "21069090;;1;SERVICO;1,00;1,00;1,00;1,00;01/01/2026"}, Text.Encoding.GetEncoding("ISO-8859-1"))
+        Using New FechaMensagens
+            sessao.Conectar()
+            Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+            Assert.Equal("frm_Importar_IBPT", tela.Name)
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+            Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+            tela.Close()
+            sessao.frm_Pai_Principal.Close()
+        End Using
+        Dim aliquotas = Variaveis.CnBanco.Execute("SELECT MIN(AL_TRIBUTOS_NF) AS MENOR, MAX(AL_TRIBUTOS_NF) AS MAIOR FROM DBO.TBL_MATERIAIS WHERE CD_NCM = '21069090'")
+        Assert.Equal(31.45D, CDec(aliquotas.Fields("MENOR").Value))
+        Assert.Equal(31.45D, CDec(aliquotas.Fields("MAIOR").Value))
+        Executar("UPDATE DBO.TBL_MATERIAIS SET AL_TRIBUTOS_NF = 0 WHERE CD_NCM = ?", "21069090")
+    End Sub
+
 End Class
