@@ -43,8 +43,9 @@ Module Programa
         End With
 
         ' The MDI parent: the host's status bar, progress bar, spinner, error provider and menu images
-        ' (blank here: the host's own images are not in this repository).
-        Dim pai As New Form With {.IsMdiContainer = True, .Text = "jalneMex - " & sessao.Tag_Exportacao, .WindowState = FormWindowState.Maximized}
+        ' (blank here: the host's own images are not in this repository). It takes the whole screen
+        ' also where no window manager maximizes it (Xvfb).
+        Dim pai As New Form With {.IsMdiContainer = True, .Text = "jalneMex - " & sessao.Tag_Exportacao, .StartPosition = FormStartPosition.Manual, .Bounds = Screen.PrimaryScreen.WorkingArea, .WindowState = FormWindowState.Maximized}
         Dim status As New ToolStripStatusLabel("Pronto.")
         sessao.Loading_Principal = New MRG.Controls.UI.LoadingCircleToolStripMenuItem
         sessao.sta_Menu_Principal.Items.AddRange({status, sessao.Loading_Principal})
