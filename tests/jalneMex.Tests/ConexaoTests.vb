@@ -110,4 +110,71 @@ Public Class ConexaoTests
         Executar("UPDATE DBO.TBL_MATERIAIS SET AL_TRIBUTOS_NF = 0 WHERE CD_NCM = ?", "21069090")
     End Sub
 
+    ' Nota Fiscal Paulista: the period's issued billing notes of the customer, searched on the
+    ' screen and confirmed, go to the file as the note (20), its products (30), totals (40),
+    ' transport (50) and instalments (60), with the count of each record at the end (90); the
+    ' recipient's country is its state's.
+    <Fact>
+    Public Sub ExportarNotaPaulista_GravaANotaEmitidaComProdutosEParcelas()
+        Dim sessao = ConexaoTests.Sessao("frm_Exportar_Nota_Paulista", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS WHERE CD_LANCAMENTO = ?", 9192)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9192)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9192)
+                         Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9192)
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9192)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_IE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE) VALUES (?, 'CLIENTE NFP', '12.345.678/0001-95', '111.222.333.444', 'RUA B', '20', 'CENTRO', '01002-000', 3550308)", 9192)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, NR_SERIE_DANFE) VALUES (1, 1, ?, '1')", 9192)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_SERIE_NF, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, CD_FRETE, VL_PRODUTOS, VL_BASE_ICMS, VL_ICMS, VL_TOTAL) VALUES (?, 1, 1, ?, ?, 2, '2026-11-10', 192, 9, 150, 150, 27, 150)", 9192, 9192, 9192)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, DS_CFOP, DS_NATUREZA, DS_SITTRIBUTARIA, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, AL_ICMS, AL_IPI, VL_IPI) VALUES (?, 1, 1, 'PRODUTO PADRAO', 'UN', '5.102', 'VENDA', '00', 3, 50, 150, 18, 0, 0)", 9192)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_PARCELAS (CD_LANCAMENTO, CD_ITEM, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (?, 1, 1, '2026-12-10', 150)", 9192)
+        Dim pasta = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_nfp")
+        If IO.Directory.Exists(pasta) Then IO.Directory.Delete(pasta, True)
+        IO.Directory.CreateDirectory(pasta)
+
+        ' The screen asks to confirm the file: answered Yes.
+        Dim mensagens As New List(Of String)
+        Dim respostas As New Timer With {.Interval = 50}
+        AddHandler respostas.Tick, Sub()
+                                       For Each janela As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                           If janela.Modal Then
+                                               mensagens.Add(CStr(janela.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(janela)))
+                                               janela.DialogResult = DialogResult.Yes
+                                           End If
+                                       Next
+                                   End Sub
+        respostas.Start()
+        Try
+            sessao.Conectar()
+            Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+            Assert.Equal("frm_Exportar_Nota_Paulista", tela.Name)
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/11/2026"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/11/2026"
+            Campo(Of TextBox)(tela, "txt_Entidade").Text = "9192"
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+            Dim barra = Campo(Of ToolStrip)(tela, "bar_Menu")
+            barra.Items("btn_Pesquisar").PerformClick()
+            Assert.Equal(1, Campo(Of DataGridView)(tela, "dgv_Nota").RowCount)
+            barra.Items("btn_Executar").PerformClick()
+            tela.Close()
+            sessao.frm_Pai_Principal.Close()
+        Finally
+            respostas.Dispose()
+            limpar()
+        End Try
+
+        Assert.Contains(mensagens, Function(texto) texto IsNot Nothing AndAlso texto.StartsWith("Nota Fiscais Geradas com Sucesso!"))
+        Dim linhas = IO.File.ReadAllLines(IO.Directory.GetFiles(pasta).Single())
+        Assert.Equal("10|1,00|11222333000181|01/11/2026|30/11/2026", linhas(0))
+        Assert.StartsWith("20|I||VENDA|1|192|10/11/2026 00:00:00||1|5102|||12345678000195|CLIENTE NFP|RUA B|20||CENTRO|SAO PAULO|SP|01002000|BRASIL||111222333444", linhas(1))
+        Assert.StartsWith("30|1|PRODUTO PADRAO|21069090|UN|3,0000|50,0000|", linhas(2))
+        Assert.StartsWith("40|", linhas(3))
+        Assert.StartsWith("50|9|", linhas(4))
+        Assert.StartsWith("60|Nro: 1 Venc.: 10/12/2026", linhas(5))
+        Assert.Equal("90|00001|00001|00001|00001|00001", linhas(6))
+    End Sub
+
 End Class
