@@ -177,4 +177,39 @@ Public Class ConexaoTests
         Assert.Equal("90|00001|00001|00001|00001|00001", linhas(6))
     End Sub
 
+    ' The city hall's return of the RPS (São Paulo's own module, the branch's): each line's NFS-e
+    ' number (field 6) and verification code (field 3) go onto the billing note of that number and
+    ' series, whose NFS-e status becomes 4; the header line is passed over.
+    <Fact>
+    Public Sub ImportarRetornoRps_GravaNumeroEVerificacaoNaNota()
+        Dim sessao = ConexaoTests.Sessao("frmImportarRetornoRpsNFSe", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9193)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_SERIE, NR_DOCUMENTO, DT_EMISSAO, VL_TOTAL) VALUES (?, 1, 1, ?, 193, '2026-11-12', 80)", 9193, 9193)
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET DS_SOFTWARE_NFSE = ? WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1", "PRÓPRIO DO MUNICÍPIO")
+        Try
+            Using New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Assert.Equal("frmImportarRetornoRpsNFSe", tela.Name)
+                Assert.Equal("PRÓPRIO DO MUNICÍPIO", Campo(Of ComboBox)(tela, "cmbModuloNFSe").SelectedItem)
+                Campo(Of TextBox)(tela, "txtSerie").Text = "9193"
+                Campo(Of TextBox)(tela, "txtCaminhoArquivo").Text = "retorno.csv"
+                tela.GetType().GetField("ArrayArquivo", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(tela,
+                    New String() {"Tipo;Data;Hora;Codigo de Verificacao;RPS;Serie;Numero da NFS-e", "1;12/11/2026;10:00;AB12-CD34;193;9193;193"})
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("Lancamento 9193 atualizado.", Campo(Of TreeView)(tela, "TreeView").Nodes(0).Text)
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim nota = Variaveis.CnBanco.Execute("SELECT DS_VERIFICACAO_NFSE, NR_NUMERO_NFSE, CD_STATUS_NFSE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = 9193")
+            Assert.Equal("AB12-CD34", nota.Fields("DS_VERIFICACAO_NFSE").Value)
+            Assert.Equal(193, CInt(nota.Fields("NR_NUMERO_NFSE").Value))
+            Assert.Equal(4, CInt(nota.Fields("CD_STATUS_NFSE").Value))
+        Finally
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET DS_SOFTWARE_NFSE = NULL WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9193)
+        End Try
+    End Sub
+
 End Class
