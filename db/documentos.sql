@@ -554,7 +554,6 @@ VALUES (1, 1, 'VENDA DE MERCADORIA', 2, 0, 20, 1, false, false, false, false, fa
 -- TMP_NFE_DANFE*): the note with its branch as issuer, its customer and carrier, its SPED message
 -- and its services' ISS; what no table holds (logo, barcode text, protocol date, ANTT, trailers,
 -- the selective tax and the reform's bases) is empty.
-CREATE VIEW SEL_NFE_FATURAMENTO_CABECALHO AS SELECT b.* FROM TBL_NOTAS_FATURAMENTO b;
 CREATE VIEW SRE_NFE_FATURAMENTO_DANFE AS
 SELECT N.CD_LANCAMENTO, N.CD_STATUS_NFE_RETORNO, N.NR_TIPO_NFE,
   (SELECT S.NR_SERIE_DANFE FROM TBL_EMPRESAS_FILIAIS_SERIE_NOTAS S WHERE S.CD_EMPRESA = N.CD_EMPRESA AND S.CD_FILIAL = N.CD_FILIAL AND S.CD_SERIE = N.CD_SERIE_NF) AS NR_SERIE_DANFE,
