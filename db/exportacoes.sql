@@ -1104,3 +1104,25 @@ SELECT n.*, e.DS_ENTIDADE AS DS_FORNECEDOR, u.DS_LOGIN
 FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA n
 LEFT JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_FORNECEDOR
 LEFT JOIN TBL_USUARIOS u ON u.CD_CODUSUARIO = n.CD_USUARIO;
+
+-- frm_Exportar_Outros' "INVENTÁRIO" (15): each material's position at the date, the unit value
+-- of its last purchase in the cost history (origin 1), and the run's rows with the material's
+-- NCM; no column holds an ownership indicator, so the file writes "1" (own stock in own hands).
+ALTER TABLE TBL_MATERIAIS_KARDEX_CUSTO ADD COLUMN IF NOT EXISTS VL_UNITARIO numeric(18,4);
+CREATE VIEW SRE_TMP_INVENTARIO AS
+SELECT t.*, NULL::integer AS NR_INDICADOR_PROPRIEDADE, m.CD_NCM
+FROM TMP_INVENTARIO t LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = t.CD_MATERIAL;
+
+-- The CFOP register (the DOW and Pegasus movements read a CFOP's short nature; frm_Importar_Mivorio_Box
+-- copies it from the accounting office's database).
+CREATE TABLE TBL_CFOP (
+  CD_CFOP integer PRIMARY KEY, DS_CFOP_DENTRO varchar, DS_CFOP_FORA varchar, DS_NATUREZA_OPERACAO varchar,
+  DS_NATUREZA_RESUMIDA varchar, DS_OBS varchar, CD_USUARIO integer, CD_USUARIOAT integer, DT_ATUALIZACAO timestamp
+);
+
+-- "OBTENÇÃO DE CRÉDITOS TRIBUTÁRIOS" (DCPA1/DCPA2, 29): the export note's month of competence and
+-- the currency's Central Bank code.
+ALTER TABLE TBL_NOTAS_FATURAMENTO ADD COLUMN IF NOT EXISTS DT_COMPETENCIA timestamp;
+ALTER TABLE TBL_FINANCEIRO_MOEDAS ADD COLUMN IF NOT EXISTS CD_MOEDA_BANCO_CENTRAL varchar;
+-- T-SQL's LEFT of a number reads the number's text (DCPA2's destination country).
+CREATE FUNCTION "left"(integer, integer) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT left($1::text, $2)';

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Windows.Forms
+Imports System.Xml.Linq
 Imports jalneMex
 
 ' frm_Exportar_Outros' product files of company 1, branch 1, run as a user runs them: the screen,
@@ -105,6 +106,197 @@ Public Class OutrosTests
                       "A;9932;SITIO 993;1;12345678909; ;ESTRADA DOIS;200;;RURAL;SP;SAO PAULO;01002-000;11;55556666;S; ;ISENTO;;;3550308;"},
                      File.ReadAllLines(Path.Combine(pasta, "Clientes.txt")))
         Assert.Equal({"B;9931;40,0000;18,7500;25,9000;ARROZ 993;10.063.021;", "B;9932;12,0000;6,0000;8,5000;FEIJAO 993;;"}, File.ReadAllLines(Path.Combine(pasta, "Produtos.txt")))
+    End Sub
+
+    ' The branch the next run is for.
+    Private Filial As String = "1"
+
+    ' Opens the screen as the user does, picks the file type (and the options ticked), fills the
+    ' folder, company 1, the branch and the period, and runs it; answers what it shows.
+    Private Sub Gerar(tipo As Integer, pasta As String, dataInicial As String, dataFinal As String, ParamArray opcoes() As Integer)
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Empresa = 1
+        Variaveis.Codigo_Filial = 1
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Directory.CreateDirectory(pasta)
+        Using New FechaMensagens
+            Dim tela As New frm_Exportar_Outros
+            tela.Show()
+            Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = tipo
+            For Each opcao In opcoes
+                Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(opcao, True)
+            Next
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = Filial
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = dataInicial
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = dataFinal
+            Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+            tela.Close()
+            tela.Dispose()
+        End Using
+    End Sub
+
+    ' Two products of a brand named DOW with their stock, kardex and last purchase's cost, and a
+    ' price table of both; two sales notes of March 2028 to two clients, one an export note.
+    Private Sub ProdutosENotasDeMarco()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        For Each tabela In {"TBL_NOTAS_FATURAMENTO_ITENS", "TBL_NOTAS_FATURAMENTO_EXPORTACAO", "TBL_NOTAS_FATURAMENTO"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98001, 98002)")
+        Next
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98001")
+        For Each tabela In {"TBL_MATERIAIS_ESTOQUE", "TBL_MATERIAIS_KARDEX_ESTOQUE", "TBL_MATERIAIS_KARDEX_CUSTO", "TBL_TABELA_PRECOS_ITENS", "TBL_MATERIAIS"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_MATERIAL IN (98001, 98002)")
+        Next
+        Executar("DELETE FROM DBO.TBL_TABELA_PRECOS WHERE CD_TABELA_PRECO = 98001")
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_MARCA WHERE CD_MARCA = 98001")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (98011, 98012)")
+        Executar("DELETE FROM DBO.TBL_CFOP WHERE CD_CFOP = 98001")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, NR_RG, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, DT_CADASTRO, X_CLIENTE) VALUES " &
+                 "(98011, 'AGROPECUARIA 980', 'AGRO 980', '44.555.666/0001-07', '111.222.333.444', NULL, 'RUA UM', '10', 'CENTRO', '01001-000', 3550308, '2027-05-04', true), " &
+                 "(98012, 'JOSE 980', 'SITIO 980', '123.456.789-09', 'ISENTO', '12.345.678-9', 'ESTRADA DOIS', '200', 'RURAL', '01002-000', 3550308, '2027-06-07', true)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_MARCA (CD_MARCA, DS_MARCA, X_ATIVO) VALUES (98001, 'DOW AGRO', true)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, CD_MARCA, CD_NCM, VL_VENDA, X_ATIVO, X_SERVICO) VALUES " &
+                 "(98001, 'HERBICIDA 980', 1, 1, 98001, '38089329', 120, true, false), (98002, 'FUNGICIDA 980', 1, 1, 98001, '38089219', 80, true, false)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 98001, 30, 90), (1, 1, 98002, 12, 50)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, DT_LANCAMENTO, NR_SALDO) VALUES " &
+                 "(98001, 1, 1, 98001, 1, '2028-02-10', 25), (98002, 1, 1, 98002, 1, '2028-02-11', 10), (98003, 1, 1, 98002, 1, '2028-04-02', 14)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_CUSTO (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, DT_LANCAMENTO, VL_CUSTO_MEDIO, VL_UNITARIO) VALUES " &
+                 "(98001, 1, 1, 98001, 1, '2028-02-10', 88, 87.5), (98002, 1, 1, 98002, 1, '2028-02-11', 49, 48.25)")
+        Executar("INSERT INTO DBO.TBL_TABELA_PRECOS (CD_TABELA_PRECO, CD_EMPRESA, CD_FILIAL, DS_TABELA_PRECO) VALUES (98001, 1, 1, 'ATACADO 980')")
+        Executar("INSERT INTO DBO.TBL_TABELA_PRECOS_ITENS (CD_TABELA_PRECO, CD_MATERIAL, CD_FORMA_PAGAMENTO, VL_UNITARIO) VALUES (98001, 98001, 1, 115.5), (98001, 98002, 1, 76)")
+        Executar("INSERT INTO DBO.TBL_CFOP (CD_CFOP, DS_CFOP_DENTRO, DS_CFOP_FORA, DS_NATUREZA_RESUMIDA) VALUES (98001, '5102', '6102', 'VENDA 980')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_ENTIDADE, CD_FORMA_PAGAMENTO, CD_SERIE, CD_SERIE_NF, CD_STATUS, NR_DOCUMENTO, " &
+                 "DT_EMISSAO, DT_CADASTRO, DT_COMPETENCIA, VL_PRODUTOS, VL_TOTAL) VALUES " &
+                 "(98001, 1, 1, 98011, 98011, 1, 1, 1, 2, 9801, '2028-03-05', '2028-03-05', '2028-03-01', 1200, 1200), " &
+                 "(98002, 1, 1, 98012, 98012, 1, 1, 1, 2, 9802, '2028-03-06', '2028-03-06', '2028-03-01', 640, 640)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_CFOP, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES " &
+                 "(98001, 1, 98001, '7101', 'UN', 10, 120, 1200), (98002, 1, 98002, '6102', 'UN', 8, 80, 640)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_EXPORTACAO (CD_LANCAMENTO, CD_MOEDA, CD_PAIS_DESTINO, NR_REGISTRO_EXPORTACAO, NR_DECLARACAO, DT_CONHECIMENTO_EMBARQUE, VL_MERCADORIAS) VALUES " &
+                 "(98001, 1, 1589, '2800012345', '2800098765', '2028-03-08', 1200)")
+        Executar("UPDATE DBO.TBL_FINANCEIRO_MOEDAS SET CD_MOEDA_BANCO_CENTRAL = '790' WHERE CD_MOEDA = 1")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, DT_EMISSAO) VALUES (98001, 1, 1, 98012, '2028-03-07')")
+    End Sub
+
+    ' "ENTIDADES - NFE" (10): the entities of the period's sales and other notes, once each, in
+    ' yyMMdd_Q.txt: code, name, trade name, J with the IE or F with the RG, the document, the
+    ' registration date, the address with its number, district, CEP, city and state.
+    <Fact>
+    Public Sub EntidadesNFe_GravaCadaEntidadeDasNotasDoPeriodo()
+        ProdutosENotasDeMarco()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_entidades")
+        Gerar(10, pasta, "01/03/2028", "31/03/2028")
+
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, Now.ToString("yyMMdd") & "_Q.txt")).Where(Function(l) l.Contains(" 980")).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray()
+        Assert.Equal({"   98011" & "AGROPECUARIA 980".PadLeft(42) & "AGRO 980".PadLeft(39) & "J" & "44555666000107".PadLeft(19) & "111222333444".PadLeft(26) & "04/05/2027" & "1" &
+                      "RUA UM0010".PadLeft(40) & "CENTRO".PadLeft(30) & "01001000" & "SAO PAULO".PadLeft(25) & "SP",
+                      "   98012" & "JOSE 980".PadLeft(42) & "SITIO 980".PadLeft(39) & "F" & "12345678909".PadLeft(19) & "123456789".PadLeft(26) & "07/06/2027" & "1" &
+                      "ESTRADA DOIS0200".PadLeft(40) & "RURAL".PadLeft(30) & "01002000" & "SAO PAULO".PadLeft(25) & "SP"}, linhas)
+    End Sub
+
+    ' "TABELA DE PREÇOS" (14): a TB line per item of each price table: table, product, unit,
+    ' payment form and price.
+    <Fact>
+    Public Sub TabelaDePrecos_GravaCadaItemDaTabela()
+        ProdutosENotasDeMarco()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_tabela")
+        Gerar(14, pasta, "01/03/2028", "31/03/2028")
+
+        Assert.Equal({"TB;98001;ATACADO 980;98001;HERBICIDA 980;UN;DINHEIRO;115,50;", "TB;98001;ATACADO 980;98002;FUNGICIDA 980;UN;DINHEIRO;76,00;"},
+                     File.ReadAllLines(Path.Combine(pasta, "TabelaPreco.txt")).Where(Function(l) l.StartsWith("TB;98001;")).ToArray())
+    End Sub
+
+    ' "INVENTÁRIO" (15): each product's kardex balance on the initial date (a later entry left
+    ' out) at its last purchase's unit value, the total, name, group, NCM, unit and group's name;
+    ' the stock of a branch of their own (98), as a product of another test with no group stops
+    ' the file.
+    <Fact>
+    Public Sub Inventario_GravaAPosicaoDeCadaProdutoNaData()
+        ProdutosENotasDeMarco()
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 98, 98001, 30), (1, 98, 98002, 12)")
+        Executar("UPDATE DBO.TBL_MATERIAIS_KARDEX_ESTOQUE SET CD_FILIAL = 98 WHERE CD_MATERIAL IN (98001, 98002)")
+        Executar("UPDATE DBO.TBL_MATERIAIS_KARDEX_CUSTO SET CD_FILIAL = 98 WHERE CD_MATERIAL IN (98001, 98002)")
+        Filial = "98"
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_inventario")
+        Gerar(15, pasta, "01/03/2028", "31/03/2028")
+
+        Dim Linha = Function(codigo As String, quantidade As String, unitario As String, total As String, nome As String, ncm As String)
+                        Return "01032028" & "0328" & "0328" & codigo.PadRight(20) & "1" & Space(36) & quantidade.PadLeft(21) & unitario.PadLeft(17) & total.PadLeft(17) &
+                               Space(77) & nome.PadRight(80) & "0001" & ncm.PadRight(10) & Space(30) & "UN " & "GERAL".PadRight(30)
+                    End Function
+        Assert.Equal({Linha("98001", "25.000000", "87.5000", "2187.50", "HERBICIDA 980", "38089329"), Linha("98002", "10.000000", "48.2500", "482.50", "FUNGICIDA 980", "38089219")},
+                     File.ReadAllLines(Path.Combine(pasta, "Inventario.txt")).Where(Function(l) l.Contains(" 980 ")).ToArray())
+    End Sub
+
+    ' "DOW" (24): the stock file of the brand's products at the final date (their kardex
+    ' balance) and the movement file of the period's sales notes of them, with the client, the
+    ' CFOP's nature, quantity and values.
+    <Fact>
+    Public Sub Dow_GravaEstoqueEMovimentacaoDosProdutosDaMarca()
+        ProdutosENotasDeMarco()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_dow")
+        Gerar(24, pasta, "01/03/2028", "31/03/2028", 0, 1)
+
+        Dim ns As XNamespace = "urn:das-edi-schema"
+        Dim estoque = XDocument.Load(Path.Combine(pasta, "EstoqueDow.xml")).Descendants(ns + "Produto_Estoque").
+            Select(Function(p) p.Element(ns + "Codigo_Produto_Estoque").Value & ";" & p.Element(ns + "Quantidade_Comercial_Estoque").Value).Where(Function(p) p.StartsWith("9800")).OrderBy(Function(p) p).ToArray()
+        Assert.Equal({"98001;25.000", "98002;10.000"}, estoque)
+        Dim notas = XDocument.Load(Path.Combine(pasta, "MovimentacaoDow.xml")).Descendants(ns + "Nota").
+            Select(Function(n) String.Join(";", n.Descendants(ns + "Numero_NF").First().Value, n.Descendants(ns + "Data_Emissao_NF").First().Value, n.Descendants(ns + "RazaoSocial_Recebedor").First().Value,
+                                           n.Descendants(ns + "Codigo_Produto").First().Value, n.Descendants(ns + "Descricao_tipo_NF").First().Value, n.Descendants(ns + "Quantidade_Faturada").First().Value,
+                                           n.Descendants(ns + "Valor_Total").First().Value)).OrderBy(Function(n) n).ToArray()
+        Assert.Equal({"9801;2028-03-05;AGROPECUARIA 980;98001;;10.000;1200.00", "9802;2028-03-06;JOSE 980;98002;VENDA 980;8.000;640.00"}, notas)
+    End Sub
+
+    ' "OBTENÇÃO DE CRÉDITOS TRIBUTÁRIOS - NOTAS DE EXPORTAÇÃO" (29): DCPA1 lists the period's notes
+    ' with an export registration (the branch's CNPJ, competence, number, series, date, value,
+    ' registration); DCPA2 their shipping: client, destination country, declaration, date, value
+    ' and the currency's Central Bank code.
+    <Fact>
+    Public Sub CreditosTributarios_GravaAsNotasDeExportacaoDoPeriodo()
+        ProdutosENotasDeMarco()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_dcpa")
+        Gerar(29, pasta, "01/03/2028", "31/03/2028", 0, 1)
+
+        Assert.Equal({"11222333000181;202803; 9801;001;05/03/2028;1200,0000;     2800012345"}, File.ReadAllLines(Path.Combine(pasta, "DCPA1_3_2028.txt")))
+        Assert.Equal({"11222333000181;  2800012345;202803;" & "AGROPECUARIA 980".PadRight(115) & ";    158;     2800098765;08/03/2028;     1200,0000;    790"},
+                     File.ReadAllLines(Path.Combine(pasta, "DCPA2_3_2028.txt")))
+    End Sub
+
+    ' "CONTAS A RECEBER - FER" (28): the period's settlements of titles of bank returns (species
+    ' RO and RGR; a title of another species left out): a header, a line per instalment with its
+    ' date, value, reference, the client's sequence number, the FER document type and species,
+    ' and the trailer with the line count.
+    <Fact>
+    Public Sub ContasAReceberFer_GravaAsBaixasDosRetornosBancarios()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        For Each tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98001, 98002, 98003)")
+        Next
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_LANCAMENTO, DS_OBS, NR_DOCUMENTO, DS_REFERENTE, CD_TIPO_DOCUMENTO_FER, DS_ESPECIE) VALUES " &
+                 "(98001, 1, 1, 6, '2028-03-02', 'BOLETO 1', 501, '501/1', 7, 'RO'), (98002, 1, 1, 20, '2028-03-03', 'BOLETO 2', 502, '502/1', 12, 'RGR'), " &
+                 "(98003, 1, 1, 20, '2028-03-03', 'CHEQUE', 503, '503/1', 1, 'CH')")
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, CD_ITEM, DT_VENCIMENTO, VL_PARCELA) VALUES " &
+                 "(98001, 1, '2028-03-20', 350.5), (98002, 1, '2028-03-21', 1200), (98003, 1, '2028-03-21', 90)")
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS (CD_LANCAMENTO, CD_ITEM, CD_EMPRESA, DT_PAGAMENTO, VL_PAGAMENTO) VALUES " &
+                 "(98001, 1, 1, '2028-03-20', 350.5), (98002, 1, 1, '2028-03-22', 1200), (98003, 1, 1, '2028-03-22', 90)")
+        Executar("UPDATE DBO.TBL_ENTIDADES SET NR_SEQUENCIAL = CD_ENTIDADE + 4000 WHERE CD_ENTIDADE IN (6, 20)")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_fer")
+        Gerar(28, pasta, "01/03/2028", "31/03/2028")
+
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "ExportaçãoArquivoFER-01032028.txt"))
+        Assert.Equal(4, linhas.Length)
+        Assert.StartsWith("1     1ZFIO003         ", linhas(0))
+        ' The detail lines follow no order of their own: each is compared past its line number.
+        Assert.Equal({"02032028          350.50BRL            350.50BOLETO 1     501/1                              000004006       00000501/12028          202807RO ",
+                      "03032028         1200.00BRL           1200.00BOLETO 2     502/1                              000004020       00000502/12028          202812RGR"},
+                     linhas.Skip(1).Take(2).Select(Function(l) l.Substring(7)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
+        Assert.Equal({"2     2", "2     3", "3     4"}, linhas.Skip(1).Select(Function(l) l.Substring(0, 7)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
     End Sub
 
 End Class

@@ -7,7 +7,7 @@ Namespace Mivorio.Empresarial.Dominio.ObjetosDeValor.ExportacaoDados
         Public Property tipoOperacao As String
         Public Property numeroDocumento As String
         Public Property serieDocumento As String
-        Public Property dataEmissao As Date?
+        Public Property dataEmissao As Date
         Public Property naturezaOperacao As String
         Public Property descricaoCFOP As String
         Public Property formaPagamento As String
