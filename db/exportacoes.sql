@@ -1126,3 +1126,6 @@ ALTER TABLE TBL_NOTAS_FATURAMENTO ADD COLUMN IF NOT EXISTS DT_COMPETENCIA timest
 ALTER TABLE TBL_FINANCEIRO_MOEDAS ADD COLUMN IF NOT EXISTS CD_MOEDA_BANCO_CENTRAL varchar;
 -- T-SQL's LEFT of a number reads the number's text (DCPA2's destination country).
 CREATE FUNCTION "left"(integer, integer) RETURNS text LANGUAGE sql IMMUTABLE AS 'SELECT left($1::text, $2)';
+
+-- frm_Integracao_Mivorio_Tributario's "Inventário": the tax system's product group of a material group.
+ALTER TABLE TBL_MATERIAIS_GRUPO ADD COLUMN IF NOT EXISTS CD_GRUPO_MIVORIO_TRIBUTARIO integer;

@@ -248,4 +248,126 @@ Public Class MivorioTributarioTests
         Assert.Equal({"5102|18.00|90.00|90.00|16.20", "5405|0.00|30.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP ORDER BY CODIGOCFOP"))
     End Sub
 
+    ' The screen as the host opens it: its default instance (the integrations read its boxes
+    ' through it), with company 1, branch 1 and the period.
+    Private Shared Function Tela(dataInicial As String, dataFinal As String) As frm_Integracao_Mivorio_Tributario
+        Dim formas = GetType(frm_Integracao_Mivorio_Tributario).Assembly.GetType("jalneMex.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Dim resultado As frm_Integracao_Mivorio_Tributario = formas.GetType().GetProperty("frm_Integracao_Mivorio_Tributario").GetValue(formas)
+        Campo(Of TextBox)(resultado, "txt_Empresa").Text = "1"
+        Campo(Of TextBox)(resultado, "txt_Filial").Text = "1"
+        Campo(Of TextBox)(resultado, "txt_DtInicial").Text = dataInicial
+        Campo(Of TextBox)(resultado, "txt_DtFinal").Text = dataFinal
+        Return resultado
+    End Function
+
+    ' Runs the ticked import as Executar does once the tax system's period is open (the company's
+    ' export settings in place), answering the screen's questions.
+    Private Shared Sub Integrar(tela As frm_Integracao_Mivorio_Tributario, lista As String, item As String)
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_CONTA_CONTABIL_DETALHAMENTO) VALUES (1, false)")
+        Dim opcoes = Campo(Of CheckedListBox)(tela, lista)
+        opcoes.SetItemChecked(opcoes.Items.IndexOf(item), True)
+        Variaveis.cFirebird = New FirebirdSql.Data.FirebirdClient.FbConnection("")
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("ExecutarIntegracaoContabil", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
+        End Using
+    End Sub
+
+    ' "Histórico Contábil" imports the tax system's accounting histories (HISTORICOCTB) not yet in
+    ' TBL_CONTABIL_HISTORICO, each linked to its code, and counts the ones already there.
+    <Fact>
+    Public Sub ImportarHistoricos_GravaOsNovosEDesconsideraOsExistentes()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE HISTORICOCTB (CODIGOHISTCTB integer, DESCRHISTCTB varchar(100))"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO HISTORICOCTB VALUES (98101, 'PAGTO FORNECEDOR 981'), (98102, 'RECEBIMENTO 981'), (98103, 'JA EXISTE 981')"))
+        Executar("DELETE FROM DBO.TBL_CONTABIL_HISTORICO WHERE CD_HISTORICO IN (98101, 98102, 98103)")
+        Executar("INSERT INTO DBO.TBL_CONTABIL_HISTORICO (CD_HISTORICO, DS_HISTORICO) VALUES (98103, 'NOSSO 981')")
+        Dim integracao = Tela("01/03/2028", "31/03/2028")
+
+        Integrar(integracao, "ckd_Importacao", "Histórico Contábil")
+
+        Assert.Contains("Total de registros para importar: 3 registros. Adicionados: 2 registros. Desconsiderados (já existentes): 1 registros.", Campo(Of TreeView)(integracao, "TreeView").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        integracao.Close()
+        Dim historicos As New List(Of String)
+        Dim rs As New ADODB.Recordset
+        rs.Open("SELECT CD_HISTORICO, CD_HISTORICO_VINCULADO, DS_HISTORICO FROM DBO.TBL_CONTABIL_HISTORICO WHERE CD_HISTORICO IN (98101, 98102, 98103) ORDER BY CD_HISTORICO", Variaveis.CnBanco)
+        Do While Not rs.EOF
+            historicos.Add(rs.Fields("CD_HISTORICO").Value & "|" & rs.Fields("CD_HISTORICO_VINCULADO").Value & "|" & rs.Fields("DS_HISTORICO").Value)
+            rs.MoveNext()
+        Loop
+        Assert.Equal({"98101|98101|PAGTO FORNECEDOR 981", "98102|98102|RECEBIMENTO 981", "98103||NOSSO 981"}, historicos)
+    End Sub
+
+    ' "Plano de Contas" imports the tax system's accounts of the company (PLANOESPEC) that the
+    ' chart lacks, with classification, short name, balance nature (1 debit) and type.
+    <Fact>
+    Public Sub ImportarPlanoDeContas_GravaAsContasQueOPlanoNaoTem()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE CFGEMPRESAGEM (CODIGOEMPRESA integer, USAGRUPESSOAPADRAO integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PLANOESPEC (CODIGOEMPRESA integer, CONTACTB integer, DESCRCONTA varchar(60), CLASSIFCONTA varchar(30), APELIDOCONTA varchar(20), NATURSALDO varchar(1), TIPOCONTA varchar(1))"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOACONTACTB (CODIGOEMPRESA integer, CODIGOPESSOA integer, CONTACTBCLI integer, CONTACTBFOR integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20))"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO CFGEMPRESAGEM VALUES (1, 0)"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO PLANOESPEC VALUES (1, 98101, 'CAIXA 981', '1.1.1.01.981', 'CX981', '1', '1'), (1, 98102, 'FORNECEDORES 981', '2.1.1.01.981', NULL, '2', '0'), " &
+                                                 "(2, 98103, 'OUTRA EMPRESA 981', '1.1.1.02.981', NULL, '1', '1')"))
+        Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE CD_CONTA IN (98101, 98102, 98103)")
+        Dim integracao = Tela("01/03/2028", "31/03/2028")
+
+        Integrar(integracao, "ckd_Importacao", "Plano de Contas")
+        integracao.Close()
+
+        Dim contas As New List(Of String)
+        Dim rs As New ADODB.Recordset
+        rs.Open("SELECT CD_CONTA, CD_EMPRESA, DS_CONTA, DS_CLASSIFICACAO, DS_ABREVIACAO, NR_NATUREZA, X_TIPO FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE CD_CONTA IN (98101, 98102, 98103) ORDER BY CD_CONTA", Variaveis.CnBanco)
+        Do While Not rs.EOF
+            contas.Add(String.Join("|", Enumerable.Range(0, 7).Select(Function(i) Convert.ToString(rs.Fields(i).Value))))
+            rs.MoveNext()
+        Loop
+        Assert.Equal({"98101|1|CAIXA 981|1.1.1.01.981|CX981|D|True", "98102|1|FORNECEDORES 981|2.1.1.01.981||C|False"}, contas)
+    End Sub
+
+    ' "Inventário" sends each product of the branch with stock and cost at the final date (a
+    ' product without stock left out) to PRODUTO, with its NCM, unit and type, and its position to
+    ' LCTOINV (its date, the final month's first day, goes to PostgreSQL as month/day text, which
+    ' the tax connection reads day first, as the program's other dates: not compared).
+    <Fact>
+    Public Sub IntegrarInventario_GravaProdutosEPosicaoDoEstoque()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PRODUTO (CODIGOPRODUTO varchar(20), CODIGOEMPRESA integer, DESCRPRODUTO varchar(120), REFERENPRODUTO varchar(60), CODIGOGRUPOPRODUTO integer, " &
+            "CODIGONCM varchar(12), UNIDADEMEDIDA varchar(10), INDICADORTIPO integer, DACON integer, DNF integer, DATAATUALIZACAO timestamp, TIPOCREDITO varchar(12), TIPODEBITO varchar(12), " &
+            "CSTENTRADA integer, CSTSAIDA integer, DACONALIQPISENT numeric(8,4), DACONALIQCOFINSENT numeric(8,4), DACONALIQPISSAI numeric(8,4), DACONALIQCOFINSSAI numeric(8,4), " &
+            "DACONTIPORECEITA integer, DACONCODIGOESPEC integer, CODBARRA varchar(20), CSTCOFINSENTRADA integer, CSTCOFINSSAIDA integer, TIPODEBITOCOFINS varchar(12), " &
+            "TIPOCREDITOCOFINS varchar(12), CONTACTB integer, CONTACTBEFDDES integer, CONTACTBEFDREC integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOINV (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOPRODUTO varchar(20), DATAINVENT date, QTDEESTOQUE numeric(18,5), " &
+            "PRECOUNIT numeric(18,5), VALORICMS numeric(18,2), VALORPIS numeric(18,2), VALORCOFINS numeric(18,2), DATAHORALCTOINV timestamp, CODIGOUSUARIO integer, ORIGEMDADO integer, MOTIVOINVENTARIO integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOINVPROPRIEDADE (CODIGOEMPRESA integer, CODIGOESTAB integer, DATAINVENT date, CODIGOPRODUTO varchar(20), SEQ integer, " &
+            "PRECOUNIT numeric(18,5), INDICADORPROPRIEDADE integer, CODIGOPESSOAPART integer, CONTACTB integer, QUANTIDADE numeric(18,5), MOTIVOINVENTARIO integer)"))
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        For Each tabela In {"TBL_MATERIAIS_ESTOQUE", "TBL_MATERIAIS_KARDEX_ESTOQUE", "TBL_MATERIAIS_KARDEX_CUSTO", "TBL_MATERIAIS"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_MATERIAL IN (98101, 98102, 98103)")
+        Next
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, CD_NCM, CD_TIPO_ITEM, X_ATIVO) VALUES " &
+                 "(98101, 'ADUBO 981', 1, 1, '31052000', 0, true), (98102, 'SEMENTE 981', 1, 1, NULL, 0, true), (98103, 'SEM ESTOQUE 981', 1, 1, NULL, 0, true)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 98101, 40), (1, 1, 98102, 7), (1, 1, 98103, 0)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, NR_SALDO) VALUES " &
+                 "(98101, 1, 1, 98101, '2028-03-10', 40), (98102, 1, 1, 98102, '2028-03-12', 7), (98103, 1, 1, 98103, '2028-03-12', 0)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_CUSTO (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, VL_CUSTO_MEDIO) VALUES " &
+                 "(98101, 1, 1, 98101, '2028-03-10', 12.5), (98102, 1, 1, 98102, '2028-03-12', 3.25), (98103, 1, 1, 98103, '2028-03-12', 9)")
+        Dim integracao = Tela("01/03/2028", "31/03/2028")
+
+        ' The option's own routine, as Executar runs it for "Inventário" (Executar then closes the tax
+        ' database's connection, and its temporary tables with it).
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Inventario", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
+        End Using
+        integracao.Close()
+
+        Assert.Equal({"98101|ADUBO 981|3105.20.00|UN|0", "98102|SEMENTE 981||UN|0"},
+                     Linhas(banco, "SELECT CODIGOPRODUTO, DESCRPRODUTO, CODIGONCM, UNIDADEMEDIDA, INDICADORTIPO FROM PRODUTO WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+        Assert.Equal({"1|98101|40.00000|12.50000", "1|98102|7.00000|3.25000"},
+                     Linhas(banco, "SELECT CODIGOESTAB, CODIGOPRODUTO, QTDEESTOQUE, PRECOUNIT FROM LCTOINV WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+    End Sub
+
 End Class

@@ -65,11 +65,11 @@ Namespace nMivorio.IntegracaoContabil.Contabilidade.Interface
         Property Cd_Entidade As Integer?
         Property Ds_Conta As String
         Property Ds_Classificacao As String
-        Property Ds_Abreviacao As String
+        Property Ds_Abreviacao As Object
         Property Dt_Cadastro As Date
         Property Dt_Atualizacao As Date
         Property Nr_Nivel As Integer
-        Property Nr_CpfCnpj As String
+        Property Nr_CpfCnpj As Object
         Property Nr_Natureza As String
         Property X_Tipo As Boolean
         Property X_Ativo As Boolean
@@ -235,11 +235,11 @@ Namespace nMivorio.IntegracaoContabil.Contabilidade
         Public Property Cd_Entidade As Integer? Implements IPlanoDeContasQE.Cd_Entidade
         Public Property Ds_Conta As String Implements IPlanoDeContasQE.Ds_Conta
         Public Property Ds_Classificacao As String Implements IPlanoDeContasQE.Ds_Classificacao
-        Public Property Ds_Abreviacao As String Implements IPlanoDeContasQE.Ds_Abreviacao
+        Public Property Ds_Abreviacao As Object Implements IPlanoDeContasQE.Ds_Abreviacao
         Public Property Dt_Cadastro As Date Implements IPlanoDeContasQE.Dt_Cadastro
         Public Property Dt_Atualizacao As Date Implements IPlanoDeContasQE.Dt_Atualizacao
         Public Property Nr_Nivel As Integer Implements IPlanoDeContasQE.Nr_Nivel
-        Public Property Nr_CpfCnpj As String Implements IPlanoDeContasQE.Nr_CpfCnpj
+        Public Property Nr_CpfCnpj As Object Implements IPlanoDeContasQE.Nr_CpfCnpj
         Public Property Nr_Natureza As String Implements IPlanoDeContasQE.Nr_Natureza
         Public Property X_Tipo As Boolean Implements IPlanoDeContasQE.X_Tipo
         Public Property X_Ativo As Boolean Implements IPlanoDeContasQE.X_Ativo
