@@ -1129,3 +1129,12 @@ CREATE FUNCTION "left"(integer, integer) RETURNS text LANGUAGE sql IMMUTABLE AS 
 
 -- frm_Integracao_Mivorio_Tributario's "Inventário": the tax system's product group of a material group.
 ALTER TABLE TBL_MATERIAIS_GRUPO ADD COLUMN IF NOT EXISTS CD_GRUPO_MIVORIO_TRIBUTARIO integer;
+
+-- A purchase note's adjustments for the tax system's E111 (per operation code) and E113 (per
+-- item and product) records, as the sales and other notes keep theirs:
+-- frm_Integracao_Mivorio_Tributario's "Complementares E111 - E113".
+CREATE TABLE TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES (
+  CD_ENTRADA integer, CD_ITEM integer, CD_MATERIAL integer, CD_OPERACAO integer, CD_OPERACAO_FISCAL integer,
+  AL_COMPLEMENTAR numeric(18,4), VL_BASE_COMPLEMENTAR numeric(18,4), VL_COMPLEMENTAR numeric(18,4), DS_DESCRICAO_COMPLEMENTAR varchar,
+  CD_USUARIO integer, CD_USUARIOAT integer, DT_CADASTRO timestamp, DT_ATUALIZACAO timestamp
+);

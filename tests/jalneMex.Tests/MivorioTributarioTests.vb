@@ -370,4 +370,37 @@ Public Class MivorioTributarioTests
                      Linhas(banco, "SELECT CODIGOESTAB, CODIGOPRODUTO, QTDEESTOQUE, PRECOUNIT FROM LCTOINV WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
     End Sub
 
+    ' "Complementares E111 - E113": the adjustments of the period's issued notes, summed per
+    ' operation code, go to the state's E111 table (OUTRAOPERACAOICMS<UF>, branch SP), numbered
+    ' from 1 within each operation, dated on the final date. (Its E113 part unions the sales notes'
+    ' numeric series with the purchases' text series, which PostgreSQL refuses: it logs the error.)
+    <Fact>
+    Public Sub IntegrarComplementaresE111_SomaOsAjustesPorOperacao()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE OPERACAOFIS (CODIGOOPERACAOFIS integer)"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO OPERACAOFIS VALUES (51), (52)"))
+        banco.ExecutarComando(banco.CriarComando("DROP TABLE IF EXISTS public.outraoperacaoicmssp"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TABLE public.outraoperacaoicmssp (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOOPERACAOFIS integer, DATALCTOFIS date, SEQ integer, VALOROUTRAOPERACAOFIS numeric(18,2))"))
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_EMPRESA_MIVORIO = 1, CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, NR_DOCUMENTO, DT_EMISSAO) VALUES " &
+                 "(98101, 1, 1, 6, 2, 98101, '2028-05-05'), (98102, 1, 1, 6, 2, 98102, '2028-05-06'), (98103, 1, 1, 6, 2, 98103, '2028-06-01')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES (CD_LANCAMENTO, CD_ITEM, CD_OPERACAO, VL_COMPLEMENTAR) VALUES " &
+                 "(98101, 1, 51, 12.5), (98102, 1, 51, 7.25), (98102, 2, 52, 3), (98103, 1, 51, 100)")
+        Dim formas = GetType(frm_Integracao_Mivorio_Tributario).Assembly.GetType("jalneMex.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Dim principal = formas.GetType().GetProperty("frm_Principal").GetValue(formas)
+        DirectCast(principal.GetType().GetProperty("st_UF", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(principal), ToolStripStatusLabel).Text = "SP"
+        Dim integracao = Tela("01/05/2028", "31/05/2028")
+
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("IntegrarComplementaresE111E113", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
+        End Using
+        integracao.Close()
+
+        Dim e111 = Linhas(banco, "SELECT CODIGOEMPRESA, CODIGOESTAB, CODIGOOPERACAOFIS, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD'), SEQ, VALOROUTRAOPERACAOFIS FROM public.outraoperacaoicmssp ORDER BY CODIGOOPERACAOFIS")
+        banco.ExecutarComando(banco.CriarComando("DROP TABLE public.outraoperacaoicmssp"))
+        Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|3.00"}, e111)
+    End Sub
+
 End Class
