@@ -7,6 +7,9 @@ CREATE FUNCTION timestamp_ge_text(timestamp, text) RETURNS boolean LANGUAGE sql 
 CREATE FUNCTION timestamp_le_text(timestamp, text) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT $1 <= $2::timestamp';
 CREATE OPERATOR >= (LEFTARG = timestamp, RIGHTARG = text, FUNCTION = timestamp_ge_text);
 CREATE OPERATOR <= (LEFTARG = timestamp, RIGHTARG = text, FUNCTION = timestamp_le_text);
+-- A text compared with a number is the number it spells, as text = number in schema.sql (CD_TIPO_ITEM <= 6).
+CREATE FUNCTION text_int_le(text, integer) RETURNS boolean LANGUAGE sql IMMUTABLE STRICT AS 'SELECT COALESCE(NULLIF(btrim($1), ''''), ''0'')::numeric <= $2';
+CREATE OPERATOR <= (LEFTARG = text, RIGHTARG = integer, FUNCTION = text_int_le);
 
 -- frm_Exportar_Inventario types 3 and 4 (contas a pagar / a receber): each instalment with what
 -- was paid or received on it, and the entities' advances; the run's rows per user.
@@ -1138,3 +1141,17 @@ CREATE TABLE TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES (
   AL_COMPLEMENTAR numeric(18,4), VL_BASE_COMPLEMENTAR numeric(18,4), VL_COMPLEMENTAR numeric(18,4), DS_DESCRICAO_COMPLEMENTAR varchar,
   CD_USUARIO integer, CD_USUARIOAT integer, DT_CADASTRO timestamp, DT_ATUALIZACAO timestamp
 );
+
+-- frm_Integracao_Mivorio_Tributario's "Produção e Estoque - Estoque Escriturado" (block K200): the
+-- run's materials of the branch with their kardex balance at the final date (NR_ESTOQUE_POSICAO),
+-- which the view gives as the stock the tax system's K200 records.
+CREATE TABLE TMP_INVENTARIO_K200 (
+  CD_USUARIO integer, CD_EMPRESA integer, CD_FILIAL integer, CD_MATERIAL integer, CD_MARCA integer, DS_MARCA varchar,
+  DS_MATERIAL varchar, DS_UNIDADE varchar, DS_EMPRESA varchar, CD_GRUPO integer, DS_GRUPO varchar, CD_SUBGRUPO integer,
+  DS_SUBGRUPO varchar, NR_CNPJ_EMPRESA varchar, NR_IE_EMPRESA varchar, DS_FILIAL varchar, NR_CNPJ_FILIAL varchar,
+  NR_IE_FILIAL varchar, NR_ESTOQUE_ATUAL numeric(18,4), VL_CUSTO_MEDIO numeric(18,4), NR_ESTOQUE_POSICAO numeric(18,4)
+);
+CREATE VIEW SEL_EXPORTA_SPED_FISCAL_K200 AS
+SELECT t.CD_USUARIO, t.CD_EMPRESA, t.CD_FILIAL, t.CD_MATERIAL, t.CD_SUBGRUPO, m.CD_TIPO_ITEM, t.NR_ESTOQUE_POSICAO AS NR_ESTOQUE_DISPONIVEL,
+  (SELECT MIN(k.DT_LANCAMENTO) FROM TBL_MATERIAIS_KARDEX_ESTOQUE k WHERE k.CD_EMPRESA = t.CD_EMPRESA AND k.CD_FILIAL = t.CD_FILIAL AND k.CD_MATERIAL = t.CD_MATERIAL) AS DT_MOVKARDEX
+FROM TMP_INVENTARIO_K200 t JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = t.CD_MATERIAL;

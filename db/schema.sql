@@ -7805,7 +7805,7 @@ LEFT JOIN TBL_FINANCEIRO_FORMAS_PAGAMENTO fp ON fp.CD_FORMA_PAGAMENTO = c.CD_FOR
 -- SPED Fiscal inventory (block H and the inventory's 0200/0190): each material's stock of a
 -- branch with the material's brand, group, subgroup and unit and the company's and branch's
 -- names and documents, as GeracaoBlocoH, GeracaoBloco0 and frm_Exportar_SPED_Fiscal copy them
--- into TMP_INVENTARIO; and the cost history the inventory's unit values come from (its average
+-- into TMP_INVENTARIO (and the block K stock, from the material's first kardex movement on); and the cost history the inventory's unit values come from (its average
 -- cost, VL_CUSTO_MEDIO, the settings' default).
 CREATE VIEW SEL_MATERIAIS_ESTOQUE_SPEDFISCAL AS
 SELECT b.*, m.AL_ICMS_DENTRO_UF, m.CD_CEST, m.CD_CODBARRA, NULL::integer AS CD_EX, m.CD_GENERO, m.CD_IDENTIFICACAO, m.CD_NCM,
@@ -7813,7 +7813,8 @@ SELECT b.*, m.AL_ICMS_DENTRO_UF, m.CD_CEST, m.CD_CODBARRA, NULL::integer AS CD_E
   NULL::numeric(18,4) AS NR_ESTOQUE_POSICAO, NULL::integer AS NR_INDICADOR_PROPRIEDADE, NULL::numeric(18,4) AS VL_CUSTO_MEDIO_POSICAO,
   m.CD_MARCA, ma.DS_MARCA, sg.CD_GRUPO, g.DS_GRUPO, m.CD_SUBGRUPO, sg.DS_SUBGRUPO,
   em.DS_EMPRESA, ee.NR_CPFCNPJ AS NR_CNPJ_EMPRESA, ee.NR_IE AS NR_IE_EMPRESA,
-  f.DS_FILIAL, fe.NR_CPFCNPJ AS NR_CNPJ_FILIAL, fe.NR_IE AS NR_IE_FILIAL
+  f.DS_FILIAL, fe.NR_CPFCNPJ AS NR_CNPJ_FILIAL, fe.NR_IE AS NR_IE_FILIAL,
+  (SELECT MIN(k.DT_LANCAMENTO) FROM TBL_MATERIAIS_KARDEX_ESTOQUE k WHERE k.CD_EMPRESA = b.CD_EMPRESA AND k.CD_FILIAL = b.CD_FILIAL AND k.CD_MATERIAL = b.CD_MATERIAL) AS DT_MOVKARDEX
 FROM TBL_MATERIAIS_ESTOQUE b
 JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = b.CD_MATERIAL
 LEFT JOIN TBL_MATERIAIS_UNIDADE u ON u.CD_UNIDADE = m.CD_UNIDADE

@@ -7,9 +7,16 @@ Imports Mivorio.Empresarial.IntegracaoTributario
 ' frm_Integracao_Mivorio_Tributario runs it), with the tax system's tables as temporary tables of
 ' the same PostgreSQL database.
 Public Class MivorioTributarioTests
+    Implements IDisposable
 
     Public Sub New()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+    End Sub
+
+    ' Each test's connections end with it (the server's connections are few).
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Variaveis.CnBanco IsNot Nothing AndAlso Variaveis.CnBanco.State = 1 Then Variaveis.CnBanco.Close()
+        Variaveis.ConexaoBancoDadosFireBird?.FecharConexao()
     End Sub
 
     Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
@@ -248,6 +255,14 @@ Public Class MivorioTributarioTests
         Assert.Equal({"5102|18.00|90.00|90.00|16.20", "5405|0.00|30.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP ORDER BY CODIGOCFOP"))
     End Sub
 
+    ' The products a test adds, with their stock and kardex, removed (the till's stock file lists
+    ' every product of the branch).
+    Private Shared Sub RemoverMateriais(ParamArray codigos() As Integer)
+        For Each tabela In {"TBL_MATERIAIS_ESTOQUE", "TBL_MATERIAIS_KARDEX_ESTOQUE", "TBL_MATERIAIS_KARDEX_CUSTO", "TBL_MATERIAIS"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_MATERIAL IN (" & String.Join(", ", codigos) & ")")
+        Next
+    End Sub
+
     ' The screen as the host opens it: its default instance (the integrations read its boxes
     ' through it), with company 1, branch 1 and the period.
     Private Shared Function Tela(dataInicial As String, dataFinal As String) As frm_Integracao_Mivorio_Tributario
@@ -345,9 +360,7 @@ Public Class MivorioTributarioTests
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
-        For Each tabela In {"TBL_MATERIAIS_ESTOQUE", "TBL_MATERIAIS_KARDEX_ESTOQUE", "TBL_MATERIAIS_KARDEX_CUSTO", "TBL_MATERIAIS"}
-            Executar("DELETE FROM DBO." & tabela & " WHERE CD_MATERIAL IN (98101, 98102, 98103)")
-        Next
+        RemoverMateriais(98101, 98102, 98103)
         Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, CD_NCM, CD_TIPO_ITEM, X_ATIVO) VALUES " &
                  "(98101, 'ADUBO 981', 1, 1, '31052000', 0, true), (98102, 'SEMENTE 981', 1, 1, NULL, 0, true), (98103, 'SEM ESTOQUE 981', 1, 1, NULL, 0, true)")
         Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 98101, 40), (1, 1, 98102, 7), (1, 1, 98103, 0)")
@@ -368,6 +381,7 @@ Public Class MivorioTributarioTests
                      Linhas(banco, "SELECT CODIGOPRODUTO, DESCRPRODUTO, CODIGONCM, UNIDADEMEDIDA, INDICADORTIPO FROM PRODUTO WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
         Assert.Equal({"1|98101|40.00000|12.50000", "1|98102|7.00000|3.25000"},
                      Linhas(banco, "SELECT CODIGOESTAB, CODIGOPRODUTO, QTDEESTOQUE, PRECOUNIT FROM LCTOINV WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+        RemoverMateriais(98101, 98102, 98103)
     End Sub
 
     ' "Complementares E111 - E113": the adjustments of the period's issued notes, summed per
@@ -401,6 +415,38 @@ Public Class MivorioTributarioTests
         Dim e111 = Linhas(banco, "SELECT CODIGOEMPRESA, CODIGOESTAB, CODIGOOPERACAOFIS, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD'), SEQ, VALOROUTRAOPERACAOFIS FROM public.outraoperacaoicmssp ORDER BY CODIGOOPERACAOFIS")
         banco.ExecutarComando(banco.CriarComando("DROP TABLE public.outraoperacaoicmssp"))
         Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|3.00"}, e111)
+    End Sub
+
+    ' "Produção e Estoque - Estoque Escriturado" (block K200): each product of the branch of an
+    ' item type up to 06 moved by the final date (one of type 07, one first moved later, left out)
+    ' goes to SPEDFISK200 with its kardex balance at the final date, dated on it.
+    <Fact>
+    Public Sub BlocoKEstoqueEscriturado_GravaOSaldoDeCadaProdutoNaData()
+        Dim banco = Conectar()
+        ' The date as the tax system compares it with its text parameters (Firebird converts them).
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE SPEDFISK200 (CODIGOEMPRESA integer, DATALCTOFIS varchar(10), CODIGOPRODUTO varchar(20), INDICADORESTOQUE integer, SEQ integer, " &
+            "QUANTIDADE numeric(18,3), CODIGOESTAB integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PRODUTO (CODIGOPRODUTO varchar(20), CODIGOEMPRESA integer, DESCRPRODUTO varchar(120), REFERENPRODUTO varchar(60), " &
+            "CODIGOGRUPOPRODUTO integer, CODIGONCM varchar(12), UNIDADEMEDIDA varchar(10), INDICADORTIPO integer, DATAATUALIZACAO timestamp)"))
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        RemoverMateriais(98111, 98112, 98113, 98114)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, CD_TIPO_ITEM, X_ATIVO) VALUES " &
+                 "(98111, 'FARINHA 981', 1, 1, '01', true), (98112, 'PAO 981', 1, 1, '04', true), (98113, 'SERVICO 981', 1, 1, '09', true), (98114, 'NOVO 981', 1, 1, '00', true)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 98111, 90), (1, 1, 98112, 8), (1, 1, 98113, 1), (1, 1, 98114, 5)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, NR_SALDO) VALUES " &
+                 "(98111, 1, 1, 98111, '2028-07-02', 120), (98112, 1, 1, 98111, '2028-07-20', 70), (98113, 1, 1, 98112, '2028-07-03', 12), (98114, 1, 1, 98111, '2028-08-03', 90), " &
+                 "(98115, 1, 1, 98113, '2028-07-03', 1), (98116, 1, 1, 98114, '2028-08-05', 5)")
+        Dim integracao = Tela("01/07/2028", "31/07/2028")
+
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("BlocoK_Estoque_Escriturado", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
+        End Using
+        integracao.Close()
+
+        Assert.Equal({"1|2028-07-31|98111|0|1|70.000", "1|2028-07-31|98112|0|1|12.000"},
+                     Linhas(banco, "SELECT CODIGOEMPRESA, DATALCTOFIS, CODIGOPRODUTO, INDICADORESTOQUE, SEQ, QUANTIDADE FROM SPEDFISK200 WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+        RemoverMateriais(98111, 98112, 98113, 98114)
     End Sub
 
 End Class

@@ -6,9 +6,15 @@ Imports jalneMex
 ' frm_Exportar_Outros' product files of company 1, branch 1, run as a user runs them: the screen,
 ' the file type, Executar.
 Public Class OutrosTests
+    Implements IDisposable
 
     Public Sub New()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+    End Sub
+
+    ' Each test's connection ends with it (the server's connections are few).
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Variaveis.CnBanco IsNot Nothing AndAlso Variaveis.CnBanco.State = 1 Then Variaveis.CnBanco.Close()
     End Sub
 
     ' Two weighed products (a unit sold by weight, X_INTEIRA off) with their prices, one with a
@@ -114,8 +120,6 @@ Public Class OutrosTests
     ' Opens the screen as the user does, picks the file type (and the options ticked), fills the
     ' folder, company 1, the branch and the period, and runs it; answers what it shows.
     Private Sub Gerar(tipo As Integer, pasta As String, dataInicial As String, dataFinal As String, ParamArray opcoes() As Integer)
-        Variaveis.CnBanco = New ADODB.Connection
-        Variaveis.CnBanco.Open(Conexao)
         Variaveis.st_Status = New ToolStripStatusLabel
         Variaveis.ErrorProvider = New ErrorProvider
         Variaveis.Codigo_Empresa = 1
