@@ -114,8 +114,9 @@ Public Class OutrosTests
         Assert.Equal({"B;9931;40,0000;18,7500;25,9000;ARROZ 993;10.063.021;", "B;9932;12,0000;6,0000;8,5000;FEIJAO 993;;"}, File.ReadAllLines(Path.Combine(pasta, "Produtos.txt")))
     End Sub
 
-    ' The branch the next run is for.
+    ' The branch and the products (none: all) the next run is for.
     Private Filial As String = "1"
+    Private Produtos As String = ""
 
     ' Opens the screen as the user does, picks the file type (and the options ticked), fills the
     ' folder, company 1, the branch and the period, and runs it; answers what it shows.
@@ -136,6 +137,7 @@ Public Class OutrosTests
             Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
             Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
             Campo(Of TextBox)(tela, "txt_Filial").Text = Filial
+            Campo(Of TextBox)(tela, "txt_Produto").Text = Produtos
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = dataInicial
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = dataFinal
             Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
@@ -282,18 +284,23 @@ Public Class OutrosTests
         For Each tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
             Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98001, 98002, 98003)")
         Next
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (98021, 98022)")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_SEQUENCIAL, X_CLIENTE) VALUES (98021, 'CLIENTE FER 1', 4006, true), (98022, 'CLIENTE FER 2', 4020, true)")
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_LANCAMENTO, DS_OBS, NR_DOCUMENTO, DS_REFERENTE, CD_TIPO_DOCUMENTO_FER, DS_ESPECIE) VALUES " &
-                 "(98001, 1, 1, 6, '2028-03-02', 'BOLETO 1', 501, '501/1', 7, 'RO'), (98002, 1, 1, 20, '2028-03-03', 'BOLETO 2', 502, '502/1', 12, 'RGR'), " &
-                 "(98003, 1, 1, 20, '2028-03-03', 'CHEQUE', 503, '503/1', 1, 'CH')")
+                 "(98001, 1, 1, 98021, '2028-03-02', 'BOLETO 1', 501, '501/1', 7, 'RO'), (98002, 1, 1, 98022, '2028-03-03', 'BOLETO 2', 502, '502/1', 12, 'RGR'), " &
+                 "(98003, 1, 1, 98022, '2028-03-03', 'CHEQUE', 503, '503/1', 1, 'CH')")
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, CD_ITEM, DT_VENCIMENTO, VL_PARCELA) VALUES " &
                  "(98001, 1, '2028-03-20', 350.5), (98002, 1, '2028-03-21', 1200), (98003, 1, '2028-03-21', 90)")
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS (CD_LANCAMENTO, CD_ITEM, CD_EMPRESA, DT_PAGAMENTO, VL_PAGAMENTO) VALUES " &
                  "(98001, 1, 1, '2028-03-20', 350.5), (98002, 1, 1, '2028-03-22', 1200), (98003, 1, 1, '2028-03-22', 90)")
-        Executar("UPDATE DBO.TBL_ENTIDADES SET NR_SEQUENCIAL = CD_ENTIDADE + 4000 WHERE CD_ENTIDADE IN (6, 20)")
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_fer")
         Gerar(28, pasta, "01/03/2028", "31/03/2028")
 
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, "ExportaçãoArquivoFER-01032028.txt"))
+        ' The titles leave with the test (the till's receivables list every open title).
+        For Each tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98001, 98002, 98003)")
+        Next
         Assert.Equal(4, linhas.Length)
         Assert.StartsWith("1     1ZFIO003         ", linhas(0))
         ' The detail lines follow no order of their own: each is compared past its line number.
@@ -301,6 +308,40 @@ Public Class OutrosTests
                       "03032028         1200.00BRL           1200.00BOLETO 2     502/1                              000004020       00000502/12028          202812RGR"},
                      linhas.Skip(1).Take(2).Select(Function(l) l.Substring(7)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
         Assert.Equal({"2     2", "2     3", "3     4"}, linhas.Skip(1).Select(Function(l) l.Substring(0, 7)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
+    End Sub
+
+    ' "PEGASUS - MOVIMENTO ESTOQUE" (0): Estoque.txt, each product asked for with the branch's
+    ' stock, and Estoque_MV.txt, the period's movements of their documents: operation, branch,
+    ' CFOP, quantity, product, date, document, the entity's city, state and name, unit value and
+    ' document.
+    <Fact>
+    Public Sub Pegasus_GravaEstoqueEMovimentacaoDosProdutos()
+        ProdutosENotasDeMarco()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_pegasus")
+        Produtos = "98001;98002"
+        Gerar(0, pasta, "01/03/2028", "31/03/2028", 0, 1)
+
+        Assert.Equal({"00098001;0000030;HERBICIDA 980;1;'-';0000030;", "00098002;0000012;FUNGICIDA 980;1;'-';0000012;"}, File.ReadAllLines(Path.Combine(pasta, "Estoque.txt")))
+        Assert.Equal({"S;001;7101;00010;00098001;""20280305"";'-';00009801;SAO PAULO;SP;AGROPECUARIA 980;120.00;44.555.666/0001-07;N;",
+                      "S;001;6102;00008;00098002;""20280306"";'-';00009802;SAO PAULO;SP;JOSE 980;80.00;123.456.789-09;N;"},
+                     File.ReadAllLines(Path.Combine(pasta, "Estoque_MV.txt")))
+    End Sub
+
+    ' "CLA-CEREAIS" (2): each item of the period's issued sales notes with a classification
+    ' certificate (an item without one left out): the branch's CNPJ, the certificate, number, date,
+    ' client, city, state, the item's net weight (quantity at the product's weight) and quantity.
+    <Fact>
+    Public Sub ClaCereais_GravaOsItensComCertificado()
+        ProdutosENotasDeMarco()
+        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO_ITENS SET NR_CERTIFICADO = CD_LANCAMENTO - 97450 WHERE CD_LANCAMENTO IN (98001, 98002)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (98002, 2, 98001, 1, 120, 120)")
+        Executar("UPDATE DBO.TBL_MATERIAIS SET NR_PESO_LIQUIDO = CASE CD_MATERIAL WHEN 98001 THEN 60 ELSE 25 END WHERE CD_MATERIAL IN (98001, 98002)")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_cla")
+        Gerar(2, pasta, "01/03/2028", "31/03/2028")
+
+        Assert.Equal({"11222333000181#Z551      #   #00009801#20280305#" & "AGROPECUARIA 980".PadRight(39) & "#" & "SAO PAULO".PadRight(20) & "#SP#0000600#0000010#B",
+                      "11222333000181#Z552      #   #00009802#20280306#" & "JOSE 980".PadRight(39) & "#" & "SAO PAULO".PadRight(20) & "#SP#0000200#0000008#B"},
+                     File.ReadAllLines(Directory.GetFiles(pasta, "Cla_Cereais*.txt").Single()).Where(Function(l) l.Contains(" 980 ")).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
     End Sub
 
 End Class
