@@ -7,9 +7,16 @@ Imports Mivorio.Empresarial.IntegracaoTributario
 ' frm_Integracao_Mivorio_Tributario runs it), with the tax system's tables as temporary tables of
 ' the same PostgreSQL database.
 Public Class MivorioTributarioTests
+    Implements IDisposable
 
     Public Sub New()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+    End Sub
+
+    ' Each test's connections end with it (the server's connections are few).
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Variaveis.CnBanco IsNot Nothing AndAlso Variaveis.CnBanco.State = 1 Then Variaveis.CnBanco.Close()
+        Variaveis.ConexaoBancoDadosFireBird?.FecharConexao()
     End Sub
 
     Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
@@ -246,6 +253,200 @@ Public Class MivorioTributarioTests
         Assert.Equal({"777|QEMP_ECF_9701|", "778|QEMP_ECF_9702|1"}, Linhas(banco, "SELECT NUMERONF, CHAVEORIGEM, CODIGOSAT FROM LCTOFISSAI ORDER BY NUMERONF"))
         Assert.Equal({"1|EMULADOR"}, Linhas(banco, "SELECT CODIGOSAT, NUMEROSERIESAT FROM EQUIPAMENTOSAT"))
         Assert.Equal({"5102|18.00|90.00|90.00|16.20", "5405|0.00|30.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP ORDER BY CODIGOCFOP"))
+    End Sub
+
+    ' The products a test adds, with their stock and kardex, removed (the till's stock file lists
+    ' every product of the branch).
+    Private Shared Sub RemoverMateriais(ParamArray codigos() As Integer)
+        For Each tabela In {"TBL_MATERIAIS_ESTOQUE", "TBL_MATERIAIS_KARDEX_ESTOQUE", "TBL_MATERIAIS_KARDEX_CUSTO", "TBL_MATERIAIS"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_MATERIAL IN (" & String.Join(", ", codigos) & ")")
+        Next
+    End Sub
+
+    ' The screen as the host opens it: its default instance (the integrations read its boxes
+    ' through it), with company 1, branch 1 and the period.
+    Private Shared Function Tela(dataInicial As String, dataFinal As String) As frm_Integracao_Mivorio_Tributario
+        Dim formas = GetType(frm_Integracao_Mivorio_Tributario).Assembly.GetType("jalneMex.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Dim resultado As frm_Integracao_Mivorio_Tributario = formas.GetType().GetProperty("frm_Integracao_Mivorio_Tributario").GetValue(formas)
+        Campo(Of TextBox)(resultado, "txt_Empresa").Text = "1"
+        Campo(Of TextBox)(resultado, "txt_Filial").Text = "1"
+        Campo(Of TextBox)(resultado, "txt_DtInicial").Text = dataInicial
+        Campo(Of TextBox)(resultado, "txt_DtFinal").Text = dataFinal
+        Return resultado
+    End Function
+
+    ' Runs the ticked import as Executar does once the tax system's period is open (the company's
+    ' export settings in place), answering the screen's questions.
+    Private Shared Sub Integrar(tela As frm_Integracao_Mivorio_Tributario, lista As String, item As String)
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_CONTA_CONTABIL_DETALHAMENTO) VALUES (1, false)")
+        Dim opcoes = Campo(Of CheckedListBox)(tela, lista)
+        opcoes.SetItemChecked(opcoes.Items.IndexOf(item), True)
+        Variaveis.cFirebird = New FirebirdSql.Data.FirebirdClient.FbConnection("")
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("ExecutarIntegracaoContabil", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
+        End Using
+    End Sub
+
+    ' "Histórico Contábil" imports the tax system's accounting histories (HISTORICOCTB) not yet in
+    ' TBL_CONTABIL_HISTORICO, each linked to its code, and counts the ones already there.
+    <Fact>
+    Public Sub ImportarHistoricos_GravaOsNovosEDesconsideraOsExistentes()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE HISTORICOCTB (CODIGOHISTCTB integer, DESCRHISTCTB varchar(100))"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO HISTORICOCTB VALUES (98101, 'PAGTO FORNECEDOR 981'), (98102, 'RECEBIMENTO 981'), (98103, 'JA EXISTE 981')"))
+        Executar("DELETE FROM DBO.TBL_CONTABIL_HISTORICO WHERE CD_HISTORICO IN (98101, 98102, 98103)")
+        Executar("INSERT INTO DBO.TBL_CONTABIL_HISTORICO (CD_HISTORICO, DS_HISTORICO) VALUES (98103, 'NOSSO 981')")
+        Dim integracao = Tela("01/03/2028", "31/03/2028")
+
+        Integrar(integracao, "ckd_Importacao", "Histórico Contábil")
+
+        Assert.Contains("Total de registros para importar: 3 registros. Adicionados: 2 registros. Desconsiderados (já existentes): 1 registros.", Campo(Of TreeView)(integracao, "TreeView").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        integracao.Close()
+        Dim historicos As New List(Of String)
+        Dim rs As New ADODB.Recordset
+        rs.Open("SELECT CD_HISTORICO, CD_HISTORICO_VINCULADO, DS_HISTORICO FROM DBO.TBL_CONTABIL_HISTORICO WHERE CD_HISTORICO IN (98101, 98102, 98103) ORDER BY CD_HISTORICO", Variaveis.CnBanco)
+        Do While Not rs.EOF
+            historicos.Add(rs.Fields("CD_HISTORICO").Value & "|" & rs.Fields("CD_HISTORICO_VINCULADO").Value & "|" & rs.Fields("DS_HISTORICO").Value)
+            rs.MoveNext()
+        Loop
+        Assert.Equal({"98101|98101|PAGTO FORNECEDOR 981", "98102|98102|RECEBIMENTO 981", "98103||NOSSO 981"}, historicos)
+    End Sub
+
+    ' "Plano de Contas" imports the tax system's accounts of the company (PLANOESPEC) that the
+    ' chart lacks, with classification, short name, balance nature (1 debit) and type.
+    <Fact>
+    Public Sub ImportarPlanoDeContas_GravaAsContasQueOPlanoNaoTem()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE CFGEMPRESAGEM (CODIGOEMPRESA integer, USAGRUPESSOAPADRAO integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PLANOESPEC (CODIGOEMPRESA integer, CONTACTB integer, DESCRCONTA varchar(60), CLASSIFCONTA varchar(30), APELIDOCONTA varchar(20), NATURSALDO varchar(1), TIPOCONTA varchar(1))"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOACONTACTB (CODIGOEMPRESA integer, CODIGOPESSOA integer, CONTACTBCLI integer, CONTACTBFOR integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20))"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO CFGEMPRESAGEM VALUES (1, 0)"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO PLANOESPEC VALUES (1, 98101, 'CAIXA 981', '1.1.1.01.981', 'CX981', '1', '1'), (1, 98102, 'FORNECEDORES 981', '2.1.1.01.981', NULL, '2', '0'), " &
+                                                 "(2, 98103, 'OUTRA EMPRESA 981', '1.1.1.02.981', NULL, '1', '1')"))
+        Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE CD_CONTA IN (98101, 98102, 98103)")
+        Dim integracao = Tela("01/03/2028", "31/03/2028")
+
+        Integrar(integracao, "ckd_Importacao", "Plano de Contas")
+        integracao.Close()
+
+        Dim contas As New List(Of String)
+        Dim rs As New ADODB.Recordset
+        rs.Open("SELECT CD_CONTA, CD_EMPRESA, DS_CONTA, DS_CLASSIFICACAO, DS_ABREVIACAO, NR_NATUREZA, X_TIPO FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE CD_CONTA IN (98101, 98102, 98103) ORDER BY CD_CONTA", Variaveis.CnBanco)
+        Do While Not rs.EOF
+            contas.Add(String.Join("|", Enumerable.Range(0, 7).Select(Function(i) Convert.ToString(rs.Fields(i).Value))))
+            rs.MoveNext()
+        Loop
+        Assert.Equal({"98101|1|CAIXA 981|1.1.1.01.981|CX981|D|True", "98102|1|FORNECEDORES 981|2.1.1.01.981||C|False"}, contas)
+    End Sub
+
+    ' "Inventário" sends each product of the branch with stock and cost at the final date (a
+    ' product without stock left out) to PRODUTO, with its NCM, unit and type, and its position to
+    ' LCTOINV (its date, the final month's first day, goes to PostgreSQL as month/day text, which
+    ' the tax connection reads day first, as the program's other dates: not compared).
+    <Fact>
+    Public Sub IntegrarInventario_GravaProdutosEPosicaoDoEstoque()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PRODUTO (CODIGOPRODUTO varchar(20), CODIGOEMPRESA integer, DESCRPRODUTO varchar(120), REFERENPRODUTO varchar(60), CODIGOGRUPOPRODUTO integer, " &
+            "CODIGONCM varchar(12), UNIDADEMEDIDA varchar(10), INDICADORTIPO integer, DACON integer, DNF integer, DATAATUALIZACAO timestamp, TIPOCREDITO varchar(12), TIPODEBITO varchar(12), " &
+            "CSTENTRADA integer, CSTSAIDA integer, DACONALIQPISENT numeric(8,4), DACONALIQCOFINSENT numeric(8,4), DACONALIQPISSAI numeric(8,4), DACONALIQCOFINSSAI numeric(8,4), " &
+            "DACONTIPORECEITA integer, DACONCODIGOESPEC integer, CODBARRA varchar(20), CSTCOFINSENTRADA integer, CSTCOFINSSAIDA integer, TIPODEBITOCOFINS varchar(12), " &
+            "TIPOCREDITOCOFINS varchar(12), CONTACTB integer, CONTACTBEFDDES integer, CONTACTBEFDREC integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOINV (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOPRODUTO varchar(20), DATAINVENT date, QTDEESTOQUE numeric(18,5), " &
+            "PRECOUNIT numeric(18,5), VALORICMS numeric(18,2), VALORPIS numeric(18,2), VALORCOFINS numeric(18,2), DATAHORALCTOINV timestamp, CODIGOUSUARIO integer, ORIGEMDADO integer, MOTIVOINVENTARIO integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOINVPROPRIEDADE (CODIGOEMPRESA integer, CODIGOESTAB integer, DATAINVENT date, CODIGOPRODUTO varchar(20), SEQ integer, " &
+            "PRECOUNIT numeric(18,5), INDICADORPROPRIEDADE integer, CODIGOPESSOAPART integer, CONTACTB integer, QUANTIDADE numeric(18,5), MOTIVOINVENTARIO integer)"))
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        RemoverMateriais(98101, 98102, 98103)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, CD_NCM, CD_TIPO_ITEM, X_ATIVO) VALUES " &
+                 "(98101, 'ADUBO 981', 1, 1, '31052000', 0, true), (98102, 'SEMENTE 981', 1, 1, NULL, 0, true), (98103, 'SEM ESTOQUE 981', 1, 1, NULL, 0, true)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 98101, 40), (1, 1, 98102, 7), (1, 1, 98103, 0)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, NR_SALDO) VALUES " &
+                 "(98101, 1, 1, 98101, '2028-03-10', 40), (98102, 1, 1, 98102, '2028-03-12', 7), (98103, 1, 1, 98103, '2028-03-12', 0)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_CUSTO (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, VL_CUSTO_MEDIO) VALUES " &
+                 "(98101, 1, 1, 98101, '2028-03-10', 12.5), (98102, 1, 1, 98102, '2028-03-12', 3.25), (98103, 1, 1, 98103, '2028-03-12', 9)")
+        Dim integracao = Tela("01/03/2028", "31/03/2028")
+
+        ' The option's own routine, as Executar runs it for "Inventário" (Executar then closes the tax
+        ' database's connection, and its temporary tables with it).
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Inventario", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
+        End Using
+        integracao.Close()
+
+        Assert.Equal({"98101|ADUBO 981|3105.20.00|UN|0", "98102|SEMENTE 981||UN|0"},
+                     Linhas(banco, "SELECT CODIGOPRODUTO, DESCRPRODUTO, CODIGONCM, UNIDADEMEDIDA, INDICADORTIPO FROM PRODUTO WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+        Assert.Equal({"1|98101|40.00000|12.50000", "1|98102|7.00000|3.25000"},
+                     Linhas(banco, "SELECT CODIGOESTAB, CODIGOPRODUTO, QTDEESTOQUE, PRECOUNIT FROM LCTOINV WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+        RemoverMateriais(98101, 98102, 98103)
+    End Sub
+
+    ' "Complementares E111 - E113": the adjustments of the period's issued notes, summed per
+    ' operation code, go to the state's E111 table (OUTRAOPERACAOICMS<UF>, branch SP), numbered
+    ' from 1 within each operation, dated on the final date. (Its E113 part unions the sales notes'
+    ' numeric series with the purchases' text series, which PostgreSQL refuses: it logs the error.)
+    <Fact>
+    Public Sub IntegrarComplementaresE111_SomaOsAjustesPorOperacao()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE OPERACAOFIS (CODIGOOPERACAOFIS integer)"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO OPERACAOFIS VALUES (51), (52)"))
+        banco.ExecutarComando(banco.CriarComando("DROP TABLE IF EXISTS public.outraoperacaoicmssp"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TABLE public.outraoperacaoicmssp (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOOPERACAOFIS integer, DATALCTOFIS date, SEQ integer, VALOROUTRAOPERACAOFIS numeric(18,2))"))
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_EMPRESA_MIVORIO = 1, CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_STATUS, NR_DOCUMENTO, DT_EMISSAO) VALUES " &
+                 "(98101, 1, 1, 2, 98101, '2028-05-05'), (98102, 1, 1, 2, 98102, '2028-05-06'), (98103, 1, 1, 2, 98103, '2028-06-01')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES (CD_LANCAMENTO, CD_ITEM, CD_OPERACAO, VL_COMPLEMENTAR) VALUES " &
+                 "(98101, 1, 51, 12.5), (98102, 1, 51, 7.25), (98102, 2, 52, 3), (98103, 1, 51, 100)")
+        Dim formas = GetType(frm_Integracao_Mivorio_Tributario).Assembly.GetType("jalneMex.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Dim principal = formas.GetType().GetProperty("frm_Principal").GetValue(formas)
+        DirectCast(principal.GetType().GetProperty("st_UF", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(principal), ToolStripStatusLabel).Text = "SP"
+        Dim integracao = Tela("01/05/2028", "31/05/2028")
+
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("IntegrarComplementaresE111E113", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
+        End Using
+        integracao.Close()
+
+        Dim e111 = Linhas(banco, "SELECT CODIGOEMPRESA, CODIGOESTAB, CODIGOOPERACAOFIS, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD'), SEQ, VALOROUTRAOPERACAOFIS FROM public.outraoperacaoicmssp ORDER BY CODIGOOPERACAOFIS")
+        banco.ExecutarComando(banco.CriarComando("DROP TABLE public.outraoperacaoicmssp"))
+        Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|3.00"}, e111)
+    End Sub
+
+    ' "Produção e Estoque - Estoque Escriturado" (block K200): each product of the branch of an
+    ' item type up to 06 moved by the final date (one of type 07, one first moved later, left out)
+    ' goes to SPEDFISK200 with its kardex balance at the final date, dated on it.
+    <Fact>
+    Public Sub BlocoKEstoqueEscriturado_GravaOSaldoDeCadaProdutoNaData()
+        Dim banco = Conectar()
+        ' The date as the tax system compares it with its text parameters (Firebird converts them).
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE SPEDFISK200 (CODIGOEMPRESA integer, DATALCTOFIS varchar(10), CODIGOPRODUTO varchar(20), INDICADORESTOQUE integer, SEQ integer, " &
+            "QUANTIDADE numeric(18,3), CODIGOESTAB integer)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PRODUTO (CODIGOPRODUTO varchar(20), CODIGOEMPRESA integer, DESCRPRODUTO varchar(120), REFERENPRODUTO varchar(60), " &
+            "CODIGOGRUPOPRODUTO integer, CODIGONCM varchar(12), UNIDADEMEDIDA varchar(10), INDICADORTIPO integer, DATAATUALIZACAO timestamp)"))
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        RemoverMateriais(98111, 98112, 98113, 98114)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, CD_TIPO_ITEM, X_ATIVO) VALUES " &
+                 "(98111, 'FARINHA 981', 1, 1, '01', true), (98112, 'PAO 981', 1, 1, '04', true), (98113, 'SERVICO 981', 1, 1, '09', true), (98114, 'NOVO 981', 1, 1, '00', true)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 98111, 90), (1, 1, 98112, 8), (1, 1, 98113, 1), (1, 1, 98114, 5)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, NR_SALDO) VALUES " &
+                 "(98111, 1, 1, 98111, '2028-07-02', 120), (98112, 1, 1, 98111, '2028-07-20', 70), (98113, 1, 1, 98112, '2028-07-03', 12), (98114, 1, 1, 98111, '2028-08-03', 90), " &
+                 "(98115, 1, 1, 98113, '2028-07-03', 1), (98116, 1, 1, 98114, '2028-08-05', 5)")
+        Dim integracao = Tela("01/07/2028", "31/07/2028")
+
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("BlocoK_Estoque_Escriturado", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
+        End Using
+        integracao.Close()
+
+        Assert.Equal({"1|2028-07-31|98111|0|1|70.000", "1|2028-07-31|98112|0|1|12.000"},
+                     Linhas(banco, "SELECT CODIGOEMPRESA, DATALCTOFIS, CODIGOPRODUTO, INDICADORESTOQUE, SEQ, QUANTIDADE FROM SPEDFISK200 WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+        RemoverMateriais(98111, 98112, 98113, 98114)
     End Sub
 
 End Class
