@@ -209,6 +209,16 @@ Partial Module Procedures
     ''' </summary>
     Public Sub Centra_Pesquisa_Sem_Maximizar(ByVal Formulario As Form)
 
+        ' Mono's ShowDialog disables the other windows and enables them again only in the dialog's
+        ' FormClosed, which a window that disposes itself never raises. One that disposes itself as
+        ' it loads also stays the UI thread's context (Application.MWFThread, which .NET lacks), to
+        ' which menus attach and Application.Exit posts its quit.
+        Dim Habilitadas As Form() = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Enabled).ToArray()
+        Dim Tipo_Thread As Type = GetType(Application).GetNestedType("MWFThread", Reflection.BindingFlags.NonPublic)
+        Dim Thread_Atual As Object = Tipo_Thread?.GetProperty("Current", Reflection.BindingFlags.Static Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic).GetValue(Nothing)
+        Dim Contexto As Reflection.PropertyInfo = Tipo_Thread?.GetProperty("Context", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
+        Dim Contexto_Anterior As Object = Contexto?.GetValue(Thread_Atual)
+
         Try
 
             With Formulario
@@ -225,8 +235,13 @@ Partial Module Procedures
         Catch ex As ObjectDisposedException When Formulario.IsDisposed
             ' A window that disposes itself as it loads (frm_Configuracoes_Impressao, when the
             ' user's profile already chose) or in its own button is done; Mono's ShowDialog then throws.
+            Contexto?.SetValue(Thread_Atual, Contexto_Anterior)
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        Finally
+            For Each Janela As Form In Habilitadas
+                If Not Janela.IsDisposed Then Janela.Enabled = True
+            Next
         End Try
 
     End Sub

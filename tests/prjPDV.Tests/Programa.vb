@@ -147,7 +147,8 @@ Public NotInheritable Class Programa
             ' The windows are closed by posted calls, so that the timer keeps closing the messages
             ' they show then (an open receipt keeps frm_Principal open: the loop ends all the same).
             Fechando = True
-            For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            ' A window that disposed itself while shown modally stays in the list under Mono, without a handle.
+            For Each f As Form In Application.OpenForms.Cast(Of Form).Where(Function(x) x.IsHandleCreated).ToArray()
                 f.BeginInvoke(New MethodInvoker(AddressOf f.Close))
             Next
         ElseIf Fechando AndAlso Incrementar() > 6 Then

@@ -64,14 +64,12 @@ Public Class VendaCompletaTests
     End Function
 
     ' The main window, shown here while frm_Logon is still the modal window of the run, is the
-    ' operator's window: Mono leaves it disabled after each dialog closes.
+    ' operator's window.
     Friend Shared Sub Pressionar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
-        Principal.Enabled = True
         VendaTests.Tecla(Principal, New KeyEventArgs(Tecla))
     End Sub
 
     Friend Shared Sub Ler(Principal As prj_PDV.frm_Principal, Codigo As String, Optional Quantidade As String = "1")
-        Principal.Enabled = True
         CType(VendaTests.Membro(Principal, "txt_NrQuantidade"), TextBox).Text = Quantidade
         CType(VendaTests.Membro(Principal, "txt_Codigo_Barra"), TextBox).Text = Codigo
         GetType(prj_PDV.frm_Principal).GetMethod("txt_Codigo_Barra_KeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).
@@ -81,7 +79,6 @@ Public Class VendaCompletaTests
     Friend Shared Sub Pagar(Principal As prj_PDV.frm_Principal, Forma As String, Valor As String)
         Dim Formas = CType(VendaTests.Membro(Principal, "cmb_FormaPagamento"), ComboBox)
         Formas.SelectedIndex = Formas.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(i).StartsWith(Forma))
-        Principal.Enabled = True
         Dim Valor_Pagar = CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox)
         Valor_Pagar.Text = Valor
         VendaTests.Tecla(Valor_Pagar, New KeyPressEventArgs(ChrW(Keys.Enter)))
