@@ -218,6 +218,43 @@ Public Class VendaCompletaTests
         Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Estoque: CD_MATERIAL 2,00, NR_ESTOQUE_DISPONIVEL 100,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
     End Sub
 
+    ' A receipt with one item, left open as the program is closed.
+    Private Shared Sub DeixarCupomAberto(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Ler(Principal, "7891234567895")
+        Programa.Anotar("Cupom: " & VendaTests.Membro(Principal, "st_PDV").Text)
+    End Sub
+
+    ' The next start (a new process knows of no open receipt) brings the open receipt back with its
+    ' item, and it is paid in cash.
+    Private Shared Sub RetomarCupom(Logon As Form)
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Cupom_Aberto_NFCE_SAT").SetValue(Nothing, False)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Dim Itens = CType(VendaTests.Membro(Principal, "dgv_Produtos"), DataGridView).Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow)
+        Programa.Anotar("Reaberto: " & Cupom & " " & String.Join(", ", Itens.Select(Function(r) r.Cells("DS_MATERIAL").Value)))
+        Try
+            Pressionar(Principal, Keys.F5)
+            Pagar(Principal, "1 - ", "10,00")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_CupomAbertoVoltaAoReiniciar()
+        Dim Cupom As String = Programa.Executar(AddressOf DeixarCupomAberto).Single(Function(t) t.StartsWith("Cupom: ")).Substring(7)
+        Dim Textos = Programa.Executar(AddressOf RetomarCupom)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ")), String.Join(vbLf, Textos))
+        Assert.Contains("Reaberto: " & Cupom & " PRODUTO PADRAO", Textos)
+        Assert.Contains("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 10,00", Textos)
+    End Sub
+
     ' A message box of the program answered Yes: the run's own closer (Programa) is held meanwhile.
     Private Shared Sub Confirmar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
         Dim Fechador = CType(GetType(Programa).GetField("Relogio", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), Timer)
