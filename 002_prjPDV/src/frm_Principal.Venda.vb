@@ -3,18 +3,22 @@ Partial Public Class frm_Principal
     ''' <summary>
     ''' Brings back the sale still open at this till after the program or the printer was
     ''' restarted: st_PDV, when not set yet, becomes this printer's last sale still open (status 1),
-    ''' the item grid is read again from TBL_PDV_ITENS and the totals are recalculated, so the sale
-    ''' goes on where it stopped. With no open sale nothing is loaded.
+    ''' with its discount and surcharge as the opening (Abrir_Cupom_Global) would have set them, the
+    ''' item grid is read again from TBL_PDV_ITENS and the totals are recalculated, so the sale goes
+    ''' on where it stopped. With no open sale nothing is loaded.
     ''' </summary>
     Public Sub Montar_Itens_Perdidos_Global()
         Try
             If Not IsNumeric(st_PDV.Text) OrElse CLng(st_PDV.Text) <= 0 Then
-                st_PDV.Text = CStr(TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Long)(
-                    "SELECT TOP 1 CD_PDV FROM DBO.TBL_PDV WHERE CD_STATUS = 1 AND CD_IMPRESSORA = ? ORDER BY CD_PDV DESC", CLng(Cd_Impressora)))
+                Dim Aberta As Object = TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)(
+                    "SELECT TOP 1 CD_PDV, ISNULL(VL_DESCONTO, 0) AS VL_DESCONTO, ISNULL(VL_ACRESCIMO, 0) AS VL_ACRESCIMO FROM DBO.TBL_PDV WHERE CD_STATUS = 1 AND CD_IMPRESSORA = ? ORDER BY CD_PDV DESC", CLng(Cd_Impressora))
+                If Aberta Is Nothing Then Exit Sub
+                st_PDV.Text = CStr(Aberta.CD_PDV)
+                Variaveis.Vl_Desconto = CStr(Aberta.VL_DESCONTO)
+                Variaveis.Vl_Acrescimo = CStr(Aberta.VL_ACRESCIMO)
+                ' An NFC-e, SAT or MF-e till knows its sale is open by this flag (Get_Cupom_Aberto).
+                If Funcoes.Contains(Codigo_Modelo_Impressora, 9, 11, 12) Then X_Cupom_Aberto_NFCE_SAT = True
             End If
-            If CLng(st_PDV.Text) <= 0 Then Exit Sub
-            ' An NFC-e, SAT or MF-e till knows its sale is open by this flag (Get_Cupom_Aberto).
-            If Funcoes.Contains(Codigo_Modelo_Impressora, 9, 11, 12) Then X_Cupom_Aberto_NFCE_SAT = True
 
             st_Status.Text = "Aguarde... Carregando Itens do Cupom em Aberto."
             Application.DoEvents()

@@ -218,18 +218,34 @@ Public Class VendaCompletaTests
         Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Estoque: CD_MATERIAL 2,00, NR_ESTOQUE_DISPONIVEL 100,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
     End Sub
 
-    ' A receipt with one item, left open as the program is closed.
+    ' A receipt with one item and a total discount of 2,00, left open as the program is closed.
     Private Shared Sub DeixarCupomAberto(Logon As Form)
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
         Principal.Show()
         Ler(Principal, "7891234567895")
         Programa.Anotar("Cupom: " & VendaTests.Membro(Principal, "st_PDV").Text)
+        Try
+            Pressionar(Principal, Keys.F5)
+            Responder("frm_Descontos", Sub(f)
+                                          Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                          Campo(Of TextBox)(f, "txt_Desconto").Text = "2,00"
+                                          Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                      End Sub)
+            Pressionar(Principal, (Keys.Control Or Keys.F4))
+        Finally
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+        End Try
     End Sub
 
-    ' The next start (a new process knows of no open receipt) brings the open receipt back with its
-    ' item, and it is paid in cash.
+    ' The next start brings the open receipt back with its item and discount, and it is paid in
+    ' cash. A new process knows of no open receipt nor discount: the run's statics are set back.
     Private Shared Sub RetomarCupom(Logon As Form)
-        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Cupom_Aberto_NFCE_SAT").SetValue(Nothing, False)
+        Dim Variaveis = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis")
+        Variaveis.GetField("X_Cupom_Aberto_NFCE_SAT").SetValue(Nothing, False)
+        Variaveis.GetField("Vl_Desconto").SetValue(Nothing, Space(14))
+        Variaveis.GetField("Vl_Acrescimo").SetValue(Nothing, Space(14))
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
         Principal.Show()
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
@@ -237,8 +253,9 @@ Public Class VendaCompletaTests
         Programa.Anotar("Reaberto: " & Cupom & " " & String.Join(", ", Itens.Select(Function(r) r.Cells("DS_MATERIAL").Value)))
         Try
             Pressionar(Principal, Keys.F5)
+            Programa.Anotar("A pagar: " & CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text)
             Pagar(Principal, "1 - ", "10,00")
-            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_DESCONTO, VL_TOTAL_CUPOM, VL_TROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
         Finally
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
@@ -252,7 +269,8 @@ Public Class VendaCompletaTests
         Dim Textos = Programa.Executar(AddressOf RetomarCupom)
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ")), String.Join(vbLf, Textos))
         Assert.Contains("Reaberto: " & Cupom & " PRODUTO PADRAO", Textos)
-        Assert.Contains("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 10,00", Textos)
+        Assert.Contains("A pagar: 8,00", Textos)
+        Assert.Contains("Fechado: CD_STATUS 2,00, VL_DESCONTO 2,00, VL_TOTAL_CUPOM 8,00, VL_TROCO 2,00", Textos)
     End Sub
 
     ' A message box of the program answered Yes: the run's own closer (Programa) is held meanwhile.
