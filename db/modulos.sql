@@ -60,3 +60,50 @@ LEFT JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = t.CD_CIDADE;
 CREATE VIEW SEL_NFE_FATURAMENTO_PARCELAS AS
 SELECT p.CD_LANCAMENTO, n.NR_DOCUMENTO AS nFat, n.VL_TOTAL AS vLiq, p.NR_PARCELA AS nDup, p.DT_VENCIMENTO AS dVenc, p.VL_PARCELA AS vDup
 FROM TBL_NOTAS_FATURAMENTO_PARCELAS p JOIN TBL_NOTAS_FATURAMENTO n ON n.CD_LANCAMENTO = p.CD_LANCAMENTO;
+-- The entry notes the Controláveis (frm_Importar_Arquivo_Entrada_MD) and SPED imports write carry
+-- their ICMS, ST and IPI values, and their items their tax situation, CFOP, nature, remark, PIS and COFINS.
+ALTER TABLE TBL_COMPRAS_NOTAFISCAL_ENTRADA ADD COLUMN IF NOT EXISTS VL_ICMS numeric(18,4),
+  ADD COLUMN IF NOT EXISTS VL_ICMS_SUBST numeric(18,4), ADD COLUMN IF NOT EXISTS VL_IPI numeric(18,4);
+ALTER TABLE TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS ADD COLUMN IF NOT EXISTS CD_SITTRIBUTARIA varchar, ADD COLUMN IF NOT EXISTS DS_CFOP varchar,
+  ADD COLUMN IF NOT EXISTS DS_NATUREZA varchar, ADD COLUMN IF NOT EXISTS DS_OBS varchar, ADD COLUMN IF NOT EXISTS VL_PIS numeric(18,4),
+  ADD COLUMN IF NOT EXISTS VL_COFINS numeric(18,4);
+
+-- An entry note's totals from its items (SP_TOTAL_COMPRAS_NOTAFISCAL_ENTRADA @CD_ENTRADA): products and
+-- taxes summed; the note's total adds IPI, ST, freight, insurance and other costs, less the discount.
+CREATE FUNCTION sp_total_compras_notafiscal_entrada(p_entrada integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_COMPRAS_NOTAFISCAL_ENTRADA n SET
+    VL_MATERIAIS = i.total, VL_BASE_ICMS = i.base, VL_ICMS = i.icms, VL_BASE_ICMS_SUBST = i.base_st, VL_ICMS_SUBST = i.st,
+    VL_IPI = i.ipi, VL_PIS = i.pis, VL_COFINS = i.cofins,
+    VL_TOTAL = i.total + i.ipi + i.st + COALESCE(n.VL_FRETENF, 0) + COALESCE(n.VL_SEGURO, 0) + COALESCE(n.VL_OUTRAS, 0) - COALESCE(n.VL_DESCONTO, 0)
+  FROM (SELECT COALESCE(SUM(VL_TOTAL), 0) AS total, COALESCE(SUM(VL_BASE_ICMS), 0) AS base, COALESCE(SUM(VL_ICMS), 0) AS icms,
+               COALESCE(SUM(VL_BASE_ICMS_SUBST), 0) AS base_st, COALESCE(SUM(VL_ICMS_SUBST), 0) AS st, COALESCE(SUM(VL_IPI), 0) AS ipi,
+               COALESCE(SUM(VL_PIS), 0) AS pis, COALESCE(SUM(VL_COFINS), 0) AS cofins
+          FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = p_entrada) i
+  WHERE n.CD_ENTRADA = p_entrada
+$$;
+
+-- A partner's last sale (SP_CALCULA_HISTORICO_VENDAS @CD_ENTIDADE, @flag): date and total of its latest
+-- billing note, as the till sets them on a sale; and its last purchase (SP_CALCULA_HISTORICO_COMPRAS
+-- @CD_ENTIDADE): date and total of the latest entry note it supplied. A partner with no note keeps its own.
+CREATE FUNCTION sp_calcula_historico_vendas(p_entidade integer, p_flag integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_ENTIDADES e SET DT_ULTIMA_VENDA = n.DT_EMISSAO, VL_ULTIMA_VENDA = n.VL_TOTAL
+  FROM (SELECT DT_EMISSAO, VL_TOTAL FROM TBL_NOTAS_FATURAMENTO WHERE CD_CLIENTE = p_entidade
+        ORDER BY DT_EMISSAO DESC, CD_LANCAMENTO DESC LIMIT 1) n
+  WHERE e.CD_ENTIDADE = p_entidade
+$$;
+CREATE FUNCTION sp_calcula_historico_compras(p_entidade integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_ENTIDADES e SET DT_ULTIMA_COMPRA = n.DT_EMISSAO, VL_ULTIMA_COMPRA = n.VL_TOTAL
+  FROM (SELECT DT_EMISSAO, VL_TOTAL FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR = p_entidade
+        ORDER BY DT_EMISSAO DESC, CD_ENTRADA DESC LIMIT 1) n
+  WHERE e.CD_ENTIDADE = p_entidade
+$$;
+
+-- The stock of a PDV receipt's item that the NFC-e/SAT import writes (SP_CALCULA_ESTOQUE origem,
+-- lançamento, item, data, filial, material, then three more that the import passes as 0, 0, 1): the
+-- till's own calculation (PROCEDURE_CALCULA_ESTOQUE of db/venda.sql) for the receipt's company.
+CREATE FUNCTION sp_calcula_estoque(p_origem integer, p_lancamento integer, p_item integer, p_data text, p_filial integer,
+                                   p_material bigint, p_lote integer, p_almoxarifado integer, p_tipo integer) RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM procedure_calcula_estoque(CD_EMPRESA, p_origem, p_lancamento, p_item, to_char(p_data::timestamp, 'YYMMDD'), p_filial, p_material)
+  FROM TBL_PDV WHERE CD_PDV = p_lancamento;
+END $$;

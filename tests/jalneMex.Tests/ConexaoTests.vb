@@ -145,4 +145,59 @@ Public Class ConexaoTests
         End Try
     End Sub
 
+    ' The Controláveis' entry notes (fixed columns): the header line (H) writes supplier 9191's note,
+    ' and its item line (I) the item of the material whose import code it names; the note's totals
+    ' are then summed from its items.
+    <Fact>
+    Public Sub ImportarArquivoEntradaMd_GravaNotaEItemESomaOsTotais()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_Arquivo_Entrada_MD", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, CD_CIDADE, X_ATIVO, X_FORNECEDOR) VALUES (?, 'FORNECEDOR MD', '19.191.919/0001-91', 3550308, 1, 1)", 9191)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_IMPORTACAO) VALUES (?, 'CONTROLAVEL', '00009191')", 9191)
+        Dim Coluna = Function(linha As String, campos As Object()) As String
+                         Dim texto As New Text.StringBuilder(linha.PadRight(340, "0"c))
+                         For i = 0 To campos.Length - 1 Step 2
+                             texto.Remove(CInt(campos(i)) - 1, CStr(campos(i + 1)).Length).Insert(CInt(campos(i)) - 1, CStr(campos(i + 1)))
+                         Next
+                         Return texto.ToString()
+                     End Function
+        IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp")) ' the ERP's folder, where the import logs the notes it refuses
+        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_md.txt")
+        IO.File.WriteAllLines(arquivo, {
+            Coluna("H", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1.102", 52, "12/11/2026", 62, "10/11/2026", 72, "10/12/2026", 82, "0000000000100", 162, "Normal              "}),
+            Coluna("I", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1    ", 42, "00009191", 65, "00200", 70, "000000000010000", 90, "0000000000100", 105, "0000000000018", 195, "0000000000100", 240, "1.102", 285, "1", 300, "ITEM CONTROLAVEL".PadRight(40)})})
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Assert.Equal("frm_Importar_Arquivo_Entrada_MD", tela.Name)
+                For Each caixa In {"txt_SubGrupo", "txt_Natureza", "txt_Tipo_Item", "txt_Unidade"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Caminho_Notas_Fiscais").Text = arquivo
+                Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(1, True)
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("Importação concluída com sucesso!", mensagens.Textos.Last())
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim nota = Variaveis.CnBanco.Execute("SELECT N.VL_MATERIAIS, N.VL_ICMS, N.VL_TOTAL, I.CD_MATERIAL, I.NR_QUANTIDADE, I.VL_UNITARIO FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA N " &
+                                                 "INNER JOIN DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS I ON I.CD_ENTRADA = N.CD_ENTRADA WHERE N.CD_FORNECEDOR = 9191")
+            Assert.Equal(100D, CDec(nota.Fields("VL_MATERIAIS").Value))
+            Assert.Equal(18D, CDec(nota.Fields("VL_ICMS").Value))
+            Assert.Equal(100D, CDec(nota.Fields("VL_TOTAL").Value))
+            Assert.Equal(9191, CInt(nota.Fields("CD_MATERIAL").Value))
+            Assert.Equal(2D, CDec(nota.Fields("NR_QUANTIDADE").Value))
+            Assert.Equal(50D, CDec(nota.Fields("VL_UNITARIO").Value))
+        Finally
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_MATERIAL = ?", 9191)
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_PARCELAS WHERE CD_ENTRADA IN (SELECT CD_ENTRADA FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR = ?)", 9191)
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR = ?", 9191)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_FORNECEDOR = ?)", 9191)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_FORNECEDOR = ?", 9191)
+            Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = ?", 9191)
+            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9191)
+        End Try
+    End Sub
+
 End Class
