@@ -68,6 +68,8 @@ Namespace ADODB
                                                                                                    Return ""
                                                                                                End Function, RegexOptions.IgnoreCase Or RegexOptions.Multiline)
             If variaveis.Count > 0 Then s = Regex.Replace(s, "(?<!@)@(\w+)", Function(m) If(variaveis.ContainsKey(m.Groups(1).Value), variaveis(m.Groups(1).Value), m.Value))
+            ' A batch of EXEC lines without ";" between them.
+            s = Regex.Replace(s, "(\r?\n\s*)(?=EXEC(?:UTE)?\s)", ";$1", RegexOptions.IgnoreCase)
             ' EXEC proc args -> SELECT * FROM proc(args); @name = value -> name => value. The program's
             ' procedures (SP_*, PROCEDURE_*) are also called bare, "SP_X a, b", which T-SQL runs as EXEC.
             s = Regex.Replace(s, "(^|;)\s*(?:EXEC(?:UTE)?\s+([\w.]+)|((?:DBO\.)?(?:SP|PROCEDURE)_\w+)(?=\s|;|$))([^;]*)", Function(m) m.Groups(1).Value & " SELECT * FROM " &

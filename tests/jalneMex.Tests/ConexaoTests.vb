@@ -200,4 +200,44 @@ Public Class ConexaoTests
         End Try
     End Sub
 
+    ' The SPED's partners and notes: the partner (0150) is written from its CNPJ, the entry note it
+    ' supplied (C100, entrada, third party's) is written, and, once the file is read, the partner's
+    ' last purchase is that note's date and total.
+    <Fact>
+    Public Sub ImportarSped_GravaParceiroENotaECalculaUltimaCompra()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_SPED", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, DS_ESPECIE_NF, X_ATIVO) VALUES (1, 1, ?, 1, 'NF SERIE 1', 'NF', true)", 9192)
+        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_sped.txt")
+        IO.File.WriteAllLines(arquivo, {"|0000|015|0|01112026|30112026|EMPRESA PADRAO LTDA|11222333000181||SP|110042490114|3550308|||A|1|",
+                                        "|0150|9192|FORNECEDOR SPED|1058|19192919000192||110042490115|3550308||RUA A|10||CENTRO|",
+                                        "|C100|0|1|9192|55|00|1|9192|35261119192919000192550010000091921000091920|10112026|12112026|150,00|0|0,00|0,00|150,00|9|0,00|0,00|0,00|150,00|27,00|0,00|0,00|0,00|0,00|0,00|0,00|0,00|",
+                                        "|C990|3|", "|9999|4|"}, Text.Encoding.GetEncoding("ISO-8859-1"))
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Assert.Equal("frm_Importar_SPED", tela.Name)
+                For Each caixa In {"txt_SubGrupo", "txt_Natureza", "txt_Natureza_Saida", "txt_Genero", "txt_Tpo_Documento", "txt_FormaPagamento", "txt_Carteira"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("IMPORTAÇÃO REALIZADA COM SUCESSO!", mensagens.Textos.Last())
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim parceiro = Variaveis.CnBanco.Execute("SELECT E.DS_ENTIDADE, E.DT_ULTIMA_COMPRA, E.VL_ULTIMA_COMPRA, N.NR_DOCUMENTO FROM DBO.TBL_ENTIDADES E " &
+                                                     "INNER JOIN DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA N ON N.CD_FORNECEDOR = E.CD_ENTIDADE WHERE E.CD_IMPORTACAO = 9192")
+            Assert.Equal("FORNECEDOR SPED", parceiro.Fields("DS_ENTIDADE").Value)
+            Assert.Equal(9192, CInt(parceiro.Fields("NR_DOCUMENTO").Value))
+            Assert.Equal(New Date(2026, 11, 10), CDate(parceiro.Fields("DT_ULTIMA_COMPRA").Value))
+            Assert.Equal(150D, CDec(parceiro.Fields("VL_ULTIMA_COMPRA").Value))
+        Finally
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR IN (SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?)", 9192)
+            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?", 9192)
+            Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9192)
+        End Try
+    End Sub
+
 End Class
