@@ -107,3 +107,19 @@ BEGIN
   PERFORM procedure_calcula_estoque(CD_EMPRESA, p_origem, p_lancamento, p_item, to_char(p_data::timestamp, 'YYMMDD'), p_filial, p_material)
   FROM TBL_PDV WHERE CD_PDV = p_lancamento;
 END $$;
+
+-- Switched off and on around the NFC-e/SAT import's writing of a receipt's items: an item's
+-- last-change date follows its insert and each update, as TBL_PDV's own trigger does (db/ecf.sql).
+CREATE FUNCTION FN_TBL_PDV_ITENS_REGISTRO() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  NEW.DT_ATUALIZACAO := now();
+  RETURN NEW;
+END $$;
+CREATE TRIGGER TRG_TBL_PDV_ITENS_REGINSERIR BEFORE INSERT ON TBL_PDV_ITENS FOR EACH ROW EXECUTE FUNCTION FN_TBL_PDV_ITENS_REGISTRO();
+CREATE TRIGGER TRG_TBL_PDV_ITENS_REGATUALIZAR BEFORE UPDATE ON TBL_PDV_ITENS FOR EACH ROW EXECUTE FUNCTION FN_TBL_PDV_ITENS_REGISTRO();
+
+-- The NFC-e/SAT import keeps a cancelled receipt's protocol date, and each item's PIS, COFINS and ISS bases
+-- and its ISS.
+ALTER TABLE TBL_PDV ADD COLUMN IF NOT EXISTS DT_PROTOCOLO_NFE_CANCELAMENTO timestamp;
+ALTER TABLE TBL_PDV_ITENS ADD COLUMN IF NOT EXISTS VL_BASE_PIS numeric(18,4), ADD COLUMN IF NOT EXISTS VL_BASE_COFINS numeric(18,4),
+  ADD COLUMN IF NOT EXISTS VL_BASE_ISS numeric(18,4), ADD COLUMN IF NOT EXISTS VL_ISS numeric(18,4);

@@ -459,7 +459,8 @@ Namespace ADODB
                         Case TypeCode.Double : value = CDbl(Number(value))
                         Case TypeCode.Single : value = CSng(Number(value))
                         Case TypeCode.DateTime : value = CDate(value)
-                        Case TypeCode.String : value = CStr(value)
+                        ' Bytes into a text column are read as their text, as SQL Server converts varbinary to varchar.
+                        Case TypeCode.String : value = If(TypeOf value Is Byte(), Text.Encoding.UTF8.GetString(DirectCast(value, Byte())), CStr(value))
                     End Select
                 Catch ex As Exception
                     Throw Ado.Failure("Multiple-step operation generated errors. Check each status value.", ex)

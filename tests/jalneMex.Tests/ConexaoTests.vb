@@ -240,4 +240,62 @@ Public Class ConexaoTests
         End Try
     End Sub
 
+    ' A SAT CF-e of the folder is written as a till receipt of the printer, its item found by its
+    ' barcode, and, with the import set to move stock, the item's stock is booked in the kardex under
+    ' the receipt (origin 44).
+    <Fact>
+    Public Sub ImportarNFCeSAT_GravaCupomEMovimentaEstoque()
+        Const Chave As String = "35261111222333000181590009001930001939191911"
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_NFCeSAT", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Dim pasta = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_cfe_importar")
+        If IO.Directory.Exists(pasta) Then IO.Directory.Delete(pasta, True)
+        IO.Directory.CreateDirectory(pasta)
+        IO.File.WriteAllText(IO.Path.Combine(pasta, "cfe.xml"),
+            "<envCFe><LoteCFe><CFe><infCFe Id=""CFe" & Chave & """ versao=""0.07"">" &
+            "<ide><cUF>35</cUF><mod>59</mod><nserieSAT>900001234</nserieSAT><nCFe>919391</nCFe><dEmi>20261112</dEmi><hEmi>101500</hEmi><tpAmb>2</tpAmb></ide>" &
+            "<emit><CNPJ>11222333000181</CNPJ><xNome>EMPRESA PADRAO LTDA</xNome><enderEmit><xMun>SAO PAULO</xMun></enderEmit><IE>ISENTO</IE></emit><dest><CPF>91939193919</CPF></dest>" &
+            "<det nItem=""1""><prod><cProd>2</cProd><cEAN>7891234567901</cEAN><xProd>REFRIGERANTE LATA</xProd><CFOP>5102</CFOP><uCom>UN</uCom><qCom>2.0000</qCom><vUnCom>5.00</vUnCom><vProd>10.00</vProd><vItem>10.00</vItem></prod>" &
+            "<imposto><ICMS><ICMS00><Orig>0</Orig><CST>00</CST><pICMS>18.00</pICMS></ICMS00></ICMS><PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>" &
+            "<total><ICMSTot><vICMS>1.80</vICMS><vProd>10.00</vProd><vDesc>0.00</vDesc><vOutro>0.00</vOutro></ICMSTot><vCFe>10.00</vCFe><vCFeLei12741>0.00</vCFeLei12741></total>" &
+            "<pgto><MP><cMP>01</cMP><vMP>10.00</vMP></MP><vTroco>0.00</vTroco></pgto></infCFe></CFe></LoteCFe></envCFe>")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, DS_ENDERECO, CD_CIDADE, X_ATIVO, X_CLIENTE) VALUES (?, 'CLIENTE CFE', '919.391.939-19', 'RUA B', 3550308, 1, 1)", 9193)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO (CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, CD_TIPO_PAGAMENTO, X_ATIVO) VALUES (?, 'A VISTA SAT', 0, 1)", 9193)
+        Executar("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_SAT_CFE = true WHERE CD_IMPRESSORA = ?", 2)
+        Executar("UPDATE DBO.TBL_CONFIGURACOES_PADRAO_SISTEMA SET X_MOVIMENTAR_ESTOQUE_IMPORTAR_NFCE = true")
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Assert.Equal("frm_Importar_NFCeSAT", tela.Name)
+                Campo(Of ComboBox)(tela, "cmb_CadastraProduto").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_GeraFinanceiro").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmbTipoPagamento").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_TipoArquivoImportar").SelectedIndex = 1
+                For Each caixa In {"txt_Natureza", "txt_Natureza_ST"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Impressora").Text = "2"
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("Importação dos arquivos concluído!", mensagens.Textos.Last())
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim cupom = Variaveis.CnBanco.Execute("SELECT P.CD_PDV, P.VL_TOTAL_CUPOM, I.CD_MATERIAL, K.CD_ORIGEM FROM DBO.TBL_PDV P INNER JOIN DBO.TBL_PDV_ITENS I ON I.CD_PDV = P.CD_PDV " &
+                                                  "INNER JOIN DBO.TBL_MATERIAIS_KARDEX_ESTOQUE K ON K.CD_LANCAMENTO = P.CD_PDV AND K.CD_MATERIAL = I.CD_MATERIAL WHERE P.NR_CHAVE_NFE = 'CFe" & Chave & "'")
+            Assert.Equal(10D, CDec(cupom.Fields("VL_TOTAL_CUPOM").Value))
+            Assert.Equal(2, CInt(cupom.Fields("CD_MATERIAL").Value))
+            Assert.Equal(44, CInt(cupom.Fields("CD_ORIGEM").Value))
+        Finally
+            Executar("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_SAT_CFE = false WHERE CD_IMPRESSORA = ?", 2)
+            Executar("UPDATE DBO.TBL_CONFIGURACOES_PADRAO_SISTEMA SET X_MOVIMENTAR_ESTOQUE_IMPORTAR_NFCE = false")
+            Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = 44 AND CD_LANCAMENTO IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE = ?)", "CFe" & Chave)
+            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE = ?)", "CFe" & Chave)
+            Executar("DELETE FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE = ?", "CFe" & Chave)
+            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9193)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = ?", 9193)
+        End Try
+    End Sub
+
 End Class
