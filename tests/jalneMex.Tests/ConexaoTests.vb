@@ -9,11 +9,15 @@ Public Class ConexaoTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    ''' <summary>The seed's company 1, branch 1 and user ADMIN, the period, and the host's MDI
+    ''' <summary>The seed's server and login, company 1, branch 1 and user ADMIN, the period, and the host's MDI
     ''' window, status bar and menu images (blank), as the host fills them.</summary>
     Friend Shared Function Sessao(tag As String, periodo As String) As jalneMex.Conexao
         Dim host As New jalneMex.Conexao
         host.CnBanco_Principal.Open(Conexao)
+        host.Ds_Server_Name_Principal = "localhost"
+        host.Ds_Database_Name_Principal = "pdv"
+        host.User_DB_Principal = "pdv"
+        host.Senha_DB_Principal = "pdv"
         host.CnBanco_Log_Principal = host.CnBanco_Principal
         host.Codigo_Empresa_Principal = 1
         host.Codigo_Filial_Principal = 1
@@ -31,6 +35,16 @@ Public Class ConexaoTests
         host.frm_Pai_Principal.Show()
         host.Tag_Exportacao = tag
         Return host
+    End Function
+
+    ''' <summary>A fixed-column line: the record's type, then each (column, text) pair in place, the
+    ''' rest zeros.</summary>
+    Private Shared Function Colunas(registro As String, campos As Object()) As String
+        Dim texto As New Text.StringBuilder(registro.PadRight(340, "0"c))
+        For i = 0 To campos.Length - 1 Step 2
+            texto.Remove(CInt(campos(i)) - 1, CStr(campos(i + 1)).Length).Insert(CInt(campos(i)) - 1, CStr(campos(i + 1)))
+        Next
+        Return texto.ToString()
     End Function
 
     ' The CT-e accounting tag opens the tax-system integration with its CT-e export ("Saídas -
@@ -154,18 +168,11 @@ Public Class ConexaoTests
         Variaveis.CnBanco = sessao.CnBanco_Principal
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, CD_CIDADE, X_ATIVO, X_FORNECEDOR) VALUES (?, 'FORNECEDOR MD', '19.191.919/0001-91', 3550308, 1, 1)", 9191)
         Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_IMPORTACAO) VALUES (?, 'CONTROLAVEL', '00009191')", 9191)
-        Dim Coluna = Function(linha As String, campos As Object()) As String
-                         Dim texto As New Text.StringBuilder(linha.PadRight(340, "0"c))
-                         For i = 0 To campos.Length - 1 Step 2
-                             texto.Remove(CInt(campos(i)) - 1, CStr(campos(i + 1)).Length).Insert(CInt(campos(i)) - 1, CStr(campos(i + 1)))
-                         Next
-                         Return texto.ToString()
-                     End Function
         IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp")) ' the ERP's folder, where the import logs the notes it refuses
         Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_md.txt")
         IO.File.WriteAllLines(arquivo, {
-            Coluna("H", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1.102", 52, "12/11/2026", 62, "10/11/2026", 72, "10/12/2026", 82, "0000000000100", 162, "Normal              "}),
-            Coluna("I", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1    ", 42, "00009191", 65, "00200", 70, "000000000010000", 90, "0000000000100", 105, "0000000000018", 195, "0000000000100", 240, "1.102", 285, "1", 300, "ITEM CONTROLAVEL".PadRight(40)})})
+            Colunas("H", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1.102", 52, "12/11/2026", 62, "10/11/2026", 72, "10/12/2026", 82, "0000000000100", 162, "Normal              "}),
+            Colunas("I", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1    ", 42, "00009191", 65, "00200", 70, "000000000010000", 90, "0000000000100", 105, "0000000000018", 195, "0000000000100", 240, "1.102", 285, "1", 300, "ITEM CONTROLAVEL".PadRight(40)})})
         Try
             Using mensagens As New FechaMensagens
                 sessao.Conectar()
@@ -295,6 +302,59 @@ Public Class ConexaoTests
             Executar("DELETE FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE = ?", "CFe" & Chave)
             Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9193)
             Executar("DELETE FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = ?", 9193)
+        End Try
+    End Sub
+
+    ' The COTEPE file imported by orders: its receipt (E14, with its payment E21) becomes an order of
+    ' the receipt's number with its item (E15); with the orders' settings asking for it, the order
+    ' becomes a requisition of that item, its total summed and its stock booked (origin 42).
+    <Fact>
+    Public Sub ImportarArquivoCotepePorPedidos_GravaPedidoERequisicao()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_Arquivo_MFD_PDV_Cotepe", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Executar("INSERT INTO DBO.TBL_CONFIGURACOES_PEDIDOS (CD_EMPRESA, CD_FILIAL, X_GERAR_REQUISICAO_IMPORTAR_COTEPE) VALUES (1, 1, true)")
+        Executar("INSERT INTO DBO.TBL_REQUISICAO_TIPO_OPERACAO (CD_OPERACAO, DS_OPERACAO) VALUES (1, 'REQUISICAO')")
+        IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp"))
+        Dim pasta = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_cotepe")
+        If IO.Directory.Exists(pasta) Then IO.Directory.Delete(pasta, True)
+        IO.Directory.CreateDirectory(pasta)
+        IO.File.WriteAllLines(IO.Path.Combine(pasta, "cotepe.txt"), {
+            Colunas("E01", {4, "ECF0000000000000001 "}),
+            Colunas("E12", {65, "20261112"}),
+            Colunas("E14", {47, "000077", 53, "919400", 59, "20261112", 109, "00000000001000", 123, "N"}),
+            Colunas("E15", {47, "919400", 59, "001", 62, "2             ", 76, "REFRIGERANTE LATA".PadRight(100), 176, "0002000", 183, "UN ", 186, "00000500",
+                            210, "00000000001000", 224, "01T1800", 231, "N", 266, "32"}),
+            Colunas("E21", {47, "919400", 65, "DINHEIRO".PadRight(15), 80, "0000000001000", 93, "N"})})
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Assert.Equal("frm_Importar_Arquivo_MFD_PDV_Cotepe", tela.Name)
+                Campo(Of ComboBox)(tela, "cmb_Tipo_Geracao_Arquivo").SelectedIndex = 1
+                For Each caixa In {"txt_SubGrupo", "txt_Tipo_Item", "txt_Natureza", "txt_Natureza_ST"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Contains(Campo(Of TreeView)(tela, "TreeView").Nodes.Cast(Of TreeNode)(), Function(no) no.Text.StartsWith("Arquivo Importado: "))
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim requisicao = Variaveis.CnBanco.Execute("SELECT R.VL_TOTAL, R.NR_ITENS, I.CD_MATERIAL, I.NR_QUANTIDADE, K.CD_ORIGEM FROM DBO.TBL_PEDIDOS P " &
+                                                       "INNER JOIN DBO.TBL_REQUISICAO R ON R.CD_PEDIDO = P.CD_PEDIDO INNER JOIN DBO.TBL_REQUISICAO_ITENS I ON I.CD_REQUISICAO = R.CD_REQUISICAO " &
+                                                       "INNER JOIN DBO.TBL_MATERIAIS_KARDEX_ESTOQUE K ON K.CD_LANCAMENTO = R.CD_REQUISICAO AND K.CD_ORIGEM = 42 WHERE P.CD_INTEGRACAO = 919400")
+            Assert.Equal(10D, CDec(requisicao.Fields("VL_TOTAL").Value))
+            Assert.Equal(1, CInt(requisicao.Fields("NR_ITENS").Value))
+            Assert.Equal(2, CInt(requisicao.Fields("CD_MATERIAL").Value))
+            Assert.Equal(2D, CDec(requisicao.Fields("NR_QUANTIDADE").Value))
+        Finally
+            Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = 42 AND CD_LANCAMENTO IN (SELECT R.CD_REQUISICAO FROM DBO.TBL_REQUISICAO R INNER JOIN DBO.TBL_PEDIDOS P ON P.CD_PEDIDO = R.CD_PEDIDO WHERE P.CD_INTEGRACAO = ?)", 919400)
+            Executar("DELETE FROM DBO.TBL_REQUISICAO_ITENS WHERE CD_REQUISICAO IN (SELECT R.CD_REQUISICAO FROM DBO.TBL_REQUISICAO R INNER JOIN DBO.TBL_PEDIDOS P ON P.CD_PEDIDO = R.CD_PEDIDO WHERE P.CD_INTEGRACAO = ?)", 919400)
+            Executar("DELETE FROM DBO.TBL_REQUISICAO WHERE CD_PEDIDO IN (SELECT CD_PEDIDO FROM DBO.TBL_PEDIDOS WHERE CD_INTEGRACAO = ?)", 919400)
+            Executar("DELETE FROM DBO.TBL_PEDIDOS_ITENS WHERE CD_PEDIDO IN (SELECT CD_PEDIDO FROM DBO.TBL_PEDIDOS WHERE CD_INTEGRACAO = ?)", 919400)
+            Executar("DELETE FROM DBO.TBL_PEDIDOS WHERE CD_INTEGRACAO = ?", 919400)
+            Executar("DELETE FROM DBO.TBL_REQUISICAO_TIPO_OPERACAO WHERE CD_OPERACAO = ?", 1)
+            Executar("DELETE FROM DBO.TBL_CONFIGURACOES_PEDIDOS WHERE CD_EMPRESA = ?", 1)
         End Try
     End Sub
 
