@@ -28,7 +28,6 @@ R(1, Pririro_FI_AcionaGuilhotinaMFD)
 R(1, Pririro_FI_ProgramaIdAplicativoMFD)
 R(1, Pririro_FI_ImprimeConfiguracoesImpressora)
 R(1, Pririro_FI_ArquivoMFDPath)
-R(1, Pririro_FI_DownloadMF)
 R(1, Pririro_FI_DownloadMFD)
 R(1, Pririro_FI_ConfiguraCodigoBarrasMFD)
 R(1, Pririro_FI_CodigoBarrasEAN13MFD)
@@ -148,6 +147,18 @@ static int dados_reducao(char *s)
     return 1;
 }
 int Pririro_FI_DadosUltimaReducaoMFD(char *s) { return dados_reducao(s); }
+/* The fiscal memory's download: the file named (a name without folder in the working folder, a
+ * Windows path's \ taken as /), empty, as the stand-in keeps no fiscal memory. */
+int Pririro_FI_DownloadMF(const char *arquivo)
+{
+    char nome[1024], *c;
+    FILE *f;
+    snprintf(nome, sizeof nome, "%s", arquivo);
+    for (c = nome; *c; c++) if (*c == '\\') *c = '/';
+    if (!(f = fopen(nome, "w"))) return 0;
+    fclose(f);
+    return 1;
+}
 int Pririro_FI_DadosUltimaReducao(char *s) { return dados_reducao(s); }
 
 /* The programming calls reach the printer: this driver drives the same printer as 001 (model 1),

@@ -500,4 +500,55 @@ Public Class EcfTests
         Assert.Contains("Laudo: LAUDO0002", Textos)
     End Sub
 
+    ' Fiscal, Gerenciamento Bloco X, Log Redução Z: the printer's reductions of the day, a status chosen.
+    Private Shared Sub LogReducaoZ(Principal As Form)
+        Dim Impressora = CInt(Variavel("Cd_Impressora"))
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO, DT_REDUCAO_Z, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
+                        "VALUES (1, 1, " & Impressora & ", 'BE030123456789012345', 7, 9, CURRENT_DATE, CURRENT_DATE, 0, 1, CURRENT_DATE)")
+        Responder("frmLogReducaoZ", Sub(f)
+                                        ClientesTests.Digitar(f, "txtDtReducaoZInicial", Today.ToString("dd/MM/yyyy"))
+                                        ClientesTests.Digitar(f, "txtDtReducaoZFinal", Today.ToString("dd/MM/yyyy"))
+                                        CType(f.Controls.Find("cmbStatus", True).Single(), ComboBox).SelectedItem = "Todas"
+                                        For Each Linha As DataGridViewRow In CType(f.Controls.Find("dgvLogReducaoZ", True).Single(), DataGridView).Rows
+                                            Programa.Anotar(String.Format("Redução: {0}, {1:dd/MM/yyyy}, {2}", Linha.Cells("Codigo").FormattedValue, Linha.Cells("DataReducaoZ").Value, Linha.Cells("Status").Value))
+                                        Next
+                                        f.Close()
+                                    End Sub)
+        Try
+            CType(VendaTests.Membro(Principal, "LogReduçaoZToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LogReducaoZ_ListaAsReducoesDaImpressora()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "LogReducaoZ")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Single(Textos, Function(t) t.StartsWith("Redução: ") AndAlso t.EndsWith(", " & Today.ToString("dd/MM/yyyy") & ", Pendente"))
+    End Sub
+
+    ' Fiscal, Arq. MF: the fiscal memory's file, downloaded by the printer's DLL into the working
+    ' folder (the exe's, as ./start.sh starts it).
+    Private Shared Sub ArquivoMF(Principal As Form)
+        Dim Antes = Environment.CurrentDirectory
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Responder("frm_Arquivo_MF", Sub(f)
+                                        CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                        f.Close()
+                                    End Sub)
+        Try
+            CType(VendaTests.Membro(Principal, "mnu_Fiscal_ARQUIVO_LMF"), ToolStripMenuItem).PerformClick()
+        Finally
+            Environment.CurrentDirectory = Antes
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ArquivoMF_GeraOArquivoDaMemoriaFiscal()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "ArquivoMF")
+        Dim Aviso = Textos.Single(Function(t) t.StartsWith("ARQUIVO GERADO COM SUCESSO!"))
+        Assert.True(File.Exists(Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")))
+    End Sub
+
 End Class
