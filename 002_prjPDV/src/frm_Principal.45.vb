@@ -191,6 +191,11 @@ Partial Public Class frm_Principal
                 End If
             End If
 
+            ' The user's layout shown: each saved column of the grid visible or hidden as stored.
+            For Each configuracaoGrid In If(RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)("SELECT DS_COLUNA, X_VISIVEL FROM DBO.TBL_CONFIGURACOES_GRID WHERE DS_FORM_PESQUISA = ? AND CD_CODUSUARIO = ? AND DS_NOME_GRID = ?", Me.Name, Codigo_Usuario, dgv_Produtos.Name), New List(Of Object))
+                If dgv_Produtos.Columns.Contains(CStr(configuracaoGrid.DS_COLUNA)) Then dgv_Produtos.Columns(CStr(configuracaoGrid.DS_COLUNA)).Visible = CBool(configuracaoGrid.X_VISIVEL)
+            Next
+
             ' On an exception this line is skipped, and the status bar keeps the last "Aguarde..."
             ' text.
             st_Status.Text = "Pronto."

@@ -430,6 +430,9 @@ Public Class EcfTests
                 CType(VendaTests.Membro(Principal, "mnu_Outras_Funcoes_Configurar_Grid"), ToolStripMenuItem).PerformClick()
             Next
             VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ID, X_VISIVEL FROM DBO.TBL_CONFIGURACOES_GRID WHERE CD_ID = " & Coluna)
+            ' The till's item grid shows it so.
+            Dim Nome As String = VendaTests.Banco().Execute("SELECT DS_COLUNA FROM DBO.TBL_CONFIGURACOES_GRID WHERE CD_ID = " & Coluna).Fields(0).Value
+            Programa.Anotar("Na grade: " & Nome & " " & CType(VendaTests.Membro(Principal, "dgv_Produtos"), DataGridView).Columns(Nome).Visible)
         Finally
             If Coluna IsNot Nothing Then VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_GRID SET X_VISIVEL = 1 WHERE CD_ID = " & Coluna)
         End Try
@@ -441,6 +444,7 @@ Public Class EcfTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Nenhum Registro"))
         Assert.Contains("Gravado: CD_ID 1,00, X_VISIVEL False", Textos)
         Assert.Contains("Visível: 1 False", Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Na grade: ") AndAlso t.EndsWith(" False"))
     End Sub
 
     ' A receipt and a DAV's item logged as its window saves it (2 x 12,50 less 1,00), then the day's
