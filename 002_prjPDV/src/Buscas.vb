@@ -47,6 +47,14 @@ Public Class Buscas
             UtilizaTEF = configuracoesPDV.NR_TIPO_TEF
         End If
 
+        ' The PAF-ECF settings (frm_Configuracao_PAFECF): the report number and the executable's MD-5
+        ' that the PAF identification prints and the PAF files are named by.
+        Dim configuracaoPaf = Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery("SELECT DS_LAUDO, DS_MD5 FROM DBO.SEL_CONFIGURACOES_PAF_ECF ORDER BY CD_ID")
+        If configuracaoPaf IsNot Nothing Then
+            Ds_Laudo = If(configuracaoPaf.DS_LAUDO, "")
+            Ds_MD5_EXE = If(configuracaoPaf.DS_MD5, "")
+        End If
+
         '-----------------------------------------------------
         'criando diretório caso não existisse.
         '-----------------------------------------------------

@@ -273,11 +273,16 @@ Public Class EcfTests
                                                  Programa.Anotar("Laudo: " & ClientesTests.Texto(f, "txt_Nro_Laudo"))
                                                  ClientesTests.Tecla(f, "Cd_Sair")
                                              End Sub)
+        For Each Vez In {1, 2}
+            CType(VendaTests.Membro(Principal, "mnu_Cadastros_PAF_ECF"), ToolStripMenuItem).PerformClick()
+        Next
+        VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_LAUDO FROM DBO.TBL_CONFIGURACOES_PAF_ECF")
+    End Sub
+
+    ' Fiscal, Identificação do PAF-ECF: printed as a management report; the settings then restored.
+    Private Shared Sub IdentificacaoPaf(Principal As Form)
         Try
-            For Each Vez In {1, 2}
-                CType(VendaTests.Membro(Principal, "mnu_Cadastros_PAF_ECF"), ToolStripMenuItem).PerformClick()
-            Next
-            VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_LAUDO FROM DBO.TBL_CONFIGURACOES_PAF_ECF")
+            CType(VendaTests.Membro(Principal, "mnu_Fiscal_IdentificacaoPAF"), ToolStripMenuItem).PerformClick()
         Finally
             VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_PAF_ECF SET DS_LAUDO = 'LAUDO0001', DS_MD5 = NULL, DS_MD5_RETARGUARDA = NULL")
         End Try
@@ -498,10 +503,16 @@ Public Class EcfTests
 
     <Fact>
     Public Sub ConfiguracaoPafEcf_SalvaEReabreOLaudo()
+        Dim Log As String = Path.Combine(Path.GetTempPath(), "prjPDV.Tests", "comandos.log")
         Dim Textos = NoCaixa(1, "BE030123456789012345", "ConfiguracaoPafEcf")
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
+        ' The next start of the till prints them in the PAF identification.
+        File.WriteAllText(Log, "")
+        Dim Identificacao = NoCaixa(1, "BE030123456789012345", "IdentificacaoPaf")
+        Assert.DoesNotContain(Textos.Concat(Identificacao), Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
         Assert.Contains("Gravado: DS_LAUDO LAUDO0002", Textos)
         Assert.Contains("Laudo: LAUDO0002", Textos)
+        Assert.Contains("NUMERO DO LAUDO: LAUDO0002", File.ReadAllText(Log))
+        Assert.Contains("MD-5: 0123456789ABCDEF0123456789ABCDEF", File.ReadAllText(Log))
     End Sub
 
     ' Fiscal, Gerenciamento Bloco X, Log Redução Z: the printer's reductions of the day, a status chosen.
