@@ -86,14 +86,27 @@ Public Class DocumentosTests
         Return Codigo
     End Function
 
-    ' The pre-sale is imported by Ctrl+F3 through frm_Importar_Pre_Venda.
+    ' A menu item of the main window clicked.
+    Private Shared Sub Menu(Principal As Form, Nome As String)
+        CType(GetType(prj_PDV.frm_Principal).GetProperty(Nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Principal), ToolStripItem).PerformClick()
+    End Sub
+
+    ' The pre-sale is imported through frm_Importar_Pre_Venda, opened by Ctrl+F3 or the Fiscal menu's item.
+    Private Shared Sub ImportarPreVendaPeloMenu(Logon As Form)
+        ImportarPreVenda(Logon, True)
+    End Sub
+
     Private Shared Sub ImportarPreVenda(Logon As Form)
+        ImportarPreVenda(Logon, False)
+    End Sub
+
+    Private Shared Sub ImportarPreVenda(Logon As Form, Pelo_Menu As Boolean)
         Dim Codigo = PreVenda()
         Try
             Dim Principal = Programa.Principal()
             Principal.Show()
             Responder("frm_Importar_Pre_Venda", Codigo)
-            Tecla(Principal, Keys.Control Or Keys.F3)
+            If Pelo_Menu Then Menu(Principal, "mnu_Fiscal_PreVenda") Else Tecla(Principal, Keys.Control Or Keys.F3)
             AnotarCupom(Principal, "CD_PRE_VENDA = " & Codigo)
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Codigo)
@@ -101,14 +114,16 @@ Public Class DocumentosTests
         End Try
     End Sub
 
-    ' Ctrl+F3 opens frm_Importar_Pre_Venda; the pre-sale's code is typed and its two items are sold
-    ' on a new receipt that keeps the pre-sale's code.
+    ' Ctrl+F3 and the menu item open frm_Importar_Pre_Venda; the pre-sale's code is typed and its two
+    ' items are sold on a new receipt that keeps the pre-sale's code.
     <Fact>
-    Public Sub PreVenda_CtrlF3_ImportaOsDoisItens()
-        Dim Textos = Programa.Executar(AddressOf ImportarPreVenda)
-        Assert.Contains("Janela: frm_Importar_Pre_Venda", Textos)
-        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
-                     Textos.Where(Function(t) t.StartsWith("Item: ")))
+    Public Sub PreVenda_CtrlF3EMenu_ImportamOsDoisItens()
+        For Each Acao As Programa.AcaoLogon In New Programa.AcaoLogon() {AddressOf ImportarPreVenda, AddressOf ImportarPreVendaPeloMenu}
+            Dim Textos = Programa.Executar(Acao)
+            Assert.Contains("Janela: frm_Importar_Pre_Venda", Textos)
+            Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
+                         Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Next
     End Sub
 
     ' A quote (DAV) of the same two items.
@@ -171,7 +186,15 @@ Public Class DocumentosTests
         Return Codigo
     End Function
 
+    Private Shared Sub ImportarDavOsPeloMenu(Logon As Form)
+        ImportarDavOs(Logon, True)
+    End Sub
+
     Private Shared Sub ImportarDavOs(Logon As Form)
+        ImportarDavOs(Logon, False)
+    End Sub
+
+    Private Shared Sub ImportarDavOs(Logon As Form, Pelo_Menu As Boolean)
         Dim Codigo = OrdemServico()
         Try
             Dim Principal = Programa.Principal()
@@ -181,7 +204,7 @@ Public Class DocumentosTests
             Tipo.Assembly.GetType("prj_PDV.Variaveis").GetField("Ds_Pesquisa_Produto").SetValue(Nothing, "2")
             Tipo.GetMethod("DefinirLabelPesquisa", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal, Nothing)
             Responder("frm_Importar_DAV_OS", Codigo)
-            Tecla(Principal, Keys.Control Or Keys.F9)
+            If Pelo_Menu Then Menu(Principal, "mnu_Fiscal_AbrirDAVOS") Else Tecla(Principal, Keys.Control Or Keys.F9)
             AnotarCupom(Principal, "CD_DAV_OS = " & Codigo)
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = " & Codigo)
@@ -189,13 +212,16 @@ Public Class DocumentosTests
         End Try
     End Sub
 
-    ' Ctrl+F9 opens frm_Importar_DAV_OS; the order's two items are sold on a receipt that keeps its code.
+    ' Ctrl+F9 and the menu item open frm_Importar_DAV_OS; the order's two items are sold on a receipt
+    ' that keeps its code.
     <Fact>
-    Public Sub DavOs_CtrlF9_ImportaOsDoisItens()
-        Dim Textos = Programa.Executar(AddressOf ImportarDavOs)
-        Assert.Contains("Janela: frm_Importar_DAV_OS", Textos)
-        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
-                     Textos.Where(Function(t) t.StartsWith("Item: ")))
+    Public Sub DavOs_CtrlF9EMenu_ImportamOsDoisItens()
+        For Each Acao As Programa.AcaoLogon In New Programa.AcaoLogon() {AddressOf ImportarDavOs, AddressOf ImportarDavOsPeloMenu}
+            Dim Textos = Programa.Executar(Acao)
+            Assert.Contains("Janela: frm_Importar_DAV_OS", Textos)
+            Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
+                         Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Next
     End Sub
 
     ' A window closed as its user closes it. A window shown modally closes under .NET without
@@ -257,7 +283,8 @@ Public Class DocumentosTests
     ' the boxes Lidos of the document found are noted, then its items (Itens) and its row (Documento)
     ' are read from the tables Tabela and Tabela_Itens by their key Chave and deleted.
     Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
-                                 Optional Nome_Itens As String = "_Itens", Optional Menu_Itens As String = "btn_Detalhamento_Itens", Optional Outros As String()() = Nothing)
+                                 Optional Nome_Itens As String = "_Itens", Optional Menu_Itens As String = "btn_Detalhamento_Itens", Optional Outros As String()() = Nothing,
+                                 Optional Depois As Action(Of Long) = Nothing)
         Cliente()
         Dim Principal = Programa.Principal()
         Principal.Show()
@@ -282,6 +309,7 @@ Public Class DocumentosTests
                                      End Sub)
         ClientesTests.Menu(Principal, Menu)
         Programa.Anotar("Código: " & Codigo)
+        If Depois IsNot Nothing AndAlso IsNumeric(Codigo) Then Depois(CLng(Codigo))
         VendaTests.AnotarLinhas("Item: ", "SELECT " & Colunas & " FROM DBO." & Tabela & "_ITENS WHERE " & Chave & " = " & Val(Codigo) & " ORDER BY CD_ITEM")
         VendaTests.AnotarLinhas("Documento: ", "SELECT VL_TOTAL FROM DBO." & Tabela & " WHERE " & Chave & " = " & Val(Codigo))
         VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & "_ITENS WHERE " & Chave & " = " & Val(Codigo))
@@ -312,7 +340,7 @@ Public Class DocumentosTests
 
     ' The counter quote, the window the Cadastros menu opens for quotes when the quotes' setting
     ' NR_TELA_ORCAMENTO_ABRIR is 1, takes its items in its own grid, their price typed by a user
-    ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO).
+    ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO); it is then imported into a sale with Ctrl+F8.
     Private Shared Sub OrcarNoBalcao(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
@@ -321,7 +349,12 @@ Public Class DocumentosTests
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 2, 100)")
         Try
             Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos_Balcao", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
-                      {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", Menu_Itens:="")
+                      {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", Menu_Itens:="",
+                      Depois:=Sub(Codigo)
+                                  Responder("frm_Importar_DAV", Codigo)
+                                  Tecla(Programa.Principal(), Keys.Control Or Keys.F8)
+                                  AnotarCupom(Programa.Principal(), "CD_DAV = " & Codigo)
+                              End Sub)
         Finally
             VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
@@ -331,7 +364,13 @@ Public Class DocumentosTests
 
     <Fact>
     Public Sub OrcamentoBalcao_GravadoComDoisItens_Reaberto()
-        Conferir(Programa.Executar(AddressOf OrcarNoBalcao), "Reaberto: {0} 90 2 22,50")
+        Dim Textos = Programa.Executar(AddressOf OrcarNoBalcao)
+        ' Imported as a DAV with Ctrl+F8, its items are sold and the receipt closed with its total.
+        Dim Inicio = Textos.FindIndex(Function(t) t.StartsWith("Cupom: ")), Fim = Textos.FindIndex(Function(t) t.StartsWith("Fechado: "))
+        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.GetRange(Inicio, Fim - Inicio).Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Equal("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 22,50", Textos(Fim))
+        Textos.RemoveRange(Inicio, Fim - Inicio + 1)
+        Conferir(Textos, "Reaberto: {0} 90 2 22,50")
     End Sub
 
     ' A pre-sale is registered on a machine with no fiscal printer (PAF-ECF, requirement V): the

@@ -65,10 +65,22 @@ Public Class NotasTests
     End Sub
 
     Private Shared Sub Seguir()
+        Relogio?.Dispose()
         Relogio = New Timer With {.Interval = 200}
         AddHandler Relogio.Tick, Sub()
-                                     ' A window no step expects (a search, an authorisation) is noted and closed.
-                                     For Each Outra In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal AndAlso Not Esperadas.Contains(f.Name) AndAlso f.Name.StartsWith("frm_") AndAlso f.Name <> "frm_Erros").ToArray()
+                                     ' The print settings a print asks for answered: graphic layout, on screen.
+                                     Dim Impressao = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "frm_Configuracoes_Impressao" AndAlso f.Visible)
+                                     If Impressao IsNot Nothing AndAlso Not New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = "frm_Configuracoes_Impressao_Load") Then
+                                         Relogio.Stop()
+                                         CType(Campo(Impressao, "X_Grafica"), RadioButton).Checked = True
+                                         CType(Campo(Impressao, "X_Video"), RadioButton).Checked = True
+                                         CType(Campo(Impressao, "btn_Imprimir"), Button).PerformClick()
+                                         Relogio.Start()
+                                     End If
+                                     ' A window no step expects (a search, an authorisation, the e-mail) is noted and closed once
+                                     ' its Load is over (closed inside it, Mono's dialog of the window never ends).
+                                     Dim Pilha = New Diagnostics.StackTrace().GetFrames().Select(Function(q) q.GetMethod().Name).ToList()
+                                     For Each Outra In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal AndAlso Not Esperadas.Contains(f.Name) AndAlso f.Name.StartsWith("frm_") AndAlso f.Name <> "frm_Erros" AndAlso Not Pilha.Contains(f.Name & "_Load")).ToArray()
                                          Programa.Anotar("Janela: " & Outra.Name)
                                          Outra.Close()
                                      Next
@@ -131,6 +143,9 @@ Public Class NotasTests
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 20, 100)")
         Dim Principal = Programa.Principal()
         Principal.Show()
+        ' The user's profile asks for the print settings (with the seed's, Mono's dialog of the note's
+        ' window can't end after a print: README).
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Configurar_Impressao").SetValue(Nothing, True)
         Seguir()
         CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe", Todos).GetValue(Principal), ToolStripItem).PerformClick()
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
@@ -247,7 +262,7 @@ Public Class NotasTests
             Retorno = "<retConsReciNFe versao=""4.00""><tpAmb>2</tpAmb><nRec>" & Campo("nRec") & "</nRec><cStat>104</cStat><xMotivo>Lote processado</xMotivo><protNFe versao=""4.00""><infProt><chNFe>" & Chave & "</chNFe><nProt>" & Protocolo() & "</nProt><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></retConsReciNFe>"
         ElseIf Pedido.Contains("<envEvento") Then
             If Campo("tpEvento") = "110111" Then Canceladas.Add(Chave)
-            Retorno = "<retEnvEvento versao=""1.00""><cStat>128</cStat><xMotivo>Lote de Evento Processado</xMotivo><retEvento versao=""1.00""><infEvento><chNFe>" & Chave & "</chNFe><tpEvento>" & Campo("tpEvento") & "</tpEvento><cStat>135</cStat><xMotivo>Evento registrado e vinculado a NF-e</xMotivo><nProt>" & Protocolo() & "</nProt></infEvento></retEvento></retEnvEvento>"
+            Retorno = "<retEnvEvento versao=""1.00""><cStat>128</cStat><xMotivo>Lote de Evento Processado</xMotivo><retEvento versao=""1.00""><infEvento><tpAmb>2</tpAmb><verAplic>SP_EVENTOS_1</verAplic><chNFe>" & Chave & "</chNFe><tpEvento>" & Campo("tpEvento") & "</tpEvento><cStat>135</cStat><xMotivo>Evento registrado e vinculado a NF-e</xMotivo><dhRegEvento>" & Now.ToString("yyyy-MM-ddTHH:mm:ss") & "-03:00</dhRegEvento><nProt>" & Protocolo() & "</nProt></infEvento></retEvento></retEnvEvento>"
         Else
             Retorno = "<retConsSitNFe versao=""4.00""><tpAmb>2</tpAmb><cStat>" & If(Canceladas.Contains(Chave), "101</cStat><xMotivo>Cancelamento de NF-e homologado", "100</cStat><xMotivo>Autorizado o uso da NF-e") & "</xMotivo><chNFe>" & Chave & "</chNFe></retConsSitNFe>"
         End If
@@ -322,6 +337,8 @@ Public Class NotasTests
                                              Programa.Anotar("Assinada: " & Assinatura_Confere(Chave))
                                              Programa.Anotar("Enviada: " & Pedidos.Any(Function(p) p.Contains("<enviNFe") AndAlso p.Contains("Id=""NFe" & Chave & """") AndAlso p.Contains("<Signature")))
                                              Programa.Anotar("Tela: " & Campo(Nota, "ed_Status_NFE").Text & " / " & Campo(Nota, "ed_NrProtocoloNFE").Text)
+                                             VendaTests.AnotarLinhas("Danfe: ", "SELECT D.NR_DOCUMENTO, D.DS_CLIENTE, D.NR_CPFCNPJ_CLIENTE, D.DS_UF_EMITENTE, D.NR_CHAVE_NFE = N.NR_CHAVE_NFE AS X_CHAVE, D.NR_PROTOCOLO_NFE = N.NR_PROTOCOLO_NFE AS X_PROTOCOLO, D.VL_PRODUTOS, D.VL_TOTAL FROM DBO.TMP_NFE_DANFE D JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = D.CD_LANCAMENTO WHERE D.CD_LANCAMENTO = " & Codigo)
+                                             VendaTests.AnotarLinhas("Danfe: ", "SELECT CD_MATERIAL, DS_CFOP, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL FROM DBO.TMP_NFE_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Codigo & " ORDER BY CD_ITEM")
                                              Fechar(Nota)
                                          End Sub)
         Try
@@ -348,6 +365,8 @@ Public Class NotasTests
     <Fact>
     Public Sub Nota_Nfe_FaturaAssinaEEnviaASefaz()
         Dim Textos = Programa.Executar(AddressOf Emitir)
+        ' Saving the items (their taxes' rules, commissions, margin) and invoicing shows no error.
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("ERRO DESCONHECIDO"))
         Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
         Assert.Matches("^Número: [1-9][0-9]*$", Textos.Single(Function(t) t.StartsWith("Número: ")))
         Assert.Equal({"Xml: cUF 35", "Xml: UF SP", "Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20", "Xml: CFOP 5405 5102",
@@ -355,6 +374,11 @@ Public Class NotasTests
         Assert.Contains("Assinada: True", Textos)
         Assert.Contains("Enviada: True", Textos)
         Assert.Matches("^Tela: 100 : Autorizado o uso da NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
+        ' The authorised note's DANFE, printed into the Crystal stand-in from what the program copied.
+        Assert.Matches("^Impresso: rpt\\Grafico\\rel_DanfeRetrato\.lay; \{TMP_NFE_DANFE\.CD_LANCAMENTO\} = [0-9]+ AND \{TMP_NFE_DANFE\.CD_USUARIO\} = 1; pdv@localhost/pdv$", Textos.Single(Function(t) t.StartsWith("Impresso: ")))
+        Assert.Equal({"Danfe: NR_DOCUMENTO " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8) & ",00, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, DS_UF_EMITENTE SP, X_CHAVE True, X_PROTOCOLO True, VL_PRODUTOS 45,50, VL_TOTAL 45,50",
+                      "Danfe: CD_MATERIAL 1,00, DS_CFOP 5405, NR_QUANTIDADE 2,00, VL_UNITARIO 10,00, VL_TOTAL 20,00",
+                      "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 2,50, VL_UNITARIO 10,20, VL_TOTAL 25,50"}, Textos.Where(Function(t) t.StartsWith("Danfe: ")))
     End Sub
 
     ' Without the NF-e schema in NFe\Schemas the signed XML can't be validated: the program says so
@@ -416,6 +440,9 @@ Public Class NotasTests
 
     ' A correction letter typed for the authorised note in frm_Notas_Faturamento_Carta_Correcao,
     ' saved and transmitted: its signed event carries the typed text, and SEFAZ's answer is kept.
+    ' Its e-mail then rebuilds SEFAZ's answer around the signed XML from what the letter's row keeps
+    ' (the XML as sent, environment, version, time, the branch's state, the customer's document) and
+    ' attaches it.
     Private Const Correcao As String = "ENDERECO DE ENTREGA: RUA DAS FLORES, 100 - FUNDOS"
 
     Private Shared Sub Corrigir(Logon As Form)
@@ -430,6 +457,11 @@ Public Class NotasTests
                                                                                                  ClientesTests.Tecla(Carta, "Cd_Salvar")
                                                                                                  AnotarErros(Carta)
                                                                                                  Programa.Sim.Add("Deseja Transmitir a Carta de Correção Eletrônica CC-e?")
+                                                                                                 Programa.Sim.Add("Enviar Informações Carta Correção para o Destinatário/Cliente?")
+                                                                                                 Quando("frm_Email", Sub(Email)
+                                                                                                                         Programa.Anotar("Anexos: " & String.Join(" ", CType(Campo(Email, "lst_Anexos"), ListBox).Items.Cast(Of Object).Select(Function(a) a.ToString().Replace(Chave, "chave").Substring(a.ToString().IndexOf("CCe")))) & "; " & Campo(Email, "txt_Assunto").Text)
+                                                                                                                         Fechar(Email)
+                                                                                                                     End Sub)
                                                                                                  Botao(Carta, "btn_Transmitir").PerformClick()
                                                                                                  Dim Xml As New Xml.XmlDocument With {.PreserveWhitespace = True}
                                                                                                  Xml.Load(IO.Path.Combine(Pasta, "CCe", "Assinadas", "ID110110" & Chave & "01.xml"))
@@ -440,6 +472,8 @@ Public Class NotasTests
                                                                                                      Programa.Anotar("Xml: " & Tag & " " & Xml.GetElementsByTagName(Tag)(0).InnerText.Replace(Chave, "chave"))
                                                                                                  Next
                                                                                                  Programa.Anotar("Enviada: " & Pedidos.Any(Function(p) p.Contains("<xCorrecao>" & Correcao & "</xCorrecao>") AndAlso p.Contains("<Signature")))
+                                                                                                 ' The e-mail's file: the stored event with SEFAZ's answer rebuilt from the letter's row.
+                                                                                                 Programa.Anotar("E-mail: " & Xml.DocumentElement.Name & String.Concat({"tpAmb", "verAplic", "cOrgao", "cStat", "CNPJDest", "dhRegEvento", "nProt"}.Select(Function(Tag) " " & Xml.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).LastOrDefault()?.InnerText)))
                                                                                                  Programa.Anotar("Tela: " & Campo(Carta, "ed_Status_CCE").Text & " / " & Campo(Carta, "ed_NrProtocoloCCE").Text)
                                                                                                  Fechar(Carta)
                                                                                              End Sub)
@@ -464,6 +498,8 @@ Public Class NotasTests
         Assert.Contains("Enviada: True", Textos)
         Assert.Contains("Carta: CD_ITEM 1,00, DS_CORRECAO " & Correcao & ", CD_STATUS_RETORNO_CCE 135,00, DS_STATUS_RETORNO_CCE Evento registrado e vinculado a NF-e, LENGTH 15,00, CD_STATUS_NFE_RETORNO 100,00, X_PROTOCOLO_NA_NOTA True", Textos)
         Assert.Matches("^Tela: 135 : Evento registrado e vinculado a NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
+        Assert.Contains("Anexos: CCe\Assinadas\ID110110chave01.xml; Arquivo XML da Carta de Correção NF-e / Nota Fiscal Nr.: " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), Textos)
+        Assert.Matches("^E-mail: procEventoNFe 2 SP_EVENTOS_1 35 135 12345678909 [0-9-]{10}T[0-9:]{8}-03:00 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("E-mail: ")))
     End Sub
 
     ' frm_Outras_Notas (Cadastros, NF-e Outras Notas) saves a note's header: document type 1, the
