@@ -501,6 +501,33 @@ Public Class EcfTests
         Assert.Equal({"PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
     End Sub
 
+    ' The day's PAF-ECF file asked for while a register's source can't be read (the products' view
+    ' renamed for the run): the register fails and the window does not say it was generated.
+    Private Shared Sub RegistrosPafComFalha(Principal As Form)
+        Dim Impressora = CInt(Variavel("Cd_Impressora"))
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO, DT_REDUCAO_Z, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
+                        "VALUES (1, 1, " & Impressora & ", 'BE030123456789012345', 1, 1, CURRENT_DATE, CURRENT_DATE, 1, 1, CURRENT_DATE)")
+        VendaTests.Banco().Execute("ALTER VIEW DBO.SEL_MATERIAIS RENAME TO SEL_MATERIAIS_FORA")
+        Responder("frm_Registros_PAF_ECF", Sub(f)
+                                               f.Controls.Find("txt_DtFinal", True).Single().Text = Today.ToString("dd/MM/yyyy")
+                                               CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                               f.Close()
+                                           End Sub)
+        Try
+            CType(VendaTests.Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
+        Finally
+            VendaTests.Banco().Execute("ALTER VIEW DBO.SEL_MATERIAIS_FORA RENAME TO SEL_MATERIAIS")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegistrosPafEcf_RegistroQueFalhaNaoDizSucesso()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "RegistrosPafComFalha")
+        Assert.Contains(Textos, Function(t) t.StartsWith("Erro: ") AndAlso t.Contains("sel_materiais"))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Arquivo gerado com sucesso."))
+    End Sub
+
     <Fact>
     Public Sub ConfiguracaoPafEcf_SalvaEReabreOLaudo()
         Dim Log As String = Path.Combine(Path.GetTempPath(), "prjPDV.Tests", "comandos.log")
