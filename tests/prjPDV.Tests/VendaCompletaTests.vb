@@ -64,14 +64,12 @@ Public Class VendaCompletaTests
     End Function
 
     ' The main window, shown here while frm_Logon is still the modal window of the run, is the
-    ' operator's window: Mono leaves it disabled after each dialog closes.
+    ' operator's window.
     Friend Shared Sub Pressionar(Principal As prj_PDV.frm_Principal, Tecla As Keys)
-        Principal.Enabled = True
         VendaTests.Tecla(Principal, New KeyEventArgs(Tecla))
     End Sub
 
     Friend Shared Sub Ler(Principal As prj_PDV.frm_Principal, Codigo As String, Optional Quantidade As String = "1")
-        Principal.Enabled = True
         CType(VendaTests.Membro(Principal, "txt_NrQuantidade"), TextBox).Text = Quantidade
         CType(VendaTests.Membro(Principal, "txt_Codigo_Barra"), TextBox).Text = Codigo
         GetType(prj_PDV.frm_Principal).GetMethod("txt_Codigo_Barra_KeyPress", BindingFlags.NonPublic Or BindingFlags.Instance).
@@ -81,7 +79,6 @@ Public Class VendaCompletaTests
     Friend Shared Sub Pagar(Principal As prj_PDV.frm_Principal, Forma As String, Valor As String)
         Dim Formas = CType(VendaTests.Membro(Principal, "cmb_FormaPagamento"), ComboBox)
         Formas.SelectedIndex = Formas.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(i).StartsWith(Forma))
-        Principal.Enabled = True
         Dim Valor_Pagar = CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox)
         Valor_Pagar.Text = Valor
         VendaTests.Tecla(Valor_Pagar, New KeyPressEventArgs(ChrW(Keys.Enter)))
@@ -219,6 +216,61 @@ Public Class VendaCompletaTests
         Assert.Contains("Caixa: 0 PDV LIVRE", Textos)
         ' The stock the sale took is back.
         Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Estoque: CD_MATERIAL 2,00, NR_ESTOQUE_DISPONIVEL 100,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
+    End Sub
+
+    ' A receipt with one item and a total discount of 2,00, left open as the program is closed.
+    Private Shared Sub DeixarCupomAberto(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Ler(Principal, "7891234567895")
+        Programa.Anotar("Cupom: " & VendaTests.Membro(Principal, "st_PDV").Text)
+        Try
+            Pressionar(Principal, Keys.F5)
+            Responder("frm_Descontos", Sub(f)
+                                          Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                          Campo(Of TextBox)(f, "txt_Desconto").Text = "2,00"
+                                          Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                      End Sub)
+            Pressionar(Principal, (Keys.Control Or Keys.F4))
+        Finally
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+        End Try
+    End Sub
+
+    ' The next start brings the open receipt back with its item and discount, and it is paid in
+    ' cash. A new process knows of no open receipt nor discount: the run's statics are set back.
+    Private Shared Sub RetomarCupom(Logon As Form)
+        Dim Variaveis = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis")
+        Variaveis.GetField("X_Cupom_Aberto_NFCE_SAT").SetValue(Nothing, False)
+        Variaveis.GetField("Vl_Desconto").SetValue(Nothing, Space(14))
+        Variaveis.GetField("Vl_Acrescimo").SetValue(Nothing, Space(14))
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Dim Itens = CType(VendaTests.Membro(Principal, "dgv_Produtos"), DataGridView).Rows.Cast(Of DataGridViewRow).Where(Function(r) Not r.IsNewRow)
+        Programa.Anotar("Reaberto: " & Cupom & " " & String.Join(", ", Itens.Select(Function(r) r.Cells("DS_MATERIAL").Value)))
+        Try
+            Pressionar(Principal, Keys.F5)
+            Programa.Anotar("A pagar: " & CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text)
+            Pagar(Principal, "1 - ", "10,00")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_DESCONTO, VL_TOTAL_CUPOM, VL_TROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_CupomAbertoVoltaAoReiniciar()
+        Dim Cupom As String = Programa.Executar(AddressOf DeixarCupomAberto).Single(Function(t) t.StartsWith("Cupom: ")).Substring(7)
+        Dim Textos = Programa.Executar(AddressOf RetomarCupom)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ")), String.Join(vbLf, Textos))
+        Assert.Contains("Reaberto: " & Cupom & " PRODUTO PADRAO", Textos)
+        Assert.Contains("A pagar: 8,00", Textos)
+        Assert.Contains("Fechado: CD_STATUS 2,00, VL_DESCONTO 2,00, VL_TOTAL_CUPOM 8,00, VL_TROCO 2,00", Textos)
     End Sub
 
     ' A message box of the program answered Yes: the run's own closer (Programa) is held meanwhile.
