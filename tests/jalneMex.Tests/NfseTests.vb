@@ -53,18 +53,26 @@ Public Class NfseTests
 
     ' A self-signed signing certificate made with openssl; Mono's certmgr puts its key in the
     ' user's key store, where the certificate store finds it again.
+    ' Mono's store does not give back the key of some of the keys openssl makes (about one in
+    ' forty, always the same for a key): such a certificate is made again.
     Private Shared Function Certificado_Teste() As X509Certificate2
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_nfse_certificado")
         Directory.CreateDirectory(pasta)
-        Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFSE TESTE jalneMex/O=PDV"" -addext keyUsage=digitalSignature", pasta)
-        Rodar("openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1", pasta)
         If Directory.Exists(Chaves) Then Chaves_Antes = Directory.GetFiles(Chaves)
-        Rodar("certmgr", "-importKey -c -p teste My cert.pfx", pasta)
-        Dim certificado As New X509Certificate2(Path.Combine(pasta, "cert.pfx"), "teste")
-        Dim loja As New X509Store("MY", StoreLocation.CurrentUser)
-        loja.Open(OpenFlags.ReadWrite)
-        loja.Add(certificado)
-        loja.Close()
+        Dim certificado As X509Certificate2 = Nothing
+        For tentativa = 1 To 5
+            Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFSE TESTE jalneMex/O=PDV"" -addext keyUsage=digitalSignature", pasta)
+            Rodar("openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1", pasta)
+            Rodar("certmgr", "-importKey -c -p teste My cert.pfx", pasta)
+            certificado = New X509Certificate2(Path.Combine(pasta, "cert.pfx"), "teste")
+            Dim loja As New X509Store("MY", StoreLocation.CurrentUser)
+            loja.Open(OpenFlags.ReadWrite)
+            loja.Add(certificado)
+            Dim guardado = loja.Certificates.Find(X509FindType.FindByThumbprint, certificado.Thumbprint, False)
+            loja.Close()
+            If guardado.Count > 0 AndAlso guardado(0).HasPrivateKey Then Exit For
+            Remover(certificado)
+        Next
         Return certificado
     End Function
 

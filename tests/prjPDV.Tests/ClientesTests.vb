@@ -528,13 +528,11 @@ Public Class ParcelasTests
     Private Shared Sub Parcelar(Logon As Form)
         Dim Principal = Programa.Principal()
         Principal.Show()
-        Principal.Enabled = True
         Dim Codigo = CType(VendaTests.Membro(Principal, "txt_Codigo_Barra"), TextBox)
         CType(VendaTests.Membro(Principal, "txt_NrQuantidade"), TextBox).Text = "2"
         Codigo.Text = "7891234567895"
         GetType(prj_PDV.frm_Principal).GetMethod("txt_Codigo_Barra_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal, {Codigo, New KeyPressEventArgs(ChrW(Keys.Enter))})
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
-        Principal.Enabled = True
         VendaTests.Tecla(Principal, New KeyEventArgs(Keys.F5))
         Dim Formas = CType(VendaTests.Membro(Principal, "cmb_FormaPagamento"), ComboBox)
         Formas.SelectedIndex = Formas.Items.Cast(Of Object).ToList().FindIndex(Function(i) CStr(i).StartsWith("3 - "))

@@ -563,12 +563,26 @@ Public NotInheritable Class CertificadoNoUsuario
 
     Public Sub New()
         IO.Directory.CreateDirectory(Pasta)
-        Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFCE TESTE PDV/O=PDV""")
-        Rodar("openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1")
-        Rodar("certmgr", "-importKey -c -p teste My cert.pfx")
-        Rodar("openssl", "x509 -in cert.pem -outform der -out cert.cer")
-        Rodar("certmgr", "-add -c My cert.cer")
+        For Tentativa = 1 To 5
+            Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFCE TESTE PDV/O=PDV""")
+            Rodar("openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1")
+            Rodar("certmgr", "-importKey -c -p teste My cert.pfx")
+            Rodar("openssl", "x509 -in cert.pem -outform der -out cert.cer")
+            Rodar("certmgr", "-add -c My cert.cer")
+            If Com_Chave(New X509Certificate2(IO.Path.Combine(Pasta, "cert.cer"))) Then Exit For
+            Dispose()
+        Next
     End Sub
+
+    ' Mono's store does not give back the key of some of the keys openssl makes (about one in
+    ' forty, always the same for a key): the certificate is then made again.
+    Friend Shared Function Com_Chave(Certificado As X509Certificate2) As Boolean
+        Dim Loja As New X509Store(StoreName.My, StoreLocation.CurrentUser)
+        Loja.Open(OpenFlags.ReadOnly)
+        Dim Guardado = Loja.Certificates.Find(X509FindType.FindByThumbprint, Certificado.Thumbprint, False)
+        Loja.Close()
+        Return Guardado.Count > 0 AndAlso Guardado(0).HasPrivateKey
+    End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Dim Loja As New X509Store(StoreName.My, StoreLocation.CurrentUser)
