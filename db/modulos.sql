@@ -142,5 +142,16 @@ CREATE FUNCTION sp_total_requisicao(p_requisicao integer) RETURNS void LANGUAGE 
   FROM (SELECT COUNT(*) AS n, COALESCE(SUM(VL_TOTAL), 0) AS total FROM TBL_REQUISICAO_ITENS WHERE CD_REQUISICAO = p_requisicao) i
   WHERE r.CD_REQUISICAO = p_requisicao
 $$;
+-- A product's technical sheet: each component material and its quantity per unit of the product, and
+-- whether it goes into documents made of the product (X_GERAR_ITEM_NFE); its view adds the component's
+-- name, unit and price. The requisitions' setting (NR_GERAR_PRODUTOS_FICHA_TECNICA) puts the
+-- components in the requisition beside or instead of the product.
+CREATE TABLE TBL_MATERIAIS_FICHA_TECNICA (CD_MATERIAL integer, CD_MATERIAL_FICHA_TECNICA integer, NR_QUANTIDADE numeric(18,4),
+  X_GERAR_ITEM_NFE boolean DEFAULT false);
+CREATE VIEW SEL_MATERIAIS_FICHA_TECNICA AS
+SELECT f.*, m.DS_MATERIAL AS DS_MATERIAL_FICHA_TECNICA, u.DS_ABREVIATURA AS DS_ABREVIATURA_FICHA_TECNICA, m.VL_VENDA AS VL_VENDA_FICHA_TECNICA
+FROM TBL_MATERIAIS_FICHA_TECNICA f
+LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = f.CD_MATERIAL_FICHA_TECNICA
+LEFT JOIN TBL_MATERIAIS_UNIDADE u ON u.CD_UNIDADE = m.CD_UNIDADE;
 -- An order's item holds no discount until one is given (the requisition copies both).
 ALTER TABLE TBL_PEDIDOS_ITENS ALTER COLUMN PR_DESCONTO SET DEFAULT 0, ALTER COLUMN VL_DESCONTO SET DEFAULT 0;

@@ -307,13 +307,16 @@ Public Class ConexaoTests
 
     ' The COTEPE file imported by orders: its receipt (E14, with its payment E21) becomes an order of
     ' the receipt's number with its item (E15); with the orders' settings asking for it, the order
-    ' becomes a requisition of that item, its total summed and its stock booked (origin 42).
+    ' becomes a requisition, which, by the requisitions' setting 3, holds the components of the item's
+    ' technical sheet instead of the item, its total summed and its stock booked (origin 42).
     <Fact>
     Public Sub ImportarArquivoCotepePorPedidos_GravaPedidoERequisicao()
         Dim sessao = ConexaoTests.Sessao("frm_Importar_Arquivo_MFD_PDV_Cotepe", "01/11/2026 a 30/11/2026")
         Variaveis.CnBanco = sessao.CnBanco_Principal
         Executar("INSERT INTO DBO.TBL_CONFIGURACOES_PEDIDOS (CD_EMPRESA, CD_FILIAL, X_GERAR_REQUISICAO_IMPORTAR_COTEPE) VALUES (1, 1, true)")
         Executar("INSERT INTO DBO.TBL_REQUISICAO_TIPO_OPERACAO (CD_OPERACAO, DS_OPERACAO) VALUES (1, 'REQUISICAO')")
+        Executar("INSERT INTO DBO.SEL_CONFIGURACOES_REQUISICAO (CD_EMPRESA, CD_FILIAL, NR_GERAR_PRODUTOS_FICHA_TECNICA) VALUES (1, 1, 3)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_FICHA_TECNICA (CD_MATERIAL, CD_MATERIAL_FICHA_TECNICA, NR_QUANTIDADE, X_GERAR_ITEM_NFE) VALUES (2, 1, 3, true)")
         IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp"))
         Dim pasta = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_cotepe")
         If IO.Directory.Exists(pasta) Then IO.Directory.Delete(pasta, True)
@@ -343,10 +346,10 @@ Public Class ConexaoTests
             Dim requisicao = Variaveis.CnBanco.Execute("SELECT R.VL_TOTAL, R.NR_ITENS, I.CD_MATERIAL, I.NR_QUANTIDADE, K.CD_ORIGEM FROM DBO.TBL_PEDIDOS P " &
                                                        "INNER JOIN DBO.TBL_REQUISICAO R ON R.CD_PEDIDO = P.CD_PEDIDO INNER JOIN DBO.TBL_REQUISICAO_ITENS I ON I.CD_REQUISICAO = R.CD_REQUISICAO " &
                                                        "INNER JOIN DBO.TBL_MATERIAIS_KARDEX_ESTOQUE K ON K.CD_LANCAMENTO = R.CD_REQUISICAO AND K.CD_ORIGEM = 42 WHERE P.CD_INTEGRACAO = 919400")
-            Assert.Equal(10D, CDec(requisicao.Fields("VL_TOTAL").Value))
+            Assert.Equal(60D, CDec(requisicao.Fields("VL_TOTAL").Value))
             Assert.Equal(1, CInt(requisicao.Fields("NR_ITENS").Value))
-            Assert.Equal(2, CInt(requisicao.Fields("CD_MATERIAL").Value))
-            Assert.Equal(2D, CDec(requisicao.Fields("NR_QUANTIDADE").Value))
+            Assert.Equal(1, CInt(requisicao.Fields("CD_MATERIAL").Value))
+            Assert.Equal(6D, CDec(requisicao.Fields("NR_QUANTIDADE").Value))
         Finally
             Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = 42 AND CD_LANCAMENTO IN (SELECT R.CD_REQUISICAO FROM DBO.TBL_REQUISICAO R INNER JOIN DBO.TBL_PEDIDOS P ON P.CD_PEDIDO = R.CD_PEDIDO WHERE P.CD_INTEGRACAO = ?)", 919400)
             Executar("DELETE FROM DBO.TBL_REQUISICAO_ITENS WHERE CD_REQUISICAO IN (SELECT R.CD_REQUISICAO FROM DBO.TBL_REQUISICAO R INNER JOIN DBO.TBL_PEDIDOS P ON P.CD_PEDIDO = R.CD_PEDIDO WHERE P.CD_INTEGRACAO = ?)", 919400)
@@ -355,6 +358,8 @@ Public Class ConexaoTests
             Executar("DELETE FROM DBO.TBL_PEDIDOS WHERE CD_INTEGRACAO = ?", 919400)
             Executar("DELETE FROM DBO.TBL_REQUISICAO_TIPO_OPERACAO WHERE CD_OPERACAO = ?", 1)
             Executar("DELETE FROM DBO.TBL_CONFIGURACOES_PEDIDOS WHERE CD_EMPRESA = ?", 1)
+            Executar("DELETE FROM DBO.SEL_CONFIGURACOES_REQUISICAO WHERE CD_EMPRESA = ?", 1)
+            Executar("DELETE FROM DBO.TBL_MATERIAIS_FICHA_TECNICA WHERE CD_MATERIAL = ?", 2)
         End Try
     End Sub
 
