@@ -87,14 +87,14 @@ Namespace ADODB
                 End If
                 If Tx Is Nothing Then
                     Try
-                        Return work(cmd)
+                        Return Unindo(cmd, work)
                     Catch ex As NpgsqlException
                         Throw Failure(ex)
                     End Try
                 End If
                 Tx.Save("ado")
                 Try
-                    Dim r = work(cmd)
+                    Dim r = Unindo(cmd, work)
                     Tx.Release("ado")
                     Return r
                 Catch ex As PostgresException When State = ObjectStateEnum.adStateOpen
@@ -104,6 +104,23 @@ Namespace ADODB
                     Throw Failure(ex)
                 End Try
             End Using
+        End Function
+
+        ''' <summary>Runs the command; where PostgreSQL matches no type for a UNION's column (integer and
+        ''' text), the later branch's expression is converted to the earlier branches' type and the command
+        ''' runs again, as SQL Server converts such a column by itself. The error's position is in the text
+        ''' as written only for a command without parameters.</summary>
+        Private Function Unindo(Of T)(cmd As NpgsqlCommand, work As Func(Of NpgsqlCommand, T)) As T
+            Do
+                Try
+                    Return work(cmd)
+                Catch ex As PostgresException When ex.SqlState = "42804" AndAlso ex.Position > 0 AndAlso cmd.Parameters.Count = 0
+                    Dim sql = TSql.UnionType(cmd.CommandText, ex.MessageText, ex.Position - 1)
+                    If sql Is Nothing Then Throw
+                    If Tx IsNot Nothing Then Tx.Rollback("ado")
+                    cmd.CommandText = sql
+                End Try
+            Loop
         End Function
 
         ''' <summary>The server's message; where the link to the server broke, SQLOLEDB's text, which

@@ -1,7 +1,8 @@
 ' Part of the ADODB stand-in: maps the program's SQLOLEDB connection strings to Npgsql ones and
 ' rewrites the T-SQL syntax PostgreSQL cannot parse (TOP n, [names], table hints, CONVERT, CAST
 ' types, DATEADD/DATEDIFF/DATEPART units, CHAR(n), FORMAT, EXEC and bare procedure calls, @@IDENTITY,
-' 'alias', ? markers, MASTER.DBO. names, DBCC USEROPTIONS, SET DATEFORMAT, 0x… literals, DECLARE @name = value).
+' 'alias', ? markers, MASTER.DBO. names, DBCC USEROPTIONS, SET DATEFORMAT, 0x… literals, DECLARE @name = value),
+' and converts a UNION's column whose types PostgreSQL does not match.
 ' T-SQL functions and operators (ISNULL, GETDATE, LEN, text + text, ...) come from db/schema.sql.
 Imports System.Text
 Imports System.Text.RegularExpressions
@@ -94,6 +95,27 @@ Namespace ADODB
                                            Return "@p" & (n - 1)
                                        End Function)
             Return Regex.Replace(s, LitOpen & "(\d+)" & LitClose, Function(m) lits(CInt(m.Groups(1).Value)))
+        End Function
+
+        ''' <summary>For PostgreSQL's "UNION types integer and character varying cannot be matched" at
+        ''' position pos (the later branch's expression): the command with that expression cast to the
+        ''' first type; Nothing where the message is another or the expression is cast already.</summary>
+        Friend Function UnionType(sql As String, message As String, pos As Integer) As String
+            Dim m = Regex.Match(message, "^UNION types (.+) and (.+) cannot be matched$")
+            If Not m.Success OrElse pos >= sql.Length OrElse Regex.IsMatch(sql.Substring(pos), "^CAST\s*\(", RegexOptions.IgnoreCase) Then Return Nothing
+            Dim depth = 0, i = pos
+            Do While i < sql.Length
+                Select Case sql(i)
+                    Case "'"c
+                        i = sql.IndexOf("'"c, i + 1)
+                        If i < 0 Then Return Nothing
+                    Case "("c : depth += 1
+                    Case ")"c : depth -= 1
+                End Select
+                If depth < 0 OrElse depth = 0 AndAlso (sql(i) = ","c OrElse Regex.IsMatch(sql.Substring(i), "^\s+(AS|FROM)\b", RegexOptions.IgnoreCase)) Then Exit Do
+                i += 1
+            Loop
+            Return sql.Substring(0, pos) & "CAST(" & sql.Substring(pos, i - pos) & " AS " & m.Groups(1).Value & ")" & sql.Substring(i)
         End Function
 
         ''' <summary>SELECT [DISTINCT] TOP n ... -> SELECT [DISTINCT] ... LIMIT n, at the end of that SELECT's level.</summary>

@@ -384,24 +384,38 @@ Public Class MivorioTributarioTests
         RemoverMateriais(98101, 98102, 98103)
     End Sub
 
-    ' "Complementares E111 - E113": the adjustments of the period's issued notes, summed per
-    ' operation code, go to the state's E111 table (OUTRAOPERACAOICMS<UF>, branch SP), numbered
-    ' from 1 within each operation, dated on the final date. (Its E113 part unions the sales notes'
-    ' numeric series with the purchases' text series, which PostgreSQL refuses: it logs the error.)
+    ' "Complementares E111 - E113": the adjustments of the period's issued notes and purchases, summed
+    ' per operation code, go to the state's E111 table (OUTRAOPERACAOICMS<UF>, branch SP), numbered
+    ' from 1 within each operation, dated on the final date; each note's adjustment goes to its E113
+    ' table (INFADICAPURACAOICMS<UF>) with its person, model, series (the sale's number, the purchase's
+    ' text) and date, numbered on across the run.
     <Fact>
-    Public Sub IntegrarComplementaresE111_SomaOsAjustesPorOperacao()
+    Public Sub IntegrarComplementaresE111E113_SomaOsAjustesPorOperacaoEPorNota()
         Dim banco = Conectar()
         banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE OPERACAOFIS (CODIGOOPERACAOFIS integer)"))
         banco.ExecutarComando(banco.CriarComando("INSERT INTO OPERACAOFIS VALUES (51), (52)"))
-        banco.ExecutarComando(banco.CriarComando("DROP TABLE IF EXISTS public.outraoperacaoicmssp"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20), SEQUENCIA integer, SIGLAESTADO varchar(2))"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO PESSOA VALUES (501, '11.222.333/0001-81', 0, 'SP'), (504, '22.333.444/0001-05', 0, 'SP')"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PRODUTO (CODIGOPRODUTO varchar(20), CODIGOEMPRESA integer, REFERENPRODUTO varchar(60))"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO PRODUTO VALUES ('P981', 1, '98121')"))
+        banco.ExecutarComando(banco.CriarComando("DROP TABLE IF EXISTS public.outraoperacaoicmssp, public.infadicapuracaoicmssp"))
         banco.ExecutarComando(banco.CriarComando("CREATE TABLE public.outraoperacaoicmssp (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOOPERACAOFIS integer, DATALCTOFIS date, SEQ integer, VALOROUTRAOPERACAOFIS numeric(18,2))"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TABLE public.infadicapuracaoicmssp (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOOPERACAOFIS integer, DATALCTOFIS date, SEQ integer, SEQINFADIC integer, " &
+            "CODIGOPESSOA integer, CODIGOMODELO varchar(2), SERIE varchar(3), SUBSERIE varchar(2), NUMERONF integer, DATADOCUMENTO date, CODIGOPRODUTO varchar(20), VALORAJUSTE numeric(18,2), CHAVENFE varchar(44))"))
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_EMPRESA_MIVORIO = 1, CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        RemoverMateriais(98121)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, CD_REFERENCIA, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, X_ATIVO) VALUES (98121, 98121, 'AJUSTADO 981', 1, 1, true)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_STATUS, NR_DOCUMENTO, DT_EMISSAO) VALUES " &
-                 "(98101, 1, 1, 2, 98101, '2028-05-05'), (98102, 1, 1, 2, 98102, '2028-05-06'), (98103, 1, 1, 2, 98103, '2028-06-01')")
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES (CD_LANCAMENTO, CD_ITEM, CD_OPERACAO, VL_COMPLEMENTAR) VALUES " &
-                 "(98101, 1, 51, 12.5), (98102, 1, 51, 7.25), (98102, 2, 52, 3), (98103, 1, 51, 100)")
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES WHERE CD_ENTRADA = 98101")
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = 98101")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SINTEGRA, CD_SERIE_NF, NR_DOCUMENTO, DT_EMISSAO) VALUES " &
+                 "(98101, 1, 1, 1, 2, 55, 1, 98101, '2028-05-05'), (98102, 1, 1, 1, 2, 55, 1, 98102, '2028-05-06'), (98103, 1, 1, 1, 2, 55, 1, 98103, '2028-06-01')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, CD_OPERACAO, VL_COMPLEMENTAR) VALUES " &
+                 "(98101, 1, 98121, 51, 12.5), (98102, 1, 98121, 51, 7.25), (98102, 2, 98121, 52, 3), (98103, 1, 98121, 51, 100)")
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, CD_SINTEGRA, DS_SERIE, NR_DOCUMENTO, DT_EMISSAO) " &
+                 "VALUES (98101, 1, 1, 4, 2, 1, '2', 777, '2028-05-07')")
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES (CD_ENTRADA, CD_ITEM, CD_MATERIAL, CD_OPERACAO, VL_COMPLEMENTAR) VALUES (98101, 1, 98121, 52, 4)")
         Dim formas = GetType(frm_Integracao_Mivorio_Tributario).Assembly.GetType("jalneMex.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
         Dim principal = formas.GetType().GetProperty("frm_Principal").GetValue(formas)
         DirectCast(principal.GetType().GetProperty("st_UF", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(principal), ToolStripStatusLabel).Text = "SP"
@@ -413,8 +427,15 @@ Public Class MivorioTributarioTests
         integracao.Close()
 
         Dim e111 = Linhas(banco, "SELECT CODIGOEMPRESA, CODIGOESTAB, CODIGOOPERACAOFIS, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD'), SEQ, VALOROUTRAOPERACAOFIS FROM public.outraoperacaoicmssp ORDER BY CODIGOOPERACAOFIS")
-        banco.ExecutarComando(banco.CriarComando("DROP TABLE public.outraoperacaoicmssp"))
-        Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|3.00"}, e111)
+        Dim e113 = Linhas(banco, "SELECT CODIGOOPERACAOFIS, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD'), SEQ, SEQINFADIC, CODIGOPESSOA, CODIGOMODELO, SERIE, SUBSERIE, NUMERONF, TO_CHAR(DATADOCUMENTO, 'YYYY-MM-DD'), " &
+                              "CODIGOPRODUTO, VALORAJUSTE FROM public.infadicapuracaoicmssp ORDER BY SEQINFADIC")
+        banco.ExecutarComando(banco.CriarComando("DROP TABLE public.outraoperacaoicmssp, public.infadicapuracaoicmssp"))
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES WHERE CD_ENTRADA = 98101")
+        Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = 98101")
+        RemoverMateriais(98121)
+        Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|7.00"}, e111)
+        Assert.Equal({"51|2028-05-31|1|1|501|55|1||98101|2028-05-05|P981|12.50", "51|2028-05-31|1|2|501|55|1||98102|2028-05-06|P981|7.25",
+                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07|P981|4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|P981|3.00"}, e113)
     End Sub
 
     ' "Produção e Estoque - Estoque Escriturado" (block K200): each product of the branch of an
