@@ -32,9 +32,9 @@ Partial Public Class Mivorio_Tributario
             ' Text with fewer than three parts throws, and the catch returns that as error text.
             Dim dtFinal = frm_Integracao_Mivorio_Tributario.txt_DtFinal.Text.Split("/"c)
             Dim dataInicial As String = String.Empty
-            ' The day is always forced to 01. With a final date of 15/07/YYYY, Postgres gets
-            ' "07/01/YYYY" (month first) and other databases get "01/07/YYYY".
-            If (Variaveis.ConexaoBancoDadosFireBird.ObterTipoBanco() = Mivorio.Empresarial.DBO.Enumeradoes.TipoBanco.Postgres) Then
+            ' The day is always forced to 01. With a final date of 15/07/YYYY, SQL Server gets
+            ' "07/01/YYYY" (month first) and other databases get "01/07/YYYY", as H020 sends it.
+            If (Variaveis.ConexaoBancoDadosFireBird.ObterTipoBanco() = Mivorio.Empresarial.DBO.Enumeradoes.TipoBanco.SqlServer) Then
                 dataInicial = dtFinal(1) + "/" + "01" + "/" + dtFinal(2)
             Else
                 dataInicial = "01" + "/" + dtFinal(1) + "/" + dtFinal(2)

@@ -343,8 +343,7 @@ Public Class MivorioTributarioTests
 
     ' "Inventário" sends each product of the branch with stock and cost at the final date (a
     ' product without stock left out) to PRODUTO, with its NCM, unit and type, and its position to
-    ' LCTOINV (its date, the final month's first day, goes to PostgreSQL as month/day text, which
-    ' the tax connection reads day first, as the program's other dates: not compared).
+    ' LCTOINV, dated on the final month's first day.
     <Fact>
     Public Sub IntegrarInventario_GravaProdutosEPosicaoDoEstoque()
         Dim banco = Conectar()
@@ -379,8 +378,8 @@ Public Class MivorioTributarioTests
 
         Assert.Equal({"98101|ADUBO 981|3105.20.00|UN|0", "98102|SEMENTE 981||UN|0"},
                      Linhas(banco, "SELECT CODIGOPRODUTO, DESCRPRODUTO, CODIGONCM, UNIDADEMEDIDA, INDICADORTIPO FROM PRODUTO WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
-        Assert.Equal({"1|98101|40.00000|12.50000", "1|98102|7.00000|3.25000"},
-                     Linhas(banco, "SELECT CODIGOESTAB, CODIGOPRODUTO, QTDEESTOQUE, PRECOUNIT FROM LCTOINV WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+        Assert.Equal({"1|98101|2028-03-01|40.00000|12.50000", "1|98102|2028-03-01|7.00000|3.25000"},
+                     Linhas(banco, "SELECT CODIGOESTAB, CODIGOPRODUTO, TO_CHAR(DATAINVENT, 'YYYY-MM-DD'), QTDEESTOQUE, PRECOUNIT FROM LCTOINV WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
         RemoverMateriais(98101, 98102, 98103)
     End Sub
 
