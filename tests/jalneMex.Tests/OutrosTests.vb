@@ -117,6 +117,7 @@ Public Class OutrosTests
     ' The branch and the products (none: all) the next run is for.
     Private Filial As String = "1"
     Private Produtos As String = ""
+    Private Revenda As String = ""
 
     ' Opens the screen as the user does, picks the file type (and the options ticked), fills the
     ' folder, company 1, the branch and the period, and runs it; answers what it shows.
@@ -132,12 +133,14 @@ Public Class OutrosTests
             tela.Show()
             Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = tipo
             For Each opcao In opcoes
+                Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SelectedIndex = opcao
                 Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(opcao, True)
             Next
             Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
             Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
             Campo(Of TextBox)(tela, "txt_Filial").Text = Filial
             Campo(Of TextBox)(tela, "txt_Produto").Text = Produtos
+            Campo(Of TextBox)(tela, "txt_Cod_Revenda").Text = Revenda
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = dataInicial
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = dataFinal
             Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
@@ -154,6 +157,7 @@ Public Class OutrosTests
         For Each tabela In {"TBL_NOTAS_FATURAMENTO_ITENS", "TBL_NOTAS_FATURAMENTO_EXPORTACAO", "TBL_NOTAS_FATURAMENTO"}
             Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98001, 98002)")
         Next
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = 98001")
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98001")
         For Each tabela In {"TBL_MATERIAIS_ESTOQUE", "TBL_MATERIAIS_KARDEX_ESTOQUE", "TBL_MATERIAIS_KARDEX_CUSTO", "TBL_TABELA_PRECOS_ITENS", "TBL_MATERIAIS"}
             Executar("DELETE FROM DBO." & tabela & " WHERE CD_MATERIAL IN (98001, 98002)")
@@ -342,6 +346,55 @@ Public Class OutrosTests
         Assert.Equal({"11222333000181#Z551      #   #00009801#20280305#" & "AGROPECUARIA 980".PadRight(39) & "#" & "SAO PAULO".PadRight(20) & "#SP#0000600#0000010#B",
                       "11222333000181#Z552      #   #00009802#20280306#" & "JOSE 980".PadRight(39) & "#" & "SAO PAULO".PadRight(20) & "#SP#0000200#0000008#B"},
                      File.ReadAllLines(Directory.GetFiles(pasta, "Cla_Cereais*.txt").Single()).Where(Function(l) l.Contains(" 980 ")).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
+    End Sub
+
+    ' March's two notes on one day (the 5th), the products with their Michelin codes, and a
+    ' return note (finality 4) of 2 of the first product by the first client.
+    Private Sub NotasDoDiaComDevolucao()
+        ProdutosENotasDeMarco()
+        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET DT_EMISSAO = '2028-03-05' WHERE CD_LANCAMENTO = 98002")
+        Executar("UPDATE DBO.TBL_MATERIAIS SET CD_IDENTIFICACAO = CASE CD_MATERIAL WHEN 98001 THEN '123401' ELSE '123402' END, NR_ESTOQUE_MINIMO = 5 WHERE CD_MATERIAL IN (98001, 98002)")
+        Executar("UPDATE DBO.TBL_NOTAS_EMITIDAS SET CD_ENTIDADE = 98011, DT_EMISSAO = '2028-03-05', CD_STATUS = 2, NR_FINALIDADE_NFE = 4, NR_DOCUMENTO = 9803 WHERE CD_NOTA = 98001")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (98001, 1, 98001, 2, 120, 240)")
+        Produtos = "98001;98002"
+        Revenda = "4321"
+    End Sub
+
+    ' "MICHELIN" (16): the day's sales less returns per client and product code: a blank line, the
+    ' dealer and date, then each client (person type, document, name, address, district, city,
+    ' CEP, state, phone) with its products' codes and quantities, the clients parted by "$".
+    <Fact>
+    Public Sub Michelin_GravaAsVendasDoDiaMenosDevolucoesPorCliente()
+        NotasDoDiaComDevolucao()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_michelin")
+        Gerar(16, pasta, "05/03/2028", "05/03/2028")
+
+        Dim Cliente = Function(tipo As String, documento As String, nome As String, endereco As String, bairro As String, cep As String)
+                          Return tipo & documento.PadLeft(14) & nome.PadLeft(100) & endereco.PadLeft(200) & bairro.PadLeft(50) & "SAO PAULO".PadLeft(50) & cep.PadLeft(12) & "SP".PadLeft(30) & Space(13)
+                      End Function
+        Assert.Equal({Space(470), "    432105032028",
+                      Cliente("J", "44555666000107", "AGROPECUARIA 980", "RUA UM, 10", "CENTRO", "01001-000"), "123401  8$", "",
+                      Cliente("F", "12345678909", "JOSE 980", "ESTRADA DOIS, 200", "RURAL", "01002-000"), "123402  8$"},
+                     File.ReadAllLines(Path.Combine(pasta, "432105032028.txt")))
+    End Sub
+
+    ' "MICHELIN V2" (25): "Venda" writes a line per item of the period's notes (a return's
+    ' quantity negative) with the dealer, date, product code, quantity, price and the client's
+    ' data; "Estoque" a line per product with its kardex balance at the final date and minimum.
+    <Fact>
+    Public Sub MichelinV2_GravaVendasEEstoqueDosProdutos()
+        NotasDoDiaComDevolucao()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_michelinv2")
+        Gerar(25, pasta, "01/03/2028", "31/03/2028", 0, 1)
+
+        Dim vendas = File.ReadAllLines(Path.Combine(pasta, "432101032028- Venda.csv"))
+        Assert.StartsWith("ID_ERP_RESELL;DAY_SELL;", vendas(0))
+        Assert.Equal({"4321;5;3;2028;123401;-2;120.00;J;44555666000107;AGROPECUARIA 980;SAO PAULO;SAO PAULO;01001000;RUA UM;;CENTRO;55;;;55;;;;;;9803;1",
+                      "4321;5;3;2028;123401;10;120.00;J;44555666000107;AGROPECUARIA 980;SAO PAULO;SAO PAULO;01001000;RUA UM;;CENTRO;55;;;55;;;;;;9801;1",
+                      "4321;5;3;2028;123402;8;80.00;F;12345678909;JOSE 980;SAO PAULO;SAO PAULO;01002000;ESTRADA DOIS;;RURAL;55;;;55;;;;;;9802;1"},
+                     vendas.Skip(1).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
+        Assert.Equal({"ID_ERP_RESELL;DAY_INVENTORY;MONTH_INVENTORY;YEAR_INVENTORY;ID_CAI_PRODUCT;QUANTITY_STOCK;QUANTITY_MINIMUM_STOCK", "4321;31;03;2028;123401;25;5", "4321;31;03;2028;123402;10;5"},
+                     File.ReadAllLines(Path.Combine(pasta, "432101032028- Estoque.csv")))
     End Sub
 
 End Class
