@@ -397,4 +397,57 @@ Public Class OutrosTests
                      File.ReadAllLines(Path.Combine(pasta, "432101032028- Estoque.csv")))
     End Sub
 
+    ' "GENEXIS" (12), for branch 98 (its own CNPJ and technical manager): VENDASGNX holds a D line per
+    ' item of the period's sales notes (N) and issued notes (B) of products with a supplier: branch,
+    ' client, date, number, bar code (zeros without one), quantity, price, seller, CEP; ESTOQUEGNX
+    ' each product's kardex balance at the final date; CLIENTESGNX each client's address;
+    ' FORCAVENDASGNX each client with the manager and the seller; PRODUTOSGNX each product with its
+    ' supplier.
+    <Fact>
+    Public Sub Genexis_GravaVendasEstoqueClientesForcaEProdutosDoFornecedor()
+        ProdutosENotasDeMarco()
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = 98")
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_FORNECEDOR WHERE CD_MATERIAL IN (98001, 98002)")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (98013, 98014, 98015, 98016)")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, X_FORNECEDOR, X_VENDEDOR) VALUES (98013, 'DOW INDUSTRIA 980', '22.333.444/0001-55', true, false), " &
+                 "(98014, 'VENDEDOR 980', '111.222.333-96', false, true), (98015, 'AGRONOMO 980', '222.333.444-05', false, false), (98016, 'FILIAL 980', '77.888.999/0001-10', false, false)")
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_RESPONSAVEL_TECNICO, DS_FILIAL) VALUES (1, 98, 98016, 98015, 'FILIAL 980')")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_FORNECEDOR (CD_FORNECEDOR, CD_MATERIAL) VALUES (98013, 98001), (98013, 98002)")
+        Executar("UPDATE DBO.TBL_MATERIAIS SET CD_CODBARRA = '7890000980011' WHERE CD_MATERIAL = 98001")
+        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_FILIAL = 98 WHERE CD_LANCAMENTO IN (98001, 98002)")
+        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO_ITENS SET CD_VENDEDOR = 98014 WHERE CD_LANCAMENTO IN (98001, 98002)")
+        Executar("UPDATE DBO.TBL_NOTAS_EMITIDAS SET CD_FILIAL = 98, CD_STATUS = 2, NR_DOCUMENTO = 9803 WHERE CD_NOTA = 98001")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, CD_VENDEDOR) VALUES (98001, 1, 98001, 3, 120, 360, 98014)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 98, 98001, 30), (1, 98, 98002, 12)")
+        Executar("UPDATE DBO.TBL_MATERIAIS_KARDEX_ESTOQUE SET CD_FILIAL = 98 WHERE CD_MATERIAL IN (98001, 98002)")
+        Filial = "98"
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_genexis")
+        Gerar(12, pasta, "01/03/2028", "31/03/2028")
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = 98")
+
+        ' The lines follow no order of their own; the branch's and supplier's CNPJ, written through
+        ' Format, are compared in PRODUTOSGNX, where the supplier's is written as it is.
+        Dim Linhas = Function(prefixo As String) File.ReadAllLines(Directory.GetFiles(pasta, prefixo & "GNX*.txt").Single())
+        Dim Detalhes = Function(prefixo As String) Linhas(prefixo).Skip(1).Select(Function(l) l.Substring(15)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray()
+        Dim Venda = Function(documento As String, data As String, numero As String, barras As String, quantidade As String, preco As String, tipo As String, cep As String)
+                        Return documento.PadRight(18) & data & numero.PadLeft(20, "0"c) & barras & quantidade.PadLeft(8, "0"c) & preco & "98014".PadLeft(20, "0"c) & Space(10) & tipo & cep & Space(21)
+                    End Function
+        Assert.Equal({Venda("12345678909", "20280306", "9802", "00000000000000", "8", "00080.00", "N", "01002-000"),
+                      Venda("12345678909", "20280307", "9803", "7890000980011 ", "3", "00120.00", "B", "01002-000"),
+                      Venda("44555666000107", "20280305", "9801", "7890000980011 ", "10", "00120.00", "N", "01001-000")}, Detalhes("VENDAS"))
+        Assert.StartsWith("HVENDA10", Linhas("VENDAS")(0))
+        Assert.Equal({"0000000000000000000010", "7890000980011 00000025"}, Detalhes("ESTOQUE"))
+        Assert.Equal("HESTOQ09", Linhas("ESTOQUE")(0).Substring(0, 8))
+        Assert.EndsWith("20280331", Linhas("ESTOQUE")(0))
+        Dim Cliente = Function(documento As String, nome As String, endereco As String, bairro As String, cep As String)
+                          Return documento.PadRight(18) & nome.PadRight(40) & endereco.PadRight(40) & bairro.PadRight(30) & cep & "SAO PAULO".PadRight(30) & "SP".PadRight(30) & Space(60) & documento.PadRight(18) & "0000000000" & Space(10) & "   4637199"
+                      End Function
+        Assert.Equal({Cliente("12345678909", "JOSE 980", "ESTRADA DOIS", "RURAL", "01002-000"), Cliente("44555666000107", "AGROPECUARIA 980", "RUA UM", "CENTRO", "01001-000")}, Detalhes("CLIENTES"))
+        Dim Forca = Function(documento As String) documento.PadRight(18) & ("98015".PadLeft(13, "0"c) & "AGRONOMO 980".PadRight(50)) & ("98015".PadLeft(13, "0"c) & "AGRONOMO 980".PadRight(50)) & "98014".PadLeft(20, "0"c) & "VENDEDOR 980".PadRight(50)
+        Assert.Equal({Forca("12345678909"), Forca("44555666000107")}, Detalhes("FORCAVENDAS"))
+        Dim Produto = Function(barras As String, tipo As String, nome As String) "V" & "22333444000155".PadRight(18) & "DOW INDUSTRIA 980".PadRight(30) & If(barras = "", "00000000000000", barras.PadRight(14)) & "0" & barras.PadRight(14) & tipo & nome.PadRight(100) & "DOW INDUSTRIA 980".PadRight(40) & Space(30) & "A" & Space(27)
+        Assert.Equal({"HCADPROD   20280331", Produto("", "2", "FUNGICIDA 980"), Produto("7890000980011", "1", "HERBICIDA 980")},
+                     Linhas("PRODUTOS").Where(Function(l) Not l.StartsWith("I")).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
+    End Sub
+
 End Class
