@@ -118,6 +118,8 @@ Public Class OutrosTests
     Private Filial As String = "1"
     Private Produtos As String = ""
     Private Revenda As String = ""
+    ' What the next run's screen fills besides (the book's fields).
+    Private Preencher As Action(Of frm_Exportar_Outros) = Nothing
 
     ' Opens the screen as the user does, picks the file type (and the options ticked), fills the
     ' folder, company 1, the branch and the period, and runs it; answers what it shows.
@@ -143,6 +145,7 @@ Public Class OutrosTests
             Campo(Of TextBox)(tela, "txt_Cod_Revenda").Text = Revenda
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = dataInicial
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = dataFinal
+            If Preencher IsNot Nothing Then Preencher(tela)
             Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
             tela.Close()
             tela.Dispose()
@@ -448,6 +451,50 @@ Public Class OutrosTests
         Dim Produto = Function(barras As String, tipo As String, nome As String) "V" & "22333444000155".PadRight(18) & "DOW INDUSTRIA 980".PadRight(30) & If(barras = "", "00000000000000", barras.PadRight(14)) & "0" & barras.PadRight(14) & tipo & nome.PadRight(100) & "DOW INDUSTRIA 980".PadRight(40) & Space(30) & "A" & Space(27)
         Assert.Equal({"HCADPROD   20280331", Produto("", "2", "FUNGICIDA 980"), Produto("7890000980011", "1", "HERBICIDA 980")},
                      Linhas("PRODUTOS").Where(Function(l) Not l.StartsWith("I")).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
+    End Sub
+
+    ' "LIVRO RAZÃO AUXILIAR - ECD" (19), for branch 98: the book of the clients' receivables (an
+    ' I550 pair each: the client, then the balance before the month plus its instalments less its
+    ' settlements), the company's 0000/0020/I030 registration, the book's number, nature and
+    ' account (its classification, looked up as the account is typed), and the record counts.
+    <Fact>
+    Public Sub LivroRazao_GravaOSaldoDeCadaCliente()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        For Each tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
+        Next
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (98021, 98022)")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, X_CLIENTE) VALUES (98021, 'CLIENTE RAZAO 1', '44.555.666/0001-07', true), (98022, 'CLIENTE RAZAO 2', '123.456.789-09', true)")
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_LANCAMENTO, NR_DOCUMENTO, NR_PARCELAS) VALUES " &
+                 "(98101, 1, 98, 98021, '2028-03-02', 601, 1), (98102, 1, 98, 98022, '2028-03-03', 602, 1), (98103, 1, 98, 98022, '2028-02-10', 603, 1)")
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, CD_ITEM, DT_VENCIMENTO, VL_PARCELA) VALUES " &
+                 "(98101, 1, '2028-03-20', 350.5), (98102, 1, '2028-03-21', 1200), (98103, 1, '2028-03-10', 300)")
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS (CD_LANCAMENTO, CD_ITEM, CD_EMPRESA, DT_PAGAMENTO, VL_PAGAMENTO) VALUES (98101, 1, 1, '2028-03-20', 350.5), (98102, 1, 1, '2028-03-22', 500)")
+        Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE CD_CONTA = 98101")
+        Executar("INSERT INTO DBO.TBL_CONTABIL_PLANO_CONTAS (CD_CONTA, CD_EMPRESA, DS_CLASSIFICACAO, DS_CONTA, X_TIPO, X_ATIVO) VALUES (98101, 1, '1.1.2.01', 'DUPLICATAS A RECEBER', false, true)")
+        Filial = "98"
+        Preencher = Sub(tela)
+                        Campo(Of TextBox)(tela, "txt_Nr_Ordem_Livro").Text = "7"
+                        Campo(Of TextBox)(tela, "txt_Natureza_Livro").Text = "RAZAO AUXILIAR"
+                        Campo(Of TextBox)(tela, "txt_Conta_Escrit_Resumida").Focus()
+                        Campo(Of TextBox)(tela, "txt_Conta_Escrit_Resumida").Text = "98101"
+                        Campo(Of TextBox)(tela, "txt_Natureza_Livro").Focus()
+                    End Sub
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_razao")
+        Gerar(19, pasta, "01/03/2028", "31/03/2028")
+
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "01032028.txt"))
+        For Each tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
+        Next
+        Assert.Equal("0000|LECD|01032028|31032028|EMPRESA PADRAO LTDA|11222333000181|SP|ISENTO|3550308||0|", linhas(0))
+        Assert.Contains("I015|1.1.2.01|", linhas)
+        Assert.Contains("I030|TERMO DE ABERTURA|7|RAZAO AUXILIAR|2|EMPRESA PADRAO LTDA||11222333000181||SAO PAULO|", linhas)
+        Assert.Equal({"I550|98021|CLIENTE RAZAO 1|44555666000107|", "I550|SALDO|0,00|", "I550|98022|CLIENTE RAZAO 2|12345678909|", "I550|SALDO|1000,00|",
+                      "I555|TOTAL GERAL DE DUPLICATAS A RECEBER|1000,00|"}, linhas.Where(Function(l) l.StartsWith("I55")).ToArray())
+        Assert.Contains("J900|TERMO DE ENCERRAMENTO|7|RAZAO AUXILIAR|EMPRESA PADRAO LTDA|2|01032028|31032028|", linhas)
+        Assert.Equal("9999|9999|" & linhas.Length & "|", linhas.Last())
     End Sub
 
 End Class
