@@ -497,4 +497,45 @@ Public Class OutrosTests
         Assert.Equal("9999|9999|" & linhas.Length & "|", linhas.Last())
     End Sub
 
+    ' "BLUELYNX - DOWNLOAD MOBILE" (17), each option ticked: the app's tables rebuilt for each
+    ' seller's login: the classifications as channels, the subgroups as categories, the seller's
+    ' clients (another seller's left out), the payment forms with their price table, the products
+    ' and the price tables' items.
+    <Fact>
+    Public Sub Bluelynx_GravaAsTabelasDoAplicativoPorVendedor()
+        ProdutosENotasDeMarco()
+        Executar("DELETE FROM DBO.TBL_USUARIOS WHERE DS_LOGIN = 'VEND980'")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (98031, 98032)")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES_CLASSIFICACAO WHERE CD_CLASSIFICACAO = 98001")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES_CLASSIFICACAO (CD_CLASSIFICACAO, DS_CLASSIFICACAO, NR_TIPO_CLASSFICACAO) VALUES (98001, 'REVENDA 980', 2)")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, X_VENDEDOR) VALUES (98031, 'VENDEDOR 980', '111.222.333-96', true)")
+        Executar("UPDATE DBO.TBL_ENTIDADES SET CD_VENDEDOR = 98031, CD_CLASSIFICACAO = 98001, CD_TABELA_PRECO = 98001, CD_FORMA_PAGAMENTO = 1, NR_TELEFONE = '3333-4444' WHERE CD_ENTIDADE IN (98011, 98012)")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, X_CLIENTE, CD_VENDEDOR) VALUES (98032, 'OUTRO VENDEDOR 980', '222.333.444-05', true, 1)")
+        Executar("INSERT INTO DBO.TBL_USUARIOS (DS_LOGIN, CD_VENDEDOR) VALUES ('VEND980', 98031)")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_bluelynx")
+        Gerar(17, pasta, "01/03/2028", "31/03/2028", 0, 1, 2, 3, 4, 5)
+        Executar("DELETE FROM DBO.TBL_USUARIOS WHERE DS_LOGIN = 'VEND980'")
+
+        Dim Linhas = Function(sql As String)
+                         Dim rs As New ADODB.Recordset
+                         rs.Open(sql & " AND LOGIN = 'VEND980'", Variaveis.CnBanco)
+                         Dim lista As New List(Of String)
+                         Do While Not rs.EOF
+                             lista.Add(String.Join(";", Enumerable.Range(0, rs.Fields.Count).Select(Function(c) Convert.ToString(rs.Fields(c).Value))))
+                             rs.MoveNext()
+                         Loop
+                         rs.Close()
+                         Return lista.OrderBy(Function(l) l, StringComparer.Ordinal).ToArray()
+                     End Function
+        Assert.Equal({"6;1;98001;REVENDA 980;2"}, Linhas("SELECT CD_EMPRESA, CD_UNIDADE, CD_CANAL, DESCR_CANAL, CD_TP_CANAL FROM DBO.SGV_CANAL WHERE CD_CANAL = 98001"))
+        Assert.Equal({"1;GERAL"}, Linhas("SELECT CD_CATEGORIA, DESCR_CATEGORIA FROM DBO.SGV_CATEGORIA_PROD WHERE CD_CATEGORIA = '1'"))
+        Assert.Equal({"98011;44.555.666/0001-07;J;AGROPECUARIA 980;RUA UM;CENTRO;SAO PAULO;01001-000;SP;111.222.333.444;98001;98001;1;3333-4444;98031",
+                      "98012;123.456.789-09;F;JOSE 980;ESTRADA DOIS;RURAL;SAO PAULO;01002-000;SP;ISENTO;98001;98001;1;3333-4444;98031"},
+                     Linhas("SELECT CD_CLIE, IDENT_CLIE, TP_CLIE, NOME_CLIE, ENDER_CLIE, BAIRRO_CLIE, CIDADE_CLIE, CEP_CLIE, ESTADO_CLIE, INSCR_CLIE, CD_CANAL_CLIE, CD_TABPRECO_CLIE, COND_PAGA_CLIE, FONE_CLIE, COD_REPRES FROM DBO.SGV_CLIENTE WHERE CD_CLIE LIKE '980%'"))
+        ' The price table's code is cut to 4 characters in both tables.
+        Assert.Equal({"1;DINHEIRO;9800"}, Linhas("SELECT CD_COND_PAG, DESCR_COND_PAG, CD_TABPRECO FROM DBO.SGV_COND_PAG WHERE CD_TABPRECO = '9800'"))
+        Assert.Equal({"98001;HERBICIDA 980;UN;1;38089329", "98002;FUNGICIDA 980;UN;1;38089219"}, Linhas("SELECT CD_PRODUTO, DESCR_PRODUTO, CD_UNID_MEDIDA, CD_CATEGORIA, CD_NCM FROM DBO.SGV_PRODUTO_CARTEIRA WHERE CD_PRODUTO LIKE '9800%'"))
+        Assert.Equal({"9800;98001;115,5000", "9800;98002;76,0000"}, Linhas("SELECT CD_TABPRECO, CD_PRODUTO, VLR_PRODUTO FROM DBO.SGV_TAB_PRECO WHERE CD_TABPRECO = '9800'"))
+    End Sub
+
 End Class
