@@ -455,7 +455,7 @@ Public Class OutrosTests
 
     ' "LIVRO RAZÃO AUXILIAR - ECD" (19), for branch 98: the book of the clients' receivables (an
     ' I550 pair each: the client, then the balance before the month plus its instalments less its
-    ' settlements), the company's 0000/0020/I030 registration, the book's number, nature and
+    ' settlements and returns), the company's 0000/0020/I030 registration, the book's number, nature and
     ' account (its classification, looked up as the account is typed), and the record counts.
     <Fact>
     Public Sub LivroRazao_GravaOSaldoDeCadaCliente()
@@ -471,6 +471,13 @@ Public Class OutrosTests
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, CD_ITEM, DT_VENCIMENTO, VL_PARCELA) VALUES " &
                  "(98101, 1, '2028-03-20', 350.5), (98102, 1, '2028-03-21', 1200), (98103, 1, '2028-03-10', 300)")
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS (CD_LANCAMENTO, CD_ITEM, CD_EMPRESA, DT_PAGAMENTO, VL_PAGAMENTO) VALUES (98101, 1, 1, '2028-03-20', 350.5), (98102, 1, 1, '2028-03-22', 500)")
+        ' A return note of the second client, shown as the financial settings ask.
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = 98101")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98101")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, DT_EMISSAO, NR_DOCUMENTO, NR_FINALIDADE_NFE, CD_STATUS) VALUES (98101, 1, 98, 98022, '2028-03-25', 9811, 4, 2)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (98101, 1, 1, 1, 100, 100)")
+        Executar("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET X_EXIBIR_DEVOLUCOES_RAZAO_DUPLICATAS_CR = true WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Executar("UPDATE DBO.TBL_ENTIDADES SET NR_INSCMUNICIPAL = ? WHERE CD_ENTIDADE = ?", "1234567", 1)
         Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE CD_CONTA = 98101")
         Executar("INSERT INTO DBO.TBL_CONTABIL_PLANO_CONTAS (CD_CONTA, CD_EMPRESA, DS_CLASSIFICACAO, DS_CONTA, X_TIPO, X_ATIVO) VALUES (98101, 1, '1.1.2.01', 'DUPLICATAS A RECEBER', false, true)")
         Filial = "98"
@@ -485,14 +492,17 @@ Public Class OutrosTests
         Gerar(19, pasta, "01/03/2028", "31/03/2028")
 
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, "01032028.txt"))
+        Executar("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET X_EXIBIR_DEVOLUCOES_RAZAO_DUPLICATAS_CR = false WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = 98101")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98101")
         For Each tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
             Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
         Next
-        Assert.Equal("0000|LECD|01032028|31032028|EMPRESA PADRAO LTDA|11222333000181|SP|ISENTO|3550308||0|", linhas(0))
+        Assert.Equal("0000|LECD|01032028|31032028|EMPRESA PADRAO LTDA|11222333000181|SP|ISENTO|3550308|1234567|0|", linhas(0))
         Assert.Contains("I015|1.1.2.01|", linhas)
         Assert.Contains("I030|TERMO DE ABERTURA|7|RAZAO AUXILIAR|2|EMPRESA PADRAO LTDA||11222333000181||SAO PAULO|", linhas)
-        Assert.Equal({"I550|98021|CLIENTE RAZAO 1|44555666000107|", "I550|SALDO|0,00|", "I550|98022|CLIENTE RAZAO 2|12345678909|", "I550|SALDO|1000,00|",
-                      "I555|TOTAL GERAL DE DUPLICATAS A RECEBER|1000,00|"}, linhas.Where(Function(l) l.StartsWith("I55")).ToArray())
+        Assert.Equal({"I550|98021|CLIENTE RAZAO 1|44555666000107|", "I550|SALDO|0,00|", "I550|98022|CLIENTE RAZAO 2|12345678909|", "I550|SALDO|900,00|",
+                      "I555|TOTAL GERAL DE DUPLICATAS A RECEBER|900,00|"}, linhas.Where(Function(l) l.StartsWith("I55")).ToArray())
         Assert.Contains("J900|TERMO DE ENCERRAMENTO|7|RAZAO AUXILIAR|EMPRESA PADRAO LTDA|2|01032028|31032028|", linhas)
         Assert.Equal("9999|9999|" & linhas.Length & "|", linhas.Last())
     End Sub
