@@ -273,11 +273,16 @@ Public Class EcfTests
                                                  Programa.Anotar("Laudo: " & ClientesTests.Texto(f, "txt_Nro_Laudo"))
                                                  ClientesTests.Tecla(f, "Cd_Sair")
                                              End Sub)
+        For Each Vez In {1, 2}
+            CType(VendaTests.Membro(Principal, "mnu_Cadastros_PAF_ECF"), ToolStripMenuItem).PerformClick()
+        Next
+        VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_LAUDO FROM DBO.TBL_CONFIGURACOES_PAF_ECF")
+    End Sub
+
+    ' Fiscal, Identificação do PAF-ECF: printed as a management report; the settings then restored.
+    Private Shared Sub IdentificacaoPaf(Principal As Form)
         Try
-            For Each Vez In {1, 2}
-                CType(VendaTests.Membro(Principal, "mnu_Cadastros_PAF_ECF"), ToolStripMenuItem).PerformClick()
-            Next
-            VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_LAUDO FROM DBO.TBL_CONFIGURACOES_PAF_ECF")
+            CType(VendaTests.Membro(Principal, "mnu_Fiscal_IdentificacaoPAF"), ToolStripMenuItem).PerformClick()
         Finally
             VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_PAF_ECF SET DS_LAUDO = 'LAUDO0001', DS_MD5 = NULL, DS_MD5_RETARGUARDA = NULL")
         End Try
@@ -430,6 +435,9 @@ Public Class EcfTests
                 CType(VendaTests.Membro(Principal, "mnu_Outras_Funcoes_Configurar_Grid"), ToolStripMenuItem).PerformClick()
             Next
             VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ID, X_VISIVEL FROM DBO.TBL_CONFIGURACOES_GRID WHERE CD_ID = " & Coluna)
+            ' The till's item grid shows it so.
+            Dim Nome As String = VendaTests.Banco().Execute("SELECT DS_COLUNA FROM DBO.TBL_CONFIGURACOES_GRID WHERE CD_ID = " & Coluna).Fields(0).Value
+            Programa.Anotar("Na grade: " & Nome & " " & CType(VendaTests.Membro(Principal, "dgv_Produtos"), DataGridView).Columns(Nome).Visible)
         Finally
             If Coluna IsNot Nothing Then VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_GRID SET X_VISIVEL = 1 WHERE CD_ID = " & Coluna)
         End Try
@@ -441,6 +449,7 @@ Public Class EcfTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Nenhum Registro"))
         Assert.Contains("Gravado: CD_ID 1,00, X_VISIVEL False", Textos)
         Assert.Contains("Visível: 1 False", Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Na grade: ") AndAlso t.EndsWith(" False"))
     End Sub
 
     ' A receipt and a DAV's item logged as its window saves it (2 x 12,50 less 1,00), then the day's
@@ -492,12 +501,96 @@ Public Class EcfTests
         Assert.Equal({"PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
     End Sub
 
+    ' The day's PAF-ECF file asked for while a register's source can't be read (the products' view
+    ' renamed for the run): the register fails and the window does not say it was generated.
+    Private Shared Sub RegistrosPafComFalha(Principal As Form)
+        Dim Impressora = CInt(Variavel("Cd_Impressora"))
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO, DT_REDUCAO_Z, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
+                        "VALUES (1, 1, " & Impressora & ", 'BE030123456789012345', 1, 1, CURRENT_DATE, CURRENT_DATE, 1, 1, CURRENT_DATE)")
+        VendaTests.Banco().Execute("ALTER VIEW DBO.SEL_MATERIAIS RENAME TO SEL_MATERIAIS_FORA")
+        Responder("frm_Registros_PAF_ECF", Sub(f)
+                                               f.Controls.Find("txt_DtFinal", True).Single().Text = Today.ToString("dd/MM/yyyy")
+                                               CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                               f.Close()
+                                           End Sub)
+        Try
+            CType(VendaTests.Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
+        Finally
+            VendaTests.Banco().Execute("ALTER VIEW DBO.SEL_MATERIAIS_FORA RENAME TO SEL_MATERIAIS")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RegistrosPafEcf_RegistroQueFalhaNaoDizSucesso()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "RegistrosPafComFalha")
+        Assert.Contains(Textos, Function(t) t.StartsWith("Erro: ") AndAlso t.Contains("sel_materiais"))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Arquivo gerado com sucesso."))
+    End Sub
+
     <Fact>
     Public Sub ConfiguracaoPafEcf_SalvaEReabreOLaudo()
+        Dim Log As String = Path.Combine(Path.GetTempPath(), "prjPDV.Tests", "comandos.log")
         Dim Textos = NoCaixa(1, "BE030123456789012345", "ConfiguracaoPafEcf")
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
+        ' The next start of the till prints them in the PAF identification.
+        File.WriteAllText(Log, "")
+        Dim Identificacao = NoCaixa(1, "BE030123456789012345", "IdentificacaoPaf")
+        Assert.DoesNotContain(Textos.Concat(Identificacao), Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
         Assert.Contains("Gravado: DS_LAUDO LAUDO0002", Textos)
         Assert.Contains("Laudo: LAUDO0002", Textos)
+        Assert.Contains("NUMERO DO LAUDO: LAUDO0002", File.ReadAllText(Log))
+        Assert.Contains("MD-5: 0123456789ABCDEF0123456789ABCDEF", File.ReadAllText(Log))
+    End Sub
+
+    ' Fiscal, Gerenciamento Bloco X, Log Redução Z: the printer's reductions of the day, a status chosen.
+    Private Shared Sub LogReducaoZ(Principal As Form)
+        Dim Impressora = CInt(Variavel("Cd_Impressora"))
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_EMPRESA, CD_FILIAL, CD_IMPRESSORA, NR_SERIE, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_ORDEM_OPERACAO, DT_MOVIMENTO, DT_REDUCAO_Z, X_TRANSMITIDA, CD_USUARIO, DT_CADASTRO) " &
+                        "VALUES (1, 1, " & Impressora & ", 'BE030123456789012345', 7, 9, CURRENT_DATE, CURRENT_DATE, 0, 1, CURRENT_DATE)")
+        Responder("frmLogReducaoZ", Sub(f)
+                                        ClientesTests.Digitar(f, "txtDtReducaoZInicial", Today.ToString("dd/MM/yyyy"))
+                                        ClientesTests.Digitar(f, "txtDtReducaoZFinal", Today.ToString("dd/MM/yyyy"))
+                                        CType(f.Controls.Find("cmbStatus", True).Single(), ComboBox).SelectedItem = "Todas"
+                                        For Each Linha As DataGridViewRow In CType(f.Controls.Find("dgvLogReducaoZ", True).Single(), DataGridView).Rows
+                                            Programa.Anotar(String.Format("Redução: {0}, {1:dd/MM/yyyy}, {2}", Linha.Cells("Codigo").FormattedValue, Linha.Cells("DataReducaoZ").Value, Linha.Cells("Status").Value))
+                                        Next
+                                        f.Close()
+                                    End Sub)
+        Try
+            CType(VendaTests.Membro(Principal, "LogReduçaoZToolStripMenuItem"), ToolStripMenuItem).PerformClick()
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub LogReducaoZ_ListaAsReducoesDaImpressora()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "LogReducaoZ")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Single(Textos, Function(t) t.StartsWith("Redução: ") AndAlso t.EndsWith(", " & Today.ToString("dd/MM/yyyy") & ", Pendente"))
+    End Sub
+
+    ' Fiscal, Arq. MF: the fiscal memory's file, downloaded by the printer's DLL into the working
+    ' folder (the exe's, as ./start.sh starts it).
+    Private Shared Sub ArquivoMF(Principal As Form)
+        Dim Antes = Environment.CurrentDirectory
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Responder("frm_Arquivo_MF", Sub(f)
+                                        CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                        f.Close()
+                                    End Sub)
+        Try
+            CType(VendaTests.Membro(Principal, "mnu_Fiscal_ARQUIVO_LMF"), ToolStripMenuItem).PerformClick()
+        Finally
+            Environment.CurrentDirectory = Antes
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ArquivoMF_GeraOArquivoDaMemoriaFiscal()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "ArquivoMF")
+        Dim Aviso = Textos.Single(Function(t) t.StartsWith("ARQUIVO GERADO COM SUCESSO!"))
+        Assert.True(File.Exists(Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")))
     End Sub
 
 End Class
