@@ -117,6 +117,9 @@ Public Class OutrosTests
     ' The branch and the products (none: all) the next run is for.
     Private Filial As String = "1"
     Private Produtos As String = ""
+    Private Revenda As String = ""
+    ' What the next run's screen fills besides (the book's fields).
+    Private Preencher As Action(Of frm_Exportar_Outros) = Nothing
 
     ' Opens the screen as the user does, picks the file type (and the options ticked), fills the
     ' folder, company 1, the branch and the period, and runs it; answers what it shows.
@@ -132,14 +135,17 @@ Public Class OutrosTests
             tela.Show()
             Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = tipo
             For Each opcao In opcoes
+                Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SelectedIndex = opcao
                 Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(opcao, True)
             Next
             Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
             Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
             Campo(Of TextBox)(tela, "txt_Filial").Text = Filial
             Campo(Of TextBox)(tela, "txt_Produto").Text = Produtos
+            Campo(Of TextBox)(tela, "txt_Cod_Revenda").Text = Revenda
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = dataInicial
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = dataFinal
+            If Preencher IsNot Nothing Then Preencher(tela)
             Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
             tela.Close()
             tela.Dispose()
@@ -154,6 +160,7 @@ Public Class OutrosTests
         For Each tabela In {"TBL_NOTAS_FATURAMENTO_ITENS", "TBL_NOTAS_FATURAMENTO_EXPORTACAO", "TBL_NOTAS_FATURAMENTO"}
             Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98001, 98002)")
         Next
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = 98001")
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98001")
         For Each tabela In {"TBL_MATERIAIS_ESTOQUE", "TBL_MATERIAIS_KARDEX_ESTOQUE", "TBL_MATERIAIS_KARDEX_CUSTO", "TBL_TABELA_PRECOS_ITENS", "TBL_MATERIAIS"}
             Executar("DELETE FROM DBO." & tabela & " WHERE CD_MATERIAL IN (98001, 98002)")
@@ -342,6 +349,203 @@ Public Class OutrosTests
         Assert.Equal({"11222333000181#Z551      #   #00009801#20280305#" & "AGROPECUARIA 980".PadRight(39) & "#" & "SAO PAULO".PadRight(20) & "#SP#0000600#0000010#B",
                       "11222333000181#Z552      #   #00009802#20280306#" & "JOSE 980".PadRight(39) & "#" & "SAO PAULO".PadRight(20) & "#SP#0000200#0000008#B"},
                      File.ReadAllLines(Directory.GetFiles(pasta, "Cla_Cereais*.txt").Single()).Where(Function(l) l.Contains(" 980 ")).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
+    End Sub
+
+    ' March's two notes on one day (the 5th), the products with their Michelin codes, and a
+    ' return note (finality 4) of 2 of the first product by the first client.
+    Private Sub NotasDoDiaComDevolucao()
+        ProdutosENotasDeMarco()
+        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET DT_EMISSAO = '2028-03-05' WHERE CD_LANCAMENTO = 98002")
+        Executar("UPDATE DBO.TBL_MATERIAIS SET CD_IDENTIFICACAO = CASE CD_MATERIAL WHEN 98001 THEN '123401' ELSE '123402' END, NR_ESTOQUE_MINIMO = 5 WHERE CD_MATERIAL IN (98001, 98002)")
+        Executar("UPDATE DBO.TBL_NOTAS_EMITIDAS SET CD_ENTIDADE = 98011, DT_EMISSAO = '2028-03-05', CD_STATUS = 2, NR_FINALIDADE_NFE = 4, NR_DOCUMENTO = 9803 WHERE CD_NOTA = 98001")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (98001, 1, 98001, 2, 120, 240)")
+        Produtos = "98001;98002"
+        Revenda = "4321"
+    End Sub
+
+    ' "MICHELIN" (16): the day's sales less returns per client and product code: a blank line, the
+    ' dealer and date, then each client (person type, document, name, address, district, city,
+    ' CEP, state, phone) with its products' codes and quantities, the clients parted by "$".
+    <Fact>
+    Public Sub Michelin_GravaAsVendasDoDiaMenosDevolucoesPorCliente()
+        NotasDoDiaComDevolucao()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_michelin")
+        Gerar(16, pasta, "05/03/2028", "05/03/2028")
+
+        Dim Cliente = Function(tipo As String, documento As String, nome As String, endereco As String, bairro As String, cep As String)
+                          Return tipo & documento.PadLeft(14) & nome.PadLeft(100) & endereco.PadLeft(200) & bairro.PadLeft(50) & "SAO PAULO".PadLeft(50) & cep.PadLeft(12) & "SP".PadLeft(30) & Space(13)
+                      End Function
+        Assert.Equal({Space(470), "    432105032028",
+                      Cliente("J", "44555666000107", "AGROPECUARIA 980", "RUA UM, 10", "CENTRO", "01001-000"), "123401  8$", "",
+                      Cliente("F", "12345678909", "JOSE 980", "ESTRADA DOIS, 200", "RURAL", "01002-000"), "123402  8$"},
+                     File.ReadAllLines(Path.Combine(pasta, "432105032028.txt")))
+    End Sub
+
+    ' "MICHELIN V2" (25): "Venda" writes a line per item of the period's notes (a return's
+    ' quantity negative) with the dealer, date, product code, quantity, price and the client's
+    ' data; "Estoque" a line per product with its kardex balance at the final date and minimum.
+    <Fact>
+    Public Sub MichelinV2_GravaVendasEEstoqueDosProdutos()
+        NotasDoDiaComDevolucao()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_michelinv2")
+        Gerar(25, pasta, "01/03/2028", "31/03/2028", 0, 1)
+
+        Dim vendas = File.ReadAllLines(Path.Combine(pasta, "432101032028- Venda.csv"))
+        Assert.StartsWith("ID_ERP_RESELL;DAY_SELL;", vendas(0))
+        Assert.Equal({"4321;5;3;2028;123401;-2;120.00;J;44555666000107;AGROPECUARIA 980;SAO PAULO;SAO PAULO;01001000;RUA UM;;CENTRO;55;;;55;;;;;;9803;1",
+                      "4321;5;3;2028;123401;10;120.00;J;44555666000107;AGROPECUARIA 980;SAO PAULO;SAO PAULO;01001000;RUA UM;;CENTRO;55;;;55;;;;;;9801;1",
+                      "4321;5;3;2028;123402;8;80.00;F;12345678909;JOSE 980;SAO PAULO;SAO PAULO;01002000;ESTRADA DOIS;;RURAL;55;;;55;;;;;;9802;1"},
+                     vendas.Skip(1).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
+        Assert.Equal({"ID_ERP_RESELL;DAY_INVENTORY;MONTH_INVENTORY;YEAR_INVENTORY;ID_CAI_PRODUCT;QUANTITY_STOCK;QUANTITY_MINIMUM_STOCK", "4321;31;03;2028;123401;25;5", "4321;31;03;2028;123402;10;5"},
+                     File.ReadAllLines(Path.Combine(pasta, "432101032028- Estoque.csv")))
+    End Sub
+
+    ' "GENEXIS" (12), for branch 98 (its own CNPJ and technical manager): VENDASGNX holds a D line per
+    ' item of the period's sales notes (N) and issued notes (B) of products with a supplier: branch,
+    ' client, date, number, bar code (zeros without one), quantity, price, seller, CEP; ESTOQUEGNX
+    ' each product's kardex balance at the final date; CLIENTESGNX each client's address;
+    ' FORCAVENDASGNX each client with the manager and the seller; PRODUTOSGNX each product with its
+    ' supplier.
+    <Fact>
+    Public Sub Genexis_GravaVendasEstoqueClientesForcaEProdutosDoFornecedor()
+        ProdutosENotasDeMarco()
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = 98")
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_FORNECEDOR WHERE CD_MATERIAL IN (98001, 98002)")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (98013, 98014, 98015, 98016)")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, X_FORNECEDOR, X_VENDEDOR) VALUES (98013, 'DOW INDUSTRIA 980', '22.333.444/0001-55', true, false), " &
+                 "(98014, 'VENDEDOR 980', '111.222.333-96', false, true), (98015, 'AGRONOMO 980', '222.333.444-05', false, false), (98016, 'FILIAL 980', '77.888.999/0001-10', false, false)")
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_RESPONSAVEL_TECNICO, DS_FILIAL) VALUES (1, 98, 98016, 98015, 'FILIAL 980')")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_FORNECEDOR (CD_FORNECEDOR, CD_MATERIAL) VALUES (98013, 98001), (98013, 98002)")
+        Executar("UPDATE DBO.TBL_MATERIAIS SET CD_CODBARRA = '7890000980011' WHERE CD_MATERIAL = 98001")
+        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_FILIAL = 98 WHERE CD_LANCAMENTO IN (98001, 98002)")
+        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO_ITENS SET CD_VENDEDOR = 98014 WHERE CD_LANCAMENTO IN (98001, 98002)")
+        Executar("UPDATE DBO.TBL_NOTAS_EMITIDAS SET CD_FILIAL = 98, CD_STATUS = 2, NR_DOCUMENTO = 9803 WHERE CD_NOTA = 98001")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, CD_VENDEDOR) VALUES (98001, 1, 98001, 3, 120, 360, 98014)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 98, 98001, 30), (1, 98, 98002, 12)")
+        Executar("UPDATE DBO.TBL_MATERIAIS_KARDEX_ESTOQUE SET CD_FILIAL = 98 WHERE CD_MATERIAL IN (98001, 98002)")
+        Filial = "98"
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_genexis")
+        Gerar(12, pasta, "01/03/2028", "31/03/2028")
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = 98")
+
+        ' The lines follow no order of their own; the branch's and supplier's CNPJ, written through
+        ' Format, are compared in PRODUTOSGNX, where the supplier's is written as it is.
+        Dim Linhas = Function(prefixo As String) File.ReadAllLines(Directory.GetFiles(pasta, prefixo & "GNX*.txt").Single())
+        Dim Detalhes = Function(prefixo As String) Linhas(prefixo).Skip(1).Select(Function(l) l.Substring(15)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray()
+        Dim Venda = Function(documento As String, data As String, numero As String, barras As String, quantidade As String, preco As String, tipo As String, cep As String)
+                        Return documento.PadRight(18) & data & numero.PadLeft(20, "0"c) & barras & quantidade.PadLeft(8, "0"c) & preco & "98014".PadLeft(20, "0"c) & Space(10) & tipo & cep & Space(21)
+                    End Function
+        Assert.Equal({Venda("12345678909", "20280306", "9802", "00000000000000", "8", "00080.00", "N", "01002-000"),
+                      Venda("12345678909", "20280307", "9803", "7890000980011 ", "3", "00120.00", "B", "01002-000"),
+                      Venda("44555666000107", "20280305", "9801", "7890000980011 ", "10", "00120.00", "N", "01001-000")}, Detalhes("VENDAS"))
+        Assert.StartsWith("HVENDA10", Linhas("VENDAS")(0))
+        Assert.Equal({"0000000000000000000010", "7890000980011 00000025"}, Detalhes("ESTOQUE"))
+        Assert.Equal("HESTOQ09", Linhas("ESTOQUE")(0).Substring(0, 8))
+        Assert.EndsWith("20280331", Linhas("ESTOQUE")(0))
+        Dim Cliente = Function(documento As String, nome As String, endereco As String, bairro As String, cep As String)
+                          Return documento.PadRight(18) & nome.PadRight(40) & endereco.PadRight(40) & bairro.PadRight(30) & cep & "SAO PAULO".PadRight(30) & "SP".PadRight(30) & Space(60) & documento.PadRight(18) & "0000000000" & Space(10) & "   4637199"
+                      End Function
+        Assert.Equal({Cliente("12345678909", "JOSE 980", "ESTRADA DOIS", "RURAL", "01002-000"), Cliente("44555666000107", "AGROPECUARIA 980", "RUA UM", "CENTRO", "01001-000")}, Detalhes("CLIENTES"))
+        Dim Forca = Function(documento As String) documento.PadRight(18) & ("98015".PadLeft(13, "0"c) & "AGRONOMO 980".PadRight(50)) & ("98015".PadLeft(13, "0"c) & "AGRONOMO 980".PadRight(50)) & "98014".PadLeft(20, "0"c) & "VENDEDOR 980".PadRight(50)
+        Assert.Equal({Forca("12345678909"), Forca("44555666000107")}, Detalhes("FORCAVENDAS"))
+        Dim Produto = Function(barras As String, tipo As String, nome As String) "V" & "22333444000155".PadRight(18) & "DOW INDUSTRIA 980".PadRight(30) & If(barras = "", "00000000000000", barras.PadRight(14)) & "0" & barras.PadRight(14) & tipo & nome.PadRight(100) & "DOW INDUSTRIA 980".PadRight(40) & Space(30) & "A" & Space(27)
+        Assert.Equal({"HCADPROD   20280331", Produto("", "2", "FUNGICIDA 980"), Produto("7890000980011", "1", "HERBICIDA 980")},
+                     Linhas("PRODUTOS").Where(Function(l) Not l.StartsWith("I")).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
+    End Sub
+
+    ' "LIVRO RAZÃO AUXILIAR - ECD" (19), for branch 98: the book of the clients' receivables (an
+    ' I550 pair each: the client, then the balance before the month plus its instalments less its
+    ' settlements and returns), the company's 0000/0020/I030 registration, the book's number, nature and
+    ' account (its classification, looked up as the account is typed), and the record counts.
+    <Fact>
+    Public Sub LivroRazao_GravaOSaldoDeCadaCliente()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        For Each tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
+        Next
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (98021, 98022)")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, X_CLIENTE) VALUES (98021, 'CLIENTE RAZAO 1', '44.555.666/0001-07', true), (98022, 'CLIENTE RAZAO 2', '123.456.789-09', true)")
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_LANCAMENTO, NR_DOCUMENTO, NR_PARCELAS) VALUES " &
+                 "(98101, 1, 98, 98021, '2028-03-02', 601, 1), (98102, 1, 98, 98022, '2028-03-03', 602, 1), (98103, 1, 98, 98022, '2028-02-10', 603, 1)")
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, CD_ITEM, DT_VENCIMENTO, VL_PARCELA) VALUES " &
+                 "(98101, 1, '2028-03-20', 350.5), (98102, 1, '2028-03-21', 1200), (98103, 1, '2028-03-10', 300)")
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS (CD_LANCAMENTO, CD_ITEM, CD_EMPRESA, DT_PAGAMENTO, VL_PAGAMENTO) VALUES (98101, 1, 1, '2028-03-20', 350.5), (98102, 1, 1, '2028-03-22', 500)")
+        ' A return note of the second client, shown as the financial settings ask.
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = 98101")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98101")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, DT_EMISSAO, NR_DOCUMENTO, NR_FINALIDADE_NFE, CD_STATUS) VALUES (98101, 1, 98, 98022, '2028-03-25', 9811, 4, 2)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (98101, 1, 1, 1, 100, 100)")
+        Executar("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET X_EXIBIR_DEVOLUCOES_RAZAO_DUPLICATAS_CR = true WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Executar("UPDATE DBO.TBL_ENTIDADES SET NR_INSCMUNICIPAL = ? WHERE CD_ENTIDADE = ?", "1234567", 1)
+        Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE CD_CONTA = 98101")
+        Executar("INSERT INTO DBO.TBL_CONTABIL_PLANO_CONTAS (CD_CONTA, CD_EMPRESA, DS_CLASSIFICACAO, DS_CONTA, X_TIPO, X_ATIVO) VALUES (98101, 1, '1.1.2.01', 'DUPLICATAS A RECEBER', false, true)")
+        Filial = "98"
+        Preencher = Sub(tela)
+                        Campo(Of TextBox)(tela, "txt_Nr_Ordem_Livro").Text = "7"
+                        Campo(Of TextBox)(tela, "txt_Natureza_Livro").Text = "RAZAO AUXILIAR"
+                        Campo(Of TextBox)(tela, "txt_Conta_Escrit_Resumida").Focus()
+                        Campo(Of TextBox)(tela, "txt_Conta_Escrit_Resumida").Text = "98101"
+                        Campo(Of TextBox)(tela, "txt_Natureza_Livro").Focus()
+                    End Sub
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_razao")
+        Gerar(19, pasta, "01/03/2028", "31/03/2028")
+
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "01032028.txt"))
+        Executar("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET X_EXIBIR_DEVOLUCOES_RAZAO_DUPLICATAS_CR = false WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = 98101")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98101")
+        For Each tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
+        Next
+        Assert.Equal("0000|LECD|01032028|31032028|EMPRESA PADRAO LTDA|11222333000181|SP|ISENTO|3550308|1234567|0|", linhas(0))
+        Assert.Contains("I015|1.1.2.01|", linhas)
+        Assert.Contains("I030|TERMO DE ABERTURA|7|RAZAO AUXILIAR|2|EMPRESA PADRAO LTDA||11222333000181||SAO PAULO|", linhas)
+        Assert.Equal({"I550|98021|CLIENTE RAZAO 1|44555666000107|", "I550|SALDO|0,00|", "I550|98022|CLIENTE RAZAO 2|12345678909|", "I550|SALDO|900,00|",
+                      "I555|TOTAL GERAL DE DUPLICATAS A RECEBER|900,00|"}, linhas.Where(Function(l) l.StartsWith("I55")).ToArray())
+        Assert.Contains("J900|TERMO DE ENCERRAMENTO|7|RAZAO AUXILIAR|EMPRESA PADRAO LTDA|2|01032028|31032028|", linhas)
+        Assert.Equal("9999|9999|" & linhas.Length & "|", linhas.Last())
+    End Sub
+
+    ' "BLUELYNX - DOWNLOAD MOBILE" (17), each option ticked: the app's tables rebuilt for each
+    ' seller's login: the classifications as channels, the subgroups as categories, the seller's
+    ' clients (another seller's left out), the payment forms with their price table, the products
+    ' and the price tables' items.
+    <Fact>
+    Public Sub Bluelynx_GravaAsTabelasDoAplicativoPorVendedor()
+        ProdutosENotasDeMarco()
+        Executar("DELETE FROM DBO.TBL_USUARIOS WHERE DS_LOGIN = 'VEND980'")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (98031, 98032)")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES_CLASSIFICACAO WHERE CD_CLASSIFICACAO = 98001")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES_CLASSIFICACAO (CD_CLASSIFICACAO, DS_CLASSIFICACAO, NR_TIPO_CLASSFICACAO) VALUES (98001, 'REVENDA 980', 2)")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, X_VENDEDOR) VALUES (98031, 'VENDEDOR 980', '111.222.333-96', true)")
+        Executar("UPDATE DBO.TBL_ENTIDADES SET CD_VENDEDOR = 98031, CD_CLASSIFICACAO = 98001, CD_TABELA_PRECO = 98001, CD_FORMA_PAGAMENTO = 1, NR_TELEFONE = '3333-4444' WHERE CD_ENTIDADE IN (98011, 98012)")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, X_CLIENTE, CD_VENDEDOR) VALUES (98032, 'OUTRO VENDEDOR 980', '222.333.444-05', true, 1)")
+        Executar("INSERT INTO DBO.TBL_USUARIOS (DS_LOGIN, CD_VENDEDOR) VALUES ('VEND980', 98031)")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_bluelynx")
+        Gerar(17, pasta, "01/03/2028", "31/03/2028", 0, 1, 2, 3, 4, 5)
+        Executar("DELETE FROM DBO.TBL_USUARIOS WHERE DS_LOGIN = 'VEND980'")
+
+        Dim Linhas = Function(sql As String)
+                         Dim rs As New ADODB.Recordset
+                         rs.Open(sql & " AND LOGIN = 'VEND980'", Variaveis.CnBanco)
+                         Dim lista As New List(Of String)
+                         Do While Not rs.EOF
+                             lista.Add(String.Join(";", Enumerable.Range(0, rs.Fields.Count).Select(Function(c) Convert.ToString(rs.Fields(c).Value))))
+                             rs.MoveNext()
+                         Loop
+                         rs.Close()
+                         Return lista.OrderBy(Function(l) l, StringComparer.Ordinal).ToArray()
+                     End Function
+        Assert.Equal({"6;1;98001;REVENDA 980;2"}, Linhas("SELECT CD_EMPRESA, CD_UNIDADE, CD_CANAL, DESCR_CANAL, CD_TP_CANAL FROM DBO.SGV_CANAL WHERE CD_CANAL = 98001"))
+        Assert.Equal({"1;GERAL"}, Linhas("SELECT CD_CATEGORIA, DESCR_CATEGORIA FROM DBO.SGV_CATEGORIA_PROD WHERE CD_CATEGORIA = '1'"))
+        Assert.Equal({"98011;44.555.666/0001-07;J;AGROPECUARIA 980;RUA UM;CENTRO;SAO PAULO;01001-000;SP;111.222.333.444;98001;98001;1;3333-4444;98031",
+                      "98012;123.456.789-09;F;JOSE 980;ESTRADA DOIS;RURAL;SAO PAULO;01002-000;SP;ISENTO;98001;98001;1;3333-4444;98031"},
+                     Linhas("SELECT CD_CLIE, IDENT_CLIE, TP_CLIE, NOME_CLIE, ENDER_CLIE, BAIRRO_CLIE, CIDADE_CLIE, CEP_CLIE, ESTADO_CLIE, INSCR_CLIE, CD_CANAL_CLIE, CD_TABPRECO_CLIE, COND_PAGA_CLIE, FONE_CLIE, COD_REPRES FROM DBO.SGV_CLIENTE WHERE CD_CLIE LIKE '980%'"))
+        ' The price table's code is cut to 4 characters in both tables.
+        Assert.Equal({"1;DINHEIRO;9800"}, Linhas("SELECT CD_COND_PAG, DESCR_COND_PAG, CD_TABPRECO FROM DBO.SGV_COND_PAG WHERE CD_TABPRECO = '9800'"))
+        Assert.Equal({"98001;HERBICIDA 980;UN;1;38089329", "98002;FUNGICIDA 980;UN;1;38089219"}, Linhas("SELECT CD_PRODUTO, DESCR_PRODUTO, CD_UNID_MEDIDA, CD_CATEGORIA, CD_NCM FROM DBO.SGV_PRODUTO_CARTEIRA WHERE CD_PRODUTO LIKE '9800%'"))
+        Assert.Equal({"9800;98001;115,5000", "9800;98002;76,0000"}, Linhas("SELECT CD_TABPRECO, CD_PRODUTO, VLR_PRODUTO FROM DBO.SGV_TAB_PRECO WHERE CD_TABPRECO = '9800'"))
     End Sub
 
 End Class
