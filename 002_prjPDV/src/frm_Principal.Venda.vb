@@ -79,7 +79,7 @@ Partial Public Class frm_Principal
     ''' Sells the item in the entry boxes (txt_Codigo_Barra, txt_NrQuantidade, txt_VlUnitario) on
     ''' the open sale st_PDV: the product is found by the caption of lbl_Codigo_Pesquisa, a price
     ''' left empty (or X_Preco_Bloqueado) takes the product's sale price, the item goes to the
-    ''' fiscal printer (model 1) and to TBL_PDV_ITENS, and the grid and subtotal are reloaded.
+    ''' fiscal printer (model 1, or model 10 through its DLL) and to TBL_PDV_ITENS, and the grid and subtotal are reloaded.
     ''' X_Preco_Digitado comes from Enter in the price box; Vl_Desconto_Item is taken off the line;
     ''' X_Item_Servico looks the code up as a product code; Ds_Complemento is added to the name.
     ''' </summary>
@@ -117,11 +117,15 @@ Partial Public Class frm_Principal
 
             Nr_Item = retornarValorConsulta(Of Integer)("SELECT COALESCE(MAX(CD_ITEM), 0) FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & CLng(st_PDV.Text), 0, False) + 1
 
+            ' The printer takes substitution, exemption and non-incidence as FF, II and NN, and a
+            ' taxed item by its ICMS rate (1800 for 18,00 %).
+            Dim Aliquota_ECF As String = If(Nr_Sittributaria.Length = 1 AndAlso "FIN".Contains(Nr_Sittributaria), Nr_Sittributaria & Nr_Sittributaria,
+                                            Format(Valor_Campo(Produto.AL_ICMS_DENTRO_UF) * 100, "0000"))
+            If Variaveis.Codigo_Modelo_Impressora = 10 Then
+                Variaveis.iRetorno = Pririro_ECF.Pririro_FI_VendeItem(CStr(Produto.CD_MATERIAL), Ds_Material, Aliquota_ECF, "F", Format(Nr_Quantidade, "0.000"), 2, Format(Vl_Unitario, "0.00"), "$", Format(Vl_Desconto_Item, "0.00"))
+                If Variaveis.iRetorno <> 1 Then Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Vender Item - Pririro_FI_VendeItem", True)
+            End If
             If Variaveis.Codigo_Modelo_Impressora = 1 Then
-                ' The printer takes substitution, exemption and non-incidence as FF, II and NN, and a
-                ' taxed item by its ICMS rate (1800 for 18,00 %).
-                Dim Aliquota_ECF As String = If(Nr_Sittributaria.Length = 1 AndAlso "FIN".Contains(Nr_Sittributaria), Nr_Sittributaria & Nr_Sittributaria,
-                                                Format(Valor_Campo(Produto.AL_ICMS_DENTRO_UF) * 100, "0000"))
                 Variaveis.ImpressoraECF.Cupom.Vender(CStr(Produto.CD_MATERIAL), Ds_Material, Aliquota_ECF, Pririro.Fiscal.ECF.TipoQuantidade.Fracionaria, CDec(Nr_Quantidade), 2, CDec(Vl_Unitario), Pririro.Fiscal.ECF.TipoAcrescimoDesconto.Valor, CDec(Vl_Desconto_Item))
             End If
 
@@ -210,6 +214,12 @@ Partial Public Class frm_Principal
                     End If
                     .EfetuarPagamento(Pagamento.Ds_Forma_Pagamento_ECF, CDec(Vl_Pagamento))
                 End With
+            ElseIf Variaveis.Codigo_Modelo_Impressora = 10 Then
+                ' The first payment starts the closing, with the sale's discount or else its surcharge.
+                Variaveis.iRetorno = 1
+                If Pagamentos_Cupom.Count = 0 Then Variaveis.iRetorno = Pririro_ECF.Pririro_FI_IniciaFechamentoCupom(If(Val(Variaveis.Vl_Desconto) > 0, "D", "A"), "$", Format(If(Val(Variaveis.Vl_Desconto) > 0, CDbl(Variaveis.Vl_Desconto), If(IsNumeric(Variaveis.Vl_Acrescimo), CDbl(Variaveis.Vl_Acrescimo), 0)), "0.00"))
+                If Variaveis.iRetorno = 1 Then Variaveis.iRetorno = Pririro_ECF.Pririro_FI_EfetuaFormaPagamento(Pagamento.Ds_Forma_Pagamento_ECF, Format(Vl_Pagamento, "0.00"))
+                If Variaveis.iRetorno <> 1 Then Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Pagamento - Pririro_FI_EfetuaFormaPagamento", True)
             End If
 
             Pagamentos_Cupom.Add(Pagamento)
@@ -246,6 +256,9 @@ Partial Public Class frm_Principal
                 Else
                     Variaveis.ImpressoraECF.Cupom.Fechar()
                 End If
+            ElseIf Variaveis.Codigo_Modelo_Impressora = 10 Then
+                Variaveis.iRetorno = Pririro_ECF.Pririro_FI_TerminaFechamentoCupom(If(Ds_CpfCnpj <> "", "CPF/CNPJ CONSUMIDOR: " & Ds_CpfCnpj, ""))
+                If Variaveis.iRetorno <> 1 Then Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Fechar Cupom - Pririro_FI_TerminaFechamentoCupom", True)
             End If
             TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
                 "UPDATE DBO.TBL_PDV SET CD_STATUS = 2, CD_FORMA_PAGAMENTO = ?, VL_TOTAL_CUPOM = ?, VL_TROCO = ?, NR_ITENS = (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ? AND X_CANCELADO = 0), CD_USUARIOAT = ?, DT_ATUALIZACAO = GETDATE() WHERE CD_PDV = ?",

@@ -11,6 +11,7 @@
  * and copied beside the exe under each DLL name; Mivorio.dll.config maps dllsat.dll onto it.
  */
 #include <stdlib.h>
+#include <stdarg.h>
 #include <string.h>
 #include <stdio.h>
 #include <time.h>
@@ -37,8 +38,6 @@ R(1, Pririro_FI_ProgramaHorarioVerao)
 R(1, Pririro_FI_ProgramaArredondamento)
 R(1, Pririro_FI_ProgramaTruncamento)
 R(1, Pririro_FI_CancelaItemGenerico)
-R(1, Pririro_FI_CancelaCupom)
-R(1, Pririro_FI_FlagsFiscais)
 R(1, Pririro_FI_VerificaTotalizadoresNaoFiscais)
 R(1, Pririro_FI_AcionaGaveta)
 R(1, Pririro_FI_FechaPortaSerial)
@@ -58,8 +57,8 @@ R(1, Pririro_FI_SubTotalizaCupomMFD)
 /* BEMAFI32.DLL answers that the program parses. A VB Declare passes a ByVal String as a buffer
  * the caller filled with blanks (Space(n)); the answer is copied over its start, cut to its length
  * and never NUL-terminated, so that the caller's blanks stay behind it as a device's padding does.
- * The device is plain: serial PRIRIRO0000000000001, no receipt open, no reduction pending, all
- * totals zero (no item is sold through it); it keeps only its reduction counter (CRZ), its COO,
+ * The device is plain: serial PRIRIRO0000000000001, no reduction pending, all totals zero; it
+ * keeps only the receipt it is told to open, sell, pay and close or cancel (below), its reduction counter (CRZ), its COO,
  * which each document it issues takes, its receipt counter (CCF), whether a management report is
  * open, and the date of its last reduction, yesterday at the start, which Pririro_FI_ReducaoZ moves
  * on to now. */
@@ -97,8 +96,9 @@ int Pririro_FI_VersaoFirmwareCV0909(char *s) { put(s, "010000"); return 1; }
 int Pririro_FI_DataHoraGravacaoUsuarioSWBasicoMFAdicional(char *usuario, char *sb, char *mf)
 { put(usuario, "01012020000000"); put(sb, "01012020000000"); put(mf, " "); return 1; }
 /* ACK 6, no status bits set */
+static int aberto;
 static int estado(int *ack, int *st1, int *st2, int *st3)
-{ if (ack) *ack = 6; if (st1) *st1 = 0; if (st2) *st2 = 0; if (st3) *st3 = 0; return 1; }
+{ if (ack) *ack = 6; if (st1) *st1 = aberto ? 2 : 0; if (st2) *st2 = 0; if (st3) *st3 = 0; return 1; }
 int Pririro_FI_RetornoImpressora(int *a, int *s1, int *s2) { return estado(a, s1, s2, NULL); }
 int Pririro_FI_RetornoImpressoraMFD(int *a, int *s1, int *s2, int *s3) { return estado(a, s1, s2, s3); }
 int Pririro_FI_VerificaEstadoImpressoraMFD(int *a, int *s1, int *s2, int *s3) { return estado(a, s1, s2, s3); }
@@ -108,7 +108,49 @@ int Pririro_FI_DataMovimentoUltimaReducaoMFD(char *d) { put(d, ultima("%d%m%y"))
 int Pririro_FI_DataHoraUltimoDocumentoMFD(char *s) { put(s, hoje("%d%m%y%H%M%S")); return 1; }
 int Pririro_FI_NumeroCupom(char *s) { put(s, numero("%06d", coo)); return 1; }
 static int documento(void) { coo++; return 1; }
-int Pririro_FI_AbreCupom(void) { ccf++; return documento(); }
+/* The receipt: while open, ST1 bit 1 (2) is set and the fiscal flags are 33 (open, may be
+ * cancelled), 0 once it is closed or cancelled. Each step is written, as it was told, to
+ * bemafi32.log in the working folder, with the receipt's total in cents once it is closed. */
+static long total, pago;
+static void anota(const char *formato, ...)
+{
+    va_list v;
+    FILE *f = fopen("bemafi32.log", "a");
+    if (!f) return;
+    va_start(v, formato);
+    vfprintf(f, formato, v);
+    va_end(v);
+    fputc('\n', f);
+    fclose(f);
+}
+static long centavos(const char *v)
+{
+    char t[32], *c;
+    snprintf(t, sizeof t, "%s", v ? v : "0");
+    for (c = t; *c; c++) if (*c == ',') *c = '.';
+    return (long)(atof(t) * 100 + 0.5);
+}
+int Pririro_FI_AbreCupom(void) { ccf++; aberto = 1; total = pago = 0; anota("AbreCupom"); return documento(); }
+int Pririro_FI_FlagsFiscais(int *flags) { if (flags) *flags = aberto ? 33 : 0; return 1; }
+int Pririro_FI_VendeItem(const char *codigo, const char *descricao, const char *aliquota, const char *tipo,
+                         const char *quantidade, int casas, const char *unitario, const char *tipo_desconto, const char *desconto)
+{
+    total += (long)(centavos(quantidade) / 100.0 * centavos(unitario) + 0.5) - centavos(desconto);
+    anota("VendeItem %s %s %s %s x %s desconto %s", codigo, descricao, aliquota, quantidade, unitario, desconto);
+    return aberto ? 1 : -1;
+}
+int Pririro_FI_IniciaFechamentoCupom(const char *ad, const char *tipo, const char *valor)
+{ total += (*ad == 'D' ? -1 : 1) * centavos(valor); anota("IniciaFechamentoCupom %s %s", ad, valor); return aberto ? 1 : -1; }
+int Pririro_FI_EfetuaFormaPagamento(const char *forma, const char *valor)
+{ pago += centavos(valor); anota("EfetuaFormaPagamento %s %s", forma, valor); return aberto ? 1 : -1; }
+int Pririro_FI_TerminaFechamentoCupom(const char *mensagem)
+{
+    if (!aberto || pago < total) return -1;
+    aberto = 0;
+    anota("TerminaFechamentoCupom %s (total %ld, troco %ld)", mensagem, total, pago - total);
+    return 1;
+}
+int Pririro_FI_CancelaCupom(void) { aberto = 0; anota("CancelaCupom"); return 1; }
 int Pririro_FI_LeituraX(void) { return documento(); }
 int Pririro_FI_Sangria(void) { return documento(); }
 int Pririro_FI_Suprimento(void) { return documento(); }

@@ -118,17 +118,48 @@ Public Class EcfTests
         End Try
     End Sub
 
+    ' Two items sold on one receipt of the vendor DLL and paid in cash; the receipts from the first
+    ' one on, as the till wrote them and the steps the DLL's stand-in was told (bemafi32.log); then
+    ' Leitura X and Redução Z.
+    Private Shared Sub VendaLeituraXEReducaoZ(Principal As prj_PDV.frm_Principal)
+        File.Delete("bemafi32.log")
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Ler(Principal, "7891234567901", "2")
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
+            VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO, (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) AS ITENS FROM DBO.TBL_PDV P WHERE CD_PDV >= " & Cupom)
+            For Each Linha In File.ReadAllLines("bemafi32.log")
+                Programa.Anotar("DLL: " & Linha)
+            Next
+            LeituraXEReducaoZ(Principal)
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV >= " & Cupom)
+            Next
+        End Try
+    End Sub
+
     ' The vendor DLL keeps its counters for the whole process: one run of the till on it.
     <Fact>
-    Public Sub Modelo10_CaixaIniciaNaDllDoFabricanteEDaLeituraXEReducaoZ()
-        Dim Textos = NoCaixa(10, "PRIRIRO0000000000001", "LeituraXEReducaoZ")
+    Public Sub Modelo10_CaixaIniciaNaDllDoFabricanteVendeEDaLeituraXEReducaoZ()
+        Dim Textos = NoCaixa(10, "PRIRIRO0000000000001", "VendaLeituraXEReducaoZ")
+        ' One receipt, closed, with both items: 10,00 and 2 x 5,00, paid with 50,00.
+        Assert.Equal({"Cupom: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 20,00, VL_TROCO 30,00, ITENS 2,00"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
+        Assert.Equal({"DLL: AbreCupom",
+                      "DLL: VendeItem 1 PRODUTO PADRAO FF 1,000 x 10,00 desconto 0,00",
+                      "DLL: VendeItem 2 REFRIGERANTE LATA FF 2,000 x 5,00 desconto 0,00",
+                      "DLL: IniciaFechamentoCupom A 0,00",
+                      "DLL: EfetuaFormaPagamento DINHEIRO 50,00",
+                      "DLL: TerminaFechamentoCupom  (total 2000, troco 3000)"}, Textos.Where(Function(t) t.StartsWith("DLL: ")))
         Assert.Contains("Série: PRIRIRO0000000000001", Textos)
         Assert.Contains("Produto: PDV PRONTO.", Textos)
         Assert.Contains("CONFIRMA EMITIR A LEITURA X?", Textos)
         Assert.Contains("CONFIRMA EMITIR A REDUÇÃO Z?", Textos)
-        ' The stand-in's second reduction (CRZ 2, at COO 3: the X reading took COO 2), of today's
-        ' movement, recorded once.
-        Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 3, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+        ' The stand-in's second reduction (CRZ 2, at COO 4: the receipt took COO 2, the X reading
+        ' COO 3), of today's movement, recorded once.
+        Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 4, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
         ' Its number reaches the day's receipts, and the till is then closed for the day.
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção:"))
         Assert.Contains(Textos, Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
