@@ -118,25 +118,25 @@ Public Class EcfTests
         End Try
     End Sub
 
-    ' Two items sold on one receipt of the vendor DLL and paid in cash; the receipts from the first
-    ' one on, as the till wrote them and the steps the DLL's stand-in was told (bemafi32.log); then
+    ' Two items sold on one receipt of the vendor DLL and paid in cash; the receipts of its serial,
+    ' as the till wrote them and the steps the DLL's stand-in was told (bemafi32.log); then
     ' Leitura X and Redução Z.
     Private Shared Sub VendaLeituraXEReducaoZ(Principal As prj_PDV.frm_Principal)
         File.Delete("bemafi32.log")
-        VendaCompletaTests.Ler(Principal, "7891234567895")
-        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Dim Cupons = "SELECT CD_PDV FROM DBO.TBL_PDV WHERE TRIM(NR_SERIE) = 'PRIRIRO0000000000001'"
         Try
+            VendaCompletaTests.Ler(Principal, "7891234567895")
             VendaCompletaTests.Ler(Principal, "7891234567901", "2")
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
-            VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO, (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) AS ITENS FROM DBO.TBL_PDV P WHERE CD_PDV >= " & Cupom)
+            VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO, (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) AS ITENS FROM DBO.TBL_PDV P WHERE CD_PDV IN (" & Cupons & ")")
             For Each Linha In File.ReadAllLines("bemafi32.log")
                 Programa.Anotar("DLL: " & Linha)
             Next
             LeituraXEReducaoZ(Principal)
         Finally
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
-                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV >= " & Cupom)
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupons & ")")
             Next
         End Try
     End Sub
