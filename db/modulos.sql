@@ -60,3 +60,98 @@ LEFT JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = t.CD_CIDADE;
 CREATE VIEW SEL_NFE_FATURAMENTO_PARCELAS AS
 SELECT p.CD_LANCAMENTO, n.NR_DOCUMENTO AS nFat, n.VL_TOTAL AS vLiq, p.NR_PARCELA AS nDup, p.DT_VENCIMENTO AS dVenc, p.VL_PARCELA AS vDup
 FROM TBL_NOTAS_FATURAMENTO_PARCELAS p JOIN TBL_NOTAS_FATURAMENTO n ON n.CD_LANCAMENTO = p.CD_LANCAMENTO;
+-- The entry notes the Controláveis (frm_Importar_Arquivo_Entrada_MD) and SPED imports write carry
+-- their ICMS, ST and IPI values, and their items their tax situation, CFOP, nature, remark, PIS and COFINS.
+ALTER TABLE TBL_COMPRAS_NOTAFISCAL_ENTRADA ADD COLUMN IF NOT EXISTS VL_ICMS numeric(18,4),
+  ADD COLUMN IF NOT EXISTS VL_ICMS_SUBST numeric(18,4), ADD COLUMN IF NOT EXISTS VL_IPI numeric(18,4);
+ALTER TABLE TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS ADD COLUMN IF NOT EXISTS CD_SITTRIBUTARIA varchar, ADD COLUMN IF NOT EXISTS DS_CFOP varchar,
+  ADD COLUMN IF NOT EXISTS DS_NATUREZA varchar, ADD COLUMN IF NOT EXISTS DS_OBS varchar, ADD COLUMN IF NOT EXISTS VL_PIS numeric(18,4),
+  ADD COLUMN IF NOT EXISTS VL_COFINS numeric(18,4);
+
+-- An entry note's totals from its items (SP_TOTAL_COMPRAS_NOTAFISCAL_ENTRADA @CD_ENTRADA): products and
+-- taxes summed; the note's total adds IPI, ST, freight, insurance and other costs, less the discount.
+CREATE FUNCTION sp_total_compras_notafiscal_entrada(p_entrada integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_COMPRAS_NOTAFISCAL_ENTRADA n SET
+    VL_MATERIAIS = i.total, VL_BASE_ICMS = i.base, VL_ICMS = i.icms, VL_BASE_ICMS_SUBST = i.base_st, VL_ICMS_SUBST = i.st,
+    VL_IPI = i.ipi, VL_PIS = i.pis, VL_COFINS = i.cofins,
+    VL_TOTAL = i.total + i.ipi + i.st + COALESCE(n.VL_FRETENF, 0) + COALESCE(n.VL_SEGURO, 0) + COALESCE(n.VL_OUTRAS, 0) - COALESCE(n.VL_DESCONTO, 0)
+  FROM (SELECT COALESCE(SUM(VL_TOTAL), 0) AS total, COALESCE(SUM(VL_BASE_ICMS), 0) AS base, COALESCE(SUM(VL_ICMS), 0) AS icms,
+               COALESCE(SUM(VL_BASE_ICMS_SUBST), 0) AS base_st, COALESCE(SUM(VL_ICMS_SUBST), 0) AS st, COALESCE(SUM(VL_IPI), 0) AS ipi,
+               COALESCE(SUM(VL_PIS), 0) AS pis, COALESCE(SUM(VL_COFINS), 0) AS cofins
+          FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = p_entrada) i
+  WHERE n.CD_ENTRADA = p_entrada
+$$;
+
+-- A partner's last sale (SP_CALCULA_HISTORICO_VENDAS @CD_ENTIDADE, @flag): date and total of its latest
+-- billing note, as the till sets them on a sale; and its last purchase (SP_CALCULA_HISTORICO_COMPRAS
+-- @CD_ENTIDADE): date and total of the latest entry note it supplied. A partner with no note keeps its own.
+CREATE FUNCTION sp_calcula_historico_vendas(p_entidade integer, p_flag integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_ENTIDADES e SET DT_ULTIMA_VENDA = n.DT_EMISSAO, VL_ULTIMA_VENDA = n.VL_TOTAL
+  FROM (SELECT DT_EMISSAO, VL_TOTAL FROM TBL_NOTAS_FATURAMENTO WHERE CD_CLIENTE = p_entidade
+        ORDER BY DT_EMISSAO DESC, CD_LANCAMENTO DESC LIMIT 1) n
+  WHERE e.CD_ENTIDADE = p_entidade
+$$;
+CREATE FUNCTION sp_calcula_historico_compras(p_entidade integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_ENTIDADES e SET DT_ULTIMA_COMPRA = n.DT_EMISSAO, VL_ULTIMA_COMPRA = n.VL_TOTAL
+  FROM (SELECT DT_EMISSAO, VL_TOTAL FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR = p_entidade
+        ORDER BY DT_EMISSAO DESC, CD_ENTRADA DESC LIMIT 1) n
+  WHERE e.CD_ENTIDADE = p_entidade
+$$;
+
+-- The stock of a PDV receipt's item that the NFC-e/SAT import writes (SP_CALCULA_ESTOQUE origem,
+-- lançamento, item, data, filial, material, then three more that the import passes as 0, 0, 1): the
+-- till's own calculation (PROCEDURE_CALCULA_ESTOQUE of db/venda.sql) for the receipt's company.
+CREATE FUNCTION sp_calcula_estoque(p_origem integer, p_lancamento integer, p_item integer, p_data text, p_filial integer,
+                                   p_material bigint, p_lote integer, p_almoxarifado integer, p_tipo integer) RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM procedure_calcula_estoque(CD_EMPRESA, p_origem, p_lancamento, p_item, to_char(p_data::timestamp, 'YYMMDD'), p_filial, p_material)
+  FROM TBL_PDV WHERE CD_PDV = p_lancamento;
+END $$;
+
+-- Switched off and on around the NFC-e/SAT import's writing of a receipt's items: an item's
+-- last-change date follows its insert and each update, as TBL_PDV's own trigger does (db/ecf.sql).
+CREATE FUNCTION FN_TBL_PDV_ITENS_REGISTRO() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  NEW.DT_ATUALIZACAO := now();
+  RETURN NEW;
+END $$;
+CREATE TRIGGER TRG_TBL_PDV_ITENS_REGINSERIR BEFORE INSERT ON TBL_PDV_ITENS FOR EACH ROW EXECUTE FUNCTION FN_TBL_PDV_ITENS_REGISTRO();
+CREATE TRIGGER TRG_TBL_PDV_ITENS_REGATUALIZAR BEFORE UPDATE ON TBL_PDV_ITENS FOR EACH ROW EXECUTE FUNCTION FN_TBL_PDV_ITENS_REGISTRO();
+
+-- The NFC-e/SAT import keeps a cancelled receipt's protocol date, and each item's PIS, COFINS and ISS bases
+-- and its ISS.
+ALTER TABLE TBL_PDV ADD COLUMN IF NOT EXISTS DT_PROTOCOLO_NFE_CANCELAMENTO timestamp;
+ALTER TABLE TBL_PDV_ITENS ADD COLUMN IF NOT EXISTS VL_BASE_PIS numeric(18,4), ADD COLUMN IF NOT EXISTS VL_BASE_COFINS numeric(18,4),
+  ADD COLUMN IF NOT EXISTS VL_BASE_ISS numeric(18,4), ADD COLUMN IF NOT EXISTS VL_ISS numeric(18,4);
+
+-- The COTEPE file's import by orders (frm_Importar_Arquivo_MFD_PDV_Cotepe): the orders it reads back
+-- by their receipt number (CD_INTEGRACAO) and date; each order, when the orders' settings ask for it and
+-- a requisition operation exists, becomes a requisition with the order's items, its total summed, and
+-- its stock booked.
+CREATE VIEW SEL_PEDIDOS AS SELECT * FROM TBL_PEDIDOS;
+CREATE TABLE TBL_REQUISICAO_TIPO_OPERACAO (CD_OPERACAO integer PRIMARY KEY, DS_OPERACAO varchar);
+ALTER TABLE TBL_REQUISICAO ADD COLUMN IF NOT EXISTS CD_PEDIDO integer, ADD COLUMN IF NOT EXISTS DS_OBS varchar,
+  ADD COLUMN IF NOT EXISTS CD_USUARIO integer, ADD COLUMN IF NOT EXISTS CD_USUARIOAT integer, ADD COLUMN IF NOT EXISTS DT_CADASTRO timestamp,
+  ADD COLUMN IF NOT EXISTS DT_ATUALIZACAO timestamp, ADD COLUMN IF NOT EXISTS NR_ITENS integer, ADD COLUMN IF NOT EXISTS VL_TOTAL numeric(18,4);
+ALTER TABLE TBL_REQUISICAO_ITENS ADD COLUMN IF NOT EXISTS CD_ID integer GENERATED BY DEFAULT AS IDENTITY,
+  ADD COLUMN IF NOT EXISTS CD_ALMOXARIFADO integer, ADD COLUMN IF NOT EXISTS CD_USUARIO integer, ADD COLUMN IF NOT EXISTS CD_USUARIOAT integer,
+  ADD COLUMN IF NOT EXISTS DT_CADASTRO timestamp, ADD COLUMN IF NOT EXISTS DT_ATUALIZACAO timestamp;
+-- A requisition's item count and total from its items (SP_TOTAL_REQUISICAO @CD_REQUISICAO).
+CREATE FUNCTION sp_total_requisicao(p_requisicao integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_REQUISICAO r SET NR_ITENS = i.n, VL_TOTAL = i.total
+  FROM (SELECT COUNT(*) AS n, COALESCE(SUM(VL_TOTAL), 0) AS total FROM TBL_REQUISICAO_ITENS WHERE CD_REQUISICAO = p_requisicao) i
+  WHERE r.CD_REQUISICAO = p_requisicao
+$$;
+-- A product's technical sheet: each component material and its quantity per unit of the product, and
+-- whether it goes into documents made of the product (X_GERAR_ITEM_NFE); its view adds the component's
+-- name, unit and price. The requisitions' setting (NR_GERAR_PRODUTOS_FICHA_TECNICA) puts the
+-- components in the requisition beside or instead of the product.
+CREATE TABLE TBL_MATERIAIS_FICHA_TECNICA (CD_MATERIAL integer, CD_MATERIAL_FICHA_TECNICA integer, NR_QUANTIDADE numeric(18,4),
+  X_GERAR_ITEM_NFE boolean DEFAULT false);
+CREATE VIEW SEL_MATERIAIS_FICHA_TECNICA AS
+SELECT f.*, m.DS_MATERIAL AS DS_MATERIAL_FICHA_TECNICA, u.DS_ABREVIATURA AS DS_ABREVIATURA_FICHA_TECNICA, m.VL_VENDA AS VL_VENDA_FICHA_TECNICA
+FROM TBL_MATERIAIS_FICHA_TECNICA f
+LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = f.CD_MATERIAL_FICHA_TECNICA
+LEFT JOIN TBL_MATERIAIS_UNIDADE u ON u.CD_UNIDADE = m.CD_UNIDADE;
+-- An order's item holds no discount until one is given (the requisition copies both).
+ALTER TABLE TBL_PEDIDOS_ITENS ALTER COLUMN PR_DESCONTO SET DEFAULT 0, ALTER COLUMN VL_DESCONTO SET DEFAULT 0;

@@ -9,11 +9,15 @@ Public Class ConexaoTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    ''' <summary>The seed's company 1, branch 1 and user ADMIN, the period, and the host's MDI
+    ''' <summary>The seed's server and login, company 1, branch 1 and user ADMIN, the period, and the host's MDI
     ''' window, status bar and menu images (blank), as the host fills them.</summary>
     Friend Shared Function Sessao(tag As String, periodo As String) As jalneMex.Conexao
         Dim host As New jalneMex.Conexao
         host.CnBanco_Principal.Open(Conexao)
+        host.Ds_Server_Name_Principal = "localhost"
+        host.Ds_Database_Name_Principal = "pdv"
+        host.User_DB_Principal = "pdv"
+        host.Senha_DB_Principal = "pdv"
         host.CnBanco_Log_Principal = host.CnBanco_Principal
         host.Codigo_Empresa_Principal = 1
         host.Codigo_Filial_Principal = 1
@@ -31,6 +35,16 @@ Public Class ConexaoTests
         host.frm_Pai_Principal.Show()
         host.Tag_Exportacao = tag
         Return host
+    End Function
+
+    ''' <summary>A fixed-column line: the record's type, then each (column, text) pair in place, the
+    ''' rest zeros.</summary>
+    Private Shared Function Colunas(registro As String, campos As Object()) As String
+        Dim texto As New Text.StringBuilder(registro.PadRight(340, "0"c))
+        For i = 0 To campos.Length - 1 Step 2
+            texto.Remove(CInt(campos(i)) - 1, CStr(campos(i + 1)).Length).Insert(CInt(campos(i)) - 1, CStr(campos(i + 1)))
+        Next
+        Return texto.ToString()
     End Function
 
     ' The CT-e accounting tag opens the tax-system integration with its CT-e export ("Saídas -
@@ -142,6 +156,210 @@ Public Class ConexaoTests
         Finally
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET DS_SOFTWARE_NFSE = NULL WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
             Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9193)
+        End Try
+    End Sub
+
+    ' The Controláveis' entry notes (fixed columns): the header line (H) writes supplier 9191's note,
+    ' and its item line (I) the item of the material whose import code it names; the note's totals
+    ' are then summed from its items.
+    <Fact>
+    Public Sub ImportarArquivoEntradaMd_GravaNotaEItemESomaOsTotais()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_Arquivo_Entrada_MD", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, CD_CIDADE, X_ATIVO, X_FORNECEDOR) VALUES (?, 'FORNECEDOR MD', '19.191.919/0001-91', 3550308, 1, 1)", 9191)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_IMPORTACAO) VALUES (?, 'CONTROLAVEL', '00009191')", 9191)
+        IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp")) ' the ERP's folder, where the import logs the notes it refuses
+        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_md.txt")
+        IO.File.WriteAllLines(arquivo, {
+            Colunas("H", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1.102", 52, "12/11/2026", 62, "10/11/2026", 72, "10/12/2026", 82, "0000000000100", 162, "Normal              "}),
+            Colunas("I", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1    ", 42, "00009191", 65, "00200", 70, "000000000010000", 90, "0000000000100", 105, "0000000000018", 195, "0000000000100", 240, "1.102", 285, "1", 300, "ITEM CONTROLAVEL".PadRight(40)})})
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Assert.Equal("frm_Importar_Arquivo_Entrada_MD", tela.Name)
+                For Each caixa In {"txt_SubGrupo", "txt_Natureza", "txt_Tipo_Item", "txt_Unidade"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Caminho_Notas_Fiscais").Text = arquivo
+                Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(1, True)
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("Importação concluída com sucesso!", mensagens.Textos.Last())
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim nota = Variaveis.CnBanco.Execute("SELECT N.VL_MATERIAIS, N.VL_ICMS, N.VL_TOTAL, I.CD_MATERIAL, I.NR_QUANTIDADE, I.VL_UNITARIO FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA N " &
+                                                 "INNER JOIN DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS I ON I.CD_ENTRADA = N.CD_ENTRADA WHERE N.CD_FORNECEDOR = 9191")
+            Assert.Equal(100D, CDec(nota.Fields("VL_MATERIAIS").Value))
+            Assert.Equal(18D, CDec(nota.Fields("VL_ICMS").Value))
+            Assert.Equal(100D, CDec(nota.Fields("VL_TOTAL").Value))
+            Assert.Equal(9191, CInt(nota.Fields("CD_MATERIAL").Value))
+            Assert.Equal(2D, CDec(nota.Fields("NR_QUANTIDADE").Value))
+            Assert.Equal(50D, CDec(nota.Fields("VL_UNITARIO").Value))
+        Finally
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_MATERIAL = ?", 9191)
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_PARCELAS WHERE CD_ENTRADA IN (SELECT CD_ENTRADA FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR = ?)", 9191)
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR = ?", 9191)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_FORNECEDOR = ?)", 9191)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_FORNECEDOR = ?", 9191)
+            Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = ?", 9191)
+            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9191)
+        End Try
+    End Sub
+
+    ' The SPED's partners and notes: the partner (0150) is written from its CNPJ, the entry note it
+    ' supplied (C100, entrada, third party's) is written, and, once the file is read, the partner's
+    ' last purchase is that note's date and total.
+    <Fact>
+    Public Sub ImportarSped_GravaParceiroENotaECalculaUltimaCompra()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_SPED", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, DS_ESPECIE_NF, X_ATIVO) VALUES (1, 1, ?, 1, 'NF SERIE 1', 'NF', true)", 9192)
+        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_sped.txt")
+        IO.File.WriteAllLines(arquivo, {"|0000|015|0|01112026|30112026|EMPRESA PADRAO LTDA|11222333000181||SP|110042490114|3550308|||A|1|",
+                                        "|0150|9192|FORNECEDOR SPED|1058|19192919000192||110042490115|3550308||RUA A|10||CENTRO|",
+                                        "|C100|0|1|9192|55|00|1|9192|35261119192919000192550010000091921000091920|10112026|12112026|150,00|0|0,00|0,00|150,00|9|0,00|0,00|0,00|150,00|27,00|0,00|0,00|0,00|0,00|0,00|0,00|0,00|",
+                                        "|C990|3|", "|9999|4|"}, Text.Encoding.GetEncoding("ISO-8859-1"))
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Assert.Equal("frm_Importar_SPED", tela.Name)
+                For Each caixa In {"txt_SubGrupo", "txt_Natureza", "txt_Natureza_Saida", "txt_Genero", "txt_Tpo_Documento", "txt_FormaPagamento", "txt_Carteira"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("IMPORTAÇÃO REALIZADA COM SUCESSO!", mensagens.Textos.Last())
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim parceiro = Variaveis.CnBanco.Execute("SELECT E.DS_ENTIDADE, E.DT_ULTIMA_COMPRA, E.VL_ULTIMA_COMPRA, N.NR_DOCUMENTO FROM DBO.TBL_ENTIDADES E " &
+                                                     "INNER JOIN DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA N ON N.CD_FORNECEDOR = E.CD_ENTIDADE WHERE E.CD_IMPORTACAO = 9192")
+            Assert.Equal("FORNECEDOR SPED", parceiro.Fields("DS_ENTIDADE").Value)
+            Assert.Equal(9192, CInt(parceiro.Fields("NR_DOCUMENTO").Value))
+            Assert.Equal(New Date(2026, 11, 10), CDate(parceiro.Fields("DT_ULTIMA_COMPRA").Value))
+            Assert.Equal(150D, CDec(parceiro.Fields("VL_ULTIMA_COMPRA").Value))
+        Finally
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR IN (SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?)", 9192)
+            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?", 9192)
+            Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9192)
+        End Try
+    End Sub
+
+    ' A SAT CF-e of the folder is written as a till receipt of the printer, its item found by its
+    ' barcode, and, with the import set to move stock, the item's stock is booked in the kardex under
+    ' the receipt (origin 44).
+    <Fact>
+    Public Sub ImportarNFCeSAT_GravaCupomEMovimentaEstoque()
+        Const Chave As String = "35261111222333000181590009001930001939191911"
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_NFCeSAT", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Dim pasta = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_cfe_importar")
+        If IO.Directory.Exists(pasta) Then IO.Directory.Delete(pasta, True)
+        IO.Directory.CreateDirectory(pasta)
+        IO.File.WriteAllText(IO.Path.Combine(pasta, "cfe.xml"),
+            "<envCFe><LoteCFe><CFe><infCFe Id=""CFe" & Chave & """ versao=""0.07"">" &
+            "<ide><cUF>35</cUF><mod>59</mod><nserieSAT>900001234</nserieSAT><nCFe>919391</nCFe><dEmi>20261112</dEmi><hEmi>101500</hEmi><tpAmb>2</tpAmb></ide>" &
+            "<emit><CNPJ>11222333000181</CNPJ><xNome>EMPRESA PADRAO LTDA</xNome><enderEmit><xMun>SAO PAULO</xMun></enderEmit><IE>ISENTO</IE></emit><dest><CPF>91939193919</CPF></dest>" &
+            "<det nItem=""1""><prod><cProd>2</cProd><cEAN>7891234567901</cEAN><xProd>REFRIGERANTE LATA</xProd><CFOP>5102</CFOP><uCom>UN</uCom><qCom>2.0000</qCom><vUnCom>5.00</vUnCom><vProd>10.00</vProd><vItem>10.00</vItem></prod>" &
+            "<imposto><ICMS><ICMS00><Orig>0</Orig><CST>00</CST><pICMS>18.00</pICMS></ICMS00></ICMS><PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>" &
+            "<total><ICMSTot><vICMS>1.80</vICMS><vProd>10.00</vProd><vDesc>0.00</vDesc><vOutro>0.00</vOutro></ICMSTot><vCFe>10.00</vCFe><vCFeLei12741>0.00</vCFeLei12741></total>" &
+            "<pgto><MP><cMP>01</cMP><vMP>10.00</vMP></MP><vTroco>0.00</vTroco></pgto></infCFe></CFe></LoteCFe></envCFe>")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, DS_ENDERECO, CD_CIDADE, X_ATIVO, X_CLIENTE) VALUES (?, 'CLIENTE CFE', '919.391.939-19', 'RUA B', 3550308, 1, 1)", 9193)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO (CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, CD_TIPO_PAGAMENTO, X_ATIVO) VALUES (?, 'A VISTA SAT', 0, 1)", 9193)
+        Executar("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_SAT_CFE = true WHERE CD_IMPRESSORA = ?", 2)
+        Executar("UPDATE DBO.TBL_CONFIGURACOES_PADRAO_SISTEMA SET X_MOVIMENTAR_ESTOQUE_IMPORTAR_NFCE = true")
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Assert.Equal("frm_Importar_NFCeSAT", tela.Name)
+                Campo(Of ComboBox)(tela, "cmb_CadastraProduto").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_GeraFinanceiro").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmbTipoPagamento").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_TipoArquivoImportar").SelectedIndex = 1
+                For Each caixa In {"txt_Natureza", "txt_Natureza_ST"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Impressora").Text = "2"
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("Importação dos arquivos concluído!", mensagens.Textos.Last())
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim cupom = Variaveis.CnBanco.Execute("SELECT P.CD_PDV, P.VL_TOTAL_CUPOM, I.CD_MATERIAL, K.CD_ORIGEM FROM DBO.TBL_PDV P INNER JOIN DBO.TBL_PDV_ITENS I ON I.CD_PDV = P.CD_PDV " &
+                                                  "INNER JOIN DBO.TBL_MATERIAIS_KARDEX_ESTOQUE K ON K.CD_LANCAMENTO = P.CD_PDV AND K.CD_MATERIAL = I.CD_MATERIAL WHERE P.NR_CHAVE_NFE = 'CFe" & Chave & "'")
+            Assert.Equal(10D, CDec(cupom.Fields("VL_TOTAL_CUPOM").Value))
+            Assert.Equal(2, CInt(cupom.Fields("CD_MATERIAL").Value))
+            Assert.Equal(44, CInt(cupom.Fields("CD_ORIGEM").Value))
+        Finally
+            Executar("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_SAT_CFE = false WHERE CD_IMPRESSORA = ?", 2)
+            Executar("UPDATE DBO.TBL_CONFIGURACOES_PADRAO_SISTEMA SET X_MOVIMENTAR_ESTOQUE_IMPORTAR_NFCE = false")
+            Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = 44 AND CD_LANCAMENTO IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE = ?)", "CFe" & Chave)
+            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE = ?)", "CFe" & Chave)
+            Executar("DELETE FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE = ?", "CFe" & Chave)
+            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9193)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = ?", 9193)
+        End Try
+    End Sub
+
+    ' The COTEPE file imported by orders: its receipt (E14, with its payment E21) becomes an order of
+    ' the receipt's number with its item (E15); with the orders' settings asking for it, the order
+    ' becomes a requisition, which, by the requisitions' setting 3, holds the components of the item's
+    ' technical sheet instead of the item, its total summed and its stock booked (origin 42).
+    <Fact>
+    Public Sub ImportarArquivoCotepePorPedidos_GravaPedidoERequisicao()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_Arquivo_MFD_PDV_Cotepe", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Executar("INSERT INTO DBO.TBL_CONFIGURACOES_PEDIDOS (CD_EMPRESA, CD_FILIAL, X_GERAR_REQUISICAO_IMPORTAR_COTEPE) VALUES (1, 1, true)")
+        Executar("INSERT INTO DBO.TBL_REQUISICAO_TIPO_OPERACAO (CD_OPERACAO, DS_OPERACAO) VALUES (1, 'REQUISICAO')")
+        Executar("INSERT INTO DBO.SEL_CONFIGURACOES_REQUISICAO (CD_EMPRESA, CD_FILIAL, NR_GERAR_PRODUTOS_FICHA_TECNICA) VALUES (1, 1, 3)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_FICHA_TECNICA (CD_MATERIAL, CD_MATERIAL_FICHA_TECNICA, NR_QUANTIDADE, X_GERAR_ITEM_NFE) VALUES (2, 1, 3, true)")
+        IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp"))
+        Dim pasta = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_cotepe")
+        If IO.Directory.Exists(pasta) Then IO.Directory.Delete(pasta, True)
+        IO.Directory.CreateDirectory(pasta)
+        IO.File.WriteAllLines(IO.Path.Combine(pasta, "cotepe.txt"), {
+            Colunas("E01", {4, "ECF0000000000000001 "}),
+            Colunas("E12", {65, "20261112"}),
+            Colunas("E14", {47, "000077", 53, "919400", 59, "20261112", 109, "00000000001000", 123, "N"}),
+            Colunas("E15", {47, "919400", 59, "001", 62, "2             ", 76, "REFRIGERANTE LATA".PadRight(100), 176, "0002000", 183, "UN ", 186, "00000500",
+                            210, "00000000001000", 224, "01T1800", 231, "N", 266, "32"}),
+            Colunas("E21", {47, "919400", 65, "DINHEIRO".PadRight(15), 80, "0000000001000", 93, "N"})})
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Assert.Equal("frm_Importar_Arquivo_MFD_PDV_Cotepe", tela.Name)
+                Campo(Of ComboBox)(tela, "cmb_Tipo_Geracao_Arquivo").SelectedIndex = 1
+                For Each caixa In {"txt_SubGrupo", "txt_Tipo_Item", "txt_Natureza", "txt_Natureza_ST"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Contains(Campo(Of TreeView)(tela, "TreeView").Nodes.Cast(Of TreeNode)(), Function(no) no.Text.StartsWith("Arquivo Importado: "))
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim requisicao = Variaveis.CnBanco.Execute("SELECT R.VL_TOTAL, R.NR_ITENS, I.CD_MATERIAL, I.NR_QUANTIDADE, K.CD_ORIGEM FROM DBO.TBL_PEDIDOS P " &
+                                                       "INNER JOIN DBO.TBL_REQUISICAO R ON R.CD_PEDIDO = P.CD_PEDIDO INNER JOIN DBO.TBL_REQUISICAO_ITENS I ON I.CD_REQUISICAO = R.CD_REQUISICAO " &
+                                                       "INNER JOIN DBO.TBL_MATERIAIS_KARDEX_ESTOQUE K ON K.CD_LANCAMENTO = R.CD_REQUISICAO AND K.CD_ORIGEM = 42 WHERE P.CD_INTEGRACAO = 919400")
+            Assert.Equal(60D, CDec(requisicao.Fields("VL_TOTAL").Value))
+            Assert.Equal(1, CInt(requisicao.Fields("NR_ITENS").Value))
+            Assert.Equal(1, CInt(requisicao.Fields("CD_MATERIAL").Value))
+            Assert.Equal(6D, CDec(requisicao.Fields("NR_QUANTIDADE").Value))
+        Finally
+            Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = 42 AND CD_LANCAMENTO IN (SELECT R.CD_REQUISICAO FROM DBO.TBL_REQUISICAO R INNER JOIN DBO.TBL_PEDIDOS P ON P.CD_PEDIDO = R.CD_PEDIDO WHERE P.CD_INTEGRACAO = ?)", 919400)
+            Executar("DELETE FROM DBO.TBL_REQUISICAO_ITENS WHERE CD_REQUISICAO IN (SELECT R.CD_REQUISICAO FROM DBO.TBL_REQUISICAO R INNER JOIN DBO.TBL_PEDIDOS P ON P.CD_PEDIDO = R.CD_PEDIDO WHERE P.CD_INTEGRACAO = ?)", 919400)
+            Executar("DELETE FROM DBO.TBL_REQUISICAO WHERE CD_PEDIDO IN (SELECT CD_PEDIDO FROM DBO.TBL_PEDIDOS WHERE CD_INTEGRACAO = ?)", 919400)
+            Executar("DELETE FROM DBO.TBL_PEDIDOS_ITENS WHERE CD_PEDIDO IN (SELECT CD_PEDIDO FROM DBO.TBL_PEDIDOS WHERE CD_INTEGRACAO = ?)", 919400)
+            Executar("DELETE FROM DBO.TBL_PEDIDOS WHERE CD_INTEGRACAO = ?", 919400)
+            Executar("DELETE FROM DBO.TBL_REQUISICAO_TIPO_OPERACAO WHERE CD_OPERACAO = ?", 1)
+            Executar("DELETE FROM DBO.TBL_CONFIGURACOES_PEDIDOS WHERE CD_EMPRESA = ?", 1)
+            Executar("DELETE FROM DBO.SEL_CONFIGURACOES_REQUISICAO WHERE CD_EMPRESA = ?", 1)
+            Executar("DELETE FROM DBO.TBL_MATERIAIS_FICHA_TECNICA WHERE CD_MATERIAL = ?", 2)
         End Try
     End Sub
 
