@@ -47,6 +47,9 @@ Public Class EcfTests
         ' No reduction or document of this printer left from an earlier run.
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE NR_SERIE = '" & Teste(1) & "'")
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & Teste(1) & "'")
+        ' Nor a receipt that an earlier class left open on the till's printer: the printer holds none.
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE CD_STATUS = 1 AND CD_IMPRESSORA = 1)")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_STATUS = 1 AND CD_IMPRESSORA = 1")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET CD_MODELO = " & Teste(0) & ", NR_SERIE = '" & Teste(1) & "', X_NFCE = 0 WHERE CD_IMPRESSORA = 1")
         ' The day's first opening asks for the cash float (frm_Sangria_Suprimento): it is cancelled; the
     ' closing asks for the withdrawal before the Z reduction: none (0,00) is confirmed.
