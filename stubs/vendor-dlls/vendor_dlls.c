@@ -8,7 +8,7 @@
  * in the layout it reads (BEMAFI32 below); the others are left as the caller passed them.
  * Texts returned by value are heap copies, which the Mono marshaller frees. Built by
  * vendor-dlls.targets (imported by prjPDV.vbproj and nConfigECFPDV.vbproj) into libvendordlls.so
- * and copied beside the exe under each DLL name; Mivorio.dll.config maps dllsat.dll onto it.
+ * and copied beside the exe under each DLL name (dllsat.dll for Mivorio.dll too).
  */
 #include <stdlib.h>
 #include <stdarg.h>

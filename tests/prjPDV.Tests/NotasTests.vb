@@ -212,18 +212,18 @@ Public Class NotasTests
     ' certmgr, where the program finds it.
     Private Shared Function Certificado() As X509Certificate2
         IO.Directory.CreateDirectory(Diretorio_Certificado)
-        Dim Cert As X509Certificate2 = Nothing
+        Dim Gerado As X509Certificate2 = Nothing
         For Tentativa = 1 To 5
             Rodar(Diretorio_Certificado, "openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFE TESTE PDV/O=PDV"" -addext keyUsage=digitalSignature")
             Rodar(Diretorio_Certificado, "openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1")
             Rodar(Diretorio_Certificado, "openssl", "x509 -in cert.pem -outform der -out cert.cer")
             Rodar(Diretorio_Certificado, "certmgr", "-importKey -c -p teste My cert.pfx")
             Rodar(Diretorio_Certificado, "certmgr", "-add -c My cert.cer")
-            Cert = New X509Certificate2(IO.Path.Combine(Diretorio_Certificado, "cert.cer"))
-            If CertificadoNoUsuario.Com_Chave(Cert) Then Exit For
-            Remover(Cert, Chaves_Antes)
+            Gerado = New X509Certificate2(IO.Path.Combine(Diretorio_Certificado, "cert.cer"))
+            If CertificadoNoUsuario.Com_Chave(Gerado) Then Exit For
+            Remover(Gerado, Chaves_Antes)
         Next
-        Return Cert
+        Return Gerado
     End Function
 
     Private Shared Sub Remover(Cert As X509Certificate2, Chaves_Antes As String())
