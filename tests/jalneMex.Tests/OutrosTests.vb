@@ -428,8 +428,7 @@ Public Class OutrosTests
         Gerar(12, pasta, "01/03/2028", "31/03/2028")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = 98")
 
-        ' The lines follow no order of their own; the branch's and supplier's CNPJ, written through
-        ' Format, are compared in PRODUTOSGNX, where the supplier's is written as it is.
+        ' The lines follow no order of their own; each sale starts with the branch's CNPJ.
         Dim Linhas = Function(prefixo As String) File.ReadAllLines(Directory.GetFiles(pasta, prefixo & "GNX*.txt").Single())
         Dim Detalhes = Function(prefixo As String) Linhas(prefixo).Skip(1).Select(Function(l) l.Substring(15)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray()
         Dim Venda = Function(documento As String, data As String, numero As String, barras As String, quantidade As String, preco As String, tipo As String, cep As String)
@@ -438,7 +437,8 @@ Public Class OutrosTests
         Assert.Equal({Venda("12345678909", "20280306", "9802", "00000000000000", "8", "00080.00", "N", "01002-000"),
                       Venda("12345678909", "20280307", "9803", "7890000980011 ", "3", "00120.00", "B", "01002-000"),
                       Venda("44555666000107", "20280305", "9801", "7890000980011 ", "10", "00120.00", "N", "01001-000")}, Detalhes("VENDAS"))
-        Assert.StartsWith("HVENDA10", Linhas("VENDAS")(0))
+        Assert.StartsWith("HVENDA1022333444000155", Linhas("VENDAS")(0))
+        Assert.All(Linhas("VENDAS").Skip(1), Sub(l) Assert.StartsWith("D77888999000110", l))
         Assert.Equal({"0000000000000000000010", "7890000980011 00000025"}, Detalhes("ESTOQUE"))
         Assert.Equal("HESTOQ09", Linhas("ESTOQUE")(0).Substring(0, 8))
         Assert.EndsWith("20280331", Linhas("ESTOQUE")(0))
