@@ -499,6 +499,7 @@ Public Class NotasTests
     <Fact>
     Public Sub Nota_Nfe_CartaDeCorrecaoEnviada()
         Dim Textos = Programa.Executar(AddressOf Corrigir)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
         Assert.Matches("^Assinada: #ID110110[0-9]{44}01 True$", Textos.Single(Function(t) t.StartsWith("Assinada: ")))
         Assert.Equal({"Xml: chNFe chave", "Xml: tpEvento 110110", "Xml: nSeqEvento 1", "Xml: xCorrecao " & Correcao}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
         Assert.Contains("Enviada: True", Textos)
