@@ -7,8 +7,9 @@
  * (the exceptions are noted at their section). The output buffers that the program parses are filled
  * in the layout it reads (BEMAFI32 below); the others are left as the caller passed them.
  * Texts returned by value are heap copies, which the Mono marshaller frees. Built by
- * vendor-dlls.targets (imported by prjPDV.vbproj and nConfigECFPDV.vbproj) into libvendordlls.so
- * and copied beside the exe under each DLL name (dllsat.dll for Mivorio.dll too).
+ * vendor-dlls.targets (imported by prjPDV.vbproj, nConfigECFPDV.vbproj and their tests) into
+ * libvendordlls.so, beside which each DLL name is a link to it (dllsat.dll for Mivorio.dll too), so
+ * that every name reaches one library and its state.
  */
 #include <stdlib.h>
 #include <stdarg.h>
@@ -96,10 +97,7 @@ int Pririro_FI_VersaoFirmwareCV0909(char *s) { put(s, "010000"); return 1; }
 int Pririro_FI_DataHoraGravacaoUsuarioSWBasicoMFAdicional(char *usuario, char *sb, char *mf)
 { put(usuario, "01012020000000"); put(sb, "01012020000000"); put(mf, " "); return 1; }
 /* ACK 6, no status bits set */
-/* Mono loads this file twice, as BEMAFI32.DLL and as libBEMAFI32.so for the Declares that write
- * BEMAFI32.dll: the open receipt is kept in the process's environment, which both copies see. */
-#define aberto (getenv("BEMAFI32_CUPOM_ABERTO") != NULL)
-#define abre(sim) ((sim) ? setenv("BEMAFI32_CUPOM_ABERTO", "1", 1) : unsetenv("BEMAFI32_CUPOM_ABERTO"))
+static int aberto;
 static int estado(int *ack, int *st1, int *st2, int *st3)
 { if (ack) *ack = 6; if (st1) *st1 = aberto ? 2 : 0; if (st2) *st2 = 0; if (st3) *st3 = 0; return 1; }
 int Pririro_FI_RetornoImpressora(int *a, int *s1, int *s2) { return estado(a, s1, s2, NULL); }
@@ -133,7 +131,7 @@ static long centavos(const char *v)
     for (c = t; *c; c++) if (*c == ',') *c = '.';
     return (long)(atof(t) * 100 + 0.5);
 }
-int Pririro_FI_AbreCupom(void) { ccf++; abre(1); total = pago = 0; anota("AbreCupom"); return documento(); }
+int Pririro_FI_AbreCupom(void) { ccf++; aberto = 1; total = pago = 0; anota("AbreCupom"); return documento(); }
 int Pririro_FI_FlagsFiscais(int *flags) { if (flags) *flags = aberto ? 33 : 0; return 1; }
 int Pririro_FI_VendeItem(const char *codigo, const char *descricao, const char *aliquota, const char *tipo,
                          const char *quantidade, int casas, const char *unitario, const char *tipo_desconto, const char *desconto)
@@ -149,11 +147,11 @@ int Pririro_FI_EfetuaFormaPagamento(const char *forma, const char *valor)
 int Pririro_FI_TerminaFechamentoCupom(const char *mensagem)
 {
     if (!aberto || pago < total) return -1;
-    abre(0);
+    aberto = 0;
     anota("TerminaFechamentoCupom %s (total %ld, troco %ld)", mensagem, total, pago - total);
     return 1;
 }
-int Pririro_FI_CancelaCupom(void) { abre(0); anota("CancelaCupom"); return 1; }
+int Pririro_FI_CancelaCupom(void) { aberto = 0; anota("CancelaCupom"); return 1; }
 int Pririro_FI_LeituraX(void) { return documento(); }
 int Pririro_FI_Sangria(void) { return documento(); }
 int Pririro_FI_Suprimento(void) { return documento(); }
