@@ -469,4 +469,65 @@ Public Class MivorioTributarioTests
         RemoverMateriais(98111, 98112, 98113, 98114)
     End Sub
 
+    ' "Produção e Estoque - Consumo Específico" (register 0210): a production order of the period
+    ' makes a product of two items, and each item goes to SPEDFIS0210 under the product with its
+    ' quantity per unit made (the order's technical-sheet quantity) and no loss.
+    <Fact>
+    Public Sub BlocoKConsumoEspecifico_GravaOsItensDeCadaProdutoPorUnidade()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE SPEDFIS0210 (CODIGOEMPRESA integer, CODIGOPRODUTO varchar(20), CODIGOINSUMO varchar(20), QUANTIDADE numeric(18,6), " &
+            "PERDA numeric(18,4), CODIGOESTAB integer)"))
+        RemoverOrdens(98131)
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_ENTRADA, DT_ENTREGA) VALUES (98131, 1, 1, 1, '2028-09-10', '2028-09-12')")
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO (CD_ENTRADA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE_PRODUZIDA) VALUES (98131, 1, 98131, 10)")
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO_CONSUMO (CD_ENTRADA, CD_ITEM, CD_ITEM_PRODUZIDO, CD_MATERIAL, NR_QUANTIDADE_FT, NR_QUANTIDADE_APONTADA) VALUES " &
+                 "(98131, 1, 1, 98132, 0.5, 5), (98131, 2, 1, 98133, 2, 20)")
+        Dim integracao = Tela("01/09/2028", "30/09/2028")
+
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("BlocoK_Consumo_Especifico", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
+        End Using
+        integracao.Close()
+        RemoverOrdens(98131)
+
+        Assert.Equal({"98131|98132|0.500000|0.0000", "98131|98133|2.000000|0.0000"},
+                     Linhas(banco, "SELECT CODIGOPRODUTO, CODIGOINSUMO, QUANTIDADE, PERDA FROM SPEDFIS0210 ORDER BY CODIGOINSUMO"))
+    End Sub
+
+    ' "Produção e Estoque - Ordem de Produção" (K230, then K235): two orders of the period, one
+    ' delivered and one still open (its end taken as its start), each go to SPEDFISK230 with the
+    ' product and quantity made, and what each consumed to SPEDFISK235 under it, dated on its start.
+    <Fact>
+    Public Sub BlocoKOrdemProducao_GravaCadaOrdemEOQueConsumiu()
+        Dim banco = Conectar()
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE SPEDFISK230 (CODIGOEMPRESA integer, CODIGOORDEMPRODUCAO varchar(30), CODIGOPRODUTO integer, DATAINICIOORDEMPRODUCAO date, " &
+            "DATAFIMORDEMPRODUCAO date, QUANTIDADE numeric(18,3), CODIGOESTAB integer, DATALCTOFIS date)"))
+        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE SPEDFISK235 (CODIGOEMPRESA integer, CODIGOORDEMPRODUCAO varchar(30), CODIGOPRODUTO integer, DATASAIDA date, CODIGOINSUMO integer, " &
+            "QUANTIDADE numeric(18,3), CODIGOINSUMOSUBSTITUIDO integer, CODIGOESTAB integer, DATALCTOFIS date)"))
+        RemoverOrdens(98141, 98142)
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_ENTRADA, DT_ENTREGA) VALUES (98141, 1, 1, 1, '2028-10-03', '2028-10-05'), (98142, 1, 1, 1, '2028-10-20', NULL)")
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO (CD_ENTRADA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE_PRODUZIDA) VALUES (98141, 1, 98141, 12), (98142, 1, 98142, 3)")
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO_CONSUMO (CD_ENTRADA, CD_ITEM, CD_ITEM_PRODUZIDO, CD_MATERIAL, NR_QUANTIDADE_APONTADA) VALUES (98141, 1, 1, 98143, 6), (98142, 1, 1, 98144, 1.5)")
+        Dim integracao = Tela("01/10/2028", "31/10/2028")
+
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("BlocoK_Ordem_Producao", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
+        End Using
+        integracao.Close()
+        RemoverOrdens(98141, 98142)
+
+        Assert.Equal({"1|98141|98141|2028-10-03|2028-10-05|12.000|2028-10-03", "1|98142|98142|2028-10-20|2028-10-20|3.000|2028-10-20"},
+                     Linhas(banco, "SELECT CODIGOEMPRESA, CODIGOORDEMPRODUCAO, CODIGOPRODUTO, TO_CHAR(DATAINICIOORDEMPRODUCAO, 'YYYY-MM-DD'), TO_CHAR(DATAFIMORDEMPRODUCAO, 'YYYY-MM-DD'), " &
+                                   "QUANTIDADE, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD') FROM SPEDFISK230 ORDER BY CODIGOORDEMPRODUCAO"))
+        Assert.Equal({"98141|98141|2028-10-03|98143|6.000|", "98142|98142|2028-10-20|98144|1.500|"},
+                     Linhas(banco, "SELECT CODIGOORDEMPRODUCAO, CODIGOPRODUTO, TO_CHAR(DATASAIDA, 'YYYY-MM-DD'), CODIGOINSUMO, QUANTIDADE, CODIGOINSUMOSUBSTITUIDO FROM SPEDFISK235 ORDER BY CODIGOORDEMPRODUCAO"))
+    End Sub
+
+    ' The production orders a test adds, with what they made and consumed, removed.
+    Private Shared Sub RemoverOrdens(ParamArray codigos() As Integer)
+        For Each tabela In {"TBL_ORDEM_PRODUCAO_CONSUMO", "TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO", "TBL_ORDEM_PRODUCAO"}
+            Executar("DELETE FROM DBO." & tabela & " WHERE CD_ENTRADA IN (" & String.Join(", ", codigos) & ")")
+        Next
+    End Sub
+
 End Class
