@@ -296,7 +296,7 @@ Partial Public Class GeracaoBloco0
     Private Function RetornarListaProdutosBloco210() As List(Of ProdutoBloco210)
         Dim sql As New StringBuilder
         sql.AppendLine("SELECT P.CD_MATERIAL, C.CD_MATERIAL AS CodigoProduto, M.CD_IDENTIFICACAO AS CodigoIdentificacao,")
-        sql.AppendLine("SUM(C.NR_QUANTIDADE_FT) / SUM(P.NR_QUANTIDADE_PRODUZIDA) AS Quantidade, 0 AS PorcentagemPerda")
+        sql.AppendLine("SUM(C.NR_QUANTIDADE_APONTADA) / SUM(P.NR_QUANTIDADE_PRODUZIDA) AS Quantidade, 0 AS PorcentagemPerda")
         sql.AppendLine("FROM DBO.TBL_ORDEM_PRODUCAO O")
         sql.AppendLine("INNER JOIN DBO.TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO P ON P.CD_ENTRADA = O.CD_ENTRADA")
         sql.AppendLine("INNER JOIN DBO.TBL_ORDEM_PRODUCAO_CONSUMO C ON C.CD_ENTRADA = P.CD_ENTRADA AND C.CD_ITEM_PRODUZIDO = P.CD_ITEM")
