@@ -185,7 +185,8 @@ Partial Public Class GeracaoBloco0
         Me.Filtro = String.Format("(CD_FILIAL = {0} And CD_EMPRESA = {1}) AND (CONVERT(DATE, DT_EMISSAO, 102) BETWEEN CONVERT(DATETIME, '{2}', 102) AND CONVERT(DATETIME, '{3}', 102))",
                                   parametros.CodigoFilial, parametros.CodigoEmpresa, Format(parametros.DataInicio, "yyyy-MM-dd"), Format(parametros.DataFinal, "yyyy-MM-dd"))
         Me.FiltroPDV = Me.Filtro
-        Me.FiltroK = Me.Filtro
+        ' The stock staged for block K's K200 (K_REG0200, read with the user's code) has no date.
+        Me.FiltroK = String.Format("(CD_FILIAL = {0} And CD_EMPRESA = {1})", parametros.CodigoFilial, parametros.CodigoEmpresa)
     End Sub
 
     ''' <summary>

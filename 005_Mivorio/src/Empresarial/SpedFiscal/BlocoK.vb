@@ -50,7 +50,7 @@ Namespace Mivorio.Empresarial.SpedFiscal.Geracao
         Private ReadOnly _codigoEmpresa As Integer
         Private ReadOnly _dataInicio As Date
         Private ReadOnly _dataFinal As Date
-        Private ReadOnly _dataInventario As Date
+        Private ReadOnly _dataInventario As Date?
         Private Shared ReadOnly Cultura As New CultureInfo("pt-BR")
 
         Public Property QuantidadeRegistrosK280 As Integer
@@ -61,7 +61,7 @@ Namespace Mivorio.Empresarial.SpedFiscal.Geracao
         Public Property QuantidadeRegistrosK301 As Integer
         Public Property QuantidadeRegistrosK302 As Integer
 
-        Public Sub New(ByVal codigoFilial As Integer, ByVal codigoEmpresa As Integer, ByVal dataInicio As Date, ByVal dataFinal As Date, ByVal dataInventario As Date)
+        Public Sub New(ByVal codigoFilial As Integer, ByVal codigoEmpresa As Integer, ByVal dataInicio As Date, ByVal dataFinal As Date, ByVal dataInventario As Date?)
             _codigoFilial = codigoFilial
             _codigoEmpresa = codigoEmpresa
             _dataInicio = dataInicio.Date
