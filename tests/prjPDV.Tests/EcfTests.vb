@@ -585,8 +585,9 @@ Public Class EcfTests
                                         ClientesTests.Digitar(f, "txtDtReducaoZInicial", Today.ToString("dd/MM/yyyy"))
                                         ClientesTests.Digitar(f, "txtDtReducaoZFinal", Today.ToString("dd/MM/yyyy"))
                                         CType(f.Controls.Find("cmbStatus", True).Single(), ComboBox).SelectedItem = "Todas"
+                                        ' Each visible cell as the grid shows it, in the columns' order on screen.
                                         For Each Linha As DataGridViewRow In CType(f.Controls.Find("dgvLogReducaoZ", True).Single(), DataGridView).Rows
-                                            Programa.Anotar(String.Format("Redução: {0}, {1:dd/MM/yyyy}, {2}", Linha.Cells("Codigo").FormattedValue, Linha.Cells("DataReducaoZ").Value, Linha.Cells("Status").Value))
+                                            Programa.Anotar("Redução: " & String.Join(" | ", From C As DataGridViewCell In Linha.Cells Where C.Visible Order By C.OwningColumn.DisplayIndex Select C.FormattedValue))
                                         Next
                                         f.Close()
                                     End Sub)
@@ -601,7 +602,8 @@ Public Class EcfTests
     Public Sub LogReducaoZ_ListaAsReducoesDaImpressora()
         Dim Textos = NoCaixa(1, "BE030123456789012345", "LogReducaoZ")
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
-        Assert.Single(Textos, Function(t) t.StartsWith("Redução: ") AndAlso t.EndsWith(", " & Today.ToString("dd/MM/yyyy") & ", Pendente"))
+        ' Lançamento, Data Redução, Impressora, Status, the Transmitir button and an empty Log.
+        Assert.Single(Textos, Function(t) Text.RegularExpressions.Regex.IsMatch(t, "^Redução: \d+ \| " & Today.ToString("dd/MM/yyyy") & " \| \d+ \| Pendente \| Transmitir \| $"))
     End Sub
 
     ' Fiscal, Arq. MF: the fiscal memory's file, downloaded by the printer's DLL into the working

@@ -90,12 +90,9 @@ Namespace Mivorio.Empresarial.Entities.PDV
     <Table("TBL_PDV_REDUCAO_Z", Schema:="DBO")>
     Public Class ReducaoZ
         <Key><Column("CD_LANCAMENTO")> Public Property Codigo As Integer
-        <Column("CD_EMPRESA")> Public Property CodigoEmpresa As Integer
-        <Column("CD_FILIAL")> Public Property CodigoFilial As Integer
         <Column("CD_IMPRESSORA")> Public Property CodigoImpressora As Integer
         <Column("DT_REDUCAO_Z")> Public Property DataReducaoZ As Date?
         <Column("DT_MOVIMENTO")> Public Property DataMovimento As Date?
-        <Column("NR_CONTADOR_REDUCAO_Z")> Public Property NumeroContadorReducaoZ As Integer?
         <Column("NR_CONTADOR_REINICIO")> Public Property NumeroContadorReinicio As Integer?
         <Column("NR_DOCUMENTO_INICIAL")> Public Property NumeroDocumentoInicial As Integer?
         <Column("X_TRANSMITIDA")> Public Property Transmitida As Boolean
