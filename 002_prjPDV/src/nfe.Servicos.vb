@@ -212,12 +212,12 @@ Partial Public Class nfe
         Return Achou
     End Function
 
-    ''' <summary>Stores the XML file of the document (key Chave) in the database; a note's correction letter's (Tipo 4) on the letter's row Codigo, where its e-mail reads it.</summary>
+    ''' <summary>Stores the XML file of the document (key Chave) in the database; a correction letter's (Tipo 4 a note's, 5 an other note's) on the letter's row Codigo, where its e-mail reads it.</summary>
     Public Sub Grava_XML_DataBase(ByVal Codigo As Long, ByVal Chave As String, ByVal Caminho As String, ByVal Tipo As Integer)
         Try
-            If Tipo = 4 Then
+            If Tipo = 4 OrElse Tipo = 5 Then
                 Dim Rs As New ADODB.Recordset
-                Rs.Open(Comando("SELECT CD_ID, IM_XML FROM DBO.TBL_NOTAS_FATURAMENTO_CARTA_CORRECAO WHERE (CD_ID = ?)", Codigo), , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
+                Rs.Open(Comando("SELECT CD_ID, IM_XML FROM DBO." & If(Tipo = 4, "TBL_NOTAS_FATURAMENTO", "TBL_NOTAS_EMITIDAS") & "_CARTA_CORRECAO WHERE (CD_ID = ?)", Codigo), , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
                 If Not Rs.EOF AndAlso File.Exists(Caminho) Then Rs.Fields("IM_XML").Value = File.ReadAllBytes(Caminho) : Rs.Update()
                 Rs.Close() : Exit Sub
             End If
@@ -729,9 +729,8 @@ Partial Public Class nfe
                 End If
             End With
             Dim Assinado As String = Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml"
-            Grava_XML_DataBase(Cod_Pdv, Chave, Assinado, 5)
-            ' Also on the sale, where the management of its files reads it (Grava_XML_DataBase's Tipo 5 is
-            ' the other notes' correction letter).
+            Gravar_Arquivo(Chave, Assinado, "IM_XML")
+            ' Also on the sale, where the management of its files reads it.
             If File.Exists(Assinado) Then Comando("UPDATE DBO.TBL_PDV SET IM_XML = ? WHERE CD_PDV = ?", File.ReadAllText(Assinado), Cod_Pdv).Execute()
             Servico.Util.Validacoes.Sucesso_Solicitacao = True
         Catch ex As Exception

@@ -451,38 +451,42 @@ Public Class NotasTests
     ' attaches it.
     Private Const Correcao As String = "ENDERECO DE ENTREGA: RUA DAS FLORES, 100 - FUNDOS"
 
+    ' The letter's window (a note's or an other note's) steps: new letter typed, saved, transmitted
+    ' and e-mailed; the signed event and the e-mail's file (CCe\Assinadas) are read back.
+    Private Shared Sub Carta_Transmitida(Carta As Form, Chave As String)
+        ClientesTests.Tecla(Carta, "Cd_Novo")
+        Campo(Carta, "txt_DtEmissao").Text = Today.ToString("dd/MM/yyyy")
+        Campo(Carta, "txt_Motivo_VlUnitario").Text = Correcao
+        ClientesTests.Tecla(Carta, "Cd_Salvar")
+        AnotarErros(Carta)
+        Programa.Sim.Add("Deseja Transmitir a Carta de Correção Eletrônica CC-e?")
+        Programa.Sim.Add("Enviar Informações Carta Correção para o Destinatário/Cliente?")
+        Quando("frm_Email", Sub(Email)
+                                Programa.Anotar("Anexos: " & String.Join(" ", CType(Campo(Email, "lst_Anexos"), ListBox).Items.Cast(Of Object).Select(Function(a) a.ToString().Replace(Chave, "chave").Substring(a.ToString().IndexOf("CCe")))) & "; " & Campo(Email, "txt_Assunto").Text)
+                                Fechar(Email)
+                            End Sub)
+        Botao(Carta, "btn_Transmitir").PerformClick()
+        Dim Xml As New Xml.XmlDocument With {.PreserveWhitespace = True}
+        Xml.Load(IO.Path.Combine(Pasta, "CCe", "Assinadas", "ID110110" & Chave & "01.xml"))
+        Dim Verificacao As New SignedXml(Xml)
+        Verificacao.LoadXml(CType(Xml.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl)(0), Xml.XmlElement))
+        Programa.Anotar("Assinada: " & Verificacao.SignedInfo.References(0).Uri & " " & Verificacao.CheckSignature())
+        For Each Tag In {"chNFe", "tpEvento", "nSeqEvento", "xCorrecao"}
+            Programa.Anotar("Xml: " & Tag & " " & Xml.GetElementsByTagName(Tag)(0).InnerText.Replace(Chave, "chave"))
+        Next
+        Programa.Anotar("Enviada: " & Pedidos.Any(Function(p) p.Contains("<xCorrecao>" & Correcao & "</xCorrecao>") AndAlso p.Contains("<Signature")))
+        ' The e-mail's file: the stored event with SEFAZ's answer rebuilt from the letter's row.
+        Programa.Anotar("E-mail: " & Xml.DocumentElement.Name & String.Concat({"tpAmb", "verAplic", "cOrgao", "cStat", "CNPJDest", "dhRegEvento", "nProt"}.Select(Function(Tag) " " & Xml.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).LastOrDefault()?.InnerText)))
+        Programa.Anotar("Tela: " & Campo(Carta, "ed_Status_CCE").Text & " / " & Campo(Carta, "ed_NrProtocoloCCE").Text)
+        Fechar(Carta)
+    End Sub
+
     Private Shared Sub Corrigir(Logon As Form)
         Preparar_Sefaz()
         Quando("frm_Notas_Faturamento", Sub(Nota)
                                              Dim Codigo = Faturar(Nota)
                                              Dim Chave = Campo(Nota, "ed_NFE").Text
-                                             Quando("frm_Notas_Faturamento_Carta_Correcao", Sub(Carta)
-                                                                                                 ClientesTests.Tecla(Carta, "Cd_Novo")
-                                                                                                 Campo(Carta, "txt_DtEmissao").Text = Today.ToString("dd/MM/yyyy")
-                                                                                                 Campo(Carta, "txt_Motivo_VlUnitario").Text = Correcao
-                                                                                                 ClientesTests.Tecla(Carta, "Cd_Salvar")
-                                                                                                 AnotarErros(Carta)
-                                                                                                 Programa.Sim.Add("Deseja Transmitir a Carta de Correção Eletrônica CC-e?")
-                                                                                                 Programa.Sim.Add("Enviar Informações Carta Correção para o Destinatário/Cliente?")
-                                                                                                 Quando("frm_Email", Sub(Email)
-                                                                                                                         Programa.Anotar("Anexos: " & String.Join(" ", CType(Campo(Email, "lst_Anexos"), ListBox).Items.Cast(Of Object).Select(Function(a) a.ToString().Replace(Chave, "chave").Substring(a.ToString().IndexOf("CCe")))) & "; " & Campo(Email, "txt_Assunto").Text)
-                                                                                                                         Fechar(Email)
-                                                                                                                     End Sub)
-                                                                                                 Botao(Carta, "btn_Transmitir").PerformClick()
-                                                                                                 Dim Xml As New Xml.XmlDocument With {.PreserveWhitespace = True}
-                                                                                                 Xml.Load(IO.Path.Combine(Pasta, "CCe", "Assinadas", "ID110110" & Chave & "01.xml"))
-                                                                                                 Dim Verificacao As New SignedXml(Xml)
-                                                                                                 Verificacao.LoadXml(CType(Xml.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl)(0), Xml.XmlElement))
-                                                                                                 Programa.Anotar("Assinada: " & Verificacao.SignedInfo.References(0).Uri & " " & Verificacao.CheckSignature())
-                                                                                                 For Each Tag In {"chNFe", "tpEvento", "nSeqEvento", "xCorrecao"}
-                                                                                                     Programa.Anotar("Xml: " & Tag & " " & Xml.GetElementsByTagName(Tag)(0).InnerText.Replace(Chave, "chave"))
-                                                                                                 Next
-                                                                                                 Programa.Anotar("Enviada: " & Pedidos.Any(Function(p) p.Contains("<xCorrecao>" & Correcao & "</xCorrecao>") AndAlso p.Contains("<Signature")))
-                                                                                                 ' The e-mail's file: the stored event with SEFAZ's answer rebuilt from the letter's row.
-                                                                                                 Programa.Anotar("E-mail: " & Xml.DocumentElement.Name & String.Concat({"tpAmb", "verAplic", "cOrgao", "cStat", "CNPJDest", "dhRegEvento", "nProt"}.Select(Function(Tag) " " & Xml.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).LastOrDefault()?.InnerText)))
-                                                                                                 Programa.Anotar("Tela: " & Campo(Carta, "ed_Status_CCE").Text & " / " & Campo(Carta, "ed_NrProtocoloCCE").Text)
-                                                                                                 Fechar(Carta)
-                                                                                             End Sub)
+                                             Quando("frm_Notas_Faturamento_Carta_Correcao", Sub(Carta) Carta_Transmitida(Carta, Chave))
                                              Botao(Nota, "btn_Carta_Correcao_Eletronica").PerformClick()
                                              VendaTests.AnotarLinhas("Carta: ", "SELECT C.CD_ITEM, C.DS_CORRECAO, C.CD_STATUS_RETORNO_CCE, C.DS_STATUS_RETORNO_CCE, LENGTH(C.NR_PROTOCOLO_CCE), N.CD_STATUS_NFE_RETORNO, N.NR_PROTOCOLO_CCE = C.NR_PROTOCOLO_CCE AS X_PROTOCOLO_NA_NOTA FROM DBO.TBL_NOTAS_FATURAMENTO_CARTA_CORRECAO C JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = C.CD_LANCAMENTO WHERE C.CD_LANCAMENTO = " & Codigo)
                                              Fechar(Nota)
@@ -510,37 +514,48 @@ Public Class NotasTests
 
     ' frm_Outras_Notas (Cadastros, NF-e Outras Notas) saves a note's header: document type 1, the
     ' customer, wallet, cash, NF-e type and purpose 1, no freight, series 1; it comes back by its code.
+    Private Shared Function OutraNotaSalva(Nota As Form) As String
+        ClientesTests.Tecla(Nota, "Cd_Novo")
+        Digitar(Nota, "txt_TipoDoc", "1")
+        Digitar(Nota, "txt_Entidade", "20")
+        Digitar(Nota, "txt_Carteira", "1")
+        Digitar(Nota, "txt_FrPagto", "1")
+        Digitar(Nota, "txt_Tipo_NFe", "1")
+        Digitar(Nota, "txt_Finalidade_NFe", "1")
+        Digitar(Nota, "txt_Frete", "9")
+        Digitar(Nota, "txt_SerieNF", "1")
+        ClientesTests.Tecla(Nota, "Cd_Salvar")
+        AnotarErros(Nota)
+        Return Campo(Nota, "lbl_Cod").Text
+    End Function
+
+    ' The note typed into the window's code and left, as the user reopens it.
+    Private Shared Sub Reabrir(Nota As Form, Codigo As String)
+        Digitar(Nota, "txt_Codigo", Codigo)
+        Campo(Nota, "txt_Entidade").Focus()
+        Application.DoEvents()
+    End Sub
+
+    Private Shared Sub AbrirOutrasNotas()
+        Programa.Principal().Show()
+        Seguir()
+        CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe_Outras", Todos).GetValue(Programa.Principal()), ToolStripItem).PerformClick()
+    End Sub
+
     Private Shared Sub Outra_Nota(Logon As Form)
         Dim Codigo As String = ""
         Quando("frm_Outras_Notas", Sub(Nota)
-                                        ClientesTests.Tecla(Nota, "Cd_Novo")
-                                        Digitar(Nota, "txt_TipoDoc", "1")
-                                        Digitar(Nota, "txt_Entidade", "20")
-                                        Digitar(Nota, "txt_Carteira", "1")
-                                        Digitar(Nota, "txt_FrPagto", "1")
-                                        Digitar(Nota, "txt_Tipo_NFe", "1")
-                                        Digitar(Nota, "txt_Finalidade_NFe", "1")
-                                        Digitar(Nota, "txt_Frete", "9")
-                                        Digitar(Nota, "txt_SerieNF", "1")
-                                        ClientesTests.Tecla(Nota, "Cd_Salvar")
-                                        AnotarErros(Nota)
-                                        Codigo = Campo(Nota, "lbl_Cod").Text
+                                        Codigo = OutraNotaSalva(Nota)
                                         VendaTests.AnotarLinhas("Nota: ", "SELECT CD_TIPODOCUMENTO, CD_ENTIDADE, CD_CARTEIRA, CD_FORMA_PAGAMENTO, CD_STATUS, CD_FILIAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
                                         Fechar(Nota)
                                     End Sub)
-        Dim Principal = Programa.Principal()
-        Principal.Show()
-        Seguir()
-        Dim Menu = CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe_Outras", Todos).GetValue(Principal), ToolStripItem)
-        Menu.PerformClick()
+        AbrirOutrasNotas()
         Quando("frm_Outras_Notas", Sub(Nota)
-                                        Digitar(Nota, "txt_Codigo", Codigo)
-                                        Campo(Nota, "txt_Entidade").Focus()
-                                        Application.DoEvents()
+                                        Reabrir(Nota, Codigo)
                                         Programa.Anotar("Reaberta: " & (Campo(Nota, "lbl_Cod").Text = Codigo) & ", entidade " & Campo(Nota, "txt_Entidade").Text & ", tipo " & Campo(Nota, "txt_TipoDoc").Text)
                                         Fechar(Nota)
                                     End Sub)
-        Menu.PerformClick()
+        AbrirOutrasNotas()
         Relogio.Dispose()
     End Sub
 
@@ -550,6 +565,52 @@ Public Class NotasTests
         Assert.Contains("Nota: CD_TIPODOCUMENTO 1,00, CD_ENTIDADE 20,00, CD_CARTEIRA 1,00, CD_FORMA_PAGAMENTO 1,00, CD_STATUS 1,00, CD_FILIAL 1,00", Textos)
         Assert.Contains("Reaberta: True, entidade 20, tipo 1", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
+    End Sub
+
+    ' An other note's letter, as the note's: the saved note authorised (its number, key and SEFAZ's
+    ' answer, its XML stored by the key, as its sending leaves them) and reopened, its letter
+    ' transmitted from frm_Outras_Notas_Carta_Correcao; the signed letter is kept on the letter's row
+    ' and the note's own XML stays.
+    Private Const Chave_Outra As String = "35261200000000000191550010000000071000000072"
+
+    Private Shared Sub Corrigir_Outra(Logon As Form)
+        Preparar_Sefaz()
+        Dim Codigo As String = ""
+        Quando("frm_Outras_Notas", Sub(Nota)
+                                        Codigo = OutraNotaSalva(Nota)
+                                        VendaTests.Banco().Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET NR_DOCUMENTO = 7, NR_CHAVE_NFE = '" & Chave_Outra & "', CD_STATUS_NFE_RETORNO = 100, DS_STATUS_NFE_RETORNO = 'Autorizado o uso da NF-e' WHERE CD_NOTA = " & Val(Codigo))
+                                        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO = '" & Chave_Outra & "'")
+                                        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ARMAZENAMENTO_ARQUIVOS (NR_CHAVE_ACESSO, IM_XML) VALUES ('" & Chave_Outra & "', convert_to('<NFe/>', 'UTF8'))")
+                                        Fechar(Nota)
+                                    End Sub)
+        ' Behind the licence check: its NF-e part granted, as frm_Logon's licence would leave it.
+        Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
+        Try
+            AbrirOutrasNotas()
+            Licenca.SetValue(Nothing, "True")
+            Quando("frm_Outras_Notas", Sub(Nota)
+                                            Reabrir(Nota, Codigo)
+                                            Quando("frm_Outras_Notas_Carta_Correcao", Sub(Carta) Carta_Transmitida(Carta, Chave_Outra))
+                                            Botao(Nota, "btn_Carta_Correcao_Eletronica").PerformClick()
+                                            VendaTests.AnotarLinhas("Carta: ", "SELECT C.CD_STATUS_RETORNO_CCE, POSITION(C.DS_CORRECAO IN convert_from(C.IM_XML, 'UTF8')) > 0 AS X_XML, N.NR_PROTOCOLO_CCE = C.NR_PROTOCOLO_CCE AS X_PROTOCOLO_NA_NOTA, convert_from(A.IM_XML, 'UTF8') AS DS_XML_NOTA FROM DBO.TBL_NOTAS_EMITIDAS_CARTA_CORRECAO C JOIN DBO.TBL_NOTAS_EMITIDAS N ON N.CD_NOTA = C.CD_NOTA JOIN DBO.TBL_ARMAZENAMENTO_ARQUIVOS A ON A.NR_CHAVE_ACESSO = N.NR_CHAVE_NFE WHERE C.CD_NOTA = " & Val(Codigo))
+                                            Fechar(Nota)
+                                        End Sub)
+            AbrirOutrasNotas()
+        Finally
+            Licenca.SetValue(Nothing, "")
+            Relogio.Dispose()
+            Programa.Sim.Clear()
+            Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OutraNota_CartaDeCorrecaoGuardadaNaCarta()
+        Dim Textos = Programa.Executar(AddressOf Corrigir_Outra)
+        Assert.Contains("Enviada: True", Textos)
+        Assert.Contains("Carta: CD_STATUS_RETORNO_CCE 135,00, X_XML True, X_PROTOCOLO_NA_NOTA True, DS_XML_NOTA <NFe/>", Textos)
+        Assert.Contains("Anexos: CCe\Assinadas\ID110110chave01.xml; Arquivo XML da Carta de Correção NF-e / Nota Fiscal Nr.: 7", Textos)
+        Assert.Matches("^E-mail: procEventoNFe 2 SP_EVENTOS_1 35 135 12345678909 [0-9-]{10}T[0-9:]{8}-03:00 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("E-mail: ")))
     End Sub
 
 End Class
