@@ -1,4 +1,3 @@
-Imports System.Security.Cryptography.X509Certificates
 Imports Xunit
 
 ''' <summary>
@@ -539,55 +538,4 @@ Public Class NFCeGerenciamentoTests
         Assert.Contains("Alíquota: 18,00", Textos)
     End Sub
 
-End Class
-
-''' <summary>
-''' The branch's signing certificate, in the user's store for the class's runs: self-signed with
-''' openssl, its key and itself put in Mono's stores by certmgr, where the program finds them
-''' (run without MONO_IOMAP, which would write the store's folder under another case).
-''' </summary>
-Public NotInheritable Class CertificadoNoUsuario
-    Implements IDisposable
-
-    Private ReadOnly Pasta As String = IO.Path.Combine(IO.Path.GetTempPath(), "pdv_nfce_certificado")
-
-    Private Sub Rodar(Comando As String, Argumentos As String)
-        Dim Inicio As New ProcessStartInfo(Comando, Argumentos) With {.WorkingDirectory = Pasta, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
-        Inicio.EnvironmentVariables.Remove("MONO_IOMAP")
-        Using Processo = Process.Start(Inicio)
-            Processo.StandardOutput.ReadToEnd()
-            Processo.StandardError.ReadToEnd()
-            Processo.WaitForExit()
-        End Using
-    End Sub
-
-    Public Sub New()
-        IO.Directory.CreateDirectory(Pasta)
-        For Tentativa = 1 To 5
-            Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFCE TESTE PDV/O=PDV""")
-            Rodar("openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1")
-            Rodar("certmgr", "-importKey -c -p teste My cert.pfx")
-            Rodar("openssl", "x509 -in cert.pem -outform der -out cert.cer")
-            Rodar("certmgr", "-add -c My cert.cer")
-            If Com_Chave(New X509Certificate2(IO.Path.Combine(Pasta, "cert.cer"))) Then Exit For
-            Dispose()
-        Next
-    End Sub
-
-    ' Mono's store does not give back the key of some of the keys openssl makes (about one in
-    ' forty, always the same for a key): the certificate is then made again.
-    Friend Shared Function Com_Chave(Certificado As X509Certificate2) As Boolean
-        Dim Loja As New X509Store(StoreName.My, StoreLocation.CurrentUser)
-        Loja.Open(OpenFlags.ReadOnly)
-        Dim Guardado = Loja.Certificates.Find(X509FindType.FindByThumbprint, Certificado.Thumbprint, False)
-        Loja.Close()
-        Return Guardado.Count > 0 AndAlso Guardado(0).HasPrivateKey
-    End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Dim Loja As New X509Store(StoreName.My, StoreLocation.CurrentUser)
-        Loja.Open(OpenFlags.ReadWrite)
-        Loja.Remove(New X509Certificate2(IO.Path.Combine(Pasta, "cert.cer")))
-        Loja.Close()
-    End Sub
 End Class

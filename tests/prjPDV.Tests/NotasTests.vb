@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Security.Cryptography.X509Certificates
 Imports System.Security.Cryptography.Xml
 Imports Xunit
 
@@ -191,47 +190,6 @@ Public Class NotasTests
     ' ones under their names), and SEFAZ's web services at the addresses the branch configured.
 
     Private Shared ReadOnly Pasta As String = IO.Path.GetDirectoryName(New Uri(GetType(NotasTests).Assembly.CodeBase).LocalPath)
-    Private Shared ReadOnly Chaves As String = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), ".mono", "keypairs")
-
-    ' A tool run in the folder, outside the program's MONO_IOMAP (under it Mono's certificate store
-    ' folder My meets its namesake MY).
-    Private Shared Sub Rodar(Diretorio As String, Programa As String, Argumentos As String)
-        Dim Inicio As New Diagnostics.ProcessStartInfo(Programa, Argumentos) With {.WorkingDirectory = Diretorio, .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
-        Inicio.EnvironmentVariables.Remove("MONO_IOMAP")
-        Using Processo = Diagnostics.Process.Start(Inicio)
-            Processo.StandardOutput.ReadToEnd()
-            Processo.StandardError.ReadToEnd()
-            Processo.WaitForExit()
-            Assert.Equal(0, Processo.ExitCode)
-        End Using
-    End Sub
-
-    Private Shared ReadOnly Diretorio_Certificado As String = IO.Path.Combine(IO.Path.GetTempPath(), "pdv_nfe_certificado")
-
-    ' A self-signed certificate made with openssl, put with its key in the user's store by Mono's
-    ' certmgr, where the program finds it.
-    Private Shared Function Certificado() As X509Certificate2
-        IO.Directory.CreateDirectory(Diretorio_Certificado)
-        Dim Gerado As X509Certificate2 = Nothing
-        For Tentativa = 1 To 5
-            Rodar(Diretorio_Certificado, "openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFE TESTE PDV/O=PDV"" -addext keyUsage=digitalSignature")
-            Rodar(Diretorio_Certificado, "openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1")
-            Rodar(Diretorio_Certificado, "openssl", "x509 -in cert.pem -outform der -out cert.cer")
-            Rodar(Diretorio_Certificado, "certmgr", "-importKey -c -p teste My cert.pfx")
-            Rodar(Diretorio_Certificado, "certmgr", "-add -c My cert.cer")
-            Gerado = New X509Certificate2(IO.Path.Combine(Diretorio_Certificado, "cert.cer"))
-            If CertificadoNoUsuario.Com_Chave(Gerado) Then Exit For
-            Remover(Gerado, Chaves_Antes)
-        Next
-        Return Gerado
-    End Function
-
-    Private Shared Sub Remover(Cert As X509Certificate2, Chaves_Antes As String())
-        Rodar(Diretorio_Certificado, "certmgr", "-del -c My " & Cert.Thumbprint)
-        For Each Chave In IO.Directory.GetFiles(Chaves).Except(Chaves_Antes)
-            IO.File.Delete(Chave)
-        Next
-    End Sub
 
     ' A schema of the portal's namespace that takes the named root elements with any content.
     Private Shared Sub Esquema(Arquivo As String, ParamArray Raizes() As String)
@@ -282,12 +240,10 @@ Public Class NotasTests
     ' The certificate, the schemas and SEFAZ put in place inside the program's domain, with the
     ' branch's web-service rows pointing at the listener on this machine; Desfazer takes them away.
     Private Shared Servico As Net.HttpListener
-    Private Shared Cert As X509Certificate2
-    Private Shared Chaves_Antes As String()
+    Private Shared Cert As CertificadoNoUsuario
 
     Private Shared Sub Preparar_Sefaz(Optional Esquemas As Boolean = True)
-        Chaves_Antes = If(IO.Directory.Exists(Chaves), IO.Directory.GetFiles(Chaves), {})
-        Cert = Certificado()
+        Cert = New CertificadoNoUsuario("NFE TESTE PDV")
         If Esquemas Then
             Esquema(IO.Path.Combine(Pasta, "NFe", "Schemas", "nfe_v4.00.xsd"), "NFe")
             Esquema(IO.Path.Combine(Pasta, "NFe", "Schemas", "eventoCancNFe_v1.00.xsd"), "envEvento")
@@ -310,7 +266,7 @@ Public Class NotasTests
         For Each Esquemas In {IO.Path.Combine(Pasta, "NFe", "Schemas"), IO.Path.Combine(Pasta, "CCe", "Schemas")}
             If IO.Directory.Exists(Esquemas) Then IO.Directory.Delete(Esquemas, True)
         Next
-        Remover(Cert, Chaves_Antes)
+        Cert.Dispose()
     End Sub
 
     ' The signed NF-e of the key as the program keeps it (NFe\Assinadas), its signature checked
