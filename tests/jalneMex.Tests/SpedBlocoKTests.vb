@@ -69,12 +69,7 @@ Public Class SpedBlocoKTests
                       "|K230|10032022|11032022|97202|97202|20,000|", "|K235|11032022|97203|8,000000||", "|K235|11032022|97204|1,000000||",
                       "|K990|10|"}, k)
 
-        ' Block 9 counts each record type of the file, its own included, and the file's lines.
-        Dim registros = linhas.Select(Function(linha) linha.Split("|"c)(1)).ToList()
-        Dim contagens = linhas.Where(Function(linha) linha.StartsWith("|9900|")).ToDictionary(Function(linha) linha.Split("|"c)(2), Function(linha) CInt(linha.Split("|"c)(3)))
-        Assert.Equal(registros.Distinct().OrderBy(Function(r) r), contagens.Keys.OrderBy(Function(r) r))
-        Assert.All(contagens, Sub(c) Assert.Equal(registros.Where(Function(r) r = c.Key).Count(), c.Value))
-        Assert.Equal("|9999|" & linhas.Length & "|", linhas.Last())
+        SpedFiscalTests.Bloco9_Conta(linhas)
     End Sub
 
 End Class

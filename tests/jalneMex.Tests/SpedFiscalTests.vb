@@ -54,12 +54,17 @@ Public Class SpedFiscalTests
         Assert.StartsWith("|1010|", linhas(12))
         Assert.Equal({"|1990|3|", "|9001|0|"}, linhas.Skip(13).Take(2))
 
-        ' Block 9 counts each record type of the file, its own included, and the file's lines.
+        Bloco9_Conta(linhas)
+        Dim registros = linhas.Select(Function(linha) linha.Split("|"c)(1)).ToList()
+        Assert.Equal("|9990|" & registros.Where(Function(r) r.StartsWith("9")).Count() & "|", linhas(linhas.Length - 2))
+    End Sub
+
+    ' Block 9 counts each record type of the file, its own included, and the file's lines.
+    Friend Shared Sub Bloco9_Conta(linhas As String())
         Dim registros = linhas.Select(Function(linha) linha.Split("|"c)(1)).ToList()
         Dim contagens = linhas.Where(Function(linha) linha.StartsWith("|9900|")).ToDictionary(Function(linha) linha.Split("|"c)(2), Function(linha) CInt(linha.Split("|"c)(3)))
         Assert.Equal(registros.Distinct().OrderBy(Function(r) r), contagens.Keys.OrderBy(Function(r) r))
         Assert.All(contagens, Sub(c) Assert.Equal(registros.Where(Function(r) r = c.Key).Count(), c.Value))
-        Assert.Equal("|9990|" & registros.Where(Function(r) r.StartsWith("9")).Count() & "|", linhas(linhas.Length - 2))
         Assert.Equal("|9999|" & linhas.Length & "|", linhas.Last())
     End Sub
 
