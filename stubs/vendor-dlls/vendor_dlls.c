@@ -96,7 +96,7 @@ int Pririro_FI_VersaoFirmwareCV0909(char *s) { put(s, "010000"); return 1; }
 /* dataUsuario and dataSWBasico: ddMMyyyyHHmmss; MFAdicional: blank, none */
 int Pririro_FI_DataHoraGravacaoUsuarioSWBasicoMFAdicional(char *usuario, char *sb, char *mf)
 { put(usuario, "01012020000000"); put(sb, "01012020000000"); put(mf, " "); return 1; }
-/* ACK 6, no status bits set */
+/* ACK 6; ST1 bit 1 (2) while a receipt is open (below), no other status bit set */
 static int aberto;
 static int estado(int *ack, int *st1, int *st2, int *st3)
 { if (ack) *ack = 6; if (st1) *st1 = aberto ? 2 : 0; if (st2) *st2 = 0; if (st3) *st3 = 0; return 1; }
