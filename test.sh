@@ -5,7 +5,8 @@ set -uo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
 dotnet build PDV.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
-[ -x db/setup.sh ] && { db/setup.sh || { echo "0 passed, 1 failed"; exit 1; }; }
+# Every run starts from the seed: no test meets rows that an earlier run left.
+[ -x db/setup.sh ] && { db/setup.sh --reload || { echo "0 passed, 1 failed"; exit 1; }; }
 # -noreset: the server does not reset when a test process, its last client, exits (a process
 # connecting meanwhile would be refused).
 if [ -z "${DISPLAY:-}" ]; then

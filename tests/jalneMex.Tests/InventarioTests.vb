@@ -343,6 +343,10 @@ Public Class InventarioTests
                          Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9811)
                          Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9811)
                          Executar("DELETE FROM DBO.TBL_TIPO_DOCUMENTOS WHERE CD_TIPODOCUMENTO = ?", 98)
+                         ' The file reads every user's run rows (SRE_TMP_FATURAMENTO), so those
+                         ' other exports left (Michelin's, under another user) go first.
+                         Executar("DELETE FROM DBO.TMP_FATURAMENTO")
+                         Executar("DELETE FROM DBO.TMP_FATURAMENTO_DEVOLUCOES")
                      End Sub
         limpar()
         Executar("INSERT INTO DBO.TBL_TIPO_DOCUMENTOS (CD_TIPODOCUMENTO, DS_TIPODOCUMENTO, CD_TIPO_DEVOLUCAO, NR_FINALIDADE_NFE) VALUES (?, 'DEVOLUCAO DE VENDA', 7, 4)", 98)
@@ -389,10 +393,12 @@ Public Class InventarioTests
 
         Dim venda = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|821|"))
         Dim compra = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|822|"))
+        ' The note's items come in no order of their own (the program's query has no ORDER BY).
         Assert.Equal({"|1|821|NFV|21/10/2025|CONSUMIDOR FINAL|UN|",
                       "|2||9821|CANETA 98|UN|5,0000|0,0000|3,6000|0,0000|0,3300|1,5200|0,0000|",
                       "|2||9822|LAPIS 98|UN|1,0000|0,0000|1,8000|0,0000|0,0000|0,0000|0,0000|",
-                      "|3|5,4000|0,0000|0,3300|1,5200|0,0000|0,0000|1,0000|0,0000|0,0000|14,0000|30,0000|0,0000|31,0000|"}, linhas.Skip(venda).Take(4))
+                      "|3|5,4000|0,0000|0,3300|1,5200|0,0000|0,0000|1,0000|0,0000|0,0000|14,0000|30,0000|0,0000|31,0000|"},
+                     linhas.Skip(venda).Take(1).Concat(linhas.Skip(venda + 1).Take(2).OrderBy(Function(l) l, StringComparer.Ordinal)).Concat(linhas.Skip(venda + 3).Take(1)))
         Assert.Equal({"|1|822|ENC|03/10/2025|ESCRITORIO CONTABIL PADRAO|CX|",
                       "|2||9821|CANETA 98|CX|30,0000|0,0000|7,2000|0,0000|0,0000|0,0000|0,0000|",
                       "|3|7,2000|0,0000|0,0000|0,0000|0,0000|5,0000|0,0000|0,0000|0,0000|2,0000|60,0000|0,0000|65,0000|"}, linhas.Skip(compra).Take(3))
