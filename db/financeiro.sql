@@ -43,15 +43,31 @@ FROM TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b;
 -- SP_CONTABIL_CONTABILIZAR @DOCUMENTO, @ORIGEM, @FILIAL, @PARCELA, @ITEM: the accounting entry of a
 -- receivable's settlement (origin 6: the title's CD_LANCAMENTO; 9: the title's billing note), made
 -- again each time the settling window saves it: debit the account's ledger account, credit the
--- account the settlement names, for the amount received. Other origins are not posted here.
+-- account the settlement names, for the amount received; and of a cash-book entry (its
+-- CD_LANCAMENTO): an exit (origin 2) debits its CD_CONTA_SAIDA and credits the account's ledger
+-- account for VL_SAIDA, an entry (3) debits the account's ledger account and credits its
+-- CD_CONTA_ENTRADA for VL_ENTRADA. Other origins are not posted here.
 CREATE FUNCTION sp_contabil_contabilizar(p_documento integer, p_origem integer, p_filial integer, p_parcela integer, p_item integer)
 RETURNS void LANGUAGE plpgsql AS $$
 BEGIN
-  IF p_origem NOT IN (6, 9) THEN
+  IF p_origem NOT IN (2, 3, 6, 9) THEN
     RAISE EXCEPTION 'SP_CONTABIL_CONTABILIZAR: origem % não contabilizada', p_origem;
   END IF;
   DELETE FROM TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_documento AND CD_FILIAL = p_filial
     AND NR_PARCELA = p_parcela AND CD_ITEM_PARCELA = p_item AND X_CONTABILIZACAO_MANUAL IS NOT TRUE;
+  IF p_origem IN (2, 3) THEN
+    INSERT INTO TBL_CONTABIL_LANCAMENTOS_CTB (CD_ORIGEM, CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, NR_PARCELA, CD_ITEM_PARCELA, CD_ENTIDADE,
+      CD_CONTA_DEBITO, CD_CONTA_CREDITO, CD_HISTORICO, DT_LANCAMENTO, NR_DOCUMENTO, VL_LANCAMENTO, DS_REFERENTE, CD_USUARIO, DT_CADASTRO,
+      X_CONTABILIZACAO_MANUAL)
+    SELECT p_origem, p_documento, d.CD_EMPRESA, d.CD_FILIAL, p_parcela, p_item, d.CD_ENTIDADE,
+      CASE p_origem WHEN 2 THEN d.CD_CONTA_SAIDA ELSE c.CD_CONTA_CONTABIL END, CASE p_origem WHEN 2 THEN c.CD_CONTA_CONTABIL ELSE d.CD_CONTA_ENTRADA END,
+      d.CD_HISTORICO, COALESCE(d.DT_CONTABIL, d.DT_LANCAMENTO), d.NR_DOCUMENTO, CASE p_origem WHEN 2 THEN d.VL_SAIDA ELSE d.VL_ENTRADA END,
+      d.DS_REFERENTE, d.CD_USUARIO, now(), false
+    FROM TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS d
+      LEFT JOIN TBL_FINANCEIRO_CONTA_CORRENTE c ON c.CD_CONTA_CORRENTE = d.CD_CONTA_CORRENTE
+    WHERE d.CD_LANCAMENTO = p_documento AND d.CD_FILIAL = p_filial;
+    RETURN;
+  END IF;
   INSERT INTO TBL_CONTABIL_LANCAMENTOS_CTB (CD_ORIGEM, CD_LANCAMENTO, CD_NOTA_FATURAMENTO, CD_EMPRESA, CD_FILIAL, NR_PARCELA,
     CD_ITEM_PARCELA, CD_ENTIDADE, CD_CONTA_DEBITO, CD_CONTA_CREDITO, CD_HISTORICO, DT_LANCAMENTO, NR_DOCUMENTO, VL_LANCAMENTO,
     CD_USUARIO, DT_CADASTRO, X_CONTABILIZACAO_MANUAL)
@@ -66,8 +82,8 @@ END $$;
 
 -- Seed: the three open titles, entered by ADMIN, belong to a customer who buys on credit (the settling window shows
 -- the customer's CPF).
-INSERT INTO TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, CD_CIDADE, DS_ENDERECO, NR_CEP, X_ATIVO, X_CLIENTE, X_FORNECEDOR,
-  X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) VALUES (6, 'CLIENTE A PRAZO', 'CLIENTE A PRAZO', '529.982.247-25', 'ISENTO', 3550308, 'RUA DIREITA', '01001000', 1, 1, 0, 0, 0, 0);
+INSERT INTO TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, CD_CIDADE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, X_ATIVO, X_CLIENTE, X_FORNECEDOR,
+  X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) VALUES (6, 'CLIENTE A PRAZO', 'CLIENTE A PRAZO', '529.982.247-25', 'ISENTO', 3550308, 'RUA DIREITA', '20', 'SE', '01001000', 1, 1, 0, 0, 0, 0);
 UPDATE TBL_FINANCEIRO_TITULOS_ARECEBER SET CD_CLIENTE = 6, CD_USUARIO = 1 WHERE CD_LANCAMENTO IN (1, 2, 3);
 -- The currency a receipt is made in, and the branch's financial defaults the settling window
 -- fills in (currency, account, history, accounting account); a return note (frm_Outras_Notas)

@@ -1,8 +1,9 @@
 ' Stand-in for the maker's ERP program, which loads jalneMex and is not in this repository. It does
 ' the host's part and no more: opens the connection the settings files name (configuracao_inicial.xml's
 ' last connection, read from conexao.xml), shows an MDI parent with a status bar, fills
-' jalneMex.Conexao with the session of configuracao_inicial.xml's company, branch, period and user,
-' and calls Conectar() with the screen's tag named on the command line.
+' jalneMex.Conexao with the session of configuracao_inicial.xml's company, branch (its state and tax
+' company), period and user, creates the ERP's installation folder (C:\nMivorioEmp) and calls
+' Conectar() with the screen's tag named on the command line.
 Imports System.Xml
 Imports Mivorio.Empresarial.Bibliotecas.Criptografias
 
@@ -40,7 +41,23 @@ Module Programa
             .Dt_Fim = padrao(3).InnerText
             .Ds_Periodo = .Dt_Incio & " a " & .Dt_Fim
             .Tag_Exportacao = If(args.Length > 0, args(0), "")
+
+            ' The branch's state (its entity's city) and the tax system's company of the branch.
+            Dim filial As New ADODB.Command
+            filial.ActiveConnection = .CnBanco_Principal
+            filial.CommandText = "SELECT c.DS_UF, f.CD_EMPRESA_MIVORIO FROM DBO.TBL_EMPRESAS_FILIAIS f LEFT JOIN DBO.TBL_ENTIDADES e ON e.CD_ENTIDADE = f.CD_ENTIDADE " &
+                                 "LEFT JOIN DBO.TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = e.CD_CIDADE WHERE f.CD_EMPRESA = ? AND f.CD_FILIAL = ?"
+            filial.Parameters.Append(filial.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, .Codigo_Empresa_Principal))
+            filial.Parameters.Append(filial.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, .Codigo_Filial_Principal))
+            rs = filial.Execute()
+            If Not rs.EOF Then
+                .Ds_UF = If(IsDBNull(rs.Fields("DS_UF").Value), "", CStr(rs.Fields("DS_UF").Value))
+                .Codigo_Empresa_Mivorio_Tributario_Principal = If(IsDBNull(rs.Fields("CD_EMPRESA_MIVORIO").Value), 0, CLng(rs.Fields("CD_EMPRESA_MIVORIO").Value))
+            End If
         End With
+
+        ' The ERP's installation folder, where 004's imports write their logs.
+        IO.Directory.CreateDirectory("C:\nMivorioEmp")
 
         ' The MDI parent: the host's status bar, progress bar, spinner, error provider and menu images
         ' (blank here: the host's own images are not in this repository). It takes the whole screen
