@@ -1,7 +1,8 @@
 Imports System.Windows.Forms
 Imports jalneMex
 
-' 004's product search window, opened as its callers open it (Centra_Pesquisa), on the seed's
+' 004's product search window, opened as its callers open it (Centra_Pesquisa, with the screen's
+' name, on which the seed's ADMIN holds a permission row), on the seed's
 ' product through the OLE DB stand-in.
 Public Class PesquisaTests
 
@@ -34,7 +35,7 @@ Public Class PesquisaTests
                                      tela.Close()
                                  End Sub
         relogio.Start()
-        Procedures.Centra_Pesquisa(tela, "frm_Materiais")
+        Procedures.Centra_Pesquisa(tela, "frm_Importar_SITEF")
         relogio.Dispose()
 
         Assert.Equal({"PRODUTO PADRAO", "fim"}, produtos)
