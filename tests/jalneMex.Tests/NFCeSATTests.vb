@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Windows.Forms
 Imports jalneMex
 
 ' Reading a SAT CF-e batch file as frm_Importar_NFCeSAT's import does (Ler_XML_CFe) before the
@@ -63,6 +64,69 @@ Public Class NFCeSATTests
         Assert.Equal("frm_Importar_NFCeSAT", sessao.frm_Pai_Principal.ActiveMdiChild.Name)
         Assert.Equal(0, mensagens.Fechadas)
         sessao.frm_Pai_Principal.Close()
+    End Sub
+
+    ' Two SAT CF-e of the folder, imported from the screen as the host opens it: the anonymous
+    ' consumer's (no CPF) goes to the till's default customer (the seed's CONSUMIDOR FINAL), the
+    ' other to the customer of its CPF.
+    <Fact>
+    Public Sub Importar_CupomSemCpfEComCpf_GravaCadaUmComSeuCliente()
+        Const Chave As String = "352611112223330001815900090012929"
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_NFCeSAT", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        IO.Directory.CreateDirectory("C:\nMivorioEmp")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_cfe_cpf")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Directory.CreateDirectory(pasta)
+        For Each cupom In {"1", "2"}
+            File.WriteAllText(Path.Combine(pasta, "cfe" & cupom & ".xml"),
+                "<envCFe><LoteCFe><CFe><infCFe Id=""CFe" & Chave & "9291" & cupom & "2"" versao=""0.07"">" &
+                "<ide><cUF>35</cUF><mod>59</mod><nserieSAT>900001234</nserieSAT><nCFe>92929" & cupom & "</nCFe><dEmi>20261113</dEmi><hEmi>101500</hEmi><tpAmb>2</tpAmb></ide>" &
+                "<emit><CNPJ>11222333000181</CNPJ><xNome>EMPRESA PADRAO LTDA</xNome><enderEmit><xMun>SAO PAULO</xMun></enderEmit><IE>ISENTO</IE></emit>" &
+                If(cupom = "1", "<dest></dest>", "<dest><CPF>92929292929</CPF></dest>") &
+                "<det nItem=""1""><prod><cProd>2</cProd><cEAN>7891234567901</cEAN><xProd>REFRIGERANTE LATA</xProd><CFOP>5102</CFOP><uCom>UN</uCom><qCom>1.0000</qCom><vUnCom>5.00</vUnCom><vProd>5.00</vProd><vItem>5.00</vItem></prod>" &
+                "<imposto><ICMS><ICMS00><Orig>0</Orig><CST>00</CST><pICMS>18.00</pICMS></ICMS00></ICMS><PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>" &
+                "<total><ICMSTot><vICMS>0.90</vICMS><vProd>5.00</vProd><vDesc>0.00</vDesc><vOutro>0.00</vOutro></ICMSTot><vCFe>5.00</vCFe><vCFeLei12741>0.00</vCFeLei12741></total>" &
+                "<pgto><MP><cMP>01</cMP><vMP>5.00</vMP></MP><vTroco>0.00</vTroco></pgto></infCFe></CFe></LoteCFe></envCFe>")
+        Next
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, DS_ENDERECO, CD_CIDADE, X_ATIVO, X_CLIENTE) VALUES (?, 'CLIENTE CFE 2929', '929.292.929-29', 'RUA C', 3550308, 1, 1)", 9292)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO (CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, CD_TIPO_PAGAMENTO, X_ATIVO) VALUES (?, 'A VISTA SAT 2929', 0, 1)", 9292)
+        Executar("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_SAT_CFE = true WHERE CD_IMPRESSORA = ?", 2)
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Campo(Of ComboBox)(tela, "cmb_CadastraProduto").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_GeraFinanceiro").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmbTipoPagamento").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_TipoArquivoImportar").SelectedIndex = 1
+                For Each caixa In {"txt_Natureza", "txt_Natureza_ST"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Impressora").Text = "2"
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("Importação dos arquivos concluído!", mensagens.Textos.Last())
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim cupons As New ADODB.Recordset
+            cupons.Open("SELECT CD_CLIENTE, NR_CPFCNPJ FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE 'CFe" & Chave & "%' ORDER BY NR_CUPOM_FISCAL", Variaveis.CnBanco)
+            Dim lidos As New List(Of String)
+            Do Until cupons.EOF
+                lidos.Add(cupons.Fields("CD_CLIENTE").Value & " " & cupons.Fields("NR_CPFCNPJ").Value)
+                cupons.MoveNext()
+            Loop
+            Assert.Equal({"2 000.000.000-00", "9292 929.292.929-29"}, lidos)
+        Finally
+            Executar("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_SAT_CFE = false WHERE CD_IMPRESSORA = ?", 2)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", "CFe" & Chave & "%")
+            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", "CFe" & Chave & "%")
+            Executar("DELETE FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?", "CFe" & Chave & "%")
+            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9292)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = ?", 9292)
+        End Try
     End Sub
 
 End Class
