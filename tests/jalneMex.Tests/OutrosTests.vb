@@ -548,4 +548,107 @@ Public Class OutrosTests
         Assert.Equal({"9800;98001;115,5000", "9800;98002;76,0000"}, Linhas("SELECT CD_TABPRECO, CD_PRODUTO, VLR_PRODUTO FROM DBO.SGV_TAB_PRECO WHERE CD_TABPRECO = '9800'"))
     End Sub
 
+    ' SCANC (6), from rows in its sources (plain tables: the ad rem rates, quantities and categories
+    ' live in no table): the company (10), the customer (20) and the sale of fuel (40) of the period.
+    <Fact>
+    Public Sub Scanc_GravaEmpresaClienteEVendaDasFontes()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        For Each fonte In {"TIPO10", "TIPO20_NOTAS_FATURAMENTO", "TIPO40_NOTAS_FATURAMENTO"}
+            Executar("DELETE FROM DBO.SEL_EXPORTAR_SCANC_" & fonte & " WHERE CD_EMPRESA = 1 AND CD_FILIAL = 29")
+        Next
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_SCANC_TIPO10 (CD_EMPRESA, CD_FILIAL, DS_ENTIDADE, DS_UF, NR_CPFCNPJ, NR_IE) VALUES (1, 29, 'POSTO 29', 'SP', '11.222.333/0001-81', '123.456.789.110')")
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_SCANC_TIPO20_NOTAS_FATURAMENTO (CD_EMPRESA, CD_FILIAL, DT_EMISSAO, CD_STATUS, DS_ENTIDADE, DS_UF, NR_CPFCNPJ, NR_IE, NR_CEP, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, DS_CIDADE, DS_CATEGORIA_ESTABELECIMENTO) " &
+                 "VALUES (1, 29, '2029-05-10', 2, 'TRANSPORTADORA 29', 'PR', '44.555.666/0001-07', '9012345678', '80000-000', 'RUA TRES', '30', 'CENTRO', 'CURITIBA', 'TRR')")
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_SCANC_TIPO40_NOTAS_FATURAMENTO (CD_EMPRESA, CD_FILIAL, DT_EMISSAO, DS_UF, NR_CPFCNPJ, NR_IE, NR_CEP, CD_SINTEGRA, NR_SERIE, NR_DOCUMENTO, DS_CFOP, CD_FRETE, " &
+                 "CD_MATERIAL_INFORMANTE_ANP, NR_QUANTIDADE, VL_TOTAL, NR_QUANTIDADE_GASOLINA_A, NR_BASE_ICMSST_SCANC, VL_BASE_ICMS_PAUTA_ENTIDADE, VL_BASE_ICMS_SUBST, VL_ICMS, VL_ICMS_SUBST, DS_UF_CONSUMO_MATERIAL) " &
+                 "VALUES (1, 29, '2029-05-10', 'PR', '44.555.666/0001-07', '9012345678', '80000-000', 55, '1', 2929, '6.102', 0, '320102001', 1000, 5500, 730, '1', 5000, 0, 0, 0, 'PR')")
+        Filial = "29"
+        Try
+            Gerar(6, Path.Combine(Path.GetTempPath(), "jalneMex_outros_scanc"), "01/05/2029", "31/05/2029")
+        Finally
+            Filial = "1"
+            For Each fonte In {"TIPO10", "TIPO20_NOTAS_FATURAMENTO", "TIPO40_NOTAS_FATURAMENTO"}
+                Executar("DELETE FROM DBO.SEL_EXPORTAR_SCANC_" & fonte & " WHERE CD_EMPRESA = 1 AND CD_FILIAL = 29")
+            Next
+        End Try
+
+        Dim arquivo = Directory.GetFiles(Path.Combine(Path.GetTempPath(), "jalneMex_outros_scanc"), "SCANC_*.txt").Single()
+        Assert.Equal({"10,11222333000181,""123456789110"",""SP"",""POSTO 29"",""SP"",""123456789110""",
+                      "20,44555666000107,""9012345678"","""",""TRANSPORTADORA 29"",""RUA TRES30"",""CENTRO"",""CURITIBA"",""PR"",""80000000"","""",""TRR""",
+                      "40,052029,44555666000107,""9012345678"",""PR"",20290510,55,""001"",002929,6102,0,00000000000000,"""","""","""","""",""320102001"",1000.000,5500.00,730.000,1,0000,0.00,0.00,PR",
+                      "90,11222333000181,10,1,20,1,40,1,45,0,60,0,62,0,70,0,80,0,90,1,99,4"}, File.ReadAllLines(arquivo))
+    End Sub
+
+    ' BASF (11), from rows in its sources (plain tables: crops and areas to treat live in no table):
+    ' a sales note of the period with its item and the customer's crop.
+    <Fact>
+    Public Sub Basf_GravaNotaItemEClienteDasFontes()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        For Each fonte In {"", "_ITENS", "_CULTURAS"}
+            Executar("DELETE FROM DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO" & fonte & " WHERE CD_EMPRESA = 1 AND DT_EMISSAO = '2029-06-12'")
+        Next
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO (CD_EMPRESA, CD_FILIAL, CD_LANCAMENTO, CD_ENTIDADE, CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, DS_ENTIDADE, DS_ENDERECO_ENTIDADE, NR_NUMERO_ENTIDADE, " &
+                 "DS_COMPLEMENTO_ENTIDADE, DS_BAIRRO_ENTIDADE, NR_CEP_ENTIDADE, NR_CPFCNPJ_ENTIDADE, DS_VENDEDOR, NR_CPFCNPJ_VENDEDOR, DS_NATUREZA, DT_EMISSAO, DT_VENCIMENTO, NR_DOCUMENTO, NR_SERIE_DANFE) " &
+                 "VALUES (1, 1, 2929, 9293, 1, 'A PRAZO', 'FAZENDA 29', 'ESTRADA 29', '29', 'KM 2', 'RURAL', '13000-000', '123.456.789-09', 'VENDEDOR 29', '987.654.321-00', 'VENDA', '2029-06-12', '2029-07-12', 2929, '1')")
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO_ITENS (CD_EMPRESA, CD_FILIAL, CD_LANCAMENTO, CD_ENTIDADE, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, DS_CULTURA, NR_CODIGO_CULTURA, NR_QUANTIDADE, VL_UNITARIO, VL_DESCONTO, DT_EMISSAO) " &
+                 "VALUES (1, 1, 2929, 9293, 2929, 'FUNGICIDA 29', 'LT', 'SOJA', '29', 4, 150, 10, '2029-06-12')")
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO_CULTURAS (CD_EMPRESA, CD_FILIAL, CD_CULTURA, DS_CULTURA, DS_AREA_TRATAR, NR_CPFCNPJ_ENTIDADE, DT_EMISSAO) " &
+                 "VALUES (1, 1, '29', 'SOJA', '120', '123.456.789-09', '2029-06-12')")
+        Try
+            Gerar(11, Path.Combine(Path.GetTempPath(), "jalneMex_outros_basf"), "01/06/2029", "30/06/2029")
+        Finally
+            For Each fonte In {"", "_ITENS", "_CULTURAS"}
+                Executar("DELETE FROM DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO" & fonte & " WHERE CD_EMPRESA = 1 AND DT_EMISSAO = '2029-06-12'")
+            Next
+        End Try
+
+        Dim linhas = File.ReadAllLines(Directory.GetFiles(Path.Combine(Path.GetTempPath(), "jalneMex_outros_basf"), "*.txt").Single())
+        Assert.Equal({"11000123456789099293    FAZENDA 29                              13000000",
+                      "3012345678909   FAZENDA 29                              OUTROS",
+                      "33000000000000029SOJA                                    0000000120MEDIA"},
+                     linhas.Where(Function(l) l.StartsWith("11") OrElse l.StartsWith("30") OrElse l.StartsWith("33")).Select(Function(l) l.TrimEnd()))
+        Assert.StartsWith("122929                                    FUNGICIDA 29                            000000000000004000LT             0000000000001500000000000000001000", linhas.Single(Function(l) l.StartsWith("12")))
+    End Sub
+
+    ' The Federal Police maps (7), from rows in their sources (plain tables: the licence, the
+    ' controlled products' concentration and density live in no table): the branch with its
+    ' technical manager, a purchase and a sale of a controlled product in the period.
+    <Fact>
+    Public Sub MapasPoliciaFederal_GravaEmpresaProdutoEMovimentacaoDasFontes()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Dim fontes = {"EMPRESA", "MOVIMENTACAO_NOTAFISCAL_ENTRADA", "PRODUTOS_VENDAS"}
+        For Each fonte In fontes
+            Executar("DELETE FROM DBO.SEL_EXPORTAR_MIVORIO_MAPAS_PF_" & fonte & " WHERE CD_EMPRESA = 1 AND CD_FILIAL = 29")
+        Next
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_MIVORIO_MAPAS_PF_EMPRESA (CD_EMPRESA, CD_FILIAL, DS_FILIAL, NR_CPFCNPJ, NR_CNAE, NR_LICENCA_MAPAS_PF, CD_RESPONSAVEL_MAPAS_PF, DS_RESPONSAVEL, NR_CPFCNPJ_RESPONSAVEL, " &
+                 "NR_RG_RESPONSAVEL, DS_ORGAO_EXPEDIDOR_RG_RESPONSAVEL, DS_UF_RG_RESPONSAVEL, NR_DDD_RESPONSAVEL, NR_TELEFONE_RESPONSAVEL, NR_FAX_RESPONSAVEL, DS_EMAIL_RESPONSAVEL, DS_GRUPO_PRINCIPAL_MAPAS_PF, DS_GRUPO_IX_MAPAS_PF, " &
+                 "X_GRUPO_I_MAPAS_PF, X_GRUPO_II_MAPAS_PF, X_GRUPO_III_MAPAS_PF, X_GRUPO_IV_MAPAS_PF, X_GRUPO_V_MAPAS_PF, X_GRUPO_VI_MAPAS_PF, X_GRUPO_VII_MAPAS_PF, X_GRUPO_VIII_MAPAS_PF, X_GRUPO_IX_MAPAS_PF) " &
+                 "VALUES (1, 29, 'QUIMICA 29', '11.222.333/0001-81', '4683400', '29/2029', 4, 'RESPONSAVEL 29', '123.456.789-09', '12.345.678-9', 'SSP', 'SP', '11', '33334444', '33335555', 'rt@exemplo.com', 'I', '', " &
+                 "true, false, false, false, false, false, false, false, false)")
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_MIVORIO_MAPAS_PF_MOVIMENTACAO_NOTAFISCAL_ENTRADA (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DS_MATERIAL_NF, DS_UNIDADE, CD_NCM, NR_CONCENTRACAO, NR_DENSIDADE, NR_ESTOQUE_DISPONIVEL, " &
+                 "NR_QUANTIDADE, DS_CFOP, NR_DOCUMENTO, NR_CPFCNPJ_FORNECEDOR, NR_CPFCNPJ_TRANSPORTADOR, DT_EMISSAO) VALUES (1, 29, 2929, 'ACETONA 29', 'L', '29141100', 99.5, 0.79, 80, 100, '1.102', 2901, '44.555.666/0001-07', '22.333.444/0001-05', '2029-07-03')")
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_MIVORIO_MAPAS_PF_PRODUTOS_VENDAS (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DS_MATERIAL_NF, DS_UNIDADE, CD_NCM, NR_CONCENTRACAO, NR_DENSIDADE, NR_ESTOQUE_DISPONIVEL, " &
+                 "NR_QUANTIDADE_FATURAMENTO, DS_CFOP, NR_DOCUMENTO, NR_CPFCNPJ_CLIENTE, NR_CPFCNPJ_TRANSPORTADOR, DT_EMISSAO) VALUES (1, 29, 2929, 'ACETONA 29', 'L', '29141100', 99.5, 0.79, 80, 20, '5.102', 2902, '12.345.678/0001-95', '22.333.444/0001-05', '2029-07-20')")
+        Filial = "29"
+        Try
+            Gerar(7, Path.Combine(Path.GetTempPath(), "jalneMex_outros_mapas"), "01/07/2029", "31/07/2029")
+        Finally
+            Filial = "1"
+            For Each fonte In fontes
+                Executar("DELETE FROM DBO.SEL_EXPORTAR_MIVORIO_MAPAS_PF_" & fonte & " WHERE CD_EMPRESA = 1 AND CD_FILIAL = 29")
+            Next
+            Executar("DELETE FROM DBO.TMP_MAPAS_PF_PRODUTOS WHERE CD_EMPRESA = 1 AND CD_FILIAL = 29")
+        End Try
+
+        Dim linhas = File.ReadAllLines(Path.Combine(Path.GetTempPath(), "jalneMex_outros_mapas", "MapasPF_Movimento7_2029.txt")).Select(Function(l) l.TrimEnd()).ToArray()
+        Assert.StartsWith("EM11222333000181QUIMICA 29", linhas(0))
+        Assert.Equal("ME112223330001812029JUL", linhas(1))
+        Assert.Equal("PR112223330001812029JUL99,50000,790" & New String("0"c, 97) & "1" & New String("0"c, 20) & "2" & New String("0"c, 181) & "L     2914.11.002929 ACETONA 29", linhas(2))
+        Assert.Equal({"MV112223330001812029JUL031.10299,50000000000000000000100L     2901      44555666000107223334440001052914.11.002929 ACETONA 29",
+                      "MV112223330001812029JUL205.10299,50000000000000000000020L     2902      12345678000195223334440001052914.11.002929 ACETONA 29"}, linhas.Skip(3))
+    End Sub
+
 End Class
