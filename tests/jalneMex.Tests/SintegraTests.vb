@@ -338,4 +338,36 @@ Public Class SintegraTests
         Assert.Empty(Directory.GetFiles(pasta))
     End Sub
 
+    ' Purchases (Entradas): a goods note bought (model 55) gives a 50 with the items' CFOP and the
+    ' note's model, and its item a 54 with the item's CFOP and tax situation; a CT-e bought (model
+    ' 57), a transport document, gives no 50.
+    <Fact>
+    Public Sub Exportacao_NotasDeCompra_GravaRegistros50_54ComCfopSituacaoEModelo()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_compras")
+        Using New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 1, X_REGISTRO_54 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+            Dim apagar = Sub()
+                             Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (?, ?)", 9291, 9292)
+                             Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA IN (?, ?)", 9291, 9292)
+                         End Sub
+            apagar()
+            Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_ENTRADA, CD_SINTEGRA, DS_SERIE, NR_DOCUMENTO, VL_TOTAL, VL_BASE_ICMS, VL_MATERIAIS, CD_FRETE, CD_STATUS) VALUES " &
+                     "(?, 1, 1, 4, '2025-09-12', 55, '1', 2929, 200, 200, 200, 1, 2), (?, 1, 1, 4, '2025-09-13', 57, '1', 2930, 50, 50, 50, 1, 2)", 9291, 9292)
+            Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, DS_CFOP, CD_SITTRIBUTARIA, NR_QUANTIDADE, AL_ICMS, VL_TOTAL, VL_DESCONTO, VL_BASE_ICMS, VL_ICMS, " &
+                     "VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 1, 1, '1.102', '000', 4, 12, 200, 0, 200, 24, 0, 0, 0), (?, 1, NULL, '1.353', '000', 1, 12, 50, 0, 50, 6, 0, 0, 0)", 9291, 9292)
+            Campo(Of ComboBox)(tela, "cmb_Tipo_Movimento").SelectedIndex = 1
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/09/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/09/2025"
+            tela.Gera_Arquivo_Sintegra()
+            tela.Dispose()
+            apagar()
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 0, X_REGISTRO_54 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+        End Using
+
+        Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("50") OrElse l.StartsWith("54")).ToList()
+        Assert.Equal({"5022333444000105ISENTO        20250912SP551  0029291102T000000002000000000000200000000000002400000000000000000000000000001200N",
+                      "5422333444000105551  0029291102000001" & "00000000000001" & "00000004000" & "000000020000" & "000000000000" & "000000020000" & "000000000000" & "000000000000" & "1200"}, registros)
+    End Sub
+
 End Class
