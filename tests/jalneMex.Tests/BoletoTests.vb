@@ -74,7 +74,8 @@ End Class
 ' frm_Exportar_SERASA's Relato file of branch 1, run as its Executar button runs it.
 Public Class SerasaTests
 
-    ' A company customer's two instalments of October 2025, one paid, give the customer's record,
+    ' A company customer (registered as the customer window leaves it, on the day) with two
+    ' instalments of October 2025, one paid, give the customer's record,
     ' an operation record each with document, instalment, issue, value, due and payment dates,
     ' and the totals record.
     <Fact>
@@ -88,7 +89,7 @@ Public Class SerasaTests
         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = ?", 9771)
         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = ?", 9771)
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9771)
-        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, DT_CADASTRO) VALUES (?, 'MERCADO 97', '33.444.555/0001-81', '2020-01-02')", 9771)
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ) VALUES (?, 'MERCADO 97', '33.444.555/0001-81')", 9771)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS) VALUES (?, 1, 1, 9771, '2025-10-03', 977, 2)", 9771)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (?, 1, '2025-10-13', 150.25), (?, 2, '2025-11-03', 80.5)", 9771, 9771)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS (CD_LANCAMENTO, NR_PARCELA, CD_ITEM, DT_PAGAMENTO, VL_PAGAMENTO) VALUES (?, 1, 1, '2025-10-12', 150.25)", 9771)
@@ -115,7 +116,7 @@ Public Class SerasaTests
 
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, "Arquivo_SERASARelato.txt"), Text.Encoding.UTF7)
         Assert.StartsWith("00RELATO COMP NEGOCIOS112223330001812025100120251031M", linhas(0))
-        Assert.Equal("01334445550001810120200102", linhas(1).Substring(0, 26))
+        Assert.Equal("013344455500018101" & Now.ToString("yyyyMMdd") & "2", linhas(1).Substring(0, 27)) ' registered today (the column's default): a customer of under a year
         Assert.Equal({"013344455500018105000977010120251003000000001502520251013", "013344455500018105000977020020251003000000000805020251103"},
                      linhas.Skip(2).Take(2).Select(Function(l) l.Substring(0, 57)))
         Assert.Equal("9900000000001" & Space(44) & "00000000002", linhas(4).Substring(0, 68))
