@@ -1,0 +1,68 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports jalneMex
+
+' frm_Importar_SITEF with its default "Gera Taxas no Caixa Diário" (Sim): each card sale's
+' operator fee goes to the cash book as an exit of the fees' account and is posted (origin 2).
+Public Class SitefTaxasTests
+
+    <Fact>
+    Public Sub Importacao_GeraTaxas_LancaEContabilizaATaxaDeCadaVenda()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_sitef_taxas.txt")
+        File.WriteAllLines(arquivo, {"0;SITEF",
+            "1;1;1;20251030;R1;X;98601;986001;10000;0;9800;20251130;1;C;0;0;0;0;0;0;200",
+            "1;1;1;20251030;R1;X;98602;986002;5000;0;4900;20251031;1;D;0;0;0;0;0;0;100",
+            "9"})
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Usuario = 1
+        Dim apagar = Sub()
+                         Executar("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 2 AND CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (98601, 98602))")
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (98601, 98602)")
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (986001, 986002))")
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (986001, 986002)")
+                     End Sub
+        apagar()
+
+        Dim respostas As New Timer With {.Interval = 50}
+        AddHandler respostas.Tick, Sub()
+                                       For Each janela As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                           If janela.Modal Then janela.DialogResult = DialogResult.Yes
+                                       Next
+                                   End Sub
+        respostas.Start()
+        Try
+            Dim tela As New frm_Importar_SITEF
+            For Each nome In {"txt_Empresa", "txt_Filial", "txt_Carteira", "txt_FormaPagamento", "txt_Carteira_Debito", "txt_Forma_Pagamento_Debito", "txt_Carteira_Diversos", "txt_Forma_Pagamento_Diversos",
+                              "txt_Conta_Corrente", "txt_Conta_Corrente_Debito", "txt_Conta_Corrente_Diversos", "txt_Historico_Contabil"}
+                Campo(Of TextBox)(tela, nome).Text = "1"
+            Next
+            Campo(Of TextBox)(tela, "txt_Conta_Contabil").Text = "3"
+            Campo(Of TextBox)(tela, "txt_Cliente").Text = "2"
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+            Campo(Of ComboBox)(tela, "cmb_AgruparLcto").SelectedIndex = 0
+            Campo(Of ComboBox)(tela, "cmb_GeraTaxasCaixaDiario").SelectedIndex = 0
+            tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
+        Finally
+            respostas.Stop()
+        End Try
+        Dim taxas As New List(Of String)
+        Dim gravados As New ADODB.Recordset
+        gravados.Open("SELECT d.NR_DOCUMENTO, d.VL_SAIDA, c.CD_CONTA_DEBITO, c.CD_CONTA_CREDITO, c.VL_LANCAMENTO FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS d " &
+                      "LEFT JOIN DBO.TBL_CONTABIL_LANCAMENTOS_CTB c ON c.CD_ORIGEM = 2 AND c.CD_LANCAMENTO = d.CD_LANCAMENTO WHERE d.NR_DOCUMENTO IN (98601, 98602) ORDER BY d.NR_DOCUMENTO", Variaveis.CnBanco)
+        Do Until gravados.EOF
+            taxas.Add(String.Join("|", Enumerable.Range(0, gravados.Fields.Count).Select(Function(i) CStr(gravados.Fields(i).Value & ""))))
+            gravados.MoveNext()
+        Loop
+        Dim titulos = CInt(Variaveis.CnBanco.Execute("SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (986001, 986002)").Fields(0).Value)
+        apagar()
+
+        Assert.Equal(2, titulos)
+        ' The fee's account (3) is debited, the cash account's ledger account (1) credited.
+        Assert.Equal({"98601|2,0000|3|1|2,0000", "98602|1,0000|3|1|1,0000"}, taxas)
+    End Sub
+
+End Class
