@@ -747,7 +747,7 @@ Partial Public Class nfe
     Private Sub XML_NFE_55(ByRef Chave As String, ByVal Tabela As String, ByVal Campo As String, ByVal Codigo As Long)
         Try
             Dim Nota As New ADODB.Recordset
-            Nota.Open(Comando("SELECT N.*, E.NR_CPFCNPJ AS NR_CPFCNPJ_DESTINATARIO, E.DS_ENTIDADE AS DS_DESTINATARIO FROM DBO." & Tabela & " N LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = COALESCE(N.CD_CLIENTE, N.CD_ENTIDADE) WHERE N." & Campo & " = ?", Codigo))
+            Nota.Open(Comando("SELECT N.*, E.NR_CPFCNPJ AS NR_CPFCNPJ_DESTINATARIO, E.DS_ENTIDADE AS DS_DESTINATARIO FROM DBO." & Tabela & " N LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = " & If(Tabela = "TBL_NOTAS_FATURAMENTO", "N.CD_CLIENTE", "COALESCE(N.CD_CLIENTE, N.CD_ENTIDADE)") & " WHERE N." & Campo & " = ?", Codigo))
             If Nota.EOF Then Nota.Close() : Exit Sub
             Dim Emissao As Date = If(IsDate(Nota.Fields("DT_EMISSAO").Value), CDate(Nota.Fields("DT_EMISSAO").Value), Now)
             Dim Serie As String = CStr(Val(Nota.Fields("CD_SERIE_NF").Value & "")), Numero As String = CStr(Val(Nota.Fields("NR_DOCUMENTO").Value & ""))

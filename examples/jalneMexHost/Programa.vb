@@ -56,8 +56,9 @@ Module Programa
             End If
         End With
 
-        ' The ERP's installation folder, where 004's imports write their logs.
-        IO.Directory.CreateDirectory("C:\nMivorioEmp")
+        ' The ERP's installation folder, where 004's imports write their logs ("C:\nMivorioEmp\…"); Mono's
+        ' MONO_IOMAP writes those paths under the working folder's "C:" folder.
+        IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp"))
 
         ' The MDI parent: the host's status bar, progress bar, spinner, error provider and menu images
         ' (blank here: the host's own images are not in this repository). It takes the whole screen

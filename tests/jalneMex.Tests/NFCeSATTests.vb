@@ -75,7 +75,7 @@ Public Class NFCeSATTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
         Dim sessao = ConexaoTests.Sessao("frm_Importar_NFCeSAT", "01/11/2026 a 30/11/2026")
         Variaveis.CnBanco = sessao.CnBanco_Principal
-        IO.Directory.CreateDirectory("C:\nMivorioEmp")
+        IO.Directory.CreateDirectory(Path.Combine("C:", "nMivorioEmp")) ' the ERP's folder, where the import writes its summary
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_cfe_cpf")
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
         Directory.CreateDirectory(pasta)
