@@ -2,7 +2,8 @@
 # Installs Debian's postgresql where it is missing, creates and starts a cluster on
 # localhost:5432 (run by the postgres user), creates the role pdv (password pdv) and the
 # database pdv, and loads db/schema.sql, db/seed.sql and then each area's db/*.sql (its
-# objects and rows, in name order) into it (schema dbo).
+# objects and rows, in name order) into it (schema dbo); then the tax bookkeeping system's
+# stand-in, the database tributario, from stubs/tributario/tributario.sql (schema public).
 # A second run on a running server leaves the data alone unless one of those files
 # changed since the last load, or --reload is given.
 set -euo pipefail
@@ -35,11 +36,17 @@ END \$\$;"
 if [ -z "$(psql_pg -d postgres -tAc "SELECT 1 FROM pg_database WHERE datname = 'pdv'")" ]; then
   psql_pg -d postgres -c "CREATE DATABASE pdv OWNER pdv ENCODING 'UTF8' TEMPLATE template0"
 fi
+if [ -z "$(psql_pg -d postgres -tAc "SELECT 1 FROM pg_database WHERE datname = 'tributario'")" ]; then
+  psql_pg -d postgres -c "CREATE DATABASE tributario OWNER pdv ENCODING 'UTF8' TEMPLATE template0"
+fi
 psql_pg -d pdv -c "ALTER DATABASE pdv SET search_path = dbo, public; ALTER DATABASE pdv SET datestyle = 'ISO, DMY'"
+# The tax system reads dates as day.month.year ('01.11.2026').
+psql_pg -d postgres -c "ALTER DATABASE tributario SET datestyle = 'ISO, DMY'"
 # SQL Server's bit takes 0/1 in INSERT and UPDATE: let integer go into boolean on assignment,
-# and, as SQL Server converts implicitly, let text go into date, number and flag columns.
-psql_pg -d pdv -c "UPDATE pg_cast SET castcontext = 'a' WHERE castsource = 'integer'::regtype AND casttarget = 'boolean'::regtype" \
-  -c "DO \$\$ DECLARE s text; t text; BEGIN
+# and, as SQL Server (and Firebird) converts implicitly, let text go into date, number and flag columns.
+for d in pdv tributario; do
+psql_pg -d $d -c "UPDATE pg_cast SET castcontext = 'a' WHERE castsource = 'integer'::regtype AND casttarget = 'boolean'::regtype" \
+    -c "DO \$\$ DECLARE s text; t text; BEGIN
   FOREACH s IN ARRAY ARRAY['text', 'character varying', 'character'] LOOP
     FOREACH t IN ARRAY ARRAY['timestamp without time zone', 'numeric', 'integer', 'boolean'] LOOP
       IF NOT EXISTS (SELECT 1 FROM pg_cast WHERE castsource = s::regtype AND casttarget = t::regtype) THEN
@@ -47,6 +54,7 @@ psql_pg -d pdv -c "UPDATE pg_cast SET castcontext = 'a' WHERE castsource = 'inte
       END IF;
     END LOOP;
   END LOOP; END \$\$;"
+done
 
 files="schema.sql seed.sql $(ls *.sql | { grep -vx 'schema.sql\|seed.sql' || true; } | sort | tr '\n' ' ')"
 sum=$(cat $files | md5sum | cut -d' ' -f1)
@@ -60,4 +68,16 @@ if [ "${1:-}" = "--reload" ] || [ "$loaded" != "$sum" ]; then
   echo "db/setup.sh: database pdv loaded on localhost:5432"
 else
   echo "db/setup.sh: database pdv up on localhost:5432 (schema unchanged)"
+fi
+
+trib=../stubs/tributario/tributario.sql
+tsum=$(md5sum < $trib | cut -d' ' -f1)
+tloaded=$(PGPASSWORD=pdv psql -X -h localhost -p 5432 -U pdv -d tributario -tAc \
+  "SELECT obj_description(oid, 'pg_namespace') FROM pg_namespace WHERE nspname = 'public'" 2>/dev/null || true)
+if [ "${1:-}" = "--reload" ] || [ "$tloaded" != "$tsum" ]; then
+  { echo "SET client_min_messages = warning; DROP SCHEMA IF EXISTS public CASCADE; CREATE SCHEMA public;"
+    cat $trib
+    echo "COMMENT ON SCHEMA public IS '$tsum';"
+  } | PGPASSWORD=pdv psql -X -q -v ON_ERROR_STOP=1 -h localhost -p 5432 -U pdv -d tributario --single-transaction >/dev/null
+  echo "db/setup.sh: database tributario loaded on localhost:5432"
 fi
