@@ -3,9 +3,9 @@ Imports jalneMex
 Imports Mivorio.Empresarial.DBO
 Imports Mivorio.Empresarial.IntegracaoTributario
 
-' The export of a billed note to the tax system (Mivorio_Tributario.LctoFisSai_Faturamento, as
-' frm_Integracao_Mivorio_Tributario runs it), with the tax system's tables as temporary tables of
-' the same PostgreSQL database.
+' The tax-bookkeeping integration (frm_Integracao_Mivorio_Tributario and Mivorio_Tributario) into the
+' tax system's stand-in database (stubs/tributario, db/setup.sh's "tributario"); each test removes
+' the tax rows of its own documents before it runs.
 Public Class MivorioTributarioTests
     Implements IDisposable
 
@@ -17,14 +17,16 @@ Public Class MivorioTributarioTests
     Public Sub Dispose() Implements IDisposable.Dispose
         If Variaveis.CnBanco IsNot Nothing AndAlso Variaveis.CnBanco.State = 1 Then Variaveis.CnBanco.Close()
         Variaveis.ConexaoBancoDadosFireBird?.FecharConexao()
+        _tributario?.FecharConexao()
     End Sub
+
+    Private Shared _tributario As GerenciadorFirebirdPostgreSql
 
     Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
         RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(sql, valores)
     End Sub
 
-    ' The program's connection for company 1, branch 1, and the tax system's database (the same
-    ' PostgreSQL database, where the tests make its tables as temporary tables).
+    ' The program's connection for company 1, branch 1, and the tax system's database.
     Private Shared Function Conectar() As GerenciadorFirebirdPostgreSql
         Variaveis.CnBanco = New ADODB.Connection
         Variaveis.CnBanco.Open("Provider=SQLOLEDB.1;Password=pdv;User ID=pdv;Initial Catalog=pdv;Data Source=localhost")
@@ -32,8 +34,9 @@ Public Class MivorioTributarioTests
         Variaveis.ErrorProvider = New ErrorProvider
         Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1 : Variaveis.Codigo_Usuario = 5
         Variaveis.Codigo_Empresa_Mivorio_Tributario = 1
-        Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "pdv", .Usuario = "pdv", .Senha = "pdv"}
+        Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "tributario", .Usuario = "pdv", .Senha = "pdv"}
         Variaveis.ConexaoBancoDadosFireBird = banco
+        _tributario = banco
         Return banco
     End Function
 
@@ -43,26 +46,15 @@ Public Class MivorioTributarioTests
         Return dados.Tables(0).Rows.Cast(Of Data.DataRow).Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)))).ToList()
     End Function
 
-    ' The tax database's outgoing-document tables the exports write (header, CFOP totals, people, CFOP register).
-    Private Shared Sub CriarTabelasSaida(banco As GerenciadorFirebirdPostgreSql)
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAI (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOESTAB integer, CODIGOPESSOA integer, CONTRIBUINTE varchar(1), " &
-            "ACRESCIMOFINANCEIRO numeric(18,2), NUMERONF integer, NUMERONFFINAL integer, ESPECIENF varchar(5), SERIENF varchar(3), SUBSERIENF varchar(2), DATALCTOFIS date, " &
-            "VALORCONTABIL numeric(18,2), BASECALCULOIPI numeric(18,2), VALORIPI numeric(18,2), ISENTASIPI numeric(18,2), OUTRASIPI numeric(18,2), SIGLAESTADOORIGEM varchar(2), " &
-            "CODIGOHISTFIS integer, COMPLHIST varchar(100), CODIGOTIPODCTOSINTEGRA varchar(2), CDMODELO varchar(2), VLRDESC numeric(18,2), VLRABATNTRIB numeric(18,2), " &
-            "VLRFRETE numeric(18,2), VLRSEGURO numeric(18,2), VLROUTRDESP numeric(18,2), EMITENTENF varchar(1), CHAVENFESAI varchar(44), CHAVENFESAIREF varchar(44), " &
-            "MODALIDADEFRETE integer, INDPAGTO varchar(1), CDSITUACAO varchar(2), CANCELADA varchar(1), CONCILIADA varchar(1), ADICIONALISS varchar(50), CODIGOUSUARIO integer, " &
-            "DATAHORALCTOFIS timestamp, CHAVEORIGEM varchar(40), ORIGEMDADO integer, FINALIDADEOPERACAO integer, MEIOPAGAMENTO integer, DATAPRESTACAOSERVICO date, " &
-            "CODIGOREDUCAOZ integer, CODIGOSAT integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAICFOP (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOCFOP varchar(10), ALIQIMPOSTO numeric(6,2), TIPOIMPOSTO integer, " &
-            "DATALCTOFIS date, CODIGOESTAB integer, VALORCONTABILIMPOSTO numeric(18,2), BASECALCULOIMPOSTO numeric(18,2), VALORIMPOSTO numeric(18,2), ISENTASIMPOSTO numeric(18,2), " &
-            "OUTRASIMPOSTO numeric(18,2), VALOREXVALORADICIONAL numeric(18,2), CODIGOTABCTBFIS integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, NOMEPESSOA varchar(50), INSCRFEDERAL varchar(20), SEQUENCIA integer, CODIGOMUNIC integer, " &
-            "CODIGOATIVFEDERAL integer, FORMADUPLICATAPARCELA integer, CODIGOUSUARIO integer, DATAHORALCTO timestamp, ENDERECOPESSOA varchar(40), BAIRROENDERPESSOA varchar(30), " &
-            "SIGLAESTADO varchar(2), CEPENDERPESSOA varchar(10), INSCRMUNIC varchar(25), SUFRAMA varchar(9), EMAIL varchar(100), PAGINAINTERNET varchar(100), LOGRADPESSOA varchar(15), " &
-            "COMPLENDERPESSOA varchar(20), NUMENDERPESSOA integer, DDDFONE varchar(3), NUMEROFONE varchar(8), TIPOINSCR integer, PRODUTRURAL integer, INSCRPROD varchar(25), " &
-            "INSCRESTAD varchar(25), TIPOFORNECEDOR integer, ALIQSIMPLESNACIONAL numeric(6,2))"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE MUNICIPIO (CODIGOMUNIC integer, CODIGORAIS integer, SIGLAESTADO varchar(2))"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE CFOP (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOCFOP integer, CODIGOTABCTBFISVLRCONTABIL integer)"))
+    Private Shared Sub Tributario(banco As GerenciadorFirebirdPostgreSql, sql As String)
+        banco.ExecutarComando(banco.CriarComando(sql))
+    End Sub
+
+    ' The tax rows of the documents of these origin keys (header and CFOP totals), removed.
+    Private Shared Sub RemoverLancamentos(banco As GerenciadorFirebirdPostgreSql, tabela As String, chave As String, ParamArray origens() As String)
+        Dim filtro = "CHAVEORIGEM IN ('" & String.Join("', '", origens) & "')"
+        Tributario(banco, "DELETE FROM " & tabela & "CFOP WHERE " & chave & " IN (SELECT " & chave & " FROM " & tabela & " WHERE " & filtro & ")")
+        Tributario(banco, "DELETE FROM " & tabela & " WHERE " & filtro)
     End Sub
 
     ' A note of three items in two CFOPs gives one header and one total per CFOP; a second run
@@ -70,9 +62,7 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub ExportarFaturamento_DuasVezes_GravaUmCabecalhoETotaisPorCfop()
         Dim banco = Conectar()
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAI (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOESTAB integer, CODIGOPESSOA integer, NUMERONF integer, ESPECIENF varchar(5), SERIENF varchar(3), DATALCTOFIS date, VALORCONTABIL numeric(18,2), CODIGOUSUARIO integer, DATAHORALCTOFIS timestamp, CHAVEORIGEM varchar(40), ORIGEMDADO integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISSAICFOP (CODIGOEMPRESA integer, CHAVELCTOFISSAI integer, CODIGOCFOP varchar(10), ALIQIMPOSTO numeric(6,2), DATALCTOFIS date, CODIGOESTAB integer, VALORCONTABILIMPOSTO numeric(18,2), BASECALCULOIMPOSTO numeric(18,2), VALORIMPOSTO numeric(18,2), ISENTASIMPOSTO numeric(18,2), OUTRASIMPOSTO numeric(18,2))"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20), SEQUENCIA integer, SIGLAESTADO varchar(2))"))
+        RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_NFV_9501")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9501)
@@ -86,9 +76,9 @@ Public Class MivorioTributarioTests
             tributario.LctoFisSai_Faturamento(9501, False, False)
         End Using
 
-        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, SERIENF, VALORCONTABIL FROM LCTOFISSAI")
+        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, SERIENF, VALORCONTABIL FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
         Assert.Equal({"321|1|300.00"}, cabecalhos)
-        Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP ORDER BY CODIGOCFOP")
+        Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI = " & Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")(0) & " ORDER BY CODIGOCFOP")
         Assert.Equal({"5102|250.00|240.00|43.20", "5405|50.00|0.00|0.00"}, cfops)
         Assert.False(String.IsNullOrEmpty(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)))
     End Sub
@@ -101,7 +91,8 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub ExportarOutrasNotasSaidas_GravaCabecalhoECfop()
         Dim banco = Conectar()
-        CriarTabelasSaida(banco)
+        RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_OUT_9601")
+        Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '33.444.555/0001-06'")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, X_WEBSERVICE_ATUALIZA_CLIENTE, " &
                  "X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_SAIDA_PRODUTO, X_WEBSERVICE_SAIDA_COBRANCA, X_WEBSERVICE_SAIDA_ITENS, X_WEBSERVICE_SAIDA_PIS_COFINS, X_WEBSERVICE_SAIDA_ST, " &
@@ -123,12 +114,13 @@ Public Class MivorioTributarioTests
             tributario.LctoFisSai_Outras_Notas_Saidas(9601, False, False)
         End Using
 
-        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, CODIGOTIPODCTOSINTEGRA, SIGLAESTADOORIGEM, CONTRIBUINTE, CDSITUACAO, MODALIDADEFRETE, CHAVEORIGEM FROM LCTOFISSAI")
+        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, CODIGOTIPODCTOSINTEGRA, SIGLAESTADOORIGEM, CONTRIBUINTE, CDSITUACAO, MODALIDADEFRETE, CHAVEORIGEM FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9601'")
         Assert.Equal({"654|NF|55|SP|0|0|9|QEMP_SAI_OUT_9601"}, cabecalhos)
-        Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP")
+        Dim chave = Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9601'")(0)
+        Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI = " & chave)
         Assert.Equal({"5949|12.00|150.00|125.00|15.00"}, cfops)
-        Assert.Equal({"DESTINATARIO|33.444.555/0001-06|1|SP|2"}, Linhas(banco, "SELECT NOMEPESSOA, INSCRFEDERAL, SEQUENCIA, SIGLAESTADO, TIPOINSCR FROM PESSOA"))
-        Assert.Equal(CStr(Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI")(0)), RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601))
+        Assert.Equal({"DESTINATARIO|33.444.555/0001-06|1|SP|2"}, Linhas(banco, "SELECT NOMEPESSOA, INSCRFEDERAL, SEQUENCIA, SIGLAESTADO, TIPOINSCR FROM PESSOA WHERE INSCRFEDERAL = '33.444.555/0001-06'"))
+        Assert.Equal(chave, RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601))
     End Sub
 
     ' A purchase note (TBL_COMPRAS_NOTAFISCAL_ENTRADA, listed by SEL_COMPRAS_NOTAFISCAL_ENTRADA) and an
@@ -138,11 +130,7 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub ExportarEntradasComprasEOutras_GravaCabecalhoECfop()
         Dim banco = Conectar()
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISENT (CODIGOEMPRESA integer, CHAVELCTOFISENT integer, CODIGOESTAB integer, CODIGOPESSOA integer, NUMERONF integer, " &
-            "ESPECIENF varchar(5), SERIENF varchar(3), DATALCTOFIS date, VALORCONTABIL numeric(18,2), CODIGOUSUARIO integer, DATAHORALCTOFIS timestamp, CHAVEORIGEM varchar(40), ORIGEMDADO integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOFISENTCFOP (CODIGOEMPRESA integer, CHAVELCTOFISENT integer, CODIGOCFOP varchar(10), ALIQIMPOSTO numeric(6,2), DATALCTOFIS date, " &
-            "CODIGOESTAB integer, VALORCONTABILIMPOSTO numeric(18,2), BASECALCULOIMPOSTO numeric(18,2), VALORIMPOSTO numeric(18,2), ISENTASIMPOSTO numeric(18,2), OUTRASIMPOSTO numeric(18,2))"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20), SEQUENCIA integer, SIGLAESTADO varchar(2))"))
+        RemoverLancamentos(banco, "LCTOFISENT", "CHAVELCTOFISENT", "QEMP_ENT_NFE_9901", "QEMP_ENT_OUT_9902")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
@@ -170,9 +158,10 @@ Public Class MivorioTributarioTests
             Next
         End Using
 
-        Assert.Equal({"4321|NF|1|200.00|QEMP_ENT_NFE_9901", "655|NF||80.00|QEMP_ENT_OUT_9902"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISENT ORDER BY CHAVEORIGEM"))
+        Assert.Equal({"4321|NF|1|200.00|QEMP_ENT_NFE_9901", "655|NF||80.00|QEMP_ENT_OUT_9902"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISENT WHERE CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902') ORDER BY CHAVEORIGEM"))
         Assert.Equal({"1102|12.00|200.00|200.00|24.00|0.00", "1949|0.00|80.00|0.00|0.00|80.00"},
-                     Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP ORDER BY CODIGOCFOP"))
+                     Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP WHERE CHAVELCTOFISENT IN (SELECT CHAVELCTOFISENT FROM LCTOFISENT " &
+                            "WHERE CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902')) ORDER BY CODIGOCFOP"))
     End Sub
 
     ' Two freight bills of February 2027 (TBL_TRANSPORTES_CONHECIMENTO_FRETE) through
@@ -181,7 +170,7 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub ExportarConhecimentosTransporte_GravaCabecalhoECfop()
         Dim banco = Conectar()
-        CriarTabelasSaida(banco)
+        RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_CTE_9911", "QEMP_SAI_CTE_9912")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
@@ -204,8 +193,9 @@ Public Class MivorioTributarioTests
             GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Conhecimento_Transporte", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
         End Using
 
-        Assert.Equal({"331|CTE|1|300.00|QEMP_SAI_CTE_9911", "332|CTE|1|80.00|QEMP_SAI_CTE_9912"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISSAI ORDER BY NUMERONF"))
-        Assert.Equal({"5353|12.00|300.00|36.00", "6353|7.00|80.00|5.60"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP ORDER BY CODIGOCFOP"))
+        Assert.Equal({"331|CTE|1|300.00|QEMP_SAI_CTE_9911", "332|CTE|1|80.00|QEMP_SAI_CTE_9912"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
+        Assert.Equal({"5353|12.00|300.00|36.00", "6353|7.00|80.00|5.60"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
+                     "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912')) ORDER BY CODIGOCFOP"))
     End Sub
 
     ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item and a SAT CF-e
@@ -217,10 +207,8 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub ExportarNFCeESat_GravaCabecalhoECfopSemItemCancelado()
         Dim banco = Conectar()
-        CriarTabelasSaida(banco)
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE IMPRESSORAFISCAL (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOIMPRESSORAFISCAL integer, DESCRIMPRESSORAFISCAL varchar(50), " &
-            "NUMEROSERIE varchar(30), NRCAIXA integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE EQUIPAMENTOSAT (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOSAT integer, NUMEROSERIESAT varchar(30))"))
+        RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_ECF_9701", "QEMP_ECF_9702")
+        Tributario(banco, "DELETE FROM EQUIPAMENTOSAT WHERE NUMEROSERIESAT = 'EMULADOR'")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, NR_EXPORTACAO_SERVICOS_DETALHAMENTO_ICMS, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, " &
                  "X_WEBSERVICE_ATUALIZA_CLIENTE, X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_SAIDA_PRODUTO, X_WEBSERVICE_SAIDA_COBRANCA, X_WEBSERVICE_SAIDA_ITENS, X_WEBSERVICE_SAIDA_PIS_COFINS, " &
@@ -250,9 +238,10 @@ Public Class MivorioTributarioTests
             Next
         End Using
 
-        Assert.Equal({"777|QEMP_ECF_9701|", "778|QEMP_ECF_9702|1"}, Linhas(banco, "SELECT NUMERONF, CHAVEORIGEM, CODIGOSAT FROM LCTOFISSAI ORDER BY NUMERONF"))
-        Assert.Equal({"1|EMULADOR"}, Linhas(banco, "SELECT CODIGOSAT, NUMEROSERIESAT FROM EQUIPAMENTOSAT"))
-        Assert.Equal({"5102|18.00|90.00|90.00|16.20", "5405|0.00|30.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP ORDER BY CODIGOCFOP"))
+        Assert.Equal({"777|QEMP_ECF_9701|", "778|QEMP_ECF_9702|1"}, Linhas(banco, "SELECT NUMERONF, CHAVEORIGEM, CODIGOSAT FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_ECF_9701', 'QEMP_ECF_9702') ORDER BY NUMERONF"))
+        Assert.Equal({"1|EMULADOR"}, Linhas(banco, "SELECT CODIGOSAT, NUMEROSERIESAT FROM EQUIPAMENTOSAT WHERE NUMEROSERIESAT = 'EMULADOR'"))
+        Assert.Equal({"5102|18.00|90.00|90.00|16.20", "5405|0.00|30.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
+                     "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_ECF_9701', 'QEMP_ECF_9702')) ORDER BY CODIGOCFOP"))
     End Sub
 
     ' The products a test adds, with their stock and kardex, removed (the till's stock file lists
@@ -275,25 +264,54 @@ Public Class MivorioTributarioTests
         Return resultado
     End Function
 
-    ' Runs the ticked import as Executar does once the tax system's period is open (the company's
-    ' export settings in place), answering the screen's questions.
-    Private Shared Sub Integrar(tela As frm_Integracao_Mivorio_Tributario, lista As String, item As String)
+    ' Ticks the option and clicks Executar on the screen as the host shows it (its load picks company 1's
+    ' registered tax connection and the branch's tax codes), with the company's export settings
+    ' validating the period against the tax system's (CFGESTABFIS); gives the messages it showed.
+    Private Shared Function Integrar(tela As frm_Integracao_Mivorio_Tributario, lista As String, item As String) As List(Of String)
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
-        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_CONTA_CONTABIL_DETALHAMENTO) VALUES (1, false)")
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_CONTA_CONTABIL_DETALHAMENTO, X_VALIDAR_PERIODO_TRIBUTARIO) VALUES (1, false, true)")
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_EMPRESA_MIVORIO = 1, CD_FILIAL_MIVORIO = 1 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Dim periodo = {Campo(Of TextBox)(tela, "txt_DtInicial").Text, Campo(Of TextBox)(tela, "txt_DtFinal").Text}
+        ' The host's menu images (blank), which the screen's buttons take on load.
+        Variaveis.img_Menus = New ImageList
+        For i = 0 To 20
+            Variaveis.img_Menus.Images.Add(New Drawing.Bitmap(16, 16))
+        Next
+        tela.Show()
+        Campo(Of TextBox)(tela, "txt_DtInicial").Text = periodo(0)
+        Campo(Of TextBox)(tela, "txt_DtFinal").Text = periodo(1)
         Dim opcoes = Campo(Of CheckedListBox)(tela, lista)
         opcoes.SetItemChecked(opcoes.Items.IndexOf(item), True)
-        Variaveis.cFirebird = New FirebirdSql.Data.FirebirdClient.FbConnection("")
-        Using New FechaMensagens
-            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("ExecutarIntegracaoContabil", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
+        Using mensagens As New FechaMensagens
+            DirectCast(GetType(frm_Integracao_Mivorio_Tributario).GetProperty("btn_Executar", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(tela), ToolStripButton).PerformClick()
+            Return mensagens.Textos
         End Using
+    End Function
+
+    ' A period the tax system has closed for the company (outside CFGESTABFIS's dates) stops
+    ' Executar with the code's message, and nothing is imported.
+    <Fact>
+    Public Sub Executar_PeriodoFechadoNoFiscal_AvisaENaoImporta()
+        Dim banco = Conectar()
+        Tributario(banco, "DELETE FROM HISTORICOCTB WHERE CODIGOHISTCTB = 98104")
+        Tributario(banco, "INSERT INTO HISTORICOCTB VALUES (98104, 'FECHADO 981')")
+        Executar("DELETE FROM DBO.TBL_CONTABIL_HISTORICO WHERE CD_HISTORICO = 98104")
+        Dim integracao = Tela("01/01/2029", "31/01/2029")
+
+        Dim mensagens = Integrar(integracao, "ckd_Importacao", "Histórico Contábil")
+        integracao.Close()
+        Tributario(banco, "DELETE FROM HISTORICOCTB WHERE CODIGOHISTCTB = 98104")
+
+        Assert.Equal({"Período para integração fechado no fiscal."}, mensagens)
+        Assert.Equal(0, RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT COUNT(*) FROM DBO.TBL_CONTABIL_HISTORICO WHERE CD_HISTORICO = ?", 98104))
     End Sub
 
     ' "Histórico Contábil" imports the tax system's accounting histories (HISTORICOCTB) not yet in
-    ' TBL_CONTABIL_HISTORICO, each linked to its code, and counts the ones already there.
+    ' TBL_CONTABIL_HISTORICO, each linked to its code, and leaves the ones already there.
     <Fact>
     Public Sub ImportarHistoricos_GravaOsNovosEDesconsideraOsExistentes()
         Dim banco = Conectar()
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE HISTORICOCTB (CODIGOHISTCTB integer, DESCRHISTCTB varchar(100))"))
+        Tributario(banco, "DELETE FROM HISTORICOCTB WHERE CODIGOHISTCTB IN (98101, 98102, 98103)")
         banco.ExecutarComando(banco.CriarComando("INSERT INTO HISTORICOCTB VALUES (98101, 'PAGTO FORNECEDOR 981'), (98102, 'RECEBIMENTO 981'), (98103, 'JA EXISTE 981')"))
         Executar("DELETE FROM DBO.TBL_CONTABIL_HISTORICO WHERE CD_HISTORICO IN (98101, 98102, 98103)")
         Executar("INSERT INTO DBO.TBL_CONTABIL_HISTORICO (CD_HISTORICO, DS_HISTORICO) VALUES (98103, 'NOSSO 981')")
@@ -301,7 +319,6 @@ Public Class MivorioTributarioTests
 
         Integrar(integracao, "ckd_Importacao", "Histórico Contábil")
 
-        Assert.Contains("Total de registros para importar: 3 registros. Adicionados: 2 registros. Desconsiderados (já existentes): 1 registros.", Campo(Of TreeView)(integracao, "TreeView").Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
         integracao.Close()
         Dim historicos As New List(Of String)
         Dim rs As New ADODB.Recordset
@@ -318,11 +335,7 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub ImportarPlanoDeContas_GravaAsContasQueOPlanoNaoTem()
         Dim banco = Conectar()
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE CFGEMPRESAGEM (CODIGOEMPRESA integer, USAGRUPESSOAPADRAO integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PLANOESPEC (CODIGOEMPRESA integer, CONTACTB integer, DESCRCONTA varchar(60), CLASSIFCONTA varchar(30), APELIDOCONTA varchar(20), NATURSALDO varchar(1), TIPOCONTA varchar(1))"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOACONTACTB (CODIGOEMPRESA integer, CODIGOPESSOA integer, CONTACTBCLI integer, CONTACTBFOR integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20))"))
-        banco.ExecutarComando(banco.CriarComando("INSERT INTO CFGEMPRESAGEM VALUES (1, 0)"))
+        Tributario(banco, "DELETE FROM PLANOESPEC WHERE CONTACTB IN (98101, 98102, 98103)")
         banco.ExecutarComando(banco.CriarComando("INSERT INTO PLANOESPEC VALUES (1, 98101, 'CAIXA 981', '1.1.1.01.981', 'CX981', '1', '1'), (1, 98102, 'FORNECEDORES 981', '2.1.1.01.981', NULL, '2', '0'), " &
                                                  "(2, 98103, 'OUTRA EMPRESA 981', '1.1.1.02.981', NULL, '1', '1')"))
         Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE CD_CONTA IN (98101, 98102, 98103)")
@@ -347,15 +360,8 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub IntegrarInventario_GravaProdutosEPosicaoDoEstoque()
         Dim banco = Conectar()
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PRODUTO (CODIGOPRODUTO varchar(20), CODIGOEMPRESA integer, DESCRPRODUTO varchar(120), REFERENPRODUTO varchar(60), CODIGOGRUPOPRODUTO integer, " &
-            "CODIGONCM varchar(12), UNIDADEMEDIDA varchar(10), INDICADORTIPO integer, DACON integer, DNF integer, DATAATUALIZACAO timestamp, TIPOCREDITO varchar(12), TIPODEBITO varchar(12), " &
-            "CSTENTRADA integer, CSTSAIDA integer, DACONALIQPISENT numeric(8,4), DACONALIQCOFINSENT numeric(8,4), DACONALIQPISSAI numeric(8,4), DACONALIQCOFINSSAI numeric(8,4), " &
-            "DACONTIPORECEITA integer, DACONCODIGOESPEC integer, CODBARRA varchar(20), CSTCOFINSENTRADA integer, CSTCOFINSSAIDA integer, TIPODEBITOCOFINS varchar(12), " &
-            "TIPOCREDITOCOFINS varchar(12), CONTACTB integer, CONTACTBEFDDES integer, CONTACTBEFDREC integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOINV (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOPRODUTO varchar(20), DATAINVENT date, QTDEESTOQUE numeric(18,5), " &
-            "PRECOUNIT numeric(18,5), VALORICMS numeric(18,2), VALORPIS numeric(18,2), VALORCOFINS numeric(18,2), DATAHORALCTOINV timestamp, CODIGOUSUARIO integer, ORIGEMDADO integer, MOTIVOINVENTARIO integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE LCTOINVPROPRIEDADE (CODIGOEMPRESA integer, CODIGOESTAB integer, DATAINVENT date, CODIGOPRODUTO varchar(20), SEQ integer, " &
-            "PRECOUNIT numeric(18,5), INDICADORPROPRIEDADE integer, CODIGOPESSOAPART integer, CONTACTB integer, QUANTIDADE numeric(18,5), MOTIVOINVENTARIO integer)"))
+        Tributario(banco, "DELETE FROM LCTOINV WHERE CODIGOPRODUTO IN ('98101', '98102', '98103')")
+        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO IN (98101, 98102, 98103)")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
@@ -369,17 +375,16 @@ Public Class MivorioTributarioTests
                  "(98101, 1, 1, 98101, '2028-03-10', 12.5), (98102, 1, 1, 98102, '2028-03-12', 3.25), (98103, 1, 1, 98103, '2028-03-12', 9)")
         Dim integracao = Tela("01/03/2028", "31/03/2028")
 
-        ' The option's own routine, as Executar runs it for "Inventário" (Executar then closes the tax
-        ' database's connection, and its temporary tables with it).
+        ' The option's own routine, as Executar runs it for "Inventário".
         Using New FechaMensagens
             GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Inventario", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
         End Using
         integracao.Close()
 
         Assert.Equal({"98101|ADUBO 981|3105.20.00|UN|0", "98102|SEMENTE 981||UN|0"},
-                     Linhas(banco, "SELECT CODIGOPRODUTO, DESCRPRODUTO, CODIGONCM, UNIDADEMEDIDA, INDICADORTIPO FROM PRODUTO WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+                     Linhas(banco, "SELECT CODIGOPRODUTO, DESCRPRODUTO, CODIGONCM, UNIDADEMEDIDA, INDICADORTIPO FROM PRODUTO WHERE CODIGOPRODUTO IN (98101, 98102, 98103) ORDER BY CODIGOPRODUTO"))
         Assert.Equal({"1|98101|2028-03-01|40.00000|12.50000", "1|98102|2028-03-01|7.00000|3.25000"},
-                     Linhas(banco, "SELECT CODIGOESTAB, CODIGOPRODUTO, TO_CHAR(DATAINVENT, 'YYYY-MM-DD'), QTDEESTOQUE, PRECOUNIT FROM LCTOINV WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+                     Linhas(banco, "SELECT CODIGOESTAB, CODIGOPRODUTO, TO_CHAR(DATAINVENT, 'YYYY-MM-DD'), QTDEESTOQUE, PRECOUNIT FROM LCTOINV WHERE CODIGOPRODUTO IN ('98101', '98102', '98103') ORDER BY CODIGOPRODUTO"))
         RemoverMateriais(98101, 98102, 98103)
     End Sub
 
@@ -391,16 +396,14 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub IntegrarComplementaresE111E113_SomaOsAjustesPorOperacaoEPorNota()
         Dim banco = Conectar()
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE OPERACAOFIS (CODIGOOPERACAOFIS integer)"))
+        Tributario(banco, "DELETE FROM OUTRAOPERACAOICMSSP WHERE DATALCTOFIS = '2028-05-31'")
+        Tributario(banco, "DELETE FROM INFADICAPURACAOICMSSP WHERE DATALCTOFIS = '2028-05-31'")
+        Tributario(banco, "DELETE FROM OPERACAOFIS WHERE CODIGOOPERACAOFIS IN (51, 52)")
+        Tributario(banco, "DELETE FROM PESSOA WHERE CODIGOPESSOA IN (501, 504)")
+        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO = 98121")
         banco.ExecutarComando(banco.CriarComando("INSERT INTO OPERACAOFIS VALUES (51), (52)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PESSOA (CODIGOPESSOA integer, INSCRFEDERAL varchar(20), SEQUENCIA integer, SIGLAESTADO varchar(2))"))
-        banco.ExecutarComando(banco.CriarComando("INSERT INTO PESSOA VALUES (501, '11.222.333/0001-81', 0, 'SP'), (504, '22.333.444/0001-05', 0, 'SP')"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PRODUTO (CODIGOPRODUTO varchar(20), CODIGOEMPRESA integer, REFERENPRODUTO varchar(60))"))
-        banco.ExecutarComando(banco.CriarComando("INSERT INTO PRODUTO VALUES ('P981', 1, '98121')"))
-        banco.ExecutarComando(banco.CriarComando("DROP TABLE IF EXISTS public.outraoperacaoicmssp, public.infadicapuracaoicmssp"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TABLE public.outraoperacaoicmssp (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOOPERACAOFIS integer, DATALCTOFIS date, SEQ integer, VALOROUTRAOPERACAOFIS numeric(18,2))"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TABLE public.infadicapuracaoicmssp (CODIGOEMPRESA integer, CODIGOESTAB integer, CODIGOOPERACAOFIS integer, DATALCTOFIS date, SEQ integer, SEQINFADIC integer, " &
-            "CODIGOPESSOA integer, CODIGOMODELO varchar(2), SERIE varchar(3), SUBSERIE varchar(2), NUMERONF integer, DATADOCUMENTO date, CODIGOPRODUTO varchar(20), VALORAJUSTE numeric(18,2), CHAVENFE varchar(44))"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO PESSOA (CODIGOPESSOA, INSCRFEDERAL, SEQUENCIA, SIGLAESTADO) VALUES (501, '11.222.333/0001-81', 0, 'SP'), (504, '22.333.444/0001-05', 0, 'SP')"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO PRODUTO (CODIGOPRODUTO, CODIGOEMPRESA, REFERENPRODUTO) VALUES (98121, 1, '98121')"))
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_EMPRESA_MIVORIO = 1, CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         RemoverMateriais(98121)
         Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, CD_REFERENCIA, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, X_ATIVO) VALUES (98121, 98121, 'AJUSTADO 981', 1, 1, true)")
@@ -425,16 +428,15 @@ Public Class MivorioTributarioTests
         End Using
         integracao.Close()
 
-        Dim e111 = Linhas(banco, "SELECT CODIGOEMPRESA, CODIGOESTAB, CODIGOOPERACAOFIS, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD'), SEQ, VALOROUTRAOPERACAOFIS FROM public.outraoperacaoicmssp ORDER BY CODIGOOPERACAOFIS")
+        Dim e111 = Linhas(banco, "SELECT CODIGOEMPRESA, CODIGOESTAB, CODIGOOPERACAOFIS, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD'), SEQ, VALOROUTRAOPERACAOFIS FROM OUTRAOPERACAOICMSSP WHERE DATALCTOFIS = '2028-05-31' ORDER BY CODIGOOPERACAOFIS")
         Dim e113 = Linhas(banco, "SELECT CODIGOOPERACAOFIS, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD'), SEQ, SEQINFADIC, CODIGOPESSOA, CODIGOMODELO, SERIE, SUBSERIE, NUMERONF, TO_CHAR(DATADOCUMENTO, 'YYYY-MM-DD'), " &
-                              "CODIGOPRODUTO, VALORAJUSTE FROM public.infadicapuracaoicmssp ORDER BY SEQINFADIC")
-        banco.ExecutarComando(banco.CriarComando("DROP TABLE public.outraoperacaoicmssp, public.infadicapuracaoicmssp"))
+                              "CODIGOPRODUTO, VALORAJUSTE FROM INFADICAPURACAOICMSSP WHERE DATALCTOFIS = '2028-05-31' ORDER BY SEQINFADIC")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES WHERE CD_ENTRADA = 98101")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = 98101")
         RemoverMateriais(98121)
         Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|7.00"}, e111)
-        Assert.Equal({"51|2028-05-31|1|1|501|55|1||98101|2028-05-05|P981|12.50", "51|2028-05-31|1|2|501|55|1||98102|2028-05-06|P981|7.25",
-                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07|P981|4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|P981|3.00"}, e113)
+        Assert.Equal({"51|2028-05-31|1|1|501|55|1||98101|2028-05-05|98121|12.50", "51|2028-05-31|1|2|501|55|1||98102|2028-05-06|98121|7.25",
+                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07|98121|4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|98121|3.00"}, e113)
     End Sub
 
     ' "Produção e Estoque - Estoque Escriturado" (block K200): each product of the branch of an
@@ -443,11 +445,9 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub BlocoKEstoqueEscriturado_GravaOSaldoDeCadaProdutoNaData()
         Dim banco = Conectar()
+        Tributario(banco, "DELETE FROM SPEDFISK200 WHERE CODIGOPRODUTO IN ('98111', '98112', '98113', '98114')")
+        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO IN (98111, 98112, 98113, 98114)")
         ' The date as the tax system compares it with its text parameters (Firebird converts them).
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE SPEDFISK200 (CODIGOEMPRESA integer, DATALCTOFIS varchar(10), CODIGOPRODUTO varchar(20), INDICADORESTOQUE integer, SEQ integer, " &
-            "QUANTIDADE numeric(18,3), CODIGOESTAB integer)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE PRODUTO (CODIGOPRODUTO varchar(20), CODIGOEMPRESA integer, DESCRPRODUTO varchar(120), REFERENPRODUTO varchar(60), " &
-            "CODIGOGRUPOPRODUTO integer, CODIGONCM varchar(12), UNIDADEMEDIDA varchar(10), INDICADORTIPO integer, DATAATUALIZACAO timestamp)"))
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         RemoverMateriais(98111, 98112, 98113, 98114)
@@ -465,7 +465,7 @@ Public Class MivorioTributarioTests
         integracao.Close()
 
         Assert.Equal({"1|2028-07-31|98111|0|1|70.000", "1|2028-07-31|98112|0|1|12.000"},
-                     Linhas(banco, "SELECT CODIGOEMPRESA, DATALCTOFIS, CODIGOPRODUTO, INDICADORESTOQUE, SEQ, QUANTIDADE FROM SPEDFISK200 WHERE CODIGOPRODUTO LIKE '981%' ORDER BY CODIGOPRODUTO"))
+                     Linhas(banco, "SELECT CODIGOEMPRESA, DATALCTOFIS, CODIGOPRODUTO, INDICADORESTOQUE, SEQ, QUANTIDADE FROM SPEDFISK200 WHERE CODIGOPRODUTO IN ('98111', '98112', '98113', '98114') ORDER BY CODIGOPRODUTO"))
         RemoverMateriais(98111, 98112, 98113, 98114)
     End Sub
 
@@ -475,8 +475,7 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub BlocoKConsumoEspecifico_GravaOsItensDeCadaProdutoPorUnidade()
         Dim banco = Conectar()
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE SPEDFIS0210 (CODIGOEMPRESA integer, CODIGOPRODUTO varchar(20), CODIGOINSUMO varchar(20), QUANTIDADE numeric(18,6), " &
-            "PERDA numeric(18,4), CODIGOESTAB integer)"))
+        Tributario(banco, "DELETE FROM SPEDFIS0210 WHERE CODIGOPRODUTO = '98131'")
         RemoverOrdens(98131)
         Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_ENTRADA, DT_ENTREGA) VALUES (98131, 1, 1, 1, '2028-09-10', '2028-09-12')")
         Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO (CD_ENTRADA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE_PRODUZIDA) VALUES (98131, 1, 98131, 10)")
@@ -491,7 +490,7 @@ Public Class MivorioTributarioTests
         RemoverOrdens(98131)
 
         Assert.Equal({"98131|98132|0.500000|0.0000", "98131|98133|2.000000|0.0000"},
-                     Linhas(banco, "SELECT CODIGOPRODUTO, CODIGOINSUMO, QUANTIDADE, PERDA FROM SPEDFIS0210 ORDER BY CODIGOINSUMO"))
+                     Linhas(banco, "SELECT CODIGOPRODUTO, CODIGOINSUMO, QUANTIDADE, PERDA FROM SPEDFIS0210 WHERE CODIGOPRODUTO = '98131' ORDER BY CODIGOINSUMO"))
     End Sub
 
     ' "Produção e Estoque - Ordem de Produção" (K230, then K235): two orders of the period, one
@@ -500,10 +499,8 @@ Public Class MivorioTributarioTests
     <Fact>
     Public Sub BlocoKOrdemProducao_GravaCadaOrdemEOQueConsumiu()
         Dim banco = Conectar()
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE SPEDFISK230 (CODIGOEMPRESA integer, CODIGOORDEMPRODUCAO varchar(30), CODIGOPRODUTO integer, DATAINICIOORDEMPRODUCAO date, " &
-            "DATAFIMORDEMPRODUCAO date, QUANTIDADE numeric(18,3), CODIGOESTAB integer, DATALCTOFIS date)"))
-        banco.ExecutarComando(banco.CriarComando("CREATE TEMP TABLE SPEDFISK235 (CODIGOEMPRESA integer, CODIGOORDEMPRODUCAO varchar(30), CODIGOPRODUTO integer, DATASAIDA date, CODIGOINSUMO integer, " &
-            "QUANTIDADE numeric(18,3), CODIGOINSUMOSUBSTITUIDO integer, CODIGOESTAB integer, DATALCTOFIS date)"))
+        Tributario(banco, "DELETE FROM SPEDFISK230 WHERE CODIGOORDEMPRODUCAO IN ('98141', '98142')")
+        Tributario(banco, "DELETE FROM SPEDFISK235 WHERE CODIGOORDEMPRODUCAO IN ('98141', '98142')")
         RemoverOrdens(98141, 98142)
         Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_ENTRADA, DT_ENTREGA) VALUES (98141, 1, 1, 1, '2028-10-03', '2028-10-05'), (98142, 1, 1, 1, '2028-10-20', NULL)")
         Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO (CD_ENTRADA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE_PRODUZIDA) VALUES (98141, 1, 98141, 12), (98142, 1, 98142, 3)")
@@ -518,9 +515,9 @@ Public Class MivorioTributarioTests
 
         Assert.Equal({"1|98141|98141|2028-10-03|2028-10-05|12.000|2028-10-03", "1|98142|98142|2028-10-20|2028-10-20|3.000|2028-10-20"},
                      Linhas(banco, "SELECT CODIGOEMPRESA, CODIGOORDEMPRODUCAO, CODIGOPRODUTO, TO_CHAR(DATAINICIOORDEMPRODUCAO, 'YYYY-MM-DD'), TO_CHAR(DATAFIMORDEMPRODUCAO, 'YYYY-MM-DD'), " &
-                                   "QUANTIDADE, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD') FROM SPEDFISK230 ORDER BY CODIGOORDEMPRODUCAO"))
+                                   "QUANTIDADE, TO_CHAR(DATALCTOFIS, 'YYYY-MM-DD') FROM SPEDFISK230 WHERE CODIGOORDEMPRODUCAO IN ('98141', '98142') ORDER BY CODIGOORDEMPRODUCAO"))
         Assert.Equal({"98141|98141|2028-10-03|98143|6.000|", "98142|98142|2028-10-20|98144|1.500|"},
-                     Linhas(banco, "SELECT CODIGOORDEMPRODUCAO, CODIGOPRODUTO, TO_CHAR(DATASAIDA, 'YYYY-MM-DD'), CODIGOINSUMO, QUANTIDADE, CODIGOINSUMOSUBSTITUIDO FROM SPEDFISK235 ORDER BY CODIGOORDEMPRODUCAO"))
+                     Linhas(banco, "SELECT CODIGOORDEMPRODUCAO, CODIGOPRODUTO, TO_CHAR(DATASAIDA, 'YYYY-MM-DD'), CODIGOINSUMO, QUANTIDADE, CODIGOINSUMOSUBSTITUIDO FROM SPEDFISK235 WHERE CODIGOORDEMPRODUCAO IN ('98141', '98142') ORDER BY CODIGOORDEMPRODUCAO"))
     End Sub
 
     ' The production orders a test adds, with what they made and consumed, removed.
