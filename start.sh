@@ -21,6 +21,8 @@ cp db/conexao.xml db/configuracao_inicial.xml db/config_pdv.xml db/ConfigECF.txt
 if [ "$1" = config ]; then sed -i 's|<modelo>[0-9]*</modelo>|<modelo>1</modelo>|' "$out/config_pdv.xml"; fi
 port=$(stubs/ecf-printer/start.sh /tmp/ecf-printer)
 echo "<PririroFiscal><Configuracao><Porta>$port</Porta></Configuracao></PririroFiscal>" > "$out/PririroFiscal.xml"
+# 004's agrochemical screens send to the CIDASC/SIGA servers: their stand-in, at app.config's UrlApiCidasc/UrlApiSiga.
+if [ "$1" = modulos ]; then stubs/cidasc/start.sh /tmp/cidasc >/dev/null; fi
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &
   export DISPLAY=:99

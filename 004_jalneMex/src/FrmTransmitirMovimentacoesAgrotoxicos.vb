@@ -35,7 +35,7 @@ Public Class FrmTransmitirMovimentacoesAgrotoxicos
         dgvMovimentacoes.Columns("CodigoFilial").Width = 80
         dgvMovimentacoes.Columns("TipoOperacao").Width = 100
         dgvMovimentacoes.Columns("Operacao").Width = 80
-        dgvMovimentacoes.Columns("NotaFiscaL").Width = 150
+        dgvMovimentacoes.Columns("NotaFiscal").Width = 150
         dgvMovimentacoes.Columns("DataOperacao").Width = 120
         dgvMovimentacoes.Columns("QuantidadeMovimentada").Width = 80
     End Sub
