@@ -790,13 +790,14 @@ WHERE EXISTS (SELECT 1 FROM TBL_NOTAS_FATURAMENTO_SERVICOS s WHERE s.CD_LANCAMEN
 
 CREATE VIEW SEL_EXPORTAR_LIVRO_ISS_FATURAMENTO_SERVICOS AS
 SELECT d.CD_LANCAMENTO, d.CD_EMPRESA, d.CD_FILIAL, d.CD_CIDADE_ENTIDADE, d.CD_CIDADE_SERVICO, d.DT_EMISSAO, d.NR_CPFCNPJ_FILIAL,
-  d.NR_CPFCNPJ_ENTIDADE, d.NR_DOCUMENTO, COALESCE(m.CD_LISTA_SERVICO::varchar, n.DS_CODIGO_LISTA) AS DS_CODIGO_LISTA,
+  d.NR_CPFCNPJ_ENTIDADE, d.NR_DOCUMENTO, COALESCE(l.DS_CODIGO_LISTA, n.DS_CODIGO_LISTA) AS DS_CODIGO_LISTA,
   ROUND(COALESCE(s.VL_TOTAL, 0), 2) AS VL_TOTAL, ROUND(COALESCE(s.AL_ISS, 0), 2) AS AL_ISS, d.CD_RAIS_ENTIDADE,
   d.CD_RAIS_SIAFI_ENTIDADE, NULL::varchar AS NR_CNAE
 FROM SEL_EXPORTAR_LIVRO_ISS_FATURAMENTO d
 JOIN TBL_NOTAS_FATURAMENTO n ON n.CD_LANCAMENTO = d.CD_LANCAMENTO
 JOIN TBL_NOTAS_FATURAMENTO_SERVICOS s ON s.CD_LANCAMENTO = d.CD_LANCAMENTO
-LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = s.CD_SERVICO;
+LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = s.CD_SERVICO
+LEFT JOIN TBL_SERVICOS_LISTA_SERVICOS l ON l.CD_LISTA = m.CD_LISTA_SERVICO;
 
 -- frm_Exportar_SERASA's Relato: each receivable instalment of a customer with its issue, due and
 -- payment dates (one row per payment).
@@ -850,12 +851,12 @@ LEFT JOIN TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p ON p.CD_LANCAMENTO = o.CD_L
 -- and document, the title's agreement (bank, agency and account with their digits after the "-",
 -- carteira) and the bank's name, the company as assignor, the customer as drawee, and the nosso
 -- número and typeable line the slip was printed with (TMP_BOLETOS, where Gerar_Boleto_Bancario
--- keeps them). No table holds a slip's instructions, species, acceptance, discount, fine or
+-- keeps them; the line's digits, without the slip's dots and spaces). No table holds a slip's instructions, species, acceptance, discount, fine or
 -- interest: the texts come as '' and the rates as 0.
 CREATE VIEW SEL_FINANCEIRO_PEFIN_OCORRENCIAS_BOLETO AS
 SELECT o.CD_PEFIN, o.CD_EMPRESA, o.CD_FILIAL, o.DT_OCORRENCIA AS DT_CADASTRO, o.DT_OCORRENCIA, o.VL_OCORRENCIA,
   c.NR_BANCO, ''::varchar AS NR_BANCO_DV, COALESCE(bk.DS_BANCO, '') AS DS_BANCO,
-  COALESCE(b.NR_CABNUMERICO, '') AS NR_LINHA_DIGITAVEL, ''::varchar AS DS_INSTRUCOES_PRIMEIRA,
+  regexp_replace(COALESCE(b.NR_CABNUMERICO, ''), '[^0-9]', '', 'g') AS NR_LINHA_DIGITAVEL, ''::varchar AS DS_INSTRUCOES_PRIMEIRA,
   ''::varchar AS DS_INSTRUCOES_SEGUNDA, ''::varchar AS DS_INSTRUCOES_TERCEIRA,
   COALESCE(ec.NR_CPFCNPJ, '') AS NR_CPFCNPJ_CEDENTE, ec.DS_ENTIDADE AS DS_NOME_CEDENTE,
   split_part(COALESCE(c.NR_AGENCIA, ''), '-', 1) AS NR_AGENCIA, split_part(COALESCE(c.NR_AGENCIA, ''), '-', 2) AS NR_AGENCIA_DV,

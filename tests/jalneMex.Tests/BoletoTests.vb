@@ -125,7 +125,8 @@ Public Class SerasaTests
     ' the branch's contact and the next file number, a record each with the debtor, value and
     ' contract, and the trailer; the debts and the settings are marked with that number. The second
     ' debt's notice carries its slip: a slip record follows it with the bank, the typeable line, the
-    ' assignor, agency and account, due date, document and nosso número the slip was printed with.
+    ' assignor, agency and account, due date, document and nosso número the slip was printed with
+    ' (the typeable line's 47 digits, kept with the slip's dots and spaces).
     <Fact>
     Public Sub Pefin_GravaCadaInclusaoEMarcaARemessa()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
@@ -148,7 +149,7 @@ Public Class SerasaTests
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, DS_ENDERECO, DS_BAIRRO, NR_CEP, CD_CIDADE, NR_DDD, NR_TELEFONE) VALUES (?, 'DEVEDORA 97 LTDA', '33.444.555/0001-81', 'RUA 97', 'CENTRO', '01002-000', 3550308, '11', '3333-4444')", 9791)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_CONTA_CORRENTE_BACEN (NR_BANCO, DS_BANCO) VALUES ('756', 'SICOOB')")
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_BOLETOS_CONVENIOS (CD_CONVENIO, NR_BANCO, NR_AGENCIA, NR_CONTA_CORRENTE, NR_CARTEIRA) VALUES (?, 756, '3069-1', '12345-6', '9')", 97)
-        Executar("INSERT INTO DBO.TMP_BOLETOS (CD_USUARIO, CD_CONVENIO, CD_LANCAMENTO, NR_PARCELA, NR_NOSSO_NUMERO, NR_NOSSO_NUMERO_DV, NR_CABNUMERICO) VALUES (1, 97, ?, 2, 97912, '4', '75691306900123456789012345678901234567890123456')", 9791)
+        Executar("INSERT INTO DBO.TMP_BOLETOS (CD_USUARIO, CD_CONVENIO, CD_LANCAMENTO, NR_PARCELA, NR_NOSSO_NUMERO, NR_NOSSO_NUMERO_DV, NR_CABNUMERICO) VALUES (1, 97, ?, 2, 97912, '4', '75691.30690 01234.567890 12345.678901 2 34567890123456')", 9791)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_CONVENIO, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS) VALUES (?, 1, 1, 9791, 97, '2025-09-01', 979, 2)", 9791)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (?, 1, '2025-10-01', 150.25), (?, 2, '2025-10-15', 80.5)", 9791, 9791)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_PEFIN_CONFIGURACOES (CD_EMPRESA, CD_FILIAL, NR_SEQUENCIAL, NUMERO_DIAS_VENCIMENTO_TITULO, DS_NOME_CONTATO, DS_RAMAL_CONTATO, DS_LOGON) VALUES (1, 1, 4, 5, 'MARIA', '12', 'LOG97')")

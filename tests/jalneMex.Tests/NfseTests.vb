@@ -162,7 +162,8 @@ Public Class LivroIssTests
     ' date and total, and a service record each with its list code, value, city and rate, under the
     ' city hall's and the branch's records; in the IPM book, a master record (10) each with number,
     ' period, branch, taker, date and total, a service record (20) each with list code, rate, value
-    ' and city, and a taker record (30) each.
+    ' and city, and a taker record (30) each. The second note's service is a material of the LC 116
+    ' list's item 14.01, whose code the books write instead of the note's.
     <Fact>
     Public Sub BethaEIpm_GravamCadaNotaDeServicoESeuServico()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
@@ -173,11 +174,15 @@ Public Class LivroIssTests
         Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
+        Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = ?", 9761)
+        Executar("DELETE FROM DBO.TBL_SERVICOS_LISTA_SERVICOS WHERE CD_LISTA = ?", 9761)
+        Executar("INSERT INTO DBO.TBL_SERVICOS_LISTA_SERVICOS (CD_LISTA, DS_CODIGO_LISTA) VALUES (?, '14.01')", 9761)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_LISTA_SERVICO) VALUES (?, 'AUDITORIA', ?)", 9761, 9761)
         Executar("UPDATE DBO.TBL_ENDERECO_CIDADES SET NR_CPFCNPJ_PREFEITURA = '12.345.678/0001-95' WHERE CD_CIDADE = 3550308")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, NR_SERIE_NF, VL_TOTAL, CD_MUNICIPIO_SERVICO) " &
                  "VALUES (?, 1, 1, 4, 2, '2025-10-15', 9761, 1, 100, 3550308), (?, 1, 1, 4, 2, '2025-10-20', 9762, 1, 250.5, 3550308)", 9761, 9762)
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_SERVICOS (CD_LANCAMENTO, CD_ITEM, DS_SERVICO, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, AL_ISS) " &
-                 "VALUES (?, 1, 'CONSULTORIA', 1, 100, 100, 5), (?, 1, 'AUDITORIA', 1, 250.5, 250.5, 2)", 9761, 9762)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_SERVICOS (CD_LANCAMENTO, CD_ITEM, CD_SERVICO, DS_SERVICO, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, AL_ISS) " &
+                 "VALUES (?, 1, NULL, 'CONSULTORIA', 1, 100, 100, 5), (?, 1, 9761, 'AUDITORIA', 1, 250.5, 250.5, 2)", 9761, 9762)
         Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET DS_CODIGO_LISTA = '1701' WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_livro_iss")
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
@@ -199,12 +204,14 @@ Public Class LivroIssTests
         End Using
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9761, 9762)
+        Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = ?", 9761)
+        Executar("DELETE FROM DBO.TBL_SERVICOS_LISTA_SERVICOS WHERE CD_LISTA = ?", 9761)
         Executar("UPDATE DBO.TBL_ENDERECO_CIDADES SET NR_CPFCNPJ_PREFEITURA = NULL WHERE CD_CIDADE = 3550308")
 
         Dim tomador = "22333444000105" & "ESCRITORIO CONTABIL PADRAO".PadRight(50) & "1     "
         Assert.Equal({"012345678000195001", "1P111222333000181" & "MATRIZ".PadRight(50) & "0110202531102025",
                       "2" & tomador & "000009761" & Space(9) & "15102025NN000000000010000D3550308 ", "31701   00000000001000035503080005",
-                      "2" & tomador & "000009762" & Space(9) & "20102025NN000000000025050D3550308 ", "31701   00000000002505035503080002"},
+                      "2" & tomador & "000009762" & Space(9) & "20102025NN000000000025050D3550308 ", "314.01  00000000002505035503080002"},
                      File.ReadAllLines(Path.Combine(pasta, "Livro_ISS_Betha.txt")))
         Dim prestadorTomador = "10/2025;J;11222333000181;J;22333444000105;"
         Dim tomadorIpm = "30;J;22333444000105;" & "ESCRITORIO CONTABIL PADRAO".PadRight(40) & ";" & "RUA DIREITA".PadRight(40) & ";10    ;" & Space(20) & ";" & "SE".PadRight(20) & ";" &
@@ -212,7 +219,7 @@ Public Class LivroIssTests
         Assert.Equal({"10;1;1;000000000009761   ;" & prestadorTomador & "15/10/2025;000000000000010000;E;" & Space(100),
                       "10;1;1;000000000009762   ;" & prestadorTomador & "20/10/2025;000000000000025050;E;" & Space(100),
                       "20;1;1;000000000009761   ;" & prestadorTomador & "0001701;000005 ;000000000000010000;" & Space(18) & ";" & Space(18) & ";3550308;  ",
-                      "20;1;1;000000000009762   ;" & prestadorTomador & "0001701;000002 ;000000000000025050;" & Space(18) & ";" & Space(18) & ";3550308;  ",
+                      "20;1;1;000000000009762   ;" & prestadorTomador & "0001401;000002 ;000000000000025050;" & Space(18) & ";" & Space(18) & ";3550308;  ",
                       tomadorIpm, tomadorIpm},
                      File.ReadAllLines(Path.Combine(pasta, "Livro_ISS_IPM.txt")))
     End Sub
