@@ -82,15 +82,14 @@ Public Class ExportacaoNfseRioDeJaneiro
         textoDetalheTipo20.Append("1")                                                                                          '(Constante)
         textoDetalheTipo20.Append(If(cnpjCliente.Length = 14, 2, 1))                                                            '(Tipo de Documento Fiscal do TOMADOR (1 = CPF, 2 = CNPJ))
         textoDetalheTipo20.Append(cnpjCliente.PadLeft(14, "0"))                                                                 '(Numero de Documento Fiscal do TOMADOR (CPF ou CNPJ))
-        ' IIf evaluates both arguments, so Replace is called on InscricaoMunicipalCliente even
-        ' when the check fails. In that case the field is 15 spaces.
-        textoDetalheTipo20.Append(IIf(ValidarMunicipioRJ(objDetalhe.CodigoLancamento), objDetalhe.InscricaoMunicipalCliente.Replace(".", ""), "").ToString.PadLeft(15, " "))        '(Inscricao municipal do TOMADOR)
+        ' A taker outside Rio de Janeiro, or one without municipal registration, gets 15 spaces.
+        textoDetalheTipo20.Append(IIf(ValidarMunicipioRJ(objDetalhe.CodigoLancamento), If(objDetalhe.InscricaoMunicipalCliente, "").Replace(".", ""), "").ToString.PadLeft(15, " "))        '(Inscricao municipal do TOMADOR)
         textoDetalheTipo20.Append(objDetalhe.InscricaoEstadual.ToString.Replace(".", "").Replace("-", "").PadLeft(15, " "))     '(Inscricao Estadual do TOMADOR)
         textoDetalheTipo20.Append(objDetalhe.DescricaoRazaoSocialCliente.ToString.PadRight(115, " "))                           '(Razao Social do TOMADOR)
         textoDetalheTipo20.Append("Rua")                                                                                        '(Tipo Logradouro do TOMADOR)
         textoDetalheTipo20.Append(Funcoes.RemoveAcentosECaracteresEspeciais(objDetalhe.EnderecoCliente.ToString.Replace(".", " ").Replace("-", " ")).PadRight(125, " "))        '(Endereco do TOMADOR)
         textoDetalheTipo20.Append(objDetalhe.EnderecoNumeroCliente.ToString.PadRight(10, " "))                                  '(Numero do TOMADOR)
-        textoDetalheTipo20.Append(Funcoes.RemoveAcentosECaracteresEspeciais(objDetalhe.EnderecoComplementoCliente.ToString.Replace(".", " ").Replace("-", " ")).PadRight(60, " "))    '(Complemento do TOMADOR)
+        textoDetalheTipo20.Append(Funcoes.RemoveAcentosECaracteresEspeciais(If(objDetalhe.EnderecoComplementoCliente, "").Replace(".", " ").Replace("-", " ")).PadRight(60, " "))    '(Complemento do TOMADOR)
         textoDetalheTipo20.Append(objDetalhe.BairroCliente.ToString.PadRight(72, " "))                                          '(Bairro do TOMADOR)
         textoDetalheTipo20.Append(objDetalhe.CidadeCliente.ToString.PadRight(50, " "))                                          '(Cidade do TOMADOR)
         textoDetalheTipo20.Append(objDetalhe.UF.ToString.PadRight(2, " "))                                                      '(UF do TOMADOR)

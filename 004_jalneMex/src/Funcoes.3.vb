@@ -249,7 +249,7 @@ Partial Public Module Funcoes
 
     Public Function RemoveAcentosECaracteresEspeciais(ByVal Palavra As String) As String
         Try
-            Dim Temp As String = Nothing
+            Dim Temp As String = ""
             Dim From As String = "áàãâäéèêëíìîïóòõôöúùûüçñÁÀÃÂÄÉÈÊËÍÌÎÏÓÒÕÖÔÚÙÛÜÇÑ#@!*%$/+=()¨><:;?§ªº°"
             Dim To1 As String = "aaaaaeeeeiiiiooooouuuucnAAAAAEEEEIIIIOOOOOUUUUCN                     "
             Dim i As Integer
