@@ -305,6 +305,48 @@ Public Class ConexaoTests
         End Try
     End Sub
 
+    ' LANÇAMENTOS DIÁRIOS: a customer line (A) of a document no entity has registers the customer
+    ' and gives it an account of company 1's customer range and classification; its entry line (C)
+    ' is stored on the cash account with its value and date.
+    <Fact>
+    Public Sub ImportarLancamentosDiarios_ClienteNovo_GravaContaContabilELancamento()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_Dados", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO = ?", 973201)
+                         Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE NR_CPFCNPJ = ?", "97.320.320/0001-00")
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ = ?", "97.320.320/0001-00")
+                     End Sub
+        limpar()
+        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_lancamentos_diarios.txt")
+        IO.File.WriteAllLines(arquivo, {"A|CLIENTE LD 9732|LD 9732|97320320000100|01001000|3550308|RUA LD|12||CENTRO|ISENTO||11|33334444|ld@x.com",
+                                        "C|97320320000100|1|1|20261110|20261110|150,75||1||973201|ENTRADA LD"})
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 5
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("IMPORTAÇÃO REALIZADA COM SUCESSO!", mensagens.Textos.Last())
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim conta = Variaveis.CnBanco.Execute("SELECT CD_CONTA, DS_CLASSIFICACAO, DS_CONTA FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE NR_CPFCNPJ = '97.320.320/0001-00' AND CD_EMPRESA = 1 AND X_ATRIBUTO = 1")
+            Assert.InRange(CLng(conta.Fields("CD_CONTA").Value), 1001L, 1999L)
+            Assert.Equal("1.1.03", CStr(conta.Fields("DS_CLASSIFICACAO").Value))
+            Assert.Equal("CLIENTE LD 9732", CStr(conta.Fields("DS_CONTA").Value))
+            Dim lancamento = Variaveis.CnBanco.Execute("SELECT L.CD_CONTA_CORRENTE, L.VL_ENTRADA, L.DT_LANCAMENTO, E.DS_ENTIDADE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS L " &
+                                                       "INNER JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = L.CD_ENTIDADE WHERE L.NR_DOCUMENTO = 973201")
+            Assert.Equal(1, CInt(lancamento.Fields("CD_CONTA_CORRENTE").Value))
+            Assert.Equal(150.75D, CDec(lancamento.Fields("VL_ENTRADA").Value))
+            Assert.Equal(#11/10/2026#, CDate(lancamento.Fields("DT_LANCAMENTO").Value))
+            Assert.Equal("CLIENTE LD 9732", CStr(lancamento.Fields("DS_ENTIDADE").Value))
+        Finally
+            limpar()
+        End Try
+    End Sub
+
     ' The COTEPE file imported by orders: its receipt (E14, with its payment E21) becomes an order of
     ' the receipt's number with its item (E15); with the orders' settings asking for it, the order
     ' becomes a requisition, which, by the requisitions' setting 3, holds the components of the item's
