@@ -2974,6 +2974,7 @@ CREATE TABLE TBL_PDV (
   X_ACRESCIMO boolean,
   X_CUPOM_CONTINGENCIA boolean DEFAULT false,
   X_DESCONTO boolean,
+  X_GERADO_MULTIPLO boolean,
   X_INFORMOU_CPFCNPJ_CUPOM boolean,
   X_SERVICO boolean
 );

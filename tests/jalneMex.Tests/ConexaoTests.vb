@@ -347,6 +347,77 @@ Public Class ConexaoTests
         End Try
     End Sub
 
+    ' The COTEPE file of type 0 (PDV/Cupons) of the seed's printer (EMULADOR): its reduction Z (E12,
+    ' with its rate E13) is stored, each receipt (E14, with its payment E21) becomes a coupon of that
+    ' reduction for the customer of its CNPJ, each with its item (E15).
+    <Fact>
+    Public Sub ImportarArquivoCotepePdvCupons_GravaReducaoZCuponsEItens()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_Arquivo_MFD_PDV_Cotepe", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Dim limpar = Sub()
+                         For Each tabela In {"TBL_PDV_ITENS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS"}
+                             Executar("DELETE FROM DBO." & tabela & " WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE CD_CLIENTE = ?)", 9320)
+                         Next
+                         Executar("DELETE FROM DBO.TBL_PDV WHERE CD_CLIENTE = ?", 9320)
+                         Executar("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = 'EMULADOR' AND NR_COO IN ('932001', '932002')")
+                         Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE NR_CONTADOR_REDUCAO_Z = ?)", 932)
+                         Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE NR_CONTADOR_REDUCAO_Z = ?", 932)
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9320)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, CD_CIDADE, X_ATIVO, X_CLIENTE) VALUES (?, 'CLIENTE COTEPE', '93.200.932/0001-00', 3550308, 1, 1)", 9320)
+        IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp"))
+        Dim pasta = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_cotepe_pdv")
+        If IO.Directory.Exists(pasta) Then IO.Directory.Delete(pasta, True)
+        IO.Directory.CreateDirectory(pasta)
+        Dim registro = Function(tipo As String, campos As Object()) Colunas(tipo, {4, "EMULADOR".PadRight(20)}.Concat(campos).ToArray())
+        Dim cupom = Function(coo As String, total As String) registro("E14", {47, "000" & coo.Substring(3), 53, coo, 59, "20261113", 109, total, 123, "N", 138, "CLIENTE COTEPE".PadRight(40), 178, "93200932000100"})
+        Dim item = Function(coo As String, total As String) registro("E15", {47, coo, 59, "001", 62, "1             ", 76, "PRODUTO".PadRight(100), 176, "0001000", 183, "UN ", 186, total.Substring(6),
+                                                                            210, total, 224, "01T1800", 231, "N", 266, "3", 267, "2"})
+        IO.File.WriteAllLines(IO.Path.Combine(pasta, "cotepe.txt"), {
+            registro("E01", {}),
+            registro("E11", {63, "000001"}),
+            registro("E12", {47, "000932", 53, "932003", 59, "000001", 65, "20261113", 73, "20261113", 81, "220000", 87, "00000000003000"}),
+            registro("E13", {53, "01T1800", 60, "0000000003000"}),
+            cupom("932001", "00000000001000"), cupom("932002", "00000000002000"),
+            item("932001", "00000000001000"), item("932002", "00000000002000"),
+            registro("E18", {53, "DINHEIRO".PadRight(15)}),
+            registro("E21", {47, "932001", 65, "DINHEIRO".PadRight(15), 80, "0000000001000", 93, "N"}),
+            registro("E21", {47, "932002", 65, "DINHEIRO".PadRight(15), 80, "0000000002000", 93, "N"})})
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                For Each caixa In {"txt_SubGrupo", "txt_Tipo_Item", "txt_Natureza", "txt_Natureza_ST"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Dim nos = Campo(Of TreeView)(tela, "TreeView").Nodes.Cast(Of TreeNode)().Select(Function(no) no.Text).ToList()
+                Assert.True(nos.Any(Function(no) no.StartsWith("Arquivo Importado: ")), String.Join(" | ", nos.Concat(mensagens.Textos)))
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim cupons = Variaveis.CnBanco.Execute("SELECT P.NR_CUPOM_FISCAL, P.VL_TOTAL_CUPOM, P.CD_STATUS, I.CD_MATERIAL, I.NR_QUANTIDADE, I.VL_TOTAL, Z.VL_TOTAL_BRUTO FROM DBO.TBL_PDV P " &
+                                                   "INNER JOIN DBO.TBL_PDV_ITENS I ON I.CD_PDV = P.CD_PDV INNER JOIN DBO.TBL_PDV_REDUCAO_Z Z ON Z.CD_LANCAMENTO = P.CD_REDUCAO_Z " &
+                                                   "WHERE P.CD_CLIENTE = 9320 ORDER BY P.NR_CUPOM_FISCAL")
+            For Each esperado In {New With {.Coo = 932001, .Total = 10D}, New With {.Coo = 932002, .Total = 20D}}
+                Assert.False(cupons.EOF)
+                Assert.Equal(esperado.Coo, CInt(cupons.Fields("NR_CUPOM_FISCAL").Value))
+                Assert.Equal(esperado.Total, CDec(cupons.Fields("VL_TOTAL_CUPOM").Value))
+                Assert.Equal(2, CInt(cupons.Fields("CD_STATUS").Value))
+                Assert.Equal(1, CInt(cupons.Fields("CD_MATERIAL").Value))
+                Assert.Equal(1D, CDec(cupons.Fields("NR_QUANTIDADE").Value))
+                Assert.Equal(esperado.Total, CDec(cupons.Fields("VL_TOTAL").Value))
+                Assert.Equal(30D, CDec(cupons.Fields("VL_TOTAL_BRUTO").Value))
+                cupons.MoveNext()
+            Next
+            Assert.True(cupons.EOF)
+        Finally
+            limpar()
+        End Try
+    End Sub
+
     ' The COTEPE file imported by orders: its receipt (E14, with its payment E21) becomes an order of
     ' the receipt's number with its item (E15); with the orders' settings asking for it, the order
     ' becomes a requisition, which, by the requisitions' setting 3, holds the components of the item's
