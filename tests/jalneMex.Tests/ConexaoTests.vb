@@ -388,8 +388,9 @@ Public Class ConexaoTests
             Using mensagens As New FechaMensagens
                 sessao.Conectar()
                 Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
-                For Each caixa In {"txt_SubGrupo", "txt_Tipo_Item", "txt_Natureza", "txt_Natureza_ST"}
-                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                ' The seed's subgroup, item type and nature that calculates no taxes.
+                For Each caixa In {"txt_SubGrupo=1", "txt_Tipo_Item=00", "txt_Natureza=2", "txt_Natureza_ST=2"}
+                    Campo(Of TextBox)(tela, caixa.Split("="c)(0)).Text = caixa.Split("="c)(1)
                 Next
                 Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
                 Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
