@@ -790,13 +790,15 @@ WHERE EXISTS (SELECT 1 FROM TBL_NOTAS_FATURAMENTO_SERVICOS s WHERE s.CD_LANCAMEN
 
 CREATE VIEW SEL_EXPORTAR_LIVRO_ISS_FATURAMENTO_SERVICOS AS
 SELECT d.CD_LANCAMENTO, d.CD_EMPRESA, d.CD_FILIAL, d.CD_CIDADE_ENTIDADE, d.CD_CIDADE_SERVICO, d.DT_EMISSAO, d.NR_CPFCNPJ_FILIAL,
-  d.NR_CPFCNPJ_ENTIDADE, d.NR_DOCUMENTO, COALESCE(m.CD_LISTA_SERVICO::varchar, n.DS_CODIGO_LISTA) AS DS_CODIGO_LISTA,
+  d.NR_CPFCNPJ_ENTIDADE, d.NR_DOCUMENTO, COALESCE(l.DS_CODIGO_LISTA, n.DS_CODIGO_LISTA) AS DS_CODIGO_LISTA,
   ROUND(COALESCE(s.VL_TOTAL, 0), 2) AS VL_TOTAL, ROUND(COALESCE(s.AL_ISS, 0), 2) AS AL_ISS, d.CD_RAIS_ENTIDADE,
   d.CD_RAIS_SIAFI_ENTIDADE, NULL::varchar AS NR_CNAE
 FROM SEL_EXPORTAR_LIVRO_ISS_FATURAMENTO d
 JOIN TBL_NOTAS_FATURAMENTO n ON n.CD_LANCAMENTO = d.CD_LANCAMENTO
 JOIN TBL_NOTAS_FATURAMENTO_SERVICOS s ON s.CD_LANCAMENTO = d.CD_LANCAMENTO
-LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = s.CD_SERVICO;
+LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = s.CD_SERVICO
+LEFT JOIN TBL_SERVICOS_LISTA_SERVICOS l ON l.CD_LISTA = m.CD_LISTA_SERVICO
+ORDER BY d.CD_LANCAMENTO, s.CD_ITEM; -- the books' order: the program's queries name none
 
 -- frm_Exportar_SERASA's Relato: each receivable instalment of a customer with its issue, due and
 -- payment dates (one row per payment).
@@ -844,18 +846,19 @@ SELECT o.*, o.DS_NATUREZA AS DS_ABREVIACAO_CURTA, COALESCE(p.DT_VENCIMENTO, o.DT
 FROM TBL_FINANCEIRO_PEFIN_OCORRENCIAS o
 JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = o.CD_ENTIDADE
 LEFT JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = e.CD_CIDADE
-LEFT JOIN TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p ON p.CD_LANCAMENTO = o.CD_LANCAMENTO AND p.NR_PARCELA = o.NR_PARCELA;
+LEFT JOIN TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p ON p.CD_LANCAMENTO = o.CD_LANCAMENTO AND p.NR_PARCELA = o.NR_PARCELA
+ORDER BY o.CD_PEFIN; -- the file's order: the program's query names none
 
 -- The slip a PEFIN notice carries (NR_TIPO_COMUNICADO 1): the debt's instalment with its due date
 -- and document, the title's agreement (bank, agency and account with their digits after the "-",
 -- carteira) and the bank's name, the company as assignor, the customer as drawee, and the nosso
 -- número and typeable line the slip was printed with (TMP_BOLETOS, where Gerar_Boleto_Bancario
--- keeps them). No table holds a slip's instructions, species, acceptance, discount, fine or
+-- keeps them; the line's digits, without the slip's dots and spaces). No table holds a slip's instructions, species, acceptance, discount, fine or
 -- interest: the texts come as '' and the rates as 0.
 CREATE VIEW SEL_FINANCEIRO_PEFIN_OCORRENCIAS_BOLETO AS
 SELECT o.CD_PEFIN, o.CD_EMPRESA, o.CD_FILIAL, o.DT_OCORRENCIA AS DT_CADASTRO, o.DT_OCORRENCIA, o.VL_OCORRENCIA,
   c.NR_BANCO, ''::varchar AS NR_BANCO_DV, COALESCE(bk.DS_BANCO, '') AS DS_BANCO,
-  COALESCE(b.NR_CABNUMERICO, '') AS NR_LINHA_DIGITAVEL, ''::varchar AS DS_INSTRUCOES_PRIMEIRA,
+  regexp_replace(COALESCE(b.NR_CABNUMERICO, ''), '[^0-9]', '', 'g') AS NR_LINHA_DIGITAVEL, ''::varchar AS DS_INSTRUCOES_PRIMEIRA,
   ''::varchar AS DS_INSTRUCOES_SEGUNDA, ''::varchar AS DS_INSTRUCOES_TERCEIRA,
   COALESCE(ec.NR_CPFCNPJ, '') AS NR_CPFCNPJ_CEDENTE, ec.DS_ENTIDADE AS DS_NOME_CEDENTE,
   split_part(COALESCE(c.NR_AGENCIA, ''), '-', 1) AS NR_AGENCIA, split_part(COALESCE(c.NR_AGENCIA, ''), '-', 2) AS NR_AGENCIA_DV,

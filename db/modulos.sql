@@ -155,3 +155,23 @@ LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = f.CD_MATERIAL_FICHA_TECNICA
 LEFT JOIN TBL_MATERIAIS_UNIDADE u ON u.CD_UNIDADE = m.CD_UNIDADE;
 -- An order's item holds no discount until one is given (the requisition copies both).
 ALTER TABLE TBL_PEDIDOS_ITENS ALTER COLUMN PR_DESCONTO SET DEFAULT 0, ALTER COLUMN VL_DESCONTO SET DEFAULT 0;
+
+-- Company 1's accounting-chart settings (issue 32): the classification and code range of the
+-- accounts the customers' and suppliers' registers give them, which frm_Importar_Dados and the
+-- customer windows read (TBL_CONTABIL_PLANO_CONTAS_CONFIGURACAO).
+INSERT INTO TBL_CONTABIL_PLANO_CONTAS_CONFIGURACAO (CD_EMPRESA, DS_CLASSIFICACAO_CLIENTE, CD_CONTA_CTB_CLIENTE_INICIAL, CD_CONTA_CTB_CLIENTE_FINAL,
+  DS_CLASSIFICACAO_EXTERIOR, DS_CLASSIFICACAO_FORNECEDOR, CD_CONTA_CTB_FORNECEDOR_INICIAL, CD_CONTA_CTB_FORNECEDOR_FINAL, DS_CLASSIFICACAO_FORNECEDOR_EXTERIOR)
+VALUES (1, '1.1.03', 1001, 1999, '1.1.04', '2.1.01', 2001, 2999, '2.1.02');
+
+-- The SPED's item types (TBL_MATERIAIS_TIPO_ITEM), which the imports' "Tipo Item" field looks up
+-- and the products they register take (issue 32).
+INSERT INTO TBL_MATERIAIS_TIPO_ITEM (CD_TIPOITEM, DS_TIPOITEM)
+VALUES ('00', 'MERCADORIA PARA REVENDA'), ('01', 'MATERIA-PRIMA'), ('02', 'EMBALAGEM'), ('03', 'PRODUTO EM PROCESSO'),
+       ('04', 'PRODUTO ACABADO'), ('05', 'SUBPRODUTO'), ('06', 'PRODUTO INTERMEDIARIO'), ('07', 'MATERIAL DE USO E CONSUMO'),
+       ('08', 'ATIVO IMOBILIZADO'), ('09', 'SERVICOS'), ('10', 'OUTROS INSUMOS'), ('99', 'OUTRAS')
+ON CONFLICT (CD_TIPOITEM) DO NOTHING;
+-- A nature of operation that calculates no taxes (X_DESABILITA_CALCULO_IMPOSTOS), the only kind the
+-- COTEPE import's "Natureza ICMS" and "Natureza ICMS ST" fields accept: the ECF's receipts carry
+-- their own taxes (issue 32).
+INSERT INTO TBL_CME (CD_CME, DS_CME, CD_EMPRESA, CD_CFOP_ECF, X_DESABILITA_CALCULO_IMPOSTOS, X_ATIVO, X_ESTOQUE, X_FATURAMENTO)
+VALUES (2, 'VENDA ECF IMPORTADA', 1, '5.102', true, true, true, true);
