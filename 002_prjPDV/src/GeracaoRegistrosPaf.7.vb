@@ -1,9 +1,67 @@
-Imports System.Reflection
+﻿Imports System.Reflection
 Imports nMivorio.Tools.Numero
 Imports prj_PDV.Repositorios
 Imports Mivorio.Empresarial.DBO
 
 Partial Public Class GeracaoRegistrosPaf
+
+    ''' <summary>R01: each fiscal printer (RetornarSqlPesquisaRegistroPAFR01), with the branch's CNPJ.</summary>
+    Private Sub Gerar_Registros_R01()
+        frm_Principal.lbl_Produto.Text = "Aguarde... Gerando Registros - R01."
+        frm_Principal.st_Status.Text = frm_Principal.lbl_Produto.Text
+        Try
+            For Each impressora In RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(RetornarSqlPesquisaRegistroPAFR01())
+                _arquivoPAF.Write("R01")
+                _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(impressora.NR_SERIE & ""), 1, 20)))
+                _arquivoPAF.Write(String.Format("{0,-1}", Mid(Ds_MFA_Adicional_ECF, 1, 1)))
+                _arquivoPAF.Write(String.Format("{0,-7}", Mid(Trim(impressora.DS_TIPO_ECF & ""), 1, 7)))
+                _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(impressora.DS_MODELO & ""), 1, 20)))
+                _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(impressora.DS_MODELO_ECF & ""), 1, 20)))
+                _arquivoPAF.Write(String.Format("{0,-10}", Mid(Trim(impressora.DS_VERSAO_SOFTWARE_BASICO_ECF & ""), 1, 10)))
+                _arquivoPAF.Write(If(IsDate(impressora.DT_VERSAO_SOFTWARE_BASICO_ECF), Format(CDate(impressora.DT_VERSAO_SOFTWARE_BASICO_ECF), "yyyyMMdd"), "00000000"))
+                _arquivoPAF.Write(If(IsDate(impressora.HR_VERSAO_SOFTWARE_BASICO_ECF), Format(CDate(impressora.HR_VERSAO_SOFTWARE_BASICO_ECF), "HHmmss"), "000000"))
+                _arquivoPAF.Write(Format(CDbl(If(IsNumeric(impressora.NR_CAIXA), impressora.NR_CAIXA, 0)), "000"))
+                _arquivoPAF.Write(String.Format("{0,-14}", Mid(Replace(Replace(Replace(_dadosFilial.NR_CPFCNPJ & "", ".", ""), "/", ""), "-", ""), 1, 14)))
+                _arquivoPAF.Write(vbNewLine)
+            Next
+        Catch ex As Exception
+            _arquivoPAF.Close()
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>R02: each Z reduction of the printer in the period (RetornarSqlPesquisaRegistroPAFR02).</summary>
+    Private Sub Gerar_Registros_R02()
+        frm_Principal.lbl_Produto.Text = "Aguarde... Gerando Registros - R02."
+        frm_Principal.st_Status.Text = frm_Principal.lbl_Produto.Text
+        Try
+            For Each reducao In RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(RetornarSqlPesquisaRegistroPAFR02())
+                Dim isImpressoraEvidenciada = _evidenciasECFs.Any(Function(x) x = _impressoraECF.Codigo) OrElse
+                                              _evidenciasReducaoZ.Any(Function(x) x = reducao.NR_CONTADOR_REDUCAO_Z)
+                _arquivoPAF.Write("R02")
+                _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Serie), 1, 20))
+                _arquivoPAF.Write(String.Format("{0,-1}", Trim(Ds_MFA_Adicional_ECF), 1, 1))
+                If isImpressoraEvidenciada Then
+                    _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
+                Else
+                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                End If
+                _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
+                _arquivoPAF.Write(Format(CDbl(If(IsNumeric(reducao.NR_CONTADOR_REDUCAO_Z), reducao.NR_CONTADOR_REDUCAO_Z, 0)), "000000"))
+                _arquivoPAF.Write(Format(CDbl(If(IsNumeric(reducao.NR_CONTADOR_ORDEM_OPERACAO), reducao.NR_CONTADOR_ORDEM_OPERACAO, 0)), "000000000"))
+                _arquivoPAF.Write(Format(CDbl(If(IsNumeric(reducao.NR_CONTADOR_REINICIO), reducao.NR_CONTADOR_REINICIO, 0)), "000000"))
+                _arquivoPAF.Write(Format(CDate(reducao.DT_MOVIMENTO), "yyyyMMdd"))
+                _arquivoPAF.Write(If(IsDate(reducao.DT_REDUCAO_Z), Format(CDate(reducao.DT_REDUCAO_Z), "yyyyMMdd"), "00000000"))
+                _arquivoPAF.Write(If(IsDate(reducao.HR_REDUCAO_Z), Format(CDate(reducao.HR_REDUCAO_Z), "HHmmss"), "000000"))
+                _arquivoPAF.Write(Replace(Format(CDbl(If(IsNumeric(reducao.VL_TOTAL_BRUTO), reducao.VL_TOTAL_BRUTO, 0)), "#000000000000.00"), ",", ""))
+                _arquivoPAF.Write("N")
+                _arquivoPAF.Write(vbNewLine)
+            Next
+        Catch ex As Exception
+            _arquivoPAF.Close()
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, "", Nothing)
+        End Try
+    End Sub
 
     Private Sub Gerar_Registros_R03()
         frm_Principal.lbl_Produto.Text = "Aguarde... Gerando Registros - R03."

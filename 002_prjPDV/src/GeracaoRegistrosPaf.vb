@@ -1,4 +1,4 @@
-Imports Mivorio.Empresarial.DBO
+﻿Imports Mivorio.Empresarial.DBO
 Imports Mivorio.Empresarial.Repositorio.Materiais
 Imports Mivorio.Empresarial.Entities.Materiais
 Imports System.IO
@@ -192,6 +192,8 @@ Partial Public Class GeracaoRegistrosPaf
                     Gerar_Registros_D3()
                     Gerar_Registros_D4()
                 End If
+                Gerar_Registros_R01()
+                Gerar_Registros_R02()
                 Gerar_Registros_R03()
                 Gerar_Registros_R04()
                 Gerar_Registros_R05()
@@ -313,11 +315,18 @@ Partial Public Class GeracaoRegistrosPaf
     Private Function RetornarSqlPesquisaRegistroPAFR05() As String
         Dim sql As New StringBuilder
         sql.AppendLine("SELECT I.*, I.VL_LIQUIDO + ISNULL(I.VL_ACRESCIMO_ITEM, 0) AS VALOR_TOTAL_LIQUIDO_ITEM, P.VL_ACRESCIMO, M.CD_TIPO_ITEM, ")
-        sql.AppendLine("       I.CD_ITEM AS CD_ITEM_ALIQUOTA_ICMS, I.CD_ITEM AS CD_ITEM_ALIQUOTA_ISS ")
+        sql.AppendLine("       ISNULL(" & RetornarSqlIndiceAliquotaReducaoZ("ICMS", "I.AL_ICMS") & ", I.CD_ITEM) AS CD_ITEM_ALIQUOTA_ICMS, ")
+        sql.AppendLine("       ISNULL(" & RetornarSqlIndiceAliquotaReducaoZ("ISSQN", "I.AL_ISS") & ", I.CD_ITEM) AS CD_ITEM_ALIQUOTA_ISS ")
         sql.AppendLine("FROM DBO.SEL_PDV_ITENS I INNER JOIN DBO.TBL_PDV P ON P.CD_PDV = I.CD_PDV LEFT JOIN DBO.TBL_MATERIAIS M ON M.CD_MATERIAL = I.CD_MATERIAL ")
         sql.AppendLine("WHERE I.CD_IMPRESSORA = " & _impressoraECF.Codigo & " AND I.NR_CUPOM_FISCAL IS NOT NULL AND " & Periodo("I.DT_LANCAMENTO"))
         sql.AppendLine("ORDER BY I.NR_CUPOM_FISCAL, I.CD_ITEM")
         Return sql.ToString()
+    End Function
+
+    ''' <summary>The printer's index of the item's rate, as the Z reduction of the item's day recorded it.</summary>
+    Private Function RetornarSqlIndiceAliquotaReducaoZ(ByVal Tributo As String, ByVal Aliquota As String) As String
+        Return "(SELECT MAX(CAST(A.NR_INDICE_ECF AS INT)) FROM DBO.TBL_PDV_REDUCAO_Z Z INNER JOIN DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_" & Tributo & " A ON A.CD_LANCAMENTO = Z.CD_LANCAMENTO " &
+               "WHERE Z.CD_IMPRESSORA = I.CD_IMPRESSORA AND CONVERT(DATE, Z.DT_MOVIMENTO) = CONVERT(DATE, I.DT_LANCAMENTO) AND A.NR_ALIQUOTA = " & Aliquota & ")"
     End Function
 
     ''' <summary>R06: the other documents the printer issued in the period (non-fiscal, management reports, ...).</summary>
@@ -332,7 +341,7 @@ Partial Public Class GeracaoRegistrosPaf
     ''' <summary>R07: the payments of the receipts and of the other documents of the period.</summary>
     Private Function RetornarSqlPesquisaRegistroPAFR07() As String
         Dim sql As New StringBuilder
-        sql.AppendLine("SELECT M.*, D.CD_STATUS, NULL AS CO_ORIGEM, NULL AS DS_ORIGEM, NULL AS NR_CCF, NULL AS NR_GNF ")
+        sql.AppendLine("SELECT M.*, D.CD_STATUS, NULL AS CO_ORIGEM, 'RV' AS DS_ORIGEM, D.NR_CONTADOR_CUPOM_FISCAL AS NR_CCF, NULL AS NR_GNF ")
         sql.AppendLine("FROM DBO.SEL_PDV_MEIOS_DE_PAGAMENTO M LEFT JOIN DBO.TBL_PDV D ON D.CD_PDV = M.CD_LANCAMENTO ")
         sql.AppendLine("WHERE M.CD_IMPRESSORA = " & _impressoraECF.Codigo & " AND " & Periodo("M.DT_LANCAMENTO"))
         sql.AppendLine("ORDER BY M.NR_DOCUMENTO")

@@ -1,4 +1,4 @@
-Imports System.Threading.Tasks
+﻿Imports System.Threading.Tasks
 
 Namespace Global.Mivorio.Empresarial.Entities
 
@@ -65,6 +65,28 @@ Public Class ReducaoZ
             valores.AddRange({prj_PDV.Variaveis.Codigo_Empresa, prj_PDV.Variaveis.Codigo_Filial, _codigoImpressora, prj_PDV.Variaveis.Nr_Fabricacao_ECF, prj_PDV.Variaveis.Codigo_Usuario, Now})
         End If
 
+        Executar(sql, valores.ToArray())
+        If _modeloImpressora <> prj_PDV.Variaveis.CdModeloECFPririro_MP2100 Then Exit Sub
+
+        ' The reduction's rates, one row per programmed rate of the printer's table, under the printer's index.
+        lancamento = Global.Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(
+            "SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = ? AND NR_CONTADOR_REDUCAO_Z = ?", _codigoImpressora, campos.Single(Function(c) c.Key = "NR_CONTADOR_REDUCAO_Z").Value)
+        Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS WHERE CD_LANCAMENTO = ?", lancamento)
+        Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN WHERE CD_LANCAMENTO = ?", lancamento)
+        Dim item As Integer = 0
+        For Each aliquota As Pririro.Fiscal.ECF.Informacoes.Aliquota In prj_PDV.Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao.TotalizadoresTributados
+            ' The table's unprogrammed places read as 0 %.
+            If aliquota.Valor = 0 AndAlso aliquota.ValorAcumulado = 0 Then Continue For
+            item += 1
+            Dim iss As Boolean = aliquota.Tipo = Pririro.Fiscal.ECF.Informacoes.Aliquota.TipoAliquota.ISS
+            Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_" & If(iss, "ISSQN", "ICMS") & " (CD_LANCAMENTO, CD_ITEM, NR_INDICE_ECF, NR_ALIQUOTA, " &
+                     If(iss, "VL_BASE_CALCULO, VL_ISSQN", "VL_BASE_ICMS, VL_ICMS") & ", NR_SERIE, CD_USUARIO, DT_CADASTRO) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?)",
+                     lancamento, item, Format(aliquota.Indice, "00"), aliquota.Valor, aliquota.ValorAcumulado, Math.Round(aliquota.ValorAcumulado * aliquota.Valor / 100, 2),
+                     prj_PDV.Variaveis.Nr_Fabricacao_ECF, prj_PDV.Variaveis.Codigo_Usuario, Now)
+        Next
+    End Sub
+
+    Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
         Dim cmd As New ADODB.Command
         cmd.ActiveConnection = prj_PDV.ConexaoBd.CnBanco
         cmd.CommandText = sql
@@ -77,14 +99,14 @@ Public Class ReducaoZ
     ' The last reduction as 001's ImpressoraFiscal reads it (model 1).
     Private Shared Function CamposImpressoraFiscal() As List(Of KeyValuePair(Of String, Object))
         Dim dados = prj_PDV.Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao
-        Dim colunas() As String = {"DT_MOVIMENTO", "DT_REDUCAO_Z", "NR_CONTADOR_REDUCAO_Z", "NR_CONTADOR_REINICIO",
+        Dim colunas() As String = {"DT_MOVIMENTO", "DT_REDUCAO_Z", "HR_REDUCAO_Z", "NR_CONTADOR_REDUCAO_Z", "NR_CONTADOR_REINICIO",
                                    "NR_CONTADOR_ORDEM_OPERACAO", "NR_DOCUMENTO_INICIAL", "NR_DOCUMENTO_FINAL", "NR_CONTADOR_CUPOM_FISCAL",
                                    "NR_CONTADOR_CUPOM_NAO_FISCAL", "NR_CONTADOR_RELATORIO_GERENCIAL", "NR_CONTADOR_FITA_DETALHE",
                                    "VL_TOTAL_BRUTO", "VL_TOTAL_GERAL", "VL_VENDA_LIQUIDA",
                                    "VL_ICMS_ACRESCIMO", "VL_ICMS_CANCELADO", "VL_ICMS_DESCONTO", "VL_ICMS_ISENTO", "VL_ICMS_NAO_INCIDENCIA", "VL_ICMS_SUBSTITUICAO_TRIBUTARIA",
                                    "VL_ISSQN_ACRESCIMO", "VL_ISSQN_CANCELADO", "VL_ISSQN_DESCONTO", "VL_ISSQN_ISENTO", "VL_ISSQN_NAO_ICIDENCIA", "VL_ISSQN_SUBSTITUICAO_TRIBUTARIA"}
         Dim valores() As Object = {
-            dados.DataMovimento, prj_PDV.Funcoes.Busca_DataHora_Servidor(1), dados.NumeroReducoes, dados.ContadorReinicioOperacao,
+            dados.DataMovimento, prj_PDV.Funcoes.Busca_DataHora_Servidor(1), prj_PDV.Variaveis.ImpressoraECF.Informacao.DataHoraUltimaReducao, dados.NumeroReducoes, dados.ContadorReinicioOperacao,
             dados.NumeroCupomReducao, dados.CupomInicial, dados.CupomFinal, dados.NumeroCuponsEmitidos,
             dados.NumeroOperacoesNaoFiscais, dados.NumeroRelatoriosGerenciais, dados.NumeroImpressoesFitaDetalhe,
             dados.VendaBruta, dados.GrandeTotal, dados.VendaBruta - dados.CancelamentoTotal - dados.DescontoTotal + dados.AcrescimoTotal,

@@ -95,7 +95,7 @@ Public Class EcfTests
 
     ' Leitura X and Redução Z from the Fiscal menu, as the operator gives them; the reductions the till
     ' recorded are read back and deleted.
-    Private Shared Sub LeituraXEReducaoZ(Principal As Form)
+    Private Shared Sub LeituraXEReducaoZ(Principal As Form, Optional Depois As Action = Nothing)
         ' The printer's previous reduction, of yesterday, as the till recorded it then (the vendor
         ' DLL's stand-in holds one, CRZ 1; the new printer of stubs/ecf-printer none: CRZ 0).
         Dim Anterior = If(Environment.GetEnvironmentVariable("ECF_TESTE").StartsWith("1|"), 0, 1)
@@ -115,6 +115,7 @@ Public Class EcfTests
                 Linhas.MoveNext()
             Loop
             Linhas.Close()
+            If Depois IsNot Nothing Then Depois()
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "'")
@@ -276,7 +277,7 @@ Public Class EcfTests
         Dim Aviso = Textos.Single(Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
         Dim Caminho = Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")
         Dim Registros = File.ReadAllLines(Caminho).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
-        Assert.Equal({"A2", "R03", "R04", "R05", "R06", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("A2"), 2, 3))).Distinct())
+        Assert.Equal({"A2", "R01", "R02", "R03", "R04", "R05", "R06", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("A2"), 2, 3))).Distinct())
         ' The reduction's totals as the printer kept them: 17,00 sold in substitution, 3,00 of
         ' discounts (item and subtotal), 20,00 cancelled (item 3 and the second receipt).
         Assert.Equal({"F1 0000000001700", "DT 0000000000300", "Can-T 0000000002000"}, Registros.Where(Function(l) l.StartsWith("R03") AndAlso CLng(l.Substring(59, 13)) > 0).Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
@@ -284,6 +285,70 @@ Public Class EcfTests
         Assert.Equal({"LX", "RZ"}, Registros.Where(Function(l) l.StartsWith("R06")).Select(Function(l) l.Substring(71, 2)))
         ' R04: the receipt sold, then the cancelled one (COO and cancelled flag).
         Assert.Equal({"000000001 N", "000000002 S"}, Registros.Where(Function(l) l.StartsWith("R04")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(128, 1)))
+    End Sub
+
+    ' The lines of the newest PAF-ECF file, each noted after Prefixo.
+    Private Shared Sub AnotarArquivoPaf(Prefixo As String)
+        Dim Arquivo = New DirectoryInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PafEcf")).GetFiles("*.txt").OrderBy(Function(f) f.LastWriteTimeUtc).Last()
+        For Each Linha In File.ReadAllLines(Arquivo.FullName)
+            Programa.Anotar(Prefixo & Linha.TrimStart(ChrW(&HFEFF)))
+        Next
+    End Sub
+
+    ' A day of two receipts on the printer of stubs/ecf-printer: 10,00 at F and 2 x 4,50 at 18 %
+    ' paid in cash, and 4,50 at 18 % cancelled (F6); Leitura X, Redução Z (its PAF-ECF file), then
+    ' the day's file of Fiscal, Registros PAF-ECF.
+    Private Shared Sub DiaComAliquotas(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        VendaCompletaTests.Ler(Principal, "7891234567925", "2")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "19,00")
+            VendaCompletaTests.Ler(Principal, "7891234567925")
+            Cupom &= ", " & VendaTests.Membro(Principal, "st_PDV").Text
+            Responder("frm_Autoriza_Credito", Sub(f)
+                                                 f.Controls.Find("txt_Usuario", True).Single().Text = "ADMIN"
+                                                 f.Controls.Find("txt_Senha", True).Single().Text = "admin"
+                                                 CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                                             End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.F6)
+            VendaTests.AnotarLinhas("CCF: ", "SELECT NR_CONTADOR_CUPOM_FISCAL FROM DBO.TBL_PDV WHERE CD_PDV IN (" & Cupom & ") ORDER BY CD_PDV")
+            LeituraXEReducaoZ(Principal, Sub()
+                                             AnotarArquivoPaf("Z: ")
+                                             Responder("frm_Registros_PAF_ECF", Sub(f)
+                                                                                    f.Controls.Find("txt_DtFinal", True).Single().Text = Today.ToString("dd/MM/yyyy")
+                                                                                    CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                                                                    AnotarArquivoPaf("Dia: ")
+                                                                                    f.Close()
+                                                                                End Sub)
+                                             CType(VendaTests.Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
+                                         End Sub)
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupom & ")")
+            Next
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Modelo1_ReducaoZGuardaAsAliquotasEOArquivoPafAsMostra()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "DiaComAliquotas")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Exceção: ") OrElse (t.StartsWith("Erro: ") AndAlso Not t.StartsWith("Erro: Access denied")))
+        Dim Z = Textos.Where(Function(t) t.StartsWith("Z: ")).Select(Function(t) t.Substring(3)).ToList()
+        Dim Dia = Textos.Where(Function(t) t.StartsWith("Dia: ")).Select(Function(t) t.Substring(5)).ToList()
+        Assert.Equal({"R01", "R02", "R03", "R04", "R05", "R06", "R07"}, Z.Where(Function(l) l.StartsWith("R")).Select(Function(l) l.Substring(0, 3)).Distinct())
+        Assert.Equal({"A2", "P2", "E2", "E3"}, Dia.Where(Function(l) Not l.StartsWith("R") AndAlso Not l.StartsWith("D")).Select(Function(l) l.Substring(0, 2)).Distinct())
+        ' R03: the printer's rate 01 (18 %) with the 9,00 sold at it, F1 with the 10,00 at F.
+        Assert.Equal({"01T1800 0000000000900", "F1 0000000001000", "Can-T 0000000000450"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso CLng(l.Substring(59, 13)) > 0).Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
+        ' R05: each item's totalizer as the printer numbers it.
+        Assert.Equal({"F1", "01T1800", "01T1800"}, Z.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(229, 7))))
+        ' R07: the paid receipt's payment with its CCF; none for the cancelled one. A2: the 19,00 paid.
+        Dim Ccf = Textos.Where(Function(t) t.StartsWith("CCF: ")).Select(Function(t) CInt(t.Split(" "c).Last().Split(","c)(0))).First()
+        Assert.Equal({Format(Ccf, "000000000") & " 0000000001900"}, Z.Where(Function(l) l.StartsWith("R07")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(85, 13)))
+        Assert.Single(Z, Function(l) l.StartsWith("A2"))
+        Assert.EndsWith("000000001900", Z.Single(Function(l) l.StartsWith("A2")))
     End Sub
 
     ' The PAF-ECF settings (Cadastros, behind the PAF password): the report number changed and
