@@ -14,7 +14,7 @@ gets NAK (0x15).
 The stand-in prints nothing. It keeps the state a printer keeps from the commands it receives
 (MEMORIA, saved beside LOG as memoria.json): the counters (COO, CCF, GNF, CER, CDC, CRZ), the
 grand total, the day's totals per tax rate, exemption, non-incidence, substitution, discounts,
-surcharges, cancellations, non-fiscal receipts, cash withdrawals and supplies, the programmed
+surcharges, cancellations, payments per form, non-fiscal receipts, cash withdrawals and supplies, the programmed
 tax rates, payment forms and non-fiscal totalizers, and the last Z reduction. Reads answer from
 that state, from its own settings (SETTINGS: serial number of an MP-4000 TH FI, CNPJ, IE) and
 from the clock.
@@ -48,7 +48,7 @@ MEMORIA = {
 DIA = {  # the day's totals, in cents, emptied by each Z reduction
     "slots": [0] * 16, "I": 0, "N": 0, "F": 0, "SI": 0, "SN": 0, "SF": 0,
     "desconto": [0, 0], "acrescimo": [0, 0], "cancelamento": [0, 0],
-    "naofiscais": [0] * 28, "sangria": 0, "suprimento": 0,
+    "naofiscais": [0] * 28, "sangria": 0, "suprimento": 0, "formas": [0] * 20,
 }
 
 
@@ -235,7 +235,7 @@ class Impressora:
         texto = p.decode("latin-1")
         if codigo == "00":                                   # open the fiscal receipt
             self.documento("ccf")
-            m["cupom"] = {"aberto": True, "itens": [], "desconto": 0, "acrescimo": 0}
+            m["cupom"] = {"aberto": True, "itens": [], "desconto": 0, "acrescimo": 0, "formas": [0] * 20}
         elif codigo in ("09", "38"):
             self.vender(codigo, p)
         elif codigo == "0d":                                 # cancel the last item
@@ -249,6 +249,11 @@ class Impressora:
             self.descontar_item(texto)
         elif codigo in ("20", "68"):                        # old and new convention
             self.fechamento(p)
+        elif codigo == "48" and m["cupom"]:                  # a payment: the form's index, then its value
+            indice = int(texto[:2] or 0) - 1
+            if 0 <= indice < 20:
+                dia.setdefault("formas", [0] * 20)[indice] += int(texto[2:16] or 0)
+                m["cupom"].setdefault("formas", [0] * 20)[indice] += int(texto[2:16] or 0)
         elif codigo == "22" and m["cupom"]:                  # close the receipt
             m["cupom"]["aberto"] = False
         elif codigo == "0e" and m["cupom"]:                  # cancel the open or the last receipt
@@ -316,14 +321,21 @@ class Impressora:
             "2308": lambda: bcd(m["cancelados"], 2),
             "2334": lambda: bcd(m["cdc"], 2),
             "1d": lambda: bcd(self.subtotal(), 7),
+            # the day's discounts, cancellations and surcharges, ICMS and ISS together
+            "2305": lambda: bcd(sum(m["dia"]["desconto"]), 7),
+            "2304": lambda: bcd(sum(m["dia"]["cancelamento"]), 7),
+            "231e": lambda: bcd(sum(m["dia"]["acrescimo"]), 7),
             "58": lambda: bytes.fromhex(ultima.get("registro", "")),
             "1a": self.tabela_aliquotas,
             "231d": self.flags_iss,
-            # names (16 each), totals up to byte 600, then the TEF flags (0x55)
+            # 20 names (16 each), the day's total of each form (7 BCD) from byte 320, the last
+            # receipt's from byte 460, then the TEF flags (0x55) from byte 600
             # 30 names of 19 (none: zeros), then the day's 30 totals
             "2332": lambda: b"".join((n or "").encode("latin-1").ljust(19, b"\0") for n in m["totalizadores"])
             + b"".join(bcd(v, 7) for v in m["dia"]["naofiscais"]),
-            "2331": lambda: b"".join(f.ljust(16).encode() for f, _ in m["formas"]).ljust(600, b"\0")
+            "2331": lambda: b"".join(f.ljust(16).encode() for f, _ in m["formas"]).ljust(320, b"\0")
+            + b"".join(bcd(v, 7) for v in m["dia"].get("formas", [0] * 20))
+            + b"".join(bcd(v, 7) for v in ((m["cupom"] or {}).get("formas") or [0] * 20))
             + bytes(0x55 if tef else 0 for _, tef in m["formas"]),
         }
         return respostas[codigo]() if codigo in respostas else b""

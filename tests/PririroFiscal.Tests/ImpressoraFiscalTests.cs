@@ -1,4 +1,4 @@
-using System;
+﻿using System;
 using System.IO;
 using System.Linq;
 using System.Threading.Tasks;
@@ -107,9 +107,15 @@ namespace PririroFiscal.Tests
             cupom.Vender("123", "ARROZ", "01", 2, 5.50m);
             cupom.Vender("456", "FEIJAO", "02", 1, 8.00m);
             cupom.CancelarItem();
+            cupom.DescontarItem(1, TipoAcrescimoDesconto.Valor, 1.00m);
             cupom.Totalizar();
-            cupom.EfetuarPagamento("Dinheiro", 11.00m);
+            cupom.EfetuarPagamento("Dinheiro", 10.00m);
             cupom.Fechar();
+            // The day's discounts, cancellations and payments as the printer received them.
+            Assert.Equal(1.00m, informacao.Descontos);
+            Assert.Equal(8.00m, informacao.Cancelamentos);
+            Assert.Equal(0m, informacao.Acrescimos);
+            Assert.Equal(10.00m, informacao.FormasPagamento.Cast<FormaPagamento>().Single(f => f.Descricao.Trim() == "Dinheiro").ValorAcumulado);
             ecf.Impressora.RelatoriosFiscais.ImprimirReducaoZ();
 
             Assert.Equal(gt + 19.00m, informacao.GrandeTotal);
@@ -120,7 +126,7 @@ namespace PririroFiscal.Tests
             Assert.Equal(gt + 19.00m, z.GrandeTotal);
             Assert.Equal(8.00m, z.CancelamentoTotal);
             Assert.Equal(19.00m, z.VendaBruta);
-            Assert.Equal(11.00m, z.TotalizadoresTributados.Cast<Aliquota>().First().ValorAcumulado);
+            Assert.Equal(10.00m, z.TotalizadoresTributados.Cast<Aliquota>().First().ValorAcumulado);
             Assert.Equal(DateTime.Today, informacao.DataHoraAtual.Date);
             Assert.Equal("BE030123456789012345", informacao.NumeroSerie);
         }
