@@ -115,6 +115,7 @@ Public Class EcfTests
                 Linhas.MoveNext()
             Loop
             Linhas.Close()
+            VendaTests.AnotarLinhas("Documento: ", "SELECT DS_ORIGEM, NR_COO FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "' AND DS_ORIGEM IN ('LX', 'RZ') ORDER BY NR_COO")
             If Depois IsNot Nothing Then Depois()
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
@@ -164,6 +165,8 @@ Public Class EcfTests
         ' The stand-in's second reduction (CRZ 2, at COO 4: the receipt took COO 2, the X reading
         ' COO 3), of today's movement, recorded once.
         Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 4, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+        ' The X reading and the reduction as documents of this printer, with its own COOs.
+        Assert.Equal({"Documento: DS_ORIGEM LX, NR_COO 3,00", "Documento: DS_ORIGEM RZ, NR_COO 4,00"}, Textos.Where(Function(t) t.StartsWith("Documento: ")))
         ' Its number reaches the day's receipts, and the till is then closed for the day.
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção:"))
         Assert.Contains(Textos, Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
