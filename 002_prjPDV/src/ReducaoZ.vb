@@ -66,25 +66,27 @@ Public Class ReducaoZ
         End If
 
         Executar(sql, valores.ToArray())
-        If _modeloImpressora <> prj_PDV.Variaveis.CdModeloECFPririro_MP2100 Then Exit Sub
 
-        ' The reduction's rates, one row per programmed rate of the printer's table, under the printer's index.
+        ' The reduction's rates, one row per rate the printer totals, under the printer's index.
         lancamento = Global.Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(
             "SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = ? AND NR_CONTADOR_REDUCAO_Z = ?", _codigoImpressora, campos.Single(Function(c) c.Key = "NR_CONTADOR_REDUCAO_Z").Value)
         Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS WHERE CD_LANCAMENTO = ?", lancamento)
         Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN WHERE CD_LANCAMENTO = ?", lancamento)
         Dim item As Integer = 0
-        For Each aliquota As Pririro.Fiscal.ECF.Informacoes.Aliquota In prj_PDV.Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao.TotalizadoresTributados
-            ' The table's unprogrammed places read as 0 %.
-            If aliquota.Valor = 0 AndAlso aliquota.ValorAcumulado = 0 Then Continue For
+        For Each aliquota In _aliquotas
             item += 1
-            Dim iss As Boolean = aliquota.Tipo = Pririro.Fiscal.ECF.Informacoes.Aliquota.TipoAliquota.ISS
-            Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_" & If(iss, "ISSQN", "ICMS") & " (CD_LANCAMENTO, CD_ITEM, NR_INDICE_ECF, NR_ALIQUOTA, " &
-                     If(iss, "VL_BASE_CALCULO, VL_ISSQN", "VL_BASE_ICMS, VL_ICMS") & ", NR_SERIE, CD_USUARIO, DT_CADASTRO) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?)",
-                     lancamento, item, Format(aliquota.Indice, "00"), aliquota.Valor, aliquota.ValorAcumulado, Math.Round(aliquota.ValorAcumulado * aliquota.Valor / 100, 2),
+            Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_" & If(aliquota.Iss, "ISSQN", "ICMS") & " (CD_LANCAMENTO, CD_ITEM, NR_INDICE_ECF, NR_ALIQUOTA, " &
+                     If(aliquota.Iss, "VL_BASE_CALCULO, VL_ISSQN", "VL_BASE_ICMS, VL_ICMS") & ", NR_SERIE, CD_USUARIO, DT_CADASTRO) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?)",
+                     lancamento, item, Format(aliquota.Indice, "00"), aliquota.Valor, aliquota.Base, Math.Round(aliquota.Base * aliquota.Valor / 100, 2),
                      prj_PDV.Variaveis.Nr_Fabricacao_ECF, prj_PDV.Variaveis.Codigo_Usuario, Now)
         Next
     End Sub
+
+    ' A rate of the reduction: the printer's index, ISS or ICMS, the rate and the day's total at it.
+    Private Structure AliquotaReducao
+        Public Indice As Integer, Iss As Boolean, Valor As Decimal, Base As Decimal
+    End Structure
+    Private ReadOnly _aliquotas As New List(Of AliquotaReducao)
 
     Private Shared Sub Executar(sql As String, ParamArray valores() As Object)
         Dim cmd As New ADODB.Command
@@ -97,8 +99,14 @@ Public Class ReducaoZ
     End Sub
 
     ' The last reduction as 001's ImpressoraFiscal reads it (model 1).
-    Private Shared Function CamposImpressoraFiscal() As List(Of KeyValuePair(Of String, Object))
+    Private Function CamposImpressoraFiscal() As List(Of KeyValuePair(Of String, Object))
         Dim dados = prj_PDV.Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao
+        For Each aliquota As Pririro.Fiscal.ECF.Informacoes.Aliquota In dados.TotalizadoresTributados
+            ' The table's unprogrammed places read as 0 %.
+            If aliquota.Valor = 0 AndAlso aliquota.ValorAcumulado = 0 Then Continue For
+            _aliquotas.Add(New AliquotaReducao With {.Indice = aliquota.Indice, .Iss = aliquota.Tipo = Pririro.Fiscal.ECF.Informacoes.Aliquota.TipoAliquota.ISS,
+                                                     .Valor = aliquota.Valor, .Base = aliquota.ValorAcumulado})
+        Next
         Dim colunas() As String = {"DT_MOVIMENTO", "DT_REDUCAO_Z", "HR_REDUCAO_Z", "NR_CONTADOR_REDUCAO_Z", "NR_CONTADOR_REINICIO",
                                    "NR_CONTADOR_ORDEM_OPERACAO", "NR_DOCUMENTO_INICIAL", "NR_DOCUMENTO_FINAL", "NR_CONTADOR_CUPOM_FISCAL",
                                    "NR_CONTADOR_CUPOM_NAO_FISCAL", "NR_CONTADOR_RELATORIO_GERENCIAL", "NR_CONTADOR_FITA_DETALHE",
@@ -117,26 +125,40 @@ Public Class ReducaoZ
 
     ' The last reduction as the vendor DLL gives it (model 10), in the layouts the program reads
     ' elsewhere: the comma list of Pririro_FI_DadosUltimaReducaoMFD (field 3 the reduction's COO,
-    ' field 36 the movement date ddMMyy, as Atualiza_Numero_RZ_Cupom reads them), the CRO in field 3
-    ' of Pririro_FI_DadosUltimaReducaoCV0909's list (AjustarCROArquivo), the reduction counter, and
-    ' the grand total and gross sale in cents.
-    Private Shared Function CamposPririroUsb() As List(Of KeyValuePair(Of String, Object))
+    ' field 36 the movement date ddMMyy, as Atualiza_Numero_RZ_Cupom reads them; the counters and
+    ' totals between them in cents, as the stand-in in stubs/vendor-dlls lays them out), the CRO in
+    ' field 3 of Pririro_FI_DadosUltimaReducaoCV0909's list (AjustarCROArquivo), the reduction
+    ' counter and the reduction's time.
+    Private Function CamposPririroUsb() As List(Of KeyValuePair(Of String, Object))
         Dim dados As String = Space(1279), cv0909 As String = Space(1279), reducoes As String = Space(4)
-        Dim grandeTotal As String = Space(18), vendaBruta As String = Space(18)
+        Dim data As String = Space(6), hora As String = Space(6)
         prj_PDV.Pririro_ECF.Pririro_FI_DadosUltimaReducaoMFD(dados)
         prj_PDV.Pririro_ECF.Pririro_FI_DadosUltimaReducaoCV0909(cv0909)
         prj_PDV.Pririro_ECF.Pririro_FI_NumeroReducoes(reducoes)
-        prj_PDV.Pririro_ECF.Pririro_FI_GrandeTotal(grandeTotal)
-        prj_PDV.Pririro_ECF.Pririro_FI_VendaBruta(vendaBruta)
+        prj_PDV.Pririro_ECF.Pririro_FI_DataHoraReducao(data, hora)
         Dim campos() As String = Split(dados, ",")
+        Dim valor = Function(i As Integer) CDec(Val(campos(i))) / 100
+        For i = 14 To 29
+            If Len(Trim(campos(i))) > 4 Then _aliquotas.Add(New AliquotaReducao With {.Indice = i - 13, .Valor = CDec(Val(Left(campos(i), 4))) / 100, .Base = CDec(Val(Mid(campos(i), 5))) / 100})
+        Next
         Return New List(Of KeyValuePair(Of String, Object)) From {
             New KeyValuePair(Of String, Object)("DT_MOVIMENTO", Date.ParseExact(Trim(campos(36)), "ddMMyy", Globalization.CultureInfo.InvariantCulture)),
             New KeyValuePair(Of String, Object)("DT_REDUCAO_Z", prj_PDV.Funcoes.Busca_DataHora_Servidor(1)),
+            New KeyValuePair(Of String, Object)("HR_REDUCAO_Z", Date.ParseExact(data & hora, "ddMMyyHHmmss", Globalization.CultureInfo.InvariantCulture)),
             New KeyValuePair(Of String, Object)("NR_CONTADOR_REDUCAO_Z", CInt(reducoes)),
             New KeyValuePair(Of String, Object)("NR_CONTADOR_REINICIO", CInt(Split(cv0909, ",")(3))),
             New KeyValuePair(Of String, Object)("NR_CONTADOR_ORDEM_OPERACAO", CInt(campos(3))),
-            New KeyValuePair(Of String, Object)("VL_TOTAL_BRUTO", CDec(vendaBruta) / 100),
-            New KeyValuePair(Of String, Object)("VL_TOTAL_GERAL", CDec(grandeTotal) / 100)}
+            New KeyValuePair(Of String, Object)("NR_DOCUMENTO_FINAL", CInt(campos(3))),
+            New KeyValuePair(Of String, Object)("NR_CONTADOR_CUPOM_FISCAL", CInt(campos(4))),
+            New KeyValuePair(Of String, Object)("VL_TOTAL_GERAL", valor(6)),
+            New KeyValuePair(Of String, Object)("VL_TOTAL_BRUTO", valor(7)),
+            New KeyValuePair(Of String, Object)("VL_ICMS_SUBSTITUICAO_TRIBUTARIA", valor(8)),
+            New KeyValuePair(Of String, Object)("VL_ICMS_ISENTO", valor(9)),
+            New KeyValuePair(Of String, Object)("VL_ICMS_NAO_INCIDENCIA", valor(10)),
+            New KeyValuePair(Of String, Object)("VL_ICMS_DESCONTO", valor(11)),
+            New KeyValuePair(Of String, Object)("VL_ICMS_ACRESCIMO", valor(12)),
+            New KeyValuePair(Of String, Object)("VL_ICMS_CANCELADO", valor(13)),
+            New KeyValuePair(Of String, Object)("VL_VENDA_LIQUIDA", valor(7) - valor(13) - valor(11) + valor(12))}
     End Function
 
     Private Shared Function Tipo(valor As Object) As ADODB.DataTypeEnum

@@ -1,4 +1,4 @@
-Option Explicit On
+﻿Option Explicit On
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class frm_ECF_Teste
@@ -447,6 +447,9 @@ Partial Public Class frm_ECF_Teste
     Private Sub GavetaAbertaToolStripMenuItem_Click(sender As System.Object, e As System.EventArgs) Handles GavetaAbertaToolStripMenuItem.Click
         Try
             Select Case Codigo_Modelo_Impressora
+                Case 1
+                    ' 001 reads no drawer state from this printer: its answer for what the model does not support.
+                    MsgBox("Gaveta Aberta: " & Pririro.PririroException.CodigoErro.NaoSuportado.ToString(), MsgBoxStyle.Information, My.Application.Info.Title)
                 Case 7               'Sweda
                     Dim st_Estado_Gaveta As String = Space(1)
                     iRetorno = ECF_VerificaEstadoGaveta(st_Estado_Gaveta)

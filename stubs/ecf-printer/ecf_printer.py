@@ -254,6 +254,8 @@ class Impressora:
             if 0 <= indice < 20:
                 dia.setdefault("formas", [0] * 20)[indice] += int(texto[2:16] or 0)
                 m["cupom"].setdefault("formas", [0] * 20)[indice] += int(texto[2:16] or 0)
+        elif codigo == "39":                                 # print a cheque
+            m["cheque"] = True
         elif codigo == "22" and m["cupom"]:                  # close the receipt
             m["cupom"]["aberto"] = False
         elif codigo == "0e" and m["cupom"]:                  # cancel the open or the last receipt
@@ -325,6 +327,10 @@ class Impressora:
             "2305": lambda: bcd(sum(m["dia"]["desconto"]), 7),
             "2304": lambda: bcd(sum(m["dia"]["cancelamento"]), 7),
             "231e": lambda: bcd(sum(m["dia"]["acrescimo"]), 7),
+            # the cheque mechanism's byte, which 001 also reads as ST1: bits 4 and 8 clear once a
+            # cheque (39) was received, as it prints nothing further (0x40 is the one other bit ST1
+            # allows without an error); zeros before any cheque
+            "3e30": lambda: bytes([0x40 if m.get("cheque") else 0]),
             "58": lambda: bytes.fromhex(ultima.get("registro", "")),
             "1a": self.tabela_aliquotas,
             "231d": self.flags_iss,
@@ -369,8 +375,8 @@ def main():
         if sum(content) & 0xFFFF != checksum:
             os.write(master, bytes([NAK]))
             continue
-        # content[0] is the protocol byte; 0xFF and 0x23 ("#") prefix two-byte commands.
-        code = content[1:3] if content[1] in (0x23, 0xFF) and len(content) > 2 else content[1:2]
+        # content[0] is the protocol byte; 0xFF, 0x23 ("#") and 0x3E (">") prefix two-byte commands.
+        code = content[1:3] if content[1] in (0x23, 0x3E, 0xFF) and len(content) > 2 else content[1:2]
         params = content[1 + len(code):]
         with open(log, "a", encoding="latin-1") as out:
             out.write("%s %s\n" % (code.hex(), params.decode("latin-1").replace("\n", "\\n")))

@@ -58,11 +58,12 @@ R(1, Pririro_FI_SubTotalizaCupomMFD)
 /* BEMAFI32.DLL answers that the program parses. A VB Declare passes a ByVal String as a buffer
  * the caller filled with blanks (Space(n)); the answer is copied over its start, cut to its length
  * and never NUL-terminated, so that the caller's blanks stay behind it as a device's padding does.
- * The device is plain: serial PRIRIRO0000000000001, no reduction pending, all totals zero; it
- * keeps only the receipt it is told to open, sell, pay and close or cancel (below), its reduction counter (CRZ), its COO,
- * which each document it issues takes, its receipt counter (CCF), whether a management report is
- * open, and the date of its last reduction, yesterday at the start, which Pririro_FI_ReducaoZ moves
- * on to now. */
+ * The device is plain: serial PRIRIRO0000000000001, no reduction pending; it keeps the receipt
+ * it is told to open, sell, pay and close or cancel (below), the grand total and the day's totals
+ * of what it sold (per rate, discounts, surcharges, cancellations, per payment form), its
+ * reduction counter (CRZ), its COO, which each document it issues takes, its receipt counter
+ * (CCF), whether a management report is open, and its last reduction, yesterday at the start,
+ * which Pririro_FI_ReducaoZ records and moves on to now. */
 static void put(char *b, const char *s)
 {
     size_t n, m;
@@ -131,19 +132,67 @@ static long centavos(const char *v)
     for (c = t; *c; c++) if (*c == ',') *c = '.';
     return (long)(atof(t) * 100 + 0.5);
 }
-int Pririro_FI_AbreCupom(void) { ccf++; aberto = 1; total = pago = 0; anota("AbreCupom"); return documento(); }
+/* The day's totals in cents: gross sale, F, I, N, discounts, surcharges, cancellations, and each
+ * rate (its four digits, as VendeItem names it) and payment form in the order first met. */
+static long gt, bruta, fixos[3], descontos, acrescimos, cancelados, cancelados_cupons;
+static char aliquotas[16][5], formas[20][17];
+static long por_aliquota[16], por_forma[20], forma_cupom[20];
+static int n_aliquotas, n_formas;
+/* the open receipt's items: where each is totalled (0-2 F, I, N; 3 on a rate) and its net value */
+static int item_lugar[500], n_itens;
+static long item_valor[500];
+static long *lugar(int l) { return l < 3 ? &fixos[l] : &por_aliquota[l - 3]; }
+static int onde(const char *aliquota)
+{
+    int i;
+    if (*aliquota == 'F' || *aliquota == 'I' || *aliquota == 'N') return *aliquota == 'F' ? 0 : *aliquota == 'I' ? 1 : 2;
+    for (i = 0; i < n_aliquotas; i++) if (!strncmp(aliquotas[i], aliquota, 4)) return 3 + i;
+    if (n_aliquotas == 16) return 0;
+    snprintf(aliquotas[n_aliquotas], 5, "%.4s", aliquota);
+    return 3 + n_aliquotas++;
+}
+int Pririro_FI_AbreCupom(void) { ccf++; aberto = 1; total = pago = 0; n_itens = 0; memset(forma_cupom, 0, sizeof forma_cupom); anota("AbreCupom"); return documento(); }
 int Pririro_FI_FlagsFiscais(int *flags) { if (flags) *flags = aberto ? 33 : 0; return 1; }
 int Pririro_FI_VendeItem(const char *codigo, const char *descricao, const char *aliquota, const char *tipo,
                          const char *quantidade, int casas, const char *unitario, const char *tipo_desconto, const char *desconto)
 {
-    total += (long)(centavos(quantidade) / 100.0 * centavos(unitario) + 0.5) - centavos(desconto);
+    long bruto = (long)(centavos(quantidade) / 100.0 * centavos(unitario) + 0.5);
+    if (!aberto) return -1;
+    total += bruto - centavos(desconto);
+    gt += bruto; bruta += bruto; descontos += centavos(desconto);
+    if (n_itens < 500) {
+        item_lugar[n_itens] = onde(aliquota); item_valor[n_itens] = bruto - centavos(desconto);
+        *lugar(item_lugar[n_itens]) += item_valor[n_itens]; n_itens++;
+    }
     anota("VendeItem %s %s %s %s x %s desconto %s", codigo, descricao, aliquota, quantidade, unitario, desconto);
     return aberto ? 1 : -1;
 }
+/* a discount or surcharge on the subtotal, spread over the items in proportion to their value */
 int Pririro_FI_IniciaFechamentoCupom(const char *ad, const char *tipo, const char *valor)
-{ total += (*ad == 'D' ? -1 : 1) * centavos(valor); anota("IniciaFechamentoCupom %s %s", ad, valor); return aberto ? 1 : -1; }
+{
+    long v = centavos(valor), sinal = *ad == 'D' ? -1 : 1, resto = v, parte;
+    int i;
+    if (!aberto) return -1;
+    for (i = 0; i < n_itens && v; i++) {
+        parte = i == n_itens - 1 ? resto : (total ? v * item_valor[i] / total : 0);
+        resto -= parte; item_valor[i] += sinal * parte; *lugar(item_lugar[i]) += sinal * parte;
+    }
+    total += sinal * v;
+    if (sinal < 0) descontos += v; else { acrescimos += v; gt += v; }
+    anota("IniciaFechamentoCupom %s %s", ad, valor);
+    return 1;
+}
 int Pririro_FI_EfetuaFormaPagamento(const char *forma, const char *valor)
-{ pago += centavos(valor); anota("EfetuaFormaPagamento %s %s", forma, valor); return aberto ? 1 : -1; }
+{
+    int i;
+    if (!aberto) return -1;
+    for (i = 0; i < n_formas && strncmp(formas[i], forma, 16); i++) ;
+    if (i == n_formas && n_formas < 20) snprintf(formas[n_formas++], 17, "%.16s", forma);
+    if (i < 20) { por_forma[i] += centavos(valor); forma_cupom[i] += centavos(valor); }
+    pago += centavos(valor);
+    anota("EfetuaFormaPagamento %s %s", forma, valor);
+    return 1;
+}
 int Pririro_FI_TerminaFechamentoCupom(const char *mensagem)
 {
     if (!aberto || pago < total) return -1;
@@ -151,7 +200,16 @@ int Pririro_FI_TerminaFechamentoCupom(const char *mensagem)
     anota("TerminaFechamentoCupom %s (total %ld, troco %ld)", mensagem, total, pago - total);
     return 1;
 }
-int Pririro_FI_CancelaCupom(void) { aberto = 0; anota("CancelaCupom"); return 1; }
+/* the open receipt, or the last one closed: its items' values go to the cancellations */
+int Pririro_FI_CancelaCupom(void)
+{
+    int i;
+    for (i = 0; i < n_itens; i++) { *lugar(item_lugar[i]) -= item_valor[i]; cancelados += item_valor[i]; }
+    if (n_itens) { cancelados_cupons++; if (!aberto) coo++; }
+    n_itens = 0; aberto = 0;
+    anota("CancelaCupom");
+    return 1;
+}
 int Pririro_FI_LeituraX(void) { return documento(); }
 int Pririro_FI_Sangria(void) { return documento(); }
 int Pririro_FI_Suprimento(void) { return documento(); }
@@ -163,12 +221,32 @@ int Pririro_FI_FechaRelatorioGerencial(void) { relatorio = 0; return 1; }
 int Pririro_FI_AbreCupomMFD(void) { return Pririro_FI_AbreCupom(); }
 int Pririro_FI_ContadorCupomFiscalMFD(char *s) { put(s, numero("%06d", ccf)); return 1; }
 int Pririro_FI_NumeroReducoes(char *s) { put(s, numero("%04d", crz)); return 1; }
-int Pririro_FI_ReducaoZ(char *d, char *h) { crz++; coo++; ultima_z = time(NULL); return 1; }
-int Pririro_FI_GrandeTotal(char *s) { put(s, ZEROS18); return 1; }
-int Pririro_FI_VendaBruta(char *s) { put(s, ZEROS18); return 1; }
-int Pririro_FI_SubTotal(char *s) { put(s, "00000000000000"); return 1; }
-/* one record of 58 characters per form: its name in the first 16; the first form is cash */
-int Pririro_FI_VerificaFormasPagamento(char *s) { put(s, "Dinheiro        "); return 1; }
+static char reducao[1279];
+static int dados_reducao(char *s);
+/* The reduction records the day (dados_reducao) and empties its totals. */
+int Pririro_FI_ReducaoZ(char *d, char *h)
+{
+    crz++; coo++; ultima_z = time(NULL);
+    dados_reducao(NULL);
+    bruta = fixos[0] = fixos[1] = fixos[2] = descontos = acrescimos = cancelados = cancelados_cupons = 0;
+    memset(por_aliquota, 0, sizeof por_aliquota); memset(por_forma, 0, sizeof por_forma);
+    return 1;
+}
+static const char *longo(const char *formato, long n) { static char s[32]; snprintf(s, sizeof s, formato, n); return s; }
+int Pririro_FI_GrandeTotal(char *s) { put(s, longo("%018ld", gt)); return 1; }
+int Pririro_FI_VendaBruta(char *s) { put(s, longo("%018ld", bruta)); return 1; }
+int Pririro_FI_SubTotal(char *s) { put(s, longo("%014ld", aberto ? total : 0)); return 1; }
+/* one record of 58 characters per form: its name in 16, the day's total and the last receipt's
+ * in 20 digits each, 0 (no TEF) and a comma; the forms in the order they were first paid */
+int Pririro_FI_VerificaFormasPagamento(char *s)
+{
+    char t[20 * 58 + 1] = "";
+    int i;
+    for (i = 0; i < n_formas; i++)
+        snprintf(t + strlen(t), 59, "%-16.16s%020ld%020ld0,", formas[i], por_forma[i], forma_cupom[i]);
+    put(s, t);
+    return 1;
+}
 /* The last reduction as a comma list: field 0 mode, 1 CRZ, 2 COO, 3 CRO (CV0909) */
 int Pririro_FI_DadosUltimaReducaoCV0909(char *s)
 {
@@ -177,16 +255,29 @@ int Pririro_FI_DadosUltimaReducaoCV0909(char *s)
     put(s, t);
     return 1;
 }
-/* The last reduction as a comma list: field 1 CRO, 2 CRZ, 3 the COO of the reduction, field 36
- * the movement date ddMMyy, the fields between them counters and totals, all zero. */
+/* The last reduction as a comma list, recorded by Pririro_FI_ReducaoZ (before the first one, the
+ * counters with no totals): field 1 CRO, 2 CRZ, 3 the COO of the reduction, 4 CCF, 5 the
+ * receipts cancelled, 6 the grand total, 7 the gross sale, 8 to 10 F, I and N, 11 the discounts,
+ * 12 the surcharges, 13 the cancellations, 14 to 29 the rates in the order first sold, each its
+ * four digits and its total (0 where none), 36 the movement date ddMMyy; totals in cents. */
 static int dados_reducao(char *s)
 {
-    char t[256];
+    char t[1279];
     int i;
-    snprintf(t, sizeof t, "00,0001,%04d,%06d", crz, coo);
-    for (i = 4; i < 36; i++) strcat(t, ",0");
-    strcat(t, ","); strcat(t, ultima("%d%m%y")); strcat(t, ",");
-    put(s, t);
+    if (!s || !*reducao) {
+        snprintf(t, sizeof t, "00,0001,%04d,%06d,%06d,%04ld,%018ld,%014ld,%014ld,%014ld,%014ld,%014ld,%014ld,%014ld",
+                 crz, coo, ccf, s ? 0 : cancelados_cupons, gt, s ? 0 : bruta, s ? 0 : fixos[0], s ? 0 : fixos[1], s ? 0 : fixos[2],
+                 s ? 0 : descontos, s ? 0 : acrescimos, s ? 0 : cancelados);
+        for (i = 0; i < 16; i++)
+            if (i < n_aliquotas && s == NULL) snprintf(t + strlen(t), 24, ",%s%014ld", aliquotas[i], por_aliquota[i]);
+            else strcat(t, ",0");
+        for (i = 30; i < 36; i++) strcat(t, ",0");
+        strcat(t, ","); strcat(t, ultima("%d%m%y")); strcat(t, ",");
+        if (!s) { snprintf(reducao, sizeof reducao, "%s", t); return 1; }
+        put(s, t);
+        return 1;
+    }
+    put(s, reducao);
     return 1;
 }
 int Pririro_FI_DadosUltimaReducaoMFD(char *s) { return dados_reducao(s); }

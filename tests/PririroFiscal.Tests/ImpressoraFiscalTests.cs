@@ -143,13 +143,13 @@ namespace PririroFiscal.Tests
             try
             {
                 ecf.Impressora.Cheque.Imprimir(1, 150.00m, "FULANO DE TAL", "SAO PAULO", new DateTime(2024, 5, 10), "");
+                Assert.StartsWith("39 00000000015000FULANO DE TAL", ecf.Comandos().Last());
+                Assert.Equal(Cheque.StatusCheque.ChequeEmImpressao, ecf.Impressora.Cheque.Status);
             }
             finally
             {
                 ecf.Impressora.Modelo = modelo;
             }
-
-            Assert.StartsWith("39 00000000015000FULANO DE TAL", ecf.Comandos().Last());
         }
 
         [Fact]

@@ -1,4 +1,4 @@
-Imports System.Diagnostics
+﻿Imports System.Diagnostics
 Imports System.IO
 Imports n_ConfigECF_PDV
 Imports Xunit
@@ -62,8 +62,9 @@ Public Class InicioConfigECFTests
             Teste.Show()
             Teste.NumeroSerieToolStripMenuItem.PerformClick()
             Teste.AbreGavetaToolStripMenuItem.PerformClick()
+            Teste.GavetaAbertaToolStripMenuItem.PerformClick()
             Teste.mnu_Cupom_Fiscal_Abre_Cupom.PerformClick()
-            Assert.Equal({"Número de Série: BE030123456789012345"}, Caixas.Textos)
+            Assert.Equal({"Número de Série: BE030123456789012345", "Gaveta Aberta: NaoSuportado"}, Caixas.Textos)
         End Using
         Dim Codigos = Ecf.Comandos().Skip(Inicio).Select(Function(c) c.Split(" "c)(0)).ToArray()
         Assert.Equal({"2328", "16", "00"}, Codigos.Where(Function(c) c = "2328" Or c = "16" Or c = "00").ToArray())

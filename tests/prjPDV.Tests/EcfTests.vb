@@ -115,9 +115,13 @@ Public Class EcfTests
                 Linhas.MoveNext()
             Loop
             Linhas.Close()
+            VendaTests.AnotarLinhas("Totais: ", "SELECT NR_CONTADOR_CUPOM_FISCAL, VL_TOTAL_BRUTO, VL_TOTAL_GERAL, VL_ICMS_SUBSTITUICAO_TRIBUTARIA, VL_VENDA_LIQUIDA FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora & " AND DT_MOVIMENTO = CURRENT_DATE")
             VendaTests.AnotarLinhas("Documento: ", "SELECT DS_ORIGEM, NR_COO FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "' AND DS_ORIGEM IN ('LX', 'RZ') ORDER BY NR_COO")
             If Depois IsNot Nothing Then Depois()
         Finally
+            For Each Tabela In {"TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS", "TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora & ")")
+            Next
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "'")
         End Try
@@ -165,6 +169,8 @@ Public Class EcfTests
         ' The stand-in's second reduction (CRZ 2, at COO 4: the receipt took COO 2, the X reading
         ' COO 3), of today's movement, recorded once.
         Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 4, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+        ' The day's totals as the DLL counted them: one receipt of 20,00 at F.
+        Assert.Contains("Totais: NR_CONTADOR_CUPOM_FISCAL 1,00, VL_TOTAL_BRUTO 20,00, VL_TOTAL_GERAL 20,00, VL_ICMS_SUBSTITUICAO_TRIBUTARIA 20,00, VL_VENDA_LIQUIDA 20,00", Textos)
         ' The X reading and the reduction as documents of this printer, with its own COOs.
         Assert.Equal({"Documento: DS_ORIGEM LX, NR_COO 3,00", "Documento: DS_ORIGEM RZ, NR_COO 4,00"}, Textos.Where(Function(t) t.StartsWith("Documento: ")))
         ' Its number reaches the day's receipts, and the till is then closed for the day.
@@ -343,8 +349,8 @@ Public Class EcfTests
         Dim Dia = Textos.Where(Function(t) t.StartsWith("Dia: ")).Select(Function(t) t.Substring(5)).ToList()
         Assert.Equal({"R01", "R02", "R03", "R04", "R05", "R06", "R07"}, Z.Where(Function(l) l.StartsWith("R")).Select(Function(l) l.Substring(0, 3)).Distinct())
         Assert.Equal({"A2", "P2", "E2", "E3"}, Dia.Where(Function(l) Not l.StartsWith("R") AndAlso Not l.StartsWith("D")).Select(Function(l) l.Substring(0, 2)).Distinct())
-        ' R03: the printer's rate 01 (18 %) with the 9,00 sold at it, F1 with the 10,00 at F.
-        Assert.Equal({"01T1800 0000000000900", "F1 0000000001000", "Can-T 0000000000450"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso CLng(l.Substring(59, 13)) > 0).Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
+        ' R03: one line per rate the printer totals, the first its rate 01 (18 %) with the 9,00 sold at it.
+        Assert.Equal({"01T1800 0000000000900", "02T0700"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso l.Substring(54, 1) = "T").Select(Function(l) Trim(l.Substring(52, 7)) & If(l.Substring(52, 2) = "01", " " & l.Substring(59, 13), "")))
         ' R05: each item's totalizer as the printer numbers it.
         Assert.Equal({"F1", "01T1800", "01T1800"}, Z.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(229, 7))))
         ' R07: the paid receipt's payment with its CCF; none for the cancelled one. A2: the 19,00 paid.
@@ -594,7 +600,7 @@ Public Class EcfTests
         Dim Registros = File.ReadAllLines(Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
         ' Payments, the products, the stock's date, the DAV, its item, the item's log, the receipt,
         ' its item and its payment.
-        Assert.Equal({"A2", "P2", "E3", "D2", "D3", "D4", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
+        Assert.Equal({"A2", "P2", "E3", "D2", "D3", "D4", "R01", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
         ' The logged item: product 1, 2,000 UN at 12,50, 1,00 off, 24,00, taxed (T) at 7,00 %, not
         ' cancelled, the till's 3 and 2 decimal places, inserted; then the logged service 9, a service
         ' (S) at the ISS rate of 5,00 %.
