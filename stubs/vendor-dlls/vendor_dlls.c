@@ -14,6 +14,7 @@
 #include <stdlib.h>
 #include <stdarg.h>
 #include <string.h>
+#include <strings.h>
 #include <stdio.h>
 #include <time.h>
 #include <fcntl.h>
@@ -135,9 +136,17 @@ static long centavos(const char *v)
 /* The day's totals in cents: gross sale, F, I, N, discounts, surcharges, cancellations, and each
  * rate (its four digits, as VendeItem names it) and payment form in the order first met. */
 static long gt, bruta, fixos[3], descontos, acrescimos, cancelados, cancelados_cupons;
-static char aliquotas[16][5], formas[20][17];
+static char aliquotas[16][5], formas[20][17] = {"Dinheiro"};
 static long por_aliquota[16], por_forma[20], forma_cupom[20];
-static int n_aliquotas, n_formas;
+static int n_aliquotas, n_formas = 1;
+/* a payment form's place, named in the table when new (cash, form 1, is there from the start) */
+static int forma_indice(const char *forma)
+{
+    int i;
+    for (i = 0; i < n_formas && strncasecmp(formas[i], forma, 16); i++) ;
+    if (i == n_formas && n_formas < 20) snprintf(formas[n_formas++], 17, "%.16s", forma);
+    return i;
+}
 /* the open receipt's items: where each is totalled (0-2 F, I, N; 3 on a rate) and its net value */
 static int item_lugar[500], n_itens;
 static long item_valor[500];
@@ -186,8 +195,7 @@ int Pririro_FI_EfetuaFormaPagamento(const char *forma, const char *valor)
 {
     int i;
     if (!aberto) return -1;
-    for (i = 0; i < n_formas && strncmp(formas[i], forma, 16); i++) ;
-    if (i == n_formas && n_formas < 20) snprintf(formas[n_formas++], 17, "%.16s", forma);
+    i = forma_indice(forma);
     if (i < 20) { por_forma[i] += centavos(valor); forma_cupom[i] += centavos(valor); }
     pago += centavos(valor);
     anota("EfetuaFormaPagamento %s %s", forma, valor);
@@ -332,7 +340,7 @@ static int programa(const char *formato, const char *a, const char *b)
 /* rate: 0x07, four digits and 0 (ICMS) or 1 (ISS) */
 int Pririro_FI_ProgramaAliquota(const char *aliquota, int iss) { return programa("\x07%s%s", aliquota, iss ? "1" : "0"); }
 /* payment form: 0x47 ('G'), the name in 16 and 1 when it takes TEF */
-int Pririro_FI_ProgramaFormaPagamentoMFD(const char *forma, const char *tef) { return programa("G%-16.16s%.1s", forma, tef); }
+int Pririro_FI_ProgramaFormaPagamentoMFD(const char *forma, const char *tef) { forma_indice(forma); return programa("G%-16.16s%.1s", forma, tef); }
 /* management report: 0x52 ('R'), the index in two digits and the name in 17 */
 int Pririro_FI_NomeiaRelatorioGerencialMFD(const char *indice, const char *nome)
 { char i[8]; snprintf(i, sizeof i, "%02d", atoi(indice)); return programa("R%s%-17.17s", i, nome); }

@@ -135,14 +135,14 @@ Public Class EcfTests
         Dim Cupons = "SELECT CD_PDV FROM DBO.TBL_PDV WHERE TRIM(NR_SERIE) = 'PRIRIRO0000000000001'"
         Try
             VendaCompletaTests.Ler(Principal, "7891234567895")
-            VendaCompletaTests.Ler(Principal, "7891234567901", "2")
+            VendaCompletaTests.Ler(Principal, "7891234567925", "2")
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
             VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO, (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) AS ITENS FROM DBO.TBL_PDV P WHERE CD_PDV IN (" & Cupons & ")")
             For Each Linha In File.ReadAllLines("bemafi32.log")
                 Programa.Anotar("DLL: " & Linha)
             Next
-            LeituraXEReducaoZ(Principal)
+            LeituraXEReducaoZ(Principal, Sub() AnotarArquivoPaf("Z: "))
         Finally
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupons & ")")
@@ -154,14 +154,14 @@ Public Class EcfTests
     <Fact>
     Public Sub Modelo10_CaixaIniciaNaDllDoFabricanteVendeEDaLeituraXEReducaoZ()
         Dim Textos = NoCaixa(10, "PRIRIRO0000000000001", "VendaLeituraXEReducaoZ")
-        ' One receipt, closed, with both items: 10,00 and 2 x 5,00, paid with 50,00.
-        Assert.Equal({"Cupom: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 20,00, VL_TROCO 30,00, ITENS 2,00"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
+        ' One receipt, closed, with both items: 10,00 at F and 2 x 4,50 at 18 %, paid with 50,00.
+        Assert.Equal({"Cupom: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 19,00, VL_TROCO 31,00, ITENS 2,00"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
         Assert.Equal({"DLL: AbreCupom",
                       "DLL: VendeItem 1 PRODUTO PADRAO FF 1,000 x 10,00 desconto 0,00",
-                      "DLL: VendeItem 2 REFRIGERANTE LATA FF 2,000 x 5,00 desconto 0,00",
+                      "DLL: VendeItem 28 CHOCOLATE BARRA 1800 2,000 x 4,50 desconto 0,00",
                       "DLL: IniciaFechamentoCupom A 0,00",
                       "DLL: EfetuaFormaPagamento DINHEIRO 50,00",
-                      "DLL: TerminaFechamentoCupom  (total 2000, troco 3000)"}, Textos.Where(Function(t) t.StartsWith("DLL: ")))
+                      "DLL: TerminaFechamentoCupom  (total 1900, troco 3100)"}, Textos.Where(Function(t) t.StartsWith("DLL: ")))
         Assert.Contains("Série: PRIRIRO0000000000001", Textos)
         Assert.Contains("Produto: PDV PRONTO.", Textos)
         Assert.Contains("CONFIRMA EMITIR A LEITURA X?", Textos)
@@ -169,8 +169,13 @@ Public Class EcfTests
         ' The stand-in's second reduction (CRZ 2, at COO 4: the receipt took COO 2, the X reading
         ' COO 3), of today's movement, recorded once.
         Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 4, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
-        ' The day's totals as the DLL counted them: one receipt of 20,00 at F.
-        Assert.Contains("Totais: NR_CONTADOR_CUPOM_FISCAL 1,00, VL_TOTAL_BRUTO 20,00, VL_TOTAL_GERAL 20,00, VL_ICMS_SUBSTITUICAO_TRIBUTARIA 20,00, VL_VENDA_LIQUIDA 20,00", Textos)
+        ' The day's totals as the DLL counted them: one receipt of 19,00, 10,00 of it at F; the rate
+        ' it counted (its first, 18 %) in R03 and on the item in R05; the 50,00 paid, with its CCF, in R07.
+        Assert.Contains("Totais: NR_CONTADOR_CUPOM_FISCAL 1,00, VL_TOTAL_BRUTO 19,00, VL_TOTAL_GERAL 19,00, VL_ICMS_SUBSTITUICAO_TRIBUTARIA 10,00, VL_VENDA_LIQUIDA 19,00", Textos)
+        Dim Z = Textos.Where(Function(t) t.StartsWith("Z: ")).Select(Function(t) t.Substring(3)).ToList()
+        Assert.Equal({"01T1800 0000000000900"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso l.Substring(54, 1) = "T").Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
+        Assert.Equal({"F1", "01T1800"}, Z.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(229, 7))))
+        Assert.Equal({"000000001 0000000005000"}, Z.Where(Function(l) l.StartsWith("R07")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(85, 13)))
         ' The X reading and the reduction as documents of this printer, with its own COOs.
         Assert.Equal({"Documento: DS_ORIGEM LX, NR_COO 3,00", "Documento: DS_ORIGEM RZ, NR_COO 4,00"}, Textos.Where(Function(t) t.StartsWith("Documento: ")))
         ' Its number reaches the day's receipts, and the till is then closed for the day.
