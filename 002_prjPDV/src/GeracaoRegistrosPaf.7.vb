@@ -1,4 +1,4 @@
-﻿Imports System.Reflection
+Imports System.Reflection
 Imports nMivorio.Tools.Numero
 Imports prj_PDV.Repositorios
 Imports Mivorio.Empresarial.DBO

@@ -1,4 +1,4 @@
-﻿Imports Mivorio.Empresarial.DBO
+Imports Mivorio.Empresarial.DBO
 Imports Mivorio.Empresarial.Repositorio.Materiais
 Imports Mivorio.Empresarial.Entities.Materiais
 Imports System.IO

@@ -1,4 +1,4 @@
-﻿Partial Public Class frm_Principal
+Partial Public Class frm_Principal
 
     ''' <summary>
     ''' Records a document the fiscal printer issued besides the sale coupon (PAF-ECF "demais

@@ -1,4 +1,4 @@
-﻿Option Explicit On
+Option Explicit On
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class frm_ECF_Teste
