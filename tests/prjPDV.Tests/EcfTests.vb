@@ -95,7 +95,7 @@ Public Class EcfTests
 
     ' Leitura X and Redução Z from the Fiscal menu, as the operator gives them; the reductions the till
     ' recorded are read back and deleted.
-    Private Shared Sub LeituraXEReducaoZ(Principal As Form)
+    Private Shared Sub LeituraXEReducaoZ(Principal As Form, Optional Depois As Action = Nothing)
         ' The printer's previous reduction, of yesterday, as the till recorded it then (the vendor
         ' DLL's stand-in holds one, CRZ 1; the new printer of stubs/ecf-printer none: CRZ 0).
         Dim Anterior = If(Environment.GetEnvironmentVariable("ECF_TESTE").StartsWith("1|"), 0, 1)
@@ -115,7 +115,13 @@ Public Class EcfTests
                 Linhas.MoveNext()
             Loop
             Linhas.Close()
+            VendaTests.AnotarLinhas("Totais: ", "SELECT NR_CONTADOR_CUPOM_FISCAL, VL_TOTAL_BRUTO, VL_TOTAL_GERAL, VL_ICMS_SUBSTITUICAO_TRIBUTARIA, VL_VENDA_LIQUIDA FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora & " AND DT_MOVIMENTO = CURRENT_DATE")
+            VendaTests.AnotarLinhas("Documento: ", "SELECT DS_ORIGEM, NR_COO FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "' AND DS_ORIGEM IN ('LX', 'RZ') ORDER BY NR_COO")
+            If Depois IsNot Nothing Then Depois()
         Finally
+            For Each Tabela In {"TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS", "TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora & ")")
+            Next
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "'")
         End Try
@@ -129,14 +135,14 @@ Public Class EcfTests
         Dim Cupons = "SELECT CD_PDV FROM DBO.TBL_PDV WHERE TRIM(NR_SERIE) = 'PRIRIRO0000000000001'"
         Try
             VendaCompletaTests.Ler(Principal, "7891234567895")
-            VendaCompletaTests.Ler(Principal, "7891234567901", "2")
+            VendaCompletaTests.Ler(Principal, "7891234567925", "2")
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
             VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO, (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) AS ITENS FROM DBO.TBL_PDV P WHERE CD_PDV IN (" & Cupons & ")")
             For Each Linha In File.ReadAllLines("bemafi32.log")
                 Programa.Anotar("DLL: " & Linha)
             Next
-            LeituraXEReducaoZ(Principal)
+            LeituraXEReducaoZ(Principal, Sub() AnotarArquivoPaf("Z: "))
         Finally
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupons & ")")
@@ -148,14 +154,14 @@ Public Class EcfTests
     <Fact>
     Public Sub Modelo10_CaixaIniciaNaDllDoFabricanteVendeEDaLeituraXEReducaoZ()
         Dim Textos = NoCaixa(10, "PRIRIRO0000000000001", "VendaLeituraXEReducaoZ")
-        ' One receipt, closed, with both items: 10,00 and 2 x 5,00, paid with 50,00.
-        Assert.Equal({"Cupom: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 20,00, VL_TROCO 30,00, ITENS 2,00"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
+        ' One receipt, closed, with both items: 10,00 at F and 2 x 4,50 at 18 %, paid with 50,00.
+        Assert.Equal({"Cupom: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 19,00, VL_TROCO 31,00, ITENS 2,00"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
         Assert.Equal({"DLL: AbreCupom",
                       "DLL: VendeItem 1 PRODUTO PADRAO FF 1,000 x 10,00 desconto 0,00",
-                      "DLL: VendeItem 2 REFRIGERANTE LATA FF 2,000 x 5,00 desconto 0,00",
+                      "DLL: VendeItem 28 CHOCOLATE BARRA 1800 2,000 x 4,50 desconto 0,00",
                       "DLL: IniciaFechamentoCupom A 0,00",
                       "DLL: EfetuaFormaPagamento DINHEIRO 50,00",
-                      "DLL: TerminaFechamentoCupom  (total 2000, troco 3000)"}, Textos.Where(Function(t) t.StartsWith("DLL: ")))
+                      "DLL: TerminaFechamentoCupom  (total 1900, troco 3100)"}, Textos.Where(Function(t) t.StartsWith("DLL: ")))
         Assert.Contains("Série: PRIRIRO0000000000001", Textos)
         Assert.Contains("Produto: PDV PRONTO.", Textos)
         Assert.Contains("CONFIRMA EMITIR A LEITURA X?", Textos)
@@ -163,6 +169,15 @@ Public Class EcfTests
         ' The stand-in's second reduction (CRZ 2, at COO 4: the receipt took COO 2, the X reading
         ' COO 3), of today's movement, recorded once.
         Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 4, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+        ' The day's totals as the DLL counted them: one receipt of 19,00, 10,00 of it at F; the rate
+        ' it counted (its first, 18 %) in R03 and on the item in R05; the 50,00 paid, with its CCF, in R07.
+        Assert.Contains("Totais: NR_CONTADOR_CUPOM_FISCAL 1,00, VL_TOTAL_BRUTO 19,00, VL_TOTAL_GERAL 19,00, VL_ICMS_SUBSTITUICAO_TRIBUTARIA 10,00, VL_VENDA_LIQUIDA 19,00", Textos)
+        Dim Z = Textos.Where(Function(t) t.StartsWith("Z: ")).Select(Function(t) t.Substring(3)).ToList()
+        Assert.Equal({"01T1800 0000000000900"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso l.Substring(54, 1) = "T").Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
+        Assert.Equal({"F1", "01T1800"}, Z.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(229, 7))))
+        Assert.Equal({"000000001 0000000005000"}, Z.Where(Function(l) l.StartsWith("R07")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(85, 13)))
+        ' The X reading and the reduction as documents of this printer, with its own COOs.
+        Assert.Equal({"Documento: DS_ORIGEM LX, NR_COO 3,00", "Documento: DS_ORIGEM RZ, NR_COO 4,00"}, Textos.Where(Function(t) t.StartsWith("Documento: ")))
         ' Its number reaches the day's receipts, and the till is then closed for the day.
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção:"))
         Assert.Contains(Textos, Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
@@ -276,7 +291,7 @@ Public Class EcfTests
         Dim Aviso = Textos.Single(Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
         Dim Caminho = Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")
         Dim Registros = File.ReadAllLines(Caminho).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
-        Assert.Equal({"A2", "R03", "R04", "R05", "R06", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("A2"), 2, 3))).Distinct())
+        Assert.Equal({"A2", "R01", "R02", "R03", "R04", "R05", "R06", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("A2"), 2, 3))).Distinct())
         ' The reduction's totals as the printer kept them: 17,00 sold in substitution, 3,00 of
         ' discounts (item and subtotal), 20,00 cancelled (item 3 and the second receipt).
         Assert.Equal({"F1 0000000001700", "DT 0000000000300", "Can-T 0000000002000"}, Registros.Where(Function(l) l.StartsWith("R03") AndAlso CLng(l.Substring(59, 13)) > 0).Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
@@ -284,6 +299,70 @@ Public Class EcfTests
         Assert.Equal({"LX", "RZ"}, Registros.Where(Function(l) l.StartsWith("R06")).Select(Function(l) l.Substring(71, 2)))
         ' R04: the receipt sold, then the cancelled one (COO and cancelled flag).
         Assert.Equal({"000000001 N", "000000002 S"}, Registros.Where(Function(l) l.StartsWith("R04")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(128, 1)))
+    End Sub
+
+    ' The lines of the newest PAF-ECF file, each noted after Prefixo.
+    Private Shared Sub AnotarArquivoPaf(Prefixo As String)
+        Dim Arquivo = New DirectoryInfo(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "PafEcf")).GetFiles("*.txt").OrderBy(Function(f) f.LastWriteTimeUtc).Last()
+        For Each Linha In File.ReadAllLines(Arquivo.FullName)
+            Programa.Anotar(Prefixo & Linha.TrimStart(ChrW(&HFEFF)))
+        Next
+    End Sub
+
+    ' A day of two receipts on the printer of stubs/ecf-printer: 10,00 at F and 2 x 4,50 at 18 %
+    ' paid in cash, and 4,50 at 18 % cancelled (F6); Leitura X, Redução Z (its PAF-ECF file), then
+    ' the day's file of Fiscal, Registros PAF-ECF.
+    Private Shared Sub DiaComAliquotas(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        VendaCompletaTests.Ler(Principal, "7891234567925", "2")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "19,00")
+            VendaCompletaTests.Ler(Principal, "7891234567925")
+            Cupom &= ", " & VendaTests.Membro(Principal, "st_PDV").Text
+            Responder("frm_Autoriza_Credito", Sub(f)
+                                                 f.Controls.Find("txt_Usuario", True).Single().Text = "ADMIN"
+                                                 f.Controls.Find("txt_Senha", True).Single().Text = "admin"
+                                                 CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                                             End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.F6)
+            VendaTests.AnotarLinhas("CCF: ", "SELECT NR_CONTADOR_CUPOM_FISCAL FROM DBO.TBL_PDV WHERE CD_PDV IN (" & Cupom & ") ORDER BY CD_PDV")
+            LeituraXEReducaoZ(Principal, Sub()
+                                             AnotarArquivoPaf("Z: ")
+                                             Responder("frm_Registros_PAF_ECF", Sub(f)
+                                                                                    f.Controls.Find("txt_DtFinal", True).Single().Text = Today.ToString("dd/MM/yyyy")
+                                                                                    CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                                                                    AnotarArquivoPaf("Dia: ")
+                                                                                    f.Close()
+                                                                                End Sub)
+                                             CType(VendaTests.Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
+                                         End Sub)
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupom & ")")
+            Next
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Modelo1_ReducaoZGuardaAsAliquotasEOArquivoPafAsMostra()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "DiaComAliquotas")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Exceção: ") OrElse (t.StartsWith("Erro: ") AndAlso Not t.StartsWith("Erro: Access denied")))
+        Dim Z = Textos.Where(Function(t) t.StartsWith("Z: ")).Select(Function(t) t.Substring(3)).ToList()
+        Dim Dia = Textos.Where(Function(t) t.StartsWith("Dia: ")).Select(Function(t) t.Substring(5)).ToList()
+        Assert.Equal({"R01", "R02", "R03", "R04", "R05", "R06", "R07"}, Z.Where(Function(l) l.StartsWith("R")).Select(Function(l) l.Substring(0, 3)).Distinct())
+        Assert.Equal({"A2", "P2", "E2", "E3"}, Dia.Where(Function(l) Not l.StartsWith("R") AndAlso Not l.StartsWith("D")).Select(Function(l) l.Substring(0, 2)).Distinct())
+        ' R03: one line per rate the printer totals, the first its rate 01 (18 %) with the 9,00 sold at it.
+        Assert.Equal({"01T1800 0000000000900", "02T0700"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso l.Substring(54, 1) = "T").Select(Function(l) Trim(l.Substring(52, 7)) & If(l.Substring(52, 2) = "01", " " & l.Substring(59, 13), "")))
+        ' R05: each item's totalizer as the printer numbers it.
+        Assert.Equal({"F1", "01T1800", "01T1800"}, Z.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(229, 7))))
+        ' R07: the paid receipt's payment with its CCF; none for the cancelled one. A2: the 19,00 paid.
+        Dim Ccf = Textos.Where(Function(t) t.StartsWith("CCF: ")).Select(Function(t) CInt(t.Split(" "c).Last().Split(","c)(0))).First()
+        Assert.Equal({Format(Ccf, "000000000") & " 0000000001900"}, Z.Where(Function(l) l.StartsWith("R07")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(85, 13)))
+        Assert.Single(Z, Function(l) l.StartsWith("A2"))
+        Assert.EndsWith("000000001900", Z.Single(Function(l) l.StartsWith("A2")))
     End Sub
 
     ' The PAF-ECF settings (Cadastros, behind the PAF password): the report number changed and
@@ -526,7 +605,7 @@ Public Class EcfTests
         Dim Registros = File.ReadAllLines(Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
         ' Payments, the products, the stock's date, the DAV, its item, the item's log, the receipt,
         ' its item and its payment.
-        Assert.Equal({"A2", "P2", "E3", "D2", "D3", "D4", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
+        Assert.Equal({"A2", "P2", "E3", "D2", "D3", "D4", "R01", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
         ' The logged item: product 1, 2,000 UN at 12,50, 1,00 off, 24,00, taxed (T) at 7,00 %, not
         ' cancelled, the till's 3 and 2 decimal places, inserted; then the logged service 9, a service
         ' (S) at the ISS rate of 5,00 %.
