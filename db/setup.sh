@@ -22,6 +22,11 @@ as_pg() { if [ "$(id -u)" = 0 ]; then runuser -u postgres -- "$@"; else sudo -u 
 if ! pg_lsclusters -h | awk -v v="$ver" '$1 == v && $2 == "main"' | grep -q .; then
   $SUDO pg_createcluster "$ver" main --port 5432 >/dev/null
 fi
+# A test process holds a connection per test until the collector ends it: more than the default 100.
+if [ "$(pg_conftool -s "$ver" main show max_connections 2>/dev/null)" != 300 ]; then
+  $SUDO pg_conftool "$ver" main set max_connections 300
+  $SUDO pg_ctlcluster "$ver" main stop 9>&- 2>/dev/null || true
+fi
 if ! pg_lsclusters -h | awk -v v="$ver" '$1 == v && $2 == "main" && $4 ~ /online/' | grep -q .; then
   # The server must not inherit the lock (fd 9), or every later run waits on it forever.
   $SUDO pg_ctlcluster "$ver" main start 9>&-
