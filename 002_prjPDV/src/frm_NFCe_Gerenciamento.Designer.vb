@@ -29,6 +29,7 @@ Partial Class frm_NFCe_Gerenciamento
         Me.btn_Email = New System.Windows.Forms.Button()
         Me.btn_Inutilizar = New System.Windows.Forms.Button()
         Me.btn_Sair = New System.Windows.Forms.Button()
+        Me.btnTransmitirTodas = New System.Windows.Forms.Button()
         Me.dgv_Pesquisa = New System.Windows.Forms.DataGridView()
         CType(Me.dgv_Pesquisa, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
@@ -109,6 +110,14 @@ Partial Class frm_NFCe_Gerenciamento
         Me.btn_Sair.TabIndex = 9
         Me.btn_Sair.Text = "Sair"
         '
+        'btnTransmitirTodas
+        '
+        Me.btnTransmitirTodas.Location = New System.Drawing.Point(436, 44)
+        Me.btnTransmitirTodas.Name = "btnTransmitirTodas"
+        Me.btnTransmitirTodas.Size = New System.Drawing.Size(120, 24)
+        Me.btnTransmitirTodas.TabIndex = 11
+        Me.btnTransmitirTodas.Text = "Transmitir Todas"
+        '
         'dgv_Pesquisa
         '
         Me.dgv_Pesquisa.Location = New System.Drawing.Point(12, 76)
@@ -123,6 +132,7 @@ Partial Class frm_NFCe_Gerenciamento
         '
         Me.ClientSize = New System.Drawing.Size(884, 488)
         Me.Controls.Add(Me.dgv_Pesquisa)
+        Me.Controls.Add(Me.btnTransmitirTodas)
         Me.Controls.Add(Me.btn_Sair)
         Me.Controls.Add(Me.btn_Inutilizar)
         Me.Controls.Add(Me.btn_Email)
@@ -153,5 +163,6 @@ Partial Class frm_NFCe_Gerenciamento
     Friend WithEvents btn_Email As System.Windows.Forms.Button
     Friend WithEvents btn_Inutilizar As System.Windows.Forms.Button
     Friend WithEvents btn_Sair As System.Windows.Forms.Button
+    Friend WithEvents btnTransmitirTodas As System.Windows.Forms.Button
     Friend WithEvents dgv_Pesquisa As System.Windows.Forms.DataGridView
 End Class

@@ -1,8 +1,9 @@
 ''' <summary>
 ''' Management of this PDV's NFC-e: lists them from SEL_PDV_PESQUISA_NFCE by date and number, and
 ''' for the current row sends the XML by e-mail (frm_Email reads nomeArquivo, identificaNomeTela
-''' and the row) or opens the number voiding (frm_NFCe_Inutilizacao reads the row). Written from
-''' its callers, in the manner of frm_SATCFe_Gerenciamento.
+''' and the row) or opens the number voiding (frm_NFCe_Inutilizacao reads the row); "Transmitir
+''' Todas" sends the listed ones issued in contingency and not yet authorised (frm_NFCe_Transmitir
+''' reads listaCupomTransmissao). Written from its callers, in the manner of frm_SATCFe_Gerenciamento.
 ''' </summary>
 Public Class frm_NFCe_Gerenciamento
 
@@ -11,6 +12,9 @@ Public Class frm_NFCe_Gerenciamento
 
     ''' <summary>Which action of this screen opened frm_Email.</summary>
     Public identificaNomeTela As String = ""
+
+    ''' <summary>The receipts "Transmitir Todas" hands to frm_NFCe_Transmitir.</summary>
+    Public listaCupomTransmissao As New List(Of Integer)
 
     Private Sub frm_NFCe_Gerenciamento_Load(sender As Object, e As EventArgs) Handles Me.Load
         txt_DtInicial.Text = Format(Date.Today, "dd/MM/yyyy")
@@ -30,7 +34,7 @@ Public Class frm_NFCe_Gerenciamento
 
             Dim Ds_Pesquisa As New DataSet
             Loading_Inicia()
-            Set_Data_Pesquisa("SELECT CD_PDV, NR_CUPOM_FISCAL, DT_LANCAMENTO, CD_CLIENTE, VL_TOTAL_CUPOM, CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, NR_CHAVE_NFE " &
+            Set_Data_Pesquisa("SELECT CD_PDV, NR_CUPOM_FISCAL, DT_LANCAMENTO, CD_CLIENTE, VL_TOTAL_CUPOM, CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, NR_CHAVE_NFE, X_CUPOM_CONTINGENCIA " &
                               "FROM DBO.SEL_PDV_PESQUISA_NFCE WHERE (" & X_Filtro & ") ORDER BY CD_PDV DESC", Ds_Pesquisa, "SEL_PDV_PESQUISA_NFCE", 0L)
             dgv_Pesquisa.DataSource = Ds_Pesquisa.Tables("SEL_PDV_PESQUISA_NFCE")
             Loading_Fim()
@@ -71,6 +75,31 @@ Public Class frm_NFCe_Gerenciamento
             frm_Chamou = Me.Name
             Centra_Pesquisa_Sem_Maximizar(frm_NFCe_Inutilizacao)
             frm_Chamou = ""
+            Carrega_Grid()
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The listed receipts issued in contingency whose transmission is pending (no status, or one
+    ''' other than 100 and 101, as the till's start counts them) sent through frm_NFCe_Transmitir.
+    ''' </summary>
+    Private Sub btnTransmitirTodas_Click(sender As Object, e As EventArgs) Handles btnTransmitirTodas.Click
+        Try
+            listaCupomTransmissao.Clear()
+            For Each Linha As DataGridViewRow In dgv_Pesquisa.Rows
+                Dim Status As Double = Val(Linha.Cells("CD_STATUS_NFE_RETORNO").Value & "")
+                If Not IsDBNull(Linha.Cells("X_CUPOM_CONTINGENCIA").Value) AndAlso CBool(Linha.Cells("X_CUPOM_CONTINGENCIA").Value) AndAlso Status <> 100 AndAlso Status <> 101 Then
+                    listaCupomTransmissao.Add(CInt(Linha.Cells("CD_PDV").Value))
+                End If
+            Next
+            If listaCupomTransmissao.Count = 0 Then
+                MsgBox("Nenhuma nota pendente para transmissão", MsgBoxStyle.Information, "Atenção")
+                Exit Sub
+            End If
+            frm_Nome = Me.Name & "_TransmitirMultiplos"
+            Centra_Pesquisa_Sem_Maximizar(frm_NFCe_Transmitir)
             Carrega_Grid()
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)

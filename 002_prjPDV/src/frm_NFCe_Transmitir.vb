@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Sends NFC-e to the tax authority by hand. The caller says what to send in frm_Nome: the
 ''' current sale of frm_Principal ("_Transmitir"), its cancellation ("_Cancelar") or every receipt
-''' listed in frm_SATCFe_Gerenciamento.listaCupomTransmissao ("_TransmitirMultiplos"). The callers
+''' listed in the calling window's listaCupomTransmissao ("_TransmitirMultiplos": frm_NFCe_Gerenciamento
+''' or frm_SATCFe_Gerenciamento). The callers
 ''' read the outcome from TBL_PDV afterwards. The freight mode comes from frm_PesqPadrao
 ''' ("frm_NFCe_Transmitir_Frete"). Written from its callers.
 ''' </summary>
@@ -9,13 +10,18 @@ Public Class frm_NFCe_Transmitir
 
     Dim Ds_Chamou As String = ""
 
+    ''' <summary>The receipts of "_TransmitirMultiplos", from the window that called.</summary>
+    Private Function Lista() As List(Of Integer)
+        Return If(Ds_Chamou.StartsWith("frm_NFCe_Gerenciamento"), frm_NFCe_Gerenciamento.listaCupomTransmissao, frm_SATCFe_Gerenciamento.listaCupomTransmissao)
+    End Function
+
     Private Sub frm_NFCe_Transmitir_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
             Ds_Chamou = frm_Nome
             If Ds_Chamou.EndsWith("_Cancelar") Then
                 lbl_Info.Text = "Cancelamento da NFC-e " & frm_Principal.st_PDV.Text & "."
             ElseIf Ds_Chamou.EndsWith("_TransmitirMultiplos") Then
-                lbl_Info.Text = frm_SATCFe_Gerenciamento.listaCupomTransmissao.Count & " NFC-e a Transmitir."
+                lbl_Info.Text = Lista().Count & " NFC-e a Transmitir."
             Else
                 lbl_Info.Text = "Transmissão da NFC-e " & frm_Principal.st_PDV.Text & "."
             End If
@@ -60,12 +66,12 @@ Public Class frm_NFCe_Transmitir
                 GravarMD5(String.Format("CD_PDV = {0}", frm_Principal.st_PDV.Text), "TBL_PDV", "")
             ElseIf Ds_Chamou.EndsWith("_TransmitirMultiplos") Then
                 Dim Autorizadas As Integer = 0
-                For Each Cod_Pdv As Integer In frm_SATCFe_Gerenciamento.listaCupomTransmissao
+                For Each Cod_Pdv As Integer In Lista()
                     lbl_Info.Text = "Aguarde... Transmitindo NFC-e " & Cod_Pdv & "."
                     Application.DoEvents()
                     If Transmitir(Cod_Pdv) Then Autorizadas += 1
                 Next
-                MsgBox(Autorizadas & " de " & frm_SATCFe_Gerenciamento.listaCupomTransmissao.Count & " NFC-e Autorizadas.", vbInformation, My.Application.Info.Title)
+                MsgBox(Autorizadas & " de " & Lista().Count & " NFC-e Autorizadas.", vbInformation, My.Application.Info.Title)
             Else
                 If Transmitir(CLng(frm_Principal.st_PDV.Text)) Then
                     MsgBox("NFC-e Autorizada.", vbInformation, My.Application.Info.Title)

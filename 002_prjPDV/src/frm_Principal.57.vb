@@ -549,7 +549,7 @@ Partial Public Class frm_Principal
         Procedures.Get_Dados_Cliente_Terminar_Venda(txt_Cliente.Text)
     End Sub
 
-    Private Sub mnuAbrirCaixa_Click(sender As Object, e As EventArgs)
+    Private Sub mnuAbrirCaixa_Click(sender As Object, e As EventArgs) Handles mnuAbriarCaixa.Click
         Dim fechamentoCaixaViewModel As New FechamentoCaixaViewModel(DBO.RepositorioBaseEmpresarial.ObterInstancia, Variaveis.Codigo_Usuario, Variaveis.Codigo_Empresa, Variaveis.Codigo_Filial)
         fechamentoCaixaViewModel.AbrirCaixaPDV()
     End Sub

@@ -275,9 +275,10 @@ Partial Public Class frm_Principal
             ' The NFC-e/SAT receipt is no longer open: the window may close again.
             Variaveis.X_Cupom_Aberto_NFCE_SAT = False
 
-            ' On an NFC-e till the note of the sale is issued now: sent to SEFAZ or kept in contingency;
-            ' on a SAT till the CF-e goes to the SAT device through frm_SATCFe_Transmitir.
-            If Variaveis.Codigo_Modelo_Impressora = 9 Then TransmitirNfceAutomaticamente()
+            ' On an NFC-e till the note of the sale takes the next number of the till's series and is
+            ' issued now: sent to SEFAZ or kept in contingency; on a SAT till the CF-e goes to the SAT
+            ' device through frm_SATCFe_Transmitir.
+            If Variaveis.Codigo_Modelo_Impressora = 9 AndAlso Documento_NotaFiscal_Numero_NFCe_SAT_CFe() = 1 Then TransmitirNfceAutomaticamente()
             If Variaveis.Codigo_Modelo_Impressora = 11 Then
                 Variaveis.frm_Nome = Me.Name & "_Transmitir"
                 Centra_Pesquisa_Sem_Maximizar(frm_SATCFe_Transmitir)

@@ -294,9 +294,18 @@ Partial Public Class nfe
         End Try
     End Sub
 
-    ''' <summary>QR code of an NFC-e in contingency (no key yet): the key stored for the sale, or its code.</summary>
+    ''' <summary>
+    ''' QR code of an NFC-e in contingency: a sale marked so (NR_TIPO_NFE 9) with no key yet is issued offline now (XML_NFCe, its
+    ''' key, signed XML and QR code kept on the sale, the DANFE being printed taking the key); then
+    ''' the key stored for the sale, or its code.
+    ''' </summary>
     Public Sub GerarQrCodeContingencia(ByVal Cod_Pdv As Long, ByVal Caminho As String)
         Dim Chave As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "NR_CHAVE_NFE", "TBL_PDV", "CD_PDV = " & Cod_Pdv, "", "", False) & ""
+        If Trim(Chave) = "" AndAlso Val(Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "NR_TIPO_NFE", "TBL_PDV", "CD_PDV = " & Cod_Pdv, "", "", False) & "") = 9 Then
+            XML_NFCe(New nMivorio_NFe.nMivorio_NFe, Cod_Pdv, True, NR_TOKEN, NR_TOKEN_CSC, 0, False)
+            Chave = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "NR_CHAVE_NFE", "TBL_PDV", "CD_PDV = " & Cod_Pdv, "", "", False) & ""
+            If Trim(Chave) <> "" Then Comando("UPDATE DBO.TMP_NFE_DANFE SET NR_CHAVE_NFE = ? WHERE CD_LANCAMENTO = ? AND CD_USUARIO = ?", Chave, Cod_Pdv, CLng(Val(Codigo_Usuario))).Execute()
+        End If
         GerarQrCodeNormal(If(Trim(Chave) = "", CStr(Cod_Pdv), Chave), Caminho)
     End Sub
 
@@ -676,7 +685,8 @@ Partial Public Class nfe
     ''' The NFC-e (model 65) of sale Cod_Pdv: builds the XML from the sale, its items and payments
     ''' and the branch, signs it with the NFC-e certificate, adds the QR code (CSC token), sends it
     ''' in synchronous mode (NFeAutorizacao4) and leaves the answer in Servico.Util.Validacoes and
-    ''' in the sale (key, status). Contingencia issues it offline (tpEmis 9) without sending.
+    ''' in the sale (key, status). Contingencia issues it offline (tpEmis 9) without sending; one
+    ''' issued so is later sent as it was signed, under its key.
     ''' </summary>
     Public Sub XML_NFCe(ByVal Servico As nMivorio_NFe.nMivorio_NFe, ByVal Cod_Pdv As Long, ByVal Contingencia As Boolean, ByVal Token As String, ByVal CSC As String, ByVal Tipo As Integer, ByVal Reenvio As Boolean)
         Servico.Util.Validacoes.Sucesso_Solicitacao = False
@@ -688,8 +698,10 @@ Partial Public Class nfe
             Dim Emissao As Date = If(IsDate(Venda.Fields("DT_CUPOM_FISCAL").Value), CDate(Venda.Fields("DT_CUPOM_FISCAL").Value), Now)
             Dim Serie As String = CStr(Val(Venda.Fields("CD_SERIE_NF").Value & ""))
             Dim Numero As String = If(Val(Venda.Fields("NR_CUPOM_FISCAL").Value & "") > 0, CStr(Val(Venda.Fields("NR_CUPOM_FISCAL").Value & "")), CStr(Cod_Pdv))
-            Dim tpEmis As String = If(Contingencia, "9", "1"), cNF As String = "", cDV As String = ""
-            Dim Chave As String = ChaveAcesso_NFE_3_10(cUF, Emissao.ToString("yy"), Emissao.ToString("MM"), CNPJ_Emitente(), "65", Serie, Numero, tpEmis, cNF, cDV, Cod_Pdv)
+            ' The signed XML of one issued in contingency, which is the one sent.
+            Dim Emitida As String = If(Not Contingencia AndAlso Val(Venda.Fields("NR_TIPO_NFE").Value & "") = 9 AndAlso Len(Trim(Venda.Fields("NR_CHAVE_NFE").Value & "")) = 44, Venda.Fields("IM_XML").Value & "", "")
+            Dim tpEmis As String = If(Contingencia OrElse Emitida <> "", "9", "1"), cNF As String = "", cDV As String = ""
+            Dim Chave As String = If(Emitida <> "", Trim(Venda.Fields("NR_CHAVE_NFE").Value & ""), ChaveAcesso_NFE_3_10(cUF, Emissao.ToString("yy"), Emissao.ToString("MM"), CNPJ_Emitente(), "65", Serie, Numero, tpEmis, cNF, cDV, Cod_Pdv))
             Dim tpAmb As String = If(Val(Venda.Fields("NR_AMBIENTE_NFE").Value & "") = 1, "1", Ambiente())
             Dim Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
             Dim Rs As New ADODB.Recordset
@@ -706,15 +718,17 @@ Partial Public Class nfe
             Venda.Close()
             '***** Assina, acrescenta o QR Code e envia *****
             Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
-            Documento.LoadXml(Texto)
+            Documento.LoadXml(If(Emitida <> "", Emitida, Texto))
             If Not Get_Certificado_NFCe() Then Exit Sub
-            Assinar_Documento(Documento, Certificado(Ds_Nome_Certificado))
-            Dim Parametros As String = Chave & "|2|" & tpAmb & "|" & CStr(Val(Token))
-            Dim Hash As String = BitConverter.ToString(System.Security.Cryptography.SHA1.Create().ComputeHash(Text.Encoding.UTF8.GetBytes(Parametros & CSC))).Replace("-", "")
-            Dim Suplementar As XmlElement = Documento.CreateElement("infNFeSupl", NS_NFE)
-            Suplementar.AppendChild(Documento.CreateElement("qrCode", NS_NFE)).AppendChild(Documento.CreateCDataSection(WS_Endereco("QRCode") & "?p=" & Parametros & "|" & Hash))
-            Suplementar.AppendChild(Documento.CreateElement("urlChave", NS_NFE)).InnerText = WS_Endereco("ConsultaNFCe")
-            Documento.DocumentElement.InsertBefore(Suplementar, Documento.DocumentElement.LastChild)
+            If Emitida = "" Then
+                Assinar_Documento(Documento, Certificado(Ds_Nome_Certificado))
+                Dim Parametros As String = Chave & "|2|" & tpAmb & "|" & CStr(Val(Token))
+                Dim Hash As String = BitConverter.ToString(System.Security.Cryptography.SHA1.Create().ComputeHash(Text.Encoding.UTF8.GetBytes(Parametros & CSC))).Replace("-", "")
+                Dim Suplementar As XmlElement = Documento.CreateElement("infNFeSupl", NS_NFE)
+                Suplementar.AppendChild(Documento.CreateElement("qrCode", NS_NFE)).AppendChild(Documento.CreateCDataSection(WS_Endereco("QRCode") & "?p=" & Parametros & "|" & Hash))
+                Suplementar.AppendChild(Documento.CreateElement("urlChave", NS_NFE)).InnerText = WS_Endereco("ConsultaNFCe")
+                Documento.DocumentElement.InsertBefore(Suplementar, Documento.DocumentElement.LastChild)
+            End If
             Salvar(Documento, Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml")
             Comando("UPDATE DBO.TBL_PDV SET NR_CHAVE_NFE = ?, NR_TIPO_NFE = ? WHERE CD_PDV = ?", Chave, CLng(tpEmis), Cod_Pdv).Execute()
             With Servico.Util.Validacoes.Retorno_Protocolo

@@ -289,20 +289,28 @@ Public Class VendaCompletaTests
         End Try
     End Sub
 
-    ' The cash session of a user with a cash account: opened (Ctrl+F11), a cash sale of 10,00, a
-    ' top-up of 50,00 (F8), a withdrawal of 20,00 (F9), the till's closing withdrawal of 40,00
-    ' (F11), each typed in frm_Sangria_Suprimento, and the session closed (Ctrl+F11) with its totals.
+    ' The cash session of the seed's ADMIN, who works on the till's cash account (1): opened
+    ' (Ctrl+F11), a sale of 20,00 on credit (the instalments form, its window generating them), a
+    ' cash sale of 10,00, a top-up of 50,00 (F8), a withdrawal of 20,00 (F9), the till's closing
+    ' withdrawal of 40,00 (F11), each typed in frm_Sangria_Suprimento, and the session closed
+    ' (Ctrl+F11) with its totals. The seed's open session is put back after.
     Private Shared Sub MovimentarCaixa(Logon As Form)
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
         Principal.Show()
-        Dim Cupom As String = "0"
+        Dim Cupom As String = "0", Credito As String = "0"
         For Each Tabela In {"TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", "TBL_FINANCEIRO_CAIXA"}
             VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela)
         Next
-        ' The user works on the cash account 1 (the till's), so the till asks for an open cash session.
-        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET CD_CONTA_CORRENTE = 1 WHERE CD_CODUSUARIO = 1")
         Try
             Confirmar(Principal, Keys.Control Or Keys.F11)
+            Ler(Principal, "7891234567895", "2")
+            Credito = VendaTests.Membro(Principal, "st_PDV").Text
+            Pressionar(Principal, Keys.F5)
+            Responder("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f)
+                                                                     ClientesTests.Menu(f, "btn_GerarParcelas")
+                                                                     f.Close()
+                                                                 End Sub)
+            Pagar(Principal, "3 - ", "20,00")
             Ler(Principal, "7891234567895")
             Cupom = VendaTests.Membro(Principal, "st_PDV").Text
             Pressionar(Principal, Keys.F5)
@@ -323,13 +331,13 @@ Public Class VendaCompletaTests
             Relogio?.Dispose()
             Relogio = Nothing
             Respostas.Clear()
-            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
-                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            For Each Tabela In {"TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Val(Cupom) & ", " & Val(Credito) & ")")
             Next
-            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET CD_CONTA_CORRENTE = NULL WHERE CD_CODUSUARIO = 1")
             For Each Tabela In {"TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", "TBL_FINANCEIRO_CAIXA", "TBL_PDV_DEMAIS_DOCUMENTOS"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela)
             Next
+            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_CAIXA (CD_USUARIO, CD_EMPRESA, CD_FILIAL, CD_CONTA_CORRENTE, DT_ABERTURA) VALUES (1, 1, 1, 1, LOCALTIMESTAMP)")
         End Try
     End Sub
 
@@ -344,8 +352,9 @@ Public Class VendaCompletaTests
         Assert.Equal({"Transferência: CD_CONTA_CORRENTE_SAIDA 1,00, CD_CONTA_CORRENTE_ENTRADA 2,00, VL_TRANSFERENCIA 20,00",
                       "Transferência: CD_CONTA_CORRENTE_SAIDA 1,00, CD_CONTA_CORRENTE_ENTRADA 2,00, VL_TRANSFERENCIA 40,00",
                       "Transferência: CD_CONTA_CORRENTE_SAIDA 2,00, CD_CONTA_CORRENTE_ENTRADA 1,00, VL_TRANSFERENCIA 50,00"}, Textos.Where(Function(t) t.StartsWith("Transferência: ")))
-        ' The closing shows the day's cash sale, the top-up and the withdrawals, and closes.
-        Assert.Contains(Textos, Function(t) t.StartsWith("Caixa ") AndAlso t.Contains("Vendas DINHEIRO: 10,00" & vbCrLf & "Suprimentos: 50,00" & vbCrLf & "Sangrias: 60,00" & vbCrLf & "Saldo em dinheiro: 0,00"))
+        ' The closing shows the day's sales per form, the top-up and the withdrawals, and closes; the
+        ' cash balance counts only the cash form's sale (type 0), not the credit one (type 1).
+        Assert.Contains(Textos, Function(t) t.StartsWith("Caixa ") AndAlso t.Contains("Vendas CREDIARIO: 20,00" & vbCrLf & "Vendas DINHEIRO: 10,00" & vbCrLf & "Suprimentos: 50,00" & vbCrLf & "Sangrias: 60,00" & vbCrLf & "Saldo em dinheiro: 0,00"))
         Assert.Contains("Caixa: FECHADOS 1,00", Textos)
     End Sub
 

@@ -120,4 +120,46 @@ Public Class VendaTests
         Assert.DoesNotContain("CUPOM FISCAL ABERTO! FINALIZE OU CANCELE O CUPOM", Textos)
     End Sub
 
+    ' The product search of a till with no shortcut of its own (the seed's), Ctrl+F5 in the code
+    ' box: the product searched by name, Enter on the found row hands it back to the till, which
+    ' sells it as if read.
+    Private Shared Sub Pesquisar(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Dim Codigo = CType(Membro(Principal, "txt_Codigo_Barra"), TextBox)
+        Principal.ActiveControl = Codigo
+        ClientesTests.NaJanela("frm_PesqMateriais", Sub(f)
+                                                        CType(f.Controls.Find("cmb_Campos", True).Single(), ComboBox).SelectedIndex = 1
+                                                        Dim Texto = f.Controls.Find("txt_Texto", True).Single()
+                                                        Texto.Text = "PRODUTO PADRAO"
+                                                        Tecla(Texto, New KeyEventArgs(Keys.Enter))
+                                                        Dim Grade = CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+                                                        Programa.Anotar("Achados: " & Grade.RowCount)
+                                                        Tecla(Grade, New KeyEventArgs(Keys.Enter))
+                                                        Programa.Anotar("Código: " & Codigo.Text)
+                                                    End Sub)
+        Tecla(Principal, New KeyEventArgs(Keys.Control Or Keys.F5))
+        ' The Enter the search queues for the code box (SendKeys): Mono hands it to the active X
+        ' window, which a window of the test's run is not, so it is pressed as it arrives.
+        GetType(prj_PDV.frm_Principal).GetMethod("txt_Codigo_Barra_KeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
+            Invoke(Principal, {Codigo, New KeyPressEventArgs(ChrW(Keys.Enter))})
+        Dim Cupom As String = Membro(Principal, "st_PDV").Text
+        Try
+            AnotarLinhas("Vendido: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Val(Cupom))
+        Finally
+            For Each Tabela In {"TBL_PDV_ITENS", "TBL_PDV"}
+                Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Pesquisa_CtrlF5EscolheEVendeOProduto()
+        Dim Textos = Programa.Executar(AddressOf Pesquisar)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Contains("Aberta: Consulta Tabela de Produtos", Textos)
+        Assert.Contains("Código: 7891234567895", Textos)
+        Assert.Equal({"Vendido: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00"}, Textos.Where(Function(t) t.StartsWith("Vendido: ")))
+    End Sub
+
 End Class

@@ -60,7 +60,7 @@ Namespace Mivorio.Empresarial.Design.ViewModels.Financeiro.FechamentoCaixa
                 "WHERE P.CD_USUARIO = ? AND P.CD_EMPRESA = ? AND P.CD_FILIAL = ? AND P.CD_STATUS = 2 AND P.DT_LANCAMENTO >= ? GROUP BY F.DS_FORMA_PAGAMENTO, F.CD_TIPO_PAGAMENTO ORDER BY F.DS_FORMA_PAGAMENTO",
                 _codigoUsuario, _codigoEmpresa, _codigoFilial, abertura)
                 texto.Append(String.Format("Vendas {0}: {1:N2}", venda.DS_FORMA_PAGAMENTO, CDec(venda.VL_TOTAL)) & vbCrLf)
-                If CInt(venda.CD_TIPO_PAGAMENTO) = 1 Then dinheiro += CDec(venda.VL_TOTAL)
+                If CInt(venda.CD_TIPO_PAGAMENTO) = 0 Then dinheiro += CDec(venda.VL_TOTAL)
             Next
             Dim entradas As Decimal = _repositorio.BuscarPorQuery(Of Decimal)(
                 "SELECT COALESCE((SELECT SUM(VL_ENTRADA) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_CONTA_CORRENTE = ? AND DT_CADASTRO >= ?), 0) + " &
