@@ -26,7 +26,7 @@ Public Class frm_NFCe_Gerenciamento
             Dim X_Filtro As String = "(DS_ESPECIE_NF = 'NFCE') AND (CD_PDV > 0) AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & Codigo_Filial & ")"
 
             If IsDate(txt_DtInicial.Text) AndAlso IsDate(txt_DtFinal.Text) Then
-                X_Filtro = X_Filtro & " AND (DT_LANCAMENTO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
+                X_Filtro = X_Filtro & " AND (DT_LANCAMENTO >= CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND DT_LANCAMENTO < CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text).AddDays(1), "yyyy-MM-dd") & "', 102))"
             End If
             If Trim(txt_NrDocumento_Final.Text) <> "" Then
                 X_Filtro = X_Filtro & " AND (NR_CUPOM_FISCAL BETWEEN " & CLng(Val(txt_NrDocumento_Inicial.Text)) & " AND " & CLng(Val(txt_NrDocumento_Final.Text)) & ")"

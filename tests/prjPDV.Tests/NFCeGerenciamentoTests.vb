@@ -268,6 +268,64 @@ Public Class NFCeGerenciamentoTests
         Assert.Contains("Gravado: CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_RETORNO_NFE Autorizado o uso da NF-e, NR_TIPO_NFE 1,00, NR_CHAVE 44,00", Textos)
     End Sub
 
+    ' A sale of the seed's NFC-e till, which issues in contingency (no SEFAZ reachable here): the
+    ' NFC-e takes the next number of the till's series and, the certificate present, its key
+    ' (emission type 9) and signed XML as it is issued. Later, SEFAZ reachable, Fiscal, NFC-e,
+    ' Gerenciar lists the day's receipt of that number and "Transmitir Todas" sends it through
+    ' frm_NFCe_Transmitir as it was signed; SEFAZ authorises it under the same key.
+    Private Shared Sub Contingencia(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Dim Servico As Net.HttpListener = Nothing
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
+            VendaTests.AnotarLinhas("Emitida: ", "SELECT NR_CUPOM_FISCAL = (SELECT NR_ULTIMA_NOTA FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = 1) AS X_SERIE, NR_TIPO_NFE, X_CUPOM_CONTINGENCIA, " &
+                                    "LENGTH(NR_CHAVE_NFE) AS TAMANHO, SUBSTRING(NR_CHAVE_NFE, 35, 1) AS TP_EMIS, CAST(SUBSTRING(NR_CHAVE_NFE, 26, 9) AS integer) = NR_CUPOM_FISCAL AS X_NUMERO, " &
+                                    "POSITION('<tpEmis>9</tpEmis>' IN IM_XML) > 0 AS X_XML, POSITION('<Signature' IN IM_XML) > 0 AS X_ASSINADA FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
+            Dim Emitida = VendaTests.Banco().Execute("SELECT NR_CUPOM_FISCAL, NR_CHAVE_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
+            Dim Numero As String = CStr(Emitida.Fields("NR_CUPOM_FISCAL").Value), Chave_Emitida As String = CStr(Emitida.Fields("NR_CHAVE_NFE").Value)
+            Servico = Sefaz("<retEnviNFe xmlns=""http://www.portalfiscal.inf.br/nfe"" versao=""4.00""><cStat>104</cStat><xMotivo>Lote processado</xMotivo><protNFe versao=""4.00""><infProt><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo><nProt>142260000000090</nProt></infProt></protNFe></retEnviNFe>")
+            ClientesTests.NaJanela("frm_NFCe_Transmitir", Sub(f)
+                                                              Programa.Anotar("Transmitir: " & ClientesTests.Texto(f, "lbl_Info"))
+                                                              CType(f.Controls.Find("btn_Transmitir", True).Single(), Button).PerformClick()
+                                                          End Sub)
+            ClientesTests.NaJanela("frm_NFCe_Gerenciamento", Sub(f)
+                                                                 For Each Campo In {"txt_DtInicial", "txt_DtFinal"}
+                                                                     f.Controls.Find(Campo, True).Single().Text = Format(Date.Today, "dd/MM/yyyy")
+                                                                 Next
+                                                                 For Each Campo In {"txt_NrDocumento_Inicial", "txt_NrDocumento_Final"}
+                                                                     f.Controls.Find(Campo, True).Single().Text = Numero
+                                                                 Next
+                                                                 CType(f.Controls.Find("btn_Pesquisar", True).Single(), Button).PerformClick()
+                                                                 CType(f.Controls.Find("btnTransmitirTodas", True).Single(), Button).PerformClick()
+                                                             End Sub)
+            CType(VendaTests.Membro(Principal, "mnu_Fiscal_NFCe_Gerenciar"), ToolStripMenuItem).PerformClick()
+            Programa.Anotar("Pedido: " & Pedido.Contains("<infNFe versao=""4.00"" Id=""NFe" & Chave_Emitida & """>") & " " & Pedido.Contains("<tpEmis>9</tpEmis>") & " " & Pedido.Contains("<Signature"))
+            VendaTests.AnotarLinhas("Autorizada: ", "SELECT CD_STATUS_NFE_RETORNO, DS_STATUS_RETORNO_NFE, NR_TIPO_NFE, NR_CHAVE_NFE = '" & Chave_Emitida & "' AS X_CHAVE FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
+        Finally
+            Servico?.Stop()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO IN (SELECT NR_CHAVE_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom) & ")")
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Contingencia_EmitidaNaVendaETransmitidaDoGerenciamento()
+        Dim Textos = Programa.Executar(AddressOf Contingencia)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Contains("Emitida: X_SERIE True, NR_TIPO_NFE 9,00, X_CUPOM_CONTINGENCIA True, TAMANHO 44,00, TP_EMIS 9, X_NUMERO True, X_XML True, X_ASSINADA True", Textos)
+        Assert.Contains("Transmitir: 1 NFC-e a Transmitir.", Textos)
+        Assert.Contains("1 de 1 NFC-e Autorizadas.", Textos)
+        Assert.Contains("Pedido: True True True", Textos)
+        Assert.Contains("Autorizada: CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_RETORNO_NFE Autorizado o uso da NF-e, NR_TIPO_NFE 9,00, X_CHAVE True", Textos)
+    End Sub
+
     ' The action run on a SAT till (config_pdv.xml's model 11; the action sets the till's printer 1
     ' so with Caixa_SAT), whose start loads the branch's SAT device.
     Private Shared Function No_Caixa_SAT(Acao As Programa.AcaoLogon) As List(Of String)

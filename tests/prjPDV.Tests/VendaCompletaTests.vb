@@ -132,6 +132,7 @@ Public Class VendaCompletaTests
             VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_DESCONTO, VL_TOTAL_CUPOM, VL_TROCO, NR_ITENS, NR_CPFCNPJ, X_INFORMOU_CPFCNPJ_CUPOM, NR_TIPO_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
             VendaTests.AnotarLinhas("Pago: ", "SELECT CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
             VendaTests.AnotarLinhas("DANFE: ", "SELECT COUNT(*) AS ITENS, SUM(VL_TOTAL) AS TOTAL FROM DBO.TMP_NFE_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Cupom)
+            VendaTests.AnotarLinhas("Cabeçalho: ", "SELECT D.DS_CLIENTE, D.VL_PRODUTOS, D.NR_DOCUMENTO = P.NR_CUPOM_FISCAL AND P.NR_CUPOM_FISCAL > 0 AS X_NUMERO FROM DBO.TMP_NFE_DANFE D JOIN DBO.TBL_PDV P ON P.CD_PDV = D.CD_LANCAMENTO WHERE D.CD_LANCAMENTO = " & Cupom)
             VendaTests.AnotarLinhas("SAT: ", "SELECT NR_CUPOM_FISCAL, CD_STATUS_NFE_RETORNO, LEFT(NR_CHAVE_NFE, 5) AS CHAVE, LENGTH(NR_CHAVE_NFE) AS TAMANHO, " &
                                     "POSITION('<dest><CPF>52998224725</CPF><xNome>JOSE DA SILVA</xNome></dest>' IN IM_XML) > 0 AS CPF_NOME, " &
                                     "POSITION('<vDescSubtot>2.00</vDescSubtot>' IN IM_XML) > 0 AS DESCONTO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
@@ -165,6 +166,8 @@ Public Class VendaCompletaTests
         Assert.Equal({"Fechado: CD_STATUS 2,00, VL_DESCONTO 2,00, VL_TOTAL_CUPOM 17,00, VL_TROCO 33,00, NR_ITENS 2,00, NR_CPFCNPJ 529.982.247-25, X_INFORMOU_CPFCNPJ_CUPOM True, NR_TIPO_NFE 9,00",
                       "Pago: CD_FORMA_PAGAMENTO 1,00, VL_PAGAMENTO 50,00, VL_TROCO 33,00",
                       "DANFE: ITENS 2,00, TOTAL 20,00"}, Textos.Where(Function(t) t.StartsWith("Fechado: ") OrElse t.StartsWith("Pago: ") OrElse t.StartsWith("DANFE: ")))
+        ' The DANFE's header: the name typed with the CPF, the items' total and the NFC-e's number.
+        Assert.Contains("Cabeçalho: DS_CLIENTE JOSE DA SILVA, VL_PRODUTOS 20,00, X_NUMERO True", Textos)
     End Sub
 
     ' An open receipt: its payment panel (F5) left with Esc, back at the items, a second item sold on
