@@ -137,3 +137,8 @@ FROM TBL_FINANCEIRO_TITULOS_ARECEBER t
   LEFT JOIN TBL_FINANCEIRO_FORMAS_PAGAMENTO f ON f.CD_FORMA_PAGAMENTO = t.CD_FORMA_PAGAMENTO
   LEFT JOIN TBL_PDV p ON p.CD_PDV = t.CD_PDV
   LEFT JOIN TBL_ENTIDADES b ON b.CD_ENTIDADE = p.CD_ENTIDADE_COMPRADORA;
+
+-- The company's management accounts (frm_PesqContabil_Plano_Contas_Gerencial lists the company's),
+-- one for the cost splits.
+INSERT INTO TBL_CONTABIL_PLANO_CONTAS_GERENCIAL (CD_CONTA_GERENCIAL, CD_EMPRESA, DS_CLASSIFICACAO, DS_CONTA_GERENCIAL) VALUES (1, 1, '3.01', 'DESPESAS ADMINISTRATIVAS');
+SELECT setval(pg_get_serial_sequence('dbo.tbl_contabil_plano_contas_gerencial', 'cd_conta_gerencial'), 10);

@@ -289,6 +289,9 @@ Partial Public Class frm_Principal
             Vl_Pago_Financeiro = "0"
 
             Montar_Caixa_Aberto_Global(True)
+            ' The DAV or DAV-OS sold, marked so on its import, is done with: the next import brings only its own document.
+            Cd_DAV = 0
+            Cd_DAV_OS = 0
             st_Status.Text = "Pronto."
 
         Catch ex As Exception

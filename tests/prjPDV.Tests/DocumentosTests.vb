@@ -280,11 +280,12 @@ Public Class DocumentosTests
     ' customer typed in its boxes Campos (name, text) and saved, two items typed in its items window
     ' (Nome & Nome_Itens, opened by the window's menu item Menu_Itens, each item with the boxes
     ' Outros; with no Menu_Itens, in the window itself), and the document found again by its code;
-    ' the boxes Lidos of the document found are noted, then its items (Itens) and its row (Documento)
+    ' the boxes Lidos of the document found are noted (with Cancelar, after the window's Cancelar,
+    ' which cancels a saved pre-sale), then its items (Itens) and its row (Documento)
     ' are read from the tables Tabela and Tabela_Itens by their key Chave and deleted.
     Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
                                  Optional Nome_Itens As String = "_Itens", Optional Menu_Itens As String = "btn_Detalhamento_Itens", Optional Outros As String()() = Nothing,
-                                 Optional Depois As Action(Of Long) = Nothing)
+                                 Optional Depois As Action(Of Long) = Nothing, Optional Cancelar As Boolean = True)
         Cliente()
         Dim Principal = Programa.Principal()
         Principal.Show()
@@ -302,7 +303,7 @@ Public Class DocumentosTests
                                              Itens(Nome & Nome_Itens, If(Outros, {}), {"1", "1", "10"}, {"2", "2,5", "5"})
                                              ClientesTests.Menu(Janela, Menu_Itens)
                                          End If
-                                         ClientesTests.Tecla(Janela, "Cd_Cancelar")
+                                         If Cancelar Then ClientesTests.Tecla(Janela, "Cd_Cancelar")
                                          Digitar(Janela, "txt_Codigo", Codigo)
                                          Programa.Anotar("Reaberto: " & String.Join(" ", Lidos.Select(Function(c) ClientesTests.Texto(Janela, c))))
                                          Fechar(Janela)
@@ -366,37 +367,75 @@ Public Class DocumentosTests
     Public Sub OrcamentoBalcao_GravadoComDoisItens_Reaberto()
         Dim Textos = Programa.Executar(AddressOf OrcarNoBalcao)
         ' Imported as a DAV with Ctrl+F8, its items are sold and the receipt closed with its total.
-        Dim Inicio = Textos.FindIndex(Function(t) t.StartsWith("Cupom: ")), Fim = Textos.FindIndex(Function(t) t.StartsWith("Fechado: "))
-        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.GetRange(Inicio, Fim - Inicio).Where(Function(t) t.StartsWith("Item: ")))
-        Assert.Equal("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 22,50", Textos(Fim))
-        Textos.RemoveRange(Inicio, Fim - Inicio + 1)
+        ConferirCupom(Textos)
         Conferir(Textos, "Reaberto: {0} 90 2 22,50")
     End Sub
 
     ' A pre-sale is registered on a machine with no fiscal printer (PAF-ECF, requirement V): the
-    ' till's printer serial is none.
+    ' till's printer serial is none; the till's own, given back, imports it with Ctrl+F3.
     Private Shared Sub PreVender(Logon As Form)
         Programa.Principal().Show()
-        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Nr_Fabricacao").SetValue(Nothing, "")
+        Dim Serie = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Nr_Fabricacao")
+        Dim Do_Caixa = Serie.GetValue(Nothing)
+        Serie.SetValue(Nothing, "")
         Documento("mnu_Cadastros_Pre_Venda", "frm_Pre_Venda", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
-                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_PDV_PRE_VENDA", "CD_PRE_VENDA", "CD_PRODUTO, NR_QUANTIDADE, VL_TOTAL")
+                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_PDV_PRE_VENDA", "CD_PRE_VENDA", "CD_PRODUTO, NR_QUANTIDADE, VL_TOTAL",
+                  Cancelar:=False, Depois:=Sub(Codigo)
+                              Serie.SetValue(Nothing, Do_Caixa)
+                              Responder("frm_Importar_Pre_Venda", Codigo)
+                              Tecla(Programa.Principal(), Keys.Control Or Keys.F3)
+                              AnotarCupom(Programa.Principal(), "CD_PRE_VENDA = " & Codigo)
+                          End Sub)
     End Sub
 
-    ' The pre-sale (Cadastros menu) likewise, its total summed by SP_TOTAL_PRE_VENDA.
+    ' The receipt a document saved in its window was imported into: its items and its closing.
+    Private Shared Sub ConferirCupom(Textos As List(Of String))
+        Dim Inicio = Textos.FindIndex(Function(t) t.StartsWith("Cupom: ")), Fim = Textos.FindIndex(Function(t) t.StartsWith("Fechado: "))
+        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.GetRange(Inicio, Fim - Inicio).Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Equal("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 22,50", Textos(Fim))
+        Textos.RemoveRange(Inicio, Fim - Inicio + 1)
+    End Sub
+
+    ' The pre-sale (Cadastros menu) likewise, its total summed by SP_TOTAL_PRE_VENDA; saved in its
+    ' window, it is imported into a sale, in the same start as a counter quote imported as a DAV just
+    ' before: each receipt sells only its own document's items.
     <Fact>
-    Public Sub PreVenda_GravadaComDoisItens_Reaberta()
-        Conferir(Programa.Executar(AddressOf PreVender), "Reaberto: {0} 90 2 22,50")
+    Public Sub PreVenda_GravadaComDoisItens_ImportadaDepoisDeUmDav()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           OrcarNoBalcao(Logon)
+                                           PreVender(Logon)
+                                       End Sub)
+        ' The pre-sale's receipt carries no DAV of the sale before (whose payment form it would look for).
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
+        ConferirCupom(Textos)
+        ConferirCupom(Textos)
+        Dim Dav = Textos.FindIndex(Function(t) t.StartsWith("Documento: ")) + 1
+        Conferir(Textos.GetRange(0, Dav), "Reaberto: {0} 90 2 22,50")
+        Conferir(Textos.GetRange(Dav, Textos.Count - Dav), "Reaberto: {0} 90 2 22,50")
     End Sub
 
+    ' A service order saved in its window, its customer's name left blank, is imported into a sale
+    ' with Ctrl+F9 on a till that searches products by their code.
     Private Shared Sub Ordenar(Logon As Form)
-        Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
-                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})})
+        Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "90"}), ({"txt_Cliente_Digitado", ""}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})},
+                  Depois:=Sub(Codigo)
+                              Dim Tipo = GetType(prj_PDV.frm_Principal)
+                              Tipo.Assembly.GetType("prj_PDV.Variaveis").GetField("Ds_Pesquisa_Produto").SetValue(Nothing, "2")
+                              Tipo.GetMethod("DefinirLabelPesquisa", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Programa.Principal(), Nothing)
+                              Responder("frm_Importar_DAV_OS", Codigo)
+                              Tecla(Programa.Principal(), Keys.Control Or Keys.F9)
+                              AnotarCupom(Programa.Principal(), "CD_DAV_OS = " & Codigo)
+                          End Sub)
     End Sub
 
-    ' The service order (Cadastros menu) likewise, each item with its technician (the seed's employee).
+    ' The service order (Cadastros menu) likewise, each item with its technician (the seed's employee),
+    ' and imported.
     <Fact>
-    Public Sub OrdemServico_GravadaComDoisItens_Reaberta()
-        Conferir(Programa.Executar(AddressOf Ordenar), "Reaberto: {0} 90 2 22,50")
+    Public Sub OrdemServico_GravadaComDoisItens_Importada()
+        Dim Textos = Programa.Executar(AddressOf Ordenar)
+        ConferirCupom(Textos)
+        Conferir(Textos, "Reaberto: {0} 90 2 22,50")
     End Sub
 
 End Class
