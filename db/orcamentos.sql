@@ -187,6 +187,9 @@ CREATE TABLE TBL_USUARIOS_SITUACOES (
 CREATE VIEW SEL_USUARIOS_SITUACOES AS SELECT b.*,
   (SELECT s.DS_STATUS FROM TBL_STATUS_ORDEM_SERVICO s WHERE s.CD_STATUS = b.CD_STATUS) AS DS_STATUS
 FROM TBL_USUARIOS_SITUACOES b;
+-- One situation, an open order's, that changes nothing of what the order may do.
+INSERT INTO TBL_STATUS_ORDEM_SERVICO (CD_STATUS, DS_STATUS, X_ALERTA_ESTOQUE, X_FINALIZACAO, X_PERMITE_ALTERAR_DADOS, X_PERMITE_SOLICITACAO_TRANSFERENCIA,
+  X_PERMITIR_COPIA, X_PERMITIR_GERAR_NF, X_VALIDA_LIMITE_CREDITO) VALUES (1, 'EM ABERTO', false, false, true, false, true, true, false);
 
 -- A service order's customer (Get_Dados_DAV_OS takes its name for the sale): the name typed on
 -- the order, else (none typed) the customer's.

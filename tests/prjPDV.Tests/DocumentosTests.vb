@@ -281,11 +281,11 @@ Public Class DocumentosTests
     ' (Nome & Nome_Itens, opened by the window's menu item Menu_Itens, each item with the boxes
     ' Outros; with no Menu_Itens, in the window itself), and the document found again by its code;
     ' the boxes Lidos of the document found are noted (with Cancelar, after the window's Cancelar,
-    ' which cancels a saved pre-sale), then its items (Itens) and its row (Documento)
+    ' which cancels a saved pre-sale) and Reaberto run on it, then its items (Itens) and its row (Documento)
     ' are read from the tables Tabela and Tabela_Itens by their key Chave and deleted.
     Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
                                  Optional Nome_Itens As String = "_Itens", Optional Menu_Itens As String = "btn_Detalhamento_Itens", Optional Outros As String()() = Nothing,
-                                 Optional Depois As Action(Of Long) = Nothing, Optional Cancelar As Boolean = True)
+                                 Optional Depois As Action(Of Long) = Nothing, Optional Cancelar As Boolean = True, Optional Reaberto As Action(Of Form) = Nothing)
         Cliente()
         Dim Principal = Programa.Principal()
         Principal.Show()
@@ -306,6 +306,7 @@ Public Class DocumentosTests
                                          If Cancelar Then ClientesTests.Tecla(Janela, "Cd_Cancelar")
                                          Digitar(Janela, "txt_Codigo", Codigo)
                                          Programa.Anotar("Reaberto: " & String.Join(" ", Lidos.Select(Function(c) ClientesTests.Texto(Janela, c))))
+                                         If Reaberto IsNot Nothing Then Reaberto(Janela)
                                          Fechar(Janela)
                                      End Sub)
         ClientesTests.Menu(Principal, Menu)
@@ -341,7 +342,8 @@ Public Class DocumentosTests
 
     ' The counter quote, the window the Cadastros menu opens for quotes when the quotes' setting
     ' NR_TELA_ORCAMENTO_ABRIR is 1, takes its items in its own grid, their price typed by a user
-    ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO); it is then imported into a sale with Ctrl+F8.
+    ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO); found again, its instalments' window opens
+    ' (Detalhamento de Parcelas); it is then imported into a sale with Ctrl+F8.
     Private Shared Sub OrcarNoBalcao(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
@@ -351,6 +353,10 @@ Public Class DocumentosTests
         Try
             Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos_Balcao", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
                       {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", Menu_Itens:="",
+                      Reaberto:=Sub(Janela)
+                                    ClientesTests.NaJanela("frm_Orcamentos_Parcelas", Sub(Parcelas) Programa.Anotar("Parcelas: " & ClientesTests.Texto(Parcelas, "ed_Orcamento")))
+                                    ClientesTests.Menu(Janela, "btn_Detalhamento_Parcelas")
+                                End Sub,
                       Depois:=Sub(Codigo)
                                   Responder("frm_Importar_DAV", Codigo)
                                   Tecla(Programa.Principal(), Keys.Control Or Keys.F8)
@@ -366,6 +372,8 @@ Public Class DocumentosTests
     <Fact>
     Public Sub OrcamentoBalcao_GravadoComDoisItens_Reaberto()
         Dim Textos = Programa.Executar(AddressOf OrcarNoBalcao)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
+        Assert.Contains("Parcelas: " & Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8), Textos)
         ' Imported as a DAV with Ctrl+F8, its items are sold and the receipt closed with its total.
         ConferirCupom(Textos)
         Conferir(Textos, "Reaberto: {0} 90 2 22,50")
@@ -414,11 +422,16 @@ Public Class DocumentosTests
         Conferir(Textos.GetRange(Dav, Textos.Count - Dav), "Reaberto: {0} 90 2 22,50")
     End Sub
 
-    ' A service order saved in its window, its customer's name left blank, is imported into a sale
-    ' with Ctrl+F9 on a till that searches products by their code.
+    ' A service order saved in its window, its customer's name left blank, found again and its
+    ' situation looked up by its code, is imported into a sale with Ctrl+F9 on a till that searches
+    ' products by their code.
     Private Shared Sub Ordenar(Logon As Form)
         Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "90"}), ({"txt_Cliente_Digitado", ""}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
                   {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})},
+                  Reaberto:=Sub(Janela)
+                                Digitar(Janela, "txt_Status_Situacao", "1")
+                                Programa.Anotar("Situação: " & ClientesTests.Texto(Janela, "lbl_Status_Situacao"))
+                            End Sub,
                   Depois:=Sub(Codigo)
                               Dim Tipo = GetType(prj_PDV.frm_Principal)
                               Tipo.Assembly.GetType("prj_PDV.Variaveis").GetField("Ds_Pesquisa_Produto").SetValue(Nothing, "2")
@@ -434,6 +447,9 @@ Public Class DocumentosTests
     <Fact>
     Public Sub OrdemServico_GravadaComDoisItens_Importada()
         Dim Textos = Programa.Executar(AddressOf Ordenar)
+        ' The situations the user may give (SEL_USUARIOS_SITUACOES: none listed, any).
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
+        Assert.Contains("Situação: EM ABERTO", Textos)
         ConferirCupom(Textos)
         Conferir(Textos, "Reaberto: {0} 90 2 22,50")
     End Sub
