@@ -174,8 +174,8 @@ Public Class RecebimentosTests
     End Sub
 
     ' A settlement in a company that splits its settlements over cost centres: the split window opens
-    ' on the settled title, one split of the whole amount to the seed's cost centre is saved with
-    ' its payment date typed in.
+    ' on the settled title, one split of the whole amount to the seed's cost centre and its management
+    ' account, found with the account search, is saved with its payment date typed in.
     Private Shared Sub Desdobrar(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 1 WHERE CD_EMPRESA = 1")
         Try
@@ -183,6 +183,12 @@ Public Class RecebimentosTests
                                                                    Programa.Anotar(String.Format("Título {0}: cliente {1}, {2}", ClientesTests.Texto(Custos, "ed_Lancamento"), ClientesTests.Texto(Custos, "ed_Entidade"), ClientesTests.Texto(Custos, "ed_VlTotal")))
                                                                    ClientesTests.Tecla(Custos, "Cd_Novo")
                                                                    ClientesTests.Digitar(Custos, "txt_Centro_Custo", "1")
+                                                                   ClientesTests.NaJanela("frm_PesqContabil_Plano_Contas_Gerencial", Sub(Contas)
+                                                                                                                                      ClientesTests.Menu(Contas, "btn_Pesquisar")
+                                                                                                                                      ClientesTests.Menu(Contas, "btn_MultiSelecao")
+                                                                                                                                  End Sub)
+                                                                   CType(Custos.Controls.Find("btn_Conta_Gerencial", True).Single(), Button).PerformClick()
+                                                                   Programa.Anotar("Conta: " & ClientesTests.Texto(Custos, "txt_Conta_Gerencial") & " " & ClientesTests.Texto(Custos, "lbl_Conta_Gerencial"))
                                                                    ClientesTests.Digitar(Custos, "txt_VlCusto", "100")
                                                                    ClientesTests.Digitar(Custos, "txt_DtPagamento", "10122026")
                                                                    ClientesTests.Tecla(Custos, "Cd_Salvar")
@@ -191,7 +197,7 @@ Public Class RecebimentosTests
                                                                    Next
                                                                End Sub)
             Baixar(Logon)
-            VendaTests.AnotarLinhas("Desdobrado: ", "SELECT CD_LANCAMENTO, CD_ORIGEM, CD_CENTRO_CUSTO, VL_CUSTO, to_char(DT_PAGAMENTO, 'DD/MM/YYYY') AS DT_PAGAMENTO FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
+            VendaTests.AnotarLinhas("Desdobrado: ", "SELECT CD_LANCAMENTO, CD_ORIGEM, CD_CENTRO_CUSTO, CD_CONTA_GERENCIAL, VL_CUSTO, to_char(DT_PAGAMENTO, 'DD/MM/YYYY') AS DT_PAGAMENTO FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 0 WHERE CD_EMPRESA = 1")
@@ -204,7 +210,8 @@ Public Class RecebimentosTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("Título 1: cliente 6, 100,0000", Textos)
         Assert.Contains("Na lista: ADMINISTRATIVO 100,00 100,00%", Textos)
-        Assert.Equal({"Desdobrado: CD_LANCAMENTO 1,00, CD_ORIGEM 4,00, CD_CENTRO_CUSTO 1,00, VL_CUSTO 100,00, DT_PAGAMENTO 10/12/2026"}, Textos.Where(Function(t) t.StartsWith("Desdobrado: ")))
+        Assert.Contains("Conta: 1 DESPESAS ADMINISTRATIVAS", Textos)
+        Assert.Equal({"Desdobrado: CD_LANCAMENTO 1,00, CD_ORIGEM 4,00, CD_CENTRO_CUSTO 1,00, CD_CONTA_GERENCIAL 1,00, VL_CUSTO 100,00, DT_PAGAMENTO 10/12/2026"}, Textos.Where(Function(t) t.StartsWith("Desdobrado: ")))
     End Sub
 
     ' A title of the seed's credit customer sold in CREDIARIO (a form that prints booklets), in two
