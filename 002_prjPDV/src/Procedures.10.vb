@@ -310,7 +310,13 @@ Partial Module Procedures
                     Case "frm_NFe_Gerenciamento_Faturamento",
                          "frm_NFe_Gerenciamento_Outras",
                          "frm_NFe_Armazena_XML_Faturamento",
-                         "frm_NFe_Armazena_XML_Outras"
+                         "frm_NFe_Armazena_XML_Outras",
+                         "frm_Notas_Faturamento",
+                         "frm_Notas_Faturamento_Danfe",
+                         "frm_Notas_Faturamento_Cancelamento",
+                         "frm_Outras_Notas",
+                         "frm_Outras_Notas_Danfe",
+                         "frm_Outras_Notas_Cancelamento"
 
                         Writer.Write("<?xml version=" & Chr(34) & "1.0" & Chr(34) & " encoding=" & Chr(34) & "UTF-8" & Chr(34) & " ?>") 'No DataGrid Gerenciamento, retirar o "Chr(34)".
 

@@ -117,8 +117,10 @@ Partial Public Class nfe
         End Select
     End Function
 
+    ''' <summary>Saves the XML with its declaration, which the files' readers (Gera_XML_Cancelamento_Distribuicao) cut off.</summary>
     Private Shared Sub Salvar(ByVal Documento As XmlDocument, ByVal Caminho As String)
         Directory.CreateDirectory(Path.GetDirectoryName(Caminho))
+        If Not TypeOf Documento.FirstChild Is XmlDeclaration Then Documento.InsertBefore(Documento.CreateXmlDeclaration("1.0", "UTF-8", Nothing), Documento.FirstChild)
         Documento.Save(Caminho)
     End Sub
 

@@ -370,13 +370,26 @@ Public Class NotasTests
     End Sub
 
     ' The authorised note cancelled with the cancel button: the signed cancellation event goes to
-    ' SEFAZ, the note's situation is asked again, and the note keeps the cancellation's protocol.
+    ' SEFAZ, the note's situation is asked again, and the note keeps the cancellation's protocol; the
+    ' e-mail to the customer the program then offers carries the cancellation's XML, from the company.
     Private Shared Sub Cancelar(Logon As Form)
         Preparar_Sefaz()
         Quando("frm_Notas_Faturamento", Sub(Nota)
                                              Dim Codigo = Faturar(Nota)
                                              Dim Chave = Campo(Nota, "ed_NFE").Text
                                              Programa.Sim.Add("A NF-e também será Cancelada sendo Impossível Desfazer o Processo! Confirma? " & Campo(Nota, "ed_Documento").Text & "?")
+                                             Dim Numero = Campo(Nota, "ed_Documento").Text
+                                             Programa.Sim.Add("Enviar Email com o Protocolo de Cancelamento para o Destinatário? " & Numero & "?")
+                                             Quando("frm_Email", Sub(Email)
+                                                                     For Each Anexo As String In CType(Campo(Email, "lst_Anexos"), ListBox).Items
+                                                                         Dim Xml As New Xml.XmlDocument
+                                                                         Xml.Load(Anexo.Replace("\", IO.Path.DirectorySeparatorChar))
+                                                                         Programa.Anotar("Anexo: " & IO.Path.GetFileName(Anexo.Replace("\", "/")).Replace(Chave, "<chave>") & " " & Xml.DocumentElement.Name & " " &
+                                                                                         String.Join(" ", {"envEvento", "Signature", "retCancNFe"}.Where(Function(n) Xml.GetElementsByTagName(n).Count > 0)))
+                                                                     Next
+                                                                     Programa.Anotar("Mensagem: " & Campo(Email, "txt_Mensagem").Text.Replace("nr. " & Numero, "nr. <nota>"))
+                                                                     Fechar(Email)
+                                                                 End Sub)
                                              Botao(Nota, "btn_CancelaNF").PerformClick()
                                              VendaTests.AnotarLinhas("Cancelada: ", "SELECT CD_STATUS, CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE_CANCELAMENTO), DS_MOTIVO_CANCELAMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
                                              Programa.Anotar("Evento: " & Pedidos.Any(Function(p) p.Contains("<envEvento") AndAlso p.Contains("<tpEvento>110111</tpEvento>") AndAlso p.Contains("Id=""ID110111" & Chave & "01""") AndAlso p.Contains("<Signature")))
@@ -398,6 +411,8 @@ Public Class NotasTests
         Assert.Contains("Evento: True", Textos)
         Assert.Contains("Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00, DS_STATUS_NFE_RETORNO Cancelamento de NF-e homologado, LENGTH 15,00, DS_MOTIVO_CANCELAMENTO Cancelamento do documento fiscal a pedido do emitente", Textos)
         Assert.StartsWith("Tela: 101 : Cancelamento de NF-e homologado", Textos.Single(Function(t) t.StartsWith("Tela: ")))
+        Assert.Equal({"Anexo: <chave>-ped-can.xml procCancNFe envEvento Signature retCancNFe"}, Textos.Where(Function(t) t.StartsWith("Anexo: ")))
+        Assert.Contains(Textos, Function(t) t.StartsWith("Mensagem: Segue em Anexo Arquivo XML de Cancelamento da NF-e / Nota Fiscal nr. <nota>" & vbCrLf & " Emitido por EMPRESA PADRAO LTDA."))
     End Sub
 
     ' A correction letter typed for the authorised note in frm_Notas_Faturamento_Carta_Correcao,
