@@ -177,7 +177,8 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             ' Only the X_BAIXAR checkbox column affects the running totals. Clicks on other
             ' columns fall through to Formata_Campos.
             If dgv_Contas_AReceber.Columns(e.ColumnIndex).Name = "X_BAIXAR" Then
-                If dgv_Contas_AReceber.IsCurrentCellDirty Then
+                ' Mono's check box cell is ticked in edit mode without marking the current cell dirty.
+                If dgv_Contas_AReceber.IsCurrentCellDirty OrElse dgv_Contas_AReceber.IsCurrentCellInEditMode Then
                     ' Commits the pending checkbox edit so the cell Value below already holds the
                     ' new ticked or unticked state.
                     dgv_Contas_AReceber.EndEdit()

@@ -88,6 +88,57 @@ Public Class RecebimentosTests
         Assert.Contains("Baixado: saldo 0,00, recebido 100,00 na conta 1, contabilizado D 1 C 3 100,00", Textos)
     End Sub
 
+    ' A title's check box clicked with the mouse, as the window gets the click from the display.
+    Private Shared Sub Clicar(Grade As DataGridView, Linha As Integer)
+        Dim Celula = Grade.GetCellDisplayRectangle(Grade.Columns("X_BAIXAR").Index, Linha, False)
+        Dim Ponto = New IntPtr((Celula.Y + Celula.Height \ 2) << 16 Or (Celula.X + Celula.Width \ 2))
+        For Each Mensagem In {&H201, &H202}
+            GetType(DataGridView).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {Message.Create(Grade.Handle, Mensagem, New IntPtr(If(Mensagem = &H201, 1, 0)), Ponto)})
+            Application.DoEvents()
+        Next
+    End Sub
+
+    ' The seed's first two titles ticked with the mouse and settled together (Baixa Coletiva: the
+    ' seed's currency, history and bank account, today's date), confirmed and their receipt issued;
+    ' the list searched again.
+    Private Shared Sub BaixarJuntos(Logon As Form)
+        Listar(Logon)
+        Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
+        Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+        Clicar(Grade, 0)
+        Clicar(Grade, 1)
+        Programa.Anotar("Selecionado: " & ClientesTests.Texto(Titulos, "lbl_VlSaldo_Total_Selecionado"))
+        Try
+            CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixa_Coletiva").PerformClick()
+            For Each Campo In {({"txt_Moeda", "1"}), ({"txt_Historico", "1"}), ({"txt_Conta_Corrente_Baixa", "1"}), ({"txt_DtRecebimento", Today.ToString("dd/MM/yyyy")})}
+                ClientesTests.Digitar(Titulos, Campo(0), Campo(1))
+            Next
+            Programa.Sim.Add("Confirma Baixa do Valor Total Selecionado de : 150,00?")
+            Using Respostas = Responder()
+                CType(Titulos.Controls.Find("btn_Executa_Baixa", True).Single(), Button).PerformClick()
+            End Using
+            VendaTests.AnotarLinhas("Baixado: ", "SELECT p.CD_LANCAMENTO, p.VL_SALDO, b.VL_PAGAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p " &
+                                    "LEFT JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_LANCAMENTO = p.CD_LANCAMENTO AND b.NR_PARCELA = p.NR_PARCELA WHERE p.CD_LANCAMENTO IN (1, 2) ORDER BY p.CD_LANCAMENTO")
+            Programa.Anotar("Depois: " & Grade.RowCount & " " & CStr(Grade.Rows(0).Cells("CD_LANCAMENTO").Value))
+        Finally
+            Programa.Sim.Clear()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO IN (1, 2)")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO IN (1, 2)")
+        End Try
+    End Sub
+
+    ' The two clicks select both titles' balances (150,00), which are settled together; the search
+    ' that follows lists the title left.
+    <Fact>
+    Public Sub Recebimentos_DoisTitulosMarcadosComOMouseBaixadosJuntos()
+        Dim Textos = Programa.Executar(AddressOf BaixarJuntos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t = "Nenhum Título a Baixar.")
+        Assert.Contains("Selecionado: 150,00", Textos)
+        Assert.Contains("Titulos Selecionados Baixados com Sucesso.", Textos)
+        Assert.Equal({"Baixado: CD_LANCAMENTO 1,00, VL_SALDO 0,00, VL_PAGAMENTO 100,00", "Baixado: CD_LANCAMENTO 2,00, VL_SALDO 0,00, VL_PAGAMENTO 50,00"}, Textos.Where(Function(t) t.StartsWith("Baixado: ")))
+        Assert.Contains("Depois: 1 3", Textos)
+    End Sub
+
     ' The seed's second and third titles ticked and grouped into one; the list searched again.
     Private Shared Sub Agrupar(Logon As Form)
         Listar(Logon)
