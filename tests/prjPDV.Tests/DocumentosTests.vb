@@ -380,8 +380,8 @@ Public Class DocumentosTests
     End Sub
 
     ' A pre-sale is registered on a machine with no fiscal printer (PAF-ECF, requirement V): the
-    ' till's printer serial is none; the till's own, given back, imports it with Ctrl+F3.
-    Private Shared Sub PreVender(Logon As Form)
+    ' till's printer serial is none; Depois then runs with its code, the till's own serial given back.
+    Friend Shared Sub PreVendaNaJanela(Depois As Action(Of Long))
         Programa.Principal().Show()
         Dim Serie = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Nr_Fabricacao")
         Dim Do_Caixa = Serie.GetValue(Nothing)
@@ -389,11 +389,18 @@ Public Class DocumentosTests
         Documento("mnu_Cadastros_Pre_Venda", "frm_Pre_Venda", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
                   {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_PDV_PRE_VENDA", "CD_PRE_VENDA", "CD_PRODUTO, NR_QUANTIDADE, VL_TOTAL",
                   Cancelar:=False, Depois:=Sub(Codigo)
-                              Serie.SetValue(Nothing, Do_Caixa)
-                              Responder("frm_Importar_Pre_Venda", Codigo)
-                              Tecla(Programa.Principal(), Keys.Control Or Keys.F3)
-                              AnotarCupom(Programa.Principal(), "CD_PRE_VENDA = " & Codigo)
-                          End Sub)
+                                               Serie.SetValue(Nothing, Do_Caixa)
+                                               Depois(Codigo)
+                                           End Sub)
+    End Sub
+
+    ' The pre-sale saved in its window is imported with Ctrl+F3.
+    Private Shared Sub PreVender(Logon As Form)
+        PreVendaNaJanela(Sub(Codigo)
+                             Responder("frm_Importar_Pre_Venda", Codigo)
+                             Tecla(Programa.Principal(), Keys.Control Or Keys.F3)
+                             AnotarCupom(Programa.Principal(), "CD_PRE_VENDA = " & Codigo)
+                         End Sub)
     End Sub
 
     ' The receipt a document saved in its window was imported into: its items and its closing.

@@ -5,7 +5,7 @@ Imports Xunit
 ''' Pre-sales, quotes (DAV) and service orders (DAV-OS) of two items of the seed's product, written
 ''' to the database as their windows write them, then, behind the licence check: printed from their
 ''' windows into the Crystal stand-in (the report file, selection formula and logon its viewer is
-''' given, noted by Programa), and two pre-sales merged (frm_Mesclar_PreVenda) into one that is
+''' given, noted by Programa), and two pre-sales saved in their window merged (frm_Mesclar_PreVenda) into one that is
 ''' imported into a sale with Ctrl+F3. The pre-sale, DAV and DAV-OS imports by their keys and the
 ''' menu are DocumentosTests'. Everything written is deleted.
 ''' </summary>
@@ -70,11 +70,15 @@ Public Class ImportacoesTests
         Executar("DELETE FROM DBO.TBL_PDV_PRE_VENDA WHERE CD_PRE_VENDA IN (" & Codigos & ")")
     End Sub
 
-    ' Two pre-sales of customer 20, merged from the import window's Mesclar: the customer typed,
-    ' searched, each pre-sale double-clicked and Ratear clicked; the new pre-sale's code comes back
-    ' in the import window, confirmed, and its items sold on a receipt, which is paid and deleted.
+    ' Two pre-sales of DocumentosTests' customer 90 saved in their window, merged from the import
+    ' window's Mesclar: the customer typed, searched, each pre-sale double-clicked and Ratear clicked;
+    ' the new pre-sale's code comes back in the import window, confirmed, and its items sold on a
+    ' receipt, which is paid and deleted.
     Private Shared Sub Mesclar(Logon As Form)
-        Dim Primeira = PreVenda("1", "10"), Segunda = PreVenda("2.5", "10.2")
+        DocumentosTests.PreVendaNaJanela(Sub(Primeira) DocumentosTests.PreVendaNaJanela(Sub(Segunda) Mesclar(Primeira, Segunda)))
+    End Sub
+
+    Private Shared Sub Mesclar(Primeira As Long, Segunda As Long)
         Dim Nova As Object = Nothing
         Try
             Quando("frm_Importar_Pre_Venda", Sub(Importar)
@@ -84,7 +88,7 @@ Public Class ImportacoesTests
                                                  Clicar(Importar, "btn_Confirmar")
                                              End Sub)
             Quando("frm_Mesclar_PreVenda", Sub(Mesclagem)
-                                               ClientesTests.Digitar(Mesclagem, "txt_Entidade", "20")
+                                               ClientesTests.Digitar(Mesclagem, "txt_Entidade", "90")
                                                Clicar(Mesclagem, "btn_Pesquisar")
                                                Dim Grade = CType(Mesclagem.Controls.Find("dgv_PreVenda", True).Single(), DataGridView)
                                                For Each Linha As DataGridViewRow In Grade.Rows
@@ -98,11 +102,11 @@ Public Class ImportacoesTests
             VendaTests.Tecla(Principal, New KeyEventArgs(Keys.Control Or Keys.F3))
             Application.DoEvents()
             If Not IsNumeric(Nova) Then Return
-            VendaTests.AnotarLinhas("Mesclada: ", "SELECT CD_PRE_VENDA, X_PRE_VENDA_MESCLADA FROM DBO.TBL_PDV_PRE_VENDA WHERE CD_PRE_VENDA IN (" & Primeira & ", " & Segunda & ") ORDER BY CD_PRE_VENDA")
+            VendaTests.AnotarLinhas("Mesclada: ", "SELECT CD_PRE_VENDA, X_PRE_VENDA_MESCLADA, CD_STATUS FROM DBO.TBL_PDV_PRE_VENDA WHERE CD_PRE_VENDA IN (" & Primeira & ", " & Segunda & ") ORDER BY CD_PRE_VENDA")
             VendaTests.AnotarLinhas("Aberto: ", "SELECT CD_PRE_VENDA FROM DBO.TBL_PDV WHERE CD_STATUS = 1 AND CD_PRE_VENDA <> " & CStr(Nova))
             Dim Cupom = Valor("SELECT MAX(CD_PDV) FROM DBO.TBL_PDV WHERE CD_PRE_VENDA = " & CStr(Nova))
             If Cupom Is Nothing OrElse IsDBNull(Cupom) Then Return
-            VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & CStr(Cupom) & " ORDER BY CD_ITEM")
+            VendaTests.AnotarLinhas("Vendido: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & CStr(Cupom) & " ORDER BY CD_ITEM")
             VendaTests.Tecla(Principal, New KeyEventArgs(Keys.F5))
             Dim Pagar = CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox)
             Pagar.Text = "100,00"
@@ -114,20 +118,22 @@ Public Class ImportacoesTests
             Next
             Relogio?.Dispose() : Relogio = Nothing
             Passos.Clear()
-            ApagarPreVendas(Primeira & ", " & Segunda & If(IsNumeric(Nova), ", " & CStr(Nova), ""))
+            If IsNumeric(Nova) Then ApagarPreVendas(CStr(Nova))
         End Try
     End Sub
 
-    ' The merged pre-sale holds both pre-sales' items, which are marked merged; Ctrl+F3 sells them.
+    ' The merged pre-sale holds both pre-sales' items; the originals are marked merged, and Ctrl+F3
+    ' registers and cancels them (status 4) before it sells the merged one.
     <Fact>
     Public Sub PreVendas_Mescladas_ImportadasComCtrlF3()
         Dim Textos = Programa.Executar(AddressOf Mesclar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Falha: "))
         Assert.Contains(Textos, Function(t) t.StartsWith("Nova Pré-Venda Gerada Com Sucesso. Código Gerado: "))
-        Assert.Equal({"Mesclada: X_PRE_VENDA_MESCLADA True", "Mesclada: X_PRE_VENDA_MESCLADA True"}, Textos.Where(Function(t) t.StartsWith("Mesclada: ")).Select(Function(t) "Mesclada: " & t.Substring(t.IndexOf("X_"))))
-        Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 2,50, VL_TOTAL 25,50"},
-                     Textos.Where(Function(t) t.StartsWith("Item: ")).OrderBy(Function(t) t))
-        Assert.Contains("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 35,50", Textos)
+        Assert.Equal({"Mesclada: X_PRE_VENDA_MESCLADA True, CD_STATUS 4,00", "Mesclada: X_PRE_VENDA_MESCLADA True, CD_STATUS 4,00"}, Textos.Where(Function(t) t.StartsWith("Mesclada: ")).Select(Function(t) "Mesclada: " & t.Substring(t.IndexOf("X_"))))
+        Assert.Equal({"Vendido: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Vendido: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
+                      "Vendido: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50", "Vendido: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"},
+                     Textos.Where(Function(t) t.StartsWith("Vendido: ")).OrderBy(Function(t) t))
+        Assert.Contains("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 45,00", Textos)
         ' The merged ones, imported and cancelled as the till registers them, leave no receipt open.
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Aberto: ") OrElse t.StartsWith("CUPOM FISCAL ABERTO"))
     End Sub
