@@ -2,7 +2,8 @@
 ''' Company and branch choice that frm_Principal opens while it loads. It starts on the company
 ''' and branch of the login, the searches (frm_PesqEmpresa, frm_PesqFilial) fill the boxes, and
 ''' Confirmar makes the pair the current Codigo_Empresa and Codigo_Filial, puts the company's name in the
-''' status bar's st_Empresa (the e-mails' sender and the reports' Nome_Empresa), and the branch's state
+''' status bar's st_Empresa (the e-mails' sender and the reports' Nome_Empresa) and the window's header
+''' (lbl_Empresa, the error e-mails' sender), and the branch's state
 ''' (its entity's city, as Verifica_UF_Filial_Entidade reads it) in the status bar's st_UF, which the
 ''' main window's load reads next. Written from its callers.
 ''' </summary>
@@ -57,6 +58,7 @@ Public Class frm_Empresa_Selecao
             Codigo_Empresa = CLng(txt_Empresa.Text)
             Codigo_Filial = CLng(txt_Filial.Text)
             frm_Principal.st_Empresa.Text = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "DS_EMPRESA", "TBL_EMPRESAS", "CD_EMPRESA = " & Codigo_Empresa, "", "", False) & ""
+            frm_Principal.lbl_Empresa.Text = frm_Principal.st_Empresa.Text
             frm_Principal.st_UF.Text = Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT E.DS_UF FROM DBO.SEL_ENTIDADES E JOIN DBO.TBL_EMPRESAS_FILIAIS F ON F.CD_ENTIDADE = E.CD_ENTIDADE WHERE F.CD_EMPRESA = ? AND F.CD_FILIAL = ?", CLng(Codigo_Empresa), CLng(Codigo_Filial)) & ""
             Me.Close()
         Catch ex As Exception
