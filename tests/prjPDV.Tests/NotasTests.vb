@@ -550,6 +550,8 @@ Public Class NotasTests
         Dim Codigo As String = ""
         Quando("frm_Outras_Notas", Sub(Nota)
                                         Codigo = OutraNotaSalva(Nota)
+                                        ' The key is this note's alone: an earlier run's note gives it up.
+                                        VendaTests.Banco().Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET NR_CHAVE_NFE = NULL WHERE NR_CHAVE_NFE = '" & Chave_Outra & "'")
                                         VendaTests.Banco().Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET NR_DOCUMENTO = 7, NR_CHAVE_NFE = '" & Chave_Outra & "', CD_STATUS_NFE_RETORNO = 100, DS_STATUS_NFE_RETORNO = 'Autorizado o uso da NF-e' WHERE CD_NOTA = " & Val(Codigo))
                                         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO = '" & Chave_Outra & "'")
                                         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ARMAZENAMENTO_ARQUIVOS (NR_CHAVE_ACESSO, IM_XML) VALUES ('" & Chave_Outra & "', convert_to('<NFe/>', 'UTF8'))")
