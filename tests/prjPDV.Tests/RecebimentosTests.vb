@@ -98,45 +98,52 @@ Public Class RecebimentosTests
         Next
     End Sub
 
-    ' The seed's first two titles ticked with the mouse and settled together (Baixa Coletiva: the
-    ' seed's currency, history and bank account, today's date), confirmed and their receipt issued;
-    ' the list searched again.
+    ' Two titles of the seed's credit customer (7: 40,00 and 8: 20,00, added here, as settling the
+    ' seed's would reorder the unsorted lists the other tests read) ticked with the mouse and settled
+    ' together (Baixa Coletiva: the seed's currency, history and bank account, today's date), confirmed
+    ' and their receipt issued; the list searched again.
     Private Shared Sub BaixarJuntos(Logon As Form)
-        Listar(Logon)
-        Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
-        Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
-        Clicar(Grade, 0)
-        Clicar(Grade, 1)
-        Programa.Anotar("Selecionado: " & ClientesTests.Texto(Titulos, "lbl_VlSaldo_Total_Selecionado"))
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_CARTEIRA, CD_FORMA_PAGAMENTO, DS_ESPECIE, DT_EMISSAO, DT_LANCAMENTO, NR_DOCUMENTO, NR_PARCELA, NR_PARCELAS, VL_TITULO, X_BOLETO_AGRUPADO, X_MOVIMENTA_LIMITE_CREDITO, CD_USUARIO) " &
+                                   "VALUES (7, 1, 1, 6, 1, 1, 'DM', '2026-12-01', '2026-12-01', 107, 1, 1, 40, 0, 0, 1), (8, 1, 1, 6, 1, 1, 'DM', '2026-12-01', '2026-12-01', 108, 1, 1, 20, 0, 0, 1)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, CD_CARTEIRA, DT_VENCIMENTO, NR_DOCUMENTO, VL_PARCELA, VL_TITULO) VALUES (7, 1, 1, '2027-01-10', '107', 40, 40), (8, 1, 1, '2027-01-10', '108', 20, 20)")
         Try
+            Listar(Logon)
+            Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
+            Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+            For Each Titulo In {7, 8}
+                Clicar(Grade, Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value) = Titulo).Index)
+            Next
+            Programa.Anotar("Selecionado: " & ClientesTests.Texto(Titulos, "lbl_VlSaldo_Total_Selecionado"))
             CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixa_Coletiva").PerformClick()
             For Each Campo In {({"txt_Moeda", "1"}), ({"txt_Historico", "1"}), ({"txt_Conta_Corrente_Baixa", "1"}), ({"txt_DtRecebimento", Today.ToString("dd/MM/yyyy")})}
                 ClientesTests.Digitar(Titulos, Campo(0), Campo(1))
             Next
-            Programa.Sim.Add("Confirma Baixa do Valor Total Selecionado de : 150,00?")
+            Programa.Sim.Add("Confirma Baixa do Valor Total Selecionado de : 60,00?")
             Using Respostas = Responder()
                 CType(Titulos.Controls.Find("btn_Executa_Baixa", True).Single(), Button).PerformClick()
             End Using
             VendaTests.AnotarLinhas("Baixado: ", "SELECT p.CD_LANCAMENTO, p.VL_SALDO, b.VL_PAGAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p " &
-                                    "LEFT JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_LANCAMENTO = p.CD_LANCAMENTO AND b.NR_PARCELA = p.NR_PARCELA WHERE p.CD_LANCAMENTO IN (1, 2) ORDER BY p.CD_LANCAMENTO")
-            Programa.Anotar("Depois: " & Grade.RowCount & " " & CStr(Grade.Rows(0).Cells("CD_LANCAMENTO").Value))
+                                    "LEFT JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_LANCAMENTO = p.CD_LANCAMENTO AND b.NR_PARCELA = p.NR_PARCELA WHERE p.CD_LANCAMENTO IN (7, 8) ORDER BY p.CD_LANCAMENTO")
+            Programa.Anotar("Depois: " & String.Join(" ", Grade.Rows.Cast(Of DataGridViewRow).Select(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value)).OrderBy(Function(c) c)))
         Finally
             Programa.Sim.Clear()
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO IN (1, 2)")
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO IN (1, 2)")
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (7, 8)")
+            Next
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO IN (7, 8)")
         End Try
     End Sub
 
-    ' The two clicks select both titles' balances (150,00), which are settled together; the search
-    ' that follows lists the title left.
+    ' The two clicks select both titles' balances (60,00), which are settled together; the search
+    ' that follows lists the seed's titles left.
     <Fact>
     Public Sub Recebimentos_DoisTitulosMarcadosComOMouseBaixadosJuntos()
         Dim Textos = Programa.Executar(AddressOf BaixarJuntos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t = "Nenhum Título a Baixar.")
-        Assert.Contains("Selecionado: 150,00", Textos)
+        Assert.Contains("Selecionado: 60,00", Textos)
         Assert.Contains("Titulos Selecionados Baixados com Sucesso.", Textos)
-        Assert.Equal({"Baixado: CD_LANCAMENTO 1,00, VL_SALDO 0,00, VL_PAGAMENTO 100,00", "Baixado: CD_LANCAMENTO 2,00, VL_SALDO 0,00, VL_PAGAMENTO 50,00"}, Textos.Where(Function(t) t.StartsWith("Baixado: ")))
-        Assert.Contains("Depois: 1 3", Textos)
+        Assert.Equal({"Baixado: CD_LANCAMENTO 7,00, VL_SALDO 0,00, VL_PAGAMENTO 40,00", "Baixado: CD_LANCAMENTO 8,00, VL_SALDO 0,00, VL_PAGAMENTO 20,00"}, Textos.Where(Function(t) t.StartsWith("Baixado: ")))
+        Assert.Contains("Depois: 1 2 3", Textos)
     End Sub
 
     ' The seed's second and third titles ticked and grouped into one; the list searched again.
