@@ -62,8 +62,10 @@ Public Class RecebimentosTests
         Listar(Logon)
         Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
         Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
-        Grade.Rows(0).Cells("X_BAIXAR").Value = 1
-        Grade.CurrentCell = Grade.Rows(0).Cells("CD_LANCAMENTO")
+        ' The list is not sorted: the title is found by its code.
+        Dim Linha = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value) = 1)
+        Linha.Cells("X_BAIXAR").Value = 1
+        Grade.CurrentCell = Linha.Cells("CD_LANCAMENTO")
         Using Respostas = Responder()
             CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixar").PerformClick()
         End Using
@@ -151,8 +153,9 @@ Public Class RecebimentosTests
         Listar(Logon)
         Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
         Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
-        Grade.Rows(1).Cells("X_BAIXAR").Value = 1
-        Grade.Rows(2).Cells("X_BAIXAR").Value = 1
+        For Each Linha In Grade.Rows.Cast(Of DataGridViewRow).Where(Function(l) {2, 3}.Contains(CInt(l.Cells("CD_LANCAMENTO").Value)))
+            Linha.Cells("X_BAIXAR").Value = 1
+        Next
         ' The titles there are before, earlier tests' included: the grouped one is the title not among them.
         Dim Antes = VendaTests.Banco().Execute("SELECT string_agg(CD_LANCAMENTO::text, ',') FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER").Fields(0).Value
         CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_GeraCR_Agrupado").PerformClick()
@@ -189,7 +192,7 @@ Public Class RecebimentosTests
     Public Sub Recebimentos_ListaOsTitulosEmAberto()
         Dim Textos = Programa.Executar(AddressOf Listar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Usuário sem Permissão"))
-        Assert.Equal({"Título: 1/1 CLIENTE A PRAZO 100,00", "Título: 2/1 CLIENTE A PRAZO 50,00", "Título: 3/1 CLIENTE A PRAZO 30,00"}, Textos.Where(Function(t) t.StartsWith("Título: ")))
+        Assert.Equal({"Título: 1/1 CLIENTE A PRAZO 100,00", "Título: 2/1 CLIENTE A PRAZO 50,00", "Título: 3/1 CLIENTE A PRAZO 30,00"}, Textos.Where(Function(t) t.StartsWith("Título: ")).OrderBy(Function(t) t))
         Assert.Equal({"A baixar: 1/1 cliente 6 100,00", "A baixar: 2/1 cliente 6 50,00", "A baixar: 3/1 cliente 6 30,00"}, Textos.Where(Function(t) t.StartsWith("A baixar: ")))
     End Sub
 
