@@ -62,8 +62,10 @@ Public Class RecebimentosTests
         Listar(Logon)
         Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
         Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
-        Grade.Rows(0).Cells("X_BAIXAR").Value = 1
-        Grade.CurrentCell = Grade.Rows(0).Cells("CD_LANCAMENTO")
+        ' The list is not sorted: the title is found by its code.
+        Dim Linha = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value) = 1)
+        Linha.Cells("X_BAIXAR").Value = 1
+        Grade.CurrentCell = Linha.Cells("CD_LANCAMENTO")
         Using Respostas = Responder()
             CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixar").PerformClick()
         End Using
@@ -88,13 +90,72 @@ Public Class RecebimentosTests
         Assert.Contains("Baixado: saldo 0,00, recebido 100,00 na conta 1, contabilizado D 1 C 3 100,00", Textos)
     End Sub
 
+    ' A title's check box clicked with the mouse, as the window gets the click from the display.
+    Private Shared Sub Clicar(Grade As DataGridView, Linha As Integer)
+        Dim Celula = Grade.GetCellDisplayRectangle(Grade.Columns("X_BAIXAR").Index, Linha, False)
+        Dim Ponto = New IntPtr((Celula.Y + Celula.Height \ 2) << 16 Or (Celula.X + Celula.Width \ 2))
+        For Each Mensagem In {&H201, &H202}
+            GetType(DataGridView).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {Message.Create(Grade.Handle, Mensagem, New IntPtr(If(Mensagem = &H201, 1, 0)), Ponto)})
+            Application.DoEvents()
+        Next
+    End Sub
+
+    ' Two titles of the seed's credit customer (7: 40,00 and 8: 20,00, added here, as settling the
+    ' seed's would reorder the unsorted lists the other tests read) ticked with the mouse and settled
+    ' together (Baixa Coletiva: the seed's currency, history and bank account, today's date), confirmed
+    ' and their receipt issued; the list searched again.
+    Private Shared Sub BaixarJuntos(Logon As Form)
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_CARTEIRA, CD_FORMA_PAGAMENTO, DS_ESPECIE, DT_EMISSAO, DT_LANCAMENTO, NR_DOCUMENTO, NR_PARCELA, NR_PARCELAS, VL_TITULO, X_BOLETO_AGRUPADO, X_MOVIMENTA_LIMITE_CREDITO, CD_USUARIO) " &
+                                   "VALUES (7, 1, 1, 6, 1, 1, 'DM', '2026-12-01', '2026-12-01', 107, 1, 1, 40, 0, 0, 1), (8, 1, 1, 6, 1, 1, 'DM', '2026-12-01', '2026-12-01', 108, 1, 1, 20, 0, 0, 1)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, CD_CARTEIRA, DT_VENCIMENTO, NR_DOCUMENTO, VL_PARCELA, VL_TITULO) VALUES (7, 1, 1, '2027-01-10', '107', 40, 40), (8, 1, 1, '2027-01-10', '108', 20, 20)")
+        Try
+            Listar(Logon)
+            Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
+            Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+            For Each Titulo In {7, 8}
+                Clicar(Grade, Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value) = Titulo).Index)
+            Next
+            Programa.Anotar("Selecionado: " & ClientesTests.Texto(Titulos, "lbl_VlSaldo_Total_Selecionado"))
+            CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixa_Coletiva").PerformClick()
+            For Each Campo In {({"txt_Moeda", "1"}), ({"txt_Historico", "1"}), ({"txt_Conta_Corrente_Baixa", "1"}), ({"txt_DtRecebimento", Today.ToString("dd/MM/yyyy")})}
+                ClientesTests.Digitar(Titulos, Campo(0), Campo(1))
+            Next
+            Programa.Sim.Add("Confirma Baixa do Valor Total Selecionado de : 60,00?")
+            Using Respostas = Responder()
+                CType(Titulos.Controls.Find("btn_Executa_Baixa", True).Single(), Button).PerformClick()
+            End Using
+            VendaTests.AnotarLinhas("Baixado: ", "SELECT p.CD_LANCAMENTO, p.VL_SALDO, b.VL_PAGAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p " &
+                                    "LEFT JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_LANCAMENTO = p.CD_LANCAMENTO AND b.NR_PARCELA = p.NR_PARCELA WHERE p.CD_LANCAMENTO IN (7, 8) ORDER BY p.CD_LANCAMENTO")
+            Programa.Anotar("Depois: " & String.Join(" ", Grade.Rows.Cast(Of DataGridViewRow).Select(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value)).OrderBy(Function(c) c)))
+        Finally
+            Programa.Sim.Clear()
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (7, 8)")
+            Next
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO IN (7, 8)")
+        End Try
+    End Sub
+
+    ' The two clicks select both titles' balances (60,00), which are settled together; the search
+    ' that follows lists the seed's titles left.
+    <Fact>
+    Public Sub Recebimentos_DoisTitulosMarcadosComOMouseBaixadosJuntos()
+        Dim Textos = Programa.Executar(AddressOf BaixarJuntos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t = "Nenhum Título a Baixar.")
+        Assert.Contains("Selecionado: 60,00", Textos)
+        Assert.Contains("Titulos Selecionados Baixados com Sucesso.", Textos)
+        Assert.Equal({"Baixado: CD_LANCAMENTO 7,00, VL_SALDO 0,00, VL_PAGAMENTO 40,00", "Baixado: CD_LANCAMENTO 8,00, VL_SALDO 0,00, VL_PAGAMENTO 20,00"}, Textos.Where(Function(t) t.StartsWith("Baixado: ")))
+        Assert.Contains("Depois: 1 2 3", Textos)
+    End Sub
+
     ' The seed's second and third titles ticked and grouped into one; the list searched again.
     Private Shared Sub Agrupar(Logon As Form)
         Listar(Logon)
         Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
         Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
-        Grade.Rows(1).Cells("X_BAIXAR").Value = 1
-        Grade.Rows(2).Cells("X_BAIXAR").Value = 1
+        For Each Linha In Grade.Rows.Cast(Of DataGridViewRow).Where(Function(l) {2, 3}.Contains(CInt(l.Cells("CD_LANCAMENTO").Value)))
+            Linha.Cells("X_BAIXAR").Value = 1
+        Next
         ' The titles there are before, earlier tests' included: the grouped one is the title not among them.
         Dim Antes = VendaTests.Banco().Execute("SELECT string_agg(CD_LANCAMENTO::text, ',') FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER").Fields(0).Value
         CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_GeraCR_Agrupado").PerformClick()
@@ -131,7 +192,7 @@ Public Class RecebimentosTests
     Public Sub Recebimentos_ListaOsTitulosEmAberto()
         Dim Textos = Programa.Executar(AddressOf Listar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Usuário sem Permissão"))
-        Assert.Equal({"Título: 1/1 CLIENTE A PRAZO 100,00", "Título: 2/1 CLIENTE A PRAZO 50,00", "Título: 3/1 CLIENTE A PRAZO 30,00"}, Textos.Where(Function(t) t.StartsWith("Título: ")))
+        Assert.Equal({"Título: 1/1 CLIENTE A PRAZO 100,00", "Título: 2/1 CLIENTE A PRAZO 50,00", "Título: 3/1 CLIENTE A PRAZO 30,00"}, Textos.Where(Function(t) t.StartsWith("Título: ")).OrderBy(Function(t) t))
         Assert.Equal({"A baixar: 1/1 cliente 6 100,00", "A baixar: 2/1 cliente 6 50,00", "A baixar: 3/1 cliente 6 30,00"}, Textos.Where(Function(t) t.StartsWith("A baixar: ")))
     End Sub
 
@@ -174,8 +235,8 @@ Public Class RecebimentosTests
     End Sub
 
     ' A settlement in a company that splits its settlements over cost centres: the split window opens
-    ' on the settled title, one split of the whole amount to the seed's cost centre is saved with
-    ' its payment date typed in.
+    ' on the settled title, one split of the whole amount to the seed's cost centre and its management
+    ' account, found with the account search, is saved with its payment date typed in.
     Private Shared Sub Desdobrar(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 1 WHERE CD_EMPRESA = 1")
         Try
@@ -183,6 +244,12 @@ Public Class RecebimentosTests
                                                                    Programa.Anotar(String.Format("Título {0}: cliente {1}, {2}", ClientesTests.Texto(Custos, "ed_Lancamento"), ClientesTests.Texto(Custos, "ed_Entidade"), ClientesTests.Texto(Custos, "ed_VlTotal")))
                                                                    ClientesTests.Tecla(Custos, "Cd_Novo")
                                                                    ClientesTests.Digitar(Custos, "txt_Centro_Custo", "1")
+                                                                   ClientesTests.NaJanela("frm_PesqContabil_Plano_Contas_Gerencial", Sub(Contas)
+                                                                                                                                      ClientesTests.Menu(Contas, "btn_Pesquisar")
+                                                                                                                                      ClientesTests.Menu(Contas, "btn_MultiSelecao")
+                                                                                                                                  End Sub)
+                                                                   CType(Custos.Controls.Find("btn_Conta_Gerencial", True).Single(), Button).PerformClick()
+                                                                   Programa.Anotar("Conta: " & ClientesTests.Texto(Custos, "txt_Conta_Gerencial") & " " & ClientesTests.Texto(Custos, "lbl_Conta_Gerencial"))
                                                                    ClientesTests.Digitar(Custos, "txt_VlCusto", "100")
                                                                    ClientesTests.Digitar(Custos, "txt_DtPagamento", "10122026")
                                                                    ClientesTests.Tecla(Custos, "Cd_Salvar")
@@ -191,7 +258,7 @@ Public Class RecebimentosTests
                                                                    Next
                                                                End Sub)
             Baixar(Logon)
-            VendaTests.AnotarLinhas("Desdobrado: ", "SELECT CD_LANCAMENTO, CD_ORIGEM, CD_CENTRO_CUSTO, VL_CUSTO, to_char(DT_PAGAMENTO, 'DD/MM/YYYY') AS DT_PAGAMENTO FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
+            VendaTests.AnotarLinhas("Desdobrado: ", "SELECT CD_LANCAMENTO, CD_ORIGEM, CD_CENTRO_CUSTO, CD_CONTA_GERENCIAL, VL_CUSTO, to_char(DT_PAGAMENTO, 'DD/MM/YYYY') AS DT_PAGAMENTO FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 0 WHERE CD_EMPRESA = 1")
@@ -204,7 +271,8 @@ Public Class RecebimentosTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("Título 1: cliente 6, 100,0000", Textos)
         Assert.Contains("Na lista: ADMINISTRATIVO 100,00 100,00%", Textos)
-        Assert.Equal({"Desdobrado: CD_LANCAMENTO 1,00, CD_ORIGEM 4,00, CD_CENTRO_CUSTO 1,00, VL_CUSTO 100,00, DT_PAGAMENTO 10/12/2026"}, Textos.Where(Function(t) t.StartsWith("Desdobrado: ")))
+        Assert.Contains("Conta: 1 DESPESAS ADMINISTRATIVAS", Textos)
+        Assert.Equal({"Desdobrado: CD_LANCAMENTO 1,00, CD_ORIGEM 4,00, CD_CENTRO_CUSTO 1,00, CD_CONTA_GERENCIAL 1,00, VL_CUSTO 100,00, DT_PAGAMENTO 10/12/2026"}, Textos.Where(Function(t) t.StartsWith("Desdobrado: ")))
     End Sub
 
     ' A title of the seed's credit customer sold in CREDIARIO (a form that prints booklets), in two
