@@ -320,6 +320,7 @@ Public Class NotasTests
         Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
         Botao(Nota, "btn_NFE").PerformClick()
         VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE), CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+        VendaTests.AnotarLinhas("Caixa: ", "SELECT CD_CONTA_CORRENTE, CD_HISTORICO, VL_ENTRADA FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_NOTA_FATURAMENTO = " & Codigo)
         Programa.Anotar("Número: " & VendaTests.Banco().Execute("SELECT NR_DOCUMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
         Return Codigo
     End Function
@@ -330,6 +331,8 @@ Public Class NotasTests
         ' Saving the items (their taxes' rules, commissions, margin) and invoicing shows no error.
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("ERRO DESCONHECIDO"))
         Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
+        ' Paid in cash (DINHEIRO, type 0): the invoice posts its total to the branch's cash account.
+        Assert.Contains("Caixa: CD_CONTA_CORRENTE 1,00, CD_HISTORICO 1,00, VL_ENTRADA 45,50", Textos)
         Assert.Matches("^Número: [1-9][0-9]*$", Textos.Single(Function(t) t.StartsWith("Número: ")))
         Assert.Equal({"Xml: cUF 35", "Xml: UF SP", "Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20", "Xml: CFOP 5405 5102",
                       "Xml: qCom 2.0000 2.5000", "Xml: vProd 20.00 25.50", "Xml: vProd 45.50", "Xml: vNF 45.50"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
