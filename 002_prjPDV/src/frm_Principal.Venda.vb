@@ -272,6 +272,9 @@ Partial Public Class frm_Principal
             CalcularImpostos()
 
             Call GravarMD5CupomFiscal()
+            ' The printer's grand total after the receipt into ConfigECF.txt, as Cancelar_Cupom_Global
+            ' keeps it, so that the next start finds the printer's.
+            If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {1, 3, 4, 5, 6, 7, 8, 10}) Then Atualiza_Configuracao_ECF()
             ' The NFC-e/SAT receipt is no longer open: the window may close again.
             Variaveis.X_Cupom_Aberto_NFCE_SAT = False
 

@@ -16,21 +16,22 @@ Public Class EcfTests
 
     ' Runs the Shared Sub named Acao (in the program's domain, so its name and the serial go by the
     ' process's environment) on the shown main window of a till of the given model.
-    Private Shared Function NoCaixa(Modelo As Integer, Serie As String, Acao As String) As List(Of String)
+    ' With Manter, ConfigECF.txt is kept as the till leaves it (a next start of the same till).
+    Private Shared Function NoCaixa(Modelo As Integer, Serie As String, Acao As String, Optional Manter As Boolean = False) As List(Of String)
         Dim Pasta = Path.GetDirectoryName(New Uri(GetType(EcfTests).Assembly.CodeBase).LocalPath)
         Dim Config = Path.Combine(Pasta, "config_pdv.xml")
         Dim Original = File.ReadAllText(Config)
         ' The till rewrites ConfigECF.txt with the printer it met; each run starts from the shipped one.
         Dim ConfigECF = Path.Combine(Pasta, "ConfigECF.txt")
         Dim OriginalECF = File.ReadAllText(Path.Combine(Pasta, "../../../../../db/ConfigECF.txt"))
-        File.WriteAllText(ConfigECF, OriginalECF)
+        If Not Manter Then File.WriteAllText(ConfigECF, OriginalECF)
         File.WriteAllText(Config, "<config><pdv><modelo>" & Modelo & "</modelo></pdv></config>")
         Environment.SetEnvironmentVariable("ECF_TESTE", Modelo & "|" & Serie & "|" & Acao)
         Try
             Return Programa.Executar(AddressOf Caixa)
         Finally
             File.WriteAllText(Config, Original)
-            File.WriteAllText(ConfigECF, OriginalECF)
+            If Not Manter Then File.WriteAllText(ConfigECF, OriginalECF)
         End Try
     End Function
 
@@ -363,6 +364,37 @@ Public Class EcfTests
         Assert.Equal({Format(Ccf, "000000000") & " 0000000001900"}, Z.Where(Function(l) l.StartsWith("R07")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(85, 13)))
         Assert.Single(Z, Function(l) l.StartsWith("A2"))
         Assert.EndsWith("000000001900", Z.Single(Function(l) l.StartsWith("A2")))
+    End Sub
+
+    ' One receipt of 10,00 sold and paid in cash.
+    Private Shared Sub UmCupom(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
+            VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    ' A till started again after a sale, its ConfigECF.txt as the sale left it: the grand total it
+    ' recorded is the printer's, and the start goes on without the GT message.
+    <Fact>
+    Public Sub Modelo1_ReiniciaDepoisDeUmaVendaComOGTDaImpressora()
+        Try
+            Dim Venda = NoCaixa(1, "BE030123456789012345", "UmCupom", True)
+            Dim Reinicio = NoCaixa(1, "BE030123456789012345", "", True)
+            Assert.Contains("Fechado: CD_STATUS 2,00", Venda)
+            Assert.DoesNotContain(Venda.Concat(Reinicio), Function(t) t.StartsWith("VALOR DO GRANDE TOTAL"))
+            Assert.Contains("Produto: PDV PRONTO.", Reinicio)
+        Finally
+            File.Copy(Path.Combine(Path.GetDirectoryName(New Uri(GetType(EcfTests).Assembly.CodeBase).LocalPath), "../../../../../db/ConfigECF.txt"),
+                      Path.Combine(Path.GetDirectoryName(New Uri(GetType(EcfTests).Assembly.CodeBase).LocalPath), "ConfigECF.txt"), True)
+        End Try
     End Sub
 
     ' The PAF-ECF settings (Cadastros, behind the PAF password): the report number changed and
