@@ -276,7 +276,7 @@ Namespace Mivorio.Empresarial.Negocios.Importacoes
                 End If
                 Dim abreviacao = String.Concat(If(nomeConta, "").Split(" "c).Where(Function(p) p.Length > 0 AndAlso Char.IsLetterOrDigit(p(0))).Select(Function(p) p(0)))
                 Repositorio.ExecutarComando("INSERT INTO DBO.TBL_CONTABIL_PLANO_CONTAS (X_ATRIBUTO, CD_CONTA, CD_EMPRESA, NR_NIVEL, NR_NATUREZA, CD_USUARIO, CD_USUARIOAT, DS_CONTA, DS_ABREVIACAO, DS_CLASSIFICACAO, NR_CPFCNPJ) VALUES (1, ?, ?, 5, 'D', ?, ?, ?, ?, ?, ?)",
-                                            proxima, empresa, _codigoUsuario, _codigoUsuario, Replace(nomeConta, "'", ""), Left(abreviacao, 10), linha(linha.Keys.First(Function(k) String.Equals(k, "classificacao", StringComparison.OrdinalIgnoreCase))), cnpj)
+                                            proxima, empresa, _codigoUsuario, _codigoUsuario, Replace(nomeConta, "'", ""), Left(abreviacao, 10), linha("Classificacao"), cnpj)
             End SyncLock
         End Sub
 
