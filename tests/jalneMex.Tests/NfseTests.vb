@@ -68,6 +68,11 @@ Public Class NfseTests
             Dim loja As New X509Store("MY", StoreLocation.CurrentUser)
             loja.Open(OpenFlags.ReadWrite)
             loja.Add(certificado)
+            loja.Close()
+            ' Read back through a store opened afresh, as the program's Busca_X509 does: the store
+            ' that added the certificate still holds the key it was given.
+            loja = New X509Store("MY", StoreLocation.CurrentUser)
+            loja.Open(OpenFlags.ReadOnly)
             Dim guardado = loja.Certificates.Find(X509FindType.FindByThumbprint, certificado.Thumbprint, False)
             loja.Close()
             If guardado.Count > 0 AndAlso guardado(0).HasPrivateKey Then Exit For
