@@ -7,7 +7,8 @@ Imports jalneMex
 Public Class PesquisaTests
 
     ' Opening stores the user's visible grid columns (TBL_CONFIGURACOES_PESQUISAS); "PROD" typed with
-    ' "contains" on the description lists the seed's PRODUTO PADRAO of branch 1.
+    ' "contains" on the description lists the seed's PRODUTO PADRAO of branch 1, in a row tall enough
+    ' for Mono to paint its text.
     <Fact>
     Public Sub PesqMateriais_GuardaColunasEListaProdutoDigitado()
         Variaveis.CnBanco = New ADODB.Connection
@@ -22,6 +23,7 @@ Public Class PesquisaTests
         Executar("DELETE FROM DBO.TBL_CONFIGURACOES_PESQUISAS WHERE DS_FORM_PESQUISA = ? AND CD_CODUSUARIO = ?", "frm_PesqMateriais", 1)
         Dim tela As New frm_PesqMateriais
         Dim produtos As New List(Of String)
+        Dim altura As Integer
         ' The window is modal: the search runs once it shows, then it is closed.
         Dim relogio As New Timer With {.Interval = 100}
         AddHandler relogio.Tick, Sub()
@@ -32,6 +34,7 @@ Public Class PesquisaTests
                                      tela.GetType().GetMethod("Pesquisar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, Nothing)
                                      produtos.AddRange(Campo(Of DataGridView)(tela, "dgv_Pesquisa").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("DS_MATERIAL").Value)))
                                      produtos.Add("fim")
+                                     altura = Campo(Of DataGridView)(tela, "dgv_Pesquisa").Rows(0).Height
                                      tela.Close()
                                  End Sub
         relogio.Start()
@@ -39,6 +42,7 @@ Public Class PesquisaTests
         relogio.Dispose()
 
         Assert.Equal({"PRODUTO PADRAO", "fim"}, produtos)
+        Assert.True(altura >= 18, "Mono paints no text in a lower row: " & altura) ' the designer's 16
         Dim colunas As New ADODB.Recordset
         colunas.Open("SELECT COUNT(*) AS N FROM DBO.TBL_CONFIGURACOES_PESQUISAS WHERE DS_FORM_PESQUISA = 'frm_PesqMateriais' AND CD_CODUSUARIO = 1 AND X_VISIVEL = 1", Variaveis.CnBanco)
         Assert.True(CInt(colunas.Fields("N").Value) > 0)
