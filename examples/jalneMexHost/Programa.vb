@@ -59,6 +59,9 @@ Module Programa
         ' The ERP's installation folder, where 004's imports write their logs ("C:\nMivorioEmp\…"); Mono's
         ' MONO_IOMAP writes those paths under the working folder's "C:" folder.
         IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp"))
+        ' The exports' default folder ("C:\Exp"): under MONO_IOMAP their own CreateDirectory makes a folder
+        ' named "C:\Exp", not the "C:/Exp" their files are then written to.
+        IO.Directory.CreateDirectory(IO.Path.Combine("C:", "Exp"))
 
         ' The MDI parent: the host's status bar, progress bar, spinner, error provider and menu images
         ' (blank here: the host's own images are not in this repository). It takes the whole screen
