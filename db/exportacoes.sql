@@ -1936,3 +1936,16 @@ CREATE TABLE TMP_MAPAS_PF_PRODUTOS (
   NR_QUANTIDADE_VENDAS numeric(18,4) DEFAULT 0
 );
 CREATE VIEW SEL_EXPORTAR_MIVORIO_MAPAS_PF_DEMONSTRATIVO_GERAL AS SELECT * FROM TMP_MAPAS_PF_PRODUTOS;
+
+-- The product-group search (frm_PesqMateriais_Grupo) of frm_Exportar_Outros' "Grupo" lists active groups
+-- with their classification.
+ALTER TABLE TBL_MATERIAIS_GRUPO ADD COLUMN IF NOT EXISTS X_ATIVO boolean DEFAULT true, ADD COLUMN IF NOT EXISTS DS_CLASSIFICACAO varchar;
+CREATE VIEW SEL_MATERIAIS_GRUPO AS SELECT * FROM TBL_MATERIAIS_GRUPO;
+-- frm_Exportar_Contabilidade's origin "Movimentação Cheques Recebidos": the posted entries of the
+-- cheques' origin (0, ORIGEM_CHEQUE of LancamentoContabil), as the entries by accounting tables give them,
+-- with their history's linked history and active flag.
+CREATE VIEW SEL_EXPORTAR_MIVORIO_CONTABILIDADE_MOVIMENTACAO_CHEQUES_RECEBIDOS AS
+SELECT v.*, h.CD_HISTORICO_VINCULADO, h.X_ATIVO
+FROM SEL_EXPORTAR_MIVORIO_CONTABILIDADE_LANC_CTB v
+LEFT JOIN TBL_CONTABIL_HISTORICO h ON h.CD_HISTORICO = v.CD_HISTORICO
+WHERE v.CD_ORIGEM = 0;
