@@ -193,6 +193,11 @@ Partial Module Procedures
 
             End If
 
+            ' Mono paints no text in a row lower than 18 pixels (the search grids' 16).
+            For Each Grade As DataGridView In Formulario_Abrir.Controls.Find("dgv_Pesquisa", True)
+                If Grade.RowTemplate.Height < 18 Then Grade.RowTemplate.Height = 18
+            Next
+
             Formulario_Abrir.ShowDialog()
             Variaveis.Ds_OrderBy = ""
 
