@@ -254,8 +254,8 @@ class Impressora:
             if 0 <= indice < 20:
                 dia.setdefault("formas", [0] * 20)[indice] += int(texto[2:16] or 0)
                 m["cupom"].setdefault("formas", [0] * 20)[indice] += int(texto[2:16] or 0)
-        elif codigo == "39":                                 # print a cheque
-            m["cheque"] = True
+        elif codigo in ("39", "3e31"):                       # print a cheque, cancel its printing
+            m["cheque"] = codigo == "39"
         elif codigo == "22" and m["cupom"]:                  # close the receipt
             m["cupom"]["aberto"] = False
         elif codigo == "0e" and m["cupom"]:                  # cancel the open or the last receipt
@@ -327,10 +327,10 @@ class Impressora:
             "2305": lambda: bcd(sum(m["dia"]["desconto"]), 7),
             "2304": lambda: bcd(sum(m["dia"]["cancelamento"]), 7),
             "231e": lambda: bcd(sum(m["dia"]["acrescimo"]), 7),
-            # the cheque mechanism's byte, which 001 also reads as ST1: bits 4 and 8 clear once a
-            # cheque (39) was received, as it prints nothing further (0x40 is the one other bit ST1
-            # allows without an error); zeros before any cheque
-            "3e30": lambda: bytes([0x40 if m.get("cheque") else 0]),
+            # the cheque mechanism's character: bit 8 alone while a cheque (39) waits to be
+            # inserted, which none is here, until its printing is cancelled (3E 31); else ready
+            # (bits 4, 32 and 64)
+            "3e30": lambda: bytes([0x08 if m.get("cheque") else 0x64]),
             "58": lambda: bytes.fromhex(ultima.get("registro", "")),
             "1a": self.tabela_aliquotas,
             "231d": self.flags_iss,

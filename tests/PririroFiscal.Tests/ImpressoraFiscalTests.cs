@@ -142,9 +142,12 @@ namespace PririroFiscal.Tests
             ecf.Impressora.Modelo = ModeloImpressora.MP20FI;
             try
             {
+                Assert.Equal(Cheque.StatusCheque.ImpressoraOK, ecf.Impressora.Cheque.Status);
                 ecf.Impressora.Cheque.Imprimir(1, 150.00m, "FULANO DE TAL", "SAO PAULO", new DateTime(2024, 5, 10), "");
                 Assert.StartsWith("39 00000000015000FULANO DE TAL", ecf.Comandos().Last());
-                Assert.Equal(Cheque.StatusCheque.ChequeEmImpressao, ecf.Impressora.Cheque.Status);
+                Assert.Equal(Cheque.StatusCheque.AguardandoCheque, ecf.Impressora.Cheque.Status);
+                ecf.Impressora.Cheque.CancelarImpressao();
+                Assert.Equal(Cheque.StatusCheque.ImpressoraOK, ecf.Impressora.Cheque.Status);
             }
             finally
             {

@@ -18,7 +18,9 @@ namespace Pririro.Fiscal.ECF
             Inicio = 0x00,
             Fim = 0x01,
             PrimeiraPosicao = Inicio,
-            posicao1 = Inicio,
+            // The cheque's replies lead with their data (Cheque.Status reads its character at 0):
+            // the status bytes follow.
+            posicao1 = Fim,
         }
         #endregion
 
