@@ -24,12 +24,14 @@ Partial Public Class frm_Principal
             Dim Dt_Documento As Date = Busca_DataHora_Servidor(1)
 
             If Variaveis.Codigo_Modelo_Impressora = Variaveis.CdModeloECFPririroUSB Then
-                ' Model 10's printer answers through its vendor DLL: the COO, the CCF and the last document's time.
-                Dim Coo As String = Space(6), Ccf As String = Space(6), Data_Hora As String = Space(12)
+                ' Model 10's printer answers through its vendor DLL: the COO, the GNF, the CCF and the last document's time.
+                Dim Coo As String = Space(6), Gnf As String = Space(6), Ccf As String = Space(6), Data_Hora As String = Space(12)
                 Pririro_ECF.Pririro_FI_NumeroCupom(Coo)
+                Pririro_ECF.Pririro_FI_NumeroOperacoesNaoFiscais(Gnf)
                 Pririro_ECF.Pririro_FI_ContadorCupomFiscalMFD(Ccf)
                 Pririro_ECF.Pririro_FI_DataHoraUltimoDocumentoMFD(Data_Hora)
                 Nr_COO = CInt(Val(Coo))
+                Nr_GNF = CInt(Val(Gnf))
                 Nr_CCF = CInt(Val(Ccf))
                 Dt_Documento = Date.ParseExact(Data_Hora, "ddMMyyHHmmss", Globalization.CultureInfo.InvariantCulture)
             ElseIf Variaveis.ImpressoraECF IsNot Nothing Then

@@ -63,8 +63,8 @@ R(1, Pririro_FI_SubTotalizaCupomMFD)
  * it is told to open, sell, pay and close or cancel (below), the grand total and the day's totals
  * of what it sold (per rate, discounts, surcharges, cancellations, per payment form), its
  * reduction counter (CRZ), its COO, which each document it issues takes, its receipt counter
- * (CCF), whether a management report is open, and its last reduction, yesterday at the start,
- * which Pririro_FI_ReducaoZ records and moves on to now. */
+ * (CCF), its non-fiscal counter (GNF), whether a management report is open, and its last
+ * reduction, yesterday at the start, which Pririro_FI_ReducaoZ records and moves on to now. */
 static void put(char *b, const char *s)
 {
     size_t n, m;
@@ -110,7 +110,11 @@ int Pririro_FI_DataHoraReducao(char *d, char *h) { put(d, ultima("%d%m%y")); put
 int Pririro_FI_DataMovimentoUltimaReducaoMFD(char *d) { put(d, ultima("%d%m%y")); return 1; }
 int Pririro_FI_DataHoraUltimoDocumentoMFD(char *s) { put(s, hoje("%d%m%y%H%M%S")); return 1; }
 int Pririro_FI_NumeroCupom(char *s) { put(s, numero("%06d", coo)); return 1; }
+/* a non-fiscal document (X reading, withdrawal, supply, non-fiscal receipt) takes the COO and the GNF */
+static int gnf;
+int Pririro_FI_NumeroOperacoesNaoFiscais(char *s) { put(s, numero("%06d", gnf)); return 1; }
 static int documento(void) { coo++; return 1; }
+static int nao_fiscal(void) { gnf++; return documento(); }
 /* The receipt: while open, ST1 bit 1 (2) is set and the fiscal flags are 33 (open, may be
  * cancelled), 0 once it is closed or cancelled. Each step is written, as it was told, to
  * bemafi32.log in the working folder, with the receipt's total in cents once it is closed. */
@@ -218,10 +222,10 @@ int Pririro_FI_CancelaCupom(void)
     anota("CancelaCupom");
     return 1;
 }
-int Pririro_FI_LeituraX(void) { return documento(); }
-int Pririro_FI_Sangria(void) { return documento(); }
-int Pririro_FI_Suprimento(void) { return documento(); }
-int Pririro_FI_RecebimentoNaoFiscal(void) { return documento(); }
+int Pririro_FI_LeituraX(void) { return nao_fiscal(); }
+int Pririro_FI_Sangria(void) { return nao_fiscal(); }
+int Pririro_FI_Suprimento(void) { return nao_fiscal(); }
+int Pririro_FI_RecebimentoNaoFiscal(void) { return nao_fiscal(); }
 /* a management report opens with its first line unless it was opened before */
 int Pririro_FI_AbreRelatorioGerencialMFD(void) { if (!relatorio) coo++; relatorio = 1; return 1; }
 int Pririro_FI_RelatorioGerencial(void) { return Pririro_FI_AbreRelatorioGerencialMFD(); }

@@ -117,7 +117,7 @@ Public Class EcfTests
             Loop
             Linhas.Close()
             VendaTests.AnotarLinhas("Totais: ", "SELECT NR_CONTADOR_CUPOM_FISCAL, VL_TOTAL_BRUTO, VL_TOTAL_GERAL, VL_ICMS_SUBSTITUICAO_TRIBUTARIA, VL_VENDA_LIQUIDA FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora & " AND DT_MOVIMENTO = CURRENT_DATE")
-            VendaTests.AnotarLinhas("Documento: ", "SELECT DS_ORIGEM, NR_COO FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "' AND DS_ORIGEM IN ('LX', 'RZ') ORDER BY NR_COO")
+            VendaTests.AnotarLinhas("Documento: ", "SELECT DS_ORIGEM, NR_COO, NR_GNF FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "' AND DS_ORIGEM IN ('LX', 'RZ') ORDER BY NR_COO")
             If Depois IsNot Nothing Then Depois()
         Finally
             For Each Tabela In {"TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS", "TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN"}
@@ -177,8 +177,8 @@ Public Class EcfTests
         Assert.Equal({"01T1800 0000000000900"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso l.Substring(54, 1) = "T").Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
         Assert.Equal({"F1", "01T1800"}, Z.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(229, 7))))
         Assert.Equal({"000000001 0000000005000"}, Z.Where(Function(l) l.StartsWith("R07")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(85, 13)))
-        ' The X reading and the reduction as documents of this printer, with its own COOs.
-        Assert.Equal({"Documento: DS_ORIGEM LX, NR_COO 3,00", "Documento: DS_ORIGEM RZ, NR_COO 4,00"}, Textos.Where(Function(t) t.StartsWith("Documento: ")))
+        ' The X reading and the reduction as documents of this printer, with its own COOs and GNF.
+        Assert.Equal({"Documento: DS_ORIGEM LX, NR_COO 3,00, NR_GNF 1,00", "Documento: DS_ORIGEM RZ, NR_COO 4,00, NR_GNF 1,00"}, Textos.Where(Function(t) t.StartsWith("Documento: ")))
         ' Its number reaches the day's receipts, and the till is then closed for the day.
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção:"))
         Assert.Contains(Textos, Function(t) t.StartsWith("Arquivo PAF gerado com sucesso."))
