@@ -57,8 +57,10 @@ Public Class MivorioTributarioTests
         Tributario(banco, "DELETE FROM " & tabela & " WHERE " & filtro)
     End Sub
 
-    ' A note of three items in two CFOPs gives one header and one total per CFOP; a second run
-    ' updates them instead of writing them again, and the note keeps the tax system's key.
+    ' A note of three items in two CFOPs, saved as the note window saves it (its series' code only),
+    ' gives one header (the series' species and number) and one total per CFOP, and takes the
+    ' series' model (which E113 reads); a second run updates them instead of writing them again,
+    ' and the note keeps the tax system's key.
     <Fact>
     Public Sub ExportarFaturamento_DuasVezes_GravaUmCabecalhoETotaisPorCfop()
         Dim banco = Conectar()
@@ -67,7 +69,7 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9501)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, NR_SERIE_NF, VL_TOTAL) VALUES (9501, 1, 1, 1, 2, '2026-12-10', 321, 'NF/NFE', '1', 300)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL) VALUES (9501, 1, 1, 1, 2, 1, '2026-12-10', 321, 300)")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9501, 1, '5.102', 18, 200, 200, 36), (9501, 2, '5.102', 18, 50, 40, 7.2), (9501, 3, '5.405', 0, 50, 0, 0)")
 
         Using New FechaMensagens
@@ -76,8 +78,9 @@ Public Class MivorioTributarioTests
             tributario.LctoFisSai_Faturamento(9501, False, False)
         End Using
 
-        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, SERIENF, VALORCONTABIL FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
-        Assert.Equal({"321|1|300.00"}, cabecalhos)
+        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
+        Assert.Equal({"321|NFE|1|300.00"}, cabecalhos)
+        Assert.Equal(55, RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT CD_SINTEGRA FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501))
         Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI = " & Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")(0) & " ORDER BY CODIGOCFOP")
         Assert.Equal({"5102|250.00|240.00|43.20", "5405|50.00|0.00|0.00"}, cfops)
         Assert.False(String.IsNullOrEmpty(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)))
