@@ -57,11 +57,12 @@ Public Class SintegraTests
         Assert.EndsWith("1", linhas(2))
     End Sub
 
-    ' Two sales notes of October 2025 (CFOP 5.102, 18 %, series 1) each give a record 50 with the
-    ' client's UF, series, CFOP and rate taken from the note, its item and the client's city, a 51
-    ' with its IPI and a 53 with its ST base and tax; with record 54 on, each note's item gives a 54
-    ' with its product, quantity and values, and each product sold gives a 75 with its NCM, unit,
-    ' rates and price.
+    ' Two sales notes of October 2025 (CFOP 5.102, 18 %), with what frm_Notas_Faturamento writes (the
+    ' issue date, the series' code 1; items of nature 1 with neither company nor situation), each give
+    ' a record 50 with the client's UF, the series' number and model, CFOP and rate taken from the
+    ' note, its item and the client's city, a 51 with its IPI and a 53 with its ST base and tax; with
+    ' record 54 on, each note's item gives a 54 with its product, its nature's situation (0500),
+    ' quantity and values, and each product sold gives a 75 with its NCM, unit, rates and price.
     <Fact>
     Public Sub Exportacao_NotasDeVenda_GravaRegistros50_51_53_54_75()
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_50")
@@ -75,10 +76,10 @@ Public Class SintegraTests
             Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
             Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
             For Each nota In {9001, 9002}
-                Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_LANCAMENTO, DT_EMISSAO, NR_DOCUMENTO, NR_SERIE_NF, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, " &
-                         "VL_IPI, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, CD_STATUS) VALUES (?, 1, 1, 4, '2025-10-10', '2025-10-10', ?, '1', 100, 100, 18, ?, ?, ?, 2)", nota, nota - 8900, nota - 9000, (nota - 9000) * 40, (nota - 9000) * 7.2)
-                Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_QUANTIDADE, DS_SITTRIBUTARIA, DS_CFOP, AL_ICMS, VL_TOTAL, VL_DESCONTO, " &
-                         "VL_BASE_ICMS, VL_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 1, 1, 1, ?, ?, '000', '5.102', 18, 100, 0, 100, 18, 0, 0, 0)", nota, nota, nota - 8998)
+                Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, CD_SERIE_NF, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, " &
+                         "VL_IPI, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, CD_STATUS) VALUES (?, 1, 1, 4, '2025-10-10', ?, 1, 100, 100, 18, ?, ?, ?, 2)", nota, nota - 8900, nota - 9000, (nota - 9000) * 40, (nota - 9000) * 7.2)
+                Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_DESCONTO_ITEM, " &
+                         "VL_BASE_ICMS, VL_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 1, ?, ?, 1, '5.102', 18, 100, 0, 100, 18, 0, 0, 0)", nota, nota, nota - 8998)
             Next
             Campo(Of ComboBox)(tela, "cmb_Tipo_Movimento").SelectedIndex = 2
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
@@ -104,8 +105,8 @@ Public Class SintegraTests
                       "5322333444000105ISENTO        20251010SP551  000102" & "5102P" & "0000000008000" & "0000000001440" & "0000000000000" & "N" & Space(30)}, impostos)
         Dim itens = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("54") OrElse l.StartsWith("75")).ToList()
         Assert.All(itens, Sub(linha) Assert.Equal(126, linha.Length))
-        Assert.Equal({"5422333444000105551  000101510200000100000000009001000000030000000000100000000000000000000000100000000000000000000000000001800",
-                      "5422333444000105551  000102510200000100000000009002000000040000000000100000000000000000000000100000000000000000000000000001800",
+        Assert.Equal({"5422333444000105551  000101510250000100000000009001000000030000000000100000000000000000000000100000000000000000000000000001800",
+                      "5422333444000105551  000102510250000100000000009002000000040000000000100000000000000000000000100000000000000000000000000001800",
                       "7520251001202510310000000000900109012100" & "CAFE 90".PadRight(53) & "UN    000001800000000000000001250",
                       "7520251001202510310000000000900217019900" & "ACUCAR 90".PadRight(53) & "UN    005001800010000000000000400"}, itens)
     End Sub
