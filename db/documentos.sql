@@ -298,13 +298,17 @@ INSERT INTO TBL_CME (CD_CME, CD_EMPRESA, CD_TRANSACAO, DS_CME, CD_CFOP_CONTRIBUI
                      DS_SITTRIBUTARIA, CD_SITTRIBUTARIA_PIS_COFINS_SAIDA, CD_SITTRIBUTARIA_COFINS_SAIDA, CD_SITTRIBUTARIA_IPI_SAIDA,
                      X_ATIVO, X_FATURAMENTO, X_ESTOQUE, X_ICMS_CONTRIBUINTE, X_ICMS_NAO_CONTRIBUINTE)
 VALUES (20, 1, 2, 'VENDA DE MERCADORIA', 5102, 5102, '5102', '000', 49, 49, 53, true, true, true, true, true);
+-- A purchase for resale (an entry, CFOP 1102, stock moved): the entry-file import accepts a nature of
+-- transaction 1 only.
+INSERT INTO TBL_CME (CD_CME, CD_EMPRESA, CD_TRANSACAO, DS_CME, CD_CFOP_CONTRIBUINTE, CD_CFOP_NAO_CONTRIBUINTE, X_ATIVO, X_ESTOQUE)
+VALUES (10, 1, 1, 'COMPRA PARA COMERCIALIZACAO', 1102, 1102, true, true);
 DO $$
 DECLARE c record;
 BEGIN
   FOR c IN SELECT column_name FROM information_schema.columns
             WHERE table_schema = 'dbo' AND table_name = 'tbl_cme' AND data_type IN ('boolean', 'integer')
   LOOP
-    EXECUTE format('UPDATE TBL_CME SET %I = %s WHERE %I IS NULL AND CD_CME = 20', c.column_name,
+    EXECUTE format('UPDATE TBL_CME SET %I = %s WHERE %I IS NULL AND CD_CME IN (10, 20)', c.column_name,
                    CASE WHEN c.column_name LIKE 'x\_%' THEN 'false' ELSE '0' END, c.column_name);
   END LOOP;
 END $$;
