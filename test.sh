@@ -16,11 +16,17 @@ if [ -z "${DISPLAY:-}" ]; then
 fi
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
 passed=0; failed=0
+# A run that ends with no results (Mono itself crashed, as libgdiplus' font release now and then
+# does, "double free or corruption", and then hangs) runs once more; failed tests are not rerun.
 run() {
-  xml=$(mktemp)
-  timeout -k 30 900 mono "$runner" "$@" -noshadow -xml "$xml" || true
-  p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
-  e=$(grep -o 'errors="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+  for try in 1 2; do
+    xml=$(mktemp)
+    timeout -k 30 300 mono "$runner" "$@" -noshadow -xml "$xml" || true
+    p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+    e=$(grep -o 'errors="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+    [ -n "$p" ] && break
+    rm -f "$xml"
+  done
   [ -n "$p" ] || { p=0; f=1; }
   passed=$((passed + p)); failed=$((failed + ${f:-0} + ${e:-0}))
   rm -f "$xml"

@@ -33,6 +33,11 @@ Public NotInheritable Class CertificadoNoUsuario
     ' forty, always the same for a key): the certificate is then made again.
     Friend Sub New(Nome As String)
         IO.Directory.CreateDirectory(Pasta)
+        ' One that a run ended before its Dispose (Mono crashed) left behind goes first.
+        Dim Antigos As New X509Store(StoreName.My, StoreLocation.CurrentUser)
+        Antigos.Open(OpenFlags.ReadWrite)
+        Antigos.RemoveRange(Antigos.Certificates.Find(X509FindType.FindBySubjectName, Nome, False))
+        Antigos.Close()
         For Tentativa = 1 To 5
             Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=" & Nome & "/O=PDV"" -addext keyUsage=digitalSignature")
             Rodar("openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1")
