@@ -293,8 +293,8 @@ Partial Public Class frm_Importar_Mivorio_Box
 
                     If IsDBNull(TbPesquisa_Dados("VL_MERCADORIA_SEGURO").Value) = False Then Conhecimento_Transporte.VL_MERCADORIA_SEGURO = TbPesquisa_Dados("VL_MERCADORIA_SEGURO").Value
 
-                    If IsDBNull(TbPesquisa_Dados("NR_RESPONSAVEL_SEGURO").Value) = False Then Conhecimento_Transporte.DS_SEGURADORA = TbPesquisa_Dados("NR_RESPONSAVEL_SEGURO").Value
-                    If IsDBNull(TbPesquisa_Dados("NR_SERIE").Value) = False Then Conhecimento_Transporte.NR_APOLICE = TbPesquisa_Dados("NR_SERIE").Value
+                    If IsDBNull(TbPesquisa_Dados("NR_RESPONSAVEL_SEGURO").Value) = False Then Conhecimento_Transporte.NR_RESPONSAVEL_SEGURO = TbPesquisa_Dados("NR_RESPONSAVEL_SEGURO").Value
+                    If IsDBNull(TbPesquisa_Dados("NR_SERIE").Value) = False Then Conhecimento_Transporte.NR_SERIE = TbPesquisa_Dados("NR_SERIE").Value
 
 
                     If IsDBNull(TbPesquisa_Dados("CD_CARTEIRA").Value) = False Then Conhecimento_Transporte.CD_CARTEIRA = TbPesquisa_Dados("CD_CARTEIRA").Value

@@ -60,6 +60,8 @@ Namespace ADODB
             s = Regex.Replace(s, "\bMASTER\s*\.\s*(?=DBO\s*\.)", "", RegexOptions.IgnoreCase)
             ' SET DATEFORMAT ymd -> the session's datestyle in the same order.
             s = Regex.Replace(s, "\bSET\s+DATEFORMAT\s+(DMY|MDY|YMD)\b", "SET datestyle = 'ISO, $1'", RegexOptions.IgnoreCase)
+            ' SET IDENTITY_INSERT table ON|OFF -> a statement of no columns: db/'s identity keys take a given value.
+            s = Regex.Replace(s, "\bSET\s+IDENTITY_INSERT\s+[\w.]+\s+(ON|OFF)\b", "SELECT WHERE FALSE;", RegexOptions.IgnoreCase)
             ' DBCC USEROPTIONS -> the useroptions view of db/.
             s = Regex.Replace(s, "^\s*DBCC\s+USEROPTIONS\s*;?\s*$", "SELECT * FROM useroptions", RegexOptions.IgnoreCase)
             ' DECLARE @name [AS] type = value lines: the value stands for @name in the rest of the batch.
