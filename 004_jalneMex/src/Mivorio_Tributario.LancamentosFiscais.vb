@@ -83,7 +83,7 @@ Partial Public Class Mivorio_Tributario
                                                 "@CODIGOEMPRESA", Codigo_Empresa_Mivorio_Tributario, "@CHAVEORIGEM", chaveOrigem)
             Dim chave As Long
             Dim sql As String
-            Dim colunas = {"CODIGOESTAB", "CODIGOPESSOA", "NUMERONF", "ESPECIENF", "SERIENF", "DATALCTOFIS", "VALORCONTABIL", "CODIGOUSUARIO", "DATAHORALCTOFIS", "ORIGEMDADO"}
+            Dim colunas = {"CODIGOESTAB", "CODIGOPESSOA", "NUMERONF", "ESPECIENF", "SERIENF", "DATALCTOFIS", "VALORCONTABIL", "CODIGOUSUARIO", "DATAHORALCTOFIS", "ORIGEMDADO", "CDMODELO"}
             If existente.Rows.Count = 0 Then
                 chave = CLng(If(saida, Get_Max_Lcto_Fis_Sai_Firebird(Codigo_Empresa_Mivorio_Tributario), Get_Max_Lcto_Fis_Ent_Firebird(Codigo_Empresa_Mivorio_Tributario)))
                 sql = String.Format("INSERT INTO {0} (CODIGOEMPRESA, {1}, CHAVEORIGEM, {2}) VALUES (@CODIGOEMPRESA, @{1}, @CHAVEORIGEM, @{3})",
@@ -108,6 +108,7 @@ Partial Public Class Mivorio_Tributario
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOUSUARIO", Codigo_Usuario, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@DATAHORALCTOFIS", Now, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@ORIGEMDADO", 3, existente)
+            ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CDMODELO", cabecalho.CD_SINTEGRA, existente)
             ConexaoBancoDadosFireBird.ExecutarComando(comando)
 
             AtualizarStatusProcessamento("Aguarde... Gerando Totais por Natureza - CFOP.")

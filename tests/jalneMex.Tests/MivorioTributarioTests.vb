@@ -169,7 +169,8 @@ Public Class MivorioTributarioTests
 
     ' Two freight bills of February 2027 (TBL_TRANSPORTES_CONHECIMENTO_FRETE) through
     ' frm_Integracao_Mivorio_Tributario's "Saídas - Conhecimento de Transporte", which lists the bills
-    ' of the period: each goes to LCTOFISSAI and its nature and rate to LCTOFISSAICFOP.
+    ' of the period: each goes to LCTOFISSAI, with the CT-e's model (its series', or 57 for a series the ERP
+    ' does not hold, as an imported bill's), and its nature and rate to LCTOFISSAICFOP.
     <Fact>
     Public Sub ExportarConhecimentosTransporte_GravaCabecalhoECfop()
         Dim banco = Conectar()
@@ -184,7 +185,7 @@ Public Class MivorioTributarioTests
         Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE WHERE CD_CONHECIMENTO IN (?, ?)", 9911, 9912)
         Executar("INSERT INTO DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE (CD_CONHECIMENTO, CD_EMPRESA, CD_FILIAL, CD_SERIE_NF, CD_STATUS, NR_CONHECIMENTO, NR_SERIE, DT_EMISSAO, " &
                  "CD_TOMADOR_SERVICO, CD_REMETENTE, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES " &
-                 "(9911, 1, 1, 9911, 2, 331, '1', '2027-02-03', 0, 9911, '5.353', 12, 300, 300, 36), (9912, 1, 1, 9911, 2, 332, '1', '2027-02-04', 0, 9911, '6.353', 7, 80, 80, 5.6)")
+                 "(9911, 1, 1, 9911, 2, 331, '1', '2027-02-03', 0, 9911, '5.353', 12, 300, 300, 36), (9912, 1, 1, NULL, 2, 332, '1', '2027-02-04', 0, 9911, '6.353', 7, 80, 80, 5.6)")
 
         Using New FechaMensagens
             Dim tela As New frm_Integracao_Mivorio_Tributario
@@ -196,7 +197,7 @@ Public Class MivorioTributarioTests
             GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Conhecimento_Transporte", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
         End Using
 
-        Assert.Equal({"331|CTE|1|300.00|QEMP_SAI_CTE_9911", "332|CTE|1|80.00|QEMP_SAI_CTE_9912"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
+        Assert.Equal({"331|CTE|1|57|300.00|QEMP_SAI_CTE_9911", "332|CTE|1|57|80.00|QEMP_SAI_CTE_9912"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, CDMODELO, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
         Assert.Equal({"5353|12.00|300.00|36.00", "6353|7.00|80.00|5.60"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
                      "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912')) ORDER BY CODIGOCFOP"))
     End Sub
