@@ -37,6 +37,9 @@ Partial Public Class Mivorio_Tributario
 
     ''' <summary>Exports one freight bill (CT-e, TBL_TRANSPORTES_CONHECIMENTO_FRETE) to LCTOFISSAI and LCTOFISSAICFOP.</summary>
     Public Sub LctoFisSai_Conhecimento_Frete(ByVal Cd_Conhecimento As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
+        ' The service taker is written to PESSOA first, so the header finds its own person.
+        Dim tomador = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)("SELECT CD_ENTIDADE_TOMADOR, NR_CPFCNPJ FROM DBO.SEL_EXPORTAR_MIVORIO_CONHECIMENTO_FRETE WHERE CD_LANCAMENTO = ?", Cd_Conhecimento)
+        If tomador IsNot Nothing AndAlso tomador.CD_ENTIDADE_TOMADOR IsNot Nothing Then CadastrarPessoaTributario(tomador.CD_ENTIDADE_TOMADOR, Convert.ToString(tomador.NR_CPFCNPJ))
         ExportarLancamentoFiscal(Cd_Conhecimento, True, "QEMP_SAI_CTE_", "DBO.SEL_EXPORTAR_MIVORIO_CONHECIMENTO_FRETE", "DBO.SEL_EXPORTAR_MIVORIO_CONHECIMENTO_FRETE_CFOP",
                                  "UPDATE DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE SET CD_CHAVE_MIVORIO_TRIBUTARIO = ? WHERE CD_CONHECIMENTO = ?")
     End Sub

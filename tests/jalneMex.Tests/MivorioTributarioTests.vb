@@ -170,11 +170,13 @@ Public Class MivorioTributarioTests
     ' Two freight bills of February 2027 (TBL_TRANSPORTES_CONHECIMENTO_FRETE) through
     ' frm_Integracao_Mivorio_Tributario's "Saídas - Conhecimento de Transporte", which lists the bills
     ' of the period: each goes to LCTOFISSAI, with the CT-e's model (its series', or 57 for a series the ERP
-    ' does not hold, as an imported bill's), and its nature and rate to LCTOFISSAICFOP.
+    ' does not hold, as an imported bill's) and its service taker's person (PESSOA), and its nature and rate to
+    ' LCTOFISSAICFOP.
     <Fact>
     Public Sub ExportarConhecimentosTransporte_GravaCabecalhoECfop()
         Dim banco = Conectar()
         RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_CTE_9911", "QEMP_SAI_CTE_9912")
+        Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '01.425.787/0001-04'")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
@@ -200,6 +202,8 @@ Public Class MivorioTributarioTests
         Assert.Equal({"331|CTE|1|57|300.00|QEMP_SAI_CTE_9911", "332|CTE|1|57|80.00|QEMP_SAI_CTE_9912"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, CDMODELO, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
         Assert.Equal({"5353|12.00|300.00|36.00", "6353|7.00|80.00|5.60"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
                      "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912')) ORDER BY CODIGOCFOP"))
+        Assert.Equal({"REMETENTE|SP|2", "REMETENTE|SP|2"}, Linhas(banco, "SELECT p.NOMEPESSOA, p.SIGLAESTADO, p.TIPOINSCR FROM LCTOFISSAI l JOIN PESSOA p ON p.CODIGOPESSOA = l.CODIGOPESSOA " &
+                     "WHERE l.CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') AND p.INSCRFEDERAL = '01.425.787/0001-04'"))
     End Sub
 
     ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item and a SAT CF-e
