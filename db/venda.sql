@@ -135,7 +135,11 @@ WHERE CD_IMPRESSORA = 1;
 -- The till's SAT CF-e series and the branch's activated SAT device (0, the SEFAZ emulator; its
 -- activation key),
 -- for a till set to model 11.
-UPDATE TBL_PDV_IMPRESSORAS SET CD_SERIE_SAT_CFE = 1 WHERE CD_IMPRESSORA = 1;
+UPDATE TBL_PDV_IMPRESSORAS SET CD_SERIE_SAT_CFE = 3 WHERE CD_IMPRESSORA = 1;
+-- The till's own series: NFC-e (2, model 65) and SAT CF-e (3, model 59), by their species as the
+-- till's management windows and the tax export list the coupons; not offered to the note windows.
+INSERT INTO TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, DS_ESPECIE_NF, NR_SERIE_DANFE, NR_ULTIMA_NOTA, X_ATIVO)
+VALUES (1, 1, 2, 65, '1', 'NFCE', '1', 0, false), (1, 1, 3, 59, '1', 'SAT', '1', 0, false);
 -- NR_CNPJCPF is the branch's CNPJ ciphered as the licence row holds it; the software house is
 -- the company itself; the signature is the AC's (sign-ac) text the CF-e carries.
 INSERT INTO TBL_SAT_ATIVACAO (CD_EMPRESA, CD_FILIAL, CD_EQUIPAMENTO, CD_ATIVACAO, CD_UF_IBGE, X_ATIVADO, DS_LAYOUT, X_ATIVO_MFE,

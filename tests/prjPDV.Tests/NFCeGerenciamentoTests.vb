@@ -282,7 +282,7 @@ Public Class NFCeGerenciamentoTests
         Try
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
-            VendaTests.AnotarLinhas("Emitida: ", "SELECT NR_CUPOM_FISCAL = (SELECT NR_ULTIMA_NOTA FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = 1) AS X_SERIE, NR_TIPO_NFE, X_CUPOM_CONTINGENCIA, " &
+            VendaTests.AnotarLinhas("Emitida: ", "SELECT NR_CUPOM_FISCAL = (SELECT NR_ULTIMA_NOTA FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = 2) AS X_SERIE, NR_TIPO_NFE, X_CUPOM_CONTINGENCIA, " &
                                     "LENGTH(NR_CHAVE_NFE) AS TAMANHO, SUBSTRING(NR_CHAVE_NFE, 35, 1) AS TP_EMIS, CAST(SUBSTRING(NR_CHAVE_NFE, 26, 9) AS integer) = NR_CUPOM_FISCAL AS X_NUMERO, " &
                                     "POSITION('<tpEmis>9</tpEmis>' IN IM_XML) > 0 AS X_XML, POSITION('<Signature' IN IM_XML) > 0 AS X_ASSINADA FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
             Dim Emitida = VendaTests.Banco().Execute("SELECT NR_CUPOM_FISCAL, NR_CHAVE_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
