@@ -202,7 +202,8 @@ Public Class MivorioTributarioTests
     End Sub
 
     ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item and a SAT CF-e
-    ' (series of species SAT, its device registered in EQUIPAMENTOSAT), through
+    ' (series of species SAT, its device registered in EQUIPAMENTOSAT; its item as the till saves it,
+    ' without CFOP or ICMS base, and its consumer without a sequence), through
     ' frm_Integracao_Mivorio_Tributario's NFC-e and SAT/CF-e exports, which list them (SEL_PDV_NFCE,
     ' SEL_PDV_SAT_CFE) and hand each to LctoFisSai_NFCe:
     ' each receipt read from SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_NFCE goes to LCTOFISSAI and its live
@@ -218,7 +219,7 @@ Public Class MivorioTributarioTests
                  "X_WEBSERVICE_SAIDA_ST, X_WEBSERVICE_SAIDA_CENTRO_CUSTO) VALUES (1, 0, false, false, false, false, false, false, false, false, false, false)")
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9701)
-        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_SEQUENCIAL, NR_IE, CD_CIDADE) VALUES (9701, 'CONSUMIDOR', '123.456.789-09', 1, 'ISENTO', 3550308)")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_IE, CD_CIDADE) VALUES (9701, 'CONSUMIDOR', '123.456.789-09', 'ISENTO', 3550308)")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE IN (?, ?)", 9701, 9702)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_SERIE, CD_EMPRESA, CD_FILIAL, DS_ESPECIE_NF, DS_SERIE, CD_SINTEGRA) VALUES (9701, 1, 1, 'NFCE', '1', 65), (9702, 1, 1, 'SAT', '2', 59)")
         Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9701, 9702)
@@ -227,7 +228,7 @@ Public Class MivorioTributarioTests
                  "VALUES (9701, 1, 1, 9701, 9701, 1, 1, 2, 100, 777, '2026-12-12'), (9702, 1, 1, 9701, 9702, 1, 1, 2, 100, 778, '2026-12-13')")
         Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_DESCONTO_RATEADO, VL_BASE_ICMS, VL_ICMS, X_SERVICO, X_CANCELADO) VALUES " &
                  "(9701, 1, '5.102', 18, 60, 10, 50, 9, false, false), (9701, 2, '5.102', 18, 40, 0, 40, 7.2, false, false), (9701, 3, '5.102', 18, 25, 0, 25, 4.5, false, true), " &
-                 "(9702, 1, '5.405', 0, 30, 0, 0, 0, false, false)")
+                 "(9702, 1, NULL, 0, 30, 0, NULL, NULL, false, false)")
 
         Using New FechaMensagens
             Dim tela As New frm_Integracao_Mivorio_Tributario
@@ -243,8 +244,8 @@ Public Class MivorioTributarioTests
 
         Assert.Equal({"777|QEMP_ECF_9701|", "778|QEMP_ECF_9702|1"}, Linhas(banco, "SELECT NUMERONF, CHAVEORIGEM, CODIGOSAT FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_ECF_9701', 'QEMP_ECF_9702') ORDER BY NUMERONF"))
         Assert.Equal({"1|EMULADOR"}, Linhas(banco, "SELECT CODIGOSAT, NUMEROSERIESAT FROM EQUIPAMENTOSAT WHERE NUMEROSERIESAT = 'EMULADOR'"))
-        Assert.Equal({"5102|18.00|90.00|90.00|16.20", "5405|0.00|30.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
-                     "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_ECF_9701', 'QEMP_ECF_9702')) ORDER BY CODIGOCFOP"))
+        Assert.Equal({"5102|0.00|30.00|0.00|0.00", "5102|18.00|90.00|90.00|16.20"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
+                     "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_ECF_9701', 'QEMP_ECF_9702')) ORDER BY CODIGOCFOP, ALIQIMPOSTO"))
     End Sub
 
     ' The products a test adds, with their stock and kardex, removed (the till's stock file lists
