@@ -145,14 +145,19 @@ $$;
 -- A product's technical sheet: each component material and its quantity per unit of the product, and
 -- whether it goes into documents made of the product (X_GERAR_ITEM_NFE); its view adds the component's
 -- name, unit and price. The requisitions' setting (NR_GERAR_PRODUTOS_FICHA_TECNICA) puts the
--- components in the requisition beside or instead of the product.
+-- components in the requisition beside or instead of the product. A production order made from a
+-- quote (frm_Orcamentos.Gera_Ordem_Producao) books each component's cost (VL_CUSTO), unit and, where
+-- one is given, the rule that computes its quantity (DS_REGRA_TABELA).
 CREATE TABLE TBL_MATERIAIS_FICHA_TECNICA (CD_MATERIAL integer, CD_MATERIAL_FICHA_TECNICA integer, NR_QUANTIDADE numeric(18,4),
-  X_GERAR_ITEM_NFE boolean DEFAULT false);
+  X_GERAR_ITEM_NFE boolean DEFAULT false, VL_CUSTO numeric(18,4) DEFAULT 0, DS_REGRA_TABELA varchar);
 CREATE VIEW SEL_MATERIAIS_FICHA_TECNICA AS
-SELECT f.*, m.DS_MATERIAL AS DS_MATERIAL_FICHA_TECNICA, u.DS_ABREVIATURA AS DS_ABREVIATURA_FICHA_TECNICA, m.VL_VENDA AS VL_VENDA_FICHA_TECNICA
+SELECT f.*, m.DS_MATERIAL AS DS_MATERIAL_FICHA_TECNICA, u.DS_ABREVIATURA AS DS_ABREVIATURA_FICHA_TECNICA, m.VL_VENDA AS VL_VENDA_FICHA_TECNICA,
+  u.DS_ABREVIATURA AS DS_UNIDADE
 FROM TBL_MATERIAIS_FICHA_TECNICA f
 LEFT JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = f.CD_MATERIAL_FICHA_TECNICA
 LEFT JOIN TBL_MATERIAIS_UNIDADE u ON u.CD_UNIDADE = m.CD_UNIDADE;
+-- The product the branch makes (db/blocok.sql): one PRODUTO PADRAO and two REFRIGERANTE LATA a kit.
+INSERT INTO TBL_MATERIAIS_FICHA_TECNICA (CD_MATERIAL, CD_MATERIAL_FICHA_TECNICA, NR_QUANTIDADE, VL_CUSTO) VALUES (30, 1, 1, 6), (30, 2, 2, 3);
 -- An order's item holds no discount until one is given (the requisition copies both).
 ALTER TABLE TBL_PEDIDOS_ITENS ALTER COLUMN PR_DESCONTO SET DEFAULT 0, ALTER COLUMN VL_DESCONTO SET DEFAULT 0;
 
