@@ -65,7 +65,7 @@ Partial Public Class Mivorio_Tributario
         t_inicioArquivo = Now
 
         Try
-            Dim configuracao = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)("SELECT CD_EMPRESA FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", CInt(Codigo_Empresa))
+            Dim configuracao = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)("SELECT CD_EMPRESA, X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_ENTRADA_PESSOA FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", CInt(Codigo_Empresa))
             If configuracao Is Nothing Then
                 MsgBox("Nenhuma Configuração de Exportação Localizada!" & vbNewLine &
                        "Verifique As Configurações de Exportação da Empresa Atual" & vbNewLine &
@@ -84,6 +84,8 @@ Partial Public Class Mivorio_Tributario
             Dim chave As Long
             Dim sql As String
             Dim colunas = {"CODIGOESTAB", "CODIGOPESSOA", "NUMERONF", "ESPECIENF", "SERIENF", "DATALCTOFIS", "VALORCONTABIL", "CODIGOUSUARIO", "DATAHORALCTOFIS", "ORIGEMDADO"}
+            ' An outgoing document's model goes with it (the other notes' export's rule: model 60 is sent as 2D).
+            If saida Then colunas = colunas.Concat({"CODIGOTIPODCTOSINTEGRA", "CDMODELO"}).ToArray()
             If existente.Rows.Count = 0 Then
                 chave = CLng(If(saida, Get_Max_Lcto_Fis_Sai_Firebird(Codigo_Empresa_Mivorio_Tributario), Get_Max_Lcto_Fis_Ent_Firebird(Codigo_Empresa_Mivorio_Tributario)))
                 sql = String.Format("INSERT INTO {0} (CODIGOEMPRESA, {1}, CHAVEORIGEM, {2}) VALUES (@CODIGOEMPRESA, @{1}, @CHAVEORIGEM, @{3})",
@@ -99,6 +101,24 @@ Partial Public Class Mivorio_Tributario
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@" & colunaChave, chave, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CHAVEORIGEM", chaveOrigem, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOESTAB", cabecalho.CD_FILIAL_MIVORIO, existente)
+            ' With the company's people step on (as the other notes' export takes it), a participant the tax
+            ' system has not yet got is registered first; the lookup answers 1 for one it lacks.
+            Dim sequencia As Integer = CInt(Val(Convert.ToString(cabecalho.NR_SEQUENCIAL)))
+            If True.Equals(If(saida, configuracao.X_WEBSERVICE_SAIDA_PESSOA, configuracao.X_WEBSERVICE_ENTRADA_PESSOA)) AndAlso
+               LerTabelaTributaria("PESSOA", "SELECT * FROM PESSOA WHERE INSCRFEDERAL = @INSCRFEDERAL AND SEQUENCIA = @SEQUENCIA AND SIGLAESTADO = @SIGLAESTADO",
+                                   "@INSCRFEDERAL", cabecalho.NR_CPFCNPJ, "@SEQUENCIA", sequencia, "@SIGLAESTADO", cabecalho.DS_UF).Rows.Count = 0 Then
+                Dim pessoa = ConexaoBancoDadosFireBird.CriarComando("INSERT INTO PESSOA (CODIGOPESSOA, NOMEPESSOA, INSCRFEDERAL, SEQUENCIA, SIGLAESTADO, TIPOINSCR, CODIGOUSUARIO, DATAHORALCTO) " &
+                                                                    "VALUES (@CODIGOPESSOA, @NOMEPESSOA, @INSCRFEDERAL, @SEQUENCIA, @SIGLAESTADO, @TIPOINSCR, @CODIGOUSUARIO, @DATAHORALCTO)")
+                ConexaoBancoDadosFireBird.AdicionarParametro(pessoa, "@CODIGOPESSOA", Get_Max_Pessoa_Firebird(), Nothing)
+                ConexaoBancoDadosFireBird.AdicionarParametro(pessoa, "@NOMEPESSOA", Left(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ = ?", cabecalho.NR_CPFCNPJ), 50), Nothing)
+                ConexaoBancoDadosFireBird.AdicionarParametro(pessoa, "@INSCRFEDERAL", cabecalho.NR_CPFCNPJ, Nothing)
+                ConexaoBancoDadosFireBird.AdicionarParametro(pessoa, "@SEQUENCIA", sequencia, Nothing)
+                ConexaoBancoDadosFireBird.AdicionarParametro(pessoa, "@SIGLAESTADO", cabecalho.DS_UF, Nothing)
+                ConexaoBancoDadosFireBird.AdicionarParametro(pessoa, "@TIPOINSCR", If(Len(Convert.ToString(cabecalho.NR_CPFCNPJ)) = 18, 2, 1), Nothing)
+                ConexaoBancoDadosFireBird.AdicionarParametro(pessoa, "@CODIGOUSUARIO", Codigo_Usuario, Nothing)
+                ConexaoBancoDadosFireBird.AdicionarParametro(pessoa, "@DATAHORALCTO", Now, Nothing)
+                ConexaoBancoDadosFireBird.ExecutarComando(pessoa)
+            End If
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOPESSOA", Get_Pessoa_Firebird(cabecalho.NR_CPFCNPJ, cabecalho.NR_SEQUENCIAL, cabecalho.CD_PAIS_BACEN, cabecalho.DS_UF, cabecalho.X_PRODUTOR_RURAL), existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@NUMERONF", cabecalho.NR_DOCUMENTO, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@ESPECIENF", If(Convert.ToString(cabecalho.DS_ESPECIE_NF) = "NF/NFE", "NF", cabecalho.DS_ESPECIE_NF), existente)
@@ -108,6 +128,10 @@ Partial Public Class Mivorio_Tributario
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOUSUARIO", Codigo_Usuario, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@DATAHORALCTOFIS", Now, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@ORIGEMDADO", 3, existente)
+            If saida Then
+                ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOTIPODCTOSINTEGRA", cabecalho.CD_SINTEGRA, existente)
+                ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CDMODELO", If(Convert.ToString(cabecalho.CD_SINTEGRA) = "60", "2D", cabecalho.CD_SINTEGRA), existente)
+            End If
             ConexaoBancoDadosFireBird.ExecutarComando(comando)
 
             AtualizarStatusProcessamento("Aguarde... Gerando Totais por Natureza - CFOP.")

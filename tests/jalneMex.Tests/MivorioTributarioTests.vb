@@ -59,17 +59,21 @@ Public Class MivorioTributarioTests
 
     ' A note of three items in two CFOPs, saved as the note window saves it (its series' code only),
     ' gives one header (the series' species and number) and one total per CFOP, and takes the
-    ' series' model (which E113 reads); a second run updates them instead of writing them again,
-    ' and the note keeps the tax system's key.
+    ' series' model (which E113 reads) as the header's; a second run updates them instead of writing
+    ' them again, and the note keeps the tax system's key. With the people step on, the customer is
+    ' registered in PESSOA once and the header takes its code.
     <Fact>
     Public Sub ExportarFaturamento_DuasVezes_GravaUmCabecalhoETotaisPorCfop()
         Dim banco = Conectar()
         RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_NFV_9501")
+        Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '95.010.950/0001-01'")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
-        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_SAIDA_PESSOA) VALUES (?, true)", 1)
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9501)
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, CD_CIDADE) VALUES (9501, 'CLIENTE 9501', '95.010.950/0001-01', 3550308)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9501)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL) VALUES (9501, 1, 1, 1, 2, 1, '2026-12-10', 321, 300)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL) VALUES (9501, 1, 1, 9501, 2, 1, '2026-12-10', 321, 300)")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9501, 1, '5.102', 18, 200, 200, 36), (9501, 2, '5.102', 18, 50, 40, 7.2), (9501, 3, '5.405', 0, 50, 0, 0)")
 
         Using New FechaMensagens
@@ -78,8 +82,12 @@ Public Class MivorioTributarioTests
             tributario.LctoFisSai_Faturamento(9501, False, False)
         End Using
 
-        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
-        Assert.Equal({"321|NFE|1|300.00"}, cabecalhos)
+        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CODIGOTIPODCTOSINTEGRA, CDMODELO FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
+        Assert.Equal({"321|NFE|1|300.00|55|55"}, cabecalhos)
+        Dim pessoas = Linhas(banco, "SELECT P.NOMEPESSOA, P.SIGLAESTADO, P.CODIGOPESSOA = L.CODIGOPESSOA FROM PESSOA P, LCTOFISSAI L WHERE P.INSCRFEDERAL = '95.010.950/0001-01' AND L.CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
+        Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '95.010.950/0001-01'")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9501)
+        Assert.Equal({"CLIENTE 9501|SP|True"}, pessoas)
         Assert.Equal(55, RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT CD_SINTEGRA FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501))
         Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI = " & Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")(0) & " ORDER BY CODIGOCFOP")
         Assert.Equal({"5102|250.00|240.00|43.20", "5405|50.00|0.00|0.00"}, cfops)
@@ -402,7 +410,7 @@ Public Class MivorioTributarioTests
         Tributario(banco, "DELETE FROM OUTRAOPERACAOICMSSP WHERE DATALCTOFIS = '2028-05-31'")
         Tributario(banco, "DELETE FROM INFADICAPURACAOICMSSP WHERE DATALCTOFIS = '2028-05-31'")
         Tributario(banco, "DELETE FROM OPERACAOFIS WHERE CODIGOOPERACAOFIS IN (51, 52)")
-        Tributario(banco, "DELETE FROM PESSOA WHERE CODIGOPESSOA IN (501, 504)")
+        Tributario(banco, "DELETE FROM PESSOA WHERE CODIGOPESSOA IN (501, 504) OR INSCRFEDERAL IN ('11.222.333/0001-81', '22.333.444/0001-05')")
         Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO = 98121")
         banco.ExecutarComando(banco.CriarComando("INSERT INTO OPERACAOFIS VALUES (51), (52)"))
         banco.ExecutarComando(banco.CriarComando("INSERT INTO PESSOA (CODIGOPESSOA, INSCRFEDERAL, SEQUENCIA, SIGLAESTADO) VALUES (501, '11.222.333/0001-81', 0, 'SP'), (504, '22.333.444/0001-05', 0, 'SP')"))
