@@ -12,6 +12,9 @@ Partial Public Class Mivorio_Tributario
     ''' header key on the invoice.
     ''' </summary>
     Public Sub LctoFisSai_Faturamento(ByVal Cd_Lancamento As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
+        ' The customer is written to PESSOA first, so the header finds its own person.
+        Dim cliente = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)("SELECT CD_CLIENTE, NR_CPFCNPJ FROM DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", Cd_Lancamento)
+        If cliente IsNot Nothing AndAlso Not X_Integracao_WebService Then CadastrarPessoaTributario(cliente.CD_CLIENTE, Convert.ToString(cliente.NR_CPFCNPJ))
         Dim chave = ExportarLancamentoFiscal(Cd_Lancamento, True, "QEMP_SAI_NFV_", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_CFOP",
                                              "UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_LANCAMENTO = ?")
         If chave Is Nothing Then Exit Sub
@@ -42,7 +45,7 @@ Partial Public Class Mivorio_Tributario
     Public Sub LctoFisSai_Conhecimento_Frete(ByVal Cd_Conhecimento As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
         ' The service taker is written to PESSOA first, so the header finds its own person.
         Dim tomador = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)("SELECT CD_ENTIDADE_TOMADOR, NR_CPFCNPJ FROM DBO.SEL_EXPORTAR_MIVORIO_CONHECIMENTO_FRETE WHERE CD_LANCAMENTO = ?", Cd_Conhecimento)
-        If tomador IsNot Nothing AndAlso tomador.CD_ENTIDADE_TOMADOR IsNot Nothing Then CadastrarPessoaTributario(tomador.CD_ENTIDADE_TOMADOR, Convert.ToString(tomador.NR_CPFCNPJ))
+        If tomador IsNot Nothing AndAlso tomador.CD_ENTIDADE_TOMADOR IsNot Nothing AndAlso Not X_Integracao_WebService Then CadastrarPessoaTributario(tomador.CD_ENTIDADE_TOMADOR, Convert.ToString(tomador.NR_CPFCNPJ))
         ExportarLancamentoFiscal(Cd_Conhecimento, True, "QEMP_SAI_CTE_", "DBO.SEL_EXPORTAR_MIVORIO_CONHECIMENTO_FRETE", "DBO.SEL_EXPORTAR_MIVORIO_CONHECIMENTO_FRETE_CFOP",
                                  "UPDATE DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE SET CD_CHAVE_MIVORIO_TRIBUTARIO = ? WHERE CD_CONHECIMENTO = ?")
     End Sub
@@ -90,6 +93,7 @@ Partial Public Class Mivorio_Tributario
             Dim chave As Long
             Dim sql As String
             Dim colunas = {"CODIGOESTAB", "CODIGOPESSOA", "NUMERONF", "ESPECIENF", "SERIENF", "DATALCTOFIS", "VALORCONTABIL", "CODIGOUSUARIO", "DATAHORALCTOFIS", "ORIGEMDADO", "CDMODELO"}
+            If saida Then colunas = colunas.Concat({"CODIGOTIPODCTOSINTEGRA"}).ToArray()
             If existente.Rows.Count = 0 Then
                 chave = CLng(If(saida, Get_Max_Lcto_Fis_Sai_Firebird(Codigo_Empresa_Mivorio_Tributario), Get_Max_Lcto_Fis_Ent_Firebird(Codigo_Empresa_Mivorio_Tributario)))
                 sql = String.Format("INSERT INTO {0} (CODIGOEMPRESA, {1}, CHAVEORIGEM, {2}) VALUES (@CODIGOEMPRESA, @{1}, @CHAVEORIGEM, @{3})",
@@ -114,7 +118,9 @@ Partial Public Class Mivorio_Tributario
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOUSUARIO", Codigo_Usuario, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@DATAHORALCTOFIS", Now, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@ORIGEMDADO", 3, existente)
-            ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CDMODELO", cabecalho.CD_SINTEGRA, existente)
+            ' The document's model goes with it (the other notes' export's rule: model 60 is sent as 2D).
+            ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CDMODELO", If(Convert.ToString(cabecalho.CD_SINTEGRA) = "60", "2D", cabecalho.CD_SINTEGRA), existente)
+            If saida Then ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOTIPODCTOSINTEGRA", cabecalho.CD_SINTEGRA, existente)
             ConexaoBancoDadosFireBird.ExecutarComando(comando)
 
             AtualizarStatusProcessamento("Aguarde... Gerando Totais por Natureza - CFOP.")
