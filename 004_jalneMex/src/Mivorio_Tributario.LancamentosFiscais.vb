@@ -20,9 +20,6 @@ Partial Public Class Mivorio_Tributario
 
     ''' <summary>Exports one purchase invoice (TBL_COMPRAS_NOTAFISCAL_ENTRADA) to LCTOFISENT and LCTOFISENTCFOP, then its observations.</summary>
     Public Sub LctoFisEnt_Compras(ByVal Cd_Entrada As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
-        ' The supplier is written to PESSOA first, so the header finds its own person.
-        Dim fornecedor = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)("SELECT CD_FORNECEDOR, NR_CPFCNPJ FROM DBO.SEL_EXPORTAR_MIVORIO_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_LANCAMENTO = ?", Cd_Entrada)
-        If fornecedor IsNot Nothing AndAlso Not X_Integracao_WebService Then CadastrarPessoaTributario(fornecedor.CD_FORNECEDOR, Convert.ToString(fornecedor.NR_CPFCNPJ))
         Dim chave = ExportarLancamentoFiscal(Cd_Entrada, False, "QEMP_ENT_NFE_", "DBO.SEL_EXPORTAR_MIVORIO_COMPRAS_NOTAFISCAL_ENTRADA", "DBO.SEL_EXPORTAR_MIVORIO_COMPRAS_NOTAFISCAL_ENTRADA_CFOP",
                                              "UPDATE DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_ENTRADA = ?")
         If chave Is Nothing Then Exit Sub
