@@ -163,11 +163,6 @@ FROM SEL_EXPORTA_SPED_FISCAL_K280 k JOIN TBL_MATERIAIS m ON m.CD_MATERIAL = k.CD
 -- REPROCESSAMENTO views: a repair's items are theirs.
 CREATE VIEW SEL_EXPORTA_SPED_FISCAL_REPARO_K260_REG0200 AS SELECT * FROM SEL_EXPORTA_SPED_FISCAL_REPROCESSAMENTO_K260_REG0200;
 CREATE VIEW SEL_EXPORTA_SPED_FISCAL_REPARO_K265_REG0200 AS SELECT * FROM SEL_EXPORTA_SPED_FISCAL_REPROCESSAMENTO_K265_REG0200;
--- A product the branch makes, a kit of the seed's products (its technical sheet, in db/modulos.sql,
--- follows the sheet's table), sold under the sale's nature; the company books an order's consumption
--- from the sheet (X_GERA_MSG_CONSUMO_OP), the items K235 and 0210 read.
-INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_GENERO, NR_SITTRIBUTARIA_ECF,
-                           AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO, CD_SUBGRUPO)
-VALUES (30, 'KIT LANCHE', 'KIT LANCHE', '7891234567925', 1, '21069090', '04', '21', 'F', 0, 25.00, 0, true, true, false, 1);
-INSERT INTO TBL_MATERIAIS_CME_EMPRESA (CD_EMPRESA, CD_CME_DUF, CD_MATERIAL) VALUES (1, 1, 30);
+-- The company books a production order's consumption from its products' technical sheets
+-- (X_GERA_MSG_CONSUMO_OP, frm_Orcamentos.Gera_Ordem_Producao), the items K235 and 0210 read.
 UPDATE TBL_EMPRESAS SET X_GERA_MSG_CONSUMO_OP = true WHERE CD_EMPRESA = 1;

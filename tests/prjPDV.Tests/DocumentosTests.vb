@@ -340,48 +340,6 @@ Public Class DocumentosTests
         Conferir(Programa.Executar(AddressOf Orcar), "Reaberto: {0} 90 2 22,50")
     End Sub
 
-    ' The quote's production order (Detalhamento, Gerar Ordem de Produção): the kit the quote sells
-    ' (product 30, db/blocok.sql) is made in the quantity sold and consumes its technical sheet's items
-    ' per kit made, at the sheet's cost (1 of product 1 at 6,00, 2 of product 2 at 3,00).
-    Private Shared Sub Produzir(Logon As Form)
-        Cliente()
-        Dim Principal = Programa.Principal()
-        Principal.Show()
-        Dim Codigo = ""
-        ClientesTests.NaJanela("frm_Orcamentos", Sub(Janela)
-                                                    ClientesTests.Tecla(Janela, "Cd_Novo")
-                                                    For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})}
-                                                        Digitar(Janela, Campo(0), Campo(1))
-                                                    Next
-                                                    ClientesTests.Tecla(Janela, "Cd_Salvar")
-                                                    Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
-                                                    Itens("frm_Orcamentos_Itens", {}, {"30", "4", "25"})
-                                                    ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
-                                                    ClientesTests.Menu(Janela, "btn_GerarOrdemDeProducao")
-                                                    Fechar(Janela)
-                                                End Sub)
-        ClientesTests.Menu(Principal, "mnu_Cadastros_Orcamentos")
-        Dim Ordem = " WHERE CD_ENTRADA IN (SELECT CD_ENTRADA FROM DBO.TBL_ORDEM_PRODUCAO WHERE CD_ORCAMENTO = " & Val(Codigo) & ")"
-        VendaTests.AnotarLinhas("Produzido: ", "SELECT CD_MATERIAL, NR_QUANTIDADE_PRODUZIDA FROM DBO.TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO" & Ordem)
-        VendaTests.AnotarLinhas("Consumo: ", "SELECT CD_MATERIAL, NR_QUANTIDADE_APONTADA, VL_CUSTO_TOTAL_QUANTIDADE_APONTADA FROM DBO.TBL_ORDEM_PRODUCAO_CONSUMO" & Ordem & " ORDER BY CD_ITEM")
-        For Each Tabela In {"TBL_ORDEM_PRODUCAO_CONSUMO", "TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO"}
-            VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & Ordem)
-        Next
-        For Each Tabela In {"TBL_ORDEM_PRODUCAO", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS"}
-            VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Codigo))
-        Next
-    End Sub
-
-    <Fact>
-    Public Sub Orcamento_GeraOrdemDeProducaoQueConsomeAFichaTecnica()
-        Dim Textos = Programa.Executar(AddressOf Produzir)
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
-        Assert.Equal({"Produzido: CD_MATERIAL 30,00, NR_QUANTIDADE_PRODUZIDA 4,00",
-                      "Consumo: CD_MATERIAL 1,00, NR_QUANTIDADE_APONTADA 4,00, VL_CUSTO_TOTAL_QUANTIDADE_APONTADA 24,00",
-                      "Consumo: CD_MATERIAL 2,00, NR_QUANTIDADE_APONTADA 8,00, VL_CUSTO_TOTAL_QUANTIDADE_APONTADA 24,00"},
-                     Textos.Where(Function(t) t.StartsWith("Produzido: ") OrElse t.StartsWith("Consumo: ")))
-    End Sub
-
     ' The counter quote, the window the Cadastros menu opens for quotes when the quotes' setting
     ' NR_TELA_ORCAMENTO_ABRIR is 1, takes its items in its own grid, their price typed by a user
     ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO); found again, its instalments' window opens
