@@ -287,7 +287,9 @@ Public Class NotasTests
     Private Shared Sub Emitir(Logon As Form)
         Preparar_Sefaz()
         Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             VendaTests.Banco().Execute("UPDATE DBO.TBL_CME SET X_GERA_C197_AUTOMATICO = true, CD_OPERACAO_FISCAL = 51 WHERE CD_CME = 20")
                                              Dim Codigo = Faturar(Nota)
+                                             VendaTests.AnotarLinhas("Complementar: ", "SELECT CD_ITEM, CD_OPERACAO, AL_COMPLEMENTAR, VL_BASE_COMPLEMENTAR, VL_COMPLEMENTAR FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO = " & Codigo)
                                              Dim Chave = CStr(VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
                                              Dim Xml As New Xml.XmlDocument
                                              Xml.Load(IO.Path.Combine(Pasta, "NFe", Chave & "-nfe.xml"))
@@ -308,6 +310,7 @@ Public Class NotasTests
         Finally
             Relogio.Dispose()
             Programa.Sim.Clear()
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CME SET X_GERA_C197_AUTOMATICO = false, CD_OPERACAO_FISCAL = NULL WHERE CD_CME = 20")
             Desfazer_Sefaz()
         End Try
     End Sub
@@ -333,6 +336,9 @@ Public Class NotasTests
         Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
         ' Paid in cash (DINHEIRO, type 0): the invoice posts its total to the branch's cash account.
         Assert.Contains("Caixa: CD_CONTA_CORRENTE 1,00, CD_HISTORICO 1,00, VL_ENTRADA 45,50", Textos)
+        ' Its nature (20) set to make the ST complement: the invoice writes one adjustment for the
+        ' nature's fiscal operation, of the items' ST (none: the ST columns the window leaves are 0).
+        Assert.Equal({"Complementar: CD_ITEM 1,00, CD_OPERACAO 51,00, AL_COMPLEMENTAR 0,00, VL_BASE_COMPLEMENTAR 0,00, VL_COMPLEMENTAR 0,00"}, Textos.Where(Function(t) t.StartsWith("Complementar: ")))
         Assert.Matches("^Número: [1-9][0-9]*$", Textos.Single(Function(t) t.StartsWith("Número: ")))
         Assert.Equal({"Xml: cUF 35", "Xml: UF SP", "Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20", "Xml: CFOP 5405 5102",
                       "Xml: qCom 2.0000 2.5000", "Xml: vProd 20.00 25.50", "Xml: vProd 45.50", "Xml: vNF 45.50"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
