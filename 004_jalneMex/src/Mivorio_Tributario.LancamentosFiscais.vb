@@ -12,22 +12,16 @@ Partial Public Class Mivorio_Tributario
     ''' header key on the invoice.
     ''' </summary>
     Public Sub LctoFisSai_Faturamento(ByVal Cd_Lancamento As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
-        ' The customer is written to PESSOA first, so the header finds its own person.
-        Dim cliente = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)("SELECT CD_CLIENTE, NR_CPFCNPJ FROM DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", Cd_Lancamento)
-        If cliente IsNot Nothing AndAlso Not X_Integracao_WebService Then CadastrarPessoaTributario(cliente.CD_CLIENTE, Convert.ToString(cliente.NR_CPFCNPJ))
         Dim chave = ExportarLancamentoFiscal(Cd_Lancamento, True, "QEMP_SAI_NFV_", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_CFOP",
-                                             "UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_LANCAMENTO = ?")
+                                             "UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_LANCAMENTO = ?", Not X_Integracao_WebService)
         If chave Is Nothing Then Exit Sub
         LctoFisSai_Faturamento_Observacoes(Cd_Lancamento, chave(0), chave(1), X_Exportacao_Unica, X_Integracao_WebService)
     End Sub
 
     ''' <summary>Exports one purchase invoice (TBL_COMPRAS_NOTAFISCAL_ENTRADA) to LCTOFISENT and LCTOFISENTCFOP, then its observations.</summary>
     Public Sub LctoFisEnt_Compras(ByVal Cd_Entrada As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
-        ' The supplier is written to PESSOA first, so the header finds its own person.
-        Dim fornecedor = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)("SELECT CD_FORNECEDOR, NR_CPFCNPJ FROM DBO.SEL_EXPORTAR_MIVORIO_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_LANCAMENTO = ?", Cd_Entrada)
-        If fornecedor IsNot Nothing AndAlso Not X_Integracao_WebService Then CadastrarPessoaTributario(fornecedor.CD_FORNECEDOR, Convert.ToString(fornecedor.NR_CPFCNPJ))
         Dim chave = ExportarLancamentoFiscal(Cd_Entrada, False, "QEMP_ENT_NFE_", "DBO.SEL_EXPORTAR_MIVORIO_COMPRAS_NOTAFISCAL_ENTRADA", "DBO.SEL_EXPORTAR_MIVORIO_COMPRAS_NOTAFISCAL_ENTRADA_CFOP",
-                                             "UPDATE DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_ENTRADA = ?")
+                                             "UPDATE DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_ENTRADA = ?", Not X_Integracao_WebService)
         If chave Is Nothing Then Exit Sub
         LctoFisEnt_Compras_Observacoes(Cd_Entrada, chave(0), chave(1), X_Exportacao_Unica, X_Integracao_WebService)
     End Sub
@@ -43,11 +37,8 @@ Partial Public Class Mivorio_Tributario
 
     ''' <summary>Exports one freight bill (CT-e, TBL_TRANSPORTES_CONHECIMENTO_FRETE) to LCTOFISSAI and LCTOFISSAICFOP.</summary>
     Public Sub LctoFisSai_Conhecimento_Frete(ByVal Cd_Conhecimento As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
-        ' The service taker is written to PESSOA first, so the header finds its own person.
-        Dim tomador = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)("SELECT CD_ENTIDADE_TOMADOR, NR_CPFCNPJ FROM DBO.SEL_EXPORTAR_MIVORIO_CONHECIMENTO_FRETE WHERE CD_LANCAMENTO = ?", Cd_Conhecimento)
-        If tomador IsNot Nothing AndAlso tomador.CD_ENTIDADE_TOMADOR IsNot Nothing AndAlso Not X_Integracao_WebService Then CadastrarPessoaTributario(tomador.CD_ENTIDADE_TOMADOR, Convert.ToString(tomador.NR_CPFCNPJ))
         ExportarLancamentoFiscal(Cd_Conhecimento, True, "QEMP_SAI_CTE_", "DBO.SEL_EXPORTAR_MIVORIO_CONHECIMENTO_FRETE", "DBO.SEL_EXPORTAR_MIVORIO_CONHECIMENTO_FRETE_CFOP",
-                                 "UPDATE DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE SET CD_CHAVE_MIVORIO_TRIBUTARIO = ? WHERE CD_CONHECIMENTO = ?")
+                                 "UPDATE DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE SET CD_CHAVE_MIVORIO_TRIBUTARIO = ? WHERE CD_CONHECIMENTO = ?", Not X_Integracao_WebService)
     End Sub
 
     ''' <summary>
@@ -67,7 +58,7 @@ Partial Public Class Mivorio_Tributario
     ''' header view has no row. An error is written to the export log.
     ''' </summary>
     Private Function ExportarLancamentoFiscal(ByVal Cd_Lancamento As Integer, ByVal saida As Boolean, ByVal prefixoChave As String, ByVal viewCabecalho As String,
-                                              ByVal viewCfop As String, ByVal sqlGravarChave As String) As String()
+                                              ByVal viewCfop As String, ByVal sqlGravarChave As String, Optional ByVal registrarParticipante As Boolean = False) As String()
         Dim tabela As String = If(saida, "LCTOFISSAI", "LCTOFISENT")
         Dim colunaChave As String = "CHAVE" & tabela
         Call Libera_Memoria()
@@ -85,6 +76,9 @@ Partial Public Class Mivorio_Tributario
             AtualizarStatusProcessamento("Aguarde... Gerando Cabeçalho do Lançamento.")
             Dim cabecalho = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)(String.Format("SELECT * FROM {0} WHERE CD_LANCAMENTO = ?", viewCabecalho), Cd_Lancamento)
             If cabecalho Is Nothing Then Return Nothing
+            ' The document's participant (its view's CD_ENTIDADE_PARTICIPANTE: customer, supplier or service
+            ' taker) is written to PESSOA first, so the header finds its own person (the lookup answers 1 for one it lacks).
+            If registrarParticipante AndAlso cabecalho.CD_ENTIDADE_PARTICIPANTE IsNot Nothing Then CadastrarPessoaTributario(cabecalho.CD_ENTIDADE_PARTICIPANTE, Convert.ToString(cabecalho.NR_CPFCNPJ))
 
             Dim chaveOrigem As String = prefixoChave & Cd_Lancamento
             Dim dataLancamento As String = Format(CDate(cabecalho.DT_EMISSAO), "dd-MM-yyyy")
