@@ -81,16 +81,21 @@ UPDATE TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = 0 WHERE CD_EMPRESA = 1;
 -- PROCEDURE_CALCULA_ESTOQUE empresa, origem, lançamento, item, data (yyMMdd), filial, material, as the
 -- till calls it after an item is sold or cancelled (origin 44, a PDV receipt item): the material's
 -- available stock at the branch becomes the stock registered on the product less what the branch's
--- receipts sold of it (items not cancelled, on receipts not cancelled: CD_STATUS 4), and the kardex
--- keeps one line per document item with the balance after it.
+-- receipts sold of it (items not cancelled, on receipts not cancelled: CD_STATUS 4) and its invoiced
+-- notes (CD_STATUS 2, origin 41 as the note window calls it), and the kardex
+-- keeps one line per document item with the balance after it, the cost kardex one with the branch's
+-- average cost, both numbered in the material's order (CD_CONTADOR) as the inventories read them.
 CREATE FUNCTION PROCEDURE_CALCULA_ESTOQUE(p_empresa integer, p_origem integer, p_lancamento integer, p_item integer,
                                           p_data text, p_filial integer, p_material bigint) RETURNS void LANGUAGE plpgsql AS $$
-DECLARE v_saldo numeric(18,4);
+DECLARE v_saldo numeric(18,4); v_contador integer;
 BEGIN
   SELECT COALESCE(MAX(M.NR_ESTOQUE_DISPONIVEL), 0) - COALESCE((SELECT SUM(I.NR_QUANTIDADE) FROM TBL_PDV_ITENS I
            INNER JOIN TBL_PDV P ON P.CD_PDV = I.CD_PDV
            WHERE I.CD_MATERIAL = p_material AND P.CD_EMPRESA = p_empresa AND P.CD_FILIAL = p_filial
              AND NOT COALESCE(I.X_CANCELADO, false) AND COALESCE(P.CD_STATUS, 0) <> 4), 0)
+    - COALESCE((SELECT SUM(I.NR_QUANTIDADE) FROM TBL_NOTAS_FATURAMENTO_ITENS I
+           INNER JOIN TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = I.CD_LANCAMENTO
+           WHERE I.CD_MATERIAL = p_material AND N.CD_EMPRESA = p_empresa AND N.CD_FILIAL = p_filial AND N.CD_STATUS = 2), 0)
     INTO v_saldo FROM TBL_MATERIAIS M WHERE M.CD_MATERIAL = p_material;
   UPDATE TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = v_saldo
    WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material;
@@ -98,8 +103,14 @@ BEGIN
     INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (p_empresa, p_filial, p_material, v_saldo);
   END IF;
   DELETE FROM TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
-  INSERT INTO TBL_MATERIAIS_KARDEX_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, DT_HORA_LCTO, NR_SALDO)
-  VALUES (p_empresa, p_filial, p_material, p_origem, p_lancamento, p_item, to_timestamp(p_data, 'YYMMDD'), LOCALTIMESTAMP(3), v_saldo);
+  DELETE FROM TBL_MATERIAIS_KARDEX_CUSTO WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
+  SELECT COALESCE(MAX(CD_CONTADOR), 0) + 1 INTO v_contador FROM TBL_MATERIAIS_KARDEX_ESTOQUE
+   WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material;
+  INSERT INTO TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, DT_HORA_LCTO, NR_SALDO)
+  VALUES (v_contador, p_empresa, p_filial, p_material, p_origem, p_lancamento, p_item, to_timestamp(p_data, 'YYMMDD'), LOCALTIMESTAMP(3), v_saldo);
+  INSERT INTO TBL_MATERIAIS_KARDEX_CUSTO (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, VL_CUSTO_MEDIO)
+  SELECT v_contador, p_empresa, p_filial, p_material, p_origem, p_lancamento, p_item, to_timestamp(p_data, 'YYMMDD'), VL_CUSTO_MEDIO
+  FROM TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material;
 END $$;
 
 -- Two products in a subgroup (the item discount looks promotions up by subgroup).
@@ -109,6 +120,8 @@ UPDATE TBL_MATERIAIS SET CD_SUBGRUPO = 1 WHERE CD_MATERIAL = 1;
 INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_GENERO, NR_SITTRIBUTARIA_ECF,
                            AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO, CD_SUBGRUPO)
 VALUES (2, 'REFRIGERANTE LATA', 'REFRIGERANTE LATA', '7891234567901', 1, '21069090', '00', '21', 'F', 0, 5.00, 100, 1, 1, 0, 1);
+-- The branch's stock of the two products at their average cost, where their cost kardex starts.
+INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 1, 100, 6), (1, 1, 2, 100, 3);
 SELECT setval(pg_get_serial_sequence('dbo.' || t, c), 10) FROM (VALUES ('tbl_materiais', 'cd_material'),
   ('tbl_materiais_grupo', 'cd_grupo'), ('tbl_materiais_subgrupo', 'cd_subgrupo')) AS s(t, c);
 

@@ -76,18 +76,23 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL) VALUES (9501, 1, 1, 9501, 2, 1, '2026-12-10', 321, 300)")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9501, 1, '5.102', 18, 200, 200, 36), (9501, 2, '5.102', 18, 50, 40, 7.2), (9501, 3, '5.405', 0, 50, 0, 0)")
 
+        ' A note without adjustments (C197) writes nothing to the export's log.
+        Variaveis.Ds_Nome_Arquivo_Log = "NFV_9501.txt"
+        Dim log = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Mivorio_Tributario).Assembly.Location), "Log_Exportacao", "NFV_9501.txt")
+        IO.File.Delete(log)
         Using New FechaMensagens
             Dim tributario As New Mivorio_Tributario
             tributario.LctoFisSai_Faturamento(9501, False, False)
             tributario.LctoFisSai_Faturamento(9501, False, False)
         End Using
+        Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
 
         Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CODIGOTIPODCTOSINTEGRA, CDMODELO FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
         Assert.Equal({"321|NFE|1|300.00|55|55"}, cabecalhos)
-        Dim pessoas = Linhas(banco, "SELECT P.NOMEPESSOA, P.SIGLAESTADO, P.CODIGOPESSOA = L.CODIGOPESSOA FROM PESSOA P, LCTOFISSAI L WHERE P.INSCRFEDERAL = '95.010.950/0001-01' AND L.CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
+        Dim pessoas = Linhas(banco, "SELECT P.NOMEPESSOA, P.SIGLAESTADO, P.CODIGOMUNIC, P.CODIGOPESSOA = L.CODIGOPESSOA FROM PESSOA P, LCTOFISSAI L WHERE P.INSCRFEDERAL = '95.010.950/0001-01' AND L.CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
         Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '95.010.950/0001-01'")
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9501)
-        Assert.Equal({"CLIENTE 9501|SP|True"}, pessoas)
+        Assert.Equal({"CLIENTE 9501|SP|3550308|True"}, pessoas)
         Assert.Equal(55, RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT CD_SINTEGRA FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501))
         Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI = " & Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")(0) & " ORDER BY CODIGOCFOP")
         Assert.Equal({"5102|250.00|240.00|43.20", "5405|50.00|0.00|0.00"}, cfops)
@@ -373,7 +378,9 @@ Public Class MivorioTributarioTests
 
     ' "Inventário" sends each product of the branch with stock and cost at the final date (a
     ' product without stock left out) to PRODUTO, with its NCM, unit and type, and its position to
-    ' LCTOINV, dated on the final month's first day.
+    ' LCTOINV, dated on the final month's first day. The stock and cost are those the note window
+    ' books when it invoices a note (PROCEDURE_CALCULA_ESTOQUE, origin 41, for each item): the
+    ' product's stock less the note's quantity, at the branch's average cost.
     <Fact>
     Public Sub IntegrarInventario_GravaProdutosEPosicaoDoEstoque()
         Dim banco = Conectar()
@@ -383,13 +390,18 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         RemoverMateriais(98101, 98102, 98103)
-        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, CD_NCM, CD_TIPO_ITEM, X_ATIVO) VALUES " &
-                 "(98101, 'ADUBO 981', 1, 1, '31052000', 0, true), (98102, 'SEMENTE 981', 1, 1, NULL, 0, true), (98103, 'SEM ESTOQUE 981', 1, 1, NULL, 0, true)")
-        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 98101, 40), (1, 1, 98102, 7), (1, 1, 98103, 0)")
-        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, NR_SALDO) VALUES " &
-                 "(98101, 1, 1, 98101, '2028-03-10', 40), (98102, 1, 1, 98102, '2028-03-12', 7), (98103, 1, 1, 98103, '2028-03-12', 0)")
-        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_CUSTO (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, VL_CUSTO_MEDIO) VALUES " &
-                 "(98101, 1, 1, 98101, '2028-03-10', 12.5), (98102, 1, 1, 98102, '2028-03-12', 3.25), (98103, 1, 1, 98103, '2028-03-12', 9)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, CD_NCM, CD_TIPO_ITEM, X_ATIVO, NR_ESTOQUE_DISPONIVEL) VALUES " &
+                 "(98101, 'ADUBO 981', 1, 1, '31052000', 0, true, 50), (98102, 'SEMENTE 981', 1, 1, NULL, 0, true, 8), (98103, 'SEM ESTOQUE 981', 1, 1, NULL, 0, true, 4)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, VL_CUSTO_MEDIO) VALUES (1, 1, 98101, 12.5), (1, 1, 98102, 3.25), (1, 1, 98103, 9)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 98101)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 98101)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_EMISSAO) VALUES (98101, 1, 1, 2, '2028-03-10')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE) VALUES (98101, 1, 98101, 10), (98101, 2, 98102, 1), (98101, 3, 98103, 4)")
+        Dim itens = Variaveis.CnBanco.Execute("SELECT CD_ID, CD_MATERIAL FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = 98101")
+        Do Until itens.EOF
+            Variaveis.CnBanco.Execute("PROCEDURE_CALCULA_ESTOQUE 1, 41," & 98101 & ", " & itens.Fields("CD_ID").Value & ", '280310', 1, " & itens.Fields("CD_MATERIAL").Value)
+            itens.MoveNext()
+        Loop
         Dim integracao = Tela("01/03/2028", "31/03/2028")
 
         ' The option's own routine, as Executar runs it for "Inventário".
@@ -397,6 +409,8 @@ Public Class MivorioTributarioTests
             GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Inventario", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
         End Using
         integracao.Close()
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 98101)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 98101)
 
         Assert.Equal({"98101|ADUBO 981|3105.20.00|UN|0", "98102|SEMENTE 981||UN|0"},
                      Linhas(banco, "SELECT CODIGOPRODUTO, DESCRPRODUTO, CODIGONCM, UNIDADEMEDIDA, INDICADORTIPO FROM PRODUTO WHERE CODIGOPRODUTO IN (98101, 98102, 98103) ORDER BY CODIGOPRODUTO"))

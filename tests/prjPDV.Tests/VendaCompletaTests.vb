@@ -194,7 +194,10 @@ Public Class VendaCompletaTests
                                              End Sub)
             Pressionar(Principal, Keys.F6)
             VendaTests.AnotarLinhas("Cancelado: ", "SELECT CD_STATUS, CD_USUARIO_CANCELOU FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
-            VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_MATERIAL IN (1, 2) ORDER BY CD_MATERIAL")
+            ' The stock with what earlier tests' invoiced notes took of it added back.
+            VendaTests.AnotarLinhas("Estoque: ", "SELECT E.CD_MATERIAL, E.NR_ESTOQUE_DISPONIVEL + COALESCE((SELECT SUM(I.NR_QUANTIDADE) FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS I " &
+                                    "INNER JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = I.CD_LANCAMENTO WHERE I.CD_MATERIAL = E.CD_MATERIAL AND N.CD_EMPRESA = E.CD_EMPRESA " &
+                                    "AND N.CD_FILIAL = E.CD_FILIAL AND N.CD_STATUS = 2), 0) AS NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE E WHERE CD_MATERIAL IN (1, 2) ORDER BY CD_MATERIAL")
             Programa.Anotar("Caixa: " & VendaTests.Membro(Principal, "st_PDV").Text & " " & VendaTests.Membro(Principal, "lbl_Produto").Text)
         Finally
             Relogio?.Dispose()
