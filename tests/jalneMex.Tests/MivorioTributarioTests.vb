@@ -399,7 +399,7 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE) VALUES (98101, 1, 98101, 10), (98101, 2, 98102, 1), (98101, 3, 98103, 4)")
         Dim itens = Variaveis.CnBanco.Execute("SELECT CD_ID, CD_MATERIAL FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = 98101")
         Do Until itens.EOF
-            Variaveis.CnBanco.Execute("PROCEDURE_CALCULA_ESTOQUE 1, 41," & 98101 & ", " & itens.Fields("CD_ID").Value & ", '280310', 1, " & itens.Fields("CD_MATERIAL").Value)
+            Variaveis.CnBanco.Execute("PROCEDURE_CALCULA_ESTOQUE 1, 41, 98101, " & itens.Fields("CD_ID").Value & ", '280310', 1, " & itens.Fields("CD_MATERIAL").Value)
             itens.MoveNext()
         Loop
         Dim integracao = Tela("01/03/2028", "31/03/2028")
