@@ -69,7 +69,7 @@ Partial Public Class frm_Principal
         Dim _Cupom As New Cupom
 
         ' Read the server time once so the launch date and time below come from the same instant.
-        jalneMex.Variaveis.Dt_Servidor = Funcoes.Busca_DataHora_Servidor(1)
+        jalneMex.Variaveis.Dt_Servidor = Funcoes.Busca_DataHora_Servidor(4)
 
         _Cupom.CD_USUARIO = Codigo_Usuario
         _Cupom.CD_USUARIOAT = Codigo_Usuario

@@ -465,10 +465,10 @@ Partial Public Class nfe
         Dim Origem() As String = Documento_Origem(Tipo)
         Dim Comando As New ADODB.Command With {.ActiveConnection = CnBanco,
             .CommandText = "UPDATE DBO." & Origem(0) & " SET CD_STATUS_NFE_RETORNO = ?, " & Origem(2) & " = ?" &
-                           If(Valor(Resultado, "nProt") = "" OrElse Tipo = 5, "", ", " & Campo_Protocolo & " = ?") & " WHERE NR_CHAVE_NFE = ?"}
+                           If(Valor(Resultado, "nProt") = "", "", ", " & Campo_Protocolo & " = ?") & " WHERE NR_CHAVE_NFE = ?"}
         Comando.Parameters.Append(Comando.CreateParameter("cStat", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 10, Valor(Resultado, "cStat")))
         Comando.Parameters.Append(Comando.CreateParameter("xMotivo", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 255, Valor(Resultado, "xMotivo")))
-        If Valor(Resultado, "nProt") <> "" AndAlso Tipo <> 5 Then Comando.Parameters.Append(Comando.CreateParameter("nProt", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 20, Valor(Resultado, "nProt")))
+        If Valor(Resultado, "nProt") <> "" Then Comando.Parameters.Append(Comando.CreateParameter("nProt", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 20, Valor(Resultado, "nProt")))
         Comando.Parameters.Append(Comando.CreateParameter("chave", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 44, Chave))
         Comando.Execute()
         frm_Principal.st_Status.Text = Valor(Resultado, "cStat") & " - " & Valor(Resultado, "xMotivo")
@@ -622,6 +622,11 @@ Partial Public Class nfe
         Return Digitos(Busca_Campo_Tabela("CNPJ_Emitente", "", "NR_CPFCNPJ", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False))
     End Function
 
+    ''' <summary>The series a document's series code (CD_SERIE_NF) stands for (DS_SERIE), which the key and the XML carry.</summary>
+    Private Shared Function Serie_Documento(ByVal Codigo As Object) As String
+        Return CStr(Val(Busca_Campo_Tabela("Serie_Documento", "", "DS_SERIE", "TBL_EMPRESAS_FILIAIS_SERIE_NOTAS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Val(Codigo_Filial) & " AND CD_SERIE = " & Val(Codigo & ""), "", "", False) & ""))
+    End Function
+
     ''' <summary>
     ''' The unsigned NFe element (layout 4.00) of a model 55 or 65 document: the branch as issuer,
     ''' the buyer's CPF/CNPJ when there is one, one det per row of Itens (CD_MATERIAL, DS_MATERIAL,
@@ -643,7 +648,8 @@ Partial Public Class nfe
         X.Append("<IE>" & Digitos(Filial.Fields("NR_IE").Value) & "</IE><CRT>3</CRT></emit>")
         Filial.Close()
         Dim Documento As String = Digitos(Documento_Destinatario)
-        If Documento.Length = 11 OrElse Documento.Length = 14 Then
+        ' The default customer's CPF of zeros is no buyer.
+        If (Documento.Length = 11 OrElse Documento.Length = 14) AndAlso Documento.Trim("0"c) <> "" Then
             X.Append("<dest><" & If(Documento.Length = 11, "CPF", "CNPJ") & ">" & Documento & "</" & If(Documento.Length = 11, "CPF", "CNPJ") & ">")
             If Trim(Nome_Destinatario) <> "" Then X.Append("<xNome>" & Texto_Xml(Nome_Destinatario) & "</xNome>")
             X.Append("<indIEDest>9</indIEDest></dest>")
@@ -651,7 +657,7 @@ Partial Public Class nfe
         Dim vProd As Decimal = 0, vDesc As Decimal = 0, vBC As Decimal = 0, vICMS As Decimal = 0, nItem As Integer = 0
         While Not Itens.EOF
             nItem += 1
-            Dim Total As Decimal = Valor_Campo(Itens.Fields("VL_TOTAL").Value), Desconto As Decimal = Valor_Campo(Itens.Fields("VL_DESCONTO_ITEM").Value)
+            Dim Total As Decimal = Valor_Campo(Itens.Fields("VL_TOTAL").Value), Desconto As Decimal = Valor_Campo(Itens.Fields("VL_DESCONTO_ITEM").Value) + Valor_Campo(Itens.Fields("VL_DESCONTO_RATEADO").Value)
             Dim Aliquota As Decimal = Valor_Campo(Itens.Fields("AL_ICMS").Value), Liquido As Decimal = Total - Desconto
             Dim CFOP As String = Mid(Digitos(Itens.Fields("DS_CFOP").Value), 1, 4), EAN As String = If(Digitos(Itens.Fields("CD_CODBARRA").Value) = "", "SEM GTIN", Digitos(Itens.Fields("CD_CODBARRA").Value))
             X.Append("<det nItem=""" & nItem & """><prod><cProd>" & Itens.Fields("CD_MATERIAL").Value & "</cProd><cEAN>" & EAN & "</cEAN><xProd>" & Texto_Xml(Itens.Fields("DS_MATERIAL").Value) & "</xProd>")
@@ -698,7 +704,7 @@ Partial Public Class nfe
             If Venda.EOF Then Venda.Close() : Exit Sub
             Dim cUF As String = UF_N(frm_Principal.st_UF.Text)
             Dim Emissao As Date = If(IsDate(Venda.Fields("DT_CUPOM_FISCAL").Value), CDate(Venda.Fields("DT_CUPOM_FISCAL").Value), Now)
-            Dim Serie As String = CStr(Val(Venda.Fields("CD_SERIE_NF").Value & ""))
+            Dim Serie As String = Serie_Documento(Venda.Fields("CD_SERIE_NF").Value)
             Dim Numero As String = If(Val(Venda.Fields("NR_CUPOM_FISCAL").Value & "") > 0, CStr(Val(Venda.Fields("NR_CUPOM_FISCAL").Value & "")), CStr(Cod_Pdv))
             ' The signed XML of one issued in contingency, which is the one sent.
             Dim Emitida As String = If(Not Contingencia AndAlso Val(Venda.Fields("NR_TIPO_NFE").Value & "") = 9 AndAlso Len(Trim(Venda.Fields("NR_CHAVE_NFE").Value & "")) = 44, Venda.Fields("IM_XML").Value & "", "")
@@ -715,7 +721,7 @@ Partial Public Class nfe
             Rs.Close()
             Dim Itens As New ADODB.Recordset
             Itens.Open(Comando("SELECT * FROM DBO.SEL_PDV_ITENS WHERE CD_PDV = ? AND ISNULL(X_CANCELADO, 0) = 0 ORDER BY CD_ITEM", Cod_Pdv))
-            Dim Texto As String = Montar_NFe("65", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, tpAmb, "VENDA", Venda.Fields("NR_CPFCNPJ").Value & "", "", Itens, Pagamentos, Contingencia)
+            Dim Texto As String = Montar_NFe("65", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, tpAmb, "VENDA", Venda.Fields("NR_CPFCNPJ").Value & "", Venda.Fields("DS_ENTIDADE_PDV").Value & "", Itens, Pagamentos, Contingencia)
             Itens.Close()
             Venda.Close()
             '***** Assina, acrescenta o QR Code e envia *****
@@ -732,6 +738,7 @@ Partial Public Class nfe
                 Documento.DocumentElement.InsertBefore(Suplementar, Documento.DocumentElement.LastChild)
             End If
             Salvar(Documento, Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml")
+            Dim Distribuicao As String = ""
             Comando("UPDATE DBO.TBL_PDV SET NR_CHAVE_NFE = ?, NR_TIPO_NFE = ? WHERE CD_PDV = ?", Chave, CLng(tpEmis), Cod_Pdv).Execute()
             With Servico.Util.Validacoes.Retorno_Protocolo
                 .chNFe = Chave
@@ -742,12 +749,19 @@ Partial Public Class nfe
                         "<enviNFe xmlns=""" & NS_NFE & """ versao=""4.00""><idLote>" & Cod_Pdv & "</idLote><indSinc>1</indSinc>" & Documento.DocumentElement.OuterXml & "</enviNFe>", Chave)
                     .cStat = Valor(Resultado, "cStat") : .Mensagem_Retorno = Valor(Resultado, "xMotivo")
                     Atualizar_Status(Chave, 5, Resultado, "NR_PROTOCOLO_NFE")
+                    Dim Protocolo As XmlNode = Resultado.GetElementsByTagName("protNFe").Cast(Of XmlNode).FirstOrDefault()
+                    If Protocolo IsNot Nothing AndAlso Valor(Resultado, "nProt") <> "" Then
+                        ' Authorised: the sale keeps the protocol's time, version and digest, and the NFC-e as its distribution file (nfeProc: the NFe and SEFAZ's protNFe).
+                        Distribuicao = "<nfeProc xmlns=""" & NS_NFE & """ versao=""4.00"">" & Documento.DocumentElement.OuterXml & Protocolo.OuterXml & "</nfeProc>"
+                        Comando("UPDATE DBO.TBL_PDV SET DT_PROTOCOLO_NFE = ?, DS_VERSAO_NFE = ?, DS_DIGEST_VALUE_NFE = ? WHERE CD_PDV = ?", If(Valor(Resultado, "dhRecbto") = "", DBNull.Value, CObj(Valor(Resultado, "dhRecbto"))),
+                                Valor(Resultado, "verAplic"), Valor(Resultado, "digVal"), Cod_Pdv).Execute()
+                    End If
                 End If
             End With
             Dim Assinado As String = Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml"
             Gravar_Arquivo(Chave, Assinado, "IM_XML")
-            ' Also on the sale, where the management of its files reads it.
-            If File.Exists(Assinado) Then Comando("UPDATE DBO.TBL_PDV SET IM_XML = ? WHERE CD_PDV = ?", File.ReadAllText(Assinado), Cod_Pdv).Execute()
+            ' Also on the sale, without its declaration, where the management of its files reads it.
+            Comando("UPDATE DBO.TBL_PDV SET IM_XML = ? WHERE CD_PDV = ?", If(Distribuicao = "", Documento.DocumentElement.OuterXml, Distribuicao), Cod_Pdv).Execute()
             Servico.Util.Validacoes.Sucesso_Solicitacao = True
         Catch ex As Exception
             Servico.Util.Validacoes.Retorno_Protocolo.Mensagem_Retorno = ex.Message
@@ -766,7 +780,7 @@ Partial Public Class nfe
             Nota.Open(Comando("SELECT N.*, E.NR_CPFCNPJ AS NR_CPFCNPJ_DESTINATARIO, E.DS_ENTIDADE AS DS_DESTINATARIO FROM DBO." & Tabela & " N LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = " & If(Tabela = "TBL_NOTAS_FATURAMENTO", "N.CD_CLIENTE", "COALESCE(N.CD_CLIENTE, N.CD_ENTIDADE)") & " WHERE N." & Campo & " = ?", Codigo))
             If Nota.EOF Then Nota.Close() : Exit Sub
             Dim Emissao As Date = If(IsDate(Nota.Fields("DT_EMISSAO").Value), CDate(Nota.Fields("DT_EMISSAO").Value), Now)
-            Dim Serie As String = CStr(Val(Nota.Fields("CD_SERIE_NF").Value & "")), Numero As String = CStr(Val(Nota.Fields("NR_DOCUMENTO").Value & ""))
+            Dim Serie As String = Serie_Documento(Nota.Fields("CD_SERIE_NF").Value), Numero As String = CStr(Val(Nota.Fields("NR_DOCUMENTO").Value & ""))
             Dim tpEmis As String = If(Val(Nota.Fields("NR_TIPO_NFE").Value & "") > 0, CStr(Val(Nota.Fields("NR_TIPO_NFE").Value & "")), "1")
             Dim cNF As String = "", cDV As String = ""
             Chave = Digitos(Nota.Fields("NR_CHAVE_NFE").Value)

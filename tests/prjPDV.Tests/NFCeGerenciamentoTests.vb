@@ -119,9 +119,20 @@ Public Class NFCeGerenciamentoTests
     ' written to a folder of the user's.
     Private Shared Sub Exportar(Logon As Form)
         Programa.Principal().Show()
+        Cupom_Do_Dia()
+        Try
+            For Each Arquivo In Exportar_Do_Dia()
+                Programa.Anotar("Arquivo: " & IO.Path.GetFileName(Arquivo) & " " & IO.File.ReadAllText(Arquivo))
+            Next
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = 990004")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO = '" & Chave & "'")
+        End Try
+    End Sub
+
+    Private Shared Function Exportar_Do_Dia() As String()
         Dim Destino = IO.Path.Combine(IO.Path.GetTempPath(), "pdv_nfce_xml")
         If IO.Directory.Exists(Destino) Then IO.Directory.Delete(Destino, True)
-        Cupom_Do_Dia()
         ClientesTests.NaJanela("frm_NFCe_Gerenciamento_Arquivo_XML", Sub(f)
                                                                          ClientesTests.Digitar(f, "txt_DtInicial", Format(Date.Today, "dd/MM/yyyy"))
                                                                          ClientesTests.Digitar(f, "txt_DtFinal", Format(Date.Today, "dd/MM/yyyy"))
@@ -133,16 +144,9 @@ Public Class NFCeGerenciamentoTests
                                                                          Clicar(f, "btn_Executar")
                                                                          Programa.Sim.Clear()
                                                                      End Sub)
-        Try
-            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_NFCe_Gerenciamento_Arquivo_NFCE"), ToolStripMenuItem).PerformClick()
-            For Each Arquivo In IO.Directory.GetFiles(Destino)
-                Programa.Anotar("Arquivo: " & IO.Path.GetFileName(Arquivo) & " " & IO.File.ReadAllText(Arquivo))
-            Next
-        Finally
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = 990004")
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO = '" & Chave & "'")
-        End Try
-    End Sub
+        CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_NFCe_Gerenciamento_Arquivo_NFCE"), ToolStripMenuItem).PerformClick()
+        Return IO.Directory.GetFiles(Destino)
+    End Function
 
     <Fact>
     Public Sub ArquivoXML_ExportaOsCuponsDoDia()
@@ -272,7 +276,8 @@ Public Class NFCeGerenciamentoTests
     ' NFC-e takes the next number of the till's series and, the certificate present, its key
     ' (emission type 9) and signed XML as it is issued. Later, SEFAZ reachable, Fiscal, NFC-e,
     ' Gerenciar lists the day's receipt of that number and "Transmitir Todas" sends it through
-    ' frm_NFCe_Transmitir as it was signed; SEFAZ authorises it under the same key.
+    ' frm_NFCe_Transmitir as it was signed; SEFAZ authorises it under the same key. A sale with no
+    ' CPF names no buyer. The protocol is kept, and the XML exported then is the NFe with it.
     Private Shared Sub Contingencia(Logon As Form)
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
         Principal.Show()
@@ -284,10 +289,10 @@ Public Class NFCeGerenciamentoTests
             VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
             VendaTests.AnotarLinhas("Emitida: ", "SELECT NR_CUPOM_FISCAL = (SELECT NR_ULTIMA_NOTA FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = 2) AS X_SERIE, NR_TIPO_NFE, X_CUPOM_CONTINGENCIA, " &
                                     "LENGTH(NR_CHAVE_NFE) AS TAMANHO, SUBSTRING(NR_CHAVE_NFE, 35, 1) AS TP_EMIS, CAST(SUBSTRING(NR_CHAVE_NFE, 26, 9) AS integer) = NR_CUPOM_FISCAL AS X_NUMERO, " &
-                                    "POSITION('<tpEmis>9</tpEmis>' IN IM_XML) > 0 AS X_XML, POSITION('<Signature' IN IM_XML) > 0 AS X_ASSINADA FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
+                                    "POSITION('<tpEmis>9</tpEmis>' IN IM_XML) > 0 AS X_XML, POSITION('<Signature' IN IM_XML) > 0 AS X_ASSINADA, POSITION('<dest>' IN IM_XML) = 0 AS X_ANONIMA FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
             Dim Emitida = VendaTests.Banco().Execute("SELECT NR_CUPOM_FISCAL, NR_CHAVE_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
             Dim Numero As String = CStr(Emitida.Fields("NR_CUPOM_FISCAL").Value), Chave_Emitida As String = CStr(Emitida.Fields("NR_CHAVE_NFE").Value)
-            Servico = Sefaz("<retEnviNFe xmlns=""http://www.portalfiscal.inf.br/nfe"" versao=""4.00""><cStat>104</cStat><xMotivo>Lote processado</xMotivo><protNFe versao=""4.00""><infProt><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo><nProt>142260000000090</nProt></infProt></protNFe></retEnviNFe>")
+            Servico = Sefaz("<retEnviNFe xmlns=""http://www.portalfiscal.inf.br/nfe"" versao=""4.00""><cStat>104</cStat><xMotivo>Lote processado</xMotivo><protNFe versao=""4.00""><infProt><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo><verAplic>SP_NFCE_PL_009</verAplic><dhRecbto>2026-12-15T10:20:30-03:00</dhRecbto><nProt>142260000000090</nProt><digVal>q1w2e3=</digVal></infProt></protNFe></retEnviNFe>")
             ClientesTests.NaJanela("frm_NFCe_Transmitir", Sub(f)
                                                               Programa.Anotar("Transmitir: " & ClientesTests.Texto(f, "lbl_Info"))
                                                               CType(f.Controls.Find("btn_Transmitir", True).Single(), Button).PerformClick()
@@ -305,6 +310,15 @@ Public Class NFCeGerenciamentoTests
             CType(VendaTests.Membro(Principal, "mnu_Fiscal_NFCe_Gerenciar"), ToolStripMenuItem).PerformClick()
             Programa.Anotar("Pedido: " & Pedido.Contains("<infNFe versao=""4.00"" Id=""NFe" & Chave_Emitida & """>") & " " & Pedido.Contains("<tpEmis>9</tpEmis>") & " " & Pedido.Contains("<Signature"))
             VendaTests.AnotarLinhas("Autorizada: ", "SELECT CD_STATUS_NFE_RETORNO, DS_STATUS_RETORNO_NFE, NR_TIPO_NFE, NR_CHAVE_NFE = '" & Chave_Emitida & "' AS X_CHAVE FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
+            ' SEFAZ's protocol kept on the sale, listed by the management's search and printed on the DANFE.
+            VendaTests.AnotarLinhas("Protocolo: ", "SELECT N.NR_PROTOCOLO_NFE, to_char(N.DT_PROTOCOLO_NFE, 'DD/MM/YYYY HH24:MI:SS') AS DT_PROTOCOLO_NFE, N.DS_VERSAO_NFE, N.DS_DIGEST_VALUE_NFE, D.NR_PROTOCOLO_NFE AS DANFE FROM DBO.SEL_PDV_PESQUISA_NFCE N " &
+                                    "JOIN DBO.SRE_NFCE_DANFE D ON D.CD_PDV = N.CD_PDV WHERE N.CD_PDV = " & Val(Cupom))
+            ' Its XML exported from Gerenciamento de Arquivos: the NFe with its protocol, which parses.
+            For Each Arquivo In Exportar_Do_Dia()
+                Dim Documento As New Xml.XmlDocument
+                Documento.Load(Arquivo)
+                Programa.Anotar("Exportada: " & Documento.DocumentElement.Name & " " & Documento.GetElementsByTagName("nProt").Item(0)?.InnerText & " " & Documento.GetElementsByTagName("Signature").Count)
+            Next
         Finally
             Servico?.Stop()
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
@@ -319,11 +333,13 @@ Public Class NFCeGerenciamentoTests
     Public Sub Contingencia_EmitidaNaVendaETransmitidaDoGerenciamento()
         Dim Textos = Programa.Executar(AddressOf Contingencia)
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
-        Assert.Contains("Emitida: X_SERIE True, NR_TIPO_NFE 9,00, X_CUPOM_CONTINGENCIA True, TAMANHO 44,00, TP_EMIS 9, X_NUMERO True, X_XML True, X_ASSINADA True", Textos)
+        Assert.Contains("Emitida: X_SERIE True, NR_TIPO_NFE 9,00, X_CUPOM_CONTINGENCIA True, TAMANHO 44,00, TP_EMIS 9, X_NUMERO True, X_XML True, X_ASSINADA True, X_ANONIMA True", Textos)
         Assert.Contains("Transmitir: 1 NFC-e a Transmitir.", Textos)
         Assert.Contains("1 de 1 NFC-e Autorizadas.", Textos)
         Assert.Contains("Pedido: True True True", Textos)
         Assert.Contains("Autorizada: CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_RETORNO_NFE Autorizado o uso da NF-e, NR_TIPO_NFE 9,00, X_CHAVE True", Textos)
+        Assert.Contains("Protocolo: NR_PROTOCOLO_NFE 142260000000090, DT_PROTOCOLO_NFE 15/12/2026 10:20:30, DS_VERSAO_NFE SP_NFCE_PL_009, DS_DIGEST_VALUE_NFE q1w2e3=, DANFE 142260000000090", Textos)
+        Assert.Equal({"Exportada: nfeProc 142260000000090 1"}, Textos.Where(Function(t) t.StartsWith("Exportada: ")))
     End Sub
 
     ' The action run on a SAT till (config_pdv.xml's model 11; the action sets the till's printer 1

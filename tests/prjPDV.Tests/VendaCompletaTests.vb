@@ -9,7 +9,7 @@ Imports Xunit
 ''' set as a granted licence sets it) and then cash. The dialogs are answered as they open.
 ''' </summary>
 Public Class VendaCompletaTests
-    Implements IClassFixture(Of ImpressoraNoStandIn)
+    Implements IClassFixture(Of ImpressoraNoStandIn), IClassFixture(Of CertificadoNoUsuario)
 
     Private Shared ReadOnly Respostas As New Dictionary(Of String, Action(Of Form))
     Private Shared Relogio As Timer
@@ -109,6 +109,7 @@ Public Class VendaCompletaTests
             Responder("frm_Informar_CPF", Sub(f)
                                              Campo(Of TextBox)(f, "txt_NrCNPJ").Text = "52998224725"
                                              Campo(Of TextBox)(f, "txt_Nome").Text = "JOSE DA SILVA"
+                                             Campo(Of TextBox)(f, "txt_Endereco").Text = "RUA DAS FLORES 10"
                                              Campo(Of Button)(f, "btn_Confirmar").PerformClick()
                                          End Sub)
             Pressionar(Principal, (Keys.Shift Or Keys.I))
@@ -132,7 +133,11 @@ Public Class VendaCompletaTests
             VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_DESCONTO, VL_TOTAL_CUPOM, VL_TROCO, NR_ITENS, NR_CPFCNPJ, X_INFORMOU_CPFCNPJ_CUPOM, NR_TIPO_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
             VendaTests.AnotarLinhas("Pago: ", "SELECT CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
             VendaTests.AnotarLinhas("DANFE: ", "SELECT COUNT(*) AS ITENS, SUM(VL_TOTAL) AS TOTAL FROM DBO.TMP_NFE_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Cupom)
-            VendaTests.AnotarLinhas("Cabeçalho: ", "SELECT D.DS_CLIENTE, D.VL_PRODUTOS, D.NR_DOCUMENTO = P.NR_CUPOM_FISCAL AND P.NR_CUPOM_FISCAL > 0 AS X_NUMERO FROM DBO.TMP_NFE_DANFE D JOIN DBO.TBL_PDV P ON P.CD_PDV = D.CD_LANCAMENTO WHERE D.CD_LANCAMENTO = " & Cupom)
+            ' The NFC-e issued (in contingency): its totals, buyer, series and time.
+            VendaTests.AnotarLinhas("NFC-e: ", "SELECT substring(IM_XML from '<serie>([^<]*)</serie>') AS NR_SERIE, substring(IM_XML from '<dest>.*</dest>') AS DS_DEST, " &
+                                    "substring(IM_XML from '<vDesc>([^<]*)</vDesc><vII>') AS VL_DESC, substring(IM_XML from '<vNF>([^<]*)</vNF>') AS VL_NF, substring(IM_XML from '<vTroco>([^<]*)</vTroco>') AS VL_TROCO, " &
+                                    "substring(IM_XML from '<dhEmi>([^<]{19})') = to_char(HR_CUPOM_FISCAL, 'YYYY-MM-DD""T""HH24:MI:SS') AND HR_CUPOM_FISCAL <> DATE_TRUNC('day', HR_CUPOM_FISCAL) AS X_HORA FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            VendaTests.AnotarLinhas("Cabeçalho: ", "SELECT D.DS_CLIENTE, D.DS_ENDERECO_CLIENTE, D.NR_SERIE_DANFE, D.VL_PRODUTOS, D.VL_DESCONTO, D.VL_TOTAL, D.NR_DOCUMENTO = P.NR_CUPOM_FISCAL AND P.NR_CUPOM_FISCAL > 0 AS X_NUMERO FROM DBO.TMP_NFE_DANFE D JOIN DBO.TBL_PDV P ON P.CD_PDV = D.CD_LANCAMENTO WHERE D.CD_LANCAMENTO = " & Cupom)
             VendaTests.AnotarLinhas("SAT: ", "SELECT NR_CUPOM_FISCAL, CD_STATUS_NFE_RETORNO, LEFT(NR_CHAVE_NFE, 5) AS CHAVE, LENGTH(NR_CHAVE_NFE) AS TAMANHO, " &
                                     "POSITION('<dest><CPF>52998224725</CPF><xNome>JOSE DA SILVA</xNome></dest>' IN IM_XML) > 0 AS CPF_NOME, " &
                                     "POSITION('<vDescSubtot>2.00</vDescSubtot>' IN IM_XML) > 0 AS DESCONTO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
@@ -167,7 +172,9 @@ Public Class VendaCompletaTests
                       "Pago: CD_FORMA_PAGAMENTO 1,00, VL_PAGAMENTO 50,00, VL_TROCO 33,00",
                       "DANFE: ITENS 2,00, TOTAL 20,00"}, Textos.Where(Function(t) t.StartsWith("Fechado: ") OrElse t.StartsWith("Pago: ") OrElse t.StartsWith("DANFE: ")))
         ' The DANFE's header: the name typed with the CPF, the items' total and the NFC-e's number.
-        Assert.Contains("Cabeçalho: DS_CLIENTE JOSE DA SILVA, VL_PRODUTOS 20,00, X_NUMERO True", Textos)
+        Assert.Contains("Cabeçalho: DS_CLIENTE JOSE DA SILVA, DS_ENDERECO_CLIENTE RUA DAS FLORES 10, NR_SERIE_DANFE 1, VL_PRODUTOS 20,00, VL_DESCONTO 3,00, VL_TOTAL 17,00, X_NUMERO True", Textos)
+        ' Its NFC-e: series 1 (not the series' code 2), the buyer with the name, both discounts, what was paid and the sale's time.
+        Assert.Contains("NFC-e: NR_SERIE 1, DS_DEST <dest><CPF>52998224725</CPF><xNome>JOSE DA SILVA</xNome><indIEDest>9</indIEDest></dest>, VL_DESC 3.00, VL_NF 17.00, VL_TROCO 33.00, X_HORA True", Textos)
     End Sub
 
     ' An open receipt: its payment panel (F5) left with Esc, back at the items, a second item sold on
@@ -364,10 +371,14 @@ Public Class VendaCompletaTests
         Assert.Contains("Caixa: FECHADOS 1,00", Textos)
     End Sub
 
-    ' A cash sale of one item on another till model: the fiscal printer (1) prints the receipt on
-    ' the stand-in printer of stubs/ecf-printer; a SAT till (11) would send the CF-e in
+    ' A cash sale of the items read (the seed's product) on another till model: the fiscal printer (1)
+    ' prints the receipt on the stand-in printer of stubs/ecf-printer; a SAT till (11) sends the CF-e in
     ' frm_SATCFe_Transmitir.
     Private Shared Sub VenderNoModelo(Logon As Form)
+        Vender_Lidos(Logon, "7891234567895")
+    End Sub
+
+    Private Shared Sub Vender_Lidos(Logon As Form, ParamArray Lidos As String())
         ' A fiscal printer's day begins with the cash opening (Abrir_Caixa_Global) as the window loads.
         Responder("frm_Sangria_Suprimento", Sub(f)
                                                Programa.Anotar("Abertura: " & f.Text)
@@ -376,7 +387,9 @@ Public Class VendaCompletaTests
                                            End Sub)
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
         Principal.Show()
-        Ler(Principal, "7891234567895")
+        For Each Codigo In Lidos
+            Ler(Principal, Codigo)
+        Next
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
         Programa.Anotar("Cupom: " & Cupom)
         If Not IsNumeric(Cupom) Then Return
@@ -387,6 +400,7 @@ Public Class VendaCompletaTests
             Pressionar(Principal, Keys.F5)
             Pagar(Principal, "1 - ", "20,00")
             VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, VL_TROCO, NR_CUPOM_FISCAL, DS_CHAVE_CONSULTA_SAT, CD_STATUS_NFE_RETORNO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            VendaTests.AnotarLinhas("CF-e: ", "SELECT substring(IM_XML from '<det nItem=""1""><prod><cProd>([0-9]*)<') AS CD_ITEM_1, substring(IM_XML from '<det nItem=""2""><prod><cProd>([0-9]*)<') AS CD_ITEM_2 FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
         Finally
             Relogio?.Dispose()
             Relogio = Nothing
@@ -446,6 +460,17 @@ Public Class VendaCompletaTests
         Assert.Contains(Textos, Function(t) t.StartsWith("SAT: NR_CUPOM_FISCAL ") AndAlso Not t.StartsWith("SAT: NR_CUPOM_FISCAL 0,00") AndAlso
                             t.EndsWith(", CD_STATUS_NFE_RETORNO 6000,00, CHAVE CFe35, TAMANHO 47,00, CPF_NOME True, DESCONTO True"))
         Assert.Contains("DANFE SAT: ITENS 2,00, TOTAL 20,00", Textos)
+    End Sub
+
+    ' A SAT sale of product 28 (its nature gives the CF-e its CFOP, origin and situation), then the
+    ' seed's product: the CF-e is sent, its items numbered in the sale's order.
+    <Fact>
+    Public Sub SAT_VendeOutroProdutoNaOrdemDaVenda()
+        Dim Textos = VenderComModelo(11, Sub(Logon) Vender_Lidos(Logon, "7891234567925", "7891234567895"))
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Contains("CF-e transmitida com sucesso para SAT.", Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 14,50, VL_TROCO 5,50, ") AndAlso t.EndsWith("CD_STATUS_NFE_RETORNO 6000,00"))
+        Assert.Contains("CF-e: CD_ITEM_1 28, CD_ITEM_2 1", Textos)
     End Sub
 
 End Class
