@@ -622,6 +622,18 @@ Partial Public Class nfe
         Return Digitos(Busca_Campo_Tabela("CNPJ_Emitente", "", "NR_CPFCNPJ", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False))
     End Function
 
+    ''' <summary>The address group (enderEmit, enderDest) of an entity, in layout 4.00's order, from its row and its city.</summary>
+    Private Shared Function Endereco(ByVal Grupo As String, ByVal Entidade As Long) As String
+        Dim Rs As New ADODB.Recordset
+        Rs.Open(Comando("SELECT E.DS_ENDERECO, E.NR_NUMERO, E.DS_COMPLEMENTO, E.DS_BAIRRO, C.CD_RAIS, C.DS_CIDADE, C.DS_UF, E.NR_CEP FROM DBO.TBL_ENTIDADES E LEFT JOIN DBO.TBL_ENDERECO_CIDADES C ON C.CD_CIDADE = E.CD_CIDADE WHERE E.CD_ENTIDADE = ?", Entidade))
+        Dim Campo As Func(Of String, String) = Function(Nome) Texto_Xml(Rs.Fields(Nome).Value & "")
+        Dim Texto As String = If(Rs.EOF, "", "<" & Grupo & "><xLgr>" & Campo("DS_ENDERECO") & "</xLgr><nro>" & If(Campo("NR_NUMERO") = "", "SN", Campo("NR_NUMERO")) & "</nro>" &
+            If(Campo("DS_COMPLEMENTO") = "", "", "<xCpl>" & Campo("DS_COMPLEMENTO") & "</xCpl>") & "<xBairro>" & Campo("DS_BAIRRO") & "</xBairro><cMun>" & Digitos(Campo("CD_RAIS")) & "</cMun><xMun>" & Campo("DS_CIDADE") & "</xMun>" &
+            "<UF>" & Campo("DS_UF") & "</UF>" & If(Digitos(Campo("NR_CEP")) = "", "", "<CEP>" & Digitos(Campo("NR_CEP")) & "</CEP>") & "</" & Grupo & ">")
+        Rs.Close()
+        Return Texto
+    End Function
+
     ''' <summary>The series a document's series code (CD_SERIE_NF) stands for (DS_SERIE), which the key and the XML carry.</summary>
     Private Shared Function Serie_Documento(ByVal Codigo As Object) As String
         Return CStr(Val(Busca_Campo_Tabela("Serie_Documento", "", "DS_SERIE", "TBL_EMPRESAS_FILIAIS_SERIE_NOTAS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Val(Codigo_Filial) & " AND CD_SERIE = " & Val(Codigo & ""), "", "", False) & ""))
@@ -634,24 +646,25 @@ Partial Public Class nfe
     ''' totals and the payments (tPag, value; none gives 90 for model 55, cash for model 65).
     ''' </summary>
     Private Function Montar_NFe(ByVal Modelo As String, ByVal Chave As String, ByVal cNF As String, ByVal cDV As String, ByVal Serie As String, ByVal Numero As String, ByVal Emissao As Date,
-                                ByVal tpEmis As String, ByVal tpAmb As String, ByVal Natureza As String, ByVal Documento_Destinatario As String, ByVal Nome_Destinatario As String,
+                                ByVal tpEmis As String, ByVal tpAmb As String, ByVal Natureza As String, ByVal Documento_Destinatario As String, ByVal Nome_Destinatario As String, ByVal Destinatario As Long,
                                 ByVal Itens As ADODB.Recordset, ByVal Pagamentos As List(Of KeyValuePair(Of String, Decimal)), ByVal Contingencia As Boolean) As String
         Dim Filial As New ADODB.Recordset
-        Filial.Open(Comando("SELECT * FROM DBO.SEL_EMPRESAS_FILIAIS WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", Codigo_Empresa, Codigo_Filial))
+        Filial.Open(Comando("SELECT F.*, E.DS_ENTIDADE FROM DBO.SEL_EMPRESAS_FILIAIS F LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = F.CD_ENTIDADE WHERE F.CD_EMPRESA = ? AND F.CD_FILIAL = ?", Codigo_Empresa, Codigo_Filial))
         Dim X As New Text.StringBuilder
         X.Append("<NFe xmlns=""" & NS_NFE & """><infNFe versao=""4.00"" Id=""NFe" & Chave & """>")
         X.Append("<ide><cUF>" & Mid(Chave, 1, 2) & "</cUF><cNF>" & cNF & "</cNF><natOp>" & Texto_Xml(Natureza) & "</natOp><mod>" & Modelo & "</mod><serie>" & Serie & "</serie><nNF>" & Numero & "</nNF>")
         X.Append("<dhEmi>" & Emissao.ToString("yyyy-MM-ddTHH:mm:sszzz") & "</dhEmi><tpNF>1</tpNF><idDest>1</idDest><cMunFG>" & Digitos(Busca_Campo_Tabela("Montar_NFe", "", "CD_IBGE", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False)) & "</cMunFG>")
         X.Append("<tpImp>" & If(Modelo = "65", "4", "1") & "</tpImp><tpEmis>" & tpEmis & "</tpEmis><cDV>" & cDV & "</cDV><tpAmb>" & tpAmb & "</tpAmb><finNFe>1</finNFe><indFinal>1</indFinal><indPres>1</indPres><procEmi>0</procEmi><verProc>" & Texto_Xml(My.Application.Info.Version.ToString) & "</verProc>")
         If Contingencia Then X.Append("<dhCont>" & Now.ToString("yyyy-MM-ddTHH:mm:sszzz") & "</dhCont><xJust>Sem comunicacao com a SEFAZ no momento da emissao</xJust>")
-        X.Append("</ide><emit><CNPJ>" & Digitos(Filial.Fields("NR_CPFCNPJ").Value) & "</CNPJ><xNome>" & Texto_Xml(Filial.Fields("DS_FILIAL").Value) & "</xNome><enderEmit><xLgr>" & Texto_Xml(Filial.Fields("DS_ENDERECO").Value) & "</xLgr><UF>" & UCase(frm_Principal.st_UF.Text) & "</UF></enderEmit>")
-        X.Append("<IE>" & Digitos(Filial.Fields("NR_IE").Value) & "</IE><CRT>3</CRT></emit>")
+        X.Append("</ide><emit><CNPJ>" & Digitos(Filial.Fields("NR_CPFCNPJ").Value) & "</CNPJ><xNome>" & Texto_Xml(Filial.Fields("DS_ENTIDADE").Value & "") & "</xNome>" & Endereco("enderEmit", Val(Filial.Fields("CD_ENTIDADE").Value & "")))
+        X.Append("<IE>" & If(UCase(Trim(Filial.Fields("NR_IE").Value & "")) = "ISENTO", "ISENTO", Digitos(Filial.Fields("NR_IE").Value)) & "</IE><CRT>3</CRT></emit>")
         Filial.Close()
         Dim Documento As String = Digitos(Documento_Destinatario)
         ' The default customer's CPF of zeros is no buyer.
         If (Documento.Length = 11 OrElse Documento.Length = 14) AndAlso Documento.Trim("0"c) <> "" Then
             X.Append("<dest><" & If(Documento.Length = 11, "CPF", "CNPJ") & ">" & Documento & "</" & If(Documento.Length = 11, "CPF", "CNPJ") & ">")
             If Trim(Nome_Destinatario) <> "" Then X.Append("<xNome>" & Texto_Xml(Nome_Destinatario) & "</xNome>")
+            If Destinatario > 0 Then X.Append(Endereco("enderDest", Destinatario))
             X.Append("<indIEDest>9</indIEDest></dest>")
         End If
         Dim vProd As Decimal = 0, vDesc As Decimal = 0, vBC As Decimal = 0, vICMS As Decimal = 0, nItem As Integer = 0
@@ -721,7 +734,7 @@ Partial Public Class nfe
             Rs.Close()
             Dim Itens As New ADODB.Recordset
             Itens.Open(Comando("SELECT * FROM DBO.SEL_PDV_ITENS WHERE CD_PDV = ? AND ISNULL(X_CANCELADO, 0) = 0 ORDER BY CD_ITEM", Cod_Pdv))
-            Dim Texto As String = Montar_NFe("65", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, tpAmb, "VENDA", Venda.Fields("NR_CPFCNPJ").Value & "", Venda.Fields("DS_ENTIDADE_PDV").Value & "", Itens, Pagamentos, Contingencia)
+            Dim Texto As String = Montar_NFe("65", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, tpAmb, "VENDA", Venda.Fields("NR_CPFCNPJ").Value & "", Venda.Fields("DS_ENTIDADE_PDV").Value & "", 0, Itens, Pagamentos, Contingencia)
             Itens.Close()
             Venda.Close()
             '***** Assina, acrescenta o QR Code e envia *****
@@ -777,7 +790,7 @@ Partial Public Class nfe
     Private Sub XML_NFE_55(ByRef Chave As String, ByVal Tabela As String, ByVal Campo As String, ByVal Codigo As Long)
         Try
             Dim Nota As New ADODB.Recordset
-            Nota.Open(Comando("SELECT N.*, E.NR_CPFCNPJ AS NR_CPFCNPJ_DESTINATARIO, E.DS_ENTIDADE AS DS_DESTINATARIO FROM DBO." & Tabela & " N LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = " & If(Tabela = "TBL_NOTAS_FATURAMENTO", "N.CD_CLIENTE", "COALESCE(N.CD_CLIENTE, N.CD_ENTIDADE)") & " WHERE N." & Campo & " = ?", Codigo))
+            Nota.Open(Comando("SELECT N.*, E.NR_CPFCNPJ AS NR_CPFCNPJ_DESTINATARIO, E.DS_ENTIDADE AS DS_DESTINATARIO, E.CD_ENTIDADE AS CD_DESTINATARIO FROM DBO." & Tabela & " N LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = " & If(Tabela = "TBL_NOTAS_FATURAMENTO", "N.CD_CLIENTE", "COALESCE(N.CD_CLIENTE, N.CD_ENTIDADE)") & " WHERE N." & Campo & " = ?", Codigo))
             If Nota.EOF Then Nota.Close() : Exit Sub
             Dim Emissao As Date = If(IsDate(Nota.Fields("DT_EMISSAO").Value), CDate(Nota.Fields("DT_EMISSAO").Value), Now)
             Dim Serie As String = Serie_Documento(Nota.Fields("CD_SERIE_NF").Value), Numero As String = CStr(Val(Nota.Fields("NR_DOCUMENTO").Value & ""))
@@ -792,9 +805,13 @@ Partial Public Class nfe
             End If
             Dim Itens As New ADODB.Recordset
             Itens.Open(Comando("SELECT I.*, M.CD_NCM, M.CD_CODBARRA FROM DBO." & Tabela & "_ITENS I LEFT JOIN DBO.TBL_MATERIAIS M ON M.CD_MATERIAL = I.CD_MATERIAL WHERE I." & Campo & " = ? ORDER BY I.CD_ITEM", Codigo))
+            ' Its payment: the note's payment form (by its code in the fiscal documents, NR_TIPO_PADRAO_IMPORTACAO) for its total.
+            Dim Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
+            Dim Forma As String = Busca_Campo_Tabela("XML_NFE_55", "", "NR_TIPO_PADRAO_IMPORTACAO", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " & Val(Nota.Fields("CD_FORMA_PAGAMENTO").Value & ""), "", "", False) & ""
+            If Val(Nota.Fields("CD_FORMA_PAGAMENTO").Value & "") > 0 Then Pagamentos.Add(New KeyValuePair(Of String, Decimal)(If(Val(Forma) > 0, Format(Val(Forma), "00"), "99"), Valor_Campo(Nota.Fields("VL_TOTAL").Value)))
             Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
-            Documento.LoadXml(Montar_NFe("55", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, Ambiente(), "VENDA", Nota.Fields("NR_CPFCNPJ_DESTINATARIO").Value & "", Nota.Fields("DS_DESTINATARIO").Value & "",
-                                         Itens, New List(Of KeyValuePair(Of String, Decimal)), False))
+            Documento.LoadXml(Montar_NFe("55", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, Ambiente(), "VENDA", Nota.Fields("NR_CPFCNPJ_DESTINATARIO").Value & "", Nota.Fields("DS_DESTINATARIO").Value & "", Val(Nota.Fields("CD_DESTINATARIO").Value & ""),
+                                         Itens, Pagamentos, False))
             Itens.Close()
             Nota.Close()
             Salvar(Documento, Arquivo_Origem(Chave, "0"))
