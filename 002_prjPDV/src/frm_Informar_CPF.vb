@@ -5,6 +5,9 @@ Public Class frm_Informar_CPF
     'variavel de conexão com BD
     Dim TbPesquisa As New ADODB.Recordset
     Dim _buscaEntidadeServico As Mivorio.Empresarial.Negocios.Cadastros.BuscaEntidadeServico
+    ' The number last looked up: leaving the box again with it asks nothing again (under Mono the
+    ' question's own box takes the focus, and giving it back raises Validating once more).
+    Dim Nr_Buscado As String = ""
 
     Private Sub btn_Confirmar_Click(sender As Object, e As EventArgs) Handles btn_Confirmar.Click
         Try
@@ -304,6 +307,9 @@ Public Class frm_Informar_CPF
             If Not IsNumeric(nMivorio.Tools.Utilidades.FormatarCpfCnpj(txt_NrCNPJ.Text)) Then
                 Return
             End If
+
+            If txt_NrCNPJ.Text = Nr_Buscado Then Return
+            Nr_Buscado = txt_NrCNPJ.Text
 
             frm_Principal.st_Status.Text = "Aguarde... Verificando CNPJ/CPF."
             ' Lets the status text paint before the lookup blocks the UI thread.

@@ -107,7 +107,13 @@ Public Class VendaCompletaTests
                                           End Sub)
             Pressionar(Principal, (Keys.F4))
             Responder("frm_Informar_CPF", Sub(f)
+                                             ' Typed and left (Enter goes to Confirmar): the CPF isn't registered, the question
+                                             ' to register it, answered No, comes once and shows the name and address.
+                                             Campo(Of TextBox)(f, "txt_NrCNPJ").Focus()
                                              Campo(Of TextBox)(f, "txt_NrCNPJ").Text = "52998224725"
+                                             Campo(Of Button)(f, "btn_Confirmar").Focus()
+                                             Campo(Of TextBox)(f, "txt_Nome").Focus()
+                                             Campo(Of TextBox)(f, "txt_Endereco").Focus()
                                              Campo(Of TextBox)(f, "txt_Nome").Text = "JOSE DA SILVA"
                                              Campo(Of TextBox)(f, "txt_Endereco").Text = "RUA DAS FLORES 10"
                                              Campo(Of Button)(f, "btn_Confirmar").PerformClick()
@@ -165,6 +171,7 @@ Public Class VendaCompletaTests
         Assert.Equal({"Item: CD_ITEM 1,00, CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 1,00, X_CANCELADO False",
                       "Item: CD_ITEM 2,00, CD_MATERIAL 2,00, NR_QUANTIDADE 2,00, VL_TOTAL 10,00, VL_DESCONTO_ITEM 0,00, X_CANCELADO False"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
         Assert.Contains("Confirma Cancelamento do Item 3 ?", Textos)
+        Assert.Single(Textos.Where(Function(t) t.StartsWith("NENHUM CLIENTE ENCONTRADO")))
         Assert.Contains("A pagar: 17,00", Textos)
         ' The card the TEF refused leaves the receipt open (status 1); cash then closes it.
         Assert.Contains("Após cartão: CD_STATUS 1,00", Textos)
@@ -402,6 +409,8 @@ Public Class VendaCompletaTests
             VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, VL_TROCO, NR_CUPOM_FISCAL, DS_CHAVE_CONSULTA_SAT, CD_STATUS_NFE_RETORNO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
             VendaTests.AnotarLinhas("CF-e: ", "SELECT substring(IM_XML from '<det nItem=""1""><prod><cProd>([0-9]*)<') AS CD_ITEM_1, substring(IM_XML from '<det nItem=""2""><prod><cProd>([0-9]*)<') AS CD_ITEM_2 FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
         Finally
+            ' The SAT's sending leaves its caller's name, which a new process would not know.
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("frm_Nome").SetValue(Nothing, "")
             Relogio?.Dispose()
             Relogio = Nothing
             Respostas.Clear()
