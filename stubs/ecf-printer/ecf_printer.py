@@ -15,7 +15,8 @@ The stand-in prints nothing. It keeps the state a printer keeps from the command
 (MEMORIA, saved beside LOG as memoria.json): the counters (COO, CCF, GNF, CER, CDC, CRZ), the
 grand total, the day's totals per tax rate, exemption, non-incidence, substitution, discounts,
 surcharges, cancellations, payments per form, non-fiscal receipts, cash withdrawals and supplies, the programmed
-tax rates, payment forms and non-fiscal totalizers, and the last Z reduction. Reads answer from
+tax rates, payment forms, non-fiscal totalizers and management reports (with the times each was
+opened), and the last Z reduction. Reads answer from
 that state, from its own settings (SETTINGS: serial number of an MP-4000 TH FI, CNPJ, IE) and
 from the clock.
 Commands it does not know change nothing and read zeros. Each command received is appended to
@@ -43,6 +44,7 @@ MEMORIA = {
     "gt": 0, "aliquotas": [[1800, 0], [700, 0]],  # [rate in hundredths, 1 for ISS]
     "formas": [["Dinheiro", 0], ["Cartao", 0]],    # [payment form, 1 when it takes TEF]
     "totalizadores": [None] * 30,                   # the non-fiscal totalizers' names
+    "relatorios": [["", 0] for _ in range(30)],     # [management report's name, times opened]
     "movimento": None, "ultimo_documento": None, "cupom": None, "ultima_reducao": None,
 }
 DIA = {  # the day's totals, in cents, emptied by each Z reduction
@@ -269,6 +271,8 @@ class Impressora:
             # non-fiscal receipt, withdrawal/supply, X reading, card slip, management report
             self.documento({"42": "cdc", "53": "cer", "14": "cer"}.get(codigo))
             m["gnf"] += 1
+            if codigo == "53" and 0 < int(texto[:2] or 0) <= 30:
+                m["relatorios"][int(texto[:2]) - 1][1] += 1
             if codigo == "19" and texto[:2] in ("SA", "SU"):
                 dia["sangria" if texto[:2] == "SA" else "suprimento"] += int(texto[2:16] or 0)
         elif codigo == "4e":                                 # non-fiscal receipt on totalizer N
@@ -283,6 +287,8 @@ class Impressora:
             indice = int(texto[:2] or 0) - 1
             if 0 <= indice < 30:
                 m["totalizadores"][indice] = texto[2:21]
+        elif codigo == "52" and 0 < int(texto[:2] or 0) <= 30:  # name management report N
+            m["relatorios"][int(texto[:2]) - 1][0] = texto[2:19]
         elif codigo == "47":                                 # a payment form's index, programmed if new
             nome, nomes = texto[:16].rstrip(), [f[0] for f in m["formas"]]
             if nome not in nomes:
@@ -332,6 +338,15 @@ class Impressora:
             # (bits 4, 32 and 64)
             "3e30": lambda: bytes([0x08 if m.get("cheque") else 0x64]),
             "58": lambda: bytes.fromhex(ultima.get("registro", "")),
+            # the day's partial totals (436 bytes, 7 BCD each): the rates, I, N, F and their ISS
+            # forms, the ICMS then the ISS discounts, surcharges and cancellations, the 28
+            # non-fiscal totals, withdrawals, supplies, the non-fiscal discounts, surcharges and
+            # cancellations (none here), then the grand total in 9
+            "57": lambda: b"".join(bcd(v, 7) for v in m["dia"]["slots"] + [m["dia"][c] for c in ("I", "N", "F", "SI", "SN", "SF")]
+                                   + [m["dia"][c][i] for i in (0, 1) for c in ("desconto", "acrescimo", "cancelamento")]
+                                   + m["dia"]["naofiscais"] + [m["dia"]["sangria"], m["dia"]["suprimento"], 0, 0, 0]) + bcd(m["gt"], 9),
+            # 30 management reports: the times opened (2 BCD) and the name in 17 (none: zeros)
+            "2333": lambda: b"".join(bcd(c, 2) + n.encode("latin-1").ljust(17, b"\0") for n, c in m["relatorios"]),
             "1a": self.tabela_aliquotas,
             "231d": self.flags_iss,
             # 20 names (16 each), the day's total of each form (7 BCD) from byte 320, the last

@@ -132,6 +132,29 @@ namespace PririroFiscal.Tests
         }
 
         [Fact]
+        public void TotalizadoresParciaisERelatoriosGerenciaisDoQueAImpressoraRecebeu()
+        {
+            var informacao = ecf.Impressora.Informacao;
+            ecf.Impressora.RelatoriosFiscais.ImprimirReducaoZ();
+            var cupom = ecf.Impressora.Cupom;
+            cupom.Abrir();
+            cupom.Vender("123", "ARROZ", "01", 2, 5.50m);
+            cupom.Vender("456", "FEIJAO", "02", 1, 8.00m);
+            cupom.DescontarItem(1, TipoAcrescimoDesconto.Valor, 1.00m);
+            cupom.Totalizar();
+            cupom.EfetuarPagamento("Dinheiro", 18.00m);
+            cupom.Fechar();
+            ecf.Impressora.Inicializacao.ProgramarRelatorioGerencial(2, "SANGRIAS");
+
+            // The day's rates, its discount and the grand total; the report's name as programmed.
+            var parciais = informacao.TotalizadoresParciais;
+            Assert.Equal(informacao.GrandeTotal, parciais.GrandeTotal);
+            Assert.Equal(1.00m, parciais.DescontoTotal);
+            Assert.Equal(new[] { 10.00m, 8.00m }, informacao.Aliquotas.Cast<Aliquota>().Select(a => a.ValorAcumulado).ToArray());
+            Assert.Contains(informacao.RelatoriosGerenciais.Cast<RelatorioGerencial>(), r => r.Indice == 2 && r.Descricao.Trim() == "SANGRIAS");
+        }
+
+        [Fact]
         public void ChequeImpressoNaImpressora()
         {
             File.WriteAllText(Path.Combine(ecf.Pasta, "bancos.xml"),
