@@ -158,3 +158,6 @@ FROM TBL_FINANCEIRO_TITULOS_ARECEBER t
 -- one for the cost splits.
 INSERT INTO TBL_CONTABIL_PLANO_CONTAS_GERENCIAL (CD_CONTA_GERENCIAL, CD_EMPRESA, DS_CLASSIFICACAO, DS_CONTA_GERENCIAL) VALUES (1, 1, '3.01', 'DESPESAS ADMINISTRATIVAS');
 SELECT setval(pg_get_serial_sequence('dbo.tbl_contabil_plano_contas_gerencial', 'cd_conta_gerencial'), 10);
+
+-- The administrator may change a customer's credit limit (frm_Analise_Credito).
+UPDATE TBL_USUARIOS SET X_PERMITE_ALTERAR_VALOR_LIMITE_CREDITO = true WHERE CD_CODUSUARIO = 1;
