@@ -5,7 +5,7 @@ Imports Mivorio.Empresarial.DBO
 
 Partial Public Class GeracaoRegistrosPaf
 
-    ''' <summary>R01: each fiscal printer (RetornarSqlPesquisaRegistroPAFR01), with the branch's CNPJ.</summary>
+    ''' <summary>R01: each fiscal printer (RetornarSqlPesquisaRegistroPAFR01), with the branch's CNPJ, the developer and the PAF-ECF.</summary>
     Private Sub Gerar_Registros_R01()
         frm_Principal.lbl_Produto.Text = "Aguarde... Gerando Registros - R01."
         frm_Principal.st_Status.Text = frm_Principal.lbl_Produto.Text
@@ -22,6 +22,9 @@ Partial Public Class GeracaoRegistrosPaf
                 _arquivoPAF.Write(If(IsDate(impressora.HR_VERSAO_SOFTWARE_BASICO_ECF), Format(CDate(impressora.HR_VERSAO_SOFTWARE_BASICO_ECF), "HHmmss"), "000000"))
                 _arquivoPAF.Write(Format(CDbl(If(IsNumeric(impressora.NR_CAIXA), impressora.NR_CAIXA, 0)), "000"))
                 _arquivoPAF.Write(String.Format("{0,-14}", Mid(Replace(Replace(Replace(_dadosFilial.NR_CPFCNPJ & "", ".", ""), "/", ""), "-", ""), 1, 14)))
+                ' The developer and the PAF-ECF as the PAF's credential data and its identification name them, the file's period and the ER-PAF-ECF version.
+                _arquivoPAF.Write("11222333000181" & String.Format("{0,-40}{1,-40}{2,-10}{3,-32}", "MIVORIO SISTEMAS LTDA", "MIVORIO EMPRESARIAL PDV", Mid(VersaoPaf, 1, 10), Mid(Ds_MD5_EXE.ToUpper, 1, 32)))
+                _arquivoPAF.Write(Format(CDate(_dataInicial), "yyyyMMdd") & Format(CDate(_dataFinal), "yyyyMMdd") & Mid(Replace(Ds_Versao_ER_ECF, ".", ""), 1, 4))
                 _arquivoPAF.Write(vbNewLine)
             Next
         Catch ex As Exception

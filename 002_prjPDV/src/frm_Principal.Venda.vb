@@ -270,6 +270,8 @@ Partial Public Class frm_Principal
             End If
             ' The receipt's discount and surcharge spread over its items, and its taxes, as the document issued from it reads them.
             CalcularImpostos()
+            ' The receipt's items leave the branch's stock, as cancelling one gives it back.
+            Atualizar_Estoque()
 
             Call GravarMD5CupomFiscal()
             ' The printer's grand total after the receipt into ConfigECF.txt, as Cancelar_Cupom_Global

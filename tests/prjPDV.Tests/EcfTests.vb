@@ -597,10 +597,10 @@ Public Class EcfTests
         Assert.Contains(Textos, Function(t) t.StartsWith("Na grade: ") AndAlso t.EndsWith(" False"))
     End Sub
 
-    ' A receipt and a DAV's item logged as its window saves it (2 x 12,50 less 1,00), then the day's
+    ' A receipt of 2 units and a DAV's item logged as its window saves it (2 x 12,50 less 1,00), then the day's
     ' PAF-ECF file asked for in Fiscal, Registros PAF-ECF.
     Private Shared Sub RegistrosPaf(Principal As prj_PDV.frm_Principal)
-        VendaCompletaTests.Ler(Principal, "7891234567895")
+        VendaCompletaTests.Ler(Principal, "7891234567895", "2")
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ORCAMENTOS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, DT_EMISSAO, CD_STATUS) VALUES (1, 1, 2, CURRENT_DATE, 1)")
         Dim Dav As Integer = VendaTests.Banco().Execute("SELECT MAX(CD_ORCAMENTO) FROM DBO.TBL_ORCAMENTOS").Fields(0).Value
@@ -615,12 +615,14 @@ Public Class EcfTests
             GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Funcoes").GetMethod("Atualiza_Registro_D4").Invoke(Nothing, {CStr(Dav), "1", "ORCAMENTO_ITEM", False, 0})
             GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Funcoes").GetMethod("Atualiza_Registro_D4").Invoke(Nothing, {CStr(Dav), "2", "ORCAMENTO_SERVICO", False, 0})
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
-            VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
+            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
             CType(VendaTests.Membro(Principal, "mnu_Fiscal_Registros_PAFECF"), ToolStripMenuItem).PerformClick()
         Finally
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
             Next
+            ' The product's stock back as the seed has it.
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = 100 WHERE CD_MATERIAL = 1")
             For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS_SERVICOS", "TBL_ORCAMENTOS"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Dav)
             Next
@@ -635,15 +637,19 @@ Public Class EcfTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Exceção: ") OrElse (t.StartsWith("Erro: ") AndAlso Not t.StartsWith("Erro: Access denied")))
         Dim Aviso = Textos.Single(Function(t) t.StartsWith("Arquivo gerado com sucesso."))
         Dim Registros = File.ReadAllLines(Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")).Select(Function(l) l.TrimStart(ChrW(&HFEFF))).ToList()
-        ' Payments, the products, the stock's date, the DAV, its item, the item's log, the receipt,
+        ' Payments, the products, their stock, the stock's date, the DAV, its item, the item's log, the receipt,
         ' its item and its payment.
-        Assert.Equal({"A2", "P2", "E3", "D2", "D3", "D4", "R01", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
+        Assert.Equal({"A2", "P2", "E2", "E3", "D2", "D3", "D4", "R01", "R04", "R05", "R07"}, Registros.Select(Function(l) l.Substring(0, If(l.StartsWith("R"), 3, 2))).Distinct())
         ' The logged item: product 1, 2,000 UN at 12,50, 1,00 off, 24,00, taxed (T) at 7,00 %, not
         ' cancelled, the till's 3 and 2 decimal places, inserted; then the logged service 9, a service
         ' (S) at the ISS rate of 5,00 %.
         Assert.Equal({"1 0002000UN 00001250 00000100 00000000 00000000002400 T0700N32I", "9 0001000UN 00003000 00000000 00000000 00000000003000 S0500N32I"}, Registros.Where(Function(l) l.StartsWith("D4")).Select(Function(l) Trim(l.Substring(29, 14)) & " " & l.Substring(143, 18) & " " & l.Substring(161, 8) & " " & l.Substring(169, 8) & " " & l.Substring(177, 14) & " " & l.Substring(191)).OrderBy(Function(t) t))
         Assert.Equal({"T0700N32", "S0500N32"}, Registros.Where(Function(l) l.StartsWith("D3")).Select(Function(l) Right(l, 8)))
         Assert.Equal({"PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
+        ' The 2 units sold left the product's stock of 100.
+        Assert.Contains(Registros, Function(l) l.StartsWith("E2") AndAlso l.Contains("PRODUTO PADRAO") AndAlso l.EndsWith("+000098000"))
+        ' Each printer's R01 ends with the developer, the PAF-ECF (no executable digest set here), the period and the ER-PAF-ECF version.
+        Assert.All(Registros.Where(Function(l) l.StartsWith("R01")), Sub(l) Assert.Equal("11222333000181" & "MIVORIO SISTEMAS LTDA".PadRight(40) & "MIVORIO EMPRESARIAL PDV".PadRight(40) & "20.11.0.0".PadRight(42) & Today.ToString("yyyyMMdd") & Today.ToString("yyyyMMdd") & "0206", l.Substring(112)))
     End Sub
 
     ' The day's PAF-ECF file asked for while a register's source can't be read (the products' view
