@@ -64,7 +64,10 @@ R(1, Pririro_FI_SubTotalizaCupomMFD)
  * of what it sold (per rate, discounts, surcharges, cancellations, per payment form), its
  * reduction counter (CRZ), its COO, which each document it issues takes, its receipt counter
  * (CCF), its non-fiscal counter (GNF), whether a management report is open, and its last
- * reduction, yesterday at the start, which Pririro_FI_ReducaoZ records and moves on to now. */
+ * reduction, yesterday at the start, which Pririro_FI_ReducaoZ records and moves on to now.
+ * The grand total and the counters outlast the program, as a printer keeps them: bemafi32.gt in
+ * the working folder (as dllsat.ncfe is kept) holds them, read as the library loads and written
+ * as they change. */
 static void put(char *b, const char *s)
 {
     size_t n, m;
@@ -75,6 +78,7 @@ static void put(char *b, const char *s)
 
 static int crz = 1, coo = 1, ccf, relatorio;
 static time_t ultima_z;
+static void guarda(void);
 
 static const char *quando(time_t t, const char *formato)
 {
@@ -113,7 +117,7 @@ int Pririro_FI_NumeroCupom(char *s) { put(s, numero("%06d", coo)); return 1; }
 /* a non-fiscal document (X reading, withdrawal, supply, non-fiscal receipt) takes the COO and the GNF */
 static int gnf;
 int Pririro_FI_NumeroOperacoesNaoFiscais(char *s) { put(s, numero("%06d", gnf)); return 1; }
-static int documento(void) { coo++; return 1; }
+static int documento(void) { coo++; guarda(); return 1; }
 static int nao_fiscal(void) { gnf++; return documento(); }
 /* The receipt: while open, ST1 bit 1 (2) is set and the fiscal flags are 33 (open, may be
  * cancelled), 0 once it is closed or cancelled. Each step is written, as it was told, to
@@ -143,6 +147,16 @@ static long gt, bruta, fixos[3], descontos, acrescimos, cancelados, cancelados_c
 static char aliquotas[16][5], formas[20][17] = {"Dinheiro"};
 static long por_aliquota[16], por_forma[20], forma_cupom[20];
 static int n_aliquotas, n_formas = 1;
+static void guarda(void)
+{
+    FILE *f = fopen("bemafi32.gt", "w");
+    if (f) { fprintf(f, "%ld %d %d %d %d\n", gt, crz, coo, ccf, gnf); fclose(f); }
+}
+__attribute__((constructor)) static void carrega(void)
+{
+    FILE *f = fopen("bemafi32.gt", "r");
+    if (f) { if (fscanf(f, "%ld %d %d %d %d", &gt, &crz, &coo, &ccf, &gnf) != 5) gt = 0; fclose(f); }
+}
 /* a payment form's place, named in the table when new (cash, form 1, is there from the start) */
 static int forma_indice(const char *forma)
 {
@@ -172,7 +186,7 @@ int Pririro_FI_VendeItem(const char *codigo, const char *descricao, const char *
     long bruto = (long)(centavos(quantidade) / 100.0 * centavos(unitario) + 0.5);
     if (!aberto) return -1;
     total += bruto - centavos(desconto);
-    gt += bruto; bruta += bruto; descontos += centavos(desconto);
+    gt += bruto; bruta += bruto; descontos += centavos(desconto); guarda();
     if (n_itens < 500) {
         item_lugar[n_itens] = onde(aliquota); item_valor[n_itens] = bruto - centavos(desconto);
         *lugar(item_lugar[n_itens]) += item_valor[n_itens]; n_itens++;
@@ -191,7 +205,7 @@ int Pririro_FI_IniciaFechamentoCupom(const char *ad, const char *tipo, const cha
         resto -= parte; item_valor[i] += sinal * parte; *lugar(item_lugar[i]) += sinal * parte;
     }
     total += sinal * v;
-    if (sinal < 0) descontos += v; else { acrescimos += v; gt += v; }
+    if (sinal < 0) descontos += v; else { acrescimos += v; gt += v; guarda(); }
     anota("IniciaFechamentoCupom %s %s", ad, valor);
     return 1;
 }
@@ -217,7 +231,7 @@ int Pririro_FI_CancelaCupom(void)
 {
     int i;
     for (i = 0; i < n_itens; i++) { *lugar(item_lugar[i]) -= item_valor[i]; cancelados += item_valor[i]; }
-    if (n_itens) { cancelados_cupons++; if (!aberto) coo++; }
+    if (n_itens) { cancelados_cupons++; if (!aberto) documento(); }
     n_itens = 0; aberto = 0;
     anota("CancelaCupom");
     return 1;
@@ -227,7 +241,7 @@ int Pririro_FI_Sangria(void) { return nao_fiscal(); }
 int Pririro_FI_Suprimento(void) { return nao_fiscal(); }
 int Pririro_FI_RecebimentoNaoFiscal(void) { return nao_fiscal(); }
 /* a management report opens with its first line unless it was opened before */
-int Pririro_FI_AbreRelatorioGerencialMFD(void) { if (!relatorio) coo++; relatorio = 1; return 1; }
+int Pririro_FI_AbreRelatorioGerencialMFD(void) { if (!relatorio) documento(); relatorio = 1; return 1; }
 int Pririro_FI_RelatorioGerencial(void) { return Pririro_FI_AbreRelatorioGerencialMFD(); }
 int Pririro_FI_FechaRelatorioGerencial(void) { relatorio = 0; return 1; }
 int Pririro_FI_AbreCupomMFD(void) { return Pririro_FI_AbreCupom(); }
@@ -238,7 +252,7 @@ static int dados_reducao(char *s);
 /* The reduction records the day (dados_reducao) and empties its totals. */
 int Pririro_FI_ReducaoZ(char *d, char *h)
 {
-    crz++; coo++; ultima_z = time(NULL);
+    crz++; documento(); ultima_z = time(NULL);
     dados_reducao(NULL);
     bruta = fixos[0] = fixos[1] = fixos[2] = descontos = acrescimos = cancelados = cancelados_cupons = 0;
     memset(por_aliquota, 0, sizeof por_aliquota); memset(por_forma, 0, sizeof por_forma);

@@ -15,7 +15,7 @@ Public NotInheritable Class ImpressoraNoStandIn
     Public Sub New()
         Dim Raiz As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../.."))
         ' A new printer: no fiscal memory of earlier runs, and no receipt 001 kept open.
-        For Each Arquivo In {"memoria.json", "cupomFiscal.bin"}
+        For Each Arquivo In {"memoria.json", "cupomFiscal.bin", "bemafi32.gt"}
             File.Delete(Path.Combine(Pasta, Arquivo))
         Next
         Dim Inicio As Process = Process.Start(New ProcessStartInfo("bash", """" & Path.Combine(Raiz, "stubs/ecf-printer/start.sh") & """ """ & Pasta & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
