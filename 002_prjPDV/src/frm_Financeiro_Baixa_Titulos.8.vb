@@ -179,6 +179,10 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             If dgv_Contas_AReceber.Columns(e.ColumnIndex).Name = "X_BAIXAR" Then
                 ' Mono's check box cell is ticked in edit mode without marking the current cell dirty.
                 If dgv_Contas_AReceber.IsCurrentCellDirty OrElse dgv_Contas_AReceber.IsCurrentCellInEditMode Then
+                    ' Mono's check box cell reads only a Boolean, not the 0 or 1 held here, and ticks a ticked
+                    ' title again: the click turns the title's tick over.
+                    Dim Celula = CType(dgv_Contas_AReceber.CurrentRow.Cells("X_BAIXAR"), DataGridViewCheckBoxCell)
+                    If Not IsDBNull(Celula.Value) AndAlso CBool(Celula.EditingCellFormattedValue) = (CDbl(Celula.Value) <> 0) Then Celula.EditingCellFormattedValue = (CDbl(Celula.Value) = 0)
                     ' Commits the pending checkbox edit so the cell Value below already holds the
                     ' new ticked or unticked state.
                     dgv_Contas_AReceber.EndEdit()
