@@ -137,11 +137,11 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
     ''' <summary>
     ''' One receivable title for the ticked ones of a customer: its balance is theirs, its wallet, payment
     ''' form and agreement are the financial settings' BOLETO_AGRUPADO ones, its installments follow that
-    ''' payment form's plan, and the grouped titles leave the list (X_BOLETO_AGRUPADO).
+    ''' payment form's plan, and the grouped installments leave the lists (CD_LANCAMENTO_AGRUPADO: X_BOLETO_AGRUPADO in the views).
     ''' </summary>
     Private Sub btn_GeraCR_Agrupado_Click(sender As Object, e As EventArgs) Handles btn_GeraCR_Agrupado.Click
         Try
-            Dim Titulos As New List(Of Long), Cd_Cliente As Object = Nothing, Vl_Titulo As Double = 0
+            Dim Titulos As New List(Of Long), Parcelas As New List(Of Integer), Cd_Cliente As Object = Nothing, Vl_Titulo As Double = 0
             For Each Linha As DataGridViewRow In dgv_Contas_AReceber.Rows
                 If Not IsDBNull(Linha.Cells("X_BAIXAR").Value) AndAlso Linha.Cells("X_BAIXAR").Value = 1 Then
                     If Cd_Cliente IsNot Nothing AndAlso Cd_Cliente <> Linha.Cells("CD_CLIENTE").Value Then
@@ -150,6 +150,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                     Cd_Cliente = Linha.Cells("CD_CLIENTE").Value
                     If Not Titulos.Contains(Linha.Cells("CD_LANCAMENTO").Value) Then Titulos.Add(Linha.Cells("CD_LANCAMENTO").Value)
                     Vl_Titulo += CDbl(Linha.Cells("VL_SALDO").Value)
+                    Parcelas.Add(Linha.Cells("CD_ID").Value)
                 End If
             Next
             If Titulos.Count = 0 Then
@@ -197,9 +198,10 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             Gerar_Parcelas_CR(Cd_Lancamento, Vl_Titulo)
             txt_FrPagto.Text = Filtro_FrPagto
 
-            For Each Titulo As Long In Titulos
-                Dim Cmd As New Command With {.ActiveConnection = CnBanco, .CommandText = "UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET X_BOLETO_AGRUPADO = 1 WHERE CD_LANCAMENTO = ?"}
-                Cmd.Parameters.Append(Cmd.CreateParameter("", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, , Titulo))
+            For Each Parcela As Integer In Parcelas
+                Dim Cmd As New Command With {.ActiveConnection = CnBanco, .CommandText = "UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS SET CD_LANCAMENTO_AGRUPADO = ? WHERE CD_ID = ?"}
+                Cmd.Parameters.Append(Cmd.CreateParameter("", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, , Cd_Lancamento))
+                Cmd.Parameters.Append(Cmd.CreateParameter("", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, , Parcela))
                 Cmd.Execute()
             Next
 

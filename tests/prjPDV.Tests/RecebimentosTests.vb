@@ -112,8 +112,10 @@ Public Class RecebimentosTests
             Listar(Logon)
             Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
             Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
-            For Each Titulo In {7, 8}
+            ' 7 and 8 ticked, 7 unticked and ticked again.
+            For Each Titulo In {7, 8, 7, 7}
                 Clicar(Grade, Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value) = Titulo).Index)
+                Programa.Anotar("Clicado: " & ClientesTests.Texto(Titulos, "lbl_VlSaldo_Total_Selecionado"))
             Next
             Programa.Anotar("Selecionado: " & ClientesTests.Texto(Titulos, "lbl_VlSaldo_Total_Selecionado"))
             CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixa_Coletiva").PerformClick()
@@ -136,24 +138,27 @@ Public Class RecebimentosTests
         End Try
     End Sub
 
-    ' The two clicks select both titles' balances (60,00), which are settled together; the search
+    ' The clicks select both titles' balances (60,00), each tick and untick counted once, which are settled together; the search
     ' that follows lists the seed's titles left.
     <Fact>
     Public Sub Recebimentos_DoisTitulosMarcadosComOMouseBaixadosJuntos()
         Dim Textos = Programa.Executar(AddressOf BaixarJuntos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t = "Nenhum Título a Baixar.")
+        Assert.Equal({"Clicado: 40,00", "Clicado: 60,00", "Clicado: 20,00", "Clicado: 60,00"}, Textos.Where(Function(t) t.StartsWith("Clicado: ")))
         Assert.Contains("Selecionado: 60,00", Textos)
         Assert.Contains("Titulos Selecionados Baixados com Sucesso.", Textos)
         Assert.Equal({"Baixado: CD_LANCAMENTO 7,00, VL_SALDO 0,00, VL_PAGAMENTO 40,00", "Baixado: CD_LANCAMENTO 8,00, VL_SALDO 0,00, VL_PAGAMENTO 20,00"}, Textos.Where(Function(t) t.StartsWith("Baixado: ")))
         Assert.Contains("Depois: 1 2 3", Textos)
     End Sub
 
-    ' The seed's second and third titles ticked and grouped into one; the list searched again.
+    ' The seed's second and third titles ticked and grouped into one, the third's second installment
+    ' (70,00, added here) not; the list searched again.
     Private Shared Sub Agrupar(Logon As Form)
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, CD_CARTEIRA, DT_VENCIMENTO, NR_DOCUMENTO, VL_PARCELA, VL_TITULO) VALUES (3, 2, 1, '2027-01-10', '103', 70, 70)")
         Listar(Logon)
         Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
         Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
-        For Each Linha In Grade.Rows.Cast(Of DataGridViewRow).Where(Function(l) {2, 3}.Contains(CInt(l.Cells("CD_LANCAMENTO").Value)))
+        For Each Linha In Grade.Rows.Cast(Of DataGridViewRow).Where(Function(l) {2, 3}.Contains(CInt(l.Cells("CD_LANCAMENTO").Value)) AndAlso CInt(l.Cells("NR_PARCELA").Value) = 1)
             Linha.Cells("X_BAIXAR").Value = 1
         Next
         ' The titles there are before, earlier tests' included: the grouped one is the title not among them.
@@ -166,24 +171,27 @@ Public Class RecebimentosTests
             If Novo Then Programa.Anotar(String.Format("Vence em {0} dias", (CDate(Linha.Cells("DT_VENCIMENTO").Value) - Date.Today).Days))
         Next
         Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
-        Linhas.Open("SELECT CD_CLIENTE, CD_FORMA_PAGAMENTO, VL_TITULO, DS_REFERENTE, (SELECT count(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE X_BOLETO_AGRUPADO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = " & Agrupado, VendaTests.Banco())
+        Linhas.Open("SELECT CD_CLIENTE, CD_FORMA_PAGAMENTO, VL_TITULO, DS_REFERENTE, (SELECT count(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO_AGRUPADO = " & Agrupado & ") FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = " & Agrupado, VendaTests.Banco())
         Programa.Anotar(String.Format("Agrupado: cliente {0}, forma {1}, {2:0.00}, {3}; agrupados {4}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value, Linhas.Fields(3).Value, Linhas.Fields(4).Value))
         Linhas.Close()
         ' The seed's titles back as they were, for the other tests.
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = " & Agrupado)
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = " & Agrupado)
-        VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET X_BOLETO_AGRUPADO = false WHERE CD_LANCAMENTO IN (2, 3)")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS SET CD_LANCAMENTO_AGRUPADO = NULL WHERE CD_LANCAMENTO IN (2, 3)")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = 3 AND NR_PARCELA = 2")
     End Sub
 
     ' btn_GeraCR_Agrupado: one title of 80,00 for the customer in the grouped payment form, one
-    ' installment at 30 days; the two grouped titles leave the list.
+    ' installment at 30 days; the two grouped installments leave the list, the one not grouped stays.
     <Fact>
     Public Sub Recebimentos_AgrupaDoisTitulosEmUm()
         Dim Textos = Programa.Executar(AddressOf Agrupar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains(Textos, Function(t) t Like "Lançamento Agrupado Nr. *# Gerado no Contas a Receber!")
-        Assert.Equal({"Depois: 1/1 100,00", "Depois: novo/1 80,00", "Vence em 30 dias"}, Textos.Where(Function(t) t.StartsWith("Depois: ") OrElse t.StartsWith("Vence em ")))
-        Assert.Contains("Agrupado: cliente 6, forma 4, 80,00, TÍTULOS AGRUPADOS: 2, 3; agrupados 2", Textos)
+        Assert.Equal({"Depois: 1/1 100,00", "Depois: 3/2 70,00", "Depois: novo/1 80,00"}, Textos.Where(Function(t) t.StartsWith("Depois: ")).OrderBy(Function(t) t, StringComparer.Ordinal))
+        Assert.Contains("Vence em 30 dias", Textos)
+        ' The titles in the list's order, which is not sorted.
+        Assert.Contains(Textos, Function(t) t = "Agrupado: cliente 6, forma 4, 80,00, TÍTULOS AGRUPADOS: 2, 3; agrupados 2" OrElse t = "Agrupado: cliente 6, forma 4, 80,00, TÍTULOS AGRUPADOS: 3, 2; agrupados 2")
     End Sub
 
     ' The window's search (with ADMIN's right to search receivables) lists the three open titles
