@@ -36,9 +36,9 @@ Partial Public Module Funcoes
                         End If
 
                         '--------------------------------------------------------------------------------------
-                        'Caso tenha objeto GroupBox dentro de Panel->Percorre todos os objetos contidos no GroupBox
+                        'Caso tenha objeto GroupBox ou Panel dentro de Panel->Percorre todos os objetos contidos nele
                         '--------------------------------------------------------------------------------------
-                        If TypeName(omPanel) = "GroupBox" Then
+                        If TypeName(omPanel) = "GroupBox" OrElse TypeName(omPanel) = "Panel" Then
                             For Each omGroup In omPanel.Controls
                                 '--------------------------------------------------
                                 'Se o Objeto  dentro do group for caixa de Texto

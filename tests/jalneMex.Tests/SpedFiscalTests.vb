@@ -59,6 +59,22 @@ Public Class SpedFiscalTests
         Assert.Equal("|9990|" & registros.Where(Function(r) r.StartsWith("9")).Count() & "|", linhas(linhas.Length - 2))
     End Sub
 
+    ' With the company cleared the export stops on its message for the fields not yet valid.
+    <Fact>
+    Public Sub Exportacao_SemEmpresa_MostraAMensagemDosCampos()
+        Dim sessao = ConexaoTests.Sessao("frm_Exportar_SPED_Fiscal", "01/01/2024 a 31/01/2024")
+        Dim mensagens As New FechaMensagens
+        Using mensagens
+            sessao.Conectar()
+            Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = ""
+            Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+            tela.Close()
+            sessao.frm_Pai_Principal.Close()
+        End Using
+        Assert.Equal("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", mensagens.Textos(0))
+    End Sub
+
     ' Block 9 counts each record type of the file, its own included, and the file's lines.
     Friend Shared Sub Bloco9_Conta(linhas As String())
         Dim registros = linhas.Select(Function(linha) linha.Split("|"c)(1)).ToList()
