@@ -129,4 +129,74 @@ Public Class NFCeSATTests
         End Try
     End Sub
 
+    ' Two NFC-e of the till's folder (nfeProc with SEFAZ's authorisation), imported from the screen
+    ' as the host opens it with its NFC-e option, then, in a second run of the same screen, the
+    ' cancellation event of the second: the sales keep their protocol and digest, the cancelled one
+    ' turns to status 4 with its reason.
+    <Fact>
+    Public Sub Importar_DuasNFCeECancelamento_GravaCuponsECancelaOSegundo()
+        Const Chave As String = "3526111122233300018165002000"
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_NFCeSAT", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        IO.Directory.CreateDirectory(Path.Combine("C:", "nMivorioEmp"))
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_nfce")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Directory.CreateDirectory(pasta)
+        Const Nfe As String = "xmlns=""http://www.portalfiscal.inf.br/nfe"""
+        For Each nota In {"1", "2"}
+            File.WriteAllText(Path.Combine(pasta, "nfce" & nota & ".xml"),
+                "<nfeProc " & Nfe & " versao=""4.00""><NFe><infNFe Id=""NFe" & Chave & "7390" & nota & "1"" versao=""4.00"">" &
+                "<ide><cUF>35</cUF><cNF>1</cNF><natOp>VENDA</natOp><mod>65</mod><serie>1</serie><nNF>7390" & nota & "</nNF><dhEmi>2026-11-13T10:1" & nota & ":00-03:00</dhEmi><tpAmb>2</tpAmb></ide>" &
+                "<emit><CNPJ>11222333000181</CNPJ><xNome>EMPRESA PADRAO LTDA</xNome><IE>ISENTO</IE></emit>" &
+                "<det nItem=""1""><prod><cProd>2</cProd><cEAN>7891234567901</cEAN><xProd>REFRIGERANTE LATA</xProd><NCM>22021000</NCM><CFOP>5102</CFOP><uCom>UN</uCom><qCom>2.0000</qCom><vUnCom>5.00</vUnCom><vProd>10.00</vProd><indTot>1</indTot></prod>" &
+                "<imposto><ICMS><ICMS00><orig>0</orig><CST>00</CST><vBC>10.00</vBC><pICMS>18.00</pICMS><vICMS>1.80</vICMS></ICMS00></ICMS><PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>" &
+                "<total><ICMSTot><vBC>10.00</vBC><vICMS>1.80</vICMS><vBCST>0.00</vBCST><vST>0.00</vST><vProd>10.00</vProd><vDesc>0.00</vDesc><vNF>10.00</vNF></ICMSTot></total>" &
+                "<transp><modFrete>9</modFrete></transp><pag><detPag><tPag>01</tPag><vPag>10.00</vPag></detPag></pag></infNFe></NFe>" &
+                "<protNFe versao=""4.00""><infProt><tpAmb>2</tpAmb><verAplic>SP_NFE_PL009_V4</verAplic><chNFe>" & Chave & "7390" & nota & "1</chNFe><dhRecbto>2026-11-13T10:20:00-03:00</dhRecbto>" &
+                "<nProt>13526000073900" & nota & "</nProt><digVal>RElHRVNU" & nota & "</digVal><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></nfeProc>")
+        Next
+        Dim lidos As New List(Of String)
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Campo(Of ComboBox)(tela, "cmb_CadastraProduto").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_GeraFinanceiro").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmbTipoPagamento").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_TipoArquivoImportar").SelectedIndex = 0
+                For Each caixa In {"txt_Natureza", "txt_Natureza_ST", "txt_Impressora"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("Importação dos arquivos concluído!", mensagens.Textos.Last())
+                For Each arquivo In Directory.GetFiles(pasta, "*.xml")
+                    File.Delete(arquivo)
+                Next
+                File.WriteAllText(Path.Combine(pasta, Chave & "73902" & "1_Canc.xml"),
+                    "<procEventoNFe " & Nfe & " versao=""1.00""><evento versao=""1.00""><infEvento Id=""ID110111" & Chave & "7390211""><cOrgao>35</cOrgao><tpAmb>2</tpAmb><CNPJ>11222333000181</CNPJ>" &
+                    "<chNFe>" & Chave & "73902" & "1</chNFe><dhEvento>2026-11-13T11:00:00-03:00</dhEvento><tpEvento>110111</tpEvento><nSeqEvento>1</nSeqEvento><verEvento>1.00</verEvento>" &
+                    "<detEvento versao=""1.00""><descEvento>Cancelamento</descEvento><nProt>1352600007390002</nProt><xJust>CLIENTE DESISTIU DA COMPRA</xJust></detEvento></infEvento></evento></procEventoNFe>")
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("Importação dos arquivos concluído!", mensagens.Textos.Last())
+                Assert.Equal(4, mensagens.Fechadas)
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim cupons As New ADODB.Recordset
+            cupons.Open("SELECT NR_CUPOM_FISCAL, CD_STATUS, VL_TOTAL_CUPOM, NR_PROTOCOLO_NFE, DS_DIGEST_VALUE_NFE, DS_MOTIVO_CANCELAMENTO, (SELECT SUM(I.NR_QUANTIDADE) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) " &
+                        "FROM DBO.TBL_PDV P WHERE NR_CHAVE_NFE LIKE '" & Chave & "%' ORDER BY NR_CUPOM_FISCAL", Variaveis.CnBanco)
+            Do Until cupons.EOF
+                lidos.Add(String.Join(" ", Enumerable.Range(0, 7).Select(Function(i) CStr(cupons.Fields(i).Value & ""))))
+                cupons.MoveNext()
+            Loop
+        Finally
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", Chave & "%")
+            Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", Chave & "%")
+            Executar("DELETE FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?", Chave & "%")
+        End Try
+        Assert.Equal({"73901 2 10,0000 135260000739001 RElHRVNU1  2,0000", "73902 4 10,0000 135260000739002 RElHRVNU2 CLIENTE DESISTIU DA COMPRA 2,0000"}, lidos)
+    End Sub
+
 End Class
