@@ -67,12 +67,10 @@ Partial Public Class frm_Exportar_Nota_Paulista
             Loading_Inicia()
 
 
-            ' A non-empty filter is used as given. Only an empty one is built from the screen
-            ' fields.
-            If Trim(Filtro) = "" Then
+            ' The filter is built from the screen fields; a non-empty one given narrows it.
 
                 ' Only invoices with a positive total and status 2 or 4 are listed.
-                Filtro = "(VL_TOTAL > 0) AND (CD_STATUS = 2 OR CD_STATUS = 4)"
+                Filtro = "(VL_TOTAL > 0) AND (CD_STATUS = 2 OR CD_STATUS = 4)" & IIf(Trim(Filtro) <> "", " AND " & Filtro, "")
 
                 ' The date range applies only when both dates parse. If either one fails, no
                 ' period filter is added.
@@ -106,7 +104,6 @@ Partial Public Class frm_Exportar_Nota_Paulista
                     End If
                 End If
 
-            End If
 
             Dim Select_SQL = New ADODB.Recordset
 
@@ -328,8 +325,16 @@ Partial Public Class frm_Exportar_Nota_Paulista
             Dim cb = New OleDbCommandBuilder(Dt_Adapter)
             Dim rowscol = Ds_Nota.Tables(0).GetChanges
 
+            ' The ticked notes, each by its number, within the screen's search.
+            For Each Linha As DataGridViewRow In dgv_Nota.Rows
+                If CBool(Linha.Cells("X_TRANSMITIR").Value) Then XFiltro &= IIf(XFiltro <> "", ", ", "") & Linha.Cells("NR_DOCUMENTO").Value
+            Next
+
             If Trim(XFiltro) <> "" Then
-                XFiltro = "(" & XFiltro & ")"
+                XFiltro = "(NR_DOCUMENTO IN (" & XFiltro & "))"
+            Else
+                MsgBox("Atenção! Nenhuma Nota-Fiscal foi Pesquisada/Selecionada!", vbInformation, My.Application.Info.Title)
+                Exit Sub
             End If
 
             Carrega_Grid_Notas(XFiltro)

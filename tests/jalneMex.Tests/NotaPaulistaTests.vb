@@ -21,9 +21,10 @@ Public Class NotaPaulistaTests
     End Sub
 
     ' A sale note with a service and two other notes of March 2019 to one customer: the grid lists
-    ' the three, newest first, and the file holds the header, each note's 20 to 60 records with its
-    ' values (the sale note's with the issuer's municipal registration), and the counts; a month
-    ' with no notes lists none, and Executar then says so.
+    ' the three, newest first; with none ticked Executar refuses, with all but the newest ticked the
+    ' file holds the header, each ticked note's 20 to 60 records with its values (the sale note's
+    ' with the issuer's municipal registration), and the counts; a month with no notes lists none,
+    ' and Executar then says so.
     <Fact>
     Public Sub Exportacao_NotaDeVendaEDuasOutrasNotas_GravaRegistrosComValores()
         Dim sessao = ConexaoTests.Sessao("frm_Exportar_Nota_Paulista", "01/03/2019 a 31/03/2019")
@@ -62,7 +63,7 @@ Public Class NotaPaulistaTests
                                        Next
                                    End Sub
         respostas.Start()
-        Dim listadas, vazia As List(Of String)
+        Dim listadas, nenhuma, vazia As List(Of String)
         Try
             sessao.Conectar()
             Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
@@ -74,6 +75,10 @@ Public Class NotaPaulistaTests
             Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
             menu.Items("btn_Pesquisar").PerformClick()
             listadas = grade.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("DS_ORIGEM").Value & " " & r.Cells("NR_DOCUMENTO").Value & " " & r.Cells("DS_CLIENTE").Value)).ToList()
+            menu.Items("btn_Executar").PerformClick()
+            nenhuma = mensagens.ToList()
+            menu.Items("btn_Todos").PerformClick()
+            grade.Rows(0).Cells("X_TRANSMITIR").Value = False
             menu.Items("btn_Executar").PerformClick()
 
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/01/2018"
@@ -92,11 +97,6 @@ Public Class NotaPaulistaTests
         Assert.Equal({"NFO 802 CLIENTE PAULISTA LTDA", "NFV 803 CLIENTE PAULISTA LTDA", "NFO 801 CLIENTE PAULISTA LTDA"}, listadas)
         Dim destinatario = "|||33444555000166|CLIENTE PAULISTA LTDA|RUA AUGUSTA|500||CONSOLACAO|SAO PAULO|SP|01305000|BRASIL|1132221111|123456789110"
         Assert.Equal({"10|1,00|11222333000181|01/03/2019|31/03/2019",
-                      "20|I||VENDA DE MERCADORIA|1|802|20/03/2019 15:30:00||1|5102" & destinatario,
-                      "30|1|PARAFUSO|21069090|UN|1,0000|90,5000|90,50|000|18,00|0|0",
-                      "40|90,50|16,29|0|0|90,5000|0|0|0|0|0|90,50||||",
-                      "50|9|||||||||||||||",
-                      "60||||",
                       "20|I||VENDA DE MERCADORIA|1|803|15/03/2019 14:00:00|15/03/2019 16:45:00|1|5102||1234567" & Mid(destinatario, 3),
                       "30|20|PARAFUSO SEXTAVADO|73181500|UN|10,0000|2,5000|25,00|000|18,00|0,0000|0,0000",
                       "40|25,00|4,50|0,0000|0,0000|25,0000|0,0000|0,0000|0,0000|0,0000|0,0000|55,00||||",
@@ -107,7 +107,8 @@ Public Class NotaPaulistaTests
                       "40|200,00|36,00|0|0|200,0000|0|0|0|0|0|200,00||||",
                       "50|9|||||||||||||10,0000|11,0000",
                       "60|Nro: 1 Venc.: 10/04/2019 Valor: 100,0000Nro: 2 Venc.: 10/05/2019 Valor: 100,0000 ||ENTREGA NA PORTARIA",
-                      "90|00003|00003|00003|00003|00003"}, File.ReadAllLines(Directory.GetFiles(pasta).Single()))
+                      "90|00002|00002|00002|00002|00002"}, File.ReadAllLines(Directory.GetFiles(pasta).Single()))
+        Assert.Equal({"Atenção! Nenhuma Nota-Fiscal foi Pesquisada/Selecionada!"}, nenhuma)
         Assert.Equal("Atenção! Nenhuma Nota-Fiscal foi Pesquisada/Selecionada!", mensagens.Skip(vazia.Count).Single())
     End Sub
 
