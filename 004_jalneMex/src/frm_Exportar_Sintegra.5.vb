@@ -103,6 +103,9 @@ Partial Public Class frm_Exportar_Sintegra
         consulta.AppendLine("SUM(TBL_PDV_ITENS.VL_TOTAL) AS VALORUNITARIO, SUM(TBL_PDV_ITENS.VL_BASE_ICMS) AS BASECALCULO, TBL_PDV_ITENS.AL_ICMS AS ALIQUOTAPRODUTO")
         consulta.AppendLine("FROM TBL_PDV")
         consulta.AppendLine("INNER JOIN TBL_PDV_ITENS ON TBL_PDV_ITENS.CD_PDV = TBL_PDV.CD_PDV")
+        ' The coupons of the tills with an NFC-e series, as record 61 takes them.
+        consulta.AppendLine("INNER JOIN TBL_PDV_IMPRESSORAS ON TBL_PDV_IMPRESSORAS.CD_IMPRESSORA = TBL_PDV.CD_IMPRESSORA")
+        consulta.AppendLine("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS ON TBL_EMPRESAS_FILIAIS_SERIE_NOTAS.CD_SERIE = TBL_PDV_IMPRESSORAS.CD_SERIE_NFCE")
         consulta.AppendLine(String.Format("WHERE TBL_PDV.CD_STATUS = 2 AND TBL_PDV.CD_EMPRESA = {0} AND TBL_PDV.CD_FILIAL = {1} AND DT_CUPOM_FISCAL >= '{2}' AND DT_CUPOM_FISCAL <= '{3}'", CodigoNumerico(txt_Empresa.Text), CodigoNumerico(txt_Filial.Text), FormartarDataUniversalHora(txt_DtInicial.Text), FormartarDataUniversalHora(txt_DtFinal.Text).Replace("T00:00:00", "T23:59:59")))
         ' Gives one row per month, product and ICMS rate within the date range.
         consulta.AppendLine("GROUP BY YEAR(TBL_PDV.DT_CUPOM_FISCAL), MONTH(TBL_PDV.DT_CUPOM_FISCAL), TBL_PDV_ITENS.CD_MATERIAL, TBL_PDV_ITENS.AL_ICMS")

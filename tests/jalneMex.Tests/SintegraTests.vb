@@ -62,22 +62,23 @@ Public Class SintegraTests
     ' a record 50 with the client's UF, the series' number and model, CFOP and rate taken from the
     ' note, its item and the client's city, a 51 with its IPI and a 53 with its ST base and tax; with
     ' record 54 on, each note's item gives a 54 with its product, its nature's situation (0500),
-    ' quantity and values, and each product sold gives a 75 with its NCM, unit, rates and price.
+    ' quantity and values, and each product sold gives a 75 with its NCM, unit, rates and price; a
+    ' third note, not yet invoiced (status 1), gives none of these.
     <Fact>
     Public Sub Exportacao_NotasDeVenda_GravaRegistros50_51_53_54_75()
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_50")
         Using New FechaMensagens
             Dim tela = AbrirTela(pasta)
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 1, X_REGISTRO_51 = 1, X_REGISTRO_53 = 1, X_REGISTRO_54 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
-            Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL IN (?, ?)", 9001, 9002)
+            Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL IN (?, ?, ?)", 9001, 9002, 9003)
             Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_NCM, AL_IPI, AL_ICMS_DENTRO_UF, NR_PERCENTUAL_RED_ICMS, VL_VENDA) VALUES " &
-                     "(?, 'CAFE 90', 1, '09012100', 0, 18, 0, 12.5), (?, 'ACUCAR 90', 1, '17019900', 5, 18, 10, 4)", 9001, 9002)
+                     "(?, 'CAFE 90', 1, '09012100', 0, 18, 0, 12.5), (?, 'ACUCAR 90', 1, '17019900', 5, 18, 10, 4), (?, 'SAL 90', 1, '25010020', 0, 18, 0, 2)", 9001, 9002, 9003)
             Executar("UPDATE DBO.TBL_EMPRESAS SET CD_MODELO = ? WHERE CD_EMPRESA = ?", 55, 1)
-            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
-            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
-            For Each nota In {9001, 9002}
+            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?, ?)", 9001, 9002, 9003)
+            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?, ?)", 9001, 9002, 9003)
+            For Each nota In {9001, 9002, 9003}
                 Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, CD_SERIE_NF, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, " &
-                         "VL_IPI, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, CD_STATUS) VALUES (?, 1, 1, 4, '2025-10-10', ?, 1, 100, 100, 18, ?, ?, ?, 2)", nota, nota - 8900, nota - 9000, (nota - 9000) * 40, (nota - 9000) * 7.2)
+                         "VL_IPI, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, CD_STATUS) VALUES (?, 1, 1, 4, '2025-10-10', ?, 1, 100, 100, 18, ?, ?, ?, ?)", nota, nota - 8900, nota - 9000, (nota - 9000) * 40, (nota - 9000) * 7.2, If(nota = 9003, 1, 2))
                 Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_DESCONTO_ITEM, " &
                          "VL_BASE_ICMS, VL_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 1, ?, ?, 1, '5.102', 18, 100, 0, 100, 18, 0, 0, 0)", nota, nota, nota - 8998)
             Next
@@ -88,8 +89,8 @@ Public Class SintegraTests
             tela.Dispose()
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 0, X_REGISTRO_51 = 0, X_REGISTRO_53 = 0, X_REGISTRO_54 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
             ' The October sales would reach the other exports of that month.
-            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
-            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9001, 9002)
+            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?, ?)", 9001, 9002, 9003)
+            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?, ?)", 9001, 9002, 9003)
         End Using
 
         Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("50")).ToList()
@@ -111,9 +112,10 @@ Public Class SintegraTests
                       "7520251001202510310000000000900217019900" & "ACUCAR 90".PadRight(53) & "UN    005001800010000000000000400"}, itens)
     End Sub
 
-    ' A Z reduction of 05/11/2025 on till 1 (serial EMULADOR, till number 1) and its two coupons: 60M
+    ' A Z reduction of 05/11/2025 on the fiscal-printer till 2 (till number 1) and its two coupons: 60M
     ' with its counters and totals, 60A with the 18 % total and the ST total, 60D each product's day,
-    ' 60I each coupon item and 60R each product's month, all of the layout's 126 characters.
+    ' 60I each coupon item and 60R each product's month, all of the layout's 126 characters; the
+    ' NFC-e till 1's coupon of that day is no 60.
     <Fact>
     Public Sub Exportacao_CuponsEReducaoZ_GravaRegistros60()
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_60")
@@ -121,19 +123,19 @@ Public Class SintegraTests
             Dim tela = AbrirTela(pasta)
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_60 = 1, X_REGISTRO_60D = 1, X_REGISTRO_60I = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
             Dim apagar = Sub()
-                Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9101, 9102)
-                Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9101, 9102)
+                Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?, ?)", 9101, 9102, 9103)
+                Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?, ?)", 9101, 9102, 9103)
                 Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS WHERE CD_LANCAMENTO = ?", 9101)
                 Executar("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_LANCAMENTO = ?", 9101)
             End Sub
             apagar()
             Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z (CD_LANCAMENTO, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DT_MOVIMENTO, NR_SERIE, NR_DOCUMENTO_INICIAL, NR_DOCUMENTO_FINAL, NR_CONTADOR_REDUCAO_Z, NR_CONTADOR_REINICIO, " &
                      "VL_TOTAL_BRUTO, VL_TOTAL_GERAL, VL_ICMS_SUBSTITUICAO_TRIBUTARIA, VL_ICMS_ISENTO, VL_ICMS_NAO_INCIDENCIA, VL_ICMS_CANCELADO, VL_ISSQN_CANCELADO, VL_ICMS_DESCONTO, VL_ISSQN_DESCONTO) " &
-                     "VALUES (?, 1, 1, 1, '2025-11-05', 'EMULADOR', 10, 11, 25, 1, 42.5, 5042.5, 5, 0, 0, 0, 0, 0, 0)", 9101)
+                     "VALUES (?, 2, 1, 1, '2025-11-05', 'BE030123456789012345', 10, 11, 25, 1, 42.5, 5042.5, 5, 0, 0, 0, 0, 0, 0)", 9101)
             Executar("INSERT INTO DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS (CD_LANCAMENTO, CD_ITEM, NR_ALIQUOTA, VL_BASE_ICMS, VL_ICMS) VALUES (?, 1, 18, 37.5, 6.75)", 9101)
-            Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_REDUCAO_Z, CD_EMPRESA, CD_FILIAL, DT_LANCAMENTO, NR_CUPOM_FISCAL) VALUES (?, 1, 9101, 1, 1, '2025-11-05', 10), (?, 1, 9101, 1, 1, '2025-11-05', 11)", 9101, 9102)
+            Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_REDUCAO_Z, CD_EMPRESA, CD_FILIAL, DT_LANCAMENTO, NR_CUPOM_FISCAL) VALUES (?, 2, 9101, 1, 1, '2025-11-05', 10), (?, 2, 9101, 1, 1, '2025-11-05', 11), (?, 1, NULL, 1, 1, '2025-11-05', 12)", 9101, 9102, 9103)
             Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, NR_SITTRIBUTARIA_ECF, AL_ICMS, X_CANCELADO, X_SERVICO) " &
-                     "VALUES (?, 1, 9001, 2, 12.5, 25, 'T', 18, false, false), (?, 1, 9001, 1, 12.5, 12.5, 'T', 18, false, false), (?, 2, 9002, 1, 5, 5, 'F', 0, false, false)", 9101, 9102, 9102)
+                     "VALUES (?, 1, 9001, 2, 12.5, 25, 'T', 18, false, false), (?, 1, 9001, 1, 12.5, 12.5, 'T', 18, false, false), (?, 2, 9002, 1, 5, 5, 'F', 0, false, false), (?, 1, 9001, 1, 12.5, 12.5, 'T', 18, false, false)", 9101, 9102, 9102, 9103)
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/11/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/11/2025"
             tela.Gera_Arquivo_Sintegra()
@@ -144,7 +146,7 @@ Public Class SintegraTests
 
         Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("60")).ToList()
         Assert.All(registros, Sub(linha) Assert.Equal(126, linha.Length))
-        Dim serie = "EMULADOR".PadRight(20)
+        Dim serie = "BE030123456789012345"
         Assert.Equal({"60M20251105" & serie & "0012D000010000011000025001" & "0000000000004250" & "0000000000504250" & Space(37),
                       "60A20251105" & serie & "1800" & "000000003750" & Space(79),
                       "60A20251105" & serie & "F   " & "000000000500" & Space(79),
@@ -202,7 +204,8 @@ Public Class SintegraTests
 
     ' Records 61 and 61R on: two NFC-e coupons of 10/09/2025 on a till whose NFC-e series is model
     ' 65, series 1, give a 61 for each rate of that day (first and last coupon, totals, base, ICMS,
-    ' the F item under other values) and a 61R for each product of the month.
+    ' the F item under other values) and a 61R for each product of the month; the fiscal-printer
+    ' till 2's coupon of that day is no 61.
     <Fact>
     Public Sub Exportacao_CuponsNFCe_GravaRegistros61_61R()
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_61")
@@ -212,16 +215,16 @@ Public Class SintegraTests
             Dim apagar = Sub()
                 Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9061)
                 Executar("DELETE FROM DBO.TBL_PDV_IMPRESSORAS WHERE CD_IMPRESSORA = ?", 9061)
-                Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9611, 9612)
-                Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9611, 9612)
+                Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?, ?)", 9611, 9612, 9613)
+                Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?, ?)", 9611, 9612, 9613)
             End Sub
             apagar()
             Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, DS_ESPECIE_NF, NR_SERIE_DANFE) VALUES (1, 1, ?, 65, 'NFC-E 1', 'NFCE', '1')", 9061)
             Executar("INSERT INTO DBO.TBL_PDV_IMPRESSORAS (CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DS_IMPRESSORA, NR_CAIXA, CD_SERIE_NFCE) VALUES (?, 1, 1, 'CAIXA 61', 61, ?)", 9061, 9061)
             Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_CUPOM_FISCAL, NR_CUPOM_FISCAL) VALUES " &
-                     "(?, ?, 1, 1, 2, '2025-09-10 10:00:00', 501), (?, ?, 1, 1, 2, '2025-09-10 18:30:00', 502)", 9611, 9061, 9612, 9061)
+                     "(?, ?, 1, 1, 2, '2025-09-10 10:00:00', 501), (?, ?, 1, 1, 2, '2025-09-10 18:30:00', 502), (?, 2, 1, 1, 2, '2025-09-10 12:00:00', 503)", 9611, 9061, 9612, 9061, 9613)
             Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, NR_SITTRIBUTARIA_ECF, AL_ICMS) VALUES " &
-                     "(?, 1, 9611, 2, 20, 20, 3.6, 'T', 18), (?, 1, 9611, 1, 10, 10, 1.8, 'T', 18), (?, 2, 9612, 1, 5, 0, 0, 'F', 0)", 9611, 9612, 9612)
+                     "(?, 1, 9611, 2, 20, 20, 3.6, 'T', 18), (?, 1, 9611, 1, 10, 10, 1.8, 'T', 18), (?, 2, 9612, 1, 5, 0, 0, 'F', 0), (?, 1, 9611, 1, 10, 10, 1.8, 'T', 18)", 9611, 9612, 9612, 9613)
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/09/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/09/2025"
             tela.Gera_Arquivo_Sintegra()
