@@ -1061,8 +1061,8 @@ Partial Public Class frm_Importar_SITEF
 
     ''' <summary>
     ''' Deletes, for the company and branch on screen, the receivable titles (with their
-    ''' installments) and the current-account entries that Importar_Arquivo_SITEF wrote with
-    ''' launch dates in the period.
+    ''' installments), the current-account entries and the fees' accounting entries (origin 2) that
+    ''' Importar_Arquivo_SITEF wrote with launch dates in the period.
     ''' </summary>
     Private Sub btn_ExecutarExclusao_Click(sender As Object, e As System.EventArgs) Handles btn_ExecutarExclusao.Click
         Try
@@ -1090,6 +1090,7 @@ Partial Public Class frm_Importar_SITEF
             Dim filtro As String = "(CD_EMPRESA = ?) AND (CD_FILIAL = ?) AND (DT_LANCAMENTO >= ?) AND (DT_LANCAMENTO <= ?) AND (DS_OBS LIKE 'Importacao Dados Via Arquivo SITEF%')"
             For Each sql As String In {"DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE " & filtro & ")",
                                        "DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE " & filtro,
+                                       "DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 2 AND CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE " & filtro & ")",
                                        "DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE " & filtro}
                 Dim cmd As New ADODB.Command
                 cmd.ActiveConnection = CnBanco

@@ -3,7 +3,8 @@ Imports System.Windows.Forms
 Imports jalneMex
 
 ' frm_Importar_SITEF with its default "Gera Taxas no Caixa Diário" (Sim): each card sale's
-' operator fee goes to the cash book as an exit of the fees' account and is posted (origin 2).
+' operator fee goes to the cash book as an exit of the fees' account and is posted (origin 2); the
+' exclusion of the period then removes the titles, the fees' entries and their postings.
 Public Class SitefTaxasTests
 
     <Fact>
@@ -34,8 +35,8 @@ Public Class SitefTaxasTests
                                        Next
                                    End Sub
         respostas.Start()
+        Dim tela As New frm_Importar_SITEF
         Try
-            Dim tela As New frm_Importar_SITEF
             For Each nome In {"txt_Empresa", "txt_Filial", "txt_Carteira", "txt_FormaPagamento", "txt_Carteira_Debito", "txt_Forma_Pagamento_Debito", "txt_Carteira_Diversos", "txt_Forma_Pagamento_Diversos",
                               "txt_Conta_Corrente", "txt_Conta_Corrente_Debito", "txt_Conta_Corrente_Diversos", "txt_Historico_Contabil"}
                 Campo(Of TextBox)(tela, nome).Text = "1"
@@ -58,9 +59,25 @@ Public Class SitefTaxasTests
             gravados.MoveNext()
         Loop
         Dim titulos = CInt(Variaveis.CnBanco.Execute("SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (986001, 986002)").Fields(0).Value)
+
+        ' Excluding the period (Excluir Dados, Executar) leaves none of the import's rows.
+        Dim caixa = Variaveis.CnBanco.Execute("SELECT MIN(CD_LANCAMENTO), MAX(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (98601, 98602)")
+        Dim lancamentos = caixa.Fields(0).Value & " AND " & caixa.Fields(1).Value
+        respostas.Start()
+        Try
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2025"
+            tela.GetType().GetMethod("btn_ExecutarExclusao_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
+        Finally
+            respostas.Stop()
+        End Try
+        Dim restantes = CInt(Variaveis.CnBanco.Execute("SELECT (SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (986001, 986002)) + " &
+                                                        "(SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (98601, 98602)) + " &
+                                                        "(SELECT COUNT(*) FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 2 AND CD_LANCAMENTO BETWEEN " & lancamentos & ")").Fields(0).Value)
         apagar()
 
         Assert.Equal(2, titulos)
+        Assert.Equal(0, restantes)
         ' The fee's account (3) is debited, the cash account's ledger account (1) credited.
         Assert.Equal({"98601|2,0000|3|1|2,0000", "98602|1,0000|3|1|1,0000"}, taxas)
     End Sub
