@@ -178,10 +178,11 @@ CREATE FUNCTION procedure_ordem_servico_servicos_paf_ecf(p_ordem integer, p_item
     LEFT JOIN TBL_PDV_IMPRESSORAS p ON p.CD_IMPRESSORA = p_impressora
   WHERE s.CD_ORDEM = p_ordem AND s.CD_ITEM = p_item $$;
 
--- A product taxed at 18 % ICMS (T), for the fiscal printer's rate totalizers (issue 28).
+-- A product taxed at 18 % ICMS (T), for the fiscal printer's rate totalizers (issue 28), in the
+-- seed's subgroup 1 (db/venda.sql) as every product is.
 INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_GENERO, NR_SITTRIBUTARIA_ECF,
-                           AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO)
-VALUES (28, 'CHOCOLATE BARRA', 'CHOCOLATE BARRA', '7891234567925', 1, '18063210', '00', '18', 'T', 18, 4.50, 100, 1, 1, 0);
+                           AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO, CD_SUBGRUPO)
+VALUES (28, 'CHOCOLATE BARRA', 'CHOCOLATE BARRA', '7891234567925', 1, '18063210', '00', '18', 'T', 18, 4.50, 100, 1, 1, 0, 1);
 
 -- The Z reductions as PAF-ECF's R02 reads them (GeracaoRegistrosPaf).
 CREATE VIEW SEL_PDV_REDUCAO_Z AS SELECT z.* FROM TBL_PDV_REDUCAO_Z z;
