@@ -141,6 +141,7 @@ Partial Public Class frm_Exportar_Contabilidade
                                     CPFCNPJ_FORNECEDOR = Replace(CPFCNPJ_FORNECEDOR, "-", "")
                                     CPFCNPJ_FORNECEDOR = Replace(CPFCNPJ_FORNECEDOR, "/", "")
 
+                                    st_VL_TELEFONE = String.Empty
                                     If IsDBNull(.Fields("NR_TELEFONE").Value) = False Then
                                         ' Dashes are removed and the result is cut to 8
                                         ' characters. "3333-4444" becomes "33334444", and
