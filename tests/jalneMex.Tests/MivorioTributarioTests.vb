@@ -143,6 +143,7 @@ Public Class MivorioTributarioTests
     ' incoming other note (TBL_NOTAS_EMITIDAS, NF-e type 0), through frm_Integracao_Mivorio_Tributario's
     ' "Entradas - Compras" and "Entradas - Outras": each header goes to LCTOFISENT under its supplier
     ' (PESSOA) and its items, summed per CFOP and rate, to LCTOFISENTCFOP; each document keeps the key.
+    ' The purchase's nature's standard message goes to SPEDFIS0460, and nothing is logged.
     <Fact>
     Public Sub ExportarEntradasComprasEOutras_GravaCabecalhoECfop()
         Dim banco = Conectar()
@@ -152,6 +153,11 @@ Public Class MivorioTributarioTests
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         Executar("DELETE FROM DBO.TBL_CME WHERE CD_CME = ?", 9901)
         Executar("INSERT INTO DBO.TBL_CME (CD_CME, CD_CFOP_CONTRIBUINTE) VALUES (9901, 1102)")
+        Tributario(banco, "DELETE FROM SPEDFIS0460 WHERE CODIGOOBS = '9901'")
+        Executar("DELETE FROM DBO.TBL_MENSAGENS WHERE CD_MENSAGEM = ?", 9901)
+        Executar("DELETE FROM DBO.TBL_CME_MENSAGEM_PADRAO WHERE CD_CME = ?", 9901)
+        Executar("INSERT INTO DBO.TBL_MENSAGENS (CD_MENSAGEM, DS_MENSAGEM) VALUES (9901, 'COMPRA PARA REVENDA 9901')")
+        Executar("INSERT INTO DBO.TBL_CME_MENSAGEM_PADRAO (CD_CME, CD_MENSAGEM) VALUES (9901, 9901)")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9901)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9901)
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO, DS_ESPECIE, DS_SERIE, VL_TOTAL) " &
@@ -163,6 +169,9 @@ Public Class MivorioTributarioTests
                  "VALUES (9902, 1, 1, 4, 2, 0, '2027-02-06', 655, 'NF/NFE', 80)")
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9902, 1, '1.949', 0, 80, 0, 0)")
 
+        Variaveis.Ds_Nome_Arquivo_Log = "ENT_9901.txt"
+        Dim log = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Mivorio_Tributario).Assembly.Location), "Log_Exportacao", "ENT_9901.txt")
+        IO.File.Delete(log)
         Using New FechaMensagens
             Dim tela As New frm_Integracao_Mivorio_Tributario
             Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
@@ -178,6 +187,8 @@ Public Class MivorioTributarioTests
         Assert.Equal({"1102|12.00|200.00|200.00|24.00|0.00", "1949|0.00|80.00|0.00|0.00|80.00"},
                      Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP WHERE CHAVELCTOFISENT IN (SELECT CHAVELCTOFISENT FROM LCTOFISENT " &
                             "WHERE CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902')) ORDER BY CODIGOCFOP"))
+        Assert.Equal({"COMPRA PARA REVENDA 9901"}, Linhas(banco, "SELECT DESCROBS FROM SPEDFIS0460 WHERE CODIGOOBS = '9901'"))
+        Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
     End Sub
 
     ' Two freight bills of February 2027 (TBL_TRANSPORTES_CONHECIMENTO_FRETE) through
