@@ -100,7 +100,7 @@ Public Class MivorioTributarioTests
     End Sub
 
     ' An outgoing other note (TBL_NOTAS_EMITIDAS, NR_TIPO_NFE 1) of two items in one CFOP and rate,
-    ' through LctoFisSai_Outras_Notas_Saidas as frm_Integracao_Mivorio_Tributario runs it, with the
+    ' through frm_Integracao_Mivorio_Tributario's "Saídas - Outras" (the period's exits), with the
     ' people, tax-substitution and cost-centre sections on: the participant (..._NOTAS_EMITIDAS_PESSOAS)
     ' goes to PESSOA, the header (..._NOTAS_EMITIDAS_SAIDAS) to LCTOFISSAI, the items summed per CFOP
     ' (..._NOTAS_EMITIDAS_SAIDAS_CFOP) to LCTOFISSAICFOP, and the note keeps the header's key.
@@ -126,8 +126,12 @@ Public Class MivorioTributarioTests
                  "(9601, 1, 9601, '5.949', 12, 100, 100, 12, 0), (9601, 2, 9601, '5.949', 12, 50, 25, 3, 0)")
 
         Using New FechaMensagens
-            Dim tributario As New Mivorio_Tributario
-            tributario.LctoFisSai_Outras_Notas_Saidas(9601, False, False)
+            Dim tela As New frm_Integracao_Mivorio_Tributario
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/12/2026"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2026"
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Outras", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, {0L})
         End Using
 
         Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, CODIGOTIPODCTOSINTEGRA, SIGLAESTADOORIGEM, CONTRIBUINTE, CDSITUACAO, MODALIDADEFRETE, CHAVEORIGEM FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9601'")
