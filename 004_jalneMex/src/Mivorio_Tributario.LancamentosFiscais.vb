@@ -87,7 +87,7 @@ Partial Public Class Mivorio_Tributario
             Dim chave As Long
             Dim sql As String
             Dim colunas = {"CODIGOESTAB", "CODIGOPESSOA", "NUMERONF", "ESPECIENF", "SERIENF", "DATALCTOFIS", "VALORCONTABIL", "CODIGOUSUARIO", "DATAHORALCTOFIS", "ORIGEMDADO", "CDMODELO"}
-            If saida Then colunas = colunas.Concat({"CODIGOTIPODCTOSINTEGRA"}).ToArray()
+            If saida Then colunas = colunas.Concat({"CODIGOTIPODCTOSINTEGRA", "CHAVENFESAI"}).ToArray()
             If existente.Rows.Count = 0 Then
                 chave = CLng(If(saida, Get_Max_Lcto_Fis_Sai_Firebird(Codigo_Empresa_Mivorio_Tributario), Get_Max_Lcto_Fis_Ent_Firebird(Codigo_Empresa_Mivorio_Tributario)))
                 sql = String.Format("INSERT INTO {0} (CODIGOEMPRESA, {1}, CHAVEORIGEM, {2}) VALUES (@CODIGOEMPRESA, @{1}, @CHAVEORIGEM, @{3})",
@@ -115,6 +115,8 @@ Partial Public Class Mivorio_Tributario
             ' The document's model goes with it (the other notes' export's rule: model 60 is sent as 2D).
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CDMODELO", If(Convert.ToString(cabecalho.CD_SINTEGRA) = "60", "2D", cabecalho.CD_SINTEGRA), existente)
             If saida Then ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOTIPODCTOSINTEGRA", cabecalho.CD_SINTEGRA, existente)
+            ' The note's or CT-e's access key, as the NFC-e and SAT exports write theirs.
+            If saida Then ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CHAVENFESAI", If(Convert.ToString(cabecalho.NR_CHAVE_NFE) = "", CObj(DBNull.Value), Left(Convert.ToString(cabecalho.NR_CHAVE_NFE), 44)), existente)
             ConexaoBancoDadosFireBird.ExecutarComando(comando)
 
             AtualizarStatusProcessamento("Aguarde... Gerando Totais por Natureza - CFOP.")

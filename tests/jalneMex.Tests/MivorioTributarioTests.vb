@@ -60,8 +60,8 @@ Public Class MivorioTributarioTests
     ' A note of three items in two CFOPs, saved as the note window saves it (its series' code only),
     ' gives one header (the series' species and number) and one total per CFOP, and takes the
     ' series' model (which E113 reads) as the header's; a second run updates them instead of writing
-    ' them again, and the note keeps the tax system's key. The customer is registered in PESSOA once
-    ' and the header takes its code.
+    ' them again, and the note keeps the tax system's key; the header carries the note's access key. The
+    ' customer is registered in PESSOA once and the header takes its code.
     <Fact>
     Public Sub ExportarFaturamento_DuasVezes_GravaUmCabecalhoETotaisPorCfop()
         Dim banco = Conectar()
@@ -73,7 +73,7 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, CD_CIDADE) VALUES (9501, 'CLIENTE 9501', '95.010.950/0001-01', 3550308)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9501)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL) VALUES (9501, 1, 1, 9501, 2, 1, '2026-12-10', 321, 300)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL, NR_CHAVE_NFE) VALUES (9501, 1, 1, 9501, 2, 1, '2026-12-10', 321, 300, '35261201234567000195550010000003211000003210')")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9501, 1, '5.102', 18, 200, 200, 36), (9501, 2, '5.102', 18, 50, 40, 7.2), (9501, 3, '5.405', 0, 50, 0, 0)")
 
         ' A note without adjustments (C197) writes nothing to the export's log.
@@ -87,8 +87,8 @@ Public Class MivorioTributarioTests
         End Using
         Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
 
-        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CODIGOTIPODCTOSINTEGRA, CDMODELO FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
-        Assert.Equal({"321|NFE|1|300.00|55|55"}, cabecalhos)
+        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CODIGOTIPODCTOSINTEGRA, CDMODELO, CHAVENFESAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
+        Assert.Equal({"321|NFE|1|300.00|55|55|35261201234567000195550010000003211000003210"}, cabecalhos)
         Dim pessoas = Linhas(banco, "SELECT P.NOMEPESSOA, P.SIGLAESTADO, P.CODIGOMUNIC, P.CODIGOPESSOA = L.CODIGOPESSOA FROM PESSOA P, LCTOFISSAI L WHERE P.INSCRFEDERAL = '95.010.950/0001-01' AND L.CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
         Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '95.010.950/0001-01'")
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9501)
@@ -199,7 +199,7 @@ Public Class MivorioTributarioTests
     ' frm_Integracao_Mivorio_Tributario's "Saídas - Conhecimento de Transporte", which lists the bills
     ' of the period: each goes to LCTOFISSAI, with the CT-e's model (its series', or 57 for a series the ERP
     ' does not hold, as an imported bill's) and its service taker's person (PESSOA), and its nature and rate to
-    ' LCTOFISSAICFOP.
+    ' LCTOFISSAICFOP; the header carries the CT-e's access key.
     <Fact>
     Public Sub ExportarConhecimentosTransporte_GravaCabecalhoECfop()
         Dim banco = Conectar()
@@ -214,8 +214,8 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_SERIE, CD_EMPRESA, CD_FILIAL, DS_ESPECIE_NF, DS_SERIE, CD_SINTEGRA) VALUES (9911, 1, 1, 'CTE', '1', 57)")
         Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE WHERE CD_CONHECIMENTO IN (?, ?)", 9911, 9912)
         Executar("INSERT INTO DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE (CD_CONHECIMENTO, CD_EMPRESA, CD_FILIAL, CD_SERIE_NF, CD_STATUS, NR_CONHECIMENTO, NR_SERIE, DT_EMISSAO, " &
-                 "CD_TOMADOR_SERVICO, CD_REMETENTE, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES " &
-                 "(9911, 1, 1, 9911, 2, 331, '1', '2027-02-03', 0, 9911, '5.353', 12, 300, 300, 36), (9912, 1, 1, NULL, 2, 332, '1', '2027-02-04', 0, 9911, '6.353', 7, 80, 80, 5.6)")
+                 "CD_TOMADOR_SERVICO, CD_REMETENTE, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, NR_CHAVE_CTE) VALUES " &
+                 "(9911, 1, 1, 9911, 2, 331, '1', '2027-02-03', 0, 9911, '5.353', 12, 300, 300, 36, '35270201234567000195570010000003311000003310'), (9912, 1, 1, NULL, 2, 332, '1', '2027-02-04', 0, 9911, '6.353', 7, 80, 80, 5.6, NULL)")
 
         Using New FechaMensagens
             Dim tela As New frm_Integracao_Mivorio_Tributario
@@ -227,7 +227,7 @@ Public Class MivorioTributarioTests
             GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Conhecimento_Transporte", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
         End Using
 
-        Assert.Equal({"331|CTE|1|57|300.00|QEMP_SAI_CTE_9911", "332|CTE|1|57|80.00|QEMP_SAI_CTE_9912"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, CDMODELO, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
+        Assert.Equal({"331|CTE|1|57|300.00|QEMP_SAI_CTE_9911|35270201234567000195570010000003311000003310", "332|CTE|1|57|80.00|QEMP_SAI_CTE_9912|"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, CDMODELO, VALORCONTABIL, CHAVEORIGEM, CHAVENFESAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
         Assert.Equal({"5353|12.00|300.00|36.00", "6353|7.00|80.00|5.60"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
                      "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912')) ORDER BY CODIGOCFOP"))
         Assert.Equal({"REMETENTE|SP|2", "REMETENTE|SP|2"}, Linhas(banco, "SELECT p.NOMEPESSOA, p.SIGLAESTADO, p.TIPOINSCR FROM LCTOFISSAI l JOIN PESSOA p ON p.CODIGOPESSOA = l.CODIGOPESSOA " &
