@@ -438,7 +438,8 @@ Public Class MivorioTributarioTests
     ' per operation code, go to the state's E111 table (OUTRAOPERACAOICMS<UF>, branch SP), numbered
     ' from 1 within each operation, dated on the final date; each note's adjustment goes to its E113
     ' table (INFADICAPURACAOICMS<UF>) with its person, model, series (the sale's number, the purchase's
-    ' text) and date, numbered on across the run.
+    ' text), date and product (the tax system's, by the material's reference; none without one), numbered
+    ' on across the run.
     <Fact>
     Public Sub IntegrarComplementaresE111E113_SomaOsAjustesPorOperacaoEPorNota()
         Dim banco = Conectar()
@@ -452,7 +453,8 @@ Public Class MivorioTributarioTests
         banco.ExecutarComando(banco.CriarComando("INSERT INTO PRODUTO (CODIGOPRODUTO, CODIGOEMPRESA, REFERENPRODUTO) VALUES (98121, 1, '98121')"))
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_EMPRESA_MIVORIO = 1, CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         RemoverMateriais(98121)
-        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, CD_REFERENCIA, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, X_ATIVO) VALUES (98121, 98121, 'AJUSTADO 981', 1, 1, true)")
+        RemoverMateriais(98122)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, CD_REFERENCIA, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, X_ATIVO) VALUES (98121, '98121', 'AJUSTADO 981', 1, 1, true), (98122, NULL, 'SEM REFERENCIA 981', 1, 1, true)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES WHERE CD_ENTRADA = 98101")
@@ -463,7 +465,7 @@ Public Class MivorioTributarioTests
                  "(98101, 1, 98121, 51, 12.5), (98102, 1, 98121, 51, 7.25), (98102, 2, 98121, 52, 3), (98103, 1, 98121, 51, 100)")
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, CD_SINTEGRA, DS_SERIE, NR_DOCUMENTO, DT_EMISSAO) " &
                  "VALUES (98101, 1, 1, 4, 2, 1, '2', 777, '2028-05-07')")
-        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES (CD_ENTRADA, CD_ITEM, CD_MATERIAL, CD_OPERACAO, VL_COMPLEMENTAR) VALUES (98101, 1, 98121, 52, 4)")
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES (CD_ENTRADA, CD_ITEM, CD_MATERIAL, CD_OPERACAO, VL_COMPLEMENTAR) VALUES (98101, 1, 98122, 52, 4)")
         Dim formas = GetType(frm_Integracao_Mivorio_Tributario).Assembly.GetType("jalneMex.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
         Dim principal = formas.GetType().GetProperty("frm_Principal").GetValue(formas)
         DirectCast(principal.GetType().GetProperty("st_UF", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(principal), ToolStripStatusLabel).Text = "SP"
@@ -479,10 +481,10 @@ Public Class MivorioTributarioTests
                               "CODIGOPRODUTO, VALORAJUSTE FROM INFADICAPURACAOICMSSP WHERE DATALCTOFIS = '2028-05-31' ORDER BY SEQINFADIC")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES WHERE CD_ENTRADA = 98101")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = 98101")
-        RemoverMateriais(98121)
+        RemoverMateriais(98121, 98122)
         Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|7.00"}, e111)
         Assert.Equal({"51|2028-05-31|1|1|501|55|1||98101|2028-05-05|98121|12.50", "51|2028-05-31|1|2|501|55|1||98102|2028-05-06|98121|7.25",
-                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07|98121|4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|98121|3.00"}, e113)
+                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07||4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|98121|3.00"}, e113)
     End Sub
 
     ' "Produção e Estoque - Estoque Escriturado" (block K200): each product of the branch of an
