@@ -371,10 +371,13 @@ END $$;
 -- run by frm_Notas_Faturamento_Itens when it reprices the items): the nature's CFOP for a contributor
 -- (a customer with an IE) or not, 6xxx when the customer's state is not the branch's; the ICMS base is the item's total less
 -- its discount, with its freight, insurance and other costs, when the nature computes ICMS; ICMS, IPI,
--- PIS and COFINS are their rates on it.
+-- PIS and COFINS are their rates on it; the nature's name and tax situation (origin and CST) are the
+-- item's. With an ST rate, the ST base is that base with the IPI, raised by the item's margin, and the
+-- ST its rate on it less the item's own ICMS.
 CREATE FUNCTION sp_calcula_impostos_notas_faturamento(p_lancamento integer, p_item integer, p_cme integer, p_material integer)
 RETURNS void LANGUAGE sql AS $$
   UPDATE TBL_NOTAS_FATURAMENTO_ITENS i SET
+    DS_NATUREZA = c.DS_CME, DS_SITTRIBUTARIA = c.DS_SITTRIBUTARIA,
     DS_CFOP = (SELECT CASE WHEN ce.DS_UF IS DISTINCT FROM cf.DS_UF THEN '6' ELSE '5' END ||
                       substr((CASE WHEN COALESCE(e.NR_IE, '') NOT IN ('', 'ISENTO') THEN c.CD_CFOP_CONTRIBUINTE ELSE c.CD_CFOP_NAO_CONTRIBUINTE END)::text, 2)
                  FROM TBL_NOTAS_FATURAMENTO n JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_CLIENTE
@@ -394,7 +397,13 @@ RETURNS void LANGUAGE sql AS $$
     VL_PIS = round((COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0)) * COALESCE(i.AL_PIS, 0) / 100, 2),
     VL_COFINS = round((COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0)) * COALESCE(i.AL_COFINS, 0) / 100, 2)
   FROM TBL_CME c
-  WHERE i.CD_LANCAMENTO = p_lancamento AND i.CD_ITEM = p_item AND c.CD_CME = p_cme
+  WHERE i.CD_LANCAMENTO = p_lancamento AND i.CD_ITEM = p_item AND c.CD_CME = p_cme;
+  UPDATE TBL_NOTAS_FATURAMENTO_ITENS SET
+    VL_BASE_ICMS_SUBST = round((COALESCE(VL_TOTAL, 0) - COALESCE(VL_DESCONTO_ITEM, 0) + COALESCE(VL_FRETE, 0) + COALESCE(VL_SEGURO, 0) + COALESCE(VL_OUTRAS, 0)
+                               + VL_IPI) * (1 + COALESCE(AL_MARGEM_SUBST, 0) / 100), 2)
+  WHERE CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item AND AL_ICMS_SUBST > 0;
+  UPDATE TBL_NOTAS_FATURAMENTO_ITENS SET VL_ICMS_SUBST = GREATEST(round(VL_BASE_ICMS_SUBST * AL_ICMS_SUBST / 100 - VL_ICMS, 2), 0)
+  WHERE CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item AND AL_ICMS_SUBST > 0
 $$;
 
 -- A note's totals from its items (SP_TOTAL_NOTAS_FATURAMENTO @CD_LANCAMENTO): products, item discounts
@@ -444,8 +453,10 @@ END $$;
 CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_INCLUSAO AFTER INSERT ON TBL_NOTAS_FATURAMENTO_ITENS
   FOR EACH ROW WHEN (NEW.VL_ICMS IS NULL AND NEW.CD_CME IS NOT NULL) EXECUTE FUNCTION trg_notas_faturamento_itens_calculo();
 CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_ALTERACAO AFTER UPDATE ON TBL_NOTAS_FATURAMENTO_ITENS
-  FOR EACH ROW WHEN (NEW.CD_CME IS NOT NULL AND (OLD.NR_QUANTIDADE, OLD.VL_UNITARIO, OLD.VL_TOTAL, OLD.VL_DESCONTO_ITEM, OLD.AL_ICMS, OLD.AL_IPI, OLD.AL_PIS, OLD.AL_COFINS, OLD.CD_CME)
-                     IS DISTINCT FROM (NEW.NR_QUANTIDADE, NEW.VL_UNITARIO, NEW.VL_TOTAL, NEW.VL_DESCONTO_ITEM, NEW.AL_ICMS, NEW.AL_IPI, NEW.AL_PIS, NEW.AL_COFINS, NEW.CD_CME))
+  FOR EACH ROW WHEN (NEW.CD_CME IS NOT NULL AND (OLD.NR_QUANTIDADE, OLD.VL_UNITARIO, OLD.VL_TOTAL, OLD.VL_DESCONTO_ITEM, OLD.AL_ICMS, OLD.AL_IPI, OLD.AL_PIS, OLD.AL_COFINS, OLD.CD_CME,
+                      OLD.AL_ICMS_SUBST, OLD.AL_MARGEM_SUBST)
+                     IS DISTINCT FROM (NEW.NR_QUANTIDADE, NEW.VL_UNITARIO, NEW.VL_TOTAL, NEW.VL_DESCONTO_ITEM, NEW.AL_ICMS, NEW.AL_IPI, NEW.AL_PIS, NEW.AL_COFINS, NEW.CD_CME,
+                                       NEW.AL_ICMS_SUBST, NEW.AL_MARGEM_SUBST))
   EXECUTE FUNCTION trg_notas_faturamento_itens_calculo();
 CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_EXCLUSAO AFTER DELETE ON TBL_NOTAS_FATURAMENTO_ITENS
   FOR EACH ROW WHEN (OLD.CD_CME IS NOT NULL) EXECUTE FUNCTION trg_notas_faturamento_itens_calculo();

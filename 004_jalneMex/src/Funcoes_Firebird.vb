@@ -864,7 +864,7 @@ Module Funcoes_Firebird
 
                 AdicionarParametro(cmd, "@CODIGOEMPRESA", CodigoEmpresa)
                 AdicionarParametro(cmd, "@CODIGOESTAB", CodigoEstab)
-                AdicionarParametro(cmd, "@CHAVELCTOFISSAI", ChaveLctoFisSai)
+                AdicionarParametro(cmd, "@CHAVELCTOFISSAI", CLng(ChaveLctoFisSai))
 
                 Dim Table As New DataSet
 
@@ -903,7 +903,7 @@ Module Funcoes_Firebird
 
                 AdicionarParametro(cmd, "@CODIGOEMPRESA", CodigoEmpresa)
                 AdicionarParametro(cmd, "@CODIGOESTAB", CodigoEstab)
-                AdicionarParametro(cmd, "@CHAVELCTOFISENT", ChaveLctoFisEnt)
+                AdicionarParametro(cmd, "@CHAVELCTOFISENT", CLng(ChaveLctoFisEnt))
 
                 Dim Table As New DataSet
 

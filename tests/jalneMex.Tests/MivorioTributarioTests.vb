@@ -99,6 +99,61 @@ Public Class MivorioTributarioTests
         Assert.False(String.IsNullOrEmpty(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)))
     End Sub
 
+    ' A note's item under a nature that makes the ST adjustment (C197), saved with ST rate 18 % and
+    ' margin 40 %: the item's procedure computes its ST (20 x 1,40 x 18 % less the ICMS of 3,60), the
+    ' invoice's complement takes it for the item's product, and the export writes it to LCTOFISSAICOMPL
+    ' with the item's CFOP, the tax system's product and the nature's message (SPEDFIS0460) as its
+    ' observation, logging nothing.
+    <Fact>
+    Public Sub ExportarFaturamento_NaturezaComAjuste_GravaOC197DoSt()
+        Dim banco = Conectar()
+        Tributario(banco, "DELETE FROM LCTOFISSAICOMPL WHERE CHAVELCTOFISSAI IN (SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9502')")
+        RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_NFV_9502")
+        Tributario(banco, "DELETE FROM SPEDFIS0460 WHERE CODIGOOBS = '9502'")
+        Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '123.456.789-09'")
+        Tributario(banco, "DELETE FROM OPERACAOFIS WHERE CODIGOOPERACAOFIS = 53")
+        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO = 98151")
+        Tributario(banco, "INSERT INTO OPERACAOFIS VALUES (53)")
+        Tributario(banco, "INSERT INTO PRODUTO (CODIGOPRODUTO, CODIGOEMPRESA, REFERENPRODUTO) VALUES (98151, 1, '98151')")
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("DELETE FROM DBO.TBL_MENSAGENS WHERE CD_MENSAGEM = ?", 9502)
+        Executar("DELETE FROM DBO.TBL_CME_MENSAGEM_PADRAO WHERE CD_CME = ?", 9502)
+        Executar("DELETE FROM DBO.TBL_CME WHERE CD_CME = ?", 9502)
+        Executar("INSERT INTO DBO.TBL_MENSAGENS (CD_MENSAGEM, DS_MENSAGEM) VALUES (9502, 'ICMS ST RETIDO 9502')")
+        Executar("INSERT INTO DBO.TBL_CME_MENSAGEM_PADRAO (CD_CME, CD_MENSAGEM) VALUES (9502, 9502)")
+        Executar("INSERT INTO DBO.TBL_CME (CD_CME, DS_CME, DS_SITTRIBUTARIA, CD_CFOP_CONTRIBUINTE, CD_CFOP_NAO_CONTRIBUINTE, X_ICMS_CONTRIBUINTE, X_ICMS_NAO_CONTRIBUINTE, X_GERA_C197_AUTOMATICO, CD_OPERACAO_FISCAL) " &
+                 "VALUES (9502, 'VENDA COM ST 9502', '010', 5401, 5401, true, true, true, 53)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO = ?", 9502)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_MENSAGENS WHERE CD_LANCAMENTO = ?", 9502)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9502)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9502)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO) VALUES (9502, 1, 1, 20, 2, 1, '2026-12-10', 322)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, CD_CME, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, AL_ICMS, AL_ICMS_SUBST, AL_MARGEM_SUBST) " &
+                 "VALUES (9502, 1, 98151, 9502, 2, 10, 20, 18, 18, 40)")
+        ' The note's messages and complement as the note window writes them when it invoices the note.
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_MENSAGENS (CD_LANCAMENTO, CD_MENSAGEM, DS_MENSAGEM) SELECT CD_LANCAMENTO, CD_MENSAGEM, DS_MENSAGEM FROM DBO.SEL_GERA_NOTAS_FATURAMENTO_MENSAGENS WHERE CD_LANCAMENTO = 9502")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES (CD_LANCAMENTO, CD_ITEM, CD_OPERACAO, CD_MATERIAL, AL_COMPLEMENTAR, VL_BASE_COMPLEMENTAR, VL_COMPLEMENTAR) " &
+                 "SELECT A.CD_LANCAMENTO, 1, B.CD_OPERACAO_FISCAL, A.CD_MATERIAL, A.AL_ICMS_SUBST, SUM(A.VL_BASE_ICMS_SUBST), SUM(A.VL_ICMS_SUBST) FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS A " &
+                 "JOIN DBO.TBL_CME B ON A.CD_CME = B.CD_CME WHERE A.CD_LANCAMENTO = 9502 AND B.X_GERA_C197_AUTOMATICO GROUP BY A.CD_LANCAMENTO, A.CD_MATERIAL, A.AL_ICMS_SUBST, B.CD_OPERACAO_FISCAL")
+
+        Variaveis.Ds_Nome_Arquivo_Log = "NFV_9502.txt"
+        Dim log = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Mivorio_Tributario).Assembly.Location), "Log_Exportacao", "NFV_9502.txt")
+        IO.File.Delete(log)
+        Using New FechaMensagens
+            Dim tributario As New Mivorio_Tributario
+            tributario.LctoFisSai_Faturamento(9502, False, False)
+        End Using
+        Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '123.456.789-09'")
+        Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
+
+        Dim nota = Variaveis.CnBanco.Execute("SELECT I.DS_CFOP, I.DS_NATUREZA, I.DS_SITTRIBUTARIA, I.VL_BASE_ICMS_SUBST, I.VL_ICMS_SUBST, N.VL_TOTAL " &
+                                             "FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS I JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = I.CD_LANCAMENTO WHERE I.CD_LANCAMENTO = 9502")
+        Assert.Equal("5401|VENDA COM ST 9502|010|28.0000|1.4400|21.44", String.Join("|", Enumerable.Range(0, 6).Select(Function(i) Convert.ToString(nota.Fields(i).Value, Globalization.CultureInfo.InvariantCulture))))
+        Assert.Equal({"53|28.00|18.00|1.44|5401|98151|9502"}, Linhas(banco, "SELECT C.CODIGOOPERACAOFIS, C.BASECALCULOCOMPL, C.ALIQCOMPL, C.VALORCOMPL, C.CODIGOCFOP, C.CODIGOPRODUTO, C.CODIGOOBS FROM LCTOFISSAICOMPL C " &
+                     "JOIN LCTOFISSAI L ON L.CHAVELCTOFISSAI = C.CHAVELCTOFISSAI WHERE L.CHAVEORIGEM = 'QEMP_SAI_NFV_9502' AND C.CODIGOOPERACAOFIS = 53"))
+    End Sub
+
     ' An outgoing other note (TBL_NOTAS_EMITIDAS, NR_TIPO_NFE 1) of two items in one CFOP and rate,
     ' through frm_Integracao_Mivorio_Tributario's "Saídas - Outras" (the period's exits), with the
     ' people, tax-substitution and cost-centre sections on: the participant (..._NOTAS_EMITIDAS_PESSOAS)
