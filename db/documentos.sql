@@ -371,13 +371,14 @@ END $$;
 -- run by frm_Notas_Faturamento_Itens when it reprices the items): the nature's CFOP for a contributor
 -- (a customer with an IE) or not, 6xxx when the customer's state is not the branch's; the ICMS base is the item's total less
 -- its discount, with its freight, insurance and other costs, when the nature computes ICMS; ICMS, IPI,
--- PIS and COFINS are their rates on it; the nature's name and tax situation (origin and CST) are the
--- item's. With an ST rate, the ST base is that base with the IPI, raised by the item's margin, and the
--- ST its rate on it less the item's own ICMS.
+-- PIS and COFINS are their rates on it; the item takes its nature's name and tax situation (the CST or
+-- CSOSN, as the note's readers take it, without the origin the nature's holds first). With an ST rate,
+-- the ST base is that base with the IPI, raised by the item's margin, and the ST its rate on it less
+-- the item's own ICMS.
 CREATE FUNCTION sp_calcula_impostos_notas_faturamento(p_lancamento integer, p_item integer, p_cme integer, p_material integer)
 RETURNS void LANGUAGE sql AS $$
   UPDATE TBL_NOTAS_FATURAMENTO_ITENS i SET
-    DS_NATUREZA = c.DS_CME, DS_SITTRIBUTARIA = c.DS_SITTRIBUTARIA,
+    DS_NATUREZA = c.DS_CME, DS_SITTRIBUTARIA = substr(c.DS_SITTRIBUTARIA, 2),
     DS_CFOP = (SELECT CASE WHEN ce.DS_UF IS DISTINCT FROM cf.DS_UF THEN '6' ELSE '5' END ||
                       substr((CASE WHEN COALESCE(e.NR_IE, '') NOT IN ('', 'ISENTO') THEN c.CD_CFOP_CONTRIBUINTE ELSE c.CD_CFOP_NAO_CONTRIBUINTE END)::text, 2)
                  FROM TBL_NOTAS_FATURAMENTO n JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_CLIENTE

@@ -149,7 +149,7 @@ Public Class MivorioTributarioTests
 
         Dim nota = Variaveis.CnBanco.Execute("SELECT I.DS_CFOP, I.DS_NATUREZA, I.DS_SITTRIBUTARIA, I.VL_BASE_ICMS_SUBST, I.VL_ICMS_SUBST, N.VL_TOTAL " &
                                              "FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS I JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = I.CD_LANCAMENTO WHERE I.CD_LANCAMENTO = 9502")
-        Assert.Equal("5401|VENDA COM ST 9502|010|28.0000|1.4400|21.44", String.Join("|", Enumerable.Range(0, 6).Select(Function(i) Convert.ToString(nota.Fields(i).Value, Globalization.CultureInfo.InvariantCulture))))
+        Assert.Equal("5401|VENDA COM ST 9502|10|28.0000|1.4400|21.44", String.Join("|", Enumerable.Range(0, 6).Select(Function(i) Convert.ToString(nota.Fields(i).Value, Globalization.CultureInfo.InvariantCulture))))
         Assert.Equal({"53|28.00|18.00|1.44|5401|98151|9502"}, Linhas(banco, "SELECT C.CODIGOOPERACAOFIS, C.BASECALCULOCOMPL, C.ALIQCOMPL, C.VALORCOMPL, C.CODIGOCFOP, C.CODIGOPRODUTO, C.CODIGOOBS FROM LCTOFISSAICOMPL C " &
                      "JOIN LCTOFISSAI L ON L.CHAVELCTOFISSAI = C.CHAVELCTOFISSAI WHERE L.CHAVEORIGEM = 'QEMP_SAI_NFV_9502' AND C.CODIGOOPERACAOFIS = 53"))
     End Sub
