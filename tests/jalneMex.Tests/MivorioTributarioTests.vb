@@ -60,8 +60,8 @@ Public Class MivorioTributarioTests
     ' A note of three items in two CFOPs, saved as the note window saves it (its series' code only),
     ' gives one header (the series' species and number) and one total per CFOP, and takes the
     ' series' model (which E113 reads) as the header's; a second run updates them instead of writing
-    ' them again, and the note keeps the tax system's key. The customer is registered in PESSOA once
-    ' and the header takes its code.
+    ' them again, and the note keeps the tax system's key; the header carries the note's access key. The
+    ' customer is registered in PESSOA once and the header takes its code.
     <Fact>
     Public Sub ExportarFaturamento_DuasVezes_GravaUmCabecalhoETotaisPorCfop()
         Dim banco = Conectar()
@@ -73,7 +73,7 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, CD_CIDADE) VALUES (9501, 'CLIENTE 9501', '95.010.950/0001-01', 3550308)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9501)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL) VALUES (9501, 1, 1, 9501, 2, 1, '2026-12-10', 321, 300)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL, NR_CHAVE_NFE) VALUES (9501, 1, 1, 9501, 2, 1, '2026-12-10', 321, 300, '35261201234567000195550010000003211000003210')")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9501, 1, '5.102', 18, 200, 200, 36), (9501, 2, '5.102', 18, 50, 40, 7.2), (9501, 3, '5.405', 0, 50, 0, 0)")
 
         ' A note without adjustments (C197) writes nothing to the export's log.
@@ -87,8 +87,8 @@ Public Class MivorioTributarioTests
         End Using
         Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
 
-        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CODIGOTIPODCTOSINTEGRA, CDMODELO FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
-        Assert.Equal({"321|NFE|1|300.00|55|55"}, cabecalhos)
+        Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CODIGOTIPODCTOSINTEGRA, CDMODELO, CHAVENFESAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
+        Assert.Equal({"321|NFE|1|300.00|55|55|35261201234567000195550010000003211000003210"}, cabecalhos)
         Dim pessoas = Linhas(banco, "SELECT P.NOMEPESSOA, P.SIGLAESTADO, P.CODIGOMUNIC, P.CODIGOPESSOA = L.CODIGOPESSOA FROM PESSOA P, LCTOFISSAI L WHERE P.INSCRFEDERAL = '95.010.950/0001-01' AND L.CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
         Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '95.010.950/0001-01'")
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9501)
@@ -99,8 +99,63 @@ Public Class MivorioTributarioTests
         Assert.False(String.IsNullOrEmpty(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)))
     End Sub
 
+    ' A note's item under a nature that makes the ST adjustment (C197), saved with ST rate 18 % and
+    ' margin 40 %: the item's procedure computes its ST (20 x 1,40 x 18 % less the ICMS of 3,60), the
+    ' invoice's complement takes it for the item's product, and the export writes it to LCTOFISSAICOMPL
+    ' with the item's CFOP, the tax system's product and the nature's message (SPEDFIS0460) as its
+    ' observation, logging nothing.
+    <Fact>
+    Public Sub ExportarFaturamento_NaturezaComAjuste_GravaOC197DoSt()
+        Dim banco = Conectar()
+        Tributario(banco, "DELETE FROM LCTOFISSAICOMPL WHERE CHAVELCTOFISSAI IN (SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9502')")
+        RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_NFV_9502")
+        Tributario(banco, "DELETE FROM SPEDFIS0460 WHERE CODIGOOBS = '9502'")
+        Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '123.456.789-09'")
+        Tributario(banco, "DELETE FROM OPERACAOFIS WHERE CODIGOOPERACAOFIS = 53")
+        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO = 98151")
+        Tributario(banco, "INSERT INTO OPERACAOFIS VALUES (53)")
+        Tributario(banco, "INSERT INTO PRODUTO (CODIGOPRODUTO, CODIGOEMPRESA, REFERENPRODUTO) VALUES (98151, 1, '98151')")
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("DELETE FROM DBO.TBL_MENSAGENS WHERE CD_MENSAGEM = ?", 9502)
+        Executar("DELETE FROM DBO.TBL_CME_MENSAGEM_PADRAO WHERE CD_CME = ?", 9502)
+        Executar("DELETE FROM DBO.TBL_CME WHERE CD_CME = ?", 9502)
+        Executar("INSERT INTO DBO.TBL_MENSAGENS (CD_MENSAGEM, DS_MENSAGEM) VALUES (9502, 'ICMS ST RETIDO 9502')")
+        Executar("INSERT INTO DBO.TBL_CME_MENSAGEM_PADRAO (CD_CME, CD_MENSAGEM) VALUES (9502, 9502)")
+        Executar("INSERT INTO DBO.TBL_CME (CD_CME, DS_CME, DS_SITTRIBUTARIA, CD_CFOP_CONTRIBUINTE, CD_CFOP_NAO_CONTRIBUINTE, X_ICMS_CONTRIBUINTE, X_ICMS_NAO_CONTRIBUINTE, X_GERA_C197_AUTOMATICO, CD_OPERACAO_FISCAL) " &
+                 "VALUES (9502, 'VENDA COM ST 9502', '010', 5401, 5401, true, true, true, 53)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO = ?", 9502)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_MENSAGENS WHERE CD_LANCAMENTO = ?", 9502)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9502)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9502)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO) VALUES (9502, 1, 1, 20, 2, 1, '2026-12-10', 322)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, CD_CME, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, AL_ICMS, AL_ICMS_SUBST, AL_MARGEM_SUBST) " &
+                 "VALUES (9502, 1, 98151, 9502, 2, 10, 20, 18, 18, 40)")
+        ' The note's messages and complement as the note window writes them when it invoices the note.
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_MENSAGENS (CD_LANCAMENTO, CD_MENSAGEM, DS_MENSAGEM) SELECT CD_LANCAMENTO, CD_MENSAGEM, DS_MENSAGEM FROM DBO.SEL_GERA_NOTAS_FATURAMENTO_MENSAGENS WHERE CD_LANCAMENTO = 9502")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES (CD_LANCAMENTO, CD_ITEM, CD_OPERACAO, CD_MATERIAL, AL_COMPLEMENTAR, VL_BASE_COMPLEMENTAR, VL_COMPLEMENTAR) " &
+                 "SELECT A.CD_LANCAMENTO, 1, B.CD_OPERACAO_FISCAL, A.CD_MATERIAL, A.AL_ICMS_SUBST, SUM(A.VL_BASE_ICMS_SUBST), SUM(A.VL_ICMS_SUBST) FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS A " &
+                 "JOIN DBO.TBL_CME B ON A.CD_CME = B.CD_CME WHERE A.CD_LANCAMENTO = 9502 AND B.X_GERA_C197_AUTOMATICO GROUP BY A.CD_LANCAMENTO, A.CD_MATERIAL, A.AL_ICMS_SUBST, B.CD_OPERACAO_FISCAL")
+
+        Variaveis.Ds_Nome_Arquivo_Log = "NFV_9502.txt"
+        Dim log = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Mivorio_Tributario).Assembly.Location), "Log_Exportacao", "NFV_9502.txt")
+        IO.File.Delete(log)
+        Using New FechaMensagens
+            Dim tributario As New Mivorio_Tributario
+            tributario.LctoFisSai_Faturamento(9502, False, False)
+        End Using
+        Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '123.456.789-09'")
+        Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
+
+        Dim nota = Variaveis.CnBanco.Execute("SELECT I.DS_CFOP, I.DS_NATUREZA, I.DS_SITTRIBUTARIA, I.VL_BASE_ICMS_SUBST, I.VL_ICMS_SUBST, N.VL_TOTAL " &
+                                             "FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS I JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = I.CD_LANCAMENTO WHERE I.CD_LANCAMENTO = 9502")
+        Assert.Equal("5401|VENDA COM ST 9502|10|28.0000|1.4400|21.44", String.Join("|", Enumerable.Range(0, 6).Select(Function(i) Convert.ToString(nota.Fields(i).Value, Globalization.CultureInfo.InvariantCulture))))
+        Assert.Equal({"53|28.00|18.00|1.44|5401|98151|9502"}, Linhas(banco, "SELECT C.CODIGOOPERACAOFIS, C.BASECALCULOCOMPL, C.ALIQCOMPL, C.VALORCOMPL, C.CODIGOCFOP, C.CODIGOPRODUTO, C.CODIGOOBS FROM LCTOFISSAICOMPL C " &
+                     "JOIN LCTOFISSAI L ON L.CHAVELCTOFISSAI = C.CHAVELCTOFISSAI WHERE L.CHAVEORIGEM = 'QEMP_SAI_NFV_9502' AND C.CODIGOOPERACAOFIS = 53"))
+    End Sub
+
     ' An outgoing other note (TBL_NOTAS_EMITIDAS, NR_TIPO_NFE 1) of two items in one CFOP and rate,
-    ' through LctoFisSai_Outras_Notas_Saidas as frm_Integracao_Mivorio_Tributario runs it, with the
+    ' through frm_Integracao_Mivorio_Tributario's "Saídas - Outras" (the period's exits), with the
     ' people, tax-substitution and cost-centre sections on: the participant (..._NOTAS_EMITIDAS_PESSOAS)
     ' goes to PESSOA, the header (..._NOTAS_EMITIDAS_SAIDAS) to LCTOFISSAI, the items summed per CFOP
     ' (..._NOTAS_EMITIDAS_SAIDAS_CFOP) to LCTOFISSAICFOP, and the note keeps the header's key.
@@ -126,8 +181,12 @@ Public Class MivorioTributarioTests
                  "(9601, 1, 9601, '5.949', 12, 100, 100, 12, 0), (9601, 2, 9601, '5.949', 12, 50, 25, 3, 0)")
 
         Using New FechaMensagens
-            Dim tributario As New Mivorio_Tributario
-            tributario.LctoFisSai_Outras_Notas_Saidas(9601, False, False)
+            Dim tela As New frm_Integracao_Mivorio_Tributario
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/12/2026"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2026"
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Outras", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, {0L})
         End Using
 
         Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, CODIGOTIPODCTOSINTEGRA, SIGLAESTADOORIGEM, CONTRIBUINTE, CDSITUACAO, MODALIDADEFRETE, CHAVEORIGEM FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9601'")
@@ -143,6 +202,7 @@ Public Class MivorioTributarioTests
     ' incoming other note (TBL_NOTAS_EMITIDAS, NF-e type 0), through frm_Integracao_Mivorio_Tributario's
     ' "Entradas - Compras" and "Entradas - Outras": each header goes to LCTOFISENT under its supplier
     ' (PESSOA) and its items, summed per CFOP and rate, to LCTOFISENTCFOP; each document keeps the key.
+    ' The purchase's nature's standard message goes to SPEDFIS0460, and nothing is logged.
     <Fact>
     Public Sub ExportarEntradasComprasEOutras_GravaCabecalhoECfop()
         Dim banco = Conectar()
@@ -152,6 +212,11 @@ Public Class MivorioTributarioTests
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         Executar("DELETE FROM DBO.TBL_CME WHERE CD_CME = ?", 9901)
         Executar("INSERT INTO DBO.TBL_CME (CD_CME, CD_CFOP_CONTRIBUINTE) VALUES (9901, 1102)")
+        Tributario(banco, "DELETE FROM SPEDFIS0460 WHERE CODIGOOBS = '9901'")
+        Executar("DELETE FROM DBO.TBL_MENSAGENS WHERE CD_MENSAGEM = ?", 9901)
+        Executar("DELETE FROM DBO.TBL_CME_MENSAGEM_PADRAO WHERE CD_CME = ?", 9901)
+        Executar("INSERT INTO DBO.TBL_MENSAGENS (CD_MENSAGEM, DS_MENSAGEM) VALUES (9901, 'COMPRA PARA REVENDA 9901')")
+        Executar("INSERT INTO DBO.TBL_CME_MENSAGEM_PADRAO (CD_CME, CD_MENSAGEM) VALUES (9901, 9901)")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9901)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9901)
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO, DS_ESPECIE, DS_SERIE, VL_TOTAL) " &
@@ -163,6 +228,9 @@ Public Class MivorioTributarioTests
                  "VALUES (9902, 1, 1, 4, 2, 0, '2027-02-06', 655, 'NF/NFE', 80)")
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9902, 1, '1.949', 0, 80, 0, 0)")
 
+        Variaveis.Ds_Nome_Arquivo_Log = "ENT_9901.txt"
+        Dim log = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Mivorio_Tributario).Assembly.Location), "Log_Exportacao", "ENT_9901.txt")
+        IO.File.Delete(log)
         Using New FechaMensagens
             Dim tela As New frm_Integracao_Mivorio_Tributario
             Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
@@ -178,13 +246,15 @@ Public Class MivorioTributarioTests
         Assert.Equal({"1102|12.00|200.00|200.00|24.00|0.00", "1949|0.00|80.00|0.00|0.00|80.00"},
                      Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP WHERE CHAVELCTOFISENT IN (SELECT CHAVELCTOFISENT FROM LCTOFISENT " &
                             "WHERE CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902')) ORDER BY CODIGOCFOP"))
+        Assert.Equal({"COMPRA PARA REVENDA 9901"}, Linhas(banco, "SELECT DESCROBS FROM SPEDFIS0460 WHERE CODIGOOBS = '9901'"))
+        Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
     End Sub
 
     ' Two freight bills of February 2027 (TBL_TRANSPORTES_CONHECIMENTO_FRETE) through
     ' frm_Integracao_Mivorio_Tributario's "Saídas - Conhecimento de Transporte", which lists the bills
     ' of the period: each goes to LCTOFISSAI, with the CT-e's model (its series', or 57 for a series the ERP
     ' does not hold, as an imported bill's) and its service taker's person (PESSOA), and its nature and rate to
-    ' LCTOFISSAICFOP.
+    ' LCTOFISSAICFOP; the header carries the CT-e's access key.
     <Fact>
     Public Sub ExportarConhecimentosTransporte_GravaCabecalhoECfop()
         Dim banco = Conectar()
@@ -199,8 +269,8 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_SERIE, CD_EMPRESA, CD_FILIAL, DS_ESPECIE_NF, DS_SERIE, CD_SINTEGRA) VALUES (9911, 1, 1, 'CTE', '1', 57)")
         Executar("DELETE FROM DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE WHERE CD_CONHECIMENTO IN (?, ?)", 9911, 9912)
         Executar("INSERT INTO DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE (CD_CONHECIMENTO, CD_EMPRESA, CD_FILIAL, CD_SERIE_NF, CD_STATUS, NR_CONHECIMENTO, NR_SERIE, DT_EMISSAO, " &
-                 "CD_TOMADOR_SERVICO, CD_REMETENTE, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES " &
-                 "(9911, 1, 1, 9911, 2, 331, '1', '2027-02-03', 0, 9911, '5.353', 12, 300, 300, 36), (9912, 1, 1, NULL, 2, 332, '1', '2027-02-04', 0, 9911, '6.353', 7, 80, 80, 5.6)")
+                 "CD_TOMADOR_SERVICO, CD_REMETENTE, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, NR_CHAVE_CTE) VALUES " &
+                 "(9911, 1, 1, 9911, 2, 331, '1', '2027-02-03', 0, 9911, '5.353', 12, 300, 300, 36, '35270201234567000195570010000003311000003310'), (9912, 1, 1, NULL, 2, 332, '1', '2027-02-04', 0, 9911, '6.353', 7, 80, 80, 5.6, NULL)")
 
         Using New FechaMensagens
             Dim tela As New frm_Integracao_Mivorio_Tributario
@@ -212,7 +282,7 @@ Public Class MivorioTributarioTests
             GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Conhecimento_Transporte", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
         End Using
 
-        Assert.Equal({"331|CTE|1|57|300.00|QEMP_SAI_CTE_9911", "332|CTE|1|57|80.00|QEMP_SAI_CTE_9912"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, CDMODELO, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
+        Assert.Equal({"331|CTE|1|57|300.00|QEMP_SAI_CTE_9911|35270201234567000195570010000003311000003310", "332|CTE|1|57|80.00|QEMP_SAI_CTE_9912|"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, CDMODELO, VALORCONTABIL, CHAVEORIGEM, CHAVENFESAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
         Assert.Equal({"5353|12.00|300.00|36.00", "6353|7.00|80.00|5.60"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
                      "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912')) ORDER BY CODIGOCFOP"))
         Assert.Equal({"REMETENTE|SP|2", "REMETENTE|SP|2"}, Linhas(banco, "SELECT p.NOMEPESSOA, p.SIGLAESTADO, p.TIPOINSCR FROM LCTOFISSAI l JOIN PESSOA p ON p.CODIGOPESSOA = l.CODIGOPESSOA " &
@@ -423,7 +493,8 @@ Public Class MivorioTributarioTests
     ' per operation code, go to the state's E111 table (OUTRAOPERACAOICMS<UF>, branch SP), numbered
     ' from 1 within each operation, dated on the final date; each note's adjustment goes to its E113
     ' table (INFADICAPURACAOICMS<UF>) with its person, model, series (the sale's number, the purchase's
-    ' text) and date, numbered on across the run.
+    ' text), date and product (the tax system's, by the material's reference; none without one), numbered
+    ' on across the run.
     <Fact>
     Public Sub IntegrarComplementaresE111E113_SomaOsAjustesPorOperacaoEPorNota()
         Dim banco = Conectar()
@@ -437,7 +508,8 @@ Public Class MivorioTributarioTests
         banco.ExecutarComando(banco.CriarComando("INSERT INTO PRODUTO (CODIGOPRODUTO, CODIGOEMPRESA, REFERENPRODUTO) VALUES (98121, 1, '98121')"))
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_EMPRESA_MIVORIO = 1, CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         RemoverMateriais(98121)
-        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, CD_REFERENCIA, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, X_ATIVO) VALUES (98121, 98121, 'AJUSTADO 981', 1, 1, true)")
+        RemoverMateriais(98122)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, CD_REFERENCIA, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, X_ATIVO) VALUES (98121, '98121', 'AJUSTADO 981', 1, 1, true), (98122, NULL, 'SEM REFERENCIA 981', 1, 1, true)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES WHERE CD_ENTRADA = 98101")
@@ -448,7 +520,7 @@ Public Class MivorioTributarioTests
                  "(98101, 1, 98121, 51, 12.5), (98102, 1, 98121, 51, 7.25), (98102, 2, 98121, 52, 3), (98103, 1, 98121, 51, 100)")
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, CD_SINTEGRA, DS_SERIE, NR_DOCUMENTO, DT_EMISSAO) " &
                  "VALUES (98101, 1, 1, 4, 2, 1, '2', 777, '2028-05-07')")
-        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES (CD_ENTRADA, CD_ITEM, CD_MATERIAL, CD_OPERACAO, VL_COMPLEMENTAR) VALUES (98101, 1, 98121, 52, 4)")
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES (CD_ENTRADA, CD_ITEM, CD_MATERIAL, CD_OPERACAO, VL_COMPLEMENTAR) VALUES (98101, 1, 98122, 52, 4)")
         Dim formas = GetType(frm_Integracao_Mivorio_Tributario).Assembly.GetType("jalneMex.My.MyProject").GetProperty("Forms", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
         Dim principal = formas.GetType().GetProperty("frm_Principal").GetValue(formas)
         DirectCast(principal.GetType().GetProperty("st_UF", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(principal), ToolStripStatusLabel).Text = "SP"
@@ -464,10 +536,10 @@ Public Class MivorioTributarioTests
                               "CODIGOPRODUTO, VALORAJUSTE FROM INFADICAPURACAOICMSSP WHERE DATALCTOFIS = '2028-05-31' ORDER BY SEQINFADIC")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES WHERE CD_ENTRADA = 98101")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = 98101")
-        RemoverMateriais(98121)
+        RemoverMateriais(98121, 98122)
         Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|7.00"}, e111)
         Assert.Equal({"51|2028-05-31|1|1|501|55|1||98101|2028-05-05|98121|12.50", "51|2028-05-31|1|2|501|55|1||98102|2028-05-06|98121|7.25",
-                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07|98121|4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|98121|3.00"}, e113)
+                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07||4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|98121|3.00"}, e113)
     End Sub
 
     ' "Produção e Estoque - Estoque Escriturado" (block K200): each product of the branch of an
