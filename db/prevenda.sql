@@ -17,3 +17,8 @@ DO $$ DECLARE t text; c record; BEGIN
       EXECUTE format('ALTER TABLE %I ALTER COLUMN %I SET DEFAULT %s', t, c.column_name, CASE c.data_type WHEN 'boolean' THEN 'false' ELSE '0' END);
     END LOOP;
   END LOOP; END $$;
+
+-- The documents' statuses (TBL_STATUS: pre-sales, quotes, service orders, notes), which their windows'
+-- status box looks up: open, finished (invoiced), cancelled, and a quote merged into another.
+INSERT INTO TBL_STATUS (CD_STATUS, DS_STATUS) VALUES (1, 'ABERTO'), (2, 'FINALIZADO'), (4, 'CANCELADO'), (6, 'MESCLADO')
+  ON CONFLICT (CD_STATUS) DO NOTHING;

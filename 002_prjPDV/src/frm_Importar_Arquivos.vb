@@ -342,6 +342,8 @@ Public Class frm_Importar_Arquivos
                         .Fields("CD_REFERENCIA").Value = frm_Outras_Notas.lbl_Cod.Text
                     Case "frm_Ordem_Servico"
                         .Fields("CD_REFERENCIA").Value = frm_Ordem_Servico.txt_Codigo.Text
+                    Case "frm_Pre_Venda"
+                        .Fields("CD_REFERENCIA").Value = frm_Pre_Venda.lbl_Cod.Text
                 End Select
 
                 If Trim(Caminho_Arquivo) <> "" Then
@@ -526,6 +528,8 @@ Public Class frm_Importar_Arquivos
                     ed_NrItens.Text = Busca_Count("TBL_BIBLIOTECA_DOCUMENTOS", "DS_FORM = '" & frm_Arquivo & "' AND CD_REFERENCIA = " & frm_Outras_Notas.lbl_Cod.Text)
                 Case "frm_Ordem_Servico"
                     ed_NrItens.Text = Busca_Count("TBL_BIBLIOTECA_DOCUMENTOS", "DS_FORM = '" & frm_Arquivo & "' AND CD_REFERENCIA = " & frm_Ordem_Servico.txt_Codigo.Text)
+                Case "frm_Pre_Venda"
+                    ed_NrItens.Text = Busca_Count("TBL_BIBLIOTECA_DOCUMENTOS", "DS_FORM = '" & frm_Arquivo & "' AND CD_REFERENCIA = " & frm_Pre_Venda.lbl_Cod.Text)
             End Select
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)

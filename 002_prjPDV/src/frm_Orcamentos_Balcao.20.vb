@@ -572,6 +572,12 @@ Partial Public Class frm_Orcamentos_Balcao
         End Try
     End Sub
 
+    ' A close validates the boxes as .NET's does, not every one as Mono's Form.Close does (the
+    ' disabled ones too, whose Validating would refill or refuse them): FormClosing's checks decide.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return True
+    End Function
+
 #End Region
 
 End Class

@@ -491,6 +491,8 @@ Partial Class frm_Ordem_Servico
         Me.bar_Menu.Items.Add(Me.btn_Copiar)
         Me.bar_Menu.Items.Add(Me.ToolStripMenuItem2)
         Me.bar_Menu.Items.Add(Me.btn_GerarOrdemDeProducao)
+        Me.btn_GerarOrdemDeProducao.Text = "Gerar Ordem de Produção"
+        Me.btn_GerarOrdemDeProducao.Visible = False
         Me.lbl_Orcamento.Name = "lbl_Orcamento"
         Me.lbl_Orcamento.Location = New System.Drawing.Point(218, 448)
         Me.Controls.Add(Me.lbl_Orcamento)

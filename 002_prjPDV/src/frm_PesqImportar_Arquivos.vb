@@ -67,6 +67,9 @@ Public Class frm_PesqImportar_Arquivos
                     ' The service order form exposes its code in txt_Codigo, not lbl_Cod.
                     FiltroSQL += " AND (CD_REFERENCIA = " & CLng(Val(frm_Ordem_Servico.txt_Codigo.Text)) & ") AND (DS_FORM = '" & frm_Nome & "')"
 
+                Case "frm_Pre_Venda"
+                    FiltroSQL += " AND (CD_REFERENCIA = " & CLng(Val(frm_Pre_Venda.lbl_Cod.Text)) & ") AND (DS_FORM = '" & frm_Nome & "')"
+
             End Select
 
             ' Blank text adds no text criterion, so every document in the scope above is listed.

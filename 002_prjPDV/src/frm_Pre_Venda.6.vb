@@ -411,6 +411,12 @@ Partial Public Class frm_Pre_Venda
         End Try
     End Sub
 
+    ' A close validates the boxes as .NET's does, not every one as Mono's Form.Close does (the
+    ' disabled ones too, whose Validating would refill or refuse them): FormClosing's checks decide.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return True
+    End Function
+
     Private Sub txt_FrPagto_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_FrPagto.KeyDown
         Try
             Select Case e.KeyCode

@@ -376,7 +376,7 @@ Public Class ClientesTests
     End Sub
 
     ' The file dialog (Mono's CommonDialog form) answered with a file, once it shows.
-    Private Shared Sub Escolher(Arquivo As String)
+    Friend Shared Sub Escolher(Arquivo As String)
         Dim Relogio As New Timer With {.Interval = 300}
         AddHandler Relogio.Tick, Sub()
                                      Dim Dialogo = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(j) j.GetType().FullName.Contains("DialogForm") AndAlso j.Visible)

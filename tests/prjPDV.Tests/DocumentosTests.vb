@@ -281,8 +281,9 @@ Public Class DocumentosTests
     ' (Nome & Nome_Itens, opened by the window's menu item Menu_Itens, each item with the boxes
     ' Outros; with no Menu_Itens, in the window itself), and the document found again by its code;
     ' the boxes Lidos of the document found are noted (with Cancelar, after the window's Cancelar,
-    ' which cancels a saved pre-sale) and Reaberto run on it, then its items (Itens) and its row (Documento)
-    ' are read from the tables Tabela and Tabela_Itens by their key Chave and deleted.
+    ' which cancels a saved pre-sale) and Reaberto run on it, the window closed as its user closes it,
+    ' then its items (Itens) and its row (Documento) are read from the tables Tabela and Tabela_Itens by
+    ' their key Chave and deleted.
     Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
                                  Optional Nome_Itens As String = "_Itens", Optional Menu_Itens As String = "btn_Detalhamento_Itens", Optional Outros As String()() = Nothing,
                                  Optional Depois As Action(Of Long) = Nothing, Optional Cancelar As Boolean = True, Optional Reaberto As Action(Of Form) = Nothing)
@@ -307,7 +308,8 @@ Public Class DocumentosTests
                                          Digitar(Janela, "txt_Codigo", Codigo)
                                          Programa.Anotar("Reaberto: " & String.Join(" ", Lidos.Select(Function(c) ClientesTests.Texto(Janela, c))))
                                          If Reaberto IsNot Nothing Then Reaberto(Janela)
-                                         Fechar(Janela)
+                                         ClientesTests.Fechar(Janela)
+                                         Programa.Anotar("Fechada: " & Janela.IsDisposed)
                                      End Sub)
         ClientesTests.Menu(Principal, Menu)
         Programa.Anotar("Código: " & Codigo)
@@ -324,6 +326,7 @@ Public Class DocumentosTests
     Private Shared Sub Conferir(Textos As List(Of String), Reaberto As String)
         Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
         Assert.Contains(String.Format(Reaberto, Codigo), Textos)
+        Assert.Contains("Fechada: True", Textos)
         Assert.Equal({"Item: 1,00, 1,00, 10,00", "Item: 2,00, 2,50, 12,50", "Documento: 22,50"},
                      Textos.Where(Function(t) t.StartsWith("Item: ") OrElse t.StartsWith("Documento: ")).Select(Function(t) System.Text.RegularExpressions.Regex.Replace(t, "[A-Z_]+ (?=[0-9])", "")))
     End Sub
@@ -343,9 +346,12 @@ Public Class DocumentosTests
     ' The counter quote, the window the Cadastros menu opens for quotes when the quotes' setting
     ' NR_TELA_ORCAMENTO_ABRIR is 1, takes its items in its own grid, their price typed by a user
     ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO); found again, its instalments' window opens
-    ' (Detalhamento de Parcelas); it is then imported into a sale with Ctrl+F8.
+    ' (Detalhamento de Parcelas), it is edited, and its situation moved forward and back in the
+    ' company's flow of the seed's situations, new quotes starting at the first; it is then imported
+    ' into a sale with Ctrl+F8.
     Private Shared Sub OrcarNoBalcao(Logon As Form)
-        VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1, CD_STATUS_SITUACAO = 1")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES (CD_EMPRESA, CD_ITEM, CD_STATUS) VALUES (1, 1, 1), (1, 2, 2), (1, 3, 3)")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
         ' The branch's stock of the two products, which the window shows as each is typed.
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
@@ -356,6 +362,15 @@ Public Class DocumentosTests
                       Reaberto:=Sub(Janela)
                                     ClientesTests.NaJanela("frm_Orcamentos_Parcelas", Sub(Parcelas) Programa.Anotar("Parcelas: " & ClientesTests.Texto(Parcelas, "ed_Orcamento")))
                                     ClientesTests.Menu(Janela, "btn_Detalhamento_Parcelas")
+                                    ClientesTests.Tecla(Janela, "Cd_Editar")
+                                    Dim Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                    Programa.Sim.Add("Confirma Atualizar Status do Orçamento Nr.: " & Codigo & "?" & vbCrLf & vbCrLf & "CLIENTE: CLIENTE DOCUMENTOS")
+                                    Programa.Sim.Add("Confirma Voltar a Situação do Orçamento Nr.: " & Codigo & "?" & vbCrLf & vbCrLf & "CLIENTE: CLIENTE DOCUMENTOS")
+                                    For Each Botao In {"btn_Atualiza_Status", "btn_Voltar_Status"}
+                                        ClientesTests.Menu(Janela, Botao)
+                                        VendaTests.AnotarLinhas("Situação: ", "SELECT CD_STATUS_SITUACAO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Codigo)
+                                    Next
+                                    Programa.Sim.Clear()
                                 End Sub,
                       Depois:=Sub(Codigo)
                                   Responder("frm_Importar_DAV", Codigo)
@@ -363,7 +378,8 @@ Public Class DocumentosTests
                                   AnotarCupom(Programa.Principal(), "CD_DAV = " & Codigo)
                               End Sub)
         Finally
-            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0, CD_STATUS_SITUACAO = NULL")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
         End Try
@@ -374,6 +390,7 @@ Public Class DocumentosTests
         Dim Textos = Programa.Executar(AddressOf OrcarNoBalcao)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
         Assert.Contains("Parcelas: " & Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8), Textos)
+        Assert.Equal({"Situação: CD_STATUS_SITUACAO 2,00", "Situação: CD_STATUS_SITUACAO 1,00"}, Textos.Where(Function(t) t.StartsWith("Situação: ")))
         ' Imported as a DAV with Ctrl+F8, its items are sold and the receipt closed with its total.
         ConferirCupom(Textos)
         Conferir(Textos, "Reaberto: {0} 90 2 22,50")
@@ -438,6 +455,15 @@ Public Class DocumentosTests
                   Reaberto:=Sub(Janela)
                                 Digitar(Janela, "txt_Status_Situacao", "1")
                                 Programa.Anotar("Situação: " & ClientesTests.Texto(Janela, "lbl_Status_Situacao"))
+                                ClientesTests.NaJanela("frm_PesqPadrao", Sub(Pesquisa)
+                                                                             CType(Pesquisa.GetType().GetProperty("btn_Pesquisar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Pesquisa), ToolStripItem).PerformClick()
+                                                                             Dim Grade = CType(Pesquisa.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+                                                                             Programa.Anotar("Situações: " & String.Join(", ", Grade.Rows.Cast(Of DataGridViewRow).Select(Function(l) l.Cells("DS_NOME").Value)))
+                                                                             Grade.CurrentCell = Grade.Rows(1).Cells("CD_CODIGO")
+                                                                             GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {New KeyEventArgs(Keys.Return)})
+                                                                         End Sub)
+                                CType(Janela.Controls.Find("btn_Status_Situacao", True).Single(), Button).PerformClick()
+                                Programa.Anotar("Situação: " & ClientesTests.Texto(Janela, "txt_Status_Situacao") & " " & ClientesTests.Texto(Janela, "lbl_Status_Situacao"))
                             End Sub,
                   Depois:=Sub(Codigo)
                               Dim Tipo = GetType(prj_PDV.frm_Principal)
@@ -457,8 +483,51 @@ Public Class DocumentosTests
         ' The situations the user may give (SEL_USUARIOS_SITUACOES: none listed, any).
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
         Assert.Contains("Situação: EM ABERTO", Textos)
+        ' Its situation's search lists the seed's situations and hands back the one chosen.
+        Assert.Contains("Situações: EM ABERTO, APROVADO, PRONTO PARA FATURAMENTO", Textos)
+        Assert.Contains("Situação: 2 APROVADO", Textos)
         ConferirCupom(Textos)
         Conferir(Textos, "Reaberto: {0} 90 2 22,50")
+    End Sub
+
+    ' A file kept from a pre-sale saved in its window and found again (Importar Documento), in a folder of
+    ' the test's own; the pre-sale's library opened again counts it.
+    Private Shared Sub Arquivar(Logon As Form)
+        Dim Arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "pedido.txt")
+        IO.File.WriteAllText(Arquivo, "PEDIDO DO CLIENTE")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_BIBLIOTECA_DOCUMENTOS_PASTAS (CD_PASTA, DS_PASTA) VALUES (90, 'PEDIDOS')")
+        Try
+            Programa.Principal().Show()
+            Documento("mnu_Cadastros_Pre_Venda", "frm_Pre_Venda", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                      {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotalNF"}, "TBL_PDV_PRE_VENDA", "CD_PRE_VENDA", "CD_PRODUTO, NR_QUANTIDADE, VL_TOTAL", Cancelar:=False,
+                      Reaberto:=Sub(Janela)
+                                    ClientesTests.NaJanela("frm_Importar_Arquivos", Sub(Documentos)
+                                                                                       Digitar(Documentos, "txt_Pasta", "90")
+                                                                                       Digitar(Documentos, "txt_Arquivo", "PEDIDO")
+                                                                                       ClientesTests.Escolher(Arquivo)
+                                                                                       CType(Documentos.Controls.Find("btn_Buscar", True).Single(), Button).PerformClick()
+                                                                                       ClientesTests.Tecla(Documentos, "Cd_Salvar")
+                                                                                   End Sub)
+                                    ClientesTests.Menu(Janela, "btn_Importar_Doc")
+                                    ClientesTests.NaJanela("frm_Importar_Arquivos", Sub(Documentos) Programa.Anotar("Documentos: " & ClientesTests.Texto(Documentos, "ed_NrItens")))
+                                    ClientesTests.Menu(Janela, "btn_Importar_Doc")
+                                    VendaTests.AnotarLinhas("Arquivo: ", "SELECT DS_ARQUIVO, DS_FORM, CD_REFERENCIA FROM DBO.TBL_BIBLIOTECA_DOCUMENTOS")
+                                End Sub)
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_BIBLIOTECA_DOCUMENTOS")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_BIBLIOTECA_DOCUMENTOS_PASTAS WHERE CD_PASTA = 90")
+        End Try
+    End Sub
+
+    ' The file belongs to the pre-sale, whose window then closes with its close button.
+    <Fact>
+    Public Sub PreVenda_Reaberta_GuardaUmArquivo()
+        Dim Textos = Programa.Executar(AddressOf Arquivar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Equal({"Arquivo: DS_ARQUIVO PEDIDO, DS_FORM frm_Pre_Venda, CD_REFERENCIA " & Codigo & ",00"}, Textos.Where(Function(t) t.StartsWith("Arquivo: ")))
+        Assert.Contains("Documentos: 1", Textos)
+        Assert.Contains("Fechada: True", Textos)
     End Sub
 
 End Class

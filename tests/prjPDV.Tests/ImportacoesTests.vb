@@ -91,6 +91,7 @@ Public Class ImportacoesTests
                                                ClientesTests.Digitar(Mesclagem, "txt_Entidade", "90")
                                                Clicar(Mesclagem, "btn_Pesquisar")
                                                Dim Grade = CType(Mesclagem.Controls.Find("dgv_PreVenda", True).Single(), DataGridView)
+                                               Programa.Anotar("Listadas: " & String.Join(", ", Grade.Rows.Cast(Of DataGridViewRow).Select(Function(l) l.Cells("VL_TOTAL_GERAL").FormattedValue)))
                                                For Each Linha As DataGridViewRow In Grade.Rows
                                                    Grade.CurrentCell = Linha.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
                                                    GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
@@ -129,6 +130,8 @@ Public Class ImportacoesTests
         Dim Textos = Programa.Executar(AddressOf Mesclar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Falha: "))
         Assert.Contains(Textos, Function(t) t.StartsWith("Nova Pré-Venda Gerada Com Sucesso. Código Gerado: "))
+        ' The merge window lists each pre-sale with its total.
+        Assert.Contains("Listadas: 22,5000, 22,5000", Textos)
         Assert.Equal({"Mesclada: X_PRE_VENDA_MESCLADA True, CD_STATUS 4,00", "Mesclada: X_PRE_VENDA_MESCLADA True, CD_STATUS 4,00"}, Textos.Where(Function(t) t.StartsWith("Mesclada: ")).Select(Function(t) "Mesclada: " & t.Substring(t.IndexOf("X_"))))
         Assert.Equal({"Vendido: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Vendido: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
                       "Vendido: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50", "Vendido: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"},
