@@ -187,7 +187,8 @@ CREATE TABLE TBL_USUARIOS_SITUACOES (
 CREATE VIEW SEL_USUARIOS_SITUACOES AS SELECT b.*,
   (SELECT s.DS_STATUS FROM TBL_STATUS_ORDEM_SERVICO s WHERE s.CD_STATUS = b.CD_STATUS) AS DS_STATUS
 FROM TBL_USUARIOS_SITUACOES b;
--- One situation, an open order's, that changes nothing of what the order may do.
+-- Three situations of an order's or a quote's course (open, approved, ready to invoice), none of
+-- which changes what the document may do.
 INSERT INTO TBL_STATUS_ORDEM_SERVICO (CD_STATUS, DS_STATUS, X_ALERTA_ESTOQUE, X_FINALIZACAO, X_PERMITE_ALTERAR_DADOS, X_PERMITE_SOLICITACAO_TRANSFERENCIA,
   X_PERMITIR_COPIA, X_PERMITIR_GERAR_NF, X_VALIDA_LIMITE_CREDITO) VALUES (1, 'EM ABERTO', false, false, true, false, true, true, false),
   (2, 'APROVADO', false, false, true, false, true, true, false), (3, 'PRONTO PARA FATURAMENTO', false, false, true, false, true, true, false);
