@@ -572,7 +572,7 @@ Partial Public Class frm_Orcamentos_Balcao
         End Try
     End Sub
 
-    ' A close validates the boxes as .NET's does, not every one as Mono's Form.Close does (the
+    ' A close validates no box, as under .NET, where Mono's Form.Close validates every one (the
     ' disabled ones too, whose Validating would refill or refuse them): FormClosing's checks decide.
     Public Overrides Function ValidateChildren() As Boolean
         Return True
