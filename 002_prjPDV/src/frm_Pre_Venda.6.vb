@@ -411,6 +411,12 @@ Partial Public Class frm_Pre_Venda
         End Try
     End Sub
 
+    ' A close validates no box, as under .NET, where Mono's Form.Close validates every one (the
+    ' disabled ones too, whose Validating would refill or refuse them): FormClosing's checks decide.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return True
+    End Function
+
     Private Sub txt_FrPagto_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_FrPagto.KeyDown
         Try
             Select Case e.KeyCode
