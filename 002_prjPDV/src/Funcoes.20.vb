@@ -501,7 +501,7 @@ Partial Module Funcoes
             Dim vConsulta_SQL As RecordsetClass
             Dim vSql As String = ""
 
-            vConsulta_SQL = New ADODB.Recordset
+            vConsulta_SQL = New ADODB.RecordsetClass
 
             frm_Principal.st_Status.Text = "Aguarde... Verificando Parcelas PDV."
 

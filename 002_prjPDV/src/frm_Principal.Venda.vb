@@ -191,6 +191,10 @@ Partial Public Class frm_Principal
                 .Ds_Forma_Pagamento_ECF = If(Ds_Forma.Length > 1, Ds_Forma(1).Trim, cmb_FormaPagamento.Text),
                 .Vl_Pagamento = Vl_Pagamento}
 
+            ' A form that details its instalments at the sale's close (its first payment) opens their
+            ' window, as the panel's button does, while the sale has none.
+            If Not X_Pagar_Total AndAlso Nr_Pagamento_Utilizados = 0 AndAlso Get_Forma_Pagamento_Parcelas(cmb_FormaPagamento.Text) AndAlso Not Get_Parcela_Forma_Pagto_PDV(st_PDV.Text) Then btn_Forma_Pagamento_Parcelas_Click(btn_Forma_Pagamento_Parcelas, EventArgs.Empty)
+
             ' A card payment (a method with X_TEF) counts only once the TEF approved it: a refused
             ' transaction leaves the amount payable.
             If Not X_Pagar_Total AndAlso Pesquisa_Cartao(cmb_FormaPagamento.Text) Then

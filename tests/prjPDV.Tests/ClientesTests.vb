@@ -550,7 +550,8 @@ Public Class ParcelasTests
             VendaTests.AnotarLinhas("Parcela: ", "SELECT NR_PARCELA, CAST(DT_VENCIMENTO AS date) - CURRENT_DATE AS NR_DIAS, VL_PARCELA FROM DBO.TBL_PDV_PARCELAS WHERE CD_PDV = " & Cupom & " ORDER BY NR_PARCELA")
             VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
         Finally
-            For Each Tabela In {"TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Cupom & ")")
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER", "TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
             Next
         End Try

@@ -328,7 +328,7 @@ Public Class VendaCompletaTests
             Pressionar(Principal, Keys.F5)
             Responder("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f)
                                                                      ClientesTests.Menu(f, "btn_GerarParcelas")
-                                                                     f.Close()
+                                                                     ClientesTests.Fechar(f)
                                                                  End Sub)
             Pagar(Principal, "3 - ", "20,00")
             Ler(Principal, "7891234567895")
@@ -351,7 +351,8 @@ Public Class VendaCompletaTests
             Relogio?.Dispose()
             Relogio = Nothing
             Respostas.Clear()
-            For Each Tabela In {"TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Val(Credito) & ")")
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER", "TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Val(Cupom) & ", " & Val(Credito) & ")")
             Next
             For Each Tabela In {"TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", "TBL_FINANCEIRO_CAIXA", "TBL_PDV_DEMAIS_DOCUMENTOS"}
@@ -376,6 +377,51 @@ Public Class VendaCompletaTests
         ' cash balance counts only the cash form's sale (type 0), not the credit one (type 1).
         Assert.Contains(Textos, Function(t) t.StartsWith("Caixa ") AndAlso t.Contains("Vendas CREDIARIO: 20,00" & vbCrLf & "Vendas DINHEIRO: 10,00" & vbCrLf & "Suprimentos: 50,00" & vbCrLf & "Sangrias: 60,00" & vbCrLf & "Saldo em dinheiro: 0,00"))
         Assert.Contains("Caixa: FECHADOS 1,00", Textos)
+    End Sub
+
+    ' A sale of 20,00 paid with the form sold in instalments (3 - CREDIARIO): paying opens its
+    ' instalments window, whose Gerar Parcelas makes them (30 and 60 days); the closed sale's
+    ' receivable is then searched in the receivables window (frm_Financeiro_Baixa_Titulos).
+    Private Shared Sub VenderACredito(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        Ler(Principal, "7891234567895", "2")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            Pressionar(Principal, Keys.F5)
+            Responder("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f)
+                                                                     ClientesTests.Menu(f, "btn_GerarParcelas")
+                                                                     ClientesTests.Fechar(f)
+                                                                 End Sub)
+            Pagar(Principal, "3 - ", "20,00")
+            VendaTests.AnotarLinhas("Título: ", "SELECT t.CD_CLIENTE, t.CD_FORMA_PAGAMENTO, t.VL_TITULO, t.NR_PARCELAS, t.NR_DOCUMENTO = p.NR_CUPOM_FISCAL AS X_NUMERO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER t JOIN DBO.TBL_PDV p ON p.CD_PDV = t.CD_PDV WHERE t.CD_PDV = " & Cupom)
+            Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
+            ClientesTests.Abrir(Titulos)
+            Application.DoEvents()
+            ClientesTests.Tecla(Titulos, "Cd_Pesquisar")
+            Dim Lancamento = VendaTests.Banco().Execute("SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Cupom).Fields(0).Value
+            For Each Linha In CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView).Rows.Cast(Of DataGridViewRow).Where(Function(l) l.Cells("CD_LANCAMENTO").Value.Equals(Lancamento))
+                Programa.Anotar(String.Format("Na lista: {0} {1} em {2} dias {3:0.00}", Linha.Cells("NR_PARCELA").Value, Linha.Cells("DS_CLIENTE").Value, (CDate(Linha.Cells("DT_VENCIMENTO").Value) - Today).Days, Linha.Cells("VL_SALDO").Value))
+            Next
+        Finally
+            Relogio?.Dispose()
+            Relogio = Nothing
+            Respostas.Clear()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Val(Cupom) & ")")
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER", "TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Crediario_VendaParceladaGeraOTituloAReceber()
+        Dim Textos = Programa.Executar(AddressOf VenderACredito)
+        Respondidas.Clear()
+        Vistas.Clear()
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Equal({"Título: CD_CLIENTE 2,00, CD_FORMA_PAGAMENTO 3,00, VL_TITULO 20,00, NR_PARCELAS 2,00, X_NUMERO True"}, Textos.Where(Function(t) t.StartsWith("Título: ")))
+        Assert.Equal({"Na lista: 1 CONSUMIDOR FINAL em 30 dias 10,00", "Na lista: 2 CONSUMIDOR FINAL em 60 dias 10,00"}, Textos.Where(Function(t) t.StartsWith("Na lista: ")).OrderBy(Function(t) t))
     End Sub
 
     ' A cash sale of the items read (the seed's product) on another till model: the fiscal printer (1)
