@@ -30,7 +30,7 @@ Public Class RecebimentosTests
     ' Answers the settling windows once their load, which lets messages through, is over: the
     ' settlement (the amount typed, saved with F-key Salvar, closed) and its non-fiscal receipt
     ' (the amount due handed over in the first payment form, confirmed).
-    Private Shared Function Responder() As Timer
+    Friend Shared Function Responder() As Timer
         Dim Vistas As New List(Of Form)
         Dim Relogio As New Timer With {.Interval = 200}
         AddHandler Relogio.Tick, Sub()

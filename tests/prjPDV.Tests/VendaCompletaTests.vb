@@ -381,12 +381,14 @@ Public Class VendaCompletaTests
 
     ' A sale of 20,00 paid with the form sold in instalments (3 - CREDIARIO): paying opens its
     ' instalments window, whose Gerar Parcelas makes them (30 and 60 days); the closed sale's
-    ' receivable is then searched in the receivables window (frm_Financeiro_Baixa_Titulos).
+    ' receivable is then searched in the receivables window (frm_Financeiro_Baixa_Titulos) and its
+    ' first instalment ticked and settled there.
     Private Shared Sub VenderACredito(Logon As Form)
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
         Principal.Show()
         Ler(Principal, "7891234567895", "2")
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Dim Titulo As String = "SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Val(Cupom)
         Try
             Pressionar(Principal, Keys.F5)
             Responder("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f)
@@ -399,21 +401,35 @@ Public Class VendaCompletaTests
             ClientesTests.Abrir(Titulos)
             Application.DoEvents()
             ClientesTests.Tecla(Titulos, "Cd_Pesquisar")
-            Dim Lancamento = VendaTests.Banco().Execute("SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Cupom).Fields(0).Value
-            For Each Linha In CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView).Rows.Cast(Of DataGridViewRow).Where(Function(l) l.Cells("CD_LANCAMENTO").Value.Equals(Lancamento))
+            Dim Lancamento = VendaTests.Banco().Execute(Titulo).Fields(0).Value
+            Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+            Dim Linhas = Grade.Rows.Cast(Of DataGridViewRow).Where(Function(l) l.Cells("CD_LANCAMENTO").Value.Equals(Lancamento)).ToList()
+            For Each Linha In Linhas
                 Programa.Anotar(String.Format("Na lista: {0} {1} em {2} dias {3:0.00}", Linha.Cells("NR_PARCELA").Value, Linha.Cells("DS_CLIENTE").Value, (CDate(Linha.Cells("DT_VENCIMENTO").Value) - Today).Days, Linha.Cells("VL_SALDO").Value))
             Next
+            Dim Primeira = Linhas.Single(Function(l) CInt(l.Cells("NR_PARCELA").Value) = 1)
+            Primeira.Cells("X_BAIXAR").Value = 1
+            Grade.CurrentCell = Primeira.Cells("CD_LANCAMENTO")
+            Using Respostas = RecebimentosTests.Responder()
+                CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixar").PerformClick()
+            End Using
+            VendaTests.AnotarLinhas("Baixado: ", "SELECT p.NR_PARCELA, p.VL_SALDO, b.VL_PAGAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_LANCAMENTO = p.CD_LANCAMENTO AND b.NR_PARCELA = p.NR_PARCELA WHERE p.CD_LANCAMENTO = " & Lancamento)
         Finally
             Relogio?.Dispose()
             Relogio = Nothing
             Respostas.Clear()
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Val(Cupom) & ")")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO IN (" & Titulo & ")")
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (" & Titulo & ")")
+            Next
             For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER", "TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
             Next
         End Try
     End Sub
 
+    ' The receivable: the sale's customer, form, total and instalments, under the receipt's number;
+    ' listed with the instalments' due dates and balances; the first one settled in full.
     <Fact>
     Public Sub Crediario_VendaParceladaGeraOTituloAReceber()
         Dim Textos = Programa.Executar(AddressOf VenderACredito)
@@ -422,6 +438,7 @@ Public Class VendaCompletaTests
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
         Assert.Equal({"Título: CD_CLIENTE 2,00, CD_FORMA_PAGAMENTO 3,00, VL_TITULO 20,00, NR_PARCELAS 2,00, X_NUMERO True"}, Textos.Where(Function(t) t.StartsWith("Título: ")))
         Assert.Equal({"Na lista: 1 CONSUMIDOR FINAL em 30 dias 10,00", "Na lista: 2 CONSUMIDOR FINAL em 60 dias 10,00"}, Textos.Where(Function(t) t.StartsWith("Na lista: ")).OrderBy(Function(t) t))
+        Assert.Equal({"Baixado: NR_PARCELA 1,00, VL_SALDO 0,00, VL_PAGAMENTO 10,00"}, Textos.Where(Function(t) t.StartsWith("Baixado: ")))
     End Sub
 
     ' A cash sale of the items read (the seed's product) on another till model: the fiscal printer (1)
