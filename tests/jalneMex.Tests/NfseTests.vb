@@ -59,6 +59,13 @@ Public Class NfseTests
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_nfse_certificado")
         Directory.CreateDirectory(pasta)
         If Directory.Exists(Chaves) Then Chaves_Antes = Directory.GetFiles(Chaves)
+        ' Those an earlier run left go first (its Remover missed them where Mono's store folders My and MY both stand).
+        For Each nome In {"MY", "My"}
+            Dim antigos As New X509Store(nome, StoreLocation.CurrentUser)
+            antigos.Open(OpenFlags.ReadWrite)
+            antigos.RemoveRange(antigos.Certificates.Find(X509FindType.FindBySubjectName, "NFSE TESTE jalneMex", False))
+            antigos.Close()
+        Next
         Dim certificado As X509Certificate2 = Nothing
         For tentativa = 1 To 5
             Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFSE TESTE jalneMex/O=PDV"" -addext keyUsage=digitalSignature", pasta)
