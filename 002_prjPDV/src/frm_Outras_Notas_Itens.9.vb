@@ -373,4 +373,10 @@ Partial Public Class frm_Outras_Notas_Itens
 
     End Sub
 
+    ' A close validates no box, as under .NET, where Mono's Form.Close validates every one (the
+    ' disabled ones too, whose Validating would refill or refuse them): FormClosing's checks decide.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return True
+    End Function
+
 End Class

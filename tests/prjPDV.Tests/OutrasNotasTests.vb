@@ -1,0 +1,168 @@
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' Other notes (NF-e Outras Notas) typed in frm_Outras_Notas behind the licence check, opened from
+''' frm_Principal's menu (Cadastros, NF-e Outras Notas) as a user opens it: the header typed and saved,
+''' two items added through frm_Outras_Notas_Itens, and what the program wrote read back.
+''' </summary>
+Public Class OutrasNotasTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    Private Const Todos As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
+
+    Private Shared Function Campo(Janela As Form, Nome As String) As Control
+        Return Janela.Controls.Find(Nome, True).Single()
+    End Function
+
+    Private Shared Function Botao(Janela As Form, Nome As String) As ToolStripItem
+        Return CType(Janela.GetType().GetProperty(Nome, Todos).GetValue(Janela), ToolStripItem)
+    End Function
+
+    ' A code typed into a field and Enter pressed on it, as the user fills a code field.
+    Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
+        Dim Caixa = Campo(Janela, Nome)
+        Caixa.Focus()
+        Caixa.Text = Texto
+        GetType(Control).GetMethod("OnKeyDown", Todos).Invoke(Caixa, {New KeyEventArgs(Keys.Enter)})
+        Application.DoEvents()
+    End Sub
+
+    ' The fields the main window's error provider flags, with their texts.
+    Private Shared Sub AnotarErros(Janela As Form)
+        Dim Provedor = CType(GetType(prj_PDV.frm_Principal).GetProperty("ErrorProvider", Todos).GetValue(Programa.Principal()), ErrorProvider)
+        Dim Pilha As New Stack(Of Control)({Janela})
+        Do While Pilha.Count > 0
+            Dim c = Pilha.Pop()
+            If Provedor.GetError(c) <> "" Then Programa.Anotar("Campo: " & c.Name & " " & Provedor.GetError(c))
+            For Each f As Control In c.Controls
+                Pilha.Push(f)
+            Next
+        Loop
+    End Sub
+
+    ' The window closed as the user closes it (Sair); one that stays open is noted and dropped.
+    Private Shared Sub Fechar(Janela As Form)
+        Janela.Close()
+        If Not Janela.IsDisposed AndAlso Janela.Visible Then
+            Programa.Anotar("Aberta: " & Janela.Name)
+            Janela.Dispose()
+        End If
+    End Sub
+
+    ' Each step runs once the window it names is shown and its Load is over, posted so that the
+    ' timer keeps ticking in the dialogs the step opens; a window no step expects is noted and closed.
+    Private Shared Relogio As Timer
+    Private Shared ReadOnly Passos As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
+    Private Shared ReadOnly Esperadas As New List(Of String)({"frm_Logon", "frm_Principal", "frm_Empresa_Selecao"})
+
+    Private Shared Sub Quando(Nome As String, Passo As Action(Of Form))
+        Esperadas.Add(Nome)
+        Passos.Enqueue(New KeyValuePair(Of String, Action(Of Form))(Nome, Passo))
+    End Sub
+
+    Private Shared Sub Seguir()
+        Relogio?.Dispose()
+        Relogio = New Timer With {.Interval = 200}
+        AddHandler Relogio.Tick, Sub()
+                                     Dim Pilha = New Diagnostics.StackTrace().GetFrames().Select(Function(q) q.GetMethod().Name).ToList()
+                                     Dim Impressao = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "frm_Configuracoes_Impressao" AndAlso f.Visible)
+                                     If Impressao IsNot Nothing AndAlso Not Pilha.Contains("frm_Configuracoes_Impressao_Load") Then
+                                         Relogio.Stop()
+                                         CType(Campo(Impressao, "X_Grafica"), RadioButton).Checked = True
+                                         CType(Campo(Impressao, "X_Video"), RadioButton).Checked = True
+                                         CType(Campo(Impressao, "btn_Imprimir"), Button).PerformClick()
+                                         Relogio.Start()
+                                     End If
+                                     For Each Outra In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal AndAlso Not Esperadas.Contains(f.Name) AndAlso f.Name.StartsWith("frm_") AndAlso f.Name <> "frm_Erros" AndAlso Not Pilha.Contains(f.Name & "_Load")).ToArray()
+                                         Programa.Anotar("Janela: " & Outra.Name)
+                                         Outra.Close()
+                                     Next
+                                     If Passos.Count = 0 Then Return
+                                     Dim Janela = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = Passos.Peek().Key AndAlso f.Visible)
+                                     If Janela Is Nothing OrElse Pilha.Contains(Janela.Name & "_Load") OrElse Pilha.Contains(Janela.Name & "_Shown") Then Return
+                                     Dim Passo = Passos.Dequeue().Value
+                                     Janela.BeginInvoke(New MethodInvoker(Sub()
+                                                                              Try
+                                                                                  Passo(Janela)
+                                                                              Catch Ex As Exception
+                                                                                  Programa.Anotar("Falha: " & Ex.ToString())
+                                                                                  Fechar(Janela)
+                                                                              End Try
+                                                                          End Sub))
+                                 End Sub
+        Relogio.Start()
+    End Sub
+
+    ' The window opened from the main window's menu, with the branch holding 100 of both products
+    ' (an earlier class's notes may have moved them).
+    Private Shared Sub Abrir()
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 1, 100, 6), (1, 1, 20, 100, 6)")
+        Programa.Principal().Show()
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Configurar_Impressao").SetValue(Nothing, True)
+        Seguir()
+        CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe_Outras", Todos).GetValue(Programa.Principal()), ToolStripItem).PerformClick()
+    End Sub
+
+    ' An item typed in frm_Outras_Notas_Itens and saved: product, nature 20, the seed's seller,
+    ' quantity and unit price.
+    Private Shared Sub Item(Itens As Form, Produto As String, Quantidade As String, Unitario As String)
+        ClientesTests.Tecla(Itens, "Cd_Novo")
+        Digitar(Itens, "txt_Produto", Produto)
+        Digitar(Itens, "txt_CME", "20")
+        Digitar(Itens, "txt_Vendedor", "3")
+        Digitar(Itens, "txt_NrQuantidade", Quantidade)
+        Digitar(Itens, "txt_VlUnitario", Unitario)
+        ClientesTests.Tecla(Itens, "Cd_Salvar")
+        AnotarErros(Itens)
+    End Sub
+
+    ' The header (document type 1, the customer, wallet, payment form, NF-e type and purpose 1, no
+    ' freight, series 1) saved, then two items: 4 x 12,50 of product 20 (ICMS 18 %) and 1 x 8,00 of product 1.
+    Private Shared Function NotaComDoisItens(Nota As Form, Cliente As String, Forma As String) As String
+        ClientesTests.Tecla(Nota, "Cd_Novo")
+        Digitar(Nota, "txt_TipoDoc", "1")
+        Digitar(Nota, "txt_Entidade", Cliente)
+        Digitar(Nota, "txt_Carteira", "1")
+        Digitar(Nota, "txt_FrPagto", Forma)
+        Digitar(Nota, "txt_Tipo_NFe", "1")
+        Digitar(Nota, "txt_Finalidade_NFe", "1")
+        Digitar(Nota, "txt_Frete", "9")
+        Digitar(Nota, "txt_SerieNF", "1")
+        ClientesTests.Tecla(Nota, "Cd_Salvar")
+        Dim Codigo = Campo(Nota, "lbl_Cod").Text
+        Quando("frm_Outras_Notas_Itens", Sub(Itens)
+                                             Item(Itens, "20", "4", "12,50")
+                                             Item(Itens, "1", "1", "8,00")
+                                             Programa.Anotar("Grade: " & CType(Campo(Itens, "dgv_Detalhamento"), DataGridView).Rows.Count & ", total " & Campo(Itens, "ed_TotalVl_Produtos").Text & ", ICMS " & Campo(Itens, "ed_TotalVl_ICMS").Text)
+                                             Fechar(Itens)
+                                         End Sub)
+        Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
+        VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL, DS_CFOP, VL_BASE_ICMS, VL_ICMS FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = " & Val(Codigo) & " ORDER BY CD_ITEM")
+        VendaTests.AnotarLinhas("Total: ", "SELECT NR_ITENS, VL_PRODUTOS, VL_BASE_ICMS, VL_ICMS, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
+        Return Codigo
+    End Function
+
+    Private Shared Sub Itens(Logon As Form)
+        Quando("frm_Outras_Notas", Sub(Nota)
+                                        NotaComDoisItens(Nota, "20", "1")
+                                        Fechar(Nota)
+                                    End Sub)
+        Abrir()
+        Relogio.Dispose()
+    End Sub
+
+    ' The items window saves two items (their CFOP, ICMS base and ICMS computed by the database for the
+    ' nature and the customer) and the note gets their totals; both windows close.
+    <Fact>
+    Public Sub OutraNota_DoisItensComTotais()
+        Dim Textos = Programa.Executar(AddressOf Itens)
+        Assert.Equal({"Item: CD_MATERIAL 20,00, NR_QUANTIDADE 4,00, VL_TOTAL 50,00, DS_CFOP 5102, VL_BASE_ICMS 50,00, VL_ICMS 9,00",
+                      "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 8,00, DS_CFOP 5102, VL_BASE_ICMS 8,00, VL_ICMS 0,00"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Contains("Total: NR_ITENS 2,00, VL_PRODUTOS 58,00, VL_BASE_ICMS 58,00, VL_ICMS 9,00, VL_TOTAL 58,00", Textos)
+        Assert.Contains("Grade: 2, total 8,00, ICMS 0,00", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
+    End Sub
+
+End Class
