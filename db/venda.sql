@@ -81,36 +81,51 @@ VALUES (0, 'SEM VENDEDOR', 'SEM VENDEDOR', 3550308, 1, 0, 0, 1, 0, 0);
 -- The product code the company's DANFEs print (0: the material's own code).
 UPDATE TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = 0 WHERE CD_EMPRESA = 1;
 
--- PROCEDURE_CALCULA_ESTOQUE empresa, origem, lançamento, item, data (yyMMdd), filial, material, as the
--- till calls it after an item is sold or cancelled (origin 44, a PDV receipt item): the material's
--- available stock at the branch becomes the stock registered on the product less what the branch's
--- receipts sold of it (items not cancelled, on receipts not cancelled: CD_STATUS 4) and its invoiced
--- notes (CD_STATUS 2, origin 41 as the note window calls it), and the kardex
--- keeps one line per document item with the balance after it, the cost kardex one with the branch's
--- average cost, both numbered in the material's order (CD_CONTADOR) as the inventories read them.
+-- PROCEDURE_CALCULA_ESTOQUE empresa, origem, lançamento, item, data (yyMMdd), filial, material, as each
+-- document calls it for an item it books or cancels: the quantity the item moves now is found by its
+-- origin (44 a till receipt's item, out unless the item or the receipt is cancelled; 41 an invoiced
+-- billing note's item and 49 its service, out; 43 an invoiced other note's item, out, and 2 one of an
+-- entry other note, in; 1 a finalised purchase entry's item, in; 48 a service order's raw material,
+-- out unless the order is cancelled; the item by its CD_ID), and the branch's available stock of the
+-- material moves by it less what the item's kardex line had moved (a branch without a stock row starts
+-- from the product's registered stock). The kardex keeps one line per document item with the quantity
+-- and the balance after it, the cost kardex one with the branch's average cost, both numbered in the
+-- material's order (CD_CONTADOR) as the inventories read them.
 CREATE FUNCTION PROCEDURE_CALCULA_ESTOQUE(p_empresa integer, p_origem integer, p_lancamento integer, p_item integer,
                                           p_data text, p_filial integer, p_material bigint) RETURNS void LANGUAGE plpgsql AS $$
-DECLARE v_saldo numeric(18,4); v_contador integer;
+DECLARE v_saldo numeric(18,4); v_contador integer; v_movimento numeric(18,4); v_anterior numeric(18,4);
 BEGIN
-  SELECT COALESCE(MAX(M.NR_ESTOQUE_DISPONIVEL), 0) - COALESCE((SELECT SUM(I.NR_QUANTIDADE) FROM TBL_PDV_ITENS I
-           INNER JOIN TBL_PDV P ON P.CD_PDV = I.CD_PDV
-           WHERE I.CD_MATERIAL = p_material AND P.CD_EMPRESA = p_empresa AND P.CD_FILIAL = p_filial
-             AND NOT COALESCE(I.X_CANCELADO, false) AND COALESCE(P.CD_STATUS, 0) <> 4), 0)
-    - COALESCE((SELECT SUM(I.NR_QUANTIDADE) FROM TBL_NOTAS_FATURAMENTO_ITENS I
-           INNER JOIN TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = I.CD_LANCAMENTO
-           WHERE I.CD_MATERIAL = p_material AND N.CD_EMPRESA = p_empresa AND N.CD_FILIAL = p_filial AND N.CD_STATUS = 2), 0)
-    INTO v_saldo FROM TBL_MATERIAIS M WHERE M.CD_MATERIAL = p_material;
-  UPDATE TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = v_saldo
-   WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material;
+  v_movimento := COALESCE(CASE p_origem
+    WHEN 44 THEN -(SELECT SUM(I.NR_QUANTIDADE) FROM TBL_PDV_ITENS I JOIN TBL_PDV P ON P.CD_PDV = I.CD_PDV
+                    WHERE I.CD_ID = p_item AND I.CD_PDV = p_lancamento AND NOT COALESCE(I.X_CANCELADO, false) AND COALESCE(P.CD_STATUS, 0) <> 4)
+    WHEN 41 THEN -(SELECT SUM(I.NR_QUANTIDADE) FROM TBL_NOTAS_FATURAMENTO_ITENS I JOIN TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = I.CD_LANCAMENTO
+                    WHERE I.CD_ID = p_item AND N.CD_STATUS = 2)
+    WHEN 49 THEN -(SELECT SUM(S.NR_QUANTIDADE) FROM TBL_NOTAS_FATURAMENTO_SERVICOS S JOIN TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = S.CD_LANCAMENTO
+                    JOIN TBL_MATERIAIS M ON M.CD_MATERIAL = S.CD_SERVICO WHERE S.CD_ID = p_item AND N.CD_STATUS = 2 AND NOT COALESCE(M.X_SERVICO, false))
+    WHEN 43 THEN -(SELECT SUM(I.NR_QUANTIDADE) FROM TBL_NOTAS_EMITIDAS_ITENS I JOIN TBL_NOTAS_EMITIDAS N ON N.CD_NOTA = I.CD_NOTA
+                    WHERE I.CD_ID = p_item AND N.CD_STATUS = 2)
+    WHEN 2 THEN (SELECT SUM(I.NR_QUANTIDADE) FROM TBL_NOTAS_EMITIDAS_ITENS I JOIN TBL_NOTAS_EMITIDAS N ON N.CD_NOTA = I.CD_NOTA
+                  WHERE I.CD_ID = p_item AND N.CD_STATUS = 2)
+    WHEN 1 THEN (SELECT SUM(I.NR_QUANTIDADE) FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS I JOIN TBL_COMPRAS_NOTAFISCAL_ENTRADA E ON E.CD_ENTRADA = I.CD_ENTRADA
+                  WHERE I.CD_ID = p_item AND E.CD_STATUS = 2)
+    WHEN 48 THEN -(SELECT SUM(I.NR_QUANTIDADE) FROM TBL_ORDEM_SERVICO_MATERIA_PRIMA I JOIN TBL_ORDEM_SERVICO O ON O.CD_ORDEM = I.CD_ORDEM
+                    WHERE I.CD_ID = p_item AND COALESCE(O.CD_STATUS, 0) <> 4)
+  END, 0);
+  SELECT COALESCE(SUM(NR_QUANTIDADE), 0) INTO v_anterior FROM TBL_MATERIAIS_KARDEX_ESTOQUE
+   WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
+  UPDATE TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = COALESCE(NR_ESTOQUE_DISPONIVEL, 0) - v_anterior + v_movimento
+   WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material
+   RETURNING NR_ESTOQUE_DISPONIVEL INTO v_saldo;
   IF NOT FOUND THEN
+    SELECT COALESCE(MAX(M.NR_ESTOQUE_DISPONIVEL), 0) + v_movimento INTO v_saldo FROM TBL_MATERIAIS M WHERE M.CD_MATERIAL = p_material;
     INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (p_empresa, p_filial, p_material, v_saldo, 0);
   END IF;
   DELETE FROM TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
   DELETE FROM TBL_MATERIAIS_KARDEX_CUSTO WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
   SELECT COALESCE(MAX(CD_CONTADOR), 0) + 1 INTO v_contador FROM TBL_MATERIAIS_KARDEX_ESTOQUE
    WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material;
-  INSERT INTO TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, DT_HORA_LCTO, NR_SALDO)
-  VALUES (v_contador, p_empresa, p_filial, p_material, p_origem, p_lancamento, p_item, to_timestamp(p_data, 'YYMMDD'), LOCALTIMESTAMP(3), v_saldo);
+  INSERT INTO TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, DT_HORA_LCTO, NR_QUANTIDADE, NR_SALDO)
+  VALUES (v_contador, p_empresa, p_filial, p_material, p_origem, p_lancamento, p_item, to_timestamp(p_data, 'YYMMDD'), LOCALTIMESTAMP(3), v_movimento, v_saldo);
   INSERT INTO TBL_MATERIAIS_KARDEX_CUSTO (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, VL_CUSTO_MEDIO)
   SELECT v_contador, p_empresa, p_filial, p_material, p_origem, p_lancamento, p_item, to_timestamp(p_data, 'YYMMDD'), VL_CUSTO_MEDIO
   FROM TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material;

@@ -189,7 +189,7 @@ Public Class NotasTests
     ' user's store, the official schemas in NFe\Schemas (not to be had here: the test writes lax
     ' ones under their names), and SEFAZ's web services at the addresses the branch configured.
 
-    Private Shared ReadOnly Pasta As String = IO.Path.GetDirectoryName(New Uri(GetType(NotasTests).Assembly.CodeBase).LocalPath)
+    Friend Shared ReadOnly Pasta As String = IO.Path.GetDirectoryName(New Uri(GetType(NotasTests).Assembly.CodeBase).LocalPath)
 
     ' A schema of the portal's namespace that takes the named root elements with any content.
     Private Shared Sub Esquema(Arquivo As String, ParamArray Raizes() As String)
@@ -201,7 +201,7 @@ Public Class NotasTests
     ' SEFAZ's services on this machine: each request is kept, and answered as SEFAZ answers it
     ' (lot received, then the note authorised with a protocol; events registered with theirs; the
     ' situation of a key, cancelled once its cancellation is registered).
-    Private Shared ReadOnly Pedidos As New List(Of String)
+    Friend Shared ReadOnly Pedidos As New List(Of String)
     Private Shared Protocolos As Integer
     Private Shared ReadOnly Canceladas As New HashSet(Of String)
     Private Shared Ultima_Chave As String = ""
@@ -242,7 +242,7 @@ Public Class NotasTests
     Private Shared Servico As Net.HttpListener
     Private Shared Cert As CertificadoNoUsuario
 
-    Private Shared Sub Preparar_Sefaz(Optional Esquemas As Boolean = True)
+    Friend Shared Sub Preparar_Sefaz(Optional Esquemas As Boolean = True)
         Cert = New CertificadoNoUsuario("NFE TESTE PDV")
         If Esquemas Then
             Esquema(IO.Path.Combine(Pasta, "NFe", "Schemas", "nfe_v4.00.xsd"), "NFe")
@@ -260,7 +260,7 @@ Public Class NotasTests
                                    String.Join(", ", {"NFeAutorizacao4", "NFeRetAutorizacao4", "NFeRecepcaoEvento4", "NFeConsultaProtocolo4"}.Select(Function(w) "(1, 1, 'http://localhost:18766/ws/" & w & ".asmx')")))
     End Sub
 
-    Private Shared Sub Desfazer_Sefaz()
+    Friend Shared Sub Desfazer_Sefaz()
         Servico.Stop()
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
         For Each Esquemas In {IO.Path.Combine(Pasta, "NFe", "Schemas"), IO.Path.Combine(Pasta, "CCe", "Schemas")}
@@ -271,7 +271,7 @@ Public Class NotasTests
 
     ' The signed NF-e of the key as the program keeps it (NFe\Assinadas), its signature checked
     ' with the certificate's public key.
-    Private Shared Function Assinatura_Confere(Chave As String) As Boolean
+    Friend Shared Function Assinatura_Confere(Chave As String) As Boolean
         Dim Assinado As New Xml.XmlDocument With {.PreserveWhitespace = True}
         Assinado.Load(IO.Path.Combine(Pasta, "NFe", "Assinadas", Chave & "-nfe_sign.xml"))
         Dim Verificacao As New SignedXml(Assinado)

@@ -165,4 +165,45 @@ Public Class OutrasNotasTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
     End Sub
 
+    ' A note with two items invoiced with the NF-e button (its number and key, its XML signed and sent to
+    ' SEFAZ's stand-in on this machine, its answer kept), its DANFE printed to the viewer, and the
+    ' branch's stock read back; its code is returned.
+    Private Shared Function Emitida(Nota As Form, Cliente As String, Forma As String) As String
+        Dim Codigo = NotaComDoisItens(Nota, Cliente, Forma)
+        Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
+        Botao(Nota, "btn_NFE").PerformClick()
+        VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE), CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE) FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
+        Dim Chave = CStr(VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo)).Fields(0).Value)
+        Programa.Anotar("Assinada: " & (Chave <> "" AndAlso NotasTests.Assinatura_Confere(Chave)))
+        Programa.Anotar("Enviada: " & NotasTests.Pedidos.Any(Function(p) p.Contains("<enviNFe") AndAlso p.Contains("Id=""NFe" & Chave & """")))
+        Programa.Anotar("Tela: " & Campo(Nota, "ed_Status_NFE").Text)
+        VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
+        Botao(Nota, "btn_VisualizarDanfe").PerformClick()
+        Return Codigo
+    End Function
+
+    Private Shared Sub Emitir(Logon As Form)
+        NotasTests.Preparar_Sefaz()
+        Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
+        Licenca.SetValue(Nothing, "True")
+        Quando("frm_Outras_Notas", Sub(Nota)
+                                        Emitida(Nota, "20", "1")
+                                        Fechar(Nota)
+                                    End Sub)
+        Try
+            Abrir()
+        Finally
+            Licenca.SetValue(Nothing, "")
+            Relogio.Dispose()
+            Programa.Sim.Clear()
+            NotasTests.Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OutraNota_Nfe_FaturaEnviaEImprime()
+        Dim Textos = Programa.Executar(AddressOf Emitir)
+        Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
+    End Sub
+
 End Class
