@@ -1797,11 +1797,4 @@ Public Class frm_Outras_Notas_Parcelas
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
-
-    ' A close validates no box, as under .NET, where Mono's Form.Close validates every one (the
-    ' disabled ones too, whose Validating would refill or refuse them): FormClosing's checks decide.
-    Public Overrides Function ValidateChildren() As Boolean
-        Return True
-    End Function
-
 End Class

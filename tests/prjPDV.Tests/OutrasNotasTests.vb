@@ -30,7 +30,7 @@ Public Class OutrasNotasTests
 
     ' The fields the main window's error provider flags, with their texts.
     Private Shared Sub AnotarErros(Janela As Form)
-        Dim Provedor = CType(GetType(prj_PDV.frm_Principal).GetProperty("ErrorProvider", Todos).GetValue(Programa.Principal()), ErrorProvider)
+        Dim Provedor = CType(If(GetType(prj_PDV.frm_Principal).GetField("ErrorProvider", Todos)?.GetValue(Programa.Principal()), GetType(prj_PDV.frm_Principal).GetProperty("ErrorProvider", Todos).GetValue(Programa.Principal())), ErrorProvider)
         Dim Pilha As New Stack(Of Control)({Janela})
         Do While Pilha.Count > 0
             Dim c = Pilha.Pop()
@@ -94,11 +94,12 @@ Public Class OutrasNotasTests
         Relogio.Start()
     End Sub
 
-    ' The window opened from the main window's menu, with the branch holding 100 of both products
-    ' (an earlier class's notes may have moved them).
+    ' The window opened from the main window's menu, with the branch holding 100 of product 1 and 500
+    ' of product 20 (the product's own registered stock is 100; an earlier class's notes may have
+    ' moved them).
     Private Shared Sub Abrir()
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
-        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 1, 100, 6), (1, 1, 20, 100, 6)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 1, 100, 6), (1, 1, 20, 500, 6)")
         Programa.Principal().Show()
         GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Configurar_Impressao").SetValue(Nothing, True)
         Seguir()
@@ -118,11 +119,11 @@ Public Class OutrasNotasTests
         AnotarErros(Itens)
     End Sub
 
-    ' The header (document type 1, the customer, wallet, payment form, NF-e type and purpose 1, no
+    ' The header (the document type, by default 1, the customer, wallet, payment form, NF-e type and purpose 1, no
     ' freight, series 1) saved, then two items: 4 x 12,50 of product 20 (ICMS 18 %) and 1 x 8,00 of product 1.
-    Private Shared Function NotaComDoisItens(Nota As Form, Cliente As String, Forma As String) As String
+    Private Shared Function NotaComDoisItens(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1") As String
         ClientesTests.Tecla(Nota, "Cd_Novo")
-        Digitar(Nota, "txt_TipoDoc", "1")
+        Digitar(Nota, "txt_TipoDoc", Tipo)
         Digitar(Nota, "txt_Entidade", Cliente)
         Digitar(Nota, "txt_Carteira", "1")
         Digitar(Nota, "txt_FrPagto", Forma)
@@ -168,8 +169,18 @@ Public Class OutrasNotasTests
     ' A note with two items invoiced with the NF-e button (its number and key, its XML signed and sent to
     ' SEFAZ's stand-in on this machine, its answer kept), its DANFE printed to the viewer, and the
     ' branch's stock read back; its code is returned.
-    Private Shared Function Emitida(Nota As Form, Cliente As String, Forma As String) As String
-        Dim Codigo = NotaComDoisItens(Nota, Cliente, Forma)
+    Private Shared Function Emitida(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1") As String
+        Dim Codigo = NotaComDoisItens(Nota, Cliente, Forma, Tipo)
+        If Tipo = "2" Then
+            ' Its instalments generated in their window from the payment form's days, which is closed.
+            Quando("frm_Outras_Notas_Parcelas", Sub(Parcelas)
+                                                    Botao(Parcelas, "btn_GerarParcelas").PerformClick()
+                                                    Programa.Nao.Add("Lançamento Financeiro de  Outras Notas não salvo." & vbCr & "Salvar Registro?")
+                                                    Parcelas.Close()
+                                                End Sub)
+            Botao(Nota, "btn_Detalhamento_Parcelas").PerformClick()
+            VendaTests.AnotarLinhas("Parcela: ", "SELECT P.NR_PARCELA, P.DT_VENCIMENTO::date - N.DT_EMISSAO::date AS NR_DIAS, P.VL_PARCELA FROM DBO.TBL_NOTAS_EMITIDAS_PARCELAS P JOIN DBO.TBL_NOTAS_EMITIDAS N ON N.CD_NOTA = P.CD_NOTA WHERE N.CD_NOTA = " & Val(Codigo) & " ORDER BY P.NR_PARCELA")
+        End If
         Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
         Botao(Nota, "btn_NFE").PerformClick()
         VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE), CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE) FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
@@ -177,8 +188,16 @@ Public Class OutrasNotasTests
         Programa.Anotar("Assinada: " & (Chave <> "" AndAlso NotasTests.Assinatura_Confere(Chave)))
         Programa.Anotar("Enviada: " & NotasTests.Pedidos.Any(Function(p) p.Contains("<enviNFe") AndAlso p.Contains("Id=""NFe" & Chave & """")))
         Programa.Anotar("Tela: " & Campo(Nota, "ed_Status_NFE").Text)
+        ' The NF-e's recipient and total as the program wrote them (NFe\<key>-nfe.xml).
+        Dim Xml As New Xml.XmlDocument
+        Xml.Load(IO.Path.Combine(NotasTests.Pasta, "NFe", Chave & "-nfe.xml"))
+        For Each Tag In {"CPF", "CNPJ", "vNF"}
+            Programa.Anotar("Xml: " & Tag & " " & String.Join(" ", Xml.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
+        Next
         VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
         Botao(Nota, "btn_VisualizarDanfe").PerformClick()
+        VendaTests.AnotarLinhas("Danfe: ", "SELECT D.NR_DOCUMENTO = N.NR_DOCUMENTO AS X_NUMERO, D.DS_CLIENTE, D.NR_CPFCNPJ_CLIENTE, D.NR_IE_CLIENTE, D.NR_CHAVE_NFE = N.NR_CHAVE_NFE AS X_CHAVE, D.VL_ICMS, D.VL_TOTAL FROM DBO.TMP_NFE_DANFE D JOIN DBO.TBL_NOTAS_EMITIDAS N ON N.CD_NOTA = D.CD_LANCAMENTO WHERE D.CD_LANCAMENTO = " & Val(Codigo))
+        VendaTests.AnotarLinhas("Danfe: ", "SELECT CD_MATERIAL, DS_CFOP, NR_QUANTIDADE, VL_TOTAL, VL_ICMS FROM DBO.TMP_NFE_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Val(Codigo) & " ORDER BY CD_ITEM")
         Return Codigo
     End Function
 
@@ -196,14 +215,62 @@ Public Class OutrasNotasTests
             Licenca.SetValue(Nothing, "")
             Relogio.Dispose()
             Programa.Sim.Clear()
+            Programa.Nao.Clear()
+            NotasTests.Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    ' A CPF customer's note: invoiced, signed and authorised with no error window, its DANFE printed
+    ' from its note and items, and the branch's stock moved by its quantities from what it held.
+    <Fact>
+    Public Sub OutraNota_Nfe_FaturaEnviaEImprime()
+        Dim Textos = Programa.Executar(AddressOf Emitir)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: "))
+        Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
+        Assert.Contains("Assinada: True", Textos)
+        Assert.Contains("Enviada: True", Textos)
+        Assert.Contains("Tela: 100 : Autorizado o uso da NF-e", Textos)
+        Assert.Equal({"Xml: CPF 12345678909", "Xml: CNPJ 11222333000181", "Xml: vNF 58.00"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
+        Assert.Matches("^Impresso: rpt\\Grafico\\rel_DanfeRetrato\.lay; \{TMP_NFE_DANFE\.CD_LANCAMENTO\} = [0-9]+ AND \{TMP_NFE_DANFE\.CD_USUARIO\} = 1; pdv@localhost/pdv$", Textos.Last(Function(t) t.StartsWith("Impresso: ")))
+        Assert.Equal({"Danfe: X_NUMERO True, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, NR_IE_CLIENTE ISENTO, X_CHAVE True, VL_ICMS 9,00, VL_TOTAL 58,00",
+                      "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 4,00, VL_TOTAL 50,00, VL_ICMS 9,00",
+                      "Danfe: CD_MATERIAL 1,00, DS_CFOP 5102, NR_QUANTIDADE 1,00, VL_TOTAL 8,00, VL_ICMS 0,00"}, Textos.Where(Function(t) t.StartsWith("Danfe: ")))
+        Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 99,00", "Estoque: CD_MATERIAL 20,00, NR_ESTOQUE_DISPONIVEL 496,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
+    End Sub
+
+    ' A CNPJ and IE customer's note of the credit sale's type (2), paid with the instalment form (3):
+    ' its instalments, its NF-e's recipient, and the receivable title its invoice makes.
+    Private Shared Sub Emitir_A_Prazo(Logon As Form)
+        NotasTests.Preparar_Sefaz()
+        Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
+        Licenca.SetValue(Nothing, "True")
+        Quando("frm_Outras_Notas", Sub(Nota)
+                                        Dim Codigo = Emitida(Nota, "21", "3", "2")
+                                        VendaTests.AnotarLinhas("Titulo: ", "SELECT T.CD_CLIENTE, T.CD_FORMA_PAGAMENTO, T.NR_PARCELAS, T.VL_TITULO, P.NR_PARCELA, P.VL_PARCELA FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER T JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS P ON P.CD_LANCAMENTO = T.CD_LANCAMENTO WHERE T.CD_NOTA_EMITIDA = " & Val(Codigo) & " ORDER BY P.NR_PARCELA")
+                                        Fechar(Nota)
+                                    End Sub)
+        Try
+            Abrir()
+        Finally
+            Licenca.SetValue(Nothing, "")
+            Relogio.Dispose()
+            Programa.Sim.Clear()
+            Programa.Nao.Clear()
             NotasTests.Desfazer_Sefaz()
         End Try
     End Sub
 
     <Fact>
-    Public Sub OutraNota_Nfe_FaturaEnviaEImprime()
-        Dim Textos = Programa.Executar(AddressOf Emitir)
+    Public Sub OutraNota_APrazo_ParcelasETitulo()
+        Dim Textos = Programa.Executar(AddressOf Emitir_A_Prazo)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: "))
+        ' The form's days (30 and 60) from the emission, the note's total split between them.
+        Assert.Equal({"Parcela: NR_PARCELA 1,00, NR_DIAS 30,00, VL_PARCELA 29,00", "Parcela: NR_PARCELA 2,00, NR_DIAS 60,00, VL_PARCELA 29,00"}, Textos.Where(Function(t) t.StartsWith("Parcela: ")))
         Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
+        Assert.Contains("Xml: CNPJ 11222333000181 33444555000181", Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Danfe: X_NUMERO True, DS_CLIENTE COMERCIO CONTRIBUINTE LTDA, NR_CPFCNPJ_CLIENTE 33.444.555/0001-81, NR_IE_CLIENTE 110.042.490.114"))
+        Assert.Equal({"Titulo: CD_CLIENTE 21,00, CD_FORMA_PAGAMENTO 3,00, NR_PARCELAS 2,00, VL_TITULO 58,00, NR_PARCELA 1,00, VL_PARCELA 29,00",
+                      "Titulo: CD_CLIENTE 21,00, CD_FORMA_PAGAMENTO 3,00, NR_PARCELAS 2,00, VL_TITULO 58,00, NR_PARCELA 2,00, VL_PARCELA 29,00"}, Textos.Where(Function(t) t.StartsWith("Titulo: ")))
     End Sub
 
 End Class

@@ -36,6 +36,9 @@ Public NotInheritable Class Programa
     ''' <summary>The message boxes (by their text) answered Yes during the action.</summary>
     Public Shared ReadOnly Sim As New List(Of String)
 
+    ''' <summary>The message boxes (by their text) answered No during the action.</summary>
+    Public Shared ReadOnly Nao As New List(Of String)
+
     ''' <summary>Adds a line of the action's own to the texts returned.</summary>
     Public Shared Sub Anotar(Texto As String)
         Textos.Add(Texto)
@@ -126,8 +129,8 @@ Public NotInheritable Class Programa
             End If
             If f.GetType().Name = "MessageBoxForm" Then
                 Textos.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                ' A question the action answers Yes; every other one is closed.
-                If Sim.Contains(Textos.Last()) Then f.DialogResult = DialogResult.Yes Else f.Close()
+                ' A question the action answers Yes or No; every other one is closed.
+                If Sim.Contains(Textos.Last()) Then f.DialogResult = DialogResult.Yes Else If Nao.Contains(Textos.Last()) Then f.DialogResult = DialogResult.No Else f.Close()
                 Return
             End If
         Next
