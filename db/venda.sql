@@ -87,8 +87,8 @@ UPDATE TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = 0 WHERE CD_EMPRESA = 1;
 -- billing note's item and 49 its service, out; 43 an invoiced other note's item, out, and 2 one of an
 -- entry other note, in; 1 a finalised purchase entry's item, in; 48 a service order's raw material,
 -- out unless the order is cancelled; the item by its CD_ID), and the branch's available stock of the
--- material moves by it less what the item's kardex line had moved (a branch without a stock row starts
--- from the product's registered stock). The kardex keeps one line per document item with the quantity
+-- material moves by it less what the item's kardex line had moved (a branch without a stock row, or
+-- without a stock in it, starts from the product's registered stock). The kardex keeps one line per document item with the quantity
 -- and the balance after it, the cost kardex one with the branch's average cost, both numbered in the
 -- material's order (CD_CONTADOR) as the inventories read them.
 CREATE FUNCTION PROCEDURE_CALCULA_ESTOQUE(p_empresa integer, p_origem integer, p_lancamento integer, p_item integer,
@@ -113,7 +113,8 @@ BEGIN
   END, 0);
   SELECT COALESCE(SUM(NR_QUANTIDADE), 0) INTO v_anterior FROM TBL_MATERIAIS_KARDEX_ESTOQUE
    WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
-  UPDATE TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = COALESCE(NR_ESTOQUE_DISPONIVEL, 0) - v_anterior + v_movimento
+  UPDATE TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = COALESCE(NR_ESTOQUE_DISPONIVEL,
+           (SELECT M.NR_ESTOQUE_DISPONIVEL FROM TBL_MATERIAIS M WHERE M.CD_MATERIAL = p_material), 0) - v_anterior + v_movimento
    WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material
    RETURNING NR_ESTOQUE_DISPONIVEL INTO v_saldo;
   IF NOT FOUND THEN

@@ -244,8 +244,9 @@ Public Class OutrasNotasTests
         NotasTests.Preparar_Sefaz()
         Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
         Licenca.SetValue(Nothing, "True")
+        Dim Codigo As String = ""
         Quando("frm_Outras_Notas", Sub(Nota)
-                                        Dim Codigo = Emitida(Nota, "21", "3", "2")
+                                        Codigo = Emitida(Nota, "21", "3", "2")
                                         VendaTests.AnotarLinhas("Titulo: ", "SELECT T.CD_CLIENTE, T.CD_FORMA_PAGAMENTO, T.NR_PARCELAS, T.VL_TITULO, P.NR_PARCELA, P.VL_PARCELA FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER T JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS P ON P.CD_LANCAMENTO = T.CD_LANCAMENTO WHERE T.CD_NOTA_EMITIDA = " & Val(Codigo) & " ORDER BY P.NR_PARCELA")
                                         Fechar(Nota)
                                     End Sub)
@@ -253,6 +254,9 @@ Public Class OutrasNotasTests
             Abrir()
         Finally
             Licenca.SetValue(Nothing, "")
+            ' Its receivable is taken away, as the other tests' titles are (the receivables' tests list the open ones).
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_NOTA_EMITIDA = " & Val(Codigo) & ")")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_NOTA_EMITIDA = " & Val(Codigo))
             Relogio.Dispose()
             Programa.Sim.Clear()
             Programa.Nao.Clear()

@@ -190,6 +190,8 @@ Public Class VendaCompletaTests
     Private Shared Sub CancelarCupom(Logon As Form)
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
         Principal.Show()
+        Const Estoque As String = "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2) ORDER BY CD_MATERIAL"
+        VendaTests.AnotarLinhas("Antes: ", Estoque)
         Ler(Principal, "7891234567895")
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
         Programa.Anotar("Cupom: " & Cupom)
@@ -208,10 +210,8 @@ Public Class VendaCompletaTests
                                              End Sub)
             Pressionar(Principal, Keys.F6)
             VendaTests.AnotarLinhas("Cancelado: ", "SELECT CD_STATUS, CD_USUARIO_CANCELOU FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
-            ' The stock with what earlier tests' invoiced notes took of it added back.
-            VendaTests.AnotarLinhas("Estoque: ", "SELECT E.CD_MATERIAL, E.NR_ESTOQUE_DISPONIVEL + COALESCE((SELECT SUM(I.NR_QUANTIDADE) FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS I " &
-                                    "INNER JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = I.CD_LANCAMENTO WHERE I.CD_MATERIAL = E.CD_MATERIAL AND N.CD_EMPRESA = E.CD_EMPRESA " &
-                                    "AND N.CD_FILIAL = E.CD_FILIAL AND N.CD_STATUS = 2), 0) AS NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE E WHERE CD_MATERIAL IN (1, 2) ORDER BY CD_MATERIAL")
+            ' The branch's stock as it was before the receipt.
+            VendaTests.AnotarLinhas("Estoque: ", Estoque)
             Programa.Anotar("Caixa: " & VendaTests.Membro(Principal, "st_PDV").Text & " " & VendaTests.Membro(Principal, "lbl_Produto").Text)
         Finally
             Relogio?.Dispose()
@@ -235,7 +235,8 @@ Public Class VendaCompletaTests
         Assert.Contains("Cancelado: CD_STATUS 4,00, CD_USUARIO_CANCELOU 1,00", Textos)
         Assert.Contains("Caixa: 0 PDV LIVRE", Textos)
         ' The stock the sale took is back.
-        Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Estoque: CD_MATERIAL 2,00, NR_ESTOQUE_DISPONIVEL 100,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
+        Assert.Equal(2, Textos.Where(Function(t) t.StartsWith("Antes: ")).Count())
+        Assert.Equal(Textos.Where(Function(t) t.StartsWith("Antes: ")).Select(Function(t) "Estoque: " & t.Substring(7)), Textos.Where(Function(t) t.StartsWith("Estoque: ")))
     End Sub
 
     ' A receipt with one item and a total discount of 2,00, left open as the program is closed.
