@@ -133,6 +133,7 @@ Public Class OutrasNotasTests
         Digitar(Nota, "txt_SerieNF", "1")
         ClientesTests.Tecla(Nota, "Cd_Salvar")
         Dim Codigo = Campo(Nota, "lbl_Cod").Text
+        Programa.Anotar("Entidade: " & Campo(Nota, "lbl_Entidade").Text)
         Quando("frm_Outras_Notas_Itens", Sub(Itens)
                                              Item(Itens, "20", "4", "12,50")
                                              Item(Itens, "1", "1", "8,00")
@@ -163,6 +164,8 @@ Public Class OutrasNotasTests
                       "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 8,00, DS_CFOP 5102, VL_BASE_ICMS 8,00, VL_ICMS 0,00"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
         Assert.Contains("Total: NR_ITENS 2,00, VL_PRODUTOS 58,00, VL_BASE_ICMS 58,00, VL_ICMS 9,00, VL_TOTAL 58,00", Textos)
         Assert.Contains("Grade: 2, total 8,00, ICMS 0,00", Textos)
+        ' The header names the customer with its CPF, IE, city and state.
+        Assert.Contains("Entidade: CLIENTE NOTA FISCAL  CNPJ: 123.456.789-09  INSC. ESTADUAL: ISENTO  -  SAO PAULO/SP", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
     End Sub
 
