@@ -313,7 +313,8 @@ Partial Module Procedures
                             ' the nfeProc wrapper and the protocol block. Other callers get the
                             ' read content written as it is.
                             createText.Write("<?xml version=" & Chr(34) & "1.0" & Chr(34) & " ?>")
-                        Case "frm_NFe_Gerenciamento_Faturamento", "frm_NFe_Gerenciamento_Outras", "frm_NFe_Armazena_XML_Faturamento", "frm_NFe_Armazena_XML_Outras"
+                        Case "frm_NFe_Gerenciamento_Faturamento", "frm_NFe_Gerenciamento_Outras", "frm_NFe_Armazena_XML_Faturamento", "frm_NFe_Armazena_XML_Outras",
+                             "frm_Notas_Faturamento", "frm_Notas_Faturamento_Danfe", "frm_Outras_Notas", "frm_Outras_Notas_Danfe"
                             createText.Write("<?xml version=" & Chr(34) & "1.0" & Chr(34) & " encoding=" & Chr(34) & "UTF-8" & Chr(34) & " ?>")
 
                             frm_Principal.st_Status.Text = "Aguarde... Gerando XML Distribuição - NF-e."
@@ -323,6 +324,8 @@ Partial Module Procedures
                             ' content that doesn't match gets the 2.00 wrapper.
                             If Replace(xConteudoArquivo, Chr(34), "").IndexOf("versao=1.10") >= 0 Then
                                 createText.Write("<nfeProc versao=" & Chr(34) & "1.10" & Chr(34) & " xmlns=" & Chr(34) & "http://www.portalfiscal.inf.br/nfe" & Chr(34) & ">")
+                            ElseIf Replace(xConteudoArquivo, Chr(34), "").IndexOf("versao=4.00") >= 0 Then
+                                createText.Write("<nfeProc versao=" & Chr(34) & "4.00" & Chr(34) & " xmlns=" & Chr(34) & "http://www.portalfiscal.inf.br/nfe" & Chr(34) & ">")
                             Else
                                 createText.Write("<nfeProc versao=" & Chr(34) & "2.00" & Chr(34) & " xmlns=" & Chr(34) & "http://www.portalfiscal.inf.br/nfe" & Chr(34) & ">")
                             End If
@@ -334,7 +337,8 @@ Partial Module Procedures
 
                     Select Case frm_Chamou
                         Case "frm_NFe_Gerenciamento_Faturamento", "frm_NFe_Gerenciamento_Outras", _
-                             "frm_NFe_Armazena_XML_Faturamento", "frm_NFe_Armazena_XML_Outras"
+                             "frm_NFe_Armazena_XML_Faturamento", "frm_NFe_Armazena_XML_Outras", _
+                             "frm_Notas_Faturamento", "frm_Notas_Faturamento_Danfe", "frm_Outras_Notas", "frm_Outras_Notas_Danfe"
 
                             frm_Principal.st_Status.Text = "Aguarde... Gerando XML Distribuição - Versão."
 
@@ -342,6 +346,8 @@ Partial Module Procedures
                             ' the same version as its wrapper.
                             If Replace(xConteudoArquivo, Chr(34), "").IndexOf("versao=1.10") >= 0 Then
                                 createText.Write("<protNFe versao=" & Chr(34) & "1.10" & Chr(34) & ">")
+                            ElseIf Replace(xConteudoArquivo, Chr(34), "").IndexOf("versao=4.00") >= 0 Then
+                                createText.Write("<protNFe versao=" & Chr(34) & "4.00" & Chr(34) & ">")
                             Else
                                 createText.Write("<protNFe versao=" & Chr(34) & "2.00" & Chr(34) & ">")
                             End If

@@ -438,7 +438,7 @@ Partial Public Class frm_Notas_Faturamento
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando OC Outros Lançamentos."
             Application.DoEvents()
 
-            Dim Filtro As String = "(NR_ORDEM_COMPRA = '" & Replace(txt_NrOrdemCompra.Text, "'", "''") & "') AND (CD_ENTIDADE = " & CLng(txt_Cliente.Text) & ")"
+            Dim Filtro As String = "(NR_ORDEM_COMPRA = '" & Replace(txt_NrOrdemCompra.Text, "'", "''") & "') AND (CD_CLIENTE = " & CLng(txt_Cliente.Text) & ")"
             If IsNumeric(lbl_Cod.Text) Then Filtro &= " AND (CD_LANCAMENTO <> " & CLng(lbl_Cod.Text) & ")"
 
             Dim OC As String = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "CD_LANCAMENTO", "TBL_NOTAS_FATURAMENTO", Filtro)
@@ -483,9 +483,9 @@ Partial Public Class frm_Notas_Faturamento
                     Provider_Erro(frm_Principal.ErrorProvider, txt_Transportador_Redespacho, "Nenhum Transportador com este Código")
                     e.Cancel = True
                 Else
+                    ' The carrier's line goes into the observations once, as the note is invoiced.
                     lbl_Transportador_Redespacho.Text = Ds_Entidade
                     Provider_Erro(frm_Principal.ErrorProvider, txt_Transportador_Redespacho, "")
-                    Call Atualiza_Observacoes_Transportador_Redespacho()
                 End If
             Else
                 lbl_Transportador_Redespacho.Text = ""

@@ -149,8 +149,10 @@ Partial Public Class nfe
         For Each Nome As String In {"infNFe", "infEvento", "infCanc", "infInut"}
             Dim Lista As XmlNodeList = Documento.GetElementsByTagName(Nome)
             For Each No As XmlElement In Lista
+                ' The NF-e's signature schema fixes RSA-SHA1 and a SHA1 digest.
                 Dim Assinatura As New SignedXml(Documento) With {.SigningKey = Cert.PrivateKey}
-                Dim Referencia As New Reference("#" & No.GetAttribute("Id"))
+                Assinatura.SignedInfo.SignatureMethod = SignedXml.XmlDsigRSASHA1Url
+                Dim Referencia As New Reference("#" & No.GetAttribute("Id")) With {.DigestMethod = SignedXml.XmlDsigSHA1Url}
                 Referencia.AddTransform(New XmlDsigEnvelopedSignatureTransform())
                 Referencia.AddTransform(New XmlDsigC14NTransform())
                 Assinatura.AddReference(Referencia)
@@ -474,6 +476,13 @@ Partial Public Class nfe
         frm_Principal.st_Status.Text = Valor(Resultado, "cStat") & " - " & Valor(Resultado, "xMotivo")
     End Sub
 
+    ''' <summary>An authorisation (protNFe with its protocol) kept on the note of the key: its time, application version, digest and environment, which the note's distribution file (nfeProc) carries.</summary>
+    Private Sub Guardar_Protocolo(ByVal Chave As String, ByVal Tipo As Integer, ByVal Resultado As XmlDocument)
+        If Valor(Resultado, "nProt") = "" OrElse Resultado.GetElementsByTagName("protNFe").Count = 0 Then Exit Sub
+        Comando("UPDATE DBO." & Documento_Origem(Tipo)(0) & " SET DT_PROTOCOLO_NFE = ?, DS_VERSAO_NFE = ?, DS_DIGEST_VALUE_NFE = ?, NR_AMBIENTE_NFE = ? WHERE NR_CHAVE_NFE = ?",
+                If(Valor(Resultado, "dhRecbto") = "", DBNull.Value, CObj(Valor(Resultado, "dhRecbto"))), Valor(Resultado, "verAplic"), Valor(Resultado, "digVal"), CLng(Val(Valor(Resultado, "tpAmb"))), Chave).Execute()
+    End Sub
+
     Private Sub Executar(ByVal Acao As Action)
         Try
             Acao()
@@ -500,6 +509,7 @@ Partial Public Class nfe
                      Dim Resultado As XmlDocument = Enviar(Nome_Certificado, Url, "NFeRetAutorizacao4",
                          "<consReciNFe xmlns=""" & NS_NFE & """ versao=""4.00""><tpAmb>" & Ambiente() & "</tpAmb><nRec>" & Texto_Xml(Recibo) & "</nRec></consReciNFe>", Chave)
                      Atualizar_Status(Chave, Tipo, Resultado, "NR_PROTOCOLO_NFE")
+                     Guardar_Protocolo(Chave, Tipo, Resultado)
                  End Sub)
     End Sub
 
@@ -634,72 +644,204 @@ Partial Public Class nfe
         Return Texto
     End Function
 
-    ''' <summary>The series a document's series code (CD_SERIE_NF) stands for (DS_SERIE), which the key and the XML carry.</summary>
+    ''' <summary>The series a document's series code (CD_SERIE_NF) stands for (NR_SERIE_DANFE, as the note windows build the key from it; else DS_SERIE), which the key and the XML carry.</summary>
     Private Shared Function Serie_Documento(ByVal Codigo As Object) As String
-        Return CStr(Val(Busca_Campo_Tabela("Serie_Documento", "", "DS_SERIE", "TBL_EMPRESAS_FILIAIS_SERIE_NOTAS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Val(Codigo_Filial) & " AND CD_SERIE = " & Val(Codigo & ""), "", "", False) & ""))
+        Dim Filtro As String = "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Val(Codigo_Filial) & " AND CD_SERIE = " & Val(Codigo & "")
+        Dim Serie As String = Busca_Campo_Tabela("Serie_Documento", "", "NR_SERIE_DANFE", "TBL_EMPRESAS_FILIAIS_SERIE_NOTAS", Filtro, "", "", False) & ""
+        If Digitos(Serie) = "" Then Serie = Busca_Campo_Tabela("Serie_Documento", "", "DS_SERIE", "TBL_EMPRESAS_FILIAIS_SERIE_NOTAS", Filtro, "", "", False) & ""
+        Return CStr(Val(Serie))
+    End Function
+
+    ''' <summary>A column of the row, Nothing where the row has none (the sale's items and the notes' differ).</summary>
+    Private Shared Function Campo_Linha(ByVal Rs As ADODB.Recordset, ByVal Nome As String) As Object
+        If Rs Is Nothing Then Return Nothing
+        For Each F As ADODB.Field In Rs.Fields
+            If String.Equals(F.Name, Nome, StringComparison.OrdinalIgnoreCase) Then Return F.Value
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>tPag of a payment form: its code in the fiscal documents (NR_TIPO_PADRAO_IMPORTACAO), 99 where it has none.</summary>
+    Private Shared Function Codigo_Pagamento(ByVal Forma As Object) As String
+        Dim Codigo As Double = Val(Busca_Campo_Tabela("Codigo_Pagamento", "", "NR_TIPO_PADRAO_IMPORTACAO", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " & Val(Forma & ""), "", "", False) & "")
+        Return If(Codigo > 0, Format(Codigo, "00"), "99")
+    End Function
+
+    ''' <summary>The time of issue with its offset: a date with no time (a note's DT_EMISSAO) takes the time it is issued at.</summary>
+    Private Shared Function Data_Hora_Xml(ByVal Emissao As Date) As String
+        If Emissao.TimeOfDay = TimeSpan.Zero Then Emissao = Emissao.Date + Now.TimeOfDay
+        Return New DateTimeOffset(DateTime.SpecifyKind(Emissao, DateTimeKind.Local)).ToString("yyyy-MM-ddTHH:mm:sszzz")
+    End Function
+
+    ''' <summary>The ICMS group of an item by its CST (two digits) or CSOSN (three), the origin its nature holds first left out.</summary>
+    Private Shared Function Grupo_ICMS(ByVal Codigo As String, ByVal Proprio As String, ByVal ST As String) As String
+        Dim CSOSN() As String = {"101", "102", "103", "201", "202", "203", "300", "400", "500", "900"}
+        If Codigo.Length = 4 OrElse (Codigo.Length = 3 AndAlso Not CSOSN.Contains(Codigo)) Then Codigo = Codigo.Substring(1)
+        Dim Grupo As String, Conteudo As String = ""
+        Select Case Codigo
+            Case "00" : Grupo = "ICMS00" : Conteudo = Proprio
+            Case "10" : Grupo = "ICMS10" : Conteudo = Proprio & ST
+            Case "20" : Grupo = "ICMS20" : Conteudo = Proprio
+            Case "30" : Grupo = "ICMS30" : Conteudo = ST
+            Case "40", "41", "50" : Grupo = "ICMS40"
+            Case "51", "60" : Grupo = "ICMS" & Codigo
+            Case "70" : Grupo = "ICMS70" : Conteudo = Proprio & ST
+            Case "90" : Grupo = "ICMS90" : Conteudo = Proprio & ST
+            Case "101" : Grupo = "ICMSSN101" : Conteudo = "<pCredSN>0.00</pCredSN><vCredICMSSN>0.00</vCredICMSSN>"
+            Case "102", "103", "300", "400" : Grupo = "ICMSSN102"
+            Case "201" : Grupo = "ICMSSN201" : Conteudo = ST & "<pCredSN>0.00</pCredSN><vCredICMSSN>0.00</vCredICMSSN>"
+            Case "202", "203" : Grupo = "ICMSSN202" : Conteudo = ST
+            Case "500" : Grupo = "ICMSSN500"
+            Case "900" : Grupo = "ICMSSN900"
+            Case Else : Return ""
+        End Select
+        Return "<" & Grupo & "><orig>0</orig><" & If(Codigo.Length = 3, "CSOSN", "CST") & ">" & Codigo & "</" & If(Codigo.Length = 3, "CSOSN", "CST") & ">" & Conteudo & "</" & Grupo & ">"
     End Function
 
     ''' <summary>
-    ''' The unsigned NFe element (layout 4.00) of a model 55 or 65 document: the branch as issuer,
-    ''' the buyer's CPF/CNPJ when there is one, one det per row of Itens (CD_MATERIAL, DS_MATERIAL,
-    ''' DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ICMS, DS_CFOP, CD_NCM, CD_CODBARRA), the
-    ''' totals and the payments (tPag, value; none gives 90 for model 55, cash for model 65).
+    ''' The unsigned NFe element (layout 4.00) of a model 55 or 65 document: the branch as issuer
+    ''' under the company's regime (CRT), the buyer's CPF/CNPJ and IE when there are, one det per row of Itens (CD_MATERIAL, DS_MATERIAL,
+    ''' DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ICMS, DS_CFOP, CD_NCM, CD_CODBARRA, and where they
+    ''' have them DS_SITTRIBUTARIA, CD_CME, the ST and IPI columns) with the ICMS group of its CST/CSOSN, the
+    ''' totals and the payments (tPag, value; none gives 90 for model 55, cash for model 65). A note's row (Nota) gives its
+    ''' finality, destination, presence, freight mode and values, carrier, volumes, observations and purchase order.
     ''' </summary>
     Private Function Montar_NFe(ByVal Modelo As String, ByVal Chave As String, ByVal cNF As String, ByVal cDV As String, ByVal Serie As String, ByVal Numero As String, ByVal Emissao As Date,
                                 ByVal tpEmis As String, ByVal tpAmb As String, ByVal Natureza As String, ByVal Documento_Destinatario As String, ByVal Nome_Destinatario As String, ByVal Destinatario As Long,
-                                ByVal Itens As ADODB.Recordset, ByVal Pagamentos As List(Of KeyValuePair(Of String, Decimal)), ByVal Contingencia As Boolean) As String
+                                ByVal Itens As ADODB.Recordset, ByVal Pagamentos As List(Of KeyValuePair(Of String, Decimal)), ByVal Contingencia As Boolean, Optional ByVal Nota As ADODB.Recordset = Nothing) As String
         Dim Filial As New ADODB.Recordset
-        Filial.Open(Comando("SELECT F.*, E.DS_ENTIDADE FROM DBO.SEL_EMPRESAS_FILIAIS F LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = F.CD_ENTIDADE WHERE F.CD_EMPRESA = ? AND F.CD_FILIAL = ?", Codigo_Empresa, Codigo_Filial))
+        Filial.Open(Comando("SELECT F.*, E.DS_ENTIDADE, C.DS_UF AS DS_UF_EMITENTE, M.NR_REGIME_TRIBUTACAO FROM DBO.SEL_EMPRESAS_FILIAIS F LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = F.CD_ENTIDADE LEFT JOIN DBO.TBL_ENDERECO_CIDADES C ON C.CD_CIDADE = E.CD_CIDADE LEFT JOIN DBO.TBL_EMPRESAS M ON M.CD_EMPRESA = F.CD_EMPRESA WHERE F.CD_EMPRESA = ? AND F.CD_FILIAL = ?", Codigo_Empresa, Codigo_Filial))
+        Dim Da_Nota As Func(Of String, Integer, String) = Function(Nome, Padrao) If(IsNumeric(Campo_Linha(Nota, Nome) & ""), CStr(Val(Campo_Linha(Nota, Nome) & "")), CStr(Padrao))
+        ' The nature of the first item (TBL_CME), the document's operation.
+        If Not Itens.EOF AndAlso Val(Campo_Linha(Itens, "CD_CME") & "") > 0 Then
+            Dim Descricao As String = Busca_Campo_Tabela("Montar_NFe", "", "DS_CME", "TBL_CME", "CD_CME = " & Val(Campo_Linha(Itens, "CD_CME") & ""), "", "", False) & ""
+            If Trim(Descricao) <> "" Then Natureza = Descricao
+        End If
+        ' The buyer's IE and state: an IE of digits is a contributor's (indIEDest 1), a company's ISENTO exempt (2), else none (9).
+        Dim IE_Destinatario As String = "", UF_Destinatario As String = ""
+        If Destinatario > 0 Then
+            IE_Destinatario = UCase(Trim(Busca_Campo_Tabela("Montar_NFe", "", "NR_IE", "TBL_ENTIDADES", "CD_ENTIDADE = " & Destinatario, "", "", False) & ""))
+            UF_Destinatario = UCase(Trim(Busca_Campo_Tabela("Montar_NFe", "", "DS_UF", "SEL_ENTIDADES", "CD_ENTIDADE = " & Destinatario, "", "", False) & ""))
+        End If
+        Dim Documento As String = Digitos(Documento_Destinatario)
+        Dim indIEDest As String = If(Modelo = "65", "9", If(Digitos(IE_Destinatario) <> "", "1", If(IE_Destinatario = "ISENTO" AndAlso Documento.Length = 14, "2", "9")))
+        Dim UF_Emitente As String = UCase(Trim(Filial.Fields("DS_UF_EMITENTE").Value & ""))
+        Dim idDest As String = If(UF_Destinatario = "EX", "3", If(UF_Destinatario <> "" AndAlso UF_Emitente <> "" AndAlso UF_Destinatario <> UF_Emitente, "2", "1"))
+        Dim CRT As String = If(Val(Filial.Fields("NR_REGIME_TRIBUTACAO").Value & "") > 0, CStr(Val(Filial.Fields("NR_REGIME_TRIBUTACAO").Value & "")), "3")
         Dim X As New Text.StringBuilder
         X.Append("<NFe xmlns=""" & NS_NFE & """><infNFe versao=""4.00"" Id=""NFe" & Chave & """>")
         X.Append("<ide><cUF>" & Mid(Chave, 1, 2) & "</cUF><cNF>" & cNF & "</cNF><natOp>" & Texto_Xml(Natureza) & "</natOp><mod>" & Modelo & "</mod><serie>" & Serie & "</serie><nNF>" & Numero & "</nNF>")
-        X.Append("<dhEmi>" & Emissao.ToString("yyyy-MM-ddTHH:mm:sszzz") & "</dhEmi><tpNF>1</tpNF><idDest>1</idDest><cMunFG>" & Digitos(Busca_Campo_Tabela("Montar_NFe", "", "CD_IBGE", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False)) & "</cMunFG>")
-        X.Append("<tpImp>" & If(Modelo = "65", "4", "1") & "</tpImp><tpEmis>" & tpEmis & "</tpEmis><cDV>" & cDV & "</cDV><tpAmb>" & tpAmb & "</tpAmb><finNFe>1</finNFe><indFinal>1</indFinal><indPres>1</indPres><procEmi>0</procEmi><verProc>" & Texto_Xml(My.Application.Info.Version.ToString) & "</verProc>")
+        X.Append("<dhEmi>" & Data_Hora_Xml(Emissao) & "</dhEmi><tpNF>1</tpNF><idDest>" & idDest & "</idDest><cMunFG>" & Digitos(Busca_Campo_Tabela("Montar_NFe", "", "CD_IBGE", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False)) & "</cMunFG>")
+        X.Append("<tpImp>" & If(Modelo = "65", "4", "1") & "</tpImp><tpEmis>" & tpEmis & "</tpEmis><cDV>" & cDV & "</cDV><tpAmb>" & tpAmb & "</tpAmb><finNFe>" & If(Val(Da_Nota("NR_FINALIDADE_NFE", 1)) > 0, Da_Nota("NR_FINALIDADE_NFE", 1), "1") & "</finNFe>")
+        X.Append("<indFinal>" & If(indIEDest = "1", "0", "1") & "</indFinal><indPres>" & Da_Nota("NR_IND_PRES", 1) & "</indPres><procEmi>0</procEmi><verProc>" & Texto_Xml(My.Application.Info.Version.ToString) & "</verProc>")
         If Contingencia Then X.Append("<dhCont>" & Now.ToString("yyyy-MM-ddTHH:mm:sszzz") & "</dhCont><xJust>Sem comunicacao com a SEFAZ no momento da emissao</xJust>")
         X.Append("</ide><emit><CNPJ>" & Digitos(Filial.Fields("NR_CPFCNPJ").Value) & "</CNPJ><xNome>" & Texto_Xml(Filial.Fields("DS_ENTIDADE").Value & "") & "</xNome>" & Endereco("enderEmit", Val(Filial.Fields("CD_ENTIDADE").Value & "")))
-        X.Append("<IE>" & If(UCase(Trim(Filial.Fields("NR_IE").Value & "")) = "ISENTO", "ISENTO", Digitos(Filial.Fields("NR_IE").Value)) & "</IE><CRT>3</CRT></emit>")
+        X.Append("<IE>" & If(UCase(Trim(Filial.Fields("NR_IE").Value & "")) = "ISENTO", "ISENTO", Digitos(Filial.Fields("NR_IE").Value)) & "</IE><CRT>" & CRT & "</CRT></emit>")
         Filial.Close()
-        Dim Documento As String = Digitos(Documento_Destinatario)
         ' The default customer's CPF of zeros is no buyer.
         If (Documento.Length = 11 OrElse Documento.Length = 14) AndAlso Documento.Trim("0"c) <> "" Then
             X.Append("<dest><" & If(Documento.Length = 11, "CPF", "CNPJ") & ">" & Documento & "</" & If(Documento.Length = 11, "CPF", "CNPJ") & ">")
             If Trim(Nome_Destinatario) <> "" Then X.Append("<xNome>" & Texto_Xml(Nome_Destinatario) & "</xNome>")
             If Destinatario > 0 Then X.Append(Endereco("enderDest", Destinatario))
-            X.Append("<indIEDest>9</indIEDest></dest>")
+            X.Append("<indIEDest>" & indIEDest & "</indIEDest>" & If(indIEDest = "1", "<IE>" & Digitos(IE_Destinatario) & "</IE>", "") & "</dest>")
         End If
-        Dim vProd As Decimal = 0, vDesc As Decimal = 0, vBC As Decimal = 0, vICMS As Decimal = 0, nItem As Integer = 0
+        ' The note's freight, insurance and other expenses, spread over the items by their value (the last takes what rounding leaves).
+        Dim vFrete As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_FRETE")), vSeg As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_SEGURO")), vOutro As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_OUTRAS"))
+        Dim Soma_Itens As Decimal = 0, Quantos As Integer = 0
+        While Not Itens.EOF
+            Soma_Itens += Valor_Campo(Itens.Fields("VL_TOTAL").Value) : Quantos += 1
+            Itens.MoveNext()
+        End While
+        If Quantos > 0 Then Itens.MoveFirst()
+        Dim Rateado() As Decimal = {0, 0, 0}
+        Dim Rateio As Func(Of Integer, Decimal, Decimal, Decimal) = Function(i, Total, Item)
+                                                                         Dim Parte As Decimal = If(Soma_Itens = 0, 0, Math.Round(Total * Item / Soma_Itens, 2))
+                                                                         Rateado(i) += Parte
+                                                                         Return Parte
+                                                                     End Function
+        Dim vProd As Decimal = 0, vDesc As Decimal = 0, vBC As Decimal = 0, vICMS As Decimal = 0, vBCST As Decimal = 0, vST As Decimal = 0, vIPI As Decimal = 0, nItem As Integer = 0
         While Not Itens.EOF
             nItem += 1
             Dim Total As Decimal = Valor_Campo(Itens.Fields("VL_TOTAL").Value), Desconto As Decimal = Valor_Campo(Itens.Fields("VL_DESCONTO_ITEM").Value) + Valor_Campo(Itens.Fields("VL_DESCONTO_RATEADO").Value)
             Dim Aliquota As Decimal = Valor_Campo(Itens.Fields("AL_ICMS").Value), Liquido As Decimal = Total - Desconto
             Dim CFOP As String = Mid(Digitos(Itens.Fields("DS_CFOP").Value), 1, 4), EAN As String = If(Digitos(Itens.Fields("CD_CODBARRA").Value) = "", "SEM GTIN", Digitos(Itens.Fields("CD_CODBARRA").Value))
+            Dim Ultimo As Boolean = nItem = Quantos
+            Dim Frete_Item As Decimal = If(Ultimo, vFrete - Rateado(0), Rateio(0, vFrete, Total)), Seguro_Item As Decimal = If(Ultimo, vSeg - Rateado(1), Rateio(1, vSeg, Total)), Outro_Item As Decimal = If(Ultimo, vOutro - Rateado(2), Rateio(2, vOutro, Total))
             X.Append("<det nItem=""" & nItem & """><prod><cProd>" & Itens.Fields("CD_MATERIAL").Value & "</cProd><cEAN>" & EAN & "</cEAN><xProd>" & Texto_Xml(Itens.Fields("DS_MATERIAL").Value) & "</xProd>")
             X.Append("<NCM>" & Digitos(Itens.Fields("CD_NCM").Value) & "</NCM><CFOP>" & If(CFOP = "", "5102", CFOP) & "</CFOP><uCom>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uCom><qCom>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qCom>")
             X.Append("<vUnCom>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnCom><vProd>" & Decimal_Xml(Total, 2) & "</vProd><cEANTrib>" & EAN & "</cEANTrib><uTrib>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uTrib><qTrib>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qTrib><vUnTrib>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnTrib>")
+            If Frete_Item > 0 Then X.Append("<vFrete>" & Decimal_Xml(Frete_Item, 2) & "</vFrete>")
+            If Seguro_Item > 0 Then X.Append("<vSeg>" & Decimal_Xml(Seguro_Item, 2) & "</vSeg>")
             If Desconto > 0 Then X.Append("<vDesc>" & Decimal_Xml(Desconto, 2) & "</vDesc>")
+            If Outro_Item > 0 Then X.Append("<vOutro>" & Decimal_Xml(Outro_Item, 2) & "</vOutro>")
             X.Append("<indTot>1</indTot></prod><imposto><ICMS>")
-            If Aliquota > 0 Then
-                X.Append("<ICMS00><orig>0</orig><CST>00</CST><modBC>3</modBC><vBC>" & Decimal_Xml(Liquido, 2) & "</vBC><pICMS>" & Decimal_Xml(Aliquota, 2) & "</pICMS><vICMS>" & Decimal_Xml(Math.Round(Liquido * Aliquota / 100, 2), 2) & "</vICMS></ICMS00>")
-                vBC += Liquido : vICMS += Math.Round(Liquido * Aliquota / 100, 2)
-            Else
-                X.Append("<ICMS40><orig>0</orig><CST>40</CST></ICMS40>")
+            ' Its own ICMS (the item's base, else its net value) and its ST (the item's base, rate, margin and value).
+            Dim Base As Decimal = If(Valor_Campo(Campo_Linha(Itens, "VL_BASE_ICMS")) > 0, Valor_Campo(Campo_Linha(Itens, "VL_BASE_ICMS")), Liquido)
+            Dim ICMS_Item As Decimal = Math.Round(Base * Aliquota / 100, 2), Reducao As Decimal = Valor_Campo(Campo_Linha(Itens, "PR_REDUCAO"))
+            Dim Base_ST As Decimal = Valor_Campo(Campo_Linha(Itens, "VL_BASE_ICMS_SUBST")), Valor_ST As Decimal = Valor_Campo(Campo_Linha(Itens, "VL_ICMS_SUBST")), Margem As Decimal = Valor_Campo(Campo_Linha(Itens, "AL_MARGEM_SUBST"))
+            Dim Proprio As String = "<modBC>3</modBC>" & If(Reducao > 0, "<pRedBC>" & Decimal_Xml(Reducao, 2) & "</pRedBC>", "") & "<vBC>" & Decimal_Xml(Base, 2) & "</vBC><pICMS>" & Decimal_Xml(Aliquota, 2) & "</pICMS><vICMS>" & Decimal_Xml(ICMS_Item, 2) & "</vICMS>"
+            Dim ST As String = "<modBCST>4</modBCST>" & If(Margem > 0, "<pMVAST>" & Decimal_Xml(Margem, 2) & "</pMVAST>", "") & "<vBCST>" & Decimal_Xml(Base_ST, 2) & "</vBCST><pICMSST>" & Decimal_Xml(Campo_Linha(Itens, "AL_ICMS_SUBST"), 2) & "</pICMSST><vICMSST>" & Decimal_Xml(Valor_ST, 2) & "</vICMSST>"
+            Dim Grupo As String = Grupo_ICMS(Digitos(Campo_Linha(Itens, "DS_SITTRIBUTARIA")), Proprio, ST)
+            If Grupo = "" Then Grupo = Grupo_ICMS(If(Aliquota > 0, "00", "40"), Proprio, ST)
+            X.Append(Grupo)
+            If Grupo.Contains("<vICMS>") Then vBC += Base : vICMS += ICMS_Item
+            If Grupo.Contains("<vICMSST>") Then vBCST += Base_ST : vST += Valor_ST
+            X.Append("</ICMS>")
+            Dim IPI As Decimal = Valor_Campo(Campo_Linha(Itens, "VL_IPI"))
+            If IPI > 0 Then
+                Dim Base_IPI As Decimal = If(Valor_Campo(Campo_Linha(Itens, "VL_BASE_IPI")) > 0, Valor_Campo(Campo_Linha(Itens, "VL_BASE_IPI")), Total)
+                X.Append("<IPI><cEnq>999</cEnq><IPITrib><CST>50</CST><vBC>" & Decimal_Xml(Base_IPI, 2) & "</vBC><pIPI>" & Decimal_Xml(Campo_Linha(Itens, "AL_IPI"), 2) & "</pIPI><vIPI>" & Decimal_Xml(IPI, 2) & "</vIPI></IPITrib></IPI>")
+                vIPI += IPI
             End If
-            X.Append("</ICMS><PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>")
+            X.Append("<PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>")
             vProd += Total : vDesc += Desconto
             Itens.MoveNext()
         End While
-        Dim vNF As Decimal = vProd - vDesc
-        X.Append("<total><ICMSTot><vBC>" & Decimal_Xml(vBC, 2) & "</vBC><vICMS>" & Decimal_Xml(vICMS, 2) & "</vICMS><vICMSDeson>0.00</vICMSDeson><vFCP>0.00</vFCP><vBCST>0.00</vBCST><vST>0.00</vST><vFCPST>0.00</vFCPST><vFCPSTRet>0.00</vFCPSTRet>")
-        X.Append("<vProd>" & Decimal_Xml(vProd, 2) & "</vProd><vFrete>0.00</vFrete><vSeg>0.00</vSeg><vDesc>" & Decimal_Xml(vDesc, 2) & "</vDesc><vII>0.00</vII><vIPI>0.00</vIPI><vIPIDevol>0.00</vIPIDevol><vPIS>0.00</vPIS><vCOFINS>0.00</vCOFINS><vOutro>0.00</vOutro><vNF>" & Decimal_Xml(vNF, 2) & "</vNF></ICMSTot></total>")
-        X.Append("<transp><modFrete>9</modFrete></transp><pag>")
+        Dim vNF As Decimal = vProd - vDesc + vST + vFrete + vSeg + vOutro + vIPI
+        X.Append("<total><ICMSTot><vBC>" & Decimal_Xml(vBC, 2) & "</vBC><vICMS>" & Decimal_Xml(vICMS, 2) & "</vICMS><vICMSDeson>0.00</vICMSDeson><vFCP>0.00</vFCP><vBCST>" & Decimal_Xml(vBCST, 2) & "</vBCST><vST>" & Decimal_Xml(vST, 2) & "</vST><vFCPST>0.00</vFCPST><vFCPSTRet>0.00</vFCPSTRet>")
+        X.Append("<vProd>" & Decimal_Xml(vProd, 2) & "</vProd><vFrete>" & Decimal_Xml(vFrete, 2) & "</vFrete><vSeg>" & Decimal_Xml(vSeg, 2) & "</vSeg><vDesc>" & Decimal_Xml(vDesc, 2) & "</vDesc><vII>0.00</vII><vIPI>" & Decimal_Xml(vIPI, 2) & "</vIPI><vIPIDevol>0.00</vIPIDevol><vPIS>0.00</vPIS><vCOFINS>0.00</vCOFINS><vOutro>" & Decimal_Xml(vOutro, 2) & "</vOutro><vNF>" & Decimal_Xml(vNF, 2) & "</vNF></ICMSTot></total>")
+        X.Append("<transp><modFrete>" & Da_Nota("CD_FRETE", 9) & "</modFrete>" & Transporte(Nota) & "</transp><pag>")
         Dim vPago As Decimal = Pagamentos.Sum(Function(p) p.Value)
         For Each Pagamento In Pagamentos
             X.Append("<detPag><tPag>" & Pagamento.Key & "</tPag><vPag>" & Decimal_Xml(Pagamento.Value, 2) & "</vPag></detPag>")
         Next
         If Pagamentos.Count = 0 Then X.Append(If(Modelo = "65", "<detPag><tPag>01</tPag><vPag>" & Decimal_Xml(vNF, 2) & "</vPag></detPag>", "<detPag><tPag>90</tPag><vPag>0.00</vPag></detPag>"))
         If vPago > vNF Then X.Append("<vTroco>" & Decimal_Xml(vPago - vNF, 2) & "</vTroco>")
-        X.Append("</pag></infNFe></NFe>")
+        X.Append("</pag>")
+        ' The note's observations and its buyer's purchase order.
+        Dim Observacoes As String = Trim(Replace(Replace(Campo_Linha(Nota, "DS_OBS") & "", vbCr, " "), vbLf, " "))
+        If Observacoes <> "" Then X.Append("<infAdic><infCpl>" & Texto_Xml(Observacoes) & "</infCpl></infAdic>")
+        If Trim(Campo_Linha(Nota, "NR_ORDEM_COMPRA") & "") <> "" Then X.Append("<compra><xPed>" & Texto_Xml(Campo_Linha(Nota, "NR_ORDEM_COMPRA") & "") & "</xPed></compra>")
+        X.Append("</infNFe></NFe>")
         Return X.ToString
+    End Function
+
+    ''' <summary>The note's carrier (transporta, from its entity) and volumes (vol: quantity, species, brand, numbering, weights and seals).</summary>
+    Private Shared Function Transporte(ByVal Nota As ADODB.Recordset) As String
+        If Nota Is Nothing Then Return ""
+        Dim Texto As String = ""
+        If Val(Campo_Linha(Nota, "CD_TRANSPORTADOR") & "") > 0 Then
+            Dim Rs As New ADODB.Recordset
+            Rs.Open(Comando("SELECT NR_CPFCNPJ, DS_ENTIDADE, NR_IE, DS_ENDERECO, NR_NUMERO, DS_CIDADE, DS_UF FROM DBO.SEL_ENTIDADES WHERE CD_ENTIDADE = ?", CLng(Val(Campo_Linha(Nota, "CD_TRANSPORTADOR") & ""))))
+            If Not Rs.EOF Then
+                Dim Doc As String = Digitos(Rs.Fields("NR_CPFCNPJ").Value), IE As String = UCase(Trim(Rs.Fields("NR_IE").Value & ""))
+                Texto = "<transporta>" & If(Doc = "", "", "<" & If(Doc.Length = 11, "CPF", "CNPJ") & ">" & Doc & "</" & If(Doc.Length = 11, "CPF", "CNPJ") & ">") & "<xNome>" & Texto_Xml(Rs.Fields("DS_ENTIDADE").Value & "") & "</xNome>" &
+                        If(IE = "ISENTO" OrElse Digitos(IE) <> "", "<IE>" & If(IE = "ISENTO", IE, Digitos(IE)) & "</IE>", "") &
+                        If(Trim(Rs.Fields("DS_ENDERECO").Value & "") = "", "", "<xEnder>" & Texto_Xml(Trim(Rs.Fields("DS_ENDERECO").Value & "") & If(Trim(Rs.Fields("NR_NUMERO").Value & "") = "", "", ", " & Trim(Rs.Fields("NR_NUMERO").Value & ""))) & "</xEnder>") &
+                        If(Trim(Rs.Fields("DS_CIDADE").Value & "") = "", "", "<xMun>" & Texto_Xml(Rs.Fields("DS_CIDADE").Value & "") & "</xMun>") & If(Trim(Rs.Fields("DS_UF").Value & "") = "", "", "<UF>" & Texto_Xml(Rs.Fields("DS_UF").Value & "") & "</UF>") & "</transporta>"
+            End If
+            Rs.Close()
+        End If
+        Dim Volume As String = If(Valor_Campo(Campo_Linha(Nota, "NR_QUANTIDADE")) > 0, "<qVol>" & CStr(CLng(Valor_Campo(Campo_Linha(Nota, "NR_QUANTIDADE")))) & "</qVol>", "") &
+                               If(Trim(Campo_Linha(Nota, "DS_ESPECIE") & "") = "", "", "<esp>" & Texto_Xml(Campo_Linha(Nota, "DS_ESPECIE") & "") & "</esp>") &
+                               If(Trim(Campo_Linha(Nota, "DS_MARCA") & "") = "", "", "<marca>" & Texto_Xml(Campo_Linha(Nota, "DS_MARCA") & "") & "</marca>") &
+                               If(Trim(Campo_Linha(Nota, "DS_NUMERACAO_VOLUMES") & "") = "", "", "<nVol>" & Texto_Xml(Campo_Linha(Nota, "DS_NUMERACAO_VOLUMES") & "") & "</nVol>") &
+                               If(Valor_Campo(Campo_Linha(Nota, "NR_PESO_LIQUIDO")) > 0, "<pesoL>" & Decimal_Xml(Campo_Linha(Nota, "NR_PESO_LIQUIDO"), 3) & "</pesoL>", "") &
+                               If(Valor_Campo(Campo_Linha(Nota, "NR_PESO_BRUTO")) > 0, "<pesoB>" & Decimal_Xml(Campo_Linha(Nota, "NR_PESO_BRUTO"), 3) & "</pesoB>", "")
+        For Each Lacre As String In (Campo_Linha(Nota, "DS_LACRES") & "").Split({","c, ";"c}, StringSplitOptions.RemoveEmptyEntries)
+            If Trim(Lacre) <> "" Then Volume &= "<lacres><nLacre>" & Texto_Xml(Lacre) & "</nLacre></lacres>"
+        Next
+        Return Texto & If(Volume = "", "", "<vol>" & Volume & "</vol>")
     End Function
 
     ''' <summary>
@@ -728,7 +870,7 @@ Partial Public Class nfe
             Dim Rs As New ADODB.Recordset
             Rs.Open(Comando("SELECT * FROM DBO.SEL_PDV_MEIOS_DE_PAGAMENTO WHERE CD_LANCAMENTO = ?", Cod_Pdv))
             While Not Rs.EOF
-                Pagamentos.Add(New KeyValuePair(Of String, Decimal)(If(UCase(Rs.Fields("DS_FORMA_PAGAMENTO").Value & "").Contains("DINHEIRO"), "01", "99"), Valor_Campo(Rs.Fields("VL_LANCAMENTO").Value)))
+                Pagamentos.Add(New KeyValuePair(Of String, Decimal)(Codigo_Pagamento(Rs.Fields("CD_FORMA_PAGAMENTO").Value), Valor_Campo(Rs.Fields("VL_LANCAMENTO").Value)))
                 Rs.MoveNext()
             End While
             Rs.Close()
@@ -743,7 +885,9 @@ Partial Public Class nfe
             If Not Get_Certificado_NFCe() Then Exit Sub
             If Emitida = "" Then
                 Assinar_Documento(Documento, Certificado(Ds_Nome_Certificado))
-                Dim Parametros As String = Chave & "|2|" & tpAmb & "|" & CStr(Val(Token))
+                ' Offline (contingency) the QR code also carries the issue's day, vNF and the signature's DigestValue (its text in hexadecimal).
+                Dim Parametros As String = Chave & "|2|" & tpAmb & "|" & If(tpEmis = "9", Emissao.ToString("dd") & "|" & Valor(Documento, "vNF") & "|" &
+                                           BitConverter.ToString(Text.Encoding.ASCII.GetBytes(Valor(Documento, "DigestValue"))).Replace("-", "") & "|", "") & CStr(Val(Token))
                 Dim Hash As String = BitConverter.ToString(System.Security.Cryptography.SHA1.Create().ComputeHash(Text.Encoding.UTF8.GetBytes(Parametros & CSC))).Replace("-", "")
                 Dim Suplementar As XmlElement = Documento.CreateElement("infNFeSupl", NS_NFE)
                 Suplementar.AppendChild(Documento.CreateElement("qrCode", NS_NFE)).AppendChild(Documento.CreateCDataSection(WS_Endereco("QRCode") & "?p=" & Parametros & "|" & Hash))
@@ -807,11 +951,10 @@ Partial Public Class nfe
             Itens.Open(Comando("SELECT I.*, M.CD_NCM, M.CD_CODBARRA FROM DBO." & Tabela & "_ITENS I LEFT JOIN DBO.TBL_MATERIAIS M ON M.CD_MATERIAL = I.CD_MATERIAL WHERE I." & Campo & " = ? ORDER BY I.CD_ITEM", Codigo))
             ' Its payment: the note's payment form (by its code in the fiscal documents, NR_TIPO_PADRAO_IMPORTACAO) for its total.
             Dim Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
-            Dim Forma As String = Busca_Campo_Tabela("XML_NFE_55", "", "NR_TIPO_PADRAO_IMPORTACAO", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " & Val(Nota.Fields("CD_FORMA_PAGAMENTO").Value & ""), "", "", False) & ""
-            If Val(Nota.Fields("CD_FORMA_PAGAMENTO").Value & "") > 0 Then Pagamentos.Add(New KeyValuePair(Of String, Decimal)(If(Val(Forma) > 0, Format(Val(Forma), "00"), "99"), Valor_Campo(Nota.Fields("VL_TOTAL").Value)))
+            If Val(Nota.Fields("CD_FORMA_PAGAMENTO").Value & "") > 0 Then Pagamentos.Add(New KeyValuePair(Of String, Decimal)(Codigo_Pagamento(Nota.Fields("CD_FORMA_PAGAMENTO").Value), Valor_Campo(Nota.Fields("VL_TOTAL").Value)))
             Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
             Documento.LoadXml(Montar_NFe("55", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, Ambiente(), "VENDA", Nota.Fields("NR_CPFCNPJ_DESTINATARIO").Value & "", Nota.Fields("DS_DESTINATARIO").Value & "", Val(Nota.Fields("CD_DESTINATARIO").Value & ""),
-                                         Itens, Pagamentos, False))
+                                         Itens, Pagamentos, False, Nota))
             Itens.Close()
             Nota.Close()
             Salvar(Documento, Arquivo_Origem(Chave, "0"))
