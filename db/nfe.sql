@@ -38,3 +38,9 @@ BEGIN
     EXECUTE format('UPDATE TBL_CME SET %I = false WHERE %I IS NULL AND CD_CME = 30', c.column_name, c.column_name);
   END LOOP;
 END $$;
+
+-- The ST margin of a product in a state (frm_Notas_Faturamento_Itens' margin for an ST nature, by
+-- the customer's state): the product's own margin in every state.
+CREATE VIEW SEL_MATERIAIS_MARGEM_ST_ESTADOS AS
+SELECT M.CD_MATERIAL, E.DS_UF, M.NR_MARGEM_SITUACAO_TRIBUTARIA
+FROM TBL_MATERIAIS M CROSS JOIN TBL_ENDERECO_ESTADOS E;

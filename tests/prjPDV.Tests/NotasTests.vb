@@ -12,17 +12,17 @@ Public Class NotasTests
 
     Private Const Todos As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
 
-    Private Shared Function Campo(Janela As Form, Nome As String) As Control
+    Friend Shared Function Campo(Janela As Form, Nome As String) As Control
         Return Janela.Controls.Find(Nome, True).Single()
     End Function
 
     ' A button of the window's tool or menu strip.
-    Private Shared Function Botao(Janela As Form, Nome As String) As ToolStripItem
+    Friend Shared Function Botao(Janela As Form, Nome As String) As ToolStripItem
         Return CType(Janela.GetType().GetProperty(Nome, Todos).GetValue(Janela), ToolStripItem)
     End Function
 
     ' A code typed into a field and Enter pressed on it, as the user fills a code field.
-    Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
+    Friend Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
         Dim Caixa = Campo(Janela, Nome)
         Caixa.Focus()
         Caixa.Text = Texto
@@ -31,7 +31,7 @@ Public Class NotasTests
     End Sub
 
     ' The fields the main window's error provider flags, with their texts.
-    Private Shared Sub AnotarErros(Janela As Form)
+    Friend Shared Sub AnotarErros(Janela As Form)
         Dim Provedor = CType(GetType(prj_PDV.frm_Principal).GetField("ErrorProvider", Todos)?.GetValue(Programa.Principal()) _
                              , ErrorProvider)
         If Provedor Is Nothing Then Provedor = CType(GetType(prj_PDV.frm_Principal).GetProperty("ErrorProvider", Todos).GetValue(Programa.Principal()), ErrorProvider)
@@ -46,19 +46,19 @@ Public Class NotasTests
     End Sub
 
     ' The window closed as the user closes it; one left unsaved by a failure is dropped.
-    Private Shared Sub Fechar(Janela As Form)
+    Friend Shared Sub Fechar(Janela As Form)
         Janela.Close()
         If Not Janela.IsDisposed AndAlso Janela.Visible Then Janela.Dispose()
     End Sub
 
     ' Each step runs once the window it names is shown and its Load is over (Loads let messages
     ' through), posted so that the timer keeps ticking in the dialogs the step opens.
-    Private Shared Relogio As Timer
+    Friend Shared Relogio As Timer
     Private Shared ReadOnly Passos As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
 
     Private Shared ReadOnly Esperadas As New List(Of String)({"frm_Logon", "frm_Principal", "frm_Empresa_Selecao"})
 
-    Private Shared Sub Quando(Nome As String, Passo As Action(Of Form))
+    Friend Shared Sub Quando(Nome As String, Passo As Action(Of Form))
         Esperadas.Add(Nome)
         Passos.Enqueue(New KeyValuePair(Of String, Action(Of Form))(Nome, Passo))
     End Sub
@@ -137,7 +137,7 @@ Public Class NotasTests
 
     ' The note's window opened from the main window's menu (Cadastros, Emissão de NF-e), with both
     ' products in stock in the branch (a nature that moves stock checks it) while it is open.
-    Private Shared Sub AbrirNotas()
+    Friend Shared Sub AbrirNotas()
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 20, 100)")
         Dim Principal = Programa.Principal()
@@ -189,7 +189,7 @@ Public Class NotasTests
     ' user's store, the official schemas in NFe\Schemas (not to be had here: the test writes lax
     ' ones under their names), and SEFAZ's web services at the addresses the branch configured.
 
-    Private Shared ReadOnly Pasta As String = IO.Path.GetDirectoryName(New Uri(GetType(NotasTests).Assembly.CodeBase).LocalPath)
+    Friend Shared ReadOnly Pasta As String = IO.Path.GetDirectoryName(New Uri(GetType(NotasTests).Assembly.CodeBase).LocalPath)
 
     ' A schema of the portal's namespace that takes the named root elements with any content.
     Private Shared Sub Esquema(Arquivo As String, ParamArray Raizes() As String)
@@ -201,7 +201,7 @@ Public Class NotasTests
     ' SEFAZ's services on this machine: each request is kept, and answered as SEFAZ answers it
     ' (lot received, then the note authorised with a protocol; events registered with theirs; the
     ' situation of a key, cancelled once its cancellation is registered).
-    Private Shared ReadOnly Pedidos As New List(Of String)
+    Friend Shared ReadOnly Pedidos As New List(Of String)
     Private Shared Protocolos As Integer
     Private Shared ReadOnly Canceladas As New HashSet(Of String)
     Private Shared Ultima_Chave As String = ""
@@ -223,7 +223,7 @@ Public Class NotasTests
         If Pedido.Contains("<enviNFe") Then
             Retorno = "<retEnviNFe versao=""4.00""><tpAmb>2</tpAmb><cStat>103</cStat><xMotivo>Lote recebido com sucesso</xMotivo><infRec><nRec>" & Chave.Substring(0, 2) & "0000000000001</nRec></infRec></retEnviNFe>"
         ElseIf Pedido.Contains("<consReciNFe") Then
-            Retorno = "<retConsReciNFe versao=""4.00""><tpAmb>2</tpAmb><nRec>" & Campo("nRec") & "</nRec><cStat>104</cStat><xMotivo>Lote processado</xMotivo><protNFe versao=""4.00""><infProt><chNFe>" & Chave & "</chNFe><nProt>" & Protocolo() & "</nProt><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></retConsReciNFe>"
+            Retorno = "<retConsReciNFe versao=""4.00""><tpAmb>2</tpAmb><nRec>" & Campo("nRec") & "</nRec><cStat>104</cStat><xMotivo>Lote processado</xMotivo><protNFe versao=""4.00""><infProt><tpAmb>2</tpAmb><verAplic>SP_NFE_PL009_V4</verAplic><chNFe>" & Chave & "</chNFe><dhRecbto>" & Now.ToString("yyyy-MM-ddTHH:mm:ss") & "-03:00</dhRecbto><nProt>" & Protocolo() & "</nProt><digVal>" & Digest(Chave) & "</digVal><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></retConsReciNFe>"
         ElseIf Pedido.Contains("<envEvento") Then
             If Campo("tpEvento") = "110111" Then Canceladas.Add(Chave)
             Retorno = "<retEnvEvento versao=""1.00""><cStat>128</cStat><xMotivo>Lote de Evento Processado</xMotivo><retEvento versao=""1.00""><infEvento><tpAmb>2</tpAmb><verAplic>SP_EVENTOS_1</verAplic><chNFe>" & Chave & "</chNFe><tpEvento>" & Campo("tpEvento") & "</tpEvento><cStat>135</cStat><xMotivo>Evento registrado e vinculado a NF-e</xMotivo><dhRegEvento>" & Now.ToString("yyyy-MM-ddTHH:mm:ss") & "-03:00</dhRegEvento><nProt>" & Protocolo() & "</nProt></infEvento></retEvento></retEnvEvento>"
@@ -237,12 +237,19 @@ Public Class NotasTests
         Contexto.Response.Close()
     End Sub
 
+    ' The DigestValue of the note of the key as it was sent, which SEFAZ's protocol carries.
+    Private Shared Function Digest(Chave As String) As String
+        SyncLock Pedidos
+            Return Text.RegularExpressions.Regex.Match(If(Pedidos.LastOrDefault(Function(p) p.Contains("<enviNFe") AndAlso p.Contains("Id=""NFe" & Chave & """")), ""), "<DigestValue>([^<]*)</DigestValue>").Groups(1).Value
+        End SyncLock
+    End Function
+
     ' The certificate, the schemas and SEFAZ put in place inside the program's domain, with the
     ' branch's web-service rows pointing at the listener on this machine; Desfazer takes them away.
     Private Shared Servico As Net.HttpListener
     Private Shared Cert As CertificadoNoUsuario
 
-    Private Shared Sub Preparar_Sefaz(Optional Esquemas As Boolean = True)
+    Friend Shared Sub Preparar_Sefaz(Optional Esquemas As Boolean = True)
         Cert = New CertificadoNoUsuario("NFE TESTE PDV")
         If Esquemas Then
             Esquema(IO.Path.Combine(Pasta, "NFe", "Schemas", "nfe_v4.00.xsd"), "NFe")
@@ -260,7 +267,7 @@ Public Class NotasTests
                                    String.Join(", ", {"NFeAutorizacao4", "NFeRetAutorizacao4", "NFeRecepcaoEvento4", "NFeConsultaProtocolo4"}.Select(Function(w) "(1, 1, 'http://localhost:18766/ws/" & w & ".asmx')")))
     End Sub
 
-    Private Shared Sub Desfazer_Sefaz()
+    Friend Shared Sub Desfazer_Sefaz()
         Servico.Stop()
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
         For Each Esquemas In {IO.Path.Combine(Pasta, "NFe", "Schemas"), IO.Path.Combine(Pasta, "CCe", "Schemas")}
@@ -271,7 +278,7 @@ Public Class NotasTests
 
     ' The signed NF-e of the key as the program keeps it (NFe\Assinadas), its signature checked
     ' with the certificate's public key.
-    Private Shared Function Assinatura_Confere(Chave As String) As Boolean
+    Friend Shared Function Assinatura_Confere(Chave As String) As Boolean
         Dim Assinado As New Xml.XmlDocument With {.PreserveWhitespace = True}
         Assinado.Load(IO.Path.Combine(Pasta, "NFe", "Assinadas", Chave & "-nfe_sign.xml"))
         Dim Verificacao As New SignedXml(Assinado)

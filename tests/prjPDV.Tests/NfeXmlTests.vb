@@ -1,0 +1,208 @@
+Imports System.Security.Cryptography.Xml
+Imports Xunit
+
+''' <summary>
+''' The NF-e XML a note typed in frm_Notas_Faturamento gives (its series, nature, buyer, regime, tax
+''' groups, ST and IPI, transport, volumes, observations and order), its signature, its sending and
+''' its distribution file sent by FTP; the note window's purchase order and redispatch carrier. The
+''' windows are driven as NotasTests drives them, behind the licence check, with SEFAZ on this machine.
+''' </summary>
+Public Class NfeXmlTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    ' An FTP server on this machine: each file stored (STOR) is kept with its name.
+    Private NotInheritable Class Ftp
+        Public ReadOnly Arquivos As New List(Of KeyValuePair(Of String, String))
+        Private ReadOnly Controle As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 18767)
+
+        Public Sub New()
+            Controle.Start()
+            Dim Tarefa As New Threading.Thread(AddressOf Atender) With {.IsBackground = True}
+            Tarefa.Start()
+        End Sub
+
+        Private Sub Atender()
+            Try
+                Do
+                    Using Cliente = Controle.AcceptTcpClient(), Fluxo = Cliente.GetStream()
+                        Dim Leitor As New IO.StreamReader(Fluxo), Escritor As New IO.StreamWriter(Fluxo) With {.AutoFlush = True, .NewLine = vbCrLf}
+                        Dim Dados As Net.Sockets.TcpListener = Nothing
+                        Escritor.WriteLine("220 FTP")
+                        Do
+                            Dim Linha = Leitor.ReadLine()
+                            If Linha Is Nothing Then Exit Do
+                            Dim Argumento = If(Linha.Contains(" "), Linha.Substring(Linha.IndexOf(" ") + 1), "")
+                            Select Case Linha.Split(" "c)(0).ToUpper()
+                                Case "USER" : Escritor.WriteLine("331 Senha")
+                                Case "PASS" : Escritor.WriteLine("230 Entrou")
+                                Case "PWD" : Escritor.WriteLine("257 ""/""")
+                                Case "CWD", "TYPE", "OPTS" : Escritor.WriteLine("200 OK")
+                                Case "PASV"
+                                    Dados = New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+                                    Dados.Start()
+                                    Dim Porta = CType(Dados.LocalEndpoint, Net.IPEndPoint).Port
+                                    Escritor.WriteLine("227 Entering Passive Mode (127,0,0,1," & (Porta \ 256) & "," & (Porta Mod 256) & ")")
+                                Case "STOR"
+                                    Escritor.WriteLine("150 Enviando")
+                                    Using Conexao = Dados.AcceptTcpClient(), Entrada As New IO.StreamReader(Conexao.GetStream())
+                                        Dim Conteudo = Entrada.ReadToEnd()
+                                        SyncLock Arquivos
+                                            Arquivos.Add(New KeyValuePair(Of String, String)(IO.Path.GetFileName(Argumento), Conteudo))
+                                        End SyncLock
+                                    End Using
+                                    Dados.Stop()
+                                    Escritor.WriteLine("226 Gravado")
+                                Case "QUIT"
+                                    Escritor.WriteLine("221 Fim")
+                                    Exit Do
+                                Case Else : Escritor.WriteLine("502 Não")
+                            End Select
+                        Loop
+                    End Using
+                Loop
+            Catch
+            End Try
+        End Sub
+
+        Public Sub Parar()
+            Controle.Stop()
+        End Sub
+    End Class
+
+    ' A note typed for the contributor customer (90: CNPJ and IE) paid in cash, series 1, freight by
+    ' the issuer with the seed's carrier (91), its purchase order and observations, and saved.
+    Private Shared Function Cabecalho(Nota As Form, Ordem As String) As String
+        ClientesTests.Tecla(Nota, "Cd_Novo")
+        NotasTests.Digitar(Nota, "txt_Cliente", "90")
+        NotasTests.Digitar(Nota, "txt_Carteira", "1")
+        NotasTests.Digitar(Nota, "txt_FrPagto", "1")
+        NotasTests.Digitar(Nota, "txt_Tipo_NFe", "1")
+        NotasTests.Digitar(Nota, "txt_Frete", "0")
+        NotasTests.Digitar(Nota, "txt_Transportador", "91")
+        NotasTests.Digitar(Nota, "txt_SerieNF", "1")
+        NotasTests.Digitar(Nota, "txt_NrOrdemCompra", Ordem)
+        NotasTests.Campo(Nota, "txt_OBS").Text = "ENTREGAR PELA MANHA"
+        ClientesTests.Tecla(Nota, "Cd_Salvar")
+        NotasTests.AnotarErros(Nota)
+        Return NotasTests.Campo(Nota, "lbl_Cod").Text
+    End Function
+
+    ' Product 20 sold under the ST nature (30): 1 at 20,00, ICMS 12 %, IPI 10 %, ST 18 % at margin 40 %.
+    Private Shared Sub Item_ST_IPI(Itens As Form)
+        ClientesTests.Tecla(Itens, "Cd_Novo")
+        ClientesTests.Digitar(Itens, "txt_Produto", "20")
+        ClientesTests.Digitar(Itens, "txt_CME", "30")
+        ClientesTests.Digitar(Itens, "txt_Vendedor", "3")
+        ClientesTests.Digitar(Itens, "txt_NrQuantidade", "1")
+        ClientesTests.Digitar(Itens, "txt_VlUnitario", "20,00")
+        ClientesTests.Digitar(Itens, "txt_Aliquota_ICMS", "12")
+        ClientesTests.Digitar(Itens, "txt_AliquotaIPI", "10")
+        ClientesTests.Digitar(Itens, "txt_AliquotaICMS_ST", "18")
+        ClientesTests.Digitar(Itens, "txt_PrMargem_ST", "40")
+        ClientesTests.Tecla(Itens, "Cd_Salvar")
+        NotasTests.AnotarErros(Itens)
+        NotasTests.Fechar(Itens)
+    End Sub
+
+    Private Shared Function Ler_Xml(Caminho As String) As Xml.XmlDocument
+        Dim Documento As New Xml.XmlDocument With {.PreserveWhitespace = True}
+        Documento.Load(Caminho)
+        Return Documento
+    End Function
+
+    ' The note saved with its item, then its volumes typed (species, brand, numbering, quantity,
+    ' weights, seals) and saved, and F2's NF-e button: invoiced, signed, sent to SEFAZ and its
+    ' distribution file sent to the branch's FTP; the XML's fields are read back.
+    Private Shared Sub Emitir(Logon As Form)
+        NotasTests.Preparar_Sefaz()
+        Dim Servidor As New Ftp()
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_DADOS_ADICIONAIS WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_DADOS_ADICIONAIS (CD_EMPRESA, CD_FILIAL, X_GRAVA_XML_NFE_FTP, X_ENDERECO_FTP_NFE_CNPJ, NR_NOME_ARQUIVOS, DS_ENDERECO_FTP_NFE, DS_USUARIO_FTP, DS_SENHA_FTP) VALUES (1, 1, true, false, 0, 'ftp://localhost:18767', 'nfe', 'senha')")
+        Dim Codigo As String = ""
+        NotasTests.Quando("frm_Notas_Faturamento", Sub(Nota)
+                                                        Programa.Sim.Add("Salvar Registro?")
+                                                        Codigo = Cabecalho(Nota, "OC4455")
+                                                        NotasTests.Quando("frm_Notas_Faturamento_Itens", AddressOf Item_ST_IPI)
+                                                        NotasTests.Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
+                                                        NotasTests.Fechar(Nota)
+                                                    End Sub)
+        ' Reopened by its code and edited: the volumes the items gave (quantity, weights) typed over.
+        Dim Emitida As Action(Of Form) = Sub(Nota)
+                                                        NotasTests.Digitar(Nota, "txt_Codigo", Codigo)
+                                                        NotasTests.Campo(Nota, "txt_Cliente").Focus()
+                                                        Application.DoEvents()
+                                                        ClientesTests.Tecla(Nota, "Cd_Editar")
+                                                        NotasTests.Digitar(Nota, "txt_QtdeVolumes", "2")
+                                                        NotasTests.Digitar(Nota, "txt_Especie", "CAIXA")
+                                                        NotasTests.Digitar(Nota, "txt_Marca", "ACME")
+                                                        NotasTests.Digitar(Nota, "txt_NrVolumes", "1 A 2")
+                                                        NotasTests.Digitar(Nota, "txt_NrPeso_Liquido", "1,500")
+                                                        NotasTests.Digitar(Nota, "txt_NrPeso_Bruto", "2,000")
+                                                        NotasTests.Digitar(Nota, "txt_Lacres", "L001, L002")
+                                                        ClientesTests.Tecla(Nota, "Cd_Salvar")
+                                                        NotasTests.AnotarErros(Nota)
+                                                        Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
+                                                        Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
+                                                        NotasTests.Botao(Nota, "btn_NFE").PerformClick()
+                                                        VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS_NFE_RETORNO, VL_TOTAL, NR_ORDEM_COMPRA, X_GRAVOU_XML_FTP FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                                        Dim Chave = CStr(VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
+                                                        Programa.Anotar("Série da chave: " & Chave.Substring(22, 3))
+                                                        Dim Nfe = Ler_Xml(IO.Path.Combine(NotasTests.Pasta, "NFe", Chave & "-nfe.xml"))
+                                                        Dim Nomes As New Xml.XmlNamespaceManager(Nfe.NameTable)
+                                                        Nomes.AddNamespace("n", "http://www.portalfiscal.inf.br/nfe")
+                                                        For Each Caminho In {"ide/n:serie", "ide/n:natOp", "ide/n:idDest", "ide/n:finNFe", "ide/n:indFinal", "emit/n:CRT", "dest/n:CNPJ", "dest/n:indIEDest", "dest/n:IE", "imposto/n:ICMS", "imposto/n:IPI",
+                                                                             "ICMSTot/n:vBCST", "ICMSTot/n:vST", "ICMSTot/n:vIPI", "ICMSTot/n:vNF", "detPag", "transp", "infAdic", "compra"}
+                                                            Programa.Anotar("Xml: " & Caminho & " " & String.Join(" ", Nfe.SelectNodes("//n:" & Caminho, Nomes).Cast(Of Xml.XmlNode).Select(Function(x) If(x.HasChildNodes AndAlso x.FirstChild.NodeType = Xml.XmlNodeType.Element, x.InnerXml.Replace(" xmlns=""http://www.portalfiscal.inf.br/nfe""", ""), x.InnerText))))
+                                                        Next
+                                                        Programa.Anotar("dhEmi: " & Nfe.SelectSingleNode("//n:dhEmi", Nomes).InnerText)
+                                                        Dim Assinado = Ler_Xml(IO.Path.Combine(NotasTests.Pasta, "NFe", "Assinadas", Chave & "-nfe_sign.xml"))
+                                                        Programa.Anotar("Assinatura: " & String.Join(" ", {"SignatureMethod", "DigestMethod"}.Select(Function(m) CType(Assinado.GetElementsByTagName(m)(0), Xml.XmlElement).GetAttribute("Algorithm"))) & " " & NotasTests.Assinatura_Confere(Chave))
+                                                        SyncLock Servidor.Arquivos
+                                                            For Each Arquivo In Servidor.Arquivos
+                                                                Dim Distribuicao As New Xml.XmlDocument
+                                                                Distribuicao.LoadXml(Arquivo.Value)
+                                                                Programa.Anotar("Ftp: " & Arquivo.Key.EndsWith("-procNFe.xml") & " " & Distribuicao.DocumentElement.Name & " " & Distribuicao.DocumentElement.GetAttribute("versao") & " " &
+                                                                                String.Join(" ", Distribuicao.DocumentElement.ChildNodes.Cast(Of Xml.XmlNode).Select(Function(x) x.Name)) & " " &
+                                                                                (Distribuicao.GetElementsByTagName("nProt")(0).InnerText = CStr(VendaTests.Banco().Execute("SELECT NR_PROTOCOLO_NFE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)) & " " &
+                                                                                (Distribuicao.GetElementsByTagName("chNFe")(0).InnerText = Chave))
+                                                            Next
+                                                        End SyncLock
+                                                        NotasTests.Fechar(Nota)
+                                                    End Sub
+        Try
+            NotasTests.AbrirNotas()
+            NotasTests.Quando("frm_Notas_Faturamento", Emitida)
+            NotasTests.AbrirNotas()
+        Finally
+            NotasTests.Relogio.Dispose()
+            Programa.Sim.Clear()
+            Servidor.Parar()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_DADOS_ADICIONAIS WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+            NotasTests.Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    ' By hand: 20,00 with IPI 10 % (2,00); ST base (20,00 + 2,00) × 1,40 = 30,80, ST 18 % of it less
+    ' the own ICMS 12 % of 20,00 (5,54 - 2,40 = 3,14); the note 25,14. The company is in the Simples
+    ' Nacional (CRT 1), the nature's CSOSN 202 carries the ST; the customer is an SP contributor.
+    <Fact>
+    Public Sub Nota_XmlDaNotaComSTIPITransporteEnviadaEDistribuidaPorFtp()
+        Dim Textos = Programa.Executar(AddressOf Emitir)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
+        Assert.Contains("Nfe: CD_STATUS_NFE_RETORNO 100,00, VL_TOTAL 25,14, NR_ORDEM_COMPRA OC4455, X_GRAVOU_XML_FTP True", Textos)
+        Assert.Contains("Série da chave: 001", Textos)
+        Assert.Equal({"Xml: ide/n:serie 1", "Xml: ide/n:natOp VENDA MERCADORIA SUBST. TRIBUTARIA", "Xml: ide/n:idDest 1", "Xml: ide/n:finNFe 1", "Xml: ide/n:indFinal 0",
+                      "Xml: emit/n:CRT 1", "Xml: dest/n:CNPJ 33444555000181", "Xml: dest/n:indIEDest 1", "Xml: dest/n:IE 110042490114",
+                      "Xml: imposto/n:ICMS <ICMSSN202><orig>0</orig><CSOSN>202</CSOSN><modBCST>4</modBCST><pMVAST>40.00</pMVAST><vBCST>30.80</vBCST><pICMSST>18.00</pICMSST><vICMSST>3.14</vICMSST></ICMSSN202>",
+                      "Xml: imposto/n:IPI <cEnq>999</cEnq><IPITrib><CST>50</CST><vBC>20.00</vBC><pIPI>10.00</pIPI><vIPI>2.00</vIPI></IPITrib>",
+                      "Xml: ICMSTot/n:vBCST 30.80", "Xml: ICMSTot/n:vST 3.14", "Xml: ICMSTot/n:vIPI 2.00", "Xml: ICMSTot/n:vNF 25.14", "Xml: detPag <tPag>01</tPag><vPag>25.14</vPag>",
+                      "Xml: transp <modFrete>0</modFrete><transporta><CNPJ>55666777000181</CNPJ><xNome>TRANSPORTADORA PADRAO LTDA</xNome><IE>110042490114</IE><xEnder>RUA TRES, 30</xEnder><xMun>SAO PAULO</xMun><UF>SP</UF></transporta>" &
+                      "<vol><qVol>2</qVol><esp>CAIXA</esp><marca>ACME</marca><nVol>1 A 2</nVol><pesoL>1.500</pesoL><pesoB>2.000</pesoB><lacres><nLacre>L001</nLacre></lacres><lacres><nLacre>L002</nLacre></lacres></vol>",
+                      "Xml: infAdic <infCpl>ENTREGAR PELA MANHA</infCpl>", "Xml: compra <xPed>OC4455</xPed>"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
+        Assert.Matches("^dhEmi: [0-9-]{10}T[0-9:]{8}[+-][0-9]{2}:[0-9]{2}$", Textos.Single(Function(t) t.StartsWith("dhEmi: ")))
+        Assert.DoesNotContain("T00:00:00", Textos.Single(Function(t) t.StartsWith("dhEmi: ")))
+        Assert.Contains("Assinatura: http://www.w3.org/2000/09/xmldsig#rsa-sha1 http://www.w3.org/2000/09/xmldsig#sha1 True", Textos)
+        Assert.Equal({"Ftp: True nfeProc 4.00 NFe protNFe True True"}, Textos.Where(Function(t) t.StartsWith("Ftp: ")))
+    End Sub
+
+End Class
