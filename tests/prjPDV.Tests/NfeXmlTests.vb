@@ -70,8 +70,9 @@ Public Class NfeXmlTests
     End Class
 
     ' A note typed for the contributor customer (90: CNPJ and IE) paid in cash, series 1, freight by
-    ' the issuer with the seed's carrier (91), its purchase order and observations, and saved.
-    Private Shared Function Cabecalho(Nota As Form, Ordem As String) As String
+    ' the issuer with the seed's carrier (91), its purchase order and observations, and saved; a
+    ' redispatch carrier given is typed, and typed again, before.
+    Private Shared Function Cabecalho(Nota As Form, Ordem As String, Optional Redespacho As String = "") As String
         ClientesTests.Tecla(Nota, "Cd_Novo")
         NotasTests.Digitar(Nota, "txt_Cliente", "90")
         NotasTests.Digitar(Nota, "txt_Carteira", "1")
@@ -82,6 +83,10 @@ Public Class NfeXmlTests
         NotasTests.Digitar(Nota, "txt_SerieNF", "1")
         NotasTests.Digitar(Nota, "txt_NrOrdemCompra", Ordem)
         NotasTests.Campo(Nota, "txt_OBS").Text = "ENTREGAR PELA MANHA"
+        If Redespacho <> "" Then
+            ClientesTests.Digitar(Nota, "txt_Transportador_Redespacho", Redespacho)
+            ClientesTests.Digitar(Nota, "txt_Transportador_Redespacho", Redespacho)
+        End If
         ClientesTests.Tecla(Nota, "Cd_Salvar")
         NotasTests.AnotarErros(Nota)
         Return NotasTests.Campo(Nota, "lbl_Cod").Text
@@ -203,6 +208,61 @@ Public Class NfeXmlTests
         Assert.DoesNotContain("T00:00:00", Textos.Single(Function(t) t.StartsWith("dhEmi: ")))
         Assert.Contains("Assinatura: http://www.w3.org/2000/09/xmldsig#rsa-sha1 http://www.w3.org/2000/09/xmldsig#sha1 True", Textos)
         Assert.Equal({"Ftp: True nfeProc 4.00 NFe protNFe True True"}, Textos.Where(Function(t) t.StartsWith("Ftp: ")))
+    End Sub
+
+
+    ' A note with its purchase order "OC4455" and its redispatch carrier typed (twice) saved with an
+    ' item and reopened; edited, the carrier typed again, saved and invoiced; then a second note of the
+    ' same customer given the same order.
+    Private Shared Sub Ordem_Redespacho(Logon As Form)
+        NotasTests.Preparar_Sefaz()
+        Dim Codigo As String = ""
+        NotasTests.Quando("frm_Notas_Faturamento", Sub(Nota)
+                                                        Programa.Sim.Add("Salvar Registro?")
+                                                        Codigo = Cabecalho(Nota, "OC4455", "91")
+                                                        NotasTests.Quando("frm_Notas_Faturamento_Itens", AddressOf Item_ST_IPI)
+                                                        NotasTests.Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
+                                                        NotasTests.Fechar(Nota)
+                                                    End Sub)
+        Dim Faturada As Action(Of Form) = Sub(Nota)
+                                              NotasTests.Digitar(Nota, "txt_Codigo", Codigo)
+                                              NotasTests.Campo(Nota, "txt_Cliente").Focus()
+                                              Application.DoEvents()
+                                              Programa.Anotar("Reaberta: " & NotasTests.Campo(Nota, "txt_NrOrdemCompra").Text)
+                                              ClientesTests.Tecla(Nota, "Cd_Editar")
+                                              ClientesTests.Digitar(Nota, "txt_Transportador_Redespacho", "91")
+                                              ClientesTests.Tecla(Nota, "Cd_Salvar")
+                                              NotasTests.AnotarErros(Nota)
+                                              Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
+                                              Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
+                                              NotasTests.Botao(Nota, "btn_NFE").PerformClick()
+                                              Dim Obs = CStr(VendaTests.Banco().Execute("SELECT DS_OBS FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
+                                              Programa.Anotar("Linhas do redespacho: " & (Obs.Length - Obs.Replace("Transportador Redespacho", "").Length) \ "Transportador Redespacho".Length)
+                                              Programa.Anotar("Outra nota:")
+                                              ClientesTests.Tecla(Nota, "Cd_Novo")
+                                              NotasTests.Digitar(Nota, "txt_Cliente", "90")
+                                              ClientesTests.Digitar(Nota, "txt_NrOrdemCompra", "OC4455")
+                                              NotasTests.Fechar(Nota)
+                                          End Sub
+        Try
+            NotasTests.AbrirNotas()
+            NotasTests.Quando("frm_Notas_Faturamento", Faturada)
+            NotasTests.AbrirNotas()
+        Finally
+            NotasTests.Relogio.Dispose()
+            Programa.Sim.Clear()
+            NotasTests.Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Nota_OrdemDeCompraAvisadaERedespachoUmaVezNasObservacoes()
+        Dim Textos = Programa.Executar(AddressOf Ordem_Redespacho)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
+        Assert.Contains("Reaberta: OC4455", Textos)
+        Assert.Contains("Linhas do redespacho: 1", Textos)
+        Dim Outra = Textos.IndexOf("Outra nota:")
+        Assert.StartsWith("Ordem de Compra já Informado em Outro Lançamento!" & vbNewLine & "Código Lançamento: ", Textos(Outra + 1))
     End Sub
 
 End Class
