@@ -266,3 +266,78 @@ Public Class NfeXmlTests
     End Sub
 
 End Class
+
+''' <summary>
+''' The NFC-e of a sale at the till, behind the licence check as VendaCompletaTests sells: the
+''' customer's CPF given with a typed address, paid part in cash and part in CREDIARIO, issued in
+''' contingency (no SEFAZ configured): its payments' codes, its offline QR code, its signature and
+''' its DANFE's address.
+''' </summary>
+Public Class NfceXmlTests
+    Implements IClassFixture(Of ImpressoraNoStandIn), IClassFixture(Of CertificadoNoUsuario)
+
+    Private Shared Function Campo(Of T As Control)(f As Form, Nome As String) As T
+        Return CType(f.Controls.Find(Nome, True).Single(), T)
+    End Function
+
+    Private Shared Sub Vender(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        VendaCompletaTests.Ler(Principal, "7891234567895", "2")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Dim Titulo As String = "SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Val(Cupom)
+        Try
+            ClientesTests.NaJanela("frm_Informar_CPF", Sub(f)
+                                                           Campo(Of TextBox)(f, "txt_NrCNPJ").Focus()
+                                                           Campo(Of TextBox)(f, "txt_NrCNPJ").Text = "52998224725"
+                                                           Campo(Of Button)(f, "btn_Confirmar").Focus()
+                                                           Campo(Of TextBox)(f, "txt_Nome").Focus()
+                                                           Campo(Of TextBox)(f, "txt_Endereco").Focus()
+                                                           Campo(Of TextBox)(f, "txt_Nome").Text = "JOSE DA SILVA"
+                                                           Campo(Of TextBox)(f, "txt_Endereco").Text = "RUA DAS FLORES 10, JARDIM, 01234-000"
+                                                           Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                                       End Sub)
+            VendaCompletaTests.Pressionar(Principal, (Keys.Shift Or Keys.I))
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
+            ClientesTests.NaJanela("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f) ClientesTests.Menu(f, "btn_GerarParcelas"))
+            VendaCompletaTests.Pagar(Principal, "3 - ", "10,00")
+            VendaTests.AnotarLinhas("NFC-e: ", "SELECT NR_TIPO_NFE, substring(IM_XML from '<pag>(.*)</pag>') AS DS_PAG, substring(IM_XML from 'p=([^\]]*)\]') AS DS_QRCODE, " &
+                                    "substring(IM_XML from '<dhEmi>[0-9]{4}-[0-9]{2}-([0-9]{2})') AS NR_DIA, substring(IM_XML from '<DigestValue>([^<]*)</DigestValue>') AS DS_DIGEST FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            Dim Xml As New Xml.XmlDocument With {.PreserveWhitespace = True}
+            Xml.LoadXml(CStr(VendaTests.Banco().Execute("SELECT IM_XML FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom).Fields(0).Value))
+            Dim Verificacao As New SignedXml(Xml)
+            Verificacao.LoadXml(CType(Xml.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl)(0), Xml.XmlElement))
+            Programa.Anotar("Assinatura: " & Verificacao.SignatureMethod & " " & Verificacao.SignedInfo.References(0).DigestMethod & " " & Verificacao.CheckSignature())
+            VendaTests.AnotarLinhas("Danfe: ", "SELECT DS_CLIENTE, DS_ENDERECO_CLIENTE, DS_BAIRRO_CLIENTE, NR_NUMERO_CLIENTE, NR_CEP_CLIENTE FROM DBO.TMP_NFE_DANFE WHERE CD_LANCAMENTO = " & Cupom)
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO IN (" & Titulo & ")")
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (" & Titulo & ")")
+            Next
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER", "TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            Next
+        End Try
+    End Sub
+
+    ' Each payment under its form's code (cash 01, the store's credit 05); the offline QR code
+    ' carries the key, version 2, the environment, the issue's day, vNF, the DigestValue in
+    ' hexadecimal, the token and the hash; the DANFE prints the typed address alone.
+    <Fact>
+    Public Sub NFCe_PagamentosQrCodeDeContingenciaEEnderecoDigitado()
+        Dim Textos = Programa.Executar(AddressOf Vender)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
+        Dim Nfce = Textos.Single(Function(t) t.StartsWith("NFC-e: "))
+        Assert.StartsWith("NFC-e: NR_TIPO_NFE 9,00, DS_PAG <detPag><tPag>01</tPag><vPag>10.00</vPag></detPag><detPag><tPag>05</tPag><vPag>10.00</vPag></detPag>, DS_QRCODE ", Nfce)
+        Dim Partes = Text.RegularExpressions.Regex.Match(Nfce, "DS_QRCODE ([^,]*), NR_DIA ([0-9]{2}), DS_DIGEST (.*)$").Groups
+        Dim QrCode = Partes(1).Value.Split("|"c)
+        Assert.Equal(8, QrCode.Length)
+        Assert.Matches("^[0-9]{44}$", QrCode(0))
+        Assert.Equal({"2", "2", Partes(2).Value, "20.00", BitConverter.ToString(Text.Encoding.ASCII.GetBytes(Partes(3).Value)).Replace("-", "")}, QrCode.Skip(1).Take(5))
+        Assert.Matches("^[0-9A-F]{40}$", QrCode(7))
+        Assert.Contains("Assinatura: http://www.w3.org/2000/09/xmldsig#rsa-sha1 http://www.w3.org/2000/09/xmldsig#sha1 True", Textos)
+        Assert.Contains("Danfe: DS_CLIENTE JOSE DA SILVA, DS_ENDERECO_CLIENTE RUA DAS FLORES 10, JARDIM, 01234-000, DS_BAIRRO_CLIENTE , NR_NUMERO_CLIENTE , NR_CEP_CLIENTE ", Textos)
+    End Sub
+
+End Class
