@@ -197,7 +197,7 @@ Public Class NfeXmlTests
         Assert.Contains("Nfe: CD_STATUS_NFE_RETORNO 100,00, VL_TOTAL 25,14, NR_ORDEM_COMPRA OC4455, X_GRAVOU_XML_FTP True", Textos)
         Assert.Contains("Série da chave: 001", Textos)
         Assert.Equal({"Xml: ide/n:serie 1", "Xml: ide/n:natOp VENDA MERCADORIA SUBST. TRIBUTARIA", "Xml: ide/n:idDest 1", "Xml: ide/n:finNFe 1", "Xml: ide/n:indFinal 0",
-                      "Xml: emit/n:CRT 1", "Xml: dest/n:CNPJ 33444555000181", "Xml: dest/n:indIEDest 1", "Xml: dest/n:IE 110042490114",
+                      "Xml: emit/n:CRT 1", "Xml: dest/n:CNPJ 77888999000181", "Xml: dest/n:indIEDest 1", "Xml: dest/n:IE 110042490114",
                       "Xml: imposto/n:ICMS <ICMSSN202><orig>0</orig><CSOSN>202</CSOSN><modBCST>4</modBCST><pMVAST>40.00</pMVAST><vBCST>30.80</vBCST><pICMSST>18.00</pICMSST><vICMSST>3.14</vICMSST></ICMSSN202>",
                       "Xml: imposto/n:IPI <cEnq>999</cEnq><IPITrib><CST>50</CST><vBC>20.00</vBC><pIPI>10.00</pIPI><vIPI>2.00</vIPI></IPITrib>",
                       "Xml: ICMSTot/n:vBCST 30.80", "Xml: ICMSTot/n:vST 3.14", "Xml: ICMSTot/n:vIPI 2.00", "Xml: ICMSTot/n:vNF 25.14", "Xml: detPag <tPag>01</tPag><vPag>25.14</vPag>",
