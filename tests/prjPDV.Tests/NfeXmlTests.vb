@@ -69,17 +69,17 @@ Public Class NfeXmlTests
         End Sub
     End Class
 
-    ' A note typed for the contributor customer (90: CNPJ and IE) paid in cash, series 1, freight by
-    ' the issuer with the seed's carrier (91), its purchase order and observations, and saved; a
+    ' A note typed for the contributor customer (8451: CNPJ and IE) paid in cash, series 1, freight by
+    ' the issuer with the seed's carrier (8452), its purchase order and observations, and saved; a
     ' redispatch carrier given is typed, and typed again, before.
     Private Shared Function Cabecalho(Nota As Form, Ordem As String, Optional Redespacho As String = "") As String
         ClientesTests.Tecla(Nota, "Cd_Novo")
-        NotasTests.Digitar(Nota, "txt_Cliente", "90")
+        NotasTests.Digitar(Nota, "txt_Cliente", "8451")
         NotasTests.Digitar(Nota, "txt_Carteira", "1")
         NotasTests.Digitar(Nota, "txt_FrPagto", "1")
         NotasTests.Digitar(Nota, "txt_Tipo_NFe", "1")
         NotasTests.Digitar(Nota, "txt_Frete", "0")
-        NotasTests.Digitar(Nota, "txt_Transportador", "91")
+        NotasTests.Digitar(Nota, "txt_Transportador", "8452")
         NotasTests.Digitar(Nota, "txt_SerieNF", "1")
         NotasTests.Digitar(Nota, "txt_NrOrdemCompra", Ordem)
         NotasTests.Campo(Nota, "txt_OBS").Text = "ENTREGAR PELA MANHA"
@@ -121,8 +121,11 @@ Public Class NfeXmlTests
     Private Shared Sub Emitir(Logon As Form)
         NotasTests.Preparar_Sefaz()
         Dim Servidor As New Ftp()
-        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_DADOS_ADICIONAIS WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
-        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_DADOS_ADICIONAIS (CD_EMPRESA, CD_FILIAL, X_GRAVA_XML_NFE_FTP, X_ENDERECO_FTP_NFE_CNPJ, NR_NOME_ARQUIVOS, DS_ENDERECO_FTP_NFE, DS_USUARIO_FTP, DS_SENHA_FTP) VALUES (1, 1, true, false, 0, 'ftp://localhost:18767', 'nfe', 'senha')")
+        ' The branch's FTP settings (its additional data, a row of its own where it has none) point at the server.
+        Dim Dados As String = "DBO.TBL_EMPRESAS_FILIAIS_DADOS_ADICIONAIS WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1"
+        Dim Novos As Boolean = CInt(VendaTests.Banco().Execute("SELECT COUNT(*) FROM " & Dados).Fields(0).Value) = 0
+        If Novos Then VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_DADOS_ADICIONAIS (CD_EMPRESA, CD_FILIAL) VALUES (1, 1)")
+        VendaTests.Banco().Execute("UPDATE " & Dados.Replace(" WHERE", " SET X_GRAVA_XML_NFE_FTP = true, X_ENDERECO_FTP_NFE_CNPJ = false, NR_NOME_ARQUIVOS = 0, DS_ENDERECO_FTP_NFE = 'ftp://localhost:18767', DS_USUARIO_FTP = 'nfe', DS_SENHA_FTP = 'senha' WHERE"))
         Dim Codigo As String = ""
         NotasTests.Quando("frm_Notas_Faturamento", Sub(Nota)
                                                         Programa.Sim.Add("Salvar Registro?")
@@ -182,7 +185,7 @@ Public Class NfeXmlTests
             NotasTests.Relogio.Dispose()
             Programa.Sim.Clear()
             Servidor.Parar()
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_DADOS_ADICIONAIS WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+            VendaTests.Banco().Execute(If(Novos, "DELETE FROM " & Dados, "UPDATE " & Dados.Replace(" WHERE", " SET X_GRAVA_XML_NFE_FTP = false WHERE")))
             NotasTests.Desfazer_Sefaz()
         End Try
     End Sub
@@ -219,7 +222,7 @@ Public Class NfeXmlTests
         Dim Codigo As String = ""
         NotasTests.Quando("frm_Notas_Faturamento", Sub(Nota)
                                                         Programa.Sim.Add("Salvar Registro?")
-                                                        Codigo = Cabecalho(Nota, "OC4455", "91")
+                                                        Codigo = Cabecalho(Nota, "OC4455", "8452")
                                                         NotasTests.Quando("frm_Notas_Faturamento_Itens", AddressOf Item_ST_IPI)
                                                         NotasTests.Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
                                                         NotasTests.Fechar(Nota)
@@ -230,7 +233,7 @@ Public Class NfeXmlTests
                                               Application.DoEvents()
                                               Programa.Anotar("Reaberta: " & NotasTests.Campo(Nota, "txt_NrOrdemCompra").Text)
                                               ClientesTests.Tecla(Nota, "Cd_Editar")
-                                              ClientesTests.Digitar(Nota, "txt_Transportador_Redespacho", "91")
+                                              ClientesTests.Digitar(Nota, "txt_Transportador_Redespacho", "8452")
                                               ClientesTests.Tecla(Nota, "Cd_Salvar")
                                               NotasTests.AnotarErros(Nota)
                                               Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
@@ -240,7 +243,7 @@ Public Class NfeXmlTests
                                               Programa.Anotar("Linhas do redespacho: " & (Obs.Length - Obs.Replace("Transportador Redespacho", "").Length) \ "Transportador Redespacho".Length)
                                               Programa.Anotar("Outra nota:")
                                               ClientesTests.Tecla(Nota, "Cd_Novo")
-                                              NotasTests.Digitar(Nota, "txt_Cliente", "90")
+                                              NotasTests.Digitar(Nota, "txt_Cliente", "8451")
                                               ClientesTests.Digitar(Nota, "txt_NrOrdemCompra", "OC4455")
                                               NotasTests.Fechar(Nota)
                                           End Sub
