@@ -355,9 +355,9 @@ Partial Public Class frm_Clientes
 
         Try
 
-            ' frm_Nome is set before Centra_Pesquisa, so it holds this form's name while the city
+            ' frm_Nome is set before Centra_Pesquisa, so it holds this box's key while the city
             ' search is open.
-            frm_Nome = Me.Name
+            frm_Nome = Me.Name & "_Trabalho_Conjuge"
             Centra_Pesquisa(frm_PesqCidade, "frm_Cidade")
 
         Catch ex As Exception

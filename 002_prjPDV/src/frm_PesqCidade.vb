@@ -167,6 +167,21 @@ Public Class frm_PesqCidade
                     My.Forms.frm_Clientes.lbl_Cidade_Cobranca.Text = dgv_Pesquisa.CurrentRow.Cells("DS_CIDADE").Value & " / " & dgv_Pesquisa.CurrentRow.Cells("DS_UF").Value
                     Provider_Erro(My.Forms.frm_Principal.ErrorProvider, My.Forms.frm_Clientes.txt_Cidade_Cobranca, "")
                     SendKeys.Send("{TAB}")
+                Case "frm_Clientes_Entrega"
+                    My.Forms.frm_Clientes.txt_Cidade_Entrega.Text = dgv_Pesquisa.CurrentRow.Cells("CD_CIDADE").Value
+                    My.Forms.frm_Clientes.lbl_Cidade_Entrega.Text = dgv_Pesquisa.CurrentRow.Cells("DS_CIDADE").Value & " / " & dgv_Pesquisa.CurrentRow.Cells("DS_UF").Value
+                    Provider_Erro(My.Forms.frm_Principal.ErrorProvider, My.Forms.frm_Clientes.txt_Cidade_Entrega, "")
+                    SendKeys.Send("{TAB}")
+                Case "frm_Clientes_Trabalho"
+                    My.Forms.frm_Clientes.txt_Cidade_Trabalho.Text = dgv_Pesquisa.CurrentRow.Cells("CD_CIDADE").Value
+                    My.Forms.frm_Clientes.lbl_Cidade_Trabalho.Text = dgv_Pesquisa.CurrentRow.Cells("DS_CIDADE").Value & " / " & dgv_Pesquisa.CurrentRow.Cells("DS_UF").Value
+                    Provider_Erro(My.Forms.frm_Principal.ErrorProvider, My.Forms.frm_Clientes.txt_Cidade_Trabalho, "")
+                    SendKeys.Send("{TAB}")
+                Case "frm_Clientes_Trabalho_Conjuge"
+                    My.Forms.frm_Clientes.txt_Cidade_Trabalho_Conjuge.Text = dgv_Pesquisa.CurrentRow.Cells("CD_CIDADE").Value
+                    My.Forms.frm_Clientes.lbl_Cidade_Trabalho_Conjuge.Text = dgv_Pesquisa.CurrentRow.Cells("DS_CIDADE").Value & " / " & dgv_Pesquisa.CurrentRow.Cells("DS_UF").Value
+                    Provider_Erro(My.Forms.frm_Principal.ErrorProvider, My.Forms.frm_Clientes.txt_Cidade_Trabalho_Conjuge, "")
+                    SendKeys.Send("{TAB}")
             End Select
 
             Me.Close()

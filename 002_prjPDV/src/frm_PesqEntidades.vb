@@ -104,7 +104,8 @@ Pesquisas__:
                     lSQL += " AND (X_TRANSPORTADOR = 1)"
                 Case "frm_Principal_Cliente", "frm_Mesclar_Dav_Cliente", "frm_Adiantamento_TEF", "frm_Orcamentos_Balcao_Cliente", "frm_Notas_Faturamento_Cliente", "frm_Pedidos_Cliente", "frm_Orcamentos_Cliente", "frm_Ordem_Servico_Simplificado_Cliente", "frm_Ordem_Servico_Cliente", "frm_Informar_CPF", "frm_Vendas_Identificadas_CPF_CNPJ"
                     lSQL += " AND (X_CLIENTE = 1)"
-                Case "frm_Vendedor", "frm_Principal_Vendedor", "frm_Mesclar_Dav_Vendedor", "frm_Mesclar_PreVenda_Vendedor", "frm_Clientes_Vendedor", "frm_Clientes_Simplificado_Vendedor", "frm_Orcamentos_Balcao_Vendedor", "frm_Orcamentos_Balcao_Vendedor_Indicador_Venda"
+                Case "frm_Vendedor", "frm_Principal_Vendedor", "frm_Mesclar_Dav_Vendedor", "frm_Mesclar_PreVenda_Vendedor", "frm_Clientes_Vendedor", "frm_Clientes_Simplificado_Vendedor", "frm_Orcamentos_Balcao_Vendedor", "frm_Orcamentos_Balcao_Vendedor_Indicador_Venda",
+                     "frm_Clientes_Vendedor_Indicador_Venda", "frm_Orcamentos_Vendedor_Indicador_Venda", "frm_Ordem_Servico_Vendedor_Indicador_Venda", "frm_Notas_Faturamento_Vendedor_Indicador_Venda"
                     lSQL += " AND (X_VENDEDOR = 1)"
                 Case "frm_Pre_Venda"
                     lSQL += " AND (X_ATIVO = 1) AND (X_CLIENTE = 1)"
@@ -386,6 +387,14 @@ Pesquisas__:
                     frm_Outras_Notas.lbl_Transportador_Redespacho.Text = dgv_Pesquisa.CurrentRow.Cells("DS_ENTIDADE").Value
 
                     Provider_Erro(frm_Principal.ErrorProvider, frm_Outras_Notas.txt_Transportador_Redespacho, "")
+
+                    SendKeys.Send("{TAB}")
+
+                Case "frm_Clientes_Vendedor_Indicador_Venda"
+                    frm_Clientes.txt_Vendedor_Indicador_Venda.Text = dgv_Pesquisa.CurrentRow.Cells("CD_ENTIDADE").Value
+                    frm_Clientes.lbl_Vendedor_Indicador_Venda.Text = dgv_Pesquisa.CurrentRow.Cells("DS_ENTIDADE").Value
+
+                    Provider_Erro(frm_Principal.ErrorProvider, frm_Clientes.txt_Vendedor_Indicador_Venda, "")
 
                     SendKeys.Send("{TAB}")
 

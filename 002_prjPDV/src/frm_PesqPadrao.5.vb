@@ -276,6 +276,14 @@ Partial Public Class frm_PesqPadrao
                     'Tabulando
                     SendKeys.Send("{TAB}")
 
+                Case "frm_Clientes_Frete"
+                    'Frete
+                    frm_Clientes.txt_Frete.Text = Me.dgv_Pesquisa.CurrentRow.Cells("CD_CODIGO").Value
+                    frm_Clientes.lbl_Frete.Text = Me.dgv_Pesquisa.CurrentRow.Cells("DS_NOME").Value
+                    Call Provider_Erro(frm_Principal.ErrorProvider, frm_Clientes.txt_Frete, "")
+                    'Tabulando
+                    SendKeys.Send("{TAB}")
+
                 Case "frm_Orcamentos_Frete"
                     'Frete
                     frm_Orcamentos.txt_Frete.Text = Me.dgv_Pesquisa.CurrentRow.Cells("CD_CODIGO").Value

@@ -13,6 +13,14 @@ Public Class frm_PesqTransportador_Veiculos
             Dim Bs_Pesquisa As New BindingSource
             Dim _Sql As String = "(X_ATIVO = 1)"
 
+            ' A note takes only its carrier's vehicles (its box checks the same).
+            Select Case frm_Chamou
+                Case "frm_Notas_Faturamento"
+                    If IsNumeric(frm_Notas_Faturamento.txt_Transportador.Text) Then _Sql = _Sql & " AND (CD_TRANSPORTADOR = " & CLng(frm_Notas_Faturamento.txt_Transportador.Text) & ")"
+                Case "frm_Outras_Notas"
+                    If IsNumeric(frm_Outras_Notas.txt_Transportador.Text) Then _Sql = _Sql & " AND (CD_TRANSPORTADOR = " & CLng(frm_Outras_Notas.txt_Transportador.Text) & ")"
+            End Select
+
             If Trim(txt_Texto.Text) <> "" Then
                 If IsNumeric(txt_Texto.Text) Then
                     _Sql = _Sql & " AND (CD_VEICULO = " & CLng(Val(txt_Texto.Text)) & ")"
