@@ -1,0 +1,133 @@
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' The "..." searches of the document windows behind the licence check (Programa): each opened
+''' from its button as a user opens it, searched, a row chosen with Enter, the row handed back into
+''' its box; the document saved, found again by its code and its names read, and what was written
+''' read back from the database and deleted.
+''' </summary>
+Public Class PesquisasTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    Private Const Todos As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
+
+    ' When the search window Nome opens, its search is run (its Pesquisar button), what it lists in
+    ' the column Coluna is noted, and the row holding Escolha there chosen with Enter.
+    Private Shared Sub Buscar(Nome As String, Coluna As String, Escolha As String)
+        ClientesTests.NaJanela(Nome, Sub(Pesquisa)
+                                         Dim Botao = Pesquisa.GetType().GetProperty("btn_Pesquisar", Todos)?.GetValue(Pesquisa)
+                                         If TypeOf Botao Is ToolStripItem Then CType(Botao, ToolStripItem).PerformClick() Else CType(Botao, Button)?.PerformClick()
+                                         Dim Grade = CType(Pesquisa.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+                                         Dim Linhas = Grade.Rows.Cast(Of DataGridViewRow).ToList()
+                                         Programa.Anotar(Nome & ": " & String.Join(", ", Linhas.Select(Function(l) l.Cells(Coluna).Value)))
+                                         Dim Linha = Linhas.FirstOrDefault(Function(l) CStr(l.Cells(Coluna).Value) = Escolha)
+                                         If Linha Is Nothing Then Return
+                                         Grade.CurrentCell = Linha.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {New KeyEventArgs(Keys.Return)})
+                                     End Sub)
+    End Sub
+
+    ' A box entered (its GotFocus keeps the text the window compares on leaving), typed into and left.
+    Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
+        GetType(Control).GetMethod("OnGotFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Janela.Controls.Find(Nome, True).Single(), {EventArgs.Empty})
+        ClientesTests.Digitar(Janela, Nome, Texto)
+    End Sub
+
+    ' A button of the window clicked (a plain button, or an item of its tool strip).
+    Private Shared Sub Clicar(Janela As Form, Nome As String)
+        Dim Achados = Janela.Controls.Find(Nome, True)
+        If Achados.Length > 0 Then CType(Achados(0), Button).PerformClick() Else ClientesTests.Menu(Janela, Nome)
+    End Sub
+
+    Private Shared Function Textos(Janela As Form, ParamArray Nomes As String()) As String
+        Return String.Join(" | ", Nomes.Select(Function(n) ClientesTests.Texto(Janela, n)))
+    End Function
+
+    ' A document's window (Menu of the main window): a new one for the seed's NF-e customer (20)
+    ' typed in its boxes Campos, the searches Buscas run from their buttons, saved, found again by its
+    ' code; the labels Nomes are noted before saving and after reopening, and Reaberto run on it.
+    ' Its row is read (Colunas of Tabela by Chave) and deleted.
+    Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Buscas As String()(), Nomes As String(), Tabela As String, Chave As String, Colunas As String,
+                                 Optional Reaberto As Action(Of Form) = Nothing)
+        Dim Principal = Programa.Principal()
+        Principal.Show()
+        Dim Codigo = ""
+        ClientesTests.NaJanela(Nome, Sub(Janela)
+                                         ClientesTests.Tecla(Janela, "Cd_Novo")
+                                         For Each Campo In Campos
+                                             Digitar(Janela, Campo(0), Campo(1))
+                                         Next
+                                         For Each Busca In Buscas
+                                             Buscar(Busca(1), Busca(2), Busca(3))
+                                             Clicar(Janela, Busca(0))
+                                         Next
+                                         Programa.Anotar("Escolhido: " & Textos(Janela, Nomes))
+                                         ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                         Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                         ClientesTests.Tecla(Janela, "Cd_Cancelar")
+                                         For Each Rotulo In Nomes
+                                             Janela.Controls.Find(Rotulo, True).Single().Text = ""
+                                         Next
+                                         Janela.Controls.Find("txt_Codigo", True).Single().Text = ""
+                                         Digitar(Janela, "txt_Codigo", Codigo)
+                                         Programa.Anotar("Código: " & ClientesTests.Texto(Janela, "lbl_Cod"))
+                                         Programa.Anotar("Reaberto: " & Textos(Janela, Nomes))
+                                         If Reaberto IsNot Nothing Then Reaberto(Janela)
+                                         ClientesTests.Fechar(Janela)
+                                     End Sub)
+        ClientesTests.Menu(Principal, Menu)
+        If Not IsNumeric(Codigo) Then Return
+        VendaTests.AnotarLinhas("Gravado: ", "SELECT " & Colunas & " FROM DBO." & Tabela & " WHERE " & Chave & " = " & Codigo)
+        VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE " & Chave & " = " & Codigo)
+    End Sub
+
+    Private Shared Sub Orcar(Logon As Form)
+        Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "20"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                  {({"btn_Obra", "frm_PesqPadrao", "DS_NOME", "OBRA CENTRO"}), ({"btn_Veiculo", "frm_PesqTransportador_Veiculos", "DS_VEICULO", "UTILITARIO"}),
+                   ({"btn_Indicador_Venda", "frm_PesqEntidades", "DS_ENTIDADE", "VENDEDOR PADRAO"}), ({"btn_Frete", "frm_PesqPadrao", "DS_NOME", "POR CONTA DO DESTINATÁRIO"}),
+                   ({"btn_Tipo_Orcamento", "frm_PesqPadrao", "DS_NOME", "ORCAMENTO DE VENDA"})},
+                  {"lbl_Obra", "lbl_Veiculo", "lbl_Vendedor_Indicador_Venda", "lbl_Frete", "lbl_Tipo_Orcamento"},
+                  "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_OBRA, CD_VEICULO, CD_VENDEDOR_INDICADOR, CD_FRETE, CD_TIPO_ORCAMENTO")
+    End Sub
+
+    ' The quote's works site, vehicle, sales indicator (sellers only), freight and quote type are
+    ' chosen in their searches, saved, and shown with their names when the quote is found again.
+    <Fact>
+    Public Sub Orcamento_BuscasDevolvemECodigosReabremComONome()
+        Dim Textos = Programa.Executar(AddressOf Orcar)
+        IO.File.WriteAllLines("/tmp/h51_Orcar.txt", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("frm_PesqEntidades: VENDEDOR PADRAO", Textos)
+        Dim Nomes = "OBRA CENTRO | UTILITARIO | VENDEDOR PADRAO | POR CONTA DO DESTINATÁRIO | ORCAMENTO DE VENDA"
+        Assert.Contains("Escolhido: " & Nomes, Textos)
+        Assert.Contains("Reaberto: " & Nomes, Textos)
+        Assert.Contains("Gravado: CD_OBRA 1,00, CD_VEICULO 2,00, CD_VENDEDOR_INDICADOR 3,00, CD_FRETE 1,00, CD_TIPO_ORCAMENTO 1,00", Textos)
+    End Sub
+
+    Private Shared Sub Ordenar(Logon As Form)
+        Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "20"}), ({"txt_Cliente_Digitado", ""}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                  {({"btn_Tipo_Atendimento", "frm_PesqPadrao", "DS_NOME", "BALCAO"}), ({"btn_Modelo", "frm_PesqPadrao", "DS_NOME", "MODELO PADRAO"}),
+                   ({"btn_Obra", "frm_PesqPadrao", "DS_NOME", "OBRA CENTRO"}), ({"btn_Veiculo", "frm_PesqTransportador_Veiculos", "DS_VEICULO", "UTILITARIO"}),
+                   ({"btn_Indicador_Venda", "frm_PesqEntidades", "DS_ENTIDADE", "VENDEDOR PADRAO"})},
+                  {"lbl_Tipo_Atendimento", "lbl_Modelo", "lbl_Obra", "lbl_Veiculo", "lbl_Vendedor_Indicador_Venda"},
+                  "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_TIPO_ATENDIMENTO, CD_MODELO, CD_OBRA, CD_VEICULO, CD_VENDEDOR_INDICADOR",
+                  Reaberto:=Sub(Janela) ClientesTests.Menu(Janela, "btn_Rastreamento"))
+    End Sub
+
+    ' The service order's attendance type, model, works site, vehicle and sales indicator likewise;
+    ' its tracking (Rastreamento) finds no event.
+    <Fact>
+    Public Sub OrdemServico_BuscasDevolvemECodigosReabremComONome()
+        Dim Textos = Programa.Executar(AddressOf Ordenar)
+        IO.File.WriteAllLines("/tmp/h51_Ordenar.txt", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("frm_PesqEntidades: VENDEDOR PADRAO", Textos)
+        Dim Nomes = "BALCAO | MODELO PADRAO | OBRA CENTRO | UTILITARIO | VENDEDOR PADRAO"
+        Assert.Contains("Escolhido: " & Nomes, Textos)
+        Assert.Contains("Reaberto: " & Nomes, Textos)
+        Assert.Contains("NENHUM REGISTRO LOCALIZADO!", Textos)
+        Assert.Contains("Gravado: CD_TIPO_ATENDIMENTO 1,00, CD_MODELO 1,00, CD_OBRA 1,00, CD_VEICULO 2,00, CD_VENDEDOR_INDICADOR 3,00", Textos)
+    End Sub
+
+End Class
