@@ -130,4 +130,59 @@ Public Class PesquisasTests
         Assert.Contains("Gravado: CD_TIPO_ATENDIMENTO 1,00, CD_MODELO 1,00, CD_OBRA 1,00, CD_VEICULO 2,00, CD_VENDEDOR_INDICADOR 3,00", Textos)
     End Sub
 
+    ' The customer's boxes that the searches fill, and the labels of their names.
+    Private Shared ReadOnly Caixas_Cliente As String() = {"txt_Cidade", "txt_Cidade_Entrega", "lbl_Cidade_Entrega", "txt_Cidade_Trabalho", "lbl_Cidade_Trabalho", "txt_Cidade_Trabalho_Conjuge", "lbl_Cidade_Trabalho_Conjuge",
+                                                          "txt_Frete", "lbl_Frete", "txt_Vendedor_Indicador_Venda", "lbl_Vendedor_Indicador_Venda", "txt_Atividade", "lbl_Atividade"}
+
+    ' The seed's NF-e customer (20) found in frm_Clientes and edited: its delivery, work and spouse's
+    ' work cities, freight, sales indicator and federal activity chosen in their searches and saved;
+    ' found again; its advances searched. The customer is then given back its seed values.
+    Private Shared Sub Cadastrar(Logon As Form)
+        Programa.Principal().Show()
+        Dim Clientes = ClientesTests.Janela("frm_Clientes")
+        ClientesTests.Abrir(Clientes)
+        Try
+            Digitar(Clientes, "txt_Codigo", "20")
+            ClientesTests.Tecla(Clientes, "Cd_Editar")
+            For Each Busca In {({"btn_Cidade_Entrega", "frm_PesqCidade", "DS_CIDADE", "SAO PAULO"}), ({"btn_Cidade_Trabalho", "frm_PesqCidade", "DS_CIDADE", "SAO PAULO"}),
+                               ({"btn_Cidade_Trabalho_Conjuge", "frm_PesqCidade", "DS_CIDADE", "SAO PAULO"}), ({"btn_Frete", "frm_PesqPadrao", "DS_NOME", "POR CONTA DO DESTINATÁRIO"}),
+                               ({"btn_Indicador_Venda", "frm_PesqEntidades", "DS_ENTIDADE", "VENDEDOR PADRAO"}), ({"btn_Atividade", "frm_PesqPadrao_Tres_Colunas", "DS_CAMPO_DOIS", "COMERCIO VAREJISTA DE MERCADORIAS EM GERAL"})}
+                Buscar(Busca(1), Busca(2), Busca(3))
+                Clicar(Clientes, Busca(0))
+            Next
+            Programa.Anotar("Escolhido: " & Textos(Clientes, Caixas_Cliente))
+            ClientesTests.Tecla(Clientes, "Cd_Salvar")
+            ClientesTests.Tecla(Clientes, "Cd_Cancelar")
+            For Each Caixa In Caixas_Cliente
+                Clientes.Controls.Find(Caixa, True).Single().Text = ""
+            Next
+            Clientes.Controls.Find("txt_Codigo", True).Single().Text = ""
+            Digitar(Clientes, "txt_Codigo", "20")
+            Programa.Anotar("Reaberto: " & Textos(Clientes, Caixas_Cliente))
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_CIDADE, CD_CIDADE_ENTREGA, CD_CIDADE_TRABALHO, CD_CIDADE_TRABALHO_CONJUGE, CD_FRETE, CD_VENDEDOR_INDICADOR, CD_ATIVIDADE_FEDERAL FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 20")
+            Buscar("frm_PesqAdiantamentos_Entidade", "DS_CONTA", "")
+            Clicar(Clientes, "btn_Adiantamentos")
+            ClientesTests.Fechar(Clientes)
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET CD_CIDADE_ENTREGA = NULL, CD_CIDADE_TRABALHO = NULL, CD_CIDADE_TRABALHO_CONJUGE = NULL, CD_FRETE = NULL, CD_VENDEDOR_INDICADOR = NULL, CD_ATIVIDADE_FEDERAL = NULL WHERE CD_ENTIDADE = 20")
+        End Try
+    End Sub
+
+    ' Each search hands its row back into its own box (the spouse's work city no longer into the
+    ' customer's city), the indicator lists sellers only, and the customer reopens with them.
+    <Fact>
+    Public Sub Cliente_BuscasDevolvemNasSuasCaixas()
+        Dim Textos = Programa.Executar(AddressOf Cadastrar)
+        IO.File.WriteAllLines("/tmp/h51_Cadastrar.txt", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("frm_PesqEntidades: VENDEDOR PADRAO", Textos)
+        Dim Caixas = "3550308 | 3550308 | SAO PAULO / SP | 3550308 | SAO PAULO / SP | 3550308 | SAO PAULO / SP | 1 | POR CONTA DO DESTINATÁRIO | 3 | VENDEDOR PADRAO | 1 | COMERCIO VAREJISTA DE MERCADORIAS EM GERAL"
+        Assert.Contains("Escolhido: " & Caixas, Textos)
+        Assert.Contains("Reaberto: " & Caixas.Replace(" / SP", ""), Textos)
+        Assert.Contains("Gravado: CD_CIDADE 3550308,00, CD_CIDADE_ENTREGA 3550308,00, CD_CIDADE_TRABALHO 3550308,00, CD_CIDADE_TRABALHO_CONJUGE 3550308,00, CD_FRETE 1,00, CD_VENDEDOR_INDICADOR 3,00, CD_ATIVIDADE_FEDERAL 1,00", Textos)
+        ' The customer has no advance: its search lists none.
+        Assert.Contains("Aberta: Pesquisa Adiantamentos da Entidade", Textos)
+        Assert.Contains("Nenhum Registro Localizado." & vbCr & "Verifique seus Critérios de Pesquisa.", Textos)
+    End Sub
+
 End Class
