@@ -34,10 +34,26 @@ Public Class PesquisasTests
         ClientesTests.Digitar(Janela, Nome, Texto)
     End Sub
 
-    ' A button of the window clicked (a plain button, or an item of its tool strip).
+    ' A button of the window clicked (a plain button, or an item of its tool strip), its tab brought
+    ' up first as the user brings it up.
     Private Shared Sub Clicar(Janela As Form, Nome As String)
         Dim Achados = Janela.Controls.Find(Nome, True)
-        If Achados.Length > 0 Then CType(Achados(0), Button).PerformClick() Else ClientesTests.Menu(Janela, Nome)
+        If Achados.Length = 0 Then
+            Dim Item = CType(Janela.GetType().GetField("_" & Nome, Todos).GetValue(Janela), ToolStripItem)
+            Mostrar(Item.Owner)
+            Item.PerformClick()
+            Return
+        End If
+        Mostrar(Achados(0))
+        CType(Achados(0), Button).PerformClick()
+    End Sub
+
+    Private Shared Sub Mostrar(Controle As Control)
+        Dim Pai = Controle
+        Do While Pai IsNot Nothing
+            If TypeOf Pai Is TabPage Then CType(Pai.Parent, TabControl).SelectedTab = CType(Pai, TabPage)
+            Pai = Pai.Parent
+        Loop
     End Sub
 
     Private Shared Function Textos(Janela As Form, ParamArray Nomes As String()) As String
@@ -183,6 +199,47 @@ Public Class PesquisasTests
         ' The customer has no advance: its search lists none.
         Assert.Contains("Aberta: Pesquisa Adiantamentos da Entidade", Textos)
         Assert.Contains("Nenhum Registro Localizado." & vbCr & "Verifique seus Critérios de Pesquisa.", Textos)
+    End Sub
+
+    ' The credit analysis of the seed's NF-e customer (frm_Clientes, Detalhamento > Análise de
+    ' Crédito): a bank account added, its bank chosen in the banks' search and its number typed with
+    ' its check digit after a dash; the accounts' list read, and the account deleted.
+    Private Shared Sub Analisar(Logon As Form)
+        Programa.Principal().Show()
+        Dim Clientes = ClientesTests.Janela("frm_Clientes")
+        ClientesTests.Abrir(Clientes)
+        Digitar(Clientes, "txt_Codigo", "20")
+        ClientesTests.NaJanela("frm_Analise_Credito", Sub(Analise)
+                                                          ClientesTests.Tecla(Analise, "Cd_Editar")
+                                                          Clicar(Analise, "btn_Novo_Conta")
+                                                          Buscar("frm_PesqFinanceiro_Conta_Corrente_Bacen", "DS_BANCO", "BANCO DO BRASIL S.A.")
+                                                          Clicar(Analise, "btn_Bacen")
+                                                          Programa.Anotar("Banco: " & Textos(Analise, "txt_Bacen", "lbl_Bacen"))
+                                                          Digitar(Analise, "txt_Agencia_Conta", "1234")
+                                                          Digitar(Analise, "txt_Conta", "56789-0")
+                                                          Digitar(Analise, "txt_DtAbertura_Conta", "01/02/2015")
+                                                          Clicar(Analise, "btn_Salvar_Conta")
+                                                          For Each Linha As DataGridViewRow In CType(Analise.Controls.Find("dgv_Contas", True).Single(), DataGridView).Rows
+                                                              Programa.Anotar(String.Format("Conta: {0} {1} {2}", Linha.Cells("DS_BACEN").Value, Linha.Cells("NR_AGENCIA").Value, Linha.Cells("NR_CONTA").Value))
+                                                          Next
+                                                      End Sub)
+        ClientesTests.Menu(Clientes, "btn_AnaliseDeCredito")
+        VendaTests.AnotarLinhas("Gravada: ", "SELECT CD_BACEN, NR_AGENCIA, NR_CONTA FROM DBO.TBL_ANALISE_CREDITO_CONTAS WHERE CD_ENTIDADE = 20")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO_CONTAS WHERE CD_ENTIDADE = 20")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO WHERE CD_ENTIDADE = 20")
+        ClientesTests.Fechar(Clientes)
+    End Sub
+
+    ' The bank is handed back with its number and name, and the account number keeps its dash.
+    <Fact>
+    Public Sub AnaliseCredito_BancoDaBuscaEContaComTraco()
+        Dim Textos = Programa.Executar(AddressOf Analisar)
+        IO.File.WriteAllLines("/tmp/h51_Analisar.txt", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("frm_PesqFinanceiro_Conta_Corrente_Bacen: BANCO DO BRASIL S.A., CAIXA ECONOMICA FEDERAL, BANCO BRADESCO S.A.", Textos)
+        Assert.Contains("Banco: 1 | 001 - BANCO DO BRASIL S.A.", Textos)
+        Assert.Contains("Conta: BANCO DO BRASIL S.A. 1234 56789-0", Textos)
+        Assert.Contains("Gravada: CD_BACEN 1,00, NR_AGENCIA 1234, NR_CONTA 56789-0", Textos)
     End Sub
 
 End Class
