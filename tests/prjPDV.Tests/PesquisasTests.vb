@@ -242,4 +242,69 @@ Public Class PesquisasTests
         Assert.Contains("Gravada: CD_BACEN 1,00, NR_AGENCIA 1234, NR_CONTA 56789-0", Textos)
     End Sub
 
+    ' The print settings a print asks for answered (graphic layout, on screen) once their Load is over.
+    Private Shared Function Imprimir() As Timer
+        Dim Relogio As New Timer With {.Interval = 200}
+        AddHandler Relogio.Tick, Sub()
+                                     Dim Impressao = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Name = "frm_Configuracoes_Impressao" AndAlso f.Visible)
+                                     If Impressao Is Nothing OrElse New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = "frm_Configuracoes_Impressao_Load") Then Return
+                                     Relogio.Stop()
+                                     CType(Impressao.Controls.Find("X_Grafica", True).Single(), RadioButton).Checked = True
+                                     CType(Impressao.Controls.Find("X_Video", True).Single(), RadioButton).Checked = True
+                                     CType(Impressao.Controls.Find("btn_Imprimir", True).Single(), Button).PerformClick()
+                                 End Sub
+        Relogio.Start()
+        Return Relogio
+    End Function
+
+    ' The receivables window: the current-account search of its filter; the seed's first title settled in full (as RecebimentosTests settles it), then listed
+    ' among the settled ones, ticked, and its receipt printed (Imprimir > Recibos). The settlement,
+    ' its accounting entry and the receipt are read and deleted.
+    Private Shared Sub Receber(Logon As Form)
+        Programa.Principal().Show()
+        Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
+        ClientesTests.Abrir(Titulos)
+        Application.DoEvents()
+        Try
+            Buscar("frm_PesqFinanceiro_Conta_Corrente", "DS_CONTA_CORRENTE", "CAIXA")
+            Clicar(Titulos, "btn_Conta_Corrente")
+            Programa.Anotar("Conta: " & Textos(Titulos, "txt_Conta_Corrente", "lbl_Conta_Corrente"))
+            Titulos.Controls.Find("txt_Conta_Corrente", True).Single().Text = ""
+            ClientesTests.Tecla(Titulos, "Cd_Pesquisar")
+            Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+            Dim Linha = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value) = 1)
+            Linha.Cells("X_BAIXAR").Value = 1
+            Grade.CurrentCell = Linha.Cells("CD_LANCAMENTO")
+            Using Respostas = RecebimentosTests.Responder()
+                CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixar").PerformClick()
+            End Using
+            CType(Titulos.Controls.Find("X_Baixados", True).Single(), RadioButton).Checked = True
+            ClientesTests.Tecla(Titulos, "Cd_Pesquisar")
+            Linha = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value) = 1)
+            Linha.Cells("X_BAIXAR").Value = 1
+            Using Impressao = Imprimir()
+                ClientesTests.Menu(Titulos, "btn_Imprimir_Recibos")
+            End Using
+            VendaTests.AnotarLinhas("Recibo: ", "SELECT r.CD_LANCAMENTO_CR, r.NR_PARCELA, r.CD_ITEM, r.CD_ENTIDADE, r.VL_RECIBO, r.DS_NOMINAL, r.DS_EXTENSO FROM DBO.SRE_FINANCEIRO_RECIBO r " &
+                                              "JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_ID = r.CD_ID_BAIXA AND b.CD_ITEM = r.CD_ITEM WHERE r.CD_LANCAMENTO_CR = 1")
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_RECIBO WHERE CD_LANCAMENTO_CR = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO = 1")
+        End Try
+    End Sub
+
+    ' The current-account search lists the branch's accounts and hand the chosen one back; the
+    ' settled title's receipt is written with its settlement's item and printed.
+    <Fact>
+    Public Sub Recebimentos_ContaCorrenteEReciboDoTituloBaixado()
+        Dim Textos = Programa.Executar(AddressOf Receber)
+        IO.File.WriteAllLines("/tmp/h51_Receber.txt", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("frm_PesqFinanceiro_Conta_Corrente: CAIXA, COFRE", Textos)
+        Assert.Contains("Conta: 1 | CAIXA", Textos)
+        Assert.Contains("Recibo: CD_LANCAMENTO_CR 1,00, NR_PARCELA 1,00, CD_ITEM 1,00, CD_ENTIDADE 6,00, VL_RECIBO 100,00, DS_NOMINAL CLIENTE A PRAZO, DS_EXTENSO  Cem  Reais", Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Impresso: rpt") AndAlso t.Contains("rel_Financeiro_Recibo.lay; {SRE_FINANCEIRO_RECIBO.CD_LANCAMENTO_CR} = 1 AND {SRE_FINANCEIRO_RECIBO.NR_PARCELA} = 1 AND {SRE_FINANCEIRO_RECIBO.CD_ITEM} = 1"))
+    End Sub
+
 End Class
