@@ -45,7 +45,8 @@ Public Class PesquisasTests
             Return
         End If
         Mostrar(Achados(0))
-        CType(Achados(0), Button).PerformClick()
+        ' Raised as its click (a dialog disposed under Mono leaves its owner disabled: Procedures.Centra_Pesquisa_Sem_Maximizar).
+        GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Achados(0), {EventArgs.Empty})
     End Sub
 
     Private Shared Sub Mostrar(Controle As Control)
@@ -112,7 +113,6 @@ Public Class PesquisasTests
     <Fact>
     Public Sub Orcamento_BuscasDevolvemECodigosReabremComONome()
         Dim Textos = Programa.Executar(AddressOf Orcar)
-        IO.File.WriteAllLines("/tmp/h51_Orcar.txt", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("frm_PesqEntidades: VENDEDOR PADRAO", Textos)
         Dim Nomes = "OBRA CENTRO | UTILITARIO | VENDEDOR PADRAO | POR CONTA DO DESTINATÁRIO | ORCAMENTO DE VENDA"
@@ -136,7 +136,6 @@ Public Class PesquisasTests
     <Fact>
     Public Sub OrdemServico_BuscasDevolvemECodigosReabremComONome()
         Dim Textos = Programa.Executar(AddressOf Ordenar)
-        IO.File.WriteAllLines("/tmp/h51_Ordenar.txt", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("frm_PesqEntidades: VENDEDOR PADRAO", Textos)
         Dim Nomes = "BALCAO | MODELO PADRAO | OBRA CENTRO | UTILITARIO | VENDEDOR PADRAO"
@@ -189,7 +188,6 @@ Public Class PesquisasTests
     <Fact>
     Public Sub Cliente_BuscasDevolvemNasSuasCaixas()
         Dim Textos = Programa.Executar(AddressOf Cadastrar)
-        IO.File.WriteAllLines("/tmp/h51_Cadastrar.txt", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("frm_PesqEntidades: VENDEDOR PADRAO", Textos)
         Dim Caixas = "3550308 | 3550308 | SAO PAULO / SP | 3550308 | SAO PAULO / SP | 3550308 | SAO PAULO / SP | 1 | POR CONTA DO DESTINATÁRIO | 3 | VENDEDOR PADRAO | 1 | COMERCIO VAREJISTA DE MERCADORIAS EM GERAL"
@@ -234,7 +232,6 @@ Public Class PesquisasTests
     <Fact>
     Public Sub AnaliseCredito_BancoDaBuscaEContaComTraco()
         Dim Textos = Programa.Executar(AddressOf Analisar)
-        IO.File.WriteAllLines("/tmp/h51_Analisar.txt", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("frm_PesqFinanceiro_Conta_Corrente_Bacen: BANCO DO BRASIL S.A., CAIXA ECONOMICA FEDERAL, BANCO BRADESCO S.A.", Textos)
         Assert.Contains("Banco: 1 | 001 - BANCO DO BRASIL S.A.", Textos)
@@ -299,12 +296,114 @@ Public Class PesquisasTests
     <Fact>
     Public Sub Recebimentos_ContaCorrenteEReciboDoTituloBaixado()
         Dim Textos = Programa.Executar(AddressOf Receber)
-        IO.File.WriteAllLines("/tmp/h51_Receber.txt", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("frm_PesqFinanceiro_Conta_Corrente: CAIXA, COFRE", Textos)
         Assert.Contains("Conta: 1 | CAIXA", Textos)
         Assert.Contains("Recibo: CD_LANCAMENTO_CR 1,00, NR_PARCELA 1,00, CD_ITEM 1,00, CD_ENTIDADE 6,00, VL_RECIBO 100,00, DS_NOMINAL CLIENTE A PRAZO, DS_EXTENSO  Cem  Reais", Textos)
         Assert.Contains(Textos, Function(t) t.StartsWith("Impresso: rpt") AndAlso t.Contains("rel_Financeiro_Recibo.lay; {SRE_FINANCEIRO_RECIBO.CD_LANCAMENTO_CR} = 1 AND {SRE_FINANCEIRO_RECIBO.NR_PARCELA} = 1 AND {SRE_FINANCEIRO_RECIBO.CD_ITEM} = 1"))
+    End Sub
+
+    ' Acao run on the window Nome once it is shown and its Load and Shown are over (posted, so that
+    ' the timers keep ticking in the dialogs it opens); Acao closes it.
+    Private Shared Sub Quando(Nome As String, Acao As Action(Of Form))
+        Dim Relogio As New Timer With {.Interval = 200}
+        AddHandler Relogio.Tick, Sub()
+                                     Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(j) j.Name = Nome AndAlso j.Visible)
+                                     If f Is Nothing OrElse New Diagnostics.StackTrace().GetFrames().Any(Function(q) {Nome & "_Load", Nome & "_Shown"}.Contains(q.GetMethod().Name)) Then Return
+                                     Relogio.Dispose()
+                                     f.BeginInvoke(New MethodInvoker(Sub() Acao(f)))
+                                 End Sub
+        Relogio.Start()
+    End Sub
+
+    ' A box of the note typed into and Enter pressed on it, as its user fills it.
+    Private Shared Sub Entrar(Janela As Form, Nome As String, Texto As String)
+        Dim Caixa = Janela.Controls.Find(Nome, True).Single()
+        Caixa.Focus()
+        Caixa.Text = Texto
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Caixa, {New KeyEventArgs(Keys.Enter)})
+        Application.DoEvents()
+    End Sub
+
+    ' A note (Cadastros, Emissão de NF-e) of a company of type 3 for the seed's NF-e customer, with
+    ' the seed's carrier and its vehicle chosen in the vehicles' search, and one item of the seed's
+    ' product (ST margin 40 %); its ICMS TRR message asked for, the note shown (Visualizar NF), found
+    ' again; the item's figures read, and the note deleted.
+    Private Shared Sub Faturar(Logon As Form)
+        Dim Banco = VendaTests.Banco()
+        Banco.Execute("UPDATE DBO.TBL_EMPRESAS SET NR_TIPO_EMPRESA = '3' WHERE CD_EMPRESA = 1")
+        Banco.Execute("UPDATE DBO.TBL_MATERIAIS SET NR_MARGEM_SITUACAO_TRIBUTARIA = 40 WHERE CD_MATERIAL = 1")
+        Banco.Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 1")
+        Banco.Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100)")
+        Dim Codigo = ""
+        Dim Principal = Programa.Principal()
+        Principal.Show()
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Configurar_Impressao").SetValue(Nothing, True)
+        Try
+            Quando("frm_Notas_Faturamento", Sub(Nota)
+                                                                ClientesTests.Tecla(Nota, "Cd_Novo")
+                                                                For Each Campo In {({"txt_Cliente", "20"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_Tipo_NFe", "1"}), ({"txt_Frete", "9"}), ({"txt_SerieNF", "1"}), ({"txt_Transportador", "51"})}
+                                                                    Entrar(Nota, Campo(0), Campo(1))
+                                                                Next
+                                                                Buscar("frm_PesqTransportador_Veiculos", "DS_VEICULO", "CAMINHAO BAU")
+                                                                Clicar(Nota, "btn_Veiculo")
+                                                                ClientesTests.Tecla(Nota, "Cd_Salvar")
+                                                                Codigo = ClientesTests.Texto(Nota, "lbl_Cod")
+                                                                Quando("frm_Notas_Faturamento_Itens", Sub(Itens)
+                                                                                                         ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                                                         For Each Campo In {({"txt_Produto", "1"}), ({"txt_Vendedor", "3"}), ({"txt_NrQuantidade", "2"}), ({"txt_VlUnitario", "10,00"}), ({"txt_CME", "20"}), ({"txt_Aliquota_ICMS", "18,00"})}
+                                                                                                             Entrar(Itens, Campo(0), Campo(1))
+                                                                                                         Next
+                                                                                                         ClientesTests.Tecla(Itens, "Cd_Salvar")
+                                                                                                         Itens.Close()
+                                                                                                         If Not Itens.IsDisposed AndAlso Itens.Visible Then Itens.Dispose()
+                                                                                                     End Sub)
+                                                                Clicar(Nota, "btn_Detalhamento_Itens")
+                                                                VendaTests.AnotarLinhas("Item: ", "SELECT CD_CME, VL_TOTAL, AL_ICMS, VL_BASE_ICMS, VL_ICMS, VL_IPI FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Val(Codigo))
+                                                                Nota.Controls.Find("txt_OBS", True).Single().Text = ""
+                                                                Clicar(Nota, "btn_Mensagem_ICMS_TRR")
+                                                                Programa.Anotar("Observação: " & ClientesTests.Texto(Nota, "txt_OBS"))
+                                                                Using Impressao = Imprimir()
+                                                                    Clicar(Nota, "btn_VisualizarNF")
+                                                                End Using
+                                                                Nota.Close()
+                                                                If Not Nota.IsDisposed AndAlso Nota.Visible Then Nota.Dispose()
+                                                            End Sub)
+            ClientesTests.Menu(Principal, "mnu_Cadastros_NFe")
+            Quando("frm_Notas_Faturamento", Sub(Nota)
+                                                Entrar(Nota, "txt_Codigo", Codigo)
+                                                Nota.Controls.Find("txt_Cliente", True).Single().Focus()
+                                                Application.DoEvents()
+                                                Programa.Anotar("Reaberta: " & Textos(Nota, "txt_Transportador", "txt_Veiculo", "lbl_Veiculo"))
+                                                Nota.Close()
+                                                If Not Nota.IsDisposed AndAlso Nota.Visible Then Nota.Dispose()
+                                            End Sub)
+            ClientesTests.Menu(Principal, "mnu_Cadastros_NFe")
+        Finally
+            Banco.Execute("UPDATE DBO.TBL_EMPRESAS SET NR_TIPO_EMPRESA = '1' WHERE CD_EMPRESA = 1")
+            Banco.Execute("UPDATE DBO.TBL_MATERIAIS SET NR_MARGEM_SITUACAO_TRIBUTARIA = NULL WHERE CD_MATERIAL = 1")
+            Banco.Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 1")
+            If IsNumeric(Codigo) Then
+                Banco.Execute("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Codigo)
+                Banco.Execute("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+            End If
+        End Try
+    End Sub
+
+    ' The vehicles' search lists only the note's carrier's vehicles and the note reopens with its
+    ' vehicle's name; the TRR message gives the ST base (the ICMS base raised by the margin, IPI
+    ' outside the ICMS base and inside the ST base) and the ST (its rate less the item's ICMS); the
+    ' note's layout is shown.
+    <Fact>
+    Public Sub Nota_VeiculoDoTransportadorMensagemTrrEVisualizacao()
+        Dim Textos = Programa.Executar(AddressOf Faturar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("frm_PesqTransportador_Veiculos: CAMINHAO BAU", Textos)
+        Assert.Contains("Reaberta: 51 | 1 | CAMINHAO BAU", Textos)
+        ' 2 x 10,00 at 18 % ICMS: ST base 20,00 x 1,40 = 28,00; ST 28,00 x 18 % - 3,60 = 1,44.
+        Assert.Contains("Item: CD_CME 20,00, VL_TOTAL 20,00, AL_ICMS 18,00, VL_BASE_ICMS 20,00, VL_ICMS 3,60, VL_IPI 0,00", Textos)
+        Assert.Contains("Observação: Valor Base Icms Substituição: 28,00 Valor Icms Substituição: 1,44", Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("Impresso: rpt") AndAlso t.Contains("rel_NotaFaturamento.lay; {SRE_NOTAS_FATURAMENTO.CD_LANCAMENTO} = "))
     End Sub
 
 End Class
