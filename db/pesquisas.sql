@@ -115,3 +115,8 @@ UPDATE TBL_EMPRESAS_FILIAIS SET DS_NOME_NOTA_VENDAS = 'rel_NotaFaturamento.lay' 
 
 -- A quote type (the quotes' txt_Tipo_Orcamento and its search), with no freight of its own.
 INSERT INTO TBL_TIPO_ORCAMENTO (CD_TIPO_ORCAMENTO, DS_TIPO_ORCAMENTO, VL_FRETE) VALUES (1, 'ORCAMENTO DE VENDA', 0);
+
+-- The codes a user's next row of these tables takes follow the rows above.
+SELECT setval(pg_get_serial_sequence('dbo.' || t, c), 10) FROM (VALUES ('tbl_obras', 'cd_obra'), ('tbl_entidades_veiculos', 'cd_veiculo'),
+  ('tbl_tipo_atendimento', 'cd_tipo_atendimento'), ('tbl_materiais_modelo', 'cd_modelo'), ('tbl_mensagens', 'cd_mensagem'),
+  ('tbl_financeiro_conta_corrente_bacen', 'cd_bacen'), ('tbl_tipo_embalagem', 'cd_tipo_embalagem'), ('tbl_tipo_orcamento', 'cd_tipo_orcamento')) s(t, c);

@@ -326,9 +326,12 @@ Public Class PesquisasTests
     End Sub
 
     ' A note (Cadastros, Emissão de NF-e) of a company of type 3 for the seed's NF-e customer, with
-    ' the seed's carrier and its vehicle chosen in the vehicles' search, and one item of the seed's
+    ' the seed's carrier and its vehicle chosen in the vehicles' search, its SPED message in the
+    ' messages' search, and one item of the seed's
     ' product (ST margin 40 %); its ICMS TRR message asked for, the note shown (Visualizar NF), found
     ' again; the item's figures read, and the note deleted.
+    Private Const Mensagem As String = "DOCUMENTO EMITIDO POR ME OU EPP OPTANTE PELO SIMPLES NACIONAL"
+
     Private Shared Sub Faturar(Logon As Form)
         Dim Banco = VendaTests.Banco()
         Banco.Execute("UPDATE DBO.TBL_EMPRESAS SET NR_TIPO_EMPRESA = '3' WHERE CD_EMPRESA = 1")
@@ -347,6 +350,8 @@ Public Class PesquisasTests
                                                                 Next
                                                                 Buscar("frm_PesqTransportador_Veiculos", "DS_VEICULO", "CAMINHAO BAU")
                                                                 Clicar(Nota, "btn_Veiculo")
+                                                                Buscar("frm_PesqPadrao", "DS_NOME", Mensagem)
+                                                                Clicar(Nota, "btn_OBSSped")
                                                                 ClientesTests.Tecla(Nota, "Cd_Salvar")
                                                                 Codigo = ClientesTests.Texto(Nota, "lbl_Cod")
                                                                 Quando("frm_Notas_Faturamento_Itens", Sub(Itens)
@@ -374,7 +379,7 @@ Public Class PesquisasTests
                                                 Entrar(Nota, "txt_Codigo", Codigo)
                                                 Nota.Controls.Find("txt_Cliente", True).Single().Focus()
                                                 Application.DoEvents()
-                                                Programa.Anotar("Reaberta: " & Textos(Nota, "txt_Transportador", "txt_Veiculo", "lbl_Veiculo"))
+                                                Programa.Anotar("Reaberta: " & Textos(Nota, "txt_Transportador", "txt_Veiculo", "lbl_Veiculo", "txt_OBSSped", "lbl_OBSSped"))
                                                 Nota.Close()
                                                 If Not Nota.IsDisposed AndAlso Nota.Visible Then Nota.Dispose()
                                             End Sub)
@@ -391,7 +396,7 @@ Public Class PesquisasTests
     End Sub
 
     ' The vehicles' search lists only the note's carrier's vehicles and the note reopens with its
-    ' vehicle's name; the TRR message gives the ST base (the ICMS base raised by the margin, IPI
+    ' vehicle's and SPED message's names; the TRR message gives the ST base (the ICMS base raised by the margin, IPI
     ' outside the ICMS base and inside the ST base) and the ST (its rate less the item's ICMS); the
     ' note's layout is shown.
     <Fact>
@@ -399,7 +404,8 @@ Public Class PesquisasTests
         Dim Textos = Programa.Executar(AddressOf Faturar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("frm_PesqTransportador_Veiculos: CAMINHAO BAU", Textos)
-        Assert.Contains("Reaberta: 51 | 1 | CAMINHAO BAU", Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("frm_PesqPadrao: ") AndAlso t.Contains(Mensagem))
+        Assert.Contains("Reaberta: 51 | 1 | CAMINHAO BAU | 1 | " & Mensagem, Textos)
         ' 2 x 10,00 at 18 % ICMS: ST base 20,00 x 1,40 = 28,00; ST 28,00 x 18 % - 3,60 = 1,44.
         Assert.Contains("Item: CD_CME 20,00, VL_TOTAL 20,00, AL_ICMS 18,00, VL_BASE_ICMS 20,00, VL_ICMS 3,60, VL_IPI 0,00", Textos)
         Assert.Contains("Observação: Valor Base Icms Substituição: 28,00 Valor Icms Substituição: 1,44", Textos)
