@@ -270,10 +270,10 @@ Partial Public Class GeracaoRegistrosPaf
                "(SELECT COUNT(*) FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & _impressoraECF.Codigo & " AND " & Periodo("DT_MOVIMENTO") & ") AS NR_REGISTROS"
     End Function
 
-    ''' <summary>A2: every payment of the printer's receipts in the period (document type 1, fiscal receipt).</summary>
+    ''' <summary>A2: every payment of the printer's receipts in the period (document type 1, fiscal receipt), less the change given.</summary>
     Private Function RetornarSqlPesquisaRegistroPAFA2() As String
         Dim sql As New StringBuilder
-        sql.AppendLine("SELECT M.DT_LANCAMENTO, M.DS_FORMA_PAGAMENTO_ECF, 1 AS CD_TIPO_DOCUMENTO, M.VL_LANCAMENTO AS VL_TOTAL_CUPOM, P.NR_CPFCNPJ, P.NR_CUPOM_FISCAL ")
+        sql.AppendLine("SELECT M.DT_LANCAMENTO, M.DS_FORMA_PAGAMENTO_ECF, 1 AS CD_TIPO_DOCUMENTO, M.VL_LANCAMENTO - ISNULL(M.VL_TROCO, 0) AS VL_TOTAL_CUPOM, P.NR_CPFCNPJ, P.NR_CUPOM_FISCAL ")
         sql.AppendLine("FROM DBO.SEL_PDV_MEIOS_DE_PAGAMENTO M INNER JOIN DBO.TBL_PDV P ON P.CD_PDV = M.CD_LANCAMENTO ")
         sql.AppendLine("WHERE M.CD_IMPRESSORA = " & _impressoraECF.Codigo & " AND " & Periodo("M.DT_LANCAMENTO"))
         sql.AppendLine("ORDER BY M.DT_LANCAMENTO, P.NR_CUPOM_FISCAL")
@@ -299,10 +299,11 @@ Partial Public Class GeracaoRegistrosPaf
         Return sql.ToString()
     End Function
 
-    ''' <summary>R04: the fiscal receipts of the printer in the period, with the subtotal before and the total after discount/surcharge.</summary>
+    ''' <summary>R04: the fiscal receipts of the printer in the period, with the subtotal before and the total after discount/surcharge, and the buyer (the CPF/CNPJ and name typed on the receipt, else its customer).</summary>
     Private Function RetornarSqlPesquisaRegistroPAFR04() As String
         Dim sql As New StringBuilder
-        sql.AppendLine("SELECT CD_PDV, CD_STATUS, DS_ENTIDADE, DT_CUPOM_FISCAL, NR_CONTADOR_CUPOM_FISCAL, NR_CUPOM_FISCAL, NR_CPFCNPJ, NR_CPFCNPJ_ENTIDADE, ")
+        sql.AppendLine("SELECT CD_PDV, CD_STATUS, ISNULL(NULLIF(DS_ENTIDADE_PDV, ''), DS_ENTIDADE) AS DS_ENTIDADE, DT_CUPOM_FISCAL, NR_CONTADOR_CUPOM_FISCAL, NR_CUPOM_FISCAL, NR_CPFCNPJ, ")
+        sql.AppendLine("       CASE WHEN X_INFORMOU_CPFCNPJ_CUPOM THEN NR_CPFCNPJ ELSE NR_CPFCNPJ_ENTIDADE END AS NR_CPFCNPJ_ENTIDADE, ")
         sql.AppendLine("       ISNULL(VL_DESCONTO, 0) AS VL_DESCONTO, ISNULL(VL_ACRESCIMO, 0) AS VL_ACRESCIMO, ")
         sql.AppendLine("       ISNULL(VL_TOTAL_CUPOM, 0) + ISNULL(VL_DESCONTO, 0) - ISNULL(VL_ACRESCIMO, 0) AS SubTotalReal, ISNULL(VL_TOTAL_CUPOM, 0) AS TotalReal ")
         sql.AppendLine("FROM DBO.SEL_PDV ")

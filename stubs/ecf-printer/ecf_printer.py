@@ -46,6 +46,10 @@ MEMORIA = {
     "totalizadores": [None] * 30,                   # the non-fiscal totalizers' names
     "relatorios": [["", 0] for _ in range(30)],     # [management report's name, times opened]
     "movimento": None, "ultimo_documento": None, "cupom": None, "ultima_reducao": None,
+    "fita": [],        # the detail tape (MFD): each document's heading and lines, as printed
+    "reducoes": [],    # the fiscal memory: one line per Z reduction
+    "verao": False,    # the clock on daylight time
+    "nao_fiscal": None,  # the last non-fiscal receipt's [totalizer, value], which 51 cancels
 }
 DIA = {  # the day's totals, in cents, emptied by each Z reduction
     "slots": [0] * 16, "I": 0, "N": 0, "F": 0, "SI": 0, "SN": 0, "SF": 0,
@@ -57,6 +61,10 @@ DIA = {  # the day's totals, in cents, emptied by each Z reduction
 def bcd(value, size):
     """A number or digit string as `size` BCD bytes, zero-padded on the left."""
     return bytes.fromhex(str(value).rjust(size * 2, "0")[-size * 2:])
+
+
+def reais(centavos):
+    return ("-" if centavos < 0 else "") + "%d,%02d" % divmod(abs(centavos), 100)
 
 
 def agora():
@@ -81,8 +89,9 @@ class Impressora:
             json.dump(self.m, saida)
 
     # -- documents -------------------------------------------------------------------------
-    def documento(self, contador=None):
-        """Every document the printer issues takes the next COO; its counter goes up too."""
+    def documento(self, contador=None, tipo=""):
+        """Every document the printer issues takes the next COO; its counter goes up too. Its
+        heading goes on the detail tape: "--dd/MM/yyyy HH:MM:SS COO:nnnnnnnnn" and its kind."""
         m = self.m
         m["coo"] += 1
         if contador:
@@ -90,6 +99,29 @@ class Impressora:
         m["ultimo_documento"] = agora().strftime("%d%m%y%H%M%S")
         if m["movimento"] is None:
             m["movimento"] = agora().strftime("%d%m%y")
+        m["fita"].append(agora().strftime("--%d/%m/%Y %H:%M:%S ") + "COO:%09d %s" % (m["coo"], tipo))
+
+    def fita(self, texto):
+        """A line of the current document on the detail tape."""
+        self.m["fita"].append("  " + texto)
+
+    def z_hoje(self):
+        """A Z reduction was made today: no sale until tomorrow."""
+        ultima = self.m["ultima_reducao"] or {}
+        return (ultima.get("data_hora") or "")[:6] == agora().strftime("%d%m%y")
+
+    def leitura_memoria_fiscal(self, texto):
+        """Command 8 to be returned ("R" complete, "r" simplified): the reductions of the dates
+        (ddMMyy ddMMyy) or of the reduction numbers (6 digits each, never a day 00) asked for."""
+        inicio, fim = texto[:6], texto[6:12]
+        linhas = ["LEITURA DA MEMORIA FISCAL", "ECF %s CNPJ %s IE %s" % (SETTINGS["serie"], SETTINGS["cnpj"], SETTINGS["ie"])]
+        por_numero = inicio[:2] == "00"
+        def dia(t):
+            return t[4:6] + t[2:4] + t[0:2]
+        for r in self.m["reducoes"]:
+            if (por_numero and int(inicio) <= r["crz"] <= int(fim)) or (not por_numero and dia(inicio) <= dia(r["movimento"]) <= dia(fim)):
+                linhas.append(r["texto"])
+        return "\n".join(linhas) + "\n"
 
     def chave(self, aliquota):
         """Where an item's rate ("01".."16", "FF", "II", "NN", "SF", "SI", "SN") is totalled."""
@@ -131,13 +163,16 @@ class Impressora:
         self.m["gt"] += bruto
         self.somar(chave, bruto - desconto)
         self.m["dia"]["desconto"][self.iss(chave)] += desconto
-        cupom["itens"].append([chave, bruto - desconto, True])
+        cupom["itens"].append([chave, bruto - desconto, True, desconto, 0])
+        self.fita("%03d %s %s %s %s x %s = %s%s" % (len(cupom["itens"]), p[:13].decode("latin-1").strip(), p[13:42].decode("latin-1").strip(),
+                                                p[42:44].decode("latin-1"), ("%.3f" % quantidade).replace(".", ","), reais(int(preco * 100)), reais(bruto), " DESCONTO " + reais(desconto) if desconto else ""))
 
     def cancelar_item(self, indice):
         itens = self.m["cupom"]["itens"] if self.m["cupom"] else []
         if 0 <= indice < len(itens) and itens[indice][2]:
-            chave, valor, _ = itens[indice]
+            chave, valor = itens[indice][:2]
             itens[indice][2] = False
+            self.fita("CANCELAMENTO ITEM %03d %s" % (indice + 1, reais(valor)))
             self.somar(chave, -valor)
             self.m["dia"]["cancelamento"][self.iss(chave)] += valor
 
@@ -148,22 +183,37 @@ class Impressora:
         indice = int(texto[1:4] or 0) - 1
         if not 0 <= indice < len(itens) or not itens[indice][2]:
             return
-        chave, liquido, _ = itens[indice]
+        chave, liquido = itens[indice][:2]
         valor = int(texto[4:] or 0)
         if len(texto[4:]) == 4:
             valor = int(Decimal(liquido * valor) / 10000)
-        sinal = 1 if texto[:1] == "A" else -1
-        itens[indice][1] += sinal * valor
-        self.somar(chave, sinal * valor)
-        self.m["dia"]["acrescimo" if sinal > 0 else "desconto"][self.iss(chave)] += valor
+        self.ajustar_item(itens[indice], texto[:1], valor)
+
+    def ajustar_item(self, item, tipo, valor):
+        """Gives an item a surcharge ("A") or discount ("D") of valor, or takes it back (valor < 0)."""
+        item.extend([0, 0][len(item) - 3:])            # an item kept before its amounts were
+        sinal = 1 if tipo == "A" else -1
+        self.fita("%s%s ITEM %s" % ("CANCELAMENTO DE " if valor < 0 else "", "ACRESCIMO" if tipo == "A" else "DESCONTO", reais(abs(valor))))
+        item[1] += sinal * valor
+        item[4 if tipo == "A" else 3] += valor
+        self.somar(item[0], sinal * valor)
+        self.m["dia"]["acrescimo" if sinal > 0 else "desconto"][self.iss(item[0])] += valor
         if sinal > 0:
             self.m["gt"] += valor
+
+    def cancelar_ajuste_item(self, texto):
+        """Command 114: "A" (surcharge) or "D" (discount) and the item's number (3 digits): the
+        item's surcharge or discount is taken back, as if it had never been given."""
+        itens = self.m["cupom"]["itens"] if self.m["cupom"] else []
+        indice = int(texto[1:4] or 0) - 1
+        if 0 <= indice < len(itens) and itens[indice][2] and len(itens[indice]) > 3:
+            self.ajustar_item(itens[indice], texto[:1], -itens[indice][4 if texto[:1] == "A" else 3])
 
     def subtotal(self):
         cupom = self.m["cupom"]
         if cupom is None or not cupom["aberto"]:
             return 0
-        return sum(v for _, v, valido in cupom["itens"] if valido) - cupom["desconto"] + cupom["acrescimo"]
+        return sum(i[1] for i in cupom["itens"] if i[2]) - cupom["desconto"] + cupom["acrescimo"]
 
     def fechamento(self, p):
         """Command 20 (32), or 68 (104) of the new convention: discount or surcharge on the
@@ -186,7 +236,7 @@ class Impressora:
             validos = [i for i in cupom["itens"] if i[2] and i[1]]
             total = sum(i[1] for i in validos)
             resto = valor
-            for n, (chave, liquido, _) in enumerate(validos):
+            for n, (chave, liquido) in enumerate(i[:2] for i in validos):
                 parte = resto if n == len(validos) - 1 else valor * liquido // total
                 resto -= parte
                 sinal = -1 if tipo == "d" else 1
@@ -196,12 +246,13 @@ class Impressora:
             if tipo == "a":
                 self.m["gt"] += valor
             cupom["acrescimo" if tipo == "a" else "desconto"] += valor
+            self.fita("%s SUBTOTAL %s" % ("ACRESCIMO" if tipo == "a" else "DESCONTO", reais(valor)))
 
     def reducao_z(self):
         m, dia = self.m, self.m["dia"]
         if m["cupom"] is not None:
             m["cupom"]["aberto"] = False
-        self.documento()
+        self.documento(tipo="REDUCAO Z")
         m["crz"] += 1
         movimento = m["movimento"] or agora().strftime("%d%m%y")
         digitos = ("%04d%04d%06d%06d%06d%06d%06d%04d%04d" % (
@@ -217,6 +268,12 @@ class Impressora:
         registro += self.tabela_aliquotas()[1:] + bcd(movimento, 3)
         m["ultima_reducao"] = {"registro": registro.hex(), "data_hora": agora().strftime("%d%m%y%H%M%S"),
                                "movimento": movimento}
+        totais = ["T%02d %s" % (n + 1, reais(v)) for n, v in enumerate(dia["slots"]) if v]
+        totais += ["%s %s" % (c, reais(dia[c])) for c in ("F", "I", "N", "SF", "SI", "SN") if dia[c]]
+        totais += ["%s %s" % (c.upper(), reais(sum(dia[c]))) for c in ("desconto", "acrescimo", "cancelamento")]
+        texto = "CRZ %04d COO %06d MOVIMENTO %s/%s/%s GT %s %s" % (m["crz"], m["coo"], movimento[:2], movimento[2:4], movimento[4:], reais(m["gt"]), " ".join(totais))
+        m.setdefault("reducoes", []).append({"crz": m["crz"], "movimento": movimento, "texto": texto})
+        self.fita(texto)
         m["movimento"] = None
         m["dia"] = json.loads(json.dumps(DIA))
 
@@ -235,8 +292,10 @@ class Impressora:
         """Changes the state as the command asks and returns the data of its reply."""
         m, dia = self.m, self.m["dia"]
         texto = p.decode("latin-1")
+        if codigo == "00" and self.z_hoje():                 # refused: ST2 "not executed", ST3 63 "blocked by Z"
+            return bytes([0, 1, 63, 0])
         if codigo == "00":                                   # open the fiscal receipt
-            self.documento("ccf")
+            self.documento("ccf", "CUPOM FISCAL CCF:%06d %s" % (m["ccf"] + 1, texto.strip()))
             m["cupom"] = {"aberto": True, "itens": [], "desconto": 0, "acrescimo": 0, "formas": [0] * 20}
         elif codigo in ("09", "38"):
             self.vender(codigo, p)
@@ -249,27 +308,36 @@ class Impressora:
             self.cancelar_item(int(texto[:4] or 0) - 1)
         elif codigo == "5d":
             self.descontar_item(texto)
+        elif codigo == "72":
+            self.cancelar_ajuste_item(texto)
         elif codigo in ("20", "68"):                        # old and new convention
             self.fechamento(p)
         elif codigo == "48" and m["cupom"]:                  # a payment: the form's index, then its value
             indice = int(texto[:2] or 0) - 1
             if 0 <= indice < 20:
+                self.fita("%s %s" % ((m["formas"][indice][0] if indice < len(m["formas"]) else "%02d" % (indice + 1)), reais(int(texto[2:16] or 0))))
                 dia.setdefault("formas", [0] * 20)[indice] += int(texto[2:16] or 0)
                 m["cupom"].setdefault("formas", [0] * 20)[indice] += int(texto[2:16] or 0)
         elif codigo in ("39", "3e31"):                       # print a cheque, cancel its printing
             m["cheque"] = codigo == "39"
         elif codigo == "22" and m["cupom"]:                  # close the receipt
+            self.fita("TOTAL %s %s" % (reais(self.subtotal()), texto.strip()))
             m["cupom"]["aberto"] = False
         elif codigo == "0e" and m["cupom"]:                  # cancel the open or the last receipt
             if not m["cupom"]["aberto"]:
-                self.documento()
+                self.documento(tipo="CUPOM FISCAL CANCELADO")
+            else:
+                self.fita("CUPOM CANCELADO")
             for n in range(len(m["cupom"]["itens"])):
                 self.cancelar_item(n)
             m["cancelados"] += 1
             m["cupom"] = None
         elif codigo in ("4d", "19", "06", "42") or codigo == "53" or (codigo == "14" and not p):
             # non-fiscal receipt, withdrawal/supply, X reading, card slip, management report
-            self.documento({"42": "cdc", "53": "cer", "14": "cer"}.get(codigo))
+            self.documento({"42": "cdc", "53": "cer", "14": "cer"}.get(codigo),
+                           {"4d": "COMPROVANTE NAO FISCAL", "06": "LEITURA X", "42": "COMPROVANTE DE CREDITO OU DEBITO",
+                            "19": {"SA": "SANGRIA", "SU": "SUPRIMENTO"}.get(texto[:2], "NAO FISCAL")}.get(codigo, "RELATORIO GERENCIAL"))
+            self.fita(texto.strip())
             m["gnf"] += 1
             if codigo == "53" and 0 < int(texto[:2] or 0) <= 30:
                 m["relatorios"][int(texto[:2]) - 1][1] += 1
@@ -279,6 +347,18 @@ class Impressora:
             indice = int(texto[:2] or 0) - 1
             if 0 <= indice < 28:
                 dia["naofiscais"][indice] += int(texto[2:16] or 0)
+                m["nao_fiscal"] = [indice, int(texto[2:16] or 0)]
+                self.fita("%s %s" % (m["totalizadores"][indice] or "%02d" % (indice + 1), reais(int(texto[2:16] or 0))))
+        elif codigo == "51":                                 # cancel the last non-fiscal receipt
+            self.documento(tipo="COMPROVANTE NAO FISCAL CANCELADO")
+            m["gnf"] += 1
+            if m.get("nao_fiscal"):
+                dia["naofiscais"][m["nao_fiscal"][0]] -= m["nao_fiscal"][1]
+                m["nao_fiscal"] = None
+        elif codigo == "12":                                 # daylight time on, or off
+            m["verao"] = not m.get("verao")
+        elif codigo == "08" and texto[12:13] in ("R", "r"):  # the fiscal memory's reading, returned
+            return bytes(4) + self.leitura_memoria_fiscal(texto).encode("latin-1")
         elif codigo == "05":
             self.reducao_z()
         elif codigo == "07" and len(m["aliquotas"]) < 16:   # program a tax rate
@@ -318,8 +398,11 @@ class Impressora:
             "231b": lambda: bcd(ultima.get("movimento") or 0, 3),
             "2340": lambda: data_hora(m["ultimo_documento"]),
             "2303": lambda: bcd(m["gt"], 9),
-            # the day's flags: bit 0x01 while a fiscal receipt is open
-            "2311": lambda: bytes([1 if m["cupom"] and m["cupom"]["aberto"] else 0]),
+            # the day's flags: 0x01 and 0x20 (may be cancelled) while a fiscal receipt is open,
+            # 0x04 on daylight time, 0x08 once today's Z reduction is made
+            "2311": lambda: bytes([(0x21 if m["cupom"] and m["cupom"]["aberto"] else 0) | (4 if m.get("verao") else 0) | (8 if self.z_hoje() else 0)]),
+            # the detail tape (MFD), as its download gives it to the vendor DLL's stand-in
+            "234d": lambda: "\n".join(m.get("fita", [])).encode("latin-1") + b"\n",
             "1e": lambda: bcd(m["coo"], 3),
             "2337": lambda: bcd(m["ccf"], 3),
             "2307": lambda: bcd(m["gnf"], 3),

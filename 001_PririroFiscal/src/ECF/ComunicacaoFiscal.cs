@@ -194,6 +194,8 @@ namespace Pririro.Fiscal.ECF
 					{
 						throw new ComunicacaoException(comando.Origem, PririroException.CodigoErro.COMUNICACAO);
 					}
+					// The closing ETX ends the frame and is no part of the reply's text.
+					Array.Resize(ref bufferLeitura, bufferLeitura.Length - 1);
 				}
 				// Caso o retorno seja previamente definido
 				else
