@@ -147,9 +147,8 @@ Partial Module Procedures
                         If File.Exists(My.Application.Info.DirectoryPath & "\PafEcf\" & "Download.MFD") Then File.Delete(My.Application.Info.DirectoryPath & "\PafEcf\" & "Download.MFD")
                         If File.Exists("C:\" & "Download.MFD") Then File.Delete("C:\" & "Download.MFD")
 
-                        ' Dt_Inicio and Dt_Fim are not used here; the date range is fixed in the
-                        ' call.
-                        iRetorno = Pririro_ECF.Pririro_FI_DownloadMFD("Download.MFD", "1", "01012008", "31122025", "1")
+                        ' The window's period (its first receipt to its last reduction), ddMMyyyy.
+                        iRetorno = Pririro_ECF.Pririro_FI_DownloadMFD("Download.MFD", "1", Replace(Dt_Inicio, "/", ""), Replace(Dt_Fim, "/", ""), "1")
 
                         If File.Exists("C:\" & "Download.MFD") Then File.Move("C:\" & "Download.MFD", My.Application.Info.DirectoryPath & "\PafEcf\" & "Download.MFD")
                         If File.Exists(My.Application.Info.DirectoryPath & "\" & "Download.MFD") Then File.Move(My.Application.Info.DirectoryPath & "\" & "Download.MFD", My.Application.Info.DirectoryPath & "\PafEcf\" & "Download.MFD")

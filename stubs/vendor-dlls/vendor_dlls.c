@@ -99,18 +99,23 @@ static const char *reais(long c) { static char s[32]; snprintf(s, sizeof s, "%s%
 #define SERIE "PRIRIRO0000000000001"
 #define ZEROS18 "000000000000000000"
 
+/* A file beside this library (which stands beside the exe). */
+static const char *ao_lado(const char *arquivo)
+{
+    static char nome[2048];
+    Dl_info i;
+    char *m;
+    if (!dladdr((void *)ao_lado, &i) || !i.dli_fname || !(m = strrchr(i.dli_fname, '/'))) return arquivo;
+    snprintf(nome, sizeof nome, "%.*s/%s", (int)(m - i.dli_fname), i.dli_fname, arquivo);
+    return nome;
+}
 /* The till's model, as config_pdv.xml beside this library names it: 1 for the printer on the port. */
 static int na_porta(void)
 {
-    Dl_info i;
-    char nome[1024], xml[4096], *m;
+    char xml[4096], *m;
     size_t n;
     FILE *f;
-    if (!dladdr((void *)na_porta, &i) || !i.dli_fname) return 0;
-    snprintf(nome, sizeof nome, "%s", i.dli_fname);
-    m = strrchr(nome, '/');
-    snprintf(m ? m + 1 : nome, sizeof nome - (m ? (size_t)(m + 1 - nome) : 0), "config_pdv.xml");
-    if (!(f = fopen(nome, "r"))) return 0;
+    if (!(f = fopen(ao_lado("config_pdv.xml"), "r"))) return 0;
     n = fread(xml, 1, sizeof xml - 1, f); xml[n] = 0;
     fclose(f);
     return (m = strstr(xml, "<modelo>")) && atoi(m + 8) == 1;
@@ -485,15 +490,16 @@ static int dados_reducao(char *s)
 int Pririro_FI_DadosUltimaReducaoMFD(char *s) { return dados_reducao(s); }
 /* The files of the Menu Fiscal, written from the detail tape and the fiscal memory of the till's
  * printer (model 1: downloaded from stubs/ecf-printer, command 35/77 and the fiscal memory's
- * reading 8 "R"; else this library's own). A file named without a folder goes to the working
- * folder; a Windows path's \ is taken as /, and its folders are found whatever their case, as
- * MONO_IOMAP finds them for the program. */
+ * reading 8 "R"; else this library's own). A file named without a folder goes beside this
+ * library, in the exe's folder; a Windows path's \ is taken as /, and its folders are found
+ * whatever their case, as MONO_IOMAP finds them for the program. */
 static FILE *abre(const char *arquivo, const char *modo)
 {
     char nome[2048], real[2048] = "", *parte, *salvo;
     size_t i;
     snprintf(nome, sizeof nome, "%s", arquivo ? arquivo : "");
     for (i = 0; nome[i]; i++) if (nome[i] == '\\') nome[i] = '/';
+    if (!strchr(nome, '/')) snprintf(nome, sizeof nome, "%s", ao_lado(arquivo));
     if (nome[0] == '/') strcpy(real, "/");
     for (parte = strtok_r(nome, "/", &salvo); parte; parte = strtok_r(NULL, "/", &salvo)) {
         char tentativa[2048];
@@ -533,13 +539,13 @@ static int escreve(const char *arquivo, const char *texto)
 /* The detail tape (a copy the caller frees). */
 static char *jornal(void)
 {
-    if (!na_porta()) return le("bemafi32.mfd");
+    if (!na_porta()) return le("./bemafi32.mfd");
     return troca("#M", 0) == 1 ? strdup((char *)resposta) : strdup("");
 }
 /* The fiscal memory, one reduction a line. */
 static char *memoria(void)
 {
-    if (!na_porta()) return le("bemafi32.mf");
+    if (!na_porta()) return le("./bemafi32.mf");
     if (troca("\x08" "000001999999R", 0) != 1 || tamanho < 4) return strdup("");
     return strdup((char *)resposta + 4);
 }
@@ -599,8 +605,8 @@ int Pririro_FI_EspelhoMFD(const char *destino, const char *inicio, const char *f
 /* The fiscal memory's file: its reductions (model 1: the printer's reading of them all). */
 int Pririro_FI_DownloadMF(const char *arquivo)
 { char *t = memoria(); int r = escreve(arquivo, t); free(t); return r; }
-/* The fiscal memory's reading sent to a file (Retorno.TXT in the working folder, which the
- * program reads): the reductions of the dates, or of the reduction numbers, asked for. */
+/* The fiscal memory's reading sent to a file (Retorno.TXT beside the exe, which the program
+ * reads): the reductions of the dates, or of the reduction numbers, asked for. */
 static int leitura(const char *inicio, const char *fim, int por_data)
 {
     char *t = memoria(), *saida = calloc(strlen(t) + 256, 1), *linha, *salvo, *m;

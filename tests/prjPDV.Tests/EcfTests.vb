@@ -17,7 +17,7 @@ Public Class EcfTests
     ' Runs the Shared Sub named Acao (in the program's domain, so its name and the serial go by the
     ' process's environment) on the shown main window of a till of the given model.
     ' With Manter, ConfigECF.txt is kept as the till leaves it (a next start of the same till).
-    Private Shared Function NoCaixa(Modelo As Integer, Serie As String, Acao As String, Optional Manter As Boolean = False) As List(Of String)
+    Friend Shared Function NoCaixa(Modelo As Integer, Serie As String, Acao As String, Optional Manter As Boolean = False) As List(Of String)
         Dim Pasta = Path.GetDirectoryName(New Uri(GetType(EcfTests).Assembly.CodeBase).LocalPath)
         Dim Config = Path.Combine(Pasta, "config_pdv.xml")
         Dim Original = File.ReadAllText(Config)
@@ -38,7 +38,7 @@ Public Class EcfTests
     ' The answers given to the other dialogs, in the order they show.
     Private Shared ReadOnly Respostas As New Dictionary(Of String, Queue(Of Action(Of Form)))
 
-    Private Shared Sub Responder(Nome As String, Resposta As Action(Of Form))
+    Friend Shared Sub Responder(Nome As String, Resposta As Action(Of Form))
         If Not Respostas.ContainsKey(Nome) Then Respostas(Nome) = New Queue(Of Action(Of Form))
         Respostas(Nome).Enqueue(Resposta)
     End Sub
@@ -86,7 +86,9 @@ Public Class EcfTests
             Principal.Show()
             Programa.Anotar("Série: " & CStr(Variavel("Nr_Fabricacao")).Trim())
             Programa.Anotar("Produto: " & CType(VendaTests.Membro(Principal, "lbl_Produto"), Label).Text)
-            If Teste(2) <> "" Then GetType(EcfTests).GetMethod(Teste(2), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {Principal})
+            ' An action of another class is named "Class.Sub".
+            Dim Classe = If(Teste(2).Contains("."), GetType(EcfTests).Assembly.GetType("prjPDV.Tests." & Teste(2).Split("."c)(0)), GetType(EcfTests))
+            If Teste(2) <> "" Then Classe.GetMethod(Teste(2).Split("."c).Last(), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Invoke(Nothing, {Principal})
         Finally
             Relogio.Dispose()
             Respostas.Clear()
@@ -96,7 +98,7 @@ Public Class EcfTests
 
     ' Leitura X and Redução Z from the Fiscal menu, as the operator gives them; the reductions the till
     ' recorded are read back and deleted.
-    Private Shared Sub LeituraXEReducaoZ(Principal As Form, Optional Depois As Action = Nothing)
+    Friend Shared Sub LeituraXEReducaoZ(Principal As Form, Optional Depois As Action = Nothing)
         ' The printer's previous reduction, of yesterday, as the till recorded it then (the vendor
         ' DLL's stand-in holds one, CRZ 1; the new printer of stubs/ecf-printer none: CRZ 0).
         Dim Anterior = If(Environment.GetEnvironmentVariable("ECF_TESTE").StartsWith("1|"), 0, 1)
@@ -125,6 +127,11 @@ Public Class EcfTests
             Next
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = " & Impressora)
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = '" & CStr(Variavel("Nr_Fabricacao")).Trim() & "'")
+            ' A printer refuses sales on the day of its reduction: the class's next test gets a new one.
+            If Environment.GetEnvironmentVariable("ECF_TESTE").StartsWith("1|") Then
+                Process.Start("bash", "-c ""kill $(cat '" & Path.Combine(Path.GetTempPath(), "prjPDV.Tests") & "/printer.pid')""").WaitForExit()
+                Dim Nova As New ImpressoraNoStandIn()
+            End If
         End Try
     End Sub
 

@@ -172,11 +172,12 @@ namespace Pririro.Fiscal.ECF
         #region Métodos
 
         /// <summary>
-        /// Flags are ORed in, so calling this adds flags and never clears ones already set.
+        /// Flags are ORed in, so calling this adds flags and never clears ones already set; OK,
+        /// which tells that none is set, gives way to the first.
         /// </summary>
         internal void AdicionaStatus(InfoStatus status)
         {
-            this.status |= status;
+            this.status = (this.status | status) & ~InfoStatus.OK;
         }
 
         /// <summary>
