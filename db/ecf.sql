@@ -186,3 +186,6 @@ VALUES (28, 'CHOCOLATE BARRA', 'CHOCOLATE BARRA', '7891234567925', 1, '18063210'
 
 -- The Z reductions as PAF-ECF's R02 reads them (GeracaoRegistrosPaf).
 CREATE VIEW SEL_PDV_REDUCAO_Z AS SELECT z.* FROM TBL_PDV_REDUCAO_Z z;
+
+-- The administrator may also cancel a non-fiscal receipt at the fiscal-printer till (Shift+F10).
+UPDATE TBL_USUARIOS SET X_CANCELA_CUPOM_NAO_FISCAL = 1 WHERE CD_CODUSUARIO = 1;

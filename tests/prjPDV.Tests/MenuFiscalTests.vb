@@ -73,7 +73,7 @@ Public Class MenuFiscalTests
 
     ' Model 1: a receipt of 10,00 whose item surcharge (Ctrl+A) and discount (Ctrl+D) are given and
     ' cancelled (Shift+A, Shift+D), with the CPF and name typed (Shift+I), paid with 20,00; one of
-    ' 5,00; daylight time programmed, checked and taken off; Leitura X and Redução Z; then the Menu Fiscal, the
+    ' 5,00; a non-fiscal receipt cancelled; daylight time programmed, checked and taken off; Leitura X and Redução Z; then the Menu Fiscal, the
     ' printer's status, the last Z's date, brand and model, and a sale tried again.
     Private Shared Sub DiaModelo1(Principal As prj_PDV.frm_Principal)
         Dim Cupons = "SELECT CD_PDV FROM DBO.TBL_PDV WHERE TRIM(NR_SERIE) = 'BE030123456789012345'"
@@ -105,6 +105,16 @@ Public Class MenuFiscalTests
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "5,00")
             VendaTests.AnotarLinhas("Cupom: ", "SELECT VL_TOTAL_CUPOM, VL_TROCO, NR_CPFCNPJ FROM DBO.TBL_PDV WHERE CD_PDV IN (" & Cupons & ") ORDER BY CD_PDV")
+            ' A non-fiscal receipt cancelled (Shift+F10), on the authorisation of a user who may.
+            EcfTests.Responder("frm_Autoriza_Credito", Sub(f)
+                                                          f.Controls.Find("txt_Usuario", True).Single().Text = "ADMIN"
+                                                          f.Controls.Find("txt_Senha", True).Single().Text = "admin"
+                                                          CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                                                      End Sub)
+            Programa.Sim.Add("DESEJA CANCELAR O COMPROVANTE NÃO FISCAL?")
+            VendaCompletaTests.Pressionar(Principal, Keys.Shift Or Keys.F10)
+            Programa.Anotar("NC: " & CType(VendaTests.Membro(Principal, "lbl_Produto"), Label).Text)
+            VendaTests.AnotarLinhas("NC: ", "SELECT NR_COO FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE DS_ORIGEM = 'NC' AND TRIM(NR_SERIE) = 'BE030123456789012345'")
             Programa.Sim.Add("A PROGRAMAÇÃO DO HORÁRIO DE VERÃO SERÁ" & vbCrLf & " REALIZADA SOMENTE APÓS UMA REDUÇÃO Z. " & vbCrLf &
                              "PARA DESPROGRAMAR, SOMENTE 1 (UMA) HORA APÓS A " & vbCrLf & "REDUÇÃO Z E NÃO PODE TER HAVIDO MOVIMENTO " &
                              "NA IMPRESSORA NESSE PERÍODO." & vbCrLf & vbCrLf & "CONFIRMA A PROGRAMAÇÃO?")
@@ -146,15 +156,19 @@ Public Class MenuFiscalTests
         ' R04: the typed buyer; A2: the cash less the change.
         Assert.Equal({"JOAO".PadRight(40) & "00052998224725"}, Paf.Where(Function(l) l.StartsWith("R04") AndAlso l.Contains("JOAO")).Select(Function(l) l.Substring(l.Length - 54)))
         Assert.Equal({"000000001000", "000000000500"}, Paf.Where(Function(l) l.StartsWith("A2")).Select(Function(l) l.Substring(l.Length - 12)))
-        ' Each file holds the day's documents: the two receipts (COO 1 and 2), the X reading and the Z (CRZ 1).
+        ' The cancellation reached the printer, a document of its own, which the till records.
+        Assert.Contains("NC: Recebimento Não Fiscal Cancelado!", Textos)
+        Assert.Contains("NC: NR_COO 3,00", Textos)
+        ' Each file holds the day's documents: the two receipts (COO 1 and 2), the cancellation, the X reading and the Z (CRZ 1).
         For Each Janela In {"frm_Espelho_MFD", "frm_Arquivo_MFD"}
             Assert.Contains(Textos, Function(t) t.StartsWith(Janela & ": --") AndAlso t.Contains("COO:000000001 CUPOM FISCAL"))
             Assert.Contains(Textos, Function(t) t.StartsWith(Janela & ": ") AndAlso t.Contains("CPF/CNPJ CONSUMIDOR: 529.982.247-25"))
-            Assert.Contains(Textos, Function(t) t.StartsWith(Janela & ": --") AndAlso t.Contains("COO:000000004 REDUCAO Z"))
+            Assert.Contains(Textos, Function(t) t.StartsWith(Janela & ": --") AndAlso t.Contains("COO:000000003 COMPROVANTE NAO FISCAL CANCELADO"))
+            Assert.Contains(Textos, Function(t) t.StartsWith(Janela & ": --") AndAlso t.Contains("COO:000000005 REDUCAO Z"))
         Next
         Assert.Contains(Textos, Function(t) t.StartsWith("frm_ArqAC_1704: E14000000002") AndAlso t.EndsWith("CUPOM FISCAL CCF:000002 "))
         For Each Janela In {"frm_Arquivo_MF", "frm_MemoriaFical_Total"}
-            Assert.Contains(Textos, Function(t) t.StartsWith(Janela & ": CRZ 0001 COO 000004 MOVIMENTO " & Today.ToString("dd/MM/yy") & " GT 15,00 F 15,00 DESCONTO 0,00 ACRESCIMO 0,00"))
+            Assert.Contains(Textos, Function(t) t.StartsWith(Janela & ": CRZ 0001 COO 000005 MOVIMENTO " & Today.ToString("dd/MM/yy") & " GT 15,00 F 15,00 DESCONTO 0,00 ACRESCIMO 0,00"))
         Next
         ' The printer's status, its last Z's date, no Z pending, its model; no sale after the Z.
         Assert.Contains("JÁ HOUVE REDUÇÃO Z.", Textos)
