@@ -16,9 +16,12 @@ The stand-in prints nothing. It keeps the state a printer keeps from the command
 grand total, the day's totals per tax rate, exemption, non-incidence, substitution, discounts,
 surcharges, cancellations, payments per form, non-fiscal receipts, cash withdrawals and supplies, the programmed
 tax rates, payment forms, non-fiscal totalizers and management reports (with the times each was
-opened), and the last Z reduction. Reads answer from
+opened), daylight time and the last Z reduction, after which it refuses a receipt for the rest of
+the day; its detail tape (each document's heading "--dd/MM/yyyy HH:MM:SS COO:nnnnnnnnn" and kind,
+then its lines) and its fiscal memory (a line per Z reduction). Reads answer from
 that state, from its own settings (SETTINGS: serial number of an MP-4000 TH FI, CNPJ, IE) and
-from the clock.
+from the clock: the fiscal memory's reading (8, "R" or "r") as text, and the detail tape (35/77,
+read by the vendor DLL's stand-in for the Menu Fiscal's files) as text.
 Commands it does not know change nothing and read zeros. Each command received is appended to
 LOG as "<command bytes hex> <parameters as latin-1 text>".
 

@@ -12,7 +12,8 @@ namespace PririroFiscal.Tests
 {
     /// <summary>
     /// The library's jobs as 002 and 003 call them, through ImpressoraFiscal.Construir() and the
-    /// fiscal-printer stand-in on a pseudo-terminal.
+    /// fiscal-printer stand-in on a pseudo-terminal: a new printer on the port for each test, as a
+    /// printer refuses sales for the rest of the day of its Z reduction.
     /// </summary>
     public class ImpressoraFiscalTests : IClassFixture<ImpressoraStandIn>
     {
@@ -21,6 +22,7 @@ namespace PririroFiscal.Tests
         public ImpressoraFiscalTests(ImpressoraStandIn ecf)
         {
             this.ecf = ecf;
+            ecf.NovaImpressora();
         }
 
         private static string[] Codigos(string[] comandos)
@@ -98,7 +100,6 @@ namespace PririroFiscal.Tests
         public void LeiturasCalculadasDoQueAImpressoraRecebeu()
         {
             var informacao = ecf.Impressora.Informacao;
-            ecf.Impressora.RelatoriosFiscais.ImprimirReducaoZ();
             decimal gt = informacao.GrandeTotal;
             int reducoes = informacao.NumeroReducoes;
 
@@ -135,7 +136,6 @@ namespace PririroFiscal.Tests
         public void TotalizadoresParciaisERelatoriosGerenciaisDoQueAImpressoraRecebeu()
         {
             var informacao = ecf.Impressora.Informacao;
-            ecf.Impressora.RelatoriosFiscais.ImprimirReducaoZ();
             var cupom = ecf.Impressora.Cupom;
             cupom.Abrir();
             cupom.Vender("123", "ARROZ", "01", 2, 5.50m);

@@ -19,7 +19,8 @@ namespace PririroFiscal.Tests
         public readonly string Pasta;
         public readonly ImpressoraFiscal Impressora;
         private readonly string log;
-        private readonly int pid;
+        private readonly string inicioImpressora;
+        private int pid;
 
         public ImpressoraStandIn()
         {
@@ -28,7 +29,19 @@ namespace PririroFiscal.Tests
             string raiz = AppDomain.CurrentDomain.BaseDirectory;
             while (!File.Exists(Path.Combine(raiz, "stubs/ecf-printer/start.sh")))
                 raiz = Path.GetDirectoryName(raiz.TrimEnd('/'));
-            var inicio = new ProcessStartInfo("bash", "\"" + Path.Combine(raiz, "stubs/ecf-printer/start.sh") + "\" \"" + Pasta + "\"")
+            inicioImpressora = Path.Combine(raiz, "stubs/ecf-printer/start.sh");
+            string porta = Iniciar();
+            log = Path.Combine(Pasta, "comandos.log");
+
+            Environment.CurrentDirectory = Pasta;
+            File.WriteAllText("PririroFiscal.xml",
+                "<PririroFiscal><Configuracao><Porta>" + porta + "</Porta></Configuracao></PririroFiscal>");
+            Impressora = ImpressoraFiscal.Construir();
+        }
+
+        private string Iniciar()
+        {
+            var inicio = new ProcessStartInfo("bash", "\"" + inicioImpressora + "\" \"" + Pasta + "\"")
             {
                 UseShellExecute = false,
                 RedirectStandardOutput = true
@@ -40,12 +53,16 @@ namespace PririroFiscal.Tests
                 processo.WaitForExit();
             }
             pid = int.Parse(File.ReadAllText(Path.Combine(Pasta, "printer.pid")).Trim());
-            log = Path.Combine(Pasta, "comandos.log");
+            return porta;
+        }
 
-            Environment.CurrentDirectory = Pasta;
-            File.WriteAllText("PririroFiscal.xml",
-                "<PririroFiscal><Configuracao><Porta>" + porta + "</Porta></Configuracao></PririroFiscal>");
-            Impressora = ImpressoraFiscal.Construir();
+        /// <summary>A new printer on the same port: no memory, no receipt the library kept open.</summary>
+        public void NovaImpressora()
+        {
+            try { Process.GetProcessById(pid).Kill(); } catch (ArgumentException) { }
+            foreach (var arquivo in new[] { "memoria.json", "cupomFiscal.bin" })
+                File.Delete(Path.Combine(Pasta, arquivo));
+            Iniciar();
         }
 
         /// <summary>Commands the stand-in has received, one "code parameters" line each.</summary>
