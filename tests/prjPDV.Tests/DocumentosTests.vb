@@ -71,7 +71,7 @@ Public Class DocumentosTests
     End Sub
 
     ' A customer of the test's own, with the CPF and address a document's customer carries.
-    Private Shared Sub Cliente()
+    Friend Shared Sub Cliente()
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 90")
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) " &
                         "VALUES (90, 'CLIENTE DOCUMENTOS', 'CLIENTE', '123.456.789-09', 'ISENTO', 'RUA UM', 5, 'CENTRO', '01001000', 3550308, 1, 1, 0, 0, 0, 0)")
@@ -240,14 +240,14 @@ Public Class DocumentosTests
 
     ' A box entered, as the user enters it (its GotFocus keeps the text it had, which its Validating
     ' compares), typed into and left.
-    Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
+    Friend Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
         GetType(Control).GetMethod("OnGotFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Janela.Controls.Find(Nome, True).Single(), {EventArgs.Empty})
         ClientesTests.Digitar(Janela, Nome, Texto)
     End Sub
 
     ' Items typed in a document's items window, each with the user's keys New and Save: product,
     ' quantity and unit price, and the boxes Outros (name, text) the window asks of each item.
-    Private Shared Sub Itens(Nome As String, Outros As String()(), ParamArray Linhas As String()())
+    Friend Shared Sub Itens(Nome As String, Outros As String()(), ParamArray Linhas As String()())
         ClientesTests.NaJanela(Nome, Sub(Janela)
                                          For Each Linha In Linhas
                                              ClientesTests.Tecla(Janela, "Cd_Novo")
@@ -265,7 +265,7 @@ Public Class DocumentosTests
 
     ' Items typed in the document's own window (product, quantity, unit price), each saved by Enter
     ' on its last box, the discount percentage, and Yes to the window's question.
-    Private Shared Sub ItensNaJanela(Janela As Form, ParamArray Linhas As String()())
+    Friend Shared Sub ItensNaJanela(Janela As Form, ParamArray Linhas As String()())
         Programa.Sim.Add("Confirma Gravar o Item?")
         For Each Linha In Linhas
             Digitar(Janela, "txt_Produto", Linha(0))
@@ -284,7 +284,7 @@ Public Class DocumentosTests
     ' which cancels a saved pre-sale) and Reaberto run on it, the window closed as its user closes it,
     ' then its items (Itens) and its row (Documento) are read from the tables Tabela and Tabela_Itens by
     ' their key Chave and deleted.
-    Private Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
+    Friend Shared Sub Documento(Menu As String, Nome As String, Campos As String()(), Lidos As String(), Tabela As String, Chave As String, Colunas As String,
                                  Optional Nome_Itens As String = "_Itens", Optional Menu_Itens As String = "btn_Detalhamento_Itens", Optional Outros As String()() = Nothing,
                                  Optional Depois As Action(Of Long) = Nothing, Optional Cancelar As Boolean = True, Optional Reaberto As Action(Of Form) = Nothing)
         Cliente()

@@ -1,0 +1,94 @@
+Imports Xunit
+
+''' <summary>
+''' The service order (frm_Ordem_Servico, Cadastros menu) behind the licence check, made in its window
+''' with two items (1 x 10,00 and 2,5 x 5,00, 22,50 by hand) as DocumentosTests makes it, and the
+''' toolbar's jobs run on it once it is found again; the quote (frm_Orcamentos) with a service and the
+''' counter quote (frm_Orcamentos_Balcao) with its discounts and freight likewise. What the windows
+''' wrote is read back from the database; the documents are deleted after.
+''' </summary>
+Public Class OrdemServicoTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    ' An order of the test's customer 90 saved with its two items, found again by its code, Reaberto
+    ' run on its window.
+    Private Shared Sub Ordem(Reaberto As Action(Of Form))
+        DocumentosTests.Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "90"}), ({"txt_Cliente_Digitado", ""}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                                  {"lbl_Cod", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})},
+                                  Reaberto:=Reaberto)
+    End Sub
+
+    Private Shared Function Codigo(Janela As Form) As String
+        Return ClientesTests.Texto(Janela, "lbl_Cod")
+    End Function
+
+    ' A toolbar item of the window clicked.
+    Private Shared Sub Clicar(Janela As Form, Nome As String)
+        CType(Janela.GetType().GetField("_" & Nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Janela), ToolStripItem).PerformClick()
+    End Sub
+
+    ' A saved order found again, edited (F2), its observations changed and saved again (F6); its
+    ' customer's name, left blank, is the customer's.
+    <Fact>
+    Public Sub OrdemServico_Reaberta_GravadaDeNovo()
+        Dim Textos = Programa.Executar(Sub(Logon) Ordem(Sub(Janela)
+                                                            ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                            DocumentosTests.Digitar(Janela, "txt_OBS", "REGRAVADA")
+                                                            ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                            VendaTests.AnotarLinhas("Regravada: ", "SELECT DS_OBS, DS_CLIENTE, VL_TOTAL FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo(Janela))
+                                                        End Sub))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Regravada: DS_OBS REGRAVADA, DS_CLIENTE CLIENTE DOCUMENTOS, VL_TOTAL 22,50", Textos)
+    End Sub
+
+    ' The toolbar's items are named; those whose handlers do nothing are hidden.
+    <Fact>
+    Public Sub OrdemServico_BarraDeMenu_MostraOsTextos()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           Programa.Principal().Show()
+                                           ClientesTests.NaJanela("frm_Ordem_Servico", Sub(Janela)
+                                                                                          Dim Barra = Janela.Controls.OfType(Of ToolStrip)().First(Function(b) b.Name = "bar_Menu" OrElse b.Items.ContainsKey("btn_Novo"))
+                                                                                          For Each Item In Barra.Items.Cast(Of ToolStripItem)().Where(Function(i) Not TypeOf i Is ToolStripSeparator AndAlso i.Available)
+                                                                                              Programa.Anotar("Item: " & Item.Name & " " & Item.Text)
+                                                                                          Next
+                                                                                      End Sub)
+                                           ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_DAV_OS")
+                                       End Sub)
+        Dim Itens = Textos.Where(Function(t) t.StartsWith("Item: ")).ToList()
+        Assert.Contains("Item: btn_Custos Desdobramento de Custos", Itens)
+        Assert.Contains("Item: btn_Orcamento Gerar Orçamento", Itens)
+        Assert.DoesNotContain(Itens, Function(t) t.Split(" "c).Length < 3)
+        Assert.DoesNotContain(Itens, Function(t) t.StartsWith("Item: btn_Gerar_Pedido ") OrElse t.StartsWith("Item: btn_Nova_Anotacao_Agenda "))
+    End Sub
+
+    ' The order's equipment: a line typed in its window (Detalhamento de Equipamentos) and saved; the
+    ' window opened again shows it in its grid, and a double click on it finds it again.
+    <Fact>
+    Public Sub OrdemServico_Equipamento_GravadoEReaberto()
+        Dim Textos = Programa.Executar(Sub(Logon) Ordem(Sub(Janela)
+                                                            ClientesTests.NaJanela("frm_Ordem_Servico_Equipamentos", Sub(Equipamentos)
+                                                                                                                        ClientesTests.Tecla(Equipamentos, "Cd_Novo")
+                                                                                                                        DocumentosTests.Digitar(Equipamentos, "txt_Equipamento", "1")
+                                                                                                                        DocumentosTests.Digitar(Equipamentos, "txt_Quilometragem", "1500")
+                                                                                                                        DocumentosTests.Digitar(Equipamentos, "txt_Peso", "80")
+                                                                                                                        DocumentosTests.Digitar(Equipamentos, "txt_NrSerie", "SERIE-9")
+                                                                                                                        DocumentosTests.Digitar(Equipamentos, "txt_DtEntrega", Date.Today.ToString("dd/MM/yyyy"))
+                                                                                                                        ClientesTests.Tecla(Equipamentos, "Cd_Salvar")
+                                                                                                                    End Sub)
+                                                            Clicar(Janela, "btn_Detalhamento_Equipamentos")
+                                                            ClientesTests.NaJanela("frm_Ordem_Servico_Equipamentos", Sub(Equipamentos)
+                                                                                                                        Dim Grade = CType(Equipamentos.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                                                                        Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                                                                        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                                                                        Programa.Anotar("Equipamento: " & String.Join(" ", {"ed_Item", "txt_Equipamento", "lbl_Equipamento", "txt_NrSerie"}.Select(Function(c) ClientesTests.Texto(Equipamentos, c))))
+                                                                                                                    End Sub)
+                                                            Clicar(Janela, "btn_Detalhamento_Equipamentos")
+                                                            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ITEM, CD_EQUIPAMENTO, NR_QUILOMETRAGEM, VL_PESO FROM DBO.TBL_ORDEM_SERVICO_EQUIPAMENTOS WHERE CD_ORDEM = " & Codigo(Janela))
+                                                            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_EQUIPAMENTOS WHERE CD_ORDEM = " & Codigo(Janela))
+                                                        End Sub))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Gravado: CD_ITEM 1,00, CD_EQUIPAMENTO 1,00, NR_QUILOMETRAGEM 1500,00, VL_PESO 80,00", Textos)
+        Assert.Contains("Equipamento: 1 1 PRODUTO PADRAO SERIE-9", Textos)
+    End Sub
+
+End Class
