@@ -47,10 +47,11 @@ fi
 psql_pg -d pdv -c "ALTER DATABASE pdv SET search_path = dbo, public; ALTER DATABASE pdv SET datestyle = 'ISO, DMY'"
 # The tax system reads dates as day.month.year ('01.11.2026').
 psql_pg -d postgres -c "ALTER DATABASE tributario SET datestyle = 'ISO, DMY'"
-# SQL Server's bit takes 0/1 in INSERT and UPDATE: let integer go into boolean on assignment,
-# and, as SQL Server (and Firebird) converts implicitly, let text go into date, number and flag columns.
+# SQL Server's bit takes 0/1 in INSERT and UPDATE, and goes into an int column: let integer go into
+# boolean and boolean into integer on assignment, and, as SQL Server (and Firebird) converts
+# implicitly, let text go into date, number and flag columns.
 for d in pdv tributario; do
-psql_pg -d $d -c "UPDATE pg_cast SET castcontext = 'a' WHERE castsource = 'integer'::regtype AND casttarget = 'boolean'::regtype" \
+psql_pg -d $d -c "UPDATE pg_cast SET castcontext = 'a' WHERE (castsource, casttarget) IN (('integer'::regtype, 'boolean'::regtype), ('boolean'::regtype, 'integer'::regtype))" \
     -c "DO \$\$ DECLARE s text; t text; BEGIN
   FOREACH s IN ARRAY ARRAY['text', 'character varying', 'character'] LOOP
     FOREACH t IN ARRAY ARRAY['timestamp without time zone', 'numeric', 'integer', 'boolean'] LOOP

@@ -91,4 +91,68 @@ Public Class OrdemServicoTests
         Assert.Contains("Equipamento: 1 1 PRODUTO PADRAO SERIE-9", Textos)
     End Sub
 
+    ' "Orçamento": the order's items make a quote (DAV) of their own, its total summed from them; the
+    ' quote and its items are read back and deleted.
+    <Fact>
+    Public Sub OrdemServico_Orcamento_GeradoComOsItens()
+        Dim Textos = Programa.Executar(Sub(Logon) Ordem(Sub(Janela)
+                                                            Programa.Sim.Add("Confirma Geração para Orçamento-Dav do pedido atual?")
+                                                            Clicar(Janela, "btn_Orcamento")
+                                                            Programa.Sim.Clear()
+                                                            Dim Orcamento = "(SELECT MAX(CD_ORCAMENTO) FROM DBO.TBL_ORCAMENTOS WHERE CD_ENTIDADE = 90)"
+                                                            VendaTests.AnotarLinhas("Orçamento: ", "SELECT CD_ENTIDADE, NR_ITENS, VL_TOTAL FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Orcamento)
+                                                            VendaTests.AnotarLinhas("Item do orçamento: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Orcamento & " ORDER BY CD_ITEM")
+                                                            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                                                                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO IN (SELECT CD_ORCAMENTO FROM DBO.TBL_ORCAMENTOS WHERE CD_ENTIDADE = 90)")
+                                                            Next
+                                                        End Sub))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Orçamento: CD_ENTIDADE 90,00, NR_ITENS 2,00, VL_TOTAL 22,50", "Item do orçamento: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
+                      "Item do orçamento: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Orçamento: ") OrElse t.StartsWith("Item do orçamento: ")))
+    End Sub
+
+    ' "Atualizar Valor Última Cotação": an order in currency 90, quoted 5,00 when its items were typed
+    ' (the items window gives each the quote as its price in the currency: 5,00 and 2,5 x 5,00), takes
+    ' the quote of 5,20 that comes after in its items: 5,00 x 5,20 = 26,00 and 12,50 x 5,20 = 65,00.
+    <Fact>
+    Public Sub OrdemServico_Cotacao_AtualizaOsItens()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS (CD_MOEDA, DS_MOEDA, DS_MOEDA_SINGULAR, CD_USUARIO, DT_CADASTRO, DT_ATUALIZACAO) VALUES (90, 'DOLARES', 'DOLAR', 1, GETDATE(), GETDATE())")
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS_COTACAO (CD_MOEDA, CD_ITEM, DT_COTACAO, VL_COTACAO, CD_USUARIO, DT_CADASTRO) VALUES (90, 1, CURRENT_DATE - 1, 5, 1, GETDATE())")
+                                           Try
+                                               DocumentosTests.Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_Moeda", "90"})},
+                                                                         {"lbl_Cod", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})},
+                                                                         Reaberto:=Sub(Janela)
+                                                         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS_COTACAO (CD_MOEDA, CD_ITEM, DT_COTACAO, VL_COTACAO, CD_USUARIO, DT_CADASTRO) VALUES (90, 2, CURRENT_DATE, 5.2, 1, GETDATE())")
+                                                         Programa.Sim.Add("Confirma Atualizar o Valor da Cotação da Ordem de Serviço?" & vbNewLine &
+                                                                          "Data Última Cotação: " & Date.Today.ToString("dd/MM/yyyy") & vbNewLine & "Valor Última Cotação: 5,2000")
+                                                         Clicar(Janela, "btn_Atualizar_Valor_Ultima_Cotacao")
+                                                         Programa.Sim.Clear()
+                                                         VendaTests.AnotarLinhas("Atualizado: ", "SELECT VL_UNITARIO, VL_TOTAL FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = " & Codigo(Janela) & " ORDER BY CD_ITEM")
+                                                         VendaTests.AnotarLinhas("Cotação: ", "SELECT VL_COTACAO FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo(Janela))
+                                                     End Sub)
+                                           Finally
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_MOEDAS_COTACAO WHERE CD_MOEDA = 90")
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_MOEDAS WHERE CD_MOEDA = 90")
+                                           End Try
+                                       End Sub)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Atualizado: VL_UNITARIO 26,00, VL_TOTAL 26,00", "Atualizado: VL_UNITARIO 26,00, VL_TOTAL 65,00", "Cotação: VL_COTACAO 5,20"},
+                     Textos.Where(Function(t) t.StartsWith("Atualizado: ") OrElse t.StartsWith("Cotação: ")))
+    End Sub
+
+    ' "Custos": the costs' window opens on the order (its code, customer and total) and closes.
+    <Fact>
+    Public Sub OrdemServico_Custos_AbreNaOrdemEFecha()
+        Dim Textos = Programa.Executar(Sub(Logon) Ordem(Sub(Janela)
+                                                            ClientesTests.NaJanela("frm_Custos_Desdobramentos", Sub(Custos) Programa.Anotar("Custos: " & String.Join(" ", {"ed_Lancamento", "ed_Entidade", "ed_VlTotal"}.Select(Function(c) ClientesTests.Texto(Custos, c)))))
+                                                            Clicar(Janela, "btn_Custos")
+                                                            Programa.Anotar("Habilitada: " & Janela.Enabled)
+                                                        End Sub))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Contains("Custos: " & Codigo & " 90 22,50", Textos)
+        Assert.Contains("Habilitada: True", Textos)
+    End Sub
+
 End Class

@@ -116,8 +116,8 @@ Public Class Moeda
 
             ' CStr follows the current culture and may write a comma as the decimal separator,
             ' which is why commas are turned into dots for SQL. The header UPDATE goes first in
-            ' the same batch as the item updates.
-            sql.AppendLine("UPDATE DBO." & TabelaCabecalho & " SET VL_COTACAO = " & Replace(CStr(CDbl(UltimaCotacao.Vl_Cotacao)), ",", ".") & " WHERE " & NomeCampoCodigo & " = " & Codigo)
+            ' the same batch as the item updates, each statement ended by its semicolon.
+            sql.AppendLine("UPDATE DBO." & TabelaCabecalho & " SET VL_COTACAO = " & Replace(CStr(CDbl(UltimaCotacao.Vl_Cotacao)), ",", ".") & " WHERE " & NomeCampoCodigo & " = " & Codigo & ";")
 
             With Rst_Atualiza_Itens
                 .ActiveConnection = ConexaoBd.CnBanco
@@ -149,7 +149,7 @@ Public Class Moeda
                         ' rate. For example, 30 at rate 5.2 gives 156.
                         Dim Vl_Total_Moeda As Decimal = CalcularValorTotalItem(CDec(IIf(CDbl(.Fields("VL_TOTAL_MOEDA").Value) = 0, .Fields("VL_TOTAL").Value, .Fields("VL_TOTAL_MOEDA").Value)), Me.Vl_Ultima_Cotacao)
 
-                        sql.AppendLine("UPDATE DBO." & TabelaDeItens & " SET VL_UNITARIO = " & Replace(CStr(Vl_Unitario), ",", ".") & ", VL_TOTAL = " & Replace(CStr(Vl_Total_Moeda), ",", ".") & " WHERE (CD_ORDEM = " & Codigo & ") AND (CD_ITEM = " & .Fields("CD_ITEM").Value & ")")
+                        sql.AppendLine("UPDATE DBO." & TabelaDeItens & " SET VL_UNITARIO = " & Replace(CStr(Vl_Unitario), ",", ".") & ", VL_TOTAL = " & Replace(CStr(Vl_Total_Moeda), ",", ".") & " WHERE (CD_ORDEM = " & Codigo & ") AND (CD_ITEM = " & .Fields("CD_ITEM").Value & ");")
 
                         .MoveNext()
                     Loop
