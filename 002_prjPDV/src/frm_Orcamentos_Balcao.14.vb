@@ -388,9 +388,7 @@ Partial Public Class frm_Orcamentos_Balcao
                     End If
 
                     ''#Foi implantado a casa decimal para o desconto de percentual 
-                    If Trim(Me.lbl_PrDesconto_Cascata.Text) <> "" Then
-                        ' Presence is tested on the quote-level cascade label, but the item-level
-                        ' label's text is stored.
+                    If Trim(Me.lbl_PrDesconto_Cascata_Item.Text) <> "" Then
                         .Fields("DS_DESCONTO_CASCATA").Value = Me.lbl_PrDesconto_Cascata_Item.Text
                     Else
                         .Fields("DS_DESCONTO_CASCATA").Value = DBNull.Value

@@ -62,9 +62,9 @@ Partial Public Class frm_Orcamentos_Balcao
                 Vl_Desconto_Itens = CDbl(.Fields("VL_DESCONTO_ITENS").Value)
 
                 ed_VlProdutos.Text = .Fields("VL_MATERIAIS").Value
-                ' Quote total = gross total − item discounts − general discount − service
-                ' discounts + item surcharges. For example, 1000 − 50 − 20 − 10 + 5 = 925.
-                ed_VlTotalNF.Text = CDbl(.Fields("VL_TOTAL").Value) - CDbl(.Fields("VL_DESCONTO_ITENS").Value) - CDbl(.Fields("VL_DESCONTO").Value) - CDbl(.Fields("VL_DESCONTO_SERVICOS").Value) + CDbl(.Fields("VL_ACRESCIMO_ITENS").Value)
+                ' The quote's total holds its discounts already (SP_TOTAL_ORCAMENTOS), as the quote
+                ' window and the quote list read it.
+                ed_VlTotalNF.Text = CDbl(.Fields("VL_TOTAL").Value)
                 ed_VlIPI.Text = .Fields("VL_IPI").Value
 
                 ed_AcrescimoTotalItens.Text = .Fields("VL_ACRESCIMO_ITENS").Value

@@ -31,7 +31,7 @@ Public Class NotasTests
     End Sub
 
     ' The fields the main window's error provider flags, with their texts.
-    Friend Shared Sub AnotarErros(Janela As Form)
+    Private Shared Sub AnotarErros(Janela As Form)
         Dim Provedor = CType(GetType(prj_PDV.frm_Principal).GetField("ErrorProvider", Todos)?.GetValue(Programa.Principal()) _
                              , ErrorProvider)
         If Provedor Is Nothing Then Provedor = CType(GetType(prj_PDV.frm_Principal).GetProperty("ErrorProvider", Todos).GetValue(Programa.Principal()), ErrorProvider)

@@ -155,4 +155,80 @@ Public Class OrdemServicoTests
         Assert.Contains("Habilitada: True", Textos)
     End Sub
 
+    ' The counter quote (frm_Orcamentos_Balcao, the Cadastros menu's quote window when the quotes'
+    ' setting NR_TELA_ORCAMENTO_ABRIR is 1) for the test's customer: product 1, 10 x 10,00 with a
+    ' cascade discount of 10+5 (14,50), product 2, 5 x 10,20 (51,00), and a header discount of 6,50
+    ' typed once the items are in: 151,00 - 14,50 - 6,50 = 130,00 by hand. Reopened, the window, the
+    ' quote list's view and the quote window (frm_Orcamentos) show that total, and the first item,
+    ' opened from the grid, its cascade.
+    Private Shared Sub OrcarComDescontos(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1, CD_STATUS_SITUACAO = 1")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES (CD_EMPRESA, CD_ITEM, CD_STATUS) VALUES (1, 1, 1)")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
+        DocumentosTests.Cliente()
+        Dim Numero = ""
+        Try
+            Programa.Principal().Show()
+            ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
+                                                                ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                                For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})}
+                                                                    DocumentosTests.Digitar(Janela, Campo(0), Campo(1))
+                                                                Next
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                Numero = Codigo(Janela)
+                                                                ' The first item's discount: "+" in its box opens the cascade window.
+                                                                DocumentosTests.Digitar(Janela, "txt_Produto", "1")
+                                                                DocumentosTests.Digitar(Janela, "txt_NrQuantidade", "10")
+                                                                DocumentosTests.Digitar(Janela, "txt_VlUnitario", "10")
+                                                                ClientesTests.NaJanela("frm_Pedidos_Desconto_Cascata", Sub(Cascata)
+                                                                                                                           DocumentosTests.Digitar(Cascata, "txt_PrDescontoCascata", "10+5")
+                                                                                                                           CType(Cascata.Controls.Find("cmd_Calcular", True).Single(), Button).PerformClick()
+                                                                                                                       End Sub)
+                                                                Try
+                                                                    VendaTests.Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), New KeyPressEventArgs("+"c))
+                                                                Catch ex As Reflection.TargetInvocationException
+                                                                End Try
+                                                                Programa.Sim.Add("Confirma Gravar o Item?")
+                                                                VendaTests.Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), New KeyEventArgs(Keys.Enter))
+                                                                Programa.Sim.Clear()
+                                                                DocumentosTests.ItensNaJanela(Janela, {"2", "5", "10,20"})
+                                                                ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                                DocumentosTests.Digitar(Janela, "txt_VlDesconto", "6,50")
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                Programa.Anotar("Na janela: " & ClientesTests.Texto(Janela, "ed_VlTotalNF"))
+                                                                ClientesTests.Tecla(Janela, "Cd_Cancelar")
+                                                                DocumentosTests.Digitar(Janela, "txt_Codigo", Numero)
+                                                                Programa.Anotar("Reaberto: " & ClientesTests.Texto(Janela, "ed_VlTotalNF"))
+                                                                Dim Grade = CType(Janela.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                Grade.CurrentCell = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CStr(l.Cells("CD_MATERIAL").Value) = "1").Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                Programa.Anotar("Item: " & String.Join(" ", {"txt_Produto", "txt_VlDesconto_Item", "lbl_PrDesconto_Cascata_Item"}.Select(Function(c) ClientesTests.Texto(Janela, c))))
+                                                            End Sub)
+            ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+            VendaTests.AnotarLinhas("Lista: ", "SELECT VL_TOTAL FROM DBO.SEL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Numero))
+            VendaTests.AnotarLinhas("Cascata: ", "SELECT CD_ITEM, DS_DESCONTO_CASCATA, VL_DESCONTO FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Numero) & " ORDER BY CD_ITEM")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+            ClientesTests.NaJanela("frm_Orcamentos", Sub(Janela)
+                                                         DocumentosTests.Digitar(Janela, "txt_Codigo", Numero)
+                                                         Programa.Anotar("Orçamento: " & ClientesTests.Texto(Janela, "ed_VlTotal"))
+                                                     End Sub)
+            ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0, CD_STATUS_SITUACAO = NULL")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
+            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Numero))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OrcamentoBalcao_DescontosDoItemEDoCabecalho_NoTotal()
+        Dim Textos = Programa.Executar(AddressOf OrcarComDescontos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Na janela: 130,00", "Reaberto: 130,00", "Item: 1 14,50 10+5", "Lista: VL_TOTAL 130,00", "Orçamento: 130,00"},
+                     Textos.Where(Function(t) {"Na janela: ", "Reaberto: ", "Item: ", "Lista: ", "Orçamento: "}.Any(Function(r) t.StartsWith(r))))
+    End Sub
+
 End Class
