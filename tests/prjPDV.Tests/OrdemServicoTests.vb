@@ -157,10 +157,10 @@ Public Class OrdemServicoTests
 
     ' The counter quote (frm_Orcamentos_Balcao, the Cadastros menu's quote window when the quotes'
     ' setting NR_TELA_ORCAMENTO_ABRIR is 1) for the test's customer: product 1, 10 x 10,00 with a
-    ' cascade discount of 10+5 (14,50), product 2, 5 x 10,20 (51,00), and a header discount of 6,50
-    ' typed once the items are in: 151,00 - 14,50 - 6,50 = 130,00 by hand. Reopened, the window, the
-    ' quote list's view and the quote window (frm_Orcamentos) show that total, and the first item,
-    ' opened from the grid, its cascade.
+    ' cascade discount of 10+5 (14,50), product 2, 5 x 10,20 (51,00), and a header discount of 6,50 and
+    ' freight of 7,50 typed once the items are in: 151,00 - 14,50 - 6,50 + 7,50 = 137,50 by hand.
+    ' Reopened, the window, the quote list's view and the quote window (frm_Orcamentos) show that
+    ' total, and the first item, opened from the grid, its cascade.
     Private Shared Sub OrcarComDescontos(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1, CD_STATUS_SITUACAO = 1")
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES (CD_EMPRESA, CD_ITEM, CD_STATUS) VALUES (1, 1, 1)")
@@ -194,6 +194,7 @@ Public Class OrdemServicoTests
                                                                 DocumentosTests.ItensNaJanela(Janela, {"2", "5", "10,20"})
                                                                 ClientesTests.Tecla(Janela, "Cd_Editar")
                                                                 DocumentosTests.Digitar(Janela, "txt_VlDesconto", "6,50")
+                                                                DocumentosTests.Digitar(Janela, "txt_VlFrete", "7,50")
                                                                 ClientesTests.Tecla(Janela, "Cd_Salvar")
                                                                 Programa.Anotar("Na janela: " & ClientesTests.Texto(Janela, "ed_VlTotalNF"))
                                                                 ClientesTests.Tecla(Janela, "Cd_Cancelar")
@@ -227,8 +228,44 @@ Public Class OrdemServicoTests
     Public Sub OrcamentoBalcao_DescontosDoItemEDoCabecalho_NoTotal()
         Dim Textos = Programa.Executar(AddressOf OrcarComDescontos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
-        Assert.Equal({"Na janela: 130,00", "Reaberto: 130,00", "Item: 1 14,50 10+5", "Lista: VL_TOTAL 130,00", "Orçamento: 130,00"},
+        Assert.Equal({"Na janela: 137,50", "Reaberto: 137,50", "Item: 1 14,50 10+5", "Lista: VL_TOTAL 137,50", "Orçamento: 137,50"},
                      Textos.Where(Function(t) {"Na janela: ", "Reaberto: ", "Item: ", "Lista: ", "Orçamento: "}.Any(Function(r) t.StartsWith(r))))
+    End Sub
+
+    ' The quote (frm_Orcamentos) of the two items (22,50) with a service typed in its services window
+    ' (Detalhamento Serviços): service 90, 2 x 40,00 at 5 % ISS; the window shows the ISS, 4,00, and the
+    ' quote totals 102,50, its services 80,00 apart.
+    <Fact>
+    Public Sub Orcamento_Servico_NoTotalComSeuIss()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_UNIDADE, VL_VENDA, AL_ISS, X_ATIVO, X_SERVICO, CD_SUBGRUPO) VALUES (90, 'INSTALACAO', 'INSTALACAO', 1, 40, 5, 1, 1, 1)")
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_CME_EMPRESA (CD_EMPRESA, CD_CME_DUF, CD_MATERIAL) VALUES (1, 1, 90)")
+                                           Try
+                                               DocumentosTests.Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                                                                         {"lbl_Cod", "ed_VlTotal"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL",
+                                                                         Reaberto:=Sub(Janela)
+                                                                                       ClientesTests.NaJanela("frm_Orcamentos_Servicos", Sub(Servicos)
+                                                                                                                                            ClientesTests.Tecla(Servicos, "Cd_Novo")
+                                                                                                                                            DocumentosTests.Digitar(Servicos, "txt_Servico", "90")
+                                                                                                                                            DocumentosTests.Digitar(Servicos, "txt_NrQuantidade", "2")
+                                                                                                                                            DocumentosTests.Digitar(Servicos, "txt_VlUnitario", "40")
+                                                                                                                                            DocumentosTests.Digitar(Servicos, "txt_AliquotaISS", "5")
+                                                                                                                                            ClientesTests.Tecla(Servicos, "Cd_Salvar")
+                                                                                                                                            Programa.Anotar("Serviços: " & ClientesTests.Texto(Servicos, "ed_TotalVl_Servicos") & " ISS " & ClientesTests.Texto(Servicos, "ed_TotalVl_ISS"))
+                                                                                                                                        End Sub)
+                                                                                       ClientesTests.Menu(Janela, "btn_Detalhamento_Servicos")
+                                                                                       Programa.Anotar("Orçamento: " & ClientesTests.Texto(Janela, "ed_VlTotal"))
+                                                                                       VendaTests.AnotarLinhas("Totais: ", "SELECT VL_MATERIAIS, VL_SERVICOS, VL_TOTAL FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Codigo(Janela))
+                                                                                       VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_SERVICOS WHERE CD_ORCAMENTO = " & Codigo(Janela))
+                                                                                   End Sub)
+                                           Finally
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_CME_EMPRESA WHERE CD_MATERIAL = 90")
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
+                                           End Try
+                                       End Sub)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Serviços: 80,00 ISS 4,00", "Orçamento: 102,50", "Totais: VL_MATERIAIS 22,50, VL_SERVICOS 80,00, VL_TOTAL 102,50"},
+                     Textos.Where(Function(t) t.StartsWith("Serviços: ") OrElse t.StartsWith("Orçamento: ") OrElse t.StartsWith("Totais: ")))
     End Sub
 
 End Class
