@@ -268,4 +268,34 @@ Public Class OrdemServicoTests
                      Textos.Where(Function(t) t.StartsWith("Serviços: ") OrElse t.StartsWith("Orçamento: ") OrElse t.StartsWith("Totais: ")))
     End Sub
 
+    ' An order of the two items for a customer with CNPJ and IE (91), as Ordem makes it.
+    Private Shared Sub OrdemDeEmpresa(Reaberto As Action(Of Form))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 91")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) " &
+                                   "VALUES (91, 'CLIENTE EMPRESA', 'EMPRESA', '45.997.418/0001-53', '110042490114', 'RUA DOIS', 7, 'CENTRO', '01001000', 3550308, 1, 1, 0, 0, 0, 0)")
+        DocumentosTests.Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "91"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                                  {"lbl_Cod", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})},
+                                  Reaberto:=Reaberto)
+    End Sub
+
+    ' "Nota": the order's items make a sale's note (TBL_NOTAS_FATURAMENTO, the order's code on it) with
+    ' their quantities and totals; the note is read back and deleted.
+    <Fact>
+    Public Sub OrdemServico_Nota_GeradaComOsItens()
+        Dim Textos = Programa.Executar(Sub(Logon) OrdemDeEmpresa(Sub(Janela)
+                                                                     Programa.Sim.Add("Confirma Gerar Nota Fiscal da Ordem de Serviço Nr: " & Codigo(Janela) & "?")
+                                                                     Clicar(Janela, "btn_Nota")
+                                                                     Programa.Sim.Clear()
+                                                                     Dim Nota = "(SELECT MAX(CD_LANCAMENTO) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_ORDEM_SERVICO = " & Codigo(Janela) & ")"
+                                                                     VendaTests.AnotarLinhas("Nota: ", "SELECT CD_CLIENTE, VL_PRODUTOS, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Nota)
+                                                                     VendaTests.AnotarLinhas("Item da nota: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Nota & " ORDER BY CD_ITEM")
+                                                                     For Each Tabela In {"TBL_NOTAS_FATURAMENTO_ITENS_NUMEROS_SERIE", "TBL_NOTAS_FATURAMENTO_ITENS", "TBL_NOTAS_FATURAMENTO"}
+                                                                         VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_ORDEM_SERVICO = " & Codigo(Janela) & ")")
+                                                                     Next
+                                                                 End Sub))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Nota: CD_CLIENTE 91,00, VL_PRODUTOS 22,50, VL_TOTAL 22,50", "Item da nota: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
+                      "Item da nota: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Nota: ") OrElse t.StartsWith("Item da nota: ")))
+    End Sub
+
 End Class
