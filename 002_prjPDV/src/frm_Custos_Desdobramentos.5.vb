@@ -206,6 +206,10 @@ Partial Public Class frm_Custos_Desdobramentos
                             Me.Tag = 5
                         Case "frm_Financeiro_Conta_Corrente_Transferencias"
                             Me.Tag = 6
+                        Case "frm_Ordem_Servico"
+                            ' The service order on its window (Tag 19).
+                            Me.Tag = 19
+                            Codigo_Pesquisado = CLng(frm_Ordem_Servico.lbl_Cod.Text)
                         Case "frm_Financeiro_Baixa_Titulos_Baixa"
                             Dim VarDestino As String = ""
                             ' Only the "CP" and "CR" prefixes of the origin label set Tag. Any

@@ -75,6 +75,12 @@ Partial Public Class frm_Custos_Desdobramentos
                                 St_Sql = "SELECT CD_TRANSFERENCIA AS CD_LANCAMENTO, CD_ENTIDADE, DS_ENTIDADE, DT_TRANSFERENCIA AS DT_EMISSAO, DS_LOGIN, VL_TRANSFERENCIA AS VL_TOTAL FROM DBO.SEL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS   " & _
                                          "   WHERE CD_TRANSFERENCIA = " & Val(Codigo_Pesquisado)
 
+                            'Ordem de Serviço
+                            '------------------
+                            Case "19"
+                                St_Sql = "SELECT CD_ORDEM AS CD_LANCAMENTO, CD_CLIENTE AS CD_ENTIDADE, DS_CLIENTE AS DS_ENTIDADE, DT_EMISSAO, DS_LOGIN, VL_TOTAL FROM DBO.SEL_ORDEM_SERVICO " & _
+                                         "   WHERE CD_ORDEM = " & Val(Codigo_Pesquisado)
+
                         End Select
 
                         ' No query is built for Tag 99 under this regime, so opening is skipped

@@ -151,7 +151,7 @@ Public Class OrdemServicoTests
                                                         End Sub))
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
-        Assert.Contains("Custos: " & Codigo & " 90 22,50", Textos)
+        Assert.Contains("Custos: " & Codigo & " 90 22,5000", Textos)
         Assert.Contains("Habilitada: True", Textos)
     End Sub
 
