@@ -290,9 +290,9 @@ FROM TBL_ORDEM_SERVICO_EQUIPAMENTOS b;
 -- with the seller of the order's item and its packing; the serial numbers of an order's items and
 -- of a note's, which the note takes from the order.
 ALTER TABLE TBL_EMPRESAS_FILIAIS ALTER NR_FORMA_FATURAMENTO_ORDEM_SERVICO SET DEFAULT 0;
+UPDATE TBL_EMPRESAS_FILIAIS SET NR_FORMA_FATURAMENTO_ORDEM_SERVICO = 0 WHERE NR_FORMA_FATURAMENTO_ORDEM_SERVICO IS NULL;
 -- The seed's service orders are invoiced on the notes' series (db/documentos.sql).
 UPDATE TBL_CONFIGURACOES_ORDEM_SERVICO SET CD_SERIE_PADRAO_NF = 1 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1;
-UPDATE TBL_EMPRESAS_FILIAIS SET NR_FORMA_FATURAMENTO_ORDEM_SERVICO = 0 WHERE NR_FORMA_FATURAMENTO_ORDEM_SERVICO IS NULL;
 -- The note made from the order is an exit (NF-e type 1) with no discount unless the order has one,
 -- and leaves its destination to the note window ("0 - Não Configurado"), which shows it once made.
 ALTER TABLE TBL_NOTAS_FATURAMENTO ALTER NR_DESTINO_OPERACAO SET DEFAULT 0, ALTER NR_TIPO_NFE SET DEFAULT 1, ALTER VL_DESCONTO SET DEFAULT 0;

@@ -22,6 +22,11 @@ Public Class OrdemServicoTests
         Return ClientesTests.Texto(Janela, "lbl_Cod")
     End Function
 
+    ' No error shown by the program; else all it noted, to tell where.
+    Private Shared Sub SemErros(Textos As List(Of String))
+        Assert.False(Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+    End Sub
+
     ' A toolbar item of the window clicked.
     Private Shared Sub Clicar(Janela As Form, Nome As String)
         CType(Janela.GetType().GetField("_" & Nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Janela), ToolStripItem).PerformClick()
@@ -37,7 +42,7 @@ Public Class OrdemServicoTests
                                                             ClientesTests.Tecla(Janela, "Cd_Salvar")
                                                             VendaTests.AnotarLinhas("Regravada: ", "SELECT DS_OBS, DS_CLIENTE, VL_TOTAL FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo(Janela))
                                                         End Sub))
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        SemErros(Textos)
         Assert.Contains("Regravada: DS_OBS REGRAVADA, DS_CLIENTE CLIENTE DOCUMENTOS, VL_TOTAL 22,50", Textos)
     End Sub
 
@@ -86,7 +91,7 @@ Public Class OrdemServicoTests
                                                             VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ITEM, CD_EQUIPAMENTO, NR_QUILOMETRAGEM, VL_PESO FROM DBO.TBL_ORDEM_SERVICO_EQUIPAMENTOS WHERE CD_ORDEM = " & Codigo(Janela))
                                                             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_EQUIPAMENTOS WHERE CD_ORDEM = " & Codigo(Janela))
                                                         End Sub))
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        SemErros(Textos)
         Assert.Contains("Gravado: CD_ITEM 1,00, CD_EQUIPAMENTO 1,00, NR_QUILOMETRAGEM 1500,00, VL_PESO 80,00", Textos)
         Assert.Contains("Equipamento: 1 1 PRODUTO PADRAO SERIE-9", Textos)
     End Sub
@@ -106,7 +111,7 @@ Public Class OrdemServicoTests
                                                                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO IN (SELECT CD_ORCAMENTO FROM DBO.TBL_ORCAMENTOS WHERE CD_ENTIDADE = 90)")
                                                             Next
                                                         End Sub))
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        SemErros(Textos)
         Assert.Equal({"Orçamento: CD_ENTIDADE 90,00, NR_ITENS 2,00, VL_TOTAL 22,50", "Item do orçamento: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
                       "Item do orçamento: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Orçamento: ") OrElse t.StartsWith("Item do orçamento: ")))
     End Sub
@@ -136,7 +141,7 @@ Public Class OrdemServicoTests
                                                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_MOEDAS WHERE CD_MOEDA = 90")
                                            End Try
                                        End Sub)
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        SemErros(Textos)
         Assert.Equal({"Atualizado: VL_UNITARIO 26,00, VL_TOTAL 26,00", "Atualizado: VL_UNITARIO 26,00, VL_TOTAL 65,00", "Cotação: VL_COTACAO 5,20"},
                      Textos.Where(Function(t) t.StartsWith("Atualizado: ") OrElse t.StartsWith("Cotação: ")))
     End Sub
@@ -149,7 +154,7 @@ Public Class OrdemServicoTests
                                                             Clicar(Janela, "btn_Custos")
                                                             Programa.Anotar("Habilitada: " & Janela.Enabled)
                                                         End Sub))
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        SemErros(Textos)
         Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
         Assert.Contains("Custos: " & Codigo & " 90 22,5000", Textos)
         Assert.Contains("Habilitada: True", Textos)
@@ -165,6 +170,9 @@ Public Class OrdemServicoTests
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1, CD_STATUS_SITUACAO = 1")
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES (CD_EMPRESA, CD_ITEM, CD_STATUS) VALUES (1, 1, 1)")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
+        ' The branch's stock of the two products, which the window shows as each is typed.
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 2, 100)")
         DocumentosTests.Cliente()
         Dim Numero = ""
         Try
@@ -218,6 +226,7 @@ Public Class OrdemServicoTests
             VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0, CD_STATUS_SITUACAO = NULL")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
             For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Numero))
             Next
@@ -227,7 +236,7 @@ Public Class OrdemServicoTests
     <Fact>
     Public Sub OrcamentoBalcao_DescontosDoItemEDoCabecalho_NoTotal()
         Dim Textos = Programa.Executar(AddressOf OrcarComDescontos)
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        SemErros(Textos)
         Assert.Equal({"Na janela: 137,50", "Reaberto: 137,50", "Item: 1 14,50 10+5", "Lista: VL_TOTAL 137,50", "Orçamento: 137,50"},
                      Textos.Where(Function(t) {"Na janela: ", "Reaberto: ", "Item: ", "Lista: ", "Orçamento: "}.Any(Function(r) t.StartsWith(r))))
     End Sub
@@ -263,7 +272,7 @@ Public Class OrdemServicoTests
                                                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
                                            End Try
                                        End Sub)
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        SemErros(Textos)
         Assert.Equal({"Serviços: 80,00 ISS 4,00", "Orçamento: 102,50", "Totais: VL_MATERIAIS 22,50, VL_SERVICOS 80,00, VL_TOTAL 102,50"},
                      Textos.Where(Function(t) t.StartsWith("Serviços: ") OrElse t.StartsWith("Orçamento: ") OrElse t.StartsWith("Totais: ")))
     End Sub
@@ -293,7 +302,7 @@ Public Class OrdemServicoTests
                                                                          VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_ORDEM_SERVICO = " & Codigo(Janela) & ")")
                                                                      Next
                                                                  End Sub))
-        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        SemErros(Textos)
         Assert.Equal({"Nota: CD_CLIENTE 91,00, VL_PRODUTOS 22,50, VL_TOTAL 22,50", "Item da nota: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
                       "Item da nota: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Nota: ") OrElse t.StartsWith("Item da nota: ")))
     End Sub
