@@ -247,7 +247,7 @@ Public Class DocumentosTests
 
     ' Items typed in a document's items window, each with the user's keys New and Save: product,
     ' quantity and unit price, and the boxes Outros (name, text) the window asks of each item.
-    Friend Shared Sub Itens(Nome As String, Outros As String()(), ParamArray Linhas As String()())
+    Private Shared Sub Itens(Nome As String, Outros As String()(), ParamArray Linhas As String()())
         ClientesTests.NaJanela(Nome, Sub(Janela)
                                          For Each Linha In Linhas
                                              ClientesTests.Tecla(Janela, "Cd_Novo")
