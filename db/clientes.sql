@@ -222,10 +222,11 @@ CREATE TABLE TBL_ENTIDADES_HISTORICO_CONSULTA_SERASA_ALERTAS (
 -- Seed rows: a department for the contacts.
 INSERT INTO TBL_DEPARTAMENTOS (CD_DEPARTAMENTO, DS_DEPARTAMENTO) VALUES (1, 'COMPRAS');
 -- A payment form sold in instalments at the till (its instalments window opens at the sale's
--- closing): 30 and 60 days; its titles print a booklet (carnê).
+-- closing and closes only once they sum to the part paid in it): 30 and 60 days; its titles go
+-- to the wallet (1) and print a booklet (carnê).
 INSERT INTO TBL_FINANCEIRO_FORMAS_PAGAMENTO (CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO_ECF, DS_ABREVIACAO,
-                                             CD_TIPO_PAGAMENTO, X_PDV, X_ATIVO, X_ABRIR_DETALHAMENTO_PARCELAS_FECHAMENTO_VENDA_PDV, X_ENTRADA_PERCENTUAL, X_VERIFICA_PARCELAS, X_TEF, X_CARNE)
-VALUES (3, 'CREDIARIO', 'Crediario', 'CRE', 1, 1, 1, 1, 0, 0, 0, true);
+                                             CD_TIPO_PAGAMENTO, X_PDV, X_ATIVO, X_ABRIR_DETALHAMENTO_PARCELAS_FECHAMENTO_VENDA_PDV, X_ENTRADA_PERCENTUAL, X_VERIFICA_PARCELAS, X_TEF, X_CARNE, CD_CARTEIRA_PDV)
+VALUES (3, 'CREDIARIO', 'Crediario', 'CRE', 1, 1, 1, 1, 0, 1, 0, true, 1);
 INSERT INTO TBL_FINANCEIRO_FORMAS_PAGAMENTO_DIAS (CD_FORMA_PAGAMENTO, CD_ITEM, NR_DIAS) VALUES (3, 1, 30), (3, 2, 60);
 
 -- The document library (frm_Biblioteca_Documentos_Pastas, frm_Importar_Arquivos): folders, and the

@@ -87,14 +87,15 @@ INSERT INTO TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR
 UPDATE TBL_FINANCEIRO_TITULOS_ARECEBER SET CD_CLIENTE = 6, CD_USUARIO = 1 WHERE CD_LANCAMENTO IN (1, 2, 3);
 -- The currency a receipt is made in, and the branch's financial defaults the settling window
 -- fills in (currency, account, history, accounting account); a return note (frm_Outras_Notas)
--- credits no advance (method 0).
+-- credits no advance (method 0); a credit analysis does not expire (0 days, which the credit check
+-- reads as a number).
 INSERT INTO TBL_FINANCEIRO_MOEDAS (CD_MOEDA, DS_MOEDA, X_CHEQUE, X_MOVIMENTA_LIMITE_CREDITO) VALUES (1, 'DINHEIRO', 0, 1);
 SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_moedas', 'cd_moeda'), 10);
 -- The customers' ledger account a receipt credits, and the cash account's, which it debits.
 INSERT INTO TBL_CONTABIL_PLANO_CONTAS (CD_CONTA, CD_EMPRESA, DS_CLASSIFICACAO, DS_CONTA, X_ATIVO) VALUES (3, 1, '1.1.03', 'CLIENTES', 1);
 UPDATE TBL_FINANCEIRO_CONTA_CORRENTE SET CD_CONTA_CONTABIL = 1, X_CONTA_ADIANTAMENTO_CLIENTE = 0 WHERE CD_CONTA_CORRENTE = 1;
 UPDATE TBL_FINANCEIRO_CONFIGURACOES SET CD_MOEDA_PADRAO = 1, CD_CONTA_CORRENTE_PADRAO = 1, CD_HISTORICO_PADRAO = 1,
-  CD_CONTA_CONTABIL_PADRAO = 3, NR_METODO_ADIANTAMENTO_DEVOLUCAO_NF = 0 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1;
+  CD_CONTA_CONTABIL_PADRAO = 3, NR_METODO_ADIANTAMENTO_DEVOLUCAO_NF = 0, NR_DIAS_VALIDADE_ANALISE_CREDITO = 0 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1;
 -- The company splits no settlement over management accounts.
 UPDATE TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 0 WHERE CD_EMPRESA = 1;
 -- ADMIN's limit for a receipt (0: none), which the settling checks as a number.

@@ -200,6 +200,22 @@ Public Class IntegracaoLogin
     End Sub
 
     ''' <summary>
+    ''' The history log's connection (CnBanco_Log, X_Database_Log), which the quotes' status changes
+    ''' and the notes' hand-overs write TBL_LOG through. Its table stands in the program's database
+    ''' here (db/schema.sql), where the program's other log rows are written through CnBanco.
+    ''' </summary>
+    Private Sub CriarConexaoBancoLog()
+        If CnBanco_Log.State = 1 Then
+            CnBanco_Log.Close()
+        End If
+
+        CnBanco_Log.CursorLocation = ADODB.CursorLocationEnum.adUseClient
+        CnBanco_Log.ConnectionString = RetornarStringConexaoBancoLegado(False)
+        CnBanco_Log.Open()
+        Variaveis.X_Database_Log = True
+    End Sub
+
+    ''' <summary>
     ''' With bancoLog True the catalog becomes the history database, for example "Loja" becomes
     ''' "Loja_Historico_Dados".
     ''' </summary>
@@ -290,6 +306,7 @@ Public Class IntegracaoLogin
         InstanciarRepositorio()
         CarregaVariaveisGlobaisConfiguracaoUsuario(dadosLogin.Usuario)
         CriarConexaoBancoLegado()
+        CriarConexaoBancoLog()
         CarregaVariavaisGlobaisConfiguracoesBanco()
         CarregarInformacoesImpressora(dadosLogin.ConfiguracaoImpressora)
         CarregarStringConexoesLegadas()

@@ -185,6 +185,8 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                 .Fields("DT_CADASTRO").Value = Data_Servidor
                 .Fields("VL_TITULO").Value = Vl_Titulo
                 .Fields("DS_REFERENTE").Value = "TÍTULOS AGRUPADOS: " & String.Join(", ", Titulos)
+                ' Its species is its payment form's abbreviation, as a till sale's title takes it.
+                .Fields("DS_ESPECIE").Value = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "DS_ABREVIACAO", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " & Val(Configuracao.Rows(0)("CD_FORMA_PAGAMENTO_BOLETO_AGRUPADO")), "", "", False)
                 .Fields("X_BOLETO_AGRUPADO").Value = 0
                 .Fields("X_MOVIMENTA_LIMITE_CREDITO").Value = 1
                 .Update()
@@ -197,6 +199,12 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             txt_FrPagto.Text = Configuracao.Rows(0)("CD_FORMA_PAGAMENTO_BOLETO_AGRUPADO").ToString()
             Gerar_Parcelas_CR(Cd_Lancamento, Vl_Titulo)
             txt_FrPagto.Text = Filtro_FrPagto
+            ' The title is numbered by its own code and counts the installments its plan made, which the
+            ' lists and the pending check read.
+            Dim Cmd_Titulo As New Command With {.ActiveConnection = CnBanco, .CommandText = "UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET NR_DOCUMENTO = CD_LANCAMENTO, NR_PARCELAS = (SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = ?) WHERE CD_LANCAMENTO = ?"}
+            Cmd_Titulo.Parameters.Append(Cmd_Titulo.CreateParameter("", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, , Cd_Lancamento))
+            Cmd_Titulo.Parameters.Append(Cmd_Titulo.CreateParameter("", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, , Cd_Lancamento))
+            Cmd_Titulo.Execute()
 
             For Each Parcela As Integer In Parcelas
                 Dim Cmd As New Command With {.ActiveConnection = CnBanco, .CommandText = "UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS SET CD_LANCAMENTO_AGRUPADO = ? WHERE CD_ID = ?"}

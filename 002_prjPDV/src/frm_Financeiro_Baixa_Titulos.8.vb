@@ -221,6 +221,18 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A title's tick (X_BAIXAR, 0 or 1) drawn as its check box: Mono's check box cell draws only a
+    ''' Boolean value, and drew every title unticked.
+    ''' </summary>
+    Private Sub dgv_Contas_AReceber_CellPainting(sender As Object, e As DataGridViewCellPaintingEventArgs) Handles dgv_Contas_AReceber.CellPainting
+        If e.RowIndex < 0 OrElse e.ColumnIndex < 0 OrElse dgv_Contas_AReceber.Columns(e.ColumnIndex).Name <> "X_BAIXAR" OrElse Not IsNumeric(e.Value) Then Exit Sub
+        e.Paint(e.CellBounds, DataGridViewPaintParts.All And Not DataGridViewPaintParts.ContentForeground)
+        ControlPaint.DrawCheckBox(e.Graphics, e.CellBounds.X + (e.CellBounds.Width - 13) \ 2, e.CellBounds.Y + (e.CellBounds.Height - 13) \ 2, 13, 13,
+                                  If(CDbl(e.Value) <> 0, ButtonState.Checked, ButtonState.Normal))
+        e.Handled = True
+    End Sub
+
     Private Sub dgv_Contas_AReceber_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles dgv_Contas_AReceber.CellFormatting
         Try
             If dgv_Contas_AReceber.Columns(e.ColumnIndex).Name = "VL_SALDO" Then

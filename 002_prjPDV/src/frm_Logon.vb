@@ -1292,6 +1292,9 @@ Public Class frm_Logon
                                                        "CD_SPID = " & Cd_Spid & " AND " &
                                                        "DS_APLICATIVO = '" & My.Application.Info.Title & "' AND DT_LOGOUT IS NULL",
                                                        "CONVERT(CHAR(24), DT_LOGIN, 113)", "", False)
+                        ' None is left open when an earlier one of the same second closed it too (two logins
+                        ' refused within a second): there is nothing to close.
+                        If Dt_Login = "" Then Exit Sub
                         CnBanco.Execute("UPDATE dbo.TBL_USUARIOS_LOGIN SET DT_LOGOUT = CONVERT(CHAR(24), GETDATE(), 13) WHERE CD_USUARIO = " & Cd_User & " AND CD_SPID = " & Cd_Spid & " AND DT_LOGIN = '" & Dt_Login & "' AND DS_APLICATIVO = '" & Ds_Aplicativo & "'")
                     Else
                         CnBanco.Execute("UPDATE dbo.TBL_USUARIOS_LOGIN SET DT_LOGOUT = '" & Format(Busca_DataHora_Servidor(5), "yyyy-MM-dd HH:mm:ss") & "' WHERE CD_USUARIO = " & Cd_User & " AND CD_SPID = " & Cd_Spid & " AND DT_LOGIN = '" & Format(CDate(Dt_Login), "yyyy-MM-dd HH:mm:ss") & "' AND DS_APLICATIVO = '" & Ds_Aplicativo & "'")

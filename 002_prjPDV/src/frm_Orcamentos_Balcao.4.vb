@@ -213,14 +213,13 @@ SemCredito:
             Application.DoEvents()
 
             ' Users with no rows in TBL_USUARIOS_STATUS_SITUACOES are not restricted by situation.
-            ' Only users with at least one row must have a row for the current situation.
-            If Funcoes.Busca_Count("TBL_USUARIOS_STATUS_SITUACOES", "CD_CODUSUARIO = " & Codigo_Usuario) > 0 Then
+            ' Only users with at least one row must have a row for the current situation; a quote
+            ' without a situation (the quotes' settings name none) is restricted by none, as below.
+            If IsNumeric(txt_Status_Situacao.Text) AndAlso Funcoes.Busca_Count("TBL_USUARIOS_STATUS_SITUACOES", "CD_CODUSUARIO = " & Codigo_Usuario) > 0 Then
 
                 frm_Principal.st_Status.Text = "Aguarde... Verificando Permissões Situação."
                 Application.DoEvents()
 
-                ' A non-numeric situation becomes NULL here, so a restricted user can never match
-                ' and is refused.
                 If Funcoes.Busca_Count("TBL_USUARIOS_STATUS_SITUACOES", "CD_STATUS = " & Codigo_Sql(txt_Status_Situacao.Text) & " AND CD_CODUSUARIO = " & Codigo_Usuario) <= 0 Then
                     MsgBox("Usuário sem Permissão Alterar Orçamento de Acordo com a Situação Atual.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Exit Sub

@@ -191,9 +191,21 @@ Partial Public Class frm_Principal
                 .Ds_Forma_Pagamento_ECF = If(Ds_Forma.Length > 1, Ds_Forma(1).Trim, cmb_FormaPagamento.Text),
                 .Vl_Pagamento = Vl_Pagamento}
 
-            ' A form that details its instalments at the sale's close (its first payment) opens their
-            ' window, as the panel's button does, while the sale has none.
-            If Not X_Pagar_Total AndAlso Nr_Pagamento_Utilizados = 0 AndAlso Get_Forma_Pagamento_Parcelas(cmb_FormaPagamento.Text) AndAlso Not Get_Parcela_Forma_Pagto_PDV(st_PDV.Text) Then btn_Forma_Pagamento_Parcelas_Click(btn_Forma_Pagamento_Parcelas, EventArgs.Empty)
+            ' A form that details its instalments at the sale's close opens their window, as the panel's
+            ' button does, while the sale has none: the window details the part paid in this form (the
+            ' sale's total it reads from lbl_VlTotal_Venda, meanwhile). Closed without instalments, the
+            ' payment is not taken.
+            If Not X_Pagar_Total AndAlso Get_Forma_Pagamento_Parcelas(cmb_FormaPagamento.Text) AndAlso Not Get_Parcela_Forma_Pagto_PDV(st_PDV.Text) Then
+                Dim Ds_Total_Venda As String = lbl_VlTotal_Venda.Text
+                lbl_VlTotal_Venda.Text = Format(Math.Min(Vl_Pagamento, Vl_Total_Venda - Vl_Pago), "#,##0.00")
+                btn_Forma_Pagamento_Parcelas_Click(btn_Forma_Pagamento_Parcelas, EventArgs.Empty)
+                lbl_VlTotal_Venda.Text = Ds_Total_Venda
+                If Not Get_Parcela_Forma_Pagto_PDV(st_PDV.Text) Then
+                    txt_VlPagar.Enabled = True
+                    st_Status.Text = "Pronto."
+                    Exit Sub
+                End If
+            End If
 
             ' A card payment (a method with X_TEF) counts only once the TEF approved it: a refused
             ' transaction leaves the amount payable.

@@ -25,7 +25,9 @@ Module Programa
             .Senha_DB_Principal = New CriptografiaServico().Decifra(banco(3).InnerText)
             .CnBanco_Principal.Open("Provider=SQLOLEDB.1;Password=" & .Senha_DB_Principal & ";User ID=" & .User_DB_Principal &
                                     ";Initial Catalog=" & .Ds_Database_Name_Principal & ";Data Source=" & .Ds_Server_Name_Principal)
+            ' The history log (TBL_LOG) stands in the same database: its connection is handed as found.
             .CnBanco_Log_Principal = .CnBanco_Principal
+            .X_Database_Log_Principal = True
 
             Dim usuario As New ADODB.Command
             usuario.ActiveConnection = .CnBanco_Principal

@@ -1,0 +1,326 @@
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' Credit at the till and in the receivables, the customers' credit check, the counter quote's
+''' situation, the history log and the login's record, as the seed's ADMIN works them behind the
+''' licence check (Programa). What a test writes is deleted after it.
+''' </summary>
+Public Class CreditoTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    ' A sale of 20,00 (the seed's product, twice) paid with 5,00 in cash and the rest in CREDIARIO:
+    ' its instalments window, closed at first without instalments, takes no payment; opened again,
+    ' its Gerar Parcelas makes them and the sale closes.
+    Private Shared Sub VenderEmDinheiroECrediario(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        VendaCompletaTests.Ler(Principal, "7891234567895", "2")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "5,00")
+            ClientesTests.NaJanela("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f) Programa.Anotar("Parcelar: " & ClientesTests.Texto(f, "ed_VlLancamento")))
+            VendaCompletaTests.Pagar(Principal, "3 - ", "15,00")
+            VendaTests.AnotarLinhas("Sem parcelas: ", "SELECT CD_STATUS FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom))
+            ClientesTests.NaJanela("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f) ClientesTests.Menu(f, "btn_GerarParcelas"))
+            VendaCompletaTests.Pagar(Principal, "3 - ", "15,00")
+            VendaTests.AnotarLinhas("Título: ", "SELECT p.CD_STATUS, t.CD_FORMA_PAGAMENTO, t.CD_CARTEIRA, t.DS_ESPECIE, t.VL_TITULO, t.NR_PARCELAS, " &
+                                    "(SELECT SUM(x.VL_PARCELA) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS x WHERE x.CD_LANCAMENTO = t.CD_LANCAMENTO) AS VL_PARCELAS " &
+                                    "FROM DBO.TBL_PDV p JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER t ON t.CD_PDV = p.CD_PDV WHERE p.CD_PDV = " & Val(Cupom))
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Val(Cupom) & ")")
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER", "TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            Next
+        End Try
+    End Sub
+
+    ' The window details the 15,00 paid on credit; the receivable is of those 15,00 alone, in the
+    ' credit form's wallet and species, its two instalments summing to it.
+    <Fact>
+    Public Sub Crediario_ComDinheiroGeraOTituloDaParteACredito()
+        Dim Textos = Programa.Executar(AddressOf VenderEmDinheiroECrediario)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
+        Assert.Equal({"Parcelar: 15,00"}, Textos.Where(Function(t) t.StartsWith("Parcelar: ")))
+        Assert.Equal({"Sem parcelas: CD_STATUS 1,00"}, Textos.Where(Function(t) t.StartsWith("Sem parcelas: ")))
+        Assert.Equal({"Título: CD_STATUS 2,00, CD_FORMA_PAGAMENTO 3,00, CD_CARTEIRA 1,00, DS_ESPECIE CRE, VL_TITULO 15,00, NR_PARCELAS 2,00, VL_PARCELAS 15,00"}, Textos.Where(Function(t) t.StartsWith("Título: ")))
+    End Sub
+
+    ' The receivables window listing the seed's open titles (its search key).
+    Private Shared Function Titulos() As Form
+        Programa.Principal().Show()
+        Dim Janela = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
+        ClientesTests.Abrir(Janela)
+        Application.DoEvents()
+        ClientesTests.Tecla(Janela, "Cd_Pesquisar")
+        Return Janela
+    End Function
+
+    Private Shared Function Linha(Grade As DataGridView, Lancamento As Long) As DataGridViewRow
+        Return Grade.Rows.Cast(Of DataGridViewRow).First(Function(l) CLng(l.Cells("CD_LANCAMENTO").Value) = Lancamento)
+    End Function
+
+    ' The seed's first title ticked (as the window's own Marcar ticks it): the list drawn, the dark
+    ' points of each title's tick box counted.
+    Private Shared Sub DesenharMarcados(Logon As Form)
+        Dim Grade = CType(Titulos().Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+        Linha(Grade, 1).Cells("X_BAIXAR").Value = 1
+        Using Imagem As New Drawing.Bitmap(Grade.Width, Grade.Height)
+            Grade.DrawToBitmap(Imagem, New Drawing.Rectangle(0, 0, Grade.Width, Grade.Height))
+            For Each Lancamento In {1, 2}
+                Dim Caixa = Grade.GetCellDisplayRectangle(Grade.Columns("X_BAIXAR").Index, Linha(Grade, Lancamento).Index, False)
+                Dim Escuros = 0
+                For x = Caixa.Left + 1 To Caixa.Right - 2
+                    For y = Caixa.Top + 1 To Caixa.Bottom - 2
+                        If Imagem.GetPixel(x, y).GetBrightness() < 0.3 Then Escuros += 1
+                    Next
+                Next
+                Programa.Anotar("Caixa " & Lancamento & ": " & Escuros)
+            Next
+        End Using
+    End Sub
+
+    ' The ticked title's box is drawn with its tick: more dark points than the unticked one's.
+    <Fact>
+    Public Sub Recebimentos_TituloMarcadoDesenhadoMarcado()
+        Dim Textos = Programa.Executar(AddressOf DesenharMarcados)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Dim Escuros = Function(Lancamento As Integer) CInt(Textos.Single(Function(t) t.StartsWith("Caixa " & Lancamento & ": ")).Split(" "c).Last())
+        Assert.True(Escuros(1) > Escuros(2) + 10, String.Join(vbLf, Textos))
+    End Sub
+
+    ' The seed's titles 2 and 3 of the credit customer (6) grouped into one, which falls due (its
+    ' instalment's date moved to yesterday); a quote for the customer given the grouped boleto (4, a
+    ' credit form) lists the customer's pending titles.
+    Private Shared Sub AgruparVencido(Logon As Form)
+        Dim Janela = Titulos()
+        Dim Grade = CType(Janela.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+        For Each Lancamento In {2, 3}
+            Linha(Grade, Lancamento).Cells("X_BAIXAR").Value = 1
+        Next
+        Dim Antes = VendaTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER").Fields(0).Value
+        Dim Agrupado As Object = Nothing
+        Try
+            CType(Janela.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_GeraCR_Agrupado").PerformClick()
+            Agrupado = VendaTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO > " & Antes).Fields(0).Value
+            Programa.Anotar("Agrupado: " & Agrupado)
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS SET DT_VENCIMENTO = CURRENT_DATE - 1 WHERE CD_LANCAMENTO = " & Val(Agrupado))
+            Dim Orcamentos = ClientesTests.Janela("frm_Orcamentos")
+            ClientesTests.Abrir(Orcamentos)
+            Application.DoEvents()
+            ClientesTests.Tecla(Orcamentos, "Cd_Novo")
+            ' The window opens each time the quote is validated again: its rows are noted the first time.
+            Dim Vistas = 0
+            Dim Relogio As New Timer With {.Interval = 300}
+            AddHandler Relogio.Tick, Sub()
+                                         Dim f = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(j) j.Name = "frm_Pendencias_Financeiras" AndAlso j.Visible)
+                                         If f Is Nothing Then Return
+                                         Vistas += 1
+                                         If Vistas < 3 Then Return
+                                         If Vistas = 3 Then
+                                             For Each Pendencia As DataGridViewRow In CType(f.Controls.Find("dgv_Pendencias", True).Single(), DataGridView).Rows
+                                                 Programa.Anotar(String.Format("Pendência: {0}/{1} {2:0.00}", Pendencia.Cells(0).Value, Pendencia.Cells(1).Value, Pendencia.Cells(3).Value))
+                                             Next
+                                         End If
+                                         f.Close()
+                                     End Sub
+            Relogio.Start()
+            ClientesTests.Digitar(Orcamentos, "txt_Cliente", "6")
+            ClientesTests.Digitar(Orcamentos, "txt_FrPagto", "4")
+            Relogio.Dispose()
+        Finally
+            If Agrupado IsNot Nothing AndAlso Not IsDBNull(Agrupado) Then
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = " & Val(Agrupado))
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = " & Val(Agrupado))
+            End If
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS SET CD_LANCAMENTO_AGRUPADO = NULL WHERE CD_LANCAMENTO IN (2, 3)")
+        End Try
+    End Sub
+
+    ' The grouped title, numbered by its code, is listed overdue beside the title left out (1).
+    <Fact>
+    Public Sub Pendencias_ListaOTituloAgrupadoVencido()
+        Dim Textos = Programa.Executar(AddressOf AgruparVencido)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Dim Agrupado = CLng(Textos.Single(Function(t) t.StartsWith("Agrupado: ")).Substring(10))
+        Assert.Equal({"Pendência: 000000101/1 100,00", String.Format("Pendência: {0:000000000}/1 80,00", Agrupado)}.OrderBy(Function(t) t, StringComparer.Ordinal), Textos.Where(Function(t) t.StartsWith("Pendência: ")).OrderBy(Function(t) t, StringComparer.Ordinal))
+    End Sub
+
+    ' A box entered, typed into and left, as the user does.
+    Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
+        GetType(Control).GetMethod("OnGotFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Janela.Controls.Find(Nome, True).Single(), {EventArgs.Empty})
+        ClientesTests.Digitar(Janela, Nome, Texto)
+    End Sub
+
+    ' A window closed as its user closes it, its boxes left out of Mono's validation on closing.
+    Private Shared Sub Fechar(Janela As Form)
+        Dim Pilha As New Stack(Of Control)(Janela.Controls.Cast(Of Control))
+        Do While Pilha.Count > 0
+            Dim Controle = Pilha.Pop()
+            Controle.CausesValidation = False
+            For Each Filho As Control In Controle.Controls : Pilha.Push(Filho) : Next
+        Loop
+        ClientesTests.Fechar(Janela)
+    End Sub
+
+    ' A customer of the test's own (46).
+    Private Shared Sub Cliente()
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 46")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) " &
+                                   "VALUES (46, 'CLIENTE CREDITO', 'CLIENTE', '123.456.789-09', 'ISENTO', 'RUA UM', 5, 'CENTRO', '01001000', 3550308, 1, 1, 0, 0, 0, 0)")
+    End Sub
+
+    ' A pre-sale (on a machine with no fiscal printer) for a customer with a credit limit of 100,00,
+    ' in the grouped boleto (4, a credit form): saved, then its items typed in its items window,
+    ' 1 x 10,00 and then 10 x 10,00, which passes the limit.
+    Private Shared Sub PreVenderComLimite(Logon As Form)
+        Cliente()
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO (CD_ENTIDADE, CD_USUARIO, VL_LIMITE) VALUES (46, 1, 100)")
+        Dim Serie = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Nr_Fabricacao")
+        Dim Do_Caixa = Serie.GetValue(Nothing)
+        Serie.SetValue(Nothing, "")
+        Dim Codigo = ""
+        Try
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            ClientesTests.NaJanela("frm_Pre_Venda", Sub(Janela)
+                                                        ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                        For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"})}
+                                                            Digitar(Janela, Campo(0), Campo(1))
+                                                        Next
+                                                        ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                        Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                                        Programa.Anotar("Gravada: " & Codigo)
+                                                        ClientesTests.NaJanela("frm_Pre_Venda_Itens", Sub(Itens)
+                                                                                                          For Each Item In {({"1", "1", "10"}), ({"1", "10", "10"})}
+                                                                                                              ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                                                              Digitar(Itens, "txt_Produto", Item(0))
+                                                                                                              Digitar(Itens, "txt_NrQuantidade", Item(1))
+                                                                                                              Digitar(Itens, "txt_VlUnitario", Item(2))
+                                                                                                              Programa.Anotar("Item: " & Item(1))
+                                                                                                              ClientesTests.Tecla(Itens, "Cd_Salvar")
+                                                                                                          Next
+                                                                                                          Fechar(Itens)
+                                                                                                      End Sub)
+                                                        ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                                                    End Sub)
+            ClientesTests.Menu(Principal, "mnu_Cadastros_Pre_Venda")
+            VendaTests.AnotarLinhas("Salvo: ", "SELECT NR_QUANTIDADE FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Val(Codigo) & " ORDER BY CD_ITEM")
+        Finally
+            Serie.SetValue(Nothing, Do_Caixa)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Val(Codigo))
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA WHERE CD_PRE_VENDA = " & Val(Codigo))
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO WHERE CD_ENTIDADE = 46")
+        End Try
+    End Sub
+
+    ' The pre-sale and its first item, within the limit, ask nothing; the second item, past it, is
+    ' told so with the limit and the balance, and is not saved once the authorisation is declined.
+    <Fact>
+    Public Sub LimiteDeCredito_AvisaSoAlemDoLimite()
+        Dim Textos = Programa.Executar(AddressOf PreVenderComLimite)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Dim Avisos = Textos.Where(Function(t) t.StartsWith("Item: ") OrElse t.StartsWith("Gravada: ") OrElse t.Contains("CRÉDITO") OrElse t.Contains("Crédito")).ToList()
+        Assert.True(Avisos.Count = 5, String.Join(vbLf, Textos))
+        Assert.StartsWith("Gravada: ", Avisos(0))
+        Assert.Equal({"Item: 1", "Item: 10", "Limite de Crédito Insuficiente!" & vbCrLf & vbCrLf & "Limite de Crédito: " & vbTab & "100,00" & vbCrLf & "Saldo Atual: " & vbTab & "100,00", "DESEJA AUTORIZAR CRÉDITO/VENDA?"}, Avisos.Skip(1))
+        Assert.Equal({"Salvo: NR_QUANTIDADE 1,00"}, Textos.Where(Function(t) t.StartsWith("Salvo: ")))
+    End Sub
+
+    ' A counter quote saved in its window with an item on the seed's quote settings (which name no
+    ' situation, so it has none), the counter quote window set as the quotes' window and the company's
+    ' flow of the seed's three situations: found again and edited (F2), given the flow's first
+    ' situation, and moved forward.
+    Private Shared Sub OrcarSemSituacao(Logon As Form)
+        Cliente()
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES (CD_EMPRESA, CD_ITEM, CD_STATUS) VALUES (1, 1, 1), (1, 2, 2), (1, 3, 3)")
+        ' ADMIN types the item's price; the branch's stock of the product, which the window shows.
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 1")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100)")
+        Dim Codigo = ""
+        Try
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
+                                                                ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                                For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})}
+                                                                    Digitar(Janela, Campo(0), Campo(1))
+                                                                Next
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                                                ' Its item (product 1, 1 x 10,00), saved by Enter on its last box.
+                                                                Programa.Sim.Add("Confirma Gravar o Item?")
+                                                                Digitar(Janela, "txt_Produto", "1")
+                                                                Digitar(Janela, "txt_NrQuantidade", "1")
+                                                                Digitar(Janela, "txt_VlUnitario", "10")
+                                                                VendaTests.Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), New KeyEventArgs(Keys.Enter))
+                                                                Programa.Sim.Clear()
+                                                                VendaTests.AnotarLinhas("Situação: ", "SELECT COALESCE(CD_STATUS_SITUACAO, 0) AS CD_STATUS_SITUACAO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+                                                                ClientesTests.Tecla(Janela, "Cd_Cancelar")
+                                                                Digitar(Janela, "txt_Codigo", Codigo)
+                                                                ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                                Programa.Anotar("Editando: " & CType(Janela.GetType().GetField("_btn_Salvar", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Janela), ToolStripItem).Enabled)
+                                                                ' The user gives it the flow's first situation and saves it.
+                                                                Digitar(Janela, "txt_Status_Situacao", "1")
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                VendaTests.AnotarLinhas("Situação: ", "SELECT CD_STATUS_SITUACAO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+                                                                Programa.Sim.Add("Confirma Atualizar Status do Orçamento Nr.: " & Codigo & "?" & vbCrLf & vbCrLf & "CLIENTE: CLIENTE CREDITO")
+                                                                ClientesTests.Menu(Janela, "btn_Atualiza_Status")
+                                                                Programa.Sim.Clear()
+                                                                VendaTests.AnotarLinhas("Situação: ", "SELECT CD_STATUS_SITUACAO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+                                                                VendaTests.AnotarLinhas("Log: ", "SELECT DS_TABELA, DS_CAMPO, DS_DADOS_ANTERIORES, DS_DADOS_ATUAIS FROM DBO.TBL_LOG WHERE DS_FORMULARIO = 'frm_Orcamentos' AND CD_CHAVE_TABELA = '" & Val(Codigo) & "'")
+                                                                Fechar(Janela)
+                                                            End Sub)
+            ClientesTests.Menu(Principal, "mnu_Cadastros_Orcamentos")
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS_LOG WHERE CD_ORCAMENTO = " & Val(Codigo))
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_LOG WHERE CD_CHAVE_TABELA = '" & Val(Codigo) & "'")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Codigo))
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+        End Try
+    End Sub
+
+    ' The quote, with no situation, is edited; moving it forward takes it to the flow's next
+    ' situation and writes its row in the history log, with no warning.
+    <Fact>
+    Public Sub OrcamentoBalcao_SemSituacaoEditadoESituacaoNoLog()
+        Dim Textos = Programa.Executar(AddressOf OrcarSemSituacao)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Usuário sem Permissão") OrElse t.StartsWith("Banco de Dados de Log")), String.Join(vbLf, Textos))
+        Assert.Contains("Editando: True", Textos)
+        Assert.Equal({"Situação: CD_STATUS_SITUACAO 0,00", "Situação: CD_STATUS_SITUACAO 1,00", "Situação: CD_STATUS_SITUACAO 2,00"}, Textos.Where(Function(t) t.StartsWith("Situação: ")))
+        Assert.Equal({"Log: DS_TABELA TBL_ORCAMENTOS, DS_CAMPO txt_Status, DS_DADOS_ANTERIORES 1, DS_DADOS_ATUAIS 2"}, Textos.Where(Function(t) t.StartsWith("Log: ")))
+    End Sub
+
+    ' The login window's Conectar clicked with the seed's ADMIN, as the user logs in.
+    Private Shared Sub Conectar(Logon As Form)
+        Dim Campo = Function(Nome As String) Logon.Controls.Find(Nome, True).Single()
+        Campo("cmb_Conexao").Text = "PDV"
+        Campo("txt_Usuario").Text = "ADMIN"
+        Campo("txt_Senha").Text = "admin"
+        CType(Campo("cmd_Conectar"), Button).PerformClick()
+    End Sub
+
+    Private Shared Sub ConectarDuasVezes(Logon As Form)
+        Conectar(Logon)
+        Conectar(Logon)
+    End Sub
+
+    ' A start after one in which the licence check refused the login twice: its login reaches the
+    ' licence check again, with no error on the logins the refused ones left open.
+    <Fact>
+    Public Sub Logon_DepoisDeDuasRecusas_ChegaNaLicencaSemErro()
+        Dim Recusas = Programa.Executar(AddressOf ConectarDuasVezes)
+        Assert.Equal(2, Recusas.Where(Function(t) t.StartsWith("Licença não encontrada")).Count())
+        Dim Textos = Programa.Executar(AddressOf Conectar)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Contains(Textos, Function(t) t.StartsWith("Licença não encontrada"))
+    End Sub
+
+End Class
