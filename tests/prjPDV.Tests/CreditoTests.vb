@@ -99,11 +99,12 @@ Public Class CreditoTests
         For Each Lancamento In {2, 3}
             Linha(Grade, Lancamento).Cells("X_BAIXAR").Value = 1
         Next
-        Dim Antes = VendaTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER").Fields(0).Value
+        ' The titles there are before, earlier tests' included: the grouped one is the title not among them.
+        Dim Antes = VendaTests.Banco().Execute("SELECT string_agg(CD_LANCAMENTO::text, ',') FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER").Fields(0).Value
         Dim Agrupado As Object = Nothing
         Try
             CType(Janela.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_GeraCR_Agrupado").PerformClick()
-            Agrupado = VendaTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO > " & Antes).Fields(0).Value
+            Agrupado = VendaTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO NOT IN (" & Antes & ")").Fields(0).Value
             Programa.Anotar("Agrupado: " & Agrupado)
             VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS SET DT_VENCIMENTO = CURRENT_DATE - 1 WHERE CD_LANCAMENTO = " & Val(Agrupado))
             Dim Orcamentos = ClientesTests.Janela("frm_Orcamentos")
