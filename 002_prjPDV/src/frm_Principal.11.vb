@@ -407,8 +407,8 @@ Partial Public Class frm_Principal
                 Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV SET VL_ACRESCIMO = 0 WHERE CD_PDV = " & Cd_PDV)
                 GravarMD5(String.Format("CD_PDV = {0}", Cd_PDV), "TBL_PDV", "")
                 Vl_Acrescimo = "0"
-                ' Clearing the surcharge also enables the discount menu again.
-                mnu_Outras_Funcoes_Desconto.Enabled = True
+                ' Clearing the surcharge enables the surcharge menu again, which giving one disabled.
+                mnu_Outras_Funcoes_Acrescimos.Enabled = True
             End If
             txt_VlPagar.Text = Format(CalcularTotalCupom(True), "Standard")
             lbl_Produto.Text = "Acréscimo Cancelado!"

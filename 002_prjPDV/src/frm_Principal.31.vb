@@ -227,6 +227,8 @@ Partial Public Class frm_Principal
 
             If impressora IsNot Nothing Then
                 Cd_Impressora = impressora.CD_IMPRESSORA
+                ' The module library's printer too, which the rounding and truncation menus and the Z reductions' transmission read.
+                jalneMex.Variaveis.Codigo_Impressora = Cd_Impressora
                 Vl_Solicitar_CPF = impressora.VL_SOLICITAR_CPF_CONSUMIDOR
                 Nr_Codigo_Nacional_ECF = impressora.DS_CODIGO_NACIONAL_ECF
                 X_Solicita_CPF_Abertura_Cupom = impressora.X_SOLICITA_CPF_ABERTURA_CUPOM

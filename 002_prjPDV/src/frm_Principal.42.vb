@@ -36,6 +36,8 @@ Partial Public Class frm_Principal
 
 
             NomeArquivo = My.Application.Info.DirectoryPath + "\Arquivos\DADOS_ULTIMA_REDUCAO_Z.txt"
+            ' The folder beside the program, created as the PAF-ECF files' folder is.
+            If Not IO.Directory.Exists(My.Application.Info.DirectoryPath & "\Arquivos") Then IO.Directory.CreateDirectory(My.Application.Info.DirectoryPath & "\Arquivos")
             If IO.File.Exists(NomeArquivo) Then
                 IO.File.Delete(NomeArquivo)
             End If

@@ -18,7 +18,9 @@ Partial Public Class frm_Principal
         Try
             Dim funcao As New TefAdministrativoSelecionarFuncaoViewModel(Nothing)
             Dim janela As New WindowManager
-            janela.ShowDialog(funcao, Nothing, Nothing)
+            ' The chosen function (the administrative menu, 110) runs as the F7 key runs it: refused
+            ' with a receipt open, else the dedicated or the dial-up TEF's administrative function.
+            If janela.ShowDialog(funcao, Nothing, Nothing) = True Then frm_Principal_KeyDown(Me, New KeyEventArgs(Keys.F7))
         Catch Ex As Exception
             ' Every handler reports the exception message plus the name of the failing method, and
             ' the form name, to Trata_Erros instead of letting the exception escape the event.

@@ -449,7 +449,7 @@ Partial Public Class frm_Principal
         sql.AppendLine($"WHERE TBL_PDV_IMPRESSORAS.NR_SERIE = '{Replace(Variaveis.Nr_Fabricacao_ECF, "'", "''")}' ")
         sql.AppendLine("       AND X_TRANSMITIDA <> 1 ")
         sql.AppendLine($"       {If((lancamento > 0), $"AND CD_LANCAMENTO = {lancamento}", "")}")
-        sql.AppendLine("ORDER  BY DT_REDUCAO DESC ")
+        sql.AppendLine("ORDER  BY DT_REDUCAO_Z DESC ")
 
         Return sql.ToString()
 

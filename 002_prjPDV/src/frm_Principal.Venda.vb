@@ -360,8 +360,9 @@ Partial Public Class frm_Principal
 
     ''' <summary>
     ''' Applies the quantity discount (TBL_MATERIAIS_DESCONTO_QUANTIDADE) to every item of the
-    ''' sale that is not cancelled: an item whose quantity falls in a range gets that percentage as
-    ''' its discount, others get none. Items sold on promotion keep their price. The total given
+    ''' sale that is not cancelled: an item whose quantity falls in a range of its product gets that
+    ''' percentage as its discount, others of a product with ranges get none; an item of a product
+    ''' without ranges keeps the discount given to it. Items sold on promotion keep their price. The total given
     ''' goes to valorDescontoItemQuantidade and each item's part to listaProdutosDescontoDicionario.
     ''' </summary>
     Private Sub RecalcularDescontosQuantidade()
@@ -369,6 +370,8 @@ Partial Public Class frm_Principal
         listaProdutosDescontoDicionario.Clear()
         For Each Linha As DataGridViewRow In dgv_Produtos.Rows
             If CStr(Linha.Cells("X_CANCELADO").Value) <> "NÃO" OrElse Valor_Campo(Linha.Cells("X_PROMOCAO").Value) <> 0 Then Continue For
+            ' A product with no quantity bands keeps the discount the operator gave its item.
+            If retornarValorConsulta(Of Integer)("SELECT COUNT(*) FROM DBO.TBL_MATERIAIS_DESCONTO_QUANTIDADE WHERE CD_MATERIAL = " & CLng(Linha.Cells("CD_MATERIAL").Value), 0, False) = 0 Then Continue For
             Dim Pr_Desconto As Double = retornarValorConsulta(Of Double)(
                 "SELECT PR_DESCONTO FROM DBO.TBL_MATERIAIS_DESCONTO_QUANTIDADE WHERE CD_MATERIAL = " & CLng(Linha.Cells("CD_MATERIAL").Value) &
                 " AND " & Replace(CDbl(Linha.Cells("NR_QUANTIDADE").Value), ",", ".") & " BETWEEN NR_QUANTIDADE AND NR_QUANTIDADE_FINAL", 0, False)
