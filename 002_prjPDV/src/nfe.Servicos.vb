@@ -92,9 +92,29 @@ Partial Public Class nfe
         Return ""
     End Function
 
-    ''' <summary>Looks up the NFC-e certificate into Ds_Nome_Certificado; False when there is none.</summary>
+    ''' <summary>
+    ''' Lets the user choose the NFC-e certificate among the valid ones with a private key in the
+    ''' user's store, as the SAT's certificate is chosen (CertificadosSAT): the chosen one goes to
+    ''' Ds_Nome_Certificado and Certificado_Digital. Cancelled, the one named before stays; False
+    ''' when none is named.
+    ''' </summary>
     Public Function Get_Certificado_NFCe() As Boolean
-        If Trim(Ds_Nome_Certificado) = "" Then Ds_Nome_Certificado = Busca_Nome_X509()
+        Dim Loja As New X509Store(StoreName.My, StoreLocation.CurrentUser)
+        Loja.Open(OpenFlags.ReadOnly)
+        Dim Validos As New X509Certificate2Collection
+        For Each Cert As X509Certificate2 In Loja.Certificates.Find(X509FindType.FindByTimeValid, Now, False)
+            If Cert.HasPrivateKey Then Validos.Add(Cert)
+        Next
+        Loja.Close()
+        If Validos.Count = 0 Then
+            MsgBox("Nenhum Certificado Digital Válido Encontrado.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+            Return False
+        End If
+        Dim Escolhidos = Certificados.X509Certificate2UI.SelectFromCollection(Validos, "CERTIFICADO(S) DISPONÍVEL(IS)", "SELECIONE UM CERTIFICADO", X509SelectionFlag.SingleSelection)
+        If Escolhidos.Count > 0 Then
+            Certificado_Digital = Escolhidos(0)
+            Ds_Nome_Certificado = Escolhidos(0).Subject
+        End If
         Return Trim(Ds_Nome_Certificado) <> ""
     End Function
 
