@@ -1,0 +1,330 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' The till's menus (issue 49), begun behind the licence check as VendaTests does: on the NFC-e
+''' till (model 9), or on a model-1 ECF till on the printer of stubs/ecf-printer (config_pdv.xml's
+''' model for the run; the till finds its printer row, 2, by the stand-in's serial). The dialogs the
+''' program opens are answered as the operator answers them.
+''' </summary>
+Public Class CaixaMenusTests
+    Implements IClassFixture(Of ImpressoraNoStandIn), IClassFixture(Of CertificadoNoUsuario)
+
+    Private Shared ReadOnly Comandos As String = Path.Combine(Path.GetTempPath(), "prjPDV.Tests", "comandos.log")
+
+    ' Runs the Shared Sub named Acao on the shown main window of a till of the given model; what it
+    ' notes, the messages the program showed and, on model 1, what the printer received ("ECF: ").
+    Private Shared Function NoCaixa(Modelo As Integer, Acao As String) As List(Of String)
+        Dim Pasta = Path.GetDirectoryName(New Uri(GetType(CaixaMenusTests).Assembly.CodeBase).LocalPath)
+        Dim Config = Path.Combine(Pasta, "config_pdv.xml"), ConfigECF = Path.Combine(Pasta, "ConfigECF.txt")
+        Dim Original = File.ReadAllText(Path.Combine(Pasta, "../../../../../db/config_pdv.xml")), OriginalECF = File.ReadAllText(Path.Combine(Pasta, "../../../../../db/ConfigECF.txt"))
+        File.WriteAllText(ConfigECF, OriginalECF)
+        File.WriteAllText(Config, Original.Replace("<modelo>9</modelo>", "<modelo>" & Modelo & "</modelo>"))
+        File.WriteAllText(Comandos, "")
+        Environment.SetEnvironmentVariable("CAIXA_TESTE", Modelo & "|" & Acao)
+        Try
+            Dim Textos = Programa.Executar(AddressOf Caixa)
+            Textos.AddRange(File.ReadAllLines(Comandos).Select(Function(c) "ECF: " & c.TrimEnd()))
+            Return Textos
+        Finally
+            File.WriteAllText(Config, Original)
+            File.WriteAllText(ConfigECF, OriginalECF)
+        End Try
+    End Function
+
+    ' The answers given to the dialogs, by window name, in the order they show.
+    Private Shared ReadOnly Respostas As New Dictionary(Of String, Queue(Of Action(Of Form)))
+
+    Private Shared Sub Responder(Nome As String, Resposta As Action(Of Form))
+        If Not Respostas.ContainsKey(Nome) Then Respostas(Nome) = New Queue(Of Action(Of Form))
+        Respostas(Nome).Enqueue(Resposta)
+    End Sub
+
+    Private Shared Function Campo(Of T As Control)(f As Form, Nome As String) As T
+        Return CType(f.Controls.Find(Nome, True).Single(), T)
+    End Function
+
+    Private Shared Sub Botao(f As Form, Nome As String)
+        CType(Campo(Of ToolStrip)(f, "nav_Bar").Items(Nome), ToolStripButton).PerformClick()
+    End Sub
+
+    ' One line per row of a grid: its visible cells.
+    Private Shared Sub Grade(Lista As DataGridView, Rotulo As String)
+        For Each Linha As DataGridViewRow In Lista.Rows
+            Programa.Anotar(Rotulo & String.Join(" ", Linha.Cells.Cast(Of DataGridViewCell).Where(Function(c) c.Visible).Select(Function(c) String.Format("{0:0.00}", c.Value))))
+        Next
+    End Sub
+
+    Private Shared Sub Clicar(Principal As Form, Menu As String)
+        CType(VendaTests.Membro(Principal, Menu), ToolStripMenuItem).PerformClick()
+    End Sub
+
+    Private Shared Sub Caixa(Logon As Form)
+        Dim Teste = Environment.GetEnvironmentVariable("CAIXA_TESTE").Split("|"c)
+        ' No receipt an earlier class left open on the till's printer (the ECF till's, row 2, is found
+        ' by the stand-in's serial): the new printer holds none.
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE CD_STATUS = 1)")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_STATUS = 1")
+        ' The day's first opening on an ECF till asks for the cash float: it is cancelled.
+        Dim Vistas As New List(Of Form)
+        Dim Relogio As New Timer With {.Interval = 200}
+        AddHandler Relogio.Tick, Sub()
+                                     Vistas.RemoveAll(Function(x) Not x.Visible)
+                                     For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso Not Vistas.Contains(x) AndAlso (x.Name = "frm_Sangria_Suprimento" OrElse (Respostas.ContainsKey(x.Name) AndAlso Respostas(x.Name).Count > 0))).ToArray()
+                                         If New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = f.Name & "_Load") Then Continue For
+                                         Vistas.Add(f)
+                                         If f.Name = "frm_Sangria_Suprimento" Then
+                                             Campo(Of Button)(f, "btn_Cancelar").PerformClick()
+                                             Continue For
+                                         End If
+                                         Dim Resposta = Respostas(f.Name).Dequeue(), Dialogo = f
+                                         f.BeginInvoke(New MethodInvoker(Sub()
+                                                                             Try
+                                                                                 Resposta(Dialogo)
+                                                                             Catch ex As Exception
+                                                                                 ' A dialog the answer could not finish is closed, so that the run goes on.
+                                                                                 Programa.Anotar("Exceção: " & ex.ToString())
+                                                                                 Dialogo.Close()
+                                                                             End Try
+                                                                         End Sub))
+                                     Next
+                                 End Sub
+        Relogio.Start()
+        Try
+            Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+            Principal.Show()
+            GetType(CaixaMenusTests).GetMethod(Teste(1), BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {Principal})
+        Finally
+            Relogio.Dispose()
+            Respostas.Clear()
+            Programa.Sim.Clear()
+        End Try
+    End Sub
+
+    ' The receipts of this run are deleted after it.
+    Private Shared Sub Apagar(Cupons As String)
+        For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+            VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupons & ")")
+        Next
+    End Sub
+
+    ' A cash sale of 10,00 paid with 50,00 (change 40,00); then the cash closing (Outras Funções,
+    ' Fechamento de Caixa) searched for today: the day's cash expected, 1 note of 10,00 counted
+    ' in its grid, the closing generated and its receipt printed; then the operator report
+    ' (authorised by ADMIN), printed as the printer's setting asks.
+    Private Shared Sub FechamentoERelatorio(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
+            Programa.Sim.AddRange({"CONFIRMA O FECHAMENTO DE CAIXA?", "CONFIRMA A IMPRESSÃO DO RELATÓRIO" & vbNewLine & vbNewLine & "DO COMPROVANTE DE FECHAMENTO DE CAIXA?",
+                                   "CONFIRMA EMITIR RELATÓRIO DO OPERADOR DE CAIXA?"})
+            Responder("frm_Fechamento_Caixa", Sub(f)
+                                                  Campo(Of TextBox)(f, "txt_DtMovimento").Text = Today.ToString("dd/MM/yyyy")
+                                                  Campo(Of TextBox)(f, "txt_DtFechamento").Text = Today.ToString("dd/MM/yyyy")
+                                                  Botao(f, "btn_Pesquisar")
+                                                  Dim Moedas = Campo(Of DataGridView)(f, "dgv_Caixa_Moeda")
+                                                  Dim Nota = Moedas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CDec(r.Cells("DS_FORMA_PAGAMENTO").Value) = 10D)
+                                                  Moedas.CurrentCell = Nota.Cells("NR_QUANTIDADE")
+                                                  Nota.Cells("NR_QUANTIDADE").Value = 1
+                                                  f.GetType().GetMethod("dgv_Caixa_Moeda_CellEndEdit", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Moedas, New DataGridViewCellEventArgs(Moedas.CurrentCell.ColumnIndex, Nota.Index)})
+                                                  Grade(Campo(Of DataGridView)(f, "dgv_Caixa_Forma_Pagamento"), "Forma: ")
+                                                  Programa.Anotar(String.Format("Totais: {0} {1} {2}", Campo(Of Label)(f, "lbl_Vl_Total").Text, Campo(Of Label)(f, "lbl_Vl_Total_Digitado").Text, Campo(Of Label)(f, "lbl_Vl_Diferenca").Text))
+                                                  Botao(f, "btn_Gerar")
+                                                  VendaTests.AnotarLinhas("Fechamento: ", "SELECT DS_FORMA_PAGAMENTO, X_MOEDA, NR_QUANTIDADE, VL_TOTAL, VL_TOTAL_DIGITADO, DT_FECHAMENTO = CURRENT_DATE AS X_HOJE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA WHERE NR_QUANTIDADE > 0 OR X_MOEDA = 0 ORDER BY CD_ID")
+                                                  Botao(f, "btn_Sair")
+                                              End Sub)
+            Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
+            Programa.Anotar("Fechada: " & Application.OpenForms.Cast(Of Form).Any(Function(x) x.Name = "frm_Fechamento_Caixa" AndAlso x.Visible))
+            ' The printer emits the report, and ADMIN may authorise it.
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 1 WHERE CD_IMPRESSORA = 2")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 1 WHERE CD_CODUSUARIO = 1")
+            Responder("frm_Autoriza_Credito", Sub(f)
+                                                 Campo(Of TextBox)(f, "txt_Usuario").Text = "ADMIN"
+                                                 Campo(Of TextBox)(f, "txt_Senha").Text = "admin"
+                                                 Campo(Of Button)(f, "cmd_Confirmar").PerformClick()
+                                                 If f.Visible Then
+                                                     Programa.Anotar("Ficou aberta: " & f.Name)
+                                                     f.Close()
+                                                 End If
+                                             End Sub)
+            Clicar(Principal, "mnu_Outras_Funcoes_Relatorio_Operador")
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 0 WHERE CD_IMPRESSORA = 2")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 0 WHERE CD_CODUSUARIO = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA")
+            Apagar(Cupom)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Modelo1_FechamentoDeCaixaERelatorioDoOperador()
+        Dim Textos = NoCaixa(1, "FechamentoERelatorio")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Ficou aberta: "))
+        ' The day's cash expected (50,00 less 40,00 of change) and the count typed, with no difference.
+        Assert.Equal({"Forma: DINHEIRO 10,00 10,00"}, Textos.Where(Function(t) t.StartsWith("Forma: ")))
+        Assert.Contains("Totais: 10,00 10,00 0,00", Textos)
+        Assert.Equal({"Fechamento: DS_FORMA_PAGAMENTO 10.00, X_MOEDA True, NR_QUANTIDADE 1,00, VL_TOTAL 0,00, VL_TOTAL_DIGITADO 10,00, X_HOJE True",
+                      "Fechamento: DS_FORMA_PAGAMENTO DINHEIRO, X_MOEDA False, NR_QUANTIDADE , VL_TOTAL 10,00, VL_TOTAL_DIGITADO 10,00, X_HOJE True"}, Textos.Where(Function(t) t.StartsWith("Fechamento: ")))
+        Assert.Contains("Fechada: False", Textos)
+        ' Both printed as management reports: the closing's note and payment lines, the operator's
+        ' day of sales, change and cash.
+        Assert.Contains("ECF: \n|     10.00              1,00             10,00|", Textos)
+        Assert.Contains("ECF: 14 |DINHEIRO                  10,00          10,00|", Textos)
+        Assert.Contains("ECF: 14 |VENDA BRUTA......: 10,00                      |", Textos)
+        Assert.Contains("ECF: \n|(-)TROCO......: 40,00                         |", Textos)
+        Assert.Equal(2, Textos.Where(Function(t) t = "ECF: 14 |DINHEIRO             : 10,00                  |").Count())
+    End Sub
+
+    ' Programar ECF: rounding and then truncation, each confirmed, with the printer row's setting
+    ' read after each; then Obter Dados Última RZ and the file it writes beside the program.
+    Private Shared Sub ProgramacaoEUltimaRZ(Principal As prj_PDV.frm_Principal)
+        Dim Confirma = vbNewLine & "DA IMPRESSORA FISCAL. " & vbNewLine & "PARA PROGRAMAR, SOMENTE APÓS A REDUÇÃO Z." & vbNewLine & vbNewLine & "CONFIRMA A PROGRAMAÇÃO?"
+        Programa.Sim.AddRange({"ESTA FUNÇÃO REALIZA O ARREDONDAMENTO" & Confirma, "ESTA FUNÇÃO REALIZA O TRUNCAMENTO" & Confirma})
+        Dim Arquivo = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Arquivos", "DADOS_ULTIMA_REDUCAO_Z.txt")
+        If Directory.Exists(Path.GetDirectoryName(Arquivo)) Then Directory.Delete(Path.GetDirectoryName(Arquivo), True)
+        ' The printer as an MP-20 FI II (PririroFiscal.xml's Modelo), a model whose rounding and
+        ' truncation the library programs (the stand-in's serial makes it an MP-4000, which has none).
+        Dim Impressora = Pririro.Fiscal.ECF.ImpressoraFiscal.Construir(), Modelo = Impressora.Modelo
+        Impressora.Modelo = Pririro.ModeloImpressora.MP_20_FI_II
+        Try
+            Clicar(Principal, "mnu_Programar_ECF_ProgramaArredondamento")
+            VendaTests.AnotarLinhas("Arredondamento: ", "SELECT NR_ARREDONDAR_TRUNCAR FROM DBO.TBL_PDV_IMPRESSORAS WHERE CD_IMPRESSORA = 2")
+            Clicar(Principal, "mnu_Programar_ECF_ProgramaTruncamento")
+            VendaTests.AnotarLinhas("Truncamento: ", "SELECT NR_ARREDONDAR_TRUNCAR FROM DBO.TBL_PDV_IMPRESSORAS WHERE CD_IMPRESSORA = 2")
+        Finally
+            Impressora.Modelo = Modelo
+        End Try
+        Clicar(Principal, "mnu_Programar_ECF_ObterDadosUltimaRZ")
+        If File.Exists(Arquivo) Then Programa.Anotar("RZ: " & String.Join("|", File.ReadAllLines(Arquivo)))
+    End Sub
+
+    <Fact>
+    Public Sub Modelo1_ArredondamentoTruncamentoEDadosDaUltimaRZ()
+        Dim Textos = NoCaixa(1, "ProgramacaoEUltimaRZ")
+        ' Each programmed in the printer row and on the printer (command 27), in that order.
+        Assert.Equal({"Arredondamento: NR_ARREDONDAR_TRUNCAR 1,00", "Truncamento: NR_ARREDONDAR_TRUNCAR 0,00"}, Textos.Where(Function(t) t.StartsWith("Arredondamento: ") OrElse t.StartsWith("Truncamento: ")))
+        Assert.Equal(2, Textos.Where(Function(t) t.StartsWith("PROGRAMAÇÃO EFETUADA COM SUCESSO!")).Count())
+        Assert.Equal(2, Textos.Where(Function(t) t.StartsWith("ECF: 27 ")).Count())
+        ' The last reduction's data as the printer gives them (it has made none yet).
+        Assert.Contains(Textos, Function(t) t.StartsWith("RZ: TOTALIZADOR GERAL|0|TOTALIZADOR CANCELAMENTO|0|") AndAlso t.Contains("|VALOR VENDA LIQUIDA|0|DATA DO MOVIMENTO|"))
+    End Sub
+
+    ' On the NFC-e till a receipt with 2,00 of discount given to its item (Ctrl+D); the closing
+    ' (F5) left with Esc; Administração TEF with the receipt open (its function window answered
+    ' OK); then at the closing a surcharge of 1,00 given (Ctrl+F7), cancelled (Shift+F12) and
+    ' given again.
+    Private Shared Sub DescontoTefEAcrescimo(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            Responder("frm_Descontos_Acrescimo_Item", Sub(f)
+                                                         Campo(Of TextBox)(f, "txt_NrItem").Text = "1"
+                                                         Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                                         Campo(Of TextBox)(f, "txt_Desconto").Text = "2,00"
+                                                         Campo(Of Button)(f, "Cmd_Confirmar").PerformClick()
+                                                     End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.D)
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pressionar(Principal, Keys.Escape)
+            VendaTests.AnotarLinhas("Item: ", "SELECT VL_TOTAL, VL_DESCONTO_ITEM FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom)
+            Programa.Anotar("Total: " & CType(VendaTests.Membro(Principal, "lbl_VlSubTotal_Venda"), Label).Text)
+            Responder("", Sub(f)
+                              Programa.Anotar("Função TEF: " & f.Text)
+                              f.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                          End Sub)
+            Clicar(Principal, "mnu_Outras_Funcoes_AdministracaoTEF")
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            For Each Valor In {"1,00", "1,50"}
+                Responder("frm_Acrescimos", Sub(f)
+                                                Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                                Campo(Of TextBox)(f, "txt_Acrescimo").Text = Valor
+                                                Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                            End Sub)
+                VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.F7)
+                VendaTests.AnotarLinhas("Acréscimo: ", "SELECT VL_ACRESCIMO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+                Programa.Anotar("Item de menu: " & CType(VendaTests.Membro(Principal, "mnu_Outras_Funcoes_Acrescimos"), ToolStripMenuItem).Enabled)
+                If Valor = "1,00" Then
+                    Programa.Sim.Add("DESEJA CANCELAR O ACRÉSCIMO?")
+                    VendaCompletaTests.Pressionar(Principal, Keys.Shift Or Keys.F12)
+                    VendaTests.AnotarLinhas("Cancelado: ", "SELECT VL_ACRESCIMO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+                    Programa.Anotar("Item de menu: " & CType(VendaTests.Membro(Principal, "mnu_Outras_Funcoes_Acrescimos"), ToolStripMenuItem).Enabled)
+                End If
+            Next
+        Finally
+            Apagar(Cupom)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_EscMantemDescontoDoItemTefRecusaCupomAbertoEAcrescimoCanceladoVolta()
+        Dim Textos = NoCaixa(9, "DescontoTefEAcrescimo")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        ' Back at the items the item keeps its discount (its product has no quantity bands).
+        Assert.Contains("Item: VL_TOTAL 10,00, VL_DESCONTO_ITEM 2,00", Textos)
+        Assert.Contains("Total: 8,00", Textos)
+        ' The TEF function chosen is refused as F7 refuses it.
+        Assert.Equal({"Função TEF: TefAdministrativoSelecionarFuncaoViewModel", "CUPOM FISCAL ABERTO! FUNÇÃO ADMINISTRATIVA TEF NÃO PODE PROSSEGUIR."},
+                     Textos.SkipWhile(Function(t) Not t.StartsWith("Função TEF: ")).Take(2))
+        ' The surcharge's item is enabled again once it is cancelled, and a new one is given.
+        Assert.Equal({"Acréscimo: VL_ACRESCIMO 1,00", "Item de menu: False", "DESEJA CANCELAR O ACRÉSCIMO?", "Cancelado: VL_ACRESCIMO 0,00", "Item de menu: True",
+                      "Acréscimo: VL_ACRESCIMO 1,50", "Item de menu: False"}, Textos.SkipWhile(Function(t) Not t.StartsWith("Acréscimo: ")).Take(7))
+    End Sub
+
+    ' A pre-sale saved in its window (Cadastros, Pré-Venda) is listed by the pending pre-sales (Ctrl+F6)
+    ' with its items; the list is closed.
+    Private Shared Sub PreVendasPendentes(Principal As prj_PDV.frm_Principal)
+        DocumentosTests.PreVendaNaJanela(Sub(Codigo)
+                                             Programa.Anotar("Pré-venda: " & Codigo)
+                                             Responder("frm_PesqPreVenda", Sub(f)
+                                                                              CType(Campo(Of ToolStrip)(f, "Nav_Bar").Items("btn_Pesquisar"), ToolStripButton).PerformClick()
+                                                                              Grade(Campo(Of DataGridView)(f, "dgv_Pesquisa"), "Pendente: ")
+                                                                              Grade(Campo(Of DataGridView)(f, "dgv_Pesquisa_Itens"), "Item: ")
+                                                                              f.Close()
+                                                                          End Sub)
+                                             VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.F6)
+                                         End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_PreVendasPendentesListaAPreVendaSalva()
+        Dim Textos = NoCaixa(9, "PreVendasPendentes")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        ' The saved pre-sale, open (status 1), of its customer and seller, with its total.
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Pré-venda: ")).Substring(11)
+        Assert.Equal({"Pendente: " & Codigo & ",00 1,00 CLIENTE DOCUMENTOS VENDEDOR PADRAO"}, Textos.Where(Function(t) t.StartsWith("Pendente: ")).Select(Function(t) t.Substring(0, t.IndexOf(" PADRAO") + 7)))
+        Assert.EndsWith(" 22,50", Textos.Single(Function(t) t.StartsWith("Pendente: ")))
+    End Sub
+
+    ' A second signing certificate in the user's store beside the fixture's; Fiscal, Selecionar
+    ' Certificado Digital offers both and the second is chosen.
+    Private Shared Sub CertificadoEscolhido(Principal As prj_PDV.frm_Principal)
+        Dim Segundo As New CertificadoNoUsuario("NFCE SEGUNDO PDV")
+        Try
+            Responder("X509Certificate2UI", Sub(f)
+                                               Dim Lista = Campo(Of ListBox)(f, "lst_Certificados")
+                                               Programa.Anotar("Oferecidos: " & String.Join(", ", Lista.Items.Cast(Of String).Select(Function(i) i.Substring(0, i.IndexOf(" | "))).OrderBy(Function(i) i)))
+                                               Lista.SelectedIndex = Lista.Items.Cast(Of String).ToList().FindIndex(Function(i) i.Contains("CN=NFCE SEGUNDO PDV"))
+                                               Campo(Of Button)(f, "btn_OK").PerformClick()
+                                           End Sub)
+            Clicar(Principal, "mnu_Fiscal_NFCe_Certificado")
+            Dim Variaveis = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis")
+            Programa.Anotar("Certificado: " & CStr(Variaveis.GetField("Ds_Nome_Certificado").GetValue(Nothing)) & " / " &
+                            CType(Variaveis.GetField("Certificado_Digital").GetValue(Nothing), Security.Cryptography.X509Certificates.X509Certificate2).Subject)
+        Finally
+            Segundo.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_SelecionarCertificadoDigitalOfereceOsDoUsuario()
+        Dim Textos = NoCaixa(9, "CertificadoEscolhido")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Oferecidos: O=PDV, CN=NFCE SEGUNDO PDV, O=PDV, CN=NFCE TESTE PDV", Textos)
+        ' The chosen one names the NFC-e's certificate and is the one kept.
+        Assert.Contains("Certificado: O=PDV, CN=NFCE SEGUNDO PDV / O=PDV, CN=NFCE SEGUNDO PDV", Textos)
+    End Sub
+
+End Class
