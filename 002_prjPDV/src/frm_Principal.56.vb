@@ -178,19 +178,21 @@ Partial Public Class frm_Principal
                     ' printer 2 and closing 15 give "...\Geradas\3_2_15".
                     Dim CaminhoArquivo As String = String.Format("C:\nMivorioEmp\PafEcf\ReducaoZ\Geradas\{0}_{1}_{2}", Variaveis.Codigo_Usuario, jalneMex.Variaveis.Codigo_Impressora, item.CD_LANCAMENTO)
 
-                    If Directory.Exists(CaminhoArquivo) = False Then
-                        Directory.CreateDirectory(CaminhoArquivo)
+                    ' The folders by the system's separator, where the files written in them by their
+                    ' Windows paths are (Mono's CreateDirectory takes a backslash as part of the name).
+                    If Directory.Exists(CaminhoArquivo.Replace("\", IO.Path.DirectorySeparatorChar)) = False Then
+                        Directory.CreateDirectory(CaminhoArquivo.Replace("\", IO.Path.DirectorySeparatorChar))
                     End If
 
                     Dim CaminhoArquivoGerar As String = String.Format("{0}\Reducao Z {1}", CaminhoArquivo, dt_movDateTime.ToString("ddMMyyyy"))
 
                     ' The day folder is deleted and recreated so each generation starts empty and
                     ' files from an earlier attempt are not sent again.
-                    If Directory.Exists(CaminhoArquivoGerar) = True Then
-                        Directory.Delete(CaminhoArquivoGerar, True)
+                    If Directory.Exists(CaminhoArquivoGerar.Replace("\", IO.Path.DirectorySeparatorChar)) = True Then
+                        Directory.Delete(CaminhoArquivoGerar.Replace("\", IO.Path.DirectorySeparatorChar), True)
                     End If
 
-                    Directory.CreateDirectory(CaminhoArquivoGerar)
+                    Directory.CreateDirectory(CaminhoArquivoGerar.Replace("\", IO.Path.DirectorySeparatorChar))
 
                     Dim validarEnvio = False
 

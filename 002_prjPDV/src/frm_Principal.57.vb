@@ -101,8 +101,10 @@ Partial Public Class frm_Principal
             ' are named by MMyyyy.
             Dim arquivosEstoque As String = String.Format("C:\nMivorioEmp\PafEcf\Estoque\Geradas\{0}_{1}", jalneMex.Variaveis.Codigo_Usuario, codigoImpressora)
 
-            If Not System.IO.Directory.Exists(arquivosEstoque) Then
-                System.IO.Directory.CreateDirectory(arquivosEstoque)
+            ' The folders by the system's separator, where the files written in them by their Windows
+            ' paths are (Mono's CreateDirectory takes a backslash as part of the name).
+            If Not System.IO.Directory.Exists(arquivosEstoque.Replace("\", IO.Path.DirectorySeparatorChar)) Then
+                System.IO.Directory.CreateDirectory(arquivosEstoque.Replace("\", IO.Path.DirectorySeparatorChar))
             End If
 
             If VerificarNovoLancamentoMensal() Then
@@ -135,11 +137,11 @@ Partial Public Class frm_Principal
                     ' The month folder is wiped and rebuilt on every pass, so files from an
                     ' earlier generation never mix with new ones. Two rows that start in the same
                     ' month share one folder, and the later row's files replace the earlier one's.
-                    If System.IO.Directory.Exists(pastaEstoque) Then
-                        System.IO.Directory.Delete(pastaEstoque, True)
+                    If System.IO.Directory.Exists(pastaEstoque.Replace("\", IO.Path.DirectorySeparatorChar)) Then
+                        System.IO.Directory.Delete(pastaEstoque.Replace("\", IO.Path.DirectorySeparatorChar), True)
                     End If
 
-                    System.IO.Directory.CreateDirectory(pastaEstoque)
+                    System.IO.Directory.CreateDirectory(pastaEstoque.Replace("\", IO.Path.DirectorySeparatorChar))
                     Dim reducaoJaTransmitida As Boolean = False
 
                     If Not IsDBNull(rsMovimentacao.Fields("NR_RECIBO").Value) Then

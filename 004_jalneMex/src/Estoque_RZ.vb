@@ -563,7 +563,9 @@ Public Class Estoque_RZ
             ' Reloaded so the returned InnerXml is the content on disk, signed or not.
             xmldoc.Load(nomeArquivo)
 
-            Dim pasta As String = caminhoArquivo.Replace(".xml", "")
+            ' The folder by the system's separator, where the copy written by its Windows path goes (Mono's
+            ' CreateDirectory takes a backslash as part of the name).
+            Dim pasta As String = caminhoArquivo.Replace(".xml", "").Replace("\", IO.Path.DirectorySeparatorChar)
 
             If IO.Directory.Exists(pasta) Then
                 ' The old folder is removed so the zip made from it holds only this copy.
@@ -665,7 +667,9 @@ Public Class Estoque_RZ
 
             End If
 
-            Dim pasta As String = caminhoArquivo.Replace(".xml", "")
+            ' The folder by the system's separator, where the copy written by its Windows path goes (Mono's
+            ' CreateDirectory takes a backslash as part of the name).
+            Dim pasta As String = caminhoArquivo.Replace(".xml", "").Replace("\", IO.Path.DirectorySeparatorChar)
 
             If IO.Directory.Exists(pasta) Then
                 IO.Directory.Delete(pasta, True)
