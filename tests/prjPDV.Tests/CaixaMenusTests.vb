@@ -15,7 +15,7 @@ Public Class CaixaMenusTests
 
     ' Runs the Shared Sub named Acao on the shown main window of a till of the given model; what it
     ' notes, the messages the program showed and, on model 1, what the printer received ("ECF: ").
-    Private Shared Function NoCaixa(Modelo As Integer, Acao As String) As List(Of String)
+    Friend Shared Function NoCaixa(Modelo As Integer, Acao As String) As List(Of String)
         Dim Pasta = Path.GetDirectoryName(New Uri(GetType(CaixaMenusTests).Assembly.CodeBase).LocalPath)
         Dim Config = Path.Combine(Pasta, "config_pdv.xml"), ConfigECF = Path.Combine(Pasta, "ConfigECF.txt")
         Dim Original = File.ReadAllText(Path.Combine(Pasta, "../../../../../db/config_pdv.xml")), OriginalECF = File.ReadAllText(Path.Combine(Pasta, "../../../../../db/ConfigECF.txt"))
@@ -75,7 +75,9 @@ Public Class CaixaMenusTests
                                          If New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = f.Name & "_Load") Then Continue For
                                          Vistas.Add(f)
                                          If f.Name = "frm_Sangria_Suprimento" Then
-                                             Campo(Of Button)(f, "btn_Cancelar").PerformClick()
+                                             ' The withdrawal the reduction Z asks for first: none (0,00).
+                                             If CStr(f.Tag) = "FECHAMENTO" Then Campo(Of TextBox)(f, "txt_Valor").Text = "0,00"
+                                             Campo(Of Button)(f, If(CStr(f.Tag) = "FECHAMENTO", "btn_Confirmar", "btn_Cancelar")).PerformClick()
                                              Continue For
                                          End If
                                          Dim Resposta = Respostas(f.Name).Dequeue(), Dialogo = f
@@ -91,6 +93,13 @@ Public Class CaixaMenusTests
                                      Next
                                  End Sub
         Relogio.Start()
+        ' An SC branch: the branch's (and company's) entity in Florianópolis, the company's CNAE
+        ' one that Santa Catarina's Bloco X obliges to transmit (4731-8/00, fuel retail).
+        If Teste(1).StartsWith("SC") Then
+            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ENDERECO_CIDADES (CD_CIDADE, DS_CIDADE, DS_UF) VALUES (4205407, 'FLORIANOPOLIS', 'SC')")
+            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ATIVIDADE_FEDERAL (CD_ATIVIDADE_FEDERAL, DS_ATIVIDADE_FEDERAL, NR_CNAE) VALUES (1, 'COMERCIO VAREJISTA DE COMBUSTIVEIS', '4731-8/00')")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET CD_CIDADE = 4205407, CD_ATIVIDADE_FEDERAL = 1 WHERE CD_ENTIDADE = 1")
+        End If
         Try
             Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
             Principal.Show()
@@ -99,6 +108,11 @@ Public Class CaixaMenusTests
             Relogio.Dispose()
             Respostas.Clear()
             Programa.Sim.Clear()
+            If Teste(1).StartsWith("SC") Then
+                VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET CD_CIDADE = 3550308, CD_ATIVIDADE_FEDERAL = NULL WHERE CD_ENTIDADE = 1")
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ATIVIDADE_FEDERAL WHERE CD_ATIVIDADE_FEDERAL = 1")
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENDERECO_CIDADES WHERE CD_CIDADE = 4205407")
+            End If
         End Try
     End Sub
 
@@ -327,4 +341,47 @@ Public Class CaixaMenusTests
         Assert.Contains("Certificado: O=PDV, CN=NFCE SEGUNDO PDV / O=PDV, CN=NFCE SEGUNDO PDV", Textos)
     End Sub
 
+    ' On an SC branch (the branch in Florianópolis, the company's CNAE one that Santa Catarina's
+    ' Bloco X obliges to transmit): the till's start, its reduction Z (Fiscal, Redução Z), then
+    ' Fiscal, Envio ao FISCO – Redução Z; the reduction's XML file it builds.
+    Private Shared Sub SCEnvioReducaoZ(Principal As prj_PDV.frm_Principal)
+        Programa.Anotar("UF: " & CType(VendaTests.Membro(Principal, "st_UF"), ToolStripStatusLabel).Text)
+        Try
+            Clicar(Principal, "mnu_Fiscal_ReducaoZ")
+            Dim Z = CInt(VendaTests.Banco().Execute("SELECT MAX(CD_LANCAMENTO) FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2").Fields(0).Value)
+            Programa.Anotar("Envio")
+            Clicar(Principal, "mnu_Fiscal_Envio_FISCO_REDUCAOZ")
+            ' Under MONO_IOMAP the paths C:\... lie under the working folder's C: folder.
+            Dim Arquivo = Path.Combine("C:", "nMivorioEmp", "PafEcf", "ReducaoZ", "Geradas", "1_2_" & Z, "Reducao Z " & Today.ToString("ddMMyyyy") & ".xml")
+            If File.Exists(Arquivo) Then Programa.Anotar("XML: " & File.ReadAllText(Arquivo))
+        Finally
+            For Each Tabela In {"TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS", "TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2)")
+            Next
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = 'BE030123456789012345'")
+        End Try
+    End Sub
+
+End Class
+
+''' <summary>
+''' The model-1 till of an SC branch, in a process and on a printer of its own (its reduction Z
+''' closes the printer's day).
+''' </summary>
+Public Class CaixaFilialSCTests
+    Implements IClassFixture(Of ImpressoraNoStandIn), IClassFixture(Of CertificadoNoUsuario)
+
+    <Fact>
+    Public Sub Modelo1_FilialSCIniciaEGeraOArquivoDaReducaoZ()
+        Dim Textos = CaixaMenusTests.NoCaixa(1, "SCEnvioReducaoZ")
+        ' The start (its PAF-ECF accreditation and month's stock file) shows no error.
+        Assert.DoesNotContain(Textos.TakeWhile(Function(t) Not t.StartsWith("UF: ")), Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("UF: SC", Textos)
+        ' The sending lists the printer's untransmitted reduction and builds its file: today's, CRZ 1.
+        Assert.DoesNotContain(Textos.SkipWhile(Function(t) t <> "Envio"), Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Dim Xml = Textos.Single(Function(t) t.StartsWith("XML: "))
+        Assert.Contains("<NumeroFabricacao>BE030123456789012345</NumeroFabricacao><DadosReducaoZ><DataReferencia>" & Today.ToString("yyyy-MM-dd") & "</DataReferencia>", Xml)
+        Assert.Contains("<CRZ>0001</CRZ>", Xml)
+    End Sub
 End Class
