@@ -27,7 +27,7 @@ Partial Public Class frm_Principal
         ' The current certificate is replaced by an empty X509Certificate2 before selection, so
         ' the previous one is not kept.
         Variaveis.Certificado_Digital = New System.Security.Cryptography.X509Certificates.X509Certificate2
-        TTNFe11.Get_Certificado_NFCe()
+        TTNFe11.Get_Certificado_NFCe(True)
     End Sub
 
     Private Sub mnu_Fiscal_NFCe_Configuracoes_Click(sender As Object, e As EventArgs) Handles mnu_Fiscal_NFCe_Configuracoes.Click

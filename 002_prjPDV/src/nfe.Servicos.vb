@@ -93,12 +93,17 @@ Partial Public Class nfe
     End Function
 
     ''' <summary>
-    ''' Lets the user choose the NFC-e certificate among the valid ones with a private key in the
-    ''' user's store, as the SAT's certificate is chosen (CertificadosSAT): the chosen one goes to
-    ''' Ds_Nome_Certificado and Certificado_Digital. Cancelled, the one named before stays; False
-    ''' when none is named.
+    ''' The NFC-e certificate into Ds_Nome_Certificado; False when there is none. A sale keeps the one
+    ''' named, or takes the first valid one; with Escolher (the menu Selecionar Certificado Digital)
+    ''' the user chooses among the valid ones with a private key in the user's store, as the SAT's
+    ''' certificate is chosen (CertificadosSAT): the chosen one goes to Ds_Nome_Certificado and
+    ''' Certificado_Digital, and cancelled, the one named before stays.
     ''' </summary>
-    Public Function Get_Certificado_NFCe() As Boolean
+    Public Function Get_Certificado_NFCe(Optional ByVal Escolher As Boolean = False) As Boolean
+        If Not Escolher Then
+            If Trim(Ds_Nome_Certificado) = "" Then Ds_Nome_Certificado = Busca_Nome_X509()
+            Return Trim(Ds_Nome_Certificado) <> ""
+        End If
         Dim Loja As New X509Store(StoreName.My, StoreLocation.CurrentUser)
         Loja.Open(OpenFlags.ReadOnly)
         Dim Validos As New X509Certificate2Collection
