@@ -178,8 +178,26 @@ VALUES ('00', 'MERCADORIA PARA REVENDA'), ('01', 'MATERIA-PRIMA'), ('02', 'EMBAL
        ('04', 'PRODUTO ACABADO'), ('05', 'SUBPRODUTO'), ('06', 'PRODUTO INTERMEDIARIO'), ('07', 'MATERIAL DE USO E CONSUMO'),
        ('08', 'ATIVO IMOBILIZADO'), ('09', 'SERVICOS'), ('10', 'OUTROS INSUMOS'), ('99', 'OUTRAS')
 ON CONFLICT (CD_TIPOITEM) DO NOTHING;
+-- The SPED's genres (TBL_MATERIAIS_GENERO, the NCM's chapter) of the seed's products, which the imports'
+-- "Gênero" field looks up (issue 53).
+INSERT INTO TBL_MATERIAIS_GENERO (CD_GENERO, DS_GENERO)
+VALUES ('18', 'CACAU E SUAS PREPARACOES'), ('21', 'PREPARACOES ALIMENTICIAS DIVERSAS'), ('73', 'OBRAS DE FERRO FUNDIDO, FERRO OU ACO')
+ON CONFLICT (CD_GENERO) DO NOTHING;
+-- A text code compared with a number converts the text, as text = number in schema.sql: the searches'
+-- CD_TIPOITEM > 0 and CD_GENERO > 0 (frm_PesqPadrao) (issue 53).
+CREATE FUNCTION text_int_gt(text, integer) RETURNS boolean LANGUAGE sql IMMUTABLE STRICT AS 'SELECT COALESCE(NULLIF(btrim($1), ''''), ''0'')::numeric > $2';
+CREATE OPERATOR > (LEFTARG = text, RIGHTARG = integer, FUNCTION = text_int_gt);
 -- A nature of operation that calculates no taxes (X_DESABILITA_CALCULO_IMPOSTOS), the only kind the
 -- COTEPE import's "Natureza ICMS" and "Natureza ICMS ST" fields accept: the ECF's receipts carry
 -- their own taxes (issue 32).
 INSERT INTO TBL_CME (CD_CME, DS_CME, CD_EMPRESA, CD_CFOP_ECF, X_DESABILITA_CALCULO_IMPOSTOS, X_ATIVO, X_ESTOQUE, X_FATURAMENTO)
 VALUES (2, 'VENDA ECF IMPORTADA', 1, '5.102', true, true, true, true);
+-- The deletion triggers (..._REGDELETAR) that deleting a period of imported till data (frm_Importar_NFCeSAT,
+-- frm_Importar_Arquivo_MFD_PDV_Cotepe) switches off around its deletes and on again: the ERP's register of
+-- deleted rows they feed is no part of this schema, so each lets its row's deletion through (issue 53).
+CREATE FUNCTION trg_regdeletar() RETURNS trigger LANGUAGE plpgsql AS 'BEGIN RETURN OLD; END';
+CREATE TRIGGER TRG_TBL_PDV_ITENS_REGDELETAR BEFORE DELETE ON TBL_PDV_ITENS FOR EACH ROW EXECUTE FUNCTION trg_regdeletar();
+CREATE TRIGGER TRG_TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS_REGDELETAR BEFORE DELETE ON TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS FOR EACH ROW EXECUTE FUNCTION trg_regdeletar();
+CREATE TRIGGER TRG_TBL_FINANCEIRO_TITULOS_ARECEBER_REGDELETAR BEFORE DELETE ON TBL_FINANCEIRO_TITULOS_ARECEBER FOR EACH ROW EXECUTE FUNCTION trg_regdeletar();
+CREATE TRIGGER TRG_TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS_REGDELETAR BEFORE DELETE ON TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS FOR EACH ROW EXECUTE FUNCTION trg_regdeletar();
+CREATE TRIGGER TRG_TBL_PEDIDOS_ITENS_REGDELETAR BEFORE DELETE ON TBL_PEDIDOS_ITENS FOR EACH ROW EXECUTE FUNCTION trg_regdeletar();

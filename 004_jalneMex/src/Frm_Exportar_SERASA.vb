@@ -1893,6 +1893,8 @@ Public Class frm_Exportar_SERASA
 
                         If CDbl(Tipo_Pessoa) = 1 Then
 
+                            ' The 14 digits of the CNPJ, which the remittance padded to 15 with a zero.
+                            Cpfcnpj = Mid(Cpfcnpj, 2, 14)
                             MaskCpfcnpj.Set(Cpfcnpj)
                             Cpfcnpj = MaskCpfcnpj.ToString
 

@@ -325,9 +325,13 @@ Partial Public Class frm_Exportar_Nota_Paulista
             Dim cb = New OleDbCommandBuilder(Dt_Adapter)
             Dim rowscol = Ds_Nota.Tables(0).GetChanges
 
-            ' The ticked notes, each by its number, within the screen's search.
+            ' The ticked notes, each by its number, within the screen's search, and by its origin and key.
+            Dim Marcadas As New List(Of String)
             For Each Linha As DataGridViewRow In dgv_Nota.Rows
-                If CBool(Linha.Cells("X_TRANSMITIR").Value) Then XFiltro &= IIf(XFiltro <> "", ", ", "") & Linha.Cells("NR_DOCUMENTO").Value
+                If CBool(Linha.Cells("X_TRANSMITIR").Value) Then
+                    XFiltro &= IIf(XFiltro <> "", ", ", "") & Linha.Cells("NR_DOCUMENTO").Value
+                    Marcadas.Add(Trim(Linha.Cells("DS_ORIGEM").Value) & " " & Linha.Cells("CD_LANCAMENTO").Value)
+                End If
             Next
 
             If Trim(XFiltro) <> "" Then
@@ -338,6 +342,11 @@ Partial Public Class frm_Exportar_Nota_Paulista
             End If
 
             Carrega_Grid_Notas(XFiltro)
+
+            ' The number filter also brings the other origin's notes of a ticked number: only the ticked stay.
+            For Each Nota As DataRow In Ds_Nota.Tables("SEL_NOTAS_FATURAMENTO").Select()
+                If Not Marcadas.Contains(Trim(Nota("DS_ORIGEM")) & " " & Nota("CD_LANCAMENTO")) Then Nota.Delete()
+            Next
 
             If MsgBox("Confirma Gerar Arquivo da Nota-Fiscal Paulista com as Notas Selecionadas?", vbQuestion + vbYesNo, My.Application.Info.Title) =
                 vbYes Then

@@ -281,7 +281,7 @@ Partial Public Class frm_Importar_NFCeSAT
                                 .Fields("VL_UNITARIO").Value = itm.prod.vUnCom
                                 .Fields("VL_TOTAL").Value = itm.prod.vProd
                                 .Fields("VL_DESCONTO_ITEM").Value = itm.prod.vDesc
-                                .Fields("VL_TRIBUTOS_NF").Value = itm.prod.vUnTrib
+                                .Fields("VL_TRIBUTOS_NF").Value = If(itm.imposto.vTotTrib, "0")
 
                                 ' Only the first non-null PIS group in this order is read. PISNT
                                 ' and a missing group leave rate, base and value at zero. COFINS

@@ -1062,7 +1062,8 @@ Partial Public Class frm_Importar_SITEF
     ''' <summary>
     ''' Deletes, for the company and branch on screen, the receivable titles (with their
     ''' installments), the current-account entries and the fees' accounting entries (origin 2) that
-    ''' Importar_Arquivo_SITEF wrote with launch dates in the period.
+    ''' Importar_Arquivo_SITEF wrote for the sales of the period: the titles by their issue date (the
+    ''' sale's; their launch date is the credit's), the entries by their launch date (the sale's).
     ''' </summary>
     Private Sub btn_ExecutarExclusao_Click(sender As Object, e As System.EventArgs) Handles btn_ExecutarExclusao.Click
         Try
@@ -1088,8 +1089,9 @@ Partial Public Class frm_Importar_SITEF
             Application.DoEvents()
 
             Dim filtro As String = "(CD_EMPRESA = ?) AND (CD_FILIAL = ?) AND (DT_LANCAMENTO >= ?) AND (DT_LANCAMENTO <= ?) AND (DS_OBS LIKE 'Importacao Dados Via Arquivo SITEF%')"
-            For Each sql As String In {"DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE " & filtro & ")",
-                                       "DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE " & filtro,
+            Dim filtroTitulos As String = filtro.Replace("DT_LANCAMENTO", "DT_EMISSAO")
+            For Each sql As String In {"DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE " & filtroTitulos & ")",
+                                       "DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE " & filtroTitulos,
                                        "DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 2 AND CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE " & filtro & ")",
                                        "DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE " & filtro}
                 Dim cmd As New ADODB.Command

@@ -33,7 +33,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Dim sqlConsultaComplementares As New StringBuilder
         sqlConsultaComplementares.Append(" SELECT COMPLEMENTARES.CD_EMPRESA_MIVORIO, COMPLEMENTARES.CD_FILIAL_MIVORIO, COMPLEMENTARES.CD_OPERACAO, SUM(COMPLEMENTARES.VL_COMPLEMENTAR) AS VL_COMPLEMENTAR, ")
-        sqlConsultaComplementares.Append(" ISNULL( COMPLEMENTARES.CD_REFERENCIA, '') AS CD_REFERENCIA, ")
+        ' Products not integrated by reference stand in the tax system under their codes, as the products' export writes them.
+        sqlConsultaComplementares.Append(If(saidaProdutoReferencia, " ISNULL( COMPLEMENTARES.CD_REFERENCIA, '') AS CD_REFERENCIA, ", " ISNULL( CAST(COMPLEMENTARES.CD_MATERIAL AS VARCHAR), '') AS CD_REFERENCIA, "))
         sqlConsultaComplementares.Append(" COMPLEMENTARES.LANCAMENTO, COMPLEMENTARES.DT_EMISSAO, COMPLEMENTARES.CD_PESSOA, COMPLEMENTARES.CD_SINTEGRA, COMPLEMENTARES.SERIE, ")
         sqlConsultaComplementares.Append(" ISNULL( COMPLEMENTARES.SUBSERIE,  '') AS SUBSERIE, COMPLEMENTARES.NR_DOCUMENTO, ISNULL( COMPLEMENTARES.NR_CHAVE_NFE, '') AS NR_CHAVE_NFE, ")
         sqlConsultaComplementares.Append(" COMPLEMENTARES.NR_SEQUENCIAL_PESSOA, COMPLEMENTARES.NR_CPFCNPJ_PESSOA, COMPLEMENTARES.DS_UF_PESSOA, COMPLEMENTARES.CD_PAIS_BACEN_PESSOA ")

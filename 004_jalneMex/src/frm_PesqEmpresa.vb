@@ -290,6 +290,13 @@ Public Class frm_PesqEmpresa
                     Provider_Erro(ErrorProvider, frm_Importar_Arquivo_MFD_PDV_Cotepe.txt_Empresa, "")
                     SendKeys.Send("{TAB}")
 
+                Case "frm_Importar_NFCeSAT_Empresa_PDV"
+
+                    frm_Importar_NFCeSAT.txt_Empresa.Text = dgv_Pesquisa.CurrentRow.Cells("CD_EMPRESA").Value
+                    frm_Importar_NFCeSAT.lbl_Empresa.Text = dgv_Pesquisa.CurrentRow.Cells("DS_EMPRESA").Value
+                    Provider_Erro(ErrorProvider, frm_Importar_NFCeSAT.txt_Empresa, "")
+                    SendKeys.Send("{TAB}")
+
                 Case "frm_Integracao_Mivorio_Tributario"
 
                     frm_Integracao_Mivorio_Tributario.txt_Empresa.Text = dgv_Pesquisa.CurrentRow.Cells("CD_EMPRESA").Value

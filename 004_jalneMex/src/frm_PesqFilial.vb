@@ -205,6 +205,12 @@ Public Class frm_PesqFilial
                     Call Procedures.Provider_Erro(ErrorProvider, frm_Importar_Arquivo_MFD_PDV_Cotepe.txt_Filial, "")
                     SendKeys.Send("{TAB}")
 
+                Case "frm_Importar_NFCeSAT_Filial"
+                    frm_Importar_NFCeSAT.txt_Filial.Text = dgv_Pesquisa.CurrentRow.Cells("CD_FILIAL").Value
+                    frm_Importar_NFCeSAT.lbl_Filial.Text = dgv_Pesquisa.CurrentRow.Cells("DS_FILIAL").Value
+                    Call Procedures.Provider_Erro(ErrorProvider, frm_Importar_NFCeSAT.txt_Filial, "")
+                    SendKeys.Send("{TAB}")
+
                 Case "frm_Importar_SITEF_Filial"
                     frm_Importar_SITEF.txt_Filial.Text = dgv_Pesquisa.CurrentRow.Cells("CD_FILIAL").Value
                     frm_Importar_SITEF.lbl_Filial.Text = dgv_Pesquisa.CurrentRow.Cells("DS_FILIAL").Value

@@ -2,8 +2,9 @@ Namespace TalneTix.Negocios.Arquivos
 
     ''' <summary>
     ''' The values of the local invoices that the integration with the tax system sends: those of
-    ''' the other invoices (TBL_NOTAS_EMITIDAS and its items) and the freight of the sales invoice
-    ''' items, read from the program's database.
+    ''' the other invoices (TBL_NOTAS_EMITIDAS and its items, by the note's code CD_NOTA, which the
+    ''' exports' views give as CD_LANCAMENTO) and the freight of the sales invoice items, read from
+    ''' the program's database.
     ''' </summary>
     Public Class IntegracaoContabilBancoDadosServico
 
@@ -18,7 +19,7 @@ Namespace TalneTix.Negocios.Arquivos
         End Function
 
         Private Function ValorItemOutrasNotas(ByVal coluna As String, ByVal codigoLancamento As Integer, ByVal codigoItem As Integer) As Decimal
-            Return Valor("SELECT ISNULL(" & coluna & ", 0) FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_LANCAMENTO = ? AND CD_ITEM = ?", codigoLancamento, codigoItem)
+            Return Valor("SELECT ISNULL(" & coluna & ", 0) FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ? AND CD_ITEM = ?", codigoLancamento, codigoItem)
         End Function
 
         Public Function CalcularValorDescontoItemOutrasNotas(ByVal codigoLancamento As Integer, ByVal codigoItem As Integer) As Decimal
@@ -39,20 +40,20 @@ Namespace TalneTix.Negocios.Arquivos
 
         ''' <summary>The discount on the whole other invoice.</summary>
         Public Function CalcularValorDescontoCabecalhoOutrasNotas(ByVal codigoLancamento As Integer) As Decimal
-            Return Valor("SELECT ISNULL(VL_DESCONTO, 0) FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_LANCAMENTO = ?", codigoLancamento)
+            Return Valor("SELECT ISNULL(VL_DESCONTO, 0) FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", codigoLancamento)
         End Function
 
         ''' <summary>The total of the other invoice, its accounting value.</summary>
         Public Function CalcularValorContabilCabecalhoOutrasNotasVenda(ByVal codigoLancamento As Integer, ByVal codigoEmpresa As Integer) As Decimal
-            Return Valor("SELECT ISNULL(VL_TOTAL, 0) FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_LANCAMENTO = ? AND CD_EMPRESA = ?", codigoLancamento, codigoEmpresa)
+            Return Valor("SELECT ISNULL(VL_TOTAL, 0) FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ? AND CD_EMPRESA = ?", codigoLancamento, codigoEmpresa)
         End Function
 
         Public Function CalcularBaseCalculoIpiOutrasNotasVenda(ByVal codigoLancamento As Integer) As Decimal
-            Return Valor("SELECT ISNULL(SUM(VL_BASE_IPI), 0) FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_LANCAMENTO = ?", codigoLancamento)
+            Return Valor("SELECT ISNULL(SUM(VL_BASE_IPI), 0) FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", codigoLancamento)
         End Function
 
         Public Function CalcularIpiOutrasNotasVenda(ByVal codigoLancamento As Integer) As Decimal
-            Return Valor("SELECT ISNULL(SUM(VL_IPI), 0) FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_LANCAMENTO = ?", codigoLancamento)
+            Return Valor("SELECT ISNULL(SUM(VL_IPI), 0) FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", codigoLancamento)
         End Function
 
         ''' <summary>The freight of one item of a sales invoice; service items carry none.</summary>
