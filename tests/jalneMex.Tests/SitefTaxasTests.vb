@@ -4,7 +4,7 @@ Imports jalneMex
 
 ' frm_Importar_SITEF with its default "Gera Taxas no Caixa Diário" (Sim): each card sale's
 ' operator fee goes to the cash book as an exit of the fees' account and is posted (origin 2); the
-' exclusion of the period then removes the titles, the fees' entries and their postings.
+' exclusion of the sales' day then removes the titles (credited later), the fees' entries and their postings.
 Public Class SitefTaxasTests
 
     <Fact>
@@ -60,13 +60,13 @@ Public Class SitefTaxasTests
         Loop
         Dim titulos = CInt(Variaveis.CnBanco.Execute("SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (986001, 986002)").Fields(0).Value)
 
-        ' Excluding the period (Excluir Dados, Executar) leaves none of the import's rows.
+        ' Excluding the sales' day (Excluir Dados, Executar) leaves none of the import's rows.
         Dim caixa = Variaveis.CnBanco.Execute("SELECT MIN(CD_LANCAMENTO), MAX(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (98601, 98602)")
         Dim lancamentos = caixa.Fields(0).Value & " AND " & caixa.Fields(1).Value
         respostas.Start()
         Try
-            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
-            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/12/2025"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "30/10/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/10/2025"
             tela.GetType().GetMethod("btn_ExecutarExclusao_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
         Finally
             respostas.Stop()
