@@ -493,8 +493,9 @@ Public Class MivorioTributarioTests
     ' per operation code, go to the state's E111 table (OUTRAOPERACAOICMS<UF>, branch SP), numbered
     ' from 1 within each operation, dated on the final date; each note's adjustment goes to its E113
     ' table (INFADICAPURACAOICMS<UF>) with its person, model, series (the sale's number, the purchase's
-    ' text), date and product (the tax system's, by the material's reference; none without one), numbered
-    ' on across the run.
+    ' text), date and product (the tax system's, by the material's code: the company's products are not
+    ' integrated by reference, so the tax system holds each under its code, one without a reference too),
+    ' numbered on across the run.
     <Fact>
     Public Sub IntegrarComplementaresE111E113_SomaOsAjustesPorOperacaoEPorNota()
         Dim banco = Conectar()
@@ -502,10 +503,10 @@ Public Class MivorioTributarioTests
         Tributario(banco, "DELETE FROM INFADICAPURACAOICMSSP WHERE DATALCTOFIS = '2028-05-31'")
         Tributario(banco, "DELETE FROM OPERACAOFIS WHERE CODIGOOPERACAOFIS IN (51, 52)")
         Tributario(banco, "DELETE FROM PESSOA WHERE CODIGOPESSOA IN (501, 504) OR INSCRFEDERAL IN ('11.222.333/0001-81', '22.333.444/0001-05')")
-        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO = 98121")
+        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO IN (98121, 98122)")
         banco.ExecutarComando(banco.CriarComando("INSERT INTO OPERACAOFIS VALUES (51), (52)"))
         banco.ExecutarComando(banco.CriarComando("INSERT INTO PESSOA (CODIGOPESSOA, INSCRFEDERAL, SEQUENCIA, SIGLAESTADO) VALUES (501, '11.222.333/0001-81', 0, 'SP'), (504, '22.333.444/0001-05', 0, 'SP')"))
-        banco.ExecutarComando(banco.CriarComando("INSERT INTO PRODUTO (CODIGOPRODUTO, CODIGOEMPRESA, REFERENPRODUTO) VALUES (98121, 1, '98121')"))
+        banco.ExecutarComando(banco.CriarComando("INSERT INTO PRODUTO (CODIGOPRODUTO, CODIGOEMPRESA, REFERENPRODUTO) VALUES (98121, 1, '98121'), (98122, 1, '98122')"))
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_EMPRESA_MIVORIO = 1, CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
         RemoverMateriais(98121)
         RemoverMateriais(98122)
@@ -539,7 +540,7 @@ Public Class MivorioTributarioTests
         RemoverMateriais(98121, 98122)
         Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|7.00"}, e111)
         Assert.Equal({"51|2028-05-31|1|1|501|55|1||98101|2028-05-05|98121|12.50", "51|2028-05-31|1|2|501|55|1||98102|2028-05-06|98121|7.25",
-                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07||4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|98121|3.00"}, e113)
+                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07|98122|4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|98121|3.00"}, e113)
     End Sub
 
     ' "Produção e Estoque - Estoque Escriturado" (block K200): each product of the branch of an

@@ -285,6 +285,10 @@ Public Class ModulosHostTests
         Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "tributario", .Usuario = "pdv", .Senha = "pdv"}
         banco.ExecutarComando(banco.CriarComando("DELETE FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN (SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9821')"))
         banco.ExecutarComando(banco.CriarComando("DELETE FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9821'"))
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, X_WEBSERVICE_ATUALIZA_CLIENTE, " &
+                 "X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_SAIDA_PRODUTO, X_WEBSERVICE_SAIDA_COBRANCA, X_WEBSERVICE_SAIDA_ITENS, X_WEBSERVICE_SAIDA_PIS_COFINS, X_WEBSERVICE_SAIDA_ST, " &
+                 "X_WEBSERVICE_SAIDA_CENTRO_CUSTO) VALUES (1, false, false, false, true, false, false, false, false, false, false)")
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9821)
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9821)
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_CARTEIRA, CD_FORMA_PAGAMENTO, CD_FRETE, CD_SERIE_NF, CD_STATUS, CD_STATUS_NFE_RETORNO, NR_TIPO_NFE, NR_FINALIDADE_NFE, " &
@@ -308,44 +312,6 @@ Public Class ModulosHostTests
             Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9821)
             Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9821)
         End Try
-    End Sub
-
-    ' A billing note's adjustment (complement) of the seed's product 1, which has no reference: with
-    ' products not integrated by reference (the seed's company) the tax system holds it under its
-    ' code, and E113 names that product.
-    <Fact>
-    Public Sub E113_ProdutoSemReferencia_NomeadoPeloCodigo()
-        Dim sessao = Abrir("frm_Integracao_Mivorio_Tributario", "01/12/2026 a 31/12/2026")
-        Dim banco As New GerenciadorFirebirdPostgreSql With {.DescricaoServidor = "localhost", .NumeroPorta = 5432, .NomeBanco = "tributario", .Usuario = "pdv", .Senha = "pdv"}
-        Dim tributario = Sub(sql As String) banco.ExecutarComando(banco.CriarComando(sql))
-        tributario("DELETE FROM INFADICAPURACAOICMSSP WHERE NUMERONF = 831")
-        tributario("DELETE FROM PRODUTO WHERE CODIGOEMPRESA = 1 AND (CODIGOPRODUTO = 1 OR REFERENPRODUTO = '1')")
-        tributario("INSERT INTO PRODUTO (CODIGOPRODUTO, CODIGOEMPRESA, REFERENPRODUTO) VALUES (1, 1, '1')")
-        tributario("DELETE FROM OPERACAOFIS WHERE CODIGOOPERACAOFIS = 53")
-        tributario("INSERT INTO OPERACAOFIS VALUES (53)")
-        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO = ?", 9831)
-        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9831)
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, CD_SINTEGRA, DT_EMISSAO, NR_DOCUMENTO) VALUES (9831, 1, 1, 20, 2, 1, 55, '2026-12-15', 831)")
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES (CD_LANCAMENTO, CD_ITEM, CD_OPERACAO, CD_MATERIAL, VL_COMPLEMENTAR) VALUES (9831, 1, 53, 1, 4.5)")
-        Dim produtos As New Data.DataSet
-        Try
-            Using New Respostas
-                sessao.Conectar()
-                Variaveis.ConexaoBancoDadosFireBird = banco
-                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
-                Campo(Of TextBox)(tela, "txt_DtInicial").Text = "15/12/2026"
-                Campo(Of TextBox)(tela, "txt_DtFinal").Text = "15/12/2026"
-                tela.GetType().GetMethod("IntegrarComplementaresE113", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
-                tela.Close()
-                sessao.frm_Pai_Principal.Close()
-            End Using
-            banco.ObterAdapter("SELECT CODIGOPRODUTO, VALORAJUSTE FROM INFADICAPURACAOICMSSP WHERE NUMERONF = 831").Fill(produtos)
-        Finally
-            tributario("DELETE FROM INFADICAPURACAOICMSSP WHERE NUMERONF = 831")
-            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO = ?", 9831)
-            Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9831)
-        End Try
-        Assert.Equal({"1|4.50"}, produtos.Tables(0).Rows.Cast(Of Data.DataRow).Select(Function(r) String.Join("|", r.ItemArray.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)))))
     End Sub
 
     ' The item-type search of the NFC-e/SAT import and the genre search of the SPED import list the
