@@ -173,10 +173,11 @@ UPDATE TBL_PDV_IMPRESSORAS SET CD_SERIE_SAT_CFE = 3 WHERE CD_IMPRESSORA = 1;
 INSERT INTO TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, DS_ESPECIE_NF, NR_SERIE_DANFE, NR_ULTIMA_NOTA, X_ATIVO)
 VALUES (1, 1, 2, 65, '1', 'NFCE', '1', 0, false), (1, 1, 3, 59, '1', 'SAT', '1', 0, false);
 -- NR_CNPJCPF is the branch's CNPJ ciphered as the licence row holds it; the software house is
--- the company itself; the signature is the AC's (sign-ac) text the CF-e carries.
+-- the company itself; the signature is the AC's (sign-ac) text the CF-e carries. The device is
+-- one of the list (1) and the certificate type the AC-SAT's (1), as the activation's checks ask.
 INSERT INTO TBL_SAT_ATIVACAO (CD_EMPRESA, CD_FILIAL, CD_EQUIPAMENTO, CD_ATIVACAO, CD_UF_IBGE, X_ATIVADO, DS_LAYOUT, X_ATIVO_MFE,
-                              NR_CNPJCPF, NR_CPFCNPJ_ENTIDADE)
-VALUES (1, 1, 0, '12345678', '35', 1, '0.07', 0, '8AjsK56sC1e5ad1SxHPdGQ==', '11.222.333/0001-81');
+                              NR_CNPJCPF, NR_CPFCNPJ_ENTIDADE, NR_SUBCOMANDO)
+VALUES (1, 1, 1, '12345678', '35', 1, '0.07', 0, '8AjsK56sC1e5ad1SxHPdGQ==', '11.222.333/0001-81', 1);
 INSERT INTO TBL_SAT_ASSINATURA (CD_EMPRESA, CD_FILIAL, DS_ASSINATURA) VALUES (1, 1, 'SGR-SAT SISTEMA DE GESTAO E RETAGUARDA DO SAT');
 
 -- A fiscal-printer till (model 1) of the branch: printer 2, the stand-in printer of stubs/ecf-printer

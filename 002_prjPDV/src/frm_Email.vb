@@ -967,8 +967,18 @@ Public Class frm_Email
                         lst_Anexos.Items.Add((My.Application.Info.DirectoryPath.ToString & "\RelatoriosPDF\Relatorio_Extra_" & Variaveis.Sessao_ID & ".pdf"))
                     End If
                     ' The XML is attached only when a file name is set and that file exists in
-                    ' Arquivos.
+                    ' Arquivos: the sale's own XML (the nfeProc with SEFAZ's protocol once authorised).
                     If frm_NFCe_Gerenciamento.nomeArquivo <> "" Then
+                        Dim Cmd_Xml As New ADODB.Command
+                        Cmd_Xml.ActiveConnection = CnBanco
+                        Cmd_Xml.CommandText = "SELECT IM_XML FROM DBO.TBL_PDV WHERE CD_PDV = ?"
+                        Cmd_Xml.Parameters.Append(Cmd_Xml.CreateParameter("CD_PDV", DataTypeEnum.adInteger, ParameterDirectionEnum.adParamInput, , CLng(frm_NFCe_Gerenciamento.dgv_Pesquisa.CurrentRow.Cells("CD_PDV").Value)))
+                        Dim Rs_Xml As ADODB.Recordset = Cmd_Xml.Execute()
+                        If Not Rs_Xml.EOF AndAlso Trim(Rs_Xml.Fields("IM_XML").Value & "") <> "" Then
+                            Directory.CreateDirectory(My.Application.Info.DirectoryPath() & "\Arquivos")
+                            File.WriteAllText(My.Application.Info.DirectoryPath() & "\Arquivos\" & frm_NFCe_Gerenciamento.nomeArquivo & ".xml", "<?xml version=""1.0"" encoding=""UTF-8""?>" & Rs_Xml.Fields("IM_XML").Value)
+                        End If
+                        Rs_Xml.Close()
                         If File.Exists(My.Application.Info.DirectoryPath() & "\Arquivos\" & frm_NFCe_Gerenciamento.nomeArquivo & ".xml") Then
                             lst_Anexos.Items.Add((My.Application.Info.DirectoryPath.ToString & "\Arquivos\" & frm_NFCe_Gerenciamento.nomeArquivo & ".xml"))
                         End If

@@ -658,7 +658,9 @@ Public Class frm_Importar_Arquivos
 
             DsError.ThrowExceptionForHR(hr)
 
-            Marshal.ReleaseComObject(devEnum)
+            ' A device enumerator that is no COM object (this machine's, which has no DirectShow) holds no
+            ' reference to release.
+            If Marshal.IsComObject(devEnum) Then Marshal.ReleaseComObject(devEnum)
 
             If Devices Is Nothing Then
                 Throw New ApplicationException("No video capture device was detected.\r\n\r\n" + "This sample requires a video capture device, such as a USB WebCam,\r\n" + "to be installed and working properly.  The sample will now close.")

@@ -167,6 +167,10 @@ Public Class frm_PesqCidade
                     My.Forms.frm_Clientes.lbl_Cidade_Cobranca.Text = dgv_Pesquisa.CurrentRow.Cells("DS_CIDADE").Value & " / " & dgv_Pesquisa.CurrentRow.Cells("DS_UF").Value
                     Provider_Erro(My.Forms.frm_Principal.ErrorProvider, My.Forms.frm_Clientes.txt_Cidade_Cobranca, "")
                     SendKeys.Send("{TAB}")
+                Case "frm_Financeiro_Cheques_Recebidos"
+                    My.Forms.frm_Financeiro_Cheques_Recebidos.txt_Praca.Text = dgv_Pesquisa.CurrentRow.Cells("CD_CIDADE").Value
+                    My.Forms.frm_Financeiro_Cheques_Recebidos.lbl_Praca.Text = dgv_Pesquisa.CurrentRow.Cells("DS_CIDADE").Value & "/" & dgv_Pesquisa.CurrentRow.Cells("DS_UF").Value
+                    Provider_Erro(My.Forms.frm_Principal.ErrorProvider, My.Forms.frm_Financeiro_Cheques_Recebidos.txt_Praca, "")
             End Select
 
             Me.Close()

@@ -173,7 +173,7 @@ Public Class frm_PesqTabela_Precos_Itens
                         If IsDBNull(Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value) = False Then
                             ' The payment method is compared with the document header form, not
                             ' the item form that receives the price.
-                            If Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value <> frm_Notas_Faturamento.txt_FrPagto.Text Then
+                            If Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value <> frm_Notas_Faturamento.lbl_FrPagto.Text Then
                                 MsgBox("Forma de Pagamento é Diferente da Utilizada do Lançamento Atual!" & vbNewLine & "Tabela de Preço não pode ser Utilizada.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                                 Exit Sub
                             End If
@@ -196,7 +196,7 @@ Public Class frm_PesqTabela_Precos_Itens
 
                     Case "frm_Orcamentos_Itens"
                         If IsDBNull(Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value) = False Then
-                            If Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value <> frm_Orcamentos.txt_FrPagto.Text Then
+                            If Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value <> frm_Orcamentos.lbl_FrPagto.Text Then
                                 MsgBox("Forma de Pagamento é Diferente da Utilizada do Lançamento Atual!" & vbNewLine & "Tabela de Preço não pode ser Utilizada.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                                 Exit Sub
                             End If
@@ -211,7 +211,7 @@ Public Class frm_PesqTabela_Precos_Itens
 
                     Case "frm_Pre_Venda_Itens"
                         If IsDBNull(Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value) = False Then
-                            If Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value <> frm_Pre_Venda.txt_FrPagto.Text Then
+                            If Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value <> frm_Pre_Venda.lbl_FrPagto.Text Then
                                 MsgBox("Forma de Pagamento é Diferente da Utilizada do Lançamento Atual!" & vbNewLine & "Tabela de Preço não pode ser Utilizada.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                                 Exit Sub
                             End If
@@ -226,7 +226,7 @@ Public Class frm_PesqTabela_Precos_Itens
 
                     Case "frm_Ordem_Servico_Produtos"
                         If IsDBNull(Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value) = False Then
-                            If Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value <> frm_Ordem_Servico.txt_FrPagto.Text Then
+                            If Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value <> frm_Ordem_Servico.lbl_FrPagto.Text Then
                                 MsgBox("Forma de Pagamento é Diferente da Utilizada do Lançamento Atual!" & vbNewLine & "Tabela de Preço não pode ser Utilizada.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                                 Exit Sub
                             End If
@@ -241,8 +241,6 @@ Public Class frm_PesqTabela_Precos_Itens
 
                     Case "frm_Ordem_Servico_Servicos"
                         If IsDBNull(Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value) = False Then
-                            ' For services the header value is read from lbl_FrPagto, while the
-                            ' other callers use txt_FrPagto.
                             If Me.dgv_Pesquisa.CurrentRow.Cells.Item("DS_FORMA_PAGAMENTO").Value <> frm_Ordem_Servico.lbl_FrPagto.Text Then
                                 MsgBox("Forma de Pagamento é Diferente da Utilizada do Lançamento Atual!" & vbNewLine & "Tabela de Preço não pode ser Utilizada.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                                 Exit Sub

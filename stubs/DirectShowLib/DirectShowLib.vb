@@ -1,6 +1,7 @@
 ' Stand-in for DirectShowLib (the .NET wrapper of Windows DirectShow camera capture), a device
 ' interface that Mono cannot reach. The device enumerator finds no video input device, so the
-' program's capture code reports that no camera is present; the graph objects accept every call.
+' program's capture code reports that no camera is present; the graph objects accept every call but
+' a missing filter.
 Imports System.Runtime.InteropServices
 Imports System.Runtime.InteropServices.ComTypes
 
@@ -92,7 +93,9 @@ Namespace DirectShowLib
     Public Class FilterGraph
         Implements IGraphBuilder, IMediaControl, IVideoWindow, IMediaEventEx
 
+        ''' <summary>A filter is taken into the graph; none (no camera found) is E_POINTER.</summary>
         Public Function AddFilter(pFilter As IBaseFilter, pName As String) As Integer Implements IGraphBuilder.AddFilter
+            If pFilter Is Nothing Then Return &H80004003
             Return 0
         End Function
 
