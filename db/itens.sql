@@ -14,6 +14,11 @@ FROM TBL_SUBDEPARTAMENTOS b;
 INSERT INTO TBL_SUBDEPARTAMENTOS (CD_SUBDEPARTAMENTO, CD_DEPARTAMENTO, DS_SUBDEPARTAMENTO) VALUES (1, 1, 'COMPRAS NACIONAIS');
 SELECT setval(pg_get_serial_sequence('tbl_subdepartamentos', 'cd_subdepartamento'), 1);
 
+-- An entity's service commission is 0 unless set, as the services window reads it for a number
+-- when its technician is a seller too.
+ALTER TABLE TBL_ENTIDADES ALTER PR_COMISSAO_SERV SET DEFAULT 0;
+UPDATE TBL_ENTIDADES SET PR_COMISSAO_SERV = 0 WHERE PR_COMISSAO_SERV IS NULL;
+
 -- An order's service lines (frm_Ordem_Servico_Servicos) with their price table's, department's,
 -- subdepartment's and technician's names; each saved line totals the order again, as its products do.
 CREATE VIEW SEL_ORDEM_SERVICO_SERVICOS AS SELECT b.*,

@@ -1,14 +1,13 @@
 ''' <summary>
 ''' Search of the sub-departments.
 ''' Written from its callers (frm_Orcamentos_Itens, frm_Ordem_Servico_Produtos, frm_Ordem_Servico_Servicos): it lists SEL_SUBDEPARTAMENTOS by code or
-''' description and hands the chosen row back to the form named in frm_Chamou.
+''' description and hands the chosen row back to the form its caller names in frm_Nome (its name and
+''' "_SubDepartamento"; frm_Chamou stays the caller's own).
 ''' </summary>
 Public Class frm_PesqSubDepartamentos
 
     Private Sub Pesquisar()
         Try
-            If frm_Chamou = "" Then frm_Chamou = frm_Nome
-
             Dim Ds_Pesquisa As New DataSet
             Dim Bs_Pesquisa As New BindingSource
             Dim _Sql As String = "(1 = 1)"
@@ -43,7 +42,7 @@ Public Class frm_PesqSubDepartamentos
         Try
             If dgv_Pesquisa.CurrentRow Is Nothing Then Exit Sub
 
-            Select Case frm_Chamou
+            Select Case frm_Nome
                 Case "frm_Orcamentos_Itens_SubDepartamento"
                     frm_Orcamentos_Itens.txt_SubDepartamento.Text = dgv_Pesquisa.CurrentRow.Cells("CD_SUBDEPARTAMENTO").Value & ""
                     frm_Orcamentos_Itens.lbl_SubDepartamento.Text = dgv_Pesquisa.CurrentRow.Cells("DS_SUBDEPARTAMENTO").Value & ""
@@ -69,7 +68,6 @@ Public Class frm_PesqSubDepartamentos
 
     Private Sub frm_PesqSubDepartamentos_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Try
-            If frm_Chamou = "" Then frm_Chamou = frm_Nome
             Pesquisar()
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
@@ -79,7 +77,6 @@ Public Class frm_PesqSubDepartamentos
     Private Sub frm_PesqSubDepartamentos_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         Try
             frm_Nome = String.Empty
-            frm_Chamou = String.Empty
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try

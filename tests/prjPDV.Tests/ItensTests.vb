@@ -1,0 +1,147 @@
+Imports System.Reflection
+Imports Xunit
+
+''' <summary>
+''' The items', instalments' and finance sub-windows behind the licence check (Programa), on
+''' documents made in the program's own windows from the Cadastros menu: a quote's instalments, an
+''' order's service with its subdepartment, a received cheque with its place. What the windows wrote
+''' is read back and then deleted.
+''' </summary>
+Public Class ItensTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    ' A box entered, typed into and left.
+    Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
+        GetType(Control).GetMethod("OnGotFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Janela.Controls.Find(Nome, True).Single(), {EventArgs.Empty})
+        ClientesTests.Digitar(Janela, Nome, Texto)
+    End Sub
+
+    ' A search window's first row chosen with Enter, once it has listed its rows (its Pesquisar
+    ' clicked where it lists none on opening).
+    Private Shared Sub Escolher(Nome As String)
+        ClientesTests.NaJanela(Nome, Sub(Pesquisa)
+                                         Dim Grade = CType(Pesquisa.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
+                                         If Grade.RowCount = 0 Then CType(Pesquisa.GetType().GetProperty("btn_Pesquisar", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Pesquisa), ToolStripItem).PerformClick()
+                                         Programa.Anotar("Listado: " & String.Join(", ", Grade.Rows.Cast(Of DataGridViewRow).Select(Function(l) String.Join(" ", l.Cells.Cast(Of DataGridViewCell).Take(2).Select(Function(c) c.Value)))))
+                                         Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                         GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {New KeyEventArgs(Keys.Return)})
+                                     End Sub)
+    End Sub
+
+    ' A document's header typed in its window (Cadastros menu) and saved; Acao then works on it.
+    Private Shared Function Documento(Menu As String, Nome As String, Campos As String()(), Acao As Action(Of Form)) As String
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 91")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) " &
+                                   "VALUES (91, 'CLIENTE ITENS', 'CLIENTE', '123.456.789-09', 'ISENTO', 'RUA UM', 5, 'CENTRO', '01001000', 3550308, 1, 1, 0, 0, 0, 0)")
+        Programa.Principal().Show()
+        Dim Codigo = ""
+        ClientesTests.NaJanela(Nome, Sub(Janela)
+                                         ClientesTests.Tecla(Janela, "Cd_Novo")
+                                         For Each Campo In Campos
+                                             Digitar(Janela, Campo(0), Campo(1))
+                                         Next
+                                         ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                         Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                         Programa.Anotar("Código: " & Codigo)
+                                         Acao(Janela)
+                                     End Sub)
+        ClientesTests.Menu(Programa.Principal(), Menu)
+        Return Codigo
+    End Function
+
+    ' A quote's instalments window (Detalhamento de Parcelas) takes two instalments in one opening,
+    ' each saved with the window's keys New and Save.
+    Private Shared Sub Parcelar(Logon As Form)
+        Dim Codigo = Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "91"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                               Sub(Janela)
+                                   ClientesTests.NaJanela("frm_Orcamentos_Parcelas", Sub(Parcelas)
+                                                                                        For Each Linha In {({"10", "30"}), ({"12,5", "60"})}
+                                                                                            ClientesTests.Tecla(Parcelas, "Cd_Novo")
+                                                                                            Digitar(Parcelas, "txt_VlParcela", Linha(0))
+                                                                                            Digitar(Parcelas, "txt_DtVencimento", Date.Today.AddDays(CInt(Linha(1))).ToString("dd/MM/yyyy"))
+                                                                                            ClientesTests.Tecla(Parcelas, "Cd_Salvar")
+                                                                                            Programa.Anotar("Parcela: " & ClientesTests.Texto(Parcelas, "ed_NrParcela") & " " & IsNumeric(ClientesTests.Texto(Parcelas, "lbl_ID")))
+                                                                                        Next
+                                                                                    End Sub)
+                                   ClientesTests.Menu(Janela, "btn_Detalhamento_Parcelas")
+                               End Sub)
+        VendaTests.AnotarLinhas("Gravada: ", "SELECT NR_PARCELA, VL_PARCELA FROM DBO.TBL_ORCAMENTOS_PARCELAS WHERE CD_ORCAMENTO = " & Val(Codigo) & " ORDER BY NR_PARCELA")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_PARCELAS WHERE CD_ORCAMENTO = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+    End Sub
+
+    <Fact>
+    Public Sub Orcamento_DuasParcelasGravadasNumaAbertura()
+        Dim Textos = Programa.Executar(AddressOf Parcelar)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Equal({"Parcela: 1 True", "Parcela: 2 True"}, Textos.Where(Function(t) t.StartsWith("Parcela: ")))
+        Assert.Equal({"Gravada: NR_PARCELA 1,00, VL_PARCELA 10,00", "Gravada: NR_PARCELA 2,00, VL_PARCELA 12,50"}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+    End Sub
+
+    ' A service order's service (Detalhamento Serviços): a service of 2 x 40,00 by the seed's
+    ' employee, its subdepartment chosen in its search; saved, found again and in the order's total.
+    Private Shared Sub Servir(Logon As Form)
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, VL_VENDA, X_ATIVO, X_SERVICO, CD_SUBGRUPO) VALUES (91, 'MAO DE OBRA', 1, 40, 1, 1, 1)")
+        Dim Codigo = Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "91"}), ({"txt_Cliente_Digitado", ""}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                               Sub(Janela)
+                                   ClientesTests.NaJanela("frm_Ordem_Servico_Servicos", Sub(Servicos)
+                                                                                           ClientesTests.Tecla(Servicos, "Cd_Novo")
+                                                                                           Digitar(Servicos, "txt_Tecnico", "3")
+                                                                                           Digitar(Servicos, "txt_Servico", "91")
+                                                                                           Digitar(Servicos, "txt_NrQuantidade", "2")
+                                                                                           Escolher("frm_PesqSubDepartamentos")
+                                                                                           CType(Servicos.Controls.Find("btn_SubDepartamento", True).Single(), Button).PerformClick()
+                                                                                           ClientesTests.Tecla(Servicos, "Cd_Salvar")
+                                                                                           Digitar(Servicos, "ed_Item", "1")
+                                                                                           Programa.Anotar("Reaberto: " & String.Join(" ", {"txt_Servico", "ed_VlTotal", "txt_SubDepartamento", "lbl_SubDepartamento"}.Select(Function(c) ClientesTests.Texto(Servicos, c))))
+                                                                                       End Sub)
+                                   ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                               End Sub)
+        VendaTests.AnotarLinhas("Serviço: ", "SELECT CD_SERVICO, VL_TOTAL, CD_SUBDEPARTAMENTO FROM DBO.TBL_ORDEM_SERVICO_SERVICOS WHERE CD_ORDEM = " & Val(Codigo))
+        VendaTests.AnotarLinhas("Ordem: ", "SELECT VL_SERVICOS, VL_TOTAL FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_SERVICOS WHERE CD_ORDEM = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 91")
+    End Sub
+
+    <Fact>
+    Public Sub OrdemServico_ServicoComSubdepartamentoGravadoReabertoENoTotal()
+        Dim Textos = Programa.Executar(AddressOf Servir)
+        ' The customers' authorised services (TBL_ENTIDADES_SERVICOS_AUTORIZADOS) are issue 52's.
+        Assert.True(Not Textos.Any(Function(t) (t.StartsWith("Erro: ") AndAlso Not t.Contains("tbl_entidades_servicos_autorizados")) OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Contains("Listado: 1 COMPRAS NACIONAIS", Textos)
+        Assert.Contains("Reaberto: 91 80,00 1 COMPRAS NACIONAIS", Textos)
+        Assert.Equal({"Serviço: CD_SERVICO 91,00, VL_TOTAL 80,00, CD_SUBDEPARTAMENTO 1,00"}, Textos.Where(Function(t) t.StartsWith("Serviço: ")))
+        Assert.Equal({"Ordem: VL_SERVICOS 80,00, VL_TOTAL 80,00"}, Textos.Where(Function(t) t.StartsWith("Ordem: ")))
+    End Sub
+
+    ' A received cheque typed in its window (Financeiro menu's Digitação de Cheques Recebidos), its
+    ' place chosen in the city search, saved with the window's key.
+    Private Shared Sub Cheque(Logon As Form)
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_CONTA_CORRENTE_BACEN (CD_BACEN, DS_BANCO, NR_BANCO) VALUES (91, 'BANCO DO TESTE', '991')")
+        Programa.Principal().Show()
+        Dim Cheques = ClientesTests.Janela("frm_Financeiro_Cheques_Recebidos")
+        ClientesTests.Abrir(Cheques)
+        ClientesTests.Tecla(Cheques, "Cd_Novo")
+        For Each Campo In {({"txt_Entidade", "2"}), ({"txt_Filial", "1"}), ({"txt_Documento", "123"}), ({"txt_Bacen", "991"}), ({"txt_VlCheque", "150"}), ({"txt_Carteira", "1"}),
+                           ({"txt_DtLancamento", Date.Today.ToString("dd/MM/yyyy")}), ({"txt_DtBomPara", Date.Today.AddDays(30).ToString("dd/MM/yyyy")}), ({"txt_Emissor", "EMITENTE"})}
+            Digitar(Cheques, Campo(0), Campo(1))
+        Next
+        Escolher("frm_PesqCidade")
+        CType(Cheques.Controls.Find("btn_Praca", True).Single(), Button).PerformClick()
+        ClientesTests.Tecla(Cheques, "Cd_Salvar")
+        Programa.Anotar("Cheque: " & IsNumeric(ClientesTests.Texto(Cheques, "lbl_Cod")) & " " & ClientesTests.Texto(Cheques, "lbl_Praca"))
+        ClientesTests.Fechar(Cheques)
+        VendaTests.AnotarLinhas("Gravado: ", "SELECT NR_DOCUMENTO, CD_PRACA, VL_CHEQUE, (CD_LANCAMENTO IS NOT NULL) AS X_CODIGO FROM DBO.TBL_FINANCEIRO_CHEQUES_RECEBIDOS")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_CHEQUES_RECEBIDOS")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_BACEN WHERE CD_BACEN = 91")
+    End Sub
+
+    <Fact>
+    Public Sub Cheque_GravadoComCodigoEPraca()
+        Dim Textos = Programa.Executar(AddressOf Cheque)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Contains("Cheque: True SAO PAULO/SP", Textos)
+        Assert.Equal({"Gravado: NR_DOCUMENTO 123,00, CD_PRACA 3550308,00, VL_CHEQUE 150,00, X_CODIGO True"}, Textos.Where(Function(t) t.StartsWith("Gravado: ")))
+    End Sub
+End Class
