@@ -144,4 +144,21 @@ Public Class ItensTests
         Assert.Contains("Cheque: True SAO PAULO/SP", Textos)
         Assert.Equal({"Gravado: NR_DOCUMENTO 123,00, CD_PRACA 3550308,00, VL_CHEQUE 150,00, X_CODIGO True"}, Textos.Where(Function(t) t.StartsWith("Gravado: ")))
     End Sub
+
+    ' The documents' window of a quote (Importar Documento): Ativar, with no camera on this machine.
+    Private Shared Sub Fotografar(Logon As Form)
+        Dim Codigo = Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "91"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                               Sub(Janela)
+                                   ClientesTests.NaJanela("frm_Importar_Arquivos", Sub(Documentos) CType(Documentos.Controls.Find("btn_Ativar", True).Single(), Button).PerformClick())
+                                   ClientesTests.Menu(Janela, "btn_Importar_Doc")
+                               End Sub)
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+    End Sub
+
+    <Fact>
+    Public Sub Camera_AtivarDizQueNaoHaCamera()
+        Dim Textos = Programa.Executar(AddressOf Fotografar)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Exceção: ") OrElse t.Contains("Com object") OrElse t.Contains("cannot be null")), String.Join(vbLf, Textos))
+        Assert.Contains(Textos, Function(t) t.StartsWith("Erro: No video capture device was detected."))
+    End Sub
 End Class
