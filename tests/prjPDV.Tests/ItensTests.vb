@@ -161,4 +161,43 @@ Public Class ItensTests
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Exceção: ") OrElse t.Contains("Com object") OrElse t.Contains("cannot be null")), String.Join(vbLf, Textos))
         Assert.Contains(Textos, Function(t) t.StartsWith("Erro: No video capture device was detected."))
     End Sub
+
+    ' A receipt sold at the till (the seed's product, paid in cash) is found for an other note's
+    ' referenced coupons (frm_Importar_Cupom) by its customer and day, and listed for the user.
+    Private Shared Sub Referenciar(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        If Not IsNumeric(Cupom) Then Return
+        Try
+            VendaTests.Tecla(Principal, New KeyEventArgs(Keys.F5))
+            CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox).Text = "20,00"
+            VendaTests.Tecla(CType(VendaTests.Membro(Principal, "txt_VlPagar"), TextBox), New KeyPressEventArgs(ChrW(Keys.Enter)))
+            ClientesTests.NaJanela("frm_Importar_Cupom", Sub(Cupons)
+                                                            For Each Campo In {({"txt_Entidade", "2"}), ({"txt_DtInicial", Date.Today.ToString("dd/MM/yyyy")}), ({"txt_DtFinal", Date.Today.AddDays(1).ToString("dd/MM/yyyy")})}
+                                                                Digitar(Cupons, Campo(0), Campo(1))
+                                                            Next
+                                                            ClientesTests.Tecla(Cupons, "Cd_Pesquisar")
+                                                            Dim Grade = CType(Cupons.Controls.Find("dgv_Cupom", True).Single(), DataGridView)
+                                                            Programa.Anotar("Cupons: " & String.Join(", ", Grade.Rows.Cast(Of DataGridViewRow).Select(Function(l) l.Cells("CD_PDV").Value & " " & String.Format("{0:0.00}", l.Cells("VL_TOTAL_CUPOM").Value))))
+                                                        End Sub)
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Procedures").GetMethod("Centra_Detalhamento").Invoke(Nothing, {ClientesTests.Janela("frm_Importar_Cupom"), 0L})
+            Programa.Anotar("Cupom: " & Cupom)
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TMP_NOTAS_EMITIDAS_CUPONS_REFERENCIADOS")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CuponsReferenciados_ListaOCupomFechadoDoCliente()
+        Dim Textos = Programa.Executar(AddressOf Referenciar)
+        Dim Erros = Textos.Where(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated")))
+        Assert.True(Not Erros.Any(), String.Join(vbLf, Textos))
+        Dim Cupom = Textos.Single(Function(t) t.StartsWith("Cupom: ")).Substring(7)
+        Assert.Contains("Cupons: " & Cupom & " 10,00", Textos)
+    End Sub
 End Class
