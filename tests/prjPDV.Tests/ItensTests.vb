@@ -70,12 +70,37 @@ Public Class ItensTests
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
     End Sub
 
+    ' A note's instalments window likewise, the note's header saved in its window (Emissão de NF-e).
+    Private Shared Sub Parcelar_Nota(Logon As Form)
+        Dim Codigo = Documento("mnu_Cadastros_NFe", "frm_Notas_Faturamento", {({"txt_Cliente", "20"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_Tipo_NFe", "1"}), ({"txt_Frete", "9"}), ({"txt_SerieNF", "1"})},
+                               Sub(Janela)
+                                   ClientesTests.NaJanela("frm_Notas_Faturamento_Parcelas", Sub(Parcelas)
+                                                                                               For Each Linha In {({"10", "30"}), ({"12,5", "60"})}
+                                                                                                   ClientesTests.Tecla(Parcelas, "Cd_Novo")
+                                                                                                   Digitar(Parcelas, "txt_VlParcela", Linha(0))
+                                                                                                   Digitar(Parcelas, "txt_DtVencimento", Date.Today.AddDays(CInt(Linha(1))).ToString("dd/MM/yyyy"))
+                                                                                                   ClientesTests.Tecla(Parcelas, "Cd_Salvar")
+                                                                                                   Programa.Anotar("Parcela: " & ClientesTests.Texto(Parcelas, "ed_NrParcela") & " " & IsNumeric(ClientesTests.Texto(Parcelas, "lbl_ID")))
+                                                                                               Next
+                                                                                           End Sub)
+                                   ClientesTests.Menu(Janela, "btn_Detalhamento_Parcelas")
+                               End Sub)
+        VendaTests.AnotarLinhas("Gravada: ", "SELECT NR_PARCELA, VL_PARCELA FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS WHERE CD_LANCAMENTO = " & Val(Codigo) & " ORDER BY NR_PARCELA")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS WHERE CD_LANCAMENTO = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Val(Codigo))
+    End Sub
+
+    ' Each instalments window (a quote's, a note's) keeps its two instalments saved in one opening.
     <Fact>
-    Public Sub Orcamento_DuasParcelasGravadasNumaAbertura()
-        Dim Textos = Programa.Executar(AddressOf Parcelar)
+    Public Sub Parcelas_DuasGravadasNumaAberturaDoOrcamentoEDaNota()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           Parcelar(Logon)
+                                           Parcelar_Nota(Logon)
+                                       End Sub)
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
-        Assert.Equal({"Parcela: 1 True", "Parcela: 2 True"}, Textos.Where(Function(t) t.StartsWith("Parcela: ")))
-        Assert.Equal({"Gravada: NR_PARCELA 1,00, VL_PARCELA 10,00", "Gravada: NR_PARCELA 2,00, VL_PARCELA 12,50"}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
+        Assert.Equal({"Parcela: 1 True", "Parcela: 2 True", "Parcela: 1 True", "Parcela: 2 True"}, Textos.Where(Function(t) t.StartsWith("Parcela: ")))
+        Assert.Equal({"Gravada: NR_PARCELA 1,00, VL_PARCELA 10,00", "Gravada: NR_PARCELA 2,00, VL_PARCELA 12,50",
+                      "Gravada: NR_PARCELA 1,00, VL_PARCELA 10,00", "Gravada: NR_PARCELA 2,00, VL_PARCELA 12,50"}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
     End Sub
 
     ' A service order's service (Detalhamento Serviços): a service of 2 x 40,00 by the seed's
