@@ -170,6 +170,36 @@ Public Class ItensTests
         Assert.Equal({"Gravado: NR_DOCUMENTO 123,00, CD_PRACA 3550308,00, VL_CHEQUE 150,00, X_CODIGO True"}, Textos.Where(Function(t) t.StartsWith("Gravado: ")))
     End Sub
 
+    ' A price table's row of the seed's payment form 1 for product 1 (12,00, no minimum), chosen in
+    ' a quote's item (Tabela de Preço) as its unit price, the item keeping the table's code.
+    Private Shared Sub Tabelar(Logon As Form)
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_TABELA_PRECOS (CD_TABELA_PRECO, CD_EMPRESA, CD_FILIAL, DS_TABELA_PRECO) VALUES (91, 1, 1, 'TABELA ITENS')")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_TABELA_PRECOS_ITENS (CD_TABELA_PRECO, CD_MATERIAL, CD_FORMA_PAGAMENTO, VL_UNITARIO, VL_MINIMO) VALUES (91, 1, 1, 12, 0)")
+        Dim Codigo = Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "91"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                               Sub(Janela)
+                                   ClientesTests.NaJanela("frm_Orcamentos_Itens", Sub(Itens)
+                                                                                     ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                                     Digitar(Itens, "txt_Produto", "1")
+                                                                                     Digitar(Itens, "txt_NrQuantidade", "1")
+                                                                                     Escolher("frm_PesqTabela_Precos_Itens")
+                                                                                     CType(Itens.Controls.Find("btn_TabelaPreco", True).Single(), Button).PerformClick()
+                                                                                     Programa.Anotar("Preço: " & ClientesTests.Texto(Itens, "txt_VlUnitario") & " tabela " & ClientesTests.Texto(Itens, "lbl_Tabela_Preco"))
+                                                                                 End Sub)
+                                   ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                               End Sub)
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_TABELA_PRECOS_ITENS WHERE CD_TABELA_PRECO = 91")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_TABELA_PRECOS WHERE CD_TABELA_PRECO = 91")
+    End Sub
+
+    <Fact>
+    Public Sub Orcamento_ItemTomaOPrecoDaTabelaDaSuaFormaDePagamento()
+        Dim Textos = Programa.Executar(AddressOf Tabelar)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Forma de Pagamento é Diferente")), String.Join(vbLf, Textos))
+        Assert.True(Textos.Contains("Preço: 12,00 tabela 91"), String.Join(vbLf, Textos))
+    End Sub
+
     ' The documents' window of a quote (Importar Documento): Ativar, with no camera on this machine.
     Private Shared Sub Fotografar(Logon As Form)
         Dim Codigo = Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "91"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
