@@ -255,4 +255,36 @@ Public Class ItensTests
         Dim Cupom = Textos.Single(Function(t) t.StartsWith("Cupom: ")).Substring(7)
         Assert.Contains("Cupons: " & Cupom & " 10,00", Textos)
     End Sub
+
+    ' An authorised NFC-e (its sale keeping the nfeProc with SEFAZ's protocol, as the NFC-e's
+    ' issue stores it) e-mailed from the NFC-e management window (E-mail): the window attaches it.
+    Private Shared Sub Enviar(Logon As Form)
+        Programa.Principal().Show()
+        Const Chave As String = "35240300000000000000650010000000781000000780"
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, NR_CUPOM_FISCAL, DT_LANCAMENTO, CD_CLIENTE, NR_CHAVE_NFE, IM_XML) VALUES (990091, 1, 1, 1, 78, '2024-03-05', 2, '" & Chave &
+                                   "', '<nfeProc xmlns=""http://www.portalfiscal.inf.br/nfe"" versao=""4.00""><NFe/><protNFe><infProt><nProt>135240000000078</nProt></infProt></protNFe></nfeProc>')")
+        Try
+            Dim Notas = ClientesTests.Janela("frm_NFCe_Gerenciamento")
+            Notas.Show()
+            ClientesTests.Digitar(Notas, "txt_DtInicial", "05/03/2024")
+            ClientesTests.Digitar(Notas, "txt_DtFinal", "05/03/2024")
+            CType(Notas.Controls.Find("btn_Pesquisar", True).Single(), Button).PerformClick()
+            ClientesTests.NaJanela("frm_Email", Sub(Email)
+                                                    For Each Anexo As String In CType(Email.Controls.Find("lst_Anexos", True).Single(), ListBox).Items
+                                                        Programa.Anotar("Anexo: " & IO.Path.GetFileName(Anexo.Replace("\", "/")) & " " & IO.File.ReadAllText(Anexo.Replace("\", "/")).Contains("<nProt>135240000000078</nProt>"))
+                                                    Next
+                                                End Sub)
+            CType(Notas.Controls.Find("btn_Email", True).Single(), Button).PerformClick()
+            Notas.Close()
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = 990091")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Email_NFCeLevaOSeuXmlComProtocolo()
+        Dim Textos = Programa.Executar(AddressOf Enviar)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Contains("Anexo: 35240300000000000000650010000000781000000780.xml True", Textos)
+    End Sub
 End Class
