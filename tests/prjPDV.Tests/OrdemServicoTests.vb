@@ -1,0 +1,331 @@
+Imports Xunit
+
+''' <summary>
+''' The service order (frm_Ordem_Servico, Cadastros menu) behind the licence check, made in its window
+''' with two items (1 x 10,00 and 2,5 x 5,00, 22,50 by hand) as DocumentosTests makes it, and the
+''' toolbar's jobs run on it once it is found again; the quote (frm_Orcamentos) with a service and the
+''' counter quote (frm_Orcamentos_Balcao) with its discounts and freight likewise. What the windows
+''' wrote is read back from the database; the documents are deleted after.
+''' </summary>
+Public Class OrdemServicoTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    ' An order of the test's customer 90 saved with its two items, found again by its code, Reaberto
+    ' run on its window.
+    Private Shared Sub Ordem(Reaberto As Action(Of Form))
+        DocumentosTests.Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "90"}), ({"txt_Cliente_Digitado", ""}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                                  {"lbl_Cod", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})},
+                                  Reaberto:=Reaberto)
+    End Sub
+
+    Private Shared Function Codigo(Janela As Form) As String
+        Return ClientesTests.Texto(Janela, "lbl_Cod")
+    End Function
+
+    ' No error shown by the program; else all it noted, to tell where.
+    Private Shared Sub SemErros(Textos As List(Of String))
+        Assert.False(Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+    End Sub
+
+    ' A toolbar item of the window clicked.
+    Private Shared Sub Clicar(Janela As Form, Nome As String)
+        CType(Janela.GetType().GetField("_" & Nome, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Janela), ToolStripItem).PerformClick()
+    End Sub
+
+    ' A saved order found again, edited (F2), its observations changed and saved again (F6); its
+    ' customer's name, left blank, is the customer's.
+    <Fact>
+    Public Sub OrdemServico_Reaberta_GravadaDeNovo()
+        Dim Textos = Programa.Executar(Sub(Logon) Ordem(Sub(Janela)
+                                                            ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                            DocumentosTests.Digitar(Janela, "txt_OBS", "REGRAVADA")
+                                                            ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                            VendaTests.AnotarLinhas("Regravada: ", "SELECT DS_OBS, DS_CLIENTE, VL_TOTAL FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo(Janela))
+                                                        End Sub))
+        SemErros(Textos)
+        Assert.Contains("Regravada: DS_OBS REGRAVADA, DS_CLIENTE CLIENTE DOCUMENTOS, VL_TOTAL 22,50", Textos)
+    End Sub
+
+    ' The toolbar's items are named; those whose handlers do nothing are hidden.
+    <Fact>
+    Public Sub OrdemServico_BarraDeMenu_MostraOsTextos()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           Programa.Principal().Show()
+                                           ClientesTests.NaJanela("frm_Ordem_Servico", Sub(Janela)
+                                                                                          Dim Barra = Janela.Controls.OfType(Of ToolStrip)().First(Function(b) b.Name = "bar_Menu" OrElse b.Items.ContainsKey("btn_Novo"))
+                                                                                          For Each Item In Barra.Items.Cast(Of ToolStripItem)().Where(Function(i) Not TypeOf i Is ToolStripSeparator AndAlso i.Available)
+                                                                                              Programa.Anotar("Item: " & Item.Name & " " & Item.Text)
+                                                                                          Next
+                                                                                      End Sub)
+                                           ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_DAV_OS")
+                                       End Sub)
+        Dim Itens = Textos.Where(Function(t) t.StartsWith("Item: ")).ToList()
+        Assert.Contains("Item: btn_Custos Desdobramento de Custos", Itens)
+        Assert.Contains("Item: btn_Orcamento Gerar Orçamento", Itens)
+        Assert.DoesNotContain(Itens, Function(t) t.Split(" "c).Length < 3)
+        Assert.DoesNotContain(Itens, Function(t) t.StartsWith("Item: btn_Gerar_Pedido ") OrElse t.StartsWith("Item: btn_Nova_Anotacao_Agenda "))
+    End Sub
+
+    ' The order's equipment: a line typed in its window (Detalhamento de Equipamentos) and saved; the
+    ' window opened again shows it in its grid, and a double click on it finds it again.
+    <Fact>
+    Public Sub OrdemServico_Equipamento_GravadoEReaberto()
+        Dim Textos = Programa.Executar(Sub(Logon) Ordem(Sub(Janela)
+                                                            ClientesTests.NaJanela("frm_Ordem_Servico_Equipamentos", Sub(Equipamentos)
+                                                                                                                        ClientesTests.Tecla(Equipamentos, "Cd_Novo")
+                                                                                                                        DocumentosTests.Digitar(Equipamentos, "txt_Equipamento", "1")
+                                                                                                                        DocumentosTests.Digitar(Equipamentos, "txt_Quilometragem", "1500")
+                                                                                                                        DocumentosTests.Digitar(Equipamentos, "txt_Peso", "80")
+                                                                                                                        DocumentosTests.Digitar(Equipamentos, "txt_NrSerie", "SERIE-9")
+                                                                                                                        DocumentosTests.Digitar(Equipamentos, "txt_DtEntrega", Date.Today.ToString("dd/MM/yyyy"))
+                                                                                                                        ClientesTests.Tecla(Equipamentos, "Cd_Salvar")
+                                                                                                                    End Sub)
+                                                            Clicar(Janela, "btn_Detalhamento_Equipamentos")
+                                                            ClientesTests.NaJanela("frm_Ordem_Servico_Equipamentos", Sub(Equipamentos)
+                                                                                                                        Dim Grade = CType(Equipamentos.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                                                                        Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                                                                        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                                                                        Programa.Anotar("Equipamento: " & String.Join(" ", {"ed_Item", "txt_Equipamento", "lbl_Equipamento", "txt_NrSerie"}.Select(Function(c) ClientesTests.Texto(Equipamentos, c))))
+                                                                                                                    End Sub)
+                                                            Clicar(Janela, "btn_Detalhamento_Equipamentos")
+                                                            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ITEM, CD_EQUIPAMENTO, NR_QUILOMETRAGEM, VL_PESO FROM DBO.TBL_ORDEM_SERVICO_EQUIPAMENTOS WHERE CD_ORDEM = " & Codigo(Janela))
+                                                            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_EQUIPAMENTOS WHERE CD_ORDEM = " & Codigo(Janela))
+                                                        End Sub))
+        SemErros(Textos)
+        Assert.Contains("Gravado: CD_ITEM 1,00, CD_EQUIPAMENTO 1,00, NR_QUILOMETRAGEM 1500,00, VL_PESO 80,00", Textos)
+        Assert.Contains("Equipamento: 1 1 PRODUTO PADRAO SERIE-9", Textos)
+    End Sub
+
+    ' "Orçamento": the order's items make a quote (DAV) of their own, its total summed from them; the
+    ' quote and its items are read back and deleted.
+    <Fact>
+    Public Sub OrdemServico_Orcamento_GeradoComOsItens()
+        Dim Textos = Programa.Executar(Sub(Logon) Ordem(Sub(Janela)
+                                                            Programa.Sim.Add("Confirma Geração para Orçamento-Dav do pedido atual?")
+                                                            Clicar(Janela, "btn_Orcamento")
+                                                            Programa.Sim.Clear()
+                                                            Dim Orcamento = "(SELECT MAX(CD_ORCAMENTO) FROM DBO.TBL_ORCAMENTOS WHERE CD_ENTIDADE = 90)"
+                                                            VendaTests.AnotarLinhas("Orçamento: ", "SELECT CD_ENTIDADE, NR_ITENS, VL_TOTAL FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Orcamento)
+                                                            VendaTests.AnotarLinhas("Item do orçamento: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Orcamento & " ORDER BY CD_ITEM")
+                                                            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                                                                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO IN (SELECT CD_ORCAMENTO FROM DBO.TBL_ORCAMENTOS WHERE CD_ENTIDADE = 90)")
+                                                            Next
+                                                        End Sub))
+        SemErros(Textos)
+        Assert.Equal({"Orçamento: CD_ENTIDADE 90,00, NR_ITENS 2,00, VL_TOTAL 22,50", "Item do orçamento: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
+                      "Item do orçamento: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Orçamento: ") OrElse t.StartsWith("Item do orçamento: ")))
+    End Sub
+
+    ' "Atualizar Valor Última Cotação": an order in currency 90, quoted 5,00 when its items were typed
+    ' (the items window gives each the quote as its price in the currency: 5,00 and 2,5 x 5,00), takes
+    ' the quote of 5,20 that comes after in its items: 5,00 x 5,20 = 26,00 and 12,50 x 5,20 = 65,00.
+    <Fact>
+    Public Sub OrdemServico_Cotacao_AtualizaOsItens()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS (CD_MOEDA, DS_MOEDA, DS_MOEDA_SINGULAR, CD_USUARIO, DT_CADASTRO, DT_ATUALIZACAO) VALUES (90, 'DOLARES', 'DOLAR', 1, GETDATE(), GETDATE())")
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS_COTACAO (CD_MOEDA, CD_ITEM, DT_COTACAO, VL_COTACAO, CD_USUARIO, DT_CADASTRO) VALUES (90, 1, CURRENT_DATE - 1, 5, 1, GETDATE())")
+                                           Try
+                                               DocumentosTests.Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_Moeda", "90"})},
+                                                                         {"lbl_Cod", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})},
+                                                                         Reaberto:=Sub(Janela)
+                                                         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS_COTACAO (CD_MOEDA, CD_ITEM, DT_COTACAO, VL_COTACAO, CD_USUARIO, DT_CADASTRO) VALUES (90, 2, CURRENT_DATE, 5.2, 1, GETDATE())")
+                                                         Programa.Sim.Add("Confirma Atualizar o Valor da Cotação da Ordem de Serviço?" & vbNewLine &
+                                                                          "Data Última Cotação: " & Date.Today.ToString("dd/MM/yyyy") & vbNewLine & "Valor Última Cotação: 5,2000")
+                                                         Clicar(Janela, "btn_Atualizar_Valor_Ultima_Cotacao")
+                                                         Programa.Sim.Clear()
+                                                         VendaTests.AnotarLinhas("Atualizado: ", "SELECT VL_UNITARIO, VL_TOTAL FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = " & Codigo(Janela) & " ORDER BY CD_ITEM")
+                                                         VendaTests.AnotarLinhas("Cotação: ", "SELECT VL_COTACAO FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo(Janela))
+                                                     End Sub)
+                                           Finally
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_MOEDAS_COTACAO WHERE CD_MOEDA = 90")
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_MOEDAS WHERE CD_MOEDA = 90")
+                                           End Try
+                                       End Sub)
+        SemErros(Textos)
+        Assert.Equal({"Atualizado: VL_UNITARIO 26,00, VL_TOTAL 26,00", "Atualizado: VL_UNITARIO 26,00, VL_TOTAL 65,00", "Cotação: VL_COTACAO 5,20"},
+                     Textos.Where(Function(t) t.StartsWith("Atualizado: ") OrElse t.StartsWith("Cotação: ")))
+    End Sub
+
+    ' "Custos": the costs' window opens on the order (its code, customer and total) and closes.
+    <Fact>
+    Public Sub OrdemServico_Custos_AbreNaOrdemEFecha()
+        Dim Textos = Programa.Executar(Sub(Logon) Ordem(Sub(Janela)
+                                                            ClientesTests.NaJanela("frm_Custos_Desdobramentos", Sub(Custos) Programa.Anotar("Custos: " & String.Join(" ", {"ed_Lancamento", "ed_Entidade", "ed_VlTotal"}.Select(Function(c) ClientesTests.Texto(Custos, c)))))
+                                                            Clicar(Janela, "btn_Custos")
+                                                            Programa.Anotar("Habilitada: " & Janela.Enabled)
+                                                        End Sub))
+        SemErros(Textos)
+        Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
+        Assert.Contains("Custos: " & Codigo & " 90 22,5000", Textos)
+        Assert.Contains("Habilitada: True", Textos)
+    End Sub
+
+    ' The counter quote (frm_Orcamentos_Balcao, the Cadastros menu's quote window when the quotes'
+    ' setting NR_TELA_ORCAMENTO_ABRIR is 1) for the test's customer: product 1, 10 x 10,00 with a
+    ' cascade discount of 10+5 (14,50), product 2, 5 x 10,20 (51,00), and a header discount of 6,50 and
+    ' freight of 7,50 typed once the items are in: 151,00 - 14,50 - 6,50 + 7,50 = 137,50 by hand.
+    ' Reopened, the window, the quote list's view and the quote window (frm_Orcamentos) show that
+    ' total, and the first item, opened from the grid, its cascade.
+    Private Shared Sub OrcarComDescontos(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1, CD_STATUS_SITUACAO = 1")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES (CD_EMPRESA, CD_ITEM, CD_STATUS) VALUES (1, 1, 1)")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
+        ' The branch's stock of the two products, which the window shows as each is typed.
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 2, 100)")
+        DocumentosTests.Cliente()
+        Dim Numero = ""
+        Try
+            Programa.Principal().Show()
+            ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
+                                                                ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                                For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})}
+                                                                    DocumentosTests.Digitar(Janela, Campo(0), Campo(1))
+                                                                Next
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                Numero = Codigo(Janela)
+                                                                ' The first item's discount: "+" in its box opens the cascade window.
+                                                                DocumentosTests.Digitar(Janela, "txt_Produto", "1")
+                                                                DocumentosTests.Digitar(Janela, "txt_NrQuantidade", "10")
+                                                                DocumentosTests.Digitar(Janela, "txt_VlUnitario", "10")
+                                                                ClientesTests.NaJanela("frm_Pedidos_Desconto_Cascata", Sub(Cascata)
+                                                                                                                           DocumentosTests.Digitar(Cascata, "txt_PrDescontoCascata", "10+5")
+                                                                                                                           CType(Cascata.Controls.Find("cmd_Calcular", True).Single(), Button).PerformClick()
+                                                                                                                       End Sub)
+                                                                Try
+                                                                    VendaTests.Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), New KeyPressEventArgs("+"c))
+                                                                Catch ex As Reflection.TargetInvocationException
+                                                                End Try
+                                                                Programa.Sim.Add("Confirma Gravar o Item?")
+                                                                VendaTests.Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), New KeyEventArgs(Keys.Enter))
+                                                                Programa.Sim.Clear()
+                                                                DocumentosTests.ItensNaJanela(Janela, {"2", "5", "10,20"})
+                                                                ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                                DocumentosTests.Digitar(Janela, "txt_VlDesconto", "6,50")
+                                                                DocumentosTests.Digitar(Janela, "txt_VlFrete", "7,50")
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                Programa.Anotar("Na janela: " & ClientesTests.Texto(Janela, "ed_VlTotalNF"))
+                                                                ClientesTests.Tecla(Janela, "Cd_Cancelar")
+                                                                DocumentosTests.Digitar(Janela, "txt_Codigo", Numero)
+                                                                Programa.Anotar("Reaberto: " & ClientesTests.Texto(Janela, "ed_VlTotalNF"))
+                                                                Dim Grade = CType(Janela.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                Grade.CurrentCell = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CStr(l.Cells("CD_MATERIAL").Value) = "1").Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                Programa.Anotar("Item: " & String.Join(" ", {"txt_Produto", "txt_VlDesconto_Item", "lbl_PrDesconto_Cascata_Item"}.Select(Function(c) ClientesTests.Texto(Janela, c))))
+                                                            End Sub)
+            ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+            VendaTests.AnotarLinhas("Lista: ", "SELECT VL_TOTAL FROM DBO.SEL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Numero))
+            VendaTests.AnotarLinhas("Cascata: ", "SELECT CD_ITEM, DS_DESCONTO_CASCATA, VL_DESCONTO FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Numero) & " ORDER BY CD_ITEM")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+            ClientesTests.NaJanela("frm_Orcamentos", Sub(Janela)
+                                                         DocumentosTests.Digitar(Janela, "txt_Codigo", Numero)
+                                                         Programa.Anotar("Orçamento: " & ClientesTests.Texto(Janela, "ed_VlTotal"))
+                                                     End Sub)
+            ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0, CD_STATUS_SITUACAO = NULL")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
+            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Numero))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OrcamentoBalcao_DescontosDoItemEDoCabecalho_NoTotal()
+        Dim Textos = Programa.Executar(AddressOf OrcarComDescontos)
+        SemErros(Textos)
+        Assert.Equal({"Na janela: 137,50", "Reaberto: 137,50", "Item: 1 14,50 10+5", "Lista: VL_TOTAL 137,50", "Orçamento: 137,50"},
+                     Textos.Where(Function(t) {"Na janela: ", "Reaberto: ", "Item: ", "Lista: ", "Orçamento: "}.Any(Function(r) t.StartsWith(r))))
+    End Sub
+
+    ' The quote (frm_Orcamentos) of the two items (22,50) with a service typed in its services window
+    ' (Detalhamento Serviços): service 90, 2 x 40,00 at 5 % ISS; the window shows the ISS, 4,00, and the
+    ' quote totals 102,50, its services 80,00 apart.
+    <Fact>
+    Public Sub Orcamento_Servico_NoTotalComSeuIss()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_UNIDADE, VL_VENDA, AL_ISS, X_ATIVO, X_SERVICO, CD_SUBGRUPO) VALUES (90, 'INSTALACAO', 'INSTALACAO', 1, 40, 5, 1, 1, 1)")
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_CME_EMPRESA (CD_EMPRESA, CD_CME_DUF, CD_MATERIAL) VALUES (1, 1, 90)")
+                                           Try
+                                               DocumentosTests.Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                                                                         {"lbl_Cod", "ed_VlTotal"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL",
+                                                                         Reaberto:=Sub(Janela)
+                                                                                       ClientesTests.NaJanela("frm_Orcamentos_Servicos", Sub(Servicos)
+                                                                                                                                            ClientesTests.Tecla(Servicos, "Cd_Novo")
+                                                                                                                                            DocumentosTests.Digitar(Servicos, "txt_Servico", "90")
+                                                                                                                                            DocumentosTests.Digitar(Servicos, "txt_NrQuantidade", "2")
+                                                                                                                                            DocumentosTests.Digitar(Servicos, "txt_VlUnitario", "40")
+                                                                                                                                            DocumentosTests.Digitar(Servicos, "txt_AliquotaISS", "5")
+                                                                                                                                            ClientesTests.Tecla(Servicos, "Cd_Salvar")
+                                                                                                                                            Programa.Anotar("Serviços: " & ClientesTests.Texto(Servicos, "ed_TotalVl_Servicos") & " ISS " & ClientesTests.Texto(Servicos, "ed_TotalVl_ISS"))
+                                                                                                                                        End Sub)
+                                                                                       ClientesTests.Menu(Janela, "btn_Detalhamento_Servicos")
+                                                                                       Programa.Anotar("Orçamento: " & ClientesTests.Texto(Janela, "ed_VlTotal"))
+                                                                                       VendaTests.AnotarLinhas("Totais: ", "SELECT VL_MATERIAIS, VL_SERVICOS, VL_TOTAL FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Codigo(Janela))
+                                                                                       VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_SERVICOS WHERE CD_ORCAMENTO = " & Codigo(Janela))
+                                                                                   End Sub)
+                                           Finally
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_CME_EMPRESA WHERE CD_MATERIAL = 90")
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
+                                           End Try
+                                       End Sub)
+        SemErros(Textos)
+        Assert.Equal({"Serviços: 80,00 ISS 4,00", "Orçamento: 102,50", "Totais: VL_MATERIAIS 22,50, VL_SERVICOS 80,00, VL_TOTAL 102,50"},
+                     Textos.Where(Function(t) t.StartsWith("Serviços: ") OrElse t.StartsWith("Orçamento: ") OrElse t.StartsWith("Totais: ")))
+    End Sub
+
+    ' An order of the two items for a customer with CNPJ and IE (91), as Ordem makes it.
+    Private Shared Sub OrdemDeEmpresa(Reaberto As Action(Of Form))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 91")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) " &
+                                   "VALUES (91, 'CLIENTE EMPRESA', 'EMPRESA', '45.997.418/0001-53', '110042490114', 'RUA DOIS', 7, 'CENTRO', '01001000', 3550308, 1, 1, 0, 0, 0, 0)")
+        DocumentosTests.Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "91"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                                  {"lbl_Cod", "ed_VlTotalNF"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"})},
+                                  Reaberto:=Reaberto)
+    End Sub
+
+    ' "Nota": the order's items make a sale's note (TBL_NOTAS_FATURAMENTO, the order's code on it) with
+    ' their quantities and totals; the note is read back and deleted.
+    <Fact>
+    Public Sub OrdemServico_Nota_GeradaComOsItens()
+        Dim Textos = Programa.Executar(Sub(Logon) OrdemDeEmpresa(Sub(Janela)
+                                                                     Programa.Sim.Add("Confirma Gerar Nota Fiscal da Ordem de Serviço Nr: " & Codigo(Janela) & "?")
+                                                                     Clicar(Janela, "btn_Nota")
+                                                                     Programa.Sim.Clear()
+                                                                     Dim Nota = "(SELECT MAX(CD_LANCAMENTO) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_ORDEM_SERVICO = " & Codigo(Janela) & ")"
+                                                                     VendaTests.AnotarLinhas("Nota: ", "SELECT CD_CLIENTE, VL_PRODUTOS, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Nota)
+                                                                     VendaTests.AnotarLinhas("Item da nota: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Nota & " ORDER BY CD_ITEM")
+                                                                     For Each Tabela In {"TBL_NOTAS_FATURAMENTO_ITENS_NUMEROS_SERIE", "TBL_NOTAS_FATURAMENTO_ITENS", "TBL_NOTAS_FATURAMENTO"}
+                                                                         VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_ORDEM_SERVICO = " & Codigo(Janela) & ")")
+                                                                     Next
+                                                                 End Sub))
+        SemErros(Textos)
+        Assert.Equal({"Nota: CD_CLIENTE 91,00, VL_PRODUTOS 22,50, VL_TOTAL 22,50", "Item da nota: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
+                      "Item da nota: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Nota: ") OrElse t.StartsWith("Item da nota: ")))
+    End Sub
+
+    ' "Gerar Nota Fiscal de Entrada - Outras NF": the order's items make an other note of the order's
+    ' entry document type (5) with their quantities and totals; the note is read back and deleted. Its
+    ' total (SP_TOTAL_NOTAS_EMITIDAS) and the other notes' window it opens then are the other notes'
+    ' own (db/outras_notas.sql), which this test leaves out.
+    <Fact>
+    Public Sub OrdemServico_OutrasNotas_EntradaGeradaComOsItens()
+        Dim Textos = Programa.Executar(Sub(Logon) OrdemDeEmpresa(Sub(Janela)
+                                                                     Programa.Sim.Add("Confirma Gerar Nota Fiscal de Entrada da Ordem de Serviço Nr: " & Codigo(Janela) & "?")
+                                                                     Clicar(Janela, "btn_Gerar_Nota_Fiscal_Entrada_Outras_NF")
+                                                                     Programa.Sim.Clear()
+                                                                     Dim Nota = "(SELECT MAX(CD_NOTA) FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_ORDEM_SERVICO = " & Codigo(Janela) & ")"
+                                                                     VendaTests.AnotarLinhas("Nota: ", "SELECT CD_ENTIDADE, CD_TIPODOCUMENTO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Nota)
+                                                                     VendaTests.AnotarLinhas("Item da nota: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = " & Nota & " ORDER BY CD_ITEM")
+                                                                     For Each Tabela In {"TBL_NOTAS_EMITIDAS_ITENS_NUMEROS_SERIE", "TBL_NOTAS_EMITIDAS_ITENS", "TBL_NOTAS_EMITIDAS"}
+                                                                         VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_NOTA IN (SELECT CD_NOTA FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_ORDEM_SERVICO = " & Codigo(Janela) & ")")
+                                                                     Next
+                                                                 End Sub))
+        Assert.Equal({"Nota: CD_ENTIDADE 91,00, CD_TIPODOCUMENTO 5,00", "Item da nota: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
+                      "Item da nota: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Nota: ") OrElse t.StartsWith("Item da nota: ")))
+    End Sub
+
+End Class
