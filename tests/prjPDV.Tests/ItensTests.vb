@@ -132,8 +132,7 @@ Public Class ItensTests
     <Fact>
     Public Sub OrdemServico_ServicoComSubdepartamentoGravadoReabertoENoTotal()
         Dim Textos = Programa.Executar(AddressOf Servir)
-        ' The customers' authorised services (TBL_ENTIDADES_SERVICOS_AUTORIZADOS) are issue 52's.
-        Assert.True(Not Textos.Any(Function(t) (t.StartsWith("Erro: ") AndAlso Not t.Contains("tbl_entidades_servicos_autorizados")) OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
         Assert.Contains("Listado: 1 COMPRAS NACIONAIS", Textos)
         Assert.Contains("Reaberto: 91 80,00 1 COMPRAS NACIONAIS", Textos)
         Assert.Equal({"Serviço: CD_SERVICO 91,00, VL_TOTAL 80,00, CD_SUBDEPARTAMENTO 1,00"}, Textos.Where(Function(t) t.StartsWith("Serviço: ")))
