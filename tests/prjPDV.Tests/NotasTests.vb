@@ -525,7 +525,7 @@ Public Class NotasTests
         Application.DoEvents()
     End Sub
 
-    Private Shared Sub AbrirOutrasNotas()
+    Friend Shared Sub AbrirOutrasNotas()
         Programa.Principal().Show()
         Seguir()
         CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe_Outras", Todos).GetValue(Programa.Principal()), ToolStripItem).PerformClick()
