@@ -1476,7 +1476,8 @@ Partial Public Class frm_PesqPadrao
                      "frm_Pedidos_Itens_Tipo_Embalagem",
                      "frm_Pedidos_Rapido_Tipo_Embalagem",
                      "frm_Pedidos_Balcao_Tipo_Embalagem",
-                     "frm_Materiais_Tipo_Embalagem"
+                     "frm_Materiais_Tipo_Embalagem",
+                     "frm_Orcamentos_Balcao_Tipo_Embalagem"
 
 
                     vCampos_Where = "(CD_TIPO_EMBALAGEM > 0)"

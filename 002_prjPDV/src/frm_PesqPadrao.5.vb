@@ -276,6 +276,11 @@ Partial Public Class frm_PesqPadrao
                     'Tabulando
                     SendKeys.Send("{TAB}")
 
+                Case "frm_Orcamentos_Balcao_Tipo_Embalagem"
+                    frm_Orcamentos_Balcao.txt_Tipo_Embalagem.Text = Me.dgv_Pesquisa.CurrentRow.Cells("CD_CODIGO").Value
+                    frm_Orcamentos_Balcao.lbl_Tipo_Embalagem.Text = Me.dgv_Pesquisa.CurrentRow.Cells("DS_NOME").Value
+                    Call Provider_Erro(frm_Principal.ErrorProvider, frm_Orcamentos_Balcao.txt_Tipo_Embalagem, "")
+
                 Case "frm_Clientes_Frete"
                     'Frete
                     frm_Clientes.txt_Frete.Text = Me.dgv_Pesquisa.CurrentRow.Cells("CD_CODIGO").Value

@@ -425,7 +425,8 @@ Partial Public Class frm_PesqPadrao
                      "frm_Pedidos_Itens_Tipo_Embalagem",
                      "frm_Pedidos_Rapido_Tipo_Embalagem",
                      "frm_Pedidos_Balcao_Tipo_Embalagem",
-                     "frm_Materiais_Tipo_Embalagem"
+                     "frm_Materiais_Tipo_Embalagem",
+                     "frm_Orcamentos_Balcao_Tipo_Embalagem"
                     Me.Text = "Pesquisa Tipos de Embalagem"
                     dgv_Pesquisa.Columns("DS_NOME").HeaderText = "Tipo de Embalagem"
                     cmb_Campos.Items.Add("TIPO")
