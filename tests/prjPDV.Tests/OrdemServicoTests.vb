@@ -308,24 +308,29 @@ Public Class OrdemServicoTests
     End Sub
 
     ' "Gerar Nota Fiscal de Entrada - Outras NF": the order's items make an other note of the order's
-    ' entry document type (5) with their quantities and totals; the note is read back and deleted. Its
-    ' total (SP_TOTAL_NOTAS_EMITIDAS) and the other notes' window it opens then are the other notes'
-    ' own (db/outras_notas.sql), which this test leaves out.
+    ' entry document type (5) with their quantities and total (22,50); the other notes' window opens on
+    ' it, showing its code and total, with no error window. The note is read back and deleted.
     <Fact>
     Public Sub OrdemServico_OutrasNotas_EntradaGeradaComOsItens()
         Dim Textos = Programa.Executar(Sub(Logon) OrdemDeEmpresa(Sub(Janela)
                                                                      Programa.Sim.Add("Confirma Gerar Nota Fiscal de Entrada da Ordem de Serviço Nr: " & Codigo(Janela) & "?")
                                                                      Clicar(Janela, "btn_Gerar_Nota_Fiscal_Entrada_Outras_NF")
                                                                      Programa.Sim.Clear()
+                                                                     ' Its Shown (Localizar) runs as the loop goes on.
+                                                                     Application.DoEvents()
+                                                                     Dim Outras = Application.OpenForms.Cast(Of Form).Single(Function(f) f.Name = "frm_Outras_Notas")
+                                                                     Programa.Anotar("Janela da nota: " & ClientesTests.Texto(Outras, "lbl_Cod") & " " & ClientesTests.Texto(Outras, "ed_VlTotalNF"))
                                                                      Dim Nota = "(SELECT MAX(CD_NOTA) FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_ORDEM_SERVICO = " & Codigo(Janela) & ")"
-                                                                     VendaTests.AnotarLinhas("Nota: ", "SELECT CD_ENTIDADE, CD_TIPODOCUMENTO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Nota)
+                                                                     VendaTests.AnotarLinhas("Nota: ", "SELECT CD_NOTA, CD_ENTIDADE, CD_TIPODOCUMENTO, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Nota)
                                                                      VendaTests.AnotarLinhas("Item da nota: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = " & Nota & " ORDER BY CD_ITEM")
                                                                      For Each Tabela In {"TBL_NOTAS_EMITIDAS_ITENS_NUMEROS_SERIE", "TBL_NOTAS_EMITIDAS_ITENS", "TBL_NOTAS_EMITIDAS"}
                                                                          VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_NOTA IN (SELECT CD_NOTA FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_ORDEM_SERVICO = " & Codigo(Janela) & ")")
                                                                      Next
                                                                  End Sub))
-        Assert.Equal({"Nota: CD_ENTIDADE 91,00, CD_TIPODOCUMENTO 5,00", "Item da nota: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
-                      "Item da nota: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Nota: ") OrElse t.StartsWith("Item da nota: ")))
+        SemErros(Textos)
+        Dim Gerada = Textos.Single(Function(t) t.StartsWith("Nota: ")).Split(","c)(0).Substring(14)
+        Assert.Equal({"Janela da nota: " & Gerada & " 22,50", "Nota: CD_NOTA " & Gerada & ",00, CD_ENTIDADE 91,00, CD_TIPODOCUMENTO 5,00, VL_TOTAL 22,50", "Item da nota: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
+                      "Item da nota: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Janela da nota: ") OrElse t.StartsWith("Nota: ") OrElse t.StartsWith("Item da nota: ")))
     End Sub
 
 End Class
