@@ -296,3 +296,11 @@ DO $$ DECLARE c record; BEGIN
            AND data_type = 'numeric' AND column_name LIKE 'vl\_%' LOOP
     EXECUTE format('ALTER TABLE TBL_NOTAS_EMITIDAS ALTER COLUMN %I SET DEFAULT 0', c.column_name);
   END LOOP; END $$;
+
+-- A wallet and a cash payment form for purchases (an entry note's window takes only those, X_SOMENTE_COMPRA),
+-- as the seed's first ones are for sales.
+INSERT INTO TBL_FINANCEIRO_CARTEIRA SELECT (jsonb_populate_record(c, '{"cd_carteira": 2, "ds_carteira": "CARTEIRA DE COMPRAS", "x_somente_venda": false, "x_somente_compra": true}')).*
+FROM TBL_FINANCEIRO_CARTEIRA c WHERE CD_CARTEIRA = 1;
+INSERT INTO TBL_FINANCEIRO_FORMAS_PAGAMENTO SELECT (jsonb_populate_record(f, '{"cd_forma_pagamento": 5, "ds_forma_pagamento": "A VISTA COMPRAS", "x_somente_venda": false, "x_somente_compra": true}')).*
+FROM TBL_FINANCEIRO_FORMAS_PAGAMENTO f WHERE CD_FORMA_PAGAMENTO = 1;
+SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_carteira', 'cd_carteira'), 10);

@@ -729,6 +729,7 @@ Partial Public Class nfe
     ''' DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ICMS, DS_CFOP, CD_NCM, CD_CODBARRA, and where they
     ''' have them DS_SITTRIBUTARIA, CD_CME, the ST and IPI columns) with the ICMS group of its CST/CSOSN, the
     ''' totals and the payments (tPag, value; none gives 90 for model 55, cash for model 65). A note's row (Nota) gives its
+    ''' operation (CD_OPERACAO, an other note's document type's: 1 entry, tpNF 0; else exit, 1),
     ''' finality, destination, presence, freight mode and values, carrier, volumes, observations and purchase order.
     ''' </summary>
     Private Function Montar_NFe(ByVal Modelo As String, ByVal Chave As String, ByVal cNF As String, ByVal cDV As String, ByVal Serie As String, ByVal Numero As String, ByVal Emissao As Date,
@@ -756,7 +757,7 @@ Partial Public Class nfe
         Dim X As New Text.StringBuilder
         X.Append("<NFe xmlns=""" & NS_NFE & """><infNFe versao=""4.00"" Id=""NFe" & Chave & """>")
         X.Append("<ide><cUF>" & Mid(Chave, 1, 2) & "</cUF><cNF>" & cNF & "</cNF><natOp>" & Texto_Xml(Natureza) & "</natOp><mod>" & Modelo & "</mod><serie>" & Serie & "</serie><nNF>" & Numero & "</nNF>")
-        X.Append("<dhEmi>" & Data_Hora_Xml(Emissao) & "</dhEmi><tpNF>1</tpNF><idDest>" & idDest & "</idDest><cMunFG>" & Digitos(Busca_Campo_Tabela("Montar_NFe", "", "CD_IBGE", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False)) & "</cMunFG>")
+        X.Append("<dhEmi>" & Data_Hora_Xml(Emissao) & "</dhEmi><tpNF>" & If(Val(Da_Nota("CD_OPERACAO", 2)) = 1, "0", "1") & "</tpNF><idDest>" & idDest & "</idDest><cMunFG>" & Digitos(Busca_Campo_Tabela("Montar_NFe", "", "CD_IBGE", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False)) & "</cMunFG>")
         X.Append("<tpImp>" & If(Modelo = "65", "4", "1") & "</tpImp><tpEmis>" & tpEmis & "</tpEmis><cDV>" & cDV & "</cDV><tpAmb>" & tpAmb & "</tpAmb><finNFe>" & If(Val(Da_Nota("NR_FINALIDADE_NFE", 1)) > 0, Da_Nota("NR_FINALIDADE_NFE", 1), "1") & "</finNFe>")
         X.Append("<indFinal>" & If(indIEDest = "1", "0", "1") & "</indFinal><indPres>" & Da_Nota("NR_IND_PRES", 1) & "</indPres><procEmi>0</procEmi><verProc>" & Texto_Xml(My.Application.Info.Version.ToString) & "</verProc>")
         If Contingencia Then X.Append("<dhCont>" & Now.ToString("yyyy-MM-ddTHH:mm:sszzz") & "</dhCont><xJust>Sem comunicacao com a SEFAZ no momento da emissao</xJust>")
@@ -959,7 +960,7 @@ Partial Public Class nfe
     Private Sub XML_NFE_55(ByRef Chave As String, ByVal Tabela As String, ByVal Campo As String, ByVal Codigo As Long)
         Try
             Dim Nota As New ADODB.Recordset
-            Nota.Open(Comando("SELECT N.*, E.NR_CPFCNPJ AS NR_CPFCNPJ_DESTINATARIO, E.DS_ENTIDADE AS DS_DESTINATARIO, E.CD_ENTIDADE AS CD_DESTINATARIO FROM DBO." & Tabela & " N LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = " & If(Tabela = "TBL_NOTAS_FATURAMENTO", "N.CD_CLIENTE", "COALESCE(N.CD_CLIENTE, N.CD_ENTIDADE)") & " WHERE N." & Campo & " = ?", Codigo))
+            Nota.Open(Comando("SELECT N.*, E.NR_CPFCNPJ AS NR_CPFCNPJ_DESTINATARIO, E.DS_ENTIDADE AS DS_DESTINATARIO, E.CD_ENTIDADE AS CD_DESTINATARIO" & If(Tabela = "TBL_NOTAS_EMITIDAS", ", (SELECT T.CD_OPERACAO FROM DBO.TBL_TIPO_DOCUMENTOS T WHERE T.CD_TIPODOCUMENTO = N.CD_TIPODOCUMENTO) AS CD_OPERACAO", "") & " FROM DBO." & Tabela & " N LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = " & If(Tabela = "TBL_NOTAS_FATURAMENTO", "N.CD_CLIENTE", "COALESCE(N.CD_CLIENTE, N.CD_ENTIDADE)") & " WHERE N." & Campo & " = ?", Codigo))
             If Nota.EOF Then Nota.Close() : Exit Sub
             Dim Emissao As Date = If(IsDate(Nota.Fields("DT_EMISSAO").Value), CDate(Nota.Fields("DT_EMISSAO").Value), Now)
             Dim Serie As String = Serie_Documento(Nota.Fields("CD_SERIE_NF").Value), Numero As String = CStr(Val(Nota.Fields("NR_DOCUMENTO").Value & ""))

@@ -42,7 +42,7 @@ Public Class OutrasNotasTests
     End Sub
 
     ' The window closed as the user closes it (Sair); one that stays open is noted and dropped.
-    Private Shared Sub Fechar(Janela As Form)
+    Friend Shared Sub Fechar(Janela As Form)
         Janela.Close()
         If Not Janela.IsDisposed AndAlso Janela.Visible Then
             Programa.Anotar("Aberta: " & Janela.Name)
@@ -52,11 +52,11 @@ Public Class OutrasNotasTests
 
     ' Each step runs once the window it names is shown and its Load is over, posted so that the
     ' timer keeps ticking in the dialogs the step opens; a window no step expects is noted and closed.
-    Private Shared Relogio As Timer
+    Friend Shared Relogio As Timer
     Private Shared ReadOnly Passos As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
     Private Shared ReadOnly Esperadas As New List(Of String)({"frm_Logon", "frm_Principal", "frm_Empresa_Selecao"})
 
-    Private Shared Sub Quando(Nome As String, Passo As Action(Of Form))
+    Friend Shared Sub Quando(Nome As String, Passo As Action(Of Form))
         Esperadas.Add(Nome)
         Passos.Enqueue(New KeyValuePair(Of String, Action(Of Form))(Nome, Passo))
     End Sub
@@ -97,7 +97,7 @@ Public Class OutrasNotasTests
     ' The window opened from the main window's menu, with the branch holding 100 of product 1 and 500
     ' of product 20 (the product's own registered stock is 100; an earlier class's notes may have
     ' moved them).
-    Private Shared Sub Abrir()
+    Friend Shared Sub Abrir()
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 1, 100, 6), (1, 1, 20, 500, 6)")
         Programa.Principal().Show()
@@ -106,12 +106,12 @@ Public Class OutrasNotasTests
         CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Cadastros_NFe_Outras", Todos).GetValue(Programa.Principal()), ToolStripItem).PerformClick()
     End Sub
 
-    ' An item typed in frm_Outras_Notas_Itens and saved: product, nature 20, the seed's seller,
+    ' An item typed in frm_Outras_Notas_Itens and saved: product, nature (by default 20), the seed's seller,
     ' quantity and unit price.
-    Private Shared Sub Item(Itens As Form, Produto As String, Quantidade As String, Unitario As String)
+    Private Shared Sub Item(Itens As Form, Produto As String, Quantidade As String, Unitario As String, Optional Natureza As String = "20")
         ClientesTests.Tecla(Itens, "Cd_Novo")
         Digitar(Itens, "txt_Produto", Produto)
-        Digitar(Itens, "txt_CME", "20")
+        Digitar(Itens, "txt_CME", Natureza)
         Digitar(Itens, "txt_Vendedor", "3")
         Digitar(Itens, "txt_NrQuantidade", Quantidade)
         Digitar(Itens, "txt_VlUnitario", Unitario)
@@ -121,11 +121,11 @@ Public Class OutrasNotasTests
 
     ' The header (the document type, by default 1, the customer, wallet, payment form, NF-e type and purpose 1, no
     ' freight, series 1) saved, then two items: 4 x 12,50 of product 20 (ICMS 18 %) and 1 x 8,00 of product 1.
-    Private Shared Function NotaComDoisItens(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1") As String
+    Private Shared Function NotaComDoisItens(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1", Optional Natureza As String = "20", Optional Carteira As String = "1") As String
         ClientesTests.Tecla(Nota, "Cd_Novo")
         Digitar(Nota, "txt_TipoDoc", Tipo)
         Digitar(Nota, "txt_Entidade", Cliente)
-        Digitar(Nota, "txt_Carteira", "1")
+        Digitar(Nota, "txt_Carteira", Carteira)
         Digitar(Nota, "txt_FrPagto", Forma)
         Digitar(Nota, "txt_Tipo_NFe", "1")
         Digitar(Nota, "txt_Finalidade_NFe", "1")
@@ -135,8 +135,8 @@ Public Class OutrasNotasTests
         Dim Codigo = Campo(Nota, "lbl_Cod").Text
         Programa.Anotar("Entidade: " & Campo(Nota, "lbl_Entidade").Text)
         Quando("frm_Outras_Notas_Itens", Sub(Itens)
-                                             Item(Itens, "20", "4", "12,50")
-                                             Item(Itens, "1", "1", "8,00")
+                                             Item(Itens, "20", "4", "12,50", Natureza)
+                                             Item(Itens, "1", "1", "8,00", Natureza)
                                              Programa.Anotar("Grade: " & CType(Campo(Itens, "dgv_Detalhamento"), DataGridView).Rows.Count & ", total " & Campo(Itens, "ed_TotalVl_Produtos").Text & ", ICMS " & Campo(Itens, "ed_TotalVl_ICMS").Text)
                                              Fechar(Itens)
                                          End Sub)
@@ -172,8 +172,8 @@ Public Class OutrasNotasTests
     ' A note with two items invoiced with the NF-e button (its number and key, its XML signed and sent to
     ' SEFAZ's stand-in on this machine, its answer kept), its DANFE printed to the viewer, and the
     ' branch's stock read back; its code is returned.
-    Private Shared Function Emitida(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1") As String
-        Dim Codigo = NotaComDoisItens(Nota, Cliente, Forma, Tipo)
+    Friend Shared Function Emitida(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1", Optional Natureza As String = "20", Optional Carteira As String = "1") As String
+        Dim Codigo = NotaComDoisItens(Nota, Cliente, Forma, Tipo, Natureza, Carteira)
         If Tipo = "2" Then
             ' Its instalments generated in their window from the payment form's days, which is closed.
             Quando("frm_Outras_Notas_Parcelas", Sub(Parcelas)

@@ -1,0 +1,47 @@
+Imports Xunit
+
+''' <summary>
+''' Follow-ups of the notes behind the licence check: an other note of an entry document type invoiced
+''' in frm_Outras_Notas as OutrasNotasTests invoices a sale's, and the note window's "Regra OBS".
+''' </summary>
+Public Class NotasEntradaERegrasTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    ' An other note of the service orders' entry type (5, operation 1) for the CPF customer, with the
+    ' purchases' wallet (2) and payment form (5), its two items under the purchase nature (10, CFOP
+    ' 1102), invoiced with the NF-e button; its signed XML's tpNF (0, entry) and CFOP are read back.
+    Private Shared Sub Emitir_Entrada(Logon As Form)
+        NotasTests.Preparar_Sefaz()
+        Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
+        Licenca.SetValue(Nothing, "True")
+        OutrasNotasTests.Quando("frm_Outras_Notas", Sub(Nota)
+                                                        Dim Codigo = OutrasNotasTests.Emitida(Nota, "20", "5", "5", "10", "2")
+                                                        Dim Chave = CStr(VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo)).Fields(0).Value)
+                                                        Dim Assinado As New Xml.XmlDocument
+                                                        Assinado.Load(IO.Path.Combine(NotasTests.Pasta, "NFe", "Assinadas", Chave & "-nfe_sign.xml"))
+                                                        For Each Tag In {"tpNF", "CFOP"}
+                                                            Programa.Anotar("Assinado: " & Tag & " " & String.Join(" ", Assinado.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
+                                                        Next
+                                                        OutrasNotasTests.Fechar(Nota)
+                                                    End Sub)
+        Try
+            OutrasNotasTests.Abrir()
+        Finally
+            Licenca.SetValue(Nothing, "")
+            OutrasNotasTests.Relogio.Dispose()
+            Programa.Sim.Clear()
+            NotasTests.Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OutraNota_Entrada_NfeDeEntrada()
+        Dim Textos = Programa.Executar(AddressOf Emitir_Entrada)
+        ' (Its invoice's cost update, Atualiza_Valores, still shows error windows: not this test's job.)
+        Assert.False(Textos.Any(Function(t) t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ")), String.Join(vbLf, Textos))
+        Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
+        Assert.Contains("Assinada: True", Textos)
+        Assert.Equal({"Assinado: tpNF 0", "Assinado: CFOP 1102 1102"}, Textos.Where(Function(t) t.StartsWith("Assinado: ")))
+    End Sub
+
+End Class
