@@ -304,3 +304,7 @@ FROM TBL_FINANCEIRO_CARTEIRA c WHERE CD_CARTEIRA = 1;
 INSERT INTO TBL_FINANCEIRO_FORMAS_PAGAMENTO SELECT (jsonb_populate_record(f, '{"cd_forma_pagamento": 5, "ds_forma_pagamento": "A VISTA COMPRAS", "x_somente_venda": false, "x_somente_compra": true}')).*
 FROM TBL_FINANCEIRO_FORMAS_PAGAMENTO f WHERE CD_FORMA_PAGAMENTO = 1;
 SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_carteira', 'cd_carteira'), 10);
+
+-- The sale nature's note observation rule ("Regra OBS" of the note windows, DS_REGRA_OBS_NF): one
+-- text per rate of its items, with their sums.
+UPDATE TBL_CME SET DS_REGRA_OBS_NF = 'ICMS @AL_ICMS% SOBRE @VL_BASE_ICMS: @VL_ICMS.' WHERE CD_CME = 20;

@@ -44,4 +44,32 @@ Public Class NotasEntradaERegrasTests
         Assert.Equal({"Assinado: tpNF 0", "Assinado: CFOP 1102 1102"}, Textos.Where(Function(t) t.StartsWith("Assinado: ")))
     End Sub
 
+    ' "Regra OBS" on an other note of two items of the sale nature (20), whose note rule is kept on the
+    ' nature: its text, once for each ICMS rate of the items with their sums, added to the note's
+    ' observations in the window and saved.
+    Private Shared Sub Regra(Logon As Form)
+        OutrasNotasTests.Quando("frm_Outras_Notas", Sub(Nota)
+                                                        Dim Codigo = OutrasNotasTests.NotaComDoisItens(Nota, "20", "1")
+                                                        CType(Nota.Controls.Find("btn_Regra_OBS", True).Single(), Button).PerformClick()
+                                                        Programa.Anotar("Observações: " & Nota.Controls.Find("txt_OBS", True).Single().Text)
+                                                        VendaTests.AnotarLinhas("Gravadas: ", "SELECT DS_OBS FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
+                                                        OutrasNotasTests.Fechar(Nota)
+                                                    End Sub)
+        Try
+            OutrasNotasTests.Abrir()
+        Finally
+            OutrasNotasTests.Relogio.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OutraNota_RegraObs_AdicionaARegraDaNatureza()
+        Dim Textos = Programa.Executar(AddressOf Regra)
+        Assert.False(Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ")), String.Join(vbLf, Textos))
+        Dim Observacoes = Textos.Single(Function(t) t.StartsWith("Observações: ")).Substring(13)
+        Assert.Contains("ICMS 18,00% SOBRE 50,00: 9,00.", Observacoes)
+        Assert.Contains("ICMS 0,00% SOBRE 8,00: 0,00.", Observacoes)
+        Assert.Contains("Gravadas: DS_OBS " & Observacoes, Textos)
+    End Sub
+
 End Class

@@ -121,7 +121,7 @@ Public Class OutrasNotasTests
 
     ' The header (the document type, by default 1, the customer, wallet, payment form, NF-e type and purpose 1, no
     ' freight, series 1) saved, then two items: 4 x 12,50 of product 20 (ICMS 18 %) and 1 x 8,00 of product 1.
-    Private Shared Function NotaComDoisItens(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1", Optional Natureza As String = "20", Optional Carteira As String = "1") As String
+    Friend Shared Function NotaComDoisItens(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1", Optional Natureza As String = "20", Optional Carteira As String = "1") As String
         ClientesTests.Tecla(Nota, "Cd_Novo")
         Digitar(Nota, "txt_TipoDoc", Tipo)
         Digitar(Nota, "txt_Entidade", Cliente)
