@@ -285,17 +285,12 @@ SELECT 2, CD_EMPRESA, 'VENDA A PRAZO', CD_OPERACAO, CD_TIPO_DEVOLUCAO, CD_CME, N
 FROM TBL_TIPO_DOCUMENTOS WHERE CD_TIPODOCUMENTO = 1;
 SELECT setval(pg_get_serial_sequence('dbo.tbl_tipo_documentos', 'cd_tipodocumento'), 10);
 
--- A note's future-stock and checked flags, buyer's presence and destination and its amounts are 0
+-- A note's future-stock and checked flags, buyer's presence and destination and its discount are 0
 -- and its NF-e type normal (1) unless set, as the billing note's (db/orcamentos.sql): a service
 -- order's other note (frm_Ordem_Servico.22.vb, .23.vb) leaves them out, and the note window reads
 -- them as Boolean and numbers (frm_Outras_Notas.8.vb Localizar, .19.vb Carrega_Totais_NF).
 ALTER TABLE TBL_NOTAS_EMITIDAS ALTER X_ESTOQUE_FUTURO SET DEFAULT false, ALTER X_CONFERIDO SET DEFAULT false,
-  ALTER NR_IND_PRES SET DEFAULT 0, ALTER NR_DESTINO_OPERACAO SET DEFAULT 0, ALTER NR_TIPO_NFE SET DEFAULT 1;
-DO $$ DECLARE c record; BEGIN
-  FOR c IN SELECT column_name FROM information_schema.columns WHERE table_schema = 'dbo' AND table_name = 'tbl_notas_emitidas'
-           AND data_type = 'numeric' AND column_name LIKE 'vl\_%' LOOP
-    EXECUTE format('ALTER TABLE TBL_NOTAS_EMITIDAS ALTER COLUMN %I SET DEFAULT 0', c.column_name);
-  END LOOP; END $$;
+  ALTER NR_IND_PRES SET DEFAULT 0, ALTER NR_DESTINO_OPERACAO SET DEFAULT 0, ALTER NR_TIPO_NFE SET DEFAULT 1, ALTER VL_DESCONTO SET DEFAULT 0;
 
 -- A wallet and a cash payment form for purchases (an entry note's window takes only those, X_SOMENTE_COMPRA),
 -- as the seed's first ones are for sales.

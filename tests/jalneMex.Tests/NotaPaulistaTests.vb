@@ -104,7 +104,7 @@ Public Class NotaPaulistaTests
                       "60|Nro: 1 Venc.: 15/04/2019 Valor: 55,0000 |PEDIDO 77|MONTAGEM NO LOCAL",
                       "20|I||VENDA DE MERCADORIA|1|801|11/03/2019 10:00:00|11/03/2019 11:00:00|1|5102" & destinatario,
                       "30|1|PARAFUSO|21069090|UN|4,0000|50,0000|200,00|000|18,00|0|0",
-                      "40|200,00|36,00|0|0|200,0000|0|0|0|0|0|200,00||||",
+                      "40|200,00|36,00|0|0|200,0000|0|0|0,0000|0|0|200,00||||",
                       "50|9|||||||||||||10,0000|11,0000",
                       "60|Nro: 1 Venc.: 10/04/2019 Valor: 100,0000Nro: 2 Venc.: 10/05/2019 Valor: 100,0000 ||ENTREGA NA PORTARIA",
                       "90|00002|00002|00002|00002|00002"}, File.ReadAllLines(Directory.GetFiles(pasta).Single()))
