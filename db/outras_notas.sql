@@ -284,3 +284,22 @@ SELECT 2, CD_EMPRESA, 'VENDA A PRAZO', CD_OPERACAO, CD_TIPO_DEVOLUCAO, CD_CME, N
   X_UTILIZA_ABREVIATURA_UNIDADE_CONVERSAO, X_UTILIZA_GRADE_TRIBUTARIA, X_ZERAR_FRETE_DOCUMENTO_ORIGEM, 1, 3
 FROM TBL_TIPO_DOCUMENTOS WHERE CD_TIPODOCUMENTO = 1;
 SELECT setval(pg_get_serial_sequence('dbo.tbl_tipo_documentos', 'cd_tipodocumento'), 10);
+
+-- A note's future-stock and checked flags, buyer's presence and destination and its discount are 0
+-- and its NF-e type normal (1) unless set, as the billing note's (db/orcamentos.sql): a service
+-- order's other note (frm_Ordem_Servico.22.vb, .23.vb) leaves them out, and the note window reads
+-- them as Boolean and numbers (frm_Outras_Notas.8.vb Localizar, .19.vb Carrega_Totais_NF).
+ALTER TABLE TBL_NOTAS_EMITIDAS ALTER X_ESTOQUE_FUTURO SET DEFAULT false, ALTER X_CONFERIDO SET DEFAULT false,
+  ALTER NR_IND_PRES SET DEFAULT 0, ALTER NR_DESTINO_OPERACAO SET DEFAULT 0, ALTER NR_TIPO_NFE SET DEFAULT 1, ALTER VL_DESCONTO SET DEFAULT 0;
+
+-- A wallet and a cash payment form for purchases (an entry note's window takes only those, X_SOMENTE_COMPRA),
+-- as the seed's first ones are for sales.
+INSERT INTO TBL_FINANCEIRO_CARTEIRA SELECT (jsonb_populate_record(c, '{"cd_carteira": 2, "ds_carteira": "CARTEIRA DE COMPRAS", "x_somente_venda": false, "x_somente_compra": true}')).*
+FROM TBL_FINANCEIRO_CARTEIRA c WHERE CD_CARTEIRA = 1;
+INSERT INTO TBL_FINANCEIRO_FORMAS_PAGAMENTO SELECT (jsonb_populate_record(f, '{"cd_forma_pagamento": 5, "ds_forma_pagamento": "A VISTA COMPRAS", "x_somente_venda": false, "x_somente_compra": true}')).*
+FROM TBL_FINANCEIRO_FORMAS_PAGAMENTO f WHERE CD_FORMA_PAGAMENTO = 1;
+SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_carteira', 'cd_carteira'), 10);
+
+-- The sale nature's note observation rule ("Regra OBS" of the note windows, DS_REGRA_OBS_NF): one
+-- text per rate of its items, with their sums.
+UPDATE TBL_CME SET DS_REGRA_OBS_NF = 'ICMS @AL_ICMS% SOBRE @VL_BASE_ICMS: @VL_ICMS.' WHERE CD_CME = 20;
