@@ -135,6 +135,10 @@ Public Class frm_Consulta_Estoque_Lotes
 
                     Provider_Erro(frm_Principal.ErrorProvider, frm_Outras_Notas_Itens.txt_Lote, "")
                     SendKeys.Send("{TAB}")
+                Case "frm_Orcamentos_Itens"
+                    frm_Orcamentos_Itens.txt_Lote.Text = dgv_Estoque.CurrentRow.Cells.Item("CD_LOTE").Value
+                    frm_Orcamentos_Itens.lbl_Lote.Text = dgv_Estoque.CurrentRow.Cells.Item("DS_LOTE").Value
+                    Provider_Erro(frm_Principal.ErrorProvider, frm_Orcamentos_Itens.txt_Lote, "")
             End Select
 
             Me.Close()
