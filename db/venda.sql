@@ -133,6 +133,13 @@ BEGIN
   INSERT INTO TBL_MATERIAIS_KARDEX_CUSTO (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, VL_CUSTO_MEDIO)
   SELECT v_contador, p_empresa, p_filial, p_material, p_origem, p_lancamento, p_item, to_timestamp(p_data, 'YYMMDD'), VL_CUSTO_MEDIO
   FROM TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material;
+  -- The item's lot follows it (db/lotes.sql), as the notes' invoicing calls no lot procedure of its own.
+  PERFORM SP_CALCULA_ESTOQUE_LOTES(L.CD_LOTE, p_material) FROM (
+    SELECT CD_LOTE FROM TBL_PDV_ITENS WHERE p_origem = 44 AND CD_ID = p_item
+    UNION SELECT CD_LOTE FROM TBL_NOTAS_FATURAMENTO_ITENS WHERE p_origem = 41 AND CD_ID = p_item
+    UNION SELECT CD_LOTE FROM TBL_NOTAS_EMITIDAS_ITENS WHERE p_origem IN (2, 43) AND CD_ID = p_item
+    UNION SELECT CD_LOTE FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE p_origem = 1 AND CD_ID = p_item
+    UNION SELECT CD_LOTE FROM TBL_ORDEM_SERVICO_MATERIA_PRIMA WHERE p_origem = 48 AND CD_ID = p_item) L WHERE L.CD_LOTE IS NOT NULL;
 END $$;
 
 -- Two products in a subgroup (the item discount looks promotions up by subgroup).
