@@ -83,6 +83,8 @@ Public Class LotesTests
     <Fact>
     Public Sub Lote_EscolhidoNoItem_FaturadoBaixaOEstoqueDoLote()
         Dim Textos = Programa.Executar(AddressOf Vender)
+        ' The lot's checks in the items window (its data, its expiry) show no error.
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
         Assert.Contains("Listado: 7001 10,0000", Textos)
         Assert.Contains("Lote: 7001 LOTE 7001", Textos)
         Assert.Contains("Item: CD_MATERIAL 1,00, CD_LOTE 7001,00, NR_QUANTIDADE 3,00", Textos)
