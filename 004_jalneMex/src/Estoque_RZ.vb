@@ -26,9 +26,11 @@ Public Class Estoque_RZ
 
     Private _descricaoCertificado As String
 
-    Private CaminhoTemporarioEstoque As String = My.Application.Info.DirectoryPath + "\PAFECF\Fisco_Estoque\Temporario"
-    Private CaminhoTemporario As String = My.Application.Info.DirectoryPath + "\PAFECF\Fisco_ReducaoZ\Temporario"
-    Private CaminhoTemporarioWS As String = My.Application.Info.DirectoryPath + "\PAFECF\WS\Temporario"
+    ' In the program's PafEcf folder, as it is named where the program creates it: under Mono a
+    ' second spelling (PAFECF) would be a second folder, and the Menu Fiscal's files would part.
+    Private CaminhoTemporarioEstoque As String = My.Application.Info.DirectoryPath + "\PafEcf\Fisco_Estoque\Temporario"
+    Private CaminhoTemporario As String = My.Application.Info.DirectoryPath + "\PafEcf\Fisco_ReducaoZ\Temporario"
+    Private CaminhoTemporarioWS As String = My.Application.Info.DirectoryPath + "\PafEcf\WS\Temporario"
 
     ''' <summary>
     ''' Shared across all instances and written by ValidationHandler.
