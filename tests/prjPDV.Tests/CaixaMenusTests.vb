@@ -341,6 +341,61 @@ Public Class CaixaMenusTests
         Assert.Contains("Certificado: O=PDV, CN=NFCE SEGUNDO PDV / O=PDV, CN=NFCE SEGUNDO PDV", Textos)
     End Sub
 
+    ' On the SAT till: Fiscal, SAT, Bloquear SAT; a cash sale of 10,00 paid with 20,00, whose CF-e
+    ' frm_SATCFe_Transmitir sends to the device; then Desbloquear SAT.
+    Private Shared Sub SATBloqueado(Principal As prj_PDV.frm_Principal)
+        Programa.Anotar("Bloquear")
+        Clicar(Principal, "mnu_Bloquear_SAT")
+        Programa.Anotar("Venda")
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            ' Refused, the window stays open on the receipt for another try; the user closes it.
+            Responder("frm_SATCFe_Transmitir", Sub(f)
+                                                   Campo(Of Button)(f, "btn_Transmitir").PerformClick()
+                                                   Programa.Anotar("Transmitir aberta: " & f.Visible)
+                                                   f.Close()
+                                               End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS, NR_CUPOM_FISCAL, CD_STATUS_NFE_RETORNO, IM_XML IS NULL AS X_SEM_XML FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Finally
+            Programa.Anotar("Desbloquear")
+            Clicar(Principal, "mnu_Desbloquear_SAT")
+            Apagar(Cupom)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SAT_BloqueadoRecusaAVendaEDizPorque()
+        Dim Textos = NoCaixa(11, "SATBloqueado")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t = "CF-e transmitida com sucesso para SAT.")
+        Assert.Contains(Textos, Function(t) t.StartsWith("Equipamento retornou código: 16000" & vbNewLine & "Mensagem: Equipamento SAT bloqueado com sucesso"))
+        ' The device's refusal shown; the window stays for another try; the closed receipt has no CF-e.
+        Assert.Contains(Textos.SkipWhile(Function(t) t <> "Venda"), Function(t) t.StartsWith("Retorno: 06006" & vbNewLine & "Mensagem: 0000-SAT bloqueado pelo contribuinte"))
+        Assert.Contains("Transmitir aberta: True", Textos)
+        Assert.Contains("Cupom: CD_STATUS 2,00, NR_CUPOM_FISCAL 0,00, CD_STATUS_NFE_RETORNO , X_SEM_XML True", Textos)
+        Assert.Contains(Textos.SkipWhile(Function(t) t <> "Desbloquear"), Function(t) t.StartsWith("Equipamento retornou código: 17000"))
+    End Sub
+
+    ' On a printer left with yesterday's movement: Verifica Redução Z Pendente, Redução Z, and the
+    ' check again; the reduction's row.
+    Private Shared Sub ZPendente(Principal As prj_PDV.frm_Principal)
+        Try
+            Clicar(Principal, "mnu_Programar_ECF_VerificaReducaoZPendente")
+            Programa.Anotar("Redução Z")
+            Clicar(Principal, "mnu_Fiscal_ReducaoZ")
+            Clicar(Principal, "mnu_Programar_ECF_VerificaReducaoZPendente")
+            VendaTests.AnotarLinhas("Z: ", "SELECT NR_CONTADOR_REDUCAO_Z, DT_MOVIMENTO = CURRENT_DATE - 1 AS X_ONTEM FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2")
+        Finally
+            For Each Tabela In {"TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS", "TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2)")
+            Next
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = 'BE030123456789012345'")
+        End Try
+    End Sub
+
     ' On an SC branch (the branch in Florianópolis, the company's CNAE one that Santa Catarina's
     ' Bloco X obliges to transmit): the till's start, its reduction Z (Fiscal, Redução Z), then
     ' Fiscal, Envio ao FISCO – Redução Z; the reduction's XML file it builds.
@@ -383,5 +438,27 @@ Public Class CaixaFilialSCTests
         Dim Xml = Textos.Single(Function(t) t.StartsWith("XML: "))
         Assert.Contains("<NumeroFabricacao>BE030123456789012345</NumeroFabricacao><DadosReducaoZ><DataReferencia>" & Today.ToString("yyyy-MM-dd") & "</DataReferencia>", Xml)
         Assert.Contains("<CRZ>0001</CRZ>", Xml)
+    End Sub
+End Class
+
+''' <summary>
+''' The model-1 till on a printer of its own left overnight: its memory holds yesterday's receipt
+''' and no Z closed that day.
+''' </summary>
+Public Class CaixaZPendenteTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    <Fact>
+    Public Sub Modelo1_ZPendenteDeOntemEAZQueOFecha()
+        Dim Pasta = Path.Combine(Path.GetTempPath(), "prjPDV.Tests"), Ontem = Today.AddDays(-1).ToString("ddMMyy")
+        Process.Start("bash", "-c ""kill $(cat '" & Pasta & "/printer.pid')""").WaitForExit()
+        File.WriteAllText(Path.Combine(Pasta, "memoria.json"), "{""coo"": 1, ""ccf"": 1, ""movimento"": """ & Ontem & """, ""ultimo_documento"": """ & Ontem & "183000""}")
+        Process.Start("bash", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/ecf-printer/start.sh") & """ """ & Pasta & """").WaitForExit()
+        Dim Textos = CaixaMenusTests.NoCaixa(1, "ZPendente")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Exceção: "))
+        Assert.Equal({"REDUÇÃO Z PENDENTE! É NECESSÁRIO EMITIR A REDUÇÃO Z PARA EMITIR CUPOM FISCAL!", "Redução Z"}, Textos.SkipWhile(Function(t) Not t.StartsWith("REDUÇÃO Z ")).Take(2))
+        ' The Z closes yesterday's movement; none is pending after it.
+        Assert.Contains("Z: NR_CONTADOR_REDUCAO_Z 1,00, X_ONTEM True", Textos)
+        Assert.Contains("REDUÇÃO Z JÁ EMITIDA!", Textos.SkipWhile(Function(t) t <> "Redução Z"))
     End Sub
 End Class
