@@ -233,7 +233,7 @@ Public Class Estoque_RZ
 
             ' Zipping runs only when the folder copy "<path>\<last segment>.xml" exists.
             ' GerarXMLReducaoZ and GerarXMLEstoque create that copy.
-            If File.Exists(String.Format("{0}\{1}.xml", caminhoArquivo, caminhoArquivo.Split("\").Last)) Then
+            If File.Exists(String.Format("{0}\{1}.xml", caminhoArquivo, caminhoArquivo.Split("\").Last).Replace("\", IO.Path.DirectorySeparatorChar)) Then
                 Dim importador As New ImportarDados
                 importador.ZiparXmlReducaoZ(caminhoArquivo)
             End If
@@ -243,7 +243,7 @@ Public Class Estoque_RZ
 
             ' From here caminhoArquivo names the zip, e.g. "C:\x\RZ_5" becomes "C:\x\RZ_5.zip".
             ' The Replace on ".zip" below turns it back into the folder path.
-            caminhoArquivo = String.Format("{0}.zip", caminhoArquivo)
+            caminhoArquivo = String.Format("{0}.zip", caminhoArquivo).Replace("\", IO.Path.DirectorySeparatorChar)
 
             If IO.File.Exists(caminhoArquivo) Then
                 conteudo = IO.File.ReadAllBytes(caminhoArquivo)

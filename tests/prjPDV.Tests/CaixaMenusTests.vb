@@ -66,6 +66,8 @@ Public Class CaixaMenusTests
         ' by the stand-in's serial): the new printer holds none.
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE CD_STATUS = 1)")
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_STATUS = 1")
+        ' Nor the NFC-e/SAT till's open-receipt flag an earlier run left in this domain (a new start has none).
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Cupom_Aberto_NFCE_SAT").SetValue(Nothing, False)
         ' The day's first opening on an ECF till asks for the cash float: it is cancelled.
         Dim Vistas As New List(Of Form)
         Dim Relogio As New Timer With {.Interval = 200}
@@ -409,6 +411,10 @@ Public Class CaixaMenusTests
             ' Under MONO_IOMAP the paths C:\... lie under the working folder's C: folder.
             Dim Arquivo = Path.Combine("C:", "nMivorioEmp", "PafEcf", "ReducaoZ", "Geradas", "1_2_" & Z, "Reducao Z " & Today.ToString("ddMMyyyy") & ".xml")
             If File.Exists(Arquivo) Then Programa.Anotar("XML: " & File.ReadAllText(Arquivo))
+            ' Zipped, its sending tried (the web service can't be reached here, so the zip stays);
+            ' the error as the sending of that reduction alone returns it (frmLogReducaoZ's Transmitir).
+            Programa.Anotar("Zip: " & File.Exists(Path.ChangeExtension(Arquivo, ".zip")))
+            Programa.Anotar("Retorno: " & Principal.EnviarReducaoZFisco(False, Z))
         Finally
             For Each Tabela In {"TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS", "TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2)")
@@ -438,6 +444,10 @@ Public Class CaixaFilialSCTests
         Dim Xml = Textos.Single(Function(t) t.StartsWith("XML: "))
         Assert.Contains("<NumeroFabricacao>BE030123456789012345</NumeroFabricacao><DadosReducaoZ><DataReferencia>" & Today.ToString("yyyy-MM-dd") & "</DataReferencia>", Xml)
         Assert.Contains("<CRZ>0001</CRZ>", Xml)
+        ' Its zip is found and sent: the web service's call fails for want of a network (Mono's web error).
+        Assert.DoesNotContain("XML zipado não encontrado.", Textos)
+        Assert.Contains("Zip: True", Textos)
+        Assert.StartsWith("Retorno: Error: ", Textos.Single(Function(t) t.StartsWith("Retorno: ")))
     End Sub
 End Class
 

@@ -213,6 +213,8 @@ Namespace Mivorio.Empresarial.Servico.ImportacaoDados
 
         ''' <summary>Packs the Z reduction folder (caminho) into caminho.zip, replacing an older one.</summary>
         Public Sub ZiparXmlReducaoZ(ByVal caminho As String)
+            ' The folder and the zip by the system's separator (the caller names them by their Windows paths).
+            caminho = caminho.Replace("\", IO.Path.DirectorySeparatorChar)
             Dim arquivoZip = caminho & ".zip"
             If IO.File.Exists(arquivoZip) Then IO.File.Delete(arquivoZip)
             IO.Compression.ZipFile.CreateFromDirectory(caminho, arquivoZip)
