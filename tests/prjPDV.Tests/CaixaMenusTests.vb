@@ -96,11 +96,12 @@ Public Class CaixaMenusTests
                                  End Sub
         Relogio.Start()
         ' An SC branch: the branch's (and company's) entity in Florianópolis, the company's CNAE
-        ' one that Santa Catarina's Bloco X obliges to transmit (4731-8/00, fuel retail).
+        ' one that Santa Catarina's Bloco X obliges to transmit (4731-8/00, fuel retail), under a
+        ' code of its own (the seed's activity 1 stays).
         If Teste(1).StartsWith("SC") Then
             VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ENDERECO_CIDADES (CD_CIDADE, DS_CIDADE, DS_UF) VALUES (4205407, 'FLORIANOPOLIS', 'SC')")
-            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ATIVIDADE_FEDERAL (CD_ATIVIDADE_FEDERAL, DS_ATIVIDADE_FEDERAL, NR_CNAE) VALUES (1, 'COMERCIO VAREJISTA DE COMBUSTIVEIS', '4731-8/00')")
-            VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET CD_CIDADE = 4205407, CD_ATIVIDADE_FEDERAL = 1 WHERE CD_ENTIDADE = 1")
+            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ATIVIDADE_FEDERAL (CD_ATIVIDADE_FEDERAL, DS_ATIVIDADE_FEDERAL, NR_CNAE) VALUES (4731, 'COMERCIO VAREJISTA DE COMBUSTIVEIS', '4731-8/00')")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET CD_CIDADE = 4205407, CD_ATIVIDADE_FEDERAL = 4731 WHERE CD_ENTIDADE = 1")
         End If
         Try
             Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
@@ -112,7 +113,7 @@ Public Class CaixaMenusTests
             Programa.Sim.Clear()
             If Teste(1).StartsWith("SC") Then
                 VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET CD_CIDADE = 3550308, CD_ATIVIDADE_FEDERAL = NULL WHERE CD_ENTIDADE = 1")
-                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ATIVIDADE_FEDERAL WHERE CD_ATIVIDADE_FEDERAL = 1")
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ATIVIDADE_FEDERAL WHERE CD_ATIVIDADE_FEDERAL = 4731")
                 VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENDERECO_CIDADES WHERE CD_CIDADE = 4205407")
             End If
         End Try
