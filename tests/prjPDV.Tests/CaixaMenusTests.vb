@@ -66,6 +66,8 @@ Public Class CaixaMenusTests
         ' by the stand-in's serial): the new printer holds none.
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE CD_STATUS = 1)")
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_STATUS = 1")
+        ' Nor the NFC-e/SAT till's open-receipt flag an earlier run left in this domain (a new start has none).
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Cupom_Aberto_NFCE_SAT").SetValue(Nothing, False)
         ' The day's first opening on an ECF till asks for the cash float: it is cancelled.
         Dim Vistas As New List(Of Form)
         Dim Relogio As New Timer With {.Interval = 200}
@@ -94,12 +96,12 @@ Public Class CaixaMenusTests
                                  End Sub
         Relogio.Start()
         ' An SC branch: the branch's (and company's) entity in Florianópolis, the company's CNAE
-        ' one that Santa Catarina's Bloco X obliges to transmit (4731-8/00, fuel retail), under a code
-        ' of its own beside the seed's activities.
+        ' one that Santa Catarina's Bloco X obliges to transmit (4731-8/00, fuel retail), under a
+        ' code of its own (the seed's activity 1 stays).
         If Teste(1).StartsWith("SC") Then
             VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ENDERECO_CIDADES (CD_CIDADE, DS_CIDADE, DS_UF) VALUES (4205407, 'FLORIANOPOLIS', 'SC')")
-            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ATIVIDADE_FEDERAL (CD_ATIVIDADE_FEDERAL, DS_ATIVIDADE_FEDERAL, NR_CNAE) VALUES (3, 'COMERCIO VAREJISTA DE COMBUSTIVEIS', '4731-8/00')")
-            VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET CD_CIDADE = 4205407, CD_ATIVIDADE_FEDERAL = 3 WHERE CD_ENTIDADE = 1")
+            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ATIVIDADE_FEDERAL (CD_ATIVIDADE_FEDERAL, DS_ATIVIDADE_FEDERAL, NR_CNAE) VALUES (4731, 'COMERCIO VAREJISTA DE COMBUSTIVEIS', '4731-8/00')")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET CD_CIDADE = 4205407, CD_ATIVIDADE_FEDERAL = 4731 WHERE CD_ENTIDADE = 1")
         End If
         Try
             Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
@@ -111,7 +113,7 @@ Public Class CaixaMenusTests
             Programa.Sim.Clear()
             If Teste(1).StartsWith("SC") Then
                 VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET CD_CIDADE = 3550308, CD_ATIVIDADE_FEDERAL = NULL WHERE CD_ENTIDADE = 1")
-                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ATIVIDADE_FEDERAL WHERE CD_ATIVIDADE_FEDERAL = 3")
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ATIVIDADE_FEDERAL WHERE CD_ATIVIDADE_FEDERAL = 4731")
                 VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENDERECO_CIDADES WHERE CD_CIDADE = 4205407")
             End If
         End Try
@@ -342,6 +344,61 @@ Public Class CaixaMenusTests
         Assert.Contains("Certificado: O=PDV, CN=NFCE SEGUNDO PDV / O=PDV, CN=NFCE SEGUNDO PDV", Textos)
     End Sub
 
+    ' On the SAT till: Fiscal, SAT, Bloquear SAT; a cash sale of 10,00 paid with 20,00, whose CF-e
+    ' frm_SATCFe_Transmitir sends to the device; then Desbloquear SAT.
+    Private Shared Sub SATBloqueado(Principal As prj_PDV.frm_Principal)
+        Programa.Anotar("Bloquear")
+        Clicar(Principal, "mnu_Bloquear_SAT")
+        Programa.Anotar("Venda")
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            ' Refused, the window stays open on the receipt for another try; the user closes it.
+            Responder("frm_SATCFe_Transmitir", Sub(f)
+                                                   Campo(Of Button)(f, "btn_Transmitir").PerformClick()
+                                                   Programa.Anotar("Transmitir aberta: " & f.Visible)
+                                                   f.Close()
+                                               End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS, NR_CUPOM_FISCAL, CD_STATUS_NFE_RETORNO, IM_XML IS NULL AS X_SEM_XML FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Finally
+            Programa.Anotar("Desbloquear")
+            Clicar(Principal, "mnu_Desbloquear_SAT")
+            Apagar(Cupom)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SAT_BloqueadoRecusaAVendaEDizPorque()
+        Dim Textos = NoCaixa(11, "SATBloqueado")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t = "CF-e transmitida com sucesso para SAT.")
+        Assert.Contains(Textos, Function(t) t.StartsWith("Equipamento retornou código: 16000" & vbNewLine & "Mensagem: Equipamento SAT bloqueado com sucesso"))
+        ' The device's refusal shown; the window stays for another try; the closed receipt has no CF-e.
+        Assert.Contains(Textos.SkipWhile(Function(t) t <> "Venda"), Function(t) t.StartsWith("Retorno: 06006" & vbNewLine & "Mensagem: 0000-SAT bloqueado pelo contribuinte"))
+        Assert.Contains("Transmitir aberta: True", Textos)
+        Assert.Contains("Cupom: CD_STATUS 2,00, NR_CUPOM_FISCAL 0,00, CD_STATUS_NFE_RETORNO , X_SEM_XML True", Textos)
+        Assert.Contains(Textos.SkipWhile(Function(t) t <> "Desbloquear"), Function(t) t.StartsWith("Equipamento retornou código: 17000"))
+    End Sub
+
+    ' On a printer left with yesterday's movement: Verifica Redução Z Pendente, Redução Z, and the
+    ' check again; the reduction's row.
+    Private Shared Sub ZPendente(Principal As prj_PDV.frm_Principal)
+        Try
+            Clicar(Principal, "mnu_Programar_ECF_VerificaReducaoZPendente")
+            Programa.Anotar("Redução Z")
+            Clicar(Principal, "mnu_Fiscal_ReducaoZ")
+            Clicar(Principal, "mnu_Programar_ECF_VerificaReducaoZPendente")
+            VendaTests.AnotarLinhas("Z: ", "SELECT NR_CONTADOR_REDUCAO_Z, DT_MOVIMENTO = CURRENT_DATE - 1 AS X_ONTEM FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2")
+        Finally
+            For Each Tabela In {"TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS", "TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2)")
+            Next
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = 'BE030123456789012345'")
+        End Try
+    End Sub
+
     ' On an SC branch (the branch in Florianópolis, the company's CNAE one that Santa Catarina's
     ' Bloco X obliges to transmit): the till's start, its reduction Z (Fiscal, Redução Z), then
     ' Fiscal, Envio ao FISCO – Redução Z; the reduction's XML file it builds.
@@ -355,6 +412,10 @@ Public Class CaixaMenusTests
             ' Under MONO_IOMAP the paths C:\... lie under the working folder's C: folder.
             Dim Arquivo = Path.Combine("C:", "nMivorioEmp", "PafEcf", "ReducaoZ", "Geradas", "1_2_" & Z, "Reducao Z " & Today.ToString("ddMMyyyy") & ".xml")
             If File.Exists(Arquivo) Then Programa.Anotar("XML: " & File.ReadAllText(Arquivo))
+            ' Zipped, its sending tried (the web service can't be reached here, so the zip stays);
+            ' the error as the sending of that reduction alone returns it (frmLogReducaoZ's Transmitir).
+            Programa.Anotar("Zip: " & File.Exists(Path.ChangeExtension(Arquivo, ".zip")))
+            Programa.Anotar("Retorno: " & Principal.EnviarReducaoZFisco(False, Z))
         Finally
             For Each Tabela In {"TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS", "TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = 2)")
@@ -384,5 +445,31 @@ Public Class CaixaFilialSCTests
         Dim Xml = Textos.Single(Function(t) t.StartsWith("XML: "))
         Assert.Contains("<NumeroFabricacao>BE030123456789012345</NumeroFabricacao><DadosReducaoZ><DataReferencia>" & Today.ToString("yyyy-MM-dd") & "</DataReferencia>", Xml)
         Assert.Contains("<CRZ>0001</CRZ>", Xml)
+        ' Its zip is found and sent: the web service's call fails for want of a network (Mono's web error).
+        Assert.DoesNotContain("XML zipado não encontrado.", Textos)
+        Assert.Contains("Zip: True", Textos)
+        Assert.StartsWith("Retorno: Error: ", Textos.Single(Function(t) t.StartsWith("Retorno: ")))
+    End Sub
+End Class
+
+''' <summary>
+''' The model-1 till on a printer of its own left overnight: its memory holds yesterday's receipt
+''' and no Z closed that day.
+''' </summary>
+Public Class CaixaZPendenteTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    <Fact>
+    Public Sub Modelo1_ZPendenteDeOntemEAZQueOFecha()
+        Dim Pasta = Path.Combine(Path.GetTempPath(), "prjPDV.Tests"), Ontem = Today.AddDays(-1).ToString("ddMMyy")
+        Process.Start("bash", "-c ""kill $(cat '" & Pasta & "/printer.pid')""").WaitForExit()
+        File.WriteAllText(Path.Combine(Pasta, "memoria.json"), "{""coo"": 1, ""ccf"": 1, ""movimento"": """ & Ontem & """, ""ultimo_documento"": """ & Ontem & "183000""}")
+        Process.Start("bash", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/ecf-printer/start.sh") & """ """ & Pasta & """").WaitForExit()
+        Dim Textos = CaixaMenusTests.NoCaixa(1, "ZPendente")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Exceção: "))
+        Assert.Equal({"REDUÇÃO Z PENDENTE! É NECESSÁRIO EMITIR A REDUÇÃO Z PARA EMITIR CUPOM FISCAL!", "Redução Z"}, Textos.SkipWhile(Function(t) Not t.StartsWith("REDUÇÃO Z ")).Take(2))
+        ' The Z closes yesterday's movement; none is pending after it.
+        Assert.Contains("Z: NR_CONTADOR_REDUCAO_Z 1,00, X_ONTEM True", Textos)
+        Assert.Contains("REDUÇÃO Z JÁ EMITIDA!", Textos.SkipWhile(Function(t) t <> "Redução Z"))
     End Sub
 End Class
