@@ -129,13 +129,17 @@ Partial Public Class frm_Principal
                 Variaveis.ImpressoraECF.Cupom.Vender(CStr(Produto.CD_MATERIAL), Ds_Material, Aliquota_ECF, Pririro.Fiscal.ECF.TipoQuantidade.Fracionaria, CDec(Nr_Quantidade), 2, CDec(Vl_Unitario), Pririro.Fiscal.ECF.TipoAcrescimoDesconto.Valor, CDec(Vl_Desconto_Item))
             End If
 
+            ' The item's nature of operation (company, product, subgroup, then branch), which an other
+            ' note referencing the receipt takes for its item.
+            Dim Cd_CME As String = "0", Ds_CME As String = ""
+            Busca_Natureza(CStr(Produto.CD_MATERIAL), Cd_CME, Ds_CME, False)
             TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
-                "INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_SITTRIBUTARIA_ECF, AL_ICMS, AL_ISS, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, PR_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO_ITEM, VL_ACRESCIMO_RATEADO, X_CANCELADO, X_PROMOCAO, X_SERVICO, CD_USUARIO, CD_USUARIOAT, DT_CADASTRO, DT_ATUALIZACAO) " &
-                "VALUES (?, ?, ?, ?, 'UN', ?, ?, ?, ?, ?, ?, ?, ?, 0, 0, 0, FALSE, ?, ?, ?, ?, GETDATE(), GETDATE())",
+                "INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_SITTRIBUTARIA_ECF, AL_ICMS, AL_ISS, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, PR_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO_ITEM, VL_ACRESCIMO_RATEADO, X_CANCELADO, X_PROMOCAO, X_SERVICO, CD_USUARIO, CD_USUARIOAT, DT_CADASTRO, DT_ATUALIZACAO, CD_CME, DS_CME) " &
+                "VALUES (?, ?, ?, ?, 'UN', ?, ?, ?, ?, ?, ?, ?, ?, 0, 0, 0, FALSE, ?, ?, ?, ?, GETDATE(), GETDATE(), NULLIF(?, 0), ?)",
                 CInt(st_PDV.Text), Nr_Item, CLng(Produto.CD_MATERIAL), Ds_Material, Nr_Sittributaria,
                 CDec(Valor_Campo(Produto.AL_ICMS_DENTRO_UF)), CDec(Valor_Campo(Produto.AL_ISS)),
                 CDec(Nr_Quantidade), CDec(Vl_Unitario), CDec(Vl_Total), CDec(Vl_Desconto_Item), If(Vl_Total > 0, CDec(Vl_Desconto_Item / Vl_Total * 100), 0D),
-                X_Produto_Promocao, X_Servico, CInt(Variaveis.Codigo_Usuario), CInt(Variaveis.Codigo_Usuario))
+                X_Produto_Promocao, X_Servico, CInt(Variaveis.Codigo_Usuario), CInt(Variaveis.Codigo_Usuario), CInt(Cd_CME), Ds_CME)
 
             GravarMD5("CD_PDV = " & CLng(st_PDV.Text) & " AND CD_ITEM = " & Nr_Item, "TBL_PDV_ITENS", "")
             ' The open receipt keeps its running total, on which frm_Descontos bases a total discount.
