@@ -1,11 +1,11 @@
 Imports Xunit
 
 ''' <summary>
-''' Referenced coupons and the cost split, behind the licence check: a coupon sold at the till linked
-''' into an other note of the referenced coupons' document type (frm_Outras_Notas, frm_Importar_Cupom),
-''' and what the program wrote read back.
+''' Referenced coupons, behind the licence check: a coupon sold at the till linked into an other note
+''' of the referenced coupons' document type (frm_Outras_Notas, frm_Importar_Cupom), and what the
+''' program wrote read back.
 ''' </summary>
-Public Class CuponsCustosTests
+Public Class CuponsTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
 
     ' A receipt sold at the till (the seed's product, paid in cash); then an other note of type 8
