@@ -457,7 +457,7 @@ Partial Public Class frm_Principal
             If Cd_DAV <= 0 Then Exit Sub
             st_Status.Text = "Aguarde... Pesquisando Itens Do DAV."
             Dim Itens As List(Of Object) = TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(
-                "SELECT CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_DESCONTO, X_CANCELADO FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = ? ORDER BY CD_ITEM", CLng(Cd_DAV))
+                "SELECT CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_DESCONTO, X_CANCELADO, CD_LOTE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = ? ORDER BY CD_ITEM", CLng(Cd_DAV))
             Dim Contador As Integer = 1
             For Each Item As Object In Itens
                 lbl_Codigo_Pesquisa.Text = "CÓDIGO PRODUTO"
@@ -465,6 +465,8 @@ Partial Public Class frm_Principal
                 txt_NrQuantidade.Text = CStr(Item.NR_QUANTIDADE)
                 txt_VlUnitario.Text = CStr(Item.VL_UNITARIO)
                 Vender_Item_Global(X_Cancelar_Pre_Venda, False, False, Valor_Campo(Item.VL_DESCONTO), False, "")
+                ' The item keeps the lot chosen in the quote's item, whose stock the receipt's close and cancellations recalculate.
+                If IsNumeric(Item.CD_LOTE) Then TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando("UPDATE DBO.TBL_PDV_ITENS SET CD_LOTE = ? WHERE CD_PDV = ? AND CD_ITEM = ?", CInt(Item.CD_LOTE), CInt(st_PDV.Text), Nr_Item)
                 If Valor_Campo(Item.X_CANCELADO) <> 0 Then Cancelar_Item_Importado(CStr(Contador))
                 Contador += 1
             Next
