@@ -11,14 +11,14 @@ Public Class ItensTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
 
     ' A box entered, typed into and left.
-    Private Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
+    Friend Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
         GetType(Control).GetMethod("OnGotFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Janela.Controls.Find(Nome, True).Single(), {EventArgs.Empty})
         ClientesTests.Digitar(Janela, Nome, Texto)
     End Sub
 
     ' A search window's first row chosen with Enter, once it has listed its rows (its Pesquisar
     ' clicked where it lists none on opening).
-    Private Shared Sub Escolher(Nome As String)
+    Friend Shared Sub Escolher(Nome As String)
         ClientesTests.NaJanela(Nome, Sub(Pesquisa)
                                          Dim Grade = CType(Pesquisa.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView)
                                          If Grade.RowCount = 0 Then CType(Pesquisa.GetType().GetProperty("btn_Pesquisar", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Pesquisa), ToolStripItem).PerformClick()
@@ -29,7 +29,7 @@ Public Class ItensTests
     End Sub
 
     ' A document's header typed in its window (Cadastros menu) and saved; Acao then works on it.
-    Private Shared Function Documento(Menu As String, Nome As String, Campos As String()(), Acao As Action(Of Form)) As String
+    Friend Shared Function Documento(Menu As String, Nome As String, Campos As String()(), Acao As Action(Of Form)) As String
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 91")
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, X_ATIVO, X_CLIENTE, X_FORNECEDOR, X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) " &
                                    "VALUES (91, 'CLIENTE ITENS', 'CLIENTE', '123.456.789-09', 'ISENTO', 'RUA UM', 5, 'CENTRO', '01001000', 3550308, 1, 1, 0, 0, 0, 0)")

@@ -115,7 +115,7 @@ Public Class NotasTests
 
     ' The note's header typed in a new record (customer 20, wallet 1, cash, NF-e type 1, no freight,
     ' series 1) and saved, then its two items added through the items window; its code is returned.
-    Private Shared Function NotaComDoisItens(Nota As Form) As String
+    Friend Shared Function NotaComDoisItens(Nota As Form) As String
         ClientesTests.Tecla(Nota, "Cd_Novo")
         Digitar(Nota, "txt_Cliente", "20")
         Digitar(Nota, "txt_Carteira", "1")
