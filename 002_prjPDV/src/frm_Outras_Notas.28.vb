@@ -445,6 +445,9 @@ Partial Public Class frm_Outras_Notas
                         Application.DoEvents()
 
                         frm_Nome = Me.Name & "_Importar_Dados_Automaticos"
+                        ' The search takes a caller left over (a DANFE printed before leaves its
+                        ' own) before this one.
+                        frm_Chamou = String.Empty
                         Call Centra_Pesquisa(frm_PesqNotas_Faturamento, "frm_Notas_Faturamento")
 
                         If txt_TipoDoc.Enabled = True Then txt_TipoDoc.Focus()

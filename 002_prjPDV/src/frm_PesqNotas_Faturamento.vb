@@ -230,6 +230,24 @@ Public Class frm_PesqNotas_Faturamento
                     End If
                     Call Provider_Erro(frm_Principal.ErrorProvider, frm_Financeiro_Cheques_Recebidos.txt_NFVenda, "")
                     SendKeys.Send("{TAB}")
+                Case "frm_Outras_Notas_Importar_Dados_Automaticos"
+                    ' The sale note a return imports (the other note's Tag lists them), with its
+                    ' items whole as the user's items to return.
+                    Dim Lancamento As Long = CLng(dgv_Pesquisa.CurrentRow.Cells("CD_LANCAMENTO").Value)
+                    Dim Cmd As New ADODB.Command
+                    Cmd.ActiveConnection = ConexaoBd.CnBanco
+                    Cmd.CommandText = "DELETE FROM DBO.TMP_DEVOLUCOES_AUTOMATICAS WHERE CD_USUARIO = ?"
+                    Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, CLng(Codigo_Usuario)))
+                    Cmd.Execute()
+                    Cmd.CommandText = "INSERT INTO DBO.TMP_DEVOLUCOES_AUTOMATICAS (CD_USUARIO, CD_LANCAMENTO, CD_ITEM, CD_ID_ITEM, NR_QUANTIDADE_IMPORTAR, VL_DESCONTO_RATEADO, " &
+                                      "VL_DESCONTO_RATEADO_UNITARIO, PR_LUCRO_CALCULADO_UNITARIO, VL_MARGEM_CALCULADA_UNITARIO, PR_MARGEM_CALCULADA_UNITARIO) " &
+                                      "SELECT ?, CD_LANCAMENTO, CD_ITEM, CD_ID, NR_QUANTIDADE, ISNULL(VL_DESCONTO_RATEADO, 0), ISNULL(VL_DESCONTO_RATEADO, 0) / NULLIF(NR_QUANTIDADE, 0), " &
+                                      "PR_LUCRO_CALCULADO / NULLIF(NR_QUANTIDADE, 0), VL_MARGEM_CALCULADA / NULLIF(NR_QUANTIDADE, 0), PR_MARGEM_CALCULADA / NULLIF(NR_QUANTIDADE, 0) " &
+                                      "FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?"
+                    Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, Lancamento))
+                    Cmd.Execute()
+                    frm_Outras_Notas.Tag = CStr(Lancamento)
+                    frm_Outras_Notas.ed_Lancamento_Faturamento.Text = CStr(Lancamento)
             End Select
 
             Me.Close()
