@@ -78,10 +78,15 @@ Public Class AdiantamentosTests
                                                                        Escolher(Pesquisa, "DS_REFERENTE", Referente)
                                                                    End Sub)
         Dim Clientes = ClientesTests.Janela("frm_Clientes")
-        ClientesTests.Abrir(Clientes)
-        ClientesTests.Digitar(Clientes, "txt_Codigo", "20")
-        CType(Clientes.GetType().GetProperty("btn_Adiantamentos", Todos).GetValue(Clientes), ToolStripItem).PerformClick()
-        ClientesTests.Fechar(Clientes)
+        Try
+            ClientesTests.Abrir(Clientes)
+            ClientesTests.Digitar(Clientes, "txt_Codigo", "20")
+            CType(Clientes.GetType().GetProperty("btn_Adiantamentos", Todos).GetValue(Clientes), ToolStripItem).PerformClick()
+            ClientesTests.Fechar(Clientes)
+        Finally
+            ' The customer is left with no advance, as the seed has it (PesquisasTests searches its advances).
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_ADIANTAMENTOS WHERE CD_ENTIDADE = 20")
+        End Try
     End Sub
 
     ' The return imports the sale's two items under the return nature (40) and, invoiced, refunds the
