@@ -304,7 +304,7 @@ SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_carteira', 'cd_carteira
 -- text per rate of its items, with their sums.
 UPDATE TBL_CME SET DS_REGRA_OBS_NF = 'ICMS @AL_ICMS% SOBRE @VL_BASE_ICMS: @VL_ICMS.' WHERE CD_CME = 20;
 
--- A sale's return (frm_Outras_Notas, type 8): an entry of the sale note chosen in its search, whole
+-- A sale's return (frm_Outras_Notas, type 9): an entry of the sale note chosen in its search, whole
 -- (CD_TIPO_DEVOLUCAO 1), an NF-e of purpose 4 under the return nature (40, CFOP 1202, stock moved as a
 -- purchase's), which a sale's nature (20) names as its return; invoiced, it refunds the customer an
 -- advance (db/adiantamentos.sql).
@@ -313,5 +313,5 @@ VALUES (1202, '1202', '2202', 'DEVOLUCAO DE VENDA DE MERCADORIA ADQUIRIDA OU REC
 INSERT INTO TBL_CME SELECT (jsonb_populate_record(c, '{"cd_cme": 40, "ds_cme": "DEVOLUCAO DE VENDA", "cd_cfop_contribuinte": 1202, "cd_cfop_nao_contribuinte": 1202, "ds_sittributaria": "000"}')).*
 FROM TBL_CME c WHERE CD_CME = 10;
 UPDATE TBL_CME SET CD_CME_DEVOLUCAO = 40 WHERE CD_CME = 20;
-INSERT INTO TBL_TIPO_DOCUMENTOS SELECT (jsonb_populate_record(t, '{"cd_tipodocumento": 8, "ds_tipodocumento": "DEVOLUCAO DE VENDA", "cd_operacao": 1, "cd_tipo_devolucao": 1, "cd_cme": 40, "nr_finalidade_nfe": 4}')).*
+INSERT INTO TBL_TIPO_DOCUMENTOS SELECT (jsonb_populate_record(t, '{"cd_tipodocumento": 9, "ds_tipodocumento": "DEVOLUCAO DE VENDA", "cd_operacao": 1, "cd_tipo_devolucao": 1, "cd_cme": 40, "nr_finalidade_nfe": 4}')).*
 FROM TBL_TIPO_DOCUMENTOS t WHERE CD_TIPODOCUMENTO = 1;

@@ -4,7 +4,7 @@ Imports Xunit
 ''' <summary>
 ''' A customer's advance made in the program's windows behind the licence check (Programa): a sale
 ''' note invoiced in cash (frm_Notas_Faturamento), returned whole by an other note of the return
-''' type (8) that takes the sale note from its search and is invoiced; the return refunds the
+''' type (9) that takes the sale note from its search and is invoiced; the return refunds the
 ''' customer an advance, which the customer's advances search (frm_Clientes) lists and lets choose.
 ''' </summary>
 Public Class AdiantamentosTests
@@ -48,7 +48,7 @@ Public Class AdiantamentosTests
             ' the sale is chosen; the note imported, its NF-e fields typed, saved and invoiced.
             OutrasNotasTests.Quando("frm_Outras_Notas", Sub(Nota)
                                                             ClientesTests.Tecla(Nota, "Cd_Novo")
-                                                            NotasTests.Digitar(Nota, "txt_TipoDoc", "8")
+                                                            NotasTests.Digitar(Nota, "txt_TipoDoc", "9")
                                                             NotasTests.Campo(Nota, "txt_Entidade").Focus()
                                                             Application.DoEvents()
                                                             Devolucao = NotasTests.Campo(Nota, "lbl_Cod").Text
