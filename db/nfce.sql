@@ -32,3 +32,9 @@ CREATE VIEW SEL_PDV_PESQUISA_NFCE AS SELECT b.*,
   NULL::varchar AS NR_RECIBO_NFE,
   NULL::boolean AS X_GERAR
 FROM TBL_PDV b;
+
+-- The seed state's (SP) NFC-e consultation addresses in the seed's environment (homologation), which an NFC-e's
+-- QR code and urlChave name (nfe.XML_NFCe: the rows whose address names QRCode and /consulta); the company's, with no
+-- branch, so that the branch's one web service of frm_Fisco_WebServices stays free. Only written into the XML.
+INSERT INTO TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE (CD_EMPRESA, CD_FILIAL, DS_URL)
+VALUES (1, NULL, 'https://www.homologacao.nfce.fazenda.sp.gov.br/qrcode'), (1, NULL, 'https://www.homologacao.nfce.fazenda.sp.gov.br/consulta');

@@ -433,10 +433,10 @@ Partial Public Class nfe
 
     '***** Web Services da SEFAZ *****
 
-    ''' <summary>URL of a SEFAZ service configured for the branch (the row whose URL names the service, else the branch's URL).</summary>
+    ''' <summary>URL of a SEFAZ service configured for the branch or its whole company (the row whose URL names the service, else the branch's URL).</summary>
     Public Function WS_Endereco(ByVal Servico As String) As String
         Dim Filtro As String = "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Val(Codigo_Filial)
-        Dim Url As String = Busca_Campo_Tabela("WS_Endereco", "", "DS_URL", "TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE", Filtro & " AND DS_URL LIKE '%" & Replace(Servico, "'", "''") & "%'", "", "", False) & ""
+        Dim Url As String = Busca_Campo_Tabela("WS_Endereco", "", "DS_URL", "TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE", "CD_EMPRESA = " & Codigo_Empresa & " AND COALESCE(CD_FILIAL, " & Val(Codigo_Filial) & ") = " & Val(Codigo_Filial) & " AND DS_URL LIKE '%" & Replace(Servico, "'", "''") & "%'", "", "", False) & ""
         If Trim(Url) = "" Then Url = Busca_Campo_Tabela("WS_Endereco", "", "DS_URL", "TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE", Filtro, "", "", False) & ""
         Return Trim(Url)
     End Function
@@ -698,10 +698,14 @@ Partial Public Class nfe
         Return New DateTimeOffset(DateTime.SpecifyKind(Emissao, DateTimeKind.Local)).ToString("yyyy-MM-ddTHH:mm:sszzz")
     End Function
 
-    ''' <summary>The ICMS group of an item by its CST (two digits) or CSOSN (three), the origin its nature holds first left out.</summary>
-    Private Shared Function Grupo_ICMS(ByVal Codigo As String, ByVal Proprio As String, ByVal ST As String) As String
+    ''' <summary>
+    ''' The ICMS group of an item, with its origin, under the issuer's regime: a CSOSN (its code's last three digits) under the
+    ''' Simples Nacional (CRT 1), else a CST (the last two); "" where the code is none of its regime's.
+    ''' </summary>
+    Private Shared Function Grupo_ICMS(ByVal Codigo As String, ByVal Proprio As String, ByVal ST As String, ByVal CRT As String, ByVal Origem As String) As String
         Dim CSOSN() As String = {"101", "102", "103", "201", "202", "203", "300", "400", "500", "900"}
-        If Codigo.Length = 4 OrElse (Codigo.Length = 3 AndAlso Not CSOSN.Contains(Codigo)) Then Codigo = Codigo.Substring(1)
+        Codigo = Right(Codigo, If(CRT = "1", 3, 2))
+        If (CRT = "1") <> CSOSN.Contains(Codigo) Then Return ""
         Dim Grupo As String, Conteudo As String = ""
         Select Case Codigo
             Case "00" : Grupo = "ICMS00" : Conteudo = Proprio
@@ -720,7 +724,16 @@ Partial Public Class nfe
             Case "900" : Grupo = "ICMSSN900"
             Case Else : Return ""
         End Select
-        Return "<" & Grupo & "><orig>0</orig><" & If(Codigo.Length = 3, "CSOSN", "CST") & ">" & Codigo & "</" & If(Codigo.Length = 3, "CSOSN", "CST") & ">" & Conteudo & "</" & Grupo & ">"
+        Return "<" & Grupo & "><orig>" & Origem & "</orig><" & If(Codigo.Length = 3, "CSOSN", "CST") & ">" & Codigo & "</" & If(Codigo.Length = 3, "CSOSN", "CST") & ">" & Conteudo & "</" & Grupo & ">"
+    End Function
+
+    ''' <summary>A PIS or COFINS group (Tributo) of its CST (none, 07): at a rate for 01 and 02, not taxed for 04 to 09, else other; its value added to Total.</summary>
+    Private Shared Function Grupo_PIS(ByVal Tributo As String, ByVal CST As String, ByVal Base As Decimal, ByVal Aliquota As Object, ByVal Valor As Decimal, ByRef Total As Decimal) As String
+        If Val(CST) = 0 Then CST = "07"
+        Dim Grupo As String = Tributo & If(CST = "01" OrElse CST = "02", "Aliq", If(Val(CST) >= 4 AndAlso Val(CST) <= 9, "NT", "Outr"))
+        If Grupo.EndsWith("NT") Then Return "<" & Grupo & "><CST>" & CST & "</CST></" & Grupo & ">"
+        Total += Valor
+        Return "<" & Grupo & "><CST>" & CST & "</CST><vBC>" & Decimal_Xml(Base, 2) & "</vBC><p" & Tributo & ">" & Decimal_Xml(Aliquota, 2) & "</p" & Tributo & "><v" & Tributo & ">" & Decimal_Xml(Valor, 2) & "</v" & Tributo & "></" & Grupo & ">"
     End Function
 
     ''' <summary>
@@ -728,9 +741,9 @@ Partial Public Class nfe
     ''' under the company's regime (CRT), the buyer's CPF/CNPJ and IE when there are, one det per row of Itens (CD_MATERIAL, DS_MATERIAL,
     ''' DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ICMS, DS_CFOP, CD_NCM, CD_CODBARRA, and where they
     ''' have them DS_SITTRIBUTARIA, CD_CME, the ST and IPI columns) with the ICMS group of its CST/CSOSN, the
-    ''' totals and the payments (tPag, value; none gives 90 for model 55, cash for model 65). A note's row (Nota) gives its
+    ''' totals and the payments (tPag, value; none gives 90 for model 55, cash for model 65). A note's or sale's row (Nota) gives its
     ''' operation (CD_OPERACAO, an other note's document type's: 1 entry, tpNF 0; else exit, 1),
-    ''' finality, destination, presence, freight mode and values, carrier, volumes, observations and purchase order.
+    ''' finality, destination, presence, freight mode and values (a sale's surcharge among its other expenses), carrier, volumes, observations and purchase order.
     ''' </summary>
     Private Function Montar_NFe(ByVal Modelo As String, ByVal Chave As String, ByVal cNF As String, ByVal cDV As String, ByVal Serie As String, ByVal Numero As String, ByVal Emissao As Date,
                                 ByVal tpEmis As String, ByVal tpAmb As String, ByVal Natureza As String, ByVal Documento_Destinatario As String, ByVal Nome_Destinatario As String, ByVal Destinatario As Long,
@@ -757,10 +770,12 @@ Partial Public Class nfe
         Dim X As New Text.StringBuilder
         X.Append("<NFe xmlns=""" & NS_NFE & """><infNFe versao=""4.00"" Id=""NFe" & Chave & """>")
         X.Append("<ide><cUF>" & Mid(Chave, 1, 2) & "</cUF><cNF>" & cNF & "</cNF><natOp>" & Texto_Xml(Natureza) & "</natOp><mod>" & Modelo & "</mod><serie>" & Serie & "</serie><nNF>" & Numero & "</nNF>")
-        X.Append("<dhEmi>" & Data_Hora_Xml(Emissao) & "</dhEmi><tpNF>" & If(Val(Da_Nota("CD_OPERACAO", 2)) = 1, "0", "1") & "</tpNF><idDest>" & idDest & "</idDest><cMunFG>" & Digitos(Busca_Campo_Tabela("Montar_NFe", "", "CD_IBGE", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False)) & "</cMunFG>")
+        Dim dhEmi As String = Data_Hora_Xml(Emissao)
+        X.Append("<dhEmi>" & dhEmi & "</dhEmi><tpNF>" & If(Val(Da_Nota("CD_OPERACAO", 2)) = 1, "0", "1") & "</tpNF><idDest>" & idDest & "</idDest><cMunFG>" & Digitos(Busca_Campo_Tabela("Montar_NFe", "", "CD_IBGE", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False)) & "</cMunFG>")
         X.Append("<tpImp>" & If(Modelo = "65", "4", "1") & "</tpImp><tpEmis>" & tpEmis & "</tpEmis><cDV>" & cDV & "</cDV><tpAmb>" & tpAmb & "</tpAmb><finNFe>" & If(Val(Da_Nota("NR_FINALIDADE_NFE", 1)) > 0, Da_Nota("NR_FINALIDADE_NFE", 1), "1") & "</finNFe>")
         X.Append("<indFinal>" & If(indIEDest = "1", "0", "1") & "</indFinal><indPres>" & Da_Nota("NR_IND_PRES", 1) & "</indPres><procEmi>0</procEmi><verProc>" & Texto_Xml(My.Application.Info.Version.ToString) & "</verProc>")
-        If Contingencia Then X.Append("<dhCont>" & Now.ToString("yyyy-MM-ddTHH:mm:sszzz") & "</dhCont><xJust>Sem comunicacao com a SEFAZ no momento da emissao</xJust>")
+        ' Offline from its issue: it entered contingency when it was issued.
+        If Contingencia Then X.Append("<dhCont>" & dhEmi & "</dhCont><xJust>Sem comunicacao com a SEFAZ no momento da emissao</xJust>")
         X.Append("</ide><emit><CNPJ>" & Digitos(Filial.Fields("NR_CPFCNPJ").Value) & "</CNPJ><xNome>" & Texto_Xml(Filial.Fields("DS_ENTIDADE").Value & "") & "</xNome>" & Endereco("enderEmit", Val(Filial.Fields("CD_ENTIDADE").Value & "")))
         X.Append("<IE>" & If(UCase(Trim(Filial.Fields("NR_IE").Value & "")) = "ISENTO", "ISENTO", Digitos(Filial.Fields("NR_IE").Value)) & "</IE><CRT>" & CRT & "</CRT></emit>")
         Filial.Close()
@@ -771,8 +786,9 @@ Partial Public Class nfe
             If Destinatario > 0 Then X.Append(Endereco("enderDest", Destinatario))
             X.Append("<indIEDest>" & indIEDest & "</indIEDest>" & If(indIEDest = "1", "<IE>" & Digitos(IE_Destinatario) & "</IE>", "") & "</dest>")
         End If
-        ' The note's freight, insurance and other expenses, spread over the items by their value (the last takes what rounding leaves).
-        Dim vFrete As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_FRETE")), vSeg As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_SEGURO")), vOutro As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_OUTRAS"))
+        ' The note's freight, insurance and other expenses (a sale's surcharge, in cents), spread over the items by their value (the last takes what rounding leaves).
+        Dim vFrete As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_FRETE")), vSeg As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_SEGURO"))
+        Dim vOutro As Decimal = Math.Round(Valor_Campo(Campo_Linha(Nota, "VL_OUTRAS")) + Valor_Campo(Campo_Linha(Nota, "VL_ACRESCIMO")), 2, MidpointRounding.AwayFromZero)
         Dim Soma_Itens As Decimal = 0, Quantos As Integer = 0
         While Not Itens.EOF
             Soma_Itens += Valor_Campo(Itens.Fields("VL_TOTAL").Value) : Quantos += 1
@@ -785,7 +801,7 @@ Partial Public Class nfe
                                                                          Rateado(i) += Parte
                                                                          Return Parte
                                                                      End Function
-        Dim vProd As Decimal = 0, vDesc As Decimal = 0, vBC As Decimal = 0, vICMS As Decimal = 0, vBCST As Decimal = 0, vST As Decimal = 0, vIPI As Decimal = 0, nItem As Integer = 0
+        Dim vProd As Decimal = 0, vDesc As Decimal = 0, vBC As Decimal = 0, vICMS As Decimal = 0, vBCST As Decimal = 0, vST As Decimal = 0, vIPI As Decimal = 0, vPIS As Decimal = 0, vCOFINS As Decimal = 0, nItem As Integer = 0
         While Not Itens.EOF
             nItem += 1
             Dim Total As Decimal = Valor_Campo(Itens.Fields("VL_TOTAL").Value), Desconto As Decimal = Valor_Campo(Itens.Fields("VL_DESCONTO_ITEM").Value) + Valor_Campo(Itens.Fields("VL_DESCONTO_RATEADO").Value)
@@ -807,25 +823,39 @@ Partial Public Class nfe
             Dim Base_ST As Decimal = Valor_Campo(Campo_Linha(Itens, "VL_BASE_ICMS_SUBST")), Valor_ST As Decimal = Valor_Campo(Campo_Linha(Itens, "VL_ICMS_SUBST")), Margem As Decimal = Valor_Campo(Campo_Linha(Itens, "AL_MARGEM_SUBST"))
             Dim Proprio As String = "<modBC>3</modBC>" & If(Reducao > 0, "<pRedBC>" & Decimal_Xml(Reducao, 2) & "</pRedBC>", "") & "<vBC>" & Decimal_Xml(Base, 2) & "</vBC><pICMS>" & Decimal_Xml(Aliquota, 2) & "</pICMS><vICMS>" & Decimal_Xml(ICMS_Item, 2) & "</vICMS>"
             Dim ST As String = "<modBCST>4</modBCST>" & If(Margem > 0, "<pMVAST>" & Decimal_Xml(Margem, 2) & "</pMVAST>", "") & "<vBCST>" & Decimal_Xml(Base_ST, 2) & "</vBCST><pICMSST>" & Decimal_Xml(Campo_Linha(Itens, "AL_ICMS_SUBST"), 2) & "</pICMSST><vICMSST>" & Decimal_Xml(Valor_ST, 2) & "</vICMSST>"
-            Dim Grupo As String = Grupo_ICMS(Digitos(Campo_Linha(Itens, "DS_SITTRIBUTARIA")), Proprio, ST)
-            If Grupo = "" Then Grupo = Grupo_ICMS(If(Aliquota > 0, "00", "40"), Proprio, ST)
+            ' The item's own codes: its nature's (the item's, else the product's in-state one) situation, whose first digit is the
+            ' origin, and IPI CST; the product's PIS and COFINS CSTs, else its nature's.
+            Dim Codigos As New ADODB.Recordset
+            Codigos.Open(Comando("SELECT C.DS_SITTRIBUTARIA, C.CD_SITTRIBUTARIA_IPI_SAIDA, COALESCE(NULLIF(M.CD_SITTRIBUTARIA_PIS_COFINS_SAIDA, 0), C.CD_SITTRIBUTARIA_PIS_COFINS_SAIDA) AS CD_PIS, " &
+                                 "COALESCE(NULLIF(M.CD_SITTRIBUTARIA_COFINS_SAIDA, 0), NULLIF(C.CD_SITTRIBUTARIA_COFINS_SAIDA, 0), NULLIF(M.CD_SITTRIBUTARIA_PIS_COFINS_SAIDA, 0), C.CD_SITTRIBUTARIA_PIS_COFINS_SAIDA) AS CD_COFINS " &
+                                 "FROM DBO.TBL_MATERIAIS M LEFT JOIN DBO.TBL_CME C ON C.CD_CME = COALESCE(NULLIF(?, 0), M.CD_CME_DUF) WHERE M.CD_MATERIAL = ?", CLng(Val(Campo_Linha(Itens, "CD_CME") & "")), CLng(Val(Itens.Fields("CD_MATERIAL").Value & ""))))
+            Dim Codigo As Func(Of String, String) = Function(Nome) If(Codigos.EOF, "", Format(Val(Codigos.Fields(Nome).Value & ""), "00"))
+            Dim Situacao As String = If(Codigos.EOF, "", Digitos(Codigos.Fields("DS_SITTRIBUTARIA").Value)), Origem As String = If(Situacao = "", "0", Left(Situacao, 1))
+            Dim Grupo As String = Grupo_ICMS(If(Digitos(Campo_Linha(Itens, "DS_SITTRIBUTARIA")) = "", Situacao, Digitos(Campo_Linha(Itens, "DS_SITTRIBUTARIA"))), Proprio, ST, CRT, Origem)
+            If Grupo = "" Then Grupo = Grupo_ICMS(If(CRT = "1", "102", If(Aliquota > 0, "00", "40")), Proprio, ST, CRT, Origem)
             X.Append(Grupo)
             If Grupo.Contains("<vICMS>") Then vBC += Base : vICMS += ICMS_Item
             If Grupo.Contains("<vICMSST>") Then vBCST += Base_ST : vST += Valor_ST
             X.Append("</ICMS>")
-            Dim IPI As Decimal = Valor_Campo(Campo_Linha(Itens, "VL_IPI"))
-            If IPI > 0 Then
+            ' IPI (model 55): taxed (CST 00, 49, 50, 99) with its base, rate and value, else not taxed; with no CST of its nature, 50 where it has IPI.
+            Dim IPI As Decimal = Valor_Campo(Campo_Linha(Itens, "VL_IPI")), CST_IPI As String = If(Codigo("CD_SITTRIBUTARIA_IPI_SAIDA") <> "00", Codigo("CD_SITTRIBUTARIA_IPI_SAIDA"), If(IPI > 0, "50", ""))
+            If Modelo = "55" AndAlso {"00", "49", "50", "99"}.Contains(CST_IPI) Then
                 Dim Base_IPI As Decimal = If(Valor_Campo(Campo_Linha(Itens, "VL_BASE_IPI")) > 0, Valor_Campo(Campo_Linha(Itens, "VL_BASE_IPI")), Total)
-                X.Append("<IPI><cEnq>999</cEnq><IPITrib><CST>50</CST><vBC>" & Decimal_Xml(Base_IPI, 2) & "</vBC><pIPI>" & Decimal_Xml(Campo_Linha(Itens, "AL_IPI"), 2) & "</pIPI><vIPI>" & Decimal_Xml(IPI, 2) & "</vIPI></IPITrib></IPI>")
+                X.Append("<IPI><cEnq>999</cEnq><IPITrib><CST>" & CST_IPI & "</CST><vBC>" & Decimal_Xml(Base_IPI, 2) & "</vBC><pIPI>" & Decimal_Xml(Campo_Linha(Itens, "AL_IPI"), 2) & "</pIPI><vIPI>" & Decimal_Xml(IPI, 2) & "</vIPI></IPITrib></IPI>")
                 vIPI += IPI
+            ElseIf Modelo = "55" AndAlso CST_IPI <> "" Then
+                X.Append("<IPI><cEnq>999</cEnq><IPINT><CST>" & CST_IPI & "</CST></IPINT></IPI>")
             End If
-            X.Append("<PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>")
+            ' PIS and COFINS by their CSTs, on the item's base.
+            X.Append("<PIS>" & Grupo_PIS("PIS", Codigo("CD_PIS"), Base, Campo_Linha(Itens, "AL_PIS"), Valor_Campo(Campo_Linha(Itens, "VL_PIS")), vPIS) &
+                     "</PIS><COFINS>" & Grupo_PIS("COFINS", Codigo("CD_COFINS"), Base, Campo_Linha(Itens, "AL_COFINS"), Valor_Campo(Campo_Linha(Itens, "VL_COFINS")), vCOFINS) & "</COFINS></imposto></det>")
+            Codigos.Close()
             vProd += Total : vDesc += Desconto
             Itens.MoveNext()
         End While
         Dim vNF As Decimal = vProd - vDesc + vST + vFrete + vSeg + vOutro + vIPI
         X.Append("<total><ICMSTot><vBC>" & Decimal_Xml(vBC, 2) & "</vBC><vICMS>" & Decimal_Xml(vICMS, 2) & "</vICMS><vICMSDeson>0.00</vICMSDeson><vFCP>0.00</vFCP><vBCST>" & Decimal_Xml(vBCST, 2) & "</vBCST><vST>" & Decimal_Xml(vST, 2) & "</vST><vFCPST>0.00</vFCPST><vFCPSTRet>0.00</vFCPSTRet>")
-        X.Append("<vProd>" & Decimal_Xml(vProd, 2) & "</vProd><vFrete>" & Decimal_Xml(vFrete, 2) & "</vFrete><vSeg>" & Decimal_Xml(vSeg, 2) & "</vSeg><vDesc>" & Decimal_Xml(vDesc, 2) & "</vDesc><vII>0.00</vII><vIPI>" & Decimal_Xml(vIPI, 2) & "</vIPI><vIPIDevol>0.00</vIPIDevol><vPIS>0.00</vPIS><vCOFINS>0.00</vCOFINS><vOutro>" & Decimal_Xml(vOutro, 2) & "</vOutro><vNF>" & Decimal_Xml(vNF, 2) & "</vNF></ICMSTot></total>")
+        X.Append("<vProd>" & Decimal_Xml(vProd, 2) & "</vProd><vFrete>" & Decimal_Xml(vFrete, 2) & "</vFrete><vSeg>" & Decimal_Xml(vSeg, 2) & "</vSeg><vDesc>" & Decimal_Xml(vDesc, 2) & "</vDesc><vII>0.00</vII><vIPI>" & Decimal_Xml(vIPI, 2) & "</vIPI><vIPIDevol>0.00</vIPIDevol><vPIS>" & Decimal_Xml(vPIS, 2) & "</vPIS><vCOFINS>" & Decimal_Xml(vCOFINS, 2) & "</vCOFINS><vOutro>" & Decimal_Xml(vOutro, 2) & "</vOutro><vNF>" & Decimal_Xml(vNF, 2) & "</vNF></ICMSTot></total>")
         X.Append("<transp><modFrete>" & Da_Nota("CD_FRETE", 9) & "</modFrete>" & Transporte(Nota) & "</transp><pag>")
         Dim vPago As Decimal = Pagamentos.Sum(Function(p) p.Value)
         For Each Pagamento In Pagamentos
@@ -902,7 +932,7 @@ Partial Public Class nfe
             Rs.Close()
             Dim Itens As New ADODB.Recordset
             Itens.Open(Comando("SELECT * FROM DBO.SEL_PDV_ITENS WHERE CD_PDV = ? AND ISNULL(X_CANCELADO, 0) = 0 ORDER BY CD_ITEM", Cod_Pdv))
-            Dim Texto As String = Montar_NFe("65", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, tpAmb, "VENDA", Venda.Fields("NR_CPFCNPJ").Value & "", Venda.Fields("DS_ENTIDADE_PDV").Value & "", 0, Itens, Pagamentos, Contingencia)
+            Dim Texto As String = Montar_NFe("65", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, tpAmb, "VENDA", Venda.Fields("NR_CPFCNPJ").Value & "", Venda.Fields("DS_ENTIDADE_PDV").Value & "", 0, Itens, Pagamentos, Contingencia, Venda)
             Itens.Close()
             Venda.Close()
             '***** Assina, acrescenta o QR Code e envia *****
@@ -917,7 +947,8 @@ Partial Public Class nfe
                 Dim Hash As String = BitConverter.ToString(System.Security.Cryptography.SHA1.Create().ComputeHash(Text.Encoding.UTF8.GetBytes(Parametros & CSC))).Replace("-", "")
                 Dim Suplementar As XmlElement = Documento.CreateElement("infNFeSupl", NS_NFE)
                 Suplementar.AppendChild(Documento.CreateElement("qrCode", NS_NFE)).AppendChild(Documento.CreateCDataSection(WS_Endereco("QRCode") & "?p=" & Parametros & "|" & Hash))
-                Suplementar.AppendChild(Documento.CreateElement("urlChave", NS_NFE)).InnerText = WS_Endereco("ConsultaNFCe")
+                ' The state's consultation page of NFC-e by key (its address ends in /consulta).
+                Suplementar.AppendChild(Documento.CreateElement("urlChave", NS_NFE)).InnerText = WS_Endereco("/consulta")
                 Documento.DocumentElement.InsertBefore(Suplementar, Documento.DocumentElement.LastChild)
             End If
             Salvar(Documento, Pasta & "\NFe\Assinadas\" & Chave & "-nfe_sign.xml")

@@ -549,7 +549,7 @@ Public Class EcfTests
             Next
             VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_EMPRESA, CD_FILIAL, DS_URL FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
         Finally
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE WHERE CD_FILIAL IS NOT NULL")
         End Try
     End Sub
 

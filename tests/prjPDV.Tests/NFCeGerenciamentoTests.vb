@@ -79,7 +79,7 @@ Public Class NFCeGerenciamentoTests
             VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_MODELO, DS_SERIE, NR_INICIAL, NR_FINAL, NR_PROTOCOLO FROM DBO.TBL_NFCE_INUTILIZADAS")
         Finally
             Servico.Stop()
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE WHERE CD_FILIAL IS NOT NULL")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_NFCE_INUTILIZADAS")
         End Try
     End Sub
@@ -256,7 +256,7 @@ Public Class NFCeGerenciamentoTests
             VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_STATUS_NFE_RETORNO, DS_STATUS_RETORNO_NFE, NR_TIPO_NFE, LENGTH(NR_CHAVE_NFE) AS NR_CHAVE FROM DBO.TBL_PDV WHERE CD_PDV = 990006")
         Finally
             Servico.Stop()
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE WHERE CD_FILIAL IS NOT NULL")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = 990006")
             Sem_Cupons_SAT()
         End Try
@@ -321,7 +321,7 @@ Public Class NFCeGerenciamentoTests
             Next
         Finally
             Servico?.Stop()
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE WHERE CD_FILIAL IS NOT NULL")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO IN (SELECT NR_CHAVE_NFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Val(Cupom) & ")")
             For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))

@@ -272,9 +272,9 @@ End Class
 
 ''' <summary>
 ''' The NFC-e of a sale at the till, behind the licence check as VendaCompletaTests sells: the
-''' customer's CPF given with a typed address, paid part in cash and part in CREDIARIO, issued in
-''' contingency (no SEFAZ configured): its payments' codes, its offline QR code, its signature and
-''' its DANFE's address.
+''' customer's CPF given with a typed address, a surcharge given at the closing, paid part in cash
+''' and part in CREDIARIO, issued in contingency (no SEFAZ configured): its payments' codes, its
+''' offline QR code, its totals and taxes, its signature and its DANFE's address.
 ''' </summary>
 Public Class NfceXmlTests
     Implements IClassFixture(Of ImpressoraNoStandIn), IClassFixture(Of CertificadoNoUsuario)
@@ -302,7 +302,13 @@ Public Class NfceXmlTests
                                                        End Sub)
             VendaCompletaTests.Pressionar(Principal, (Keys.Shift Or Keys.I))
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
-            VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
+            ClientesTests.NaJanela("frm_Acrescimos", Sub(f)
+                                                         Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                                         Campo(Of TextBox)(f, "txt_Acrescimo").Text = "1,00"
+                                                         Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                                     End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.F7)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "11,00")
             ClientesTests.NaJanela("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f) ClientesTests.Menu(f, "btn_GerarParcelas"))
             VendaCompletaTests.Pagar(Principal, "3 - ", "10,00")
             VendaTests.AnotarLinhas("NFC-e: ", "SELECT NR_TIPO_NFE, substring(IM_XML from '<pag>(.*)</pag>') AS DS_PAG, substring(IM_XML from 'p=([^\]]*)\]') AS DS_QRCODE, " &
@@ -311,6 +317,9 @@ Public Class NfceXmlTests
             Xml.LoadXml(CStr(VendaTests.Banco().Execute("SELECT IM_XML FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom).Fields(0).Value))
             Dim Verificacao As New SignedXml(Xml)
             Verificacao.LoadXml(CType(Xml.GetElementsByTagName("Signature", SignedXml.XmlDsigNamespaceUrl)(0), Xml.XmlElement))
+            Dim Nfe = Function(Nome As String) Xml.GetElementsByTagName(Nome)(0).InnerXml.Replace(" xmlns=""http://www.portalfiscal.inf.br/nfe""", "")
+            Programa.Anotar("Impostos: " & Nfe("imposto"))
+            Programa.Anotar("Total: " & Nfe("vOutro") & " " & Nfe("vNF") & " " & (Nfe("dhCont") = Nfe("dhEmi")) & " " & Xml.GetElementsByTagName("qrCode")(0).InnerText.Split("?"c)(0) & " " & Nfe("urlChave"))
             Programa.Anotar("Assinatura: " & Verificacao.SignatureMethod & " " & Verificacao.SignedInfo.References(0).DigestMethod & " " & Verificacao.CheckSignature())
             VendaTests.AnotarLinhas("Danfe: ", "SELECT DS_CLIENTE, DS_ENDERECO_CLIENTE, DS_BAIRRO_CLIENTE, NR_NUMERO_CLIENTE, NR_CEP_CLIENTE FROM DBO.TMP_NFE_DANFE WHERE CD_LANCAMENTO = " & Cupom)
         Finally
@@ -326,20 +335,25 @@ Public Class NfceXmlTests
 
     ' Each payment under its form's code (cash 01, the store's credit 05); the offline QR code
     ' carries the key, version 2, the environment, the issue's day, vNF, the DigestValue in
-    ' hexadecimal, the token and the hash; the DANFE prints the typed address alone.
+    ' hexadecimal, the token and the hash; the DANFE prints the typed address alone. The surcharge is
+    ' in vOutro and vNF (21,00, what was paid); the item has its nature's (1) CSOSN 500, origin 0 and
+    ' PIS/COFINS CST 49; dhCont is dhEmi; the QR code and urlChave name the seed's SP consultation pages.
     <Fact>
     Public Sub NFCe_PagamentosQrCodeDeContingenciaEEnderecoDigitado()
         Dim Textos = Programa.Executar(AddressOf Vender)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
         Dim Nfce = Textos.Single(Function(t) t.StartsWith("NFC-e: "))
-        Assert.StartsWith("NFC-e: NR_TIPO_NFE 9,00, DS_PAG <detPag><tPag>01</tPag><vPag>10.00</vPag></detPag><detPag><tPag>05</tPag><vPag>10.00</vPag></detPag>, DS_QRCODE ", Nfce)
+        Assert.StartsWith("NFC-e: NR_TIPO_NFE 9,00, DS_PAG <detPag><tPag>01</tPag><vPag>11.00</vPag></detPag><detPag><tPag>05</tPag><vPag>10.00</vPag></detPag>, DS_QRCODE ", Nfce)
         Dim Partes = Text.RegularExpressions.Regex.Match(Nfce, "DS_QRCODE ([^,]*), NR_DIA ([0-9]{2}), DS_DIGEST (.*)$").Groups
         Dim QrCode = Partes(1).Value.Split("|"c)
         Assert.Equal(8, QrCode.Length)
         Assert.Matches("^[0-9]{44}$", QrCode(0))
-        Assert.Equal({"2", "2", Partes(2).Value, "20.00", BitConverter.ToString(Text.Encoding.ASCII.GetBytes(Partes(3).Value)).Replace("-", "")}, QrCode.Skip(1).Take(5))
+        Assert.Equal({"2", "2", Partes(2).Value, "21.00", BitConverter.ToString(Text.Encoding.ASCII.GetBytes(Partes(3).Value)).Replace("-", "")}, QrCode.Skip(1).Take(5))
         Assert.Matches("^[0-9A-F]{40}$", QrCode(7))
         Assert.Contains("Assinatura: http://www.w3.org/2000/09/xmldsig#rsa-sha1 http://www.w3.org/2000/09/xmldsig#sha1 True", Textos)
+        Assert.Contains("Impostos: <ICMS><ICMSSN500><orig>0</orig><CSOSN>500</CSOSN></ICMSSN500></ICMS><PIS><PISOutr><CST>49</CST><vBC>20.00</vBC><pPIS>0.00</pPIS><vPIS>0.00</vPIS></PISOutr></PIS>" &
+                        "<COFINS><COFINSOutr><CST>49</CST><vBC>20.00</vBC><pCOFINS>0.00</pCOFINS><vCOFINS>0.00</vCOFINS></COFINSOutr></COFINS>", Textos)
+        Assert.Contains("Total: 1.00 21.00 True https://www.homologacao.nfce.fazenda.sp.gov.br/qrcode https://www.homologacao.nfce.fazenda.sp.gov.br/consulta", Textos)
         Assert.Contains("Danfe: DS_CLIENTE JOSE DA SILVA, DS_ENDERECO_CLIENTE RUA DAS FLORES 10, JARDIM, 01234-000, DS_BAIRRO_CLIENTE , NR_NUMERO_CLIENTE , NR_CEP_CLIENTE ", Textos)
     End Sub
 

@@ -302,7 +302,8 @@ Public Class NotasTests
                                              Xml.Load(IO.Path.Combine(Pasta, "NFe", Chave & "-nfe.xml"))
                                              Dim Nomes As New Xml.XmlNamespaceManager(Xml.NameTable)
                                              Nomes.AddNamespace("n", "http://www.portalfiscal.inf.br/nfe")
-                                             For Each Caminho In {"//n:ide/n:cUF", "//n:emit/n:xNome", "//n:enderEmit", "//n:emit/n:IE", "//n:dest/n:CPF", "//n:dest/n:xNome", "//n:ide/n:nNF", "//n:det/n:prod/n:cProd", "//n:det/n:prod/n:CFOP", "//n:det/n:prod/n:qCom", "//n:det/n:prod/n:vProd", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vNF", "//n:enderDest", "//n:detPag"}
+                                             For Each Caminho In {"//n:ide/n:cUF", "//n:emit/n:xNome", "//n:enderEmit", "//n:emit/n:IE", "//n:dest/n:CPF", "//n:dest/n:xNome", "//n:ide/n:nNF", "//n:det/n:prod/n:cProd", "//n:det/n:prod/n:CFOP", "//n:det/n:prod/n:qCom", "//n:det/n:prod/n:vProd", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vNF", "//n:enderDest", "//n:detPag",
+                                                                 "//n:orig", "//n:CSOSN", "//n:IPINT/n:CST", "//n:PISOutr/n:CST", "//n:COFINSOutr/n:CST"}
                                                  Programa.Anotar("Xml: " & Caminho.Substring(Caminho.LastIndexOf(":") + 1) & " " & String.Join(" ", Xml.SelectNodes(Caminho, Nomes).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
                                              Next
                                              Programa.Anotar("Assinada: " & Assinatura_Confere(Chave))
@@ -347,9 +348,11 @@ Public Class NotasTests
         ' nature's fiscal operation, of the items' ST (none: the ST columns the window leaves are 0).
         Assert.Equal({"Complementar: CD_ITEM 1,00, CD_OPERACAO 51,00, AL_COMPLEMENTAR 0,00, VL_BASE_COMPLEMENTAR 0,00, VL_COMPLEMENTAR 0,00"}, Textos.Where(Function(t) t.StartsWith("Complementar: ")))
         Assert.Matches("^Número: [1-9][0-9]*$", Textos.Single(Function(t) t.StartsWith("Número: ")))
-        ' The issuer by the company's name, with its address and exempt IE; the customer's address; paid in cash.
+        ' The issuer by the company's name, with its address and exempt IE; the customer's address; paid in cash;
+        ' the items' origin, CSOSN (the company is in the Simples Nacional), IPI and PIS/COFINS CSTs of their natures (1, 20).
         Assert.Equal({"Xml: cUF 35", "Xml: xNome EMPRESA PADRAO LTDA", "Xml: enderEmit PRACA DA SE1SE3550308SAO PAULOSP01001000", "Xml: IE ISENTO", "Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20", "Xml: CFOP 5405 5102",
-                      "Xml: qCom 2.0000 2.5000", "Xml: vProd 20.00 25.50", "Xml: vProd 45.50", "Xml: vNF 45.50", "Xml: enderDest RUA UM5CENTRO3550308SAO PAULOSP01001000", "Xml: detPag 0145.50"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
+                      "Xml: qCom 2.0000 2.5000", "Xml: vProd 20.00 25.50", "Xml: vProd 45.50", "Xml: vNF 45.50", "Xml: enderDest RUA UM5CENTRO3550308SAO PAULOSP01001000", "Xml: detPag 0145.50",
+                      "Xml: orig 0 0", "Xml: CSOSN 500 102", "Xml: CST 53", "Xml: CST 49 49", "Xml: CST 49 49"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
         Assert.Contains("Assinada: True", Textos)
         Assert.Contains("Enviada: True", Textos)
         Assert.Matches("^Tela: 100 : Autorizado o uso da NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
