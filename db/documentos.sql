@@ -293,11 +293,12 @@ BEGIN
 END $$;
 
 -- The nature of operation a note's item is sold under: a sale of goods (an exit, CFOP 5102), stock moved,
--- ICMS computed for contributors and others alike (origin 0, CST 00); its other flags off.
+-- ICMS computed for contributors and others alike (origin 0, CSOSN 102: the company is in the Simples Nacional,
+-- CRT 1, and its other natures hold CSOSNs); its other flags off.
 INSERT INTO TBL_CME (CD_CME, CD_EMPRESA, CD_TRANSACAO, DS_CME, CD_CFOP_CONTRIBUINTE, CD_CFOP_NAO_CONTRIBUINTE, CD_CFOP_ECF,
                      DS_SITTRIBUTARIA, CD_SITTRIBUTARIA_PIS_COFINS_SAIDA, CD_SITTRIBUTARIA_COFINS_SAIDA, CD_SITTRIBUTARIA_IPI_SAIDA,
                      X_ATIVO, X_FATURAMENTO, X_ESTOQUE, X_ICMS_CONTRIBUINTE, X_ICMS_NAO_CONTRIBUINTE)
-VALUES (20, 1, 2, 'VENDA DE MERCADORIA', 5102, 5102, '5102', '000', 49, 49, 53, true, true, true, true, true);
+VALUES (20, 1, 2, 'VENDA DE MERCADORIA', 5102, 5102, '5102', '0102', 49, 49, 53, true, true, true, true, true);
 -- A purchase for resale (an entry, CFOP 1102, stock moved): the entry-file import accepts a nature of
 -- transaction 1 only.
 INSERT INTO TBL_CME (CD_CME, CD_EMPRESA, CD_TRANSACAO, DS_CME, CD_CFOP_CONTRIBUINTE, CD_CFOP_NAO_CONTRIBUINTE, X_ATIVO, X_ESTOQUE)

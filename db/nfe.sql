@@ -38,7 +38,3 @@ BEGIN
     EXECUTE format('UPDATE TBL_CME SET %I = false WHERE %I IS NULL AND CD_CME = 30', c.column_name, c.column_name);
   END LOOP;
 END $$;
-
--- The company is in the Simples Nacional (CRT 1): its sale of goods (nature 20) is taxed by it without ICMS credit
--- (origin 0, CSOSN 102), as its other natures hold CSOSNs.
-UPDATE TBL_CME SET DS_SITTRIBUTARIA = '0102' WHERE CD_CME = 20;
