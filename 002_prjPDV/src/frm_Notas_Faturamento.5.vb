@@ -487,6 +487,9 @@ Partial Public Class frm_Notas_Faturamento
 
             Call Get_Regra_Base_Calculo_Impostos_Servicos(TbNotaFaturamento.Fields("CD_LANCAMENTO").Value, 0)
 
+            ' The header's freight, insurance, other costs and discount enter the note's total.
+            ConexaoBd.CnBanco.Execute("SP_TOTAL_NOTAS_FATURAMENTO " & TbNotaFaturamento.Fields("CD_LANCAMENTO").Value, , -1)
+
             ' GravarMD5 runs after both recalculations, keeping this order.
             Call GravarMD5(String.Format("CD_LANCAMENTO = {0}", TbNotaFaturamento.Fields("CD_LANCAMENTO").Value), "TBL_NOTAS_FATURAMENTO", "")
 

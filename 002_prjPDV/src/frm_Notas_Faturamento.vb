@@ -333,12 +333,13 @@ Partial Public Class frm_Notas_Faturamento
         Try
             If Trim(txt_Lacres.Text) = txt_DescCampo Then Exit Sub
 
-            ' The seal numbers go into the notes, on a new line when there are notes already.
-            If Trim(txt_OBS.Text) = "" Then
-                txt_OBS.Text = txt_Lacres.Text
-            Else
-                txt_OBS.Text = txt_OBS.Text & vbNewLine & txt_Lacres.Text
-            End If
+            ' The seal numbers go into the notes, on a new line when there are notes already, in
+            ' place of the line the seals had when the box was entered (txt_DescCampo).
+            Dim Linhas As New List(Of String)(txt_OBS.Text.Split({vbNewLine}, StringSplitOptions.None))
+            If Trim(txt_DescCampo) <> "" Then Linhas.Remove(txt_DescCampo)
+            If Trim(String.Join("", Linhas)) = "" Then Linhas.Clear()
+            Linhas.Add(txt_Lacres.Text)
+            txt_OBS.Text = String.Join(vbNewLine, Linhas)
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try

@@ -347,6 +347,7 @@ Public Class frm_PesqMateriais
                     SendKeys.Send("{TAB}")
                 Case "frm_Notas_Faturamento_Itens"
                     frm_Notas_Faturamento_Itens.txt_Produto.Text = Me.dgv_Pesquisa.CurrentRow.Cells("CD_MATERIAL").Value
+                    frm_Notas_Faturamento_Itens.lbl_Produto.Text = Me.dgv_Pesquisa.CurrentRow.Cells("DS_MATERIAL_NF").Value
                     frm_Notas_Faturamento_Itens.txt_VlDesconto.Text = "0,00"
                     frm_Notas_Faturamento_Itens.txt_PrDesconto.Text = "0,00"
                     frm_Notas_Faturamento_Itens.txt_VlUnitario.Text = Me.dgv_Pesquisa.CurrentRow.Cells("VL_VENDA").Value
@@ -525,6 +526,7 @@ Public Class frm_PesqMateriais
 
                 Case "frm_Outras_Notas_Itens"
                     frm_Outras_Notas_Itens.txt_Produto.Text = Me.dgv_Pesquisa.CurrentRow.Cells("CD_MATERIAL").Value
+                    frm_Outras_Notas_Itens.lbl_Produto.Text = Me.dgv_Pesquisa.CurrentRow.Cells("DS_MATERIAL_NF").Value
                     frm_Outras_Notas_Itens.txt_VlDesconto.Text = "0,00"
                     frm_Outras_Notas_Itens.txt_PrDesconto.Text = "0,00"
                     frm_Outras_Notas_Itens.txt_VlUnitario.Text = Me.dgv_Pesquisa.CurrentRow.Cells("VL_VENDA").Value

@@ -113,13 +113,13 @@ Public Class NotasTests
         AnotarErros(Itens)
     End Sub
 
-    ' The note's header typed in a new record (customer 20, wallet 1, cash, NF-e type 1, no freight,
-    ' series 1) and saved, then its two items added through the items window; its code is returned.
-    Friend Shared Function NotaComDoisItens(Nota As Form) As String
+    ' The note's header typed in a new record (customer 20, wallet 1, by default cash, NF-e type 1, no
+    ' freight, series 1) and saved, then its two items added through the items window; its code is returned.
+    Friend Shared Function NotaComDoisItens(Nota As Form, Optional Forma As String = "1") As String
         ClientesTests.Tecla(Nota, "Cd_Novo")
         Digitar(Nota, "txt_Cliente", "20")
         Digitar(Nota, "txt_Carteira", "1")
-        Digitar(Nota, "txt_FrPagto", "1")
+        Digitar(Nota, "txt_FrPagto", Forma)
         Digitar(Nota, "txt_Tipo_NFe", "1")
         Digitar(Nota, "txt_Frete", "9")
         Digitar(Nota, "txt_SerieNF", "1")
@@ -184,6 +184,45 @@ Public Class NotasTests
         Assert.Contains("Reaberta: " & Codigo & ", cliente 20, total 45,50", Textos)
     End Sub
 
+
+    ' The note of two items (45,50) reopened: its freight (5,00) and insurance (1,00) typed in the
+    ' header, its seals typed and then typed again with one more (the box entered and left each
+    ' time), and the note saved; the window's total and the row are read.
+    Private Shared Sub Frete_E_Lacres(Logon As Form)
+        Dim Codigo As String = ""
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Codigo = NotaComDoisItens(Nota)
+                                             Fechar(Nota)
+                                         End Sub)
+        AbrirNotas()
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Digitar(Nota, "txt_Codigo", Codigo)
+                                             Campo(Nota, "txt_Cliente").Focus()
+                                             Application.DoEvents()
+                                             ClientesTests.Tecla(Nota, "Cd_Editar")
+                                             For Each Caixa In {({"txt_VlFrete_NF", "5,00"}), ({"txt_VlSeguro", "1,00"}), ({"txt_Lacres", "L1"}), ({"txt_Lacres", "L1, L2"})}
+                                                 GetType(Control).GetMethod("OnGotFocus", Todos).Invoke(Campo(Nota, Caixa(0)), {EventArgs.Empty})
+                                                 ClientesTests.Digitar(Nota, Caixa(0), Caixa(1))
+                                             Next
+                                             ClientesTests.Tecla(Nota, "Cd_Salvar")
+                                             AnotarErros(Nota)
+                                             Programa.Anotar("Tela: " & Campo(Nota, "ed_VlTotalNF").Text)
+                                             VendaTests.AnotarLinhas("Nota: ", "SELECT VL_PRODUTOS, VL_FRETE, VL_SEGURO, VL_TOTAL, DS_LACRES, DS_OBS FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                             Fechar(Nota)
+                                         End Sub)
+        AbrirNotas()
+        Relogio.Dispose()
+    End Sub
+
+    ' The header's freight and insurance enter the note's total, and the seals typed again leave
+    ' one line of seals in the observations.
+    <Fact>
+    Public Sub Nota_FreteESeguroNoTotal_LacresNumaLinha()
+        Dim Textos = Programa.Executar(AddressOf Frete_E_Lacres)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Campo: ") OrElse t.StartsWith("Falha: "))
+        Assert.Contains("Nota: VL_PRODUTOS 45,50, VL_FRETE 5,00, VL_SEGURO 1,00, VL_TOTAL 51,50, DS_LACRES L1, L2, DS_OBS L1, L2", Textos)
+        Assert.Contains("Tela: 51,50", Textos)
+    End Sub
 
     ' ----- The NF-e's outside world, as a user's machine has it: a signing certificate in the
     ' user's store, the official schemas in NFe\Schemas (not to be had here: the test writes lax
@@ -324,9 +363,9 @@ Public Class NotasTests
 
     ' A note with two items saved and invoiced with F2's NF-e button, its code returned; the note's
     ' number, key length and SEFAZ's answer (status, text, protocol) are noted.
-    Private Shared Function Faturar(Nota As Form) As String
+    Private Shared Function Faturar(Nota As Form, Optional Forma As String = "1") As String
         Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
-        Dim Codigo = NotaComDoisItens(Nota)
+        Dim Codigo = NotaComDoisItens(Nota, Forma)
         Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
         Botao(Nota, "btn_NFE").PerformClick()
         VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE), CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
@@ -358,6 +397,39 @@ Public Class NotasTests
         Assert.Equal({"Danfe: NR_DOCUMENTO " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8) & ",00, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, DS_UF_EMITENTE SP, X_CHAVE True, X_PROTOCOLO True, VL_PRODUTOS 45,50, VL_TOTAL 45,50",
                       "Danfe: CD_MATERIAL 1,00, DS_CFOP 5405, NR_QUANTIDADE 2,00, VL_UNITARIO 10,00, VL_TOTAL 20,00",
                       "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 2,50, VL_UNITARIO 10,20, VL_TOTAL 25,50"}, Textos.Where(Function(t) t.StartsWith("Danfe: ")))
+    End Sub
+
+    ' A note paid in CREDIARIO (3, instalments at the form's days) invoiced with F2's NF-e button:
+    ' the customer's credit use is booked with its instalments' total.
+    Private Shared Sub Faturar_Crediario(Logon As Form)
+        Preparar_Sefaz()
+        Dim Codigo As String = ""
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Codigo = Faturar(Nota, "3")
+                                             VendaTests.AnotarLinhas("Limite: ", "SELECT L.CD_ENTIDADE, L.CD_ORIGEM, L.VL_DEBITO, L.VL_DEBITO = (SELECT SUM(VL_PARCELA) FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS P WHERE P.CD_LANCAMENTO = N.CD_LANCAMENTO) AS X_PARCELAS, L.NR_DOCUMENTO = N.NR_DOCUMENTO AS X_NUMERO FROM DBO.TBL_ENTIDADES_LIMITE_CREDITO L JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = L.CD_LANCAMENTO_FATURAMENTO WHERE N.CD_LANCAMENTO = " & Codigo)
+                                             Fechar(Nota)
+                                         End Sub)
+        Try
+            AbrirNotas()
+        Finally
+            Relogio.Dispose()
+            Programa.Sim.Clear()
+            Desfazer_Sefaz()
+            ' Its receivable and credit use are taken away (the receivables' and credit tests read customer 20's).
+            If IsNumeric(Codigo) Then
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_NOTA_FATURAMENTO = " & Codigo & ")")
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_NOTA_FATURAMENTO = " & Codigo)
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_LIMITE_CREDITO WHERE CD_LANCAMENTO_FATURAMENTO = " & Codigo)
+            End If
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Nota_Crediario_FaturadaComOLimiteDeCreditoUsado()
+        Dim Textos = Programa.Executar(AddressOf Faturar_Crediario)
+        Assert.False(Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Falha: ")), String.Join(vbLf, Textos))
+        Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
+        Assert.Contains("Limite: CD_ENTIDADE 20,00, CD_ORIGEM 1,00, VL_DEBITO 45,50, X_PARCELAS True, X_NUMERO True", Textos)
     End Sub
 
     ' Without the NF-e schema in NFe\Schemas the signed XML can't be validated: the program says so

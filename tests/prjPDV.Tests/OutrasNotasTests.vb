@@ -169,6 +169,57 @@ Public Class OutrasNotasTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
     End Sub
 
+    ' An entry note (the service orders' entry type 5, the purchases' wallet 2 and form 5) whose item's
+    ' product is chosen in the product search ("...": by its name, Enter on its row), then 4 x 12,50
+    ' under the purchase nature (10) saved.
+    Private Shared Sub Entrada_Buscada(Logon As Form)
+        Quando("frm_Outras_Notas", Sub(Nota)
+                                        ClientesTests.Tecla(Nota, "Cd_Novo")
+                                        For Each Caixa In {({"txt_TipoDoc", "5"}), ({"txt_Entidade", "20"}), ({"txt_Carteira", "2"}), ({"txt_FrPagto", "5"}), ({"txt_Tipo_NFe", "1"}), ({"txt_Finalidade_NFe", "1"}), ({"txt_Frete", "9"}), ({"txt_SerieNF", "1"})}
+                                            Digitar(Nota, Caixa(0), Caixa(1))
+                                        Next
+                                        ClientesTests.Tecla(Nota, "Cd_Salvar")
+                                        Dim Codigo = Campo(Nota, "lbl_Cod").Text
+                                        Quando("frm_Outras_Notas_Itens", Sub(Itens)
+                                                                             ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                             Quando("frm_PesqMateriais", Sub(Pesquisa)
+                                                                                                            CType(Campo(Pesquisa, "cmb_Campos"), ComboBox).SelectedIndex = 1
+                                                                                                            Campo(Pesquisa, "txt_Texto").Text = "PRODUTO PADRAO"
+                                                                                                            Dim Pesquisar = Pesquisa.GetType().GetProperty("btn_Pesquisar", Todos).GetValue(Pesquisa)
+                                                                                                            If TypeOf Pesquisar Is ToolStripItem Then CType(Pesquisar, ToolStripItem).PerformClick() Else CType(Pesquisar, Button).PerformClick()
+                                                                                                            Dim Grade = CType(Campo(Pesquisa, "dgv_Pesquisa"), DataGridView)
+                                                                                                            Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                                                            GetType(Control).GetMethod("OnKeyDown", Todos).Invoke(Grade, {New KeyEventArgs(Keys.Enter)})
+                                                                                                            Fechar(Pesquisa)
+                                                                                                        End Sub)
+                                                                             CType(Campo(Itens, "btn_Produto"), Button).PerformClick()
+                                                                             Programa.Anotar("Produto: " & Campo(Itens, "txt_Produto").Text & " | " & Campo(Itens, "lbl_Produto").Text & " | " & Campo(Itens, "lbl_Unidade").Text)
+                                                                             Digitar(Itens, "txt_CME", "10")
+                                                                             Digitar(Itens, "txt_Vendedor", "3")
+                                                                             Digitar(Itens, "txt_NrQuantidade", "4")
+                                                                             Digitar(Itens, "txt_VlUnitario", "12,50")
+                                                                             ClientesTests.Tecla(Itens, "Cd_Salvar")
+                                                                             AnotarErros(Itens)
+                                                                             Fechar(Itens)
+                                                                         End Sub)
+                                        Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
+                                        VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, DS_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = " & Val(Codigo))
+                                        Fechar(Nota)
+                                    End Sub)
+        Abrir()
+        Relogio.Dispose()
+    End Sub
+
+    ' The product search hands the product back into the items window (its code, name and unit), and
+    ' the entry note keeps the branch's entry decimals: 4 x 12,50 is 50,00.
+    <Fact>
+    Public Sub OutraNota_Entrada_ProdutoDaBuscaECentavos()
+        Dim Textos = Programa.Executar(AddressOf Entrada_Buscada)
+        Assert.False(Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: ")), String.Join(vbLf, Textos))
+        Assert.Contains("Produto: 1 | PRODUTO PADRAO | UN", Textos)
+        Assert.Contains("Item: CD_MATERIAL 1,00, DS_MATERIAL PRODUTO PADRAO, NR_QUANTIDADE 4,00, VL_UNITARIO 12,50, VL_TOTAL 50,00", Textos)
+    End Sub
+
     ' A note with two items invoiced with the NF-e button (its number and key, its XML signed and sent to
     ' SEFAZ's stand-in on this machine, its answer kept), its DANFE printed to the viewer, and the
     ' branch's stock read back; its code is returned.
