@@ -272,6 +272,9 @@ Partial Class frm_Notas_Faturamento
 
             Cursor.Current = Cursors.Default
 
+            ' The print is over: the next search of this start names its own caller.
+            frm_Chamou = ""
+
         Catch ex As Exception
 
             ' Rows already inserted stay in the temporary tables until this user's next run clears

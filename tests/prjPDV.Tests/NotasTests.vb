@@ -363,9 +363,9 @@ Public Class NotasTests
 
     ' A note with two items saved and invoiced with F2's NF-e button, its code returned; the note's
     ' number, key length and SEFAZ's answer (status, text, protocol) are noted.
-    Private Shared Function Faturar(Nota As Form, Optional Forma As String = "1") As String
+    Private Shared Function Faturar(Nota As Form) As String
         Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
-        Dim Codigo = NotaComDoisItens(Nota, Forma)
+        Dim Codigo = NotaComDoisItens(Nota)
         Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
         Botao(Nota, "btn_NFE").PerformClick()
         VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE), CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
@@ -405,7 +405,10 @@ Public Class NotasTests
         Preparar_Sefaz()
         Dim Codigo As String = ""
         Quando("frm_Notas_Faturamento", Sub(Nota)
-                                             Codigo = Faturar(Nota, "3")
+                                             Codigo = NotaComDoisItens(Nota, "3")
+                                             Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
+                                             Botao(Nota, "btn_NFE").PerformClick()
+                                             VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE), CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
                                              VendaTests.AnotarLinhas("Limite: ", "SELECT L.CD_ENTIDADE, L.CD_ORIGEM, L.VL_DEBITO, L.VL_DEBITO = (SELECT SUM(VL_PARCELA) FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS P WHERE P.CD_LANCAMENTO = N.CD_LANCAMENTO) AS X_PARCELAS, L.NR_DOCUMENTO = N.NR_DOCUMENTO AS X_NUMERO FROM DBO.TBL_ENTIDADES_LIMITE_CREDITO L JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = L.CD_LANCAMENTO_FATURAMENTO WHERE N.CD_LANCAMENTO = " & Codigo)
                                              Fechar(Nota)
                                          End Sub)
