@@ -571,6 +571,7 @@ Partial Class frm_Fechamento_Caixa
         Me.NR_QUANTIDADE.DefaultCellStyle = DataGridViewCellStyle4
         Me.NR_QUANTIDADE.HeaderText = "Quantidade"
         Me.NR_QUANTIDADE.Name = "NR_QUANTIDADE"
+        Me.NR_QUANTIDADE.Width = 100
         '
         'VL_TOTAL_DIGITADO
         '
