@@ -74,6 +74,22 @@ Partial Public Class frm_Principal
             End With
             Cmd.Execute()
 
+            ' The operator's copy of the row (TMP_PDV_DEMAIS_DOCUMENTOS), with its title as the document's type
+            ' (SUPRIMENTO, SANGRIA) and its amount: what the operator and withdrawal reports total, until the
+            ' operator zeroes the day's totals.
+            Dim Tmp As New ADODB.Command
+            Tmp.ActiveConnection = CnBanco
+            Tmp.CommandText = "INSERT INTO DBO.TMP_PDV_DEMAIS_DOCUMENTOS (CD_LANCAMENTO, CD_PDV, CD_USUARIO, CD_IMPRESSORA, DS_ORIGEM, DS_TIPO_DOCUMENTO, DT_FINAL, VL_TOTAL, VL_CANCELAMENTO, VL_DESCONTO, VL_TROCO) " &
+                              "SELECT CD_LANCAMENTO, CD_PDV, ?, ?, DS_ORIGEM, ?, DT_FINAL, ?, VL_CANCELAMENTO, 0, 0 FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE CD_LANCAMENTO = ?"
+            With Tmp.Parameters
+                .Append(Tmp.CreateParameter("CD_USUARIO", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CInt(Variaveis.Codigo_Usuario)))
+                .Append(Tmp.CreateParameter("CD_IMPRESSORA", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CInt(Variaveis.Cd_Impressora)))
+                .Append(Tmp.CreateParameter("DS_TIPO_DOCUMENTO", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 20, Ds_Titulo))
+                .Append(Tmp.CreateParameter("VL_TOTAL", ADODB.DataTypeEnum.adDouble, ADODB.ParameterDirectionEnum.adParamInput, , If(IsNumeric(Vl_Documento), CDbl(Vl_Documento), 0)))
+                .Append(Tmp.CreateParameter("CD_LANCAMENTO", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CInt(Cd_Lancamento)))
+            End With
+            Tmp.Execute()
+
             GravarMD5("CD_LANCAMENTO = " & Cd_Lancamento, "TBL_PDV_DEMAIS_DOCUMENTOS", "")
 
             st_Status.Text = "Pronto."
