@@ -76,7 +76,7 @@ Public Class CaixaMenusTests
                                      For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x.Visible AndAlso Not Vistas.Contains(x) AndAlso (x.Name = "frm_Sangria_Suprimento" OrElse (Respostas.ContainsKey(x.Name) AndAlso Respostas(x.Name).Count > 0))).ToArray()
                                          If New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = f.Name & "_Load") Then Continue For
                                          Vistas.Add(f)
-                                         If f.Name = "frm_Sangria_Suprimento" Then
+                                         If f.Name = "frm_Sangria_Suprimento" AndAlso Not (Respostas.ContainsKey(f.Name) AndAlso Respostas(f.Name).Count > 0) Then
                                              ' The withdrawal the reduction Z asks for first: none (0,00).
                                              If CStr(f.Tag) = "FECHAMENTO" Then Campo(Of TextBox)(f, "txt_Valor").Text = "0,00"
                                              Campo(Of Button)(f, If(CStr(f.Tag) = "FECHAMENTO", "btn_Confirmar", "btn_Cancelar")).PerformClick()
@@ -126,11 +126,21 @@ Public Class CaixaMenusTests
         Next
     End Sub
 
-    ' A cash sale of 10,00 paid with 50,00 (change 40,00); then the cash closing (Outras Funções,
-    ' Fechamento de Caixa) searched for today: the day's cash expected, 1 note of 10,00 counted
-    ' in its grid, the closing generated and its receipt printed; then the operator report
-    ' (authorised by ADMIN), printed as the printer's setting asks.
+    ' A supply of 50,00 and a withdrawal of 20,00 (Outras Funções, F8 and F9, typed in their
+    ' window) and a cash sale of 10,00 paid with 50,00 (change 40,00); then the cash closing
+    ' (Outras Funções, Fechamento de Caixa) searched for today: the day's cash expected, 1 note of
+    ' 10,00 typed in its count column, the closing generated and its receipt printed, and again
+    ' with no count; then the operator report (authorised by ADMIN), printed as the printer's
+    ' setting asks.
     Private Shared Sub FechamentoERelatorio(Principal As prj_PDV.frm_Principal)
+        For Each Movimento In {Tuple.Create("mnu_Outras_Funcoes_Suprimento", "50,00"), Tuple.Create("mnu_Outras_Funcoes_Sangria", "20,00")}
+            Dim Valor = Movimento.Item2
+            Responder("frm_Sangria_Suprimento", Sub(f)
+                                                   Campo(Of TextBox)(f, "txt_Valor").Text = Valor
+                                                   Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                               End Sub)
+            Clicar(Principal, Movimento.Item1)
+        Next
         VendaCompletaTests.Ler(Principal, "7891234567895")
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
         Try
@@ -144,13 +154,20 @@ Public Class CaixaMenusTests
                                                   Botao(f, "btn_Pesquisar")
                                                   Dim Moedas = Campo(Of DataGridView)(f, "dgv_Caixa_Moeda")
                                                   Dim Nota = Moedas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CDec(r.Cells("DS_FORMA_PAGAMENTO").Value) = 10D)
+                                                  ' The count column is as wide as its header's text, and a count is typed in it.
+                                                  Programa.Anotar("Quantidade visível: " & (Moedas.Columns("NR_QUANTIDADE").Width >= TextRenderer.MeasureText(Moedas.Columns("NR_QUANTIDADE").HeaderText, Moedas.Font).Width))
                                                   Moedas.CurrentCell = Nota.Cells("NR_QUANTIDADE")
-                                                  Nota.Cells("NR_QUANTIDADE").Value = 1
-                                                  f.GetType().GetMethod("dgv_Caixa_Moeda_CellEndEdit", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Moedas, New DataGridViewCellEventArgs(Moedas.CurrentCell.ColumnIndex, Nota.Index)})
+                                                  Moedas.BeginEdit(True)
+                                                  Moedas.EditingControl.Text = "1"
+                                                  Moedas.EndEdit()
                                                   Grade(Campo(Of DataGridView)(f, "dgv_Caixa_Forma_Pagamento"), "Forma: ")
                                                   Programa.Anotar(String.Format("Totais: {0} {1} {2}", Campo(Of Label)(f, "lbl_Vl_Total").Text, Campo(Of Label)(f, "lbl_Vl_Total_Digitado").Text, Campo(Of Label)(f, "lbl_Vl_Diferenca").Text))
                                                   Botao(f, "btn_Gerar")
                                                   VendaTests.AnotarLinhas("Fechamento: ", "SELECT DS_FORMA_PAGAMENTO, X_MOEDA, NR_QUANTIDADE, VL_TOTAL, VL_TOTAL_DIGITADO, DT_FECHAMENTO = CURRENT_DATE AS X_HOJE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA WHERE NR_QUANTIDADE > 0 OR X_MOEDA = 0 ORDER BY CD_ID")
+                                                  ' The day's closing made again, with no count.
+                                                  VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA")
+                                                  Botao(f, "btn_Pesquisar")
+                                                  Botao(f, "btn_Gerar")
                                                   Botao(f, "btn_Sair")
                                               End Sub)
             Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
@@ -172,6 +189,7 @@ Public Class CaixaMenusTests
             VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 0 WHERE CD_IMPRESSORA = 2")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TMP_PDV_DEMAIS_DOCUMENTOS")
             Apagar(Cupom)
         End Try
     End Sub
@@ -183,8 +201,9 @@ Public Class CaixaMenusTests
         ' The day's cash expected (50,00 less 40,00 of change) and the count typed, with no difference.
         Assert.Equal({"Forma: DINHEIRO 10,00 10,00"}, Textos.Where(Function(t) t.StartsWith("Forma: ")))
         Assert.Contains("Totais: 10,00 10,00 0,00", Textos)
+        Assert.Contains("Quantidade visível: True", Textos)
         Assert.Equal({"Fechamento: DS_FORMA_PAGAMENTO 10.00, X_MOEDA True, NR_QUANTIDADE 1,00, VL_TOTAL 0,00, VL_TOTAL_DIGITADO 10,00, X_HOJE True",
-                      "Fechamento: DS_FORMA_PAGAMENTO DINHEIRO, X_MOEDA False, NR_QUANTIDADE , VL_TOTAL 10,00, VL_TOTAL_DIGITADO 10,00, X_HOJE True"}, Textos.Where(Function(t) t.StartsWith("Fechamento: ")))
+                      "Fechamento: DS_FORMA_PAGAMENTO DINHEIRO, X_MOEDA False, NR_QUANTIDADE 0,00, VL_TOTAL 10,00, VL_TOTAL_DIGITADO 10,00, X_HOJE True"}, Textos.Where(Function(t) t.StartsWith("Fechamento: ")))
         Assert.Contains("Fechada: False", Textos)
         ' Both printed as management reports: the closing's note and payment lines, the operator's
         ' day of sales, change and cash.
@@ -193,6 +212,12 @@ Public Class CaixaMenusTests
         Assert.Contains("ECF: 14 |VENDA BRUTA......: 10,00                      |", Textos)
         Assert.Contains("ECF: \n|(-)TROCO......: 40,00                         |", Textos)
         Assert.Equal(2, Textos.Where(Function(t) t = "ECF: 14 |DINHEIRO             : 10,00                  |").Count())
+        ' The closing with no count prints its notes at 0 and the cash typed as 0,00.
+        Assert.Contains("ECF: 14 |DINHEIRO                  10,00           0,00|", Textos)
+        ' The day's supply and withdrawal, and the float.
+        Assert.Contains("ECF: \n|(+)SUPRIMENTOS: 50,00                         |", Textos)
+        Assert.Contains("ECF: 14 |(-)SANGRIAS...: 20,00                         |", Textos)
+        Assert.Contains("ECF: \n|FUNDO DE CAIXA:50,00                          |", Textos)
     End Sub
 
     ' Programar ECF: rounding and then truncation, each confirmed, with the printer row's setting
