@@ -189,6 +189,11 @@ Public Class CaixaMenusTests
             VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 0 WHERE CD_IMPRESSORA = 2")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA")
+            ' The supply's and withdrawal's documents and cash entries (a later cancellation of the same COO would find them).
+            For Each Tabela In {"TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE NR_SERIE_ECF = 'BE030123456789012345'")
+            Next
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE NR_SERIE = 'BE030123456789012345'")
             VendaTests.Banco().Execute("DELETE FROM DBO.TMP_PDV_DEMAIS_DOCUMENTOS")
             Apagar(Cupom)
         End Try
