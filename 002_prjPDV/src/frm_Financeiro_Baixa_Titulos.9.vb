@@ -528,17 +528,17 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
 
     ''' <summary>
     ''' Adds a grid row to listaTitulos, or adds its interest and fine to an entry that already has
-    ''' the same code. Any exception goes to Trata_Erros, so a failing cell value or conversion
-    ''' never reaches the caller.
+    ''' the same code and instalment. Any exception goes to Trata_Erros, so a failing cell value or
+    ''' conversion never reaches the caller.
     ''' </summary>
     Public Sub adicionarLancamento(data As Windows.Forms.DataGridViewRow)
         Try
 
 
-            ' Entries are keyed on CD_LANCAMENTO alone. A second row with the same code adds its
-            ' interest and fine to the existing entry and keeps that entry's instalment, client
-            ' and received amount. For example, juros 2.50 followed by 1.00 gives 3.50.
-            If listaTitulos.Where(Function(p) p.cdLancamento = data.Cells("CD_LANCAMENTO").Value).Count <= 0 Then
+            ' Entries are keyed on CD_LANCAMENTO and NR_PARCELA, as removerLancamento removes them. A
+            ' second row with the same pair adds its interest and fine to the existing entry and keeps
+            ' that entry's client and received amount. For example, juros 2.50 followed by 1.00 gives 3.50.
+            If listaTitulos.Where(Function(p) p.cdLancamento = data.Cells("CD_LANCAMENTO").Value AndAlso p.nrParcela = data.Cells("NR_PARCELA").Value).Count <= 0 Then
                 Dim item As New BaixaTitulosPDV
                 With item
                     .cdLancamento = data.Cells("CD_LANCAMENTO").Value
@@ -553,8 +553,8 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                 listaTitulos.Add(item)
             Else
                 ' This cannot return Nothing here, because the count test above has already found
-                ' at least one entry with this code.
-                Dim i = listaTitulos.Where(Function(p) p.cdLancamento = data.Cells("CD_LANCAMENTO").Value).FirstOrDefault
+                ' at least one entry with this code and instalment.
+                Dim i = listaTitulos.Where(Function(p) p.cdLancamento = data.Cells("CD_LANCAMENTO").Value AndAlso p.nrParcela = data.Cells("NR_PARCELA").Value).FirstOrDefault
                 With i
                     i.vlJuroMensal += data.Cells("VL_JUROS_MENSAL").Value
                     i.vlMultaMensal += data.Cells("VL_MULTA_MENSAL").Value
