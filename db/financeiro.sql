@@ -85,11 +85,11 @@ END $$;
 INSERT INTO TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, DS_FANTASIA, NR_CPFCNPJ, NR_IE, CD_CIDADE, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, X_ATIVO, X_CLIENTE, X_FORNECEDOR,
   X_VENDEDOR, X_FUNCIONARIO, X_TRANSPORTADOR) VALUES (6, 'CLIENTE A PRAZO', 'CLIENTE A PRAZO', '529.982.247-25', 'ISENTO', 3550308, 'RUA DIREITA', '20', 'SE', '01001000', 1, 1, 0, 0, 0, 0);
 UPDATE TBL_FINANCEIRO_TITULOS_ARECEBER SET CD_CLIENTE = 6, CD_USUARIO = 1 WHERE CD_LANCAMENTO IN (1, 2, 3);
--- The currency a receipt is made in, and the branch's financial defaults the settling window
+-- The currencies a receipt is made in (a cheque's asks for the cheque received), and the branch's financial defaults the settling window
 -- fills in (currency, account, history, accounting account); a return note (frm_Outras_Notas)
 -- credits no advance (method 0); a credit analysis does not expire (0 days, which the credit check
 -- reads as a number).
-INSERT INTO TBL_FINANCEIRO_MOEDAS (CD_MOEDA, DS_MOEDA, X_CHEQUE, X_MOVIMENTA_LIMITE_CREDITO) VALUES (1, 'DINHEIRO', 0, 1);
+INSERT INTO TBL_FINANCEIRO_MOEDAS (CD_MOEDA, DS_MOEDA, X_CHEQUE, X_MOVIMENTA_LIMITE_CREDITO) VALUES (1, 'DINHEIRO', 0, 1), (2, 'CHEQUE', 1, 1);
 SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_moedas', 'cd_moeda'), 10);
 -- The customers' ledger account a receipt credits, and the cash account's, which it debits.
 INSERT INTO TBL_CONTABIL_PLANO_CONTAS (CD_CONTA, CD_EMPRESA, DS_CLASSIFICACAO, DS_CONTA, X_ATIVO) VALUES (3, 1, '1.1.03', 'CLIENTES', 1);

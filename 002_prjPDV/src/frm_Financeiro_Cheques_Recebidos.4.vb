@@ -198,6 +198,9 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
                     ' frm_Detalhamento keeps the calling form's name, because frm_Nome is
                     ' overwritten when any search opens.
                     frm_Detalhamento = frm_Nome
+                    ' frm_Chamou still names the receivables grid that opened the settlement: emptied,
+                    ' so that this window's searches go by frm_Nome, as when it is opened on its own.
+                    frm_Chamou = String.Empty
                     ' All prefilled values come from the open Baixa form, and the cheque amount is
                     ' its received value.
                     txt_OBS.Text = "Referente ao Baixa do Título Nr. " & frm_Financeiro_Baixa_Titulos_Baixa.ed_Documento.Text & " Lancamento Contas a Receber Nr: " & frm_Financeiro_Baixa_Titulos_Baixa.ed_Lancamento.Text

@@ -39,6 +39,12 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
         End Try
     End Sub
 
+    ' A close validates no box, as under .NET, where Mono's Form.Close validates every one (the
+    ' bank's, holding CD_BACEN, would be looked up as a bank's number): FormClosing's checks decide.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return True
+    End Function
+
 #Region "TRATAMENTO DE EVENTOS DOS CAMPOS"
 
 #Region "VALOR DO CHEQUE"
