@@ -28,9 +28,9 @@ Public Class RecebimentosTests
     End Sub
 
     ' Answers the settling windows once their load, which lets messages through, is over: the
-    ' settlement (the amount typed, saved with F-key Salvar, closed) and its non-fiscal receipt
-    ' (the amount due handed over in the first payment form, confirmed).
-    Friend Shared Function Responder() As Timer
+    ' settlement (the currency given typed, the amount typed, saved with F-key Salvar, closed) and
+    ' its non-fiscal receipt (the amount due handed over in the first payment form, confirmed).
+    Friend Shared Function Responder(Optional Moeda As String = "") As Timer
         Dim Vistas As New List(Of Form)
         Dim Relogio As New Timer With {.Interval = 200}
         AddHandler Relogio.Tick, Sub()
@@ -38,6 +38,7 @@ Public Class RecebimentosTests
                                          If New Diagnostics.StackTrace().GetFrames().Any(Function(q) q.GetMethod().Name = f.Name & "_Load") Then Continue For
                                          If f.Name = "frm_Financeiro_Baixa_Titulos_Baixa" Then
                                              Vistas.Add(f)
+                                             If Moeda <> "" Then ClientesTests.Digitar(f, "txt_Moeda", Moeda)
                                              ClientesTests.Digitar(f, "txt_VlRecebido", ClientesTests.Texto(f, "ed_VlSaldo"))
                                              ' Posted, so that the timer keeps ticking in the receipt window the saving opens.
                                              f.BeginInvoke(New MethodInvoker(Sub()
@@ -90,9 +91,61 @@ Public Class RecebimentosTests
         Assert.Contains("Baixado: saldo 0,00, recebido 100,00 na conta 1, contabilizado D 1 C 3 100,00", Textos)
     End Sub
 
-    ' A title's check box clicked with the mouse, as the window gets the click from the display.
+    ' The seed's third title settled in the seed's cheque currency: the settlement opens the cheque's
+    ' window, which is given the bank's number, its place from the city search and the rest, and
+    ' saved; the cheque is then reopened in its own window by its code.
+    Private Shared Sub BaixarEmCheque(Logon As Form)
+        Listar(Logon)
+        Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
+        Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+        Dim Linha = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value) = 3)
+        Linha.Cells("X_BAIXAR").Value = 1
+        Grade.CurrentCell = Linha.Cells("CD_LANCAMENTO")
+        Try
+            ClientesTests.NaJanela("frm_Financeiro_Cheques_Recebidos", Sub(Cheque)
+                                                                           For Each Campo In {({"txt_Bacen", "237"}), ({"txt_Carteira", "1"}), ({"txt_VlCheque", "30"}), ({"txt_Documento", "555"})}
+                                                                               ItensTests.Digitar(Cheque, Campo(0), Campo(1))
+                                                                           Next
+                                                                           ItensTests.Escolher("frm_PesqCidade")
+                                                                           CType(Cheque.Controls.Find("btn_Praca", True).Single(), Button).PerformClick()
+                                                                           ClientesTests.Tecla(Cheque, "Cd_Salvar")
+                                                                           Programa.Anotar("Cheque fechado ao salvar: " & Not Cheque.Visible)
+                                                                       End Sub)
+            Using Respostas = Responder("2")
+                CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixar").PerformClick()
+            End Using
+            VendaTests.AnotarLinhas("Cheque: ", "SELECT c.CD_BACEN, c.CD_PRACA, c.VL_CHEQUE, b.NR_CHEQUE, b.VL_PAGAMENTO FROM DBO.TBL_FINANCEIRO_CHEQUES_RECEBIDOS c JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_LANCAMENTO = 3 AND b.NR_CHEQUE = c.NR_DOCUMENTO::varchar")
+            Dim Cheques = ClientesTests.Janela("frm_Financeiro_Cheques_Recebidos")
+            ClientesTests.Abrir(Cheques)
+            ItensTests.Digitar(Cheques, "txt_Codigo", VendaTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_CHEQUES_RECEBIDOS").Fields(0).Value.ToString())
+            Programa.Anotar("Reaberto: " & ClientesTests.Texto(Cheques, "lbl_Bacen") & " " & ClientesTests.Texto(Cheques, "lbl_Praca"))
+            ClientesTests.Fechar(Cheques)
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO = 3")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO = 3")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_CHEQUES_RECEBIDOS")
+        End Try
+    End Sub
+
+    ' The cheque's place comes back from the first city search, the cheque window closes on its
+    ' save and hands its number to the settlement; reopened, it shows its bank and place.
+    <Fact>
+    Public Sub Recebimentos_BaixaEmChequeGravaOChequeComPracaEBanco()
+        Dim Textos = Programa.Executar(AddressOf BaixarEmCheque)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Contains("Cheque fechado ao salvar: True", Textos)
+        Assert.Equal({"Cheque: CD_BACEN 3,00, CD_PRACA 3550308,00, VL_CHEQUE 30,00, NR_CHEQUE 555, VL_PAGAMENTO 30,00"}, Textos.Where(Function(t) t.StartsWith("Cheque: ")))
+        Assert.Contains("Reaberto: 237 - BANCO BRADESCO S.A. SAO PAULO/SP", Textos)
+    End Sub
+
+    ' A title's check box clicked with the mouse, as the window gets the click from the display (the
+    ' list scrolled down with the wheel first where the row runs under its scroll bar).
     Private Shared Sub Clicar(Grade As DataGridView, Linha As Integer)
         Dim Celula = Grade.GetCellDisplayRectangle(Grade.Columns("X_BAIXAR").Index, Linha, False)
+        If Celula.Bottom > Grade.ClientSize.Height - SystemInformation.HorizontalScrollBarHeight Then
+            GetType(Control).GetMethod("OnMouseWheel", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {New MouseEventArgs(MouseButtons.None, 0, 0, 0, -120)})
+            Celula = Grade.GetCellDisplayRectangle(Grade.Columns("X_BAIXAR").Index, Linha, False)
+        End If
         Dim Ponto = New IntPtr((Celula.Y + Celula.Height \ 2) << 16 Or (Celula.X + Celula.Width \ 2))
         For Each Mensagem In {&H201, &H202}
             GetType(DataGridView).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {Message.Create(Grade.Handle, Mensagem, New IntPtr(If(Mensagem = &H201, 1, 0)), Ponto)})
@@ -100,21 +153,21 @@ Public Class RecebimentosTests
         Next
     End Sub
 
-    ' Two titles of the seed's credit customer (7: 40,00 and 8: 20,00, added here, as settling the
-    ' seed's would reorder the unsorted lists the other tests read) ticked with the mouse and settled
-    ' together (Baixa Coletiva: the seed's currency, history and bank account, today's date), confirmed
+    ' Two titles of the seed's credit customer (7: 40,00 and 8: 20,00 and 9,00 in two instalments,
+    ' added here, as settling the seed's would reorder the unsorted lists the other tests read) ticked
+    ' with the mouse and settled together (Baixa Coletiva: the seed's currency, history and bank account, today's date), confirmed
     ' and their receipt issued; the list searched again.
     Private Shared Sub BaixarJuntos(Logon As Form)
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_CARTEIRA, CD_FORMA_PAGAMENTO, DS_ESPECIE, DT_EMISSAO, DT_LANCAMENTO, NR_DOCUMENTO, NR_PARCELA, NR_PARCELAS, VL_TITULO, X_BOLETO_AGRUPADO, X_MOVIMENTA_LIMITE_CREDITO, CD_USUARIO) " &
-                                   "VALUES (7, 1, 1, 6, 1, 1, 'DM', '2026-12-01', '2026-12-01', 107, 1, 1, 40, 0, 0, 1), (8, 1, 1, 6, 1, 1, 'DM', '2026-12-01', '2026-12-01', 108, 1, 1, 20, 0, 0, 1)")
-        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, CD_CARTEIRA, DT_VENCIMENTO, NR_DOCUMENTO, VL_PARCELA, VL_TITULO) VALUES (7, 1, 1, '2027-01-10', '107', 40, 40), (8, 1, 1, '2027-01-10', '108', 20, 20)")
+                                   "VALUES (7, 1, 1, 6, 1, 1, 'DM', '2026-12-01', '2026-12-01', 107, 1, 1, 40, 0, 0, 1), (8, 1, 1, 6, 1, 1, 'DM', '2026-12-01', '2026-12-01', 108, 1, 2, 29, 0, 0, 1)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, CD_CARTEIRA, DT_VENCIMENTO, NR_DOCUMENTO, VL_PARCELA, VL_TITULO) VALUES (7, 1, 1, '2027-01-10', '107', 40, 40), (8, 1, 1, '2027-01-10', '108', 20, 29), (8, 2, 1, '2027-02-10', '108', 9, 29)")
         Try
             Listar(Logon)
             Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
             Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
-            ' 7 and 8 ticked, 7 unticked and ticked again.
-            For Each Titulo In {7, 8, 7, 7}
-                Clicar(Grade, Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value) = Titulo).Index)
+            ' 7 and 8/1 ticked, 7 unticked and ticked again, 8/2 ticked.
+            For Each Titulo In {"7/1", "8/1", "7/1", "7/1", "8/2"}
+                Clicar(Grade, Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) l.Cells("CD_LANCAMENTO").Value & "/" & l.Cells("NR_PARCELA").Value = Titulo).Index)
                 Programa.Anotar("Clicado: " & ClientesTests.Texto(Titulos, "lbl_VlSaldo_Total_Selecionado"))
             Next
             Programa.Anotar("Selecionado: " & ClientesTests.Texto(Titulos, "lbl_VlSaldo_Total_Selecionado"))
@@ -122,12 +175,12 @@ Public Class RecebimentosTests
             For Each Campo In {({"txt_Moeda", "1"}), ({"txt_Historico", "1"}), ({"txt_Conta_Corrente_Baixa", "1"}), ({"txt_DtRecebimento", Today.ToString("dd/MM/yyyy")})}
                 ClientesTests.Digitar(Titulos, Campo(0), Campo(1))
             Next
-            Programa.Sim.Add("Confirma Baixa do Valor Total Selecionado de : 60,00?")
+            Programa.Sim.Add("Confirma Baixa do Valor Total Selecionado de : 69,00?")
             Using Respostas = Responder()
                 CType(Titulos.Controls.Find("btn_Executa_Baixa", True).Single(), Button).PerformClick()
             End Using
-            VendaTests.AnotarLinhas("Baixado: ", "SELECT p.CD_LANCAMENTO, p.VL_SALDO, b.VL_PAGAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p " &
-                                    "LEFT JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_LANCAMENTO = p.CD_LANCAMENTO AND b.NR_PARCELA = p.NR_PARCELA WHERE p.CD_LANCAMENTO IN (7, 8) ORDER BY p.CD_LANCAMENTO")
+            VendaTests.AnotarLinhas("Baixado: ", "SELECT p.CD_LANCAMENTO, p.NR_PARCELA, p.VL_SALDO, b.VL_PAGAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS p " &
+                                    "LEFT JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS b ON b.CD_LANCAMENTO = p.CD_LANCAMENTO AND b.NR_PARCELA = p.NR_PARCELA WHERE p.CD_LANCAMENTO IN (7, 8) ORDER BY p.CD_LANCAMENTO, p.NR_PARCELA")
             Programa.Anotar("Depois: " & String.Join(" ", Grade.Rows.Cast(Of DataGridViewRow).Select(Function(l) CInt(l.Cells("CD_LANCAMENTO").Value)).OrderBy(Function(c) c)))
         Finally
             Programa.Sim.Clear()
@@ -138,16 +191,17 @@ Public Class RecebimentosTests
         End Try
     End Sub
 
-    ' The clicks select both titles' balances (60,00), each tick and untick counted once, which are settled together; the search
-    ' that follows lists the seed's titles left.
+    ' The clicks select the titles' balances (69,00), each tick and untick counted once, which are settled together, both
+    ' instalments of one title too; the search that follows lists the seed's titles left.
     <Fact>
     Public Sub Recebimentos_DoisTitulosMarcadosComOMouseBaixadosJuntos()
         Dim Textos = Programa.Executar(AddressOf BaixarJuntos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t = "Nenhum Título a Baixar.")
-        Assert.Equal({"Clicado: 40,00", "Clicado: 60,00", "Clicado: 20,00", "Clicado: 60,00"}, Textos.Where(Function(t) t.StartsWith("Clicado: ")))
-        Assert.Contains("Selecionado: 60,00", Textos)
+        Assert.Equal({"Clicado: 40,00", "Clicado: 60,00", "Clicado: 20,00", "Clicado: 60,00", "Clicado: 69,00"}, Textos.Where(Function(t) t.StartsWith("Clicado: ")))
+        Assert.Contains("Selecionado: 69,00", Textos)
         Assert.Contains("Titulos Selecionados Baixados com Sucesso.", Textos)
-        Assert.Equal({"Baixado: CD_LANCAMENTO 7,00, VL_SALDO 0,00, VL_PAGAMENTO 40,00", "Baixado: CD_LANCAMENTO 8,00, VL_SALDO 0,00, VL_PAGAMENTO 20,00"}, Textos.Where(Function(t) t.StartsWith("Baixado: ")))
+        Assert.Equal({"Baixado: CD_LANCAMENTO 7,00, NR_PARCELA 1,00, VL_SALDO 0,00, VL_PAGAMENTO 40,00", "Baixado: CD_LANCAMENTO 8,00, NR_PARCELA 1,00, VL_SALDO 0,00, VL_PAGAMENTO 20,00",
+                      "Baixado: CD_LANCAMENTO 8,00, NR_PARCELA 2,00, VL_SALDO 0,00, VL_PAGAMENTO 9,00"}, Textos.Where(Function(t) t.StartsWith("Baixado: ")))
         Assert.Contains("Depois: 1 2 3", Textos)
     End Sub
 
