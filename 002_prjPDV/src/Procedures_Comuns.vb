@@ -261,6 +261,10 @@ Partial Module Procedures
 
     Public Sub Centra_Detalhamento_Sem_Maximizar(ByVal Formulario As Form, Optional ByVal Cod_Modulo As Long = 0)
 
+        ' As in Centra_Pesquisa_Sem_Maximizar: a window that disposes itself (frm_Fechamento_Caixa's
+        ' exit) never raises the FormClosed in which Mono enables the other windows again.
+        Dim Habilitadas As Form() = Application.OpenForms.Cast(Of Form)().Where(Function(f) f.Enabled).ToArray()
+
         Try
 
             With Formulario
@@ -275,6 +279,10 @@ Partial Module Procedures
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        Finally
+            For Each Janela As Form In Habilitadas
+                If Not Janela.IsDisposed Then Janela.Enabled = True
+            Next
         End Try
 
     End Sub

@@ -171,7 +171,7 @@ Public Class CaixaMenusTests
                                                   Botao(f, "btn_Sair")
                                               End Sub)
             Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
-            Programa.Anotar("Fechada: " & Application.OpenForms.Cast(Of Form).Any(Function(x) x.Name = "frm_Fechamento_Caixa" AndAlso x.Visible))
+            Programa.Anotar("Fechada: " & Application.OpenForms.Cast(Of Form).Any(Function(x) x.Name = "frm_Fechamento_Caixa" AndAlso x.Visible) & ", caixa habilitado: " & Principal.Enabled)
             ' The printer emits the report, and ADMIN may authorise it.
             VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 1 WHERE CD_IMPRESSORA = 2")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 1 WHERE CD_CODUSUARIO = 1")
@@ -209,7 +209,8 @@ Public Class CaixaMenusTests
         Assert.Contains("Quantidade visível: True", Textos)
         Assert.Equal({"Fechamento: DS_FORMA_PAGAMENTO 10.00, X_MOEDA True, NR_QUANTIDADE 1,00, VL_TOTAL 0,00, VL_TOTAL_DIGITADO 10,00, X_HOJE True",
                       "Fechamento: DS_FORMA_PAGAMENTO DINHEIRO, X_MOEDA False, NR_QUANTIDADE 0,00, VL_TOTAL 10,00, VL_TOTAL_DIGITADO 10,00, X_HOJE True"}, Textos.Where(Function(t) t.StartsWith("Fechamento: ")))
-        Assert.Contains("Fechada: False", Textos)
+        ' The till takes the user's keys again once the closing, which disposes itself, is gone.
+        Assert.Contains("Fechada: False, caixa habilitado: True", Textos)
         ' Both printed as management reports: the closing's note and payment lines, the operator's
         ' day of sales, change and cash.
         Assert.Contains("ECF: \n|     10.00              1,00             10,00|", Textos)
