@@ -159,6 +159,39 @@ Public Class SintegraTests
                       "60R112025" & "00000000009002" & "0000000001000" & "0000000000000500" & "0000000000000500" & "F   " & Space(54)}, registros)
     End Sub
 
+    ' An other note of June 2025 as frm_Outras_Notas saves it (its customer in CD_ENTIDADE, CD_CLIENTE
+    ' empty; its item's discount in VL_DESCONTO_ITEM, VL_DESCONTO empty) gives a 50 with the customer and
+    ' the series, a 54 with the item's discount, and the file ends with its 90.
+    <Fact>
+    Public Sub Exportacao_OutraNota_GravaRegistros50_54ComClienteEDesconto()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_outra")
+        Using New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 1, X_REGISTRO_54 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+            Dim apagar = Sub()
+                             Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9621)
+                             Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9621)
+                         End Sub
+            apagar()
+            Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_SERIE_NF, CD_STATUS, NR_DOCUMENTO, DT_EMISSAO, DT_LANCAMENTO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) " &
+                     "VALUES (?, 1, 1, 4, 1, 2, 961, '2025-06-10', '2025-06-10', 48, 48, 8.64)", 9621)
+            Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, DS_CFOP, DS_SITTRIBUTARIA, AL_ICMS, VL_TOTAL, VL_DESCONTO_ITEM, VL_BASE_ICMS, VL_ICMS, " &
+                     "VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 1, 20, 4, '5102', '00', 18, 50, 2, 48, 8.64, 0, 0, 0)", 9621)
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/06/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/06/2025"
+            tela.Gera_Arquivo_Sintegra()
+            tela.Dispose()
+            apagar()
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 0, X_REGISTRO_54 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+        End Using
+
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt"))
+        Assert.Equal({"5022333444000105ISENTO        20250610SP551  000961" & "5102P" & "0000000004800" & "0000000004800" & "0000000000864" & "0000000000000" & "0000000000000" & "1800N",
+                      "5422333444000105551  000961" & "5102" & "000" & "001" & "00000000000020" & "00000004000" & "000000005000" & "000000000200" & "000000004800" & "000000000000" & "000000000000" & "1800"},
+                     linhas.Where(Function(l) l.StartsWith("50") OrElse l.StartsWith("54")))
+        Assert.StartsWith("9011222333000181ISENTO        50" & "00000001" & "54" & "00000001", linhas.Last())
+    End Sub
+
     ' Record 74 on: the products moved in December 2019 (a coupon of two items) give each its stock
     ' and its value at the period's end from the kardex (the last balance and average cost up to
     ' that day), with the owner code 1 and the branch's UF; a product without stock gives none.
