@@ -42,8 +42,8 @@ Partial Public Class Mivorio_Tributario
 
                 If Not usarReferencia Then
 
-                    s_Sql = s_Sql.Replace("@CODIGOPRODUTO ", produto.CD_REFERENCIA)
-                    s_Sql = s_Sql.Replace("@REFERENPRODUTO ", LiteralTextoSql(Strings.Left(produto.CD_REFERENCIA, 60)))
+                    s_Sql = s_Sql.Replace("@CODIGOPRODUTO ", produto.CD_MATERIAL)
+                    s_Sql = s_Sql.Replace("@REFERENPRODUTO ", LiteralTextoSql(Strings.Left(produto.CD_MATERIAL, 60)))
 
                 ElseIf produtoNovo Then
 

@@ -186,10 +186,9 @@ Partial Public Class Mivorio_Tributario
             Dim sql = ""
 
             For Each p In produtos
-                ' A match counts only when usarReferencia is True, by reference or by code.
-                ' Otherwise the lambda never matches, so every product is passed on as a new
-                ' record.
-                Dim adicionarNovoRegistro = produtosTrib.Find(Function(x) usarReferencia AndAlso (x.REFERENPRODUTO = p.CD_REFERENCIA OrElse x.CODIGOPRODUTO = p.CD_MATERIAL)) Is Nothing
+                ' A product the tax system already holds, by its reference (when integrated by
+                ' reference) or by its code, is not new.
+                Dim adicionarNovoRegistro = produtosTrib.Find(Function(x) (usarReferencia AndAlso x.REFERENPRODUTO = p.CD_REFERENCIA) OrElse x.CODIGOPRODUTO = p.CD_MATERIAL) Is Nothing
 
                 sql = GravarProdutoBancoTributario(adicionarNovoRegistro, atualizarProduto, usarReferencia, p)
                 ' The unit is registered before the product command runs. If the unit already

@@ -198,6 +198,47 @@ Public Class MivorioTributarioTests
         Assert.Equal(chave, RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601))
     End Sub
 
+    ' With the company's products export on (not by reference), "Saídas - Outras" run twice writes the
+    ' note's product (one without a reference) to PRODUTO once, under its code, with its NCM and unit,
+    ' and the unit to UNIDADEMEDIDA, then the note's header, logging nothing.
+    <Fact>
+    Public Sub ExportarOutrasNotasSaidas_ProdutosLigados_GravaProdutoEUnidade()
+        Dim banco = Conectar()
+        RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_OUT_9631")
+        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO = 9631")
+        Tributario(banco, "DELETE FROM UNIDADEMEDIDA WHERE SIGLAUNIDMED = 'UN'")
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, X_WEBSERVICE_ATUALIZA_PRODUTO_SAIDA, X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, X_WEBSERVICE_ATUALIZA_CLIENTE, " &
+                 "X_WEBSERVICE_SAIDA_PESSOA, X_WEBSERVICE_SAIDA_PRODUTO, X_WEBSERVICE_SAIDA_COBRANCA, X_WEBSERVICE_SAIDA_ITENS, X_WEBSERVICE_SAIDA_PIS_COFINS, X_WEBSERVICE_SAIDA_ST, " &
+                 "X_WEBSERVICE_SAIDA_CENTRO_CUSTO) VALUES (1, false, false, false, false, true, false, false, false, false, false)")
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        RemoverMateriais(9631)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_SUBGRUPO, X_ATIVO) VALUES (9631, 'PRODUTO 9631', 1, '21069090', '00', 1, true)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9631)
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9631)
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, CD_STATUS_NFE_RETORNO, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, CD_SERIE_NF, CD_SINTEGRA, " &
+                 "CD_FRETE, CD_FORMA_PAGAMENTO, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_IPI, VL_TOTAL) VALUES (9631, 1, 1, 4, 2, 100, 1, '2027-03-11', 963, 'NF/NFE', 1, 55, 9, 1, 0, 0, 0, 0, 40)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, VL_BASE_IPI) VALUES (9631, 1, 9631, 20, '5.102', 18, 40, 40, 7.2, 0)")
+        ' The tax system's repository, as Executar opens it, and the server's date, as the host's connection reads it.
+        Variaveis.RepositorioFirebird = New Mivorio.Empresarial.Repositorio.RepositorioBase(banco.RetornarStringConexao(), banco.ObterTipoBanco())
+        Variaveis.Dt_Servidor = "11/03/2027"
+        Dim inicio = Now.AddSeconds(-1)
+
+        Using New FechaMensagens
+            Dim integracao = Tela("01/03/2027", "31/03/2027")
+            For vez = 1 To 2
+                GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Outras", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, {0L})
+            Next
+        End Using
+        RemoverMateriais(9631)
+
+        Assert.Equal({"9631|1|PRODUTO 9631|9631|2106.90.90|UN"}, Linhas(banco, "SELECT CODIGOPRODUTO, CODIGOEMPRESA, DESCRPRODUTO, REFERENPRODUTO, CODIGONCM, UNIDADEMEDIDA FROM PRODUTO WHERE CODIGOPRODUTO = 9631"))
+        Assert.Equal({"UN|UNIDADE"}, Linhas(banco, "SELECT SIGLAUNIDMED, DESCRUNIDMED FROM UNIDADEMEDIDA WHERE SIGLAUNIDMED = 'UN'"))
+        Assert.Equal({"963"}, Linhas(banco, "SELECT NUMERONF FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9631'"))
+        Dim logs = IO.Directory.GetFiles(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Mivorio_Tributario).Assembly.Location), "Log_Exportacao"), "NFVO_Exp_*")
+        Assert.Empty(logs.Where(Function(l) IO.File.GetLastWriteTime(l) >= inicio).SelectMany(AddressOf IO.File.ReadAllLines).Where(Function(l) l.StartsWith("Natureza do Evento")))
+    End Sub
+
     ' A purchase note (TBL_COMPRAS_NOTAFISCAL_ENTRADA, listed by SEL_COMPRAS_NOTAFISCAL_ENTRADA) and an
     ' incoming other note (TBL_NOTAS_EMITIDAS, NF-e type 0), through frm_Integracao_Mivorio_Tributario's
     ' "Entradas - Compras" and "Entradas - Outras": each header goes to LCTOFISENT under its supplier
