@@ -171,6 +171,15 @@ CREATE VIEW SEL_ORCAMENTOS_SERVICOS AS SELECT b.*,
   b.VL_CUSTO_DIGITADO AS VL_CUSTO_FINAL
 FROM TBL_ORCAMENTOS_SERVICOS b;
 
+-- A quote's items in the quotes' search (frm_PesqOrcamentos, Produtos): the product's code of
+-- identification and its stock in the quote's branch.
+CREATE VIEW SEL_ORCAMENTOS_ITENS_PESQUISA AS SELECT i.CD_ORCAMENTO, i.CD_ITEM, i.CD_MATERIAL,
+  (SELECT m.CD_IDENTIFICACAO FROM TBL_MATERIAIS m WHERE m.CD_MATERIAL = i.CD_MATERIAL) AS CD_IDENTIFICACAO, i.DS_MATERIAL,
+  (SELECT e.NR_ESTOQUE_DISPONIVEL FROM TBL_MATERIAIS_ESTOQUE e WHERE e.CD_EMPRESA = o.CD_EMPRESA AND e.CD_FILIAL = o.CD_FILIAL
+     AND e.CD_MATERIAL = i.CD_MATERIAL) AS NR_ESTOQUE_ATUAL,
+  i.NR_QUANTIDADE, i.VL_UNITARIO, i.VL_TOTAL, i.VL_DESCONTO
+FROM TBL_ORCAMENTOS_ITENS i JOIN TBL_ORCAMENTOS o ON o.CD_ORCAMENTO = i.CD_ORCAMENTO;
+
 -- The counter quote's instalments (frm_Orcamentos_Parcelas) with the users who wrote them.
 CREATE VIEW SEL_ORCAMENTOS_PARCELAS AS SELECT b.*,
   (SELECT u.DS_LOGIN FROM TBL_USUARIOS u WHERE u.CD_CODUSUARIO = b.CD_USUARIO) AS DS_LOGIN,
@@ -202,6 +211,9 @@ CREATE TABLE TBL_USUARIOS_STATUS_SITUACOES (
   CD_STATUS integer
 );
 INSERT INTO TBL_USUARIOS_STATUS_SITUACOES (CD_CODUSUARIO, CD_STATUS) SELECT 1, CD_STATUS FROM TBL_STATUS_ORDEM_SERVICO;
+-- The seed company's flow of those situations (Atualiza_Situacao_Orcamento, Voltar_Situacao_Orcamento):
+-- a quote moves from one to the next, 1, 2, 3, and back to the first.
+INSERT INTO TBL_EMPRESAS_FLUXOGRAMA_SITUACOES (CD_EMPRESA, CD_ITEM, CD_STATUS) VALUES (1, 1, 1), (1, 2, 2), (1, 3, 3);
 
 -- A service order's customer (Get_Dados_DAV_OS takes its name for the sale): the name typed on
 -- the order, else (none typed) the customer's, as the window fills it when the customer is typed;

@@ -346,6 +346,11 @@ Partial Public Class frm_Notas_Faturamento_Itens
             Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
+    ' A close validates no box, as under .NET, where Mono's Form.Close validates every one (the
+    ' disabled ones too, whose Validating would refill or refuse them): FormClosing's checks decide.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return True
+    End Function
     Private Sub txt_Produto_GotFocus(sender As Object, e As EventArgs) Handles txt_Produto.GotFocus
         ComFocus(txt_Produto, "Código do Produto.")
     End Sub

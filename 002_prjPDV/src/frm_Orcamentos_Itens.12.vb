@@ -58,6 +58,12 @@ Partial Public Class frm_Orcamentos_Itens
             Trata_Erros(ex.Message & Chr(13) & Chr(10) & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Name, Nothing)
         End Try
     End Sub
+
+    ' A close validates no box, as under .NET, where Mono's Form.Close validates every one (the
+    ' disabled ones too, whose Validating would refill or refuse them): FormClosing's checks decide.
+    Public Overrides Function ValidateChildren() As Boolean
+        Return True
+    End Function
 #End Region
 
 #Region "Controles..."

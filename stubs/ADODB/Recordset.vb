@@ -1,7 +1,7 @@
 ' Stand-in for ADODB.Recordset, Fields and Field (Microsoft ActiveX Data Objects): a client-side
 ' recordset over PostgreSQL. Open reads all rows of the query; AddNew/Update/Delete write the row
-' back to the one table the SELECT names (INSERT ... RETURNING, UPDATE/DELETE by primary key, or
-' by all original values where the table has none). Filter and Find take ADO's criteria.
+' back to the one table the SELECT names (INSERT ... RETURNING, UPDATE/DELETE by primary key, a
+' view's by its base table's, or by all original values where there is none). Filter and Find take ADO's criteria.
 Imports System.Runtime.InteropServices
 Imports System.Text.RegularExpressions
 Imports Microsoft.VisualBasic.CompilerServices
@@ -376,8 +376,8 @@ Namespace ADODB
             Return m.Groups(1).Value
         End Function
 
-        ''' <summary>WHERE text that finds the row by its original values: the primary key's columns,
-        ''' or every column but floating ones where the table has no primary key.</summary>
+        ''' <summary>WHERE text that finds the row by its original values: the primary key's columns (a
+        ''' view's base table's), or every column but floating ones where there is no primary key.</summary>
         Private Function KeyCondition(table As String, r As Row, ps As List(Of NpgsqlParameter)) As String
             Dim key As List(Of String) = Nothing
             If Not Keys.TryGetValue(table, key) Then
@@ -390,6 +390,17 @@ Namespace ADODB
                                   End Using
                                   Return l
                               End Function)
+                ' A view's row is found by the key of the table its columns are read from, as ADO
+                ' finds a view's base table.
+                Dim View = If(key.Count > 0, Nothing, _cn.Run("SELECT pg_get_viewdef(to_regclass(@t))", {New NpgsqlParameter("t", table)}, _cn.CommandTimeout, Function(cmd) cmd.ExecuteScalar()))
+                If TypeOf View Is String Then
+                    key = _cn.Run(CStr(View), Nothing, _cn.CommandTimeout,
+                                  Function(cmd)
+                                      Using rd = cmd.ExecuteReader(CommandBehavior.SchemaOnly Or CommandBehavior.KeyInfo)
+                                          Return rd.GetColumnSchema().Where(Function(c) c.IsKey.GetValueOrDefault()).Select(Function(c) c.ColumnName).ToList()
+                                      End Using
+                                  End Function)
+                End If
                 Keys(table) = key
             End If
             Dim own = Enumerable.Range(0, Names.Count).Where(Function(i) _table = 0UI OrElse _tables(i) = _table).ToList()

@@ -154,17 +154,6 @@ Public Class CreditoTests
         ClientesTests.Digitar(Janela, Nome, Texto)
     End Sub
 
-    ' A window closed as its user closes it, its boxes left out of Mono's validation on closing.
-    Private Shared Sub Fechar(Janela As Form)
-        Dim Pilha As New Stack(Of Control)(Janela.Controls.Cast(Of Control))
-        Do While Pilha.Count > 0
-            Dim Controle = Pilha.Pop()
-            Controle.CausesValidation = False
-            For Each Filho As Control In Controle.Controls : Pilha.Push(Filho) : Next
-        Loop
-        ClientesTests.Fechar(Janela)
-    End Sub
-
     ' A customer of the test's own (46).
     Private Shared Sub Cliente()
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 46")
@@ -202,7 +191,7 @@ Public Class CreditoTests
                                                                                                               Programa.Anotar("Item: " & Item(1))
                                                                                                               ClientesTests.Tecla(Itens, "Cd_Salvar")
                                                                                                           Next
-                                                                                                          Fechar(Itens)
+                                                                                                          ClientesTests.Fechar(Itens)
                                                                                                       End Sub)
                                                         ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
                                                     End Sub)
@@ -229,6 +218,58 @@ Public Class CreditoTests
         Assert.Equal({"Salvo: NR_QUANTIDADE 1,00"}, Textos.Where(Function(t) t.StartsWith("Salvo: ")))
     End Sub
 
+    ' A quote (frm_Orcamentos) for the customer with a credit limit of 100,00, in the grouped boleto (4),
+    ' in the seed's first situation, here one that checks the limit: saved, its item 10 x 15,00 typed in
+    ' its items window, which closes as its user closes it, then edited and saved again past the limit.
+    Private Shared Sub OrcarComLimite(Logon As Form)
+        Cliente()
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO (CD_ENTIDADE, CD_USUARIO, VL_LIMITE) VALUES (46, 1, 100)")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_STATUS_ORDEM_SERVICO SET X_VALIDA_LIMITE_CREDITO = true WHERE CD_STATUS = 1")
+        Dim Codigo = ""
+        Try
+            Programa.Principal().Show()
+            ClientesTests.NaJanela("frm_Orcamentos", Sub(Janela)
+                                                        ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                        For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"}), ({"txt_PrEntrega", "1"}), ({"txt_Status_Situacao", "1"})}
+                                                            Digitar(Janela, Campo(0), Campo(1))
+                                                        Next
+                                                        ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                        Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                                        Programa.Anotar("Gravado: " & IsNumeric(Codigo))
+                                                        ClientesTests.NaJanela("frm_Orcamentos_Itens", Sub(Itens)
+                                                                                                          ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                                                          For Each Campo In {({"txt_Produto", "1"}), ({"txt_NrQuantidade", "10"}), ({"txt_VlUnitario", "15"})}
+                                                                                                              Digitar(Itens, Campo(0), Campo(1))
+                                                                                                          Next
+                                                                                                          ClientesTests.Tecla(Itens, "Cd_Salvar")
+                                                                                                          Itens.Close()
+                                                                                                          Programa.Anotar("Itens fechados: " & Not Itens.Visible)
+                                                                                                          If Itens.Visible Then Itens.Dispose()
+                                                                                                      End Sub)
+                                                        ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                                                        ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                        ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                    End Sub)
+            ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_STATUS_ORDEM_SERVICO SET X_VALIDA_LIMITE_CREDITO = false WHERE CD_STATUS = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO WHERE CD_ENTIDADE = 46")
+            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Codigo))
+            Next
+        End Try
+    End Sub
+
+    ' Under Mono its items window closes, the user is back on the quote, and the save past the limit
+    ' is told so and asks for the credit's authorisation.
+    <Fact>
+    Public Sub Orcamento_ItensFechadosEGravadoAlemDoLimite_AvisaOLimite()
+        Dim Textos = Programa.Executar(AddressOf OrcarComLimite)
+        Assert.True(Textos.Contains("Gravado: True") AndAlso Textos.Contains("Itens fechados: True"), String.Join(vbLf, Textos))
+        Assert.True(Textos.Contains("Limite de Crédito Insuficiente!" & vbCrLf & vbCrLf & "Limite de Crédito: " & vbTab & "100,00" & vbCrLf & "Saldo Atual: " & vbTab & "100,00"), String.Join(vbLf, Textos))
+        Assert.Contains("DESEJA AUTORIZAR CRÉDITO/VENDA?", Textos)
+    End Sub
+
     ' A counter quote saved in its window with an item on the seed's quote settings (which name no
     ' situation, so it has none), the counter quote window set as the quotes' window and the company's
     ' flow of the seed's three situations: found again and edited (F2), given the flow's first
@@ -236,7 +277,6 @@ Public Class CreditoTests
     Private Shared Sub OrcarSemSituacao(Logon As Form)
         Cliente()
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
-        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES (CD_EMPRESA, CD_ITEM, CD_STATUS) VALUES (1, 1, 1), (1, 2, 2), (1, 3, 3)")
         ' ADMIN types the item's price; the branch's stock of the product, which the window shows.
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 1")
@@ -273,12 +313,11 @@ Public Class CreditoTests
                                                                 Programa.Sim.Clear()
                                                                 VendaTests.AnotarLinhas("Situação: ", "SELECT CD_STATUS_SITUACAO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
                                                                 VendaTests.AnotarLinhas("Log: ", "SELECT DS_TABELA, DS_CAMPO, DS_DADOS_ANTERIORES, DS_DADOS_ATUAIS FROM DBO.TBL_LOG WHERE DS_FORMULARIO = 'frm_Orcamentos' AND CD_CHAVE_TABELA = '" & Val(Codigo) & "'")
-                                                                Fechar(Janela)
+                                                                ClientesTests.Fechar(Janela)
                                                             End Sub)
             ClientesTests.Menu(Principal, "mnu_Cadastros_Orcamentos")
         Finally
             VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS_LOG WHERE CD_ORCAMENTO = " & Val(Codigo))

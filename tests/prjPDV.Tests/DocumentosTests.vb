@@ -224,20 +224,6 @@ Public Class DocumentosTests
         Next
     End Sub
 
-    ' A window closed as its user closes it. A window shown modally closes under .NET without
-    ' validating its boxes; Mono's Form.Close validates every one, the disabled ones too, whose
-    ' Validating then marks them as missing, and the window's FormClosing refuses to close: its
-    ' boxes are left out of that validation, as under .NET.
-    Private Shared Sub Fechar(Janela As Form)
-        Dim Pilha As New Stack(Of Control)(Janela.Controls.Cast(Of Control))
-        Do While Pilha.Count > 0
-            Dim Controle = Pilha.Pop()
-            Controle.CausesValidation = False
-            For Each Filho As Control In Controle.Controls : Pilha.Push(Filho) : Next
-        Loop
-        ClientesTests.Fechar(Janela)
-    End Sub
-
     ' A box entered, as the user enters it (its GotFocus keeps the text it had, which its Validating
     ' compares), typed into and left.
     Friend Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
@@ -259,7 +245,7 @@ Public Class DocumentosTests
                                              Next
                                              ClientesTests.Tecla(Janela, "Cd_Salvar")
                                          Next
-                                         Fechar(Janela)
+                                         ClientesTests.Fechar(Janela)
                                      End Sub)
     End Sub
 
@@ -333,14 +319,57 @@ Public Class DocumentosTests
 
     Private Shared Sub Orcar(Logon As Form)
         Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
-                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotal"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL")
+                  {"lbl_Cod", "txt_Cliente", "ed_NrItens", "ed_VlTotal"}, "TBL_ORCAMENTOS", "CD_ORCAMENTO", "CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL",
+                  Reaberto:=Sub(Janela)
+                                ' The quotes' search (F-key Pesquisar) lists it by its code, with its items.
+                                ClientesTests.NaJanela("frm_PesqOrcamentos", Sub(Pesquisa)
+                                                                                 Pesquisa.Controls.Find("txt_Texto", True).Single().Text = ClientesTests.Texto(Janela, "lbl_Cod")
+                                                                                 CType(Pesquisa.GetType().GetProperty("btn_Pesquisar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Pesquisa), ToolStripItem).PerformClick()
+                                                                                 Programa.Anotar("Listado: " & String.Join(", ", CType(Pesquisa.Controls.Find("dgv_Pesquisa_Itens", True).Single(), DataGridView).Rows.Cast(Of DataGridViewRow).
+                                                                                                 Select(Function(l) String.Join(" ", {"CD_MATERIAL", "NR_QUANTIDADE", "VL_TOTAL"}.Select(Function(c) DirectCast(l.DataBoundItem, DataRowView)(c))))))
+                                                                             End Sub)
+                                ClientesTests.Tecla(Janela, "Cd_Pesquisar")
+                            End Sub)
     End Sub
 
     ' The quote (Cadastros menu) keeps its customer and its two items, whose sum is its total
-    ' (SP_TOTAL_ORCAMENTOS), in the database and in the window when it is found again.
+    ' (SP_TOTAL_ORCAMENTOS), in the database and in the window when it is found again, where the
+    ' quotes' search lists its items with no error.
     <Fact>
     Public Sub Orcamento_GravadoComDoisItens_Reaberto()
-        Conferir(Programa.Executar(AddressOf Orcar), "Reaberto: {0} 90 2 22,50")
+        Dim Textos = Programa.Executar(AddressOf Orcar)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ")) AndAlso Textos.Contains("Listado: 1 1,0000 10,0000, 2 2,5000 12,5000"), String.Join(vbLf, Textos))
+        Conferir(Textos, "Reaberto: {0} 90 2 22,50")
+    End Sub
+
+    ' A new quote saved (F6), at once edited (F2), given whom it is for and saved again (F6).
+    Private Shared Sub Reeditar(Logon As Form)
+        Cliente()
+        Programa.Principal().Show()
+        Dim Codigo = ""
+        ClientesTests.NaJanela("frm_Orcamentos", Sub(Janela)
+                                                    ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                    For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})}
+                                                        Digitar(Janela, Campo(0), Campo(1))
+                                                    Next
+                                                    ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                    Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                                    ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                    Digitar(Janela, "txt_Atencao", "COMPRAS")
+                                                    ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                End Sub)
+        ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+        VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_ATENCAO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+    End Sub
+
+    ' The second save finds the quote it re-read from its view (SEL_ORCAMENTOS) by the quote's key,
+    ' though its integrity hash was written in between, and keeps the change.
+    <Fact>
+    Public Sub Orcamento_NovoEditadoLogoAposGravar_GuardaAAlteracao()
+        Dim Textos = Programa.Executar(AddressOf Reeditar)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ")), String.Join(vbLf, Textos))
+        Assert.Equal({"Gravado: DS_ATENCAO COMPRAS"}, Textos.Where(Function(t) t.StartsWith("Gravado: ")))
     End Sub
 
     ' The counter quote, the window the Cadastros menu opens for quotes when the quotes' setting
@@ -351,7 +380,6 @@ Public Class DocumentosTests
     ' into a sale with Ctrl+F8.
     Private Shared Sub OrcarNoBalcao(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1, CD_STATUS_SITUACAO = 1")
-        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES (CD_EMPRESA, CD_ITEM, CD_STATUS) VALUES (1, 1, 1), (1, 2, 2), (1, 3, 3)")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
         ' The branch's stock of the two products, which the window shows as each is typed.
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
@@ -379,7 +407,6 @@ Public Class DocumentosTests
                               End Sub)
         Finally
             VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0, CD_STATUS_SITUACAO = NULL")
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FLUXOGRAMA_SITUACOES")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
         End Try

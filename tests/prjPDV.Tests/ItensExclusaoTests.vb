@@ -68,9 +68,6 @@ Public Class ItensExclusaoTests
                                                                                      Programa.Anotar("Preço: " & Itens_Nome & " " & ClientesTests.Texto(Itens, "txt_VlUnitario") & " tabela " & ClientesTests.Texto(Itens, "lbl_Tabela_Preco"))
                                                                                      ClientesTests.Tecla(Itens, "Cd_Salvar")
                                                                                      NotasTests.AnotarErros(Itens)
-                                                                                     ' A new item begun: on the saved one, Mono's close validates the note's empty
-                                                                                     ' disabled lot and warehouse boxes, and FormClosing keeps the window open.
-                                                                                     ClientesTests.Tecla(Itens, "Cd_Novo")
                                                                                  End Sub)
                                               ClientesTests.Menu(Janela, Botao)
                                           End Sub)

@@ -65,13 +65,6 @@ Public Class LotesCaixaTests
                         Application.DoEvents()
                         Digitar(Itens, "txt_NrQuantidade", "3")
                         ClientesTests.Tecla(Itens, "Cd_Salvar")
-                        ' Closed as under .NET, its boxes not validated (README: Mono's Form.Close validates them).
-                        Dim Pilha As New Stack(Of Control)(Itens.Controls.Cast(Of Control))
-                        Do While Pilha.Count > 0
-                            Dim Controle = Pilha.Pop()
-                            Controle.CausesValidation = False
-                            For Each Filho As Control In Controle.Controls : Pilha.Push(Filho) : Next
-                        Loop
                     End Sub)
                 ClientesTests.Menu(Orcamento, "btn_Detalhamento_Itens")
             End Sub)
