@@ -479,9 +479,13 @@ Public Class NotasTests
                                              VendaTests.AnotarLinhas("Carta: ", "SELECT C.CD_ITEM, C.DS_CORRECAO, C.CD_STATUS_RETORNO_CCE, C.DS_STATUS_RETORNO_CCE, LENGTH(C.NR_PROTOCOLO_CCE), N.CD_STATUS_NFE_RETORNO, N.NR_PROTOCOLO_CCE = C.NR_PROTOCOLO_CCE AS X_PROTOCOLO_NA_NOTA FROM DBO.TBL_NOTAS_FATURAMENTO_CARTA_CORRECAO C JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = C.CD_LANCAMENTO WHERE C.CD_LANCAMENTO = " & Codigo)
                                              Fechar(Nota)
                                          End Sub)
+        ' Behind the licence check: its NF-e part granted, as frm_Logon's licence would leave it.
+        Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
         Try
+            Licenca.SetValue(Nothing, "True")
             AbrirNotas()
         Finally
+            Licenca.SetValue(Nothing, "")
             Relogio.Dispose()
             Programa.Sim.Clear()
             Desfazer_Sefaz()
