@@ -117,7 +117,7 @@ Public Class ReducaoZ
             dados.DataMovimento, prj_PDV.Funcoes.Busca_DataHora_Servidor(1), prj_PDV.Variaveis.ImpressoraECF.Informacao.DataHoraUltimaReducao, dados.NumeroReducoes, dados.ContadorReinicioOperacao,
             dados.NumeroCupomReducao, dados.CupomInicial, dados.CupomFinal, dados.NumeroCuponsEmitidos,
             dados.NumeroOperacoesNaoFiscais, dados.NumeroRelatoriosGerenciais, dados.NumeroImpressoesFitaDetalhe,
-            dados.VendaBruta, dados.GrandeTotal, dados.VendaBruta - dados.CancelamentoTotal - dados.DescontoTotal + dados.AcrescimoTotal,
+            dados.VendaBruta, dados.GrandeTotal, dados.VendaBruta - dados.CancelamentoTotal - dados.DescontoTotal,
             dados.AcrescimoICMS, dados.CancelamentoICMS, dados.DescontoICMS, dados.IsencaoICMS, dados.NaoIncidenciaICMS, dados.SubstituicaoICMS,
             dados.AcrescimoISSQN, dados.CancelamentoISSQN, dados.DescontoISSQN, dados.IsencaoISSQN, dados.NaoIncidenciaISSQN, dados.SubstituicaoISSQN}
         Return colunas.Select(Function(c, i) New KeyValuePair(Of String, Object)(c, valores(i))).ToList()
@@ -158,7 +158,7 @@ Public Class ReducaoZ
             New KeyValuePair(Of String, Object)("VL_ICMS_DESCONTO", valor(11)),
             New KeyValuePair(Of String, Object)("VL_ICMS_ACRESCIMO", valor(12)),
             New KeyValuePair(Of String, Object)("VL_ICMS_CANCELADO", valor(13)),
-            New KeyValuePair(Of String, Object)("VL_VENDA_LIQUIDA", valor(7) - valor(13) - valor(11) + valor(12))}
+            New KeyValuePair(Of String, Object)("VL_VENDA_LIQUIDA", valor(7) - valor(13) - valor(11))}
     End Function
 
     Private Shared Function Tipo(valor As Object) As ADODB.DataTypeEnum

@@ -172,9 +172,10 @@ Partial Public Class frm_Principal
     ''' <summary>
     ''' Takes the amount in txt_VlPagar with the method in cmb_FormaPagamento as one payment of the
     ''' receipt. With X_Pagar_Total (closing a receipt only to cancel it) the whole balance is paid
-    ''' at once. Once the payments reach the total, the change is shown, the payments are written to
-    ''' TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS, the sale is finished (CD_STATUS 2) and the till is set for
-    ''' the next sale. X_Adiantamento marks a payment made from the customer's advance.
+    ''' at once. Once the payments reach the total, the change is shown and, once the printer closed
+    ''' the receipt, the payments are written to TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS, the sale is
+    ''' finished (CD_STATUS 2) and the till is set for the next sale. X_Adiantamento marks a payment
+    ''' made from the customer's advance.
     ''' </summary>
     Public Sub Terminar_Venda_Global(ByVal X_Pagar_Total As Boolean, ByVal X_Adiantamento As Boolean)
         Try
@@ -258,12 +259,6 @@ Partial Public Class frm_Principal
             Dim Vl_Troco As Double = Vl_Pago - Vl_Total_Venda
             lbl_Troco.Text = Format(Vl_Troco, "#,##0.00")
 
-            For Each Item In Pagamentos_Cupom
-                TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
-                    "INSERT INTO DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS (CD_PDV, CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO) VALUES (?, ?, ?, ?)",
-                    CInt(st_PDV.Text), Item.Cd_Forma_Pagamento, CDec(Item.Vl_Pagamento), If(Item Is Pagamento, CDec(Vl_Troco), 0D))
-            Next
-
             ' The CPF/CNPJ the customer gave (Shift+I, or as the receipt opened) stays on the receipt,
             ' with the name and address typed with it.
             Dim Ds_CpfCnpj As String = If(Informou_Nr_CNPJ_Termina_Venda_Cupom <> "", Informou_Nr_CNPJ_Termina_Venda_Cupom, Informou_Nr_CNPJ_Inicio_Venda_Cupom)
@@ -278,8 +273,19 @@ Partial Public Class frm_Principal
                 End If
             ElseIf Variaveis.Codigo_Modelo_Impressora = 10 Then
                 Variaveis.iRetorno = Pririro_ECF.Pririro_FI_TerminaFechamentoCupom(If(Ds_CpfCnpj <> "", "CPF/CNPJ CONSUMIDOR: " & Ds_CpfCnpj, ""))
-                If Variaveis.iRetorno <> 1 Then Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Fechar Cupom - Pririro_FI_TerminaFechamentoCupom", True)
+                If Variaveis.iRetorno <> 1 Then
+                    ' Refused by the printer, with its message: the receipt stays open and payable.
+                    Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Fechar Cupom - Pririro_FI_TerminaFechamentoCupom", True)
+                    txt_VlPagar.Enabled = True
+                    st_Status.Text = "Pronto."
+                    Exit Sub
+                End If
             End If
+            For Each Item In Pagamentos_Cupom
+                TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
+                    "INSERT INTO DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS (CD_PDV, CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO) VALUES (?, ?, ?, ?)",
+                    CInt(st_PDV.Text), Item.Cd_Forma_Pagamento, CDec(Item.Vl_Pagamento), If(Item Is Pagamento, CDec(Vl_Troco), 0D))
+            Next
             TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
                 "UPDATE DBO.TBL_PDV SET CD_STATUS = 2, CD_FORMA_PAGAMENTO = ?, VL_TOTAL_CUPOM = ?, VL_TROCO = ?, NR_ITENS = (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ? AND X_CANCELADO = 0), CD_USUARIOAT = ?, DT_ATUALIZACAO = GETDATE() WHERE CD_PDV = ?",
                 Pagamentos_Cupom(0).Cd_Forma_Pagamento, CDec(Vl_Total_Venda), CDec(Vl_Troco), CInt(st_PDV.Text), CInt(Variaveis.Codigo_Usuario), CInt(st_PDV.Text))

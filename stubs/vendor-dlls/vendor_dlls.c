@@ -43,12 +43,10 @@ R(1, Pririro_FI_AcionaGaveta)
 R(1, Pririro_FI_FechaPortaSerial)
 R(1, Pririro_FI_VerificaImpressoraLigada)
 R(1, Pririro_FI_AberturaDoDia)
-R(1, Pririro_FI_AcrescimoDescontoItemMFD)
 R(1, Pririro_FI_VerificaTotalizadoresNaoFiscaisMFD)
 R(1, Pririro_FI_VerificaRelatorioGerencialMFD)
 R(1, Pririro_FI_LeituraMemoriaFiscalDataMFD)
 R(1, Pririro_FI_LeituraMemoriaFiscalReducaoMFD)
-R(1, Pririro_FI_CancelaAcrescimoDescontoItemMFD)
 R(1, Pririro_FI_SubTotalizaCupomMFD)
 
 /* BEMAFI32.DLL answers that the program parses. A VB Declare passes a ByVal String as a buffer
@@ -263,8 +261,9 @@ static long centavos(const char *v)
     for (c = t; *c; c++) if (*c == ',') *c = '.';
     return (long)(atof(t) * 100 + 0.5);
 }
-/* The day's totals in cents: gross sale, F, I, N, discounts, surcharges, cancellations, and each
- * rate (its four digits, as VendeItem names it) and payment form in the order first met. */
+/* The day's totals in cents: gross sale (the items and surcharges, as the grand total grows), F, I,
+ * N, discounts, surcharges, cancellations, and each rate (its four digits, as VendeItem names it)
+ * and payment form in the order first met. */
 static long gt, bruta, fixos[3], descontos, acrescimos, cancelados, cancelados_cupons;
 static char aliquotas[16][5], formas[20][17] = {"Dinheiro"};
 static long por_aliquota[16], por_forma[20], forma_cupom[20];
@@ -310,7 +309,7 @@ static int forma_indice(const char *forma)
 }
 /* the open receipt's items: where each is totalled (0-2 F, I, N; 3 on a rate) and its net value */
 static int item_lugar[500], n_itens;
-static long item_valor[500];
+static long item_valor[500], item_ajuste[500][2];   /* [0] the item's discount, [1] its surcharge */
 static long *lugar(int l) { return l < 3 ? &fixos[l] : &por_aliquota[l - 3]; }
 static int onde(const char *aliquota)
 {
@@ -324,7 +323,7 @@ static int onde(const char *aliquota)
 int Pririro_FI_AbreCupom(void)
 {
     if (mesmo_dia(ultima_z, time(NULL))) { erro = 63; anota("AbreCupom recusado: bloqueio por RZ"); return -27; }
-    ccf++; aberto = 1; total = pago = 0; n_itens = 0; memset(forma_cupom, 0, sizeof forma_cupom); anota("AbreCupom");
+    ccf++; aberto = 1; total = pago = 0; n_itens = 0; memset(forma_cupom, 0, sizeof forma_cupom); memset(item_ajuste, 0, sizeof item_ajuste); anota("AbreCupom");
     return documento(numero("CUPOM FISCAL CCF:%06d", ccf));
 }
 /* model 1: the printer's flags (35/17): 1 receipt open, 4 daylight time, 8 reduction made today, 32 may be cancelled */
@@ -351,6 +350,33 @@ int Pririro_FI_VendeItem(const char *codigo, const char *descricao, const char *
     anota("VendeItem %s %s %s %s x %s desconto %s", codigo, descricao, aliquota, quantidade, unitario, desconto);
     return aberto ? 1 : -1;
 }
+/* An item's discount ("D") or surcharge ("A") given, or taken back (valor < 0, as if never given):
+ * its value, the receipt's total and the day's totals. */
+static int ajusta(const char *item, const char *ad, long valor)
+{
+    int i = atoi(item ? item : "") - 1, a = ad && *ad == 'A';
+    long sinal = a ? 1 : -1;
+    if (!aberto || i < 0 || i >= n_itens) { erro = aberto ? 18 : 8; return -27; }
+    item_ajuste[i][a] += valor; item_valor[i] += sinal * valor; *lugar(item_lugar[i]) += sinal * valor; total += sinal * valor;
+    if (a) { acrescimos += valor; gt += valor; bruta += valor; } else descontos += valor;
+    guarda();
+    fita("%s%s ITEM %03d %s", valor < 0 ? "CANCELAMENTO DE " : "", a ? "ACRESCIMO" : "DESCONTO", i + 1, reais(labs(valor)));
+    anota("%sAcrescimoDescontoItemMFD %s %s %ld", valor < 0 ? "Cancela" : "", ad, item, labs(valor));
+    return 1;
+}
+/* by value ("$") or by a percentage ("%") of the item's value */
+int Pririro_FI_AcrescimoDescontoItemMFD(const char *item, const char *ad, const char *tipo, const char *valor)
+{
+    int i = atoi(item ? item : "") - 1;
+    long v = centavos(valor);
+    if (tipo && *tipo == '%' && i >= 0 && i < n_itens) v = (item_valor[i] * v + 5000) / 10000;
+    return ajusta(item, ad, v);
+}
+int Pririro_FI_CancelaAcrescimoDescontoItemMFD(const char *ad, const char *item)
+{
+    int i = atoi(item ? item : "") - 1;
+    return ajusta(item, ad, i >= 0 && i < n_itens ? -item_ajuste[i][ad && *ad == 'A'] : 0);
+}
 /* a discount or surcharge on the subtotal, spread over the items in proportion to their value */
 int Pririro_FI_IniciaFechamentoCupom(const char *ad, const char *tipo, const char *valor)
 {
@@ -362,7 +388,7 @@ int Pririro_FI_IniciaFechamentoCupom(const char *ad, const char *tipo, const cha
         resto -= parte; item_valor[i] += sinal * parte; *lugar(item_lugar[i]) += sinal * parte;
     }
     total += sinal * v;
-    if (sinal < 0) descontos += v; else { acrescimos += v; gt += v; }
+    if (sinal < 0) descontos += v; else { acrescimos += v; gt += v; bruta += v; }
     guarda();
     if (v) fita("%s SUBTOTAL %s", sinal < 0 ? "DESCONTO" : "ACRESCIMO", valor);
     anota("IniciaFechamentoCupom %s %s", ad, valor);
@@ -382,9 +408,11 @@ int Pririro_FI_EfetuaFormaPagamento(const char *forma, const char *valor)
 }
 int Pririro_FI_TerminaFechamentoCupom(const char *mensagem)
 {
-    if (!aberto || pago < total) return -1;
+    char t[32];
+    if (!aberto || pago < total) { erro = aberto ? 64 : 8; anota("TerminaFechamentoCupom recusado: %s", aberto ? "forma de pagamento aberta" : "cupom fechado"); return -27; }
     aberto = 0;
-    fita("TOTAL %s TROCO %s %s", reais(total), reais(pago - total), mensagem);
+    snprintf(t, sizeof t, "%s", reais(total));   /* reais() answers in one buffer */
+    fita("TOTAL %s TROCO %s %s", t, reais(pago - total), mensagem);
     anota("TerminaFechamentoCupom %s (total %ld, troco %ld)", mensagem, total, pago - total);
     return 1;
 }

@@ -135,17 +135,29 @@ Public Class EcfTests
         End Try
     End Sub
 
-    ' Two items sold on one receipt of the vendor DLL and paid in cash; the receipts of its serial,
-    ' as the till wrote them and the steps the DLL's stand-in was told (bemafi32.log); then
-    ' Leitura X and Redução Z.
+    ' Two items sold on one receipt of the vendor DLL, item 1's discount of 1,00 kept (Ctrl+D), item
+    ' 2's surcharge of 1,00 given and cancelled (Ctrl+A, Shift+A) and one of 0,50 kept, paid in cash;
+    ' the receipts of its serial, as the till wrote them, the steps the DLL's stand-in was told
+    ' (bemafi32.log) and its tape's closing line; then Leitura X and Redução Z.
     Private Shared Sub VendaLeituraXEReducaoZ(Principal As prj_PDV.frm_Principal)
         File.Delete("bemafi32.log")
         Dim Cupons = "SELECT CD_PDV FROM DBO.TBL_PDV WHERE TRIM(NR_SERIE) = 'PRIRIRO0000000000001'"
         Try
             VendaCompletaTests.Ler(Principal, "7891234567895")
             VendaCompletaTests.Ler(Principal, "7891234567925", "2")
+            For Each Ajuste In {Tuple.Create(Keys.Control Or Keys.D, "1", "1,00"), Tuple.Create(Keys.Control Or Keys.A, "2", "1,00"), Tuple.Create(Keys.Shift Or Keys.A, "2", ""), Tuple.Create(Keys.Control Or Keys.A, "2", "0,50")}
+                Dim Valor = Ajuste.Item3, Item = Ajuste.Item2
+                Responder(If(Valor = "", "frm_Cancela_Descontos_Acrescimo_Item", "frm_Descontos_Acrescimo_Item"), Sub(f)
+                                                                                                                        f.Controls.Find("txt_NrItem", True).Single().Text = Item
+                                                                                                                        If Valor <> "" Then CType(f.Controls.Find("X_DescValor", True).Single(), RadioButton).Checked = True
+                                                                                                                        If Valor <> "" Then f.Controls.Find("txt_Desconto", True).Single().Text = Valor
+                                                                                                                        CType(f.Controls.Find("Cmd_Confirmar", True).Single(), Button).PerformClick()
+                                                                                                                    End Sub)
+                VendaCompletaTests.Pressionar(Principal, Ajuste.Item1)
+            Next
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
+            Programa.Anotar("Fita: " & File.ReadAllLines("bemafi32.mfd").Last(Function(l) l.Contains("TROCO")).Trim())
             VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO, (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) AS ITENS FROM DBO.TBL_PDV P WHERE CD_PDV IN (" & Cupons & ")")
             For Each Linha In File.ReadAllLines("bemafi32.log")
                 Programa.Anotar("DLL: " & Linha)
@@ -162,14 +174,19 @@ Public Class EcfTests
     <Fact>
     Public Sub Modelo10_CaixaIniciaNaDllDoFabricanteVendeEDaLeituraXEReducaoZ()
         Dim Textos = NoCaixa(10, "PRIRIRO0000000000001", "VendaLeituraXEReducaoZ")
-        ' One receipt, closed, with both items: 10,00 at F and 2 x 4,50 at 18 %, paid with 50,00.
-        Assert.Equal({"Cupom: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 19,00, VL_TROCO 31,00, ITENS 2,00"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
+        ' One receipt, closed, with both items: 10,00 at F less 1,00 and 2 x 4,50 at 18 % plus 0,50, paid with 50,00.
+        Assert.Equal({"Cupom: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 18,50, VL_TROCO 31,50, ITENS 2,00"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
         Assert.Equal({"DLL: AbreCupom",
                       "DLL: VendeItem 1 PRODUTO PADRAO FF 1,000 x 10,00 desconto 0,00",
                       "DLL: VendeItem 28 CHOCOLATE BARRA 1800 2,000 x 4,50 desconto 0,00",
+                      "DLL: AcrescimoDescontoItemMFD D 1 100",
+                      "DLL: AcrescimoDescontoItemMFD A 2 100",
+                      "DLL: CancelaAcrescimoDescontoItemMFD A 2 100",
+                      "DLL: AcrescimoDescontoItemMFD A 2 50",
                       "DLL: IniciaFechamentoCupom A 0,00",
                       "DLL: EfetuaFormaPagamento DINHEIRO 50,00",
-                      "DLL: TerminaFechamentoCupom  (total 1900, troco 3100)"}, Textos.Where(Function(t) t.StartsWith("DLL: ")))
+                      "DLL: TerminaFechamentoCupom  (total 1850, troco 3150)"}, Textos.Where(Function(t) t.StartsWith("DLL: ")))
+        Assert.Contains("Fita: TOTAL 18,50 TROCO 31,50", Textos)
         Assert.Contains("Série: PRIRIRO0000000000001", Textos)
         Assert.Contains("Produto: PDV PRONTO.", Textos)
         Assert.Contains("CONFIRMA EMITIR A LEITURA X?", Textos)
@@ -177,11 +194,12 @@ Public Class EcfTests
         ' The stand-in's second reduction (CRZ 2, at COO 4: the receipt took COO 2, the X reading
         ' COO 3), of today's movement, recorded once.
         Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 4, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
-        ' The day's totals as the DLL counted them: one receipt of 19,00, 10,00 of it at F; the rate
-        ' it counted (its first, 18 %) in R03 and on the item in R05; the 50,00 paid, with its CCF, in R07.
-        Assert.Contains("Totais: NR_CONTADOR_CUPOM_FISCAL 1,00, VL_TOTAL_BRUTO 19,00, VL_TOTAL_GERAL 19,00, VL_ICMS_SUBSTITUICAO_TRIBUTARIA 10,00, VL_VENDA_LIQUIDA 19,00", Textos)
+        ' The day's totals as the DLL counted them: one receipt of 18,50 (19,50 with its surcharge,
+        ' less its discount), 9,00 of it at F; the rate it counted (its first, 18 %) in R03 and on the
+        ' item in R05; the 50,00 paid, with its CCF, in R07.
+        Assert.Contains("Totais: NR_CONTADOR_CUPOM_FISCAL 1,00, VL_TOTAL_BRUTO 19,50, VL_TOTAL_GERAL 19,50, VL_ICMS_SUBSTITUICAO_TRIBUTARIA 9,00, VL_VENDA_LIQUIDA 18,50", Textos)
         Dim Z = Textos.Where(Function(t) t.StartsWith("Z: ")).Select(Function(t) t.Substring(3)).ToList()
-        Assert.Equal({"01T1800 0000000000900"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso l.Substring(54, 1) = "T").Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
+        Assert.Equal({"01T1800 0000000000950"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso l.Substring(54, 1) = "T").Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
         Assert.Equal({"F1", "01T1800"}, Z.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(229, 7))))
         Assert.Equal({"000000001 0000000005000"}, Z.Where(Function(l) l.StartsWith("R07")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(85, 13)))
         ' The X reading and the reduction as documents of this printer, with its own COOs and GNF.
@@ -317,16 +335,23 @@ Public Class EcfTests
         Next
     End Sub
 
-    ' A day of two receipts on the printer of stubs/ecf-printer: 10,00 at F and 2 x 4,50 at 18 %
-    ' paid in cash, and 4,50 at 18 % cancelled (F6); Leitura X, Redução Z (its PAF-ECF file), then
-    ' the day's file of Fiscal, Registros PAF-ECF.
+    ' A day of two receipts on the printer of stubs/ecf-printer: 10,00 at F and 2 x 4,50 at 18 % with
+    ' a surcharge of 1,00 (Ctrl+A) paid in cash, and 4,50 at 18 % cancelled (F6); Leitura X, Redução Z
+    ' (its PAF-ECF file), then the day's file of Fiscal, Registros PAF-ECF.
     Private Shared Sub DiaComAliquotas(Principal As prj_PDV.frm_Principal)
         VendaCompletaTests.Ler(Principal, "7891234567895")
         VendaCompletaTests.Ler(Principal, "7891234567925", "2")
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
         Try
+            Responder("frm_Descontos_Acrescimo_Item", Sub(f)
+                                                         f.Controls.Find("txt_NrItem", True).Single().Text = "2"
+                                                         CType(f.Controls.Find("X_DescValor", True).Single(), RadioButton).Checked = True
+                                                         f.Controls.Find("txt_Desconto", True).Single().Text = "1,00"
+                                                         CType(f.Controls.Find("Cmd_Confirmar", True).Single(), Button).PerformClick()
+                                                     End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.A)
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
-            VendaCompletaTests.Pagar(Principal, "1 - ", "19,00")
+            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
             VendaCompletaTests.Ler(Principal, "7891234567925")
             Cupom &= ", " & VendaTests.Membro(Principal, "st_PDV").Text
             Responder("frm_Autoriza_Credito", Sub(f)
@@ -356,21 +381,26 @@ Public Class EcfTests
 
     <Fact>
     Public Sub Modelo1_ReducaoZGuardaAsAliquotasEOArquivoPafAsMostra()
+        ' A new printer: the day's reduction holds this day's receipts alone.
+        Process.Start("bash", "-c ""kill $(cat '" & Path.Combine(Path.GetTempPath(), "prjPDV.Tests") & "/printer.pid')""").WaitForExit()
+        Dim Nova As New ImpressoraNoStandIn()
         Dim Textos = NoCaixa(1, "BE030123456789012345", "DiaComAliquotas")
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Exceção: ") OrElse (t.StartsWith("Erro: ") AndAlso Not t.StartsWith("Erro: Access denied")))
         Dim Z = Textos.Where(Function(t) t.StartsWith("Z: ")).Select(Function(t) t.Substring(3)).ToList()
         Dim Dia = Textos.Where(Function(t) t.StartsWith("Dia: ")).Select(Function(t) t.Substring(5)).ToList()
         Assert.Equal({"R01", "R02", "R03", "R04", "R05", "R06", "R07"}, Z.Where(Function(l) l.StartsWith("R")).Select(Function(l) l.Substring(0, 3)).Distinct())
         Assert.Equal({"A2", "P2", "E2", "E3"}, Dia.Where(Function(l) Not l.StartsWith("R") AndAlso Not l.StartsWith("D")).Select(Function(l) l.Substring(0, 2)).Distinct())
-        ' R03: one line per rate the printer totals, the first its rate 01 (18 %) with the 9,00 sold at it.
-        Assert.Equal({"01T1800 0000000000900", "02T0700"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso l.Substring(54, 1) = "T").Select(Function(l) Trim(l.Substring(52, 7)) & If(l.Substring(52, 2) = "01", " " & l.Substring(59, 13), "")))
+        ' The reduction's net sales: the 20,00 of the day's receipts.
+        Assert.Contains(Textos, Function(t) t.StartsWith("Totais: ") AndAlso t.EndsWith("VL_VENDA_LIQUIDA 20,00"))
+        ' R03: one line per rate the printer totals, the first its rate 01 (18 %) with the 10,00 sold at it.
+        Assert.Equal({"01T1800 0000000001000", "02T0700"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso l.Substring(54, 1) = "T").Select(Function(l) Trim(l.Substring(52, 7)) & If(l.Substring(52, 2) = "01", " " & l.Substring(59, 13), "")))
         ' R05: each item's totalizer as the printer numbers it.
         Assert.Equal({"F1", "01T1800", "01T1800"}, Z.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(229, 7))))
-        ' R07: the paid receipt's payment with its CCF; none for the cancelled one. A2: the 19,00 paid.
+        ' R07: the paid receipt's payment with its CCF; none for the cancelled one. A2: the 20,00 paid.
         Dim Ccf = Textos.Where(Function(t) t.StartsWith("CCF: ")).Select(Function(t) CInt(t.Split(" "c).Last().Split(","c)(0))).First()
-        Assert.Equal({Format(Ccf, "000000000") & " 0000000001900"}, Z.Where(Function(l) l.StartsWith("R07")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(85, 13)))
+        Assert.Equal({Format(Ccf, "000000000") & " 0000000002000"}, Z.Where(Function(l) l.StartsWith("R07")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(85, 13)))
         Assert.Single(Z, Function(l) l.StartsWith("A2"))
-        Assert.EndsWith("000000001900", Z.Single(Function(l) l.StartsWith("A2")))
+        Assert.EndsWith("000000002000", Z.Single(Function(l) l.StartsWith("A2")))
     End Sub
 
     ' One receipt of 10,00 sold and paid in cash.
@@ -753,4 +783,41 @@ Public Class EcfTests
         Assert.True(File.Exists(Aviso.Substring(Aviso.IndexOf("CAMINHO: ") + 9).Trim().Replace("\", "/")))
     End Sub
 
+End Class
+
+''' <summary>
+''' A receipt that the model-10 printer refuses to close: the printer was told of an item surcharge
+''' that the till never recorded, so the till's payment falls short of the printer's total. The
+''' printer's message is shown and the receipt stays open and payable. In a process of its own, as
+''' the printer's day is EcfTests' one reduction.
+''' </summary>
+Public Class FechamentoRecusadoTests
+    Implements IClassFixture(Of ImpressoraNoStandIn)
+
+    Private Shared Sub Recusado(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Dim Linha = "SELECT CD_STATUS, (SELECT COUNT(*) FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS F WHERE F.CD_PDV = P.CD_PDV) AS PAGAMENTOS FROM DBO.TBL_PDV P WHERE CD_PDV = " & Cupom
+        Try
+            GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Pririro_ECF").GetMethod("Pririro_FI_AcrescimoDescontoItemMFD").Invoke(Nothing, {"1", "A", "$", "1,00"})
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "10,00")
+            VendaTests.AnotarLinhas("Recusado: ", Linha)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "1,00")
+            VendaTests.AnotarLinhas("Fechado: ", Linha)
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Modelo10_CupomQueAImpressoraNaoFechaFicaAPagar()
+        Dim Textos = EcfTests.NoCaixa(10, "PRIRIRO0000000000001", "FechamentoRecusadoTests.Recusado")
+        Assert.Contains("FORMA DE PAGAMENTO ABERTA", Textos)
+        Assert.Contains("Recusado: CD_STATUS 1,00, PAGAMENTOS 0,00", Textos)
+        ' A second payment reaches the printer's total: the receipt closes with both payments.
+        Assert.Contains("Fechado: CD_STATUS 2,00, PAGAMENTOS 2,00", Textos)
+    End Sub
 End Class
