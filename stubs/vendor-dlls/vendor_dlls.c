@@ -37,7 +37,6 @@ R(1, Pririro_FI_CodigoBarrasEAN13MFD)
 R(1, Pririro_FI_CancelaCupomCV0909)
 R(1, Pririro_FI_ProgramaArredondamento)
 R(1, Pririro_FI_ProgramaTruncamento)
-R(1, Pririro_FI_CancelaItemGenerico)
 R(1, Pririro_FI_VerificaTotalizadoresNaoFiscais)
 R(1, Pririro_FI_AcionaGaveta)
 R(1, Pririro_FI_FechaPortaSerial)
@@ -310,6 +309,7 @@ static int forma_indice(const char *forma)
 /* the open receipt's items: where each is totalled (0-2 F, I, N; 3 on a rate) and its net value */
 static int item_lugar[500], n_itens;
 static long item_valor[500], item_ajuste[500][2];   /* [0] the item's discount, [1] its surcharge */
+static char item_cancelado[500];
 static long *lugar(int l) { return l < 3 ? &fixos[l] : &por_aliquota[l - 3]; }
 static int onde(const char *aliquota)
 {
@@ -323,7 +323,7 @@ static int onde(const char *aliquota)
 int Pririro_FI_AbreCupom(void)
 {
     if (mesmo_dia(ultima_z, time(NULL))) { erro = 63; anota("AbreCupom recusado: bloqueio por RZ"); return -27; }
-    ccf++; aberto = 1; total = pago = 0; n_itens = 0; memset(forma_cupom, 0, sizeof forma_cupom); memset(item_ajuste, 0, sizeof item_ajuste); anota("AbreCupom");
+    ccf++; aberto = 1; total = pago = 0; n_itens = 0; memset(forma_cupom, 0, sizeof forma_cupom); memset(item_ajuste, 0, sizeof item_ajuste); memset(item_cancelado, 0, sizeof item_cancelado); anota("AbreCupom");
     return documento(numero("CUPOM FISCAL CCF:%06d", ccf));
 }
 /* model 1: the printer's flags (35/17): 1 receipt open, 4 daylight time, 8 reduction made today, 32 may be cancelled */
@@ -376,6 +376,18 @@ int Pririro_FI_CancelaAcrescimoDescontoItemMFD(const char *ad, const char *item)
 {
     int i = atoi(item ? item : "") - 1;
     return ajusta(item, ad, i >= 0 && i < n_itens ? -item_ajuste[i][ad && *ad == 'A'] : 0);
+}
+/* an item of the open receipt cancelled: its value goes from the receipt's and its rate's totals to the cancellations */
+int Pririro_FI_CancelaItemGenerico(const char *item)
+{
+    int i = atoi(item ? item : "") - 1;
+    if (!aberto || i < 0 || i >= n_itens || item_cancelado[i]) { erro = aberto ? 18 : 8; return -27; }
+    item_cancelado[i] = 1; total -= item_valor[i]; *lugar(item_lugar[i]) -= item_valor[i]; cancelados += item_valor[i];
+    guarda();
+    fita("CANCELAMENTO ITEM %03d %s", i + 1, reais(item_valor[i]));
+    anota("CancelaItemGenerico %s %ld", item, item_valor[i]);
+    item_valor[i] = 0;
+    return 1;
 }
 /* a discount or surcharge on the subtotal, spread over the items in proportion to their value */
 int Pririro_FI_IniciaFechamentoCupom(const char *ad, const char *tipo, const char *valor)

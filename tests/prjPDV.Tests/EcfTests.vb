@@ -136,7 +136,8 @@ Public Class EcfTests
     End Sub
 
     ' Two items sold on one receipt of the vendor DLL, item 1's discount of 1,00 kept (Ctrl+D), item
-    ' 2's surcharge of 1,00 given and cancelled (Ctrl+A, Shift+A) and one of 0,50 kept, paid in cash;
+    ' 2's surcharge of 1,00 given and cancelled (Ctrl+A, Shift+A) and one of 0,50 kept, a third item
+    ' sold and cancelled, paid in cash;
     ' the receipts of its serial, as the till wrote them, the steps the DLL's stand-in was told
     ' (bemafi32.log) and its tape's closing line; then Leitura X and Redução Z.
     Private Shared Sub VendaLeituraXEReducaoZ(Principal As prj_PDV.frm_Principal)
@@ -155,6 +156,13 @@ Public Class EcfTests
                                                                                                                     End Sub)
                 VendaCompletaTests.Pressionar(Principal, Ajuste.Item1)
             Next
+            ' A third item sold and cancelled (F4).
+            VendaCompletaTests.Ler(Principal, "7891234567895")
+            Responder("frm_Cancelar_Item", Sub(f)
+                                              f.Controls.Find("txt_NrItem", True).Single().Text = "3"
+                                              CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                          End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.F4)
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
             Programa.Anotar("Fita: " & File.ReadAllLines("bemafi32.mfd").Last(Function(l) l.Contains("TROCO")).Trim())
@@ -174,8 +182,9 @@ Public Class EcfTests
     <Fact>
     Public Sub Modelo10_CaixaIniciaNaDllDoFabricanteVendeEDaLeituraXEReducaoZ()
         Dim Textos = NoCaixa(10, "PRIRIRO0000000000001", "VendaLeituraXEReducaoZ")
-        ' One receipt, closed, with both items: 10,00 at F less 1,00 and 2 x 4,50 at 18 % plus 0,50, paid with 50,00.
-        Assert.Equal({"Cupom: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 18,50, VL_TROCO 31,50, ITENS 2,00"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
+        ' One receipt, closed, with its two items: 10,00 at F less 1,00 and 2 x 4,50 at 18 % plus 0,50, paid with 50,00
+        ' (the third, cancelled, kept as such).
+        Assert.Equal({"Cupom: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 18,50, VL_TROCO 31,50, ITENS 3,00"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
         Assert.Equal({"DLL: AbreCupom",
                       "DLL: VendeItem 1 PRODUTO PADRAO FF 1,000 x 10,00 desconto 0,00",
                       "DLL: VendeItem 28 CHOCOLATE BARRA 1800 2,000 x 4,50 desconto 0,00",
@@ -183,6 +192,8 @@ Public Class EcfTests
                       "DLL: AcrescimoDescontoItemMFD A 2 100",
                       "DLL: CancelaAcrescimoDescontoItemMFD A 2 100",
                       "DLL: AcrescimoDescontoItemMFD A 2 50",
+                      "DLL: VendeItem 1 PRODUTO PADRAO FF 1,000 x 10,00 desconto 0,00",
+                      "DLL: CancelaItemGenerico 3 1000",
                       "DLL: IniciaFechamentoCupom A 0,00",
                       "DLL: EfetuaFormaPagamento DINHEIRO 50,00",
                       "DLL: TerminaFechamentoCupom  (total 1850, troco 3150)"}, Textos.Where(Function(t) t.StartsWith("DLL: ")))
@@ -194,13 +205,13 @@ Public Class EcfTests
         ' The stand-in's second reduction (CRZ 2, at COO 4: the receipt took COO 2, the X reading
         ' COO 3), of today's movement, recorded once.
         Assert.Equal({"Gravada: série PRIRIRO0000000000001, CRZ 2, COO 4, movimento " & Today.ToString("dd/MM/yyyy")}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
-        ' The day's totals as the DLL counted them: one receipt of 18,50 (19,50 with its surcharge,
-        ' less its discount), 9,00 of it at F; the rate it counted (its first, 18 %) in R03 and on the
+        ' The day's totals as the DLL counted them: one receipt of 18,50 (29,50 with its surcharge and
+        ' cancelled item, less its discount and the cancellation), 9,00 of it at F; the rate it counted (its first, 18 %) in R03 and on the
         ' item in R05; the 50,00 paid, with its CCF, in R07.
-        Assert.Contains("Totais: NR_CONTADOR_CUPOM_FISCAL 1,00, VL_TOTAL_BRUTO 19,50, VL_TOTAL_GERAL 19,50, VL_ICMS_SUBSTITUICAO_TRIBUTARIA 9,00, VL_VENDA_LIQUIDA 18,50", Textos)
+        Assert.Contains("Totais: NR_CONTADOR_CUPOM_FISCAL 1,00, VL_TOTAL_BRUTO 29,50, VL_TOTAL_GERAL 29,50, VL_ICMS_SUBSTITUICAO_TRIBUTARIA 9,00, VL_VENDA_LIQUIDA 18,50", Textos)
         Dim Z = Textos.Where(Function(t) t.StartsWith("Z: ")).Select(Function(t) t.Substring(3)).ToList()
         Assert.Equal({"01T1800 0000000000950"}, Z.Where(Function(l) l.StartsWith("R03") AndAlso l.Substring(54, 1) = "T").Select(Function(l) Trim(l.Substring(52, 7)) & " " & l.Substring(59, 13)))
-        Assert.Equal({"F1", "01T1800"}, Z.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(229, 7))))
+        Assert.Equal({"F1", "01T1800", "F1"}, Z.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(229, 7))))
         Assert.Equal({"000000001 0000000005000"}, Z.Where(Function(l) l.StartsWith("R07")).Select(Function(l) l.Substring(55, 9) & " " & l.Substring(85, 13)))
         ' The X reading and the reduction as documents of this printer, with its own COOs and GNF.
         Assert.Equal({"Documento: DS_ORIGEM LX, NR_COO 3,00, NR_GNF 1,00", "Documento: DS_ORIGEM RZ, NR_COO 4,00, NR_GNF 1,00"}, Textos.Where(Function(t) t.StartsWith("Documento: ")))
