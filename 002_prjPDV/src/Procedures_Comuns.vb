@@ -193,8 +193,8 @@ Partial Module Procedures
 
             End If
 
-            ' Mono paints no text in a row lower than 18 pixels (the search grids' 16).
-            For Each Grade As DataGridView In Formulario_Abrir.Controls.Find("dgv_Pesquisa", True)
+            ' Mono paints no text in a row lower than 18 pixels (the search grids' 16, and their items' and services').
+            For Each Grade As DataGridView In {"dgv_Pesquisa", "dgv_Pesquisa_Itens", "dgv_Pesquisa_Servico"}.SelectMany(Function(Nome) Formulario_Abrir.Controls.Find(Nome, True))
                 If Grade.RowTemplate.Height < 18 Then Grade.RowTemplate.Height = 18
             Next
 

@@ -443,6 +443,7 @@ Partial Class frm_PesqOrcamentos
         Me.NR_QUANTIDADE_ITEM.FillWeight = 77.7769!
         Me.NR_QUANTIDADE_ITEM.HeaderText = "Quantidade"
         Me.NR_QUANTIDADE_ITEM.Name = "NR_QUANTIDADE_ITEM"
+        Me.NR_QUANTIDADE_ITEM.Width = 85
         '
         'NR_ESTOQUE_ATUAL
         '
@@ -454,6 +455,7 @@ Partial Class frm_PesqOrcamentos
         Me.NR_ESTOQUE_ATUAL.DefaultCellStyle = DataGridViewCellStyle6
         Me.NR_ESTOQUE_ATUAL.HeaderText = "Estoque Atual"
         Me.NR_ESTOQUE_ATUAL.Name = "NR_ESTOQUE_ATUAL"
+        Me.NR_ESTOQUE_ATUAL.Width = 85
         '
         'VL_UNITARIO_ITEM
         '
@@ -463,6 +465,7 @@ Partial Class frm_PesqOrcamentos
         Me.VL_UNITARIO_ITEM.DefaultCellStyle = DataGridViewCellStyle7
         Me.VL_UNITARIO_ITEM.HeaderText = "Vl. Unitário"
         Me.VL_UNITARIO_ITEM.Name = "VL_UNITARIO_ITEM"
+        Me.VL_UNITARIO_ITEM.Width = 85
         '
         'VL_DESCONTO_ITEM
         '
@@ -484,6 +487,7 @@ Partial Class frm_PesqOrcamentos
         Me.VL_TOTAL_ITEM.DefaultCellStyle = DataGridViewCellStyle9
         Me.VL_TOTAL_ITEM.HeaderText = "Vl. Total"
         Me.VL_TOTAL_ITEM.Name = "VL_TOTAL_ITEM"
+        Me.VL_TOTAL_ITEM.Width = 85
         '
         'VL_LIQUIDO_ITEM
         '
@@ -495,6 +499,7 @@ Partial Class frm_PesqOrcamentos
         Me.VL_LIQUIDO_ITEM.DefaultCellStyle = DataGridViewCellStyle10
         Me.VL_LIQUIDO_ITEM.HeaderText = "Vl. Liquido"
         Me.VL_LIQUIDO_ITEM.Name = "VL_LIQUIDO_ITEM"
+        Me.VL_LIQUIDO_ITEM.Width = 85
         '
         'tab_Servicos
         '

@@ -325,8 +325,12 @@ Public Class DocumentosTests
                                 ClientesTests.NaJanela("frm_PesqOrcamentos", Sub(Pesquisa)
                                                                                  Pesquisa.Controls.Find("txt_Texto", True).Single().Text = ClientesTests.Texto(Janela, "lbl_Cod")
                                                                                  CType(Pesquisa.GetType().GetProperty("btn_Pesquisar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(Pesquisa), ToolStripItem).PerformClick()
-                                                                                 Programa.Anotar("Listado: " & String.Join(", ", CType(Pesquisa.Controls.Find("dgv_Pesquisa_Itens", True).Single(), DataGridView).Rows.Cast(Of DataGridViewRow).
+                                                                                 Dim Itens = CType(Pesquisa.Controls.Find("dgv_Pesquisa_Itens", True).Single(), DataGridView)
+                                                                                 Programa.Anotar("Listado: " & String.Join(", ", Itens.Rows.Cast(Of DataGridViewRow).
                                                                                                  Select(Function(l) String.Join(" ", {"CD_MATERIAL", "NR_QUANTIDADE", "VL_TOTAL"}.Select(Function(c) DirectCast(l.DataBoundItem, DataRowView)(c))))))
+                                                                                 ' Mono draws no text in a row under 18 pixels, nor in a column left with no width (3 pixels).
+                                                                                 Programa.Anotar("Desenhado: " & Itens.Rows(0).Height & " " & Itens.Columns.Cast(Of DataGridViewColumn).Min(Function(c) c.Width))
+                                                                                 Programa.Anotar("Líquido: " & CType(Pesquisa.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView).Rows(0).Cells("VL_TOTAL_LIQUIDO").FormattedValue)
                                                                              End Sub)
                                 ClientesTests.Tecla(Janela, "Cd_Pesquisar")
                             End Sub)
@@ -334,11 +338,15 @@ Public Class DocumentosTests
 
     ' The quote (Cadastros menu) keeps its customer and its two items, whose sum is its total
     ' (SP_TOTAL_ORCAMENTOS), in the database and in the window when it is found again, where the
-    ' quotes' search lists its items with no error.
+    ' quotes' search lists its items with no error, in rows and columns Mono draws text in, and its
+    ' net value (its items' totals less their discounts).
     <Fact>
     Public Sub Orcamento_GravadoComDoisItens_Reaberto()
         Dim Textos = Programa.Executar(AddressOf Orcar)
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ")) AndAlso Textos.Contains("Listado: 1 1,0000 10,0000, 2 2,5000 12,5000"), String.Join(vbLf, Textos))
+        Assert.Contains("Líquido: 22,50", Textos)
+        Dim Desenhado = Textos.Single(Function(t) t.StartsWith("Desenhado: ")).Split(" "c)
+        Assert.True(CInt(Desenhado(1)) >= 18 AndAlso CInt(Desenhado(2)) >= 40, String.Join(" ", Desenhado))
         Conferir(Textos, "Reaberto: {0} 90 2 22,50")
     End Sub
 

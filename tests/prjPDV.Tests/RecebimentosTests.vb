@@ -93,8 +93,10 @@ Public Class RecebimentosTests
 
     ' The seed's third title settled in the seed's cheque currency: the settlement opens the cheque's
     ' window, which is given the bank's number, its place from the city search and the rest, and
-    ' saved; the cheque is then reopened in its own window by its code.
+    ' saved; the cheque is then reopened in its own window by its code, with its own registration
+    ' date, not its customer's (set back to 2020 here).
     Private Shared Sub BaixarEmCheque(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET DT_CADASTRO = '2020-01-02' WHERE CD_ENTIDADE = 6")
         Listar(Logon)
         Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
         Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
@@ -119,11 +121,13 @@ Public Class RecebimentosTests
             ClientesTests.Abrir(Cheques)
             ItensTests.Digitar(Cheques, "txt_Codigo", VendaTests.Banco().Execute("SELECT max(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_CHEQUES_RECEBIDOS").Fields(0).Value.ToString())
             Programa.Anotar("Reaberto: " & ClientesTests.Texto(Cheques, "lbl_Bacen") & " " & ClientesTests.Texto(Cheques, "lbl_Praca"))
+            Programa.Anotar("Cadastrado hoje: " & (CDate(CType(Cheques.Controls.Find("stb_Usuarios", True).Single(), StatusStrip).Items("lbl_DtCadastro").Text).Date = Today))
             ClientesTests.Fechar(Cheques)
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO = 3")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO = 3")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_CHEQUES_RECEBIDOS")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET DT_CADASTRO = now() WHERE CD_ENTIDADE = 6")
         End Try
     End Sub
 
@@ -136,6 +140,7 @@ Public Class RecebimentosTests
         Assert.Contains("Cheque fechado ao salvar: True", Textos)
         Assert.Equal({"Cheque: CD_BACEN 3,00, CD_PRACA 3550308,00, VL_CHEQUE 30,00, NR_CHEQUE 555, VL_PAGAMENTO 30,00"}, Textos.Where(Function(t) t.StartsWith("Cheque: ")))
         Assert.Contains("Reaberto: 237 - BANCO BRADESCO S.A. SAO PAULO/SP", Textos)
+        Assert.Contains("Cadastrado hoje: True", Textos)
     End Sub
 
     ' A title's check box clicked with the mouse, as the window gets the click from the display (the
