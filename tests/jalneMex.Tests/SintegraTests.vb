@@ -60,7 +60,8 @@ Public Class SintegraTests
     ' Two sales notes of October 2025 (CFOP 5.102, 18 %), with what frm_Notas_Faturamento writes (the
     ' issue date, the series' code 1; items of nature 1 with neither company nor situation), each give
     ' a record 50 with the client's UF, the series' number and model, CFOP and rate taken from the
-    ' note, its item and the client's city, a 51 with its IPI and a 53 with its ST base and tax; with
+    ' note, its item and the client's city, a 51 with its IPI and a 53 with its ST base and tax; the
+    ' first note's second item (CFOP 5.405, 0 %) its own 50 with its part of the note's total; with
     ' record 54 on, each note's item gives a 54 with its product, its nature's situation (0500),
     ' quantity and values, and each product sold gives a 75 with its NCM, unit, rates and price; a
     ' third note, not yet invoiced (status 1), gives none of these.
@@ -78,10 +79,12 @@ Public Class SintegraTests
             Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?, ?)", 9001, 9002, 9003)
             For Each nota In {9001, 9002, 9003}
                 Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, CD_SERIE_NF, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, " &
-                         "VL_IPI, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, CD_STATUS) VALUES (?, 1, 1, 4, '2025-10-10', ?, 1, 100, 100, 18, ?, ?, ?, ?)", nota, nota - 8900, nota - 9000, (nota - 9000) * 40, (nota - 9000) * 7.2, If(nota = 9003, 1, 2))
+                         "VL_IPI, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, CD_STATUS) VALUES (?, 1, 1, 4, '2025-10-10', ?, 1, ?, 100, 18, ?, ?, ?, ?)", nota, nota - 8900, If(nota = 9001, 118.2, 100), nota - 9000, (nota - 9000) * 40, (nota - 9000) * 7.2, If(nota = 9003, 1, 2))
                 Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_DESCONTO_ITEM, " &
-                         "VL_BASE_ICMS, VL_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 1, ?, ?, 1, '5.102', 18, 100, 0, 100, 18, 0, 0, 0)", nota, nota, nota - 8998)
+                         "VL_BASE_ICMS, VL_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 1, ?, ?, 1, '5.102', 18, 100, 0, 100, 18, ?, ?, ?)", nota, nota, nota - 8998, (nota - 9000) * 40, (nota - 9000) * 7.2, nota - 9000)
             Next
+            Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_DESCONTO_ITEM, " &
+                     "VL_BASE_ICMS, VL_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 2, ?, 1, 1, '5.405', 0, 10, 0, 0, 0, 0, 0, 0)", 9001, 9003)
             Campo(Of ComboBox)(tela, "cmb_Tipo_Movimento").SelectedIndex = 2
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
@@ -93,23 +96,26 @@ Public Class SintegraTests
             Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?, ?)", 9001, 9002, 9003)
         End Using
 
-        Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("50")).ToList()
-        Assert.Equal(2, registros.Count)
-        Assert.StartsWith("5022333444000105ISENTO        20251010SP551  000101" & "5102P", registros(0))
-        Assert.EndsWith("5102P" & "0000000010000" & "0000000010000" & "0000000001800" & "0000000000000" & "0000000000000" & "1800N", registros(0))
-        Assert.Contains("000102" & "5102P", registros(1))
+        Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("50")).OrderBy(Function(l) l).ToList()
+        Assert.Equal(3, registros.Count)
+        Assert.Equal("5022333444000105ISENTO        20251010SP551  000101" & "5102P" & "0000000010820" & "0000000010000" & "0000000001800" & "0000000000000" & "0000000000000" & "1800N", registros(0))
+        Assert.EndsWith("000101" & "5405P" & "0000000001000" & "0000000000000" & "0000000000000" & "0000000000000" & "0000000000000" & "0000N", registros(1))
+        Assert.Contains("000102" & "5102P", registros(2))
         Dim impostos = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("51") OrElse l.StartsWith("53")).ToList()
         Assert.All(impostos, Sub(linha) Assert.Equal(126, linha.Length))
-        Assert.Equal({"5122333444000105ISENTO        20251010SP1  000101" & "5102" & "0000000010000" & "0000000000100" & "0000000000000" & "0000000000000" & Space(20) & "N",
+        Assert.Equal({"5122333444000105ISENTO        20251010SP1  000101" & "5102" & "0000000010820" & "0000000000100" & "0000000000000" & "0000000000000" & Space(20) & "N",
                       "5122333444000105ISENTO        20251010SP1  000102" & "5102" & "0000000010000" & "0000000000200" & "0000000000000" & "0000000000000" & Space(20) & "N",
                       "5322333444000105ISENTO        20251010SP551  000101" & "5102P" & "0000000004000" & "0000000000720" & "0000000000000" & "N" & Space(30),
                       "5322333444000105ISENTO        20251010SP551  000102" & "5102P" & "0000000008000" & "0000000001440" & "0000000000000" & "N" & Space(30)}, impostos)
         Dim itens = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("54") OrElse l.StartsWith("75")).ToList()
         Assert.All(itens, Sub(linha) Assert.Equal(126, linha.Length))
-        Assert.Equal({"5422333444000105551  000101510250000100000000009001000000030000000000100000000000000000000000100000000000000000000000000001800",
-                      "5422333444000105551  000102510250000100000000009002000000040000000000100000000000000000000000100000000000000000000000000001800",
+        Assert.Equal({"5422333444000105551  000101510250000100000000009001000000030000000000100000000000000000000000100000000000040000000000001001800",
+                      "5422333444000105551  000101540550000200000000009003000000010000000000010000000000000000000000000000000000000000000000000000000",
+                      "5422333444000105551  000102510250000100000000009002000000040000000000100000000000000000000000100000000000080000000000002001800",
                       "7520251001202510310000000000900109012100" & "CAFE 90".PadRight(53) & "UN    000001800000000000000001250",
-                      "7520251001202510310000000000900217019900" & "ACUCAR 90".PadRight(53) & "UN    005001800010000000000000400"}, itens)
+                      "7520251001202510310000000000900217019900" & "ACUCAR 90".PadRight(53) & "UN    005001800010000000000000400",
+                      "7520251001202510310000000000900325010020" & "SAL 90".PadRight(53) & "UN    000001800000000000000000200"}, itens)
+        Assert.StartsWith("9011222333000181ISENTO        50" & "00000003", File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Last())
     End Sub
 
     ' A Z reduction of 05/11/2025 on the fiscal-printer till 2 (till number 1) and its two coupons: 60M
@@ -160,10 +166,12 @@ Public Class SintegraTests
     End Sub
 
     ' An other note of June 2025 as frm_Outras_Notas saves it (its customer in CD_ENTIDADE, CD_CLIENTE
-    ' empty; its item's discount in VL_DESCONTO_ITEM, VL_DESCONTO empty) gives a 50 with the customer and
-    ' the series, a 54 with the item's discount, and the file ends with its 90.
+    ' empty; its sale document type in CD_TIPODOCUMENTO, NR_OPERACAO empty; its items' discount in
+    ' VL_DESCONTO_ITEM, VL_DESCONTO empty), with an item at 18 % and one at 0 % of the same CFOP: "Vendas"
+    ' gives a 50 for each rate with the customer, the series and that rate's values, a 54 for each item
+    ' with its discount, and the file ends with its 90 counting them.
     <Fact>
-    Public Sub Exportacao_OutraNota_GravaRegistros50_54ComClienteEDesconto()
+    Public Sub Exportacao_OutraNota_GravaRegistros50PorAliquota_54ComClienteEDesconto()
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_outra")
         Using New FechaMensagens
             Dim tela = AbrirTela(pasta)
@@ -173,10 +181,11 @@ Public Class SintegraTests
                              Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9621)
                          End Sub
             apagar()
-            Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_SERIE_NF, CD_STATUS, NR_DOCUMENTO, DT_EMISSAO, DT_LANCAMENTO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) " &
-                     "VALUES (?, 1, 1, 4, 1, 2, 961, '2025-06-10', '2025-06-10', 48, 48, 8.64)", 9621)
+            Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_SERIE_NF, CD_STATUS, NR_DOCUMENTO, DT_EMISSAO, DT_LANCAMENTO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) " &
+                     "VALUES (?, 1, 1, 4, 1, 1, 2, 961, '2025-06-10', '2025-06-10', 57, 57, 8.64)", 9621)
             Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, DS_CFOP, DS_SITTRIBUTARIA, AL_ICMS, VL_TOTAL, VL_DESCONTO_ITEM, VL_BASE_ICMS, VL_ICMS, " &
-                     "VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 1, 20, 4, '5102', '00', 18, 50, 2, 48, 8.64, 0, 0, 0)", 9621)
+                     "VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 1, 20, 4, '5102', '00', 18, 50, 2, 48, 8.64, 0, 0, 0), (?, 2, 1, 2, '5102', '00', 0, 9, 0, 9, 0, 0, 0, 0)", 9621, 9621)
+            Campo(Of ComboBox)(tela, "cmb_Tipo_Movimento").SelectedIndex = 2
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/06/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/06/2025"
             tela.Gera_Arquivo_Sintegra()
@@ -186,10 +195,12 @@ Public Class SintegraTests
         End Using
 
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt"))
-        Assert.Equal({"5022333444000105ISENTO        20250610SP551  000961" & "5102P" & "0000000004800" & "0000000004800" & "0000000000864" & "0000000000000" & "0000000000000" & "1800N",
-                      "5422333444000105551  000961" & "5102" & "000" & "001" & "00000000000020" & "00000004000" & "000000005000" & "000000000200" & "000000004800" & "000000000000" & "000000000000" & "1800"},
-                     linhas.Where(Function(l) l.StartsWith("50") OrElse l.StartsWith("54")))
-        Assert.StartsWith("9011222333000181ISENTO        50" & "00000001" & "54" & "00000001", linhas.Last())
+        Assert.Equal({"5022333444000105ISENTO        20250610SP551  000961" & "5102P" & "0000000000900" & "0000000000900" & "0000000000000" & "0000000000000" & "0000000000000" & "0000N",
+                      "5022333444000105ISENTO        20250610SP551  000961" & "5102P" & "0000000004800" & "0000000004800" & "0000000000864" & "0000000000000" & "0000000000000" & "1800N",
+                      "5422333444000105551  000961" & "5102" & "000" & "001" & "00000000000020" & "00000004000" & "000000005000" & "000000000200" & "000000004800" & "000000000000" & "000000000000" & "1800",
+                      "5422333444000105551  000961" & "5102" & "000" & "002" & "00000000000001" & "00000002000" & "000000000900" & "000000000000" & "000000000900" & "000000000000" & "000000000000" & "0000"},
+                     linhas.Where(Function(l) l.StartsWith("50") OrElse l.StartsWith("54")).OrderBy(Function(l) l))
+        Assert.StartsWith("9011222333000181ISENTO        50" & "00000002" & "54" & "00000002", linhas.Last())
     End Sub
 
     ' Record 74 on: the products moved in December 2019 (a coupon of two items) give each its stock
