@@ -824,10 +824,10 @@ Partial Public Class nfe
             Dim Proprio As String = "<modBC>3</modBC>" & If(Reducao > 0, "<pRedBC>" & Decimal_Xml(Reducao, 2) & "</pRedBC>", "") & "<vBC>" & Decimal_Xml(Base, 2) & "</vBC><pICMS>" & Decimal_Xml(Aliquota, 2) & "</pICMS><vICMS>" & Decimal_Xml(ICMS_Item, 2) & "</vICMS>"
             Dim ST As String = "<modBCST>4</modBCST>" & If(Margem > 0, "<pMVAST>" & Decimal_Xml(Margem, 2) & "</pMVAST>", "") & "<vBCST>" & Decimal_Xml(Base_ST, 2) & "</vBCST><pICMSST>" & Decimal_Xml(Campo_Linha(Itens, "AL_ICMS_SUBST"), 2) & "</pICMSST><vICMSST>" & Decimal_Xml(Valor_ST, 2) & "</vICMSST>"
             ' The item's own codes: its nature's (the item's, else the product's in-state one) situation, whose first digit is the
-            ' origin, and IPI CST; the product's PIS and COFINS CSTs, else its nature's.
+            ' origin, and IPI CST; the product's PIS and COFINS CSTs (COFINS its own, else the combined one as PIS), else its nature's.
             Dim Codigos As New ADODB.Recordset
             Codigos.Open(Comando("SELECT C.DS_SITTRIBUTARIA, C.CD_SITTRIBUTARIA_IPI_SAIDA, COALESCE(NULLIF(M.CD_SITTRIBUTARIA_PIS_COFINS_SAIDA, 0), C.CD_SITTRIBUTARIA_PIS_COFINS_SAIDA) AS CD_PIS, " &
-                                 "COALESCE(NULLIF(M.CD_SITTRIBUTARIA_COFINS_SAIDA, 0), NULLIF(C.CD_SITTRIBUTARIA_COFINS_SAIDA, 0), NULLIF(M.CD_SITTRIBUTARIA_PIS_COFINS_SAIDA, 0), C.CD_SITTRIBUTARIA_PIS_COFINS_SAIDA) AS CD_COFINS " &
+                                 "COALESCE(NULLIF(M.CD_SITTRIBUTARIA_COFINS_SAIDA, 0), NULLIF(M.CD_SITTRIBUTARIA_PIS_COFINS_SAIDA, 0), NULLIF(C.CD_SITTRIBUTARIA_COFINS_SAIDA, 0), C.CD_SITTRIBUTARIA_PIS_COFINS_SAIDA) AS CD_COFINS " &
                                  "FROM DBO.TBL_MATERIAIS M LEFT JOIN DBO.TBL_CME C ON C.CD_CME = COALESCE(NULLIF(?, 0), M.CD_CME_DUF) WHERE M.CD_MATERIAL = ?", CLng(Val(Campo_Linha(Itens, "CD_CME") & "")), CLng(Val(Itens.Fields("CD_MATERIAL").Value & ""))))
             Dim Codigo As Func(Of String, String) = Function(Nome) If(Codigos.EOF, "", Format(Val(Codigos.Fields(Nome).Value & ""), "00"))
             Dim Situacao As String = If(Codigos.EOF, "", Digitos(Codigos.Fields("DS_SITTRIBUTARIA").Value)), Origem As String = If(Situacao = "", "0", Left(Situacao, 1))
