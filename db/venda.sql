@@ -374,3 +374,23 @@ CREATE TRIGGER TRG_TBL_PDV_TITULO_ARECEBER AFTER UPDATE ON TBL_PDV FOR EACH ROW
   EXECUTE FUNCTION FN_TBL_PDV_TITULO_ARECEBER();
 -- The seed's credit form serves sales, as the settling window takes a title's form.
 UPDATE TBL_FINANCEIRO_FORMAS_PAGAMENTO SET X_SOMENTE_VENDA = true WHERE CD_FORMA_PAGAMENTO = 3;
+
+-- A till item's ICMS base and value, as its NFC-e computes them (nfe.Servicos.Montar_NFe): an item
+-- taxed by its rate (a rate above 0, neither a service nor F, I or N at the printer) has its net
+-- value, its total less its own discount and its share of the sale's, as its base and its rate on
+-- that, in cents, as its ICMS; the others none. They follow the item as discounts are given and as
+-- the sale's discount is spread at its closing (SP_RATEIO_DESCONTOS_PVD); an item written with its
+-- own base (an imported receipt's) keeps it.
+CREATE FUNCTION FN_TBL_PDV_ITENS_ICMS() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  NEW.VL_BASE_ICMS := CASE WHEN COALESCE(NEW.AL_ICMS, 0) > 0 AND NOT COALESCE(NEW.X_SERVICO, false) AND COALESCE(NEW.NR_SITTRIBUTARIA_ECF, '') NOT IN ('F', 'I', 'N')
+                           THEN COALESCE(NEW.VL_TOTAL, 0) - COALESCE(NEW.VL_DESCONTO_ITEM, 0) - COALESCE(NEW.VL_DESCONTO_RATEADO, 0) ELSE 0 END;
+  NEW.VL_ICMS := round(NEW.VL_BASE_ICMS * COALESCE(NEW.AL_ICMS, 0) / 100, 2);
+  RETURN NEW;
+END $$;
+CREATE TRIGGER TRG_TBL_PDV_ITENS_ICMS_INCLUSAO BEFORE INSERT ON TBL_PDV_ITENS FOR EACH ROW
+  WHEN (NEW.VL_BASE_ICMS IS NULL) EXECUTE FUNCTION FN_TBL_PDV_ITENS_ICMS();
+CREATE TRIGGER TRG_TBL_PDV_ITENS_ICMS_ALTERACAO BEFORE UPDATE ON TBL_PDV_ITENS FOR EACH ROW
+  WHEN ((OLD.VL_TOTAL, OLD.VL_DESCONTO_ITEM, OLD.VL_DESCONTO_RATEADO, OLD.AL_ICMS) IS DISTINCT FROM (NEW.VL_TOTAL, NEW.VL_DESCONTO_ITEM, NEW.VL_DESCONTO_RATEADO, NEW.AL_ICMS)
+        AND (OLD.VL_BASE_ICMS, OLD.VL_ICMS) IS NOT DISTINCT FROM (NEW.VL_BASE_ICMS, NEW.VL_ICMS))
+  EXECUTE FUNCTION FN_TBL_PDV_ITENS_ICMS();

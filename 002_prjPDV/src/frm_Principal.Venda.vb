@@ -94,7 +94,8 @@ Partial Public Class frm_Principal
 
             Dim Ds_Campo As String = If(lbl_Codigo_Pesquisa.Text = "CÓDIGO PRODUTO" OrElse X_Item_Servico, "CAST(CD_MATERIAL AS VARCHAR)", "CD_CODBARRA")
             Dim Produto As Object = TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)(
-                "SELECT CD_MATERIAL, DS_MATERIAL, NR_SITTRIBUTARIA_ECF, AL_ICMS_DENTRO_UF, AL_ISS, VL_VENDA, X_SERVICO FROM DBO.TBL_MATERIAIS WHERE " & Ds_Campo & " = ?", txt_Codigo_Barra.Text.Trim)
+                "SELECT CD_MATERIAL, DS_MATERIAL, NR_SITTRIBUTARIA_ECF, AL_ICMS_DENTRO_UF, AL_ISS, VL_VENDA, X_SERVICO, " &
+                "(SELECT U.DS_ABREVIATURA FROM DBO.TBL_MATERIAIS_UNIDADE U WHERE U.CD_UNIDADE = M.CD_UNIDADE) AS DS_ABREVIATURA FROM DBO.TBL_MATERIAIS M WHERE " & Ds_Campo & " = ?", txt_Codigo_Barra.Text.Trim)
 
             If Produto Is Nothing Then
                 If Not X_Cancelar_Pre_Venda Then MsgBox("PRODUTO NÃO ENCONTRADO!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
@@ -130,16 +131,19 @@ Partial Public Class frm_Principal
             End If
 
             ' The item's nature of operation (company, product, subgroup, then branch), which an other
-            ' note referencing the receipt takes for its item.
+            ' note referencing the receipt takes for its item, and that nature's CFOP for the till
+            ' (5.405 for goods under substitution); the item is sold in its product's unit.
             Dim Cd_CME As String = "0", Ds_CME As String = ""
             Busca_Natureza(CStr(Produto.CD_MATERIAL), Cd_CME, Ds_CME, False)
+            Dim Ds_CFOP As String = retornarValorConsulta(Of String)("SELECT CD_CFOP_ECF FROM DBO.TBL_CME WHERE CD_CME = " & CLng(Val(Cd_CME)), Nothing, False)
+            Dim Ds_Unidade As String = Trim(Produto.DS_ABREVIATURA & "")
             TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
-                "INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_SITTRIBUTARIA_ECF, AL_ICMS, AL_ISS, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, PR_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO_ITEM, VL_ACRESCIMO_RATEADO, X_CANCELADO, X_PROMOCAO, X_SERVICO, CD_USUARIO, CD_USUARIOAT, DT_CADASTRO, DT_ATUALIZACAO, CD_CME, DS_CME) " &
-                "VALUES (?, ?, ?, ?, 'UN', ?, ?, ?, ?, ?, ?, ?, ?, 0, 0, 0, FALSE, ?, ?, ?, ?, GETDATE(), GETDATE(), NULLIF(?, 0), ?)",
-                CInt(st_PDV.Text), Nr_Item, CLng(Produto.CD_MATERIAL), Ds_Material, Nr_Sittributaria,
+                "INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_SITTRIBUTARIA_ECF, AL_ICMS, AL_ISS, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, PR_DESCONTO, VL_DESCONTO_RATEADO, VL_ACRESCIMO_ITEM, VL_ACRESCIMO_RATEADO, X_CANCELADO, X_PROMOCAO, X_SERVICO, CD_USUARIO, CD_USUARIOAT, DT_CADASTRO, DT_ATUALIZACAO, CD_CME, DS_CME, DS_CFOP) " &
+                "VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, 0, 0, 0, FALSE, ?, ?, ?, ?, GETDATE(), GETDATE(), NULLIF(?, 0), ?, NULLIF(?, ''))",
+                CInt(st_PDV.Text), Nr_Item, CLng(Produto.CD_MATERIAL), Ds_Material, If(Ds_Unidade = "", "UN", Ds_Unidade), Nr_Sittributaria,
                 CDec(Valor_Campo(Produto.AL_ICMS_DENTRO_UF)), CDec(Valor_Campo(Produto.AL_ISS)),
                 CDec(Nr_Quantidade), CDec(Vl_Unitario), CDec(Vl_Total), CDec(Vl_Desconto_Item), If(Vl_Total > 0, CDec(Vl_Desconto_Item / Vl_Total * 100), 0D),
-                X_Produto_Promocao, X_Servico, CInt(Variaveis.Codigo_Usuario), CInt(Variaveis.Codigo_Usuario), CInt(Cd_CME), Ds_CME)
+                X_Produto_Promocao, X_Servico, CInt(Variaveis.Codigo_Usuario), CInt(Variaveis.Codigo_Usuario), CInt(Cd_CME), Ds_CME, Trim(Ds_CFOP & ""))
 
             GravarMD5("CD_PDV = " & CLng(st_PDV.Text) & " AND CD_ITEM = " & Nr_Item, "TBL_PDV_ITENS", "")
             ' The open receipt keeps its running total, on which frm_Descontos bases a total discount.

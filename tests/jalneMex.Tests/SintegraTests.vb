@@ -238,7 +238,8 @@ Public Class SintegraTests
     ' Records 61 and 61R on: two NFC-e coupons of 10/09/2025 on a till whose NFC-e series is model
     ' 65, series 1, give a 61 for each rate of that day (first and last coupon, totals, base, ICMS,
     ' the F item under other values) and a 61R for each product of the month; the fiscal-printer
-    ' till 2's coupon of that day is no 61.
+    ' till 2's coupon of that day is no 61. The items are written as the till writes them, with no
+    ' ICMS base or value: their rows give them (a T item's total and 18 % of it, none for the F item).
     <Fact>
     Public Sub Exportacao_CuponsNFCe_GravaRegistros61_61R()
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_61")
@@ -256,8 +257,8 @@ Public Class SintegraTests
             Executar("INSERT INTO DBO.TBL_PDV_IMPRESSORAS (CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, DS_IMPRESSORA, NR_CAIXA, CD_SERIE_NFCE) VALUES (?, 1, 1, 'CAIXA 61', 61, ?)", 9061, 9061)
             Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_CUPOM_FISCAL, NR_CUPOM_FISCAL) VALUES " &
                      "(?, ?, 1, 1, 2, '2025-09-10 10:00:00', 501), (?, ?, 1, 1, 2, '2025-09-10 18:30:00', 502), (?, 2, 1, 1, 2, '2025-09-10 12:00:00', 503)", 9611, 9061, 9612, 9061, 9613)
-            Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, NR_SITTRIBUTARIA_ECF, AL_ICMS) VALUES " &
-                     "(?, 1, 9611, 2, 20, 20, 3.6, 'T', 18), (?, 1, 9611, 1, 10, 10, 1.8, 'T', 18), (?, 2, 9612, 1, 5, 0, 0, 'F', 0), (?, 1, 9611, 1, 10, 10, 1.8, 'T', 18)", 9611, 9612, 9612, 9613)
+            Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL, VL_DESCONTO_ITEM, NR_SITTRIBUTARIA_ECF, AL_ICMS) VALUES " &
+                     "(?, 1, 9611, 2, 20, 0, 'T', 18), (?, 1, 9611, 1, 10, 0, 'T', 18), (?, 2, 9612, 1, 5, 0, 'F', 0), (?, 1, 9611, 1, 10, 0, 'T', 18)", 9611, 9612, 9612, 9613)
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/09/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/09/2025"
             tela.Gera_Arquivo_Sintegra()

@@ -357,4 +357,62 @@ Public Class NfceXmlTests
         Assert.Contains("Danfe: DS_CLIENTE JOSE DA SILVA, DS_ENDERECO_CLIENTE RUA DAS FLORES 10, JARDIM, 01234-000, DS_BAIRRO_CLIENTE , NR_NUMERO_CLIENTE , NR_CEP_CLIENTE ", Textos)
     End Sub
 
+    ' The seed's product 1 (UN, F, nature 1 of CFOP 5.405) and a cheese of our own, sold by the kilo
+    ' (KG), taxed at 18 % (T) under nature 20 (CFOP 5102, PIS/COFINS 49) and with the combined
+    ' PIS/COFINS CST 01 and no COFINS CST of its own: 1 at 10,00 and 1,5 kg at 30,00, 5,50 off the sale,
+    ' paid in cash; the items' rows, units, CFOPs and the cheese's taxes in the NFC-e are read back.
+    Private Shared Sub Vender_Unidade_CFOP(Logon As Form)
+        Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
+        Principal.Show()
+        For Each Comando In {"INSERT INTO DBO.TBL_MATERIAIS_UNIDADE (CD_UNIDADE, DS_UNIDADE, DS_ABREVIATURA) VALUES (9651, 'QUILOGRAMA', 'KG')",
+                             "CREATE TEMP TABLE QUEIJO AS SELECT * FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 28",
+                             "UPDATE QUEIJO SET CD_MATERIAL = 9651, DS_MATERIAL = 'QUEIJO MUSSARELA', CD_CODBARRA = '7891234569653', CD_UNIDADE = 9651, VL_VENDA = 30, CD_CME_DUF = 20, " &
+                             "CD_SITTRIBUTARIA_PIS_COFINS_SAIDA = 1, CD_SITTRIBUTARIA_COFINS_SAIDA = 0",
+                             "INSERT INTO DBO.TBL_MATERIAIS SELECT * FROM QUEIJO", "DROP TABLE QUEIJO"}
+            VendaTests.Banco().Execute(Comando)
+        Next
+        VendaCompletaTests.Ler(Principal, "7891234567895")
+        VendaCompletaTests.Ler(Principal, "7891234569653", "1,5")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            ClientesTests.NaJanela("frm_Descontos", Sub(f)
+                                                        Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                                        Campo(Of TextBox)(f, "txt_Desconto").Text = "5,50"
+                                                        Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                                    End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.F4)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "49,50")
+            VendaTests.AnotarLinhas("Item: ", "SELECT CD_ITEM, DS_UNIDADE, DS_CFOP, VL_TOTAL, VL_DESCONTO_RATEADO, VL_BASE_ICMS, VL_ICMS FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & " ORDER BY CD_ITEM")
+            Dim Xml As New Xml.XmlDocument
+            Xml.LoadXml(CStr(VendaTests.Banco().Execute("SELECT IM_XML FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom).Fields(0).Value))
+            For Each Item As Xml.XmlElement In Xml.GetElementsByTagName("det")
+                Programa.Anotar("Det: " & String.Join(" ", {"CFOP", "uCom", "qCom", "uTrib"}.Select(Function(n) Item.GetElementsByTagName(n)(0).InnerText)))
+            Next
+            Programa.Anotar("Impostos: " & Xml.GetElementsByTagName("imposto")(1).InnerXml.Replace(" xmlns=""http://www.portalfiscal.inf.br/nfe""", ""))
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Val(Cupom))
+            Next
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_MATERIAL = 9651")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 9651")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_UNIDADE WHERE CD_UNIDADE = 9651")
+        End Try
+    End Sub
+
+    ' Each item in its product's unit and its nature's CFOP (5405 under substitution). By hand: the
+    ' 5,50 off 55,00 is 1,00 on the 10,00 and 4,50 on the 45,00 of cheese, whose ICMS base is then
+    ' 40,50 and its ICMS 18 % of it, 7,29; the item under substitution has none. COFINS follows the
+    ' product's combined CST 01 as PIS does, before its nature's 49.
+    <Fact>
+    Public Sub NFCe_UnidadeCfopDaNaturezaEIcmsDosItens()
+        Dim Textos = Programa.Executar(AddressOf Vender_Unidade_CFOP)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
+        Assert.Equal({"Item: CD_ITEM 1,00, DS_UNIDADE UN, DS_CFOP 5.405, VL_TOTAL 10,00, VL_DESCONTO_RATEADO 1,00, VL_BASE_ICMS 0,00, VL_ICMS 0,00",
+                      "Item: CD_ITEM 2,00, DS_UNIDADE KG, DS_CFOP 5102, VL_TOTAL 45,00, VL_DESCONTO_RATEADO 4,50, VL_BASE_ICMS 40,50, VL_ICMS 7,29"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Equal({"Det: 5405 UN 1.0000 UN", "Det: 5102 KG 1.5000 KG"}, Textos.Where(Function(t) t.StartsWith("Det: ")))
+        Assert.Contains("Impostos: <ICMS><ICMSSN102><orig>0</orig><CSOSN>102</CSOSN></ICMSSN102></ICMS><PIS><PISAliq><CST>01</CST><vBC>40.50</vBC><pPIS>0.00</pPIS><vPIS>0.00</vPIS></PISAliq></PIS>" &
+                        "<COFINS><COFINSAliq><CST>01</CST><vBC>40.50</vBC><pCOFINS>0.00</pCOFINS><vCOFINS>0.00</vCOFINS></COFINSAliq></COFINS>", Textos)
+    End Sub
+
 End Class
