@@ -456,9 +456,9 @@ Retorno:
                         .ActiveConnection = ConexaoBd.CnBanco
                         .CursorLocation = 3
 
-                        SQL = "SELECT SUM(A.VL_ICMS_SUBST) AS VL_ICMS_SUBST,  SUM(A.VL_BASE_ICMS_SUBST) AS VL_BASE_ICMS_SUBST, A.AL_ICMS_SUBST AS AL_ICMS_SUBST, B.X_GERA_C197_AUTOMATICO AS X_GERA_C197_AUTOMATICO, B.CD_OPERACAO_FISCAL AS CD_OPERACAO_FISCAL " & _
+                        SQL = "SELECT SUM(A.VL_ICMS_SUBST) AS VL_ICMS_SUBST,  SUM(A.VL_BASE_ICMS_SUBST) AS VL_BASE_ICMS_SUBST, A.AL_ICMS_SUBST AS AL_ICMS_SUBST, B.X_GERA_C197_AUTOMATICO AS X_GERA_C197_AUTOMATICO, B.CD_OPERACAO_FISCAL AS CD_OPERACAO_FISCAL, A.CD_MATERIAL " & _
                               "FROM [dbo].[TBL_NOTAS_EMITIDAS_ITENS] A INNER JOIN [dbo].[TBL_CME] B ON A.CD_CME = B.CD_CME " & _
-                              "WHERE CD_NOTA = " & Cod_Saida & " AND  B.X_GERA_C197_AUTOMATICO = 1 GROUP BY A.AL_ICMS_SUBST, B.X_GERA_C197_AUTOMATICO, B.CD_OPERACAO_FISCAL "
+                              "WHERE CD_NOTA = " & Cod_Saida & " AND  B.X_GERA_C197_AUTOMATICO = 1 GROUP BY A.CD_MATERIAL, A.AL_ICMS_SUBST, B.X_GERA_C197_AUTOMATICO, B.CD_OPERACAO_FISCAL "
 
                         Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Formulario.Name, rsPesquisa, SQL)
                         SQL = String.Empty
@@ -468,11 +468,11 @@ Retorno:
                             While Not .EOF
 
                                 RepositorioBaseEmpresarial.ObterInstancia.Query(" INSERT INTO dbo.TBL_NOTAS_EMITIDAS_COMPLEMENTARES " & _
-                                        "(CD_NOTA,         CD_ITEM,         CD_OPERACAO,                              CD_USUARIO,             CD_USUARIOAT,       DT_CADASTRO, DT_ATUALIZACAO, " & _
+                                        "(CD_NOTA,         CD_ITEM,         CD_OPERACAO,                              CD_USUARIO,             CD_USUARIOAT,       DT_CADASTRO, DT_ATUALIZACAO, CD_MATERIAL, " & _
                                         " AL_COMPLEMENTAR,                                                  VL_BASE_COMPLEMENTAR,                                                 VL_COMPLEMENTAR) " & _
                                         "                                                        VALUES " & _
                                         "(" & Cod_Saida & "," & Cont & "," & .Fields("CD_OPERACAO_FISCAL").Value & "," & Codigo_Usuario & "," & _
-                                         Codigo_Usuario & ", GETDATE(),   GETDATE(),  " & _
+                                         Codigo_Usuario & ", GETDATE(),   GETDATE(),  " & .Fields("CD_MATERIAL").Value & ", " & _
                                          Replace(CStr(CDbl(.Fields("AL_ICMS_SUBST").Value)), ",", ".") & "," & _
                                          Replace(CStr(CDbl(.Fields("VL_BASE_ICMS_SUBST").Value)), ",", ".") & "," & _
                                          Replace(CStr(CDbl(.Fields("VL_ICMS_SUBST").Value)), ",", ".") & ") ")

@@ -536,7 +536,8 @@ Public Class MivorioTributarioTests
     ' table (INFADICAPURACAOICMS<UF>) with its person, model, series (the sale's number, the purchase's
     ' text), date and product (the tax system's, by the material's code: the company's products are not
     ' integrated by reference, so the tax system holds each under its code, one without a reference too),
-    ' numbered on across the run.
+    ' numbered on across the run. An other note saved as its window saves it (its series, no model)
+    ' takes its series' model, and names each product of its adjustments.
     <Fact>
     Public Sub IntegrarComplementaresE111E113_SomaOsAjustesPorOperacaoEPorNota()
         Dim banco = Conectar()
@@ -556,6 +557,10 @@ Public Class MivorioTributarioTests
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES WHERE CD_ENTRADA = 98101")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = 98101")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_COMPLEMENTARES WHERE CD_NOTA = 98104")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98104")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, CD_SERIE_NF, NR_DOCUMENTO, DT_EMISSAO) VALUES (98104, 1, 1, 4, 2, 1, 98104, '2028-05-08')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_COMPLEMENTARES (CD_NOTA, CD_ITEM, CD_MATERIAL, CD_OPERACAO, VL_COMPLEMENTAR) VALUES (98104, 1, 98121, 52, 1.5), (98104, 2, 98122, 52, 2.5)")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SINTEGRA, CD_SERIE_NF, NR_DOCUMENTO, DT_EMISSAO) VALUES " &
                  "(98101, 1, 1, 1, 2, 55, 1, 98101, '2028-05-05'), (98102, 1, 1, 1, 2, 55, 1, 98102, '2028-05-06'), (98103, 1, 1, 1, 2, 55, 1, 98103, '2028-06-01')")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, CD_OPERACAO, VL_COMPLEMENTAR) VALUES " &
@@ -578,10 +583,13 @@ Public Class MivorioTributarioTests
                               "CODIGOPRODUTO, VALORAJUSTE FROM INFADICAPURACAOICMSSP WHERE DATALCTOFIS = '2028-05-31' ORDER BY SEQINFADIC")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES WHERE CD_ENTRADA = 98101")
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = 98101")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_COMPLEMENTARES WHERE CD_NOTA = 98104")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98104")
         RemoverMateriais(98121, 98122)
-        Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|7.00"}, e111)
+        Assert.Equal({"1|1|51|2028-05-31|1|19.75", "1|1|52|2028-05-31|1|11.00"}, e111)
         Assert.Equal({"51|2028-05-31|1|1|501|55|1||98101|2028-05-05|98121|12.50", "51|2028-05-31|1|2|501|55|1||98102|2028-05-06|98121|7.25",
-                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07|98122|4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|98121|3.00"}, e113)
+                      "52|2028-05-31|1|3|504|1|2||777|2028-05-07|98122|4.00", "52|2028-05-31|1|4|501|55|1||98102|2028-05-06|98121|3.00",
+                      "52|2028-05-31|1|5|504|55|1||98104|2028-05-08|98121|1.50", "52|2028-05-31|1|6|504|55|1||98104|2028-05-08|98122|2.50"}, e113)
     End Sub
 
     ' "Produção e Estoque - Estoque Escriturado" (block K200): each product of the branch of an

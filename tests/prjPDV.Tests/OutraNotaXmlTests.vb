@@ -36,6 +36,7 @@ Public Class OutraNotaXmlTests
         NotasTests.Botao(Janela, "btn_Detalhamento_Itens").PerformClick()
         Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
         NotasTests.Botao(Janela, "btn_NFE").PerformClick()
+        VendaTests.AnotarLinhas("Complementar: ", "SELECT CD_OPERACAO, CD_MATERIAL, VL_COMPLEMENTAR FROM DBO.TBL_NOTAS_EMITIDAS_COMPLEMENTARES WHERE CD_NOTA = " & Val(Codigo))
         ' What the note holds, to compare by hand with its XML.
         VendaTests.AnotarLinhas("Nota: ", "SELECT CD_STATUS_NFE_RETORNO, CD_FRETE, NR_FINALIDADE_NFE, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
         Dim Chave = CStr(VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo)).Fields(0).Value)
@@ -59,12 +60,14 @@ Public Class OutraNotaXmlTests
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 20, 500, 6)")
         ' The user may change an item's nature and ICMS (the seed's ADMIN may not: the items take the document type's).
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERAR_CME = true, X_ALTERAR_ICMS = true WHERE CD_CODUSUARIO = 1")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CME SET X_GERA_C197_AUTOMATICO = true, CD_OPERACAO_FISCAL = 53 WHERE CD_CME = 30")
         NotasTests.Quando("frm_Outras_Notas", AddressOf Nota)
         Try
             NotasTests.AbrirOutrasNotas()
         Finally
             Licenca.SetValue(Nothing, "")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERAR_CME = false, X_ALTERAR_ICMS = false WHERE CD_CODUSUARIO = 1")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CME SET X_GERA_C197_AUTOMATICO = false, CD_OPERACAO_FISCAL = NULL WHERE CD_CME = 30")
             NotasTests.Relogio.Dispose()
             Programa.Sim.Clear()
             NotasTests.Desfazer_Sefaz()
@@ -74,13 +77,15 @@ Public Class OutraNotaXmlTests
     ' By hand, as the billing note's: IPI 2,00; ST base 30,80, ST 5,54 - 2,40 = 3,14; the note 25,14.
     ' The nature 30 "VENDA MERCADORIA SUBST. TRIBUTARIA" with CSOSN 202, the company in the Simples
     ' Nacional (CRT 1), the customer an SP contributor in the branch's state (idDest 1, indFinal 0),
-    ' freight 0, purpose 1, cash (01).
+    ' freight 0, purpose 1, cash (01). The nature making the ST adjustment (operation 53), the invoice's
+    ' complement names the item's product (the E113 export names it).
     <Fact>
     Public Sub OutraNota_XmlComSTIPIDaNotaSuaNaturezaEFormaDePagamento()
         Dim Textos = Programa.Executar(AddressOf Emitir)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
         Assert.Contains("Nota: CD_STATUS_NFE_RETORNO 100,00, CD_FRETE 0,00, NR_FINALIDADE_NFE 1,00, VL_BASE_ICMS_SUBST 30,80, VL_ICMS_SUBST 3,14, VL_IPI 2,00, VL_TOTAL 25,14", Textos)
         Assert.Contains("Série da chave: 001", Textos)
+        Assert.Contains("Complementar: CD_OPERACAO 53,00, CD_MATERIAL 20,00, VL_COMPLEMENTAR 3,14", Textos)
         Assert.Equal({"Xml: ide/n:serie 1", "Xml: ide/n:natOp VENDA MERCADORIA SUBST. TRIBUTARIA", "Xml: ide/n:finNFe 1", "Xml: ide/n:idDest 1", "Xml: ide/n:indFinal 0",
                       "Xml: transp/n:modFrete 0", "Xml: emit/n:CRT 1", "Xml: dest/n:IE 110042490114", "Xml: dest/n:indIEDest 1",
                       "Xml: imposto/n:ICMS <ICMSSN202><orig>0</orig><CSOSN>202</CSOSN><modBCST>4</modBCST><pMVAST>40.00</pMVAST><vBCST>30.80</vBCST><pICMSST>18.00</pICMSST><vICMSST>3.14</vICMSST></ICMSSN202>",
