@@ -273,6 +273,12 @@ Public Class frm_Autoriza_Credito
         Call Enter_Tab(Me, e)
     End Sub
 
+    ' Each caller names itself in frm_Chamou just before opening this window; once it closes, a window
+    ' that names its caller by frm_Nome (the product search) finds frm_Chamou empty again.
+    Private Sub frm_Autoriza_Credito_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        Variaveis.frm_Chamou = ""
+    End Sub
+
     Private Sub frm_Autoriza_Credito_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
             _criptografia = New CriptografiaServico()

@@ -131,6 +131,7 @@ Partial Public Class frm_Orcamentos
                         Centra_Pesquisa_Sem_Maximizar(frm_Autoriza_Credito)
                         ' The jump is what skips the Exit Sub. Grava is the very next step, so
                         ' there is no other difference from falling through.
+                        If X_Autorizou_Credito Then Cd_Usuario_Autorizou = Cod_Usuario_Autorizou_Desconto
                         If X_Autorizou_Credito Then GoTo Grava
                      End If
 

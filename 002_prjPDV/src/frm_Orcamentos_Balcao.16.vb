@@ -152,6 +152,7 @@ Partial Public Class frm_Orcamentos_Balcao
                     Application.DoEvents()
 
                     Dim Nr_Estoque_Disponivel As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "NR_ESTOQUE_DISPONIVEL", "SEL_MATERIAIS_ESTOQUE", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial & " AND (CD_MATERIAL = " & Codigo_Material_Sql(txt_Produto.Text) & " OR CD_CODBARRA = " & Texto_Sql(txt_Produto.Text) & ")", "", "", False)
+                    If Nr_Estoque_Disponivel = "" Then Nr_Estoque_Disponivel = "0"
 
                     ' Both lookups return strings and go through CDbl. In an en-US culture, 1234.5
                     ' shows as "1,234.50000", and 12 shows as "12.00" with "Standard".

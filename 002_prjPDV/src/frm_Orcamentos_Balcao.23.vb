@@ -206,6 +206,7 @@ Partial Public Class frm_Orcamentos_Balcao
                     frm_Principal.st_Status.Text = "Aguarde... Buscando Estoque Disponível."
                     Application.DoEvents()
                     Dim Quantidade_Disponivel As String = Busca_Campo_Tabela(MethodBase.GetCurrentMethod.Name, "", "NR_ESTOQUE_DISPONIVEL", "SEL_MATERIAIS_ESTOQUE", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial & " AND (CD_MATERIAL = " + txt_Produto.Text + " OR CD_CODBARRA = '" + txt_Produto.Text + "')", "", "", False)
+                    If Quantidade_Disponivel = "" Then Quantidade_Disponivel = "0"
 
                     lbl_Estoque.Text = "Vl. Mín. Venda: " + Format(CDbl(Valor_Venda_Minimo), "#,#####0.00000") + " " + "Estoq. Atual: " + Format(CDbl(Quantidade_Disponivel), "Standard")
 

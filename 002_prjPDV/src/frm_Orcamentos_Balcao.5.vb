@@ -217,6 +217,7 @@ Partial Public Class frm_Orcamentos_Balcao
                                 If Not X_Autorizou_Credito Then
                                     Exit Sub
                                 End If
+                                Cd_Usuario_Autorizou = Cod_Usuario_Autorizou_Desconto
                             Else
                                 Exit Sub
                             End If

@@ -325,6 +325,7 @@ Public Class frm_PesqMateriais
                     frm_Pre_Venda_Itens.txt_Produto.Text = Me.dgv_Pesquisa.CurrentRow.Cells("CD_MATERIAL").Value
                     frm_Pre_Venda_Itens.lbl_Produto.Text = Me.dgv_Pesquisa.CurrentRow.Cells("DS_MATERIAL_NF").Value
                     frm_Pre_Venda_Itens.txt_VlUnitario.Text = Me.dgv_Pesquisa.CurrentRow.Cells("VL_VENDA").Value
+                    frm_Pre_Venda_Itens.lbl_Unidade.Text = Me.dgv_Pesquisa.CurrentRow.Cells("DS_ABREVIATURA").Value
                     ' Discount fields are reset in the comma-decimal form used by the caller's
                     ' text boxes.
                     frm_Pre_Venda_Itens.txt_VlDesconto.Text = "0,00"
@@ -707,8 +708,10 @@ Public Class frm_PesqMateriais
                     Dim vlEstoque As String = String.Empty
                     ' Stock is read again for the current company and branch instead of being
                     ' taken from the grid. "Standard" formats it with thousands separators and two
-                    ' decimals, so 1234.5 becomes 1.234,50 under a pt-BR culture.
+                    ' decimals, so 1234.5 becomes 1.234,50 under a pt-BR culture. A product with no
+                    ' stock row in the branch has none (0).
                     vlEstoque = Funcoes.Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "NR_ESTOQUE_DISPONIVEL", "SEL_MATERIAIS_ESTOQUE", "CD_EMPRESA = " & Variaveis.Codigo_Empresa & " AND CD_FILIAL = " & Variaveis.Codigo_Filial & " AND CD_MATERIAL = " & Me.dgv_Pesquisa.CurrentRow.Cells("CD_MATERIAL").Value, "", "", False)
+                    If vlEstoque = "" Then vlEstoque = "0"
                     frm_Orcamentos_Balcao.lbl_Produto.Text = frm_Orcamentos_Balcao.lbl_Produto.Text & "  Estoque Atual: " & Format(CDbl(vlEstoque), "Standard")
 
                     Procedures.Provider_Erro(frm_Principal.ErrorProvider, frm_Orcamentos_Balcao.txt_Produto, "")

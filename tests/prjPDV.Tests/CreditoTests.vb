@@ -218,9 +218,25 @@ Public Class CreditoTests
         Assert.Equal({"Salvo: NR_QUANTIDADE 1,00"}, Textos.Where(Function(t) t.StartsWith("Salvo: ")))
     End Sub
 
+    ' The credit's authorisation answered Yes and given in its window by the seed's ADMIN.
+    Private Shared Sub Autorizar()
+        Programa.Sim.Add("DESEJA AUTORIZAR CRÉDITO/VENDA?")
+        ClientesTests.NaJanela("frm_Autoriza_Credito", Sub(f)
+                                                          f.Controls.Find("txt_Usuario", True).Single().Text = "ADMIN"
+                                                          f.Controls.Find("txt_Senha", True).Single().Text = "admin"
+                                                          CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                                                      End Sub)
+    End Sub
+
+    ' Who authorised the quote, and whether when is kept.
+    Private Shared Sub Autorizado(Codigo As String)
+        VendaTests.AnotarLinhas("Autorizado: ", "SELECT CD_USUARIO_AUTORIZOU, DT_AUTORIZACAO IS NOT NULL AS X_DATA FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+    End Sub
+
     ' A quote (frm_Orcamentos) for the customer with a credit limit of 100,00, in the grouped boleto (4),
-    ' in the seed's first situation, here one that checks the limit: saved, its item 10 x 15,00 typed in
-    ' its items window, which closes as its user closes it, then edited and saved again past the limit.
+    ' in the seed's first situation, here one that checks the limit: saved, its item (the seed's product
+    ' 20) 10 x 15,00 typed in its items window, which closes as its user closes it, then edited and saved
+    ' again past the limit, which ADMIN authorises.
     Private Shared Sub OrcarComLimite(Logon As Form)
         Cliente()
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO (CD_ENTIDADE, CD_USUARIO, VL_LIMITE) VALUES (46, 1, 100)")
@@ -238,7 +254,7 @@ Public Class CreditoTests
                                                         Programa.Anotar("Gravado: " & IsNumeric(Codigo))
                                                         ClientesTests.NaJanela("frm_Orcamentos_Itens", Sub(Itens)
                                                                                                           ClientesTests.Tecla(Itens, "Cd_Novo")
-                                                                                                          For Each Campo In {({"txt_Produto", "1"}), ({"txt_NrQuantidade", "10"}), ({"txt_VlUnitario", "15"})}
+                                                                                                          For Each Campo In {({"txt_Produto", "20"}), ({"txt_NrQuantidade", "10"}), ({"txt_VlUnitario", "15"})}
                                                                                                               Digitar(Itens, Campo(0), Campo(1))
                                                                                                           Next
                                                                                                           ClientesTests.Tecla(Itens, "Cd_Salvar")
@@ -248,9 +264,12 @@ Public Class CreditoTests
                                                                                                       End Sub)
                                                         ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
                                                         ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                        Autorizar()
                                                         ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                        Programa.Sim.Clear()
                                                     End Sub)
             ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+            Autorizado(Codigo)
         Finally
             VendaTests.Banco().Execute("UPDATE DBO.TBL_STATUS_ORDEM_SERVICO SET X_VALIDA_LIMITE_CREDITO = false WHERE CD_STATUS = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO WHERE CD_ENTIDADE = 46")
@@ -261,13 +280,61 @@ Public Class CreditoTests
     End Sub
 
     ' Under Mono its items window closes, the user is back on the quote, and the save past the limit
-    ' is told so and asks for the credit's authorisation.
+    ' is told so and asks for the credit's authorisation; the quote keeps who gave it, and when.
     <Fact>
-    Public Sub Orcamento_ItensFechadosEGravadoAlemDoLimite_AvisaOLimite()
+    Public Sub Orcamento_ItensFechadosEGravadoAlemDoLimite_AvisaOLimiteEGuardaQuemAutorizou()
         Dim Textos = Programa.Executar(AddressOf OrcarComLimite)
         Assert.True(Textos.Contains("Gravado: True") AndAlso Textos.Contains("Itens fechados: True"), String.Join(vbLf, Textos))
         Assert.True(Textos.Contains("Limite de Crédito Insuficiente!" & vbCrLf & vbCrLf & "Limite de Crédito: " & vbTab & "100,00" & vbCrLf & "Saldo Atual: " & vbTab & "100,00"), String.Join(vbLf, Textos))
         Assert.Contains("DESEJA AUTORIZAR CRÉDITO/VENDA?", Textos)
+        Assert.Equal({"Autorizado: CD_USUARIO_AUTORIZOU 1,00, X_DATA True"}, Textos.Where(Function(t) t.StartsWith("Autorizado: ")))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("A Natureza de Estoque"))
+    End Sub
+
+    ' The counter quote likewise (its window the quotes' window): saved in the limit-checking situation,
+    ' its item 10 x 15,00 typed in its own grid, then edited and saved again past the limit, which ADMIN
+    ' authorises.
+    Private Shared Sub OrcarNoBalcaoComLimite(Logon As Form)
+        Cliente()
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO (CD_ENTIDADE, CD_USUARIO, VL_LIMITE) VALUES (46, 1, 100)")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_STATUS_ORDEM_SERVICO SET X_VALIDA_LIMITE_CREDITO = true WHERE CD_STATUS = 1")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
+        Dim Codigo = ""
+        Try
+            Programa.Principal().Show()
+            ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
+                                                                ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                                For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"}), ({"txt_Status_Situacao", "1"})}
+                                                                    Digitar(Janela, Campo(0), Campo(1))
+                                                                Next
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                                                DocumentosTests.ItensNaJanela(Janela, {"1", "10", "15"})
+                                                                ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                                Autorizar()
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                Programa.Sim.Clear()
+                                                                ClientesTests.Fechar(Janela)
+                                                            End Sub)
+            ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+            Autorizado(Codigo)
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_STATUS_ORDEM_SERVICO SET X_VALIDA_LIMITE_CREDITO = false WHERE CD_STATUS = 1")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO WHERE CD_ENTIDADE = 46")
+            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Codigo))
+            Next
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub OrcamentoBalcao_AutorizadoAlemDoLimite_GuardaQuemAutorizou()
+        Dim Textos = Programa.Executar(AddressOf OrcarNoBalcaoComLimite)
+        Assert.True(Textos.Contains("DESEJA AUTORIZAR CRÉDITO/VENDA?"), String.Join(vbLf, Textos))
+        Assert.Equal({"Autorizado: CD_USUARIO_AUTORIZOU 1,00, X_DATA True"}, Textos.Where(Function(t) t.StartsWith("Autorizado: ")))
     End Sub
 
     ' A counter quote saved in its window with an item on the seed's quote settings (which name no

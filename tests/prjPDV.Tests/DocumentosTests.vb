@@ -557,4 +557,110 @@ Public Class DocumentosTests
         Assert.Contains("Fechada: True", Textos)
     End Sub
 
+    ' The product search (frm_PesqMateriais) once it opens: the product searched by its name and Enter
+    ' on the row found, as the user picks it.
+    Private Shared Sub Buscar(Nome As String)
+        ClientesTests.NaJanela("frm_PesqMateriais", Sub(Pesquisa)
+                                                        CType(Pesquisa.Controls.Find("cmb_Campos", True).Single(), ComboBox).SelectedIndex = 1
+                                                        Dim Texto = Pesquisa.Controls.Find("txt_Texto", True).Single()
+                                                        Texto.Text = Nome
+                                                        Tecla(Texto, Keys.Enter)
+                                                        Tecla(Pesquisa.Controls.Find("dgv_Pesquisa", True).Single(), Keys.Enter)
+                                                    End Sub)
+    End Sub
+
+    ' A pre-sale saved in its window, whose item's product is chosen in the product search (its button).
+    Private Shared Sub PreVenderBuscado(Logon As Form)
+        Cliente()
+        Dim Serie = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Nr_Fabricacao")
+        Dim Do_Caixa = Serie.GetValue(Nothing)
+        Serie.SetValue(Nothing, "")
+        Dim Codigo = ""
+        Try
+            Programa.Principal().Show()
+            ClientesTests.NaJanela("frm_Pre_Venda", Sub(Janela)
+                                                        ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                        For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})}
+                                                            Digitar(Janela, Campo(0), Campo(1))
+                                                        Next
+                                                        ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                        Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                                        ClientesTests.NaJanela("frm_Pre_Venda_Itens", Sub(Itens)
+                                                                                                          ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                                                          Buscar("PRODUTO PADRAO")
+                                                                                                          CType(Itens.Controls.Find("btn_Produto", True).Single(), Button).PerformClick()
+                                                                                                          Programa.Anotar("Produto: " & String.Join(" | ", {"txt_Produto", "lbl_Produto", "lbl_Unidade"}.Select(Function(c) ClientesTests.Texto(Itens, c))))
+                                                                                                          ClientesTests.Fechar(Itens)
+                                                                                                      End Sub)
+                                                        ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                                                        ClientesTests.Fechar(Janela)
+                                                    End Sub)
+            ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Pre_Venda")
+        Finally
+            Serie.SetValue(Nothing, Do_Caixa)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA WHERE CD_PRE_VENDA = " & Val(Codigo))
+        End Try
+    End Sub
+
+    ' The search hands the product back with its code, name and unit.
+    <Fact>
+    Public Sub PreVenda_ProdutoDaBusca_ComSuaUnidade()
+        Dim Textos = Programa.Executar(AddressOf PreVenderBuscado)
+        Assert.True(Textos.Contains("Produto: 1 | PRODUTO PADRAO | UN"), String.Join(vbLf, Textos))
+    End Sub
+
+    ' A counter quote saved in its window, whose item is the seed's product 28, which has no stock
+    ' row in the branch, found by its name typed in the product box (the product search) and saved by
+    ' Enter on its last box.
+    Private Shared Sub OrcarSemEstoque(Logon As Form)
+        Cliente()
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (20, 28)")
+        Dim Codigo = ""
+        Try
+            Programa.Principal().Show()
+            ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
+                                                                ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                                For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})}
+                                                                    Digitar(Janela, Campo(0), Campo(1))
+                                                                Next
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                                                Buscar("CHOCOLATE")
+                                                                Digitar(Janela, "txt_Produto", "CHOCOLATE")
+                                                                Programa.Anotar("Produto: " & ClientesTests.Texto(Janela, "txt_Produto") & " | " & ClientesTests.Texto(Janela, "lbl_Produto"))
+                                                                Programa.Sim.Add("Confirma Gravar o Item?")
+                                                                Digitar(Janela, "txt_NrQuantidade", "2")
+                                                                Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), Keys.Enter)
+                                                                ' Then the seed's product 20, also with no stock row, typed by its code.
+                                                                Digitar(Janela, "txt_Produto", "20")
+                                                                Digitar(Janela, "txt_NrQuantidade", "1")
+                                                                Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), Keys.Enter)
+                                                                Programa.Sim.Clear()
+                                                                ' The first item opened again (double-click on its row).
+                                                                Dim Grade = CType(Janela.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                Programa.Anotar("Aberto: " & ClientesTests.Texto(Janela, "lbl_Estoque"))
+                                                                ClientesTests.Fechar(Janela)
+                                                            End Sub)
+            ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+            VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Codigo) & " ORDER BY CD_ITEM")
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Codigo))
+            Next
+        End Try
+    End Sub
+
+    ' The search hands the product back, its stock none, and the item is saved under the product's nature.
+    <Fact>
+    Public Sub OrcamentoBalcao_ProdutoSemEstoqueDaBusca_Orcado()
+        Dim Textos = Programa.Executar(AddressOf OrcarSemEstoque)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("A Natureza")), String.Join(vbLf, Textos))
+        Assert.Contains(Textos, Function(t) t.StartsWith("Produto: 28 | CHOCOLATE BARRA ") AndAlso t.EndsWith("Estoque Atual: 0,00"))
+        Assert.Equal({"Item: CD_MATERIAL 28,00, NR_QUANTIDADE 2,00, VL_TOTAL 9,00", "Item: CD_MATERIAL 20,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,20"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+    End Sub
+
 End Class
