@@ -84,6 +84,7 @@ SELECT i.CD_PDV, i.CD_ITEM, i.CD_MATERIAL, i.DS_MATERIAL, i.DS_UNIDADE, i.NR_QUA
   FROM TBL_PDV_ITENS i JOIN TBL_PDV p ON p.CD_PDV = i.CD_PDV LEFT JOIN TBL_PDV_IMPRESSORAS e ON e.CD_IMPRESSORA = p.CD_IMPRESSORA
  WHERE i.X_CANCELADO IS NOT TRUE;
 
--- The seed's other products (20, 28) are sold in its company under the sale's nature too, as a
--- quote's item takes it (db/orcamentos.sql holds products 1 and 2's).
-INSERT INTO TBL_MATERIAIS_CME_EMPRESA (CD_EMPRESA, CD_CME_DUF, CD_MATERIAL) VALUES (1, 1, 20), (1, 1, 28);
+-- The seed's other products are sold in its company under their natures too, as a quote's item takes
+-- it (db/orcamentos.sql holds products 1 and 2's): 20 under the sale of goods (20, db/documentos.sql),
+-- 28 under its own (1).
+INSERT INTO TBL_MATERIAIS_CME_EMPRESA (CD_EMPRESA, CD_CME_DUF, CD_MATERIAL) VALUES (1, 20, 20), (1, 1, 28);

@@ -659,7 +659,7 @@ Public Class DocumentosTests
     Public Sub OrcamentoBalcao_ProdutoSemEstoqueDaBusca_Orcado()
         Dim Textos = Programa.Executar(AddressOf OrcarSemEstoque)
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("A Natureza")), String.Join(vbLf, Textos))
-        Assert.Contains(Textos, Function(t) t.StartsWith("Produto: 28 | CHOCOLATE BARRA ") AndAlso t.EndsWith("Estoque Atual: 0,00"))
+        Assert.True(Textos.Any(Function(t) t.StartsWith("Produto: 28 | CHOCOLATE BARRA ") AndAlso t.EndsWith("Estoque Atual: 0,00")), String.Join(vbLf, Textos))
         Assert.Equal({"Item: CD_MATERIAL 28,00, NR_QUANTIDADE 2,00, VL_TOTAL 9,00", "Item: CD_MATERIAL 20,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,20"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
     End Sub
 
