@@ -10,7 +10,7 @@ Partial Module Procedures
     ''' <summary>
     ''' Prints a Crystal layout (rpt\Grafico, rpt\Texto or rpt\Personalizado, by the style the
     ''' print settings screen stored in Imp_Estilo) filtered by Ds_Formula_Relatorio, to the printer
-    ''' (Imp_Destino 1) or to a viewer window (2). X_Documento_PDV marks the slips of the till
+    ''' (Imp_Destino 1) or else to a viewer window. X_Documento_PDV marks the slips of the till
     ''' (DANFE, carnê, receipts): their viewer shows no group tree nor export button. Nr_Tipo_Impressao
     ''' is the POS print setting (TipoImpressaoPOS): on a roll (Bobina) the margins are not shifted.
     ''' </summary>
@@ -24,8 +24,9 @@ Partial Module Procedures
             frm_Principal.st_Status.Text = "Aguarde... Gerando Relatório."
             Application.DoEvents()
 
-            ' The print settings screen leaves 0 when it was closed without a choice.
-            If Imp_Estilo = 0 OrElse Imp_Destino = 0 Then
+            ' The print settings screen leaves 0 when it was closed without a choice. The NFC-e/SAT till's
+            ' slips open no such screen and set the style only: the last destination chosen, else the viewer.
+            If Imp_Estilo = 0 Then
                 frm_Principal.st_Status.Text = "Pronto. Impressão Cancelada."
                 Exit Sub
             End If
@@ -103,6 +104,8 @@ Partial Module Procedures
             Loading_Fim()
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name & " - " & Ds_Relatorio, "", Nothing)
         Finally
+            ' The caller's key is given back, printed or cancelled, so that the next search takes its own caller (frm_Nome).
+            frm_Chamou = String.Empty
             Relatorio.Close()
             Relatorio.Dispose()
         End Try

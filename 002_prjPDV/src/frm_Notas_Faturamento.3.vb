@@ -461,8 +461,6 @@ Partial Public Class frm_Notas_Faturamento
 
                     Centra_Relatorio("rel_Notas_Faturamento_Numero_Serie.lay", "RELAÇÃO DE SÉRIES CADASTRADAS.", "Relatório de Séries Cadastradas", False, 0)
             End Select
-            ' The print's key is given back, so that the next search takes its own caller (frm_Nome).
-            frm_Chamou = String.Empty
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try

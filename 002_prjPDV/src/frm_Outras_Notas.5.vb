@@ -207,8 +207,6 @@ Partial Public Class frm_Outras_Notas
             Else
                 Call Centra_Relatorio("rel_DanfeRetratoSimplificado.lay", "Danfe - Documento Auxiliar de Venda.", "Documento Auxiliar de Venda", False, 0)
             End If
-            ' The print is over: the next search of this start names its own caller.
-            frm_Chamou = ""
 
         Catch ex As Exception
             ' Steps already run are not rolled back. Partially filled temporary rows stay until

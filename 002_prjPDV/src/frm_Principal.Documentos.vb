@@ -21,7 +21,7 @@ Partial Public Class frm_Principal
 
             Dim Nr_COO As Integer = 0, Nr_GNF As Integer = 0, Nr_GRG As Integer = 0, Nr_CDC As Integer = 0, Nr_CCF As Integer = 0
             Dim Nr_Serie As String = Variaveis.Nr_Fabricacao_ECF
-            Dim Dt_Documento As Date = Busca_DataHora_Servidor(1)
+            Dim Dt_Documento As Date = Busca_DataHora_Servidor(4)
 
             If Variaveis.Codigo_Modelo_Impressora = Variaveis.CdModeloECFPririroUSB Then
                 ' Model 10's printer answers through its vendor DLL: the COO, the GNF, the CCF and the last document's time.
@@ -34,7 +34,8 @@ Partial Public Class frm_Principal
                 Nr_GNF = CInt(Val(Gnf))
                 Nr_CCF = CInt(Val(Ccf))
                 Dt_Documento = Date.ParseExact(Data_Hora, "ddMMyyHHmmss", Globalization.CultureInfo.InvariantCulture)
-            ElseIf Variaveis.ImpressoraECF IsNot Nothing Then
+            ' The NFC-e/SAT tills (9, 11, 12) have no fiscal printer: their documents keep the server's date.
+            ElseIf Variaveis.ImpressoraECF IsNot Nothing AndAlso Not (Variaveis.Codigo_Modelo_Impressora = 9 Or Variaveis.Codigo_Modelo_Impressora = 11 Or Variaveis.Codigo_Modelo_Impressora = 12) Then
                 With Variaveis.ImpressoraECF.Informacao
                     Nr_COO = .NumeroCupom
                     Nr_GNF = .NumeroOperacoesNaoFiscais
@@ -89,6 +90,8 @@ Partial Public Class frm_Principal
                 .Append(Tmp.CreateParameter("CD_LANCAMENTO", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CInt(Cd_Lancamento)))
             End With
             Tmp.Execute()
+            ' The document's ID, by which the NFC-e/SAT till's withdrawal and supply slip selects it.
+            _idPdvDemaisDocumentos = CInt(Cd_Lancamento)
 
             GravarMD5("CD_LANCAMENTO = " & Cd_Lancamento, "TBL_PDV_DEMAIS_DOCUMENTOS", "")
 

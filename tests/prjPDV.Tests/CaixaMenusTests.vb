@@ -226,6 +226,72 @@ Public Class CaixaMenusTests
         Assert.Contains("ECF: \n|FUNDO DE CAIXA:50,00                          |", Textos)
     End Sub
 
+    ' The source of the report the viewer was last given, read with its selection formula (its
+    ' fields named bare, CDATE as a date): one line per row.
+    Private Shared Sub LerRelatorio(Colunas As String)
+        Dim Textos = CType(GetType(Programa).GetField("Textos", BindingFlags.NonPublic Or BindingFlags.Static).GetValue(Nothing), List(Of String))
+        Dim Formula = Textos.Last(Function(t) t.StartsWith("Impresso: ")).Split(";"c)(1)
+        Dim Vista = System.Text.RegularExpressions.Regex.Match(Formula, "\{(\w+)\.").Groups(1).Value
+        Dim Filtro = System.Text.RegularExpressions.Regex.Replace(System.Text.RegularExpressions.Regex.Replace(Formula, "\{\w+\.(\w+)\}", "$1"), "CDATE\(('[^']*')\)", "CAST($1 AS date)")
+        VendaTests.AnotarLinhas(Vista & ": ", "SELECT " & Colunas & " FROM DBO." & Vista & " WHERE " & Filtro & " ORDER BY DS_ORIGEM DESC, DS_TIPO_DOCUMENTO")
+    End Sub
+
+    ' On the NFC-e till, whose printer prints the supply and withdrawal slips and the operator report:
+    ' first in the start a supply of 50,00 (Outras Funções), a cash sale of 10,00 paid with 50,00, a
+    ' withdrawal of 20,00, then the operator report (authorised by ADMIN); each slip's source read as
+    ' its viewer got it.
+    Private Shared Sub SlipsNFCe(Principal As prj_PDV.frm_Principal)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_SUPRIMENTO_FUNDO_DE_CAIXA = 1, X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 1 WHERE CD_IMPRESSORA = 1")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 1 WHERE CD_CODUSUARIO = 1")
+        Dim Cupom = ""
+        Try
+            For Each Movimento In {Tuple.Create("mnu_Outras_Funcoes_Suprimento", "50,00"), Tuple.Create("mnu_Outras_Funcoes_Sangria", "20,00")}
+                Dim Valor = Movimento.Item2
+                If Valor = "20,00" Then
+                    VendaCompletaTests.Ler(Principal, "7891234567895")
+                    Cupom = VendaTests.Membro(Principal, "st_PDV").Text
+                    VendaCompletaTests.Pressionar(Principal, Keys.F5)
+                    VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
+                End If
+                Responder("frm_Sangria_Suprimento", Sub(f)
+                                                       Campo(Of TextBox)(f, "txt_Valor").Text = Valor
+                                                       Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                                   End Sub)
+                Clicar(Principal, Movimento.Item1)
+                LerRelatorio("ID_TBL_DEMAIS_DOCUMENTOS > 0 AS X_ID, DS_ORIGEM, DS_TIPO_DOCUMENTO, DT_LANCAMENTO = CURRENT_DATE AS X_HOJE, VL_TOTAL, VL_TOTAL_VENDAS, VL_TOTAL_SUPRIMENTO")
+            Next
+            Programa.Sim.Add("CONFIRMA EMITIR RELATÓRIO DO OPERADOR DE CAIXA?")
+            Responder("frm_Autoriza_Credito", Sub(f)
+                                                 Campo(Of TextBox)(f, "txt_Usuario").Text = "ADMIN"
+                                                 Campo(Of TextBox)(f, "txt_Senha").Text = "admin"
+                                                 Campo(Of Button)(f, "cmd_Confirmar").PerformClick()
+                                             End Sub)
+            Clicar(Principal, "mnu_Outras_Funcoes_Relatorio_Operador")
+            LerRelatorio("DS_ORIGEM, DS_TIPO_DOCUMENTO, DS_FORMA_PAGAMENTO, VL_TOTAL, VL_TOTAL_CUPOM, VL_TROCO")
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_SUPRIMENTO_FUNDO_DE_CAIXA = 0, X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 0 WHERE CD_IMPRESSORA = 1")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 0 WHERE CD_CODUSUARIO = 1")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TMP_PDV_DEMAIS_DOCUMENTOS)")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TMP_PDV_DEMAIS_DOCUMENTOS")
+            If IsNumeric(Cupom) Then Apagar(Cupom)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_SangriaSuprimentoERelatorioDoOperadorNoVisualizador()
+        Dim Textos = NoCaixa(9, "SlipsNFCe")
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        ' Each layout in the viewer, selected by its document or by the day, operator and printer.
+        Assert.Equal(2, Textos.Where(Function(t) t.StartsWith("Impresso: rpt\Grafico\rel_Sangria_Suprimento_NFCESAT.lay; {SRE_SANGRIA_SUPRIMENTO_NFCESAT.ID_TBL_DEMAIS_DOCUMENTOS} = ")).Count())
+        Assert.Contains("Impresso: rpt\Grafico\rel_Operador_NFCESAT.lay; {SRE_TMP_PDV_DEMAIS_DOCUMENTOS_NFCESAT.DT_LANCAMENTO} = CDATE('" & Today.ToString("yyyy/MM/dd") & "') AND {SRE_TMP_PDV_DEMAIS_DOCUMENTOS_NFCESAT.CD_USUARIO} = 1 AND {SRE_TMP_PDV_DEMAIS_DOCUMENTOS_NFCESAT.CD_IMPRESSORA} = 1 AND {SRE_TMP_PDV_DEMAIS_DOCUMENTOS_NFCESAT.DS_ORIGEM} <> 'RG'; pdv@localhost/pdv", Textos)
+        ' The supply, then the withdrawal with the day's sales (50,00 less 40,00 of change) and float; the operator's day: the sale, the withdrawal and the supply.
+        Assert.Equal({"SRE_SANGRIA_SUPRIMENTO_NFCESAT: X_ID True, DS_ORIGEM CN, DS_TIPO_DOCUMENTO SUPRIMENTO, X_HOJE True, VL_TOTAL 50,00, VL_TOTAL_VENDAS 0,00, VL_TOTAL_SUPRIMENTO 50,00",
+                      "SRE_SANGRIA_SUPRIMENTO_NFCESAT: X_ID True, DS_ORIGEM CN, DS_TIPO_DOCUMENTO SANGRIA, X_HOJE True, VL_TOTAL 20,00, VL_TOTAL_VENDAS 10,00, VL_TOTAL_SUPRIMENTO 50,00",
+                      "SRE_TMP_PDV_DEMAIS_DOCUMENTOS_NFCESAT: DS_ORIGEM RV, DS_TIPO_DOCUMENTO VENDA, DS_FORMA_PAGAMENTO DINHEIRO, VL_TOTAL 10,00, VL_TOTAL_CUPOM 10,00, VL_TROCO 40,00",
+                      "SRE_TMP_PDV_DEMAIS_DOCUMENTOS_NFCESAT: DS_ORIGEM CN, DS_TIPO_DOCUMENTO SANGRIA, DS_FORMA_PAGAMENTO , VL_TOTAL 20,00, VL_TOTAL_CUPOM 0,00, VL_TROCO 0,00",
+                      "SRE_TMP_PDV_DEMAIS_DOCUMENTOS_NFCESAT: DS_ORIGEM CN, DS_TIPO_DOCUMENTO SUPRIMENTO, DS_FORMA_PAGAMENTO , VL_TOTAL 50,00, VL_TOTAL_CUPOM 0,00, VL_TROCO 0,00"}, Textos.Where(Function(t) t.StartsWith("SRE_")))
+    End Sub
+
     ' Programar ECF: rounding and then truncation, each confirmed, with the printer row's setting
     ' read after each; then Obter Dados Última RZ and the file it writes beside the program.
     Private Shared Sub ProgramacaoEUltimaRZ(Principal As prj_PDV.frm_Principal)

@@ -185,6 +185,45 @@ Public Class NotasTests
     End Sub
 
 
+    ' A note of two items saved, its check copy (Imprimir Lançamento Atual) and its bill (Imprimir
+    ' Fatura) printed to the viewer; then in its items window a new item's product is chosen in the
+    ' product search (by its name, Enter on its row).
+    Private Shared Sub Imprimir_E_Pesquisar(Logon As Form)
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             NotaComDoisItens(Nota)
+                                             Botao(Nota, "btn_ImprimirLancamentoAtual").PerformClick()
+                                             Botao(Nota, "btn_ImprimirFatura").PerformClick()
+                                             Quando("frm_Notas_Faturamento_Itens", Sub(Itens)
+                                                                                      ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                                      Quando("frm_PesqMateriais", Sub(Pesquisa)
+                                                                                                                     CType(Campo(Pesquisa, "cmb_Campos"), ComboBox).SelectedIndex = 1
+                                                                                                                     Campo(Pesquisa, "txt_Texto").Text = "PRODUTO PADRAO"
+                                                                                                                     CType(Pesquisa.GetType().GetProperty("btn_Pesquisar", Todos).GetValue(Pesquisa), ToolStripItem).PerformClick()
+                                                                                                                     Dim Grade = CType(Campo(Pesquisa, "dgv_Pesquisa"), DataGridView)
+                                                                                                                     Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                                                                     GetType(Control).GetMethod("OnKeyDown", Todos).Invoke(Grade, {New KeyEventArgs(Keys.Enter)})
+                                                                                                                     Fechar(Pesquisa)
+                                                                                                                 End Sub)
+                                                                                      CType(Campo(Itens, "btn_Produto"), Button).PerformClick()
+                                                                                      Programa.Anotar("Produto: " & Campo(Itens, "txt_Produto").Text & " | " & Campo(Itens, "lbl_Produto").Text)
+                                                                                      Fechar(Itens)
+                                                                                  End Sub)
+                                             Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
+                                             Fechar(Nota)
+                                         End Sub)
+        AbrirNotas()
+        Relogio.Dispose()
+    End Sub
+
+    ' Each print shows its layout and gives the key it set back (frm_Chamou), so the search hands
+    ' the product back to the items window that opened it.
+    <Fact>
+    Public Sub Nota_AposImprimirConferenciaEFatura_PesquisaDevolveOProduto()
+        Dim Textos = Programa.Executar(AddressOf Imprimir_E_Pesquisar)
+        Assert.Equal({"Impresso: rpt\Grafico\rel_Notas_Faturamento_Conferencia.lay", "Impresso: rpt\Grafico\rel_Notas_Faturamento_Fatura.lay"}, Textos.Where(Function(t) t.StartsWith("Impresso: ")).Select(Function(t) t.Substring(0, t.IndexOf(";"))))
+        Assert.Contains("Produto: 1 | PRODUTO PADRAO", Textos)
+    End Sub
+
     ' The note of two items (45,50) reopened: its freight (5,00) and insurance (1,00) typed in the
     ' header, its seals typed and then typed again with one more (the box entered and left each
     ' time), and the note saved; the window's total and the row are read.
