@@ -39,6 +39,9 @@ Public Class CuponsTests
                                                              ClientesTests.Tecla(Nota, "Cd_Salvar")
                                                              VendaTests.AnotarLinhas("Salva: ", "SELECT NR_FINALIDADE_NFE, NR_IND_PRES, NR_ITENS, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
                                                              OutrasNotasTests.Quando("frm_PesqOutras_Notas", Sub(Notas)
+                                                                                                                  ' Searched by its code (the list holds other tests' notes too), and chosen.
+                                                                                                                  CType(Notas.Controls.Find("cmb_Campos", True).Single(), ComboBox).SelectedIndex = 0
+                                                                                                                  Notas.Controls.Find("txt_Texto", True).Single().Text = CStr(Val(Codigo))
                                                                                                                   ClientesTests.Menu(Notas, "btn_Pesquisar")
                                                                                                                   ClientesTests.Menu(Notas, "btn_MultiSelecao")
                                                                                                               End Sub)
