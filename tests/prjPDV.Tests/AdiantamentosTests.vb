@@ -53,7 +53,7 @@ Public Class AdiantamentosTests
                                                             Application.DoEvents()
                                                             Devolucao = NotasTests.Campo(Nota, "lbl_Cod").Text
                                                             VendaTests.AnotarLinhas("Devolução: ", "SELECT CD_ENTIDADE, CD_NOTA_FATURAMENTO_IMPORTADA = " & Val(Venda) & " AS X_VENDA, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Devolucao))
-                                                            VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, CD_CME, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = " & Val(Devolucao) & " ORDER BY CD_ITEM")
+                                                            VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, CD_CME, NR_QUANTIDADE, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = " & Val(Devolucao) & " ORDER BY CD_MATERIAL")
                                                             NotasTests.Digitar(Nota, "txt_Tipo_NFe", "1")
                                                             NotasTests.Digitar(Nota, "txt_Frete", "9")
                                                             NotasTests.Digitar(Nota, "txt_SerieNF", "1")
