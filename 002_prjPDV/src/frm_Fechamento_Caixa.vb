@@ -323,12 +323,16 @@ Public Class frm_Fechamento_Caixa
 
             dgv_Caixa_Forma_Pagamento.CurrentRow.Cells("VL_TOTAL_DIGITADO_DETALHAMENTO").Value = Replace(Format(CDbl(Vl_Atual), "##0.00"), ".", ",")
 
-            Atualiza_Forma_Pagamento()
-            Atualiza_Totais()
+            ' The grid, which Atualiza_Totais binds again, moves its current cell on after this event
+            ' when Enter ended the edit: the totals follow once it has.
+            BeginInvoke(New MethodInvoker(Sub()
+                                              Atualiza_Forma_Pagamento()
+                                              Atualiza_Totais()
 
-            If dgv_Caixa_Forma_Pagamento.Columns("VL_TOTAL_DIGITADO_DETALHAMENTO").Visible = True Then
-                dgv_Caixa_Forma_Pagamento.CurrentCell = dgv_Caixa_Forma_Pagamento.Item("VL_TOTAL_DIGITADO_DETALHAMENTO", 0)
-            End If
+                                              If dgv_Caixa_Forma_Pagamento.Columns("VL_TOTAL_DIGITADO_DETALHAMENTO").Visible = True Then
+                                                  dgv_Caixa_Forma_Pagamento.CurrentCell = dgv_Caixa_Forma_Pagamento.Item("VL_TOTAL_DIGITADO_DETALHAMENTO", 0)
+                                              End If
+                                          End Sub))
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try

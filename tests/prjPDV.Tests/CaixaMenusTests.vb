@@ -185,7 +185,40 @@ Public Class CaixaMenusTests
                                                  End If
                                              End Sub)
             Clicar(Principal, "mnu_Outras_Funcoes_Relatorio_Operador")
+            ' A sale of 10,00 on credit (its instalments made in their window); the closing searched
+            ' again takes the amount typed in the CREDIARIO row with Enter, leaves with Sair and opens again.
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA")
+            VendaCompletaTests.Ler(Principal, "7891234567895")
+            Cupom &= ", " & VendaTests.Membro(Principal, "st_PDV").Text
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            ClientesTests.NaJanela("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f) ClientesTests.Menu(f, "btn_GerarParcelas"))
+            VendaCompletaTests.Pagar(Principal, "3 - ", "10,00")
+            Responder("frm_Fechamento_Caixa", Sub(f)
+                                                  Campo(Of TextBox)(f, "txt_DtMovimento").Text = Today.ToString("dd/MM/yyyy")
+                                                  Botao(f, "btn_Pesquisar")
+                                                  Dim Formas = Campo(Of DataGridView)(f, "dgv_Caixa_Forma_Pagamento")
+                                                  Formas.CurrentCell = Formas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("DS_FORMA_PAGAMENTO_DETALHAMENTO").Value) = "CREDIARIO").Cells("VL_TOTAL_DIGITADO_DETALHAMENTO")
+                                                  Formas.BeginEdit(True)
+                                                  Formas.EditingControl.Text = "10,00"
+                                                  ' Enter, as the grid takes it from its editing box.
+                                                  GetType(DataGridView).GetMethod("ProcessDialogKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Formas, {Keys.Enter})
+                                                  Application.DoEvents()
+                                                  Grade(Formas, "Informada: ")
+                                                  Programa.Anotar(String.Format("Totais informados: {0} {1} {2}", Campo(Of Label)(f, "lbl_Vl_Total").Text, Campo(Of Label)(f, "lbl_Vl_Total_Digitado").Text, Campo(Of Label)(f, "lbl_Vl_Diferenca").Text))
+                                                  Botao(f, "btn_Sair")
+                                              End Sub)
+            Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
+            Responder("frm_Fechamento_Caixa", Sub(f)
+                                                  Programa.Anotar("Aberta de novo: " & f.Visible)
+                                                  Botao(f, "btn_Sair")
+                                              End Sub)
+            Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
+            Programa.Anotar("Fechada de novo: " & Application.OpenForms.Cast(Of Form).Any(Function(x) x.Name = "frm_Fechamento_Caixa" AndAlso x.Visible))
         Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV IN (" & Cupom & "))")
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER", "TBL_PDV_PARCELAS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupom & ")")
+            Next
             VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 0 WHERE CD_IMPRESSORA = 2")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA")
@@ -224,6 +257,11 @@ Public Class CaixaMenusTests
         Assert.Contains("ECF: \n|(+)SUPRIMENTOS: 50,00                         |", Textos)
         Assert.Contains("ECF: 14 |(-)SANGRIAS...: 20,00                         |", Textos)
         Assert.Contains("ECF: \n|FUNDO DE CAIXA:50,00                          |", Textos)
+        ' The credit sale's amount typed and taken with Enter; the window closes and opens again.
+        Assert.Equal({"Informada: CREDIARIO 10,00 10,00", "Informada: DINHEIRO 10,00 0,00"}, Textos.Where(Function(t) t.StartsWith("Informada: ")))
+        Assert.Contains("Totais informados: 20,00 10,00 -10,00", Textos)
+        Assert.Contains("Aberta de novo: True", Textos)
+        Assert.Contains("Fechada de novo: False", Textos)
     End Sub
 
     ' Programar ECF: rounding and then truncation, each confirmed, with the printer row's setting
