@@ -417,6 +417,8 @@ Public Class frm_Acrescimos
 
                         End If
                 End Select
+                ' The surcharge in the cents the printer and the NFC-e charge: 5 % of 18,50 is 0,93.
+                If IsNumeric(Variaveis.Vl_Acrescimo) Then Variaveis.Vl_Acrescimo = CStr(Math.Round(CDec(Variaveis.Vl_Acrescimo), 2, MidpointRounding.AwayFromZero))
             End If
 
             ' An empty Vl_Acrescimo skips the write, but the MD5 below is still recalculated.

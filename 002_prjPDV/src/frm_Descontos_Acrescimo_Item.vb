@@ -918,7 +918,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     Else
                                         If X_DescPercentual.Checked Then
-                                            Valor_Acrescimo = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Acrescimo = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
 
                                             If CDbl(Valor_Acrescimo) >= CDbl(Valor_Item) Then
                                                 MsgBox("Valor do Acréscimo não pode ser igual ou maior que o Valor Total" & vbNewLine & "do Item do Cupom.", vbExclamation + vbOKOnly, My.Application.Info.Title)
@@ -1012,7 +1012,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     Else
                                         If X_DescPercentual.Checked Then
-                                            Valor_Acrescimo = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Acrescimo = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
                                             Percentual_Acrescimo = txt_Desconto.Text
 
                                             If CDbl(Valor_Acrescimo) >= CDbl(Valor_Item) Then
@@ -1109,7 +1109,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     Else
                                         If X_DescPercentual.Checked Then
-                                            Valor_Acrescimo = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Acrescimo = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
 
                                             If CDbl(Valor_Acrescimo) >= CDbl(Valor_Item) Then
                                                 MsgBox("Valor do Acréscimo não pode ser igual ou maior que o Valor Total" & vbNewLine & "do Item do Cupom.", vbExclamation + vbOKOnly, My.Application.Info.Title)

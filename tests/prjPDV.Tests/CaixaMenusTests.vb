@@ -359,6 +359,35 @@ Public Class CaixaMenusTests
                       "Acréscimo: VL_ACRESCIMO 1,50", "Item de menu: False"}, Textos.SkipWhile(Function(t) Not t.StartsWith("Acréscimo: ")).Take(7))
     End Sub
 
+    ' On the NFC-e till a receipt of 18,50 (5,00 and three of 4,50) with 5 % of surcharge (Ctrl+F7 at
+    ' the closing), paid with 20,00: the receipt's row and its NFC-e.
+    Private Shared Sub AcrescimoPercentual(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567901")
+        VendaCompletaTests.Ler(Principal, "7891234567925", "3")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            Responder("frm_Acrescimos", Sub(f)
+                                            Campo(Of RadioButton)(f, "X_DescPercentual").Checked = True
+                                            Campo(Of TextBox)(f, "txt_Acrescimo").Text = "5,00"
+                                            Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                        End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.F7)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Cupom: ", "SELECT CAST(VL_ACRESCIMO AS VARCHAR) AS VL_ACRESCIMO, CAST(VL_TOTAL_CUPOM AS VARCHAR) AS VL_TOTAL_CUPOM, CAST(VL_TROCO AS VARCHAR) AS VL_TROCO, " &
+                                    "substring(IM_XML from '<vNF>([^<]*)<') AS VNF, substring(IM_XML from '<vTroco>([^<]*)<') AS VTROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Finally
+            Apagar(Cupom)
+        End Try
+    End Sub
+
+    ' The surcharge is stored in the cents the NFC-e charges (0,925 is 0,93), and so are the total and the change.
+    <Fact>
+    Public Sub NFCe_AcrescimoPercentualGravaOsCentavosDaNFCe()
+        Dim Textos = NoCaixa(9, "AcrescimoPercentual")
+        Assert.Equal({"Cupom: VL_ACRESCIMO 0.9300, VL_TOTAL_CUPOM 19.4300, VL_TROCO 0.5700, vNF 19.43, vTroco 0.57"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
+    End Sub
+
     ' A pre-sale saved in its window (Cadastros, Pré-Venda) is listed by the pending pre-sales (Ctrl+F6)
     ' with its items; the list is closed.
     Private Shared Sub PreVendasPendentes(Principal As prj_PDV.frm_Principal)
