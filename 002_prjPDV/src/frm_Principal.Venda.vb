@@ -236,15 +236,25 @@ Partial Public Class frm_Principal
                     .EfetuarPagamento(Pagamento.Ds_Forma_Pagamento_ECF, CDec(Vl_Pagamento))
                 End With
             ElseIf Variaveis.Codigo_Modelo_Impressora = 10 Then
-                ' The first payment starts the closing, with the sale's discount or else its surcharge.
+                ' The first payment starts the closing, with the sale's discount or else its surcharge;
+                ' once started the receipt stays totalled (Nr_Pagamento_Utilizados), its payment taken or not.
                 Variaveis.iRetorno = 1
-                If Pagamentos_Cupom.Count = 0 Then Variaveis.iRetorno = Pririro_ECF.Pririro_FI_IniciaFechamentoCupom(If(Val(Variaveis.Vl_Desconto) > 0, "D", "A"), "$", Format(If(Val(Variaveis.Vl_Desconto) > 0, CDbl(Variaveis.Vl_Desconto), If(IsNumeric(Variaveis.Vl_Acrescimo), CDbl(Variaveis.Vl_Acrescimo), 0)), "0.00"))
+                If Nr_Pagamento_Utilizados = 0 Then Variaveis.iRetorno = Pririro_ECF.Pririro_FI_IniciaFechamentoCupom(If(Val(Variaveis.Vl_Desconto) > 0, "D", "A"), "$", Format(If(Val(Variaveis.Vl_Desconto) > 0, CDbl(Variaveis.Vl_Desconto), If(IsNumeric(Variaveis.Vl_Acrescimo), CDbl(Variaveis.Vl_Acrescimo), 0)), "0.00"))
+                If Variaveis.iRetorno = 1 Then Nr_Pagamento_Utilizados = Math.Max(Nr_Pagamento_Utilizados, 1)
                 If Variaveis.iRetorno = 1 Then Variaveis.iRetorno = Pririro_ECF.Pririro_FI_EfetuaFormaPagamento(Pagamento.Ds_Forma_Pagamento_ECF, Format(Vl_Pagamento, "0.00"))
-                If Variaveis.iRetorno <> 1 Then Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Pagamento - Pririro_FI_EfetuaFormaPagamento", True)
+                If Variaveis.iRetorno <> 1 Then
+                    ' Refused by the printer, with its message: the payment is not counted (nor the
+                    ' instalments detailed for it) and the receipt stays payable.
+                    Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Pagamento - Pririro_FI_EfetuaFormaPagamento", True)
+                    If Get_Forma_Pagamento_Parcelas(cmb_FormaPagamento.Text) Then TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando("DELETE FROM DBO.TBL_PDV_PARCELAS WHERE CD_PDV = ?", CInt(st_PDV.Text))
+                    txt_VlPagar.Enabled = True
+                    st_Status.Text = "Pronto."
+                    Exit Sub
+                End If
             End If
 
             Pagamentos_Cupom.Add(Pagamento)
-            Nr_Pagamento_Utilizados += 1
+            Nr_Pagamento_Utilizados = Pagamentos_Cupom.Count
             Vl_Pago += Vl_Pagamento
             Vl_Pago_Financeiro = CStr(Vl_Pago)
 

@@ -62,7 +62,8 @@ R(1, Pririro_FI_SubTotalizaCupomMFD)
  * COO, which each document it issues takes, its receipt counter (CCF), its non-fiscal counter
  * (GNF), whether a management report is open, the day's first document, daylight time and its
  * last reduction (before the first one, yesterday), which Pririro_FI_ReducaoZ records and moves
- * on to now; a receipt is refused on the day of a reduction (ST3 63, blocked by Z) and a
+ * on to now; a receipt is refused on the day of a reduction (ST3 63, blocked by Z), a payment in
+ * a form it was never programmed with (ST3 20, its table holding cash alone at first), and a
  * reduction is pending once a day with documents has passed. All of it outlasts the program, as a
  * printer keeps it: bemafi32.gt in the working folder (as dllsat.ncfe is kept) holds it, read as
  * the library loads and written as it changes. Its detail tape (MFD) is bemafi32.mfd: each
@@ -298,12 +299,13 @@ __attribute__((constructor)) static void carrega(void)
     if (!n_formas) n_formas = 1;
     fclose(f);
 }
-/* a payment form's place, named in the table when new (cash, form 1, is there from the start) */
-static int forma_indice(const char *forma)
+/* a payment form's place, named in the table when new and programmed (cash, form 1, is there from
+ * the start); n_formas when it is not in the table */
+static int forma_indice(const char *forma, int programa)
 {
     int i;
     for (i = 0; i < n_formas && strncasecmp(formas[i], forma, 16); i++) ;
-    if (i == n_formas && n_formas < 20) snprintf(formas[n_formas++], 17, "%.16s", forma);
+    if (i == n_formas && programa && n_formas < 20) snprintf(formas[n_formas++], 17, "%.16s", forma);
     return i;
 }
 /* the open receipt's items: where each is totalled (0-2 F, I, N; 3 on a rate) and its net value */
@@ -410,8 +412,9 @@ int Pririro_FI_EfetuaFormaPagamento(const char *forma, const char *valor)
 {
     int i;
     if (!aberto) return -1;
-    i = forma_indice(forma);
-    if (i < 20) { por_forma[i] += centavos(valor); forma_cupom[i] += centavos(valor); }
+    /* a form never programmed (ProgramaFormaPagamentoMFD) is refused: ST3 20 */
+    if ((i = forma_indice(forma, 0)) == n_formas) { erro = 20; anota("EfetuaFormaPagamento recusado: %s nao programada", forma); return -27; }
+    por_forma[i] += centavos(valor); forma_cupom[i] += centavos(valor);
     pago += centavos(valor);
     guarda();
     fita("%s %s", forma, valor);
@@ -700,7 +703,7 @@ static int programa(const char *formato, const char *a, const char *b)
 /* rate: 0x07, four digits and 0 (ICMS) or 1 (ISS) */
 int Pririro_FI_ProgramaAliquota(const char *aliquota, int iss) { return programa("\x07%s%s", aliquota, iss ? "1" : "0"); }
 /* payment form: 0x47 ('G'), the name in 16 and 1 when it takes TEF */
-int Pririro_FI_ProgramaFormaPagamentoMFD(const char *forma, const char *tef) { forma_indice(forma); return programa("G%-16.16s%.1s", forma, tef); }
+int Pririro_FI_ProgramaFormaPagamentoMFD(const char *forma, const char *tef) { forma_indice(forma, 1); return programa("G%-16.16s%.1s", forma, tef); }
 /* management report: 0x52 ('R'), the index in two digits and the name in 17 */
 int Pririro_FI_NomeiaRelatorioGerencialMFD(const char *indice, const char *nome)
 { char i[8]; snprintf(i, sizeof i, "%02d", atoi(indice)); return programa("R%s%-17.17s", i, nome); }

@@ -799,8 +799,8 @@ End Class
 ''' <summary>
 ''' A receipt that the model-10 printer refuses to close: the printer was told of an item surcharge
 ''' that the till never recorded, so the till's payment falls short of the printer's total. The
-''' printer's message is shown and the receipt stays open and payable. In a process of its own, as
-''' the printer's day is EcfTests' one reduction.
+''' printer's message is shown and the receipt stays open and payable; so does a payment that the
+''' printer refuses. In a process of its own, as the printer's day is EcfTests' one reduction.
 ''' </summary>
 Public Class FechamentoRecusadoTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
@@ -821,6 +821,55 @@ Public Class FechamentoRecusadoTests
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
             Next
         End Try
+    End Sub
+
+    ' A receipt of 15,00 (three of 5,00) with 0,30 % of surcharge on its item (Ctrl+A), which the
+    ' printer charges as 0,05; at the closing the credit form, never programmed on the printer, is
+    ' refused after its instalments are made; then 20,00 in cash closes it.
+    Private Shared Sub PagamentoRecusado(Principal As prj_PDV.frm_Principal)
+        File.Delete("bemafi32.log")
+        VendaCompletaTests.Ler(Principal, "7891234567901", "3")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Dim Linha = "SELECT CD_STATUS, CAST(VL_TOTAL_CUPOM AS VARCHAR) AS VL_TOTAL_CUPOM, CAST(VL_TROCO AS VARCHAR) AS VL_TROCO, (SELECT CAST(VL_ACRESCIMO_ITEM AS VARCHAR) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) AS VL_ACRESCIMO_ITEM, " &
+                    "(SELECT COUNT(*) FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS F WHERE F.CD_PDV = P.CD_PDV) AS PAGAMENTOS, (SELECT COUNT(*) FROM DBO.TBL_PDV_PARCELAS F WHERE F.CD_PDV = P.CD_PDV) AS PARCELAS FROM DBO.TBL_PDV P WHERE CD_PDV = " & Cupom
+        Try
+            EcfTests.Responder("frm_Descontos_Acrescimo_Item", Sub(f)
+                                                                  f.Controls.Find("txt_NrItem", True).Single().Text = "1"
+                                                                  CType(f.Controls.Find("X_DescPercentual", True).Single(), RadioButton).Checked = True
+                                                                  f.Controls.Find("txt_Desconto", True).Single().Text = "0,30"
+                                                                  CType(f.Controls.Find("Cmd_Confirmar", True).Single(), Button).PerformClick()
+                                                              End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.A)
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            ClientesTests.NaJanela("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f) ClientesTests.Menu(f, "btn_GerarParcelas"))
+            VendaCompletaTests.Pagar(Principal, "3 - ", "15,05")
+            VendaTests.AnotarLinhas("Recusado: ", Linha)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Fechado: ", Linha)
+            For Each Texto In File.ReadAllLines("bemafi32.log")
+                Programa.Anotar("DLL: " & Texto)
+            Next
+        Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Cupom & ")")
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER", "TBL_PDV_PARCELAS", "TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    ' The refused payment is not counted and its instalments are gone; the receipt stays payable and
+    ' closes in cash with what the printer charged.
+    <Fact>
+    Public Sub Modelo10_PagamentoRecusadoNaoContaEAcrescimoDoItemFicaComoCobrado()
+        Dim Textos = EcfTests.NoCaixa(10, "PRIRIRO0000000000001", "FechamentoRecusadoTests.PagamentoRecusado")
+        Assert.Contains("FORMA DE PAGAMENTO NÃO PROGRAMADA", Textos)
+        Assert.Equal({"Recusado: CD_STATUS 1,00, VL_TOTAL_CUPOM 15.0000, VL_TROCO , VL_ACRESCIMO_ITEM 0.0500, PAGAMENTOS 0,00, PARCELAS 0,00",
+                      "Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 15.0500, VL_TROCO 4.9500, VL_ACRESCIMO_ITEM 0.0500, PAGAMENTOS 1,00, PARCELAS 0,00"}, Textos.Where(Function(t) t.StartsWith("Recusado: ") OrElse t.StartsWith("Fechado: ")))
+        Assert.Contains("DLL: AcrescimoDescontoItemMFD A 1 5", Textos)
+        Assert.Contains("DLL: EfetuaFormaPagamento recusado: CREDIARIO nao programada", Textos)
+        ' The closing, started with the refused payment, is not started again with the next one.
+        Assert.Single(Textos, Function(t) t.StartsWith("DLL: IniciaFechamentoCupom"))
+        Assert.Contains("DLL: TerminaFechamentoCupom  (total 1505, troco 495)", Textos)
     End Sub
 
     <Fact>
