@@ -68,6 +68,8 @@ Public Class CaixaMenusTests
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_STATUS = 1")
         ' Nor the NFC-e/SAT till's open-receipt flag an earlier run left in this domain (a new start has none).
         GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Cupom_Aberto_NFCE_SAT").SetValue(Nothing, False)
+        ' Nor the certificate an earlier run chose, which its store no longer holds (a new start has chosen none).
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Ds_Nome_Certificado").SetValue(Nothing, String.Empty)
         ' The day's first opening on an ECF till asks for the cash float: it is cancelled.
         Dim Vistas As New List(Of Form)
         Dim Relogio As New Timer With {.Interval = 200}
@@ -373,6 +375,8 @@ Public Class CaixaMenusTests
                                             Campo(Of Button)(f, "btn_Confirmar").PerformClick()
                                         End Sub)
             VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.F7)
+            ' The print settings the DANFE may ask for after an earlier print of the class: closed.
+            Responder("frm_Configuracoes_Impressao", Sub(f) Campo(Of Button)(f, "btn_Fechar").PerformClick())
             VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
             VendaTests.AnotarLinhas("Cupom: ", "SELECT CAST(VL_ACRESCIMO AS VARCHAR) AS VL_ACRESCIMO, CAST(VL_TOTAL_CUPOM AS VARCHAR) AS VL_TOTAL_CUPOM, CAST(VL_TROCO AS VARCHAR) AS VL_TROCO, " &
                                     "substring(IM_XML from '<vNF>([^<]*)<') AS VNF, substring(IM_XML from '<vTroco>([^<]*)<') AS VTROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
