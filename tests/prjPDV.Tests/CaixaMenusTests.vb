@@ -68,6 +68,8 @@ Public Class CaixaMenusTests
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_STATUS = 1")
         ' Nor the NFC-e/SAT till's open-receipt flag an earlier run left in this domain (a new start has none).
         GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Cupom_Aberto_NFCE_SAT").SetValue(Nothing, False)
+        ' Nor the certificate an earlier run chose, which its store no longer holds (a new start has chosen none).
+        GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Ds_Nome_Certificado").SetValue(Nothing, String.Empty)
         ' The day's first opening on an ECF till asks for the cash float: it is cancelled.
         Dim Vistas As New List(Of Form)
         Dim Relogio As New Timer With {.Interval = 200}
@@ -185,7 +187,40 @@ Public Class CaixaMenusTests
                                                  End If
                                              End Sub)
             Clicar(Principal, "mnu_Outras_Funcoes_Relatorio_Operador")
+            ' A sale of 10,00 on credit (its instalments made in their window); the closing searched
+            ' again takes the amount typed in the CREDIARIO row with Enter, leaves with Sair and opens again.
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA")
+            VendaCompletaTests.Ler(Principal, "7891234567895")
+            Cupom &= ", " & VendaTests.Membro(Principal, "st_PDV").Text
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            ClientesTests.NaJanela("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f) ClientesTests.Menu(f, "btn_GerarParcelas"))
+            VendaCompletaTests.Pagar(Principal, "3 - ", "10,00")
+            Responder("frm_Fechamento_Caixa", Sub(f)
+                                                  Campo(Of TextBox)(f, "txt_DtMovimento").Text = Today.ToString("dd/MM/yyyy")
+                                                  Botao(f, "btn_Pesquisar")
+                                                  Dim Formas = Campo(Of DataGridView)(f, "dgv_Caixa_Forma_Pagamento")
+                                                  Formas.CurrentCell = Formas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("DS_FORMA_PAGAMENTO_DETALHAMENTO").Value) = "CREDIARIO").Cells("VL_TOTAL_DIGITADO_DETALHAMENTO")
+                                                  Formas.BeginEdit(True)
+                                                  Formas.EditingControl.Text = "10,00"
+                                                  ' Enter, as the grid takes it from its editing box.
+                                                  GetType(DataGridView).GetMethod("ProcessDialogKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Formas, {Keys.Enter})
+                                                  Application.DoEvents()
+                                                  Grade(Formas, "Informada: ")
+                                                  Programa.Anotar(String.Format("Totais informados: {0} {1} {2}", Campo(Of Label)(f, "lbl_Vl_Total").Text, Campo(Of Label)(f, "lbl_Vl_Total_Digitado").Text, Campo(Of Label)(f, "lbl_Vl_Diferenca").Text))
+                                                  Botao(f, "btn_Sair")
+                                              End Sub)
+            Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
+            Responder("frm_Fechamento_Caixa", Sub(f)
+                                                  Programa.Anotar("Aberta de novo: " & f.Visible)
+                                                  Botao(f, "btn_Sair")
+                                              End Sub)
+            Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
+            Programa.Anotar("Fechada de novo: " & Application.OpenForms.Cast(Of Form).Any(Function(x) x.Name = "frm_Fechamento_Caixa" AndAlso x.Visible))
         Finally
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV IN (" & Cupom & "))")
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER", "TBL_PDV_PARCELAS"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV IN (" & Cupom & ")")
+            Next
             VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 0 WHERE CD_IMPRESSORA = 2")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA")
@@ -224,6 +259,11 @@ Public Class CaixaMenusTests
         Assert.Contains("ECF: \n|(+)SUPRIMENTOS: 50,00                         |", Textos)
         Assert.Contains("ECF: 14 |(-)SANGRIAS...: 20,00                         |", Textos)
         Assert.Contains("ECF: \n|FUNDO DE CAIXA:50,00                          |", Textos)
+        ' The credit sale's amount typed and taken with Enter; the window closes and opens again.
+        Assert.Equal({"Informada: CREDIARIO 10,00 10,00", "Informada: DINHEIRO 10,00 0,00"}, Textos.Where(Function(t) t.StartsWith("Informada: ")))
+        Assert.Contains("Totais informados: 20,00 10,00 -10,00", Textos)
+        Assert.Contains("Aberta de novo: True", Textos)
+        Assert.Contains("Fechada de novo: False", Textos)
     End Sub
 
     ' The source of the report the viewer was last given, read with its selection formula (its
@@ -385,6 +425,37 @@ Public Class CaixaMenusTests
         ' The surcharge's item is enabled again once it is cancelled, and a new one is given.
         Assert.Equal({"Acréscimo: VL_ACRESCIMO 1,00", "Item de menu: False", "DESEJA CANCELAR O ACRÉSCIMO?", "Cancelado: VL_ACRESCIMO 0,00", "Item de menu: True",
                       "Acréscimo: VL_ACRESCIMO 1,50", "Item de menu: False"}, Textos.SkipWhile(Function(t) Not t.StartsWith("Acréscimo: ")).Take(7))
+    End Sub
+
+    ' On the NFC-e till a receipt of 18,50 (5,00 and three of 4,50) with 5 % of surcharge (Ctrl+F7 at
+    ' the closing), paid with 20,00: the receipt's row and its NFC-e.
+    Private Shared Sub AcrescimoPercentual(Principal As prj_PDV.frm_Principal)
+        VendaCompletaTests.Ler(Principal, "7891234567901")
+        VendaCompletaTests.Ler(Principal, "7891234567925", "3")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            Responder("frm_Acrescimos", Sub(f)
+                                            Campo(Of RadioButton)(f, "X_DescPercentual").Checked = True
+                                            Campo(Of TextBox)(f, "txt_Acrescimo").Text = "5,00"
+                                            Campo(Of Button)(f, "btn_Confirmar").PerformClick()
+                                        End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.F7)
+            ' The print settings the DANFE may ask for after an earlier print of the class: closed.
+            Responder("frm_Configuracoes_Impressao", Sub(f) Campo(Of Button)(f, "btn_Fechar").PerformClick())
+            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Cupom: ", "SELECT CAST(VL_ACRESCIMO AS VARCHAR) AS VL_ACRESCIMO, CAST(VL_TOTAL_CUPOM AS VARCHAR) AS VL_TOTAL_CUPOM, CAST(VL_TROCO AS VARCHAR) AS VL_TROCO, " &
+                                    "substring(IM_XML from '<vNF>([^<]*)<') AS VNF, substring(IM_XML from '<vTroco>([^<]*)<') AS VTROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        Finally
+            Apagar(Cupom)
+        End Try
+    End Sub
+
+    ' The surcharge is stored in the cents the NFC-e charges (0,925 is 0,93), and so are the total and the change.
+    <Fact>
+    Public Sub NFCe_AcrescimoPercentualGravaOsCentavosDaNFCe()
+        Dim Textos = NoCaixa(9, "AcrescimoPercentual")
+        Assert.Equal({"Cupom: VL_ACRESCIMO 0.9300, VL_TOTAL_CUPOM 19.4300, VL_TROCO 0.5700, vNF 19.43, vTroco 0.57"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
     End Sub
 
     ' A pre-sale saved in its window (Cadastros, Pré-Venda) is listed by the pending pre-sales (Ctrl+F6)
