@@ -147,6 +147,11 @@ CREATE TABLE LCTOGER (CHAVELCTOCTB integer, CODIGOEMPRESA integer, CODIGOCENTROC
 CREATE TABLE CCTOCTBQ100 (CODIGOEMPRESA integer, CHAVELCTOCTB integer, CODIGOESTAB integer, DATALCTOCTB date, NUMERODCTO varchar(20), COMPLHIST varchar(150),
   VALORENTRADA numeric(18,2), VALORSAIDA numeric(18,2), CODIGOUSUARIO integer, ORIGEMDADO varchar(20));
 
+-- Firebird converts a text parameter to its column's type when it compares them (004 looks up an
+-- other note's complements by its key bound as text): an integer equals a text as integers.
+CREATE FUNCTION INTEIRO_IGUAL_TEXTO(integer, text) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT $1 = $2::integer';
+CREATE OPERATOR = (LEFTARG = integer, RIGHTARG = text, FUNCTION = INTEIRO_IGUAL_TEXTO);
+
 -- Company 1, establishment 1: open for 2026 to 2028, people without a group; its accounting
 -- histories and two accounts of its chart.
 INSERT INTO CFGESTABFIS VALUES (1, 1, '01.01.2026', '31.12.2028');
