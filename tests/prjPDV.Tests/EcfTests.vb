@@ -20,7 +20,8 @@ Public Class EcfTests
     Friend Shared Function NoCaixa(Modelo As Integer, Serie As String, Acao As String, Optional Manter As Boolean = False) As List(Of String)
         Dim Pasta = Path.GetDirectoryName(New Uri(GetType(EcfTests).Assembly.CodeBase).LocalPath)
         Dim Config = Path.Combine(Pasta, "config_pdv.xml")
-        Dim Original = File.ReadAllText(Config)
+        ' The shipped file, not the one beside the tests: a run that crashed (Mono's font release) left it changed.
+        Dim Original = File.ReadAllText(Path.Combine(Pasta, "../../../../../db/config_pdv.xml"))
         ' The till rewrites ConfigECF.txt with the printer it met; each run starts from the shipped one.
         Dim ConfigECF = Path.Combine(Pasta, "ConfigECF.txt")
         Dim OriginalECF = File.ReadAllText(Path.Combine(Pasta, "../../../../../db/ConfigECF.txt"))

@@ -346,7 +346,7 @@ Public Class NFCeGerenciamentoTests
     ' so with Caixa_SAT), whose start loads the branch's SAT device.
     Private Shared Function No_Caixa_SAT(Acao As Programa.AcaoLogon) As List(Of String)
         Dim Config = IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(NFCeGerenciamentoTests).Assembly.CodeBase).LocalPath), "config_pdv.xml")
-        Dim Original = IO.File.ReadAllText(Config)
+        Dim Original = IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetDirectoryName(Config), "../../../../../db/config_pdv.xml"))
         IO.File.WriteAllText(Config, "<config><pdv><modelo>11</modelo></pdv></config>")
         Try
             Return Programa.Executar(Acao)

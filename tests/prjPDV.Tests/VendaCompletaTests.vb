@@ -487,7 +487,7 @@ Public Class VendaCompletaTests
     ' The till's model is the one config_pdv.xml beside the program names.
     Private Shared Function VenderComModelo(Modelo As Integer, Venda As Programa.AcaoLogon) As List(Of String)
         Dim Arquivo As String = IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(Programa).Assembly.CodeBase).LocalPath), "config_pdv.xml")
-        Dim Original As String = IO.File.ReadAllText(Arquivo)
+        Dim Original As String = IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetDirectoryName(Arquivo), "../../../../../db/config_pdv.xml"))
         IO.File.WriteAllText(Arquivo, Original.Replace("<modelo>9</modelo>", "<modelo>" & Modelo & "</modelo>"))
         ' The printer's configuration file as installed: the run writes the printer's serial and GT into it.
         Dim Configuracao As String = IO.Path.Combine(IO.Path.GetDirectoryName(Arquivo), "ConfigECF.txt")
