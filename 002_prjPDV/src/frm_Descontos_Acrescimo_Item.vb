@@ -232,7 +232,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                 Case Is = 1 ' Impressoras PRIRIRO automação
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
-                                            Valor_Desconto = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Desconto = Math.Truncate(CDec(txt_Desconto.Text) * CDec(Valor_Item)) / 100
                                             Percentual_Desconto = txt_Desconto.Text
 
                                             If CDbl(Valor_Desconto) >= CDbl(Valor_Item) Then
@@ -288,7 +288,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     Else
                                         If X_DescPercentual.Checked Then
-                                            Valor_Acrescimo = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Acrescimo = Math.Truncate(CDec(txt_Desconto.Text) * CDec(Valor_Item)) / 100
 
                                             If CDbl(Valor_Acrescimo) >= CDbl(Valor_Item) Then
                                                 MsgBox("Valor do Acréscimo não pode ser igual ou maior que o Valor Total" & vbNewLine & "do Item do Cupom.", vbExclamation + vbOKOnly, My.Application.Info.Title)
@@ -316,7 +316,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                 Case Is = 3 ' Impressoras Daruma
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
-                                            Valor_Desconto = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
                                             Percentual_Desconto = txt_Desconto.Text
 
                                             If CDbl(Valor_Desconto) >= CDbl(Valor_Item) Then
@@ -426,7 +426,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                 Case Is = 4, 8 ' Impressoras Urano FiscNet
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
-                                            Valor_Desconto = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
                                             Percentual_Desconto = txt_Desconto.Text
 
                                             If CDbl(Valor_Desconto) >= CDbl(Valor_Item) Then
@@ -561,7 +561,7 @@ Public Class frm_Descontos_Acrescimo_Item
 
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
-                                            Valor_Desconto = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
                                             Percentual_Desconto = txt_Desconto.Text
 
                                             If CDbl(Valor_Desconto) >= CDbl(Valor_Item) Then
@@ -661,7 +661,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                 Case Is = 6 ' Impressoras Elgin
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
-                                            Valor_Desconto = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
                                             Percentual_Desconto = txt_Desconto.Text
 
                                             If CDbl(Valor_Desconto) >= CDbl(Valor_Item) Then
@@ -771,7 +771,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                 Case Is = 7
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
-                                            Valor_Desconto = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
                                             Percentual_Desconto = txt_Desconto.Text
 
                                             If CDbl(Valor_Desconto) >= CDbl(Valor_Item) Then
@@ -861,7 +861,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                 Case Is = 9
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
-                                            Valor_Desconto = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
                                             Percentual_Desconto = txt_Desconto.Text
 
                                             If CDbl(Valor_Desconto) >= CDbl(Valor_Item) Then
@@ -945,7 +945,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                 Case Is = 10 ' Impressoras Pririro MFD
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
-                                            Valor_Desconto = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
                                             Percentual_Desconto = txt_Desconto.Text
 
                                             If CDbl(Valor_Desconto) >= CDbl(Valor_Item) Then
@@ -1053,7 +1053,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                 Case Is = 11, 12
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
-                                            Valor_Desconto = CDbl(txt_Desconto.Text) / 100 * Valor_Item
+                                            Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
                                             Percentual_Desconto = txt_Desconto.Text
 
                                             If CDbl(Valor_Desconto) >= CDbl(Valor_Item) Then
