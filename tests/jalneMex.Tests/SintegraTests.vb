@@ -118,6 +118,42 @@ Public Class SintegraTests
         Assert.StartsWith("9011222333000181ISENTO        50" & "00000003", File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Last())
     End Sub
 
+    ' A sales note and a purchase of March 2025, each of 10,00 at 18 % (CFOP 5.102 / 1.102) and 10,00 at
+    ' 0 % (5.405 / 1.403) with a freight of 0,01 its items don't hold (20,01): "Ambos" gives each note two
+    ' 50s that add up to its total, the cent to its first CFOP (10,01 and 10,00), and 90 counts four.
+    <Fact>
+    Public Sub Exportacao_CentavoDoTotal_Registros50SomamONota()
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_rateio")
+        Using New FechaMensagens
+            Dim tela = AbrirTela(pasta)
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+            Dim apagar = Sub()
+                             Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9081)
+                             Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9081)
+                             Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9082)
+                             Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9082)
+                         End Sub
+            apagar()
+            Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, CD_SERIE_NF, VL_FRETE, VL_TOTAL, CD_STATUS) VALUES (?, 1, 1, 4, '2025-03-10', 81, 1, 0.01, 20.01, 2)", 9081)
+            Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES " &
+                     "(?, 1, 20, 1, 20, '5.102', 18, 10, 10, 1.8), (?, 2, 1, 1, 20, '5.405', 0, 10, 0, 0)", 9081, 9081)
+            Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_ENTRADA, CD_SINTEGRA, DS_SERIE, NR_DOCUMENTO, VL_TOTAL, CD_FRETE, CD_STATUS) VALUES (?, 1, 1, 4, '2025-03-10', 55, '1', 82, 20.01, 1, 2)", 9082)
+            Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, DS_CFOP, NR_QUANTIDADE, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES " &
+                     "(?, 1, 20, '1.102', 1, 18, 10, 10, 1.8), (?, 2, 1, '1.403', 1, 0, 10, 0, 0)", 9082, 9082)
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/03/2025"
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/03/2025"
+            tela.Gera_Arquivo_Sintegra()
+            tela.Dispose()
+            apagar()
+            Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
+        End Using
+
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt"))
+        Assert.Equal({"000081" & "5102P" & "0000000001001", "000081" & "5405P" & "0000000001000", "000082" & "1102T" & "0000000001001", "000082" & "1403T" & "0000000001000"},
+                     linhas.Where(Function(l) l.StartsWith("50")).Select(Function(l) l.Substring(45, 24)).OrderBy(Function(l) l))
+        Assert.StartsWith("9011222333000181ISENTO        50" & "00000004", linhas.Last())
+    End Sub
+
     ' A Z reduction of 05/11/2025 on the fiscal-printer till 2 (till number 1) and its two coupons: 60M
     ' with its counters and totals, 60A with the 18 % total and the ST total, 60D each product's day,
     ' 60I each coupon item and 60R each product's month, all of the layout's 126 characters; the
