@@ -324,8 +324,10 @@ Public Class frm_Fechamento_Caixa
             dgv_Caixa_Forma_Pagamento.CurrentRow.Cells("VL_TOTAL_DIGITADO_DETALHAMENTO").Value = Replace(Format(CDbl(Vl_Atual), "##0.00"), ".", ",")
 
             ' The grid, which Atualiza_Totais binds again, moves its current cell on after this event
-            ' when Enter ended the edit: the totals follow once it has.
+            ' when Enter ended the edit: the totals follow once it has. Sair and Limpar end the edit
+            ' by unbinding the grid: then there is nothing to total.
             BeginInvoke(New MethodInvoker(Sub()
+                                              If dgv_Caixa_Forma_Pagamento.DataSource Is Nothing Then Exit Sub
                                               Atualiza_Forma_Pagamento()
                                               Atualiza_Totais()
 

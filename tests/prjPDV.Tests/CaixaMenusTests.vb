@@ -210,12 +210,29 @@ Public Class CaixaMenusTests
                                                   Botao(f, "btn_Sair")
                                               End Sub)
             Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
+            ' Opened again: a value typed in the CREDIARIO row and left in edit, then Limpar; searched
+            ' again, a value left in edit, then Sair; the till opens the closing once more.
             Responder("frm_Fechamento_Caixa", Sub(f)
                                                   Programa.Anotar("Aberta de novo: " & f.Visible)
+                                                  For Each Saida In {"btn_Limpar", "btn_Sair"}
+                                                      Campo(Of TextBox)(f, "txt_DtMovimento").Text = Today.ToString("dd/MM/yyyy")
+                                                      Botao(f, "btn_Pesquisar")
+                                                      Dim Formas = Campo(Of DataGridView)(f, "dgv_Caixa_Forma_Pagamento")
+                                                      Formas.CurrentCell = Formas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("DS_FORMA_PAGAMENTO_DETALHAMENTO").Value) = "CREDIARIO").Cells("VL_TOTAL_DIGITADO_DETALHAMENTO")
+                                                      Formas.BeginEdit(True)
+                                                      Formas.EditingControl.Text = "7,50"
+                                                      Botao(f, Saida)
+                                                      If Saida = "btn_Limpar" Then Programa.Anotar(String.Format("Limpa em edição: {0} {1}", f.Enabled, Formas.RowCount))
+                                                  Next
+                                              End Sub)
+            Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
+            Application.DoEvents()
+            Responder("frm_Fechamento_Caixa", Sub(f)
+                                                  Programa.Anotar("Aberta após Sair em edição: " & f.Visible)
                                                   Botao(f, "btn_Sair")
                                               End Sub)
             Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
-            Programa.Anotar("Fechada de novo: " & Application.OpenForms.Cast(Of Form).Any(Function(x) x.Name = "frm_Fechamento_Caixa" AndAlso x.Visible))
+            Programa.Anotar("Fechada de novo: " & Application.OpenForms.Cast(Of Form).Any(Function(x) x.Name = "frm_Fechamento_Caixa" AndAlso x.Visible) & ", caixa habilitado: " & Principal.Enabled)
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV IN (" & Cupom & "))")
             For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER", "TBL_PDV_PARCELAS"}
@@ -263,7 +280,10 @@ Public Class CaixaMenusTests
         Assert.Equal({"Informada: CREDIARIO 10,00 10,00", "Informada: DINHEIRO 10,00 0,00"}, Textos.Where(Function(t) t.StartsWith("Informada: ")))
         Assert.Contains("Totais informados: 20,00 10,00 -10,00", Textos)
         Assert.Contains("Aberta de novo: True", Textos)
-        Assert.Contains("Fechada de novo: False", Textos)
+        ' A value left in edit: Limpar leaves the window usable and empty, Sair the till (no error, above).
+        Assert.Contains("Limpa em edição: True 0", Textos)
+        Assert.Contains("Aberta após Sair em edição: True", Textos)
+        Assert.Contains("Fechada de novo: False, caixa habilitado: True", Textos)
     End Sub
 
     ' The source of the report the viewer was last given, read with its selection formula (its
