@@ -154,16 +154,18 @@ Public Class MivorioTributarioTests
                      "JOIN LCTOFISSAI L ON L.CHAVELCTOFISSAI = C.CHAVELCTOFISSAI WHERE L.CHAVEORIGEM = 'QEMP_SAI_NFV_9502' AND C.CODIGOOPERACAOFIS = 53"))
     End Sub
 
-    ' An outgoing other note (TBL_NOTAS_EMITIDAS, NR_TIPO_NFE 1) of two items in one CFOP and rate,
+    ' An outgoing other note (TBL_NOTAS_EMITIDAS, a sale's document type) of two items in one CFOP and rate,
     ' through frm_Integracao_Mivorio_Tributario's "Saídas - Outras" (the period's exits), with the
     ' people, tax-substitution and cost-centre sections on: the participant (..._NOTAS_EMITIDAS_PESSOAS)
     ' goes to PESSOA, the header (..._NOTAS_EMITIDAS_SAIDAS) to LCTOFISSAI, the items summed per CFOP
     ' (..._NOTAS_EMITIDAS_SAIDAS_CFOP) to LCTOFISSAICFOP, and the note keeps the header's key. Its ST
     ' complement (C197, operation 53) goes to LCTOFISSAICOMPL, then its nature's message as the
-    ' header's C110 (operation 1789) and C195 (1788) observations.
+    ' header's C110 (operation 1789) and C195 (1788) observations. Its item 2, of product 20, under ST goes to
+    ' LCTOFISSAISUBTRIBUT with the operation of product 20's complement (numbered 1, as the invoice numbers them).
     <Fact>
     Public Sub ExportarOutrasNotasSaidas_GravaCabecalhoECfop()
         Dim banco = Conectar()
+        Tributario(banco, "DELETE FROM LCTOFISSAISUBTRIBUT WHERE CHAVELCTOFISSAI IN (SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9601')")
         Tributario(banco, "DELETE FROM LCTOFISSAICOMPL WHERE CHAVELCTOFISSAI IN (SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9601')")
         RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_OUT_9601")
         Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '33.444.555/0001-06'")
@@ -186,10 +188,10 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_COMPLEMENTARES (CD_NOTA, CD_ITEM, CD_MATERIAL, CD_OPERACAO, AL_COMPLEMENTAR, VL_BASE_COMPLEMENTAR, VL_COMPLEMENTAR) VALUES (9601, 1, 20, 53, 18, 30.8, 3.14)")
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9601)
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601)
-        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, CD_STATUS_NFE_RETORNO, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, CD_SERIE_NF, CD_SINTEGRA, " &
-                 "CD_FRETE, CD_FORMA_PAGAMENTO, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_IPI, VL_TOTAL) VALUES (9601, 1, 1, 9601, 2, 100, 1, '2026-12-11', 654, 'NF/NFE', 1, 55, 9, 1, 0, 0, 0, 0, 150)")
-        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, VL_BASE_IPI) VALUES " &
-                 "(9601, 1, 9601, '5.949', 12, 100, 100, 12, 0), (9601, 2, 9601, '5.949', 12, 50, 25, 3, 0)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_STATUS, CD_STATUS_NFE_RETORNO, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, CD_SERIE_NF, CD_SINTEGRA, " &
+                 "CD_FRETE, CD_FORMA_PAGAMENTO, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_IPI, VL_TOTAL) VALUES (9601, 1, 1, 9601, 1, 2, 100, 1, '2026-12-11', 654, 'NF/NFE', 1, 55, 9, 1, 0, 0, 0, 0, 150)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, VL_BASE_IPI, VL_OUTRAS, AL_ICMS_SUBST, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST) VALUES " &
+                 "(9601, 1, 1, 9601, '5.949', 12, 100, 100, 12, 0, 0, 0, 0, 0), (9601, 2, 20, 9601, '5.949', 12, 50, 25, 3, 0, 0, 18, 30.8, 3.14)")
 
         Using New FechaMensagens
             Dim tela As New frm_Integracao_Mivorio_Tributario
@@ -207,6 +209,7 @@ Public Class MivorioTributarioTests
         Assert.Equal({"5949|12.00|150.00|125.00|15.00"}, cfops)
         Assert.Equal({"1|53|30.80|18.00|3.14||", "2|1789|0.00|0.00|0.00|9601|", "3|1788|0.00|0.00|0.00||9601"},
                      Linhas(banco, "SELECT SEQ, CODIGOOPERACAOFIS, BASECALCULOCOMPL, ALIQCOMPL, VALORCOMPL, CODOBS0450, CODIGOOBS FROM LCTOFISSAICOMPL WHERE CHAVELCTOFISSAI = " & chave & " ORDER BY SEQ"))
+        Assert.Equal({"2|53|30.80|3.14|20"}, Linhas(banco, "SELECT SEQ, CODIGOOPERACAOFIS, BASECALCULOSUBTRIBUT, VALORSUBTRIBUT, CODIGOPRODUTO FROM LCTOFISSAISUBTRIBUT WHERE CHAVELCTOFISSAI = " & chave))
         Assert.Equal({"DESTINATARIO|33.444.555/0001-06|1|SP|2"}, Linhas(banco, "SELECT NOMEPESSOA, INSCRFEDERAL, SEQUENCIA, SIGLAESTADO, TIPOINSCR FROM PESSOA WHERE INSCRFEDERAL = '33.444.555/0001-06'"))
         Assert.Equal(chave, RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9601))
     End Sub
@@ -229,8 +232,8 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_SUBGRUPO, X_ATIVO) VALUES (9631, 'PRODUTO 9631', 1, '21069090', '00', 1, true)")
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9631)
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9631)
-        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, CD_STATUS_NFE_RETORNO, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, CD_SERIE_NF, CD_SINTEGRA, " &
-                 "CD_FRETE, CD_FORMA_PAGAMENTO, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_IPI, VL_TOTAL) VALUES (9631, 1, 1, 4, 2, 100, 1, '2027-03-11', 963, 'NF/NFE', 1, 55, 9, 1, 0, 0, 0, 0, 40)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_STATUS, CD_STATUS_NFE_RETORNO, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, CD_SERIE_NF, CD_SINTEGRA, " &
+                 "CD_FRETE, CD_FORMA_PAGAMENTO, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_IPI, VL_TOTAL) VALUES (9631, 1, 1, 4, 1, 2, 100, 1, '2027-03-11', 963, 'NF/NFE', 1, 55, 9, 1, 0, 0, 0, 0, 40)")
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, VL_BASE_IPI) VALUES (9631, 1, 9631, 20, '5.102', 18, 40, 40, 7.2, 0)")
         ' The tax system's repository, as Executar opens it, and the server's date, as the host's connection reads it.
         Variaveis.RepositorioFirebird = New Mivorio.Empresarial.Repositorio.RepositorioBase(banco.RetornarStringConexao(), banco.ObterTipoBanco())
@@ -253,14 +256,16 @@ Public Class MivorioTributarioTests
     End Sub
 
     ' A purchase note (TBL_COMPRAS_NOTAFISCAL_ENTRADA, listed by SEL_COMPRAS_NOTAFISCAL_ENTRADA) and an
-    ' incoming other note (TBL_NOTAS_EMITIDAS, NF-e type 0), through frm_Integracao_Mivorio_Tributario's
-    ' "Entradas - Compras" and "Entradas - Outras": each header goes to LCTOFISENT under its supplier
-    ' (PESSOA) and its items, summed per CFOP and rate, to LCTOFISENTCFOP; each document keeps the key.
-    ' The purchase's nature's standard message goes to SPEDFIS0460, and nothing is logged.
+    ' incoming other note (TBL_NOTAS_EMITIDAS of the service orders' entry type 5, NF-e emission type 1 as the
+    ' note window writes it), through frm_Integracao_Mivorio_Tributario's "Entradas - Compras" and
+    ' "Entradas - Outras": each header goes to LCTOFISENT under its supplier (PESSOA) and its items, summed
+    ' per CFOP and rate, to LCTOFISENTCFOP; each document keeps the key. The purchase's nature's standard
+    ' message goes to SPEDFIS0460, and nothing is logged; "Saídas - Outras" leaves the entry note out.
     <Fact>
     Public Sub ExportarEntradasComprasEOutras_GravaCabecalhoECfop()
         Dim banco = Conectar()
         RemoverLancamentos(banco, "LCTOFISENT", "CHAVELCTOFISENT", "QEMP_ENT_NFE_9901", "QEMP_ENT_OUT_9902")
+        RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_OUT_9902")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
@@ -278,8 +283,8 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_CME, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9901, 1, 9901, 12, 150, 150, 18), (9901, 2, 9901, 12, 50, 50, 6)")
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9902)
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9902)
-        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, VL_TOTAL) " &
-                 "VALUES (9902, 1, 1, 4, 2, 0, '2027-02-06', 655, 'NF/NFE', 80)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_STATUS, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, VL_TOTAL) " &
+                 "VALUES (9902, 1, 1, 4, 5, 2, 1, '2027-02-06', 655, 'NF/NFE', 80)")
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9902, 1, '1.949', 0, 80, 0, 0)")
 
         Variaveis.Ds_Nome_Arquivo_Log = "ENT_9901.txt"
@@ -291,7 +296,7 @@ Public Class MivorioTributarioTests
             Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/02/2027"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "28/02/2027"
-            For Each exportacao In {"Gerar_Arquivo_Entradas_Compras", "Gerar_Arquivo_Entrada_Outras"}
+            For Each exportacao In {"Gerar_Arquivo_Entradas_Compras", "Gerar_Arquivo_Entrada_Outras", "Gerar_Arquivo_Saidas_Outras"}
                 GetType(frm_Integracao_Mivorio_Tributario).GetMethod(exportacao, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, {0L})
             Next
         End Using
@@ -300,6 +305,7 @@ Public Class MivorioTributarioTests
         Assert.Equal({"1102|12.00|200.00|200.00|24.00|0.00", "1949|0.00|80.00|0.00|0.00|80.00"},
                      Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP WHERE CHAVELCTOFISENT IN (SELECT CHAVELCTOFISENT FROM LCTOFISENT " &
                             "WHERE CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902')) ORDER BY CODIGOCFOP"))
+        Assert.Empty(Linhas(banco, "SELECT NUMERONF FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9902'"))
         Assert.Equal({"COMPRA PARA REVENDA 9901"}, Linhas(banco, "SELECT DESCROBS FROM SPEDFIS0460 WHERE CODIGOOBS = '9901'"))
         Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
     End Sub
