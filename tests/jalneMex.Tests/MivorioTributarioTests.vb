@@ -259,7 +259,7 @@ Public Class MivorioTributarioTests
     ' incoming other note (TBL_NOTAS_EMITIDAS of the service orders' entry type 5, NF-e emission type 1 as the
     ' note window writes it), through frm_Integracao_Mivorio_Tributario's "Entradas - Compras" and
     ' "Entradas - Outras": each header goes to LCTOFISENT under its supplier (PESSOA) and its items, summed
-    ' per CFOP and rate, to LCTOFISENTCFOP; each document keeps the key. The purchase's nature's standard
+    ' per CFOP and rate, to LCTOFISENTCFOP, the other note with its series' printed number; each document keeps the key. The purchase's nature's standard
     ' message goes to SPEDFIS0460, and nothing is logged; "Saídas - Outras" leaves the entry note out.
     <Fact>
     Public Sub ExportarEntradasComprasEOutras_GravaCabecalhoECfop()
@@ -283,8 +283,8 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_CME, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9901, 1, 9901, 12, 150, 150, 18), (9901, 2, 9901, 12, 50, 50, 6)")
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9902)
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9902)
-        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_STATUS, NR_TIPO_NFE, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, VL_TOTAL) " &
-                 "VALUES (9902, 1, 1, 4, 5, 2, 1, '2027-02-06', 655, 'NF/NFE', 80)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_STATUS, NR_TIPO_NFE, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, VL_TOTAL) " &
+                 "VALUES (9902, 1, 1, 4, 5, 2, 1, 1, '2027-02-06', 655, 'NF/NFE', 80)")
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9902, 1, '1.949', 0, 80, 0, 0)")
 
         Variaveis.Ds_Nome_Arquivo_Log = "ENT_9901.txt"
@@ -301,7 +301,7 @@ Public Class MivorioTributarioTests
             Next
         End Using
 
-        Assert.Equal({"4321|NF|1|200.00|QEMP_ENT_NFE_9901", "655|NF||80.00|QEMP_ENT_OUT_9902"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISENT WHERE CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902') ORDER BY CHAVEORIGEM"))
+        Assert.Equal({"4321|NF|1|200.00|QEMP_ENT_NFE_9901", "655|NF|1|80.00|QEMP_ENT_OUT_9902"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISENT WHERE CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902') ORDER BY CHAVEORIGEM"))
         Assert.Equal({"1102|12.00|200.00|200.00|24.00|0.00", "1949|0.00|80.00|0.00|0.00|80.00"},
                      Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP WHERE CHAVELCTOFISENT IN (SELECT CHAVELCTOFISENT FROM LCTOFISENT " &
                             "WHERE CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902')) ORDER BY CODIGOCFOP"))
