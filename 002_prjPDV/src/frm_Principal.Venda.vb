@@ -243,14 +243,19 @@ Partial Public Class frm_Principal
                 ' The first payment starts the closing, with the sale's discount or else its surcharge;
                 ' once started the receipt stays totalled (Nr_Pagamento_Utilizados), its payment taken or not.
                 Variaveis.iRetorno = 1
-                If Nr_Pagamento_Utilizados = 0 Then Variaveis.iRetorno = Pririro_ECF.Pririro_FI_IniciaFechamentoCupom(If(Val(Variaveis.Vl_Desconto) > 0, "D", "A"), "$", Format(If(Val(Variaveis.Vl_Desconto) > 0, CDbl(Variaveis.Vl_Desconto), If(IsNumeric(Variaveis.Vl_Acrescimo), CDbl(Variaveis.Vl_Acrescimo), 0)), "0.00"))
+                If Nr_Pagamento_Utilizados = 0 Then Variaveis.iRetorno = Pririro_ECF.Pririro_FI_IniciaFechamentoCupom(If(IsNumeric(Variaveis.Vl_Desconto) AndAlso CDbl(Variaveis.Vl_Desconto) > 0, "D", "A"), "$", Format(If(IsNumeric(Variaveis.Vl_Desconto) AndAlso CDbl(Variaveis.Vl_Desconto) > 0, CDbl(Variaveis.Vl_Desconto), If(IsNumeric(Variaveis.Vl_Acrescimo), CDbl(Variaveis.Vl_Acrescimo), 0)), "0.00"))
                 If Variaveis.iRetorno = 1 Then Nr_Pagamento_Utilizados = Math.Max(Nr_Pagamento_Utilizados, 1)
                 If Variaveis.iRetorno = 1 Then Variaveis.iRetorno = Pririro_ECF.Pririro_FI_EfetuaFormaPagamento(Pagamento.Ds_Forma_Pagamento_ECF, Format(Vl_Pagamento, "0.00"))
                 If Variaveis.iRetorno <> 1 Then
                     ' Refused by the printer, with its message: the payment is not counted (nor the
-                    ' instalments detailed for it) and the receipt stays payable.
+                    ' instalments detailed for it, which free the form box as their emptied window
+                    ' does) and the receipt stays payable.
                     Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Pagamento - Pririro_FI_EfetuaFormaPagamento", True)
-                    If Get_Forma_Pagamento_Parcelas(cmb_FormaPagamento.Text) Then TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando("DELETE FROM DBO.TBL_PDV_PARCELAS WHERE CD_PDV = ?", CInt(st_PDV.Text))
+                    If Get_Forma_Pagamento_Parcelas(cmb_FormaPagamento.Text) Then
+                        TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando("DELETE FROM DBO.TBL_PDV_PARCELAS WHERE CD_PDV = ?", CInt(st_PDV.Text))
+                        cmb_FormaPagamento.Enabled = True
+                        st_Parcelas_PDV.Text = ""
+                    End If
                     txt_VlPagar.Enabled = True
                     st_Status.Text = "Pronto."
                     Exit Sub

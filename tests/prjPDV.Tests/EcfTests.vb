@@ -800,7 +800,8 @@ End Class
 ''' A receipt that the model-10 printer refuses to close: the printer was told of an item surcharge
 ''' that the till never recorded, so the till's payment falls short of the printer's total. The
 ''' printer's message is shown and the receipt stays open and payable; so does a payment that the
-''' printer refuses. In a process of its own, as the printer's day is EcfTests' one reduction.
+''' printer refuses. A sale discount under 1,00 reaches the printer. In a process of its own, as the
+''' printer's day is EcfTests' one reduction.
 ''' </summary>
 Public Class FechamentoRecusadoTests
     Implements IClassFixture(Of ImpressoraNoStandIn)
@@ -844,6 +845,7 @@ Public Class FechamentoRecusadoTests
             ClientesTests.NaJanela("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f) ClientesTests.Menu(f, "btn_GerarParcelas"))
             VendaCompletaTests.Pagar(Principal, "3 - ", "15,05")
             VendaTests.AnotarLinhas("Recusado: ", Linha)
+            Programa.Anotar("Formas: " & CType(VendaTests.Membro(Principal, "cmb_FormaPagamento"), ComboBox).Enabled & ", parcelas '" & VendaTests.Membro(Principal, "st_Parcelas_PDV").Text & "'")
             VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
             VendaTests.AnotarLinhas("Fechado: ", Linha)
             For Each Texto In File.ReadAllLines("bemafi32.log")
@@ -867,9 +869,47 @@ Public Class FechamentoRecusadoTests
                       "Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 15.0500, VL_TROCO 4.9500, VL_ACRESCIMO_ITEM 0.0500, PAGAMENTOS 1,00, PARCELAS 0,00"}, Textos.Where(Function(t) t.StartsWith("Recusado: ") OrElse t.StartsWith("Fechado: ")))
         Assert.Contains("DLL: AcrescimoDescontoItemMFD A 1 5", Textos)
         Assert.Contains("DLL: EfetuaFormaPagamento recusado: CREDIARIO nao programada", Textos)
+        ' With its instalments gone the form box takes another form at once.
+        Assert.Contains("Formas: True, parcelas ''", Textos)
         ' The closing, started with the refused payment, is not started again with the next one.
         Assert.Single(Textos, Function(t) t.StartsWith("DLL: IniciaFechamentoCupom"))
         Assert.Contains("DLL: TerminaFechamentoCupom  (total 1505, troco 495)", Textos)
+    End Sub
+
+    ' A receipt of 18,50 (three of 4,50 and one of 5,00) with 3 % off its subtotal (Ctrl+F4),
+    ' paid with 20,00 in cash.
+    Private Shared Sub DescontoNoSubtotal(Principal As prj_PDV.frm_Principal)
+        File.Delete("bemafi32.log")
+        VendaCompletaTests.Ler(Principal, "7891234567925", "3")
+        VendaCompletaTests.Ler(Principal, "7891234567901")
+        Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
+        Try
+            VendaCompletaTests.Pressionar(Principal, Keys.F5)
+            EcfTests.Responder("frm_Descontos", Sub(f)
+                                                   CType(f.Controls.Find("X_DescPercentual", True).Single(), RadioButton).Checked = True
+                                                   f.Controls.Find("txt_Desconto", True).Single().Text = "3"
+                                                   CType(f.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
+                                               End Sub)
+            VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.F4)
+            VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
+            VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS, VL_DESCONTO, VL_TOTAL_CUPOM, VL_TROCO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+            For Each Texto In File.ReadAllLines("bemafi32.log")
+                Programa.Anotar("DLL: " & Texto)
+            Next
+        Finally
+            For Each Tabela In {"TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS", "TBL_PDV_ITENS", "TBL_PDV"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_PDV = " & Cupom)
+            Next
+        End Try
+    End Sub
+
+    ' A sale discount under 1,00 reaches the printer, which charges the total the till stored.
+    <Fact>
+    Public Sub Modelo10_DescontoNoSubtotalMenorQueUmChegaAImpressora()
+        Dim Textos = EcfTests.NoCaixa(10, "PRIRIRO0000000000001", "FechamentoRecusadoTests.DescontoNoSubtotal")
+        Assert.Contains("Cupom: CD_STATUS 2,00, VL_DESCONTO 0,55, VL_TOTAL_CUPOM 17,95, VL_TROCO 2,05", Textos)
+        Assert.Contains("DLL: IniciaFechamentoCupom D 0,55", Textos)
+        Assert.Contains("DLL: TerminaFechamentoCupom  (total 1795, troco 205)", Textos)
     End Sub
 
     <Fact>
