@@ -8,14 +8,52 @@ Partial Public Class Mivorio_Tributario
 
     ''' <summary>
     ''' Exports one sales invoice (TBL_NOTAS_FATURAMENTO) to the tax tables: the LCTOFISSAI header,
-    ''' its totals per CFOP and rate in LCTOFISSAICFOP and the SPED observations, then keeps the
-    ''' header key on the invoice.
+    ''' its totals per CFOP and rate in LCTOFISSAICFOP, its tax-substitution items and the SPED
+    ''' observations, then keeps the header key on the invoice.
     ''' </summary>
     Public Sub LctoFisSai_Faturamento(ByVal Cd_Lancamento As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
         Dim chave = ExportarLancamentoFiscal(Cd_Lancamento, True, "QEMP_SAI_NFV_", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_CFOP",
                                              "UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_LANCAMENTO = ?", Not X_Integracao_WebService)
         If chave Is Nothing Then Exit Sub
+        LctoFisSai_Faturamento_SubstituicaoTributaria(Cd_Lancamento, chave)
         LctoFisSai_Faturamento_Observacoes(Cd_Lancamento, chave(0), chave(1), X_Exportacao_Unica, X_Integracao_WebService)
+    End Sub
+
+    ''' <summary>
+    ''' With the company's X_WEBSERVICE_SAIDA_ST on, the invoice's items under tax substitution to
+    ''' LCTOFISSAISUBTRIBUT, as the other notes' export writes them: one row per item, found again by
+    ''' the header key and the item, with its complement's fiscal operation (which OPERACAOFIS must
+    ''' hold) and the header's state. An error is written to the export log.
+    ''' </summary>
+    Private Sub LctoFisSai_Faturamento_SubstituicaoTributaria(ByVal Cd_Lancamento As Integer, ByVal chave() As String)
+        Try
+            Dim configuracao = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)("SELECT X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ? AND X_WEBSERVICE_SAIDA_ST", CInt(Codigo_Empresa))
+            If configuracao Is Nothing Then Exit Sub
+            AtualizarStatusProcessamento("Aguarde... Gerando Detalhamento Susb. Tributária ")
+            Dim colunas = {"CODIGOEMPRESA", "CHAVELCTOFISSAI", "SEQ", "CODIGOESTAB", "DATALCTOFIS", "VALORDESPESA", "CODIGOANTECIPACAO", "CODIGOCFOP", "ALIQIMPOSTOCFOP", "CODIGOOPERACAOFIS",
+                           "BASECALCULOSUBTRIBUT", "VALORSUBTRIBUT", "BASECALCICMSPROP", "VALORICMSPROP", "SIGLAESTADO", "CODIGOOBS", "COMPLOBS", "CODIGOPRODUTO", "VALORSTRETIDOANT",
+                           "BCSTRETIDOANT", "ALIQICMSSUPORT", "ALIQICMSEFETIVO", "REDUCAOBCICMSEFETIVO", "VALORICMSEFETIVO", "BCICMSEFETIVO"}
+            For Each item In RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)("SELECT * FROM DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_SUBSTITUICAO_TRIBUTARIA WHERE CD_LANCAMENTO = ? ORDER BY CD_ITEM", Cd_Lancamento)
+                Dim existente = LerTabelaTributaria("LCTOFISSAISUBTRIBUT", "SELECT * FROM LCTOFISSAISUBTRIBUT WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND CHAVELCTOFISSAI = @CHAVELCTOFISSAI AND SEQ = @SEQ",
+                                                    "@CODIGOEMPRESA", Codigo_Empresa_Mivorio_Tributario, "@CHAVELCTOFISSAI", chave(0), "@SEQ", item.CD_ITEM)
+                Dim sql = If(existente.Rows.Count = 0,
+                             String.Format("INSERT INTO LCTOFISSAISUBTRIBUT ({0}) VALUES (@{1})", String.Join(", ", colunas), String.Join(", @", colunas)),
+                             String.Format("UPDATE LCTOFISSAISUBTRIBUT SET {0} WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND CHAVELCTOFISSAI = @CHAVELCTOFISSAI AND SEQ = @SEQ", String.Join(", ", colunas.Select(Function(c) c & " = @" & c))))
+                Dim valores As Object() = {Codigo_Empresa_Mivorio_Tributario, chave(0), item.CD_ITEM, item.CD_FILIAL_MIVORIO, chave(1), item.VL_DESPESAS_ACESSORIAS, item.CD_ANTECIPACAO,
+                                           Replace(Replace(Convert.ToString(item.DS_CFOP), ".", ""), " ", ""), item.AL_ICMS, ObterVerificarOperacaoFiscalCadastrada(Cd_Lancamento, CLng(If(item.CD_OPERACAO_FISCAL, 0))),
+                                           item.VL_BASE_ICMS_SUBST, item.VL_ICMS_SUBST, 0, 0, chave(2), Nothing, Nothing,
+                                           If(CBool(If(configuracao.X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA, False)), Get_Codigo_Produto_Firebird(item.CD_REFERENCIA), item.CD_MATERIAL),
+                                           item.VL_ICMS_SUBST_RETIDO, item.VL_BASE_ICMS_SUBST_RETIDO, item.PR_ST, 0, item.NR_PERCENTUAL_RED_ICMS, 0, 0}
+                Dim comando = ConexaoBancoDadosFireBird.CriarComando(sql)
+                For i As Integer = 0 To colunas.Length - 1
+                    ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@" & colunas(i), valores(i), existente)
+                Next
+                ConexaoBancoDadosFireBird.ExecutarComando(comando)
+            Next
+        Catch e As Exception
+            Call Gravar_Log_Exportacao(False, Ds_Nome_Arquivo_Log, frm_Integracao_Mivorio_Tributario.TreeView, e.Message, "LCTOFISSAISUBTRIBUT QEMP_SAI_NFV_" & Cd_Lancamento,
+                                       "Inicio: " & t_inicioArquivo.ToString & "  Fim: " & Now.ToString, False)
+        End Try
     End Sub
 
     ''' <summary>Exports one purchase invoice (TBL_COMPRAS_NOTAFISCAL_ENTRADA) to LCTOFISENT and LCTOFISENTCFOP, then its observations.</summary>
@@ -54,7 +92,7 @@ Partial Public Class Mivorio_Tributario
     ''' Writes the header of one document to LCTOFISSAI (saida) or LCTOFISENT and its totals per CFOP
     ''' and ICMS rate to the table's CFOP rows, both found again by company and origin key (prefix and
     ''' code), so a second export updates them. Returns the header key and the document date (as the
-    ''' observations take them), or Nothing when the company has no export configuration or the
+    ''' observations take them) and the participant's state, or Nothing when the company has no export configuration or the
     ''' header view has no row. An error is written to the export log.
     ''' </summary>
     Private Function ExportarLancamentoFiscal(ByVal Cd_Lancamento As Integer, ByVal saida As Boolean, ByVal prefixoChave As String, ByVal viewCabecalho As String,
@@ -153,7 +191,7 @@ Partial Public Class Mivorio_Tributario
             AtualizarStatusProcessamento("Aguarde... Gravando Chave")
             RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(sqlGravarChave, CStr(chave), Cd_Lancamento)
             AtualizarStatusProcessamento("Pronto.")
-            Return {CStr(chave), dataLancamento}
+            Return {CStr(chave), dataLancamento, Convert.ToString(cabecalho.DS_UF)}
 
         Catch e As Exception
             t_fimArquivo = Now

@@ -103,10 +103,14 @@ Public Class MivorioTributarioTests
     ' margin 40 %: the item's procedure computes its ST (20 x 1,40 x 18 % less the ICMS of 3,60), the
     ' invoice's complement takes it for the item's product, and the export writes it to LCTOFISSAICOMPL
     ' with the item's CFOP, the tax system's product and the nature's message (SPEDFIS0460) as its
-    ' observation, logging nothing.
+    ' observation, logging nothing. With the company's ST section off nothing goes to LCTOFISSAISUBTRIBUT;
+    ' with it on, two more runs write the item there once, with the complement's operation.
     <Fact>
     Public Sub ExportarFaturamento_NaturezaComAjuste_GravaOC197DoSt()
         Dim banco = Conectar()
+        Dim substituicoes = "SELECT S.SEQ, S.CODIGOOPERACAOFIS, S.CODIGOCFOP, S.ALIQIMPOSTOCFOP, S.BASECALCULOSUBTRIBUT, S.VALORSUBTRIBUT, S.ALIQICMSSUPORT, S.SIGLAESTADO, S.CODIGOPRODUTO " &
+                            "FROM LCTOFISSAISUBTRIBUT S JOIN LCTOFISSAI L ON L.CHAVELCTOFISSAI = S.CHAVELCTOFISSAI WHERE L.CHAVEORIGEM = 'QEMP_SAI_NFV_9502'"
+        Tributario(banco, "DELETE FROM LCTOFISSAISUBTRIBUT WHERE CHAVELCTOFISSAI IN (SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9502')")
         Tributario(banco, "DELETE FROM LCTOFISSAICOMPL WHERE CHAVELCTOFISSAI IN (SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9502')")
         RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_NFV_9502")
         Tributario(banco, "DELETE FROM SPEDFIS0460 WHERE CODIGOOBS = '9502'")
@@ -152,6 +156,17 @@ Public Class MivorioTributarioTests
         Assert.Equal("5401|VENDA COM ST 9502|10|28.0000|1.4400|21.44", String.Join("|", Enumerable.Range(0, 6).Select(Function(i) Convert.ToString(nota.Fields(i).Value, Globalization.CultureInfo.InvariantCulture))))
         Assert.Equal({"53|28.00|18.00|1.44|5401|98151|9502"}, Linhas(banco, "SELECT C.CODIGOOPERACAOFIS, C.BASECALCULOCOMPL, C.ALIQCOMPL, C.VALORCOMPL, C.CODIGOCFOP, C.CODIGOPRODUTO, C.CODIGOOBS FROM LCTOFISSAICOMPL C " &
                      "JOIN LCTOFISSAI L ON L.CHAVELCTOFISSAI = C.CHAVELCTOFISSAI WHERE L.CHAVEORIGEM = 'QEMP_SAI_NFV_9502' AND C.CODIGOOPERACAOFIS = 53"))
+        Assert.Empty(Linhas(banco, substituicoes))
+
+        Executar("UPDATE DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB SET X_WEBSERVICE_SAIDA_ST = true WHERE CD_EMPRESA = ?", 1)
+        Using New FechaMensagens
+            Dim tributario As New Mivorio_Tributario
+            tributario.LctoFisSai_Faturamento(9502, False, False)
+            tributario.LctoFisSai_Faturamento(9502, False, False)
+        End Using
+        Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '123.456.789-09'")
+        Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
+        Assert.Equal({"1|53|5401|18.00|28.00|1.44|18.00|SP|98151"}, Linhas(banco, substituicoes))
     End Sub
 
     ' An outgoing other note (TBL_NOTAS_EMITIDAS, a sale's document type) of two items in one CFOP and rate,
