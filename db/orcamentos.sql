@@ -157,6 +157,8 @@ CREATE FUNCTION procedure_ordem_servico_item_paf_ecf(p_ordem integer, p_item int
 -- A quote's item is on promotion as 0/1, as SQL Server gives the flag where the counter quote's grid
 -- unions it with its services' 0 (PostgreSQL unions no boolean with an integer); 0 until marked.
 ALTER TABLE TBL_ORCAMENTOS_ITENS ALTER COLUMN X_PROMOCAO SET DEFAULT 0;
+-- A quote is stamped with when it was made ("Cadastrado em"), which neither quote window writes.
+ALTER TABLE TBL_ORCAMENTOS ALTER COLUMN DT_CADASTRO SET DEFAULT now();
 
 -- A quote's services beside its items (the counter quote's grid lists both): the service's net
 -- price and total after its discount; its cost is the one typed.

@@ -417,6 +417,11 @@ MontaSQL:
             cmd_Autorizacao.Parameters.Append(cmd_Autorizacao.CreateParameter("CD_USUARIO_AUTORIZOU", DataTypeEnum.adBigInt, ParameterDirectionEnum.adParamInput, 0, CLng(Cd_Usuario_Autorizou)))
             cmd_Autorizacao.Parameters.Append(cmd_Autorizacao.CreateParameter("CD_ORCAMENTO", DataTypeEnum.adBigInt, ParameterDirectionEnum.adParamInput, 0, CLng(lbl_Cod.Text)))
             cmd_Autorizacao.Execute()
+            ' The authorisation is this quote's alone: the next save, or the next quote, asks again.
+            ' The quote is read again so that it names its authoriser.
+            Cd_Usuario_Autorizou = ""
+            Codigo_Pesquisado = lbl_Cod.Text
+            Localizar()
          End If
 
          ' This is called after both writes to the row, including the authorisation update.

@@ -616,6 +616,11 @@ Partial Public Class frm_Orcamentos_Balcao
                 Cn.Execute("UPDATE DBO.TBL_ORCAMENTOS SET CD_USUARIO_AUTORIZOU = " & Cd_Usuario_Autorizou & ", DT_AUTORIZACAO = GETDATE() WHERE CD_ORCAMENTO = " & lbl_Cod.Text)
                 ' Called after the direct UPDATE, which changes the row outside the recordset.
                 Call Procedures.GravarMD5(String.Format("CD_ORCAMENTO = {0}", lbl_Cod.Text), "TBL_ORCAMENTOS", "")
+                ' The authorisation is this quote's alone: the next save, or the next quote, asks again.
+                ' The quote is read again so that it names its authoriser.
+                Cd_Usuario_Autorizou = ""
+                Codigo_Pesquisado = lbl_Cod.Text
+                Call Localizar()
             End If
 
             frm_Principal.st_Status.Text = "Pronto."

@@ -233,74 +233,111 @@ Public Class CreditoTests
         VendaTests.AnotarLinhas("Autorizado: ", "SELECT CD_USUARIO_AUTORIZOU, DT_AUTORIZACAO IS NOT NULL AS X_DATA FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
     End Sub
 
+    ' What a quote window's status strip shows: who authorised the quote, and whether "Cadastrado em" is a date.
+    Private Shared Sub AnotarRodape(Rotulo As String, Janela As Form)
+        Dim Rodape = CType(Janela.Controls.Find("stb_Usuarios", True).Single(), StatusStrip).Items
+        Programa.Anotar(Rotulo & "[" & Rodape("lbl_UsuarioAutorizou_Credito").Text & "] " & IsDate(Rodape("lbl_DtCadastro").Text))
+    End Sub
+
+    ' Whether the box, entered, takes a 5 typed in it.
+    Private Shared Function Aceita(Janela As Form, Nome As String) As Boolean
+        Dim Caixa = Janela.Controls.Find(Nome, True).Single()
+        Janela.ActiveControl = Caixa
+        Dim Tecla As New KeyPressEventArgs("5"c)
+        VendaTests.Tecla(Caixa, Tecla)
+        Return Not Tecla.Handled
+    End Function
+
     ' A quote (frm_Orcamentos) for the customer with a credit limit of 100,00, in the grouped boleto (4),
     ' in the seed's first situation, here one that checks the limit: saved, its item (the seed's product
     ' 20) 10 x 15,00 typed in its items window, which closes as its user closes it, then edited and saved
-    ' again past the limit, which ADMIN authorises.
+    ' again past the limit, which ADMIN authorises, and edited again (its header discounts typed into).
+    ' Then a new quote in the same window, with no situation (no credit question): saved, its item
+    ' 1 x 15,00 typed, and edited likewise.
     Private Shared Sub OrcarComLimite(Logon As Form)
         Cliente()
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO (CD_ENTIDADE, CD_USUARIO, VL_LIMITE) VALUES (46, 1, 100)")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_STATUS_ORDEM_SERVICO SET X_VALIDA_LIMITE_CREDITO = true WHERE CD_STATUS = 1")
-        Dim Codigo = ""
+        Dim Codigos As New List(Of String)
         Try
             Programa.Principal().Show()
             ClientesTests.NaJanela("frm_Orcamentos", Sub(Janela)
-                                                        ClientesTests.Tecla(Janela, "Cd_Novo")
-                                                        For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"}), ({"txt_PrEntrega", "1"}), ({"txt_Status_Situacao", "1"})}
-                                                            Digitar(Janela, Campo(0), Campo(1))
+                                                        For Each Quantidade In {"10", "1"}
+                                                            ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                            For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"}), ({"txt_PrEntrega", "1"}), ({"txt_Status_Situacao", If(Quantidade = "10", "1", "")})}
+                                                                Digitar(Janela, Campo(0), Campo(1))
+                                                            Next
+                                                            ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                            Codigos.Add(ClientesTests.Texto(Janela, "lbl_Cod"))
+                                                            Programa.Anotar("Gravado: " & IsNumeric(Codigos.Last()))
+                                                            AnotarRodape("Novo: ", Janela)
+                                                            ClientesTests.NaJanela("frm_Orcamentos_Itens", Sub(Itens)
+                                                                                                              ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                                                              For Each Campo In {({"txt_Produto", "20"}), ({"txt_NrQuantidade", Quantidade}), ({"txt_VlUnitario", "15"})}
+                                                                                                                  Digitar(Itens, Campo(0), Campo(1))
+                                                                                                              Next
+                                                                                                              Programa.Anotar("Desconto do item digitado: " & Aceita(Itens, "txt_VlDesconto"))
+                                                                                                              ClientesTests.Tecla(Itens, "Cd_Salvar")
+                                                                                                              Itens.Close()
+                                                                                                              Programa.Anotar("Itens fechados: " & Not Itens.Visible)
+                                                                                                              If Itens.Visible Then Itens.Dispose()
+                                                                                                          End Sub)
+                                                            ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                                                            ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                            If Quantidade = "10" Then
+                                                                Autorizar()
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                Programa.Sim.Clear()
+                                                                AnotarRodape("Salvo: ", Janela)
+                                                                ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                            End If
+                                                            Programa.Anotar("Descontos digitados: " & Aceita(Janela, "txt_PrDesconto") & " " & Aceita(Janela, "txt_VlDesconto"))
+                                                            ClientesTests.Tecla(Janela, "Cd_Cancelar")
+                                                            AnotarRodape("Reaberto: ", Janela)
                                                         Next
-                                                        ClientesTests.Tecla(Janela, "Cd_Salvar")
-                                                        Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
-                                                        Programa.Anotar("Gravado: " & IsNumeric(Codigo))
-                                                        ClientesTests.NaJanela("frm_Orcamentos_Itens", Sub(Itens)
-                                                                                                          ClientesTests.Tecla(Itens, "Cd_Novo")
-                                                                                                          For Each Campo In {({"txt_Produto", "20"}), ({"txt_NrQuantidade", "10"}), ({"txt_VlUnitario", "15"})}
-                                                                                                              Digitar(Itens, Campo(0), Campo(1))
-                                                                                                          Next
-                                                                                                          ClientesTests.Tecla(Itens, "Cd_Salvar")
-                                                                                                          Itens.Close()
-                                                                                                          Programa.Anotar("Itens fechados: " & Not Itens.Visible)
-                                                                                                          If Itens.Visible Then Itens.Dispose()
-                                                                                                      End Sub)
-                                                        ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
-                                                        ClientesTests.Tecla(Janela, "Cd_Editar")
-                                                        Autorizar()
-                                                        ClientesTests.Tecla(Janela, "Cd_Salvar")
-                                                        Programa.Sim.Clear()
                                                     End Sub)
             ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
-            Autorizado(Codigo)
+            Codigos.ForEach(AddressOf Autorizado)
         Finally
             VendaTests.Banco().Execute("UPDATE DBO.TBL_STATUS_ORDEM_SERVICO SET X_VALIDA_LIMITE_CREDITO = false WHERE CD_STATUS = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO WHERE CD_ENTIDADE = 46")
-            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
-                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Codigo))
+            For Each Codigo In Codigos
+                For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                    VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Codigo))
+                Next
             Next
         End Try
     End Sub
 
     ' Under Mono its items window closes, the user is back on the quote, and the save past the limit
-    ' is told so and asks for the credit's authorisation; the quote keeps who gave it, and when.
+    ' is told so and asks for the credit's authorisation; the quote keeps who gave it, and when, and
+    ' the next quote does not.
     <Fact>
     Public Sub Orcamento_ItensFechadosEGravadoAlemDoLimite_AvisaOLimiteEGuardaQuemAutorizou()
         Dim Textos = Programa.Executar(AddressOf OrcarComLimite)
         Assert.True(Textos.Contains("Gravado: True") AndAlso Textos.Contains("Itens fechados: True"), String.Join(vbLf, Textos))
         Assert.True(Textos.Contains("Limite de Crédito Insuficiente!" & vbCrLf & vbCrLf & "Limite de Crédito: " & vbTab & "100,00" & vbCrLf & "Saldo Atual: " & vbTab & "100,00"), String.Join(vbLf, Textos))
         Assert.Contains("DESEJA AUTORIZAR CRÉDITO/VENDA?", Textos)
-        Assert.Equal({"Autorizado: CD_USUARIO_AUTORIZOU 1,00, X_DATA True"}, Textos.Where(Function(t) t.StartsWith("Autorizado: ")))
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("A Natureza de Estoque"))
+        ' The authorised quote names ADMIN and its header discounts take no key; the next quote saved in
+        ' the same window has no authoriser, an empty label and discounts that take keys; each shows when
+        ' it was made, new and reopened.
+        Assert.Equal({"Autorizado: CD_USUARIO_AUTORIZOU 1,00, X_DATA True", "Autorizado: CD_USUARIO_AUTORIZOU , X_DATA False"}, Textos.Where(Function(t) t.StartsWith("Autorizado: ")))
+        Assert.Equal({"Novo: [] True", "Salvo: [ADMIN] True", "Reaberto: [ADMIN] True", "Novo: [] True", "Reaberto: [] True"}, Textos.Where(Function(t) t.StartsWith("Novo: ") OrElse t.StartsWith("Salvo: ") OrElse t.StartsWith("Reaberto: ")))
+        Assert.Equal({"Descontos digitados: False False", "Descontos digitados: True True"}, Textos.Where(Function(t) t.StartsWith("Descontos digitados: ")))
+        Assert.Equal({"Desconto do item digitado: True", "Desconto do item digitado: True"}, Textos.Where(Function(t) t.StartsWith("Desconto do item digitado: ")))
     End Sub
 
     ' The counter quote likewise (its window the quotes' window): saved in the limit-checking situation,
     ' its item 10 x 15,00 typed in its own grid, then edited and saved again past the limit, which ADMIN
-    ' authorises.
+    ' authorises; then a new one in the same window, with no situation, saved.
     Private Shared Sub OrcarNoBalcaoComLimite(Logon As Form)
         Cliente()
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO (CD_ENTIDADE, CD_USUARIO, VL_LIMITE) VALUES (46, 1, 100)")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_STATUS_ORDEM_SERVICO SET X_VALIDA_LIMITE_CREDITO = true WHERE CD_STATUS = 1")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
-        Dim Codigo = ""
+        Dim Codigo = "", Novo = ""
         Try
             Programa.Principal().Show()
             ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
@@ -315,26 +352,39 @@ Public Class CreditoTests
                                                                 Autorizar()
                                                                 ClientesTests.Tecla(Janela, "Cd_Salvar")
                                                                 Programa.Sim.Clear()
+                                                                AnotarRodape("Salvo: ", Janela)
+                                                                ' The next quote in the same window, with no situation.
+                                                                ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                                For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"})}
+                                                                    Digitar(Janela, Campo(0), Campo(1))
+                                                                Next
+                                                                ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                Novo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                                                AnotarRodape("Novo: ", Janela)
                                                                 ClientesTests.Fechar(Janela)
                                                             End Sub)
             ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
             Autorizado(Codigo)
+            Autorizado(Novo)
         Finally
             VendaTests.Banco().Execute("UPDATE DBO.TBL_STATUS_ORDEM_SERVICO SET X_VALIDA_LIMITE_CREDITO = false WHERE CD_STATUS = 1")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO WHERE CD_ENTIDADE = 46")
             For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
-                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Codigo))
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO IN (" & Val(Codigo) & ", " & Val(Novo) & ")")
             Next
         End Try
     End Sub
 
+    ' The authorised counter quote names ADMIN; the next one saved in the same window has no authoriser
+    ' and an empty label; each shows when it was made.
     <Fact>
     Public Sub OrcamentoBalcao_AutorizadoAlemDoLimite_GuardaQuemAutorizou()
         Dim Textos = Programa.Executar(AddressOf OrcarNoBalcaoComLimite)
         Assert.True(Textos.Contains("DESEJA AUTORIZAR CRÉDITO/VENDA?"), String.Join(vbLf, Textos))
-        Assert.Equal({"Autorizado: CD_USUARIO_AUTORIZOU 1,00, X_DATA True"}, Textos.Where(Function(t) t.StartsWith("Autorizado: ")))
+        Assert.Equal({"Autorizado: CD_USUARIO_AUTORIZOU 1,00, X_DATA True", "Autorizado: CD_USUARIO_AUTORIZOU , X_DATA False"}, Textos.Where(Function(t) t.StartsWith("Autorizado: ")))
+        Assert.Equal({"Salvo: [ADMIN] True", "Novo: [] True"}, Textos.Where(Function(t) t.StartsWith("Salvo: ") OrElse t.StartsWith("Novo: ")))
     End Sub
 
     ' A counter quote saved in its window with an item on the seed's quote settings (which name no

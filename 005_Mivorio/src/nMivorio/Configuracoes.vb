@@ -69,7 +69,7 @@ Namespace nMivorio.Configuracoes
 
         ''' <summary>
         ''' Empties the input controls of the list for a new record: text boxes, combo boxes (a list
-        ''' to its first choice), check boxes and the data labels (named lbl_…); caption labels keep their text, and so do
+        ''' to its first choice), check boxes and the data labels (named lbl_…, also in a status strip); caption labels keep their text, and so do
         ''' the header boxes (named ed_…), which hold what the record belongs to (the customer of a
         ''' comment): the windows read them right after clearing, or empty them themselves.
         ''' </summary>
@@ -87,6 +87,11 @@ Namespace nMivorio.Configuracoes
                     CType(controle, CheckBox).Checked = False
                 ElseIf TypeOf controle Is Label AndAlso controle.Name.StartsWith(PrefixoLabelDados, StringComparison.OrdinalIgnoreCase) Then
                     controle.Text = ""
+                ElseIf TypeOf controle Is ToolStrip Then
+                    ' The record's data labels in a status strip (who made it and when, who authorised it).
+                    For Each item As ToolStripItem In CType(controle, ToolStrip).Items
+                        If TypeOf item Is ToolStripStatusLabel AndAlso item.Name.StartsWith(PrefixoLabelDados, StringComparison.OrdinalIgnoreCase) Then item.Text = ""
+                    Next
                 End If
             Next
         End Sub
