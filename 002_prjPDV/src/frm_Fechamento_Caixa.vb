@@ -501,7 +501,10 @@ Public Class frm_Fechamento_Caixa
 
     Private Sub Limpar()
         Try
-            ' Removes only this user's work rows, unbinds both grids and re-enables generation.
+            ' Removes only this user's work rows, unbinds both grids and re-enables generation. A count
+            ' or value still in edit is taken first, while its rows are there to total.
+            dgv_Caixa_Moeda.EndEdit()
+            dgv_Caixa_Forma_Pagamento.EndEdit()
             ConexaoBd.CnBanco.Execute("DELETE FROM DBO.TMP_PDV_FECHAMENTO_CAIXA WHERE CD_USUARIO = " & Codigo_Usuario)
 
             dgv_Caixa_Moeda.DataSource = Nothing
@@ -627,7 +630,9 @@ Public Class frm_Fechamento_Caixa
             'Sair
             If e.KeyCode = Cd_Sair Or (e.KeyCode = Keys.Escape And e.Shift = False) Then
                 ' The user's work rows are removed before the form closes, so a closing not yet
-                ' generated is lost.
+                ' generated is lost. A count or value still in edit is taken first.
+                dgv_Caixa_Moeda.EndEdit()
+                dgv_Caixa_Forma_Pagamento.EndEdit()
                 ConexaoBd.CnBanco.Execute("DELETE FROM DBO.TMP_PDV_FECHAMENTO_CAIXA WHERE CD_USUARIO = " & Codigo_Usuario)
                 dgv_Caixa_Moeda.DataSource = Nothing
                 dgv_Caixa_Forma_Pagamento.DataSource = Nothing
@@ -674,7 +679,10 @@ Public Class frm_Fechamento_Caixa
 
     Private Sub btn_Sair_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_Sair.Click
         Try
-            ' As with the exit key, the user's work rows are removed before the form goes away.
+            ' As with the exit key, the user's work rows are removed before the form goes away, once
+            ' a count or value still in edit is taken.
+            dgv_Caixa_Moeda.EndEdit()
+            dgv_Caixa_Forma_Pagamento.EndEdit()
             ConexaoBd.CnBanco.Execute("DELETE FROM DBO.TMP_PDV_FECHAMENTO_CAIXA WHERE CD_USUARIO = " & Codigo_Usuario)
             dgv_Caixa_Moeda.DataSource = Nothing
             dgv_Caixa_Forma_Pagamento.DataSource = Nothing

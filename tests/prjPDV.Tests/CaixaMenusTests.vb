@@ -211,24 +211,22 @@ Public Class CaixaMenusTests
                                               End Sub)
             Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
             ' Opened again: a value typed in the CREDIARIO row and left in edit, then Limpar; searched
-            ' again, a value left in edit, then Sair; the till opens the closing once more.
+            ' again, a count of the 10,00 note left in edit, then Limpar, and again, then Sair; the till
+            ' opens the closing once more, where a value left in edit, then Sair.
             Responder("frm_Fechamento_Caixa", Sub(f)
                                                   Programa.Anotar("Aberta de novo: " & f.Visible)
-                                                  For Each Saida In {"btn_Limpar", "btn_Sair"}
-                                                      Campo(Of TextBox)(f, "txt_DtMovimento").Text = Today.ToString("dd/MM/yyyy")
-                                                      Botao(f, "btn_Pesquisar")
-                                                      Dim Formas = Campo(Of DataGridView)(f, "dgv_Caixa_Forma_Pagamento")
-                                                      Formas.CurrentCell = Formas.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("DS_FORMA_PAGAMENTO_DETALHAMENTO").Value) = "CREDIARIO").Cells("VL_TOTAL_DIGITADO_DETALHAMENTO")
-                                                      Formas.BeginEdit(True)
-                                                      Formas.EditingControl.Text = "7,50"
-                                                      Botao(f, Saida)
-                                                      If Saida = "btn_Limpar" Then Programa.Anotar(String.Format("Limpa em edição: {0} {1}", f.Enabled, Formas.RowCount))
+                                                  For Each Passo In {"dgv_Caixa_Forma_Pagamento btn_Limpar", "dgv_Caixa_Moeda btn_Limpar", "dgv_Caixa_Moeda btn_Sair"}
+                                                      Dim Partes = Passo.Split(" "c)
+                                                      EmEdicao(f, Partes(0))
+                                                      Botao(f, Partes(1))
+                                                      If Partes(1) = "btn_Limpar" Then Programa.Anotar(String.Format("Limpa em edição: {0} {1} {2}", Partes(0), f.Enabled, Campo(Of DataGridView)(f, Partes(0)).RowCount))
                                                   Next
                                               End Sub)
             Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
             Application.DoEvents()
             Responder("frm_Fechamento_Caixa", Sub(f)
                                                   Programa.Anotar("Aberta após Sair em edição: " & f.Visible)
+                                                  EmEdicao(f, "dgv_Caixa_Forma_Pagamento")
                                                   Botao(f, "btn_Sair")
                                               End Sub)
             Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
@@ -249,6 +247,18 @@ Public Class CaixaMenusTests
             VendaTests.Banco().Execute("DELETE FROM DBO.TMP_PDV_DEMAIS_DOCUMENTOS")
             Apagar(Cupom)
         End Try
+    End Sub
+
+    ' The closing searched for today, and 2 typed and left in edit in the CREDIARIO row's value or
+    ' in the 10,00 note's count.
+    Private Shared Sub EmEdicao(f As Form, Grade As String)
+        Campo(Of TextBox)(f, "txt_DtMovimento").Text = Today.ToString("dd/MM/yyyy")
+        Botao(f, "btn_Pesquisar")
+        Dim Lista = Campo(Of DataGridView)(f, Grade)
+        Lista.CurrentCell = If(Grade = "dgv_Caixa_Moeda", Lista.Rows.Cast(Of DataGridViewRow).Single(Function(r) CDec(r.Cells("DS_FORMA_PAGAMENTO").Value) = 10D).Cells("NR_QUANTIDADE"),
+                               Lista.Rows.Cast(Of DataGridViewRow).Single(Function(r) CStr(r.Cells("DS_FORMA_PAGAMENTO_DETALHAMENTO").Value) = "CREDIARIO").Cells("VL_TOTAL_DIGITADO_DETALHAMENTO"))
+        Lista.BeginEdit(True)
+        Lista.EditingControl.Text = "2"
     End Sub
 
     <Fact>
@@ -280,8 +290,8 @@ Public Class CaixaMenusTests
         Assert.Equal({"Informada: CREDIARIO 10,00 10,00", "Informada: DINHEIRO 10,00 0,00"}, Textos.Where(Function(t) t.StartsWith("Informada: ")))
         Assert.Contains("Totais informados: 20,00 10,00 -10,00", Textos)
         Assert.Contains("Aberta de novo: True", Textos)
-        ' A value left in edit: Limpar leaves the window usable and empty, Sair the till (no error, above).
-        Assert.Contains("Limpa em edição: True 0", Textos)
+        ' A value or a count left in edit: Limpar leaves the window usable and empty, Sair the till (no error, above).
+        Assert.Equal({"Limpa em edição: dgv_Caixa_Forma_Pagamento True 0", "Limpa em edição: dgv_Caixa_Moeda True 0"}, Textos.Where(Function(t) t.StartsWith("Limpa em edição: ")))
         Assert.Contains("Aberta após Sair em edição: True", Textos)
         Assert.Contains("Fechada de novo: False, caixa habilitado: True", Textos)
     End Sub
