@@ -130,6 +130,16 @@ CREATE TRIGGER TRG_TBL_NOTAS_EMITIDAS_ITENS_ALTERACAO AFTER UPDATE ON TBL_NOTAS_
   EXECUTE FUNCTION trg_notas_emitidas_itens_calculo();
 CREATE TRIGGER TRG_TBL_NOTAS_EMITIDAS_ITENS_EXCLUSAO AFTER DELETE ON TBL_NOTAS_EMITIDAS_ITENS
   FOR EACH ROW EXECUTE FUNCTION trg_notas_emitidas_itens_calculo();
+-- A note's header saved with other freight, insurance, other costs or discount (the note window's save
+-- and the items window's apportionment run no total) totals the note again.
+CREATE FUNCTION trg_notas_emitidas_total() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM sp_total_notas_emitidas(NEW.CD_NOTA);
+  RETURN NULL;
+END $$;
+CREATE TRIGGER TRG_TBL_NOTAS_EMITIDAS_TOTAL AFTER UPDATE OF VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_DESCONTO ON TBL_NOTAS_EMITIDAS
+  FOR EACH ROW WHEN ((OLD.VL_FRETE, OLD.VL_SEGURO, OLD.VL_OUTRAS, OLD.VL_DESCONTO) IS DISTINCT FROM (NEW.VL_FRETE, NEW.VL_SEGURO, NEW.VL_OUTRAS, NEW.VL_DESCONTO))
+  EXECUTE FUNCTION trg_notas_emitidas_total();
 
 -- The branch's stock of the notes' second product (20), at its average cost.
 INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO)

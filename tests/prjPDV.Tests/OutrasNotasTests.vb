@@ -148,7 +148,15 @@ Public Class OutrasNotasTests
 
     Private Shared Sub Itens(Logon As Form)
         Quando("frm_Outras_Notas", Sub(Nota)
-                                        NotaComDoisItens(Nota, "20", "1")
+                                        Dim Codigo = NotaComDoisItens(Nota, "20", "1")
+                                        ' Freight typed after the items and saved, then changed and saved again.
+                                        For Each Frete In {"5,00", "3,00"}
+                                            ClientesTests.Tecla(Nota, "Cd_Editar")
+                                            Digitar(Nota, "txt_VlFrete_NF", Frete)
+                                            ClientesTests.Tecla(Nota, "Cd_Salvar")
+                                            VendaTests.AnotarLinhas("Frete: ", "SELECT VL_FRETE, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
+                                            Programa.Anotar("Tela: " & Campo(Nota, "ed_VlTotalNF").Text)
+                                        Next
                                         Fechar(Nota)
                                     End Sub)
         Abrir()
@@ -164,6 +172,8 @@ Public Class OutrasNotasTests
                       "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 8,00, DS_CFOP 5102, VL_BASE_ICMS 8,00, VL_ICMS 0,00"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
         Assert.Contains("Total: NR_ITENS 2,00, VL_PRODUTOS 58,00, VL_BASE_ICMS 58,00, VL_ICMS 9,00, VL_TOTAL 58,00", Textos)
         Assert.Contains("Grade: 2, total 8,00, ICMS 0,00", Textos)
+        ' The stored total and the window's follow the freight each time it is saved.
+        Assert.Equal({"Frete: VL_FRETE 5,00, VL_TOTAL 63,00", "Tela: 63,00", "Frete: VL_FRETE 3,00, VL_TOTAL 61,00", "Tela: 61,00"}, Textos.Where(Function(t) t.StartsWith("Frete: ") OrElse t.StartsWith("Tela: ")))
         ' The header names the customer with its CPF, IE, city and state.
         Assert.Contains("Entidade: CLIENTE NOTA FISCAL  CNPJ: 123.456.789-09  INSC. ESTADUAL: ISENTO  -  SAO PAULO/SP", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
