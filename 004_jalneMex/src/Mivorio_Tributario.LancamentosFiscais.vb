@@ -13,7 +13,7 @@ Partial Public Class Mivorio_Tributario
     ''' </summary>
     Public Sub LctoFisSai_Faturamento(ByVal Cd_Lancamento As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
         Dim chave = ExportarLancamentoFiscal(Cd_Lancamento, True, "QEMP_SAI_NFV_", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_CFOP",
-                                             "UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_LANCAMENTO = ?", Not X_Integracao_WebService)
+                                             "UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_LANCAMENTO = ?", Not X_Integracao_WebService, 4)
         If chave Is Nothing Then Exit Sub
         LctoFisSai_Faturamento_SubstituicaoTributaria(Cd_Lancamento, chave)
         LctoFisSai_Faturamento_Observacoes(Cd_Lancamento, chave(0), chave(1), X_Exportacao_Unica, X_Integracao_WebService)
@@ -67,7 +67,7 @@ Partial Public Class Mivorio_Tributario
     ''' <summary>Exports one incoming other note (TBL_NOTAS_EMITIDAS) to LCTOFISENT and LCTOFISENTCFOP, its observations and the note it references.</summary>
     Public Sub LctoFisEnt_Outras_Notas_Entradas(ByVal Cd_Nota As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
         Dim chave = ExportarLancamentoFiscal(Cd_Nota, False, "QEMP_ENT_OUT_", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_ENTRADA", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_ENTRADA_CFOP",
-                                             "UPDATE DBO.TBL_NOTAS_EMITIDAS SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_NOTA = ?")
+                                             "UPDATE DBO.TBL_NOTAS_EMITIDAS SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_NOTA = ?", Not X_Integracao_WebService)
         If chave Is Nothing Then Exit Sub
         LctoFisEnt_Outras_Notas_Entradas_Observacoes(Cd_Nota, chave(0), chave(1), X_Exportacao_Unica, X_Integracao_WebService)
         InserirNotaReferenciadaOutrasEntradas(CStr(Cd_Nota))
@@ -93,10 +93,12 @@ Partial Public Class Mivorio_Tributario
     ''' and ICMS rate to the table's CFOP rows, both found again by company and origin key (prefix and
     ''' code), so a second export updates them. Returns the header key and the document date (as the
     ''' observations take them) and the participant's state, or Nothing when the company has no export configuration or the
-    ''' header view has no row. An error is written to the export log.
+    ''' header view has no row. An error is written to the export log. A document of statusCancelado (a billing note's 4)
+    ''' goes as the other notes' export sends a cancelled one: its amounts zeroed, situation 2 and CANCELADA 1.
     ''' </summary>
     Private Function ExportarLancamentoFiscal(ByVal Cd_Lancamento As Integer, ByVal saida As Boolean, ByVal prefixoChave As String, ByVal viewCabecalho As String,
-                                              ByVal viewCfop As String, ByVal sqlGravarChave As String, Optional ByVal registrarParticipante As Boolean = False) As String()
+                                              ByVal viewCfop As String, ByVal sqlGravarChave As String, Optional ByVal registrarParticipante As Boolean = False,
+                                              Optional ByVal statusCancelado As Integer = -1) As String()
         Dim tabela As String = If(saida, "LCTOFISSAI", "LCTOFISENT")
         Dim colunaChave As String = "CHAVE" & tabela
         Call Libera_Memoria()
@@ -114,6 +116,7 @@ Partial Public Class Mivorio_Tributario
             AtualizarStatusProcessamento("Aguarde... Gerando Cabeçalho do Lançamento.")
             Dim cabecalho = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Object)(String.Format("SELECT * FROM {0} WHERE CD_LANCAMENTO = ?", viewCabecalho), Cd_Lancamento)
             If cabecalho Is Nothing Then Return Nothing
+            Dim cancelada As Boolean = cabecalho.CD_STATUS = statusCancelado
             ' The document's participant (its view's CD_ENTIDADE_PARTICIPANTE: customer, supplier or service
             ' taker) is written to PESSOA first, so the header finds its own person (the lookup answers 1 for one it lacks).
             If registrarParticipante AndAlso cabecalho.CD_ENTIDADE_PARTICIPANTE IsNot Nothing Then CadastrarPessoaTributario(cabecalho.CD_ENTIDADE_PARTICIPANTE, Convert.ToString(cabecalho.NR_CPFCNPJ))
@@ -126,6 +129,7 @@ Partial Public Class Mivorio_Tributario
             Dim sql As String
             Dim colunas = {"CODIGOESTAB", "CODIGOPESSOA", "NUMERONF", "ESPECIENF", "SERIENF", "DATALCTOFIS", "VALORCONTABIL", "CODIGOUSUARIO", "DATAHORALCTOFIS", "ORIGEMDADO", "CDMODELO"}
             If saida Then colunas = colunas.Concat({"CODIGOTIPODCTOSINTEGRA", "CHAVENFESAI"}).ToArray()
+            If statusCancelado >= 0 Then colunas = colunas.Concat({"CDSITUACAO", "CANCELADA"}).ToArray()
             If existente.Rows.Count = 0 Then
                 chave = CLng(If(saida, Get_Max_Lcto_Fis_Sai_Firebird(Codigo_Empresa_Mivorio_Tributario), Get_Max_Lcto_Fis_Ent_Firebird(Codigo_Empresa_Mivorio_Tributario)))
                 sql = String.Format("INSERT INTO {0} (CODIGOEMPRESA, {1}, CHAVEORIGEM, {2}) VALUES (@CODIGOEMPRESA, @{1}, @CHAVEORIGEM, @{3})",
@@ -146,7 +150,7 @@ Partial Public Class Mivorio_Tributario
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@ESPECIENF", If(Convert.ToString(cabecalho.DS_ESPECIE_NF) = "NF/NFE", "NF", cabecalho.DS_ESPECIE_NF), existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@SERIENF", cabecalho.DS_SERIE, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@DATALCTOFIS", dataLancamento, existente)
-            ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@VALORCONTABIL", cabecalho.VL_TOTAL, existente)
+            ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@VALORCONTABIL", If(cancelada, 0D, cabecalho.VL_TOTAL), existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOUSUARIO", Codigo_Usuario, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@DATAHORALCTOFIS", Now, existente)
             ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@ORIGEMDADO", 3, existente)
@@ -155,6 +159,8 @@ Partial Public Class Mivorio_Tributario
             If saida Then ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOTIPODCTOSINTEGRA", cabecalho.CD_SINTEGRA, existente)
             ' The note's or CT-e's access key, as the NFC-e and SAT exports write theirs.
             If saida Then ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CHAVENFESAI", If(Convert.ToString(cabecalho.NR_CHAVE_NFE) = "", CObj(DBNull.Value), Left(Convert.ToString(cabecalho.NR_CHAVE_NFE), 44)), existente)
+            If statusCancelado >= 0 Then ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CDSITUACAO", If(cancelada, "2", "0"), existente)
+            If statusCancelado >= 0 Then ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CANCELADA", If(cancelada, "1", "0"), existente)
             ConexaoBancoDadosFireBird.ExecutarComando(comando)
 
             AtualizarStatusProcessamento("Aguarde... Gerando Totais por Natureza - CFOP.")
@@ -172,7 +178,7 @@ Partial Public Class Mivorio_Tributario
                                         tabelaCfop, String.Join(", ", colunasCfop.Select(Function(c) c & " = @" & c)), colunaChave)
                 End If
                 ' Without ICMS the part of the value outside the base is exempt; with it, "other".
-                Dim foraBase As Decimal = CDec(total.VL_CONTABIL) - CDec(total.VL_BASE_ICMS)
+                Dim foraBase As Decimal = If(cancelada, 0D, CDec(total.VL_CONTABIL) - CDec(total.VL_BASE_ICMS))
                 comando = ConexaoBancoDadosFireBird.CriarComando(sql)
                 ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOEMPRESA", Codigo_Empresa_Mivorio_Tributario, existenteCfop)
                 ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@" & colunaChave, chave, existenteCfop)
@@ -180,9 +186,9 @@ Partial Public Class Mivorio_Tributario
                 ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@ALIQIMPOSTO", total.AL_ICMS, existenteCfop)
                 ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@DATALCTOFIS", dataLancamento, existenteCfop)
                 ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOESTAB", cabecalho.CD_FILIAL_MIVORIO, existenteCfop)
-                ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@VALORCONTABILIMPOSTO", total.VL_CONTABIL, existenteCfop)
-                ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@BASECALCULOIMPOSTO", total.VL_BASE_ICMS, existenteCfop)
-                ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@VALORIMPOSTO", total.VL_ICMS, existenteCfop)
+                ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@VALORCONTABILIMPOSTO", If(cancelada, 0D, total.VL_CONTABIL), existenteCfop)
+                ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@BASECALCULOIMPOSTO", If(cancelada, 0D, total.VL_BASE_ICMS), existenteCfop)
+                ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@VALORIMPOSTO", If(cancelada, 0D, total.VL_ICMS), existenteCfop)
                 ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@ISENTASIMPOSTO", If(CDec(total.VL_ICMS) = 0, foraBase, 0D), existenteCfop)
                 ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@OUTRASIMPOSTO", If(CDec(total.VL_ICMS) = 0, 0D, foraBase), existenteCfop)
                 ConexaoBancoDadosFireBird.ExecutarComando(comando)

@@ -97,6 +97,15 @@ Public Class MivorioTributarioTests
         Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI = " & Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")(0) & " ORDER BY CODIGOCFOP")
         Assert.Equal({"5102|250.00|240.00|43.20", "5405|50.00|0.00|0.00"}, cfops)
         Assert.False(String.IsNullOrEmpty(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)))
+
+        ' Cancelled once exported (status 4), the next run updates it as a cancelled note: amounts zeroed, situation 2, flag 1.
+        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_STATUS = 4 WHERE CD_LANCAMENTO = ?", 9501)
+        Using New FechaMensagens
+            Call New Mivorio_Tributario().LctoFisSai_Faturamento(9501, False, False)
+        End Using
+        Assert.Equal({"0.00|2|1"}, Linhas(banco, "SELECT VALORCONTABIL, CDSITUACAO, CANCELADA FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'"))
+        Assert.Equal({"5102|0.00|0.00|0.00", "5405|0.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI = " &
+                                                                          Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")(0) & " ORDER BY CODIGOCFOP"))
     End Sub
 
     ' A note's item under a nature that makes the ST adjustment (C197), saved with ST rate 18 % and
@@ -281,6 +290,7 @@ Public Class MivorioTributarioTests
         Dim banco = Conectar()
         RemoverLancamentos(banco, "LCTOFISENT", "CHAVELCTOFISENT", "QEMP_ENT_NFE_9901", "QEMP_ENT_OUT_9902")
         RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_OUT_9902")
+        Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '33.444.555/0001-81'")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
         Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
@@ -299,7 +309,7 @@ Public Class MivorioTributarioTests
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9902)
         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9902)
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_STATUS, NR_TIPO_NFE, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, VL_TOTAL) " &
-                 "VALUES (9902, 1, 1, 4, 5, 2, 1, 1, '2027-02-06', 655, 'NF/NFE', 80)")
+                 "VALUES (9902, 1, 1, 21, 5, 2, 1, 1, '2027-02-06', 655, 'NF/NFE', 80)")
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9902, 1, '1.949', 0, 80, 0, 0)")
 
         Variaveis.Ds_Nome_Arquivo_Log = "ENT_9901.txt"
@@ -321,6 +331,8 @@ Public Class MivorioTributarioTests
                      Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO, ISENTASIMPOSTO FROM LCTOFISENTCFOP WHERE CHAVELCTOFISENT IN (SELECT CHAVELCTOFISENT FROM LCTOFISENT " &
                             "WHERE CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902')) ORDER BY CODIGOCFOP"))
         Assert.Empty(Linhas(banco, "SELECT NUMERONF FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_OUT_9902'"))
+        ' The other note's supplier, not yet in the tax system, is registered and the entry takes its person.
+        Assert.Equal({"True"}, Linhas(banco, "SELECT P.CODIGOPESSOA = L.CODIGOPESSOA FROM PESSOA P, LCTOFISENT L WHERE P.INSCRFEDERAL = '33.444.555/0001-81' AND L.CHAVEORIGEM = 'QEMP_ENT_OUT_9902'"))
         Assert.Equal({"COMPRA PARA REVENDA 9901"}, Linhas(banco, "SELECT DESCROBS FROM SPEDFIS0460 WHERE CODIGOOBS = '9901'"))
         Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
     End Sub
