@@ -739,7 +739,7 @@ Partial Public Class nfe
     ''' <summary>
     ''' The unsigned NFe element (layout 4.00) of a model 55 or 65 document: the branch as issuer
     ''' under the company's regime (CRT), the buyer's CPF/CNPJ and IE when there are, one det per row of Itens (CD_MATERIAL, DS_MATERIAL,
-    ''' DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ICMS, DS_CFOP, CD_NCM, CD_CODBARRA, and where they
+    ''' DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_DESCONTO_ITEM, VL_ACRESCIMO_ITEM, AL_ICMS, DS_CFOP, CD_NCM, CD_CODBARRA, and where they
     ''' have them DS_SITTRIBUTARIA, CD_CME, the ST and IPI columns) with the ICMS group of its CST/CSOSN, the
     ''' totals and the payments (tPag, value; none gives 90 for model 55, cash for model 65). A note's or sale's row (Nota) gives its
     ''' operation (CD_OPERACAO, an other note's document type's: 1 entry, tpNF 0; else exit, 1),
@@ -786,7 +786,7 @@ Partial Public Class nfe
             If Destinatario > 0 Then X.Append(Endereco("enderDest", Destinatario))
             X.Append("<indIEDest>" & indIEDest & "</indIEDest>" & If(indIEDest = "1", "<IE>" & Digitos(IE_Destinatario) & "</IE>", "") & "</dest>")
         End If
-        ' The note's freight, insurance and other expenses (a sale's surcharge, in cents), spread over the items by their value (the last takes what rounding leaves).
+        ' The note's freight, insurance and other expenses (a sale's surcharge, in cents), spread over the items by their value (the last takes what rounding leaves); an item's own surcharge joins its other expenses.
         Dim vFrete As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_FRETE")), vSeg As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_SEGURO"))
         Dim vOutro As Decimal = Math.Round(Valor_Campo(Campo_Linha(Nota, "VL_OUTRAS")) + Valor_Campo(Campo_Linha(Nota, "VL_ACRESCIMO")), 2, MidpointRounding.AwayFromZero)
         Dim Soma_Itens As Decimal = 0, Quantos As Integer = 0
@@ -801,14 +801,14 @@ Partial Public Class nfe
                                                                          Rateado(i) += Parte
                                                                          Return Parte
                                                                      End Function
-        Dim vProd As Decimal = 0, vDesc As Decimal = 0, vBC As Decimal = 0, vICMS As Decimal = 0, vBCST As Decimal = 0, vST As Decimal = 0, vIPI As Decimal = 0, vPIS As Decimal = 0, vCOFINS As Decimal = 0, nItem As Integer = 0
+        Dim vProd As Decimal = 0, vDesc As Decimal = 0, vBC As Decimal = 0, vICMS As Decimal = 0, vBCST As Decimal = 0, vST As Decimal = 0, vIPI As Decimal = 0, vPIS As Decimal = 0, vCOFINS As Decimal = 0, Acrescimos As Decimal = 0, nItem As Integer = 0
         While Not Itens.EOF
             nItem += 1
-            Dim Total As Decimal = Valor_Campo(Itens.Fields("VL_TOTAL").Value), Desconto As Decimal = Valor_Campo(Itens.Fields("VL_DESCONTO_ITEM").Value) + Valor_Campo(Itens.Fields("VL_DESCONTO_RATEADO").Value)
+            Dim Total As Decimal = Valor_Campo(Itens.Fields("VL_TOTAL").Value), Desconto As Decimal = Valor_Campo(Itens.Fields("VL_DESCONTO_ITEM").Value) + Valor_Campo(Itens.Fields("VL_DESCONTO_RATEADO").Value), Acrescimo As Decimal = Valor_Campo(Campo_Linha(Itens, "VL_ACRESCIMO_ITEM"))
             Dim Aliquota As Decimal = Valor_Campo(Itens.Fields("AL_ICMS").Value), Liquido As Decimal = Total - Desconto
             Dim CFOP As String = Mid(Digitos(Itens.Fields("DS_CFOP").Value), 1, 4), EAN As String = If(Digitos(Itens.Fields("CD_CODBARRA").Value) = "", "SEM GTIN", Digitos(Itens.Fields("CD_CODBARRA").Value))
             Dim Ultimo As Boolean = nItem = Quantos
-            Dim Frete_Item As Decimal = If(Ultimo, vFrete - Rateado(0), Rateio(0, vFrete, Total)), Seguro_Item As Decimal = If(Ultimo, vSeg - Rateado(1), Rateio(1, vSeg, Total)), Outro_Item As Decimal = If(Ultimo, vOutro - Rateado(2), Rateio(2, vOutro, Total))
+            Dim Frete_Item As Decimal = If(Ultimo, vFrete - Rateado(0), Rateio(0, vFrete, Total)), Seguro_Item As Decimal = If(Ultimo, vSeg - Rateado(1), Rateio(1, vSeg, Total)), Outro_Item As Decimal = Acrescimo + If(Ultimo, vOutro - Rateado(2), Rateio(2, vOutro, Total))
             X.Append("<det nItem=""" & nItem & """><prod><cProd>" & Itens.Fields("CD_MATERIAL").Value & "</cProd><cEAN>" & EAN & "</cEAN><xProd>" & Texto_Xml(Itens.Fields("DS_MATERIAL").Value) & "</xProd>")
             X.Append("<NCM>" & Digitos(Itens.Fields("CD_NCM").Value) & "</NCM><CFOP>" & If(CFOP = "", "5102", CFOP) & "</CFOP><uCom>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uCom><qCom>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qCom>")
             X.Append("<vUnCom>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnCom><vProd>" & Decimal_Xml(Total, 2) & "</vProd><cEANTrib>" & EAN & "</cEANTrib><uTrib>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uTrib><qTrib>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qTrib><vUnTrib>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnTrib>")
@@ -850,9 +850,10 @@ Partial Public Class nfe
             X.Append("<PIS>" & Grupo_PIS("PIS", Codigo("CD_PIS"), Base, Campo_Linha(Itens, "AL_PIS"), Valor_Campo(Campo_Linha(Itens, "VL_PIS")), vPIS) &
                      "</PIS><COFINS>" & Grupo_PIS("COFINS", Codigo("CD_COFINS"), Base, Campo_Linha(Itens, "AL_COFINS"), Valor_Campo(Campo_Linha(Itens, "VL_COFINS")), vCOFINS) & "</COFINS></imposto></det>")
             Codigos.Close()
-            vProd += Total : vDesc += Desconto
+            vProd += Total : vDesc += Desconto : Acrescimos += Acrescimo
             Itens.MoveNext()
         End While
+        vOutro += Acrescimos
         Dim vNF As Decimal = vProd - vDesc + vST + vFrete + vSeg + vOutro + vIPI
         X.Append("<total><ICMSTot><vBC>" & Decimal_Xml(vBC, 2) & "</vBC><vICMS>" & Decimal_Xml(vICMS, 2) & "</vICMS><vICMSDeson>0.00</vICMSDeson><vFCP>0.00</vFCP><vBCST>" & Decimal_Xml(vBCST, 2) & "</vBCST><vST>" & Decimal_Xml(vST, 2) & "</vST><vFCPST>0.00</vFCPST><vFCPSTRet>0.00</vFCPSTRet>")
         X.Append("<vProd>" & Decimal_Xml(vProd, 2) & "</vProd><vFrete>" & Decimal_Xml(vFrete, 2) & "</vFrete><vSeg>" & Decimal_Xml(vSeg, 2) & "</vSeg><vDesc>" & Decimal_Xml(vDesc, 2) & "</vDesc><vII>0.00</vII><vIPI>" & Decimal_Xml(vIPI, 2) & "</vIPI><vIPIDevol>0.00</vIPIDevol><vPIS>" & Decimal_Xml(vPIS, 2) & "</vPIS><vCOFINS>" & Decimal_Xml(vCOFINS, 2) & "</vCOFINS><vOutro>" & Decimal_Xml(vOutro, 2) & "</vOutro><vNF>" & Decimal_Xml(vNF, 2) & "</vNF></ICMSTot></total>")

@@ -489,10 +489,12 @@ Public Class CaixaMenusTests
     End Sub
 
     ' A receipt of one item, three of a product, with a percentage discount (Ctrl+D) or surcharge
-    ' (Ctrl+A) on it, paid with 20,00 in cash: the item's and the receipt's rows, and the NFC-e's sums
-    ' (model 9) or what the printer charged on its tape (model 1).
-    Private Shared Sub AjustePercentualDoItem(Principal As prj_PDV.frm_Principal, Codigo As String, Tecla As Keys, Percentual As String)
+    ' (Ctrl+A) on it, and where one is given a second item with a surcharge in R$ (Ctrl+A), paid with
+    ' 20,00 in cash: the items' and the receipt's rows, and the NFC-e's sums (model 9) or what the
+    ' printer charged on its tape (model 1).
+    Private Shared Sub AjustePercentualDoItem(Principal As prj_PDV.frm_Principal, Codigo As String, Tecla As Keys, Percentual As String, Optional Acrescimo As String = "")
         VendaCompletaTests.Ler(Principal, Codigo, "3")
+        If Acrescimo <> "" Then VendaCompletaTests.Ler(Principal, "7891234567901")
         Dim Cupom As String = VendaTests.Membro(Principal, "st_PDV").Text
         Try
             Responder("frm_Descontos_Acrescimo_Item", Sub(f)
@@ -502,11 +504,21 @@ Public Class CaixaMenusTests
                                                          Campo(Of Button)(f, "Cmd_Confirmar").PerformClick()
                                                      End Sub)
             VendaCompletaTests.Pressionar(Principal, Tecla)
+            If Acrescimo <> "" Then
+                Responder("frm_Descontos_Acrescimo_Item", Sub(f)
+                                                             Campo(Of TextBox)(f, "txt_NrItem").Text = "2"
+                                                             Campo(Of RadioButton)(f, "X_DescValor").Checked = True
+                                                             Campo(Of TextBox)(f, "txt_Desconto").Text = Acrescimo
+                                                             Campo(Of Button)(f, "Cmd_Confirmar").PerformClick()
+                                                         End Sub)
+                VendaCompletaTests.Pressionar(Principal, Keys.Control Or Keys.A)
+            End If
             VendaCompletaTests.Pressionar(Principal, Keys.F5)
             VendaCompletaTests.Pagar(Principal, "1 - ", "20,00")
             VendaTests.AnotarLinhas("Cupom: ", "SELECT CAST(VL_DESCONTO_ITEM AS VARCHAR) AS VL_DESCONTO_ITEM, CAST(VL_ACRESCIMO_ITEM AS VARCHAR) AS VL_ACRESCIMO_ITEM, CAST(VL_TOTAL_CUPOM AS VARCHAR) AS VL_TOTAL_CUPOM, CAST(VL_TROCO AS VARCHAR) AS VL_TROCO, " &
-                                    "substring(IM_XML from '<ICMSTot>.*<vProd>([^<]*)<') AS VPROD, substring(IM_XML from '<ICMSTot>.*<vDesc>([^<]*)<') AS VDESC, substring(IM_XML from '<vNF>([^<]*)<') AS VNF, substring(IM_XML from '<vTroco>([^<]*)<') AS VTROCO " &
-                                    "FROM DBO.TBL_PDV P JOIN DBO.TBL_PDV_ITENS I ON I.CD_PDV = P.CD_PDV WHERE P.CD_PDV = " & Cupom)
+                                    "substring(IM_XML from '<ICMSTot>.*<vProd>([^<]*)<') AS VPROD, substring(IM_XML from '<ICMSTot>.*<vDesc>([^<]*)<') AS VDESC, substring(IM_XML from '<det nItem=""' || I.CD_ITEM || '"">(?:(?!</det>).)*<vOutro>([^<]*)<') AS VOUTRO_ITEM, " &
+                                    "substring(IM_XML from '<ICMSTot>.*<vOutro>([^<]*)<') AS VOUTRO, substring(IM_XML from '<vNF>([^<]*)<') AS VNF, substring(IM_XML from '<vTroco>([^<]*)<') AS VTROCO " &
+                                    "FROM DBO.TBL_PDV P JOIN DBO.TBL_PDV_ITENS I ON I.CD_PDV = P.CD_PDV WHERE P.CD_PDV = " & Cupom & " ORDER BY I.CD_ITEM")
         Finally
             Apagar(Cupom)
         End Try
@@ -519,25 +531,27 @@ Public Class CaixaMenusTests
     End Sub
 
     Private Shared Sub DescontoPercentualDoItem(Principal As prj_PDV.frm_Principal)
-        AjustePercentualDoItem(Principal, "7891234567925", Keys.Control Or Keys.D, "3,00")
+        AjustePercentualDoItem(Principal, "7891234567925", Keys.Control Or Keys.D, "3,00", "1,00")
     End Sub
 
     Private Shared Sub AcrescimoPercentualDoItem(Principal As prj_PDV.frm_Principal)
         AjustePercentualDoItem(Principal, "7891234567901", Keys.Control Or Keys.A, "0,30")
     End Sub
 
-    ' 3 % of 3 x 4,50 (0,405) is stored as the NFC-e's 0,41: vNF is vProd less vDesc, vTroco 20,00 less vNF.
+    ' 3 % of 3 x 4,50 (0,405) is stored as the NFC-e's 0,41, and the other item's surcharge of 1,00 is
+    ' its vOutro and the total's: vNF is vProd less vDesc plus vOutro, vTroco 20,00 less vNF.
     <Fact>
     Public Sub NFCe_DescontoPercentualDoItemGravaOsCentavosDaNFCe()
         Dim Textos = NoCaixa(9, "DescontoPercentualDoItem")
-        Assert.Equal({"Cupom: VL_DESCONTO_ITEM 0.4100, VL_ACRESCIMO_ITEM 0.0000, VL_TOTAL_CUPOM 13.0900, VL_TROCO 6.9100, vProd 13.50, vDesc 0.41, vNF 13.09, vTroco 6.91"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
+        Assert.Equal({"Cupom: VL_DESCONTO_ITEM 0.4100, VL_ACRESCIMO_ITEM 0.0000, VL_TOTAL_CUPOM 19.0900, VL_TROCO 0.9100, vProd 18.50, vDesc 0.41, VOUTRO_ITEM , vOutro 1.00, vNF 19.09, vTroco 0.91",
+                      "Cupom: VL_DESCONTO_ITEM 0.0000, VL_ACRESCIMO_ITEM 1.0000, VL_TOTAL_CUPOM 19.0900, VL_TROCO 0.9100, vProd 18.50, vDesc 0.41, VOUTRO_ITEM 1.00, vOutro 1.00, vNF 19.09, vTroco 0.91"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
     End Sub
 
     ' 0,30 % of 3 x 5,00 (0,045) is charged by the printer, which truncates, as 0,04: so it is stored.
     <Fact>
     Public Sub Modelo1_AcrescimoPercentualDoItemGravaOQueAImpressoraCobra()
         Dim Textos = NoCaixa(1, "AcrescimoPercentualDoItem")
-        Assert.Equal({"Cupom: VL_DESCONTO_ITEM 0.0000, VL_ACRESCIMO_ITEM 0.0400, VL_TOTAL_CUPOM 15.0400, VL_TROCO 4.9600, vProd , vDesc , vNF , vTroco "}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
+        Assert.Equal({"Cupom: VL_DESCONTO_ITEM 0.0000, VL_ACRESCIMO_ITEM 0.0400, VL_TOTAL_CUPOM 15.0400, VL_TROCO 4.9600, vProd , vDesc , VOUTRO_ITEM , vOutro , vNF , vTroco "}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
         ' The printer's tape: the item's surcharge, then the receipt's total.
         Dim Fita = Textos.Where(Function(t) t.StartsWith("Fita: ")).Reverse().Take(2).Reverse().ToList()
         Assert.Equal("Fita: ACRESCIMO ITEM 0,04", Fita(0))
