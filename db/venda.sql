@@ -6,7 +6,7 @@
 UPDATE TBL_CONFIGURACOES_PERSONALIZACAO SET CD_REVENDA_MIVORIO = 'XFMNS5rFc8kwfkJL6pivGA==' WHERE CD_ID = 1;
 
 -- The NFC-e DANFE of a receipt (Procedures.Relatorio_DANFE_NFCe copies these into TMP_NFE_DANFE*):
--- the receipt (its NFC-e number and series, its items' total, its discounts: the items' and the total one; SEFAZ's
+-- the receipt (its NFC-e number and series, its items' total, its discounts and surcharges: the items' and the total one; SEFAZ's
 -- protocol) with its branch as issuer and its customer, under the name and address typed with the CPF where
 -- one was (the whole address then: no complement, district, number or CEP of the customer's); what a PDV receipt does not carry (transport, volumes, reform
 -- taxes) is empty.
@@ -32,7 +32,8 @@ SELECT P.CD_PDV, P.NR_TIPO_NFE, COALESCE(S.DS_SERIE, CAST(P.CD_SERIE_NF AS varch
   (SELECT SUM(I.NR_QUANTIDADE) FROM TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV AND NOT COALESCE(I.X_CANCELADO, false)) AS NR_QUANTIDADE,
   NULL::numeric(18,4) AS NR_PESO_BRUTO, NULL::numeric(18,4) AS NR_PESO_LIQUIDO, P.NR_CHAVE_NFE,
   P.DT_CUPOM_FISCAL AS DT_EMISSAO, P.DT_CUPOM_FISCAL AS DT_SAIDA, P.HR_CUPOM_FISCAL AS HR_SAIDA,
-  P.VL_FRETE, 0::numeric(18,4) AS VL_SEGURO, P.VL_ACRESCIMO AS VL_OUTRAS,
+  P.VL_FRETE, 0::numeric(18,4) AS VL_SEGURO,
+  COALESCE(P.VL_ACRESCIMO, 0) + (SELECT COALESCE(SUM(I.VL_ACRESCIMO_ITEM), 0) FROM TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV AND NOT COALESCE(I.X_CANCELADO, false)) AS VL_OUTRAS,
   COALESCE(P.VL_DESCONTO, 0) + (SELECT COALESCE(SUM(I.VL_DESCONTO_ITEM), 0) FROM TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV AND NOT COALESCE(I.X_CANCELADO, false)) AS VL_DESCONTO,
   (SELECT COALESCE(SUM(I.VL_TOTAL), 0) FROM TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV AND NOT COALESCE(I.X_CANCELADO, false)) AS VL_PRODUTOS,
   0::numeric(18,4) AS VL_SERVICOS, P.VL_TOTAL_CUPOM AS VL_TOTAL, P.VL_BASE_ICMS, P.VL_BASE_ICMS_SUBST, P.VL_ICMS,
