@@ -150,11 +150,19 @@ Public Class NotasTests
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
     End Sub
 
-    ' A note saved with two items, then reopened in the window by typing its code.
+    ' The note's status strip: whether "Cadastrado em" is today's date, and the user who made it.
+    Private Shared Function Cadastro(Nota As Form) As String
+        Dim Data = Botao(Nota, "lbl_DtCadastro").Text
+        Return (IsDate(Data) AndAlso CDate(Data).Date = Date.Today) & " por " & Botao(Nota, "lbl_Usuario").Text
+    End Function
+
+    ' A note saved with two items, then reopened in the window by typing its code; with the user's
+    ' limit of 1 day to change a note and a login 2 days later, its Editar is refused.
     Private Shared Sub Salvar(Logon As Form)
         Dim Codigo As String = ""
         Quando("frm_Notas_Faturamento", Sub(Nota)
                                              Codigo = NotaComDoisItens(Nota)
+                                             Programa.Anotar("Cadastrada: " & Cadastro(Nota))
                                              VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Codigo & " ORDER BY CD_ITEM")
                                              VendaTests.AnotarLinhas("Total: ", "SELECT NR_ITENS, VL_PRODUTOS, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
                                              Fechar(Nota)
@@ -166,6 +174,22 @@ Public Class NotasTests
                                              Application.DoEvents()
                                              Programa.Anotar("Reaberta: " & Campo(Nota, "lbl_Cod").Text & ", cliente " & Campo(Nota, "txt_Cliente").Text & ", total " & Campo(Nota, "ed_VlTotalNF").Text)
                                              Programa.Anotar("Código: " & Codigo)
+                                             Programa.Anotar("Reaberta cadastrada: " & Cadastro(Nota))
+                                             Dim Variaveis = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Dt_Servidor_Login")
+                                             Dim Login = Variaveis.GetValue(Nothing)
+                                             Dim Limite = Sub(Dias As String)
+                                                              For Each Tabela In {"TBL_USUARIOS_PERMISSOES", "TBL_USUARIOS_PERMISSOES_FILIAIS"}
+                                                                  VendaTests.Banco().Execute("UPDATE DBO." & Tabela & " SET NR_DIAS_ALTERAR_DADOS = " & Dias & " WHERE CD_CODUSUARIO = 1 AND CD_FORMULARIO = (SELECT CD_FORMULARIO FROM DBO.TBL_FORMULARIOS WHERE DS_NOMEFORM = 'frm_Notas_Faturamento')")
+                                                              Next
+                                                          End Sub
+                                             Limite("1")
+                                             Variaveis.SetValue(Nothing, Date.Today.AddDays(2).ToString("dd/MM/yyyy"))
+                                             Try
+                                                 ClientesTests.Tecla(Nota, "Cd_Editar")
+                                             Finally
+                                                 Variaveis.SetValue(Nothing, Login)
+                                                 Limite("NULL")
+                                             End Try
                                              Fechar(Nota)
                                          End Sub)
         AbrirNotas()
@@ -173,7 +197,8 @@ Public Class NotasTests
     End Sub
 
     ' frm_Notas_Faturamento saves the header and the items window two items of two products; the
-    ' database gives the note its count and totals, and the note comes back by its code.
+    ' database gives the note its count and totals, and the note comes back by its code, with its own
+    ' "Cadastrado em" and user, so that the days-limit on changing it applies.
     <Fact>
     Public Sub Nota_DoisItens_SalvaEReabre()
         Dim Textos = Programa.Executar(AddressOf Salvar)
@@ -182,6 +207,9 @@ Public Class NotasTests
         Assert.Contains("Total: NR_ITENS 2,00, VL_PRODUTOS 45,50, VL_TOTAL 45,50", Textos)
         Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
         Assert.Contains("Reaberta: " & Codigo & ", cliente 20, total 45,50", Textos)
+        Assert.Contains("Cadastrada: True por ADMIN", Textos)
+        Assert.Contains("Reaberta cadastrada: True por ADMIN", Textos)
+        Assert.Contains("DIAS PARA ALTERAR/INSERIR DADOS ULTRAPASSOU O LIMITE!" & vbNewLine & "Prazo Permitido: 1 Dias." & vbNewLine & "Prazo Calculado: 2 Dias.", Textos)
     End Sub
 
 
