@@ -21,6 +21,8 @@ Partial Public Class frm_Orcamentos
          ' Returns without doing anything whenever the save button is disabled, so every caller is
          ' bound by the button's state.
          If Not btn_Salvar.Enabled Then Exit Sub
+         ' The authorisation is this save's alone: a save that stops, the next save or the next quote asks again.
+         Cd_Usuario_Autorizou = ""
 
          'Tab não tem Tratamento de Evento
          SendKeys.Send("{TAB}")
@@ -417,9 +419,7 @@ MontaSQL:
             cmd_Autorizacao.Parameters.Append(cmd_Autorizacao.CreateParameter("CD_USUARIO_AUTORIZOU", DataTypeEnum.adBigInt, ParameterDirectionEnum.adParamInput, 0, CLng(Cd_Usuario_Autorizou)))
             cmd_Autorizacao.Parameters.Append(cmd_Autorizacao.CreateParameter("CD_ORCAMENTO", DataTypeEnum.adBigInt, ParameterDirectionEnum.adParamInput, 0, CLng(lbl_Cod.Text)))
             cmd_Autorizacao.Execute()
-            ' The authorisation is this quote's alone: the next save, or the next quote, asks again.
             ' The quote is read again so that it names its authoriser.
-            Cd_Usuario_Autorizou = ""
             Codigo_Pesquisado = lbl_Cod.Text
             Localizar()
          End If

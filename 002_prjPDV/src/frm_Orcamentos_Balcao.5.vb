@@ -22,6 +22,8 @@ Partial Public Class frm_Orcamentos_Balcao
             If Not btn_Salvar.Enabled = True Then
                 Exit Sub
             End If
+            ' The authorisation is this save's alone: a save that stops, the next save or the next quote asks again.
+            Cd_Usuario_Autorizou = ""
 
             ' Moves focus off the field being edited so its leave handlers run before
             ' Formata_Campos and the checks below read the text.
@@ -616,9 +618,7 @@ Partial Public Class frm_Orcamentos_Balcao
                 Cn.Execute("UPDATE DBO.TBL_ORCAMENTOS SET CD_USUARIO_AUTORIZOU = " & Cd_Usuario_Autorizou & ", DT_AUTORIZACAO = GETDATE() WHERE CD_ORCAMENTO = " & lbl_Cod.Text)
                 ' Called after the direct UPDATE, which changes the row outside the recordset.
                 Call Procedures.GravarMD5(String.Format("CD_ORCAMENTO = {0}", lbl_Cod.Text), "TBL_ORCAMENTOS", "")
-                ' The authorisation is this quote's alone: the next save, or the next quote, asks again.
                 ' The quote is read again so that it names its authoriser.
-                Cd_Usuario_Autorizou = ""
                 Codigo_Pesquisado = lbl_Cod.Text
                 Call Localizar()
             End If

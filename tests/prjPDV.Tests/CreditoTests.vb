@@ -239,6 +239,15 @@ Public Class CreditoTests
         Programa.Anotar(Rotulo & "[" & Rodape("lbl_UsuarioAutorizou_Credito").Text & "] " & IsDate(Rodape("lbl_DtCadastro").Text))
     End Sub
 
+    ' The quote in edit saved again past the limit with the box emptied: authorised by ADMIN, then
+    ' stopped before it is written.
+    Private Shared Sub AutorizadoEParado(Janela As Form, Nome As String)
+        Digitar(Janela, Nome, "")
+        Autorizar()
+        ClientesTests.Tecla(Janela, "Cd_Salvar")
+        Programa.Sim.Clear()
+    End Sub
+
     ' Whether the box, entered, takes a 5 typed in it.
     Private Shared Function Aceita(Janela As Form, Nome As String) As Boolean
         Dim Caixa = Janela.Controls.Find(Nome, True).Single()
@@ -290,6 +299,7 @@ Public Class CreditoTests
                                                                 Programa.Sim.Clear()
                                                                 AnotarRodape("Salvo: ", Janela)
                                                                 ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                                AutorizadoEParado(Janela, "txt_PrEntrega")
                                                             End If
                                                             Programa.Anotar("Descontos digitados: " & Aceita(Janela, "txt_PrDesconto") & " " & Aceita(Janela, "txt_VlDesconto"))
                                                             ClientesTests.Tecla(Janela, "Cd_Cancelar")
@@ -311,13 +321,14 @@ Public Class CreditoTests
 
     ' Under Mono its items window closes, the user is back on the quote, and the save past the limit
     ' is told so and asks for the credit's authorisation; the quote keeps who gave it, and when, and
-    ' the next quote does not.
+    ' the next quote, after a save authorised and then stopped, does not.
     <Fact>
     Public Sub Orcamento_ItensFechadosEGravadoAlemDoLimite_AvisaOLimiteEGuardaQuemAutorizou()
         Dim Textos = Programa.Executar(AddressOf OrcarComLimite)
         Assert.True(Textos.Contains("Gravado: True") AndAlso Textos.Contains("Itens fechados: True"), String.Join(vbLf, Textos))
         Assert.True(Textos.Contains("Limite de Crédito Insuficiente!" & vbCrLf & vbCrLf & "Limite de Crédito: " & vbTab & "100,00" & vbCrLf & "Saldo Atual: " & vbTab & "100,00"), String.Join(vbLf, Textos))
-        Assert.Contains("DESEJA AUTORIZAR CRÉDITO/VENDA?", Textos)
+        Assert.Equal(2, Textos.Where(Function(t) t = "DESEJA AUTORIZAR CRÉDITO/VENDA?").Count())
+        Assert.Contains("Existem Campos que ainda não Foram Validados. Favor Corrigir!", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("A Natureza de Estoque"))
         ' The authorised quote names ADMIN and its header discounts take no key; the next quote saved in
         ' the same window has no authoriser, an empty label and discounts that take keys; each shows when
@@ -353,6 +364,9 @@ Public Class CreditoTests
                                                                 ClientesTests.Tecla(Janela, "Cd_Salvar")
                                                                 Programa.Sim.Clear()
                                                                 AnotarRodape("Salvo: ", Janela)
+                                                                ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                                AutorizadoEParado(Janela, "txt_DtEntrega")
+                                                                ClientesTests.Tecla(Janela, "Cd_Cancelar")
                                                                 ' The next quote in the same window, with no situation.
                                                                 ClientesTests.Tecla(Janela, "Cd_Novo")
                                                                 For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"})}
@@ -377,12 +391,12 @@ Public Class CreditoTests
         End Try
     End Sub
 
-    ' The authorised counter quote names ADMIN; the next one saved in the same window has no authoriser
-    ' and an empty label; each shows when it was made.
+    ' The authorised counter quote names ADMIN; the next one saved in the same window, after a save
+    ' authorised and then stopped, has no authoriser and an empty label; each shows when it was made.
     <Fact>
     Public Sub OrcamentoBalcao_AutorizadoAlemDoLimite_GuardaQuemAutorizou()
         Dim Textos = Programa.Executar(AddressOf OrcarNoBalcaoComLimite)
-        Assert.True(Textos.Contains("DESEJA AUTORIZAR CRÉDITO/VENDA?"), String.Join(vbLf, Textos))
+        Assert.True(Textos.Where(Function(t) t = "DESEJA AUTORIZAR CRÉDITO/VENDA?").Count() = 2, String.Join(vbLf, Textos))
         Assert.Equal({"Autorizado: CD_USUARIO_AUTORIZOU 1,00, X_DATA True", "Autorizado: CD_USUARIO_AUTORIZOU , X_DATA False"}, Textos.Where(Function(t) t.StartsWith("Autorizado: ")))
         Assert.Equal({"Salvo: [ADMIN] True", "Novo: [] True"}, Textos.Where(Function(t) t.StartsWith("Salvo: ") OrElse t.StartsWith("Novo: ")))
     End Sub
