@@ -212,6 +212,32 @@ Public Class NotasTests
         Assert.Contains("DIAS PARA ALTERAR/INSERIR DADOS ULTRAPASSOU O LIMITE!" & vbNewLine & "Prazo Permitido: 1 Dias." & vbNewLine & "Prazo Calculado: 2 Dias.", Textos)
     End Sub
 
+    ' The NFC-e settings (Fiscal > NFC-e > Configurações): the seed's branch configuration opened by
+    ' its code, its token typed and saved; "Cadastrado em" and the token read back.
+    Private Shared Sub ConfiguracaoNFCe(Logon As Form)
+        Quando("frm_NFCe_Configuracoes", Sub(Janela)
+                                              GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Codigo_Pesquisado").SetValue(Nothing, 1L)
+                                              Janela.GetType().GetMethod("Localizar", Todos).Invoke(Janela, Nothing)
+                                              ClientesTests.Tecla(Janela, "Cd_Editar")
+                                              Campo(Janela, "txt_Token_NFCe").Text = "42"
+                                              ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                              Programa.Anotar("Configuração: " & IsDate(Botao(Janela, "lbl_DtCadastro").Text) & ", token " & Campo(Janela, "txt_Token_NFCe").Text)
+                                              Fechar(Janela)
+                                              VendaTests.Banco().Execute("UPDATE DBO.TBL_NFCE_CONFIGURACOES SET NR_TOKEN = NULL")
+                                          End Sub)
+        Dim Principal = Programa.Principal()
+        Principal.Show()
+        Seguir()
+        CType(GetType(prj_PDV.frm_Principal).GetProperty("mnu_Fiscal_NFCe_Configuracoes", Todos).GetValue(Principal), ToolStripItem).PerformClick()
+        Relogio.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ConfiguracaoNFCe_AbertaEGravada()
+        Dim Textos = Programa.Executar(AddressOf ConfiguracaoNFCe)
+        Assert.Contains("Configuração: True, token 000042", Textos)
+    End Sub
+
 
     ' A note of two items saved, its check copy (Imprimir Lançamento Atual) and its bill (Imprimir
     ' Fatura) printed to the viewer; then in its items window a new item's product is chosen in the
