@@ -339,9 +339,9 @@ Public Class CreditoTests
         Assert.Equal({"Desconto do item digitado: True", "Desconto do item digitado: True"}, Textos.Where(Function(t) t.StartsWith("Desconto do item digitado: ")))
     End Sub
 
-    ' The counter quote likewise (its window the quotes' window): saved in the limit-checking situation,
-    ' its item 10 x 15,00 typed in its own grid, then edited and saved again past the limit, which ADMIN
-    ' authorises; then a new one in the same window, with no situation, saved.
+    ' The counter quote likewise (its window the quotes' window): saved in the quotes' default situation,
+    ' here one that checks the limit, its item 10 x 15,00 typed in its own grid, then edited and saved
+    ' again past the limit, which ADMIN authorises; then a new one in the same window, saved.
     Private Shared Sub OrcarNoBalcaoComLimite(Logon As Form)
         Cliente()
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO (CD_ENTIDADE, CD_USUARIO, VL_LIMITE) VALUES (46, 1, 100)")
@@ -353,7 +353,7 @@ Public Class CreditoTests
             Programa.Principal().Show()
             ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
                                                                 ClientesTests.Tecla(Janela, "Cd_Novo")
-                                                                For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"}), ({"txt_Status_Situacao", "1"})}
+                                                                For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"})}
                                                                     Digitar(Janela, Campo(0), Campo(1))
                                                                 Next
                                                                 ClientesTests.Tecla(Janela, "Cd_Salvar")
@@ -367,7 +367,7 @@ Public Class CreditoTests
                                                                 ClientesTests.Tecla(Janela, "Cd_Editar")
                                                                 AutorizadoEParado(Janela, "txt_DtEntrega")
                                                                 ClientesTests.Tecla(Janela, "Cd_Cancelar")
-                                                                ' The next quote in the same window, with no situation.
+                                                                ' The next quote in the same window.
                                                                 ClientesTests.Tecla(Janela, "Cd_Novo")
                                                                 For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"})}
                                                                     Digitar(Janela, Campo(0), Campo(1))
@@ -401,11 +401,11 @@ Public Class CreditoTests
         Assert.Equal({"Salvo: [ADMIN] True", "Novo: [] True"}, Textos.Where(Function(t) t.StartsWith("Salvo: ") OrElse t.StartsWith("Novo: ")))
     End Sub
 
-    ' A counter quote saved in its window with an item on the seed's quote settings (which name no
-    ' situation, so it has none), the counter quote window set as the quotes' window and the company's
-    ' flow of the seed's three situations: found again and edited (F2), given the flow's first
-    ' situation, and moved forward.
-    Private Shared Sub OrcarSemSituacao(Logon As Form)
+    ' A counter quote saved in its window with an item on the seed's quote settings, the counter quote
+    ' window set as the quotes' window and the company's flow of the seed's three situations: new, it
+    ' shows the quotes' default situation, the flow's first, locked; found again, edited (F2), saved and
+    ' moved forward.
+    Private Shared Sub OrcarComSituacaoPadrao(Logon As Form)
         Cliente()
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
         ' ADMIN types the item's price; the branch's stock of the product, which the window shows.
@@ -421,6 +421,7 @@ Public Class CreditoTests
                                                                 For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})}
                                                                     Digitar(Janela, Campo(0), Campo(1))
                                                                 Next
+                                                                Mostrada(Janela)
                                                                 ClientesTests.Tecla(Janela, "Cd_Salvar")
                                                                 Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
                                                                 ' Its item (product 1, 1 x 10,00), saved by Enter on its last box.
@@ -430,13 +431,12 @@ Public Class CreditoTests
                                                                 Digitar(Janela, "txt_VlUnitario", "10")
                                                                 VendaTests.Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), New KeyEventArgs(Keys.Enter))
                                                                 Programa.Sim.Clear()
-                                                                VendaTests.AnotarLinhas("Situação: ", "SELECT COALESCE(CD_STATUS_SITUACAO, 0) AS CD_STATUS_SITUACAO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+                                                                VendaTests.AnotarLinhas("Situação: ", "SELECT CD_STATUS_SITUACAO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
                                                                 ClientesTests.Tecla(Janela, "Cd_Cancelar")
                                                                 Digitar(Janela, "txt_Codigo", Codigo)
                                                                 ClientesTests.Tecla(Janela, "Cd_Editar")
                                                                 Programa.Anotar("Editando: " & CType(Janela.GetType().GetField("_btn_Salvar", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Janela), ToolStripItem).Enabled)
-                                                                ' The user gives it the flow's first situation and saves it.
-                                                                Digitar(Janela, "txt_Status_Situacao", "1")
+                                                                Mostrada(Janela)
                                                                 ClientesTests.Tecla(Janela, "Cd_Salvar")
                                                                 VendaTests.AnotarLinhas("Situação: ", "SELECT CD_STATUS_SITUACAO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
                                                                 Programa.Sim.Add("Confirma Atualizar Status do Orçamento Nr.: " & Codigo & "?" & vbCrLf & vbCrLf & "CLIENTE: CLIENTE CREDITO")
@@ -458,14 +458,20 @@ Public Class CreditoTests
         End Try
     End Sub
 
-    ' The quote, with no situation, is edited; moving it forward takes it to the flow's next
-    ' situation and writes its row in the history log, with no warning.
+    ' The situation box as the user sees it: code, name, and whether it takes keys.
+    Private Shared Sub Mostrada(Janela As Form)
+        Programa.Anotar("Mostrada: " & String.Join(" ", {"txt_Status_Situacao", "lbl_Status_Situacao"}.Select(Function(c) ClientesTests.Texto(Janela, c))) & " " & Janela.Controls.Find("txt_Status_Situacao", True).Single().Enabled)
+    End Sub
+
+    ' The quote, new and edited, shows and is saved with the default situation; moving it forward takes
+    ' it to the flow's next situation and writes its row in the history log, with no warning.
     <Fact>
-    Public Sub OrcamentoBalcao_SemSituacaoEditadoESituacaoNoLog()
-        Dim Textos = Programa.Executar(AddressOf OrcarSemSituacao)
+    Public Sub OrcamentoBalcao_SituacaoPadraoEditadoESituacaoNoLog()
+        Dim Textos = Programa.Executar(AddressOf OrcarComSituacaoPadrao)
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.StartsWith("Usuário sem Permissão") OrElse t.StartsWith("Banco de Dados de Log")), String.Join(vbLf, Textos))
         Assert.Contains("Editando: True", Textos)
-        Assert.Equal({"Situação: CD_STATUS_SITUACAO 0,00", "Situação: CD_STATUS_SITUACAO 1,00", "Situação: CD_STATUS_SITUACAO 2,00"}, Textos.Where(Function(t) t.StartsWith("Situação: ")))
+        Assert.Equal({"Mostrada: 1 EM ABERTO False", "Mostrada: 1 EM ABERTO False"}, Textos.Where(Function(t) t.StartsWith("Mostrada: ")))
+        Assert.Equal({"Situação: CD_STATUS_SITUACAO 1,00", "Situação: CD_STATUS_SITUACAO 1,00", "Situação: CD_STATUS_SITUACAO 2,00"}, Textos.Where(Function(t) t.StartsWith("Situação: ")))
         Assert.Equal({"Log: DS_TABELA TBL_ORCAMENTOS, DS_CAMPO txt_Status, DS_DADOS_ANTERIORES 1, DS_DADOS_ATUAIS 2"}, Textos.Where(Function(t) t.StartsWith("Log: ")))
     End Sub
 
