@@ -341,4 +341,42 @@ Public Class OutrasNotasTests
                       "Titulo: CD_CLIENTE 21,00, CD_FORMA_PAGAMENTO 3,00, NR_PARCELAS 2,00, VL_TITULO 58,00, NR_PARCELA 2,00, VL_PARCELA 29,00"}, Textos.Where(Function(t) t.StartsWith("Titulo: ")))
     End Sub
 
+    ' An exit note and an entry one (type 5, purchase nature 10, wallet 2, form 5) invoiced, then each
+    ' cancelled with the cancel button on the seed's NF-e settings; the rows the exports read of the exit one.
+    Private Shared Sub Cancelar(Logon As Form)
+        NotasTests.Preparar_Sefaz()
+        Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
+        Licenca.SetValue(Nothing, "True")
+        Quando("frm_Outras_Notas", Sub(Nota)
+                                        For Each Dados In {({"1", "1", "20", "1"}), ({"5", "5", "10", "2"})}
+                                            Dim Codigo = Emitida(Nota, "20", Dados(0), Dados(1), Dados(2), Dados(3))
+                                            Programa.Sim.Add("A NF-e também será Cancelada sendo Impossível Desfazer o Processo! Confirma? " & Campo(Nota, "ed_Documento").Text & "?")
+                                            Programa.Nao.Add("Enviar Email com o Protocolo de Cancelamento para o Destinatário? " & Campo(Nota, "ed_Documento").Text & "?")
+                                            Botao(Nota, "btn_CancelaNF").PerformClick()
+                                            VendaTests.AnotarLinhas("Cancelada: ", "SELECT CD_STATUS, CD_STATUS_NFE_RETORNO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
+                                            VendaTests.AnotarLinhas("Exportada: ", "SELECT S.CD_STATUS, (SELECT COUNT(*) FROM DBO.SEL_EXPORTAR_SINTEGRA_REGISTRO_50_NOTAS_EMITIDAS_CANCELADAS C WHERE C.NR_DOCUMENTO = S.NR_DOCUMENTO::integer) AS NR_SINTEGRA FROM DBO.SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_SAIDAS S WHERE S.CD_NOTA = " & Val(Codigo))
+                                        Next
+                                        Fechar(Nota)
+                                    End Sub)
+        Try
+            Abrir()
+        Finally
+            Licenca.SetValue(Nothing, "")
+            Relogio.Dispose()
+            Programa.Sim.Clear()
+            Programa.Nao.Clear()
+            NotasTests.Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    ' SEFAZ's 101 for each, the note cancelled (status 4) with no error window; the exit one reaches the
+    ' tax integration with status 4 (sent as cancelled, amounts zeroed) and Sintegra's cancelled records 50 (one per rate).
+    <Fact>
+    Public Sub OutraNota_Nfe_SaidaEEntradaCanceladas()
+        Dim Textos = Programa.Executar(AddressOf Cancelar)
+        Assert.False(Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ")), String.Join(vbLf, Textos))
+        Assert.Equal({"Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00", "Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00"}, Textos.Where(Function(t) t.StartsWith("Cancelada: ")))
+        Assert.Equal({"Exportada: CD_STATUS 4,00, NR_SINTEGRA 2,00"}, Textos.Where(Function(t) t.StartsWith("Exportada: ")))
+    End Sub
+
 End Class
