@@ -408,10 +408,17 @@ RETURNS void LANGUAGE sql AS $$
   WHERE CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item AND AL_ICMS_SUBST > 0
 $$;
 
--- A note's totals from its items (SP_TOTAL_NOTAS_FATURAMENTO @CD_LANCAMENTO): products, item discounts
--- and taxes summed; the note's total adds IPI, ST, freight, insurance and other costs and its services,
--- less the discounts.
+-- A note's totals from its items (SP_TOTAL_NOTAS_FATURAMENTO @CD_LANCAMENTO): the note's discount shared
+-- over its items by their value (VL_DESCONTO_RATEADO, each item its running total's rounded part less the
+-- one before it, which its NF-e's vDesc takes); products, item discounts and taxes summed; the note's
+-- total adds IPI, ST, freight, insurance and other costs and its services, less the discounts.
 CREATE FUNCTION sp_total_notas_faturamento(p_lancamento integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_NOTAS_FATURAMENTO_ITENS i SET
+    VL_DESCONTO_RATEADO = round(COALESCE(n.VL_DESCONTO, 0) * t.ate / t.total, 2) - round(COALESCE(n.VL_DESCONTO, 0) * (t.ate - i.VL_TOTAL) / t.total, 2)
+  FROM TBL_NOTAS_FATURAMENTO n,
+       (SELECT CD_ID, SUM(VL_TOTAL) OVER (ORDER BY CD_ITEM, CD_ID) AS ate, SUM(VL_TOTAL) OVER () AS total
+          FROM TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = p_lancamento) t
+  WHERE n.CD_LANCAMENTO = p_lancamento AND i.CD_LANCAMENTO = p_lancamento AND t.CD_ID = i.CD_ID AND t.total <> 0;
   UPDATE TBL_NOTAS_FATURAMENTO n SET
     NR_ITENS = i.n, VL_PRODUTOS = i.total, VL_MATERIAIS = i.total, VL_DESCONTO_ITENS = i.desconto,
     VL_BASE_ICMS = i.base, VL_ICMS = i.icms, VL_BASE_ICMS_SUBST = i.base_st, VL_ICMS_SUBST = i.st,

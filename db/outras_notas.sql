@@ -49,7 +49,7 @@ FROM TBL_MATERIAIS_MARGEM_ST_ESTADOS b;
 -- An other note's item CFOP and taxes (the items window saves rates, quantity and prices and reads
 -- these back): the nature's CFOP for a contributor (an entity with an IE) or not, its first digit
 -- raised (5 to 6, 1 to 2) when the entity's state is not the branch's; the ICMS base is the item's
--- total less its discount, with its freight, insurance and other costs, less its reduction, when the
+-- total less its discounts, with its freight, insurance and other costs, less its reduction, when the
 -- nature computes ICMS; ICMS, IPI, PIS and COFINS are their rates on it; with an ST rate, the ST base
 -- is that base with the IPI raised by the margin, and the ST its rate on it less the item's ICMS; the
 -- cost of the operation is the quantity at the branch's average cost.
@@ -65,7 +65,7 @@ CREATE FUNCTION sp_calcula_impostos_notas_emitidas(p_nota integer, p_item intege
                       LEFT JOIN TBL_ENDERECO_CIDADES cf ON cf.CD_CIDADE = fe.CD_CIDADE
                 WHERE n.CD_NOTA = i.CD_NOTA),
     VL_BASE_ICMS = CASE WHEN c.X_ICMS_CONTRIBUINTE OR c.X_ICMS_NAO_CONTRIBUINTE
-                        THEN round((COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0) + COALESCE(i.VL_FRETE, 0) + COALESCE(i.VL_SEGURO, 0) + COALESCE(i.VL_OUTRAS, 0))
+                        THEN round((COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0) - COALESCE(i.VL_DESCONTO_RATEADO, 0) + COALESCE(i.VL_FRETE, 0) + COALESCE(i.VL_SEGURO, 0) + COALESCE(i.VL_OUTRAS, 0))
                                    * (1 - COALESCE(i.PR_REDUCAO, 0) / 100), 2)
                         ELSE 0 END,
     VL_BASE_IPI = COALESCE(i.VL_TOTAL, 0),
@@ -130,15 +130,21 @@ CREATE TRIGGER TRG_TBL_NOTAS_EMITIDAS_ITENS_ALTERACAO AFTER UPDATE ON TBL_NOTAS_
   EXECUTE FUNCTION trg_notas_emitidas_itens_calculo();
 CREATE TRIGGER TRG_TBL_NOTAS_EMITIDAS_ITENS_EXCLUSAO AFTER DELETE ON TBL_NOTAS_EMITIDAS_ITENS
   FOR EACH ROW EXECUTE FUNCTION trg_notas_emitidas_itens_calculo();
--- A note's header saved with other freight, insurance, other costs or discount (the note window's save
--- and the items window's apportionment run no total) totals the note again.
+-- A note's header saved with other freight, insurance, other costs, discount or additional value (the
+-- note window's save and the items window's apportionment run no total) shares them over its items,
+-- computes their taxes again and totals the note; the window then adds each item's additional unit value
+-- to its price (Atualiza_Valor_Unitario_Adicional), which an item holds as 0 until shared.
+ALTER TABLE TBL_NOTAS_EMITIDAS_ITENS ALTER VL_UNITARIO_ADICIONAL_RATEAR SET DEFAULT 0;
 CREATE FUNCTION trg_notas_emitidas_total() RETURNS trigger LANGUAGE plpgsql AS $$
 BEGIN
+  PERFORM sp_rateio_custo_notas_emitidas(NEW.CD_NOTA);
+  PERFORM sp_calcula_impostos_notas_emitidas(CD_NOTA, CD_ITEM) FROM TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = NEW.CD_NOTA AND CD_CME IS NOT NULL;
   PERFORM sp_total_notas_emitidas(NEW.CD_NOTA);
   RETURN NULL;
 END $$;
-CREATE TRIGGER TRG_TBL_NOTAS_EMITIDAS_TOTAL AFTER UPDATE OF VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_DESCONTO ON TBL_NOTAS_EMITIDAS
-  FOR EACH ROW WHEN ((OLD.VL_FRETE, OLD.VL_SEGURO, OLD.VL_OUTRAS, OLD.VL_DESCONTO) IS DISTINCT FROM (NEW.VL_FRETE, NEW.VL_SEGURO, NEW.VL_OUTRAS, NEW.VL_DESCONTO))
+CREATE TRIGGER TRG_TBL_NOTAS_EMITIDAS_TOTAL AFTER UPDATE OF VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_DESCONTO, VL_TOTAL_ADICIONAL_RATEAR ON TBL_NOTAS_EMITIDAS
+  FOR EACH ROW WHEN ((OLD.VL_FRETE, OLD.VL_SEGURO, OLD.VL_OUTRAS, OLD.VL_DESCONTO, OLD.VL_TOTAL_ADICIONAL_RATEAR)
+                     IS DISTINCT FROM (NEW.VL_FRETE, NEW.VL_SEGURO, NEW.VL_OUTRAS, NEW.VL_DESCONTO, NEW.VL_TOTAL_ADICIONAL_RATEAR))
   EXECUTE FUNCTION trg_notas_emitidas_total();
 
 -- The branch's stock of the notes' second product (20), at its average cost.

@@ -427,14 +427,14 @@ Public Class NotasTests
         Preparar_Sefaz()
         Quando("frm_Notas_Faturamento", Sub(Nota)
                                              VendaTests.Banco().Execute("UPDATE DBO.TBL_CME SET X_GERA_C197_AUTOMATICO = true, CD_OPERACAO_FISCAL = 51 WHERE CD_CME = 20")
-                                             Dim Codigo = Faturar(Nota)
+                                             Dim Codigo = Faturar(Nota, "1,50")
                                              VendaTests.AnotarLinhas("Complementar: ", "SELECT CD_ITEM, CD_OPERACAO, AL_COMPLEMENTAR, VL_BASE_COMPLEMENTAR, VL_COMPLEMENTAR FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO = " & Codigo)
                                              Dim Chave = CStr(VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
                                              Dim Xml As New Xml.XmlDocument
                                              Xml.Load(IO.Path.Combine(Pasta, "NFe", Chave & "-nfe.xml"))
                                              Dim Nomes As New Xml.XmlNamespaceManager(Xml.NameTable)
                                              Nomes.AddNamespace("n", "http://www.portalfiscal.inf.br/nfe")
-                                             For Each Caminho In {"//n:ide/n:cUF", "//n:emit/n:xNome", "//n:enderEmit", "//n:emit/n:IE", "//n:dest/n:CPF", "//n:dest/n:xNome", "//n:ide/n:nNF", "//n:det/n:prod/n:cProd", "//n:det/n:prod/n:CFOP", "//n:det/n:prod/n:qCom", "//n:det/n:prod/n:vProd", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vNF", "//n:enderDest", "//n:detPag",
+                                             For Each Caminho In {"//n:ide/n:cUF", "//n:emit/n:xNome", "//n:enderEmit", "//n:emit/n:IE", "//n:dest/n:CPF", "//n:dest/n:xNome", "//n:ide/n:nNF", "//n:det/n:prod/n:cProd", "//n:det/n:prod/n:CFOP", "//n:det/n:prod/n:qCom", "//n:det/n:prod/n:vProd", "//n:det/n:prod/n:vDesc", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vDesc", "//n:ICMSTot/n:vNF", "//n:enderDest", "//n:detPag",
                                                                  "//n:orig", "//n:CSOSN", "//n:IPINT/n:CST", "//n:PISOutr/n:CST", "//n:COFINSOutr/n:CST"}
                                                  Programa.Anotar("Xml: " & Caminho.Substring(Caminho.LastIndexOf(":") + 1) & " " & String.Join(" ", Xml.SelectNodes(Caminho, Nomes).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
                                              Next
@@ -455,11 +455,18 @@ Public Class NotasTests
         End Try
     End Sub
 
-    ' A note with two items saved and invoiced with F2's NF-e button, its code returned; the note's
+    ' A note with two items (and a header discount, if given, saved) invoiced with F2's NF-e button, its code returned; the note's
     ' number, key length and SEFAZ's answer (status, text, protocol) are noted.
-    Private Shared Function Faturar(Nota As Form) As String
+    Private Shared Function Faturar(Nota As Form, Optional Desconto As String = "") As String
         Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
         Dim Codigo = NotaComDoisItens(Nota)
+        If Desconto <> "" Then
+            ClientesTests.Tecla(Nota, "Cd_Editar")
+            GetType(Control).GetMethod("OnGotFocus", Todos).Invoke(Campo(Nota, "txt_VlDesconto"), {EventArgs.Empty})
+            ClientesTests.Digitar(Nota, "txt_VlDesconto", Desconto)
+            ClientesTests.Tecla(Nota, "Cd_Salvar")
+            AnotarErros(Nota)
+        End If
         Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
         Botao(Nota, "btn_NFE").PerformClick()
         VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE), CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
@@ -474,8 +481,8 @@ Public Class NotasTests
         ' Saving the items (their taxes' rules, commissions, margin) and invoicing shows no error.
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("ERRO DESCONHECIDO"))
         Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
-        ' Paid in cash (DINHEIRO, type 0): the invoice posts its total to the branch's cash account.
-        Assert.Contains("Caixa: CD_CONTA_CORRENTE 1,00, CD_HISTORICO 1,00, VL_ENTRADA 45,50", Textos)
+        ' Paid in cash (DINHEIRO, type 0): the invoice posts its total (45,50 less the header's discount of 1,50) to the branch's cash account.
+        Assert.Contains("Caixa: CD_CONTA_CORRENTE 1,00, CD_HISTORICO 1,00, VL_ENTRADA 44,00", Textos)
         ' Its nature (20) set to make the ST complement: the invoice writes one adjustment for the
         ' nature's fiscal operation, of the items' ST (none: the ST columns the window leaves are 0).
         Assert.Equal({"Complementar: CD_ITEM 1,00, CD_OPERACAO 51,00, AL_COMPLEMENTAR 0,00, VL_BASE_COMPLEMENTAR 0,00, VL_COMPLEMENTAR 0,00"}, Textos.Where(Function(t) t.StartsWith("Complementar: ")))
@@ -483,14 +490,14 @@ Public Class NotasTests
         ' The issuer by the company's name, with its address and exempt IE; the customer's address; paid in cash;
         ' the items' origin, CSOSN (the company is in the Simples Nacional), IPI and PIS/COFINS CSTs of their natures (1, 20).
         Assert.Equal({"Xml: cUF 35", "Xml: xNome EMPRESA PADRAO LTDA", "Xml: enderEmit PRACA DA SE1SE3550308SAO PAULOSP01001000", "Xml: IE ISENTO", "Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20", "Xml: CFOP 5405 5102",
-                      "Xml: qCom 2.0000 2.5000", "Xml: vProd 20.00 25.50", "Xml: vProd 45.50", "Xml: vNF 45.50", "Xml: enderDest RUA UM5CENTRO3550308SAO PAULOSP01001000", "Xml: detPag 0145.50",
+                      "Xml: qCom 2.0000 2.5000", "Xml: vProd 20.00 25.50", "Xml: vDesc 0.66 0.84", "Xml: vProd 45.50", "Xml: vDesc 1.50", "Xml: vNF 44.00", "Xml: enderDest RUA UM5CENTRO3550308SAO PAULOSP01001000", "Xml: detPag 0144.00",
                       "Xml: orig 0 0", "Xml: CSOSN 500 102", "Xml: CST 53", "Xml: CST 49 49", "Xml: CST 49 49"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
         Assert.Contains("Assinada: True", Textos)
         Assert.Contains("Enviada: True", Textos)
         Assert.Matches("^Tela: 100 : Autorizado o uso da NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
         ' The authorised note's DANFE, printed into the Crystal stand-in from what the program copied.
         Assert.Matches("^Impresso: rpt\\Grafico\\rel_DanfeRetrato\.lay; \{TMP_NFE_DANFE\.CD_LANCAMENTO\} = [0-9]+ AND \{TMP_NFE_DANFE\.CD_USUARIO\} = 1; pdv@localhost/pdv$", Textos.Single(Function(t) t.StartsWith("Impresso: ")))
-        Assert.Equal({"Danfe: NR_DOCUMENTO " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8) & ",00, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, DS_UF_EMITENTE SP, X_CHAVE True, X_PROTOCOLO True, VL_PRODUTOS 45,50, VL_TOTAL 45,50",
+        Assert.Equal({"Danfe: NR_DOCUMENTO " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8) & ",00, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, DS_UF_EMITENTE SP, X_CHAVE True, X_PROTOCOLO True, VL_PRODUTOS 45,50, VL_TOTAL 44,00",
                       "Danfe: CD_MATERIAL 1,00, DS_CFOP 5405, NR_QUANTIDADE 2,00, VL_UNITARIO 10,00, VL_TOTAL 20,00",
                       "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 2,50, VL_UNITARIO 10,20, VL_TOTAL 25,50"}, Textos.Where(Function(t) t.StartsWith("Danfe: ")))
     End Sub

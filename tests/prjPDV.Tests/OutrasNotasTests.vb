@@ -147,20 +147,30 @@ Public Class OutrasNotasTests
     End Function
 
     Private Shared Sub Itens(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_TIPO_DOCUMENTOS SET X_VALOR_UNITARIO_RATEIO = true WHERE CD_TIPODOCUMENTO = 1")
         Quando("frm_Outras_Notas", Sub(Nota)
                                         Dim Codigo = NotaComDoisItens(Nota, "20", "1")
-                                        ' Freight typed after the items and saved, then changed and saved again.
-                                        For Each Frete In {"5,00", "3,00"}
+                                        ' Freight typed after the items and saved, then changed with insurance, other costs and a
+                                        ' discount and saved again, then the type's additional value (unit-value apportionment) saved.
+                                        For Each Valores In {({"5,00", "0,00", "0,00", "0,00", "0,00"}), ({"3,00", "2,00", "1,50", "1,00", "0,00"}), ({"3,00", "2,00", "1,50", "1,00", "3,00"})}
                                             ClientesTests.Tecla(Nota, "Cd_Editar")
-                                            Digitar(Nota, "txt_VlFrete_NF", Frete)
+                                            For Each Caixa In {"txt_VlFrete_NF", "txt_VlSeguro", "txt_VlOutras", "txt_VlDesconto", "txt_VlAdicionalUnitario"}.Select(Function(c, i) ({c, Valores(i)}))
+                                                Digitar(Nota, Caixa(0), Caixa(1))
+                                            Next
                                             ClientesTests.Tecla(Nota, "Cd_Salvar")
                                             VendaTests.AnotarLinhas("Frete: ", "SELECT VL_FRETE, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
+                                            VendaTests.AnotarLinhas("Rateio: ", "SELECT VL_UNITARIO, VL_TOTAL, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_DESCONTO_RATEADO, VL_BASE_ICMS FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = " & Val(Codigo) & " ORDER BY CD_ITEM")
                                             Programa.Anotar("Tela: " & Campo(Nota, "ed_VlTotalNF").Text)
                                         Next
+                                        VendaTests.AnotarLinhas("Cfop: ", "SELECT SUM(VL_CONTABIL) AS VL_CONTABIL FROM DBO.SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_SAIDAS_CFOP WHERE CD_LANCAMENTO = " & Val(Codigo))
                                         Fechar(Nota)
                                     End Sub)
-        Abrir()
-        Relogio.Dispose()
+        Try
+            Abrir()
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_TIPO_DOCUMENTOS SET X_VALOR_UNITARIO_RATEIO = false WHERE CD_TIPODOCUMENTO = 1")
+            Relogio.Dispose()
+        End Try
     End Sub
 
     ' The items window saves two items (their CFOP, ICMS base and ICMS computed by the database for the
@@ -172,8 +182,18 @@ Public Class OutrasNotasTests
                       "Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 8,00, DS_CFOP 5102, VL_BASE_ICMS 8,00, VL_ICMS 0,00"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
         Assert.Contains("Total: NR_ITENS 2,00, VL_PRODUTOS 58,00, VL_BASE_ICMS 58,00, VL_ICMS 9,00, VL_TOTAL 58,00", Textos)
         Assert.Contains("Grade: 2, total 8,00, ICMS 0,00", Textos)
-        ' The stored total and the window's follow the freight each time it is saved.
-        Assert.Equal({"Frete: VL_FRETE 5,00, VL_TOTAL 63,00", "Tela: 63,00", "Frete: VL_FRETE 3,00, VL_TOTAL 61,00", "Tela: 61,00"}, Textos.Where(Function(t) t.StartsWith("Frete: ") OrElse t.StartsWith("Tela: ")))
+        ' The stored total and the window's follow the freight each time it is saved; the header's charges and discount
+        ' are shared over the items by their value (into their ICMS base), and the additional value 3,00 into their prices.
+        Assert.Equal({"Frete: VL_FRETE 5,00, VL_TOTAL 63,00", "Tela: 63,00", "Frete: VL_FRETE 3,00, VL_TOTAL 63,50", "Tela: 63,50", "Frete: VL_FRETE 3,00, VL_TOTAL 66,50", "Tela: 66,50"},
+                     Textos.Where(Function(t) t.StartsWith("Frete: ") OrElse t.StartsWith("Tela: ")))
+        Assert.Equal({"Rateio: VL_UNITARIO 12,50, VL_TOTAL 50,00, VL_FRETE 4,31, VL_SEGURO 0,00, VL_OUTRAS 0,00, VL_DESCONTO_RATEADO 0,00, VL_BASE_ICMS 54,31",
+                      "Rateio: VL_UNITARIO 8,00, VL_TOTAL 8,00, VL_FRETE 0,69, VL_SEGURO 0,00, VL_OUTRAS 0,00, VL_DESCONTO_RATEADO 0,00, VL_BASE_ICMS 8,69",
+                      "Rateio: VL_UNITARIO 12,50, VL_TOTAL 50,00, VL_FRETE 2,59, VL_SEGURO 1,72, VL_OUTRAS 1,29, VL_DESCONTO_RATEADO 0,86, VL_BASE_ICMS 54,74",
+                      "Rateio: VL_UNITARIO 8,00, VL_TOTAL 8,00, VL_FRETE 0,41, VL_SEGURO 0,28, VL_OUTRAS 0,21, VL_DESCONTO_RATEADO 0,14, VL_BASE_ICMS 8,76",
+                      "Rateio: VL_UNITARIO 13,15, VL_TOTAL 52,59, VL_FRETE 2,59, VL_SEGURO 1,72, VL_OUTRAS 1,29, VL_DESCONTO_RATEADO 0,86, VL_BASE_ICMS 57,33",
+                      "Rateio: VL_UNITARIO 8,41, VL_TOTAL 8,41, VL_FRETE 0,41, VL_SEGURO 0,28, VL_OUTRAS 0,21, VL_DESCONTO_RATEADO 0,14, VL_BASE_ICMS 9,17"}, Textos.Where(Function(t) t.StartsWith("Rateio: ")))
+        ' The tax integration's CFOP rows sum to the note's total.
+        Assert.Contains("Cfop: VL_CONTABIL 66,50", Textos)
         ' The header names the customer with its CPF, IE, city and state.
         Assert.Contains("Entidade: CLIENTE NOTA FISCAL  CNPJ: 123.456.789-09  INSC. ESTADUAL: ISENTO  -  SAO PAULO/SP", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
@@ -230,11 +250,16 @@ Public Class OutrasNotasTests
         Assert.Contains("Item: CD_MATERIAL 1,00, DS_MATERIAL PRODUTO PADRAO, NR_QUANTIDADE 4,00, VL_UNITARIO 12,50, VL_TOTAL 50,00", Textos)
     End Sub
 
-    ' A note with two items invoiced with the NF-e button (its number and key, its XML signed and sent to
+    ' A note with two items (and a header discount, if given, saved) invoiced with the NF-e button (its number and key, its XML signed and sent to
     ' SEFAZ's stand-in on this machine, its answer kept), its DANFE printed to the viewer, and the
     ' branch's stock read back; its code is returned.
-    Friend Shared Function Emitida(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1", Optional Natureza As String = "20", Optional Carteira As String = "1") As String
+    Friend Shared Function Emitida(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1", Optional Natureza As String = "20", Optional Carteira As String = "1", Optional Desconto As String = "") As String
         Dim Codigo = NotaComDoisItens(Nota, Cliente, Forma, Tipo, Natureza, Carteira)
+        If Desconto <> "" Then
+            ClientesTests.Tecla(Nota, "Cd_Editar")
+            Digitar(Nota, "txt_VlDesconto", Desconto)
+            ClientesTests.Tecla(Nota, "Cd_Salvar")
+        End If
         If Tipo = "2" Then
             ' Its instalments generated in their window from the payment form's days, which is closed.
             Quando("frm_Outras_Notas_Parcelas", Sub(Parcelas)
@@ -255,7 +280,7 @@ Public Class OutrasNotasTests
         ' The NF-e's recipient and total as the program wrote them (NFe\<key>-nfe.xml).
         Dim Xml As New Xml.XmlDocument
         Xml.Load(IO.Path.Combine(NotasTests.Pasta, "NFe", Chave & "-nfe.xml"))
-        For Each Tag In {"CPF", "CNPJ", "vNF"}
+        For Each Tag In {"CPF", "CNPJ", "vDesc", "vNF", "vPag"}
             Programa.Anotar("Xml: " & Tag & " " & String.Join(" ", Xml.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
         Next
         VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
@@ -270,7 +295,7 @@ Public Class OutrasNotasTests
         Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
         Licenca.SetValue(Nothing, "True")
         Quando("frm_Outras_Notas", Sub(Nota)
-                                        Emitida(Nota, "20", "1")
+                                        Emitida(Nota, "20", "1", Desconto:="2,00")
                                         Fechar(Nota)
                                     End Sub)
         Try
@@ -284,8 +309,9 @@ Public Class OutrasNotasTests
         End Try
     End Sub
 
-    ' A CPF customer's note: invoiced, signed and authorised with no error window, its DANFE printed
-    ' from its note and items, and the branch's stock moved by its quantities from what it held.
+    ' A CPF customer's note with a header discount of 2,00: invoiced, signed and authorised with no error window, its
+    ' NF-e's items carrying their shares of the discount (vDesc) and its vNF and vPag the stored total, its DANFE
+    ' printed from its note and items, and the branch's stock moved by its quantities from what it held.
     <Fact>
     Public Sub OutraNota_Nfe_FaturaEnviaEImprime()
         Dim Textos = Programa.Executar(AddressOf Emitir)
@@ -294,10 +320,10 @@ Public Class OutrasNotasTests
         Assert.Contains("Assinada: True", Textos)
         Assert.Contains("Enviada: True", Textos)
         Assert.Contains("Tela: 100 : Autorizado o uso da NF-e", Textos)
-        Assert.Equal({"Xml: CPF 12345678909", "Xml: CNPJ 11222333000181", "Xml: vNF 58.00"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
+        Assert.Equal({"Xml: CPF 12345678909", "Xml: CNPJ 11222333000181", "Xml: vDesc 1.72 0.28 2.00", "Xml: vNF 56.00", "Xml: vPag 56.00"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
         Assert.Matches("^Impresso: rpt\\Grafico\\rel_DanfeRetrato\.lay; \{TMP_NFE_DANFE\.CD_LANCAMENTO\} = [0-9]+ AND \{TMP_NFE_DANFE\.CD_USUARIO\} = 1; pdv@localhost/pdv$", Textos.Last(Function(t) t.StartsWith("Impresso: ")))
-        Assert.Equal({"Danfe: X_NUMERO True, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, NR_IE_CLIENTE ISENTO, X_CHAVE True, VL_ICMS 9,00, VL_TOTAL 58,00",
-                      "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 4,00, VL_TOTAL 50,00, VL_ICMS 9,00",
+        Assert.Equal({"Danfe: X_NUMERO True, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, NR_IE_CLIENTE ISENTO, X_CHAVE True, VL_ICMS 8,69, VL_TOTAL 56,00",
+                      "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 4,00, VL_TOTAL 50,00, VL_ICMS 8,69",
                       "Danfe: CD_MATERIAL 1,00, DS_CFOP 5102, NR_QUANTIDADE 1,00, VL_TOTAL 8,00, VL_ICMS 0,00"}, Textos.Where(Function(t) t.StartsWith("Danfe: ")))
         Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 99,00", "Estoque: CD_MATERIAL 20,00, NR_ESTOQUE_DISPONIVEL 496,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
     End Sub
