@@ -59,7 +59,7 @@ Partial Public Class Mivorio_Tributario
     ''' <summary>Exports one purchase invoice (TBL_COMPRAS_NOTAFISCAL_ENTRADA) to LCTOFISENT and LCTOFISENTCFOP, then its observations.</summary>
     Public Sub LctoFisEnt_Compras(ByVal Cd_Entrada As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
         Dim chave = ExportarLancamentoFiscal(Cd_Entrada, False, "QEMP_ENT_NFE_", "DBO.SEL_EXPORTAR_MIVORIO_COMPRAS_NOTAFISCAL_ENTRADA", "DBO.SEL_EXPORTAR_MIVORIO_COMPRAS_NOTAFISCAL_ENTRADA_CFOP",
-                                             "UPDATE DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_ENTRADA = ?", Not X_Integracao_WebService)
+                                             "UPDATE DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_ENTRADA = ?", Not X_Integracao_WebService, 4)
         If chave Is Nothing Then Exit Sub
         LctoFisEnt_Compras_Observacoes(Cd_Entrada, chave(0), chave(1), X_Exportacao_Unica, X_Integracao_WebService)
     End Sub
@@ -67,7 +67,7 @@ Partial Public Class Mivorio_Tributario
     ''' <summary>Exports one incoming other note (TBL_NOTAS_EMITIDAS) to LCTOFISENT and LCTOFISENTCFOP, its observations and the note it references.</summary>
     Public Sub LctoFisEnt_Outras_Notas_Entradas(ByVal Cd_Nota As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
         Dim chave = ExportarLancamentoFiscal(Cd_Nota, False, "QEMP_ENT_OUT_", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_ENTRADA", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_ENTRADA_CFOP",
-                                             "UPDATE DBO.TBL_NOTAS_EMITIDAS SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_NOTA = ?", Not X_Integracao_WebService)
+                                             "UPDATE DBO.TBL_NOTAS_EMITIDAS SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_NOTA = ?", Not X_Integracao_WebService, 4)
         If chave Is Nothing Then Exit Sub
         LctoFisEnt_Outras_Notas_Entradas_Observacoes(Cd_Nota, chave(0), chave(1), X_Exportacao_Unica, X_Integracao_WebService)
         InserirNotaReferenciadaOutrasEntradas(CStr(Cd_Nota))
@@ -93,7 +93,7 @@ Partial Public Class Mivorio_Tributario
     ''' and ICMS rate to the table's CFOP rows, both found again by company and origin key (prefix and
     ''' code), so a second export updates them. Returns the header key and the document date (as the
     ''' observations take them) and the participant's state, or Nothing when the company has no export configuration or the
-    ''' header view has no row. An error is written to the export log. A document of statusCancelado (a billing note's 4)
+    ''' header view has no row. An error is written to the export log. A document of statusCancelado (a billing note's, purchase's or entry other note's 4)
     ''' goes as the other notes' export sends a cancelled one: its amounts zeroed, situation 2 and CANCELADA 1.
     ''' </summary>
     Private Function ExportarLancamentoFiscal(ByVal Cd_Lancamento As Integer, ByVal saida As Boolean, ByVal prefixoChave As String, ByVal viewCabecalho As String,

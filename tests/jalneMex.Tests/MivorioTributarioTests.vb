@@ -285,10 +285,12 @@ Public Class MivorioTributarioTests
     ' "Entradas - Outras": each header goes to LCTOFISENT under its supplier (PESSOA) and its items, summed
     ' per CFOP and rate, to LCTOFISENTCFOP, the other note with its series' printed number; each document keeps the key. The purchase's nature's standard
     ' message goes to SPEDFIS0460, and nothing is logged; "Saídas - Outras" leaves the entry note out.
+    ' Cancelled (status 4), an other note not yet exported and the purchase once exported go, on the next two
+    ' runs, with their amounts 0, situation 2 and flag 1, once each; the other note beside them keeps its own.
     <Fact>
     Public Sub ExportarEntradasComprasEOutras_GravaCabecalhoECfop()
         Dim banco = Conectar()
-        RemoverLancamentos(banco, "LCTOFISENT", "CHAVELCTOFISENT", "QEMP_ENT_NFE_9901", "QEMP_ENT_OUT_9902")
+        RemoverLancamentos(banco, "LCTOFISENT", "CHAVELCTOFISENT", "QEMP_ENT_NFE_9901", "QEMP_ENT_OUT_9902", "QEMP_ENT_OUT_9903")
         RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_OUT_9902")
         Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '33.444.555/0001-81'")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
@@ -306,25 +308,28 @@ Public Class MivorioTributarioTests
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO, DS_ESPECIE, DS_SERIE, VL_TOTAL) " &
                  "VALUES (9901, 1, 1, 4, 2, '2027-02-04', '2027-02-05', 4321, 'NF/NFE', '1', 200)")
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_CME, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9901, 1, 9901, 12, 150, 150, 18), (9901, 2, 9901, 12, 50, 50, 6)")
-        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9902)
-        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9902)
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA IN (9902, 9903)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA IN (9902, 9903)")
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_STATUS, NR_TIPO_NFE, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, VL_TOTAL) " &
-                 "VALUES (9902, 1, 1, 21, 5, 2, 1, 1, '2027-02-06', 655, 'NF/NFE', 80)")
-        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9902, 1, '1.949', 0, 80, 0, 0)")
+                 "VALUES (9902, 1, 1, 21, 5, 2, 1, 1, '2027-02-06', 655, 'NF/NFE', 80), (9903, 1, 1, 21, 5, 4, 1, 1, '2027-02-06', 656, 'NF/NFE', 30)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (9902, 1, '1.949', 0, 80, 0, 0), (9903, 1, '1.949', 0, 30, 0, 0)")
 
         Variaveis.Ds_Nome_Arquivo_Log = "ENT_9901.txt"
         Dim log = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Mivorio_Tributario).Assembly.Location), "Log_Exportacao", "ENT_9901.txt")
         IO.File.Delete(log)
-        Using New FechaMensagens
-            Dim tela As New frm_Integracao_Mivorio_Tributario
-            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
-            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
-            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/02/2027"
-            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "28/02/2027"
-            For Each exportacao In {"Gerar_Arquivo_Entradas_Compras", "Gerar_Arquivo_Entrada_Outras", "Gerar_Arquivo_Saidas_Outras"}
-                GetType(frm_Integracao_Mivorio_Tributario).GetMethod(exportacao, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, {0L})
-            Next
-        End Using
+        Dim exportar = Sub(exportacoes As String())
+                           Using New FechaMensagens
+                               Dim tela As New frm_Integracao_Mivorio_Tributario
+                               Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+                               Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+                               Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/02/2027"
+                               Campo(Of TextBox)(tela, "txt_DtFinal").Text = "28/02/2027"
+                               For Each exportacao In exportacoes
+                                   GetType(frm_Integracao_Mivorio_Tributario).GetMethod(exportacao, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, {0L})
+                               Next
+                           End Using
+                       End Sub
+        exportar({"Gerar_Arquivo_Entradas_Compras", "Gerar_Arquivo_Entrada_Outras", "Gerar_Arquivo_Saidas_Outras"})
 
         Assert.Equal({"4321|NF|1|200.00|QEMP_ENT_NFE_9901", "655|NF|1|80.00|QEMP_ENT_OUT_9902"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CHAVEORIGEM FROM LCTOFISENT WHERE CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902') ORDER BY CHAVEORIGEM"))
         Assert.Equal({"1102|12.00|200.00|200.00|24.00|0.00", "1949|0.00|80.00|0.00|0.00|80.00"},
@@ -335,6 +340,12 @@ Public Class MivorioTributarioTests
         Assert.Equal({"True"}, Linhas(banco, "SELECT P.CODIGOPESSOA = L.CODIGOPESSOA FROM PESSOA P, LCTOFISENT L WHERE P.INSCRFEDERAL = '33.444.555/0001-81' AND L.CHAVEORIGEM = 'QEMP_ENT_OUT_9902'"))
         Assert.Equal({"COMPRA PARA REVENDA 9901"}, Linhas(banco, "SELECT DESCROBS FROM SPEDFIS0460 WHERE CODIGOOBS = '9901'"))
         Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
+
+        Executar("UPDATE DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA SET CD_STATUS = 4 WHERE CD_ENTRADA = ?", 9901)
+        exportar({"Gerar_Arquivo_Entradas_Compras", "Gerar_Arquivo_Entrada_Outras", "Gerar_Arquivo_Entradas_Compras", "Gerar_Arquivo_Entrada_Outras"})
+        Assert.Equal({"QEMP_ENT_NFE_9901|0.00|2|1|0.00|0.00|0.00|0.00", "QEMP_ENT_OUT_9902|80.00|0|0|80.00|0.00|0.00|80.00", "QEMP_ENT_OUT_9903|0.00|2|1|0.00|0.00|0.00|0.00"},
+                     Linhas(banco, "SELECT L.CHAVEORIGEM, L.VALORCONTABIL, L.CDSITUACAO, L.CANCELADA, C.VALORCONTABILIMPOSTO, C.BASECALCULOIMPOSTO, C.VALORIMPOSTO, C.ISENTASIMPOSTO FROM LCTOFISENT L " &
+                            "JOIN LCTOFISENTCFOP C ON C.CHAVELCTOFISENT = L.CHAVELCTOFISENT WHERE L.CHAVEORIGEM IN ('QEMP_ENT_NFE_9901', 'QEMP_ENT_OUT_9902', 'QEMP_ENT_OUT_9903') ORDER BY L.CHAVEORIGEM"))
     End Sub
 
     ' Two freight bills of February 2027 (TBL_TRANSPORTES_CONHECIMENTO_FRETE) through
