@@ -137,9 +137,10 @@ CREATE TABLE TBL_CONFIGURACOES_GRID_PESQUISAS (
   IM_CONFIGURACAO bytea
 );
 
--- The PAF-ECF settings the program reads at start (one row: report, ER-PAF version, files).
-INSERT INTO TBL_CONFIGURACOES_PAF_ECF (CD_ID, CD_USUARIO, CD_USUARIOAT, DS_LAUDO, DS_VERSAO_ER_PAF, DS_TIPO_VALIDACAO, NR_ARQUIVOS, DT_CADASTRO, DT_ATUALIZACAO)
-VALUES (1, 1, 1, 'LAUDO0001', '02.06', '', 0, now(), now());
+-- The PAF-ECF settings the program reads at start (one row: report, ER-PAF version, files), code 1
+-- from the identity, which a configuration saved in the settings window goes on from.
+INSERT INTO TBL_CONFIGURACOES_PAF_ECF (CD_USUARIO, CD_USUARIOAT, DS_LAUDO, DS_VERSAO_ER_PAF, DS_TIPO_VALIDACAO, NR_ARQUIVOS, DT_CADASTRO, DT_ATUALIZACAO)
+VALUES (1, 1, 'LAUDO0001', '02.06', '', 0, now(), now());
 
 -- PAF-ECF's register D4 reads each logged DAV item's values from the log itself (its time, product,
 -- quantity, price, discount, surcharge, total, tax, cancelling, the till's decimal places and the kind

@@ -161,8 +161,17 @@ ALTER TABLE TBL_ORCAMENTOS_ITENS ALTER COLUMN X_PROMOCAO SET DEFAULT 0;
 ALTER TABLE TBL_ORCAMENTOS ALTER COLUMN DT_CADASTRO SET DEFAULT now();
 
 -- A quote's services beside its items (the counter quote's grid lists both): the service's net
--- price and total after its discount; its cost is the one typed.
+-- price and total after its discount; its cost is the one typed; the names of its users, price
+-- table, department and subdepartment (the services window reopens a line with them). The
+-- department, subdepartment and referring seller each line is saved with go in first.
+ALTER TABLE TBL_ORCAMENTOS_SERVICOS ADD COLUMN CD_DEPARTAMENTO integer, ADD COLUMN CD_SUBDEPARTAMENTO integer,
+  ADD COLUMN CD_VENDEDOR_INDICADOR integer;
 CREATE VIEW SEL_ORCAMENTOS_SERVICOS AS SELECT b.*,
+  (SELECT l.DS_LOGIN FROM TBL_USUARIOS l WHERE l.CD_CODUSUARIO = b.CD_USUARIO) AS DS_LOGIN,
+  (SELECT l.DS_LOGIN FROM TBL_USUARIOS l WHERE l.CD_CODUSUARIO = b.CD_USUARIOAT) AS DS_LOGINAT,
+  (SELECT l.DS_TABELA_PRECO FROM TBL_TABELA_PRECOS l WHERE l.CD_TABELA_PRECO = b.CD_TABELA_PRECO) AS DS_TABELA_PRECO,
+  (SELECT l.DS_DEPARTAMENTO FROM TBL_DEPARTAMENTOS l WHERE l.CD_DEPARTAMENTO = b.CD_DEPARTAMENTO) AS DS_DEPARTAMENTO,
+  (SELECT l.DS_SUBDEPARTAMENTO FROM TBL_SUBDEPARTAMENTOS l WHERE l.CD_SUBDEPARTAMENTO = b.CD_SUBDEPARTAMENTO) AS DS_SUBDEPARTAMENTO,
   NULL::numeric(18,4) AS VL_VENDA,
   NULL::numeric(18,4) AS PR_LUCRO_CALCULADO,
   NULL::numeric(18,4) AS PR_MARGEM_CALCULADA,
@@ -240,11 +249,8 @@ END $$;
 CREATE TRIGGER TRG_TBL_ORCAMENTOS_TOTAL AFTER INSERT OR UPDATE OF VL_DESCONTO, VL_FRETE, VL_OUTRAS ON TBL_ORCAMENTOS
   FOR EACH ROW EXECUTE FUNCTION trg_orcamentos_total();
 
--- A quote's services (frm_Orcamentos_Servicos): the department, subdepartment and referring seller
--- each line is saved with; its ISS is its rate on its total less its discount; the quote's totals
--- follow the services as they follow the items.
-ALTER TABLE TBL_ORCAMENTOS_SERVICOS ADD COLUMN CD_DEPARTAMENTO integer, ADD COLUMN CD_SUBDEPARTAMENTO integer,
-  ADD COLUMN CD_VENDEDOR_INDICADOR integer;
+-- A quote's services (frm_Orcamentos_Servicos): its ISS is its rate on its total less its discount;
+-- the quote's totals follow the services as they follow the items.
 CREATE FUNCTION trg_orcamentos_servicos_iss() RETURNS trigger LANGUAGE plpgsql AS $$
 BEGIN
   NEW.VL_ISS := round((COALESCE(NEW.VL_TOTAL, 0) - COALESCE(NEW.VL_DESCONTO, 0)) * COALESCE(NEW.AL_ISS, 0) / 100, 2);

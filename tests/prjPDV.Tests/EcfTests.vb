@@ -447,8 +447,10 @@ Public Class EcfTests
     End Sub
 
     ' The PAF-ECF settings (Cadastros, behind the PAF password): the report number changed and
-    ' saved, then the window opened again.
+    ' saved, then the window opened again; then a new configuration (Editar, Cancelar, typed, Salvar,
+    ' as the window's hidden Novo leaves) saved with its own code and date, and deleted.
     Private Shared Sub ConfiguracaoPafEcf(Principal As Form)
+        Dim Nova As String = ""
         Dim Senha = Sub(f As Form)
                         f.Controls.Find("txt_Senha", True).Single().Text = "#ECF!@"
                         CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
@@ -467,10 +469,24 @@ Public Class EcfTests
                                                  Programa.Anotar("Laudo: " & ClientesTests.Texto(f, "txt_Nro_Laudo"))
                                                  ClientesTests.Tecla(f, "Cd_Sair")
                                              End Sub)
-        For Each Vez In {1, 2}
+        Responder("frm_Autoriza_Credito", Senha)
+        Responder("frm_Configuracao_PAFECF", Sub(f)
+                                                 ClientesTests.Tecla(f, "Cd_Editar")
+                                                 ClientesTests.Tecla(f, "Cd_Cancelar")
+                                                 For Each Campo In {({"txt_Nro_Laudo", "LAUDO0003"}), ({"txt_Nro_Arquivos", "1"}), ({"txt_VersaoER", "02.06"}), ({"txt_Cod_MD5_Executavel", "0123"}), ({"txt_Cod_MD5_Executaveis_PAF_ECF", "3210"})}
+                                                     ClientesTests.Digitar(f, Campo(0), Campo(1))
+                                                 Next
+                                                 ClientesTests.Tecla(f, "Cd_Salvar")
+                                                 Nova = ClientesTests.Texto(f, "lbl_Cod")
+                                                 Programa.Anotar("Nova: " & IsDate(NotasTests.Botao(f, "lbl_DtCadastro").Text))
+                                                 ClientesTests.Tecla(f, "Cd_Sair")
+                                             End Sub)
+        For Each Vez In {1, 2, 3}
             CType(VendaTests.Membro(Principal, "mnu_Cadastros_PAF_ECF"), ToolStripMenuItem).PerformClick()
         Next
-        VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_LAUDO FROM DBO.TBL_CONFIGURACOES_PAF_ECF")
+        VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_LAUDO FROM DBO.TBL_CONFIGURACOES_PAF_ECF WHERE CD_ID = 1")
+        VendaTests.AnotarLinhas("Nova gravada: ", "SELECT DS_LAUDO, DT_CADASTRO IS NOT NULL AS X_DATA FROM DBO.TBL_CONFIGURACOES_PAF_ECF WHERE CD_ID > 1 AND CD_ID = " & Val(Nova))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONFIGURACOES_PAF_ECF WHERE CD_ID > 1")
     End Sub
 
     ' Fiscal, Identificação do PAF-ECF: printed as a management report; the settings then restored.
@@ -738,6 +754,8 @@ Public Class EcfTests
         Assert.DoesNotContain(Textos.Concat(Identificacao), Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ") OrElse t.Contains("não salvo"))
         Assert.Contains("Gravado: DS_LAUDO LAUDO0002", Textos)
         Assert.Contains("Laudo: LAUDO0002", Textos)
+        Assert.Contains("Nova: True", Textos)
+        Assert.Contains("Nova gravada: DS_LAUDO LAUDO0003, X_DATA True", Textos)
         Assert.Contains("NUMERO DO LAUDO: LAUDO0002", File.ReadAllText(Log))
         Assert.Contains("MD-5: 0123456789ABCDEF0123456789ABCDEF", File.ReadAllText(Log))
     End Sub

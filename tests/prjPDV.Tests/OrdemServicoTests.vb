@@ -240,8 +240,9 @@ Public Class OrdemServicoTests
     End Sub
 
     ' The quote (frm_Orcamentos) of the two items (22,50) with a service typed in its services window
-    ' (Detalhamento Serviços): service 90, 2 x 40,00 at 5 % ISS; the window shows the ISS, 4,00, and the
-    ' quote totals 102,50, its services 80,00 apart.
+    ' (Detalhamento Serviços): service 90, 2 x 40,00 at 5 % ISS, department 1; the window shows the ISS,
+    ' 4,00, and reopens the line (double-click) with its date, user and names; the quote totals 102,50,
+    ' its services 80,00 apart.
     <Fact>
     Public Sub Orcamento_Servico_NoTotalComSeuIss()
         Dim Textos = Programa.Executar(Sub(Logon)
@@ -257,8 +258,14 @@ Public Class OrdemServicoTests
                                                                                                                                             DocumentosTests.Digitar(Servicos, "txt_NrQuantidade", "2")
                                                                                                                                             DocumentosTests.Digitar(Servicos, "txt_VlUnitario", "40")
                                                                                                                                             DocumentosTests.Digitar(Servicos, "txt_AliquotaISS", "5")
+                                                                                                                                            DocumentosTests.Digitar(Servicos, "txt_Departamento", "1")
                                                                                                                                             ClientesTests.Tecla(Servicos, "Cd_Salvar")
                                                                                                                                             Programa.Anotar("Serviços: " & ClientesTests.Texto(Servicos, "ed_TotalVl_Servicos") & " ISS " & ClientesTests.Texto(Servicos, "ed_TotalVl_ISS"))
+                                                                                                                                            ClientesTests.Tecla(Servicos, "Cd_Novo")
+                                                                                                                                            Dim Grade = CType(Servicos.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                                                                                            Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                                                                                            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                                                                                            Programa.Anotar("Linha reaberta: " & IsDate(NotasTests.Botao(Servicos, "lbl_DtCadastro").Text) & " " & String.Join(" ", {NotasTests.Botao(Servicos, "lbl_Usuario").Text, ClientesTests.Texto(Servicos, "lbl_Servico"), ClientesTests.Texto(Servicos, "lbl_Departamento"), ClientesTests.Texto(Servicos, "ed_VlTotal")}))
                                                                                                                                         End Sub)
                                                                                        ClientesTests.Menu(Janela, "btn_Detalhamento_Servicos")
                                                                                        Programa.Anotar("Orçamento: " & ClientesTests.Texto(Janela, "ed_VlTotal"))
@@ -271,8 +278,8 @@ Public Class OrdemServicoTests
                                            End Try
                                        End Sub)
         SemErros(Textos)
-        Assert.Equal({"Serviços: 80,00 ISS 4,00", "Orçamento: 102,50", "Totais: VL_MATERIAIS 22,50, VL_SERVICOS 80,00, VL_TOTAL 102,50"},
-                     Textos.Where(Function(t) t.StartsWith("Serviços: ") OrElse t.StartsWith("Orçamento: ") OrElse t.StartsWith("Totais: ")))
+        Assert.Equal({"Serviços: 80,00 ISS 4,00", "Linha reaberta: True ADMIN INSTALACAO COMPRAS 80,00", "Orçamento: 102,50", "Totais: VL_MATERIAIS 22,50, VL_SERVICOS 80,00, VL_TOTAL 102,50"},
+                     Textos.Where(Function(t) {"Serviços: ", "Linha reaberta: ", "Orçamento: ", "Totais: "}.Any(Function(r) t.StartsWith(r))))
     End Sub
 
     ' An order of the two items for a customer with CNPJ and IE (91), as Ordem makes it.
