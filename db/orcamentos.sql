@@ -161,11 +161,12 @@ ALTER TABLE TBL_ORCAMENTOS_ITENS ALTER COLUMN X_PROMOCAO SET DEFAULT 0;
 ALTER TABLE TBL_ORCAMENTOS ALTER COLUMN DT_CADASTRO SET DEFAULT now();
 
 -- A quote's services beside its items (the counter quote's grid lists both): the service's net
--- price and total after its discount; its cost is the one typed; the names of its users, price
--- table, department and subdepartment (the services window reopens a line with them). The
--- department, subdepartment and referring seller each line is saved with go in first.
+-- price and total after its discount; its cost is the one typed (the note it turns into takes it as
+-- the service's cost); the names of its users, price table, department and subdepartment (the
+-- services window and the counter quote reopen a line with them). The department, subdepartment
+-- and referring seller each line is saved with go in first; a line is not cancelled until marked.
 ALTER TABLE TBL_ORCAMENTOS_SERVICOS ADD COLUMN CD_DEPARTAMENTO integer, ADD COLUMN CD_SUBDEPARTAMENTO integer,
-  ADD COLUMN CD_VENDEDOR_INDICADOR integer;
+  ADD COLUMN CD_VENDEDOR_INDICADOR integer, ALTER COLUMN X_CANCELADO SET DEFAULT false;
 CREATE VIEW SEL_ORCAMENTOS_SERVICOS AS SELECT b.*,
   (SELECT l.DS_LOGIN FROM TBL_USUARIOS l WHERE l.CD_CODUSUARIO = b.CD_USUARIO) AS DS_LOGIN,
   (SELECT l.DS_LOGIN FROM TBL_USUARIOS l WHERE l.CD_CODUSUARIO = b.CD_USUARIOAT) AS DS_LOGINAT,
@@ -179,7 +180,10 @@ CREATE VIEW SEL_ORCAMENTOS_SERVICOS AS SELECT b.*,
   0::numeric(18,4) AS VL_DESCONTO_RATEADO,
   CASE WHEN COALESCE(b.NR_QUANTIDADE, 0) = 0 THEN b.VL_UNITARIO ELSE round((COALESCE(b.VL_TOTAL, 0) - COALESCE(b.VL_DESCONTO, 0)) / b.NR_QUANTIDADE, 4) END AS VL_UNITARIO_LIQUIDO,
   COALESCE(b.VL_TOTAL, 0) - COALESCE(b.VL_DESCONTO, 0) AS VL_TOTAL_LIQUIDO,
-  b.VL_CUSTO_DIGITADO AS VL_CUSTO_FINAL
+  b.VL_CUSTO_DIGITADO AS VL_CUSTO_FINAL,
+  b.VL_CUSTO_DIGITADO AS VL_CUSTO_OS,
+  NULL::integer AS CD_TABELA_PRECO_ENTIDADE,
+  NULL::numeric(18,4) AS NR_METRO_QUADRADO_MINIMO
 FROM TBL_ORCAMENTOS_SERVICOS b;
 
 -- A quote's items in the quotes' search (frm_PesqOrcamentos, Produtos): the product's code of

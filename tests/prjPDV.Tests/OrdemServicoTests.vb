@@ -162,16 +162,19 @@ Public Class OrdemServicoTests
 
     ' The counter quote (frm_Orcamentos_Balcao, the Cadastros menu's quote window when the quotes'
     ' setting NR_TELA_ORCAMENTO_ABRIR is 1) for the test's customer: product 1, 10 x 10,00 with a
-    ' cascade discount of 10+5 (14,50), product 2, 5 x 10,20 (51,00), and a header discount of 6,50 and
-    ' freight of 7,50 typed once the items are in: 151,00 - 14,50 - 6,50 + 7,50 = 137,50 by hand.
-    ' Reopened, the window, the quote list's view and the quote window (frm_Orcamentos) show that
-    ' total, and the first item, opened from the grid, its cascade.
+    ' cascade discount of 10+5 (14,50), product 2, 5 x 10,20 (51,00), service 90, 2 x 40,00 (80,00), and a
+    ' header discount of 6,50 and freight of 7,50 typed once the items are in: 151,00 + 80,00 - 14,50 -
+    ' 6,50 + 7,50 = 217,50 by hand. Reopened, the window, the quote list's view and the quote window
+    ' (frm_Orcamentos) show that total, the first item, opened from the grid, its cascade, and the
+    ' service, opened likewise, its date, user, name and total.
     Private Shared Sub OrcarComDescontos(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
         ' The branch's stock of the two products, which the window shows as each is typed.
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100), (1, 1, 2, 100)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_UNIDADE, CD_TIPO_ITEM, VL_VENDA, AL_ISS, X_ATIVO, X_SERVICO, CD_SUBGRUPO) VALUES (90, 'INSTALACAO', 'INSTALACAO', 1, '09', 40, 5, 1, 1, 1)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_CME_EMPRESA (CD_EMPRESA, CD_CME_DUF, CD_MATERIAL) VALUES (1, 1, 90)")
         DocumentosTests.Cliente()
         Dim Numero = ""
         Try
@@ -198,7 +201,7 @@ Public Class OrdemServicoTests
                                                                 Programa.Sim.Add("Confirma Gravar o Item?")
                                                                 VendaTests.Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), New KeyEventArgs(Keys.Enter))
                                                                 Programa.Sim.Clear()
-                                                                DocumentosTests.ItensNaJanela(Janela, {"2", "5", "10,20"})
+                                                                DocumentosTests.ItensNaJanela(Janela, {"2", "5", "10,20"}, {"90", "2", "40"})
                                                                 ClientesTests.Tecla(Janela, "Cd_Editar")
                                                                 DocumentosTests.Digitar(Janela, "txt_VlDesconto", "6,50")
                                                                 DocumentosTests.Digitar(Janela, "txt_VlFrete", "7,50")
@@ -211,6 +214,9 @@ Public Class OrdemServicoTests
                                                                 Grade.CurrentCell = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CStr(l.Cells("CD_MATERIAL").Value) = "1").Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
                                                                 GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
                                                                 Programa.Anotar("Item: " & String.Join(" ", {"txt_Produto", "txt_VlDesconto_Item", "lbl_PrDesconto_Cascata_Item"}.Select(Function(c) ClientesTests.Texto(Janela, c))))
+                                                                Grade.CurrentCell = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CStr(l.Cells("CD_MATERIAL").Value) = "90").Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                Programa.Anotar("Serviço: " & IsDate(NotasTests.Botao(Janela, "lbl_DtCadastro").Text) & " " & NotasTests.Botao(Janela, "lbl_Usuario").Text & " " & String.Join(" ", {"txt_Produto", "lbl_Produto", "ed_VlTotal"}.Select(Function(c) ClientesTests.Texto(Janela, c))))
                                                             End Sub)
             ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
             VendaTests.AnotarLinhas("Lista: ", "SELECT VL_TOTAL FROM DBO.SEL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Numero))
@@ -225,7 +231,9 @@ Public Class OrdemServicoTests
             VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
-            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_CME_EMPRESA WHERE CD_MATERIAL = 90")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
+            For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS_SERVICOS", "TBL_ORCAMENTOS"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Numero))
             Next
         End Try
@@ -235,8 +243,8 @@ Public Class OrdemServicoTests
     Public Sub OrcamentoBalcao_DescontosDoItemEDoCabecalho_NoTotal()
         Dim Textos = Programa.Executar(AddressOf OrcarComDescontos)
         SemErros(Textos)
-        Assert.Equal({"Na janela: 137,50", "Reaberto: 137,50", "Item: 1 14,50 10+5", "Lista: VL_TOTAL 137,50", "Orçamento: 137,50"},
-                     Textos.Where(Function(t) {"Na janela: ", "Reaberto: ", "Item: ", "Lista: ", "Orçamento: "}.Any(Function(r) t.StartsWith(r))))
+        Assert.Equal({"Na janela: 217,50", "Reaberto: 217,50", "Item: 1 14,50 10+5", "Serviço: True ADMIN 90 INSTALACAO 80,00", "Lista: VL_TOTAL 217,50", "Orçamento: 217,50"},
+                     Textos.Where(Function(t) {"Na janela: ", "Reaberto: ", "Item: ", "Serviço: ", "Lista: ", "Orçamento: "}.Any(Function(r) t.StartsWith(r))))
     End Sub
 
     ' The quote (frm_Orcamentos) of the two items (22,50) with a service typed in its services window
