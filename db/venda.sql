@@ -92,12 +92,13 @@ UPDATE TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = 0 WHERE CD_EMPRESA = 1;
 -- entry other note, in; 1 a finalised purchase entry's item, in; 48 a service order's raw material,
 -- out unless the order is cancelled; the item by its CD_ID), and the branch's available stock of the
 -- material moves by it less what the item's kardex line had moved (a branch without a stock row, or
--- without a stock in it, starts from the product's registered stock). The kardex keeps one line per document item with the quantity
+-- without a stock in it, starts from the product's registered stock); a kardex line deleted, by it or
+-- by a cancel that clears the whole document's lines after its first item, takes its movement back. The kardex keeps one line per document item with the quantity
 -- and the balance after it, the cost kardex one with the branch's average cost, both numbered in the
 -- material's order (CD_CONTADOR) as the inventories read them.
 CREATE FUNCTION PROCEDURE_CALCULA_ESTOQUE(p_empresa integer, p_origem integer, p_lancamento integer, p_item integer,
                                           p_data text, p_filial integer, p_material bigint) RETURNS void LANGUAGE plpgsql AS $$
-DECLARE v_saldo numeric(18,4); v_contador integer; v_movimento numeric(18,4); v_anterior numeric(18,4);
+DECLARE v_saldo numeric(18,4); v_contador integer; v_movimento numeric(18,4);
 BEGIN
   v_movimento := COALESCE(CASE p_origem
     WHEN 44 THEN -(SELECT SUM(I.NR_QUANTIDADE) FROM TBL_PDV_ITENS I JOIN TBL_PDV P ON P.CD_PDV = I.CD_PDV
@@ -115,17 +116,15 @@ BEGIN
     WHEN 48 THEN -(SELECT SUM(I.NR_QUANTIDADE) FROM TBL_ORDEM_SERVICO_MATERIA_PRIMA I JOIN TBL_ORDEM_SERVICO O ON O.CD_ORDEM = I.CD_ORDEM
                     WHERE I.CD_ID = p_item AND COALESCE(O.CD_STATUS, 0) <> 4)
   END, 0);
-  SELECT COALESCE(SUM(NR_QUANTIDADE), 0) INTO v_anterior FROM TBL_MATERIAIS_KARDEX_ESTOQUE
-   WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
+  DELETE FROM TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
   UPDATE TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = COALESCE(NR_ESTOQUE_DISPONIVEL,
-           (SELECT M.NR_ESTOQUE_DISPONIVEL FROM TBL_MATERIAIS M WHERE M.CD_MATERIAL = p_material), 0) - v_anterior + v_movimento
+           (SELECT M.NR_ESTOQUE_DISPONIVEL FROM TBL_MATERIAIS M WHERE M.CD_MATERIAL = p_material), 0) + v_movimento
    WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material
    RETURNING NR_ESTOQUE_DISPONIVEL INTO v_saldo;
   IF NOT FOUND THEN
     SELECT COALESCE(MAX(M.NR_ESTOQUE_DISPONIVEL), 0) + v_movimento INTO v_saldo FROM TBL_MATERIAIS M WHERE M.CD_MATERIAL = p_material;
     INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (p_empresa, p_filial, p_material, v_saldo, 0);
   END IF;
-  DELETE FROM TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
   DELETE FROM TBL_MATERIAIS_KARDEX_CUSTO WHERE CD_ORIGEM = p_origem AND CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item;
   SELECT COALESCE(MAX(CD_CONTADOR), 0) + 1 INTO v_contador FROM TBL_MATERIAIS_KARDEX_ESTOQUE
    WHERE CD_EMPRESA = p_empresa AND CD_FILIAL = p_filial AND CD_MATERIAL = p_material;
@@ -142,6 +141,14 @@ BEGIN
     UNION SELECT CD_LOTE FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE p_origem = 1 AND CD_ID = p_item
     UNION SELECT CD_LOTE FROM TBL_ORDEM_SERVICO_MATERIA_PRIMA WHERE p_origem = 48 AND CD_ID = p_item) L WHERE L.CD_LOTE IS NOT NULL;
 END $$;
+CREATE FUNCTION trg_materiais_kardex_estoque_exclusao() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  UPDATE TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = NR_ESTOQUE_DISPONIVEL - OLD.NR_QUANTIDADE
+   WHERE CD_EMPRESA = OLD.CD_EMPRESA AND CD_FILIAL = OLD.CD_FILIAL AND CD_MATERIAL = OLD.CD_MATERIAL;
+  RETURN NULL;
+END $$;
+CREATE TRIGGER TRG_TBL_MATERIAIS_KARDEX_ESTOQUE_EXCLUSAO AFTER DELETE ON TBL_MATERIAIS_KARDEX_ESTOQUE
+  FOR EACH ROW WHEN (OLD.NR_QUANTIDADE <> 0) EXECUTE FUNCTION trg_materiais_kardex_estoque_exclusao();
 
 -- Two products in a subgroup (the item discount looks promotions up by subgroup).
 INSERT INTO TBL_MATERIAIS_GRUPO (CD_GRUPO, DS_GRUPO) VALUES (1, 'GERAL');

@@ -570,6 +570,7 @@ Public Class NotasTests
     Private Shared Sub Cancelar(Logon As Form)
         Preparar_Sefaz()
         Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
                                              Dim Codigo = Faturar(Nota)
                                              Dim Chave = Campo(Nota, "ed_NFE").Text
                                              Programa.Sim.Add("A NF-e também será Cancelada sendo Impossível Desfazer o Processo! Confirma? " & Campo(Nota, "ed_Documento").Text & "?")
@@ -586,6 +587,7 @@ Public Class NotasTests
                                                                      Fechar(Email)
                                                                  End Sub)
                                              Botao(Nota, "btn_CancelaNF").PerformClick()
+                                             VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
                                              VendaTests.AnotarLinhas("Cancelada: ", "SELECT CD_STATUS, CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE_CANCELAMENTO), DS_MOTIVO_CANCELAMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
                                              Programa.Anotar("Evento: " & Pedidos.Any(Function(p) p.Contains("<envEvento") AndAlso p.Contains("<tpEvento>110111</tpEvento>") AndAlso p.Contains("Id=""ID110111" & Chave & "01""") AndAlso p.Contains("<Signature")))
                                              Programa.Anotar("Tela: " & Campo(Nota, "ed_Status_NFE").Text)
@@ -604,6 +606,10 @@ Public Class NotasTests
     Public Sub Nota_Nfe_CanceladaNaSefaz()
         Dim Textos = Programa.Executar(AddressOf Cancelar)
         Assert.Contains("Evento: True", Textos)
+        ' Both products' stock is back where it stood before the note.
+        Dim Estoque = Textos.Where(Function(t) t.StartsWith("Estoque: ")).ToList()
+        Assert.Equal(4, Estoque.Count)
+        Assert.Equal(Estoque.Take(2), Estoque.Skip(2))
         Assert.Contains("Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00, DS_STATUS_NFE_RETORNO Cancelamento de NF-e homologado, LENGTH 15,00, DS_MOTIVO_CANCELAMENTO Cancelamento do documento fiscal a pedido do emitente", Textos)
         Assert.StartsWith("Tela: 101 : Cancelamento de NF-e homologado", Textos.Single(Function(t) t.StartsWith("Tela: ")))
         Assert.Equal({"Anexo: <chave>-ped-can.xml procCancNFe envEvento Signature retCancNFe"}, Textos.Where(Function(t) t.StartsWith("Anexo: ")))

@@ -163,6 +163,7 @@ Public Class OutrasNotasTests
                                             Programa.Anotar("Tela: " & Campo(Nota, "ed_VlTotalNF").Text)
                                         Next
                                         VendaTests.AnotarLinhas("Cfop: ", "SELECT SUM(VL_CONTABIL) AS VL_CONTABIL FROM DBO.SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_SAIDAS_CFOP WHERE CD_LANCAMENTO = " & Val(Codigo))
+                                        Copiada(Nota, False)
                                         Fechar(Nota)
                                     End Sub)
         Try
@@ -194,6 +195,9 @@ Public Class OutrasNotasTests
                       "Rateio: VL_UNITARIO 8,41, VL_TOTAL 8,41, VL_FRETE 0,41, VL_SEGURO 0,28, VL_OUTRAS 0,21, VL_DESCONTO_RATEADO 0,14, VL_BASE_ICMS 9,17"}, Textos.Where(Function(t) t.StartsWith("Rateio: ")))
         ' The tax integration's CFOP rows sum to the note's total.
         Assert.Contains("Cfop: VL_CONTABIL 66,50", Textos)
+        ' Its copy has its totals, and each of the copy's items opens in the items window with its cost (at the average cost, 6).
+        Assert.Equal({"Copia: NR_ITENS 2,00, VL_PRODUTOS 61,00, VL_BASE_ICMS 66,50, VL_TOTAL 66,50", "Copia: NR_ITENS 2,00, VL_PRODUTOS 61,00, VL_BASE_ICMS 66,50, VL_TOTAL 66,50"}, Textos.Where(Function(t) t.StartsWith("Copia: ")))
+        Assert.Equal({"Aberto: PRODUTO PADRAO, custo 6,0000", "Aberto: PARAFUSO SEXTAVADO, custo 24,0000"}, Textos.Where(Function(t) t.StartsWith("Aberto: ")))
         ' The header names the customer with its CPF, IE, city and state.
         Assert.Contains("Entidade: CLIENTE NOTA FISCAL  CNPJ: 123.456.789-09  INSC. ESTADUAL: ISENTO  -  SAO PAULO/SP", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
@@ -367,6 +371,33 @@ Public Class OutrasNotasTests
                       "Titulo: CD_CLIENTE 21,00, CD_FORMA_PAGAMENTO 3,00, NR_PARCELAS 2,00, VL_TITULO 58,00, NR_PARCELA 2,00, VL_PARCELA 29,00"}, Textos.Where(Function(t) t.StartsWith("Titulo: ")))
     End Sub
 
+    ' The note loaded copied (Copiar): the copy's totals, then in its items window each item of the copy
+    ' opened from the grid (its cost shown) and, if asked, the first one deleted; the totals read again.
+    Private Shared Sub Copiada(Nota As Form, Excluir As Boolean)
+        Programa.Sim.Add("Confirma Copiar Registro Atual?")
+        Botao(Nota, "btn_Copiar").PerformClick()
+        Dim Copia = "SELECT NR_ITENS, VL_PRODUTOS, VL_BASE_ICMS, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Campo(Nota, "lbl_Cod").Text)
+        VendaTests.AnotarLinhas("Copia: ", Copia)
+        Quando("frm_Outras_Notas_Itens", Sub(Itens)
+                                             Dim Grade = CType(Campo(Itens, "dgv_Detalhamento"), DataGridView)
+                                             For Each Linha In {1, 0}
+                                                 Grade.CurrentCell = Grade.Rows(Linha).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                 GetType(Control).GetMethod("OnDoubleClick", Todos).Invoke(Grade, {EventArgs.Empty})
+                                                 Programa.Anotar("Aberto: " & Campo(Itens, "lbl_Produto").Text & ", custo " & Campo(Itens, "ed_TotalVl_Custo_Operacao").Text)
+                                             Next
+                                             If Excluir Then
+                                                 Programa.Sim.Add("Confirma Exclusão do Item : " & Campo(Itens, "lbl_Produto").Text & "?")
+                                                 ClientesTests.Tecla(Itens, "Cd_Editar")
+                                                 ClientesTests.Tecla(Itens, "Cd_Excluir")
+                                                 Programa.Anotar("Grade: " & Grade.Rows.Count & ", total " & Campo(Itens, "ed_TotalVl_Produtos").Text)
+                                                 Programa.Nao.Add("Lançamento Itens Outras Notas não salvo." & vbCr & "Salvar Registro?")
+                                             End If
+                                             Fechar(Itens)
+                                         End Sub)
+        Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
+        VendaTests.AnotarLinhas("Copia: ", Copia)
+    End Sub
+
     ' An exit note and an entry one (type 5, purchase nature 10, wallet 2, form 5) invoiced, then each
     ' cancelled with the cancel button on the seed's NF-e settings; the rows the exports read of the exit one.
     Private Shared Sub Cancelar(Logon As Form)
@@ -380,8 +411,10 @@ Public Class OutrasNotasTests
                                             Programa.Nao.Add("Enviar Email com o Protocolo de Cancelamento para o Destinatário? " & Campo(Nota, "ed_Documento").Text & "?")
                                             Botao(Nota, "btn_CancelaNF").PerformClick()
                                             VendaTests.AnotarLinhas("Cancelada: ", "SELECT CD_STATUS, CD_STATUS_NFE_RETORNO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
+                                            VendaTests.AnotarLinhas("Devolvido: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
                                             VendaTests.AnotarLinhas("Exportada: ", "SELECT S.CD_STATUS, (SELECT COUNT(*) FROM DBO.SEL_EXPORTAR_SINTEGRA_REGISTRO_50_NOTAS_EMITIDAS_CANCELADAS C WHERE C.NR_DOCUMENTO = S.NR_DOCUMENTO::integer) AS NR_SINTEGRA FROM DBO.SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_SAIDAS S WHERE S.CD_NOTA = " & Val(Codigo))
                                         Next
+                                        Copiada(Nota, True)
                                         Fechar(Nota)
                                     End Sub)
         Try
@@ -403,6 +436,12 @@ Public Class OutrasNotasTests
         Assert.False(Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ")), String.Join(vbLf, Textos))
         Assert.Equal({"Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00", "Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00"}, Textos.Where(Function(t) t.StartsWith("Cancelada: ")))
         Assert.Equal({"Exportada: CD_STATUS 4,00, NR_SINTEGRA 2,00"}, Textos.Where(Function(t) t.StartsWith("Exportada: ")))
+        ' Each note gives back the stock of both its products (100 of product 1 and 500 of 20 before each).
+        Assert.Equal({"Devolvido: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Devolvido: CD_MATERIAL 20,00, NR_ESTOQUE_DISPONIVEL 500,00",
+                      "Devolvido: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Devolvido: CD_MATERIAL 20,00, NR_ESTOQUE_DISPONIVEL 500,00"}, Textos.Where(Function(t) t.StartsWith("Devolvido: ")))
+        ' The cancelled entry note copied: both items of the copy open, one is deleted, and the copy's totals follow.
+        Assert.Equal({"Aberto: PRODUTO PADRAO, custo 6,0000", "Aberto: PARAFUSO SEXTAVADO, custo 24,0000", "Grade: 1, total 8,00"}, Textos.Where(Function(t) t.StartsWith("Aberto: ") OrElse t.StartsWith("Grade: 1")))
+        Assert.Equal({"Copia: NR_ITENS 2,00, VL_PRODUTOS 58,00, VL_BASE_ICMS 0,00, VL_TOTAL 58,00", "Copia: NR_ITENS 1,00, VL_PRODUTOS 8,00, VL_BASE_ICMS 0,00, VL_TOTAL 8,00"}, Textos.Where(Function(t) t.StartsWith("Copia: ")))
     End Sub
 
 End Class
