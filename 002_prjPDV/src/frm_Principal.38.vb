@@ -426,10 +426,7 @@ Partial Public Class frm_Principal
         Call SemFocus(txt_Cliente, 1)
     End Sub
 
-    ''' <summary>
-    ''' The Handles clause wires this to txtSerieNota, not to txt_Cliente.
-    ''' </summary>
-    Private Sub txt_Cliente_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtSerieNota.KeyPress
+    Private Sub txt_Cliente_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtSerieNota.KeyPress, txt_Cliente.KeyPress
         If e.KeyChar = Chr(13) Then 'caso tecle enter
             SendKeys.Send("{TAB}") 'da um TAB
         End If

@@ -138,7 +138,7 @@ Partial Public Class frm_Principal
 
 #Region "Eventos:CODIGO, VENDEDOR e CONVENIO"
 
-    Private Sub txt_Cliente_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_Cliente_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Cliente.Validating
         Try
             If txt_Cliente.Text = "" Then
                 MsgBox("CÓDIGO DO CLIENTE É OBRIGATÓRIO.", MsgBoxStyle.Exclamation, My.Application.Info.Title)

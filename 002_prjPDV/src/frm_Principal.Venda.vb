@@ -300,6 +300,8 @@ Partial Public Class frm_Principal
                     Exit Sub
                 End If
             End If
+            ' The customer of the closing panel is the sale's, and so its title's.
+            If IsNumeric(txt_Cliente.Text) Then TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando("UPDATE DBO.TBL_PDV SET CD_CLIENTE = ? WHERE CD_PDV = ?", CInt(txt_Cliente.Text), CInt(st_PDV.Text))
             For Each Item In Pagamentos_Cupom
                 TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando(
                     "INSERT INTO DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS (CD_PDV, CD_FORMA_PAGAMENTO, VL_PAGAMENTO, VL_TROCO) VALUES (?, ?, ?, ?)",

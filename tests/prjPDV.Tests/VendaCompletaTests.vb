@@ -392,6 +392,11 @@ Public Class VendaCompletaTests
         Dim Titulo As String = "SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & Val(Cupom)
         Try
             Pressionar(Principal, Keys.F5)
+            ' The customer typed into the closing panel's box: an unknown code is told, a known one named.
+            For Each Codigo In {"99", "6"}
+                ClientesTests.Digitar(Principal, "txt_Cliente", Codigo)
+            Next
+            Programa.Anotar("Cliente: " & VendaTests.Membro(Principal, "lbl_Cliente").Text)
             Responder("frm_Financeiro_Forma_Pagamento_Parcelas", Sub(f)
                                                                      ClientesTests.Menu(f, "btn_GerarParcelas")
                                                                      ClientesTests.Fechar(f)
@@ -429,7 +434,7 @@ Public Class VendaCompletaTests
         End Try
     End Sub
 
-    ' The receivable: the sale's customer, form, total and instalments, under the receipt's number;
+    ' The receivable: the customer typed at the closing, the sale's form, total and instalments, under the receipt's number;
     ' listed with the instalments' due dates and balances; the first one settled in full.
     <Fact>
     Public Sub Crediario_VendaParceladaGeraOTituloAReceber()
@@ -437,8 +442,10 @@ Public Class VendaCompletaTests
         Respondidas.Clear()
         Vistas.Clear()
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
-        Assert.Equal({"Título: CD_CLIENTE 2,00, CD_FORMA_PAGAMENTO 3,00, VL_TITULO 20,00, NR_PARCELAS 2,00, X_NUMERO True"}, Textos.Where(Function(t) t.StartsWith("Título: ")))
-        Assert.Equal({"Na lista: 1 CONSUMIDOR FINAL em 30 dias 10,00", "Na lista: 2 CONSUMIDOR FINAL em 60 dias 10,00"}, Textos.Where(Function(t) t.StartsWith("Na lista: ")).OrderBy(Function(t) t))
+        Assert.Contains("NENHUM REGISTRO COM ESTE CÓDIGO", Textos)
+        Assert.Contains("Cliente: CLIENTE A PRAZO", Textos)
+        Assert.Equal({"Título: CD_CLIENTE 6,00, CD_FORMA_PAGAMENTO 3,00, VL_TITULO 20,00, NR_PARCELAS 2,00, X_NUMERO True"}, Textos.Where(Function(t) t.StartsWith("Título: ")))
+        Assert.Equal({"Na lista: 1 CLIENTE A PRAZO em 30 dias 10,00", "Na lista: 2 CLIENTE A PRAZO em 60 dias 10,00"}, Textos.Where(Function(t) t.StartsWith("Na lista: ")).OrderBy(Function(t) t))
         Assert.Equal({"Baixado: NR_PARCELA 1,00, VL_SALDO 0,00, VL_PAGAMENTO 10,00"}, Textos.Where(Function(t) t.StartsWith("Baixado: ")))
     End Sub
 
