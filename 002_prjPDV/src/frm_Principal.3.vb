@@ -157,6 +157,12 @@ Partial Public Class frm_Principal
                     Exit Sub
                 End If
 
+                ' The DAV's header discount (Get_Dados_DAV) is kept on the sale of models 9, 11 and 12,
+                ' as the DAV-OS's and the pre-sale's are, for its total, its items' shares and its note.
+                If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, 9, 11, 12) AndAlso IsNumeric(Variaveis.Vl_Desconto) AndAlso CDec(Variaveis.Vl_Desconto) > 0 Then
+                    RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando("UPDATE DBO.TBL_PDV SET VL_DESCONTO = ? WHERE CD_PDV = ?", CDec(Variaveis.Vl_Desconto), CInt(st_PDV.Text))
+                End If
+
                 'Importa acrescimo
                 If IsNumeric(Vl_Frete) AndAlso Vl_Frete > 0 Then
 

@@ -8,7 +8,7 @@ Imports Xunit
 ''' back and everything written is deleted.
 ''' </summary>
 Public Class DocumentosTests
-    Implements IClassFixture(Of ImpressoraNoStandIn)
+    Implements IClassFixture(Of ImpressoraNoStandIn), IClassFixture(Of CertificadoNoUsuario)
 
     Private Shared Function Valor(Sql As String) As Object
         Dim Rs As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
@@ -64,7 +64,10 @@ Public Class DocumentosTests
         Pagar.Text = "100,00"
         GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Pagar, {New KeyPressEventArgs(ChrW(Keys.Enter))})
         Relogio.Dispose()
-        VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        ' With the document's discount, the items' shares of it, and its NFC-e's and DANFE's totals.
+        VendaTests.AnotarLinhas("Fechado: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, VL_DESCONTO, (SELECT SUM(VL_DESCONTO_RATEADO) FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom & ") AS RATEADO FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
+        VendaTests.AnotarLinhas("NFC-e: ", "SELECT substring(IM_XML from '<vDesc>([^<]*)</vDesc><vII>') AS VL_DESC, substring(IM_XML from '<vNF>([^<]*)<') AS VL_NF, substring(IM_XML from '<vPag>([^<]*)<') AS VL_PAG, " &
+                                "substring(IM_XML from '<vTroco>([^<]*)<') AS VL_TROCO, (SELECT VL_TOTAL FROM DBO.TMP_NFE_DANFE WHERE CD_LANCAMENTO = " & Cupom & ") AS DANFE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS WHERE CD_PDV = " & Cupom)
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & Cupom)
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
@@ -309,11 +312,11 @@ Public Class DocumentosTests
     End Sub
 
     ' What a document saved with the items 1 x 10,00 and 2,5 x 5,00 shows when reopened and holds.
-    Private Shared Sub Conferir(Textos As List(Of String), Reaberto As String)
+    Private Shared Sub Conferir(Textos As List(Of String), Reaberto As String, Optional Total As String = "22,50")
         Dim Codigo = Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8)
         Assert.Contains(String.Format(Reaberto, Codigo), Textos)
         Assert.Contains("Fechada: True", Textos)
-        Assert.Equal({"Item: 1,00, 1,00, 10,00", "Item: 2,00, 2,50, 12,50", "Documento: 22,50"},
+        Assert.Equal({"Item: 1,00, 1,00, 10,00", "Item: 2,00, 2,50, 12,50", "Documento: " & Total},
                      Textos.Where(Function(t) t.StartsWith("Item: ") OrElse t.StartsWith("Documento: ")).Select(Function(t) System.Text.RegularExpressions.Regex.Replace(t, "[A-Z_]+ (?=[0-9])", "")))
     End Sub
 
@@ -384,8 +387,8 @@ Public Class DocumentosTests
     ' NR_TELA_ORCAMENTO_ABRIR is 1, takes its items in its own grid, their price typed by a user
     ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO); found again, its instalments' window opens
     ' (Detalhamento de Parcelas), it is edited, and its situation moved forward and back in the
-    ' company's flow of the seed's situations, new quotes starting at the first; it is then imported
-    ' into a sale with Ctrl+F8.
+    ' company's flow of the seed's situations, new quotes starting at the first, and given a discount
+    ' of 2,25; it is then imported into a sale with Ctrl+F8.
     Private Shared Sub OrcarNoBalcao(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 1 WHERE CD_CODUSUARIO = 1")
@@ -407,6 +410,9 @@ Public Class DocumentosTests
                                         VendaTests.AnotarLinhas("Situação: ", "SELECT CD_STATUS_SITUACAO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Codigo)
                                     Next
                                     Programa.Sim.Clear()
+                                    ClientesTests.Tecla(Janela, "Cd_Editar")
+                                    Digitar(Janela, "txt_VlDesconto", "2,25")
+                                    ClientesTests.Tecla(Janela, "Cd_Salvar")
                                 End Sub,
                       Depois:=Sub(Codigo)
                                   Responder("frm_Importar_DAV", Codigo)
@@ -426,9 +432,12 @@ Public Class DocumentosTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
         Assert.Contains("Parcelas: " & Textos.Single(Function(t) t.StartsWith("Código: ")).Substring(8), Textos)
         Assert.Equal({"Situação: CD_STATUS_SITUACAO 2,00", "Situação: CD_STATUS_SITUACAO 1,00"}, Textos.Where(Function(t) t.StartsWith("Situação: ")))
-        ' Imported as a DAV with Ctrl+F8, its items are sold and the receipt closed with its total.
-        ConferirCupom(Textos)
-        Conferir(Textos, "Reaberto: {0} 90 2 22,50")
+        ' Imported as a DAV with Ctrl+F8, its items are sold and the receipt closed with its total, its
+        ' discount kept and shared by its items; the NFC-e gives it, and the total paid (less the change)
+        ' as its DANFE does.
+        ConferirCupom(Textos, "20,25, VL_DESCONTO 2,25, RATEADO 2,25")
+        Assert.Contains("NFC-e: VL_DESC 2.25, VL_NF 20.25, VL_PAG 100.00, VL_TROCO 79.75, DANFE 20,25", Textos)
+        Conferir(Textos, "Reaberto: {0} 90 2 22,50", "20,25")
     End Sub
 
     ' A pre-sale is registered on a machine with no fiscal printer (PAF-ECF, requirement V): the
@@ -456,10 +465,10 @@ Public Class DocumentosTests
     End Sub
 
     ' The receipt a document saved in its window was imported into: its items and its closing.
-    Private Shared Sub ConferirCupom(Textos As List(Of String))
+    Private Shared Sub ConferirCupom(Textos As List(Of String), Optional Fechado As String = "22,50, VL_DESCONTO 0,00, RATEADO 0,00")
         Dim Inicio = Textos.FindIndex(Function(t) t.StartsWith("Cupom: ")), Fim = Textos.FindIndex(Function(t) t.StartsWith("Fechado: "))
         Assert.Equal({"Item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00", "Item: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.GetRange(Inicio, Fim - Inicio).Where(Function(t) t.StartsWith("Item: ")))
-        Assert.Equal("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 22,50", Textos(Fim))
+        Assert.Equal("Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM " & Fechado, Textos(Fim))
         Textos.RemoveRange(Inicio, Fim - Inicio + 1)
     End Sub
 
@@ -474,10 +483,10 @@ Public Class DocumentosTests
                                        End Sub)
         ' The pre-sale's receipt carries no DAV of the sale before (whose payment form it would look for).
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
-        ConferirCupom(Textos)
+        ConferirCupom(Textos, "20,25, VL_DESCONTO 2,25, RATEADO 2,25")
         ConferirCupom(Textos)
         Dim Dav = Textos.FindIndex(Function(t) t.StartsWith("Documento: ")) + 1
-        Conferir(Textos.GetRange(0, Dav), "Reaberto: {0} 90 2 22,50")
+        Conferir(Textos.GetRange(0, Dav), "Reaberto: {0} 90 2 22,50", "20,25")
         Conferir(Textos.GetRange(Dav, Textos.Count - Dav), "Reaberto: {0} 90 2 22,50")
     End Sub
 
