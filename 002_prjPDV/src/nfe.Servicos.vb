@@ -786,7 +786,8 @@ Partial Public Class nfe
             If Destinatario > 0 Then X.Append(Endereco("enderDest", Destinatario))
             X.Append("<indIEDest>" & indIEDest & "</indIEDest>" & If(indIEDest = "1", "<IE>" & Digitos(IE_Destinatario) & "</IE>", "") & "</dest>")
         End If
-        ' The note's freight, insurance and other expenses (a sale's surcharge, in cents), spread over the items by their value (the last takes what rounding leaves); an item's own surcharge joins its other expenses.
+        ' The note's freight, insurance and other expenses (a sale's surcharge, in cents): a note's item holds its shares once they are shared (VL_FRETE, VL_SEGURO,
+        ' VL_OUTRAS), else they are spread over the items by their value (the last takes what rounding leaves); an item's own surcharge joins its other expenses.
         Dim vFrete As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_FRETE")), vSeg As Decimal = Valor_Campo(Campo_Linha(Nota, "VL_SEGURO"))
         Dim vOutro As Decimal = Math.Round(Valor_Campo(Campo_Linha(Nota, "VL_OUTRAS")) + Valor_Campo(Campo_Linha(Nota, "VL_ACRESCIMO")), 2, MidpointRounding.AwayFromZero)
         Dim Soma_Itens As Decimal = 0, Quantos As Integer = 0
@@ -808,7 +809,8 @@ Partial Public Class nfe
             Dim Aliquota As Decimal = Valor_Campo(Itens.Fields("AL_ICMS").Value), Liquido As Decimal = Total - Desconto
             Dim CFOP As String = Mid(Digitos(Itens.Fields("DS_CFOP").Value), 1, 4), EAN As String = If(Digitos(Itens.Fields("CD_CODBARRA").Value) = "", "SEM GTIN", Digitos(Itens.Fields("CD_CODBARRA").Value))
             Dim Ultimo As Boolean = nItem = Quantos
-            Dim Frete_Item As Decimal = If(Ultimo, vFrete - Rateado(0), Rateio(0, vFrete, Total)), Seguro_Item As Decimal = If(Ultimo, vSeg - Rateado(1), Rateio(1, vSeg, Total)), Outro_Item As Decimal = Acrescimo + If(Ultimo, vOutro - Rateado(2), Rateio(2, vOutro, Total))
+            Dim Guardada As Func(Of String, Decimal, Decimal) = Function(Coluna, Parte) If(IsDBNull(If(Campo_Linha(Itens, Coluna), DBNull.Value)), Parte, Valor_Campo(Campo_Linha(Itens, Coluna)))
+            Dim Frete_Item As Decimal = Guardada("VL_FRETE", If(Ultimo, vFrete - Rateado(0), Rateio(0, vFrete, Total))), Seguro_Item As Decimal = Guardada("VL_SEGURO", If(Ultimo, vSeg - Rateado(1), Rateio(1, vSeg, Total))), Outro_Item As Decimal = Acrescimo + Guardada("VL_OUTRAS", If(Ultimo, vOutro - Rateado(2), Rateio(2, vOutro, Total)))
             X.Append("<det nItem=""" & nItem & """><prod><cProd>" & Itens.Fields("CD_MATERIAL").Value & "</cProd><cEAN>" & EAN & "</cEAN><xProd>" & Texto_Xml(Itens.Fields("DS_MATERIAL").Value) & "</xProd>")
             X.Append("<NCM>" & Digitos(Itens.Fields("CD_NCM").Value) & "</NCM><CFOP>" & If(CFOP = "", "5102", CFOP) & "</CFOP><uCom>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uCom><qCom>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qCom>")
             X.Append("<vUnCom>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnCom><vProd>" & Decimal_Xml(Total, 2) & "</vProd><cEANTrib>" & EAN & "</cEANTrib><uTrib>" & Texto_Xml(Itens.Fields("DS_UNIDADE").Value) & "</uTrib><qTrib>" & Decimal_Xml(Itens.Fields("NR_QUANTIDADE").Value, 4) & "</qTrib><vUnTrib>" & Decimal_Xml(Itens.Fields("VL_UNITARIO").Value, 2) & "</vUnTrib>")

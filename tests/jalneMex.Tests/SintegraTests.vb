@@ -203,9 +203,9 @@ Public Class SintegraTests
 
     ' An other note of June 2025 as frm_Outras_Notas saves it (its customer in CD_ENTIDADE, CD_CLIENTE
     ' empty; its sale document type in CD_TIPODOCUMENTO, NR_OPERACAO empty; its items' discount in
-    ' VL_DESCONTO_ITEM, VL_DESCONTO empty), with an item at 18 % and one at 0 % of the same CFOP: "Vendas"
-    ' gives a 50 for each rate with the customer, the series and that rate's values, a 54 for each item
-    ' with its discount, and the file ends with its 90 counting them.
+    ' VL_DESCONTO_ITEM, VL_DESCONTO empty; the header's discount of 0,50 shared to the second in VL_DESCONTO_RATEADO),
+    ' with an item at 18 % and one at 0 % of the same CFOP: "Vendas" gives a 50 for each rate with the customer, the series and that
+    ' rate's values, a 54 for each item with its discount and share, and the file ends with its 90 counting them.
     <Fact>
     Public Sub Exportacao_OutraNota_GravaRegistros50PorAliquota_54ComClienteEDesconto()
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_outra")
@@ -217,10 +217,10 @@ Public Class SintegraTests
                              Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9621)
                          End Sub
             apagar()
-            Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_SERIE_NF, CD_STATUS, NR_DOCUMENTO, DT_EMISSAO, DT_LANCAMENTO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) " &
-                     "VALUES (?, 1, 1, 4, 1, 1, 2, 961, '2025-06-10', '2025-06-10', 57, 57, 8.64)", 9621)
+            Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_SERIE_NF, CD_STATUS, NR_DOCUMENTO, DT_EMISSAO, DT_LANCAMENTO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, VL_DESCONTO) " &
+                     "VALUES (?, 1, 1, 4, 1, 1, 2, 961, '2025-06-10', '2025-06-10', 56.5, 56.5, 8.64, 0.5)", 9621)
             Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, DS_CFOP, DS_SITTRIBUTARIA, AL_ICMS, VL_TOTAL, VL_DESCONTO_ITEM, VL_BASE_ICMS, VL_ICMS, " &
-                     "VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI) VALUES (?, 1, 20, 4, '5102', '00', 18, 50, 2, 48, 8.64, 0, 0, 0), (?, 2, 1, 2, '5102', '00', 0, 9, 0, 9, 0, 0, 0, 0)", 9621, 9621)
+                     "VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI, VL_DESCONTO_RATEADO) VALUES (?, 1, 20, 4, '5102', '00', 18, 50, 2, 48, 8.64, 0, 0, 0, 0), (?, 2, 1, 2, '5102', '00', 0, 9, 0, 8.5, 0, 0, 0, 0, 0.5)", 9621, 9621)
             Campo(Of ComboBox)(tela, "cmb_Tipo_Movimento").SelectedIndex = 2
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/06/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/06/2025"
@@ -231,10 +231,10 @@ Public Class SintegraTests
         End Using
 
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt"))
-        Assert.Equal({"5022333444000105ISENTO        20250610SP551  000961" & "5102P" & "0000000000900" & "0000000000900" & "0000000000000" & "0000000000000" & "0000000000000" & "0000N",
+        Assert.Equal({"5022333444000105ISENTO        20250610SP551  000961" & "5102P" & "0000000000850" & "0000000000850" & "0000000000000" & "0000000000000" & "0000000000000" & "0000N",
                       "5022333444000105ISENTO        20250610SP551  000961" & "5102P" & "0000000004800" & "0000000004800" & "0000000000864" & "0000000000000" & "0000000000000" & "1800N",
                       "5422333444000105551  000961" & "5102" & "000" & "001" & "00000000000020" & "00000004000" & "000000005000" & "000000000200" & "000000004800" & "000000000000" & "000000000000" & "1800",
-                      "5422333444000105551  000961" & "5102" & "000" & "002" & "00000000000001" & "00000002000" & "000000000900" & "000000000000" & "000000000900" & "000000000000" & "000000000000" & "0000"},
+                      "5422333444000105551  000961" & "5102" & "000" & "002" & "00000000000001" & "00000002000" & "000000000900" & "000000000050" & "000000000850" & "000000000000" & "000000000000" & "0000"},
                      linhas.Where(Function(l) l.StartsWith("50") OrElse l.StartsWith("54")).OrderBy(Function(l) l))
         Assert.StartsWith("9011222333000181ISENTO        50" & "00000002" & "54" & "00000002", linhas.Last())
     End Sub

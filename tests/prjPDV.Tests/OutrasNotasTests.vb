@@ -94,12 +94,12 @@ Public Class OutrasNotasTests
         Relogio.Start()
     End Sub
 
-    ' The window opened from the main window's menu, with the branch holding 100 of product 1 and 500
+    ' The window opened from the main window's menu, with the branch holding 100 of products 1 and 2 and 500
     ' of product 20 (the product's own registered stock is 100; an earlier class's notes may have
     ' moved them).
     Friend Shared Sub Abrir()
-        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)")
-        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 1, 100, 6), (1, 1, 20, 500, 6)")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2, 20)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 1, 100, 6), (1, 1, 2, 100, 3), (1, 1, 20, 500, 6)")
         Programa.Principal().Show()
         GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Configurar_Impressao").SetValue(Nothing, True)
         Seguir()
@@ -250,15 +250,24 @@ Public Class OutrasNotasTests
         Assert.Contains("Item: CD_MATERIAL 1,00, DS_MATERIAL PRODUTO PADRAO, NR_QUANTIDADE 4,00, VL_UNITARIO 12,50, VL_TOTAL 50,00", Textos)
     End Sub
 
-    ' A note with two items (and a header discount, if given, saved) invoiced with the NF-e button (its number and key, its XML signed and sent to
-    ' SEFAZ's stand-in on this machine, its answer kept), its DANFE printed to the viewer, and the
+    ' A note with two items (with a header discount given, a third item of 2 x 3,00 of product 2, and the discount, freight 2,50 and
+    ' other costs 0,70 saved) invoiced with the NF-e button (its number and key, its XML signed and sent to SEFAZ's stand-in on this machine, its answer kept), its DANFE printed to the viewer, and the
     ' branch's stock read back; its code is returned.
     Friend Shared Function Emitida(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1", Optional Natureza As String = "20", Optional Carteira As String = "1", Optional Desconto As String = "") As String
         Dim Codigo = NotaComDoisItens(Nota, Cliente, Forma, Tipo, Natureza, Carteira)
         If Desconto <> "" Then
+            Quando("frm_Outras_Notas_Itens", Sub(Itens)
+                                                 Item(Itens, "2", "2", "3,00", Natureza)
+                                                 Fechar(Itens)
+                                             End Sub)
+            Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
             ClientesTests.Tecla(Nota, "Cd_Editar")
             Digitar(Nota, "txt_VlDesconto", Desconto)
+            Digitar(Nota, "txt_VlFrete_NF", "2,50")
+            Digitar(Nota, "txt_VlOutras", "0,70")
             ClientesTests.Tecla(Nota, "Cd_Salvar")
+            VendaTests.AnotarLinhas("Rateio: ", "SELECT VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_DESCONTO_RATEADO FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = " & Val(Codigo) & " ORDER BY CD_ITEM")
+            VendaTests.AnotarLinhas("Rateio: ", "SELECT VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
         End If
         If Tipo = "2" Then
             ' Its instalments generated in their window from the payment form's days, which is closed.
@@ -280,7 +289,7 @@ Public Class OutrasNotasTests
         ' The NF-e's recipient and total as the program wrote them (NFe\<key>-nfe.xml).
         Dim Xml As New Xml.XmlDocument
         Xml.Load(IO.Path.Combine(NotasTests.Pasta, "NFe", Chave & "-nfe.xml"))
-        For Each Tag In {"CPF", "CNPJ", "vDesc", "vNF", "vPag"}
+        For Each Tag In {"CPF", "CNPJ", "vFrete", "vSeg", "vDesc", "vOutro", "vNF", "vPag"}
             Programa.Anotar("Xml: " & Tag & " " & String.Join(" ", Xml.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
         Next
         VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
@@ -309,8 +318,9 @@ Public Class OutrasNotasTests
         End Try
     End Sub
 
-    ' A CPF customer's note with a header discount of 2,00: invoiced, signed and authorised with no error window, its
-    ' NF-e's items carrying their shares of the discount (vDesc) and its vNF and vPag the stored total, its DANFE
+    ' A CPF customer's note of three items with a header discount of 2,00, freight 2,50 and other costs 0,70: invoiced, signed and authorised
+    ' with no error window, its NF-e's items carrying their stored shares of the freight, discount and other costs (vFrete, vDesc, vOutro;
+    ' not spread again, which parts the last two by a cent), their sums the header's, and its vNF and vPag the stored total, its DANFE
     ' printed from its note and items, and the branch's stock moved by its quantities from what it held.
     <Fact>
     Public Sub OutraNota_Nfe_FaturaEnviaEImprime()
@@ -320,11 +330,15 @@ Public Class OutrasNotasTests
         Assert.Contains("Assinada: True", Textos)
         Assert.Contains("Enviada: True", Textos)
         Assert.Contains("Tela: 100 : Autorizado o uso da NF-e", Textos)
-        Assert.Equal({"Xml: CPF 12345678909", "Xml: CNPJ 11222333000181", "Xml: vDesc 1.72 0.28 2.00", "Xml: vNF 56.00", "Xml: vPag 56.00"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
+        Assert.Equal({"Rateio: VL_FRETE 1,95, VL_SEGURO 0,00, VL_OUTRAS 0,55, VL_DESCONTO_RATEADO 1,56", "Rateio: VL_FRETE 0,32, VL_SEGURO 0,00, VL_OUTRAS 0,08, VL_DESCONTO_RATEADO 0,25",
+                      "Rateio: VL_FRETE 0,23, VL_SEGURO 0,00, VL_OUTRAS 0,07, VL_DESCONTO_RATEADO 0,19", "Rateio: VL_TOTAL 65,20"}, Textos.Where(Function(t) t.StartsWith("Rateio: ")))
+        Assert.Equal({"Xml: CPF 12345678909", "Xml: CNPJ 11222333000181", "Xml: vFrete 1.95 0.32 0.23 2.50", "Xml: vSeg 0.00", "Xml: vDesc 1.56 0.25 0.19 2.00", "Xml: vOutro 0.55 0.08 0.07 0.70",
+                      "Xml: vNF 65.20", "Xml: vPag 65.20"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
         Assert.Matches("^Impresso: rpt\\Grafico\\rel_DanfeRetrato\.lay; \{TMP_NFE_DANFE\.CD_LANCAMENTO\} = [0-9]+ AND \{TMP_NFE_DANFE\.CD_USUARIO\} = 1; pdv@localhost/pdv$", Textos.Last(Function(t) t.StartsWith("Impresso: ")))
-        Assert.Equal({"Danfe: X_NUMERO True, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, NR_IE_CLIENTE ISENTO, X_CHAVE True, VL_ICMS 8,69, VL_TOTAL 56,00",
-                      "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 4,00, VL_TOTAL 50,00, VL_ICMS 8,69",
-                      "Danfe: CD_MATERIAL 1,00, DS_CFOP 5102, NR_QUANTIDADE 1,00, VL_TOTAL 8,00, VL_ICMS 0,00"}, Textos.Where(Function(t) t.StartsWith("Danfe: ")))
+        Assert.Equal({"Danfe: X_NUMERO True, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, NR_IE_CLIENTE ISENTO, X_CHAVE True, VL_ICMS 9,17, VL_TOTAL 65,20",
+                      "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 4,00, VL_TOTAL 50,00, VL_ICMS 9,17",
+                      "Danfe: CD_MATERIAL 1,00, DS_CFOP 5102, NR_QUANTIDADE 1,00, VL_TOTAL 8,00, VL_ICMS 0,00",
+                      "Danfe: CD_MATERIAL 2,00, DS_CFOP 5102, NR_QUANTIDADE 2,00, VL_TOTAL 6,00, VL_ICMS 0,00"}, Textos.Where(Function(t) t.StartsWith("Danfe: ")))
         Assert.Equal({"Estoque: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 99,00", "Estoque: CD_MATERIAL 20,00, NR_ESTOQUE_DISPONIVEL 496,00"}, Textos.Where(Function(t) t.StartsWith("Estoque: ")))
     End Sub
 
