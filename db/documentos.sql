@@ -371,7 +371,7 @@ END $$;
 -- A note's item CFOP and taxes (SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO @CD_LANCAMENTO, @CD_ITEM, @CD_CME, @CD_MATERIAL,
 -- run by frm_Notas_Faturamento_Itens when it reprices the items): the nature's CFOP for a contributor
 -- (a customer with an IE) or not, 6xxx when the customer's state is not the branch's; the ICMS base is the item's total less
--- its discount, with its freight, insurance and other costs, when the nature computes ICMS; ICMS, IPI,
+-- its discounts (its own and its share of the note's), with its freight, insurance and other costs, when the nature computes ICMS; ICMS, IPI,
 -- PIS and COFINS are their rates on it; the item takes its nature's name and tax situation (the CST or
 -- CSOSN, as the note's readers take it, without the origin the nature's holds first). With an ST rate,
 -- the ST base is that base with the IPI, raised by the item's margin, and the ST its rate on it less
@@ -389,10 +389,10 @@ RETURNS void LANGUAGE sql AS $$
                       LEFT JOIN TBL_ENDERECO_CIDADES cf ON cf.CD_CIDADE = fe.CD_CIDADE
                 WHERE n.CD_LANCAMENTO = i.CD_LANCAMENTO),
     VL_BASE_ICMS = CASE WHEN c.X_ICMS_CONTRIBUINTE OR c.X_ICMS_NAO_CONTRIBUINTE
-                        THEN COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0) + COALESCE(i.VL_FRETE, 0) + COALESCE(i.VL_SEGURO, 0) + COALESCE(i.VL_OUTRAS, 0)
+                        THEN COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0) - COALESCE(i.VL_DESCONTO_RATEADO, 0) + COALESCE(i.VL_FRETE, 0) + COALESCE(i.VL_SEGURO, 0) + COALESCE(i.VL_OUTRAS, 0)
                         ELSE 0 END,
     VL_ICMS = CASE WHEN c.X_ICMS_CONTRIBUINTE OR c.X_ICMS_NAO_CONTRIBUINTE
-                   THEN round((COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0) + COALESCE(i.VL_FRETE, 0) + COALESCE(i.VL_SEGURO, 0) + COALESCE(i.VL_OUTRAS, 0)) * COALESCE(i.AL_ICMS, 0) / 100, 2)
+                   THEN round((COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0) - COALESCE(i.VL_DESCONTO_RATEADO, 0) + COALESCE(i.VL_FRETE, 0) + COALESCE(i.VL_SEGURO, 0) + COALESCE(i.VL_OUTRAS, 0)) * COALESCE(i.AL_ICMS, 0) / 100, 2)
                    ELSE 0 END,
     VL_BASE_IPI = COALESCE(i.VL_TOTAL, 0),
     VL_IPI = round(COALESCE(i.VL_TOTAL, 0) * COALESCE(i.AL_IPI, 0) / 100, 2),
@@ -401,7 +401,7 @@ RETURNS void LANGUAGE sql AS $$
   FROM TBL_CME c
   WHERE i.CD_LANCAMENTO = p_lancamento AND i.CD_ITEM = p_item AND c.CD_CME = p_cme;
   UPDATE TBL_NOTAS_FATURAMENTO_ITENS SET
-    VL_BASE_ICMS_SUBST = round((COALESCE(VL_TOTAL, 0) - COALESCE(VL_DESCONTO_ITEM, 0) + COALESCE(VL_FRETE, 0) + COALESCE(VL_SEGURO, 0) + COALESCE(VL_OUTRAS, 0)
+    VL_BASE_ICMS_SUBST = round((COALESCE(VL_TOTAL, 0) - COALESCE(VL_DESCONTO_ITEM, 0) - COALESCE(VL_DESCONTO_RATEADO, 0) + COALESCE(VL_FRETE, 0) + COALESCE(VL_SEGURO, 0) + COALESCE(VL_OUTRAS, 0)
                                + VL_IPI) * (1 + COALESCE(AL_MARGEM_SUBST, 0) / 100), 2)
   WHERE CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item AND AL_ICMS_SUBST > 0;
   UPDATE TBL_NOTAS_FATURAMENTO_ITENS SET VL_ICMS_SUBST = GREATEST(round(VL_BASE_ICMS_SUBST * AL_ICMS_SUBST / 100 - VL_ICMS, 2), 0)
@@ -469,6 +469,19 @@ CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_ALTERACAO AFTER UPDATE ON TBL_NOT
   EXECUTE FUNCTION trg_notas_faturamento_itens_calculo();
 CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_ITENS_EXCLUSAO AFTER DELETE ON TBL_NOTAS_FATURAMENTO_ITENS
   FOR EACH ROW WHEN (OLD.CD_CME IS NOT NULL) EXECUTE FUNCTION trg_notas_faturamento_itens_calculo();
+-- A note's header saved with other freight, insurance, other costs or discount (the note window's save;
+-- the items window zeroes them before it changes an item) shares them over its items, computes their
+-- taxes again and totals the note.
+CREATE FUNCTION trg_notas_faturamento_total() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM sp_rateio_custo_notas_faturamento(NEW.CD_LANCAMENTO);
+  PERFORM sp_calcula_impostos_notas_faturamento(CD_LANCAMENTO, CD_ITEM, CD_CME, CD_MATERIAL) FROM TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = NEW.CD_LANCAMENTO AND CD_CME IS NOT NULL;
+  PERFORM sp_total_notas_faturamento(NEW.CD_LANCAMENTO);
+  RETURN NULL;
+END $$;
+CREATE TRIGGER TRG_TBL_NOTAS_FATURAMENTO_TOTAL AFTER UPDATE OF VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_DESCONTO ON TBL_NOTAS_FATURAMENTO
+  FOR EACH ROW WHEN ((OLD.VL_FRETE, OLD.VL_SEGURO, OLD.VL_OUTRAS, OLD.VL_DESCONTO) IS DISTINCT FROM (NEW.VL_FRETE, NEW.VL_SEGURO, NEW.VL_OUTRAS, NEW.VL_DESCONTO))
+  EXECUTE FUNCTION trg_notas_faturamento_total();
 
 -- The standard messages of the natures of a note's services (frm_Notas_Faturamento.Gera_Mensagens).
 CREATE VIEW SEL_GERA_NOTAS_FATURAMENTO_MENSAGENS_SERVICOS AS

@@ -341,17 +341,20 @@ CREATE TABLE TBL_NOTAS_FATURAMENTO_ITENS_NUMEROS_SERIE (
   DS_NR_SERIE varchar, DS_OBS varchar, NR_QUANTIDADE_VENDA numeric(18,4), CD_USUARIO integer, CD_USUARIOAT integer,
   DT_CADASTRO timestamp DEFAULT now(), DT_ATUALIZACAO timestamp
 );
--- A note's freight, insurance and other expenses shared over its items by each item's part of the
--- products' total (SP_RATEIO_CUSTO_NOTAS_FATURAMENTO @CD_LANCAMENTO, run once a note is made from a
--- service order or a pre-sale, before its total).
+-- A note's freight, insurance, other expenses and discount shared over its items by their value, each
+-- item taking its running total's rounded part less the one before it, so the shares sum to the header's
+-- (SP_RATEIO_CUSTO_NOTAS_FATURAMENTO @CD_LANCAMENTO, run once a note is made from a service order or a
+-- pre-sale, before its total, and by the header's trigger, db/documentos.sql).
 CREATE FUNCTION sp_rateio_custo_notas_faturamento(p_lancamento integer) RETURNS void LANGUAGE sql AS $$
   UPDATE TBL_NOTAS_FATURAMENTO_ITENS i SET
-    VL_FRETE = round(COALESCE(n.VL_FRETE, 0) * i.VL_TOTAL / t.total, 2),
-    VL_SEGURO = round(COALESCE(n.VL_SEGURO, 0) * i.VL_TOTAL / t.total, 2),
-    VL_OUTRAS = round(COALESCE(n.VL_OUTRAS, 0) * i.VL_TOTAL / t.total, 2)
+    VL_FRETE = round(COALESCE(n.VL_FRETE, 0) * t.ate / t.total, 2) - round(COALESCE(n.VL_FRETE, 0) * (t.ate - i.VL_TOTAL) / t.total, 2),
+    VL_SEGURO = round(COALESCE(n.VL_SEGURO, 0) * t.ate / t.total, 2) - round(COALESCE(n.VL_SEGURO, 0) * (t.ate - i.VL_TOTAL) / t.total, 2),
+    VL_OUTRAS = round(COALESCE(n.VL_OUTRAS, 0) * t.ate / t.total, 2) - round(COALESCE(n.VL_OUTRAS, 0) * (t.ate - i.VL_TOTAL) / t.total, 2),
+    VL_DESCONTO_RATEADO = round(COALESCE(n.VL_DESCONTO, 0) * t.ate / t.total, 2) - round(COALESCE(n.VL_DESCONTO, 0) * (t.ate - i.VL_TOTAL) / t.total, 2)
   FROM TBL_NOTAS_FATURAMENTO n,
-       (SELECT SUM(VL_TOTAL) AS total FROM TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = p_lancamento) t
-  WHERE n.CD_LANCAMENTO = p_lancamento AND i.CD_LANCAMENTO = p_lancamento AND t.total <> 0
+       (SELECT CD_ID, SUM(VL_TOTAL) OVER (ORDER BY CD_ITEM, CD_ID) AS ate, SUM(VL_TOTAL) OVER () AS total
+          FROM TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = p_lancamento) t
+  WHERE n.CD_LANCAMENTO = p_lancamento AND i.CD_LANCAMENTO = p_lancamento AND t.CD_ID = i.CD_ID AND t.total <> 0
 $$;
 
 -- A service order's other notes (frm_Ordem_Servico "Gerar Nota Fiscal de Entrada/Devolução - Outras

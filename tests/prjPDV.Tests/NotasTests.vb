@@ -278,9 +278,10 @@ Public Class NotasTests
         Assert.Contains("Produto: 1 | PRODUTO PADRAO", Textos)
     End Sub
 
-    ' The note of two items (45,50) reopened: its freight (5,00) and insurance (1,00) typed in the
-    ' header, its seals typed and then typed again with one more (the box entered and left each
-    ' time), and the note saved; the window's total and the row are read.
+    ' The note of two items (45,50) reopened: its freight (5,00), insurance (1,00), other costs (0,70)
+    ' and discount (2,30) typed in the header, its seals typed and then typed again with one more (the
+    ' box entered and left each time), and the note saved; then its freight and discount changed and
+    ' saved again. Each time the window's total, the rows and the tax integration's CFOP rows are read.
     Private Shared Sub Frete_E_Lacres(Logon As Form)
         Dim Codigo As String = ""
         Quando("frm_Notas_Faturamento", Sub(Nota)
@@ -292,29 +293,41 @@ Public Class NotasTests
                                              Digitar(Nota, "txt_Codigo", Codigo)
                                              Campo(Nota, "txt_Cliente").Focus()
                                              Application.DoEvents()
-                                             ClientesTests.Tecla(Nota, "Cd_Editar")
-                                             For Each Caixa In {({"txt_VlFrete_NF", "5,00"}), ({"txt_VlSeguro", "1,00"}), ({"txt_Lacres", "L1"}), ({"txt_Lacres", "L1, L2"})}
-                                                 GetType(Control).GetMethod("OnGotFocus", Todos).Invoke(Campo(Nota, Caixa(0)), {EventArgs.Empty})
-                                                 ClientesTests.Digitar(Nota, Caixa(0), Caixa(1))
+                                             For Each Caixas In {({({"txt_VlFrete_NF", "5,00"}), ({"txt_VlSeguro", "1,00"}), ({"txt_VlOutras", "0,70"}), ({"txt_VlDesconto", "2,30"}), ({"txt_Lacres", "L1"}), ({"txt_Lacres", "L1, L2"})}),
+                                                                 ({({"txt_VlFrete_NF", "3,00"}), ({"txt_VlDesconto", "1,50"})})}
+                                                 ClientesTests.Tecla(Nota, "Cd_Editar")
+                                                 For Each Caixa In Caixas
+                                                     GetType(Control).GetMethod("OnGotFocus", Todos).Invoke(Campo(Nota, Caixa(0)), {EventArgs.Empty})
+                                                     ClientesTests.Digitar(Nota, Caixa(0), Caixa(1))
+                                                 Next
+                                                 ClientesTests.Tecla(Nota, "Cd_Salvar")
+                                                 AnotarErros(Nota)
+                                                 Programa.Anotar("Tela: " & Campo(Nota, "ed_VlTotalNF").Text)
+                                                 VendaTests.AnotarLinhas("Nota: ", "SELECT VL_PRODUTOS, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_DESCONTO, VL_BASE_ICMS, VL_TOTAL, DS_LACRES, DS_OBS FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                                 VendaTests.AnotarLinhas("Rateio: ", "SELECT VL_TOTAL, VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_DESCONTO_RATEADO, VL_BASE_ICMS FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Codigo & " ORDER BY CD_ITEM")
+                                                 VendaTests.AnotarLinhas("Cfop: ", "SELECT SUM(VL_CONTABIL) AS VL_CONTABIL FROM DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_CFOP WHERE CD_LANCAMENTO = " & Codigo)
                                              Next
-                                             ClientesTests.Tecla(Nota, "Cd_Salvar")
-                                             AnotarErros(Nota)
-                                             Programa.Anotar("Tela: " & Campo(Nota, "ed_VlTotalNF").Text)
-                                             VendaTests.AnotarLinhas("Nota: ", "SELECT VL_PRODUTOS, VL_FRETE, VL_SEGURO, VL_TOTAL, DS_LACRES, DS_OBS FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
                                              Fechar(Nota)
                                          End Sub)
         AbrirNotas()
         Relogio.Dispose()
     End Sub
 
-    ' The header's freight and insurance enter the note's total, and the seals typed again leave
-    ' one line of seals in the observations.
+    ' The header's charges and discount enter the note's total, and the seals typed again leave one
+    ' line of seals in the observations; they are shared over the items by their value (summing to
+    ' the header's, and following the change), into the ICMS base of the item whose nature computes
+    ' it (product 20's; product 1's is ST), and the CFOP rows sum to the note's total.
     <Fact>
     Public Sub Nota_FreteESeguroNoTotal_LacresNumaLinha()
         Dim Textos = Programa.Executar(AddressOf Frete_E_Lacres)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Campo: ") OrElse t.StartsWith("Falha: "))
-        Assert.Contains("Nota: VL_PRODUTOS 45,50, VL_FRETE 5,00, VL_SEGURO 1,00, VL_TOTAL 51,50, DS_LACRES L1, L2, DS_OBS L1, L2", Textos)
-        Assert.Contains("Tela: 51,50", Textos)
+        Assert.Equal({"Tela: 49,90", "Nota: VL_PRODUTOS 45,50, VL_FRETE 5,00, VL_SEGURO 1,00, VL_OUTRAS 0,70, VL_DESCONTO 2,30, VL_BASE_ICMS 27,96, VL_TOTAL 49,90, DS_LACRES L1, L2, DS_OBS L1, L2",
+                      "Rateio: VL_TOTAL 20,00, VL_FRETE 2,20, VL_SEGURO 0,44, VL_OUTRAS 0,31, VL_DESCONTO_RATEADO 1,01, VL_BASE_ICMS 0,00",
+                      "Rateio: VL_TOTAL 25,50, VL_FRETE 2,80, VL_SEGURO 0,56, VL_OUTRAS 0,39, VL_DESCONTO_RATEADO 1,29, VL_BASE_ICMS 27,96", "Cfop: VL_CONTABIL 49,90",
+                      "Tela: 48,70", "Nota: VL_PRODUTOS 45,50, VL_FRETE 3,00, VL_SEGURO 1,00, VL_OUTRAS 0,70, VL_DESCONTO 1,50, VL_BASE_ICMS 27,29, VL_TOTAL 48,70, DS_LACRES L1, L2, DS_OBS L1, L2",
+                      "Rateio: VL_TOTAL 20,00, VL_FRETE 1,32, VL_SEGURO 0,44, VL_OUTRAS 0,31, VL_DESCONTO_RATEADO 0,66, VL_BASE_ICMS 0,00",
+                      "Rateio: VL_TOTAL 25,50, VL_FRETE 1,68, VL_SEGURO 0,56, VL_OUTRAS 0,39, VL_DESCONTO_RATEADO 0,84, VL_BASE_ICMS 27,29", "Cfop: VL_CONTABIL 48,70"},
+                     Textos.Where(Function(t) {"Tela: ", "Nota: ", "Rateio: ", "Cfop: "}.Any(Function(p) t.StartsWith(p))))
     End Sub
 
     ' ----- The NF-e's outside world, as a user's machine has it: a signing certificate in the
