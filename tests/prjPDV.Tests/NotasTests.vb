@@ -434,7 +434,7 @@ Public Class NotasTests
     ' F2's NF-e button invoices the note (its number and access key), writes its XML, signs it with
     ' the certificate of the user's store and sends it to SEFAZ, whose protocol the note keeps; the
     ' XML's issuer, recipient, items and totals are read back.
-    ' The branch and the customer are both in SP: product 1 takes its company's in-state nature
+    ' The branch and the customer are both in SP: products 1 and 2 take their company's in-state nature
     ' (1, tax substitution: CFOP 5405).
     Private Shared Sub Emitir(Logon As Form)
         Preparar_Sefaz()
@@ -447,7 +447,7 @@ Public Class NotasTests
                                              Xml.Load(IO.Path.Combine(Pasta, "NFe", Chave & "-nfe.xml"))
                                              Dim Nomes As New Xml.XmlNamespaceManager(Xml.NameTable)
                                              Nomes.AddNamespace("n", "http://www.portalfiscal.inf.br/nfe")
-                                             For Each Caminho In {"//n:ide/n:cUF", "//n:emit/n:xNome", "//n:enderEmit", "//n:emit/n:IE", "//n:dest/n:CPF", "//n:dest/n:xNome", "//n:ide/n:nNF", "//n:det/n:prod/n:cProd", "//n:det/n:prod/n:CFOP", "//n:det/n:prod/n:qCom", "//n:det/n:prod/n:vProd", "//n:det/n:prod/n:vDesc", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vDesc", "//n:ICMSTot/n:vNF", "//n:enderDest", "//n:detPag",
+                                             For Each Caminho In {"//n:ide/n:cUF", "//n:emit/n:xNome", "//n:enderEmit", "//n:emit/n:IE", "//n:dest/n:CPF", "//n:dest/n:xNome", "//n:ide/n:nNF", "//n:det/n:prod/n:cProd", "//n:det/n:prod/n:CFOP", "//n:det/n:prod/n:qCom", "//n:det/n:prod/n:vProd", "//n:det/n:prod/n:vFrete", "//n:det/n:prod/n:vSeg", "//n:det/n:prod/n:vDesc", "//n:det/n:prod/n:vOutro", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vDesc", "//n:ICMSTot/n:vNF", "//n:enderDest", "//n:detPag",
                                                                  "//n:orig", "//n:CSOSN", "//n:IPINT/n:CST", "//n:PISOutr/n:CST", "//n:COFINSOutr/n:CST"}
                                                  Programa.Anotar("Xml: " & Caminho.Substring(Caminho.LastIndexOf(":") + 1) & " " & String.Join(" ", Xml.SelectNodes(Caminho, Nomes).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
                                              Next
@@ -468,17 +468,26 @@ Public Class NotasTests
         End Try
     End Sub
 
-    ' A note with two items (and a header discount, if given, saved) invoiced with F2's NF-e button, its code returned; the note's
+    ' A note with two items (with a header discount given, a third item of 3 x 3,00 of product 2, and the discount, freight 5,00, insurance 1,00
+    ' and other costs 0,70 saved, the items' shares noted) invoiced with F2's NF-e button, its code returned; the note's
     ' number, key length and SEFAZ's answer (status, text, protocol) are noted.
     Private Shared Function Faturar(Nota As Form, Optional Desconto As String = "") As String
         Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
         Dim Codigo = NotaComDoisItens(Nota)
         If Desconto <> "" Then
+            Quando("frm_Notas_Faturamento_Itens", Sub(Itens)
+                                                     Item(Itens, "2", "3", "3,00")
+                                                     Fechar(Itens)
+                                                 End Sub)
+            Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
             ClientesTests.Tecla(Nota, "Cd_Editar")
-            GetType(Control).GetMethod("OnGotFocus", Todos).Invoke(Campo(Nota, "txt_VlDesconto"), {EventArgs.Empty})
-            ClientesTests.Digitar(Nota, "txt_VlDesconto", Desconto)
+            For Each Caixa In {({"txt_VlDesconto", Desconto}), ({"txt_VlFrete_NF", "5,00"}), ({"txt_VlSeguro", "1,00"}), ({"txt_VlOutras", "0,70"})}
+                GetType(Control).GetMethod("OnGotFocus", Todos).Invoke(Campo(Nota, Caixa(0)), {EventArgs.Empty})
+                ClientesTests.Digitar(Nota, Caixa(0), Caixa(1))
+            Next
             ClientesTests.Tecla(Nota, "Cd_Salvar")
             AnotarErros(Nota)
+            VendaTests.AnotarLinhas("Rateio: ", "SELECT VL_FRETE, VL_SEGURO, VL_OUTRAS, VL_DESCONTO_RATEADO FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Codigo & " ORDER BY CD_ITEM")
         End If
         Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
         Botao(Nota, "btn_NFE").PerformClick()
@@ -494,25 +503,32 @@ Public Class NotasTests
         ' Saving the items (their taxes' rules, commissions, margin) and invoicing shows no error.
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("ERRO DESCONHECIDO"))
         Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
-        ' Paid in cash (DINHEIRO, type 0): the invoice posts its total (45,50 less the header's discount of 1,50) to the branch's cash account.
-        Assert.Contains("Caixa: CD_CONTA_CORRENTE 1,00, CD_HISTORICO 1,00, VL_ENTRADA 44,00", Textos)
+        ' Paid in cash (DINHEIRO, type 0): the invoice posts its total (54,50 less the header's discount of 1,50, with freight 5,00, insurance 1,00
+        ' and other costs 0,70) to the branch's cash account.
+        Assert.Contains("Caixa: CD_CONTA_CORRENTE 1,00, CD_HISTORICO 1,00, VL_ENTRADA 59,70", Textos)
+        ' The header's charges and discount shared over the three items by their value, each summing to the header's.
+        Assert.Equal({"Rateio: VL_FRETE 1,83, VL_SEGURO 0,37, VL_OUTRAS 0,26, VL_DESCONTO_RATEADO 0,55", "Rateio: VL_FRETE 2,34, VL_SEGURO 0,46, VL_OUTRAS 0,32, VL_DESCONTO_RATEADO 0,70",
+                      "Rateio: VL_FRETE 0,83, VL_SEGURO 0,17, VL_OUTRAS 0,12, VL_DESCONTO_RATEADO 0,25"}, Textos.Where(Function(t) t.StartsWith("Rateio: ")))
         ' Its nature (20) set to make the ST complement: the invoice writes one adjustment for the
         ' nature's fiscal operation, of the items' ST (none: the ST columns the window leaves are 0).
         Assert.Equal({"Complementar: CD_ITEM 1,00, CD_OPERACAO 51,00, AL_COMPLEMENTAR 0,00, VL_BASE_COMPLEMENTAR 0,00, VL_COMPLEMENTAR 0,00"}, Textos.Where(Function(t) t.StartsWith("Complementar: ")))
         Assert.Matches("^Número: [1-9][0-9]*$", Textos.Single(Function(t) t.StartsWith("Número: ")))
         ' The issuer by the company's name, with its address and exempt IE; the customer's address; paid in cash;
+        ' the items' freight, insurance, discount and other costs their stored shares (not spread again, which parts the insurance by a cent);
         ' the items' origin, CSOSN (the company is in the Simples Nacional), IPI and PIS/COFINS CSTs of their natures (1, 20).
-        Assert.Equal({"Xml: cUF 35", "Xml: xNome EMPRESA PADRAO LTDA", "Xml: enderEmit PRACA DA SE1SE3550308SAO PAULOSP01001000", "Xml: IE ISENTO", "Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20", "Xml: CFOP 5405 5102",
-                      "Xml: qCom 2.0000 2.5000", "Xml: vProd 20.00 25.50", "Xml: vDesc 0.66 0.84", "Xml: vProd 45.50", "Xml: vDesc 1.50", "Xml: vNF 44.00", "Xml: enderDest RUA UM5CENTRO3550308SAO PAULOSP01001000", "Xml: detPag 0144.00",
-                      "Xml: orig 0 0", "Xml: CSOSN 500 102", "Xml: CST 53", "Xml: CST 49 49", "Xml: CST 49 49"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
+        Assert.Equal({"Xml: cUF 35", "Xml: xNome EMPRESA PADRAO LTDA", "Xml: enderEmit PRACA DA SE1SE3550308SAO PAULOSP01001000", "Xml: IE ISENTO", "Xml: CPF 12345678909", "Xml: xNome CLIENTE NOTA FISCAL", "Xml: nNF " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8), "Xml: cProd 1 20 2", "Xml: CFOP 5405 5102 5405",
+                      "Xml: qCom 2.0000 2.5000 3.0000", "Xml: vProd 20.00 25.50 9.00", "Xml: vFrete 1.83 2.34 0.83", "Xml: vSeg 0.37 0.46 0.17", "Xml: vDesc 0.55 0.70 0.25", "Xml: vOutro 0.26 0.32 0.12",
+                      "Xml: vProd 54.50", "Xml: vDesc 1.50", "Xml: vNF 59.70", "Xml: enderDest RUA UM5CENTRO3550308SAO PAULOSP01001000", "Xml: detPag 0159.70",
+                      "Xml: orig 0 0 0", "Xml: CSOSN 500 102 500", "Xml: CST 53", "Xml: CST 49 49 49", "Xml: CST 49 49 49"}, Textos.Where(Function(t) t.StartsWith("Xml: ")))
         Assert.Contains("Assinada: True", Textos)
         Assert.Contains("Enviada: True", Textos)
         Assert.Matches("^Tela: 100 : Autorizado o uso da NF-e / 1[0-9]{14}$", Textos.Single(Function(t) t.StartsWith("Tela: ")))
         ' The authorised note's DANFE, printed into the Crystal stand-in from what the program copied.
         Assert.Matches("^Impresso: rpt\\Grafico\\rel_DanfeRetrato\.lay; \{TMP_NFE_DANFE\.CD_LANCAMENTO\} = [0-9]+ AND \{TMP_NFE_DANFE\.CD_USUARIO\} = 1; pdv@localhost/pdv$", Textos.Single(Function(t) t.StartsWith("Impresso: ")))
-        Assert.Equal({"Danfe: NR_DOCUMENTO " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8) & ",00, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, DS_UF_EMITENTE SP, X_CHAVE True, X_PROTOCOLO True, VL_PRODUTOS 45,50, VL_TOTAL 44,00",
+        Assert.Equal({"Danfe: NR_DOCUMENTO " & Textos.Single(Function(t) t.StartsWith("Número: ")).Substring(8) & ",00, DS_CLIENTE CLIENTE NOTA FISCAL, NR_CPFCNPJ_CLIENTE 123.456.789-09, DS_UF_EMITENTE SP, X_CHAVE True, X_PROTOCOLO True, VL_PRODUTOS 54,50, VL_TOTAL 59,70",
                       "Danfe: CD_MATERIAL 1,00, DS_CFOP 5405, NR_QUANTIDADE 2,00, VL_UNITARIO 10,00, VL_TOTAL 20,00",
-                      "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 2,50, VL_UNITARIO 10,20, VL_TOTAL 25,50"}, Textos.Where(Function(t) t.StartsWith("Danfe: ")))
+                      "Danfe: CD_MATERIAL 20,00, DS_CFOP 5102, NR_QUANTIDADE 2,50, VL_UNITARIO 10,20, VL_TOTAL 25,50",
+                      "Danfe: CD_MATERIAL 2,00, DS_CFOP 5405, NR_QUANTIDADE 3,00, VL_UNITARIO 3,00, VL_TOTAL 9,00"}, Textos.Where(Function(t) t.StartsWith("Danfe: ")))
     End Sub
 
     ' A note paid in CREDIARIO (3, instalments at the form's days) invoiced with F2's NF-e button:
