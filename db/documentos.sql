@@ -411,8 +411,16 @@ $$;
 -- A note's totals from its items (SP_TOTAL_NOTAS_FATURAMENTO @CD_LANCAMENTO): the note's discount shared
 -- over its items by their value (VL_DESCONTO_RATEADO, each item its running total's rounded part less the
 -- one before it, which its NF-e's vDesc takes); products, item discounts and taxes summed; the note's
--- total adds IPI, ST, freight, insurance and other costs and its services, less the discounts.
+-- total adds IPI, ST, freight, insurance and other costs and its services, less the discounts. Its
+-- services' lines get their ISS (their base, else their net value, at their rate) unless a rule gave
+-- it, and the note their value and discounts, as a quote's (sp_total_orcamentos).
 CREATE FUNCTION sp_total_notas_faturamento(p_lancamento integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_NOTAS_FATURAMENTO_SERVICOS SET VL_ISS = round(COALESCE(VL_BASE_ISS, VL_TOTAL - COALESCE(VL_DESCONTO_ITEM, 0)) * COALESCE(AL_ISS, 0) / 100, 2)
+  WHERE CD_LANCAMENTO = p_lancamento AND VL_ISS IS NULL;
+  UPDATE TBL_NOTAS_FATURAMENTO n SET VL_SERVICOS = s.total, VL_DESCONTO_SERVICOS = s.desconto
+  FROM (SELECT COALESCE(SUM(VL_TOTAL), 0) AS total, COALESCE(SUM(VL_DESCONTO_ITEM), 0) AS desconto
+          FROM TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = p_lancamento) s
+  WHERE n.CD_LANCAMENTO = p_lancamento;
   UPDATE TBL_NOTAS_FATURAMENTO_ITENS i SET
     VL_DESCONTO_RATEADO = round(COALESCE(n.VL_DESCONTO, 0) * t.ate / t.total, 2) - round(COALESCE(n.VL_DESCONTO, 0) * (t.ate - i.VL_TOTAL) / t.total, 2)
   FROM TBL_NOTAS_FATURAMENTO n,

@@ -20,7 +20,8 @@ ALTER TABLE TBL_ENTIDADES ALTER PR_COMISSAO_SERV SET DEFAULT 0;
 UPDATE TBL_ENTIDADES SET PR_COMISSAO_SERV = 0 WHERE PR_COMISSAO_SERV IS NULL;
 
 -- An order's service lines (frm_Ordem_Servico_Servicos) with their price table's, department's,
--- subdepartment's and technician's names; each saved line totals the order again, as its products do.
+-- subdepartment's and technician's names and the ISS rate of the service's register (the order's note
+-- takes it); each saved line totals the order again, as its products do.
 CREATE VIEW SEL_ORDEM_SERVICO_SERVICOS AS SELECT b.*,
   NULL::varchar AS DS_IDENTIFICACAO_DOT,
   NULL::varchar AS DS_IDENTIFICACAO_FOGO,
@@ -34,7 +35,8 @@ CREATE VIEW SEL_ORDEM_SERVICO_SERVICOS AS SELECT b.*,
   (SELECT l.DS_DEPARTAMENTO FROM TBL_DEPARTAMENTOS l WHERE l.CD_DEPARTAMENTO = b.CD_DEPARTAMENTO) AS DS_DEPARTAMENTO,
   (SELECT l.DS_SUBDEPARTAMENTO FROM TBL_SUBDEPARTAMENTOS l WHERE l.CD_SUBDEPARTAMENTO = b.CD_SUBDEPARTAMENTO) AS DS_SUBDEPARTAMENTO,
   (SELECT o.DT_EMISSAO FROM TBL_ORDEM_SERVICO o WHERE o.CD_ORDEM = b.CD_ORDEM) AS DT_EMISSAO,
-  NULL::numeric(18,4) AS VL_ACRESCIMO
+  NULL::numeric(18,4) AS VL_ACRESCIMO,
+  (SELECT m.AL_ISS FROM TBL_MATERIAIS m WHERE m.CD_MATERIAL = b.CD_SERVICO) AS AL_ISS
 FROM TBL_ORDEM_SERVICO_SERVICOS b;
 CREATE FUNCTION trg_ordem_servico_servicos_total() RETURNS trigger LANGUAGE plpgsql AS $$
 BEGIN

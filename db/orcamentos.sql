@@ -315,8 +315,11 @@ FROM TBL_ORDEM_SERVICO_EQUIPAMENTOS b;
 -- of a note's, which the note takes from the order.
 ALTER TABLE TBL_EMPRESAS_FILIAIS ALTER NR_FORMA_FATURAMENTO_ORDEM_SERVICO SET DEFAULT 0;
 UPDATE TBL_EMPRESAS_FILIAIS SET NR_FORMA_FATURAMENTO_ORDEM_SERVICO = 0 WHERE NR_FORMA_FATURAMENTO_ORDEM_SERVICO IS NULL;
--- The seed's service orders are invoiced on the notes' series (db/documentos.sql).
-UPDATE TBL_CONFIGURACOES_ORDEM_SERVICO SET CD_SERIE_PADRAO_NF = 1 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1;
+-- The seed's service orders are invoiced on the notes' series (db/documentos.sql), an order of
+-- services only on the branch's NFS-e series (4, model 99), whose notes take services.
+INSERT INTO TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, DS_ESPECIE_NF, NR_SERIE_DANFE, NR_ULTIMA_NOTA, X_ATIVO, X_CONTINGENCIA_SCAN, X_DIGITACAO_RETROATIVA, X_FATURA, X_PERMITE_DETALHAR_SERVICOS)
+VALUES (1, 1, 4, 99, 'NFS-E SERIE 1', 'NFSE', '1', 0, true, false, false, true, true);
+UPDATE TBL_CONFIGURACOES_ORDEM_SERVICO SET CD_SERIE_PADRAO_NF = 1, CD_SERIE_PADRAO_NFS = 4 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1;
 -- The note made from the order is an exit (NF-e type 1) with no discount unless the order has one,
 -- and leaves its destination to the note window ("0 - Não Configurado"), which shows it once made.
 ALTER TABLE TBL_NOTAS_FATURAMENTO ALTER NR_DESTINO_OPERACAO SET DEFAULT 0, ALTER NR_TIPO_NFE SET DEFAULT 1, ALTER VL_DESCONTO SET DEFAULT 0;

@@ -747,7 +747,8 @@ Partial Public Class nfe
     ''' </summary>
     Private Function Montar_NFe(ByVal Modelo As String, ByVal Chave As String, ByVal cNF As String, ByVal cDV As String, ByVal Serie As String, ByVal Numero As String, ByVal Emissao As Date,
                                 ByVal tpEmis As String, ByVal tpAmb As String, ByVal Natureza As String, ByVal Documento_Destinatario As String, ByVal Nome_Destinatario As String, ByVal Destinatario As Long,
-                                ByVal Itens As ADODB.Recordset, ByVal Pagamentos As List(Of KeyValuePair(Of String, Decimal)), ByVal Contingencia As Boolean, Optional ByVal Nota As ADODB.Recordset = Nothing) As String
+                                ByVal Itens As ADODB.Recordset, ByVal Pagamentos As List(Of KeyValuePair(Of String, Decimal)), ByVal Contingencia As Boolean, Optional ByVal Nota As ADODB.Recordset = Nothing,
+                                Optional ByVal Servicos As ADODB.Recordset = Nothing) As String
         Dim Filial As New ADODB.Recordset
         Filial.Open(Comando("SELECT F.*, E.DS_ENTIDADE, C.DS_UF AS DS_UF_EMITENTE, M.NR_REGIME_TRIBUTACAO FROM DBO.SEL_EMPRESAS_FILIAIS F LEFT JOIN DBO.TBL_ENTIDADES E ON E.CD_ENTIDADE = F.CD_ENTIDADE LEFT JOIN DBO.TBL_ENDERECO_CIDADES C ON C.CD_CIDADE = E.CD_CIDADE LEFT JOIN DBO.TBL_EMPRESAS M ON M.CD_EMPRESA = F.CD_EMPRESA WHERE F.CD_EMPRESA = ? AND F.CD_FILIAL = ?", Codigo_Empresa, Codigo_Filial))
         Dim Da_Nota As Func(Of String, Integer, String) = Function(Nome, Padrao) If(IsNumeric(Campo_Linha(Nota, Nome) & ""), CStr(Val(Campo_Linha(Nota, Nome) & "")), CStr(Padrao))
@@ -853,10 +854,26 @@ Partial Public Class nfe
             vProd += Total : vDesc += Desconto : Acrescimos += Acrescimo
             Itens.MoveNext()
         End While
+        ' A note's services (Servicos: its TBL_NOTAS_FATURAMENTO_SERVICOS with the list item of their register, DS_CODIGO_LISTA): each a det of NCM 00 taxed by the
+        ' ISSQN instead of the ICMS, at the branch's municipality; their value goes to ISSQNtot's vServ, not to vProd, and their discount to vDesc.
+        Dim vServ As Decimal = 0, vBC_ISS As Decimal = 0, vISS As Decimal = 0, cMunFG As String = Digitos(Busca_Campo_Tabela("Montar_NFe", "", "CD_IBGE", "SEL_EMPRESAS_FILIAIS", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial, "", "", False))
+        While Servicos IsNot Nothing AndAlso Not Servicos.EOF
+            nItem += 1
+            Dim Total As Decimal = Valor_Campo(Servicos.Fields("VL_TOTAL").Value), Desconto As Decimal = Valor_Campo(Servicos.Fields("VL_DESCONTO_ITEM").Value), Nada As Decimal = 0
+            Dim Base As Decimal = If(Valor_Campo(Servicos.Fields("VL_BASE_ISS").Value) > 0, Valor_Campo(Servicos.Fields("VL_BASE_ISS").Value), Total - Desconto), CFOP As String = Mid(Digitos(Servicos.Fields("DS_CFOP").Value), 1, 4)
+            X.Append("<det nItem=""" & nItem & """><prod><cProd>" & Servicos.Fields("CD_SERVICO").Value & "</cProd><cEAN>SEM GTIN</cEAN><xProd>" & Texto_Xml(Servicos.Fields("DS_SERVICO").Value & "") & "</xProd><NCM>00</NCM><CFOP>" & If(CFOP = "", "5933", CFOP) & "</CFOP>")
+            X.Append("<uCom>" & Texto_Xml(Servicos.Fields("DS_UNIDADE").Value & "") & "</uCom><qCom>" & Decimal_Xml(Servicos.Fields("NR_QUANTIDADE").Value, 4) & "</qCom><vUnCom>" & Decimal_Xml(Servicos.Fields("VL_UNITARIO").Value, 2) & "</vUnCom><vProd>" & Decimal_Xml(Total, 2) & "</vProd>")
+            X.Append("<cEANTrib>SEM GTIN</cEANTrib><uTrib>" & Texto_Xml(Servicos.Fields("DS_UNIDADE").Value & "") & "</uTrib><qTrib>" & Decimal_Xml(Servicos.Fields("NR_QUANTIDADE").Value, 4) & "</qTrib><vUnTrib>" & Decimal_Xml(Servicos.Fields("VL_UNITARIO").Value, 2) & "</vUnTrib>" & If(Desconto > 0, "<vDesc>" & Decimal_Xml(Desconto, 2) & "</vDesc>", "") & "<indTot>1</indTot></prod>")
+            X.Append("<imposto><ISSQN><vBC>" & Decimal_Xml(Base, 2) & "</vBC><vAliq>" & Decimal_Xml(Servicos.Fields("AL_ISS").Value, 2) & "</vAliq><vISSQN>" & Decimal_Xml(Servicos.Fields("VL_ISS").Value, 2) & "</vISSQN><cMunFG>" & cMunFG & "</cMunFG>")
+            X.Append("<cListServ>" & Texto_Xml(Trim(Servicos.Fields("DS_CODIGO_LISTA").Value & "")) & "</cListServ><indISS>1</indISS><indIncentivo>2</indIncentivo></ISSQN><PIS>" & Grupo_PIS("PIS", "", 0, 0, 0, Nada) & "</PIS><COFINS>" & Grupo_PIS("COFINS", "", 0, 0, 0, Nada) & "</COFINS></imposto></det>")
+            vServ += Total : vDesc += Desconto : vBC_ISS += Base : vISS += Valor_Campo(Servicos.Fields("VL_ISS").Value)
+            Servicos.MoveNext()
+        End While
         vOutro += Acrescimos
-        Dim vNF As Decimal = vProd - vDesc + vST + vFrete + vSeg + vOutro + vIPI
+        Dim vNF As Decimal = vProd - vDesc + vST + vFrete + vSeg + vOutro + vIPI + vServ
         X.Append("<total><ICMSTot><vBC>" & Decimal_Xml(vBC, 2) & "</vBC><vICMS>" & Decimal_Xml(vICMS, 2) & "</vICMS><vICMSDeson>0.00</vICMSDeson><vFCP>0.00</vFCP><vBCST>" & Decimal_Xml(vBCST, 2) & "</vBCST><vST>" & Decimal_Xml(vST, 2) & "</vST><vFCPST>0.00</vFCPST><vFCPSTRet>0.00</vFCPSTRet>")
-        X.Append("<vProd>" & Decimal_Xml(vProd, 2) & "</vProd><vFrete>" & Decimal_Xml(vFrete, 2) & "</vFrete><vSeg>" & Decimal_Xml(vSeg, 2) & "</vSeg><vDesc>" & Decimal_Xml(vDesc, 2) & "</vDesc><vII>0.00</vII><vIPI>" & Decimal_Xml(vIPI, 2) & "</vIPI><vIPIDevol>0.00</vIPIDevol><vPIS>" & Decimal_Xml(vPIS, 2) & "</vPIS><vCOFINS>" & Decimal_Xml(vCOFINS, 2) & "</vCOFINS><vOutro>" & Decimal_Xml(vOutro, 2) & "</vOutro><vNF>" & Decimal_Xml(vNF, 2) & "</vNF></ICMSTot></total>")
+        X.Append("<vProd>" & Decimal_Xml(vProd, 2) & "</vProd><vFrete>" & Decimal_Xml(vFrete, 2) & "</vFrete><vSeg>" & Decimal_Xml(vSeg, 2) & "</vSeg><vDesc>" & Decimal_Xml(vDesc, 2) & "</vDesc><vII>0.00</vII><vIPI>" & Decimal_Xml(vIPI, 2) & "</vIPI><vIPIDevol>0.00</vIPIDevol><vPIS>" & Decimal_Xml(vPIS, 2) & "</vPIS><vCOFINS>" & Decimal_Xml(vCOFINS, 2) & "</vCOFINS><vOutro>" & Decimal_Xml(vOutro, 2) & "</vOutro><vNF>" & Decimal_Xml(vNF, 2) & "</vNF></ICMSTot>" &
+                 If(vServ > 0, "<ISSQNtot><vServ>" & Decimal_Xml(vServ, 2) & "</vServ><vBC>" & Decimal_Xml(vBC_ISS, 2) & "</vBC><vISS>" & Decimal_Xml(vISS, 2) & "</vISS><dCompet>" & Emissao.ToString("yyyy-MM-dd") & "</dCompet></ISSQNtot>", "") & "</total>")
         X.Append("<transp><modFrete>" & Da_Nota("CD_FRETE", 9) & "</modFrete>" & Transporte(Nota) & "</transp><pag>")
         Dim vPago As Decimal = Pagamentos.Sum(Function(p) p.Value)
         For Each Pagamento In Pagamentos
@@ -1008,12 +1025,19 @@ Partial Public Class nfe
             Dim Itens As New ADODB.Recordset
             Itens.Open(Comando("SELECT I.*, M.CD_NCM, M.CD_CODBARRA FROM DBO." & Tabela & "_ITENS I LEFT JOIN DBO.TBL_MATERIAIS M ON M.CD_MATERIAL = I.CD_MATERIAL WHERE I." & Campo & " = ? ORDER BY I.CD_ITEM", Codigo))
             ' Its payment: the note's payment form (by its code in the fiscal documents, NR_TIPO_PADRAO_IMPORTACAO) for its total.
+            ' A billing note's services, with their list item.
+            Dim Servicos As ADODB.Recordset = Nothing
+            If Tabela = "TBL_NOTAS_FATURAMENTO" Then
+                Servicos = New ADODB.Recordset
+                Servicos.Open(Comando("SELECT S.*, L.DS_CODIGO_LISTA FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS S LEFT JOIN DBO.TBL_MATERIAIS M ON M.CD_MATERIAL = S.CD_SERVICO LEFT JOIN DBO.TBL_SERVICOS_LISTA_SERVICOS L ON L.CD_LISTA = M.CD_LISTA_SERVICO WHERE S.CD_LANCAMENTO = ? ORDER BY S.CD_ITEM", Codigo))
+            End If
             Dim Pagamentos As New List(Of KeyValuePair(Of String, Decimal))
             If Val(Nota.Fields("CD_FORMA_PAGAMENTO").Value & "") > 0 Then Pagamentos.Add(New KeyValuePair(Of String, Decimal)(Codigo_Pagamento(Nota.Fields("CD_FORMA_PAGAMENTO").Value), Valor_Campo(Nota.Fields("VL_TOTAL").Value)))
             Dim Documento As New XmlDocument With {.PreserveWhitespace = True}
             Documento.LoadXml(Montar_NFe("55", Chave, cNF, cDV, Serie, Numero, Emissao, tpEmis, Ambiente(), "VENDA", Nota.Fields("NR_CPFCNPJ_DESTINATARIO").Value & "", Nota.Fields("DS_DESTINATARIO").Value & "", Val(Nota.Fields("CD_DESTINATARIO").Value & ""),
-                                         Itens, Pagamentos, False, Nota))
+                                         Itens, Pagamentos, False, Nota, Servicos))
             Itens.Close()
+            If Servicos IsNot Nothing Then Servicos.Close()
             Nota.Close()
             Salvar(Documento, Arquivo_Origem(Chave, "0"))
         Catch ex As Exception

@@ -231,8 +231,7 @@ Public Class OrdemServicoTests
             VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERA_VALOR_ORCAMENTO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 2)")
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_CME_EMPRESA WHERE CD_MATERIAL = 90")
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
             For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS_SERVICOS", "TBL_ORCAMENTOS"}
                 VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Numero))
             Next
@@ -281,8 +280,7 @@ Public Class OrdemServicoTests
                                                                                        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_SERVICOS WHERE CD_ORCAMENTO = " & Codigo(Janela))
                                                                                    End Sub)
                                            Finally
-                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_CME_EMPRESA WHERE CD_MATERIAL = 90")
-                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
+                                                                                      VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
                                            End Try
                                        End Sub)
         SemErros(Textos)
@@ -344,6 +342,135 @@ Public Class OrdemServicoTests
         Dim Gerada = Textos.Single(Function(t) t.StartsWith("Nota: ")).Split(","c)(0).Substring(14)
         Assert.Equal({"Janela da nota: " & Gerada & " 22,50", "Nota: CD_NOTA " & Gerada & ",00, CD_ENTIDADE 91,00, CD_TIPODOCUMENTO 5,00, VL_TOTAL 22,50", "Item da nota: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
                       "Item da nota: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Janela da nota: ") OrElse t.StartsWith("Nota: ") OrElse t.StartsWith("Item da nota: ")))
+    End Sub
+
+    ' The service 90 (5 % ISS in its register, its in-state nature 20) typed in the order's services window
+    ' (Detalhamento Serviços): 2 x 40,00 by the technician 3, less Desconto.
+    Private Shared Sub Servico(Janela As Form, Desconto As String)
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_UNIDADE, VL_VENDA, AL_ISS, X_ATIVO, X_SERVICO, CD_SUBGRUPO, CD_CME_DUF) VALUES (90, 'INSTALACAO', 'INSTALACAO', 1, 40, 5, 1, 1, 1, 20)")
+        ClientesTests.NaJanela("frm_Ordem_Servico_Servicos", Sub(Servicos)
+                                                                ClientesTests.Tecla(Servicos, "Cd_Novo")
+                                                                For Each Caixa In {({"txt_Tecnico", "3"}), ({"txt_Servico", "90"}), ({"txt_NrQuantidade", "2"}), ({"txt_VlDesconto", Desconto}), ({"txt_Departamento", "1"}), ({"txt_SubDepartamento", "1"})}
+                                                                    DocumentosTests.Digitar(Servicos, Caixa(0), Caixa(1))
+                                                                Next
+                                                                ClientesTests.Tecla(Servicos, "Cd_Salvar")
+                                                            End Sub)
+        ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+    End Sub
+
+    ' "Nota" on the order: the note window it opens (once the order's is closed) is read and closed;
+    ' Emitir, if given, then runs on the note found again in the notes' window (Cadastros, NF-e), as
+    ' NotasTests issues a note; the note's rows are read and deleted.
+    Private Shared Lancamento As String
+
+    Private Shared Sub Notas(Janela As Form)
+        Lancamento = ""
+        ClientesTests.NaJanela("frm_Notas_Faturamento", Sub(Nota)
+                                                           Programa.Anotar("Janela da nota: " & String.Join(" ", {"txt_SerieNF", "ed_VlProdutos", "ed_VlServicos", "ed_VlTotalNF"}.Select(Function(c) ClientesTests.Texto(Nota, c))))
+                                                           Lancamento = ClientesTests.Texto(Nota, "lbl_Cod")
+                                                       End Sub)
+        Programa.Sim.Add("Confirma Gerar Nota Fiscal da Ordem de Serviço Nr: " & Codigo(Janela) & "?")
+        Clicar(Janela, "btn_Nota")
+        Programa.Sim.Clear()
+    End Sub
+
+    Private Shared Sub Nota_Lida(Emitir As Action(Of Form))
+        Dim Ate = Now.AddSeconds(30)
+        While Lancamento = "" AndAlso Now < Ate
+            Application.DoEvents()
+        End While
+        If Emitir IsNot Nothing Then
+            NotasTests.Quando("frm_Notas_Faturamento", Sub(Nota)
+                                                            NotasTests.Digitar(Nota, "txt_Codigo", Lancamento)
+                                                            NotasTests.Campo(Nota, "txt_Cliente").Focus()
+                                                            Application.DoEvents()
+                                                            Emitir(Nota)
+                                                            NotasTests.Fechar(Nota)
+                                                        End Sub)
+            ' The branch holds the order's product 2 (its seed stock, which the counter quote's test takes away).
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 2")
+            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 2, 100, 3)")
+            NotasTests.AbrirNotas()
+            NotasTests.Relogio.Dispose()
+        End If
+        Dim Codigo = Val(Lancamento)
+        VendaTests.AnotarLinhas("Nota: ", "SELECT CD_SERIE_NF, VL_PRODUTOS, VL_DESCONTO_ITENS, VL_SERVICOS, VL_DESCONTO_SERVICOS, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+        VendaTests.AnotarLinhas("Serviço da nota: ", "SELECT CD_SERVICO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ISS, VL_BASE_ISS, VL_ISS FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = " & Codigo)
+        VendaTests.AnotarLinhas("Caixa: ", "SELECT SUM(VL_ENTRADA) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_NOTA_FATURAMENTO = " & Codigo)
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_NOTA_FATURAMENTO = " & Codigo)
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_SERVICOS WHERE CD_ORDEM IN (SELECT CD_ORDEM_SERVICO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo & ")")
+        For Each Tabela In {"TBL_NOTAS_FATURAMENTO_ITENS_NUMEROS_SERIE", "TBL_NOTAS_FATURAMENTO_ITENS", "TBL_NOTAS_FATURAMENTO_SERVICOS", "TBL_NOTAS_FATURAMENTO"}
+            VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO = " & Codigo)
+        Next
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
+    End Sub
+
+    ' F2's NF-e button on the note: its XML's items, ISSQN and totals, payment and DANFE are read.
+    Private Shared Sub Emitir(Nota As Form)
+        ' Behind the licence check: its NF-e part granted, as frm_Logon's licence would leave it.
+        Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
+        NotasTests.Preparar_Sefaz()
+        Licenca.SetValue(Nothing, "True")
+        Try
+            Dim Codigo = ClientesTests.Texto(Nota, "lbl_Cod")
+            Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
+            Programa.Sim.Add("Confirma FATURAR o Lançamento Cód.: " & Codigo & "?")
+            NotasTests.Botao(Nota, "btn_NFE").PerformClick()
+            Dim Chave = CStr(VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
+            Dim Xml As New Xml.XmlDocument
+            Xml.Load(IO.Path.Combine(NotasTests.Pasta, "NFe", Chave & "-nfe.xml"))
+            Dim Nomes As New Xml.XmlNamespaceManager(Xml.NameTable)
+            Nomes.AddNamespace("n", "http://www.portalfiscal.inf.br/nfe")
+            For Each Caminho In {"//n:det/n:prod/n:NCM", "//n:det/n:prod/n:vProd", "//n:det/n:imposto/*[1]", "//n:ISSQN/n:vBC", "//n:ISSQN/n:vISSQN", "//n:ICMSTot/n:vProd", "//n:ICMSTot/n:vDesc", "//n:ISSQNtot/n:vServ", "//n:ISSQNtot/n:vISS", "//n:ICMSTot/n:vNF", "//n:detPag/n:vPag"}
+                Programa.Anotar("Xml: " & Caminho.Substring(Caminho.LastIndexOf("/") + 1).Replace("n:", "") & " " & String.Join(" ", Xml.SelectNodes(Caminho, Nomes).Cast(Of Xml.XmlNode).Select(Function(x) If(x.Name = "ICMS" OrElse x.Name = "ISSQN", x.Name, x.InnerText))))
+            Next
+            VendaTests.AnotarLinhas("Danfe: ", "SELECT N.CD_STATUS_NFE_RETORNO, D.VL_TOTAL FROM DBO.TMP_NFE_DANFE D JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.CD_LANCAMENTO = D.CD_LANCAMENTO WHERE D.CD_LANCAMENTO = " & Codigo)
+        Finally
+            Licenca.SetValue(Nothing, "")
+            Programa.Sim.Clear()
+            NotasTests.Desfazer_Sefaz()
+        End Try
+    End Sub
+
+    ' "Nota" on an order of the two items (22,50) and the service (80,00 less 5,00): one note of
+    ' both, its service at the register's rate with its ISS, 97,50 in all as the window shows it and
+    ' the cash book takes it; issued (F2's NF-e button), its NF-e has the service as an ISSQN item and
+    ' ISSQNtot, vNF = vPag = the note's total = the DANFE's.
+    <Fact>
+    Public Sub OrdemServico_NotaComServico_TotalIssENfe()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           OrdemDeEmpresa(Sub(Janela)
+                                                              Servico(Janela, "5")
+                                                              Notas(Janela)
+                                                          End Sub)
+                                           Nota_Lida(AddressOf Emitir)
+                                       End Sub)
+        SemErros(Textos)
+        Assert.Equal({"Janela da nota: 1 22,50 80,00 97,50", "Nota: CD_SERIE_NF 1,00, VL_PRODUTOS 22,50, VL_DESCONTO_ITENS 0,00, VL_SERVICOS 80,00, VL_DESCONTO_SERVICOS 5,00, VL_TOTAL 97,50",
+                      "Serviço da nota: CD_SERVICO 90,00, VL_TOTAL 80,00, VL_DESCONTO_ITEM 5,00, AL_ISS 5,00, VL_BASE_ISS 80,00, VL_ISS 4,00", "Caixa: SUM 97,50"},
+                     Textos.Where(Function(t) {"Janela da nota: ", "Nota: ", "Serviço da nota: ", "Caixa: "}.Any(Function(r) t.StartsWith(r))))
+        Assert.Equal({"Xml: NCM 21069090 21069090 00", "Xml: vProd 10.00 12.50 80.00", "Xml: *[1] ICMS ICMS ISSQN", "Xml: vBC 80.00", "Xml: vISSQN 4.00", "Xml: vProd 22.50", "Xml: vDesc 5.00",
+                      "Xml: vServ 80.00", "Xml: vISS 4.00", "Xml: vNF 97.50", "Xml: vPag 97.50", "Danfe: CD_STATUS_NFE_RETORNO 100,00, VL_TOTAL 97,50"},
+                     Textos.Where(Function(t) t.StartsWith("Xml: ") OrElse t.StartsWith("Danfe: ")))
+    End Sub
+
+    ' "Nota" on an order of the service alone (80,00): its note is made on the branch's NFS-e series
+    ' (4) with its total and ISS, as its window shows them.
+    <Fact>
+    Public Sub OrdemServico_NotaSoDeServico_NaSerieNfse()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           ItensTests.Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "91"}), ({"txt_Cliente_Digitado", ""}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                                                                       Sub(Janela)
+                                                                           Servico(Janela, "0")
+                                                                           Notas(Janela)
+                                                                       End Sub)
+                                           Nota_Lida(Nothing)
+                                       End Sub)
+        SemErros(Textos)
+        Assert.Equal({"Janela da nota: 4 0,00 80,00 80,00", "Nota: CD_SERIE_NF 4,00, VL_PRODUTOS 0,00, VL_DESCONTO_ITENS 0,00, VL_SERVICOS 80,00, VL_DESCONTO_SERVICOS 0,00, VL_TOTAL 80,00",
+                      "Serviço da nota: CD_SERVICO 90,00, VL_TOTAL 80,00, VL_DESCONTO_ITEM 0,00, AL_ISS 5,00, VL_BASE_ISS 80,00, VL_ISS 4,00"},
+                     Textos.Where(Function(t) {"Janela da nota: ", "Nota: ", "Serviço da nota: "}.Any(Function(r) t.StartsWith(r))))
     End Sub
 
 End Class
