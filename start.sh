@@ -16,6 +16,10 @@ export MONO_IOMAP=all
 dotnet build "$proj" -nologo -v q -clp:ErrorsOnly
 out=$(dirname "$proj")/bin/Debug/net48
 db/setup.sh
+# Windows keeps the user's proxy choice under Internet Settings, which Procedures.Get_Proxy reads
+# before the NFS-e, boleto and GNRE services; Mono's registry starts without it: no proxy.
+reg="$HOME/.mono/registry/CurrentUser/software/microsoft/windows/currentversion/internet settings"
+[ -f "$reg/values.xml" ] || { mkdir -p "$reg"; echo '<values><value name="ProxyEnable" type="int">0</value></values>' > "$reg/values.xml"; }
 cp db/conexao.xml db/configuracao_inicial.xml db/config_pdv.xml db/ConfigECF.txt "$out/"
 # 003 sets up and tests the fiscal printer (ECF): there config_pdv.xml names model 1, the PririroFiscal printer.
 if [ "$1" = config ]; then sed -i 's|<modelo>[0-9]*</modelo>|<modelo>1</modelo>|' "$out/config_pdv.xml"; fi

@@ -7,6 +7,10 @@ export MONO_IOMAP=all
 dotnet build PDV.slnx -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
 # Every run starts from the seed: no test meets rows that an earlier run left.
 [ -x db/setup.sh ] && { db/setup.sh --reload || { echo "0 passed, 1 failed"; exit 1; }; }
+# Windows keeps the user's proxy choice under Internet Settings, which Procedures.Get_Proxy reads
+# before the NFS-e, boleto and GNRE services; Mono's registry starts without it: no proxy.
+reg="$HOME/.mono/registry/CurrentUser/software/microsoft/windows/currentversion/internet settings"
+[ -f "$reg/values.xml" ] || { mkdir -p "$reg"; echo '<values><value name="ProxyEnable" type="int">0</value></values>' > "$reg/values.xml"; }
 # -noreset: the server does not reset when a test process, its last client, exits (a process
 # connecting meanwhile would be refused).
 if [ -z "${DISPLAY:-}" ]; then

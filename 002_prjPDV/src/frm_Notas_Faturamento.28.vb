@@ -30,7 +30,9 @@ Partial Public Class frm_Notas_Faturamento
                 End If
             End If
 
-            Documento_NFE()
+            ' A series of species NFSE enables this button too (Verifica_Serie_NF): its RPS goes to the
+            ' municipal server (Documento_NFSE), any other series' NF-e to SEFAZ.
+            If X_Serie_NFSE Then Documento_NFSE(False) Else Documento_NFE()
             btn_NFE.Visible = True
 
         Catch ex As Exception

@@ -458,7 +458,8 @@ Public Class OrdemServicoTests
     End Sub
 
     ' "Nota" on an order of the service alone (80,00): its note is made on the branch's NFS-e series
-    ' (4) with its total and ISS, as its window shows them.
+    ' (4) with its total and ISS, as its window shows them; its NF-e button (the series' NFS-e) stops at
+    ' the licence's NFS-e module, which the licence doesn't grant.
     <Fact>
     Public Sub OrdemServico_NotaSoDeServico_NaSerieNfse()
         Dim Textos = Programa.Executar(Sub(Logon)
@@ -467,12 +468,12 @@ Public Class OrdemServicoTests
                                                                            Servico(Janela, "0")
                                                                            Notas(Janela)
                                                                        End Sub)
-                                           Nota_Lida(Nothing)
+                                           Nota_Lida(Sub(Nota) NotasTests.Botao(Nota, "btn_NFE").PerformClick())
                                        End Sub)
         SemErros(Textos)
-        Assert.Equal({"Janela da nota: 4 0,00 80,00 80,00", "Nota: CD_SERIE_NF 4,00, VL_PRODUTOS 0,00, VL_DESCONTO_ITENS 0,00, VL_SERVICOS 80,00, VL_DESCONTO_SERVICOS 0,00, VL_TOTAL 80,00",
+        Assert.Equal({"Janela da nota: 4 0,00 80,00 80,00", "Módulo [ NFS-e ] não Habilitado na Licença da Aplicação!", "Nota: CD_SERIE_NF 4,00, VL_PRODUTOS 0,00, VL_DESCONTO_ITENS 0,00, VL_SERVICOS 80,00, VL_DESCONTO_SERVICOS 0,00, VL_TOTAL 80,00",
                       "Serviço da nota: CD_SERVICO 90,00, VL_TOTAL 80,00, VL_DESCONTO_ITEM 0,00, AL_ISS 5,00, VL_BASE_ISS 80,00, VL_ISS 4,00"},
-                     Textos.Where(Function(t) {"Janela da nota: ", "Nota: ", "Serviço da nota: "}.Any(Function(r) t.StartsWith(r))))
+                     Textos.Where(Function(t) {"Janela da nota: ", "Nota: ", "Serviço da nota: ", "Módulo "}.Any(Function(r) t.StartsWith(r))))
     End Sub
 
 End Class
