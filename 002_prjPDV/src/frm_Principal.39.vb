@@ -140,6 +140,8 @@ Partial Public Class frm_Principal
 
     Private Sub txt_Cliente_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Cliente.Validating
         Try
+            ' The box is the closing panel's: left as the panel is hidden (Esc back to the items), it isn't asked for.
+            If Not pnl_Pagamento.Visible Then Exit Sub
             If txt_Cliente.Text = "" Then
                 MsgBox("CÓDIGO DO CLIENTE É OBRIGATÓRIO.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 lbl_Cliente.Text = ""

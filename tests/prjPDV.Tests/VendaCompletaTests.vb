@@ -199,6 +199,8 @@ Public Class VendaCompletaTests
         Try
             Pressionar(Principal, Keys.F5)
             Programa.Anotar("Pagamento: " & CType(VendaTests.Membro(Principal, "pnl_Dados_Produto"), Control).Enabled)
+            ' The customer's box, where the panel put the focus, emptied before the panel is left.
+            CType(VendaTests.Membro(Principal, "txt_Cliente"), Control).Text = ""
             Pressionar(Principal, Keys.Escape)
             Programa.Anotar("Itens: " & CType(VendaTests.Membro(Principal, "pnl_Dados_Produto"), Control).Enabled)
             Ler(Principal, "7891234567901", "2")
@@ -231,6 +233,8 @@ Public Class VendaCompletaTests
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
         Assert.Contains("Pagamento: False", Textos)
         Assert.Contains("Itens: True", Textos)
+        ' The customer's code is asked for only while the panel is in use.
+        Assert.DoesNotContain("CÓDIGO DO CLIENTE É OBRIGATÓRIO.", Textos)
         Assert.Contains("Aberto: CD_STATUS 1,00, VL_TOTAL_CUPOM 20,00, ITENS 2,00", Textos)
         Assert.Contains("Cancelado: CD_STATUS 4,00, CD_USUARIO_CANCELOU 1,00", Textos)
         Assert.Contains("Caixa: 0 PDV LIVRE", Textos)
