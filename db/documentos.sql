@@ -408,15 +408,73 @@ RETURNS void LANGUAGE sql AS $$
   WHERE CD_LANCAMENTO = p_lancamento AND CD_ITEM = p_item AND AL_ICMS_SUBST > 0
 $$;
 
+-- The taxes a nature of services retains at the source (the customer pays them for the company).
+ALTER TABLE TBL_CME ADD COLUMN IF NOT EXISTS X_RETEM_ISS boolean DEFAULT false, ADD COLUMN IF NOT EXISTS X_RETEM_INSS boolean DEFAULT false,
+  ADD COLUMN IF NOT EXISTS X_RETEM_IRRF boolean DEFAULT false, ADD COLUMN IF NOT EXISTS X_RETEM_CSLL boolean DEFAULT false,
+  ADD COLUMN IF NOT EXISTS X_RETEM_PIS boolean DEFAULT false, ADD COLUMN IF NOT EXISTS X_RETEM_COFINS boolean DEFAULT false;
+
+-- A note's service lines and their taxes (SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO_SERVICOS @CD_LANCAMENTO, @CD_ITEM, @CD_CME,
+-- @CD_SERVICO, run by the note's copy and by the orders', quotes' and pre-sales' notes after each service line they write,
+-- most with the item number already moved on past it: so the note's lines of that service are reached, whatever their
+-- number). Each takes its nature's name and CFOP, as an item does; its ISS base (its own, else its value less its
+-- discount) and ISS at its rate; its IRRF, INSS, CSLL, PIS and COFINS at its rates on its bases (their own, else its
+-- ISS base); and, where its nature retains them (X_RETEM_*), those amounts retained, 0 elsewhere, with PIS, COFINS
+-- and CSLL retained summed.
+CREATE FUNCTION sp_calcula_impostos_notas_faturamento_servicos(p_lancamento integer, p_item integer, p_cme integer, p_servico integer)
+RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_NOTAS_FATURAMENTO_SERVICOS s SET
+    DS_NATUREZA = c.DS_CME,
+    DS_CFOP = (SELECT CASE WHEN ce.DS_UF IS DISTINCT FROM cf.DS_UF THEN '6' ELSE '5' END ||
+                      substr((CASE WHEN COALESCE(e.NR_IE, '') NOT IN ('', 'ISENTO') THEN c.CD_CFOP_CONTRIBUINTE ELSE c.CD_CFOP_NAO_CONTRIBUINTE END)::text, 2)
+                 FROM TBL_NOTAS_FATURAMENTO n JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_CLIENTE
+                      LEFT JOIN TBL_ENDERECO_CIDADES ce ON ce.CD_CIDADE = e.CD_CIDADE
+                      LEFT JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_EMPRESA = n.CD_EMPRESA AND f.CD_FILIAL = n.CD_FILIAL
+                      LEFT JOIN TBL_ENTIDADES fe ON fe.CD_ENTIDADE = f.CD_ENTIDADE
+                      LEFT JOIN TBL_ENDERECO_CIDADES cf ON cf.CD_CIDADE = fe.CD_CIDADE
+                WHERE n.CD_LANCAMENTO = s.CD_LANCAMENTO),
+    VL_BASE_ISS = COALESCE(NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0)),
+    VL_BASE_IRRF = COALESCE(NULLIF(s.VL_BASE_IRRF, 0), NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0)),
+    VL_BASE_INSS = COALESCE(NULLIF(s.VL_BASE_INSS, 0), NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0)),
+    VL_BASE_CSLL = COALESCE(NULLIF(s.VL_BASE_CSLL, 0), NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0)),
+    VL_BASE_PIS = COALESCE(NULLIF(s.VL_BASE_PIS, 0), NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0)),
+    VL_BASE_COFINS = COALESCE(NULLIF(s.VL_BASE_COFINS, 0), NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0))
+  FROM (SELECT p_cme AS CD_CME) k LEFT JOIN TBL_CME c ON c.CD_CME = k.CD_CME
+  WHERE s.CD_LANCAMENTO = p_lancamento AND s.CD_SERVICO = p_servico;
+  UPDATE TBL_NOTAS_FATURAMENTO_SERVICOS SET
+    VL_ISS = round(VL_BASE_ISS * COALESCE(AL_ISS, 0) / 100, 2), VL_IRRF = round(VL_BASE_IRRF * COALESCE(AL_IRRF, 0) / 100, 2),
+    VL_INSS = round(VL_BASE_INSS * COALESCE(AL_INSS, 0) / 100, 2), VL_CSLL = round(VL_BASE_CSLL * COALESCE(AL_CSLL, 0) / 100, 2),
+    VL_PIS = round(VL_BASE_PIS * COALESCE(AL_PIS, 0) / 100, 2), VL_COFINS = round(VL_BASE_COFINS * COALESCE(AL_COFINS, 0) / 100, 2)
+  WHERE CD_LANCAMENTO = p_lancamento AND CD_SERVICO = p_servico;
+  UPDATE TBL_NOTAS_FATURAMENTO_SERVICOS s SET
+    VL_ISS_RETIDO = CASE WHEN c.X_RETEM_ISS THEN s.VL_ISS ELSE 0 END, VL_IRRF_RETIDO = CASE WHEN c.X_RETEM_IRRF THEN s.VL_IRRF ELSE 0 END,
+    VL_INSS_RETIDO = CASE WHEN c.X_RETEM_INSS THEN s.VL_INSS ELSE 0 END, VL_CSLL_RETIDO = CASE WHEN c.X_RETEM_CSLL THEN s.VL_CSLL ELSE 0 END,
+    VL_PIS_RETIDO = CASE WHEN c.X_RETEM_PIS THEN s.VL_PIS ELSE 0 END, VL_COFINS_RETIDO = CASE WHEN c.X_RETEM_COFINS THEN s.VL_COFINS ELSE 0 END,
+    VL_SOMATORIO_PIS_COFINS_CSLL = CASE WHEN c.X_RETEM_PIS THEN s.VL_PIS ELSE 0 END + CASE WHEN c.X_RETEM_COFINS THEN s.VL_COFINS ELSE 0 END
+                                   + CASE WHEN c.X_RETEM_CSLL THEN s.VL_CSLL ELSE 0 END
+  FROM (SELECT p_cme AS CD_CME) k LEFT JOIN TBL_CME c ON c.CD_CME = k.CD_CME
+  WHERE s.CD_LANCAMENTO = p_lancamento AND s.CD_SERVICO = p_servico
+$$;
+
+-- A note's taxes retained on its services (SP_RATEIO_IMPOSTO_RETIDO_NOTAS_FATURAMENTO @CD_LANCAMENTO): its lines' retained
+-- ISS, INSS, IRRF, CSLL, PIS and COFINS summed, the note window's "Retenções".
+CREATE FUNCTION sp_rateio_imposto_retido_notas_faturamento(p_lancamento integer) RETURNS void LANGUAGE sql AS $$
+  UPDATE TBL_NOTAS_FATURAMENTO n SET VL_IMPOSTO_RETIDO_SERVICOS =
+    (SELECT COALESCE(SUM(COALESCE(VL_ISS_RETIDO, 0) + COALESCE(VL_INSS_RETIDO, 0) + COALESCE(VL_IRRF_RETIDO, 0) + COALESCE(VL_CSLL_RETIDO, 0)
+                         + COALESCE(VL_PIS_RETIDO, 0) + COALESCE(VL_COFINS_RETIDO, 0)), 0)
+       FROM TBL_NOTAS_FATURAMENTO_SERVICOS s WHERE s.CD_LANCAMENTO = n.CD_LANCAMENTO)
+  WHERE n.CD_LANCAMENTO = p_lancamento
+$$;
+
 -- A note's totals from its items (SP_TOTAL_NOTAS_FATURAMENTO @CD_LANCAMENTO): the note's discount shared
 -- over its items by their value (VL_DESCONTO_RATEADO, each item its running total's rounded part less the
 -- one before it, which its NF-e's vDesc takes); products, item discounts and taxes summed; the note's
 -- total adds IPI, ST, freight, insurance and other costs and its services, less the discounts. Its
--- services' lines get their ISS (their base, else their net value, at their rate) unless a rule gave
--- it, and the note their value and discounts, as a quote's (sp_total_orcamentos).
+-- services' lines get their taxes (sp_calcula_impostos_notas_faturamento_servicos) unless a rule or that
+-- routine gave their ISS, and the note their value, discounts and retained taxes, as a quote's (sp_total_orcamentos).
 CREATE FUNCTION sp_total_notas_faturamento(p_lancamento integer) RETURNS void LANGUAGE sql AS $$
-  UPDATE TBL_NOTAS_FATURAMENTO_SERVICOS SET VL_ISS = round(COALESCE(VL_BASE_ISS, VL_TOTAL - COALESCE(VL_DESCONTO_ITEM, 0)) * COALESCE(AL_ISS, 0) / 100, 2)
-  WHERE CD_LANCAMENTO = p_lancamento AND VL_ISS IS NULL;
+  SELECT sp_calcula_impostos_notas_faturamento_servicos(CD_LANCAMENTO, CD_ITEM, CD_CME, CD_SERVICO)
+  FROM TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = p_lancamento AND VL_ISS IS NULL;
+  SELECT sp_rateio_imposto_retido_notas_faturamento(p_lancamento);
   UPDATE TBL_NOTAS_FATURAMENTO n SET VL_SERVICOS = s.total, VL_DESCONTO_SERVICOS = s.desconto
   FROM (SELECT COALESCE(SUM(VL_TOTAL), 0) AS total, COALESCE(SUM(VL_DESCONTO_ITEM), 0) AS desconto
           FROM TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = p_lancamento) s

@@ -400,10 +400,11 @@ Public Class OrdemServicoTests
         VendaTests.AnotarLinhas("Nota: ", "SELECT CD_SERIE_NF, VL_PRODUTOS, VL_DESCONTO_ITENS, VL_SERVICOS, VL_DESCONTO_SERVICOS, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
         VendaTests.AnotarLinhas("Serviço da nota: ", "SELECT CD_SERVICO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ISS, VL_BASE_ISS, VL_ISS FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = " & Codigo)
         VendaTests.AnotarLinhas("Caixa: ", "SELECT SUM(VL_ENTRADA) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_NOTA_FATURAMENTO = " & Codigo)
-        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_NOTA_FATURAMENTO = " & Codigo)
+        ' The note and any copy made of it after.
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_NOTA_FATURAMENTO >= " & Codigo)
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_SERVICOS WHERE CD_ORDEM IN (SELECT CD_ORDEM_SERVICO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo & ")")
         For Each Tabela In {"TBL_NOTAS_FATURAMENTO_ITENS_NUMEROS_SERIE", "TBL_NOTAS_FATURAMENTO_ITENS", "TBL_NOTAS_FATURAMENTO_SERVICOS", "TBL_NOTAS_FATURAMENTO"}
-            VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO = " & Codigo)
+            VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO >= " & Codigo)
         Next
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 90")
     End Sub
@@ -454,6 +455,56 @@ Public Class OrdemServicoTests
                      Textos.Where(Function(t) {"Janela da nota: ", "Nota: ", "Serviço da nota: ", "Caixa: "}.Any(Function(r) t.StartsWith(r))))
         Assert.Equal({"Xml: NCM 21069090 21069090 00", "Xml: vProd 10.00 12.50 80.00", "Xml: *[1] ICMS ICMS ISSQN", "Xml: vBC 80.00", "Xml: vISSQN 4.00", "Xml: vProd 22.50", "Xml: vDesc 5.00",
                       "Xml: vServ 80.00", "Xml: vISS 4.00", "Xml: vNF 97.50", "Xml: vPag 97.50", "Danfe: CD_STATUS_NFE_RETORNO 100,00, VL_TOTAL 97,50"},
+                     Textos.Where(Function(t) t.StartsWith("Xml: ") OrElse t.StartsWith("Danfe: ")))
+    End Sub
+
+    ' The note of the order with the two items and the service (80,00 less 6,00) whose nature (20) retains ISS and IRRF,
+    ' the company's IRRF on services 1,5 %: copied with the note window's copy button by a user with the copy right, the
+    ' copy's items, service line (nature, CFOP, bases, ISS 4,00 and IRRF 1,20 on 80,00, both retained) and totals equal
+    ' the original's, its "Retenções" 5,20; the copy issued, its NF-e's ISSQN and totals are its stored ones.
+    Private Shared Sub Copiar_E_Emitir(Nota As Form)
+        Dim Original = ClientesTests.Texto(Nota, "lbl_Cod")
+        Programa.Sim.Add("Confirma Copiar Registro Atual?")
+        NotasTests.Botao(Nota, "btn_Copiar").PerformClick()
+        Programa.Sim.Clear()
+        Dim Copia = ClientesTests.Texto(Nota, "lbl_Cod")
+        Programa.Anotar("Retenções: " & ClientesTests.Texto(Nota, "ed_VlRetencoes") & " " & (Copia <> Original))
+        For Each Numero In {Original, Copia}
+            Dim Qual = If(Numero = Original, "Original ", "Copiada ")
+            VendaTests.AnotarLinhas(Qual & "nota: ", "SELECT VL_PRODUTOS, VL_SERVICOS, VL_DESCONTO_SERVICOS, VL_IMPOSTO_RETIDO_SERVICOS, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Numero)
+            VendaTests.AnotarLinhas(Qual & "item: ", "SELECT CD_MATERIAL, NR_QUANTIDADE, VL_TOTAL, DS_CFOP FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Numero & " ORDER BY CD_ITEM")
+            VendaTests.AnotarLinhas(Qual & "serviço: ", "SELECT DS_NATUREZA, DS_CFOP, VL_BASE_ISS, VL_ISS, VL_ISS_RETIDO, VL_BASE_IRRF, VL_IRRF, VL_IRRF_RETIDO, VL_INSS_RETIDO, VL_SOMATORIO_PIS_COFINS_CSLL FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = " & Numero)
+        Next
+        Emitir(Nota)
+    End Sub
+
+    <Fact>
+    Public Sub OrdemServico_NotaComServico_CopiadaComRetencoesEEmitida()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_CME SET X_IRRF = true, X_RETEM_ISS = true, X_RETEM_IRRF = true WHERE CD_CME = 20")
+                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_IMPOSTOS SET PR_IRRF_SERVICO = 1.5 WHERE CD_EMPRESA = 1")
+                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_PERMITIR_COPIAR_NF_VENDA = true WHERE CD_CODUSUARIO = 1")
+                                           Try
+                                               OrdemDeEmpresa(Sub(Janela)
+                                                                  Servico(Janela, "6")
+                                                                  Notas(Janela)
+                                                              End Sub)
+                                               Nota_Lida(AddressOf Copiar_E_Emitir)
+                                           Finally
+                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_CME SET X_IRRF = false, X_RETEM_ISS = false, X_RETEM_IRRF = false WHERE CD_CME = 20")
+                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_IMPOSTOS SET PR_IRRF_SERVICO = NULL WHERE CD_EMPRESA = 1")
+                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_PERMITIR_COPIAR_NF_VENDA = false WHERE CD_CODUSUARIO = 1")
+                                           End Try
+                                       End Sub)
+        SemErros(Textos)
+        Dim Copia = Textos.Where(Function(t) t.StartsWith("Copiada ")).ToList()
+        Assert.Equal(Textos.Where(Function(t) t.StartsWith("Original ")).Select(Function(t) "Copiada " & t.Substring(9)), Copia)
+        Assert.Equal({"Copiada nota: VL_PRODUTOS 22,50, VL_SERVICOS 80,00, VL_DESCONTO_SERVICOS 6,00, VL_IMPOSTO_RETIDO_SERVICOS 5,20, VL_TOTAL 96,50",
+                      "Copiada item: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00, DS_CFOP 5405", "Copiada item: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50, DS_CFOP 5405",
+                      "Copiada serviço: DS_NATUREZA VENDA DE MERCADORIA, DS_CFOP 5102, VL_BASE_ISS 80,00, VL_ISS 4,00, VL_ISS_RETIDO 4,00, VL_BASE_IRRF 80,00, VL_IRRF 1,20, VL_IRRF_RETIDO 1,20, VL_INSS_RETIDO 0,00, VL_SOMATORIO_PIS_COFINS_CSLL 0,00"}, Copia)
+        Assert.Equal({"Cópia Efetuada com Sucesso!", "Retenções: 5,20 True"}, Textos.Where(Function(t) t.StartsWith("Cópia Efetuada") OrElse t.StartsWith("Retenções: ")))
+        Assert.Equal({"Xml: NCM 21069090 21069090 00", "Xml: vProd 10.00 12.50 80.00", "Xml: *[1] ICMS ICMS ISSQN", "Xml: vBC 80.00", "Xml: vISSQN 4.00", "Xml: vProd 22.50", "Xml: vDesc 6.00",
+                      "Xml: vServ 80.00", "Xml: vISS 4.00", "Xml: vNF 96.50", "Xml: vPag 96.50", "Danfe: CD_STATUS_NFE_RETORNO 100,00, VL_TOTAL 96,50"},
                      Textos.Where(Function(t) t.StartsWith("Xml: ") OrElse t.StartsWith("Danfe: ")))
     End Sub
 
