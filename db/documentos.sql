@@ -415,8 +415,8 @@ ALTER TABLE TBL_CME ADD COLUMN IF NOT EXISTS X_RETEM_ISS boolean DEFAULT false, 
 
 -- A note's service lines and their taxes (SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO_SERVICOS @CD_LANCAMENTO, @CD_ITEM, @CD_CME,
 -- @CD_SERVICO, run by the note's copy and by the orders', quotes' and pre-sales' notes after each service line they write,
--- most with the item number already moved on past it: so the note's lines of that service are reached, whatever their
--- number). Each takes its nature's name and CFOP, as an item does; its ISS base (its own, else its value less its
+-- most with the item number already moved on past it: so the note's lines of that service and nature are reached,
+-- whatever their number). Each takes its nature's name and CFOP, as an item does; its ISS base (its own, else its value less its
 -- discount) and ISS at its rate; its IRRF, INSS, CSLL, PIS and COFINS at its rates on its bases (their own, else its
 -- ISS base); and, where its nature retains them (X_RETEM_*), those amounts retained, 0 elsewhere, with PIS, COFINS
 -- and CSLL retained summed.
@@ -439,12 +439,12 @@ RETURNS void LANGUAGE sql AS $$
     VL_BASE_PIS = COALESCE(NULLIF(s.VL_BASE_PIS, 0), NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0)),
     VL_BASE_COFINS = COALESCE(NULLIF(s.VL_BASE_COFINS, 0), NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0))
   FROM (SELECT p_cme AS CD_CME) k LEFT JOIN TBL_CME c ON c.CD_CME = k.CD_CME
-  WHERE s.CD_LANCAMENTO = p_lancamento AND s.CD_SERVICO = p_servico;
+  WHERE s.CD_LANCAMENTO = p_lancamento AND s.CD_SERVICO = p_servico AND s.CD_CME IS NOT DISTINCT FROM p_cme;
   UPDATE TBL_NOTAS_FATURAMENTO_SERVICOS SET
     VL_ISS = round(VL_BASE_ISS * COALESCE(AL_ISS, 0) / 100, 2), VL_IRRF = round(VL_BASE_IRRF * COALESCE(AL_IRRF, 0) / 100, 2),
     VL_INSS = round(VL_BASE_INSS * COALESCE(AL_INSS, 0) / 100, 2), VL_CSLL = round(VL_BASE_CSLL * COALESCE(AL_CSLL, 0) / 100, 2),
     VL_PIS = round(VL_BASE_PIS * COALESCE(AL_PIS, 0) / 100, 2), VL_COFINS = round(VL_BASE_COFINS * COALESCE(AL_COFINS, 0) / 100, 2)
-  WHERE CD_LANCAMENTO = p_lancamento AND CD_SERVICO = p_servico;
+  WHERE CD_LANCAMENTO = p_lancamento AND CD_SERVICO = p_servico AND CD_CME IS NOT DISTINCT FROM p_cme;
   UPDATE TBL_NOTAS_FATURAMENTO_SERVICOS s SET
     VL_ISS_RETIDO = CASE WHEN c.X_RETEM_ISS THEN s.VL_ISS ELSE 0 END, VL_IRRF_RETIDO = CASE WHEN c.X_RETEM_IRRF THEN s.VL_IRRF ELSE 0 END,
     VL_INSS_RETIDO = CASE WHEN c.X_RETEM_INSS THEN s.VL_INSS ELSE 0 END, VL_CSLL_RETIDO = CASE WHEN c.X_RETEM_CSLL THEN s.VL_CSLL ELSE 0 END,
@@ -452,7 +452,7 @@ RETURNS void LANGUAGE sql AS $$
     VL_SOMATORIO_PIS_COFINS_CSLL = CASE WHEN c.X_RETEM_PIS THEN s.VL_PIS ELSE 0 END + CASE WHEN c.X_RETEM_COFINS THEN s.VL_COFINS ELSE 0 END
                                    + CASE WHEN c.X_RETEM_CSLL THEN s.VL_CSLL ELSE 0 END
   FROM (SELECT p_cme AS CD_CME) k LEFT JOIN TBL_CME c ON c.CD_CME = k.CD_CME
-  WHERE s.CD_LANCAMENTO = p_lancamento AND s.CD_SERVICO = p_servico
+  WHERE s.CD_LANCAMENTO = p_lancamento AND s.CD_SERVICO = p_servico AND s.CD_CME IS NOT DISTINCT FROM p_cme
 $$;
 
 -- A note's taxes retained on its services (SP_RATEIO_IMPOSTO_RETIDO_NOTAS_FATURAMENTO @CD_LANCAMENTO): its lines' retained
