@@ -596,7 +596,10 @@ Public Class NotasTests
     ' The authorised note cancelled with the cancel button: the signed cancellation event goes to
     ' SEFAZ, the note's situation is asked again, and the note keeps the cancellation's protocol; the
     ' e-mail to the customer the program then offers carries the cancellation's XML, from the company.
+    ' With the company's cumulative PIS/COFINS/CSLL rule on, the cancel and a second note deleted
+    ' with its button clear its retentions' rows with no error.
     Private Shared Sub Cancelar(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_IMPOSTOS SET X_REGRA_PIS_COFINS_CSLL_CUMULATIVA = 1 WHERE CD_EMPRESA = 1")
         Preparar_Sefaz()
         Quando("frm_Notas_Faturamento", Sub(Nota)
                                              VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
@@ -620,11 +623,17 @@ Public Class NotasTests
                                              VendaTests.AnotarLinhas("Cancelada: ", "SELECT CD_STATUS, CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE_CANCELAMENTO), DS_MOTIVO_CANCELAMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
                                              Programa.Anotar("Evento: " & Pedidos.Any(Function(p) p.Contains("<envEvento") AndAlso p.Contains("<tpEvento>110111</tpEvento>") AndAlso p.Contains("Id=""ID110111" & Chave & "01""") AndAlso p.Contains("<Signature")))
                                              Programa.Anotar("Tela: " & Campo(Nota, "ed_Status_NFE").Text)
+                                             Dim Outra = NotaComDoisItens(Nota)
+                                             Programa.Sim.Add("Confirma Exclusão do Lançamento de Venda Número : " & Outra & "?")
+                                             ClientesTests.Tecla(Nota, "Cd_Editar")
+                                             ClientesTests.Tecla(Nota, "Cd_Excluir")
+                                             VendaTests.AnotarLinhas("Excluída: ", "SELECT COUNT(*) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Outra)
                                              Fechar(Nota)
                                          End Sub)
         Try
             AbrirNotas()
         Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_IMPOSTOS SET X_REGRA_PIS_COFINS_CSLL_CUMULATIVA = NULL WHERE CD_EMPRESA = 1")
             Relogio.Dispose()
             Programa.Sim.Clear()
             Desfazer_Sefaz()
@@ -643,6 +652,8 @@ Public Class NotasTests
         Assert.StartsWith("Tela: 101 : Cancelamento de NF-e homologado", Textos.Single(Function(t) t.StartsWith("Tela: ")))
         Assert.Equal({"Anexo: <chave>-ped-can.xml procCancNFe envEvento Signature retCancNFe"}, Textos.Where(Function(t) t.StartsWith("Anexo: ")))
         Assert.Contains(Textos, Function(t) t.StartsWith("Mensagem: Segue em Anexo Arquivo XML de Cancelamento da NF-e / Nota Fiscal nr. <nota>" & vbCrLf & " Emitido por EMPRESA PADRAO LTDA."))
+        Assert.Contains("Excluída: COUNT 0,00", Textos)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
     End Sub
 
     ' A correction letter typed for the authorised note in frm_Notas_Faturamento_Carta_Correcao,

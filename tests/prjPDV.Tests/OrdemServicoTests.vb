@@ -457,6 +457,40 @@ Public Class OrdemServicoTests
                      Textos.Where(Function(t) t.StartsWith("Xml: ") OrElse t.StartsWith("Danfe: ")))
     End Sub
 
+    ' With the branch's setting to bill an order's services apart (NR_FORMA_FATURAMENTO_ORDEM_SERVICO 1,
+    ' which no window sets), "Nota" on the order of the two items (22,50) and the service (80,00 less
+    ' 5,00) gives two notes: the items' on the NF-e series (1), 22,50, the service's on the NFS-e series
+    ' (4), 75,00 with its ISS at 5 % of 80,00, 4,00; the order points to the items' note.
+    <Fact>
+    Public Sub OrdemServico_ServicosEmNotaPropria_DuasNotas()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET NR_FORMA_FATURAMENTO_ORDEM_SERVICO = 1")
+                                           Try
+                                               OrdemDeEmpresa(Sub(Janela)
+                                                                  Servico(Janela, "5")
+                                                                  Notas(Janela)
+                                                                  Dim Notas_Da_Ordem = "DBO.TBL_NOTAS_FATURAMENTO WHERE CD_ORDEM_SERVICO = " & Codigo(Janela)
+                                                                  VendaTests.AnotarLinhas("Notas: ", "SELECT CD_LANCAMENTO, CD_SERIE_NF, VL_PRODUTOS, VL_SERVICOS, VL_DESCONTO_SERVICOS, VL_TOTAL FROM " & Notas_Da_Ordem & " ORDER BY CD_LANCAMENTO")
+                                                                  VendaTests.AnotarLinhas("Serviço: ", "SELECT VL_BASE_ISS, VL_ISS FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM " & Notas_Da_Ordem & ")")
+                                                                  VendaTests.AnotarLinhas("Ordem: ", "SELECT CD_LANCAMENTO_NF FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo(Janela))
+                                                                  For Each Tabela In {"TBL_NOTAS_FATURAMENTO_SERVICOS", "TBL_NOTAS_FATURAMENTO"}
+                                                                      VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM " & Notas_Da_Ordem & " AND CD_SERIE_NF = 4)")
+                                                                  Next
+                                                              End Sub)
+                                               Nota_Lida(Nothing)
+                                           Finally
+                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET NR_FORMA_FATURAMENTO_ORDEM_SERVICO = 0")
+                                           End Try
+                                       End Sub)
+        SemErros(Textos)
+        Dim Codigos = Textos.Where(Function(t) t.StartsWith("Notas: ")).Select(Function(t) t.Split(","c)(0).Substring(21)).ToArray()
+        Assert.Equal({"Notas: CD_LANCAMENTO " & Codigos(0) & ",00, CD_SERIE_NF 1,00, VL_PRODUTOS 22,50, VL_SERVICOS 0,00, VL_DESCONTO_SERVICOS 0,00, VL_TOTAL 22,50",
+                      "Notas: CD_LANCAMENTO " & Codigos(1) & ",00, CD_SERIE_NF 4,00, VL_PRODUTOS 0,00, VL_SERVICOS 80,00, VL_DESCONTO_SERVICOS 5,00, VL_TOTAL 75,00",
+                      "Serviço: VL_BASE_ISS 80,00, VL_ISS 4,00", "Ordem: CD_LANCAMENTO_NF " & Codigos(0) & ",00", "Janela da nota: 1 22,50 0,00 22,50"},
+                     Textos.Where(Function(t) {"Notas: ", "Serviço: ", "Ordem: ", "Janela da nota: "}.Any(Function(r) t.StartsWith(r))))
+        Assert.Contains("LANÇAMENTO DE VENDA GERADO COM SUCESSO!" & vbNewLine & "Códigos de Lançamento Números: " & Codigos(0) & " e " & Codigos(1), Textos)
+    End Sub
+
     ' "Nota" on an order of the service alone (80,00): its note is made on the branch's NFS-e series
     ' (4) with its total and ISS, as its window shows them; its NF-e button (the series' NFS-e) stops at
     ' the licence's NFS-e module, which the licence doesn't grant.
