@@ -9,11 +9,13 @@ Partial Public Class Mivorio_Tributario
     ''' <summary>
     ''' Exports one sales invoice (TBL_NOTAS_FATURAMENTO) to the tax tables: the LCTOFISSAI header,
     ''' its totals per CFOP and rate in LCTOFISSAICFOP, its tax-substitution items and the SPED
-    ''' observations, then keeps the header key on the invoice.
+    ''' observations, then keeps the header key on the invoice. Its services (a CFOP of no ICMS, as its NF-e gives
+    ''' them) get their own CFOP rows, so that the rows add up to the header's total.
     ''' </summary>
     Public Sub LctoFisSai_Faturamento(ByVal Cd_Lancamento As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
         Dim chave = ExportarLancamentoFiscal(Cd_Lancamento, True, "QEMP_SAI_NFV_", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_CFOP",
-                                             "UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_LANCAMENTO = ?", Not X_Integracao_WebService, 4)
+                                             "UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_CHAVE_MIVORIO_TRIBUTARIO = ?, CD_STATUS_INTEGRACAO_MIVORIO = 2 WHERE CD_LANCAMENTO = ?", Not X_Integracao_WebService, 4,
+                                             "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_CFOP_SERVICOS")
         If chave Is Nothing Then Exit Sub
         LctoFisSai_Faturamento_SubstituicaoTributaria(Cd_Lancamento, chave)
         LctoFisSai_Faturamento_Observacoes(Cd_Lancamento, chave(0), chave(1), X_Exportacao_Unica, X_Integracao_WebService)
@@ -95,10 +97,11 @@ Partial Public Class Mivorio_Tributario
     ''' observations take them) and the participant's state, or Nothing when the company has no export configuration or the
     ''' header view has no row. An error is written to the export log. A document of statusCancelado (a billing note's, purchase's or entry other note's 4)
     ''' goes as the other notes' export sends a cancelled one: its amounts zeroed, situation 2 and CANCELADA 1.
+    ''' The view of its services, if given, adds a row of no ICMS for each of their CFOPs.
     ''' </summary>
     Private Function ExportarLancamentoFiscal(ByVal Cd_Lancamento As Integer, ByVal saida As Boolean, ByVal prefixoChave As String, ByVal viewCabecalho As String,
                                               ByVal viewCfop As String, ByVal sqlGravarChave As String, Optional ByVal registrarParticipante As Boolean = False,
-                                              Optional ByVal statusCancelado As Integer = -1) As String()
+                                              Optional ByVal statusCancelado As Integer = -1, Optional ByVal viewCfopServicos As String = Nothing) As String()
         Dim tabela As String = If(saida, "LCTOFISSAI", "LCTOFISENT")
         Dim colunaChave As String = "CHAVE" & tabela
         Call Libera_Memoria()
@@ -165,7 +168,10 @@ Partial Public Class Mivorio_Tributario
 
             AtualizarStatusProcessamento("Aguarde... Gerando Totais por Natureza - CFOP.")
             Dim tabelaCfop As String = tabela & "CFOP"
-            For Each total In RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(String.Format("SELECT * FROM {0} WHERE CD_LANCAMENTO = ? ORDER BY DS_CFOP", viewCfop), Cd_Lancamento)
+            Dim totais = RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(String.Format("SELECT * FROM {0} WHERE CD_LANCAMENTO = ? ORDER BY DS_CFOP", viewCfop), Cd_Lancamento)
+            If viewCfopServicos IsNot Nothing Then totais.AddRange(RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(String.Format("SELECT DS_CFOP, 0 AS AL_ICMS, SUM(VL_CONTABIL) AS VL_CONTABIL, " &
+                "SUM(VL_BASE_ICMS) AS VL_BASE_ICMS, 0 AS VL_ICMS FROM {0} WHERE CD_LANCAMENTO = ? GROUP BY DS_CFOP ORDER BY DS_CFOP", viewCfopServicos), Cd_Lancamento))
+            For Each total In totais
                 Dim cfop As String = Replace(Replace(Convert.ToString(total.DS_CFOP), ".", ""), " ", "")
                 Dim existenteCfop = LerTabelaTributaria(tabelaCfop, "SELECT * FROM " & tabelaCfop & " WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND " & colunaChave & " = @CHAVE AND CODIGOCFOP = @CODIGOCFOP AND ALIQIMPOSTO = @ALIQIMPOSTO",
                                                         "@CODIGOEMPRESA", Codigo_Empresa_Mivorio_Tributario, "@CHAVE", chave, "@CODIGOCFOP", cfop, "@ALIQIMPOSTO", total.AL_ICMS)

@@ -61,7 +61,8 @@ Public Class MivorioTributarioTests
     ' gives one header (the series' species and number) and one total per CFOP, and takes the
     ' series' model (which E113 reads) as the header's; a second run updates them instead of writing
     ' them again, and the note keeps the tax system's key; the header carries the note's access key. The
-    ' customer is registered in PESSOA once and the header takes its code.
+    ' customer is registered in PESSOA once and the header takes its code. Its service (80,00 less 5,00,
+    ' no CFOP typed) gets a row of its own, at the NF-e's CFOP 5933 with no ICMS, so that the rows add up to the header.
     <Fact>
     Public Sub ExportarFaturamento_DuasVezes_GravaUmCabecalhoETotaisPorCfop()
         Dim banco = Conectar()
@@ -72,8 +73,10 @@ Public Class MivorioTributarioTests
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9501)
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, CD_CIDADE) VALUES (9501, 'CLIENTE 9501', '95.010.950/0001-01', 3550308)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9501)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = ?", 9501)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL, NR_CHAVE_NFE) VALUES (9501, 1, 1, 9501, 2, 1, '2026-12-10', 321, 303, '35261201234567000195550010000003211000003210')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, CD_SERIE_NF, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL, NR_CHAVE_NFE) VALUES (9501, 1, 1, 9501, 2, 1, '2026-12-10', 321, 378, '35261201234567000195550010000003211000003210')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_SERVICOS (CD_LANCAMENTO, CD_ITEM, VL_TOTAL, VL_DESCONTO_ITEM) VALUES (9501, 1, 80, 5)")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, VL_FRETE, VL_DESCONTO_RATEADO) VALUES (9501, 1, '5.102', 18, 200, 200, 36, 4, 1.6), (9501, 2, '5.102', 18, 50, 40, 7.2, 1, 0.4), (9501, 3, '5.405', 0, 50, 0, 0, 0, 0)")
 
         ' A note without adjustments (C197) writes nothing to the export's log.
@@ -88,7 +91,7 @@ Public Class MivorioTributarioTests
         Assert.False(IO.File.Exists(log), If(IO.File.Exists(log), IO.File.ReadAllText(log), ""))
 
         Dim cabecalhos = Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, VALORCONTABIL, CODIGOTIPODCTOSINTEGRA, CDMODELO, CHAVENFESAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
-        Assert.Equal({"321|NFE|1|303.00|55|55|35261201234567000195550010000003211000003210"}, cabecalhos)
+        Assert.Equal({"321|NFE|1|378.00|55|55|35261201234567000195550010000003211000003210"}, cabecalhos)
         Dim pessoas = Linhas(banco, "SELECT P.NOMEPESSOA, P.SIGLAESTADO, P.CODIGOMUNIC, P.CODIGOPESSOA = L.CODIGOPESSOA FROM PESSOA P, LCTOFISSAI L WHERE P.INSCRFEDERAL = '95.010.950/0001-01' AND L.CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")
         Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '95.010.950/0001-01'")
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9501)
@@ -96,7 +99,7 @@ Public Class MivorioTributarioTests
         Assert.Equal(55, RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT CD_SINTEGRA FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501))
         Dim cfops = Linhas(banco, "SELECT CODIGOCFOP, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI = " & Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")(0) & " ORDER BY CODIGOCFOP")
         ' The items' accounting value with their shares of the note's freight (5) and discount (2), as the note's total.
-        Assert.Equal({"5102|253.00|240.00|43.20", "5405|50.00|0.00|0.00"}, cfops)
+        Assert.Equal({"5102|253.00|240.00|43.20", "5405|50.00|0.00|0.00", "5933|75.00|0.00|0.00"}, cfops)
         Assert.False(String.IsNullOrEmpty(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CD_CHAVE_MIVORIO_TRIBUTARIO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9501)))
 
         ' Cancelled once exported (status 4), the next run updates it as a cancelled note: amounts zeroed, situation 2, flag 1.
@@ -105,7 +108,7 @@ Public Class MivorioTributarioTests
             Call New Mivorio_Tributario().LctoFisSai_Faturamento(9501, False, False)
         End Using
         Assert.Equal({"0.00|2|1"}, Linhas(banco, "SELECT VALORCONTABIL, CDSITUACAO, CANCELADA FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'"))
-        Assert.Equal({"5102|0.00|0.00|0.00", "5405|0.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI = " &
+        Assert.Equal({"5102|0.00|0.00|0.00", "5405|0.00|0.00|0.00", "5933|0.00|0.00|0.00"}, Linhas(banco, "SELECT CODIGOCFOP, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI = " &
                                                                           Linhas(banco, "SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM = 'QEMP_SAI_NFV_9501'")(0) & " ORDER BY CODIGOCFOP"))
     End Sub
 

@@ -120,7 +120,8 @@ Public Class SintegraTests
 
     ' A sales note and a purchase of March 2025, each of 10,00 at 18 % (CFOP 5.102 / 1.102) and 10,00 at
     ' 0 % (5.405 / 1.403) with a freight of 0,01 its items don't hold (20,01): "Ambos" gives each note two
-    ' 50s that add up to its total, the cent to its first CFOP (10,01 and 10,00), and 90 counts four.
+    ' 50s that add up to its total, the cent to its first CFOP (10,01 and 10,00), and 90 counts four; the sales
+    ' note's service (80,00 less 5,00, in its total) is none of its goods and no part of its 50s.
     <Fact>
     Public Sub Exportacao_CentavoDoTotal_Registros50SomamONota()
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sintegra_rateio")
@@ -129,12 +130,14 @@ Public Class SintegraTests
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_50 = 1 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
             Dim apagar = Sub()
                              Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9081)
+                             Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = ?", 9081)
                              Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9081)
                              Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9082)
                              Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9082)
                          End Sub
             apagar()
-            Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, CD_SERIE_NF, VL_FRETE, VL_TOTAL, CD_STATUS) VALUES (?, 1, 1, 4, '2025-03-10', 81, 1, 0.01, 20.01, 2)", 9081)
+            Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, CD_SERIE_NF, VL_FRETE, VL_TOTAL, CD_STATUS) VALUES (?, 1, 1, 4, '2025-03-10', 81, 1, 0.01, 95.01, 2)", 9081)
+            Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_SERVICOS (CD_LANCAMENTO, CD_ITEM, VL_TOTAL, VL_DESCONTO_ITEM) VALUES (?, 1, 80, 5)", 9081)
             Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, CD_CME, DS_CFOP, AL_ICMS, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES " &
                      "(?, 1, 20, 1, 20, '5.102', 18, 10, 10, 1.8), (?, 2, 1, 1, 20, '5.405', 0, 10, 0, 0)", 9081, 9081)
             Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_ENTRADA, CD_SINTEGRA, DS_SERIE, NR_DOCUMENTO, VL_TOTAL, CD_FRETE, CD_STATUS) VALUES (?, 1, 1, 4, '2025-03-10', 55, '1', 82, 20.01, 1, 2)", 9082)
