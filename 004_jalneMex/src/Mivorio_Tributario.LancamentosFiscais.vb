@@ -97,7 +97,7 @@ Partial Public Class Mivorio_Tributario
     ''' observations take them) and the participant's state, or Nothing when the company has no export configuration or the
     ''' header view has no row. An error is written to the export log. A document of statusCancelado (a billing note's, purchase's or entry other note's 4)
     ''' goes as the other notes' export sends a cancelled one: its amounts zeroed, situation 2 and CANCELADA 1.
-    ''' The view of its services, if given, adds a row of no ICMS for each of their CFOPs.
+    ''' The view of its services, if given, adds their values at no ICMS to the rows of their CFOPs (a row of the same CFOP and rate sums both).
     ''' </summary>
     Private Function ExportarLancamentoFiscal(ByVal Cd_Lancamento As Integer, ByVal saida As Boolean, ByVal prefixoChave As String, ByVal viewCabecalho As String,
                                               ByVal viewCfop As String, ByVal sqlGravarChave As String, Optional ByVal registrarParticipante As Boolean = False,
@@ -168,9 +168,10 @@ Partial Public Class Mivorio_Tributario
 
             AtualizarStatusProcessamento("Aguarde... Gerando Totais por Natureza - CFOP.")
             Dim tabelaCfop As String = tabela & "CFOP"
-            Dim totais = RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(String.Format("SELECT * FROM {0} WHERE CD_LANCAMENTO = ? ORDER BY DS_CFOP", viewCfop), Cd_Lancamento)
-            If viewCfopServicos IsNot Nothing Then totais.AddRange(RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(String.Format("SELECT DS_CFOP, 0 AS AL_ICMS, SUM(VL_CONTABIL) AS VL_CONTABIL, " &
-                "SUM(VL_BASE_ICMS) AS VL_BASE_ICMS, 0 AS VL_ICMS FROM {0} WHERE CD_LANCAMENTO = ? GROUP BY DS_CFOP ORDER BY DS_CFOP", viewCfopServicos), Cd_Lancamento))
+            Dim totais = If(viewCfopServicos Is Nothing, RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(String.Format("SELECT * FROM {0} WHERE CD_LANCAMENTO = ? ORDER BY DS_CFOP", viewCfop), Cd_Lancamento),
+                RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(String.Format("SELECT REPLACE(DS_CFOP, '.', '') AS DS_CFOP, AL_ICMS, SUM(VL_CONTABIL) AS VL_CONTABIL, SUM(VL_BASE_ICMS) AS VL_BASE_ICMS, SUM(VL_ICMS) AS VL_ICMS " &
+                "FROM (SELECT DS_CFOP, AL_ICMS, VL_CONTABIL, VL_BASE_ICMS, VL_ICMS FROM {0} WHERE CD_LANCAMENTO = ? UNION ALL SELECT DS_CFOP, 0, VL_CONTABIL, VL_BASE_ICMS, 0 FROM {1} WHERE CD_LANCAMENTO = ?) t " &
+                "GROUP BY REPLACE(DS_CFOP, '.', ''), AL_ICMS ORDER BY 1", viewCfop, viewCfopServicos), Cd_Lancamento, Cd_Lancamento))
             For Each total In totais
                 Dim cfop As String = Replace(Replace(Convert.ToString(total.DS_CFOP), ".", ""), " ", "")
                 Dim existenteCfop = LerTabelaTributaria(tabelaCfop, "SELECT * FROM " & tabelaCfop & " WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND " & colunaChave & " = @CHAVE AND CODIGOCFOP = @CODIGOCFOP AND ALIQIMPOSTO = @ALIQIMPOSTO",
