@@ -93,7 +93,8 @@ UPDATE TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = 0 WHERE CD_EMPRESA = 1;
 -- out unless the order is cancelled; the item by its CD_ID), and the branch's available stock of the
 -- material moves by it less what the item's kardex line had moved (a branch without a stock row, or
 -- without a stock in it, starts from the product's registered stock); a kardex line deleted, by it or
--- by a cancel that clears the whole document's lines after its first item, takes its movement back. The kardex keeps one line per document item with the quantity
+-- by a cancel that clears the whole document's lines after its first item, takes its movement back,
+-- from the stock and from the balance of the material's later lines. The kardex keeps one line per document item with the quantity
 -- and the balance after it, the cost kardex one with the branch's average cost, both numbered in the
 -- material's order (CD_CONTADOR) as the inventories read them.
 CREATE FUNCTION PROCEDURE_CALCULA_ESTOQUE(p_empresa integer, p_origem integer, p_lancamento integer, p_item integer,
@@ -145,6 +146,8 @@ CREATE FUNCTION trg_materiais_kardex_estoque_exclusao() RETURNS trigger LANGUAGE
 BEGIN
   UPDATE TBL_MATERIAIS_ESTOQUE SET NR_ESTOQUE_DISPONIVEL = NR_ESTOQUE_DISPONIVEL - OLD.NR_QUANTIDADE
    WHERE CD_EMPRESA = OLD.CD_EMPRESA AND CD_FILIAL = OLD.CD_FILIAL AND CD_MATERIAL = OLD.CD_MATERIAL;
+  UPDATE TBL_MATERIAIS_KARDEX_ESTOQUE SET NR_SALDO = NR_SALDO - OLD.NR_QUANTIDADE
+   WHERE CD_EMPRESA = OLD.CD_EMPRESA AND CD_FILIAL = OLD.CD_FILIAL AND CD_MATERIAL = OLD.CD_MATERIAL AND CD_CONTADOR > OLD.CD_CONTADOR;
   RETURN NULL;
 END $$;
 CREATE TRIGGER TRG_TBL_MATERIAIS_KARDEX_ESTOQUE_EXCLUSAO AFTER DELETE ON TBL_MATERIAIS_KARDEX_ESTOQUE

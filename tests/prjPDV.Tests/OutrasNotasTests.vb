@@ -413,19 +413,27 @@ Public Class OutrasNotasTests
     End Sub
 
     ' An exit note and an entry one (type 5, purchase nature 10, wallet 2, form 5) invoiced, then each
-    ' cancelled with the cancel button on the seed's NF-e settings; the rows the exports read of the exit one.
+    ' reopened and cancelled with the cancel button on the seed's NF-e settings; the rows the exports
+    ' read of the exit one, and the stock with its kardex's last balance.
     Private Shared Sub Cancelar(Logon As Form)
         NotasTests.Preparar_Sefaz()
         Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
         Licenca.SetValue(Nothing, "True")
         Quando("frm_Outras_Notas", Sub(Nota)
-                                        For Each Dados In {({"1", "1", "20", "1"}), ({"5", "5", "10", "2"})}
-                                            Dim Codigo = Emitida(Nota, "20", Dados(0), Dados(1), Dados(2), Dados(3))
+                                        Dim Codigos = {({"1", "1", "20", "1"}), ({"5", "5", "10", "2"})}.Select(Function(Dados) Emitida(Nota, "20", Dados(0), Dados(1), Dados(2), Dados(3))).ToArray()
+                                        For Each Codigo In Codigos
+                                            Quando("frm_PesqOutras_Notas", Sub(Notas)
+                                                                                CType(Campo(Notas, "cmb_Campos"), ComboBox).SelectedIndex = 0
+                                                                                Campo(Notas, "txt_Texto").Text = CStr(Val(Codigo))
+                                                                                ClientesTests.Menu(Notas, "btn_Pesquisar")
+                                                                                ClientesTests.Menu(Notas, "btn_MultiSelecao")
+                                                                            End Sub)
+                                            ClientesTests.Tecla(Nota, "Cd_Pesquisar")
                                             Programa.Sim.Add("A NF-e também será Cancelada sendo Impossível Desfazer o Processo! Confirma? " & Campo(Nota, "ed_Documento").Text & "?")
                                             Programa.Nao.Add("Enviar Email com o Protocolo de Cancelamento para o Destinatário? " & Campo(Nota, "ed_Documento").Text & "?")
                                             Botao(Nota, "btn_CancelaNF").PerformClick()
                                             VendaTests.AnotarLinhas("Cancelada: ", "SELECT CD_STATUS, CD_STATUS_NFE_RETORNO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
-                                            VendaTests.AnotarLinhas("Devolvido: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
+                                            VendaTests.AnotarLinhas("Devolvido: ", "SELECT E.CD_MATERIAL, E.NR_ESTOQUE_DISPONIVEL, (SELECT K.NR_SALDO FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE K WHERE K.CD_EMPRESA = 1 AND K.CD_FILIAL = 1 AND K.CD_MATERIAL = E.CD_MATERIAL ORDER BY K.CD_CONTADOR DESC LIMIT 1) AS NR_SALDO FROM DBO.TBL_MATERIAIS_ESTOQUE E WHERE E.CD_EMPRESA = 1 AND E.CD_FILIAL = 1 AND E.CD_MATERIAL IN (1, 20) ORDER BY E.CD_MATERIAL")
                                             VendaTests.AnotarLinhas("Exportada: ", "SELECT S.CD_STATUS, (SELECT COUNT(*) FROM DBO.SEL_EXPORTAR_SINTEGRA_REGISTRO_50_NOTAS_EMITIDAS_CANCELADAS C WHERE C.NR_DOCUMENTO = S.NR_DOCUMENTO::integer) AS NR_SINTEGRA FROM DBO.SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_SAIDAS S WHERE S.CD_NOTA = " & Val(Codigo))
                                         Next
                                         Copiada(Nota, True)
@@ -450,9 +458,12 @@ Public Class OutrasNotasTests
         Assert.False(Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ")), String.Join(vbLf, Textos))
         Assert.Equal({"Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00", "Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00"}, Textos.Where(Function(t) t.StartsWith("Cancelada: ")))
         Assert.Equal({"Exportada: CD_STATUS 4,00, NR_SINTEGRA 2,00"}, Textos.Where(Function(t) t.StartsWith("Exportada: ")))
-        ' Each note gives back the stock of both its products (100 of product 1 and 500 of 20 before each).
-        Assert.Equal({"Devolvido: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Devolvido: CD_MATERIAL 20,00, NR_ESTOQUE_DISPONIVEL 500,00",
-                      "Devolvido: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Devolvido: CD_MATERIAL 20,00, NR_ESTOQUE_DISPONIVEL 500,00"}, Textos.Where(Function(t) t.StartsWith("Devolvido: ")))
+        ' Each note gives back the stock of both its products (100 of product 1 and 500 of 20 before both; the exit
+        ' one's cancel leaves the entry's 1 and 4), and the balance of the entry's later kardex lines follows the exit's
+        ' (the lines before both notes are an earlier test's).
+        Assert.Equal({"Devolvido: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 101,00, NR_SALDO 101,00", "Devolvido: CD_MATERIAL 20,00, NR_ESTOQUE_DISPONIVEL 504,00, NR_SALDO 504,00",
+                      "Devolvido: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Devolvido: CD_MATERIAL 20,00, NR_ESTOQUE_DISPONIVEL 500,00"},
+                     Textos.Where(Function(t) t.StartsWith("Devolvido: ")).Select(Function(t, i) If(i < 2, t, t.Remove(t.IndexOf(", NR_SALDO")))))
         ' The cancelled entry note copied: both items of the copy open, one is deleted, and the copy's totals follow.
         Assert.Equal({"Aberto: PRODUTO PADRAO, custo 6,0000", "Aberto: PARAFUSO SEXTAVADO, custo 24,0000", "Grade: 1, total 8,00"}, Textos.Where(Function(t) t.StartsWith("Aberto: ") OrElse t.StartsWith("Grade: 1")))
         Assert.Equal({"Copia: NR_ITENS 2,00, VL_PRODUTOS 58,00, VL_BASE_ICMS 0,00, VL_TOTAL 58,00", "Copia: NR_ITENS 1,00, VL_PRODUTOS 8,00, VL_BASE_ICMS 0,00, VL_TOTAL 8,00"}, Textos.Where(Function(t) t.StartsWith("Copia: ")))
