@@ -368,9 +368,22 @@ BEGIN
   END LOOP;
 END $$;
 
+-- The CFOP a billing note's nature gives its lines: the nature's CFOP for a contributor (a customer with an IE)
+-- or not, 6xxx when the customer's state is not the branch's.
+CREATE FUNCTION cfop_nota_faturamento(p_lancamento integer, p_cme integer) RETURNS varchar LANGUAGE sql AS $$
+  SELECT CASE WHEN ce.DS_UF IS DISTINCT FROM cf.DS_UF THEN '6' ELSE '5' END ||
+         substr((CASE WHEN COALESCE(e.NR_IE, '') NOT IN ('', 'ISENTO') THEN c.CD_CFOP_CONTRIBUINTE ELSE c.CD_CFOP_NAO_CONTRIBUINTE END)::text, 2)
+  FROM TBL_NOTAS_FATURAMENTO n JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_CLIENTE
+       JOIN TBL_CME c ON c.CD_CME = p_cme
+       LEFT JOIN TBL_ENDERECO_CIDADES ce ON ce.CD_CIDADE = e.CD_CIDADE
+       LEFT JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_EMPRESA = n.CD_EMPRESA AND f.CD_FILIAL = n.CD_FILIAL
+       LEFT JOIN TBL_ENTIDADES fe ON fe.CD_ENTIDADE = f.CD_ENTIDADE
+       LEFT JOIN TBL_ENDERECO_CIDADES cf ON cf.CD_CIDADE = fe.CD_CIDADE
+  WHERE n.CD_LANCAMENTO = p_lancamento
+$$;
+
 -- A note's item CFOP and taxes (SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO @CD_LANCAMENTO, @CD_ITEM, @CD_CME, @CD_MATERIAL,
--- run by frm_Notas_Faturamento_Itens when it reprices the items): the nature's CFOP for a contributor
--- (a customer with an IE) or not, 6xxx when the customer's state is not the branch's; the ICMS base is the item's total less
+-- run by frm_Notas_Faturamento_Itens when it reprices the items): its nature's CFOP (cfop_nota_faturamento); the ICMS base is the item's total less
 -- its discounts (its own and its share of the note's), with its freight, insurance and other costs, when the nature computes ICMS; ICMS, IPI,
 -- PIS and COFINS are their rates on it; the item takes its nature's name and tax situation (the CST or
 -- CSOSN, as the note's readers take it, without the origin the nature's holds first). With an ST rate,
@@ -380,14 +393,7 @@ CREATE FUNCTION sp_calcula_impostos_notas_faturamento(p_lancamento integer, p_it
 RETURNS void LANGUAGE sql AS $$
   UPDATE TBL_NOTAS_FATURAMENTO_ITENS i SET
     DS_NATUREZA = c.DS_CME, DS_SITTRIBUTARIA = substr(c.DS_SITTRIBUTARIA, 2),
-    DS_CFOP = (SELECT CASE WHEN ce.DS_UF IS DISTINCT FROM cf.DS_UF THEN '6' ELSE '5' END ||
-                      substr((CASE WHEN COALESCE(e.NR_IE, '') NOT IN ('', 'ISENTO') THEN c.CD_CFOP_CONTRIBUINTE ELSE c.CD_CFOP_NAO_CONTRIBUINTE END)::text, 2)
-                 FROM TBL_NOTAS_FATURAMENTO n JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_CLIENTE
-                      LEFT JOIN TBL_ENDERECO_CIDADES ce ON ce.CD_CIDADE = e.CD_CIDADE
-                      LEFT JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_EMPRESA = n.CD_EMPRESA AND f.CD_FILIAL = n.CD_FILIAL
-                      LEFT JOIN TBL_ENTIDADES fe ON fe.CD_ENTIDADE = f.CD_ENTIDADE
-                      LEFT JOIN TBL_ENDERECO_CIDADES cf ON cf.CD_CIDADE = fe.CD_CIDADE
-                WHERE n.CD_LANCAMENTO = i.CD_LANCAMENTO),
+    DS_CFOP = cfop_nota_faturamento(i.CD_LANCAMENTO, c.CD_CME),
     VL_BASE_ICMS = CASE WHEN c.X_ICMS_CONTRIBUINTE OR c.X_ICMS_NAO_CONTRIBUINTE
                         THEN COALESCE(i.VL_TOTAL, 0) - COALESCE(i.VL_DESCONTO_ITEM, 0) - COALESCE(i.VL_DESCONTO_RATEADO, 0) + COALESCE(i.VL_FRETE, 0) + COALESCE(i.VL_SEGURO, 0) + COALESCE(i.VL_OUTRAS, 0)
                         ELSE 0 END,
@@ -424,14 +430,7 @@ CREATE FUNCTION sp_calcula_impostos_notas_faturamento_servicos(p_lancamento inte
 RETURNS void LANGUAGE sql AS $$
   UPDATE TBL_NOTAS_FATURAMENTO_SERVICOS s SET
     DS_NATUREZA = c.DS_CME,
-    DS_CFOP = (SELECT CASE WHEN ce.DS_UF IS DISTINCT FROM cf.DS_UF THEN '6' ELSE '5' END ||
-                      substr((CASE WHEN COALESCE(e.NR_IE, '') NOT IN ('', 'ISENTO') THEN c.CD_CFOP_CONTRIBUINTE ELSE c.CD_CFOP_NAO_CONTRIBUINTE END)::text, 2)
-                 FROM TBL_NOTAS_FATURAMENTO n JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_CLIENTE
-                      LEFT JOIN TBL_ENDERECO_CIDADES ce ON ce.CD_CIDADE = e.CD_CIDADE
-                      LEFT JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_EMPRESA = n.CD_EMPRESA AND f.CD_FILIAL = n.CD_FILIAL
-                      LEFT JOIN TBL_ENTIDADES fe ON fe.CD_ENTIDADE = f.CD_ENTIDADE
-                      LEFT JOIN TBL_ENDERECO_CIDADES cf ON cf.CD_CIDADE = fe.CD_CIDADE
-                WHERE n.CD_LANCAMENTO = s.CD_LANCAMENTO),
+    DS_CFOP = cfop_nota_faturamento(s.CD_LANCAMENTO, c.CD_CME),
     VL_BASE_ISS = COALESCE(NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0)),
     VL_BASE_IRRF = COALESCE(NULLIF(s.VL_BASE_IRRF, 0), NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0)),
     VL_BASE_INSS = COALESCE(NULLIF(s.VL_BASE_INSS, 0), NULLIF(s.VL_BASE_ISS, 0), s.VL_TOTAL - COALESCE(s.VL_DESCONTO_ITEM, 0)),

@@ -10,7 +10,7 @@ Partial Public Class Mivorio_Tributario
     ''' Exports one sales invoice (TBL_NOTAS_FATURAMENTO) to the tax tables: the LCTOFISSAI header,
     ''' its totals per CFOP and rate in LCTOFISSAICFOP, its tax-substitution items and the SPED
     ''' observations, then keeps the header key on the invoice. Its services (a CFOP of no ICMS, as its NF-e gives
-    ''' them) get their own CFOP rows, so that the rows add up to the header's total.
+    ''' them) add to the CFOP rows, so that the rows add up to the header's total.
     ''' </summary>
     Public Sub LctoFisSai_Faturamento(ByVal Cd_Lancamento As Integer, ByVal X_Exportacao_Unica As Boolean, ByVal X_Integracao_WebService As Boolean)
         Dim chave = ExportarLancamentoFiscal(Cd_Lancamento, True, "QEMP_SAI_NFV_", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO", "DBO.SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_CFOP",
