@@ -7964,6 +7964,8 @@ CREATE TABLE TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE (
   CD_EMPRESA integer,
   CD_FILIAL integer,
   DS_URL varchar,
+  DS_SERVICO varchar,
+  DS_SCHEMA varchar,
   CD_USUARIO integer,
   CD_USUARIOAT integer,
   DT_CADASTRO timestamp DEFAULT now(),

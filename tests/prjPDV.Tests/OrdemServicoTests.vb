@@ -461,7 +461,8 @@ Public Class OrdemServicoTests
     ' With the branch's setting to bill an order's services apart (NR_FORMA_FATURAMENTO_ORDEM_SERVICO 1,
     ' which no window sets), "Nota" on the order of the two items (22,50) and the service (80,00 less
     ' 5,00) gives two notes: the items' on the NF-e series (1), 22,50, the service's on the NFS-e series
-    ' (4), 75,00 with its ISS at 5 % of 80,00, 4,00; the order points to the items' note.
+    ' (4), 75,00 with its ISS at 5 % of 80,00, 4,00; the order points to the items' note. The services'
+    ' note is then edited and deleted in the notes' window (Excluir).
     <Fact>
     Public Sub OrdemServico_ServicosEmNotaPropria_DuasNotas()
         Dim Textos = Programa.Executar(Sub(Logon)
@@ -474,11 +475,9 @@ Public Class OrdemServicoTests
                                                                   VendaTests.AnotarLinhas("Notas: ", "SELECT CD_LANCAMENTO, CD_SERIE_NF, VL_PRODUTOS, VL_SERVICOS, VL_DESCONTO_SERVICOS, VL_TOTAL FROM " & Notas_Da_Ordem & " ORDER BY CD_LANCAMENTO")
                                                                   VendaTests.AnotarLinhas("Serviço: ", "SELECT VL_BASE_ISS, VL_ISS FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM " & Notas_Da_Ordem & ")")
                                                                   VendaTests.AnotarLinhas("Ordem: ", "SELECT CD_LANCAMENTO_NF FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo(Janela))
-                                                                  For Each Tabela In {"TBL_NOTAS_FATURAMENTO_SERVICOS", "TBL_NOTAS_FATURAMENTO"}
-                                                                      VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM " & Notas_Da_Ordem & " AND CD_SERIE_NF = 4)")
-                                                                  Next
+                                                                  Nota_Servicos = CStr(VendaTests.Banco().Execute("SELECT CD_LANCAMENTO FROM " & Notas_Da_Ordem & " AND CD_SERIE_NF = 4").Fields(0).Value)
                                                               End Sub)
-                                               Nota_Lida(Nothing)
+                                               Nota_Lida(AddressOf Excluir)
                                            Finally
                                                VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET NR_FORMA_FATURAMENTO_ORDEM_SERVICO = 0")
                                            End Try
@@ -490,6 +489,20 @@ Public Class OrdemServicoTests
                       "Serviço: VL_BASE_ISS 80,00, VL_ISS 4,00", "Ordem: CD_LANCAMENTO_NF " & Codigos(0) & ",00", "Janela da nota: 1 22,50 0,00 22,50"},
                      Textos.Where(Function(t) {"Notas: ", "Serviço: ", "Ordem: ", "Janela da nota: "}.Any(Function(r) t.StartsWith(r))))
         Assert.Contains("LANÇAMENTO DE VENDA GERADO COM SUCESSO!" & vbNewLine & "Códigos de Lançamento Números: " & Codigos(0) & " e " & Codigos(1), Textos)
+        Assert.Contains("Excluída: COUNT 0,00", Textos)
+    End Sub
+
+    ' The services' note (NFS-e series 4) found again in the notes' window, edited (F2: its NFS-e not
+    ' cancelled) and deleted: its header and service rows are gone.
+    Private Shared Nota_Servicos As String
+
+    Private Shared Sub Excluir(Nota As Form)
+        ClientesTests.Digitar(Nota, "txt_Codigo", Nota_Servicos)
+        Programa.Sim.Add("Confirma Exclusão do Lançamento de Venda Número : " & Nota_Servicos & "?")
+        ClientesTests.Tecla(Nota, "Cd_Editar")
+        ClientesTests.Tecla(Nota, "Cd_Excluir")
+        Programa.Sim.Clear()
+        VendaTests.AnotarLinhas("Excluída: ", "SELECT COUNT(*) FROM DBO.TBL_NOTAS_FATURAMENTO N FULL JOIN DBO.TBL_NOTAS_FATURAMENTO_SERVICOS S ON S.CD_LANCAMENTO = N.CD_LANCAMENTO WHERE " & Nota_Servicos & " IN (N.CD_LANCAMENTO, S.CD_LANCAMENTO)")
     End Sub
 
     ' The note of the order with the two items and the service (80,00 less 6,00) whose nature (20) retains ISS and IRRF,
@@ -544,7 +557,7 @@ Public Class OrdemServicoTests
 
     ' "Nota" on an order of the service alone (80,00): its note is made on the branch's NFS-e series
     ' (4) with its total and ISS, as its window shows them; its NF-e button (the series' NFS-e) stops at
-    ' the licence's NFS-e module, which the licence doesn't grant.
+    ' the licence's NFS-e module, which the licence doesn't grant; F2 opens it for editing.
     <Fact>
     Public Sub OrdemServico_NotaSoDeServico_NaSerieNfse()
         Dim Textos = Programa.Executar(Sub(Logon)
@@ -553,12 +566,16 @@ Public Class OrdemServicoTests
                                                                            Servico(Janela, "0")
                                                                            Notas(Janela)
                                                                        End Sub)
-                                           Nota_Lida(Sub(Nota) NotasTests.Botao(Nota, "btn_NFE").PerformClick())
+                                           Nota_Lida(Sub(Nota)
+                                                         NotasTests.Botao(Nota, "btn_NFE").PerformClick()
+                                                         ClientesTests.Tecla(Nota, "Cd_Editar")
+                                                         Programa.Anotar("Editada: " & NotasTests.Botao(Nota, "btn_Salvar").Enabled)
+                                                     End Sub)
                                        End Sub)
         SemErros(Textos)
-        Assert.Equal({"Janela da nota: 4 0,00 80,00 80,00", "Módulo [ NFS-e ] não Habilitado na Licença da Aplicação!", "Nota: CD_SERIE_NF 4,00, VL_PRODUTOS 0,00, VL_DESCONTO_ITENS 0,00, VL_SERVICOS 80,00, VL_DESCONTO_SERVICOS 0,00, VL_TOTAL 80,00",
+        Assert.Equal({"Janela da nota: 4 0,00 80,00 80,00", "Módulo [ NFS-e ] não Habilitado na Licença da Aplicação!", "Editada: True", "Nota: CD_SERIE_NF 4,00, VL_PRODUTOS 0,00, VL_DESCONTO_ITENS 0,00, VL_SERVICOS 80,00, VL_DESCONTO_SERVICOS 0,00, VL_TOTAL 80,00",
                       "Serviço da nota: CD_SERVICO 90,00, VL_TOTAL 80,00, VL_DESCONTO_ITEM 0,00, AL_ISS 5,00, VL_BASE_ISS 80,00, VL_ISS 4,00"},
-                     Textos.Where(Function(t) {"Janela da nota: ", "Nota: ", "Serviço da nota: ", "Módulo "}.Any(Function(r) t.StartsWith(r))))
+                     Textos.Where(Function(t) {"Janela da nota: ", "Nota: ", "Serviço da nota: ", "Módulo ", "Editada: "}.Any(Function(r) t.StartsWith(r))))
     End Sub
 
 End Class
