@@ -6,7 +6,8 @@ Partial Module Procedures
     ''' <summary>
     ''' Writes the integrity hash (DS_MD5_INTEGRIDADE) of each row of Tabela that Filtro selects,
     ''' or of the rows that Sql selects when it is given: the MD5, in hexadecimal, of every other
-    ''' column's value in order. A row edited outside the program no longer matches its hash.
+    ''' column's value in order. A row edited outside the program no longer matches its hash. Sql
+    ''' reads Tabela's columns first (SELECT * FROM Tabela JOIN ...): the hash covers those alone.
     ''' </summary>
     Public Sub GravarMD5(ByVal Filtro As String, ByVal Tabela As String, Optional ByVal Sql As String = "")
 
@@ -15,6 +16,7 @@ Partial Module Procedures
         Try
 
             If String.IsNullOrEmpty(Sql) Then Sql = "SELECT * FROM " & Tabela & " WHERE " & Filtro
+            Dim Colunas As Integer = CnBanco.Execute("SELECT * FROM " & Tabela & " WHERE 1 = 0").Fields.Count
 
             With Rst
                 .ActiveConnection = CnBanco
@@ -26,7 +28,7 @@ Partial Module Procedures
                     Do While Not .EOF
 
                         Dim Dados As New StringBuilder
-                        For I As Integer = 0 To .Fields.Count - 1
+                        For I As Integer = 0 To Colunas - 1
                             If Not .Fields(I).Name.Equals("DS_MD5_INTEGRIDADE", StringComparison.OrdinalIgnoreCase) Then
                                 Dados.Append(Convert.ToString(.Fields(I).Value))
                             End If

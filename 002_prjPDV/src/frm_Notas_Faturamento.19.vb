@@ -1114,7 +1114,7 @@ Partial Public Class frm_Notas_Faturamento
 
             ' The stock hash is recomputed for the materials of this invoice's items in the
             ' current company and branch.
-            GravarMD5("", "TBL_MATERIAIS_ESTOQUE", String.Format("SELECT * FROM TBL_MATERIAIS_ESTOQUE E INNER JOIN TBL_NOTAS_FATURAMENTO_ITENS T ON E.CD_MATERIAL = T.CD_MATERIAL WHERE T.CD_LANCAMENTO = {0} AND T.CD_FILIAL = {1} AND T.CD_EMPRESA = {2}", lbl_Cod.Text, Codigo_Filial, Codigo_Empresa))
+            GravarMD5("", "TBL_MATERIAIS_ESTOQUE", String.Format("SELECT * FROM TBL_MATERIAIS_ESTOQUE E INNER JOIN TBL_NOTAS_FATURAMENTO_ITENS T ON E.CD_MATERIAL = T.CD_MATERIAL WHERE T.CD_LANCAMENTO = {0} AND E.CD_FILIAL = {1} AND E.CD_EMPRESA = {2}", lbl_Cod.Text, Codigo_Filial, Codigo_Empresa))
 
             ' The reload shows the cancelled state of the document.
             Codigo_Pesquisado = lbl_Cod.Text

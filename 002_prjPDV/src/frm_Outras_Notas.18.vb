@@ -549,7 +549,7 @@ Partial Public Class frm_Outras_Notas
                 Exit Sub
             End If
 
-            GravarMD5("", "TBL_MATERIAIS_ESTOQUE", String.Format("SELECT * FROM TBL_MATERIAIS_ESTOQUE E INNER JOIN TBL_NOTAS_EMITIDAS T ON E.CD_MATERIAL = T.CD_MATERIAL WHERE T.CD_NOTA = {0} AND T.CD_FILIAL = {1} AND T.CD_EMPRESA = {2}", lbl_Cod.Text, Codigo_Filial, Codigo_Empresa))
+            GravarMD5("", "TBL_MATERIAIS_ESTOQUE", String.Format("SELECT * FROM TBL_MATERIAIS_ESTOQUE E INNER JOIN TBL_NOTAS_EMITIDAS_ITENS T ON E.CD_MATERIAL = T.CD_MATERIAL WHERE T.CD_NOTA = {0} AND E.CD_FILIAL = {1} AND E.CD_EMPRESA = {2}", lbl_Cod.Text, Codigo_Filial, Codigo_Empresa))
 
             Codigo_Pesquisado = lbl_Cod.Text
 

@@ -38,7 +38,7 @@ Public Class AdiantamentosTests
             ' The sale: the note window's two items (2 x 10,00 of product 1, 2,5 x 10,20 of product 20)
             ' for customer 20, in cash, invoiced (its cash entry of 45,50).
             NotasTests.Quando("frm_Notas_Faturamento", Sub(Nota)
-                                                           Venda = CStr(GetType(NotasTests).GetMethod("Faturar", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {Nota, ""}))
+                                                           Venda = CStr(GetType(NotasTests).GetMethod("Faturar", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, {Nota, "", "2"}))
                                                            NotasTests.Fechar(Nota)
                                                        End Sub)
             NotasTests.AbrirNotas()

@@ -468,15 +468,15 @@ Public Class NotasTests
         End Try
     End Sub
 
-    ' A note with two items (with a header discount given, a third item of 3 x 3,00 of product 2, and the discount, freight 5,00, insurance 1,00
+    ' A note with two items (with a header discount given, a third item of 3 x 3,00 of product 2 or the one given, and the discount, freight 5,00, insurance 1,00
     ' and other costs 0,70 saved, the items' shares noted) invoiced with F2's NF-e button, its code returned; the note's
-    ' number, key length and SEFAZ's answer (status, text, protocol) are noted.
-    Private Shared Function Faturar(Nota As Form, Optional Desconto As String = "") As String
+    ' number, key length and SEFAZ's answer (status, text, protocol) are noted, and the stock rows the PAF check finds altered.
+    Private Shared Function Faturar(Nota As Form, Optional Desconto As String = "", Optional Produto As String = "2") As String
         Programa.Sim.Add("Atenção!!! A Forma de Pagamento Utilizada não Configurada para Gerar Parcelas Financeiras." & vbCrLf & vbCrLf & "Confirma Continuar Emissão da Nota?")
         Dim Codigo = NotaComDoisItens(Nota)
         If Desconto <> "" Then
             Quando("frm_Notas_Faturamento_Itens", Sub(Itens)
-                                                     Item(Itens, "2", "3", "3,00")
+                                                     Item(Itens, Produto, "3", "3,00")
                                                      Fechar(Itens)
                                                  End Sub)
             Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
@@ -494,8 +494,14 @@ Public Class NotasTests
         VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS, LENGTH(NR_CHAVE_NFE), CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
         VendaTests.AnotarLinhas("Caixa: ", "SELECT CD_CONTA_CORRENTE, CD_HISTORICO, VL_ENTRADA FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_NOTA_FATURAMENTO = " & Codigo)
         Programa.Anotar("Número: " & VendaTests.Banco().Execute("SELECT NR_DOCUMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
+        AnotarAlterados()
         Return Codigo
     End Function
+
+    ' The branch's stock rows of products 1 and 20 whose hash does not match them, by the program's PAF check.
+    Friend Shared Sub AnotarAlterados()
+        Programa.Anotar("Alterados: " & String.Join(",", Mivorio.Empresarial.CriptografiaRegistrosPaf.VerificarAlteracoesTabela(Of Integer)("CD_MATERIAL", "SELECT * FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20)", VendaTests.Banco())))
+    End Sub
 
     <Fact>
     Public Sub Nota_Nfe_FaturaAssinaEEnviaASefaz()
@@ -597,13 +603,16 @@ Public Class NotasTests
     ' SEFAZ, the note's situation is asked again, and the note keeps the cancellation's protocol; the
     ' e-mail to the customer the program then offers carries the cancellation's XML, from the company.
     ' With the company's cumulative PIS/COFINS/CSLL rule on, the cancel and a second note deleted
-    ' with its button clear its retentions' rows with no error.
+    ' with its button clear its retentions' rows with no error. Product 1 stands on two items (the
+    ' settings allow an item twice).
     Private Shared Sub Cancelar(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_IMPOSTOS SET X_REGRA_PIS_COFINS_CSLL_CUMULATIVA = 1 WHERE CD_EMPRESA = 1")
+        Dim Duplicado = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Permitir_Item_Duplicado")
+        Duplicado.SetValue(Nothing, True)
         Preparar_Sefaz()
         Quando("frm_Notas_Faturamento", Sub(Nota)
                                              VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
-                                             Dim Codigo = Faturar(Nota)
+                                             Dim Codigo = Faturar(Nota, "0,00", "1")
                                              Dim Chave = Campo(Nota, "ed_NFE").Text
                                              Programa.Sim.Add("A NF-e também será Cancelada sendo Impossível Desfazer o Processo! Confirma? " & Campo(Nota, "ed_Documento").Text & "?")
                                              Dim Numero = Campo(Nota, "ed_Documento").Text
@@ -620,6 +629,7 @@ Public Class NotasTests
                                                                  End Sub)
                                              Botao(Nota, "btn_CancelaNF").PerformClick()
                                              VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
+                                             AnotarAlterados()
                                              VendaTests.AnotarLinhas("Cancelada: ", "SELECT CD_STATUS, CD_STATUS_NFE_RETORNO, DS_STATUS_NFE_RETORNO, LENGTH(NR_PROTOCOLO_NFE_CANCELAMENTO), DS_MOTIVO_CANCELAMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
                                              Programa.Anotar("Evento: " & Pedidos.Any(Function(p) p.Contains("<envEvento") AndAlso p.Contains("<tpEvento>110111</tpEvento>") AndAlso p.Contains("Id=""ID110111" & Chave & "01""") AndAlso p.Contains("<Signature")))
                                              Programa.Anotar("Tela: " & Campo(Nota, "ed_Status_NFE").Text)
@@ -634,6 +644,7 @@ Public Class NotasTests
             AbrirNotas()
         Finally
             VendaTests.Banco().Execute("UPDATE DBO.TBL_IMPOSTOS SET X_REGRA_PIS_COFINS_CSLL_CUMULATIVA = NULL WHERE CD_EMPRESA = 1")
+            Duplicado.SetValue(Nothing, False)
             Relogio.Dispose()
             Programa.Sim.Clear()
             Desfazer_Sefaz()
@@ -644,7 +655,8 @@ Public Class NotasTests
     Public Sub Nota_Nfe_CanceladaNaSefaz()
         Dim Textos = Programa.Executar(AddressOf Cancelar)
         Assert.Contains("Evento: True", Textos)
-        ' Both products' stock is back where it stood before the note.
+        ' Both products' stock is back where it stood before the note, and its rows' hashes match them after the invoice and the cancel.
+        Assert.Equal({"Alterados: ", "Alterados: "}, Textos.Where(Function(t) t.StartsWith("Alterados: ")))
         Dim Estoque = Textos.Where(Function(t) t.StartsWith("Estoque: ")).ToList()
         Assert.Equal(4, Estoque.Count)
         Assert.Equal(Estoque.Take(2), Estoque.Skip(2))

@@ -254,14 +254,14 @@ Public Class OutrasNotasTests
         Assert.Contains("Item: CD_MATERIAL 1,00, DS_MATERIAL PRODUTO PADRAO, NR_QUANTIDADE 4,00, VL_UNITARIO 12,50, VL_TOTAL 50,00", Textos)
     End Sub
 
-    ' A note with two items (with a header discount given, a third item of 2 x 3,00 of product 2, and the discount, freight 2,50 and
+    ' A note with two items (with a header discount given, a third item of 2 x 3,00 of product 2 or the one given, and the discount, freight 2,50 and
     ' other costs 0,70 saved) invoiced with the NF-e button (its number and key, its XML signed and sent to SEFAZ's stand-in on this machine, its answer kept), its DANFE printed to the viewer, and the
-    ' branch's stock read back; its code is returned.
-    Friend Shared Function Emitida(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1", Optional Natureza As String = "20", Optional Carteira As String = "1", Optional Desconto As String = "") As String
+    ' branch's stock read back with the rows the PAF check finds altered; its code is returned.
+    Friend Shared Function Emitida(Nota As Form, Cliente As String, Forma As String, Optional Tipo As String = "1", Optional Natureza As String = "20", Optional Carteira As String = "1", Optional Desconto As String = "", Optional Produto As String = "2") As String
         Dim Codigo = NotaComDoisItens(Nota, Cliente, Forma, Tipo, Natureza, Carteira)
         If Desconto <> "" Then
             Quando("frm_Outras_Notas_Itens", Sub(Itens)
-                                                 Item(Itens, "2", "2", "3,00", Natureza)
+                                                 Item(Itens, Produto, "2", "3,00", Natureza)
                                                  Fechar(Itens)
                                              End Sub)
             Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
@@ -297,6 +297,7 @@ Public Class OutrasNotasTests
             Programa.Anotar("Xml: " & Tag & " " & String.Join(" ", Xml.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
         Next
         VendaTests.AnotarLinhas("Estoque: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
+        NotasTests.AnotarAlterados()
         Botao(Nota, "btn_VisualizarDanfe").PerformClick()
         VendaTests.AnotarLinhas("Danfe: ", "SELECT D.NR_DOCUMENTO = N.NR_DOCUMENTO AS X_NUMERO, D.DS_CLIENTE, D.NR_CPFCNPJ_CLIENTE, D.NR_IE_CLIENTE, D.NR_CHAVE_NFE = N.NR_CHAVE_NFE AS X_CHAVE, D.VL_ICMS, D.VL_TOTAL FROM DBO.TMP_NFE_DANFE D JOIN DBO.TBL_NOTAS_EMITIDAS N ON N.CD_NOTA = D.CD_LANCAMENTO WHERE D.CD_LANCAMENTO = " & Val(Codigo))
         VendaTests.AnotarLinhas("Danfe: ", "SELECT CD_MATERIAL, DS_CFOP, NR_QUANTIDADE, VL_TOTAL, VL_ICMS FROM DBO.TMP_NFE_DANFE_PRODUTOS_SERVICOS WHERE CD_LANCAMENTO = " & Val(Codigo) & " ORDER BY CD_ITEM")
@@ -414,13 +415,16 @@ Public Class OutrasNotasTests
 
     ' An exit note and an entry one (type 5, purchase nature 10, wallet 2, form 5) invoiced, then each
     ' reopened and cancelled with the cancel button on the seed's NF-e settings; the rows the exports
-    ' read of the exit one, and the stock with its kardex's last balance.
+    ' read of the exit one, and the stock with its kardex's last balance. The exit one's product 20 stands
+    ' on two items (a third of 2 x 3,00, with no discount; the settings allow an item twice).
     Private Shared Sub Cancelar(Logon As Form)
         NotasTests.Preparar_Sefaz()
         Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
         Licenca.SetValue(Nothing, "True")
+        Dim Duplicado = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Permitir_Item_Duplicado")
+        Duplicado.SetValue(Nothing, True)
         Quando("frm_Outras_Notas", Sub(Nota)
-                                        Dim Codigos = {({"1", "1", "20", "1"}), ({"5", "5", "10", "2"})}.Select(Function(Dados) Emitida(Nota, "20", Dados(0), Dados(1), Dados(2), Dados(3))).ToArray()
+                                        Dim Codigos = {({"1", "1", "20", "1", "0,00"}), ({"5", "5", "10", "2", ""})}.Select(Function(Dados) Emitida(Nota, "20", Dados(0), Dados(1), Dados(2), Dados(3), Dados(4), "20")).ToArray()
                                         For Each Codigo In Codigos
                                             Quando("frm_PesqOutras_Notas", Sub(Notas)
                                                                                 CType(Campo(Notas, "cmb_Campos"), ComboBox).SelectedIndex = 0
@@ -433,6 +437,7 @@ Public Class OutrasNotasTests
                                             Programa.Nao.Add("Enviar Email com o Protocolo de Cancelamento para o Destinatário? " & Campo(Nota, "ed_Documento").Text & "?")
                                             Botao(Nota, "btn_CancelaNF").PerformClick()
                                             VendaTests.AnotarLinhas("Cancelada: ", "SELECT CD_STATUS, CD_STATUS_NFE_RETORNO FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
+                                            NotasTests.AnotarAlterados()
                                             VendaTests.AnotarLinhas("Devolvido: ", "SELECT E.CD_MATERIAL, E.NR_ESTOQUE_DISPONIVEL, (SELECT K.NR_SALDO FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE K WHERE K.CD_EMPRESA = 1 AND K.CD_FILIAL = 1 AND K.CD_MATERIAL = E.CD_MATERIAL ORDER BY K.CD_CONTADOR DESC LIMIT 1) AS NR_SALDO FROM DBO.TBL_MATERIAIS_ESTOQUE E WHERE E.CD_EMPRESA = 1 AND E.CD_FILIAL = 1 AND E.CD_MATERIAL IN (1, 20) ORDER BY E.CD_MATERIAL")
                                             VendaTests.AnotarLinhas("Exportada: ", "SELECT S.CD_STATUS, (SELECT COUNT(*) FROM DBO.SEL_EXPORTAR_SINTEGRA_REGISTRO_50_NOTAS_EMITIDAS_CANCELADAS C WHERE C.NR_DOCUMENTO = S.NR_DOCUMENTO::integer) AS NR_SINTEGRA FROM DBO.SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_SAIDAS S WHERE S.CD_NOTA = " & Val(Codigo))
                                         Next
@@ -443,6 +448,7 @@ Public Class OutrasNotasTests
             Abrir()
         Finally
             Licenca.SetValue(Nothing, "")
+            Duplicado.SetValue(Nothing, False)
             Relogio.Dispose()
             Programa.Sim.Clear()
             Programa.Nao.Clear()
@@ -458,6 +464,8 @@ Public Class OutrasNotasTests
         Assert.False(Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ")), String.Join(vbLf, Textos))
         Assert.Equal({"Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00", "Cancelada: CD_STATUS 4,00, CD_STATUS_NFE_RETORNO 101,00"}, Textos.Where(Function(t) t.StartsWith("Cancelada: ")))
         Assert.Equal({"Exportada: CD_STATUS 4,00, NR_SINTEGRA 2,00"}, Textos.Where(Function(t) t.StartsWith("Exportada: ")))
+        ' The stock rows' hashes match them after each invoice and cancel.
+        Assert.Equal(Enumerable.Repeat("Alterados: ", 4), Textos.Where(Function(t) t.StartsWith("Alterados: ")))
         ' Each note gives back the stock of both its products (100 of product 1 and 500 of 20 before both; the exit
         ' one's cancel leaves the entry's 1 and 4), and the balance of the entry's later kardex lines follows the exit's
         ' (the lines before both notes are an earlier test's).
