@@ -6,7 +6,8 @@ Partial Module Procedures
     ''' <summary>
     ''' Writes the integrity hash (DS_MD5_INTEGRIDADE) of each row of Tabela that Filtro selects,
     ''' or of the rows that Sql selects when it is given: the MD5, in hexadecimal, of every other
-    ''' column's value in order. A row edited outside the program no longer matches its hash.
+    ''' column of Tabela's value in Tabela's order, also where Sql joins other tables to choose the
+    ''' rows. A row edited outside the program no longer matches its hash.
     ''' </summary>
     Public Sub GravarMD5(ByVal Filtro As String, ByVal Tabela As String, Optional ByVal Sql As String = "")
 
@@ -15,6 +16,14 @@ Partial Module Procedures
         Try
 
             If String.IsNullOrEmpty(Sql) Then Sql = "SELECT * FROM " & Tabela & " WHERE " & Filtro
+
+            Dim Colunas As New List(Of String)
+            Dim Estrutura As New ADODB.Recordset
+            Estrutura.Open("SELECT * FROM " & Tabela & " WHERE 1 = 0", CnBanco)
+            For I As Integer = 0 To Estrutura.Fields.Count - 1
+                Colunas.Add(Estrutura.Fields(I).Name)
+            Next
+            Estrutura.Close()
 
             With Rst
                 .ActiveConnection = CnBanco
@@ -26,9 +35,9 @@ Partial Module Procedures
                     Do While Not .EOF
 
                         Dim Dados As New StringBuilder
-                        For I As Integer = 0 To .Fields.Count - 1
-                            If Not .Fields(I).Name.Equals("DS_MD5_INTEGRIDADE", StringComparison.OrdinalIgnoreCase) Then
-                                Dados.Append(Convert.ToString(.Fields(I).Value))
+                        For Each Coluna As String In Colunas
+                            If Not Coluna.Equals("DS_MD5_INTEGRIDADE", StringComparison.OrdinalIgnoreCase) Then
+                                Dados.Append(Convert.ToString(.Fields(Coluna).Value))
                             End If
                         Next
 

@@ -572,6 +572,7 @@ Public Class NFCeGerenciamentoTests
     ' own, of a nature that taxes ICMS: the item takes the customer's state's internal rate (18 %).
     Private Shared Sub Aliquota_Estado(Logon As Form)
         VendaTests.Banco().Execute("UPDATE DBO.TBL_ENDERECO_ESTADOS SET AL_ICMS_DENTRO = 18, AL_ICMS_FORA = 12 WHERE DS_UF = 'SP'")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 1")
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 1, 1, 100)")
         Dim Ultima = VendaTests.Banco().Execute("SELECT COALESCE(MAX(CD_LANCAMENTO), 0) FROM DBO.TBL_NOTAS_FATURAMENTO").Fields(0).Value
         Programa.Principal().Show()

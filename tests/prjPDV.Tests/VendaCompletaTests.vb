@@ -184,9 +184,9 @@ Public Class VendaCompletaTests
         Assert.Contains("NFC-e: NR_SERIE 1, DS_DEST <dest><CPF>52998224725</CPF><xNome>JOSE DA SILVA</xNome><indIEDest>9</indIEDest></dest>, VL_DESC 3.00, VL_NF 17.00, VL_TROCO 33.00, X_HORA True", Textos)
     End Sub
 
-    ' An open receipt: its payment panel (F5) left with Esc, back at the items, a second item sold on
-    ' it, and the receipt then cancelled with F6, the cancelling authorised by a user who may
-    ' (frm_Autoriza_Credito): the receipt is cancelled (status 4), its stock returned and the till is free again.
+    ' An open receipt: its payment panel (F5) left with Esc, back at the items, the same product sold
+    ' again on a second line, and the receipt then cancelled with F6, the cancelling authorised by a user who may
+    ' (frm_Autoriza_Credito): the receipt is cancelled (status 4), its stock returned and hashed, and the till is free again.
     Private Shared Sub CancelarCupom(Logon As Form)
         Dim Principal = CType(Programa.Principal(), prj_PDV.frm_Principal)
         Principal.Show()
@@ -203,7 +203,7 @@ Public Class VendaCompletaTests
             CType(VendaTests.Membro(Principal, "txt_Cliente"), Control).Text = ""
             Pressionar(Principal, Keys.Escape)
             Programa.Anotar("Itens: " & CType(VendaTests.Membro(Principal, "pnl_Dados_Produto"), Control).Enabled)
-            Ler(Principal, "7891234567901", "2")
+            Ler(Principal, "7891234567895")
             VendaTests.AnotarLinhas("Aberto: ", "SELECT CD_STATUS, VL_TOTAL_CUPOM, (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) AS ITENS FROM DBO.TBL_PDV P WHERE CD_PDV = " & Cupom)
             Responder("frm_Autoriza_Credito", Sub(f)
                                                  Campo(Of TextBox)(f, "txt_Usuario").Text = "ADMIN"
@@ -214,6 +214,9 @@ Public Class VendaCompletaTests
             VendaTests.AnotarLinhas("Cancelado: ", "SELECT CD_STATUS, CD_USUARIO_CANCELOU FROM DBO.TBL_PDV WHERE CD_PDV = " & Cupom)
             ' The branch's stock as it was before the receipt.
             VendaTests.AnotarLinhas("Estoque: ", Estoque)
+            ' The product's stock row holds the hash that the PAF-ECF check computes for it (none is empty).
+            Programa.Anotar("Hash alterado: " & String.Join(", ", Mivorio.Empresarial.CriptografiaRegistrosPaf.VerificarAlteracoesTabela(Of Integer)("CD_MATERIAL",
+                            "SELECT * FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 1", VendaTests.Banco())))
             Programa.Anotar("Caixa: " & VendaTests.Membro(Principal, "st_PDV").Text & " " & VendaTests.Membro(Principal, "lbl_Produto").Text)
         Finally
             Relogio?.Dispose()
@@ -238,6 +241,7 @@ Public Class VendaCompletaTests
         Assert.Contains("Aberto: CD_STATUS 1,00, VL_TOTAL_CUPOM 20,00, ITENS 2,00", Textos)
         Assert.Contains("Cancelado: CD_STATUS 4,00, CD_USUARIO_CANCELOU 1,00", Textos)
         Assert.Contains("Caixa: 0 PDV LIVRE", Textos)
+        Assert.Contains("Hash alterado: ", Textos)
         ' The stock the sale took is back.
         Assert.Equal(2, Textos.Where(Function(t) t.StartsWith("Antes: ")).Count())
         Assert.Equal(Textos.Where(Function(t) t.StartsWith("Antes: ")).Select(Function(t) "Estoque: " & t.Substring(7)), Textos.Where(Function(t) t.StartsWith("Estoque: ")))
