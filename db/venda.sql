@@ -162,6 +162,13 @@ INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA
 VALUES (2, 'REFRIGERANTE LATA', 'REFRIGERANTE LATA', '7891234567901', 1, '21069090', '00', '21', 'F', 0, 5.00, 100, 1, 1, 0, 1);
 -- The branch's stock of the two products at their average cost, where their cost kardex starts.
 INSERT INTO TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 1, 100, 6), (1, 1, 2, 100, 3);
+-- Their opening balance: each one's first kardex and cost kardex line (no document: origin, document
+-- and item 0), dated on a day before any document's, as the inventories take a material's last line
+-- dated on or before the day they are asked for.
+INSERT INTO TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, DT_HORA_LCTO, NR_QUANTIDADE, NR_SALDO)
+VALUES (1, 1, 1, 1, 0, 0, 0, '2000-01-01', '2000-01-01', 100, 100), (1, 1, 1, 2, 0, 0, 0, '2000-01-01', '2000-01-01', 100, 100);
+INSERT INTO TBL_MATERIAIS_KARDEX_CUSTO (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, VL_CUSTO_MEDIO)
+VALUES (1, 1, 1, 1, 0, 0, 0, '2000-01-01', 6), (1, 1, 1, 2, 0, 0, 0, '2000-01-01', 3);
 SELECT setval(pg_get_serial_sequence('dbo.' || t, c), 10) FROM (VALUES ('tbl_materiais', 'cd_material'),
   ('tbl_materiais_grupo', 'cd_grupo'), ('tbl_materiais_subgrupo', 'cd_subgrupo')) AS s(t, c);
 

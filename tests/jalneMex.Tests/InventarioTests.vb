@@ -38,7 +38,8 @@ Public Class InventarioTests
     End Sub
 
     ' Two products with stock on the kardex at the reference date give two lines with their
-    ' balance, average cost and total; the totals line sums them.
+    ' balance, average cost and total; the totals line sums them. The seed's products, before any
+    ' document, give their opening stock at their stock row's average cost.
     <Fact>
     Public Sub Inventario_GravaCadaProdutoComSaldoNaData()
         Conectar()
@@ -62,6 +63,9 @@ Public Class InventarioTests
         Assert.Equal("EMPRESA PADRAO LTDA", produtos(0)(10))
         Assert.Equal({3D, 4D, 12.5D, 50D}, produtos(0).Skip(20).Take(4).Select(Function(c) CDec(c)))
         Assert.Equal({2D, 6D, 2D, 12D}, produtos(1).Skip(20).Take(4).Select(Function(c) CDec(c)))
+        Dim semeados = linhas.Select(Function(l) l.Split("|"c)).Where(Function(c) c.Length > 23 AndAlso c(1) = "1" AndAlso {"1", "2", "20"}.Contains(c(4))).ToArray()
+        Assert.Equal({"PARAFUSO SEXTAVADO", "PRODUTO PADRAO", "REFRIGERANTE LATA"}, semeados.Select(Function(c) c(8)))
+        Assert.Equal({6D, 100D, 6D, 600D, 6D, 100D, 6D, 600D, 3D, 100D, 3D, 300D}, semeados.SelectMany(Function(c) c.Skip(20).Take(4).Select(Function(v) CDec(v))))
     End Sub
 
     ' Two accounting entries of the day give a day line, one line each with the debit and credit
@@ -552,7 +556,8 @@ Public Class InventarioTests
 
     ' Type 19 (validar estoque): each product whose stock differs from its kardex's last balance
     ' gives a line with both and the difference, one with stock and no kardex a line saying so, one
-    ' that agrees no line; the last line counts those that agree and those that do not.
+    ' that agrees no line (as the seed's products, with their opening balance); the last line
+    ' counts those that agree and those that do not.
     <Fact>
     Public Sub ValidarEstoque_GravaProdutosComEstoqueDiferenteDoKardex()
         Conectar()
@@ -566,6 +571,7 @@ Public Class InventarioTests
 
         Assert.Equal({"|1|1|9942|7,0000|4,0000|99422|3,0000|", "|2|9943| MATERIAL NÃO ENCONTRADO NA TABELA DE KARDEX | QUANTIDADE NO ESTOQUE: 2,0000"},
                      linhas.Where(Function(l) l.Contains("|994")).ToArray())
+        Assert.DoesNotContain(linhas, Function(l) {"1", "2", "20"}.Any(Function(m) l.StartsWith("|1|1|" & m & "|") OrElse l.StartsWith("|2|" & m & "|")))
         Assert.StartsWith("|3|", linhas.Last())
     End Sub
 
