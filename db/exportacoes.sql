@@ -82,9 +82,9 @@ FROM TMP_FINANCEIRO_CONTAS_ARECEBER t LEFT JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE
 -- frm_Exportar_Inventario types 1 and 18 (movimentação do produto, kardex por lote) and frm_Exportar_Outros'
 -- Pegasus movement: every stock movement the documents' items make (the notes invoiced, CD_STATUS 2, and the
 -- receipts not cancelled, as the stock procedure counts them; with the item's CFOP, a purchase's
--- from its nature, and the entity's city, state and document), one source view each; NR_ANTERIOR is the balance the earlier movements of the
--- product in the branch leave. Fracionamento, contagem and requisição have no table in this
--- schema: their views hold no rows.
+-- from its nature, and the entity's city, state and document), one source view each; NR_ANTERIOR is the balance the kardex's
+-- opening lines (origin 0, no document: no movement) and the earlier movements of the product in the branch leave.
+-- Fracionamento, contagem and requisição have no table in this schema: their views hold no rows.
 CREATE VIEW SRE_KARDEX AS
 WITH m AS (
   SELECT 'COMPRAS_NOTAFISCAL_ENTRADA' AS DS_FONTE, 1 AS CD_ORIGEM, 'NF ENTRADA' AS DS_ORIGEM,
@@ -136,7 +136,9 @@ WITH m AS (
   FROM TBL_ORDEM_SERVICO o JOIN TBL_ORDEM_SERVICO_MATERIA_PRIMA i ON i.CD_ORDEM = o.CD_ORDEM
 ), k AS (
   SELECT m.*, (ROW_NUMBER() OVER w)::integer AS CD_CONTADOR,
-    COALESCE(SUM(m.NR_ENTRADA - m.NR_SAIDA) OVER (w ROWS BETWEEN UNBOUNDED PRECEDING AND 1 PRECEDING), 0) AS NR_ANTERIOR
+    COALESCE(SUM(m.NR_ENTRADA - m.NR_SAIDA) OVER (w ROWS BETWEEN UNBOUNDED PRECEDING AND 1 PRECEDING), 0)
+    + COALESCE((SELECT SUM(o.NR_QUANTIDADE) FROM TBL_MATERIAIS_KARDEX_ESTOQUE o WHERE o.CD_ORIGEM = 0 AND o.CD_EMPRESA = m.CD_EMPRESA
+                AND o.CD_FILIAL = m.CD_FILIAL AND o.CD_MATERIAL = m.CD_MATERIAL), 0) AS NR_ANTERIOR
   FROM m WINDOW w AS (PARTITION BY m.CD_EMPRESA, m.CD_FILIAL, m.CD_MATERIAL
                       ORDER BY m.DT_LANCAMENTO, m.CD_ORIGEM, m.CD_LANCAMENTO, m.CD_ITEM)
 )

@@ -88,11 +88,13 @@ Public Class InventarioTests
     End Sub
 
     ' A purchase of 10 and a sale of 4 of one product in the period give two movement lines, the
-    ' sale's balance following the purchase's, and the product's totals line; a note not yet
-    ' invoiced (status 1) moves nothing.
+    ' sale's balance following the purchase's from the kardex's opening line of 100 (no movement),
+    ' and the product's totals line; a note not yet invoiced (status 1) moves nothing.
     <Fact>
     Public Sub MovimentacaoProduto_GravaEntradaESaidaComSaldo()
         Conectar()
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_MATERIAL = ?", 9711)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, NR_QUANTIDADE, NR_SALDO) VALUES (1, 1, 1, ?, 0, 0, 0, '2000-01-01', 100, 100)", 9711)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9711)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9711)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9711, 9712)
@@ -103,15 +105,16 @@ Public Class InventarioTests
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, 1, 9711, 4, 7), (?, 1, 9711, 3, 7)", 9711, 9712)
 
         Dim linhas = Exportar(1, Path.Combine(Path.GetTempPath(), "jalneMex_kardex"), "01/10/2025")
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_MATERIAL = ?", 9711)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9711)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9711)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9711, 9712)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9711, 9712)
 
         Dim produto = Array.IndexOf(linhas, linhas.First(Function(l) l.StartsWith("|1|1|1|9711|")))
-        Assert.Equal({"|1|1|1|9711|NF ENTRADA||5|501|05/10/2025|2,5000|3,0000|3,0000|10,0000|0,0000|10,0000|",
-                      "|1|1|1|9711|NF VENDA||6|702|20/10/2025|7,0000|7,0000|7,0000|0,0000|4,0000|6,0000|",
-                      "|2|10,0000|4,0000|6,0000|"}, linhas.Skip(produto).Take(3))
+        Assert.Equal({"|1|1|1|9711|NF ENTRADA||5|501|05/10/2025|2,5000|3,0000|3,0000|10,0000|0,0000|110,0000|",
+                      "|1|1|1|9711|NF VENDA||6|702|20/10/2025|7,0000|7,0000|7,0000|0,0000|4,0000|106,0000|",
+                      "|2|10,0000|4,0000|106,0000|"}, linhas.Skip(produto).Take(3))
     End Sub
 
     ' A sales note of the period with two items gives a line per item with quantity, price, taxes
