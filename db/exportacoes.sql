@@ -1165,10 +1165,11 @@ CREATE TABLE TBL_COMPRAS_NOTAFISCAL_ENTRADA_COMPLEMENTARES (
   CD_USUARIO integer, CD_USUARIOAT integer, DT_CADASTRO timestamp, DT_ATUALIZACAO timestamp
 );
 
--- frm_Integracao_Mivorio_Tributario's "Produção e Estoque - Estoque Escriturado" (block K200): the
--- run's materials of the branch with their kardex balance at the final date (NR_ESTOQUE_POSICAO),
--- which the view gives as the stock the tax system's K200 records, and the SPED Fiscal export's
--- K200 (the branch's own stock: indicator 0, no owner) with its items' 0200 lines (K_REG0200).
+-- frm_Integracao_Mivorio_Tributario's "Produção e Estoque - Estoque Escriturado" (block K200) and the
+-- SPED Fiscal export with block K each stage the user's run: the branch's materials with their kardex
+-- balance at the final date (NR_ESTOQUE_POSICAO), which the view gives as the stock the tax system's
+-- K200 records, and the SPED Fiscal export's K200 (the branch's own stock: indicator 0, no owner)
+-- with its items' 0200 lines (K_REG0200).
 CREATE TABLE TMP_INVENTARIO_K200 (
   CD_USUARIO integer, CD_EMPRESA integer, CD_FILIAL integer, CD_MATERIAL integer, CD_MARCA integer, DS_MARCA varchar,
   DS_MATERIAL varchar, DS_UNIDADE varchar, DS_EMPRESA varchar, CD_GRUPO integer, DS_GRUPO varchar, CD_SUBGRUPO integer,

@@ -243,6 +243,25 @@ Partial Public Class frm_Exportar_SPED_Fiscal
 
     End Sub
 
+    ''' <summary>
+    ''' Rebuilds this user's rows in TMP_INVENTARIO_K200, the stock that block K's K200 and block
+    ''' 0's items of block K read, with each material's kardex balance at the period end, as the
+    ''' tax integration's "Estoque Escriturado" stages them for the same branch and date.
+    ''' </summary>
+    Private Sub PopularTmpInventarioK200(ByVal parametros As ParametroPesquisa)
+        Dim repositorio = RepositorioBaseEmpresarial.ObterInstancia
+        repositorio.ExecutarComando("DELETE FROM DBO.TMP_INVENTARIO_K200 WHERE CD_USUARIO = ?", Codigo_Usuario)
+        repositorio.ExecutarComando("INSERT INTO DBO.TMP_INVENTARIO_K200 (CD_USUARIO, CD_EMPRESA, CD_MATERIAL, CD_FILIAL, CD_MARCA, DS_MARCA, DS_MATERIAL, DS_UNIDADE, DS_EMPRESA, CD_GRUPO, DS_GRUPO, CD_SUBGRUPO, DS_SUBGRUPO, " &
+                                    "NR_CNPJ_EMPRESA, NR_IE_EMPRESA, DS_FILIAL, NR_CNPJ_FILIAL, NR_IE_FILIAL, NR_ESTOQUE_ATUAL, VL_CUSTO_MEDIO, NR_ESTOQUE_POSICAO) " &
+                                    "SELECT ?, CD_EMPRESA, CD_MATERIAL, CD_FILIAL, CD_MARCA, DS_MARCA, DS_MATERIAL, DS_UNIDADE, DS_EMPRESA, CD_GRUPO, DS_GRUPO, CD_SUBGRUPO, DS_SUBGRUPO, " &
+                                    "NR_CNPJ_EMPRESA, NR_IE_EMPRESA, DS_FILIAL, NR_CNPJ_FILIAL, NR_IE_FILIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO, " &
+                                    "ISNULL((SELECT TOP 1 NR_SALDO FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE (CD_EMPRESA = SEL_MATERIAIS_ESTOQUE_SPEDFISCAL.CD_EMPRESA) " &
+                                    "AND (CD_FILIAL = SEL_MATERIAIS_ESTOQUE_SPEDFISCAL.CD_FILIAL) AND (CD_MATERIAL = SEL_MATERIAIS_ESTOQUE_SPEDFISCAL.CD_MATERIAL) " &
+                                    "AND (DT_LANCAMENTO <= ?) AND (CD_CONTADOR > 0) ORDER BY CD_CONTADOR DESC),0) " &
+                                    "FROM DBO.SEL_MATERIAIS_ESTOQUE_SPEDFISCAL WHERE CD_FILIAL = ? AND CD_EMPRESA = ? AND CD_MATERIAL > 0 AND CD_TIPO_ITEM <= 6 AND DT_MOVKARDEX <= ?",
+                                    Codigo_Usuario, parametros.DataFinal.Date, parametros.CodigoFilial, parametros.CodigoEmpresa, parametros.DataFinal.Date)
+    End Sub
+
 #Region " SPED Fiscal Bloco C177 "
 
     ''' <summary>

@@ -303,6 +303,10 @@ Partial Public Class frm_Exportar_SPED_Fiscal
                 .Finalidade = CType(Math.Max(cmb_Finalidade.SelectedIndex, 0), TipoDeclaracao),
                 .VersaoLayout = CInt(Val(cmb_Versao_Layout.Text))}
             If parametros.GerarRegistroInventario Then parametros.DataInventario = CDate(txt_DtInventario.Text)
+            ' Block 0's 0190 reads the inventory's units from this user's TMP_INVENTARIO, and block 0's
+            ' 0200 and block K's K200 the stock staged for the period end in TMP_INVENTARIO_K200.
+            If parametros.GerarRegistroInventario Then PopularTmpInventario()
+            If CBool(tbConfiguracoes.Fields("X_BLOCO_K").Value) Then PopularTmpInventarioK200(parametros)
 
             Dim arquivo As New System.Text.StringBuilder
             Dim bloco0 = New GeracaoBloco0(parametros, ProgressBar, st_Status, tbConfiguracoes).GerarBloco0(ObterVersaoLayout())

@@ -11,9 +11,11 @@ Public Class SpedBlocoKTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    ' Two orders of March 2022, each making one product of two items (flour in KG), and the stock
-    ' the tax-system integration staged for the user (the seed's product): K230 per order with its
-    ' K235 lines, K200, the 0210 consumption per unit made under each product, and block 9's counts.
+    ' Two orders of March 2022, each making one product of two items (flour in KG), and a stock the
+    ' tax-system integration staged for the user earlier (42 of the seed's product): K230 per order
+    ' with its K235 lines, K200 of the branch's stock at the period end that the run stages itself
+    ' (the seed's three products), the 0210 consumption per unit made under each product, and
+    ' block 9's counts.
     <Fact>
     Public Sub Exportacao_OrdensDeProducao_GravaK230K235E0210()
         Dim limpar = Sub()
@@ -60,14 +62,15 @@ Public Class SpedBlocoKTests
         Assert.Equal({"|0210|97203|0,400000|0,000|", "|0210|97204|0,050000|0,000|"}, linhas.Skip(pao + 1).Take(2))
         Assert.Contains("|0200|97203|FARINHA 972|||KG|01|11010010|0|||0,0000||", linhas)
         Assert.Contains("|0200|1|PRODUTO PADRAO|7891234567895||UN|00|21069090|0|21||0,0000||", linhas)
-        Assert.Equal(5, bloco("0200").Length)
+        Assert.Equal(7, bloco("0200").Length)
         Assert.Equal(4, bloco("0210").Length)
 
         Dim k = linhas.SkipWhile(Function(l) Not l.StartsWith("|K001|")).TakeWhile(Function(l) l.StartsWith("|K")).ToArray()
-        Assert.Equal({"|K001|0|", "|K100|01032022|31032022|", "|K200|31032022|1|42,000|0||",
+        Assert.Equal({"|K001|0|", "|K100|01032022|31032022|", "|K200|31032022|1|100,000|0||", "|K200|31032022|2|100,000|0||", "|K200|31032022|20|100,000|0||",
                       "|K230|02032022|04032022|97201|97201|10,000|", "|K235|04032022|97203|5,000000||", "|K235|04032022|97204|2,500000||",
                       "|K230|10032022|11032022|97202|97202|20,000|", "|K235|11032022|97203|8,000000||", "|K235|11032022|97204|1,000000||",
-                      "|K990|10|"}, k)
+                      "|K990|12|"}, k)
+        Assert.All(k.Where(Function(l) l.StartsWith("|K200|")), Sub(l) Assert.Contains(bloco("0200"), Function(p) p.Split("|"c)(2) = l.Split("|"c)(3)))
 
         SpedFiscalTests.Bloco9_Conta(linhas)
     End Sub

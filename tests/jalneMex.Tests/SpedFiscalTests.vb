@@ -59,6 +59,36 @@ Public Class SpedFiscalTests
         Assert.Equal("|9990|" & registros.Where(Function(r) r.StartsWith("9")).Count() & "|", linhas(linhas.Length - 2))
     End Sub
 
+    ' "Gerar Registro Inventário" Sim, as the user's first run (no inventory of theirs staged): the
+    ' run stages the stock at the inventory date, so the unit of the inventory's 0200 lines has its
+    ' 0190 and H010 gives the seed's stock of its three products.
+    <Fact>
+    Public Sub Exportacao_InventarioNaPrimeiraExecucao_Grava0190DasUnidadesEH010DoEstoque()
+        Dim sessao = ConexaoTests.Sessao("frm_Exportar_SPED_Fiscal", "01/06/2023 a 30/06/2023")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sped_h")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Dim mensagens As New FechaMensagens
+        Using mensagens
+            sessao.Conectar()
+            Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+            Executar("DELETE FROM DBO.TMP_INVENTARIO WHERE CD_USUARIO = ?", 1)
+            Campo(Of ComboBox)(tela, "cmb_Gerar_Registro_Inventario").SelectedIndex = 1
+            Campo(Of TextBox)(tela, "txt_DtInventario").Text = "30/06/2023"
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+            Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+            tela.Close()
+            sessao.frm_Pai_Principal.Close()
+        End Using
+
+        Assert.Empty(mensagens.Textos)
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA PADRAO LTDA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
+        Dim bloco = Function(registro As String) linhas.Where(Function(l) l.StartsWith("|" & registro & "|")).ToArray()
+        Assert.Equal({"|0190|UN|UN|"}, bloco("0190"))
+        Assert.Equal({"1", "2", "20"}, bloco("0200").Select(Function(l) l.Split("|"c)(2)))
+        Assert.All(bloco("0200"), Sub(l) Assert.Equal("UN", l.Split("|"c)(6)))
+        Assert.Equal({"|H010|1|UN|100,000|6,000000|600,00|0|||0||", "|H010|2|UN|100,000|3,000000|300,00|0|||0||", "|H010|20|UN|100,000|6,000000|600,00|0|||0||"}, bloco("H010"))
+    End Sub
+
     ' With the company cleared the export stops on its message for the fields not yet valid.
     <Fact>
     Public Sub Exportacao_SemEmpresa_MostraAMensagemDosCampos()
