@@ -66,6 +66,9 @@ Public Class InventarioTests
         Dim semeados = linhas.Select(Function(l) l.Split("|"c)).Where(Function(c) c.Length > 23 AndAlso c(1) = "1" AndAlso {"1", "2", "20"}.Contains(c(4))).ToArray()
         Assert.Equal({"PARAFUSO SEXTAVADO", "PRODUTO PADRAO", "REFRIGERANTE LATA"}, semeados.Select(Function(c) c(8)))
         Assert.Equal({6D, 100D, 6D, 600D, 6D, 100D, 6D, 600D, 3D, 100D, 3D, 300D}, semeados.SelectMany(Function(c) c.Skip(20).Take(4).Select(Function(v) CDec(v))))
+        Dim chocolate = linhas.Select(Function(l) l.Split("|"c)).Single(Function(c) c.Length > 23 AndAlso c(1) = "1" AndAlso c(4) = "28")
+        Assert.Equal("CHOCOLATE BARRA", chocolate(8))
+        Assert.Equal({2.7D, 100D, 2.7D, 270D}, chocolate.Skip(20).Take(4).Select(Function(v) CDec(v)))
     End Sub
 
     ' Two accounting entries of the day give a day line, one line each with the debit and credit

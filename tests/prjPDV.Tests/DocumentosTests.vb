@@ -626,8 +626,8 @@ Public Class DocumentosTests
         Assert.True(Textos.Contains("Produto: 1 | PRODUTO PADRAO | UN"), String.Join(vbLf, Textos))
     End Sub
 
-    ' A counter quote saved in its window, whose item is the seed's product 28, which has no stock
-    ' row in the branch, found by its name typed in the product box (the product search) and saved by
+    ' A counter quote saved in its window, whose item is the seed's product 28, its stock row in the
+    ' branch deleted, found by its name typed in the product box (the product search) and saved by
     ' Enter on its last box.
     Private Shared Sub OrcarSemEstoque(Logon As Form)
         Cliente()

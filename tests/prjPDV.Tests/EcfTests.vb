@@ -140,10 +140,13 @@ Public Class EcfTests
     ' 2's surcharge of 1,00 given and cancelled (Ctrl+A, Shift+A) and one of 0,50 kept, a third item
     ' sold and cancelled, paid in cash;
     ' the receipts of its serial, as the till wrote them, the steps the DLL's stand-in was told
-    ' (bemafi32.log) and its tape's closing line; then Leitura X and Redução Z.
+    ' (bemafi32.log) and its tape's closing line, and item 2's stock (product 28's row as the seed
+    ' holds it, 100 at 2,70, which other tests of the class delete); then Leitura X and Redução Z.
     Private Shared Sub VendaLeituraXEReducaoZ(Principal As prj_PDV.frm_Principal)
         File.Delete("bemafi32.log")
         Dim Cupons = "SELECT CD_PDV FROM DBO.TBL_PDV WHERE TRIM(NR_SERIE) = 'PRIRIRO0000000000001'"
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 28")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO) VALUES (1, 1, 28, 100, 2.7)")
         Try
             VendaCompletaTests.Ler(Principal, "7891234567895")
             VendaCompletaTests.Ler(Principal, "7891234567925", "2")
@@ -168,6 +171,8 @@ Public Class EcfTests
             VendaCompletaTests.Pagar(Principal, "1 - ", "50,00")
             Programa.Anotar("Fita: " & File.ReadAllLines("bemafi32.mfd").Last(Function(l) l.Contains("TROCO")).Trim())
             VendaTests.AnotarLinhas("Cupom: ", "SELECT CD_STATUS, NR_ITENS, VL_TOTAL_CUPOM, VL_TROCO, (SELECT COUNT(*) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) AS ITENS FROM DBO.TBL_PDV P WHERE CD_PDV IN (" & Cupons & ")")
+            VendaTests.AnotarLinhas("Estoque: ", "SELECT NR_ESTOQUE_DISPONIVEL, VL_CUSTO_MEDIO, (SELECT NR_SALDO FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE K WHERE K.CD_EMPRESA = 1 AND K.CD_FILIAL = 1 AND K.CD_MATERIAL = 28 ORDER BY CD_CONTADOR DESC LIMIT 1) AS NR_SALDO " &
+                                    "FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL = 28")
             For Each Linha In File.ReadAllLines("bemafi32.log")
                 Programa.Anotar("DLL: " & Linha)
             Next
@@ -186,6 +191,8 @@ Public Class EcfTests
         ' One receipt, closed, with its two items: 10,00 at F less 1,00 and 2 x 4,50 at 18 % plus 0,50, paid with 50,00
         ' (the third, cancelled, kept as such).
         Assert.Equal({"Cupom: CD_STATUS 2,00, NR_ITENS 2,00, VL_TOTAL_CUPOM 18,50, VL_TROCO 31,50, ITENS 3,00"}, Textos.Where(Function(t) t.StartsWith("Cupom: ")))
+        ' The 2 chocolates sold left 98 in stock and as the kardex's last balance, at the same average cost.
+        Assert.Contains("Estoque: NR_ESTOQUE_DISPONIVEL 98,00, VL_CUSTO_MEDIO 2,70, NR_SALDO 98,00", Textos)
         Assert.Equal({"DLL: AbreCupom",
                       "DLL: VendeItem 1 PRODUTO PADRAO FF 1,000 x 10,00 desconto 0,00",
                       "DLL: VendeItem 28 CHOCOLATE BARRA 1800 2,000 x 4,50 desconto 0,00",
