@@ -94,7 +94,7 @@ Partial Public Class nfse
             st_Status.Text = "Aguarde... Gerando XML RPS NFS-e."
             Application.DoEvents()
 
-            Dim Nota = Executar("SELECT N.NR_SERIE_NF, N.DT_EMISSAO, N.NR_LOTE_NFSE, N.DS_OBS, E.NR_REGIME_TRIBUTACAO, " &
+            Dim Nota = Executar("SELECT COALESCE(N.NR_SERIE_NF, S.NR_SERIE_DANFE) AS NR_SERIE_NF, N.DT_EMISSAO, N.NR_LOTE_NFSE, N.DS_OBS, E.NR_REGIME_TRIBUTACAO, " &
                                 "F.NR_CPFCNPJ, F.NR_INSCMUNICIPAL, F.CD_IBGE, " &
                                 "C.NR_CPFCNPJ AS NR_CPFCNPJ_CLIENTE, C.DS_ENTIDADE, C.NR_INSCMUNICIPAL AS NR_INSCMUNICIPAL_CLIENTE, " &
                                 "C.DS_ENDERECO, C.NR_NUMERO, C.DS_COMPLEMENTO, C.DS_BAIRRO, C.NR_CEP, C.NR_DDD, C.NR_TELEFONE, C.DS_EMAIL, " &
@@ -104,13 +104,15 @@ Partial Public Class nfse
                                 "INNER JOIN DBO.TBL_EMPRESAS E ON E.CD_EMPRESA = N.CD_EMPRESA " &
                                 "INNER JOIN DBO.TBL_ENTIDADES C ON C.CD_ENTIDADE = N.CD_CLIENTE " &
                                 "LEFT JOIN DBO.TBL_ENDERECO_CIDADES M ON M.CD_CIDADE = C.CD_CIDADE " &
+                                "LEFT JOIN DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS S ON S.CD_EMPRESA = N.CD_EMPRESA AND S.CD_FILIAL = N.CD_FILIAL AND S.CD_SERIE = N.CD_SERIE_NF " &
                                 "WHERE N.CD_LANCAMENTO = ?", CLng(Cod_Lancamento))
 
             Dim Servicos = Executar("SELECT S.DS_SERVICO, S.VL_TOTAL, S.VL_DESCONTO_ITEM, S.AL_ISS, S.VL_BASE_ISS, S.VL_ISS, S.VL_ISS_RETIDO, " &
                                     "S.VL_PIS_RETIDO, S.VL_COFINS_RETIDO, S.VL_INSS_RETIDO, S.VL_IRRF_RETIDO, S.VL_CSLL_RETIDO, " &
-                                    "M.DS_CODIGO_TRIBUTACAO_NFSE " &
+                                    "L.DS_CODIGO_LISTA " &
                                     "FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS S " &
                                     "LEFT JOIN DBO.TBL_MATERIAIS M ON M.CD_MATERIAL = S.CD_SERVICO " &
+                                    "LEFT JOIN DBO.TBL_SERVICOS_LISTA_SERVICOS L ON L.CD_LISTA = M.CD_LISTA_SERVICO " &
                                     "WHERE S.CD_LANCAMENTO = ? ORDER BY S.CD_ITEM", CLng(Cod_Lancamento))
 
             If Nota.EOF Or Servicos.EOF Then
@@ -120,7 +122,7 @@ Partial Public Class nfse
 
             Dim Vl_Servicos, Vl_Desconto, Vl_Base, Vl_Iss, Vl_Iss_Retido, Vl_Pis, Vl_Cofins, Vl_Inss, Vl_Ir, Vl_Csll As Decimal
             Dim Al_Iss As Decimal = Valor(Servicos.Fields("AL_ISS").Value)
-            Dim Item_Lista As String = Texto(Servicos.Fields("DS_CODIGO_TRIBUTACAO_NFSE").Value)
+            Dim Item_Lista As String = Texto(Servicos.Fields("DS_CODIGO_LISTA").Value)
             Dim Discriminacao As New List(Of String)
             Do While Not Servicos.EOF
                 With Servicos.Fields

@@ -17,7 +17,8 @@ Public Class NfseTests
     Private Const Lancamento As Integer = 9101
     Private Const Cnpj_Filial As String = "11222333000181"
 
-    ' Note 9101 of branch 1: one consulting service of 1000.00 at 5% ISS for customer 4, lot 7.
+    ' Note 9101 of branch 1 on the NFS-e series (4), its series number left to it as the note window
+    ' leaves it: one consulting service (material 9111) of 1000.00 at 5% ISS for customer 4, lot 7.
     Private Shared Function Preparar() As nfse
         Variaveis.CnBanco = New ADODB.Connection
         Variaveis.CnBanco.Open(Conexao)
@@ -28,10 +29,10 @@ Public Class NfseTests
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = ?", Lancamento)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", Lancamento)
         Executar("DELETE FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO = ?", "rps_" & Cnpj_Filial & "_15_")
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, NR_DOCUMENTO, NR_SERIE_NF, DT_EMISSAO, NR_LOTE_NFSE, VL_SERVICOS) " &
-                 "VALUES (?, 1, 1, 4, 15, '1', '2024-03-05 10:20:00', 7, 1000)", Lancamento)
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_SERVICOS (CD_LANCAMENTO, CD_ITEM, DS_SERVICO, VL_TOTAL, AL_ISS, VL_BASE_ISS, VL_ISS) " &
-                 "VALUES (?, 1, 'CONSULTORIA', 1000, 5, 1000, 50)", Lancamento)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, NR_DOCUMENTO, CD_SERIE_NF, DT_EMISSAO, NR_LOTE_NFSE, VL_SERVICOS) " &
+                 "VALUES (?, 1, 1, 4, 15, 4, '2024-03-05 10:20:00', 7, 1000)", Lancamento)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_SERVICOS (CD_LANCAMENTO, CD_ITEM, CD_SERVICO, DS_SERVICO, VL_TOTAL, AL_ISS, VL_BASE_ISS, VL_ISS) " &
+                 "VALUES (?, 1, 9111, 'CONSULTORIA', 1000, 5, 1000, 50)", Lancamento)
         Return New nfse
     End Function
 
@@ -98,11 +99,14 @@ Public Class NfseTests
         Next
     End Sub
 
+    ' The series' number (1) and the service's item of the LC 116 list (17.01), not its municipal tax code.
     <Fact>
     Public Sub RPS_GeradoDaNota_AssinadoComOCertificado_VerificaEFicaGravado()
         Dim nfse = Preparar()
         Dim certificado = Certificado_Teste()
         Try
+            Executar("INSERT INTO DBO.TBL_SERVICOS_LISTA_SERVICOS (CD_LISTA, DS_CODIGO_LISTA) VALUES (9111, '17.01')")
+            Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_LISTA_SERVICO, DS_CODIGO_TRIBUTACAO_NFSE) VALUES (9111, 'CONSULTORIA', 9111, '170101')")
           Using mensagens As New FechaMensagens
             Assert.True(nfse.XML_RPS(CStr(Lancamento), "15", "GINFES", Cnpj_Filial, certificado.Subject, "3550308"))
 
@@ -116,6 +120,8 @@ Public Class NfseTests
             Assert.Equal(Cnpj_Filial, lote.SelectSingleNode("n:Cnpj", ns).InnerText)
             Dim rps = lote.SelectSingleNode("n:ListaRps/n:Rps/n:InfRps", ns)
             Assert.Equal("15", rps.SelectSingleNode("n:IdentificacaoRps/n:Numero", ns).InnerText)
+            Assert.Equal("1", rps.SelectSingleNode("n:IdentificacaoRps/n:Serie", ns).InnerText)
+            Assert.Equal("17.01", rps.SelectSingleNode("n:Servico/n:ItemListaServico", ns).InnerText)
             Assert.Equal("2024-03-05T10:20:00", rps.SelectSingleNode("n:DataEmissao", ns).InnerText)
             Assert.Equal("1000.00", rps.SelectSingleNode("n:Servico/n:Valores/n:ValorServicos", ns).InnerText)
             Assert.Equal("50.00", rps.SelectSingleNode("n:Servico/n:Valores/n:ValorIss", ns).InnerText)
@@ -146,6 +152,8 @@ Public Class NfseTests
           End Using
         Finally
             Remover(certificado)
+            Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 9111")
+            Executar("DELETE FROM DBO.TBL_SERVICOS_LISTA_SERVICOS WHERE CD_LISTA = 9111")
         End Try
     End Sub
 
