@@ -62,14 +62,14 @@ Public Class SpedBlocoKTests
         Assert.Equal({"|0210|97203|0,400000|0,000|", "|0210|97204|0,050000|0,000|"}, linhas.Skip(pao + 1).Take(2))
         Assert.Contains("|0200|97203|FARINHA 972|||KG|01|11010010|0|||0,0000||", linhas)
         Assert.Contains("|0200|1|PRODUTO PADRAO|7891234567895||UN|00|21069090|0|21||0,0000||", linhas)
-        Assert.Equal(7, bloco("0200").Length)
+        Assert.Equal(8, bloco("0200").Length)
         Assert.Equal(4, bloco("0210").Length)
 
         Dim k = linhas.SkipWhile(Function(l) Not l.StartsWith("|K001|")).TakeWhile(Function(l) l.StartsWith("|K")).ToArray()
-        Assert.Equal({"|K001|0|", "|K100|01032022|31032022|", "|K200|31032022|1|100,000|0||", "|K200|31032022|2|100,000|0||", "|K200|31032022|20|100,000|0||",
+        Assert.Equal({"|K001|0|", "|K100|01032022|31032022|", "|K200|31032022|1|100,000|0||", "|K200|31032022|2|100,000|0||", "|K200|31032022|20|100,000|0||", "|K200|31032022|28|100,000|0||",
                       "|K230|02032022|04032022|97201|97201|10,000|", "|K235|04032022|97203|5,000000||", "|K235|04032022|97204|2,500000||",
                       "|K230|10032022|11032022|97202|97202|20,000|", "|K235|11032022|97203|8,000000||", "|K235|11032022|97204|1,000000||",
-                      "|K990|12|"}, k)
+                      "|K990|13|"}, k)
         Assert.All(k.Where(Function(l) l.StartsWith("|K200|")), Sub(l) Assert.Contains(bloco("0200"), Function(p) p.Split("|"c)(2) = l.Split("|"c)(3)))
 
         SpedFiscalTests.Bloco9_Conta(linhas)
