@@ -14,7 +14,7 @@ Public Class SpedBlocoKTests
     ' Two orders of March 2022, each making one product of two items (flour in KG), and a stock the
     ' tax-system integration staged for the user earlier (42 of the seed's product): K230 per order
     ' with its K235 lines, K200 of the branch's stock at the period end that the run stages itself
-    ' (the seed's three products), the 0210 consumption per unit made under each product, and
+    ' (the seed's products), the 0210 consumption per unit made under each product, and
     ' block 9's counts.
     <Fact>
     Public Sub Exportacao_OrdensDeProducao_GravaK230K235E0210()
