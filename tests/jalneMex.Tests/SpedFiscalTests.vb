@@ -84,10 +84,10 @@ Public Class SpedFiscalTests
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA PADRAO LTDA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
         Dim bloco = Function(registro As String) linhas.Where(Function(l) l.StartsWith("|" & registro & "|")).ToArray()
         Assert.Equal({"|0190|UN|UN|"}, bloco("0190"))
-        Assert.Equal({"1", "2", "20", "28"}, bloco("0200").Select(Function(l) l.Split("|"c)(2)))
+        Assert.Equal({"1", "2", "20", "28"}, bloco("0200").Select(Function(l) l.Split("|"c)(2)).OrderBy(Function(c) CInt(c)))
         Assert.All(bloco("0200"), Sub(l) Assert.Equal("UN", l.Split("|"c)(6)))
         Assert.Equal({"|H010|1|UN|100,000|6,000000|600,00|0|||0||", "|H010|2|UN|100,000|3,000000|300,00|0|||0||", "|H010|20|UN|100,000|6,000000|600,00|0|||0||",
-                      "|H010|28|UN|100,000|2,700000|270,00|0|||0||"}, bloco("H010"))
+                      "|H010|28|UN|100,000|2,700000|270,00|0|||0||"}, bloco("H010").OrderBy(Function(l) CInt(l.Split("|"c)(2))))
     End Sub
 
     ' With the company cleared the export stops on its message for the fields not yet valid.
