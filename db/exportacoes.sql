@@ -83,7 +83,9 @@ FROM TMP_FINANCEIRO_CONTAS_ARECEBER t LEFT JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE
 -- Pegasus movement: every stock movement the documents' items make (the notes invoiced, CD_STATUS 2, and the
 -- receipts not cancelled, as the stock procedure counts them; with the item's CFOP, a purchase's
 -- from its nature, and the entity's city, state and document), one source view each; NR_ANTERIOR is the balance the kardex's
--- opening lines (origin 0, no document: no movement) and the earlier movements of the product in the branch leave.
+-- opening lines (origin 0, no document: no movement) and the earlier movements of the product in the branch leave;
+-- VL_CUSTO_MEDIO the material's average cost at the movement, as the inventory takes it (the branch's last cost
+-- kardex line dated on or before the movement's day, an entry's own line included), VL_CUSTO_FINAL it times the quantity.
 -- Fracionamento, contagem and requisição have no table in this schema: their views hold no rows.
 CREATE VIEW SRE_KARDEX AS
 WITH m AS (
@@ -152,9 +154,12 @@ SELECT k.*, sg.CD_GRUPO, mt.CD_SUBGRUPO, g.DS_GRUPO, sg.DS_SUBGRUPO, mt.CD_IDENT
   ''::varchar AS DS_CLASSE_LIVROS, ''::varchar AS DS_CONCENTRACAO_LIVROS, NULL::varchar AS NR_RECEITA,
   a.DS_ALMOXARIFADO, l.DS_LOTE, 'N'::varchar AS DS_CONVERSAO, ce.DS_CIDADE AS DS_CIDADE_ENTIDADE, ce.DS_UF AS DS_UF_ENTIDADE,
   en.NR_CPFCNPJ AS NR_CPFCNPJ_ENTIDADE,
-  k.VL_CUSTO_OPERACAO AS VL_CUSTO_MEDIO, k.VL_CUSTO_OPERACAO AS VL_CUSTO_FINAL_MEDIO,
-  k.VL_CUSTO_OPERACAO * (k.NR_ENTRADA + k.NR_SAIDA) AS VL_CUSTO_FINAL
+  cm.VL_CUSTO_MEDIO, cm.VL_CUSTO_MEDIO AS VL_CUSTO_FINAL_MEDIO,
+  cm.VL_CUSTO_MEDIO * (k.NR_ENTRADA + k.NR_SAIDA) AS VL_CUSTO_FINAL
 FROM k
+CROSS JOIN LATERAL (SELECT COALESCE((SELECT c.VL_CUSTO_MEDIO FROM TBL_MATERIAIS_KARDEX_CUSTO c WHERE c.CD_EMPRESA = k.CD_EMPRESA
+  AND c.CD_FILIAL = k.CD_FILIAL AND c.CD_MATERIAL = k.CD_MATERIAL AND c.DT_LANCAMENTO <= CAST(k.DT_LANCAMENTO AS date)
+  AND c.CD_CONTADOR > 0 ORDER BY c.CD_CONTADOR DESC LIMIT 1), 0) AS VL_CUSTO_MEDIO) cm
 LEFT JOIN TBL_MATERIAIS mt ON mt.CD_MATERIAL = k.CD_MATERIAL
 LEFT JOIN TBL_MATERIAIS_SUBGRUPO sg ON sg.CD_SUBGRUPO = mt.CD_SUBGRUPO
 LEFT JOIN TBL_MATERIAIS_GRUPO g ON g.CD_GRUPO = sg.CD_GRUPO

@@ -92,12 +92,16 @@ Public Class InventarioTests
 
     ' A purchase of 10 and a sale of 4 of one product in the period give two movement lines, the
     ' sale's balance following the purchase's from the kardex's opening line of 100 (no movement),
-    ' and the product's totals line; a note not yet invoiced (status 1) moves nothing.
+    ' and the product's totals line; a note not yet invoiced (status 1) moves nothing. Each line's
+    ' average cost is the cost kardex's last line on or before its day (the purchase's own, not a
+    ' later one), its final cost that cost times the quantity.
     <Fact>
     Public Sub MovimentacaoProduto_GravaEntradaESaidaComSaldo()
         Conectar()
         Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_MATERIAL = ?", 9711)
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_CUSTO WHERE CD_MATERIAL = ?", 9711)
         Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, NR_QUANTIDADE, NR_SALDO) VALUES (1, 1, 1, ?, 0, 0, 0, '2000-01-01', 100, 100)", 9711)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_CUSTO (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, VL_CUSTO_MEDIO) VALUES (1, 1, 1, ?, '2000-01-01', 1.9), (2, 1, 1, ?, '2025-10-05', 2), (3, 1, 1, ?, '2025-10-25', 5)", 9711, 9711, 9711)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9711)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9711)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9711, 9712)
@@ -108,16 +112,21 @@ Public Class InventarioTests
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, 1, 9711, 4, 7), (?, 1, 9711, 3, 7)", 9711, 9712)
 
         Dim linhas = Exportar(1, Path.Combine(Path.GetTempPath(), "jalneMex_kardex"), "01/10/2025")
+        Dim custos As New ADODB.Recordset
+        custos.Open("SELECT VL_CUSTO_FINAL FROM DBO.TMP_KARDEX WHERE CD_USUARIO = 1 AND CD_MATERIAL = 9711 ORDER BY CD_CONTADOR", Variaveis.CnBanco)
+        Dim finais = New Decimal() {custos.Fields(0).Value, 0} : custos.MoveNext() : finais(1) = custos.Fields(0).Value : custos.Close()
         Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_MATERIAL = ?", 9711)
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_CUSTO WHERE CD_MATERIAL = ?", 9711)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9711)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9711)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9711, 9712)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9711, 9712)
 
         Dim produto = Array.IndexOf(linhas, linhas.First(Function(l) l.StartsWith("|1|1|1|9711|")))
-        Assert.Equal({"|1|1|1|9711|NF ENTRADA||5|501|05/10/2025|2,5000|3,0000|3,0000|10,0000|0,0000|110,0000|",
-                      "|1|1|1|9711|NF VENDA||6|702|20/10/2025|7,0000|7,0000|7,0000|0,0000|4,0000|106,0000|",
+        Assert.Equal({"|1|1|1|9711|NF ENTRADA||5|501|05/10/2025|2,5000|3,0000|2,0000|10,0000|0,0000|110,0000|",
+                      "|1|1|1|9711|NF VENDA||6|702|20/10/2025|7,0000|7,0000|2,0000|0,0000|4,0000|106,0000|",
                       "|2|10,0000|4,0000|106,0000|"}, linhas.Skip(produto).Take(3))
+        Assert.Equal({20D, 8D}, finais)
     End Sub
 
     ' A sales note of the period with two items gives a line per item with quantity, price, taxes
