@@ -7898,6 +7898,30 @@ LEFT JOIN TBL_EMPRESAS em ON em.CD_EMPRESA = b.CD_EMPRESA
 LEFT JOIN TBL_ENTIDADES ee ON ee.CD_ENTIDADE = em.CD_ENTIDADE
 LEFT JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_EMPRESA = b.CD_EMPRESA AND f.CD_FILIAL = b.CD_FILIAL
 LEFT JOIN TBL_ENTIDADES fe ON fe.CD_ENTIDADE = f.CD_ENTIDADE;
+-- Third-party stock (SPED Fiscal's "Gerar Inventário Estoque Terceiros"): the movements that
+-- frm_Exportar_SPED_Fiscal adds to TMP_INVENTARIO, and the stock counts (apurações) and their
+-- items that block H reads (InventarioEstoqueTerceiro, InventarioEstoqueTerceiroItem). No table of
+-- this schema records stock held by or for third parties, so they come with the columns their
+-- callers read and no rows.
+CREATE VIEW SEL_MATERIAIS_APURACAO_INVENTARIO_TERCEIROS AS
+SELECT NULL::integer AS CD_EMPRESA, NULL::integer AS CD_FILIAL, NULL::integer AS CD_MATERIAL, NULL::integer AS CD_MARCA, NULL::varchar AS DS_MARCA,
+  NULL::varchar AS DS_MATERIAL, NULL::varchar AS DS_UNIDADE, NULL::varchar AS DS_EMPRESA, NULL::integer AS CD_GRUPO, NULL::varchar AS DS_GRUPO,
+  NULL::integer AS CD_SUBGRUPO, NULL::varchar AS DS_SUBGRUPO, NULL::varchar AS NR_CNPJ_EMPRESA, NULL::varchar AS NR_IE_EMPRESA, NULL::varchar AS DS_FILIAL,
+  NULL::varchar AS NR_CNPJ_FILIAL, NULL::varchar AS NR_IE_FILIAL, NULL::integer AS CD_ENTIDADE_PROPRIEDADE, NULL::numeric(18,4) AS NR_QUANTIDADE_ENTRADA,
+  NULL::numeric(18,4) AS NR_QUANTIDADE_SAIDA, NULL::numeric(18,4) AS VL_UNITARIO, NULL::numeric(18,4) AS VL_TOTAL, NULL::timestamp AS DT_LANCAMENTO
+WHERE false;
+CREATE VIEW SEL_TMP_INVENTARIO_APURACAO_ESTOQUE_TERCEIROS AS
+SELECT NULL::integer AS CD_LANCAMENTO, NULL::integer AS CD_USUARIO, NULL::integer AS CD_USUARIO_GERA_SPED, NULL::timestamp AS DT_LANCAMENTO
+WHERE false;
+CREATE VIEW SEL_MATERIAIS_APURACAO_ESTOQUE_TERCEIROS AS
+SELECT NULL::integer AS CD_LANCAMENTO, NULL::integer AS CD_EMPRESA, NULL::integer AS CD_FILIAL, NULL::integer AS CD_ENTIDADE, NULL::varchar AS DS_ENTIDADE,
+  NULL::timestamp AS DT_LANCAMENTO
+WHERE false;
+CREATE VIEW SEL_MATERIAIS_APURACAO_ESTOQUE_TERCEIROS_ITENS AS
+SELECT NULL::integer AS CD_LANCAMENTO, NULL::integer AS CD_ID, NULL::integer AS CD_ITEM, NULL::integer AS CD_MATERIAL, NULL::numeric(18,4) AS NR_QUANTIDADE_SAIDA,
+  NULL::numeric(18,4) AS NR_QUANTIDADE_ENTRADA, NULL::numeric(18,4) AS VL_UNITARIO, NULL::numeric(18,4) AS VL_TOTAL, NULL::timestamp AS DT_LANCAMENTO,
+  NULL::integer AS NR_INDICADOR_PROPRIEDADE, NULL::varchar AS DS_INDICADOR_PROPRIEDADE
+WHERE false;
 CREATE VIEW SEL_MATERIAIS_KARDEX_CUSTO AS
 SELECT b.* FROM TBL_MATERIAIS_KARDEX_CUSTO b;
 -- The inventory's items with the material's tax grid and nature (GeracaoBlocoH's H010 natures

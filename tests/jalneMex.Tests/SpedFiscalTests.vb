@@ -90,6 +90,32 @@ Public Class SpedFiscalTests
                       "|H010|28|UN|100,000|2,700000|270,00|0|||0||"}, bloco("H010").OrderBy(Function(l) CInt(l.Split("|"c)(2))))
     End Sub
 
+    ' "Gerar Inventário Estoque Terceiros" Sim as well: the branch records no third-party stock, so
+    ' the file is written with the branch's own stock in H010.
+    <Fact>
+    Public Sub Exportacao_InventarioComEstoqueTerceiros_GravaH010DoEstoque()
+        Dim sessao = ConexaoTests.Sessao("frm_Exportar_SPED_Fiscal", "01/06/2023 a 30/06/2023")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sped_terceiros")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Dim mensagens As New FechaMensagens
+        Using mensagens
+            sessao.Conectar()
+            Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+            Campo(Of ComboBox)(tela, "cmb_Gerar_Registro_Inventario").SelectedIndex = 1
+            Campo(Of ComboBox)(tela, "cmb_Gerar_Inventario_Estoque_Terceiros").SelectedIndex = 1
+            Campo(Of TextBox)(tela, "txt_DtInventario").Text = "30/06/2023"
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+            Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+            tela.Close()
+            sessao.frm_Pai_Principal.Close()
+        End Using
+
+        Assert.Empty(mensagens.Textos)
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA PADRAO LTDA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
+        Assert.Equal({"|H010|1|UN|100,000|6,000000|600,00|0|||0||", "|H010|2|UN|100,000|3,000000|300,00|0|||0||", "|H010|20|UN|100,000|6,000000|600,00|0|||0||",
+                      "|H010|28|UN|100,000|2,700000|270,00|0|||0||"}, linhas.Where(Function(l) l.StartsWith("|H010|")).OrderBy(Function(l) CInt(l.Split("|"c)(2))))
+    End Sub
+
     ' With the company cleared the export stops on its message for the fields not yet valid.
     <Fact>
     Public Sub Exportacao_SemEmpresa_MostraAMensagemDosCampos()
