@@ -115,6 +115,41 @@ Public Class SpedFiscalTests
         Assert.Equal("|9999|" & linhas.Length & "|", linhas.Last())
     End Sub
 
+    ' A company that names its products by their identification code (NR_CODIGO_PRODUTO_NFE 1):
+    ' the inventory's H010 lines carry the codes of its 0200 lines, with the seed's stock.
+    <Fact>
+    Public Sub Exportacao_InventarioPorCodigoDeIdentificacao_GravaH010ComOsCodigosDo0200()
+        Dim sessao = ConexaoTests.Sessao("frm_Exportar_SPED_Fiscal", "01/06/2023 a 30/06/2023")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sped_identificacao")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Dim mensagens As New FechaMensagens
+        Using mensagens
+            sessao.Conectar()
+            Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+            Dim codigoProdutoNFe = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT NR_CODIGO_PRODUTO_NFE FROM DBO.TBL_EMPRESAS WHERE CD_EMPRESA = 1")
+            Executar("UPDATE DBO.TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = 1 WHERE CD_EMPRESA = 1")
+            Executar("UPDATE DBO.TBL_MATERIAIS SET CD_IDENTIFICACAO = CONCAT('ID', CD_MATERIAL) WHERE CD_IDENTIFICACAO IS NULL")
+            Try
+                Campo(Of ComboBox)(tela, "cmb_Gerar_Registro_Inventario").SelectedIndex = 1
+                Campo(Of TextBox)(tela, "txt_DtInventario").Text = "30/06/2023"
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+            Finally
+                Executar("UPDATE DBO.TBL_MATERIAIS SET CD_IDENTIFICACAO = NULL WHERE CD_IDENTIFICACAO = CONCAT('ID', CD_MATERIAL)")
+                Executar("UPDATE DBO.TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = ? WHERE CD_EMPRESA = 1", codigoProdutoNFe)
+            End Try
+            tela.Close()
+            sessao.frm_Pai_Principal.Close()
+        End Using
+
+        Assert.Empty(mensagens.Textos)
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA PADRAO LTDA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
+        Dim codigos = Function(registro As String) linhas.Where(Function(l) l.StartsWith("|" & registro & "|")).Select(Function(l) l.Split("|"c)(2)).OrderBy(Function(c) c, StringComparer.Ordinal)
+        Assert.Equal({"ID1", "ID2", "ID20", "ID28"}, codigos("0200"))
+        Assert.Equal({"|H010|ID1|UN|100,000|6,000000|600,00|0|||0||", "|H010|ID2|UN|100,000|3,000000|300,00|0|||0||", "|H010|ID20|UN|100,000|6,000000|600,00|0|||0||",
+                      "|H010|ID28|UN|100,000|2,700000|270,00|0|||0||"}, linhas.Where(Function(l) l.StartsWith("|H010|")).OrderBy(Function(l) l.Split("|"c)(2), StringComparer.Ordinal))
+    End Sub
+
 End Class
 
 ' Bloco X: the reduction Z file the till (002) generates through 004's Estoque_RZ, from the
