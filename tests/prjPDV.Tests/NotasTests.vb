@@ -100,12 +100,12 @@ Public Class NotasTests
         Relogio.Start()
     End Sub
 
-    ' An item typed in frm_Notas_Faturamento_Itens and saved: product, nature of operation 20,
-    ' the seed's seller, quantity and unit price.
-    Private Shared Sub Item(Itens As Form, Produto As String, Quantidade As String, Unitario As String)
+    ' An item typed in frm_Notas_Faturamento_Itens and saved: product, nature of operation (20 or
+    ' the one given), the seed's seller, quantity and unit price.
+    Private Shared Sub Item(Itens As Form, Produto As String, Quantidade As String, Unitario As String, Optional Natureza As String = "20")
         ClientesTests.Tecla(Itens, "Cd_Novo")
         Digitar(Itens, "txt_Produto", Produto)
-        Digitar(Itens, "txt_CME", "20")
+        Digitar(Itens, "txt_CME", Natureza)
         Digitar(Itens, "txt_Vendedor", "3")
         Digitar(Itens, "txt_NrQuantidade", Quantidade)
         Digitar(Itens, "txt_VlUnitario", Unitario)
@@ -114,8 +114,9 @@ Public Class NotasTests
     End Sub
 
     ' The note's header typed in a new record (customer 20, wallet 1, by default cash, NF-e type 1, no
-    ' freight, series 1) and saved, then its two items added through the items window; its code is returned.
-    Friend Shared Function NotaComDoisItens(Nota As Form, Optional Forma As String = "1") As String
+    ' freight, series 1) and saved, then its two items added through the items window (nature 20 or the
+    ' one given typed on each); its code is returned.
+    Friend Shared Function NotaComDoisItens(Nota As Form, Optional Forma As String = "1", Optional Natureza As String = "20") As String
         ClientesTests.Tecla(Nota, "Cd_Novo")
         Digitar(Nota, "txt_Cliente", "20")
         Digitar(Nota, "txt_Carteira", "1")
@@ -127,8 +128,8 @@ Public Class NotasTests
         AnotarErros(Nota)
         Dim Codigo = Campo(Nota, "lbl_Cod").Text
         Quando("frm_Notas_Faturamento_Itens", Sub(Itens)
-                                                 Item(Itens, "1", "2", "10,00")
-                                                 Item(Itens, "20", "2,5", "10,20")
+                                                 Item(Itens, "1", "2", "10,00", Natureza)
+                                                 Item(Itens, "20", "2,5", "10,20", Natureza)
                                                  Fechar(Itens)
                                              End Sub)
         Botao(Nota, "btn_Detalhamento_Itens").PerformClick()
@@ -210,6 +211,32 @@ Public Class NotasTests
         Assert.Contains("Cadastrada: True por ADMIN", Textos)
         Assert.Contains("Reaberta cadastrada: True por ADMIN", Textos)
         Assert.Contains("DIAS PARA ALTERAR/INSERIR DADOS ULTRAPASSOU O LIMITE!" & vbNewLine & "Prazo Permitido: 1 Dias." & vbNewLine & "Prazo Calculado: 2 Dias.", Textos)
+    End Sub
+
+    ' A user who may change an item's nature (the user's right X_ALTERAR_CME) types the seed's in-state
+    ' nature 1 on both items, product 20's own being 20; the flagged fields and the items are read back.
+    Private Shared Sub Natureza_Digitada(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERAR_CME = true WHERE CD_CODUSUARIO = 1")
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Dim Codigo = NotaComDoisItens(Nota, Natureza:="1")
+                                             VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, CD_CME, DS_CFOP FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Codigo & " ORDER BY CD_ITEM")
+                                             Fechar(Nota)
+                                         End Sub)
+        Try
+            AbrirNotas()
+        Finally
+            Relogio.Dispose()
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_ALTERAR_CME = false WHERE CD_CODUSUARIO = 1")
+        End Try
+    End Sub
+
+    ' Nature 1 is a sale (transaction 2) of the company, active and billing: the items window takes it
+    ' typed, and both items are saved under it (CFOP 5405).
+    <Fact>
+    Public Sub Nota_NaturezaDigitadaPeloUsuarioComDireito_Tomada()
+        Dim Textos = Programa.Executar(AddressOf Natureza_Digitada)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Campo: ") OrElse t.StartsWith("Erro: ") OrElse t.StartsWith("Falha: "))
+        Assert.Equal({"Item: CD_MATERIAL 1,00, CD_CME 1,00, DS_CFOP 5405", "Item: CD_MATERIAL 20,00, CD_CME 1,00, DS_CFOP 5405"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
     End Sub
 
     ' The NFC-e settings (Fiscal > NFC-e > Configurações): the seed's branch configuration opened by
