@@ -36,7 +36,14 @@ Namespace ADODB
             If Password <> "" Then cs &= ";Password=" & Password
             Dim c As New NpgsqlConnection(TSql.MapConnectionString(cs, ConnectionTimeout))
             Try
-                c.Open()
+                Try
+                    c.Open()
+                Catch ex As NpgsqlException When ex.Message.StartsWith("The connection pool has been exhausted")
+                    ' COM closes a connection with its last reference: those that nobody closed and
+                    ' nothing holds go back to the pool (Finalize), and the open is tried again.
+                    GC.Collect() : GC.WaitForPendingFinalizers()
+                    c.Open()
+                End Try
             Catch ex As Exception
                 c.Dispose()
                 Throw Ado.Failure(ex.Message, ex)
@@ -51,6 +58,13 @@ Namespace ADODB
             Tx = Nothing
             Npg.Dispose()
             Npg = Nothing
+        End Sub
+
+        Protected Overrides Sub Finalize()
+            Try
+                If Npg IsNot Nothing AndAlso Not Environment.HasShutdownStarted Then Npg.Dispose()
+            Catch
+            End Try
         End Sub
 
         ''' <summary>Runs a command; a query's rows come back as an open client-side Recordset.</summary>
