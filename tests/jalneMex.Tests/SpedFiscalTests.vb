@@ -64,24 +64,7 @@ Public Class SpedFiscalTests
     ' 0190 and H010 gives the seed's stock of its four products.
     <Fact>
     Public Sub Exportacao_InventarioNaPrimeiraExecucao_Grava0190DasUnidadesEH010DoEstoque()
-        Dim sessao = ConexaoTests.Sessao("frm_Exportar_SPED_Fiscal", "01/06/2023 a 30/06/2023")
-        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sped_h")
-        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
-        Dim mensagens As New FechaMensagens
-        Using mensagens
-            sessao.Conectar()
-            Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
-            Executar("DELETE FROM DBO.TMP_INVENTARIO WHERE CD_USUARIO = ?", 1)
-            Campo(Of ComboBox)(tela, "cmb_Gerar_Registro_Inventario").SelectedIndex = 1
-            Campo(Of TextBox)(tela, "txt_DtInventario").Text = "30/06/2023"
-            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
-            Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
-            tela.Close()
-            sessao.frm_Pai_Principal.Close()
-        End Using
-
-        Assert.Empty(mensagens.Textos)
-        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA PADRAO LTDA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
+        Dim linhas = ExportarInventario("jalneMex_sped_h", False, Sub() Executar("DELETE FROM DBO.TMP_INVENTARIO WHERE CD_USUARIO = ?", 1))
         Dim bloco = Function(registro As String) linhas.Where(Function(l) l.StartsWith("|" & registro & "|")).ToArray()
         Assert.Equal({"|0190|UN|UN|"}, bloco("0190"))
         Assert.Equal({"1", "2", "20", "28"}, bloco("0200").Select(Function(l) l.Split("|"c)(2)).OrderBy(Function(c) CInt(c)))
@@ -94,15 +77,25 @@ Public Class SpedFiscalTests
     ' the file is written with the branch's own stock in H010.
     <Fact>
     Public Sub Exportacao_InventarioComEstoqueTerceiros_GravaH010DoEstoque()
+        Dim linhas = ExportarInventario("jalneMex_sped_terceiros", True, Nothing)
+        Assert.Equal({"|H010|1|UN|100,000|6,000000|600,00|0|||0||", "|H010|2|UN|100,000|3,000000|300,00|0|||0||", "|H010|20|UN|100,000|6,000000|600,00|0|||0||",
+                      "|H010|28|UN|100,000|2,700000|270,00|0|||0||"}, linhas.Where(Function(l) l.StartsWith("|H010|")).OrderBy(Function(l) CInt(l.Split("|"c)(2))))
+    End Sub
+
+    ' The window for June 2023 with "Gerar Registro Inventário" Sim at 30/06/2023 (and "Gerar Inventário
+    ' Estoque Terceiros" Sim when asked), run into its own folder after preparar (once the window is
+    ' open): no message is shown, and the file's lines come back.
+    Private Shared Function ExportarInventario(nomePasta As String, terceiros As Boolean, preparar As Action) As String()
         Dim sessao = ConexaoTests.Sessao("frm_Exportar_SPED_Fiscal", "01/06/2023 a 30/06/2023")
-        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sped_terceiros")
+        Dim pasta = Path.Combine(Path.GetTempPath(), nomePasta)
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
         Dim mensagens As New FechaMensagens
         Using mensagens
             sessao.Conectar()
             Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+            If preparar IsNot Nothing Then preparar()
             Campo(Of ComboBox)(tela, "cmb_Gerar_Registro_Inventario").SelectedIndex = 1
-            Campo(Of ComboBox)(tela, "cmb_Gerar_Inventario_Estoque_Terceiros").SelectedIndex = 1
+            If terceiros Then Campo(Of ComboBox)(tela, "cmb_Gerar_Inventario_Estoque_Terceiros").SelectedIndex = 1
             Campo(Of TextBox)(tela, "txt_DtInventario").Text = "30/06/2023"
             Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
             Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
@@ -111,10 +104,8 @@ Public Class SpedFiscalTests
         End Using
 
         Assert.Empty(mensagens.Textos)
-        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA PADRAO LTDA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
-        Assert.Equal({"|H010|1|UN|100,000|6,000000|600,00|0|||0||", "|H010|2|UN|100,000|3,000000|300,00|0|||0||", "|H010|20|UN|100,000|6,000000|600,00|0|||0||",
-                      "|H010|28|UN|100,000|2,700000|270,00|0|||0||"}, linhas.Where(Function(l) l.StartsWith("|H010|")).OrderBy(Function(l) CInt(l.Split("|"c)(2))))
-    End Sub
+        Return File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA PADRAO LTDA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
+    End Function
 
     ' With the company cleared the export stops on its message for the fields not yet valid.
     <Fact>
@@ -145,31 +136,18 @@ Public Class SpedFiscalTests
     ' the inventory's H010 lines carry the codes of its 0200 lines, with the seed's stock.
     <Fact>
     Public Sub Exportacao_InventarioPorCodigoDeIdentificacao_GravaH010ComOsCodigosDo0200()
-        Dim sessao = ConexaoTests.Sessao("frm_Exportar_SPED_Fiscal", "01/06/2023 a 30/06/2023")
-        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sped_identificacao")
-        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
-        Dim mensagens As New FechaMensagens
-        Using mensagens
-            sessao.Conectar()
-            Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
-            Dim codigoProdutoNFe = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT NR_CODIGO_PRODUTO_NFE FROM DBO.TBL_EMPRESAS WHERE CD_EMPRESA = 1")
-            Executar("UPDATE DBO.TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = 1 WHERE CD_EMPRESA = 1")
-            Executar("UPDATE DBO.TBL_MATERIAIS SET CD_IDENTIFICACAO = CONCAT('ID', CD_MATERIAL) WHERE CD_IDENTIFICACAO IS NULL")
-            Try
-                Campo(Of ComboBox)(tela, "cmb_Gerar_Registro_Inventario").SelectedIndex = 1
-                Campo(Of TextBox)(tela, "txt_DtInventario").Text = "30/06/2023"
-                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
-                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
-            Finally
-                Executar("UPDATE DBO.TBL_MATERIAIS SET CD_IDENTIFICACAO = NULL WHERE CD_IDENTIFICACAO = CONCAT('ID', CD_MATERIAL)")
-                Executar("UPDATE DBO.TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = ? WHERE CD_EMPRESA = 1", codigoProdutoNFe)
-            End Try
-            tela.Close()
-            sessao.frm_Pai_Principal.Close()
-        End Using
-
-        Assert.Empty(mensagens.Textos)
-        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "SPED_Fiscal_EMPRESA PADRAO LTDA_Filial_1.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
+        Dim codigoProdutoNFe = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT NR_CODIGO_PRODUTO_NFE FROM DBO.TBL_EMPRESAS WHERE CD_EMPRESA = 1")
+        Dim linhas As String()
+        Try
+            linhas = ExportarInventario("jalneMex_sped_identificacao", False,
+                                        Sub()
+                                            Executar("UPDATE DBO.TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = 1 WHERE CD_EMPRESA = 1")
+                                            Executar("UPDATE DBO.TBL_MATERIAIS SET CD_IDENTIFICACAO = CONCAT('ID', CD_MATERIAL) WHERE CD_IDENTIFICACAO IS NULL")
+                                        End Sub)
+        Finally
+            Executar("UPDATE DBO.TBL_MATERIAIS SET CD_IDENTIFICACAO = NULL WHERE CD_IDENTIFICACAO = CONCAT('ID', CD_MATERIAL)")
+            Executar("UPDATE DBO.TBL_EMPRESAS SET NR_CODIGO_PRODUTO_NFE = ? WHERE CD_EMPRESA = 1", codigoProdutoNFe)
+        End Try
         Dim codigos = Function(registro As String) linhas.Where(Function(l) l.StartsWith("|" & registro & "|")).Select(Function(l) l.Split("|"c)(2)).OrderBy(Function(c) c, StringComparer.Ordinal)
         Assert.Equal({"ID1", "ID2", "ID20", "ID28"}, codigos("0200"))
         Assert.Equal({"|H010|ID1|UN|100,000|6,000000|600,00|0|||0||", "|H010|ID2|UN|100,000|3,000000|300,00|0|||0||", "|H010|ID20|UN|100,000|6,000000|600,00|0|||0||",
