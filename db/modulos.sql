@@ -5,10 +5,10 @@
 -- 002 reads the billing note's company from the header view too.
 
 -- The header: the series printed on the DANFE, number, issue date, exit date and time and the NF-e type
--- (1, an exit, where the note holds none).
+-- (tpNF 1: a billing note is a sale, an exit, as 002 writes it in its XML; NR_TIPO_NFE is its emission type).
 CREATE VIEW SEL_NFE_FATURAMENTO_CABECALHO AS
 SELECT b.*, s.NR_SERIE_DANFE AS serie, b.NR_DOCUMENTO AS nNF, b.DT_EMISSAO AS dEmi, b.DT_SAIDA::date + COALESCE(b.HR_SAIDA::time, '00:00') AS dSaiEnt,
-  COALESCE(b.NR_TIPO_NFE, 1) AS tpNF
+  1 AS tpNF
 FROM TBL_NOTAS_FATURAMENTO b
 LEFT JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS s ON s.CD_EMPRESA = b.CD_EMPRESA AND s.CD_FILIAL = b.CD_FILIAL AND s.CD_SERIE = b.CD_SERIE_NF;
 -- The issuer: the branch's entity, with the note's ST registration.

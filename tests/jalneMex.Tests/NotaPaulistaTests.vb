@@ -23,7 +23,7 @@ Public Class NotaPaulistaTests
     ' A sale note with a service and two other notes of March 2019 to one customer: the grid lists
     ' the three, newest first; with none ticked Executar refuses, with all but the newest ticked the
     ' file holds the header, each ticked note's 20 to 60 records with its values (the sale note's
-    ' with the issuer's municipal registration), and the counts; a month with no notes lists none,
+    ' with the issuer's municipal registration, an exit though issued in contingency), and the counts; a month with no notes lists none,
     ' and Executar then says so.
     <Fact>
     Public Sub Exportacao_NotaDeVendaEDuasOutrasNotas_GravaRegistrosComValores()
@@ -40,8 +40,8 @@ Public Class NotaPaulistaTests
                  "VALUES (9801, 1, 1, 'PARAFUSO', 'UN', 4, 50, 200, '5.102', 'VENDA DE MERCADORIA', '00', 18), (9802, 1, 1, 'PARAFUSO', 'UN', 1, 90.5, 90.5, '5.102', 'VENDA DE MERCADORIA', '00', 18)")
         Executar("UPDATE DBO.TBL_ENTIDADES SET NR_INSCMUNICIPAL = ? WHERE CD_ENTIDADE = ?", "1234567", 1)
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_SERIE_NF, CD_STATUS, NR_DOCUMENTO, DT_EMISSAO, DT_SAIDA, HR_SAIDA, " &
-                 "CD_FRETE, VL_BASE_ICMS, VL_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_PRODUTOS, VL_FRETE, VL_SEGURO, VL_DESCONTO, VL_IPI, VL_OUTRAS, VL_SERVICOS, VL_TOTAL, DS_OBS) " &
-                 "VALUES (9803, 1, 1, 9801, 1, 2, 803, '2019-03-15 14:00', '2019-03-15', '2019-03-15 16:45', 0, 25, 4.5, 0, 0, 25, 0, 0, 0, 0, 0, 30, 55, 'MONTAGEM NO LOCAL')")
+                 "CD_FRETE, VL_BASE_ICMS, VL_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_PRODUTOS, VL_FRETE, VL_SEGURO, VL_DESCONTO, VL_IPI, VL_OUTRAS, VL_SERVICOS, VL_TOTAL, DS_OBS, NR_TIPO_NFE) " &
+                 "VALUES (9803, 1, 1, 9801, 1, 2, 803, '2019-03-15 14:00', '2019-03-15', '2019-03-15 16:45', 0, 25, 4.5, 0, 0, 25, 0, 0, 0, 0, 0, 30, 55, 'MONTAGEM NO LOCAL', 5)")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, DS_CFOP, DS_NATUREZA, DS_SITTRIBUTARIA, AL_ICMS, AL_IPI, VL_IPI) " &
                  "VALUES (9803, 1, 20, 'PARAFUSO SEXTAVADO', 'UN', 10, 2.5, 25, '5.102', 'VENDA DE MERCADORIA', '00', 18, 0, 0)")
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_SERVICOS (CD_LANCAMENTO, CD_ITEM, CD_SERVICO, DS_SERVICO, NR_QUANTIDADE, VL_TOTAL, DS_CFOP, DS_NATUREZA) VALUES (9803, 1, 1, 'MONTAGEM', 1, 30, '5.933', 'PRESTACAO DE SERVICO')")
