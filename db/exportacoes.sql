@@ -82,8 +82,11 @@ FROM TMP_FINANCEIRO_CONTAS_ARECEBER t LEFT JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE
 -- frm_Exportar_Inventario types 1 and 18 (movimentação do produto, kardex por lote) and frm_Exportar_Outros'
 -- Pegasus movement: every stock movement the documents' items make (the notes invoiced, CD_STATUS 2, and the
 -- receipts not cancelled, as the stock procedure counts them; with the item's CFOP, a purchase's
--- from its nature, and the entity's city, state and document), one source view each; NR_ANTERIOR is the balance the kardex's
--- opening lines (origin 0, no document: no movement) and the earlier movements of the product in the branch leave;
+-- from its nature, and the entity's city, state and document), one source view each; an other note is an entry or an exit as
+-- its document type's operation (CD_OPERACAO 1 entry) moves its stock, and a receipt is dated by its day, as every document is;
+-- NR_ANTERIOR is the balance the kardex's opening lines (origin 0, no document: no movement) and the earlier movements of the
+-- product in the branch leave, a day's movements in their kardex lines' order (TBL_MATERIAIS_KARDEX_ESTOQUE's counter, found by
+-- the document and its stock origin);
 -- VL_CUSTO_MEDIO the material's average cost at the movement, as the inventory takes it (the branch's last cost
 -- kardex line dated on or before the movement's day, an entry's own line included), VL_CUSTO_FINAL it times the quantity.
 -- Fracionamento, contagem and requisição have no table in this schema: their views hold no rows.
@@ -98,13 +101,14 @@ WITH m AS (
   FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA e JOIN TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS i ON i.CD_ENTRADA = e.CD_ENTRADA
   WHERE e.CD_STATUS = 2
   UNION ALL
-  SELECT CASE WHEN n.NR_TIPO_NFE = 0 THEN 'NOTAS_EMITIDAS_ENTRADAS' ELSE 'NOTAS_EMITIDAS_SAIDAS' END,
+  SELECT CASE WHEN t.CD_OPERACAO = 1 THEN 'NOTAS_EMITIDAS_ENTRADAS' ELSE 'NOTAS_EMITIDAS_SAIDAS' END,
     2, 'NF EMITIDA', n.CD_EMPRESA, n.CD_FILIAL, COALESCE(n.CD_ENTIDADE, n.CD_CLIENTE), i.CD_CME, i.DS_CME,
     i.CD_MATERIAL, i.DS_MATERIAL, i.DS_UNIDADE, n.CD_NOTA, i.CD_ITEM, n.DT_EMISSAO, n.NR_DOCUMENTO::varchar,
-    CASE WHEN n.NR_TIPO_NFE = 0 THEN i.NR_QUANTIDADE ELSE 0 END,
-    CASE WHEN n.NR_TIPO_NFE = 0 THEN 0 ELSE i.NR_QUANTIDADE END, i.VL_UNITARIO,
+    CASE WHEN t.CD_OPERACAO = 1 THEN i.NR_QUANTIDADE ELSE 0 END,
+    CASE WHEN t.CD_OPERACAO = 1 THEN 0 ELSE i.NR_QUANTIDADE END, i.VL_UNITARIO,
     COALESCE(i.VL_CUSTO_OPERACAO, i.VL_UNITARIO), i.CD_ALMOXARIFADO, i.CD_LOTE, i.DS_CFOP
-  FROM TBL_NOTAS_EMITIDAS n JOIN TBL_NOTAS_EMITIDAS_ITENS i ON i.CD_NOTA = n.CD_NOTA WHERE n.CD_STATUS = 2
+  FROM TBL_NOTAS_EMITIDAS n JOIN TBL_NOTAS_EMITIDAS_ITENS i ON i.CD_NOTA = n.CD_NOTA
+  LEFT JOIN TBL_TIPO_DOCUMENTOS t ON t.CD_TIPODOCUMENTO = n.CD_TIPODOCUMENTO WHERE n.CD_STATUS = 2
   UNION ALL
   SELECT 'NOTAS_FATURAMENTO', 3, 'NF VENDA', n.CD_EMPRESA, n.CD_FILIAL, n.CD_CLIENTE,
     i.CD_CME, i.DS_CME, i.CD_MATERIAL, i.DS_MATERIAL, i.DS_UNIDADE, n.CD_LANCAMENTO, i.CD_ITEM, n.DT_EMISSAO,
@@ -117,7 +121,7 @@ WITH m AS (
   FROM TBL_NOTAS_FATURAMENTO n JOIN TBL_NOTAS_FATURAMENTO_SERVICOS s ON s.CD_LANCAMENTO = n.CD_LANCAMENTO WHERE n.CD_STATUS = 2
   UNION ALL
   SELECT 'PDV', 5, 'PDV', p.CD_EMPRESA, p.CD_FILIAL, p.CD_CLIENTE, i.CD_CME, i.DS_CME, i.CD_MATERIAL,
-    i.DS_MATERIAL, i.DS_UNIDADE, p.CD_PDV, i.CD_ITEM, p.DT_CUPOM_FISCAL,
+    i.DS_MATERIAL, i.DS_UNIDADE, p.CD_PDV, i.CD_ITEM, CAST(p.DT_CUPOM_FISCAL AS date),
     COALESCE(p.NR_CUPOM_FISCAL, p.NR_DOCUMENTO)::varchar, 0, i.NR_QUANTIDADE, i.VL_UNITARIO, i.VL_UNITARIO,
     i.CD_ALMOXARIFADO, i.CD_LOTE, i.DS_CFOP
   FROM TBL_PDV p JOIN TBL_PDV_ITENS i ON i.CD_PDV = p.CD_PDV WHERE NOT COALESCE(i.X_CANCELADO, false) AND COALESCE(p.CD_STATUS, 0) <> 4
@@ -142,7 +146,12 @@ WITH m AS (
     + COALESCE((SELECT SUM(o.NR_QUANTIDADE) FROM TBL_MATERIAIS_KARDEX_ESTOQUE o WHERE o.CD_ORIGEM = 0 AND o.CD_EMPRESA = m.CD_EMPRESA
                 AND o.CD_FILIAL = m.CD_FILIAL AND o.CD_MATERIAL = m.CD_MATERIAL), 0) AS NR_ANTERIOR
   FROM m WINDOW w AS (PARTITION BY m.CD_EMPRESA, m.CD_FILIAL, m.CD_MATERIAL
-                      ORDER BY m.DT_LANCAMENTO, m.CD_ORIGEM, m.CD_LANCAMENTO, m.CD_ITEM)
+                      ORDER BY m.DT_LANCAMENTO, (SELECT MIN(o.CD_CONTADOR) FROM TBL_MATERIAIS_KARDEX_ESTOQUE o WHERE o.CD_EMPRESA = m.CD_EMPRESA
+                        AND o.CD_FILIAL = m.CD_FILIAL AND o.CD_MATERIAL = m.CD_MATERIAL AND o.CD_LANCAMENTO = m.CD_LANCAMENTO
+                        AND o.CD_ORIGEM = CASE m.DS_FONTE WHEN 'COMPRAS_NOTAFISCAL_ENTRADA' THEN 1 WHEN 'NOTAS_EMITIDAS_ENTRADAS' THEN 2
+                          WHEN 'NOTAS_EMITIDAS_SAIDAS' THEN 43 WHEN 'NOTAS_FATURAMENTO' THEN 41 WHEN 'NOTAS_FATURAMENTO_SERVICOS' THEN 49
+                          WHEN 'PDV' THEN 44 WHEN 'ORDEM_SERVICO_MATERIA_PRIMA' THEN 48 END),
+                        m.CD_ORIGEM, m.CD_LANCAMENTO, m.CD_ITEM)
 )
 SELECT k.*, sg.CD_GRUPO, mt.CD_SUBGRUPO, g.DS_GRUPO, sg.DS_SUBGRUPO, mt.CD_IDENTIFICACAO,
   mt.DS_MATERIAL, mt.DS_MATERIAL_NF, mt.DT_CADASTRO, mt.X_ATIVO, emp.DS_EMPRESA, f.DS_FILIAL, en.DS_ENTIDADE,

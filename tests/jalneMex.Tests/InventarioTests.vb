@@ -94,13 +94,15 @@ Public Class InventarioTests
     ' sale's balance following the purchase's from the kardex's opening line of 100 (no movement),
     ' and the product's totals line; a note not yet invoiced (status 1) moves nothing. Each line's
     ' average cost is the cost kardex's last line on or before its day (the purchase's own, not a
-    ' later one), its final cost that cost times the quantity.
+    ' later one), its final cost that cost times the quantity. On the final day, a till receipt of 2
+    ' (with its time of day) and an other note of 6 of the entry document type 5, issued normally
+    ' (emission type 1), follow in the kardex's order: the receipt an exit, the note an entry.
     <Fact>
     Public Sub MovimentacaoProduto_GravaEntradaESaidaComSaldo()
         Conectar()
         Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE WHERE CD_MATERIAL = ?", 9711)
         Executar("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_CUSTO WHERE CD_MATERIAL = ?", 9711)
-        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, NR_QUANTIDADE, NR_SALDO) VALUES (1, 1, 1, ?, 0, 0, 0, '2000-01-01', 100, 100)", 9711)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_ESTOQUE (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, DT_LANCAMENTO, NR_QUANTIDADE, NR_SALDO) VALUES (1, 1, 1, ?, 0, 0, 0, '2000-01-01', 100, 100), (4, 1, 1, ?, 44, ?, 1, '2025-10-31', -2, 104), (5, 1, 1, ?, 2, ?, 1, '2025-10-31', 6, 110)", 9711, 9711, 9711, 9711, 9711)
         Executar("INSERT INTO DBO.TBL_MATERIAIS_KARDEX_CUSTO (CD_CONTADOR, CD_EMPRESA, CD_FILIAL, CD_MATERIAL, DT_LANCAMENTO, VL_CUSTO_MEDIO) VALUES (1, 1, 1, ?, '2000-01-01', 1.9), (2, 1, 1, ?, '2025-10-05', 2), (3, 1, 1, ?, '2025-10-25', 5)", 9711, 9711, 9711)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9711)
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9711)
@@ -110,6 +112,17 @@ Public Class InventarioTests
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_CUSTO_FINAL) VALUES (?, 1, 9711, 10, 2.5, 3)", 9711)
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_STATUS, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO) VALUES (?, 1, 1, 2, 6, '2025-10-20', 702), (?, 1, 1, 1, 6, '2025-10-21', 703)", 9711, 9712)
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, 1, 9711, 4, 7), (?, 1, 9711, 3, 7)", 9711, 9712)
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9711)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9711)
+                         Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9711)
+                         Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9711)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_STATUS, CD_TIPODOCUMENTO, NR_TIPO_NFE, CD_ENTIDADE, DT_EMISSAO, NR_DOCUMENTO) VALUES (?, 1, 1, 2, 5, 1, 20, '2025-10-31', 704)", 9711)
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_ID, CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, ?, 1, 9711, 6, 5)", 9711, 9711)
+        Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, CD_STATUS, CD_CLIENTE, DT_CUPOM_FISCAL, NR_CUPOM_FISCAL) VALUES (?, 1, 1, 2, 1, '2025-10-31 14:30', 705)", 9711)
+        Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_ID, CD_PDV, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, ?, 1, 9711, 2, 4.5)", 9711, 9711)
 
         Dim linhas = Exportar(1, Path.Combine(Path.GetTempPath(), "jalneMex_kardex"), "01/10/2025")
         Dim custos As New ADODB.Recordset
@@ -121,11 +134,14 @@ Public Class InventarioTests
         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9711)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9711, 9712)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9711, 9712)
+        limpar()
 
         Dim produto = Array.IndexOf(linhas, linhas.First(Function(l) l.StartsWith("|1|1|1|9711|")))
         Assert.Equal({"|1|1|1|9711|NF ENTRADA||5|501|05/10/2025|2,5000|3,0000|2,0000|10,0000|0,0000|110,0000|",
                       "|1|1|1|9711|NF VENDA||6|702|20/10/2025|7,0000|7,0000|2,0000|0,0000|4,0000|106,0000|",
-                      "|2|10,0000|4,0000|106,0000|"}, linhas.Skip(produto).Take(3))
+                      "|1|1|1|9711|PDV||1|705|31/10/2025|4,5000|4,5000|5,0000|0,0000|2,0000|104,0000|",
+                      "|1|1|1|9711|NF EMITIDA||20|704|31/10/2025|5,0000|0,0000|5,0000|6,0000|0,0000|110,0000|",
+                      "|2|16,0000|6,0000|110,0000|"}, linhas.Skip(produto).Take(5))
         Assert.Equal({20D, 8D}, finais)
     End Sub
 
