@@ -453,6 +453,7 @@ Partial Public Class frm_Exportar_Outros
 
                     With RC_Recordset
                         If .RecordCount > 0 Then
+                            ProgressBar.Maximum = .RecordCount
                             Do While .EOF = False
 
                                 st_Status.Text = "Aguarde... Gerando Movimento Estoque."

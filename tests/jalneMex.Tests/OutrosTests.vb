@@ -160,8 +160,8 @@ Public Class OutrosTests
         For Each tabela In {"TBL_NOTAS_FATURAMENTO_ITENS", "TBL_NOTAS_FATURAMENTO_EXPORTACAO", "TBL_NOTAS_FATURAMENTO"}
             Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98001, 98002)")
         Next
-        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = 98001")
-        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98001")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA IN (98001, 98002)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA IN (98001, 98002)")
         For Each tabela In {"TBL_MATERIAIS_ESTOQUE", "TBL_MATERIAIS_KARDEX_ESTOQUE", "TBL_MATERIAIS_KARDEX_CUSTO", "TBL_TABELA_PRECOS_ITENS", "TBL_MATERIAIS"}
             Executar("DELETE FROM DBO." & tabela & " WHERE CD_MATERIAL IN (98001, 98002)")
         Next
@@ -401,9 +401,10 @@ Public Class OutrosTests
     End Sub
 
     ' "GENEXIS" (12), for branch 98 (its own CNPJ and technical manager): VENDASGNX holds a D line per
-    ' item of the period's sales notes (N) and issued notes (B) of products with a supplier: branch,
-    ' client, date, number, bar code (zeros without one), quantity, price, seller, CEP; ESTOQUEGNX
-    ' each product's kardex balance at the final date; CLIENTESGNX each client's address;
+    ' item of the period's sales notes (N) and issued exit notes (B, an entry note of document type 5
+    ' left out) of products with a supplier: branch, client, date, number, bar code (zeros without
+    ' one), quantity, price, seller, CEP; ESTOQUEGNX each product's kardex balance at the final date,
+    ' more products than sales items; CLIENTESGNX each client's address;
     ' FORCAVENDASGNX each client with the manager and the seller; PRODUTOSGNX each product with its
     ' supplier.
     <Fact>
@@ -417,10 +418,12 @@ Public Class OutrosTests
         Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_RESPONSAVEL_TECNICO, DS_FILIAL) VALUES (1, 98, 98016, 98015, 'FILIAL 980')")
         Executar("INSERT INTO DBO.TBL_MATERIAIS_FORNECEDOR (CD_FORNECEDOR, CD_MATERIAL) VALUES (98013, 98001), (98013, 98002)")
         Executar("UPDATE DBO.TBL_MATERIAIS SET CD_CODBARRA = '7890000980011' WHERE CD_MATERIAL = 98001")
-        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_FILIAL = 98 WHERE CD_LANCAMENTO IN (98001, 98002)")
+        Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET CD_FILIAL = 98 WHERE CD_LANCAMENTO = 98001")
         Executar("UPDATE DBO.TBL_NOTAS_FATURAMENTO_ITENS SET CD_VENDEDOR = 98014 WHERE CD_LANCAMENTO IN (98001, 98002)")
         Executar("UPDATE DBO.TBL_NOTAS_EMITIDAS SET CD_FILIAL = 98, CD_STATUS = 2, NR_DOCUMENTO = 9803 WHERE CD_NOTA = 98001")
-        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, CD_VENDEDOR) VALUES (98001, 1, 98001, 3, 120, 360, 98014)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_TIPODOCUMENTO, CD_STATUS, NR_DOCUMENTO, DT_EMISSAO) VALUES (98002, 1, 98, 98011, 5, 2, 9804, '2028-03-07')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, CD_VENDEDOR) VALUES " &
+                 "(98001, 1, 98001, 3, 120, 360, 98014), (98001, 2, 98002, 8, 80, 640, 98014), (98002, 1, 98001, 10, 90, 900, 98014)")
         Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, NR_ESTOQUE_DISPONIVEL) VALUES (1, 98, 98001, 30), (1, 98, 98002, 12)")
         Executar("UPDATE DBO.TBL_MATERIAIS_KARDEX_ESTOQUE SET CD_FILIAL = 98 WHERE CD_MATERIAL IN (98001, 98002)")
         Filial = "98"
@@ -434,7 +437,7 @@ Public Class OutrosTests
         Dim Venda = Function(documento As String, data As String, numero As String, barras As String, quantidade As String, preco As String, tipo As String, cep As String)
                         Return documento.PadRight(18) & data & numero.PadLeft(20, "0"c) & barras & quantidade.PadLeft(8, "0"c) & preco & "98014".PadLeft(20, "0"c) & Space(10) & tipo & cep & Space(21)
                     End Function
-        Assert.Equal({Venda("12345678909", "20280306", "9802", "00000000000000", "8", "00080.00", "N", "01002-000"),
+        Assert.Equal({Venda("12345678909", "20280307", "9803", "00000000000000", "8", "00080.00", "B", "01002-000"),
                       Venda("12345678909", "20280307", "9803", "7890000980011 ", "3", "00120.00", "B", "01002-000"),
                       Venda("44555666000107", "20280305", "9801", "7890000980011 ", "10", "00120.00", "N", "01001-000")}, Detalhes("VENDAS"))
         Assert.StartsWith("HVENDA1022333444000155", Linhas("VENDAS")(0))
