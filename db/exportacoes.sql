@@ -1288,6 +1288,9 @@ CREATE VIEW SEL_EXPORTAR_GENEXIS_FORCA_VENDAS AS
 SELECT * FROM SEL_EXPORTAR_GENEXIS_VENDAS WHERE DS_SUPERVISOR IS NOT NULL AND DS_VENDEDOR IS NOT NULL;
 CREATE VIEW SEL_EXPORTAR_GENEXIS_FORCA_NOTAS_EMITIDAS AS
 SELECT * FROM SEL_EXPORTAR_GENEXIS_NOTAS_EMITIDAS WHERE DS_SUPERVISOR IS NOT NULL AND DS_VENDEDOR IS NOT NULL;
+-- The seed's products are bought from its supplier (entity 4), as the product register's supplier tab records them
+-- (that window is not in this fragment): Genexis writes the notes' items of products with a supplier.
+INSERT INTO TBL_MATERIAIS_FORNECEDOR (CD_FORNECEDOR, CD_MATERIAL) VALUES (4, 1), (4, 2), (4, 20), (4, 28);
 
 -- frm_Exportar_Outros' "LIVRO RAZÃO AUXILIAR - ECD" (19): the receivables' instalments (debits,
 -- dated by their title), their settlements (credits, by payment date) and, where the financial
