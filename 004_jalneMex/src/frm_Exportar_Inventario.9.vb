@@ -183,10 +183,9 @@ Partial Public Class frm_Exportar_Inventario
             End With
 
             With Rst_Rel
-                ' One row per document, where a document is the pair of launch and number. The
-                ' same document number under two launches is reported twice, as separate
-                ' documents.
-                Ds_Sql_Consulta = " SELECT NR_DOCUMENTO, CD_LANCAMENTO FROM TMP_REL_FISCAL WHERE CD_USUARIO = " & Variaveis.Codigo_Usuario & " GROUP BY CD_LANCAMENTO, NR_DOCUMENTO ORDER BY CD_LANCAMENTO"
+                ' One row per document, where a document is its origin, launch and number: each
+                ' origin's launches are counted apart, so a receipt and an other note may share both.
+                Ds_Sql_Consulta = " SELECT NR_DOCUMENTO, CD_LANCAMENTO, DS_ORIGEM FROM TMP_REL_FISCAL WHERE CD_USUARIO = " & Variaveis.Codigo_Usuario & " GROUP BY CD_LANCAMENTO, NR_DOCUMENTO, DS_ORIGEM ORDER BY CD_LANCAMENTO"
                 .Open(Ds_Sql_Consulta, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
                 If .RecordCount > 0 Then
                     Progress_Bar.Maximum = .RecordCount
@@ -212,7 +211,7 @@ Partial Public Class frm_Exportar_Inventario
                         ' and the totals. If no row of a document matches, MoveFirst on the empty
                         ' recordset raises an error and the run ends in the Catch.
                         Ds_Sql_Consulta = " SELECT A.*, DS_ENTIDADE FROM TMP_REL_FISCAL A INNER JOIN TBL_ENTIDADES B ON A.CD_ENTIDADE = B.CD_ENTIDADE " &
-                             " WHERE A.CD_USUARIO = " & Variaveis.Codigo_Usuario & " AND A.NR_DOCUMENTO = " & Rst_Rel.Fields("NR_DOCUMENTO").Value & " AND CD_LANCAMENTO = " & Rst_Rel.Fields("CD_LANCAMENTO").Value & ""
+                             " WHERE A.CD_USUARIO = " & Variaveis.Codigo_Usuario & " AND A.NR_DOCUMENTO = " & Rst_Rel.Fields("NR_DOCUMENTO").Value & " AND CD_LANCAMENTO = " & Rst_Rel.Fields("CD_LANCAMENTO").Value & " AND A.DS_ORIGEM = '" & Rst_Rel.Fields("DS_ORIGEM").Value & "'"
                         .Open(Ds_Sql_Consulta, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
 
                         'Zera as Variáveis da Nota.

@@ -393,7 +393,8 @@ Public Class InventarioTests
     ' A sales note of two items and a purchase note of the period give a line per document with its
     ' origin, date and entity, a line per item with its taxes, and the document's totals. An other
     ' note goes under ENO or OUS by its document type's operation, whatever its NF-e emission type
-    ' (an entry, type 5, issued normally; an exit, type 1, in contingency).
+    ' (an entry, type 5, issued normally; an exit, type 1, in contingency), and is a document apart
+    ' from a purchase of the same code and number.
     <Fact>
     Public Sub RelatorioFiscal_GravaNotasDeSaidaEEntradaComImpostos()
         Conectar()
@@ -402,14 +403,14 @@ Public Class InventarioTests
                          Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9821)
                          Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9821)
                          Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9821)
-                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA IN (?, ?)", 9823, 9824)
-                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA IN (?, ?)", 9823, 9824)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA IN (?, ?)", 9823, 9821)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA IN (?, ?)", 9823, 9821)
                      End Sub
         limpar()
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, CD_TIPODOCUMENTO, NR_TIPO_NFE) VALUES " &
-                 "(?, 1, 1, 4, 2, '2025-10-22', 823, 5, 1), (?, 1, 1, 2, 2, '2025-10-23', 824, 1, 5)", 9823, 9824)
+                 "(?, 1, 1, 4, 2, '2025-10-22', 823, 5, 1), (?, 1, 1, 2, 2, '2025-10-23', 822, 1, 5)", 9823, 9821)
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES " &
-                 "(?, 1, 9821, 'CANETA 98', 'UN', 10, 5, 50), (?, 1, 9822, 'LAPIS 98', 'UN', 4, 3.5, 14)", 9823, 9824)
+                 "(?, 1, 9821, 'CANETA 98', 'UN', 10, 5, 50), (?, 1, 9822, 'LAPIS 98', 'UN', 4, 3.5, 14)", 9823, 9821)
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO) VALUES (?, 1, 1, 2, 2, '2025-10-21', 821)", 9821)
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_ICMS, VL_PIS, VL_COFINS, VL_IPI) VALUES " &
                  "(?, 1, 9821, 'CANETA 98', 'UN', 4, 5, 20, 3.6, 0.33, 1.52, 1), (?, 2, 9822, 'LAPIS 98', 'UN', 10, 1, 10, 1.8, 0, 0, 0)", 9821, 9821)
@@ -420,7 +421,7 @@ Public Class InventarioTests
         limpar()
 
         Dim venda = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|821|"))
-        Dim compra = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|822|"))
+        Dim compra = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|822|ENC|"))
         ' The note's items come in no order of their own (the program's query has no ORDER BY).
         Assert.Equal({"|1|821|NFV|21/10/2025|CONSUMIDOR FINAL|UN|",
                       "|2||9821|CANETA 98|UN|5,0000|0,0000|3,6000|0,0000|0,3300|1,5200|0,0000|",
@@ -431,7 +432,7 @@ Public Class InventarioTests
                       "|2||9821|CANETA 98|CX|30,0000|0,0000|7,2000|0,0000|0,0000|0,0000|0,0000|",
                       "|3|7,2000|0,0000|0,0000|0,0000|0,0000|5,0000|0,0000|0,0000|0,0000|2,0000|60,0000|0,0000|65,0000|"}, linhas.Skip(compra).Take(3))
         Assert.Contains("|1|823|ENO|22/10/2025|ESCRITORIO CONTABIL PADRAO|UN|", linhas)
-        Assert.Contains("|1|824|OUS|23/10/2025|CONSUMIDOR FINAL|UN|", linhas)
+        Assert.Contains("|1|822|OUS|23/10/2025|CONSUMIDOR FINAL|UN|", linhas)
     End Sub
 
     ' A sale of 3 of a product whose last purchase, before the period, paid ICMS ST on 10 gives the
