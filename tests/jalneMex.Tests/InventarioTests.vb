@@ -410,7 +410,7 @@ Public Class InventarioTests
     ' origin, date and entity, a line per item with its taxes, and the document's totals. An other
     ' note goes under ENO or OUS by its document type's operation, whatever its NF-e emission type
     ' (an entry, type 5, issued normally; an exit, type 1, in contingency), and is a document apart
-    ' from a purchase of the same code and number.
+    ' from a purchase of the same code and number. A till receipt of the final day, at its time, is in.
     <Fact>
     Public Sub RelatorioFiscal_GravaNotasDeSaidaEEntradaComImpostos()
         Conectar()
@@ -421,6 +421,8 @@ Public Class InventarioTests
                          Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9821)
                          Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA IN (?, ?)", 9823, 9821)
                          Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA IN (?, ?)", 9823, 9821)
+                         Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = ?", 9821)
+                         Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = ?", 9821)
                      End Sub
         limpar()
         Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, CD_TIPODOCUMENTO, NR_TIPO_NFE) VALUES " &
@@ -433,6 +435,8 @@ Public Class InventarioTests
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO) VALUES (?, 1, 1, 4, 2, '2025-10-02', '2025-10-03', 822)", 9821)
         Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, VL_ICMS, VL_FRETENF) VALUES (?, 1, 9821, 'CANETA 98', 'CX', 2, 30, 60, 7.2, 5)", 9821)
 
+        Executar("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_EMPRESA, CD_FILIAL, CD_STATUS, CD_CLIENTE, DT_CUPOM_FISCAL, NR_CUPOM_FISCAL) VALUES (?, 1, 1, 2, 2, '2025-10-31 14:30', 824)", 9821)
+        Executar("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (?, 1, 9821, 'CANETA 98', 'UN', 1, 5, 5)", 9821)
         Dim linhas = Exportar(9, Path.Combine(Path.GetTempPath(), "jalneMex_fiscal"), "01/10/2025")
         limpar()
 
@@ -449,6 +453,7 @@ Public Class InventarioTests
                       "|3|7,2000|0,0000|0,0000|0,0000|0,0000|5,0000|0,0000|0,0000|0,0000|2,0000|60,0000|0,0000|65,0000|"}, linhas.Skip(compra).Take(3))
         Assert.Contains("|1|823|ENO|22/10/2025|ESCRITORIO CONTABIL PADRAO|UN|", linhas)
         Assert.Contains("|1|822|OUS|23/10/2025|CONSUMIDOR FINAL|UN|", linhas)
+        Assert.Contains("|1|824|PDV|31/10/2025|CONSUMIDOR FINAL|UN|", linhas)
     End Sub
 
     ' A sale of 3 of a product whose last purchase, before the period, paid ICMS ST on 10 gives the
