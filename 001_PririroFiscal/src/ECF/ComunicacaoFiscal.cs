@@ -105,7 +105,7 @@ namespace Pririro.Fiscal.ECF
     	
 		private String nomePorta = "COM1";
 		/// <summary>
-		/// Assigning a different name creates a new port object; the old one is not closed here.
+		/// Assigning a different name creates a new port object; the old one is closed first if open.
 		/// </summary>
 		public String NomePorta
 		{
@@ -113,7 +113,11 @@ namespace Pririro.Fiscal.ECF
 			set
 			{
 				if (value != nomePorta)
+				{
+					if (porta != null && porta.IsOpen)
+						porta.Close();
 					porta = CreatePort(value);
+				}
 
 				nomePorta = value;
 			}
