@@ -36,7 +36,8 @@ namespace PririroFiscal.Tests
             var cupom = ecf.Impressora.Cupom;
             int inicio = ecf.Comandos().Length;
 
-            cupom.Abrir();
+            // A customer with CPF and address and no name, as 002 fills one from an import.
+            cupom.Abrir(new Cliente { CpfCgc = "123.456.789-09", Nome = "", Endereco = "RUA UM, 10" });
             cupom.Vender("123", "ARROZ", "01", 2, 5.50m);
             cupom.Vender("456", "FEIJAO", "02", 1, 8.00m);
             cupom.DescontarItem(1, TipoAcrescimoDesconto.Valor, 1.00m);
@@ -49,6 +50,8 @@ namespace PririroFiscal.Tests
             Assert.False(cupom.Status.Aberto);
             Assert.Equal(2, cupom.ItensVendidos.Count);
             var comandos = ecf.ComandosDesde(inicio);
+            // The document fills 29 columns, the name 30 and the address 80.
+            Assert.Equal("00 " + "123.456.789-09".PadRight(59) + "RUA UM, 10".PadRight(80), comandos.First(c => c.StartsWith("00 ")));
             var vendas = comandos.Where(c => c.StartsWith("09 ")).ToArray();
             Assert.Equal(2, vendas.Length);
             Assert.Contains("ARROZ", vendas[0]);

@@ -221,9 +221,9 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
                 }
                 if (cliente.Endereco.Length > 0)
                 {
-                    // PadLeft(59) brings the string to 59 characters before the 80-character
+                    // PadRight(59) brings the string to 59 characters before the 80-character
                     // address is appended.
-                    cpfCnpj = cpfCnpj.PadLeft(59, ' ') + cliente.Endereco.PadRight(80, ' ');
+                    cpfCnpj = cpfCnpj.PadRight(59, ' ') + cliente.Endereco.PadRight(80, ' ');
                 }
             }
             // Decides whether this open must record the first COO of the period. If the printer
@@ -505,7 +505,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
                     bilheteFormatado += "3";
                 else if (((BilheteExtendido)bilhete).Tipo == TipoBilhete.FerroviarioInterestadual)
                     bilheteFormatado += "4";
-                else if (((BilheteExtendido)bilhete).Tipo == TipoBilhete.AquaviarioIntermunicipal)
+                else if (((BilheteExtendido)bilhete).Tipo == TipoBilhete.AquaviarioInterestadual)
                     bilheteFormatado += "5";
                 else if (((BilheteExtendido)bilhete).Tipo == TipoBilhete.RodoviarioInternacional)
                     bilheteFormatado += "6";
@@ -618,7 +618,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
             this.pagamentos.Clear();
             status.AdicionaStatus(StatusImpressora.InfoStatus.CupomFiscalAberto);
 
-            // Unlike Abrir, this path does not reset auxAcrescimo and auxDesconto.
+            // As in Abrir, auxAcrescimo and auxDesconto are reset as well.
             this.valorPago = 0;
             this.acrescimoSubTotal = 0;
             this.descontoSubTotal = 0;
@@ -626,6 +626,8 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
             this.subTotal = 0;
             this.numeroItensValidos = 0;
             this.totalVendido = 0;
+            this.auxDesconto = 0;
+            this.auxAcrescimo = 0;
 
             this.dirtyData = false;
             this.listaAcrescidos = this.listaCancelados = this.listaDescontados = this.listaVendidos = null;
@@ -694,6 +696,10 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
                             this.comunicacao.ModeloImpressora = modeloSalvo;
                             throw;
                         }
+                    }
+                    else
+                    {
+                        throw;
                     }
                 }
             }
@@ -798,7 +804,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
             status.AdicionaStatus(StatusImpressora.InfoStatus.CupomFiscalAberto);
 
             this.SalvarEstadoCupom();
-            return (Item)itemModificado.Clone();
+            return (itemModificado != null) ? (Item)itemModificado.Clone() : null;
         }
 
         /// <summary>
@@ -1405,7 +1411,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
             status.AdicionaStatus(StatusImpressora.InfoStatus.CupomFiscalAberto);
 
             this.SalvarEstadoCupom();
-            return (Item)itemModificado.Clone();
+            return (itemModificado != null) ? (Item)itemModificado.Clone() : null;
         }
 
         /// <summary>
@@ -2805,8 +2811,14 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
             // FileShare.None keeps other readers out while the file is being written.
             Stream stream = new FileStream(CupomFiscal.CUPOM_FISCAL_FILE,
                 FileMode.Create, FileAccess.Write, FileShare.None);
-            formatter.Serialize(stream, this);
-            stream.Close();
+            try
+            {
+                formatter.Serialize(stream, this);
+            }
+            finally
+            {
+                stream.Close();
+            }
 
             if (foiEngado)
                 ImpressoraFiscal.Logger.SkipClosing = false;
@@ -3011,7 +3023,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
             {
                 if ((this.status & StatusCupom.Totalizado) != 0)
                 {
-                    new StatusImpressora(0x06, 0x00, 0x01, 064, PririroException.OrigemException.CUPOM_FISCAL_CANCELAR_ITEM);
+                    new StatusImpressora(0x06, 0x00, 0x01, 064, PririroException.OrigemException.CUPOM_FISCAL_TOTALIZAR);
                 }
                 if ((this.status & StatusCupom.SubTotalizado) == 0)
                 {
