@@ -122,7 +122,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
 			{
 				// Only 2 or 3 is accepted. Any other value is ignored without notice, and the
 				// status is left unchanged.
-				if (value == 2 || value == 3)
+				if ((value == 2 || value == 3) && m_casasDecimais != value)
 				{
 					m_casasDecimais = value;
 					m_status = StatusItem.NaoValidado;
@@ -507,6 +507,11 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
 
 		protected virtual bool QuantidadeValida()
 		{
+			if (m_quantidade < 0)
+			{
+				return false;
+			}
+
 			if (m_tipoQtde == TipoQuantidade.Inteira)
 			{
 				if (!Validacao.IsInteger(m_quantidade))
