@@ -23,6 +23,8 @@ namespace Pririro.Fiscal.ECF.CupomFiscal {
             ItemArredondamento item = new ItemArredondamento();
 
             this.Clone(item);
+            item.m_Arredondamento = this.m_Arredondamento;
+            item.unidadeMedida = this.unidadeMedida;
             return item;
         }
         #endregion
