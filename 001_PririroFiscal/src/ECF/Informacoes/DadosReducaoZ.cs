@@ -453,7 +453,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
             for(int i = 0; i < 30; i++)
             {
                 retorno.AppendFormat(CultureInfo.CurrentCulture,
-                                 val.FormataValor(contadoresRelatoriosGerenciais[i], 4));
+                                 val.FormataValor(i < contadoresRelatoriosGerenciais.Length ? contadoresRelatoriosGerenciais[i] : 0, 4));
             }
             retorno.Append(val.FormataValor(isencaoTotal, 14));
             retorno.Append(val.FormataValor(isencaoICMS, 14));
@@ -481,17 +481,19 @@ namespace Pririro.Fiscal.ECF.Informacoes
             // The grand total is 18 wide, unlike the 14-wide amounts above it.
             retorno.Append(val.FormataValor(grandeTotal, 18));
 
-            retorno.Append(aliquotas.ToString());
+            if(aliquotas != null)
+                retorno.Append(aliquotas.ToString());
             // The tax-rate section is padded to 16 slots of 24 characters each. For example, 10
             // configured rates get 6 blank slots, so later fields keep a fixed position.
-            for(int i = 0; i < 16 - aliquotas.Count; i++)
+            for(int i = 0; i < 16 - (aliquotas == null ? 0 : aliquotas.Count); i++)
                 retorno.AppendFormat(CultureInfo.CurrentCulture,
                     "{0,-24:G}",
                     " ");
 
-            retorno.Append(totalizadores.ToString());
+            if(totalizadores != null)
+                retorno.Append(totalizadores.ToString());
             // The totalizer section is padded in the same way, to 50 slots of 39 characters.
-            for(int i = 0; i < 50 - totalizadores.Count; i++)
+            for(int i = 0; i < 50 - (totalizadores == null ? 0 : totalizadores.Count); i++)
                 retorno.AppendFormat(CultureInfo.CurrentCulture,
                     "{0,-39:G}",
                     " ");
