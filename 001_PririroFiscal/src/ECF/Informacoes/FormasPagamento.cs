@@ -105,7 +105,7 @@ namespace Pririro.Fiscal.ECF.Informacoes
 					byte[] descricaoForma = new byte[16];
 					// In this layout descriptions start one byte into the reply, hence the extra 1
 					// in the offset.
-					Array.Copy(dados, 1 + indice * 16, descricaoForma, 0, 16);
+					Array.Copy(dados, 1 + i * 16, descricaoForma, 0, 16);
 					string descricao = Conversoes.ArrayToString(descricaoForma);
 					
 					if(descricao.Length > 0)
@@ -138,10 +138,9 @@ namespace Pririro.Fiscal.ECF.Informacoes
 				for(int i = 0; i < numeroFormas; i++)
 				{
 					byte[] descricaoForma = new byte[16];
-					// Descriptions are read at indice * 16 and indice only grows for non-empty
-					// slots, while the flag and totals use i; after an empty slot the two stop
-					// matching.
-					Array.Copy(dados, indice * 16, descricaoForma, 0, 16);
+					// Descriptions are read at i * 16, the same slot number used by the flag
+					// and totals.
+					Array.Copy(dados, i * 16, descricaoForma, 0, 16);
 					string descricao = Conversoes.ArrayToString(descricaoForma);
 					
 					if(descricao.Length > 0)
