@@ -761,17 +761,19 @@ namespace Pririro.Fiscal.ECF.Informacoes {
         byte[] pRetorno = new byte[186];
         int leitura = 0;
         int escrita = 0;
-        // Copies bytes up to the first zero byte. The reply is expected to be zero-terminated
-        // within its 186 bytes.
-        for (; dados[leitura] != 0; leitura++) {
+        // Copies bytes up to the first zero byte or the end of the reply. The reply is expected
+        // to be zero-terminated within its 186 bytes.
+        for (; leitura < dados.Length && dados[leitura] != 0; leitura++) {
           // A byte 27 and the byte after it are blanked to spaces. When that next byte is 87 or
           // 45, a third byte is blanked as well, so those three-byte sequences are not printed as
           // text.
           if (dados[leitura] == 27) {
-            if (dados[leitura + 1] == 87 || dados[leitura + 1] == 45) {
+            if (leitura + 2 < dados.Length && (dados[leitura + 1] == 87 || dados[leitura + 1] == 45)) {
               dados[leitura + 2] = 32;
             }
-            dados[leitura + 1] = 32;
+            if (leitura + 1 < dados.Length) {
+              dados[leitura + 1] = 32;
+            }
             dados[leitura] = 32;
           }
           // Bytes with value 1 are dropped instead of being copied, which shifts later bytes left.
