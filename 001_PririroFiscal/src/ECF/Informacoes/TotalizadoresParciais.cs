@@ -125,12 +125,13 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		private void Montar(byte[] dados, int tamanhoDados)
 		{
 			// When the length is wrong, every total stays zero and totalizadoresTributados stays
-			// null, so ToString would then throw.
+			// null, which ToString leaves out.
 			if (dados == null || dados.Length != tamanhoDados)
 			{
 				return;
 			}
 			decimal[] array = informacao.BuscarValorTotalizadoresTributados();
+			valorTotalizadoresTributados = array;
 			totalizadoresTributados = new Aliquotas(aliquotas, array, informacao.BuscarFlagAliquotasISS());
 			byte[] array2 = new byte[7];
 			// The two layouts differ in their offsets and in the description width of the non-ICMS
@@ -246,14 +247,16 @@ namespace Pririro.Fiscal.ECF.Informacoes
 			stringBuilder.Append(validacao.FormataValor(sangria, 14));
 			stringBuilder.Append(validacao.FormataValor(suprimento, 14));
 			stringBuilder.Append(validacao.FormataValor(grandeTotal, 14));
-			stringBuilder.Append(totalizadoresTributados.ToString());
+			if (totalizadoresTributados != null)
+				stringBuilder.Append(totalizadoresTributados.ToString());
 			// Fills every unregistered rate slot with 24 blanks, so the rate section always spans
 			// 16 slots.
-			for (int i = 0; i < 16 - totalizadoresTributados.Count; i++)
+			for (int i = 0; i < 16 - (totalizadoresTributados == null ? 0 : totalizadoresTributados.Count); i++)
 			{
 				stringBuilder.AppendFormat(System.Globalization.CultureInfo.CurrentCulture, "{0,-24:G}", " ");
 			}
-			stringBuilder.Append(totalizadoresNaoSujeitosICMS.ToString());
+			if (totalizadoresNaoSujeitosICMS != null)
+				stringBuilder.Append(totalizadoresNaoSujeitosICMS.ToString());
 			return stringBuilder.ToString();
 		}
 
