@@ -408,13 +408,13 @@ namespace Pririro.Fiscal.ECF.Inicializacao
 		{
 			ImpressoraFiscal.Logger.LogMethod(this, "ProgramarFormaPagamento", forma, fazTEF);
 
-			// Logging of the method close is suspended so the return value can be logged
-			// explicitly. If the length check below throws, SkipClosing is left set to true.
-			ImpressoraFiscal.Logger.SkipClosing = true;
-
 			// The payment name must be 1 to 16 characters.
 			if (forma.Length < 1 || forma.Length > 16)
 				throw new ParametroInvalidoException(PririroException.OrigemException.Inicializacao, PririroException.CodigoErro.ParametroInvalido);
+
+			// Logging of the method close is suspended so the return value can be logged
+			// explicitly.
+			ImpressoraFiscal.Logger.SkipClosing = true;
 
 			string cod = printer.Informacao.BuscarIndiceFormaPagamento(forma, fazTEF);
 
@@ -492,6 +492,7 @@ namespace Pririro.Fiscal.ECF.Inicializacao
 			printer.OperacaoNaoFiscal.status = Pririro.Fiscal.ECF.OperacoesNaoFiscais.OperacaoNaoFiscal.StatusNaoFiscal.Encerrado;
 			Comando comando = new Comando(0x3D, System.Convert.ToByte(linhas));
 			comando.Origem = PririroException.OrigemException.Inicializacao;
+			comunicacao.Envia(comando);
 		}
 
 		/// <summary>
