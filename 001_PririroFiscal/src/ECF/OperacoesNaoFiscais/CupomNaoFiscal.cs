@@ -1119,9 +1119,10 @@ namespace Pririro.Fiscal.ECF.OperacoesNaoFiscais
             // open clears any items already held.
             if (!this.Status.Aberto)
             {
+                bool skipEventAnterior = ImpressoraFiscal.SkipEvent;
                 ImpressoraFiscal.SkipEvent = true;
                 this.Abrir();
-                ImpressoraFiscal.SkipEvent = false;
+                ImpressoraFiscal.SkipEvent = skipEventAnterior;
             }
 
             if (comunicacao.ConvenioNovo)
@@ -1577,7 +1578,7 @@ namespace Pririro.Fiscal.ECF.OperacoesNaoFiscais
         internal Boolean Truncamento
         {
             get { return truncamento; }
-            set { truncamento = false; }
+            set { truncamento = value; }
         }
         #endregion
     }
