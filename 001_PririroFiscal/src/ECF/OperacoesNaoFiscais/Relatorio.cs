@@ -169,6 +169,7 @@ namespace Pririro.Fiscal.ECF.OperacoesNaoFiscais
 		{
 			ImpressoraFiscal.Logger.LogMethod(this, "Imprimir", buffer);
             
+			bool skipAnterior = ImpressoraFiscal.SkipEvent;
 			ImpressoraFiscal.SkipEvent = true;
 			
 			byte[] buffer2;
@@ -184,7 +185,15 @@ namespace Pririro.Fiscal.ECF.OperacoesNaoFiscais
 				Array.Copy (buffer, buffer.Length - 620, buffer3, 0, 620);
 
 				buffer = buffer3;
-				this.Imprimir (buffer2);
+				try
+				{
+					this.Imprimir (buffer2);
+				}
+				catch
+				{
+					ImpressoraFiscal.SkipEvent = skipAnterior;
+					throw;
+				}
 			}
 
             Comando comando;
@@ -202,7 +211,7 @@ namespace Pririro.Fiscal.ECF.OperacoesNaoFiscais
 
 			// SkipEvent is cleared before the last block is sent, so events are held back only for
 			// the earlier blocks.
-			ImpressoraFiscal.SkipEvent = false;
+			ImpressoraFiscal.SkipEvent = skipAnterior;
 			comunicacao.Envia (comando);
 		}
 			
