@@ -108,8 +108,12 @@ namespace Pririro.Fiscal.ECF
 
 		internal	string	BuscaValor( byte[] buffer )
 		{
-			// A null result from here makes both branches below throw.
+			// A null result from here means the field is missing and gives null.
 			byte[] dados = this.BuscaValorBinario( buffer );
+			if ( dados == null )
+			{
+				return null;
+			}
 
 			if( this.tipo == TipoFormato.BCD )
 			{
