@@ -11,8 +11,8 @@ namespace Pririro.Fiscal.ECF
 	internal class PortaFiscalSerial : PortaSerial, IPortaFiscal
 	{
 
-		static Timer timer;
-		static bool timerEnable;
+		Timer timer;
+		bool timerEnable;
 		Mutex mutex = new Mutex(true);
 
 		public PortaFiscalSerial()
@@ -26,19 +26,19 @@ namespace Pririro.Fiscal.ECF
             return base.Close();
 		}
 
-		static void DesabilitaTimer()
+		void DesabilitaTimer()
 		{
 			timer.Change(Timeout.Infinite, 5000);
 			timerEnable = false;
 		}
 
-		static void HabilitaTimer(long timeOut)
+		void HabilitaTimer(long timeOut)
 		{
 			timerEnable = true;
 			timer.Change(timeOut, 5000);
 		}
 
-		static void OnTimeOutEvent(Object source)
+		void OnTimeOutEvent(Object source)
 		{
 			DesabilitaTimer();
 		}
