@@ -59,8 +59,8 @@ namespace Pririro.Fiscal.ECF
         }
 
         /// <summary>
-        /// Collects bytes until ETX (3) arrives, with no timeout applied; the ETX byte is kept as
-        /// the last element of the result.
+        /// Collects bytes until ETX (3) arrives, failing if no byte arrives within timeOut; the ETX
+        /// byte is kept as the last element of the result.
         /// </summary>
         public bool ReadUntilEtx(ref byte[] retorno, int timeOut)
         {
@@ -70,6 +70,7 @@ namespace Pririro.Fiscal.ECF
             const byte ETX = 3;
 
             int index = 0;
+            int inicio = Environment.TickCount;
             // On failure the caller gets null rather than a partial frame.
             retorno = null;
 
@@ -86,9 +87,14 @@ namespace Pririro.Fiscal.ECF
                     fifo.Enqueue(buffer);
                     bytesLidos = 0;
                     index++;
+                    inicio = Environment.TickCount;
                 }
                 else
                 {
+                    if (timeOut > 0 && unchecked(Environment.TickCount - inicio) >= timeOut)
+                    {
+                        return false;
+                    }
                     // Yields the thread when no byte arrived, so the loop spins without blocking.
                     System.Threading.Thread.Sleep(0);
                 }
