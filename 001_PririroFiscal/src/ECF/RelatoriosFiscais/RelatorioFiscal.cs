@@ -58,7 +58,7 @@ namespace Pririro.Fiscal.ECF.RelatoriosFiscais {
             // printer status itself.
             if (esperaDesocupar) {
                 DateTime stopTime = System.DateTime.Now.Add(System.TimeSpan.FromSeconds(timeout));
-                bool stopTimeEnanlble = true;
+                bool stopTimeEnanlble = false;
                 // Checks the status every 2 seconds. The wait ends once ST3 differs from 9.
                 while (System.DateTime.Now <= stopTime || stopTimeEnanlble) {
                     try {
@@ -225,6 +225,7 @@ namespace Pririro.Fiscal.ECF.RelatoriosFiscais {
             comando.Origem = PririroException.OrigemException.FX_ReducaoZ;
             comando.TimeOut = timeOut;
             comando.WaitTillFree = esperaDesocupar;
+            try {
             comunicacao.Envia(comando);
             this.AguardarImpressao(timeOut);
             printer.OperacaoNaoFiscal.FecharStatusRelatorio();
@@ -252,6 +253,11 @@ namespace Pririro.Fiscal.ECF.RelatoriosFiscais {
                 // A save error is raised only after asynchronous mode has been restored.
                 if (printer.GerenciamentoDados.DataManager.OnError) {
                     throw printer.GerenciamentoDados.DataManager.Excecao;
+                }
+            }
+            } finally {
+                if (assinc) {
+                    printer.GerenciamentoDados.Assincrono = true;
                 }
             }
         }
