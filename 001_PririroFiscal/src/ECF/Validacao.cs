@@ -74,7 +74,7 @@ namespace Pririro.Fiscal.ECF
         /// <returns>Valor truncado ou arredondado</returns>
         public decimal FormataCasasDecimais(decimal valor)
         {
-            // Truncation casts through int, which drops the fraction toward zero. For example,
+            // Truncation uses decimal.Truncate, which drops the fraction toward zero. For example,
             // 12.3456 becomes 12345.6, then 12345, then 12.345 with three places, or 12.34 with
             // two. Rounding uses decimal.Round's default to-even rule, so 2.345 gives 2.34 and
             // 2.355 gives 2.36.
@@ -82,7 +82,7 @@ namespace Pririro.Fiscal.ECF
             {
                 if(this.truncamento)
                 {
-                    valor = (decimal) (int) (valor*1000)/1000;
+                    valor = decimal.Truncate(valor*1000)/1000;
                     return valor;
                 }
                 valor = decimal.Round(valor, 3);
@@ -92,7 +92,7 @@ namespace Pririro.Fiscal.ECF
             {
                 if(this.truncamento)
                 {
-                    valor = (decimal) (int) (valor*100)/100;
+                    valor = decimal.Truncate(valor*100)/100;
                     return valor;
                 }
                 valor = decimal.Round(valor, 2);
@@ -115,7 +115,7 @@ namespace Pririro.Fiscal.ECF
             {
                 if(truncamento)
                 {
-                    valor = (decimal) (int) (valor*1000)/1000;
+                    valor = decimal.Truncate(valor*1000)/1000;
                     return valor;
                 }
                 valor = decimal.Round(valor, 3);
@@ -125,7 +125,7 @@ namespace Pririro.Fiscal.ECF
             {
                 if(truncamento)
                 {
-                    valor = (decimal) (int) (valor*100)/100;
+                    valor = decimal.Truncate(valor*100)/100;
                     return valor;
                 }
                 valor = decimal.Round(valor, 2);
@@ -211,7 +211,7 @@ namespace Pririro.Fiscal.ECF
         /// </summary>
         public static bool IsInteger(decimal valor)
         {
-            return ((valor - (decimal) (int) valor) == 0);
+            return ((valor - decimal.Truncate(valor)) == 0);
         }
 
         /// <summary>
@@ -276,7 +276,7 @@ namespace Pririro.Fiscal.ECF
             // 10^CasasDecimais, computed as a double and converted to decimal. For example,
             // 3.14159 with 2 places becomes 314.159, then 314, then 3.14.
             n = Convert.ToDecimal(Math.Pow(10, CasasDecimais));
-            resultado = (decimal) (int) (valor*n)/n;
+            resultado = decimal.Truncate(valor*n)/n;
 
             return resultado;
         }
