@@ -77,7 +77,8 @@ namespace Pririro.Fiscal.GerenciamentoDados
 		{
 			if(gerenciador.ClienteCommand == null)
 			{
-				IDbCommand comandoIDB = gerenciador.Conexao.CreateCommand();
+				using(IDbCommand comandoIDB = gerenciador.Conexao.CreateCommand())
+				{
 				comandoIDB.CommandType = CommandType.Text;
 				string pCpf = AdicionarParametro(comandoIDB, "cpf_cgc", CPF);
 				string pNome = AdicionarParametro(comandoIDB, "nome", nome);
@@ -86,6 +87,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 										string.Format("VALUES({0},{1},{2})", pCpf, pNome, pEndereco); 
 				comandoIDB.Transaction = gerenciador.DataManager.Transaction;
 				comandoIDB.ExecuteNonQuery();
+				}
 			}
 			else
 			{
@@ -101,13 +103,15 @@ namespace Pririro.Fiscal.GerenciamentoDados
 		{
 			if(gerenciador.ClienteCommand == null)
 			{
-				IDbCommand comandoIDB = gerenciador.Conexao.CreateCommand();
+				using(IDbCommand comandoIDB = gerenciador.Conexao.CreateCommand())
+				{
 				comandoIDB.CommandType = CommandType.Text;
 				comandoIDB.CommandText = "SELECT cod_cliente FROM cliente WHERE cpf_cgc = " + AdicionarParametro(comandoIDB, "cpf_cgc", CPF);
 				comandoIDB.Transaction = gerenciador.DataManager.Transaction;
 				// ExecuteScalar returns null when no row matches, and Convert.ToInt32 turns that
 				// into 0.
 				idCliente = Convert.ToInt32(comandoIDB.ExecuteScalar());
+				}
 			}
 			else
 			{
