@@ -85,7 +85,7 @@ namespace Pririro.Fiscal.GerenciamentoDados {
 
         private void InsertCupom() {
             if (this.gerenciador.CupomCommand == null) {
-                IDbCommand dbCmd = this.gerenciador.Conexao.CreateCommand();
+                using (IDbCommand dbCmd = this.gerenciador.Conexao.CreateCommand()) {
                 dbCmd.CommandType = CommandType.Text;
                 if (this.gerenciador.GerenciaRelatorio) {
                     string clienteID,vendedorID;
@@ -120,6 +120,7 @@ namespace Pririro.Fiscal.GerenciamentoDados {
                 }
                 dbCmd.Transaction = this.gerenciador.DataManager.Transaction;
                 dbCmd.ExecuteNonQuery();
+                }
                 // Items are inserted here only on the inline path, after the receipt row exists.
                 foreach (DBItem item in this.dbItens) {
                     item.InsertItem();
@@ -160,8 +161,7 @@ namespace Pririro.Fiscal.GerenciamentoDados {
         /// </summary>
         private void LerCodigoCupom() {
             if (this.gerenciador.CupomCommand == null) {
-                IDbCommand dbCmd;
-                dbCmd = this.gerenciador.Conexao.CreateCommand();
+                using (IDbCommand dbCmd = this.gerenciador.Conexao.CreateCommand()) {
                 dbCmd.CommandType = CommandType.Text;
                 dbCmd.CommandText = "SELECT cod_cupom FROM cupom INNER JOIN ecf ON ecf.cod_ecf = cupom.cod_ecf WHERE " +
                                                 "ecf.numero_serie = '" + EscaparTexto(this.ecfManager.NumeroSerie) + "' AND cupom.numero = " +
@@ -169,6 +169,7 @@ namespace Pririro.Fiscal.GerenciamentoDados {
                                                 this.data.ToString(this.gerenciador.CulturaInfo).Replace("$", "'");
                 dbCmd.Transaction = this.gerenciador.DataManager.Transaction;
                 this.idCupom = Convert.ToInt32(dbCmd.ExecuteScalar());
+                }
             } else {
                 ((IDataParameter)this.gerenciador.CupomCommand.SelectCommand.Parameters[0]).Value = this.ecfManager.NumeroSerie;
                 ((IDataParameter)this.gerenciador.CupomCommand.SelectCommand.Parameters[1]).Value = this.numero;
@@ -219,6 +220,7 @@ namespace Pririro.Fiscal.GerenciamentoDados {
                 if (this.clienteManager != null) {
                     this.clienteManager.SetarGerenciador = this.gerenciador;
                 }
+                if (this.dbItens != null)
                 foreach (DBItem dbItem in this.dbItens) {
                     dbItem.SetarCupom = this;
                 }
