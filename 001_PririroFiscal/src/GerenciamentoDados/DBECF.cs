@@ -40,7 +40,8 @@ namespace Pririro.Fiscal.GerenciamentoDados
 			// numero do caixa); otherwise a one-off command is built.
 			if (this.gerenciador.ECFCommand == null)
 			{
-				IDbCommand insertCommand = this.gerenciador.Conexao.CreateCommand() ;
+				using (IDbCommand insertCommand = this.gerenciador.Conexao.CreateCommand())
+				{
 				insertCommand.CommandType = CommandType.Text ;
 
 				insertCommand.CommandText = "INSERT INTO ecf (numero_serie, numero_caixa) " 
@@ -51,6 +52,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 				insertCommand.Transaction = this.gerenciador.DataManager.Transaction ;
 
 				insertCommand.ExecuteNonQuery() ;
+				}
 			}
 			else
 			{
@@ -67,7 +69,8 @@ namespace Pririro.Fiscal.GerenciamentoDados
 		{
 			if (this.gerenciador.ECFCommand == null)
 			{
-				IDbCommand selectCommand = this.gerenciador.Conexao.CreateCommand() ;
+				using (IDbCommand selectCommand = this.gerenciador.Conexao.CreateCommand())
+				{
 				selectCommand.CommandType = CommandType.Text ;
 
 				selectCommand.CommandText = "SELECT cod_ecf FROM ecf WHERE numero_serie = @numeroSerie" ;
@@ -77,6 +80,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 
 				// A missing row yields null from ExecuteScalar, which converts to 0.
 				this.idECF = Convert.ToInt32(selectCommand.ExecuteScalar()) ;
+				}
 			}
 			else
 			{
