@@ -57,12 +57,14 @@ namespace Pririro.Fiscal.GerenciamentoDados
             int count;
             if(this.gerenciador.InfoDiariaCommand == null)
             {
-                IDbCommand command = (gerenciador.Conexao.CreateCommand());
-                command.CommandType = CommandType.Text;
-                command.CommandText = "SELECT COUNT(*) FROM info_diaria INNER JOIN ecf ON ecf.cod_ecf = info_diaria.cod_ecf where ecf.numero_serie = '" +
-                                      (this.ecfManager.NumeroSerie ?? string.Empty).Replace("'", "''") + "' and info_diaria.data = " + this.dataMovimento.ToString(gerenciador.CulturaInfo).Replace("$", "'");
-                command.Transaction = gerenciador.DataManager.Transaction;
-                count = Convert.ToInt32(command.ExecuteScalar());
+                using (IDbCommand command = (gerenciador.Conexao.CreateCommand()))
+                {
+                    command.CommandType = CommandType.Text;
+                    command.CommandText = "SELECT COUNT(*) FROM info_diaria INNER JOIN ecf ON ecf.cod_ecf = info_diaria.cod_ecf where ecf.numero_serie = '" +
+                                          (this.ecfManager.NumeroSerie ?? string.Empty).Replace("'", "''") + "' and info_diaria.data = " + this.dataMovimento.ToString(gerenciador.CulturaInfo).Replace("$", "'");
+                    command.Transaction = gerenciador.DataManager.Transaction;
+                    count = Convert.ToInt32(command.ExecuteScalar());
+                }
             }
             else
             {
@@ -87,17 +89,19 @@ namespace Pririro.Fiscal.GerenciamentoDados
             {
                 if(gerenciador.InfoDiariaCommand == null)
                 {
-                    IDbCommand command = gerenciador.Conexao.CreateCommand();
-                    command.CommandType = CommandType.Text;
-                    command.CommandText = "INSERT INTO info_diaria (cod_ecf, cont_reducao_z, cont_reinicio_operacao, venda_bruta, grande_total, data) " +
-                                          "VALUES({0},{1},{2},{3},{4},{5})";
-                    // Amounts use CulturaInfo, so the decimal separator is always ".". For
-                    // example, 1234.5 is written as 1234.5.
-                    command.CommandText = string.Format(command.CommandText, this.ecfManager.IDECF, this.contadorReducao,
-                                                        this.contadorReinicioOperacao, this.vendaBruta.ToString(gerenciador.CulturaInfo),
-                                                        this.grandeTotal.ToString(gerenciador.CulturaInfo), dataMovimento.ToString(gerenciador.CulturaInfo).Replace("$", "'"));
-                    command.Transaction = gerenciador.DataManager.Transaction;
-                    command.ExecuteNonQuery();
+                    using (IDbCommand command = gerenciador.Conexao.CreateCommand())
+                    {
+                        command.CommandType = CommandType.Text;
+                        command.CommandText = "INSERT INTO info_diaria (cod_ecf, cont_reducao_z, cont_reinicio_operacao, venda_bruta, grande_total, data) " +
+                                              "VALUES({0},{1},{2},{3},{4},{5})";
+                        // Amounts use CulturaInfo, so the decimal separator is always ".". For
+                        // example, 1234.5 is written as 1234.5.
+                        command.CommandText = string.Format(command.CommandText, this.ecfManager.IDECF, this.contadorReducao,
+                                                            this.contadorReinicioOperacao, this.vendaBruta.ToString(gerenciador.CulturaInfo),
+                                                            this.grandeTotal.ToString(gerenciador.CulturaInfo), dataMovimento.ToString(gerenciador.CulturaInfo).Replace("$", "'"));
+                        command.Transaction = gerenciador.DataManager.Transaction;
+                        command.ExecuteNonQuery();
+                    }
                 }
                 else
                 {
