@@ -107,7 +107,8 @@ namespace Pririro.Fiscal.GerenciamentoDados
 			if (gerenciador.ItemCommand == null) 
 			{
                 // Gerencia o Item sem comandos.
-				IDbCommand command = gerenciador.Conexao.CreateCommand();
+				using (IDbCommand command = gerenciador.Conexao.CreateCommand())
+				{
 				command.CommandType = CommandType.Text;
 
                 // Quando GerenciaRelatorio é true, a coluna total_rateio entra junto. Os dois
@@ -152,6 +153,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 				// transação for confirmada.
 				command.Transaction = gerenciador.DataManager.Transaction; 
 				command.ExecuteNonQuery();
+				}
 			} 
 			else 
 			{

@@ -50,7 +50,8 @@ namespace Pririro.Fiscal.GerenciamentoDados
 			// unidade, 2 codigo de barras), so that order must match its text.
 			if (this.gerenciador.ProdutoCommand == null)
 			{
-				IDbCommand insertCommand = gerenciador.Conexao.CreateCommand() ;
+				using (IDbCommand insertCommand = gerenciador.Conexao.CreateCommand())
+				{
 				insertCommand.CommandType = CommandType.Text ;
 
 				insertCommand.CommandText = "INSERT INTO produto (descricao, unidade_medida,cod_barras) "
@@ -62,6 +63,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 				// the same data.
 				insertCommand.Transaction = gerenciador.DataManager.Transaction ;
 				insertCommand.ExecuteNonQuery() ;
+				}
 			}
 			else
 			{
@@ -80,7 +82,8 @@ namespace Pririro.Fiscal.GerenciamentoDados
 		{
 			if (this.gerenciador.ProdutoCommand == null)
 			{
-				IDbCommand selectCommand = this.gerenciador.Conexao.CreateCommand() ;
+				using (IDbCommand selectCommand = this.gerenciador.Conexao.CreateCommand())
+				{
 				selectCommand.CommandType = CommandType.Text ;
 
 				selectCommand.CommandText = "Select cod_produto from produto where descricao = @descricao" ;
@@ -89,6 +92,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 				// ExecuteScalar returns null when no row matches and Convert.ToInt32(null) gives
 				// 0, so 0 means "not registered".
 				this.idProduto = Convert.ToInt32(selectCommand.ExecuteScalar()) ;
+				}
 			}
 			else
 			{
