@@ -33,15 +33,21 @@ namespace Pririro.Fiscal.GerenciamentoDados
 
 			public CommandManager Dequeue()
 			{			
-				CommandManager temp = (CommandManager)commands.Dequeue();
-				SerializarCommandManager();
-				return (CommandManager)temp;
+				lock(commands)
+				{
+					CommandManager temp = (CommandManager)commands.Dequeue();
+					SerializarCommandManager();
+					return (CommandManager)temp;
+				}
 			}
 
             public void Enqueue(CommandManager command)
 			{
-				commands.Enqueue(command);
-				SerializarCommandManager();
+				lock(commands)
+				{
+					commands.Enqueue(command);
+					SerializarCommandManager();
+				}
 			}
         
 			public void GetObjectData(SerializationInfo info, StreamingContext context)
@@ -51,22 +57,37 @@ namespace Pririro.Fiscal.GerenciamentoDados
         
 			public CommandManager Peek()
 			{
-				return (CommandManager)commands.Peek();
+				lock(commands)
+				{
+					return (CommandManager)commands.Peek();
+				}
 			}
 
 			internal void SerializarCommandManager()
 			{			
 				IFormatter formatter = new BinaryFormatter();
-				Stream stream = new FileStream(COMMAND_MANAGERS_FILE, FileMode.Create, FileAccess.Write, FileShare.None);
-				formatter.Serialize(stream, this);
-				stream.Close();
+				lock(commands)
+				{
+					Stream stream = new FileStream(COMMAND_MANAGERS_FILE, FileMode.Create, FileAccess.Write, FileShare.None);
+					try
+					{
+						formatter.Serialize(stream, this);
+					}
+					finally
+					{
+						stream.Close();
+					}
+				}
 			}
 
 			internal int Count
 			{
 				get
 				{
-					return commands.Count;
+					lock(commands)
+					{
+						return commands.Count;
+					}
 				}
 
 			}
@@ -93,7 +114,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 		bool error;
 		GerenciadorDadosException excecao;
 		GerenciadorDados gerenciador;
-		static Thread threadExecute;
+		Thread threadExecute;
 		IDbTransaction trans;
 		#endregion
 
@@ -130,13 +151,12 @@ namespace Pririro.Fiscal.GerenciamentoDados
 
 		private void CreateThread()
 		{
-			if(threadExecute == null)
+			if(threadExecute == null || !threadExecute.IsAlive)
 			{
 				threadExecute = new Thread(new ThreadStart(ExecuteThread));
 				threadExecute.Start();
 			}
-			if(threadExecute.ThreadState == ThreadState.Suspended)
-				threadExecute.Resume();
+			wakeEvent.Set();
 		}
 		#region IDisposable Members
 
@@ -145,8 +165,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 			if(threadExecute != null)
 			{
 				active = false;
-				if(threadExecute.ThreadState == ThreadState.Suspended)
-					threadExecute.Resume();
+				wakeEvent.Set();
 			}
 		}
 
@@ -169,7 +188,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 						continue;
 					if(gerenciador.Assincrono)
 					{						
-						threadExecute.Suspend();
+						wakeEvent.WaitOne();
 						continue;
 					}
 				}
@@ -181,7 +200,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 						continue;
 					if(gerenciador.Assincrono)
 					{						
-						threadExecute.Suspend();
+						wakeEvent.WaitOne();
 						continue;
 					}
 				}
@@ -191,6 +210,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 
 		private ManualResetEvent syncEvent = new ManualResetEvent(true);	
 		private bool active = true;
+		private AutoResetEvent wakeEvent = new AutoResetEvent(false);
 	
 		public void SaveCupom(CupomFiscal cupom)
 		{
