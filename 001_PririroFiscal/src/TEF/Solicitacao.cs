@@ -156,7 +156,8 @@ namespace Pririro.Fiscal.TEF
 				if(value < 0)
 					throw new ArgumentException("Valor inválido para a propriedade","Trailer");
 
-				this.AtualizarBuffer(CODIGO_CAMPO_TRAILER, this.trailer, value);
+				int indice = this.Buffer.IndexOf(CODIGO_CAMPO_TRAILER + " = " + this.trailer.ToString());
+				this.Buffer[indice] = CODIGO_CAMPO_TRAILER + " = " + value.ToString();
 				this.trailer = value;
 			}
 		}
