@@ -218,9 +218,15 @@ namespace PririroFiscal.Tests
                 pedido = File.ReadAllText(arquivo);
                 string id = "001-000 = " + solicitacao.Identificacao + "\r\n";
                 File.WriteAllText(Path.Combine(resp, "intpos.sts"), "000-000 = CRT\r\n" + id + "999-999 = 0\r\n");
-                File.WriteAllText(Path.Combine(resp, "intpos.001"), "000-000 = CRT\r\n" + id +
-                    "003-000 = 5000\r\n009-000 = 0\r\n010-000 = REDE\r\n012-000 = 987654\r\n" +
-                    "028-000 = 2\r\n029-001 = \"COMPROVANTE\"\r\n029-002 = \"VALOR 50,00\"\r\n999-999 = 0\r\n");
+                // It holds the reply to itself while it writes it.
+                using (var escrita = new StreamWriter(new FileStream(Path.Combine(resp, "intpos.001"), FileMode.Create, FileAccess.Write, FileShare.None)))
+                {
+                    escrita.Write("000-000 = CRT\r\n" + id);
+                    escrita.Flush();
+                    System.Threading.Thread.Sleep(500);
+                    escrita.Write("003-000 = 5000\r\n009-000 = 0\r\n010-000 = REDE\r\n012-000 = 987654\r\n" +
+                        "028-000 = 2\r\n029-001 = \"COMPROVANTE\"\r\n029-002 = \"VALOR 50,00\"\r\n999-999 = 0\r\n");
+                }
             });
 
             Transacao transacao = tef.EnviarSolicitacao(solicitacao);

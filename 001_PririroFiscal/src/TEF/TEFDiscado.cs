@@ -138,7 +138,7 @@ namespace Pririro.Fiscal.TEF
                             reader = new StreamReader(arquivoResposta);
                             break;
                         }
-                        catch (FileLoadException)
+                        catch (IOException)
                         {
                             Thread.Sleep(1000);
                         }
@@ -451,7 +451,7 @@ namespace Pririro.Fiscal.TEF
             }
             catch (Exception exception2)
             {
-                throw new TEFException(exception2.Message, exception2.InnerException);
+                throw new TEFException(exception2.Message, exception2);
             }
         }
 
@@ -580,7 +580,7 @@ namespace Pririro.Fiscal.TEF
             }
             catch (Exception exception)
             {
-                throw new TEFException("Erro na impressão do comprovante TEF", exception.InnerException);
+                throw new TEFException("Erro na impressão do comprovante TEF", exception);
             }
         }
 
