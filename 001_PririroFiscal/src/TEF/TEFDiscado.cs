@@ -144,6 +144,7 @@ namespace Pririro.Fiscal.TEF
                         }
                     }
                     string str = "";
+                    using (reader)
                     while (str != null)
                     {
                         str = reader.ReadLine();
@@ -157,7 +158,6 @@ namespace Pririro.Fiscal.TEF
                             break;
                         }
                     }
-                    reader.Close();
                     if (flag)
                     {
                         this.ApagarArquivo(arquivoResposta);
@@ -664,6 +664,7 @@ namespace Pririro.Fiscal.TEF
             XmlNode parentNode = document.DocumentElement.LastChild;
             StreamReader reader = new StreamReader(arquivoResposta, this.encoding);
             string str = "";
+            using (reader)
             for (str = reader.ReadLine(); str != null; str = reader.ReadLine())
             {
                 int startIndex = str.IndexOf("=") + 1;
@@ -673,7 +674,6 @@ namespace Pririro.Fiscal.TEF
                 element.InnerText = innerText;
                 parentNode.AppendChild(element);
             }
-            reader.Close();
             XmlTextWriter w = new XmlTextWriter("TransacoesTEF.xml", null);
             w.Formatting = Formatting.Indented;
             document.Save(w);

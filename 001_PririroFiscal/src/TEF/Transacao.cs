@@ -346,9 +346,10 @@ namespace Pririro.Fiscal.TEF
 		/// </summary>
 		private void MontarTransacao()
 		{
+			StreamReader sr = null;
 			try
 			{
-				StreamReader sr = new StreamReader(arquivoResposta, encoding);
+				sr = new StreamReader(arquivoResposta, encoding);
 				string linha = "";
 				linha = sr.ReadLine();
 				while(linha != null)
@@ -515,6 +516,13 @@ namespace Pririro.Fiscal.TEF
 			catch
 			{
 				throw;
+			}
+			finally
+			{
+				if(sr != null)
+				{
+					sr.Close();
+				}
 			}
 			
 		}
