@@ -5,6 +5,7 @@ Imports System.Runtime.InteropServices
 ''' an exception.
 ''' </summary>
 Public Class BalancaToledo
+    Implements IDisposable
 
     'Foi declarada somente uma Dll, a da porta de COM 1, como a porta usada é serial
     ' a definição da Porta No. 1 no computador equivale a COM 1 e de No. 2 para COM2 e assim por diante
@@ -37,6 +38,14 @@ Public Class BalancaToledo
         ' The port counts as open only when AbrePorta returns nonzero. Data bits 7 is sent as code
         ' 0 and any other value as 1, and parity is always passed as 0 (even).
         Me.PortaAberta = (AbrePorta(numeroPorta, Me.BuscarCodigoBaudRate(baudRate), If(dataBits = 7, 0, 1), 0) <> 0)
+    End Sub
+
+    ' Fecha a porta serial, se aberta por esta instancia.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Me.PortaAberta Then
+            FechaPorta()
+            Me.PortaAberta = False
+        End If
     End Sub
 
     ' BAUD RATE IDENTIFICADO PELO CÓDIGO DE BAUD RATE (CODIGOS FIXOS)
@@ -74,9 +83,9 @@ Public Class BalancaToledo
         If ChrW(dadosPeso(0)) = "I" OrElse ChrW(dadosPeso(0)) = "N" Then
             Return "0,000"
         Else
-            ' The comma goes in at Length - 5, which is index 1 for six bytes, so "012345" becomes
-            ' "1,2345". Buffers shorter than five bytes make the index negative and throw.
-            Return String.Join("", pesoString).Insert(dadosPeso.Length - 5, ",")
+            ' The comma goes in at Count - 4 of the gathered characters, so "012345" becomes
+            ' "1,2345". Fewer than four gathered characters make the index negative and throw.
+            Return String.Join("", pesoString).Insert(pesoString.Count - 4, ",")
         End If
     End Function
 

@@ -400,8 +400,9 @@ Partial Public Class frm_Principal
                         ' This model is read through BalancaToledo. The "COM" prefix is stripped
                         ' from the port, e.g. "COM3" gives 3. It returns early, so the checks
                         ' below do not apply to it.
-                        Dim balancaToledo As New BalancaToledo(CInt(st_Porta.Replace("COM", "")), CInt(st_BaundRate), CInt(st_StopBits))
-                        txt_NrQuantidade.Text = balancaToledo.LerPesoBalanca()
+                        Using balancaToledo As New BalancaToledo(CInt(st_Porta.Replace("COM", "")), CInt(st_BaundRate), CInt(st_StopBits))
+                            txt_NrQuantidade.Text = balancaToledo.LerPesoBalanca()
+                        End Using
                         st_Status.Text = "Pronto"
                         lbl_Produto.Text = "Pronto"
                         Return
