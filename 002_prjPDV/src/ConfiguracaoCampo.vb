@@ -81,7 +81,7 @@ Public Class ConfiguracaoCampo
         Finally
             CmTexto = String.Empty
             ' The return value is fully built before this Finally closes the recordset.
-            RsConfiguracaoCampos.Close()
+            If RsConfiguracaoCampos.State = 1 Then RsConfiguracaoCampos.Close()
             RsConfiguracaoCampos = Nothing
         End Try
     End Function
@@ -135,7 +135,7 @@ Public Class ConfiguracaoCampo
             Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + MethodBase.GetCurrentMethod().Name, Me.GetType().Name, Nothing)
         Finally
             CmTexto = String.Empty
-            RsConfiguracaoCampos.Close()
+            If RsConfiguracaoCampos.State = 1 Then RsConfiguracaoCampos.Close()
             RsConfiguracaoCampos = Nothing
         End Try
 
