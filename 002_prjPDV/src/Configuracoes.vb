@@ -61,7 +61,7 @@ Public Class Configuracoes
             el.SetAttribute("value", value)
             myDocument.Save(System.Reflection.Assembly.GetExecutingAssembly.Location + ".config")
         Catch ex As Exception
-
+            Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod().Name, "Configuracoes", Nothing)
         End Try
     End Sub
 
