@@ -285,7 +285,7 @@ Public Class Contabilizacao
                     ValorRegra = ValorRegra.Replace("@VL_PARCELA", Funcoes.Busca_Campo_Tabela("", "", "VL_PARCELA", "DBO.SEL_CONTABIL_CONTABILIZACAO_MULTIPLA_CONTAS_RECEBER_BAIXAS_NFV", "CD_LANCAMENTO = " & Cd_Lancamento & " AND NR_PARCELA = " & NroParcela, "", "", False))
                 End If
 
-                ValorRegra = ValorRegra.Replace("@VL_OUTRAS", "0")
+                ValorRegra = System.Text.RegularExpressions.Regex.Replace(ValorRegra, "@VL_OUTRAS(?!\w)", "0")
             Case SAIDAS_LANCAMENTOS_CONTAS_APAGAR, ENTRADAS_LANCAMENTOS_CONTAS_ARECEBER
                 ValorRegra = ValorRegra.Replace("@VL_ADUANEIRO", "0")
                 ValorRegra = ValorRegra.Replace("@VL_BASE_ICMS_SUBST", "0")
@@ -549,7 +549,7 @@ Public Class Contabilizacao
                 ' Purchase notes have no services table, so only their items are summed. Services
                 ' are matched to TBL_MATERIAIS through CD_SERVICO.
                 If Not ObjetoServicos.Equals("") Then
-                    Sql.Append(" UNION ")
+                    Sql.Append(" UNION ALL ")
                     Sql.Append(String.Format("SELECT MATERIAIS.{0} AS CD_CONTA_CONTABIL, ", CampoContaContabil))
                     Sql.Append("        SUM(LANCAMENTO_SERVICOS.VL_TOTAL) AS VL_TOTAL ")
                     Sql.Append(String.Format("  FROM {0} LANCAMENTO_SERVICOS ", ObjetoServicos))
@@ -572,7 +572,7 @@ Public Class Contabilizacao
                 Sql.Append(String.Format(" GROUP BY SUBGRUPO.CD_SUBGRUPO, SUBGRUPO.{0} ", CampoContaContabil))
 
                 If Not ObjetoServicos.Equals("") Then
-                    Sql.Append(" UNION ")
+                    Sql.Append(" UNION ALL ")
                     Sql.Append(String.Format("SELECT SUBGRUPO.{0} AS CD_CONTA_CONTABIL, ", CampoContaContabil))
                     Sql.Append("        SUM(LANCAMENTO_SERVICOS.VL_TOTAL) AS VL_TOTAL ")
                     Sql.Append(String.Format("  FROM {0} LANCAMENTO_SERVICOS ", ObjetoServicos))
@@ -775,7 +775,7 @@ Public Class Contabilizacao
                 TbContabilizacao.Update()
             End If
         Catch ex As Exception
-            Trata_Erros(String.Format("ex.Message {0}Natureza do Evento: {1}", vbCrLf, MethodBase.GetCurrentMethod.Name), "", Nothing)
+            Trata_Erros(String.Format("{0} {1}Natureza do Evento: {2}", ex.Message, vbCrLf, MethodBase.GetCurrentMethod.Name), "", Nothing)
         Finally
             If TbContabilizacao.State = ObjectStateEnum.adStateOpen Then TbContabilizacao.Close()
             TbContabilizacao = Nothing
