@@ -2,8 +2,8 @@ Imports Pririro.Fiscal
 Imports prj_PDV.Fiscal_TESTE
 
 Module Daruma_ECF_FrameWork
-    Public Declare Sub Sleep Lib "kernel32.dll" (ByVal dwMilliseconds As Long)
-    Public Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Long
+    Public Declare Sub Sleep Lib "kernel32.dll" (ByVal dwMilliseconds As Integer)
+    Public Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
     'Método Genérico
     Declare Function iCFAbrir_ECF_Daruma Lib "DarumaFrameWork.dll" (ByVal CPF As String, ByVal Nome As String, ByVal Endereco As String) As Integer
     ''' <summary>
@@ -116,7 +116,7 @@ Module Daruma_ECF_FrameWork
                 msg1 = Space(200)
                 ' Both calls below overwrite iRetorno. After this block it holds the result of the
                 ' message lookups, not the failed command's code.
-                iRetorno = eInterpretarRetorno_ECF_Daruma(iRetorno, msg2)
+                iRetorno = eInterpretarRetorno_ECF_Daruma(Retorno, msg2)
                 ' The first argument receives the warning text and the second the error text. The
                 ' MsgBox below labels msg1 as the warning and msg3 as the error, so swapping the
                 ' arguments here would mislabel both.

@@ -285,6 +285,6 @@ Partial Public Class frm_Principal
     ''' means no top-level window matched the given class and window name. Pass Nothing for
     ''' either argument to leave that criterion out.
     ''' </summary>
-    Private Declare Ansi Function FindWindow Lib "user32.dll" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Long
+    Private Declare Ansi Function FindWindow Lib "user32.dll" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As Integer
 
 End Class
