@@ -218,6 +218,7 @@ Module ECF_ECF
         Dim Ds_Ack As String = ""
         Dim Ds_St3 As String = ""
         Dim Ds_St1 As String = ""
+        Dim Ds_St2 As String = ""
 
         ' This refreshes iAck, iSt1, iSt2 and iSt3 before they are decoded. Its own return code is
         ' thrown away, so the Select below classifies whatever iRetorno the caller stored from its
@@ -247,12 +248,12 @@ Module ECF_ECF
             Case Else
         End Select
 
-        ' Only St1 and St2 decide the result: if both are zero the function returns True, whatever
-        ' iRetorno, iAck or iSt3 hold. Ds_Ack and Ds_St3 are shown only inside this branch.
-        If iSt1 <> 0 Or iSt2 <> 0 Then
+        ' St1, St2 and a listed error return code decide the result: if all are clear the function
+        ' returns True, whatever iAck or iSt3 hold. Ds_Ack and Ds_St3 are shown only inside this branch.
+        If iSt1 <> 0 Or iSt2 <> 0 Or Ds_Ack <> "" Then
 
-            ' The Ack test runs only when St1 or St2 is nonzero. Its text also goes into Ds_St1,
-            ' so any St1 or St2 message below replaces it.
+            ' The Ack test runs only inside this branch. Its text also goes into Ds_St1,
+            ' so any St1 message below replaces it.
             If iAck <> 6 Then
                 ' Houve problema com a comunicação com a porta Com1 ou a impressora está desligada
                 Ds_St1 = "PROBLEMAS AO ENVIAR COMANDO"
@@ -293,39 +294,39 @@ Module ECF_ECF
 
             '-'St2 - Tratamento de erros Esperados e Inesperado funçao não efetivada
             If iSt2 >= 128 Then
-                ' St2 messages are also written into Ds_St1. When both bytes have bits set, the
-                ' St2 text replaces the St1 text, and only one of them reaches the message box.
-                Ds_St1 = "TIPO DE CMD INVALIDO - ABRIR CHAMADO"
+                ' St2 messages are written into Ds_St2, so when both bytes have bits set, the
+                ' St1 text and the St2 text both reach the message box.
+                Ds_St2 = "TIPO DE CMD INVALIDO - ABRIR CHAMADO"
                 ' As with St1, only the highest set bit of St2 is decoded, and iSt2 is left
                 ' holding the remaining lower bits.
                 iSt2 -= 128
 
             ElseIf (iSt2 >= 64) Then
-                Ds_St1 = "MEMORIA FISCAL CHEIA CHAMAR ASSITÊNCIA TECNICA"
+                Ds_St2 = "MEMORIA FISCAL CHEIA CHAMAR ASSITÊNCIA TECNICA"
                 iSt2 -= 64
 
             ElseIf (iSt2 >= 32) Then
-                Ds_St1 = "ERRO DE CMOS DO ECF CHAMAR ASSINTECIA TECNICA"
+                Ds_St2 = "ERRO DE CMOS DO ECF CHAMAR ASSINTECIA TECNICA"
                 iSt2 -= 32
 
             ElseIf (iSt2 >= 16) Then
-                Ds_St1 = "ALIQUOTA NÃO PROGRAMADA"
+                Ds_St2 = "ALIQUOTA NÃO PROGRAMADA"
                 iSt2 -= 16
 
             ElseIf (iSt2 >= 8) Then
-                Ds_St1 = "CAPACIDADE DE ALIQUOTA LOTADA "
+                Ds_St2 = "CAPACIDADE DE ALIQUOTA LOTADA "
                 iSt2 -= 8
 
             ElseIf (iSt2 >= 4) Then
-                Ds_St1 = "CANCELAMENTO NÃO PERMITIDO PELO ECF"
+                Ds_St2 = "CANCELAMENTO NÃO PERMITIDO PELO ECF"
                 iSt2 -= 4
 
             ElseIf (iSt2 >= 2) Then
-                Ds_St1 = "CGC/IE NÃO PROGRAMADOS CHAMAR ASSITENCIA TECNICA"
+                Ds_St2 = "CGC/IE NÃO PROGRAMADOS CHAMAR ASSITENCIA TECNICA"
                 iSt2 -= 2
 
             ElseIf (iSt2 >= 1) Then
-                Ds_St1 = "COMANDO NÃO EXECUTADO -  VERIFIQUE STATUS DA IMPRESSORA"
+                Ds_St2 = "COMANDO NÃO EXECUTADO -  VERIFIQUE STATUS DA IMPRESSORA"
                 iSt2 -= 1
             End If
 
@@ -543,20 +544,20 @@ Module ECF_ECF
                     Ds_St3 += "ACRÉSCIMO OU DESCONTO EM SANGRIA OU SUPRIMENTO NÃO PERMITIDO"
             End Select
 
-            ' The message lines run in a fixed order: return-code text, St3 text, St1/St2 text,
+            ' The message lines run in a fixed order: return-code text, St3 text, St1 text, St2 text,
             ' then the name of the calling function. Empty parts still take up a line.
-            MsgBox(Ds_Ack + vbNewLine + Ds_St3 + vbNewLine + Ds_St1 +
+            MsgBox(Ds_Ack + vbNewLine + Ds_St3 + vbNewLine + Ds_St1 + vbNewLine + Ds_St2 +
                    vbNewLine + "Função: " + Ds_Funcao, MsgBoxStyle.Critical, My.Application.Info.Title)
 
             ' Only the St3 text goes on the main screen's product label. If St3 matched no case,
             ' the label is cleared to an empty string.
             frm_Principal.lbl_Produto.Text = Ds_St3
-            ' False means St1 or St2 reported a problem, and the cashier has already seen the
-            ' message box.
+            ' False means St1, St2 or the return code reported a problem, and the cashier has
+            ' already seen the message box.
             Return False
         Else
-            ' Reached when St1 and St2 are both zero. No message is shown and the label is left as
-            ' it was.
+            ' Reached when St1 and St2 are both zero and the return code is not a listed error. No
+            ' message is shown and the label is left as it was.
             Return True
         End If
     End Function
@@ -727,9 +728,8 @@ Module ECF_ECF
             ' code is not checked before the flag value is used.
             iRetorno = ECF_FlagsFiscais(iFlagFiscal)
 
-            ' The raw flag value is compared with 8 directly, without first removing any higher
-            ' flags.
-            If iFlagFiscal >= 8 Then
+            ' Only the Z-reduction bit (8) of the flag value is tested.
+            If (iFlagFiscal And 8) <> 0 Then
                 ' The message box appears every time the check finds the flag, so callers that
                 ' test repeatedly will show it repeatedly.
                 MsgBox("Já houve Redução 'Z'.", MsgBoxStyle.Critical, My.Application.Info.Title)

@@ -158,15 +158,16 @@ Friend Module ECF_ECF
 #Region "Start"
     ''' <summary>
     ''' Turns the outcome of the last driver command into a message box and a log line. Returns True
-    ''' only when both iSt1 and iSt2 are zero. The values it reads (iRetorno, iAck, iSt1, iSt2,
-    ''' iSt3) are not local to this routine: the caller must store the command's return code in
-    ''' iRetorno before calling. This routine also overwrites the four status values and changes
+    ''' only when iSt1 and iSt2 are zero and iRetorno is no listed error. The values it reads
+    ''' (iRetorno, iAck, iSt1, iSt2, iSt3) are not local to this routine: the caller must store the
+    ''' command's return code in iRetorno before calling. This routine also overwrites the four status values and changes
     ''' iSt1 and iSt2.
     ''' </summary>
     Function Sweda_Verifica_iRetorno_Impressora(ByVal Ds_Funcao As String) As Boolean
         Dim cRetorno As String = ""
         Dim cRetorno2 As String = ""
         Dim cRetorno3 As String = ""
+        Dim cRetorno4 As String = ""
 
         ' The four ByRef values are overwritten here, so any status held before this call is lost.
         ' The return value of this call itself is ignored.
@@ -187,10 +188,9 @@ Friend Module ECF_ECF
             Case 1 'Tudo ok
         End Select
 
-        ' Only St1 and St2 decide the result. If both are zero the function returns True with no
-        ' message, even when iRetorno is an error code or iSt3 is non-zero. Example: iRetorno = 0,
-        ' iSt1 = 0, iSt2 = 0 gives True.
-        If iSt1 <> 0 Or iSt2 <> 0 Then
+        ' St1, St2 and a listed iRetorno error decide the result. If all are clear the function
+        ' returns True with no message, even when iSt3 is non-zero.
+        If iSt1 <> 0 Or iSt2 <> 0 Or cRetorno <> "" Then
             If iAck <> 6 Then cRetorno3 = "PROBLEMAS AO ENVIAR COMANDO"
             ' St1 is a bit mask, tested from the highest bit down with ElseIf, so only the highest
             ' set bit produces a message. Example: iSt1 = 66 (64 + 2) reports paper running low
@@ -222,32 +222,31 @@ Friend Module ECF_ECF
                 iSt1 = iSt1 - 1
             End If
 
-            ' St2 is decoded the same way, highest set bit only. When St2 has any bit set, its
-            ' message replaces the one chosen from St1, because both write to cRetorno3. Example:
-            ' iSt1 = 2 and iSt2 = 16 ends with "ALIQUOTA NÃO PROGRAMADA" in cRetorno3.
+            ' St2 is decoded the same way, highest set bit only, into cRetorno4, so the St1 text
+            ' in cRetorno3 is kept beside it.
             If iSt2 >= 128 Then
-                cRetorno3 = "TIPO DE CMD INVALIDO - ABRIR CHAMADO"
+                cRetorno4 = "TIPO DE CMD INVALIDO - ABRIR CHAMADO"
                 iSt2 = iSt2 - 128
             ElseIf iSt2 >= 64 Then
-                cRetorno3 = "MEMORIA FISCAL CHEIA CHAMAR ASSITÊNCIA TECNICA"
+                cRetorno4 = "MEMORIA FISCAL CHEIA CHAMAR ASSITÊNCIA TECNICA"
                 iSt2 = iSt2 - 64
             ElseIf iSt2 >= 32 Then
-                cRetorno3 = "ERRO DE CMOS DO ECF CHAMAR ASSINTECIA TECNICA"
+                cRetorno4 = "ERRO DE CMOS DO ECF CHAMAR ASSINTECIA TECNICA"
                 iSt2 = iSt2 - 32
             ElseIf iSt2 >= 16 Then
-                cRetorno3 = "ALIQUOTA NÃO PROGRAMADA"
+                cRetorno4 = "ALIQUOTA NÃO PROGRAMADA"
                 iSt2 = iSt2 - 16
             ElseIf iSt2 >= 8 Then
-                cRetorno3 = "CAPACIDADE DE ALIQUOTA LOTADA "
+                cRetorno4 = "CAPACIDADE DE ALIQUOTA LOTADA "
                 iSt2 = iSt2 - 8
             ElseIf iSt2 >= 4 Then
-                cRetorno3 = "CANCELAMENTO NÃO PERMITIDO PELO ECF"
+                cRetorno4 = "CANCELAMENTO NÃO PERMITIDO PELO ECF"
                 iSt2 = iSt2 - 4
             ElseIf iSt2 >= 2 Then
-                cRetorno3 = "CGC/IE NÃO PROGRAMADOS CHAMAR ASSITENCIA TECNICA"
+                cRetorno4 = "CGC/IE NÃO PROGRAMADOS CHAMAR ASSITENCIA TECNICA"
                 iSt2 = iSt2 - 2
             ElseIf iSt2 >= 1 Then
-                cRetorno3 = "COMANDO NÃO EXECUTADO -  VERIFIQUE STATUS DA IMPRESSORA"
+                cRetorno4 = "COMANDO NÃO EXECUTADO -  VERIFIQUE STATUS DA IMPRESSORA"
                 iSt2 = iSt2 - 1
             End If
 
@@ -362,10 +361,10 @@ Friend Module ECF_ECF
 
             End Select
 
-            ' The box always has four lines in the same order: the iRetorno text, the St3 text,
-            ' the St1/St2 text, then the function name. An empty part leaves a blank line so the
-            ' order stays fixed.
-            MsgBox(cRetorno & CrLf & cRetorno2 & CrLf & cRetorno3 & CrLf & "Função: " & Ds_Funcao, _
+            ' The box always has five lines in the same order: the iRetorno text, the St3 text,
+            ' the St1 text, the St2 text, then the function name. An empty part leaves a blank line
+            ' so the order stays fixed.
+            MsgBox(cRetorno & CrLf & cRetorno2 & CrLf & cRetorno3 & CrLf & cRetorno4 & CrLf & "Função: " & Ds_Funcao, _
                 MsgBoxStyle.Critical, My.Application.Info.Title)
 
             ' Only the St3 text goes to the log label. If iSt3 had no listed code, the label is
@@ -504,7 +503,7 @@ Friend Module ECF_ECF
     End Sub
 
     ''' <summary>
-    ''' Returns True, after showing a box, when the fiscal flags value is 8 or more, which the
+    ''' Returns True, after showing a box, when the fiscal flags value has bit 8 set, which the
     ''' message reports as a Z reduction already done. Otherwise it returns False without a message.
     ''' </summary>
     Function Sweda_Verifica_ReducaoZ() As Boolean
@@ -513,9 +512,8 @@ Friend Module ECF_ECF
             ' Like Sweda_Verifica_Flags, this overwrites iRetorno with the flags call's code.
             iRetorno = ECF_FlagsFiscais(Fg)
 
-            ' Compares the whole flags value against 8 rather than isolating one bit, so the
-            ' result depends on every bit from 8 upward.
-            If Fg >= 8 Then
+            ' Only the Z-reduction bit (8) of the flags value is tested.
+            If (Fg And 8) <> 0 Then
                 MsgBox("Já houve Redução 'Z'.", MsgBoxStyle.Critical, My.Application.Info.Title)
                 Fg = Fg - 8
                 Return True
