@@ -218,8 +218,8 @@ Public Class Moeda
 
                         Moeda.Ds_Obs = If(IsDBNull(.Fields("DS_OBS").Value), 0, .Fields("DS_OBS").Value)
 
-                        Moeda.Dt_Cadastro = If(IsDBNull(.Fields("DT_CADASTRO").Value), 0, .Fields("DT_CADASTRO").Value)
-                        Moeda.Dt_Atualizacao = If(IsDBNull(.Fields("DT_ATUALIZACAO").Value), 0, .Fields("DT_ATUALIZACAO").Value)
+                        Moeda.Dt_Cadastro = If(IsDBNull(.Fields("DT_CADASTRO").Value), Nothing, .Fields("DT_CADASTRO").Value)
+                        Moeda.Dt_Atualizacao = If(IsDBNull(.Fields("DT_ATUALIZACAO").Value), Nothing, .Fields("DT_ATUALIZACAO").Value)
 
                         Moeda.Ds_Login = If(IsDBNull(.Fields("DS_LOGIN").Value), 0, .Fields("DS_LOGIN").Value)
                         Moeda.Ds_Loginat = If(IsDBNull(.Fields("DS_LOGINAT").Value), 0, .Fields("DS_LOGINAT").Value)
@@ -250,6 +250,8 @@ Public Class Moeda
             Trata_Erros(ex.Message & vbNewLine &
                            "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name & vbNewLine &
                            "Linha: " & st.GetFrame(0).GetFileLineNumber.ToString, GetType(Moeda).Name, Nothing)
+        Finally
+            If Rst.State = 1 Then Rst.Close()
         End Try
         Return Moeda
     End Function

@@ -257,7 +257,7 @@ Public Class MoedaCotacao
 
                         _item.Cd_Moeda = IIf(IsDBNull(.Fields("CD_MOEDA").Value), 0, .Fields("CD_MOEDA").Value) 'CD_MOEDA
 
-                        _item.Dt_Cotacao = IIf(IsDBNull(.Fields("DT_COTACAO").Value), 0, .Fields("DT_COTACAO").Value) 'DT_COTACAO
+                        _item.Dt_Cotacao = IIf(IsDBNull(.Fields("DT_COTACAO").Value), Nothing, .Fields("DT_COTACAO").Value) 'DT_COTACAO
 
                         ' Nothing converts to 0 for a Decimal, so a null rate is stored as 0
                         ' rather than the constructor's default of 1.
@@ -297,6 +297,8 @@ Public Class MoedaCotacao
             ' Frame 0 of the exception's trace is where it was thrown. Its line number is 0 when
             ' no debug symbols are available.
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name & vbNewLine & "Linha: " & st.GetFrame(0).GetFileLineNumber().ToString, GetType(MoedaCotacao).Name, Nothing)
+        Finally
+            If _rs.State = 1 Then _rs.Close()
         End Try
 
         ' The query already sorts by DT_COTACAO descending. LINQ ordering is stable, so rows with
