@@ -785,9 +785,9 @@ Public Class FormaDePagamento
     End Sub
 
     ''' <summary>
-    ''' Loads the row of SEL_FINANCEIRO_FORMAS_PAGAMENTO with this code into the properties. When no
-    ''' row matches, every property keeps the value it had before, so after a change to an unknown
-    ''' code the object still carries the previous method's settings. Properties set here raise no
+    ''' Loads the row of SEL_FINANCEIRO_FORMAS_PAGAMENTO with this code into the properties. Every
+    ''' other property is first cleared to its default, so when no row matches the object carries
+    ''' no settings of the previous method. Properties set here raise no
     ''' PropertyChanged; only the code change does.
     ''' </summary>
     Private Sub ObterFormaDePagamento(Codigo_Forma_Pagamento As Integer)
@@ -798,6 +798,7 @@ Public Class FormaDePagamento
         "WHERE CD_FORMA_PAGAMENTO = " & Codigo_Forma_Pagamento
 
         Try
+            LimparPropriedades()
             With oRs
 
                 If .State = 1 Then .Close()
@@ -816,7 +817,7 @@ Public Class FormaDePagamento
                         Ds_Forma_Pagamento = If(Not IsDBNull(oRs.Fields("DS_FORMA_PAGAMENTO").Value), oRs!DS_FORMA_PAGAMENTO.Value, String.Empty)
                         ' The X_ columns are read with no DBNull check. A NULL in one of them
                         ' fails the Boolean conversion, and the catch below logs it. That property
-                        ' and every one after it keep their earlier values.
+                        ' and every one after it keep their default values.
                         X_Verifica_Credito = oRs!X_VERIFICA_CREDITO.Value
                         ' For numeric columns, Nothing converts to 0. A NULL therefore reads as 0
                         ' and can't be told apart from a stored zero.
@@ -905,11 +906,19 @@ Public Class FormaDePagamento
 
         Finally
 
-            oRs.Close()
+            If oRs.State = 1 Then oRs.Close()
             oRs = Nothing
 
         End Try
 
+    End Sub
+
+    Private Sub LimparPropriedades()
+        For Each p As System.Reflection.PropertyInfo In GetType(FormaDePagamento).GetProperties()
+            If p.Name <> "Cd_Forma_Pagamento" AndAlso p.CanWrite Then
+                p.SetValue(Me, If(p.PropertyType.IsValueType, Activator.CreateInstance(p.PropertyType), Nothing), Nothing)
+            End If
+        Next
     End Sub
 
     ''' <summary>
@@ -952,11 +961,11 @@ Public Class FormaDePagamento
 
             ElseIf Pr_Maximo_Desconto > 0 AndAlso Vl_Maximo_Desconto > 0 Then
 
-                ' With both limits set, the decision rests on Pr_Maximo_Desconto. The discount
-                ' percentage must be within it, and the amount must be within the cap derived from
-                ' it. For example, total 300 at 5 gives a cap of 15, so a discount of 12 (4
-                ' percent) passes and 18 fails.
-                If PercentualDesconto <= Pr_Maximo_Desconto AndAlso VlrDesconto <= VlrMaximoPermitidoPeloDescontoPercentual Then
+                ' With both limits set, the discount percentage must be within Pr_Maximo_Desconto,
+                ' and the amount must be within the cap derived from it and within
+                ' Vl_Maximo_Desconto. For example, total 300 at 5 gives a cap of 15, so a discount
+                ' of 12 (4 percent) passes and 18 fails.
+                If PercentualDesconto <= Pr_Maximo_Desconto AndAlso VlrDesconto <= VlrMaximoPermitidoPeloDescontoPercentual AndAlso VlrDesconto <= Vl_Maximo_Desconto Then
                     Retorno = True
 
                 Else

@@ -247,6 +247,55 @@ Public Class OrdemServicoTests
                      Textos.Where(Function(t) {"Na janela: ", "Reaberto: ", "Item: ", "Serviço: ", "Lista: ", "Orçamento: "}.Any(Function(r) t.StartsWith(r))))
     End Sub
 
+    ' The counter quote's cascade discount when payment method 1 caps discounts at 20 % and at 10,00:
+    ' 10+5 on the item's 100,00 (14,50, 14,5 %) is within the percentage but above the amount, so the
+    ' window refuses it and asks for an authorisation (not given); 5 (5,00) is within both.
+    <Fact>
+    Public Sub OrcamentoBalcao_DescontoAcimaDoValorMaximoDaForma_Recusado()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           Dim Numero = ""
+                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
+                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO SET PR_MAXIMO_DESCONTO = 20, VL_MAXIMO_DESCONTO = 10 WHERE CD_FORMA_PAGAMENTO = 1")
+                                           DocumentosTests.Cliente()
+                                           Try
+                                               Programa.Principal().Show()
+                                               ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
+                                                                                                   ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                                                                   For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})}
+                                                                                                       DocumentosTests.Digitar(Janela, Campo(0), Campo(1))
+                                                                                                   Next
+                                                                                                   ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                                                   Numero = Codigo(Janela)
+                                                                                                   DocumentosTests.Digitar(Janela, "txt_Produto", "1")
+                                                                                                   DocumentosTests.Digitar(Janela, "txt_NrQuantidade", "10")
+                                                                                                   DocumentosTests.Digitar(Janela, "txt_VlUnitario", "10")
+                                                                                                   ClientesTests.NaJanela("frm_Pedidos_Desconto_Cascata", Sub(Cascata)
+                                                                                                                                                              ClientesTests.NaJanela("frm_Autoriza_Credito", Sub(f)
+                                                                                                                                                                                                             End Sub)
+                                                                                                                                                              DocumentosTests.Digitar(Cascata, "txt_PrDescontoCascata", "10+5")
+                                                                                                                                                              Programa.Anotar("Recusado: " & ClientesTests.Texto(Cascata, "txt_PrDescontoCascata"))
+                                                                                                                                                              DocumentosTests.Digitar(Cascata, "txt_PrDescontoCascata", "5")
+                                                                                                                                                              Programa.Anotar("Aceito: " & ClientesTests.Texto(Cascata, "txt_VlDesconto"))
+                                                                                                                                                          End Sub)
+                                                                                                   Try
+                                                                                                       VendaTests.Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), New KeyPressEventArgs("+"c))
+                                                                                                   Catch ex As Reflection.TargetInvocationException
+                                                                                                   End Try
+                                                                                               End Sub)
+                                               ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+                                           Finally
+                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO SET PR_MAXIMO_DESCONTO = 0, VL_MAXIMO_DESCONTO = 0 WHERE CD_FORMA_PAGAMENTO = 1")
+                                               For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                                                   VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Numero))
+                                               Next
+                                           End Try
+                                       End Sub)
+        SemErros(Textos)
+        Assert.Contains("O Percentual de Desconto Informado não Autorizado para a Forma de Pagamento Atual." & vbNewLine & "Percentual Máximo de Desconto Configurado: 20,00%.", Textos)
+        Assert.Equal({"Recusado: ", "Aceito: 5,00"}, Textos.Where(Function(t) t.StartsWith("Recusado: ") OrElse t.StartsWith("Aceito: ")))
+    End Sub
+
     ' The quote (frm_Orcamentos) of the two items (22,50) with a service typed in its services window
     ' (Detalhamento Serviços): service 90, 2 x 40,00 at 5 % ISS, department 1; the window shows the ISS,
     ' 4,00, and reopens the line (double-click) with its date, user and names; the quote totals 102,50,
