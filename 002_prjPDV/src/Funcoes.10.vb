@@ -182,8 +182,7 @@ Partial Module Funcoes
     End Sub
 
     ''' <summary>
-    ''' Returns the payment method's installment flag. With no row, reading the field at EOF raises
-    ''' an error, so the function ends in the Catch and returns False.
+    ''' Returns the payment method's installment flag. With no row, the function returns False.
     ''' </summary>
     Function Verifica_Parcelas(ByVal Cd_Forma_Pagamento As Long) As Boolean
         Try
@@ -201,7 +200,7 @@ Partial Module Funcoes
             Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, "", RECORDSET, Sql)
             Sql = String.Empty
 
-            If RECORDSET.Fields("X_VERIFICA_PARCELAS").Value = True Then
+            If RECORDSET.RecordCount > 0 AndAlso RECORDSET.Fields("X_VERIFICA_PARCELAS").Value = True Then
                 Verifica = True
             Else
                 Verifica = False
@@ -350,7 +349,7 @@ Partial Module Funcoes
             RECORDSET.ActiveConnection = CnBanco
             RECORDSET.CursorLocation = CursorLocationEnum.adUseClient
 
-            Sql = "SELECT ISNULL(NR_DIA_VENCIMENTO,0) AS NR_MELHOR_DIA, NR_DIAS_MINIMO_VENCIMENTO FROM DBO.TBL_CONVENIOS WHERE (CD_CONVENIO = " & Cd_Convenio & ")"
+            Sql = "SELECT ISNULL(NR_DIA_VENCIMENTO,0) AS NR_MELHOR_DIA, ISNULL(NR_DIAS_MINIMO_VENCIMENTO,0) AS NR_DIAS_MINIMO_VENCIMENTO FROM DBO.TBL_CONVENIOS WHERE (CD_CONVENIO = " & Cd_Convenio & ")"
             Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, "", RECORDSET, Sql)
 
             Codigo_Pesquisado = 0
