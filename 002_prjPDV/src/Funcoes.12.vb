@@ -13,8 +13,8 @@ Partial Module Funcoes
         Dim Ds_ISS As String = ""
         Dim Ds_INSS As String = ""
         Dim Ds_VL_ISS As String = ""
+        Dim RsRegraBaseCalculo As New ADODB.Recordset
         Try
-            Dim RsRegraBaseCalculo As New ADODB.Recordset
             Dim SQL As String = ""
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Regra Base Cálculo ISS."
             With RsRegraBaseCalculo
@@ -67,14 +67,16 @@ Partial Module Funcoes
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & _
                         "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, "", Nothing)
+        Finally
+            If RsRegraBaseCalculo IsNot Nothing AndAlso RsRegraBaseCalculo.State = 1 Then RsRegraBaseCalculo.Close()
         End Try
     End Sub
 
     Public Function Get_Calculo_SQL(ByVal Ds_Dados As String) As String
         Dim SQL As String = ""
         Dim vRetorno As String = ""
+        Dim R As New ADODB.Recordset
         Try
-            Dim R As New ADODB.Recordset
             With R
                 .ActiveConnection = ConexaoBd.CnBanco
                 .CursorLocation = 3
@@ -94,6 +96,8 @@ Partial Module Funcoes
                         "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbNewLine & _
                         "Comando: " & SQL, "", Nothing)
             Return vRetorno
+        Finally
+            If R IsNot Nothing AndAlso R.State = 1 Then R.Close()
         End Try
     End Function
 
