@@ -17,8 +17,9 @@ Partial Module Funcoes
         Dim V_Campos_Permitidos(0) As String
         Dim Wi_Pos As Long = 0
 
+        Dim Rst_Versao As New Recordset
+        Dim Rst_Consulta As Recordset = Nothing
         Try
-            Dim Rst_Versao As New Recordset
             Dim Wsql As String = ""
 
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Regra Observações Impostos."
@@ -82,7 +83,7 @@ Partial Module Funcoes
                            Ws_Regra_OBS_NFI.IndexOf("NR_MARGEM_SITUACAO_TRIBUTARIA") >= 0 Or _
                            Ws_Regra_OBS_NFI.IndexOf("VL_CUSTO_FINAL") >= 0 Or _
                            Ws_Regra_OBS_NFI.IndexOf("VL_CUSTO_FINAL_MEDIO") >= 0 Then
-                            Dim Rst_Consulta As New Recordset
+                            Rst_Consulta = New Recordset
                             With Rst_Consulta
                                 .ActiveConnection = CnBanco
                                 .CursorLocation = CursorLocationEnum.adUseClient
@@ -143,8 +144,8 @@ Partial Module Funcoes
                         End If
                         ' A template with more than one line is handled line by line, so "#"
                         ' formula lines can be evaluated separately from plain text lines. A
-                        ' single-line template gets one pass over all columns, without the cost
-                        ' placeholders.
+                        ' single-line template gets one pass over all columns, after the cost
+                        ' placeholders are filled.
                         If V_ItensQuery.Length > 1 Then
                             Ws_Regra_OBS_NFI = ""
                             For Wi_Linha = 0 To V_ItensQuery.Length - 1
@@ -184,12 +185,11 @@ Partial Module Funcoes
                                         Wi_Pos = Wi_Pos + 1
                                     Next
 
-                                    ' Replacement order follows the column order of the SELECT,
-                                    ' not the order of V_Campos_Permitidos. Reordering the SELECT
-                                    ' columns changes which placeholder is replaced first when one
-                                    ' column name starts with another.
-                                    For BX_Wc = 0 To V_Campos_Permitidos.Length - 1
-                                        For AX_Wc = 0 To V_Campos_Permitidos.Length - 1
+                                    ' Replacement order follows V_Campos_Permitidos, as sorted by
+                                    ' Ordena_Vetor_String_Por_Tamanho, not the column order of the
+                                    ' SELECT.
+                                    For AX_Wc = 0 To V_Campos_Permitidos.Length - 1
+                                        For BX_Wc = 0 To V_Campos_Permitidos.Length - 1
                                             ' The names in V_Campos_Permitidos come from the same
                                             ' Fields collection, so every column finds its name
                                             ' and is substituted.
@@ -216,8 +216,8 @@ Partial Module Funcoes
                                                 End Select
 
                                             End If
-                                        Next AX_Wc
-                                    Next BX_Wc
+                                        Next BX_Wc
+                                    Next AX_Wc
                                     ' Under a culture with "." grouping and "," decimal,
                                     ' "Standard" turns 1234.5 into "1.234,50". Dropping every "."
                                     ' and then turning "," into "." gives "1234.50", which the
@@ -276,34 +276,34 @@ Partial Module Funcoes
                                     For IX_Wc = 0 To V_Campos_Permitidos.Length - 1
                                         If IX_Wc = 0 Then
                                             For BX_Wc = 0 To V_Campos_Permitidos.Length - 1
-                                                If V_Campos_Permitidos(BX_Wc) = .Fields(IX_Wc).Name Then
-                                                    Select Case .Fields(IX_Wc).Type.ToString
+                                                If V_Campos_Permitidos(IX_Wc) = .Fields(BX_Wc).Name Then
+                                                    Select Case .Fields(BX_Wc).Type.ToString
                                                         Case "adDecimal", "adNumeric"
-                                                            ' When column 0 matches, a space is put in front of
-                                                            ' the accumulated text on each plain line. The final
+                                                            ' On the first name, a space is put in front of the
+                                                            ' accumulated text on each plain line. The final
                                                             ' collapse of spaces removes these.
                                                             Ws_Regra_OBS_NFI =
-                                                                " " & Replace(Ws_Regra_OBS_NFI, "@" & V_Campos_Permitidos(BX_Wc),
-                                                                              Format(CDbl(.Fields(IX_Wc).Value), "Standard"))
+                                                                " " & Replace(Ws_Regra_OBS_NFI, "@" & V_Campos_Permitidos(IX_Wc),
+                                                                              Format(CDbl(.Fields(BX_Wc).Value), "Standard"))
                                                         Case Else
                                                             Ws_Regra_OBS_NFI =
-                                                                " " & Replace(Ws_Regra_OBS_NFI, "@" & V_Campos_Permitidos(BX_Wc),
-                                                                              .Fields(IX_Wc).Value)
+                                                                " " & Replace(Ws_Regra_OBS_NFI, "@" & V_Campos_Permitidos(IX_Wc),
+                                                                              .Fields(BX_Wc).Value)
                                                     End Select
                                                 End If
                                             Next
                                         Else
                                             For BX_Wc = 0 To V_Campos_Permitidos.Length - 1
-                                                If V_Campos_Permitidos(BX_Wc) = .Fields(IX_Wc).Name Then
-                                                    Select Case .Fields(IX_Wc).Type.ToString
+                                                If V_Campos_Permitidos(IX_Wc) = .Fields(BX_Wc).Name Then
+                                                    Select Case .Fields(BX_Wc).Type.ToString
                                                         Case "adDecimal", "adNumeric"
                                                             Ws_Regra_OBS_NFI =
-                                                                Replace(Ws_Regra_OBS_NFI, "@" & V_Campos_Permitidos(BX_Wc),
-                                                                        Format(CDbl(.Fields(IX_Wc).Value), "Standard"))
+                                                                Replace(Ws_Regra_OBS_NFI, "@" & V_Campos_Permitidos(IX_Wc),
+                                                                        Format(CDbl(.Fields(BX_Wc).Value), "Standard"))
                                                         Case Else
                                                             Ws_Regra_OBS_NFI =
-                                                                Replace(Ws_Regra_OBS_NFI, "@" & V_Campos_Permitidos(BX_Wc),
-                                                                        .Fields(IX_Wc).Value)
+                                                                Replace(Ws_Regra_OBS_NFI, "@" & V_Campos_Permitidos(IX_Wc),
+                                                                        .Fields(BX_Wc).Value)
                                                     End Select
                                                 End If
                                             Next
@@ -312,6 +312,13 @@ Partial Module Funcoes
                                 End If
                             Next Wi_Linha
                         Else
+                            Ws_Regra_OBS_NFI = Replace(Ws_Regra_OBS_NFI, "@VL_CUSTO_MEDIO", Ws_Vl_Custo_Medio)
+                            Ws_Regra_OBS_NFI = Replace(Ws_Regra_OBS_NFI, "@VL_ULTIMA_COMPRA", Ws_Vl_Ultima_Compra)
+                            Ws_Regra_OBS_NFI = Replace(Ws_Regra_OBS_NFI, "@AL_ICMS_DENTRO_UF", Ws_Al_Icms_Dentro_UF)
+                            Ws_Regra_OBS_NFI = Replace(Ws_Regra_OBS_NFI, "@NR_MARGEM_SITUACAO_TRIBUTARIA",
+                                                       Ws_Nr_Margem_Situacao_Tributaria)
+                            Ws_Regra_OBS_NFI = Replace(Ws_Regra_OBS_NFI, "@VL_CUSTO_FINAL_MEDIO", Ws_VL_Custo_Final_Medio)
+                            Ws_Regra_OBS_NFI = Replace(Ws_Regra_OBS_NFI, "@VL_CUSTO_FINAL", Ws_Vl_Custo_Final)
                             ReDim V_Campos_Permitidos(.Fields.Count - 1)
                             Wi_Pos = 0
                             For IX_Wc = 0 To .Fields.Count - 1
@@ -322,8 +329,8 @@ Partial Module Funcoes
                                 V_Campos_Permitidos(Wi_Pos) = Linha
                                 Wi_Pos = Wi_Pos + 1
                             Next
-                            For IX_Wc = 0 To .Fields.Count - 1
-                                For BX_Wc = 0 To V_Campos_Permitidos.Length - 1
+                            For BX_Wc = 0 To V_Campos_Permitidos.Length - 1
+                                For IX_Wc = 0 To .Fields.Count - 1
                                     If V_Campos_Permitidos(BX_Wc) = .Fields(IX_Wc).Name Then
                                         Select Case .Fields(IX_Wc).Type.ToString
                                             Case "adDecimal", "adNumeric"
@@ -336,7 +343,7 @@ Partial Module Funcoes
                                         End Select
                                     End If
                                 Next
-                            Next IX_Wc
+                            Next BX_Wc
                         End If
                     End If
                     ' A "#" still present here can only come from a single-line template; the
@@ -386,6 +393,8 @@ Partial Module Funcoes
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " &
                              Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+            If Rst_Consulta IsNot Nothing AndAlso Rst_Consulta.State = 1 Then Rst_Consulta.Close()
+            If Rst_Versao IsNot Nothing AndAlso Rst_Versao.State = 1 Then Rst_Versao.Close()
             ' Returns the partly built note: empty unless the error came after the merge with
             ' Ds_Observacao.
             Get_Regra_OBS_NF_Item = Ws_Ds_Nota_Fiscal_Item

@@ -247,6 +247,9 @@ Partial Module Funcoes
 
             With rs
                 If .RecordCount > 0 Then
+                    ' Placeholders are filled longest name first, so @AL_ICMS does not take the
+                    ' start of @AL_ICMS_SUBST.
+                    Dim Ordem() As Integer = (From C In Enumerable.Range(0, .Fields.Count) Order By rs.Fields(C).Name.Length Descending).ToArray()
 
                     While Not .EOF
 
@@ -271,7 +274,7 @@ Partial Module Funcoes
                                     If Vetor(i).IndexOf("#") >= 0 Then
                                         Obs_Aux2 = Replace(Vetor(i), "#", "")
 
-                                        For Z As Integer = 0 To .Fields.Count - 1
+                                        For Each Z As Integer In Ordem
                                             Obs_Aux2 = Replace(Obs_Aux2, "@" & .Fields(Z).Name, .Fields(Z).Value)
                                         Next Z
 
@@ -291,16 +294,16 @@ Partial Module Funcoes
                                         ' The first plain line starts the text, and later lines
                                         ' are appended after a space.
                                         If Trim(Obs_Aux3) = "" Then
-                                            For Z As Integer = 0 To .Fields.Count - 1
-                                                If Z = 0 Then
+                                            For Each Z As Integer In Ordem
+                                                If Z = Ordem(0) Then
                                                     Obs_Aux3 = Replace(Vetor(i), "@" & .Fields(Z).Name, .Fields(Z).Value)
                                                 Else
                                                     Obs_Aux3 = Replace(Obs_Aux3, "@" & .Fields(Z).Name, .Fields(Z).Value)
                                                 End If
                                             Next Z
                                         Else
-                                            For Z As Integer = 0 To .Fields.Count - 1
-                                                If Z = 0 Then
+                                            For Each Z As Integer In Ordem
+                                                If Z = Ordem(0) Then
                                                     Obs_Aux3 = Obs_Aux3 & " " & Replace(Vetor(i), "@" & .Fields(Z).Name, .Fields(Z).Value)
                                                 Else
                                                     Obs_Aux3 = Replace(Obs_Aux3, "@" & .Fields(Z).Name, .Fields(Z).Value)
@@ -312,7 +315,7 @@ Partial Module Funcoes
 
                                 Next
                             Else
-                                For Z As Integer = 0 To .Fields.Count - 1
+                                For Each Z As Integer In Ordem
                                     Obs_Aux3 = Replace(Obs_Aux3, "@" & .Fields(Z).Name, .Fields(Z).Value)
                                 Next Z
                             End If

@@ -48,6 +48,8 @@ Public Class NotasEntradaERegrasTests
     ' nature: its text, once for each ICMS rate of the items with their sums, added to the note's
     ' observations in the window and saved.
     Private Shared Sub Regra(Logon As Form)
+        ' The rule also names the ICMS-ST rate, whose name starts with the ICMS rate's.
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CME SET DS_REGRA_OBS_NF = DS_REGRA_OBS_NF || ' ST @AL_ICMS_SUBST%' WHERE CD_CME = 20")
         OutrasNotasTests.Quando("frm_Outras_Notas", Sub(Nota)
                                                         Dim Codigo = OutrasNotasTests.NotaComDoisItens(Nota, "20", "1")
                                                         CType(Nota.Controls.Find("btn_Regra_OBS", True).Single(), Button).PerformClick()
@@ -59,6 +61,7 @@ Public Class NotasEntradaERegrasTests
             OutrasNotasTests.Abrir()
         Finally
             OutrasNotasTests.Relogio.Dispose()
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CME SET DS_REGRA_OBS_NF = 'ICMS @AL_ICMS% SOBRE @VL_BASE_ICMS: @VL_ICMS.' WHERE CD_CME = 20")
         End Try
     End Sub
 
@@ -67,8 +70,8 @@ Public Class NotasEntradaERegrasTests
         Dim Textos = Programa.Executar(AddressOf Regra)
         Assert.False(Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ")), String.Join(vbLf, Textos))
         Dim Observacoes = Textos.Single(Function(t) t.StartsWith("Observações: ")).Substring(13)
-        Assert.Contains("ICMS 18,00% SOBRE 50,00: 9,00.", Observacoes)
-        Assert.Contains("ICMS 0,00% SOBRE 8,00: 0,00.", Observacoes)
+        Assert.Contains("ICMS 18,00% SOBRE 50,00: 9,00. ST 0,0000%", Observacoes)
+        Assert.Contains("ICMS 0,00% SOBRE 8,00: 0,00. ST 0,0000%", Observacoes)
         Assert.Contains("Gravadas: DS_OBS " & Observacoes, Textos)
     End Sub
 
