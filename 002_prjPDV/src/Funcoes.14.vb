@@ -207,7 +207,9 @@ Partial Module Funcoes
                         ' filter names every rule column, so each origin's query must return all
                         ' of them. Columns an origin lacks are selected as '' so the filter works
                         ' and never matches on them.
-                        .Filter = "(DS_REGRA_BASE_PIS <> '') OR " &
+                        .Filter = "(DS_REGRA_VALOR_COFINS_RETIDO <> '') OR " &
+                                  "(DS_REGRA_VALOR_PIS_RETIDO <> '') OR " &
+                                  "(DS_REGRA_BASE_PIS <> '') OR " &
                                   "(DS_REGRA_VALOR_PIS <> '') OR " &
                                   "(DS_REGRA_BASE_COFINS <> '') OR " &
                                   "(DS_REGRA_VALOR_COFINS <> '') OR " &
