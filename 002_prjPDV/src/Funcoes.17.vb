@@ -99,9 +99,11 @@ Partial Module Funcoes
                 Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Formulario.Name, Rst, Sql)
                 Sql = String.Empty
 
-                ' The first row is read without a count check; an entity with no row makes this
-                ' raise, and the catch reports it and returns "".
-                D_U_F = .Fields("DS_UF").Value
+                ' Only the first row is read; an entity with no row leaves D_U_F as "" and the
+                ' recordset is still closed below.
+                If .RecordCount > 0 Then
+                    D_U_F = .Fields("DS_UF").Value
+                End If
 
                 .Close()
             End With

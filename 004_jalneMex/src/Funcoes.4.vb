@@ -284,7 +284,8 @@ Partial Module Funcoes
                 Comando = String.Empty
                 'ACIMA CARREGA CONFORME PAGINACAO DE FILTRO
 
-                Return .Fields("DS_UF").Value
+                Busca_UF_Entidades = If(.RecordCount > 0, .Fields("DS_UF").Value, "")
+                .Close()
             End With
         Catch Ex As Exception
             Call Trata_Erros((Ex.Message & ControlChars.NewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name), "")
