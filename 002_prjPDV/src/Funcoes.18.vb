@@ -190,6 +190,7 @@ Partial Module Funcoes
                             Filtro = Mid(Filtro, 1, Len(Filtro) - 4)
                         End If
                     End If
+                    If .State = 1 Then .Close()
                 End With
             End If
             Return Filtro
