@@ -284,7 +284,7 @@ Partial Module Funcoes
                     End If
 
                     If Trim(Cidade) <> "" Then
-                        If Cidade.Split(",").Length > 1 Then
+                        If Cidade.Split(",").Length > 3 Then
                             Origem_Busca = "BYJG"
                             Achou = True
                             Exit Do
@@ -361,7 +361,7 @@ Partial Module Funcoes
 
                     ElseIf Origem_Busca = "BYJG" Then
 
-                        If Trim(Matriz(4)) <> "" Then
+                        If Matriz.Length > 4 AndAlso Trim(Matriz(4)) <> "" Then
                             CD_RAIS_ = Matriz(4)
                         Else
                             DS_Cidade_ = Matriz(2)
