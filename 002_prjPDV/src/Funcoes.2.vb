@@ -1,6 +1,7 @@
 Partial Module Funcoes
 
     Function Get_Pendencias_Cliente(ByVal Cod_Forma_Pagamento As String, ByVal Ds_Campo As String, ByVal Ds_Tabela As String, ByVal Cod_Entidade As String, ByVal Ds_Filtro As String, ByVal X_Exibir_Mensagem As Boolean, ByVal X_Validar_Forma_Pagamento As Boolean) As Boolean
+        Dim Rst_Query As ADODB.Recordset = Nothing
         Try
             Dim Ds_Sql As String = ""
             Dim Ds_Sql_Pendencia As String = ""
@@ -47,7 +48,7 @@ Partial Module Funcoes
                     Ds_Dias_Liberar_Vendas = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod.Name, "", "NR_DIAS_LIBERAR_VENDAS", "TBL_EMPRESAS", "CD_EMPRESA = " & Variaveis.Codigo_Empresa, "", "", False)
                 End If
 
-                Dim Rst_Query As New ADODB.Recordset
+                Rst_Query = New ADODB.Recordset
                 Rst_Query.ActiveConnection = ConexaoBd.CnBanco
                 Rst_Query.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
@@ -222,6 +223,10 @@ Partial Module Funcoes
         Catch Ex As Exception
             Trata_Erros(Ex.Message & vbNewLine &
                         "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, "", Nothing)
+        Finally
+            If Rst_Query IsNot Nothing AndAlso Rst_Query.State = 1 Then
+                Rst_Query.Close()
+            End If
         End Try
     End Function
 
@@ -325,7 +330,7 @@ Partial Module Funcoes
                         ' the units digit is spelled by recursion.
                         Return array_number((number \ 10) - 2) + " "
                     Else
-                        Return array_number((number \ 10) - 2) + " e " + getDecimal(number Mod 10) + " "
+                        Return array_number((number \ 10) - 2) + " e " + getDecimal(number Mod 10)
                     End If
             End Select
 
