@@ -55,6 +55,7 @@ Partial Module Funcoes
 
                     MsgBox("Nenhuma Configuração de Contas Contábeis Encontrada para a Empresa Logada.", MsgBoxStyle.Critical, My.Application.Info.Title)
 
+                    .Close()
                     Exit Function
 
                 Else
@@ -142,6 +143,8 @@ Partial Module Funcoes
                                 ' range ending at 1999 with 1999 in use, nothing is inserted.
                                 If .Fields("CD_CONTA").Value = vFinal Then
                                     MsgBox("Não Foi Possível Gerar a Conta Contábil do Cliente!" & vbNewLine & "O Limite da Configuração Inicial/Final excedeu o Limite.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                                    .Close()
+                                    vConsulta_Conta_Ctb_Existe.Close()
                                     Exit Function
                                 Else
                                     vCodigo_Conta_Ctb = .Fields("CD_CONTA").Value + 1
@@ -265,7 +268,7 @@ Partial Module Funcoes
                 ' The result starts with " AND " so it can be appended to an existing WHERE
                 ' clause. Entities with a null or empty branch list are visible from every branch.
                 ' When validation is off, the result is an empty string.
-                vRetorno = " AND (DS_FILIAL_ENTIDADE IS NULL OR DS_FILIAL_ENTIDADE = '' OR DS_FILIAL_ENTIDADE = '" & Variaveis.Codigo_Filial & "' OR DS_FILIAL_ENTIDADE LIKE '%;" & Variaveis.Codigo_Filial & "%' OR DS_FILIAL_ENTIDADE LIKE '%" & Variaveis.Codigo_Filial & ";%')"
+                vRetorno = " AND (DS_FILIAL_ENTIDADE IS NULL OR DS_FILIAL_ENTIDADE = '' OR DS_FILIAL_ENTIDADE = '" & Variaveis.Codigo_Filial & "' OR ';' + DS_FILIAL_ENTIDADE + ';' LIKE '%;" & Variaveis.Codigo_Filial & ";%')"
             End If
 
         Catch ex As Exception

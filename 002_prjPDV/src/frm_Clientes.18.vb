@@ -37,7 +37,7 @@ Partial Public Class frm_Clientes
                     .ActiveConnection = CnBanco
                     .CursorLocation = CursorLocationEnum.adUseClient
 
-                    Caminho_Relatorio = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & txt_Vendedor_Indicador_Venda.Text & " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR DS_FILIAIS_ACESSO LIKE '%" & ";" & Codigo_Filial & "%' OR DS_FILIAIS_ACESSO LIKE '%" & Codigo_Filial & ";" & "%')"
+                    Caminho_Relatorio = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & txt_Vendedor_Indicador_Venda.Text & " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%" & ";" & Codigo_Filial & ";" & "%')"
 
                     Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, rst, Caminho_Relatorio)
                     Caminho_Relatorio = String.Empty

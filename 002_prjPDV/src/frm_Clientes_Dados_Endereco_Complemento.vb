@@ -36,7 +36,7 @@ Partial Public Class frm_Clientes
                     ' The salesperson must have X_VENDEDOR = 1 and be open to the current branch.
                     ' DS_FILIAIS_ACESSO must be NULL, equal Codigo_Filial, or be a
                     ' semicolon-separated list that contains it. With Codigo_Filial = 2, "1;2"
-                    ' matches through '%;2%' and "2;3" matches through '%2;%'. The result of
+                    ' and "2;3" match through ';1;2;' and ';2;3;' LIKE '%;2;%'. The result of
                     ' Get_Filtro_Entidade_Filial is appended directly after the closing
                     ' parenthesis, so it must be empty or start with a space and a connector such
                     ' as AND.
@@ -44,7 +44,7 @@ Partial Public Class frm_Clientes
                            " WHERE CD_ENTIDADE = " & txt_Vendedor.Text &
                            " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" &
                            Codigo_Filial &
-                           "' OR DS_FILIAIS_ACESSO LIKE '%;" & Codigo_Filial & "%' OR DS_FILIAIS_ACESSO LIKE '%" &
+                           "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%;" &
                            Codigo_Filial & ";%')" & Get_Filtro_Entidade_Filial(Me)
 
                     Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Rst, sSql)

@@ -35,13 +35,13 @@ Partial Public Class frm_Clientes_Simplificado
                     ' below depend on it. A server-side cursor may report -1.
                     .CursorLocation = ADODB.CursorLocationEnum.adUseClient
                     ' A salesperson matches when DS_FILIAIS_ACESSO is null, equals the branch
-                    ' code, or holds it with a semicolon before or after it. With branch "3", the
-                    ' list "1;3" matches through '%;3%'. Whatever Get_Filtro_Entidade_Filial
+                    ' code, or holds it as one item of its semicolon list. With branch "3", the
+                    ' list "1;3" matches through ';1;3;' LIKE '%;3;%'. Whatever Get_Filtro_Entidade_Filial
                     ' returns is appended after the closing parenthesis exactly as it is.
                     Serie = "SELECT CD_ENTIDADE, DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " &
                                                  txt_Vendedor.Text & " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR " &
-                                                 "DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR DS_FILIAIS_ACESSO LIKE '%;" & Codigo_Filial &
-                                                 "%' OR DS_FILIAIS_ACESSO LIKE '%" & Codigo_Filial & ";%')" & Get_Filtro_Entidade_Filial(Me)
+                                                 "DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%;" & Codigo_Filial &
+                                                 ";%')" & Get_Filtro_Entidade_Filial(Me)
                     Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, Rst, Serie)
                     Serie = String.Empty
                     If .RecordCount = 0 Then

@@ -195,8 +195,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
                                    "AND X_VENDEDOR = 1 " & _
                                    "AND (DS_FILIAIS_ACESSO IS NULL OR " & _
                                         "DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR " & _
-                                        "DS_FILIAIS_ACESSO LIKE '%;" & Codigo_Filial & "%' OR " & _
-                                        "DS_FILIAIS_ACESSO LIKE '%" & Codigo_Filial & ";%')" & _
+                                        "';' + DS_FILIAIS_ACESSO + ';' LIKE '%;" & Codigo_Filial & ";%')" & _
                                    Get_Filtro_Entidade_Filial(Me)
 
                         Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_QConsulta, Consulta)

@@ -276,8 +276,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
                                 "WHERE (DBO.TBL_ENTIDADES.CD_ENTIDADE = " & Val(frm_Notas_Faturamento.txt_Cliente.Text) & ") AND " & _
                                 "(TBL_ENTIDADES_1.DS_FILIAIS_ACESSO IS NULL OR " & _
                                 "TBL_ENTIDADES_1.DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR " & _
-                                "TBL_ENTIDADES_1.DS_FILIAIS_ACESSO LIKE '%;" & Codigo_Filial & "%' OR " & _
-                                "TBL_ENTIDADES_1.DS_FILIAIS_ACESSO LIKE '%" & Codigo_Filial & ";%')"
+                                "';' + TBL_ENTIDADES_1.DS_FILIAIS_ACESSO + ';' LIKE '%;" & Codigo_Filial & ";%')"
                 Call Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst, StrSQL)
                 StrSQL = String.Empty
                 If .RecordCount > 0 Then

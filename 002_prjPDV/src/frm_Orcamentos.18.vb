@@ -289,7 +289,7 @@ Partial Public Class frm_Orcamentos
 
                     Qr_Sql = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES" _
                            & " WHERE CD_ENTIDADE = " & txt_Vendedor.Text & " AND X_VENDEDOR = 1" _
-                           & " AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR DS_FILIAIS_ACESSO LIKE '%;" & Codigo_Filial & "%' OR DS_FILIAIS_ACESSO LIKE '%" & Codigo_Filial & ";%')" _
+                           & " AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%;" & Codigo_Filial & ";%')" _
                            & Get_Filtro_Entidade_Filial(Me)
                     Abrir_RecordSet(MethodInfo.GetCurrentMethod().Name, Name, TbVendedor, Qr_Sql)
                     Qr_Sql = String.Empty

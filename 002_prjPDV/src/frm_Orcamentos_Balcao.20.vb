@@ -301,10 +301,10 @@ Partial Public Class frm_Orcamentos_Balcao
 
                     ' The seller must be flagged X_VENDEDOR and visible to the current branch.
                     ' That means DS_FILIAIS_ACESSO is NULL, equals the branch code, or holds it in
-                    ' a semicolon list; branch 3 with list "1;3" matches through "%;3%".
+                    ' a semicolon list; branch 3 with list "1;3" matches through ";1;3;" LIKE "%;3;%".
                     ConsultaSQL = "SELECT DS_ENTIDADE" &
                                   " FROM DBO.TBL_ENTIDADES" &
-                                  " WHERE CD_ENTIDADE = " & Literal_Numerico(txt_Vendedor.Text) & " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Variaveis.Codigo_Filial & "' OR DS_FILIAIS_ACESSO LIKE '%;" & Variaveis.Codigo_Filial & "%' OR DS_FILIAIS_ACESSO LIKE '%" & Variaveis.Codigo_Filial & ";%')" & Funcoes.Get_Filtro_Entidade_Filial(Me)
+                                  " WHERE CD_ENTIDADE = " & Literal_Numerico(txt_Vendedor.Text) & " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Variaveis.Codigo_Filial & "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%;" & Variaveis.Codigo_Filial & ";%')" & Funcoes.Get_Filtro_Entidade_Filial(Me)
 
 
                     ' Retries the open for as long as Get_DeadLock returns True. When it returns

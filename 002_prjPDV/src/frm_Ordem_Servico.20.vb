@@ -30,13 +30,13 @@ Partial Public Class frm_Ordem_Servico
                 End With
 
                 ' Only entities flagged X_VENDEDOR = 1 match. DS_FILIAIS_ACESSO NULL means every
-                ' branch; otherwise the branch code must equal the column or appear beside a
-                ' semicolon. For example, '1;3' matches branch 3 through the '%;3%' pattern.
+                ' branch; otherwise the branch code must equal the column or be one item of its
+                ' semicolon list. For example, '1;3' matches branch 3 through ';1;3;' LIKE '%;3;%'.
                 Sql = "SELECT DS_ENTIDADE, PR_COMISSAO " &
                         "FROM DBO.TBL_ENTIDADES " &
                             "WHERE CD_ENTIDADE = " & txt_Vendedor.Text & " " &
                                 "AND X_VENDEDOR = 1 " &
-                                "AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Variaveis.Codigo_Filial & "' OR DS_FILIAIS_ACESSO LIKE '%;" & Variaveis.Codigo_Filial & "%' OR DS_FILIAIS_ACESSO LIKE '%" & Variaveis.Codigo_Filial & ";%')" & Funcoes.Get_Filtro_Entidade_Filial(Me)
+                                "AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Variaveis.Codigo_Filial & "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%;" & Variaveis.Codigo_Filial & ";%')" & Funcoes.Get_Filtro_Entidade_Filial(Me)
 
                 Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst, Sql)
                 Sql = String.Empty

@@ -115,10 +115,10 @@ Pesquisas__:
 
             ' Only this caller is limited by branch. DS_FILIAIS_ACESSO NULL means the party is
             ' open to every branch. Otherwise the branch code must equal the field or appear in
-            ' its semicolon list. Example: with Codigo_Filial 2, "1;2;3" matches through '%;2%'.
+            ' its semicolon list. Example: with Codigo_Filial 2, "1;2;3" matches through ';1;2;3;' LIKE '%;2;%'.
             Select Case frm_Chamou
                 Case "frm_Orcamentos_Balcao_Vendedor"
-                    lSQL += " AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR DS_FILIAIS_ACESSO LIKE '%;" & Codigo_Filial & "%' OR DS_FILIAIS_ACESSO LIKE '%" & Codigo_Filial & ";%')"
+                    lSQL += " AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%;" & Codigo_Filial & ";%')"
                     lSQL += " AND (X_VENDEDOR = 1)"
             End Select
 

@@ -95,7 +95,7 @@ Partial Public Class frm_Pre_Venda
                     .ActiveConnection = CnBanco
                     .CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-                    SQL = "SELECT CD_ALMOXARIFADO, DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & txt_Vendedor.Text & " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR DS_FILIAIS_ACESSO LIKE '%;" & Codigo_Filial & "%' OR DS_FILIAIS_ACESSO LIKE '%" & Codigo_Filial & ";%')" & Get_Filtro_Entidade_Filial(Me)
+                    SQL = "SELECT CD_ALMOXARIFADO, DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & txt_Vendedor.Text & " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%;" & Codigo_Filial & ";%')" & Get_Filtro_Entidade_Filial(Me)
                     Abrir_RecordSet(Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, TbVendedor, SQL)
                     SQL = String.Empty
 

@@ -366,6 +366,14 @@ Public Class DocumentosTests
                                                     ClientesTests.Tecla(Janela, "Cd_Salvar")
                                                     Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
                                                     ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                    ' A seller open only to branches 2 and 10 is no seller of branch 1.
+                                                    VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET DS_FILIAIS_ACESSO = '2;10' WHERE CD_ENTIDADE = 3")
+                                                    Digitar(Janela, "txt_Vendedor", "")
+                                                    Digitar(Janela, "txt_Vendedor", "3")
+                                                    NotasTests.AnotarErros(Janela)
+                                                    VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET DS_FILIAIS_ACESSO = NULL WHERE CD_ENTIDADE = 3")
+                                                    Digitar(Janela, "txt_Vendedor", "")
+                                                    Digitar(Janela, "txt_Vendedor", "3")
                                                     Digitar(Janela, "txt_Atencao", "COMPRAS")
                                                     ClientesTests.Tecla(Janela, "Cd_Salvar")
                                                 End Sub)
@@ -381,6 +389,7 @@ Public Class DocumentosTests
         Dim Textos = Programa.Executar(AddressOf Reeditar)
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ")), String.Join(vbLf, Textos))
         Assert.Equal({"Gravado: DS_ATENCAO COMPRAS"}, Textos.Where(Function(t) t.StartsWith("Gravado: ")))
+        Assert.Contains("Campo: txt_Vendedor Nenhum Vendedor com este Código.", Textos)
     End Sub
 
     ' The counter quote, the window the Cadastros menu opens for quotes when the quotes' setting
