@@ -51,11 +51,11 @@ Partial Module Funcoes
 
         ' The value is the text "0", which is returned when there is no row or an error occurs.
         Dim Aliquota As String = 0
+        Dim RS_Aliquotas_Materiais_DIFAL_FCP As New ADODB.Recordset
 
         Try
 
             Dim sSQL As String = String.Empty
-            Dim RS_Aliquotas_Materiais_DIFAL_FCP As New ADODB.Recordset
             With RS_Aliquotas_Materiais_DIFAL_FCP
                 .ActiveConnection = CnBanco
                 ' 3 is adUseClient. RecordCount is only reliable with a client-side cursor, and
@@ -83,6 +83,8 @@ Partial Module Funcoes
             RS_Aliquotas_Materiais_DIFAL_FCP = Nothing
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        Finally
+            If RS_Aliquotas_Materiais_DIFAL_FCP IsNot Nothing AndAlso RS_Aliquotas_Materiais_DIFAL_FCP.State = 1 Then RS_Aliquotas_Materiais_DIFAL_FCP.Close()
         End Try
         Return Aliquota
     End Function
@@ -91,11 +93,11 @@ Partial Module Funcoes
 
         ' As above, "0" is the result for no row or an error.
         Dim Aliquota As String = 0
+        Dim RS_Aliquotas_Materiais_DIFAL_FCP As New ADODB.Recordset
 
         Try
 
             Dim sSQL As String = String.Empty
-            Dim RS_Aliquotas_Materiais_DIFAL_FCP As New ADODB.Recordset
             With RS_Aliquotas_Materiais_DIFAL_FCP
                 .ActiveConnection = CnBanco
                 .CursorLocation = 3 'aguarda 5 seg para o sql poder responder
@@ -119,6 +121,8 @@ Partial Module Funcoes
             RS_Aliquotas_Materiais_DIFAL_FCP = Nothing
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        Finally
+            If RS_Aliquotas_Materiais_DIFAL_FCP IsNot Nothing AndAlso RS_Aliquotas_Materiais_DIFAL_FCP.State = 1 Then RS_Aliquotas_Materiais_DIFAL_FCP.Close()
         End Try
         Return Aliquota
     End Function
@@ -263,7 +267,7 @@ Partial Module Funcoes
 
     ''' <summary>
     ''' True only when the series row exists for the current company and branch and X_ATIVO is True.
-    ''' A missing row or any error gives False silently.
+    ''' A missing row or any error gives False.
     ''' </summary>
     Public Function Valida_Serie_Inativa(ByVal codigoSerie As Integer) As Boolean
         Dim retorno As Boolean = False
@@ -286,6 +290,7 @@ Partial Module Funcoes
                 RsSerie = Nothing
             End With
         Catch ex As Exception
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try
         Return retorno
     End Function
