@@ -213,8 +213,9 @@ Partial Module Funcoes
         Dim Resultado_Formatado As String = ""
         Dim Expressao As String = ""
 
+        Dim rsRegra_Observacoes As New Recordset
+
         Try
-            Dim rsRegra_Observacoes As New Recordset
             Dim SQL As String = ""
             Dim vObs() As String
             Dim Contador As Integer
@@ -319,22 +320,24 @@ Partial Module Funcoes
                             End If
                         End If
 
+                        Retorno = Trim(Regex.Replace(Replace(Retorno, Chr(10), "",,, CompareMethod.Binary) & "", " +", " "))
+
                         If Trim(Retorno) <> "" Then
                             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Regra Observações Impostos."
 
-                            Resultado = Ds_Observacao
+                            If Trim(Resultado_Formatado) = "" Then
+                                Resultado = Ds_Observacao
+                            Else
+                                Resultado = Resultado_Formatado
+                            End If
 
                             ' Removing an earlier copy of this piece before appending stops it
                             ' doubling when Ds_Observacao already holds the note from a previous
                             ' call. The piece always ends up at the end.
-                            Resultado = Replace(Resultado, " " & Retorno, "",,, CompareMethod.Binary)
+                            Resultado = Replace(" " & Resultado, " " & Retorno, "",,, CompareMethod.Binary)
                             Resultado = Resultado & " " & Retorno
                             
-                            If Trim(Resultado_Formatado) = "" Then
-                                Resultado_Formatado = Resultado
-                            Else
-                                Resultado_Formatado = Resultado_Formatado & " " & Resultado
-                            End If
+                            Resultado_Formatado = Resultado
                         End If
 
                         .MoveNext()
@@ -362,6 +365,8 @@ Partial Module Funcoes
         Catch ex As Exception
             ' The error is reported and whatever Resultado held at that moment is returned. The
             ' status bar keeps the "Aguarde..." text because "Pronto." is never reached.
+            If Not rsRegra_Observacoes Is Nothing AndAlso rsRegra_Observacoes.State = ObjectStateEnum.adStateOpen Then rsRegra_Observacoes.Close()
+
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodInfo.GetCurrentMethod.Name, "", Nothing)
 
             Get_Regra_OBS_Tipo_DOC = Resultado

@@ -2231,7 +2231,8 @@ Partial Public Class frm_Outras_Notas
                 If IsNumeric(lbl_Cod.Text) Then
 
                     If Not Trim(txt_OBS.Text) = "" Then
-                        txt_OBS.Text = txt_OBS.Text & Get_Regra_OBS_Tipo_DOC(lbl_Cod.Text, txt_OBS.Text, 2)
+                        Dim Obs As String = Get_Regra_OBS_Tipo_DOC(lbl_Cod.Text, txt_OBS.Text, 2)
+                        If Obs <> "" Then txt_OBS.Text = Obs
                     Else
                         txt_OBS.Text = Get_Regra_OBS_Tipo_DOC(lbl_Cod.Text, txt_OBS.Text, 2)
                     End If
