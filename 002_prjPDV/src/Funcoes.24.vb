@@ -91,6 +91,8 @@ Partial Module Funcoes
                     Ds_Regra_Markup = !DS_REGRA_MARKUP.Value
                     Ds_Regra_Markup_Minimo = IIf(Not IsDBNull(!DS_REGRA_MARKUP_MINIMO.Value), !DS_REGRA_MARKUP_MINIMO.Value, Ds_Regra_Markup_Minimo)
                 End If
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
+                Ars_Registros = Nothing
             End With
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name(), "", Nothing)
