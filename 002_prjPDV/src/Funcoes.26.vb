@@ -155,6 +155,9 @@ Partial Module Funcoes
 
             End With
 
+            If Rst_Nf_Fat.State = 1 Then Rst_Nf_Fat.Close()
+            If Rst_Total_Nf_Fat.State = 1 Then Rst_Total_Nf_Fat.Close()
+
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, Formulario.Name, Nothing)
         End Try
@@ -226,9 +229,11 @@ Partial Module Funcoes
                     .Fields("CD_USUARIOAT").Value = Variaveis.Codigo_Usuario
 
                     .Update()
+                    .Close()
                 End With
 
                 frm_Principal.st_Status.Text = "Aguarde... DANFE Gravado com Sucesso!."
+                ArmazenaDANFE_TabelaAuxiliar = True
             End If
 
         Catch ex As Exception
