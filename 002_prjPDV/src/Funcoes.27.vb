@@ -137,7 +137,9 @@ Partial Module Funcoes
             ' The function returns 0 when the wallet has no row.
             vRetorno = .Fields("NR_PADRAO_VALOR_VENDA").Value
           End If
+          .Close()
         End With
+        cn_Pesquisa = Nothing
       Catch Ex As Exception
         Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
       End Try
