@@ -223,7 +223,7 @@ Partial Module Funcoes
     ''' or negative differences add nothing. In first-parcel mode the whole difference goes to
     ''' parcel 1. Otherwise one cent goes to each parcel while its number does not exceed the
     ''' difference in cents: a difference of 0.03 gives 0.01 to parcels 1 to 3 and 0 to parcel 4.
-    ''' The comparison is done in floating point.
+    ''' The difference in cents is rounded to a whole number before the comparison.
     ''' </summary>
     Public Function CalcularValorAjusteParcela(ByVal ValorDiferenca As Double, ByVal NumeroParcela As Long, ByVal GerarDiferencaPrimeiraParcela As Boolean) As Double
         CalcularValorAjusteParcela = 0
@@ -233,7 +233,7 @@ Partial Module Funcoes
                     CalcularValorAjusteParcela = ValorDiferenca
                 End If
             Else
-                If ValorDiferenca * 100 >= NumeroParcela Then
+                If Math.Round(ValorDiferenca * 100) >= NumeroParcela Then
                     CalcularValorAjusteParcela = 0.01
                 End If
             End If
@@ -384,11 +384,13 @@ Partial Module Funcoes
 
     ''' <summary>
     ''' Returns True unless the typed discount exceeds the seller's limit and the user either
-    ''' declines or authorisation is not granted. A non-numeric seller or payment code returns True
+    ''' declines or authorisation is not granted, or the lookup fails. A non-numeric seller or payment code returns True
     ''' without any check.
     ''' </summary>
     Public Function Verifica_Desconto_Vendedor(ByVal Cod_FrPagto As String, ByVal Cod_Vendedor As String, ByVal Campo As Control, ByVal Origem As Long) As Boolean
         Verifica_Desconto_Vendedor = True
+        Dim Rst_Consulta As ADODB.Recordset = Nothing
+        Dim Rst_Consulta1 As ADODB.Recordset = Nothing
         Try
             If Not IsNumeric(Cod_Vendedor) Then
                 Exit Function
@@ -402,7 +404,7 @@ Partial Module Funcoes
                 Campo.Text = 0
             End If
 
-            Dim Rst_Consulta As New ADODB.Recordset
+            Rst_Consulta = New ADODB.Recordset
             Dim Sql As String = ""
             frm_Principal.st_Status.Text = "Aguarde... Verificando Desconto Promoção."
             With Rst_Consulta
@@ -417,8 +419,8 @@ Partial Module Funcoes
                 If .RecordCount > 0 Then
                     ' A seller with both limits at zero skips the check entirely, so any discount
                     ' is allowed.
-                    If CDbl(.Fields("PR_MAXIMO_DESCONTO_AVISTA").Value) Or CDbl(.Fields("PR_MAXIMO_DESCONTO_APRAZO").Value) Then
-                        Dim Rst_Consulta1 As New ADODB.Recordset
+                    If CDbl(.Fields("PR_MAXIMO_DESCONTO_AVISTA").Value) <> 0 OrElse CDbl(.Fields("PR_MAXIMO_DESCONTO_APRAZO").Value) <> 0 Then
+                        Rst_Consulta1 = New ADODB.Recordset
                         With Rst_Consulta1
                             .ActiveConnection = CnBanco
                             .CursorLocation = CursorLocationEnum.adUseClient
@@ -482,8 +484,11 @@ Partial Module Funcoes
             End With
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, Campo.FindForm.Name, Nothing)
-            ' After an error the function still returns True, the value set at entry, so a failed
-            ' lookup lets the discount through.
+            ' After an error the function returns False, so a failed
+            ' lookup does not let the discount through.
+            If Rst_Consulta1 IsNot Nothing AndAlso Rst_Consulta1.State = 1 Then Rst_Consulta1.Close()
+            If Rst_Consulta IsNot Nothing AndAlso Rst_Consulta.State = 1 Then Rst_Consulta.Close()
+            Verifica_Desconto_Vendedor = False
             Exit Function
         End Try
     End Function
