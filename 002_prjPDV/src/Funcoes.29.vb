@@ -10,9 +10,9 @@ Partial Module Funcoes
 
     Function Atualizar_Valores_Tabela_Preco(frm_Chamou_Tela As String, ByVal X_Verificar_Existe_Tabela_Preco As Boolean, Cod_Tabela As String) As Boolean
 
-        Try
+        Dim V_Atualizou_Tabela As Boolean
 
-            Dim V_Atualizou_Tabela As Boolean
+        Try
 
             V_Atualizou_Tabela = False
 
@@ -70,9 +70,9 @@ Partial Module Funcoes
                     If IsNumeric(Cod_Tabela) Then
 
                         ' Get_Valores_Tabela_Preco takes Long arguments, so the payment and wallet
-                        ' text is converted here. Text that is not numeric throws. The Catch then
-                        ' ends the loop, and items already written stay changed.
-                        V_Novo_Valor = Get_Valores_Tabela_Preco(Cod_Tabela, Rst_Sql.Fields("CD_MATERIAL").Value, frm_Orcamentos.txt_FrPagto.Text, frm_Orcamentos.txt_Carteira.Text)
+                        ' text is converted here. Empty text is passed as 0. Other text that is not
+                        ' numeric throws. The Catch then ends the loop, and items already written stay changed.
+                        V_Novo_Valor = Get_Valores_Tabela_Preco(Cod_Tabela, Rst_Sql.Fields("CD_MATERIAL").Value, If(frm_Orcamentos.txt_FrPagto.Text = "", "0", frm_Orcamentos.txt_FrPagto.Text), If(frm_Orcamentos.txt_Carteira.Text = "", "0", frm_Orcamentos.txt_Carteira.Text))
 
                         If Not IsNumeric(V_Novo_Valor) Then V_Novo_Valor = "0"
 
@@ -172,7 +172,7 @@ Partial Module Funcoes
 
                     If IsNumeric(Cod_Tabela) Then
 
-                        V_Novo_Valor = Get_Valores_Tabela_Preco(Cod_Tabela, Rst_Sql.Fields("CD_MATERIAL").Value, frm_Orcamentos_Balcao.txt_FrPagto.Text, frm_Orcamentos_Balcao.txt_Carteira.Text)
+                        V_Novo_Valor = Get_Valores_Tabela_Preco(Cod_Tabela, Rst_Sql.Fields("CD_MATERIAL").Value, If(frm_Orcamentos_Balcao.txt_FrPagto.Text = "", "0", frm_Orcamentos_Balcao.txt_FrPagto.Text), If(frm_Orcamentos_Balcao.txt_Carteira.Text = "", "0", frm_Orcamentos_Balcao.txt_Carteira.Text))
 
                         If Not IsNumeric(V_Novo_Valor) Then V_Novo_Valor = "0"
 
@@ -255,6 +255,18 @@ Partial Module Funcoes
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+            If V_Atualizou_Tabela Then
+                Try
+                    If frm_Chamou_Tela = "frm_Orcamentos_Balcao" Then
+                        GravarMD5(String.Format("CD_ORCAMENTO = {0}", frm_Orcamentos_Balcao.lbl_Cod.Text), "TBL_ORCAMENTOS_ITENS", "")
+                    Else
+                        GravarMD5(String.Format("CD_ORCAMENTO = {0}", frm_Orcamentos.lbl_Cod.Text), "TBL_ORCAMENTOS_ITENS", "")
+                    End If
+                Catch ex2 As Exception
+                    Trata_Erros(ex2.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+                End Try
+            End If
+            Return V_Atualizou_Tabela
         End Try
 
     End Function
