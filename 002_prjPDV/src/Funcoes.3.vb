@@ -114,7 +114,7 @@ Partial Module Funcoes
                 Case 2000000 To 999999999
                     Select Case number Mod 1000000
                         Case 0
-                            Result = getInteger(number \ 1000000) & " Milhões"
+                            Result = getInteger(number \ 1000000) & "Milhões"
                         Case Is <= 100
                             Result = getInteger(number \ 1000000) & "Milhões e " & getInteger(number Mod 1000000)
                         Case Else
@@ -132,7 +132,7 @@ Partial Module Funcoes
                 Case Else
                     Select Case number Mod 1000000000
                         Case 0
-                            Result = getInteger(number \ 1000000000) & " Bilhões"
+                            Result = getInteger(number \ 1000000000) & "Bilhões"
                         Case Is <= 100
                             Result = getInteger(number \ 1000000000) & "Bilhões e " & getInteger(number Mod 1000000000)
                         Case Else
@@ -156,11 +156,11 @@ Partial Module Funcoes
     ''' unchanged.
     ''' </summary>
     Function Verifica_Empresa_Gera_Conta_Ctb_Automatica() As Boolean
+        Dim Rst As New Recordset
         Try
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando dados da Empresa Logada."
             Dim Def_Campo As Boolean = False
             Dim Sql As String
-            Dim Rst As New Recordset
             With Rst
                 .ActiveConnection = CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
@@ -182,6 +182,7 @@ Partial Module Funcoes
             Return Def_Campo
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+            If Rst IsNot Nothing AndAlso (Rst.State And ObjectStateEnum.adStateOpen) <> 0 Then Rst.Close()
         End Try
     End Function
 
