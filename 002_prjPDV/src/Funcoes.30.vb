@@ -338,6 +338,7 @@ Partial Module Funcoes
                     Exit Do
                 End If
             Loop
+            x.Close()
             If retorno <> "" Then
                 Dim cmdResposta As New ADODB.Command
                 cmdResposta.ActiveConnection = ConexaoBd.CnBanco
@@ -442,11 +443,13 @@ Partial Module Funcoes
                     Exit Do
                 End If
             Loop
+            x.Close()
+            If idPagamento <> "" Then Exit For
         Next
         Return idPagamento
     End Function
 
-    Public Sub gerarXmlVerificarPagamento(cdCupom As Integer, ByRef dado As ListaDadosCartaoTEF, idPagamento As String,
+    Public Sub gerarXmlVerificarPagamento(cdCupom As Integer, ByRef dado As ListaDadosCartaoTEF, ByRef idPagamento As String,
                                           vlPagamento As Decimal)
         dado.vlPagamentoMFE = vlPagamento
         montarXmlVerificarPagamento(cdCupom, dado, idPagamento)
@@ -461,9 +464,12 @@ Partial Module Funcoes
             Do While x.Read()
                 If x.Name = "IdPagamento" Then
                     idPagamento = x.ReadElementString("IdPagamento")
-                    Exit Do
+                    x.Close()
+                    file.Delete()
+                    Exit For
                 End If
             Loop
+            x.Close()
         Next
     End Sub
 
