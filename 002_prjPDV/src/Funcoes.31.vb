@@ -83,7 +83,7 @@ Partial Module Funcoes
 
             xmlPagamento.WriteStartElement("Parametro")
             xmlPagamento.WriteElementString("Nome", "Cnpj")
-            xmlPagamento.WriteElementString("Valor", "11222333000181")
+            xmlPagamento.WriteElementString("Valor", Replace(Replace(Replace(Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of String)("SELECT CNPJ FROM DBO.SEL_NFCE_EMITENTE WHERE CD_PDV = ?", cdCupom), ".", ""), "-", ""), "/", ""))
             xmlPagamento.WriteEndElement()
 
             xmlPagamento.WriteStartElement("Parametro")
@@ -347,6 +347,7 @@ Partial Module Funcoes
                     numLote = sessao
                 End If
 
+                Dim inicioEnvio As DateTime = DateTime.Now
                 If Variaveis.IntegradorCanceladoLeiEstadual Then
                     CancelarXmlIntegrador(resultadoVenda, numLote, cdCupom)
                 Else
@@ -356,13 +357,13 @@ Partial Module Funcoes
                 End If
 
                 ' The pause gives the integrator time to write its reply into the Output folder.
-                ' Files are then scanned newest first by creation time, and the first file with a
-                ' non-empty retorno decides the outcome.
+                ' Files written since the request are then scanned newest first by creation time,
+                ' and the first file with a non-empty retorno decides the outcome.
                 Threading.Thread.Sleep(1500)
 
                 Dim dir As New IO.DirectoryInfo("C:\Integrador\Output\")
-                For Each filename As System.IO.FileSystemInfo In dir.GetFileSystemInfos("*.xml").OrderByDescending(Function(x) x.CreationTime)
-                    Dim reader As New XmlTextReader(filename.FullName)
+                For Each filename As System.IO.FileSystemInfo In dir.GetFileSystemInfos("*.xml").Where(Function(x) x.LastWriteTime >= inicioEnvio).OrderByDescending(Function(x) x.CreationTime)
+                    Using reader As New XmlTextReader(filename.FullName)
                     Dim xmlRetorno As String = ""
                     ' If a file holds several retorno elements, the last one read wins.
                     Do While (reader.Read())
@@ -426,6 +427,7 @@ Partial Module Funcoes
                             Exit For
                         End If
                     End If
+                    End Using
                 Next
 
                 ' The MD5 is recorded whenever the loop ends, including when no file held a
@@ -436,10 +438,9 @@ Partial Module Funcoes
                 Exit Sub
             End If
         Catch ex As Exception
-            ' This matches the Portuguese text of IndexOutOfRangeException, so it only catches a
-            ' short reply when .NET reports exceptions in Portuguese. Otherwise the exception goes
-            ' to Trata_Erros.
-            If ex.Message.Equals("O índice estava fora dos limites da matriz.") Then
+            ' This matches IndexOutOfRangeException, which a short reply raises. Otherwise the
+            ' exception goes to Trata_Erros.
+            If TypeOf ex Is IndexOutOfRangeException Then
                 MsgBox("Falha de comunicação com o WebService, cupom não cancelado", vbInformation, "Atenção")
                 Exit Sub
             Else
