@@ -132,7 +132,7 @@ Partial Module Funcoes
             cfe.infCFe.ide.signAC = assinatura
             ' The cash register number is always three digits, so 7 becomes "007".
             cfe.infCFe.ide.numeroCaixa = Format(rst_Dados_Emitente.Fields("numeroCaixa").Value, "000")
-            cfe.infCFe.emit.CNPJ = DS_CNPJ
+            If DS_Tam_CPF_CNPJ <> 11 Then cfe.infCFe.emit.CNPJ = DS_CNPJ
             If codEquipamento = NR_IMPRESSORA_SWEDA Then
                 ' "ISENTO" becomes twelve zeros only for that printer model. For any other
                 ' equipment the text is kept and then padded: "ISENTO" becomes "000000ISENTO".
@@ -413,8 +413,8 @@ Partial Module Funcoes
                     ' ",", ".") below relies on this.
                     Prod.qCom = Replace(Format(CDbl(rst_Produto.Fields("qCom").Value), "0.0000"), ",", ".")
                     Prod.vUnCom = Replace(Format(CDbl(rst_Produto.Fields("vUnCom").Value), "0.00"), ",", ".")
-                    ' A configured value of "0" gives indRegra "T". Any other value gives "A".
-                    Prod.indRegra = IIf(Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "X_PADRAO_CALCULO_ICMS", "TBL_PDV_IMPRESSORAS", "CD_EMPRESA = " & Cod_Empresa & " AND CD_FILIAL = " & Cod_Filial & " AND CD_IMPRESSORA = " & Nr_Codigo_Impressora_PDV, "", "", False) = "0", "T", "A")
+                    ' A configured value of False gives indRegra "T". Any other value gives "A".
+                    Prod.indRegra = IIf(Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "X_PADRAO_CALCULO_ICMS", "TBL_PDV_IMPRESSORAS", "CD_EMPRESA = " & Cod_Empresa & " AND CD_FILIAL = " & Cod_Filial & " AND CD_IMPRESSORA = " & Nr_Codigo_Impressora_PDV, "", "", False) = "False", "T", "A")
 
                     ' Discount and other charges are sent only when above zero. A zero or negative
                     ' value leaves the tag out. CDbl on a null field throws and is caught below.
