@@ -33,6 +33,8 @@ Partial Module Funcoes
     ''' </summary>
     Public Function Get_Produto_Promocao(Formulario As Form, X_Campo_Adicional As Boolean, Cod_Produto As String, Cod_FrPagamento As String, Dt_Promocao As String, txt_Unitario As Control, ByRef X_Produto_Promocao As Boolean, ByRef Ds_Mensagem As String, ByRef Pr_Desconto_Maximo As String, X_Mostrar_Mensagem As Boolean, Optional ByRef Promocao As Promocao = Nothing) As String
 
+        Dim Rst_Promocao As Recordset = Nothing
+
         Try
 
             Promocao = Nothing
@@ -44,7 +46,7 @@ Partial Module Funcoes
 
             ' For printer model 9, an extra condition on NR_QUANTIDADE_MINIMA is appended to both
             ' promotion queries. For other models it adds nothing.
-            Dim x_Filtro As String = If(Variaveis.Codigo_Modelo_Impressora = 9, "AND (NR_QUANTIDADE_MINIMA = NULL OR NR_QUANTIDADE_MINIMA = 0)", "")
+            Dim x_Filtro As String = If(Variaveis.Codigo_Modelo_Impressora = 9, "AND (NR_QUANTIDADE_MINIMA IS NULL OR NR_QUANTIDADE_MINIMA = 0)", "")
 
             X_Produto_Promocao = False
             Pr_Desconto_Maximo = "0"
@@ -100,7 +102,7 @@ Partial Module Funcoes
             ' For 15/03/2024 this yields "31/03/2024", the last day of the promotion date's month.
             X_Dia = Format(DatePart(DateInterval.Day, X_DtFinal), "00") & "/" & X_DtPromocao.ToString("MM/yyyy")
 
-            Dim Rst_Promocao As New Recordset
+            Rst_Promocao = New Recordset
             Dim Ds_Comando As String = ""
 
             With Rst_Promocao
@@ -146,7 +148,7 @@ Try_Produto_Promocao_Novamente4:
                             If X_Mostrar_Mensagem Then
                                 txt_Unitario.Text = .Fields("VL_PROMOCIONAL").Value
                             End If
-                            Pr_Desconto_Maximo = .Fields("PR_MAXIMO_DESCONTO").Value
+                            Pr_Desconto_Maximo = If(Not IsDBNull(.Fields("PR_MAXIMO_DESCONTO").Value), .Fields("PR_MAXIMO_DESCONTO").Value, "0")
 
                             X_Produto_Promocao = True
 
@@ -174,7 +176,7 @@ Try_Produto_Promocao_Novamente4:
                                 If X_Mostrar_Mensagem Then
                                     txt_Unitario.Text = .Fields("VL_PROMOCIONAL").Value
                                 End If
-                                Pr_Desconto_Maximo = .Fields("PR_MAXIMO_DESCONTO").Value
+                                Pr_Desconto_Maximo = If(Not IsDBNull(.Fields("PR_MAXIMO_DESCONTO").Value), .Fields("PR_MAXIMO_DESCONTO").Value, "0")
 
                                 X_Produto_Promocao = True
 
@@ -226,7 +228,7 @@ Try_Produto_Promocao_Novamente5:
                                 If X_Mostrar_Mensagem Then
                                     txt_Unitario.Text = .Fields("VL_PROMOCIONAL").Value
                                 End If
-                                Pr_Desconto_Maximo = .Fields("PR_MAXIMO_DESCONTO").Value
+                                Pr_Desconto_Maximo = If(Not IsDBNull(.Fields("PR_MAXIMO_DESCONTO").Value), .Fields("PR_MAXIMO_DESCONTO").Value, "0")
 
                                 X_Produto_Promocao = True
 
@@ -255,7 +257,7 @@ Try_Produto_Promocao_Novamente5:
                                     If X_Mostrar_Mensagem Then
                                         txt_Unitario.Text = .Fields("VL_PROMOCIONAL").Value
                                     End If
-                                    Pr_Desconto_Maximo = .Fields("PR_MAXIMO_DESCONTO").Value
+                                    Pr_Desconto_Maximo = If(Not IsDBNull(.Fields("PR_MAXIMO_DESCONTO").Value), .Fields("PR_MAXIMO_DESCONTO").Value, "0")
 
                                     X_Produto_Promocao = True
 
@@ -321,6 +323,7 @@ Try_Produto_Promocao_Novamente5:
 
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, txt_Unitario.FindForm.Name, Nothing)
+            If Rst_Promocao IsNot Nothing AndAlso Rst_Promocao.State = 1 Then Rst_Promocao.Close()
 
             ' On any error the promotion flag is cleared, and the price box keeps whatever value
             ' it had reached.
@@ -407,6 +410,8 @@ Try_Produto_Promocao_Novamente5:
 
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, "", Nothing)
+            Call Loading_Fim()
+            frm_Principal.st_Status.Text = "Pronto."
             Return ds
 
         End Try
