@@ -287,6 +287,7 @@ Partial Module Funcoes
                     My.Forms.frm_Principal.st_Status.Text = "Aguarde... Abrindo Conexão Servidor XML."
 
                     Dim CnString As String
+                    Dim X_Conexao_Local As Boolean = False
                     ' A connection passed by the caller is used as given. Only when none is passed
                     ' is one opened here, with 120-second connect and command timeouts.
                     If cnBanco_XML Is Nothing Then
@@ -300,6 +301,7 @@ Partial Module Funcoes
                             .CursorLocation = 3
                             .ConnectionString = CnString
                             .Open()
+                            X_Conexao_Local = True
                             strNomeBanco = String.Empty
                             CnString = String.Empty
                         End With
@@ -319,14 +321,15 @@ Partial Module Funcoes
                         ' The access key is a quoted SQL literal, so single quotes in it are
                         ' doubled.
                         strSql = "SELECT * FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE (NR_CHAVE_ACESSO = '" & Replace(Nr_Chave_NFE, "'", "''") & "')"
+                        If Nr_Origem = 0 Or Nr_Origem = 1 Then strSql = strSql & " AND (ISNULL(X_CANCELADO, 0) = 0)"
                         .Open(strSql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
                         strSql = String.Empty
 
                         'Cria registro caso não exista"
                         My.Forms.frm_Principal.st_Status.Text = "Aguarde... Gravando Arquivo XML OnLine."
 
-                        ' The filter does not exclude rows with X_CANCELADO = 1, and there is no
-                        ' ORDER BY. When several rows share the key, the one returned first is
+                        ' For origins 0 and 1 the filter excludes rows with X_CANCELADO = 1; there is
+                        ' no ORDER BY. When several rows share the key, the one returned first is
                         ' overwritten. With no match, AddNew starts a row that Update inserts.
                         If .RecordCount <= 0 Then
                             .AddNew()
@@ -547,7 +550,9 @@ Partial Module Funcoes
                         ' the slip files stay.
                         System.IO.File.Delete(My.Application.Info.DirectoryPath & "\Danfe_ONLINE.pdf")
                     End If
+                    If rsXML.State = ADODB.ObjectStateEnum.adStateOpen Then rsXML.Close()
                     rsXML = Nothing
+                    If X_Conexao_Local = True Then cnBanco_XML.Close()
                 Else
                     ' Nothing is stored here, yet the function still goes on to return True.
                     MsgBox("Lançamento não Localizado para Armazenamento XML!", vbExclamation, My.Application.Info.Title)
