@@ -136,10 +136,10 @@ Partial Module Funcoes
     ''' Compares the state of the branch's own entity with the state of the given entity.
     ''' </summary>
     Function Verifica_UF_Filial_Entidade(ByVal Cd_Filial As Integer, ByVal Cd_Entidade As Integer) As Boolean
+        Dim Rst As ADODB.Recordset = New ADODB.RecordsetClass
         Try
 
             frm_Principal.st_Status.Text = "Aguarde... Verificando UF da Entidade / Filial."
-            Dim Rst As ADODB.Recordset = New ADODB.RecordsetClass
             Dim Sql As String = ""
             Dim V_UF_FILIAL As String = ""
             Dim V_UF_ENTIDADE As String = ""
@@ -179,6 +179,7 @@ Partial Module Funcoes
             End With
 
         Catch ex As Exception
+            If Rst IsNot Nothing AndAlso Rst.State = 1 Then Rst.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod.Name, "", Nothing)
         End Try
     End Function
