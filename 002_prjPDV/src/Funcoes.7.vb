@@ -484,6 +484,8 @@ Partial Module Funcoes
             Else
 
                 ' An entity with no authorized portfolios is unrestricted.
+                Rst.Close()
+
                 Return Ds_Carteira
 
             End If
@@ -613,13 +615,19 @@ Partial Module Funcoes
 
                     If Rst_FrPagto.RecordCount > 0 Then
 
-                        Return Rst_FrPagto.Fields("DS_FORMA_PAGAMENTO").Value
+                        Ds_FrPagto = Rst_FrPagto.Fields("DS_FORMA_PAGAMENTO").Value
+
+                        Rst_FrPagto.Close()
+
+                        Return Ds_FrPagto
 
                     Else
 
                         Provider_Erro(frm_Principal.ErrorProvider, Campo_FrPagto, "Forma de Pagamento não Autorizada para a Entidade Atual!")
 
                         Campo_FrPagto.Text = ""
+
+                        Rst_FrPagto.Close()
 
                         Return ""
 
@@ -644,6 +652,8 @@ Partial Module Funcoes
 
             Else
 
+                Rst_FrPagto.Close()
+
                 Return Ds_FrPagto
 
             End If
@@ -658,6 +668,7 @@ Partial Module Funcoes
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, "", Nothing)
+            Return ""
         End Try
 
     End Function
