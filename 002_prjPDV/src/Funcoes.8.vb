@@ -74,6 +74,7 @@ Partial Module Funcoes
                                               "", _
                                               False) Then
                             MsgBox("ATENÇÃO! FATURAMENTO BLOQUEADO PARA ESSE CLIENTE NAS VENDAS A PRAZO!", vbCritical, My.Application.Info.Title)
+                            .Close()
                             Return False
                         End If
                     End If
@@ -148,6 +149,7 @@ Partial Module Funcoes
                     RD_Busca_Grade_Tributaria = Nothing
                     Return Ds_Pesquisa_Grade_Tributaria
                 End If
+                .Close()
 
             End With
 

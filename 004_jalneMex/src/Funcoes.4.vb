@@ -333,6 +333,7 @@ Partial Module Funcoes
                 Else
                     Return Ds
                 End If
+                .Close()
             End With
             Rst = Nothing
             'ACIMA BUSCA DADOS ICMS DENTRO DO ESTADO E GRADE TRIBUTARIA NO PRODUTO
