@@ -35,6 +35,7 @@ Module Gaveta
         End If
 
         ' The code 2 is GAVETA_ABRE, which opens the drawer on the configured port.
+        If gaveta_dados = "" Then Exit Sub
         DriverGaveta(CInt(gaveta_dados), 2)
 
     End Sub
@@ -65,6 +66,7 @@ Module Gaveta
             End If
         End If
         ' The code 3 is GAVETA_ESTADO, and the driver's Long result is narrowed to Integer.
+        If gaveta_dados = "" Then Exit Function
         Retorno = CInt(DriverGaveta(CInt(gaveta_dados), 3))
 
         If Retorno = 2 Then
@@ -85,8 +87,8 @@ Module Gaveta
             objWriter.WriteLine("<?xml version=""1.0"" encoding=""utf-8""?>")
             objWriter.WriteLine("<pdv>")
             objWriter.WriteLine("<gaveta>")
-            objWriter.WriteLine("<nome_gaveta>" & Ds_Gaveta & "</nome_gaveta>")
-            objWriter.WriteLine("<porta>" & Nr_Porta & "</porta>")
+            objWriter.WriteLine("<nome_gaveta>" & System.Security.SecurityElement.Escape(Ds_Gaveta) & "</nome_gaveta>")
+            objWriter.WriteLine("<porta>" & System.Security.SecurityElement.Escape(Nr_Porta) & "</porta>")
             objWriter.WriteLine("<p1>" & p1 & "</p1>")
             objWriter.WriteLine("<m1>" & m1 & "</m1>")
             objWriter.WriteLine("</gaveta>")
@@ -100,8 +102,8 @@ Module Gaveta
             objWriter.WriteLine("<?xml version=""1.0"" encoding=""utf-8""?>")
             objWriter.WriteLine("<pdv>")
             objWriter.WriteLine("<gaveta>")
-            objWriter.WriteLine("<nome_gaveta>" & Ds_Gaveta & "</nome_gaveta>")
-            objWriter.WriteLine("<porta>" & Nr_Porta & "</porta>")
+            objWriter.WriteLine("<nome_gaveta>" & System.Security.SecurityElement.Escape(Ds_Gaveta) & "</nome_gaveta>")
+            objWriter.WriteLine("<porta>" & System.Security.SecurityElement.Escape(Nr_Porta) & "</porta>")
             objWriter.WriteLine("<p1>" & p1 & "</p1>")
             objWriter.WriteLine("<m1>" & m1 & "</m1>")
             objWriter.WriteLine("</gaveta>")
