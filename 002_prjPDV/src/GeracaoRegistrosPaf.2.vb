@@ -85,7 +85,7 @@ Partial Public Class GeracaoRegistrosPaf
                                                                                             , ConexaoBd.CnBanco)
 
         _evidenciaISSReducaoZ = Mivorio.Empresarial.CriptografiaRegistrosPaf.VerificarAlteracoesTabela(Of Integer)("CD_ID" _
-                                                                                        , String.Format("select TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN.* from TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN INNER JOIN TBL_PDV_REDUCAO_Z ON TBL_PDV_REDUCAO_Z.CD_LANCAMENTO = TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN.CD_LANCAMENTO WHERE CD_IMPRESSORA = {0} AND CONVERT(DATE,DT_REDUCAO_Z) BETWEEN CONVERT(DATETIME, '{1}', 102) AND CONVERT(DATETIME, '{2}', 102)", _impressoraECF.Codigo, Format(CDate(_dataInicial), "yyyy-MM-dd"), Format(CDate(_dataFinal), "yyyy-MM-dd")) _
+                                                                                        , String.Format("select TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN.* from TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN INNER JOIN TBL_PDV_REDUCAO_Z ON TBL_PDV_REDUCAO_Z.CD_LANCAMENTO = TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN.CD_LANCAMENTO WHERE CD_IMPRESSORA = {0} AND CONVERT(DATE,DT_MOVIMENTO) BETWEEN CONVERT(DATETIME, '{1}', 102) AND CONVERT(DATETIME, '{2}', 102)", _impressoraECF.Codigo, Format(CDate(_dataInicial), "yyyy-MM-dd"), Format(CDate(_dataFinal), "yyyy-MM-dd")) _
                                                                                             , ConexaoBd.CnBanco)
 
         ' Other documents are filtered by DT_FINAL, not by an issue date, and have no printer
