@@ -43,7 +43,7 @@ Partial Public Class GeracaoRegistrosPaf
             End If
 
             If Trim(dataVerificao) <> "" Then
-                If Trim(hrFinalBalanco) <> "" Then
+                If hrFinalBalanco > CDate("01/01/1900") Then
 
                     'Se a data for maior que a data do Fechamento do balanço entã define a data como a data do Fechamento do balanço
                     If (dataVerificao) > hrFinalBalanco Then
@@ -53,7 +53,7 @@ Partial Public Class GeracaoRegistrosPaf
                     If hrFinalDemaisDocumentos > hrFinalBalanco Then
                         dataVerificao = hrFinalBalanco
                     End If
-                ElseIf Trim(hrFinalDemaisDocumentos) <> "" Then
+                ElseIf hrFinalDemaisDocumentos > CDate("01/01/1900") Then
                     If (dataVerificao) > hrFinalDemaisDocumentos Then
                         dataVerificao = hrFinalDemaisDocumentos
                     End If
@@ -79,7 +79,7 @@ Partial Public Class GeracaoRegistrosPaf
                 ' to 20 with "?": "AB CD" gives "AB?CD" plus 15 "?".
                 _arquivoPAF.Write(Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20).PadRight(20, "?"))
             Else
-                _arquivoPAF.Write($"{Trim(_impressoraECF.Modelo),-20}")
+                _arquivoPAF.Write($"{Mid(Trim(_impressoraECF.Modelo), 1, 20),-20}")
             End If
             ' Separators are removed, leaving 8 digits for the date and, on the next line, 6 for
             ' the time.
