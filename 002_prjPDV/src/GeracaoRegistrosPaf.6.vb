@@ -41,7 +41,8 @@ Partial Public Class GeracaoRegistrosPaf
     '***************************************************************************************************************
 
     Try
-      frm_Principal.st_Status.Text = (frm_Principal.lbl_Produto.Text = "Aguarde... Gerando Registros - D4.")
+      frm_Principal.lbl_Produto.Text = "Aguarde... Gerando Registros - D4."
+      frm_Principal.st_Status.Text = frm_Principal.lbl_Produto.Text
 
       ' Rows come back as Object, so every column is read by late binding. A renamed or missing
       ' column fails at run time, not at build time.
@@ -119,6 +120,7 @@ Partial Public Class GeracaoRegistrosPaf
 
       ' The message includes the method name so the log shows which record type failed.
       Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod.Name, "", Nothing)
+      Throw
 
     End Try
   End Sub
@@ -144,7 +146,8 @@ Partial Public Class GeracaoRegistrosPaf
     '***************************************************************************************************************
 
     Try
-      frm_Principal.st_Status.Text = (frm_Principal.lbl_Produto.Text = "Aguarde... Gerando Registros - D4.")
+      frm_Principal.lbl_Produto.Text = "Aguarde... Gerando Registros - D4."
+      frm_Principal.st_Status.Text = frm_Principal.lbl_Produto.Text
 
       For Each registroD4 In RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Object)(RetornarSqlPesquisaRegistroPAFD4())
         'os if´s são uma condicional para saber quantas casas antes e depois do ponto tem na string,
@@ -202,6 +205,7 @@ Partial Public Class GeracaoRegistrosPaf
       _arquivoPAF.Close()
 
       Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod.Name, "", Nothing)
+      Throw
 
     End Try
 
