@@ -47,7 +47,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
                 _arquivoPAF.Write(Format(CDbl(If(IsNumeric(reducao.NR_CONTADOR_REDUCAO_Z), reducao.NR_CONTADOR_REDUCAO_Z, 0)), "000000"))
@@ -101,7 +101,7 @@ Partial Public Class GeracaoRegistrosPaf
                     ' followed by 15 "?".
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 ' The user number is written as two digits, so 3 becomes "03". Any non-numeric
@@ -137,7 +137,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -178,7 +178,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -198,7 +198,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -216,7 +216,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -234,7 +234,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -254,7 +254,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -272,7 +272,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -290,7 +290,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -311,7 +311,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -329,7 +329,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -347,7 +347,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -365,7 +365,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -383,7 +383,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))
@@ -401,7 +401,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If isImpressoraEvidenciada Then
                     _arquivoPAF.Write((Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20)).PadRight(20, "?"))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01"))

@@ -46,7 +46,7 @@ Partial Public Class GeracaoRegistrosPaf
                     ' "MP 4000" becomes "MP?4000" followed by 13 more "?" to fill 20 characters.
                     _arquivoPAF.Write(Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20).PadRight(20, "?"c))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 ' A non-numeric user number is written as "01". A numeric one is padded to two
@@ -132,7 +132,7 @@ Partial Public Class GeracaoRegistrosPaf
                 If eviCaixa Then
                     _arquivoPAF.Write(Mid(Trim(_impressoraECF.Modelo.Replace(" ", "?")), 1, 20).PadRight(20, "?"c))
                 Else
-                    _arquivoPAF.Write(String.Format("{0,-20}", Trim(_impressoraECF.Modelo), 1, 20))
+                    _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(_impressoraECF.Modelo), 1, 20)))
                 End If
 
                 _arquivoPAF.Write(If(IsNumeric(Nr_Usuario_ECF), Format(CDbl(Nr_Usuario_ECF), "00"), "01")) ' Número de Caixa'Número do Usuário Atual do PAF-ECF
@@ -143,7 +143,7 @@ Partial Public Class GeracaoRegistrosPaf
                 _arquivoPAF.Write(Format(CDbl(dadosR05Linha.CD_MATERIAL), "00000000000000")) 'Código do Produto ou Serviço do Item
                 _arquivoPAF.Write(String.Format("{0,-100}", Mid(CStr(dadosR05Linha.DS_MATERIAL), 1, 100))) 'Descrição do Produto ou Serviço
                 'Quantidade do Item na data e hora da emissão com a máscara 9(3)V999
-                _arquivoPAF.Write(Replace(Format(CDbl(dadosR05Linha.NR_QUANTIDADE), "0000"), ",", "") & "000")
+                _arquivoPAF.Write(Replace(Format(CDbl(dadosR05Linha.NR_QUANTIDADE), "0000.000"), ",", ""))
                 _arquivoPAF.Write(String.Format("{0,-3}", Mid(CStr(dadosR05Linha.DS_UNIDADE), 1, 3))) ' Carecteres da Unidade de Medida do Produto
 
                 'Valor Unitário do materia/serviço na data e hora da emissão com a máscara 9(6)V99
@@ -179,8 +179,8 @@ Partial Public Class GeracaoRegistrosPaf
                 _arquivoPAF.Write(If(CBool(dadosR05Linha.X_CANCELADO) OrElse dadosR05Linha.CD_STATUS = 4, "S", "N"))
 
                 If CBool(dadosR05Linha.X_CANCELADO) Then
-                    ' The cancelled quantity is written as 7 integer digits with no decimal part.
-                    _arquivoPAF.Write(Replace(Format(CDbl(dadosR05Linha.NR_QUANTIDADE), "0000000"), ",", "")) ' Quantidade Cancelada
+                    ' The cancelled quantity has the same 7 digits, 3 of them decimals, as the quantity.
+                    _arquivoPAF.Write(Replace(Format(CDbl(dadosR05Linha.NR_QUANTIDADE), "0000.000"), ",", "")) ' Quantidade Cancelada
                     _arquivoPAF.Write(Replace(Format(CDbl(dadosR05Linha.VL_TOTAL), "#00000000000.00"), ",", "")) ' Valor Cancelado
                 Else
                     ' Items that are not cancelled get zeroed fields of the same widths, 7 and 13
