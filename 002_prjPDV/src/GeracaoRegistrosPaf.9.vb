@@ -34,7 +34,7 @@ Partial Public Class GeracaoRegistrosPaf
                         ' "AB 12" gives "AB?12" followed by 15 "?".
                         Call _arquivoPAF.Write(Mid(Trim(Me._impressoraECF.Modelo.Replace(" ", "?")), 1, 20).PadRight(20, "?"c))
                     Else
-                        Call _arquivoPAF.Write(String.Format("{0,-20}", Trim(Me._impressoraECF.Modelo), 1, 20))
+                        Call _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(Me._impressoraECF.Modelo), 1, 20)))
                     End If
                     'Número do Usuário.
                     If IsNumeric(Variaveis.Nr_Usuario_ECF) = True Then
@@ -113,7 +113,7 @@ Partial Public Class GeracaoRegistrosPaf
                     If ehEvidencia = True Then
                         Call _arquivoPAF.Write(Mid(Trim(Me._impressoraECF.Modelo.Replace(" ", "?")), 1, 20).PadRight(20, "?"c))
                     Else
-                        Call _arquivoPAF.Write(String.Format("{0,-20}", Trim(Me._impressoraECF.Modelo), 1, 20))
+                        Call _arquivoPAF.Write(String.Format("{0,-20}", Mid(Trim(Me._impressoraECF.Modelo), 1, 20)))
                     End If
                     'Número do Usuário.
                     If IsNumeric(Variaveis.Nr_Usuario_ECF) = True Then
@@ -132,13 +132,13 @@ Partial Public Class GeracaoRegistrosPaf
                         ' A positive document number uses the printer's payment description,
                         ' otherwise the general one. A null description becomes 15 blanks.
                         If Not registro.DS_FORMA_PAGAMENTO_ECF Is Nothing Then
-                            Call _arquivoPAF.Write(String.Format("{0,-15}", Trim(registro.DS_FORMA_PAGAMENTO_ECF), 1, 15))
+                            Call _arquivoPAF.Write(String.Format("{0,-15}", Mid(Trim(registro.DS_FORMA_PAGAMENTO_ECF), 1, 15)))
                         Else
                             Call _arquivoPAF.Write(Space(15))
                         End If
                     Else
                         If Not registro.DS_FORMA_PAGAMENTO Is Nothing Then
-                            Call _arquivoPAF.Write(String.Format("{0,-15}", Trim(registro.DS_FORMA_PAGAMENTO), 1, 15))
+                            Call _arquivoPAF.Write(String.Format("{0,-15}", Mid(Trim(registro.DS_FORMA_PAGAMENTO), 1, 15)))
                         Else
                             Call _arquivoPAF.Write(Space(15))
                         End If
