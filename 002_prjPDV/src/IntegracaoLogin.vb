@@ -283,7 +283,7 @@ Public Class IntegracaoLogin
     End Sub
 
     Private Sub CarregarStringConexoesLegadas()
-        ConexaoBd.CnRelatorio = "DSN = SERVER,391 ;" & "UID = " & ConexaoBd.Senha_DB & ";PWD = " & ConexaoBd.User_DB & ";DSQ = " & ConexaoBd.DataBase
+        ConexaoBd.CnRelatorio = "DSN = SERVER,391 ;" & "UID = " & ConexaoBd.User_DB & ";PWD = " & ConexaoBd.Senha_DB & ";DSQ = " & ConexaoBd.DataBase
     End Sub
 
     Private Sub IniciarInformacoesPDV(ByVal configuracao As ConexaoConfiguracao)

@@ -518,8 +518,8 @@ Public Class frm_Logon
                                 "User ID = " & ConexaoBd.User_DB & " ;" & _
                                 "Initial Catalog = " & Nr_Banco_Dados & "; Data Source = " & ConexaoBd.Endereco_Conexao
 
-            ConexaoBd.CnRelatorio = "DSN = " & ConexaoBd.Endereco_Conexao & " ;UID = " & ConexaoBd.Senha_DB & _
-                     ";PWD = " & ConexaoBd.User_DB & ";DSQ = " & Nr_Banco_Dados
+            ConexaoBd.CnRelatorio = "DSN = " & ConexaoBd.Endereco_Conexao & " ;UID = " & ConexaoBd.User_DB & _
+                     ";PWD = " & ConexaoBd.Senha_DB & ";DSQ = " & Nr_Banco_Dados
             Ds_DatabaseName_Relatorio = Nr_Banco_Dados
             Ds_ServerName_Relatorio = ConexaoBd.Endereco_Conexao
 
