@@ -249,6 +249,8 @@ Partial Public Class Mivorio_Tributario
             ' Returns before the loading indicator starts and before any XML is sent.
             If REntidade.RecordCount = 0 Then
                 MsgBox("Nenhuma Entidade Encontrada. Verifique seus Critérios de Pesquisa.", MsgBoxStyle.Critical, My.Application.Info.Title)
+                REntidade.Close()
+                p_dados.Close()
                 Exit Sub
             End If
 
@@ -334,6 +336,7 @@ Partial Public Class Mivorio_Tributario
                         p_dados.WriteEndElement()
                     End If
 
+                    RConta.Close()
                     RConta = Nothing
                     Application.DoEvents()
 
@@ -343,6 +346,7 @@ Partial Public Class Mivorio_Tributario
 
             End If
 
+            REntidade.Close()
             REntidade = Nothing
 
             p_dados.WriteEndElement()
