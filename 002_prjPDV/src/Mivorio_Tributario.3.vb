@@ -307,24 +307,24 @@ Partial Public Class Mivorio_Tributario
                     ' Only status 2 carries values. Any other status is exported with zero totals,
                     ' CDSITUACAO 2 and CANCELADA 1.
                     If .Fields!CD_STATUS.Value = 2 Then
-                        ' These CDbl values become text through the current culture, with no
-                        ' comma-to-dot replacement.
-                        Arquivo_XML.WriteElementString("VALORCONTABIL", CDbl(.Fields!VL_TOTAL.Value))
+                        ' These CDbl values become text through the current culture, and a comma
+                        ' decimal separator is replaced with a dot.
+                        Arquivo_XML.WriteElementString("VALORCONTABIL", Replace(CDbl(.Fields!VL_TOTAL.Value), ",", "."))
                     Else
                         Arquivo_XML.WriteElementString("VALORCONTABIL", "0")
                     End If
                     If .Fields!CD_STATUS.Value = 2 Then
-                        Arquivo_XML.WriteElementString("VALORBASEIPI", CDbl(.Fields!Vl_BASE_IPI.Value))
+                        Arquivo_XML.WriteElementString("VALORBASEIPI", Replace(CDbl(.Fields!Vl_BASE_IPI.Value), ",", "."))
                     Else
                         Arquivo_XML.WriteElementString("VALORBASEIPI", "0")
                     End If
                     If .Fields!CD_STATUS.Value = 2 Then
-                        Arquivo_XML.WriteElementString("VALORIPI", CDbl(.Fields!Vl_IPI.Value))
+                        Arquivo_XML.WriteElementString("VALORIPI", Replace(CDbl(.Fields!Vl_IPI.Value), ",", "."))
                     Else
                         Arquivo_XML.WriteElementString("VALORIPI", "0")
                     End If
-                    Arquivo_XML.WriteElementString("VALORISENTASIPI", ValorNegativoIsentasIPI)
-                    Arquivo_XML.WriteElementString("VALOROUTRASIPI", ValorNegativoOutrasIPI)
+                    Arquivo_XML.WriteElementString("VALORISENTASIPI", Replace(ValorNegativoIsentasIPI, ",", "."))
+                    Arquivo_XML.WriteElementString("VALOROUTRASIPI", Replace(ValorNegativoOutrasIPI, ",", "."))
                     If Not X_Agrupado Then
                         ' A customer whose state inscription is "ISENTO" is sent as
                         ' non-contributor. Grouped exports are always sent as contributor.
@@ -342,11 +342,11 @@ Partial Public Class Mivorio_Tributario
                     Arquivo_XML.WriteElementString("CODIGOHISTFIS", .Fields!CD_CODIGO_HIST_FIS.Value)
                     Arquivo_XML.WriteElementString("COMPLHIST", .Fields!DS_CODIGO_HIST_FIS.Value)
                     Arquivo_XML.WriteElementString("MODELOSINTEGRA", .Fields!CD_SINTEGRA.Value)
-                    Arquivo_XML.WriteElementString("VALORDESCONTO", .Fields!VL_DESCONTO.Value)
-                    Arquivo_XML.WriteElementString("VALORABATTRIBUTADO", .Fields!VL_ABTNAOTRIBUTADO.Value)
-                    Arquivo_XML.WriteElementString("VALORFRETE", .Fields!VL_FRETE.Value)
-                    Arquivo_XML.WriteElementString("VALOROUTRAS", .Fields!VL_OUTRAS.Value)
-                    Arquivo_XML.WriteElementString("VALORSEGURO", .Fields!VL_SEGURO.Value)
+                    Arquivo_XML.WriteElementString("VALORDESCONTO", Replace(Format(CDbl(.Fields!VL_DESCONTO.Value), "0.00"), ",", "."))
+                    Arquivo_XML.WriteElementString("VALORABATTRIBUTADO", Replace(Format(CDbl(.Fields!VL_ABTNAOTRIBUTADO.Value), "0.00"), ",", "."))
+                    Arquivo_XML.WriteElementString("VALORFRETE", Replace(Format(CDbl(.Fields!VL_FRETE.Value), "0.00"), ",", "."))
+                    Arquivo_XML.WriteElementString("VALOROUTRAS", Replace(Format(CDbl(.Fields!VL_OUTRAS.Value), "0.00"), ",", "."))
+                    Arquivo_XML.WriteElementString("VALORSEGURO", Replace(Format(CDbl(.Fields!VL_SEGURO.Value), "0.00"), ",", "."))
                     Arquivo_XML.WriteElementString("EMITENTE", "P")
                     If Not IsDBNull(.Fields!NR_CHAVE_NFE.Value) Then
                         Arquivo_XML.WriteElementString("CHAVENFE", .Fields!NR_CHAVE_NFE.Value)
@@ -379,11 +379,11 @@ Partial Public Class Mivorio_Tributario
                     Arquivo_XML.WriteElementString("ADICIONALISS", .Fields!DS_ADICIONALISS.Value)
                     Arquivo_XML.WriteElementString("CODIGOREDUCAOZ", Chave_LctoFisSai_ECF)
 
-                End If
+                    Arquivo_XML.WriteElementString("CODIGOUSUARIO", "0")
+                    Arquivo_XML.WriteElementString("ORIGEMDADO", "3")
+                    Arquivo_XML.WriteEndElement()                                           '</LCTOFISSAICABECALHO>
 
-                Arquivo_XML.WriteElementString("CODIGOUSUARIO", "0")
-                Arquivo_XML.WriteElementString("ORIGEMDADO", "3")
-                Arquivo_XML.WriteEndElement()                                               '</LCTOFISSAICABECALHO>
+                End If
 
             End With
 

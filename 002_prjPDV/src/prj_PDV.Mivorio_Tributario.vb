@@ -324,25 +324,25 @@ Partial Public Class Mivorio_Tributario
                     ' Only CD_STATUS 2 exports real values. Every other status writes zeros here
                     ' and is sent below with CDSITUACAO 2 and CANCELADA 1.
                     If .Fields("CD_STATUS").Value = 2 Then
-                        xFileCreator.WriteElementString("VALORCONTABIL", CDbl(.Fields("VL_TOTAL").Value))
+                        xFileCreator.WriteElementString("VALORCONTABIL", Replace(CDbl(.Fields("VL_TOTAL").Value), ",", "."))
                     Else
                         xFileCreator.WriteElementString("VALORCONTABIL", "0")
                     End If
 
                     If .Fields("CD_STATUS").Value = 2 Then
-                        xFileCreator.WriteElementString("VALORBASEIPI", CDbl(.Fields("VL_BASE_IPI").Value))
+                        xFileCreator.WriteElementString("VALORBASEIPI", Replace(CDbl(.Fields("VL_BASE_IPI").Value), ",", "."))
                     Else
                         xFileCreator.WriteElementString("VALORBASEIPI", "0")
                     End If
 
                     If .Fields("CD_STATUS").Value = 2 Then
-                        xFileCreator.WriteElementString("VALORIPI", CDbl(.Fields("VL_IPI").Value))
+                        xFileCreator.WriteElementString("VALORIPI", Replace(CDbl(.Fields("VL_IPI").Value), ",", "."))
                     Else
                         xFileCreator.WriteElementString("VALORIPI", "0")
                     End If
 
                     xFileCreator.WriteElementString("VALORISENTASIPI", VL_TOTAL_BASE_IPI_0_AVD)
-                    xFileCreator.WriteElementString("VALOROUTRASIPI", VL_TOTAL_BASE_IPI_0)
+                    xFileCreator.WriteElementString("VALOROUTRASIPI", Replace(VL_TOTAL_BASE_IPI_0, ",", "."))
 
                     ' Only the exact text "ISENTO" marks the customer as a non-contributor (0).
                     ' Any other value, including a blank, marks a contributor (1).
@@ -358,11 +358,11 @@ Partial Public Class Mivorio_Tributario
                     xFileCreator.WriteElementString("CODIGOHISTFIS", .Fields("CD_CODIGO_HIST_FIS").Value)
                     xFileCreator.WriteElementString("COMPLHIST", .Fields("DS_CODIGO_HIST_FIS").Value)
                     xFileCreator.WriteElementString("MODELOSINTEGRA", .Fields("CD_SINTEGRA").Value)
-                    xFileCreator.WriteElementString("VALORDESCONTO", .Fields("VL_DESCONTO").Value)
-                    xFileCreator.WriteElementString("VALORABATTRIBUTADO", .Fields("VL_ABTNAOTRIBUTADO").Value)
-                    xFileCreator.WriteElementString("VALORFRETE", .Fields("VL_FRETE").Value)
-                    xFileCreator.WriteElementString("VALOROUTRAS", .Fields("VL_OUTRAS").Value)
-                    xFileCreator.WriteElementString("VALORSEGURO", .Fields("VL_SEGURO").Value)
+                    xFileCreator.WriteElementString("VALORDESCONTO", Replace(Format(CDbl(.Fields("VL_DESCONTO").Value), "0.00"), ",", "."))
+                    xFileCreator.WriteElementString("VALORABATTRIBUTADO", Replace(Format(CDbl(.Fields("VL_ABTNAOTRIBUTADO").Value), "0.00"), ",", "."))
+                    xFileCreator.WriteElementString("VALORFRETE", Replace(Format(CDbl(.Fields("VL_FRETE").Value), "0.00"), ",", "."))
+                    xFileCreator.WriteElementString("VALOROUTRAS", Replace(Format(CDbl(.Fields("VL_OUTRAS").Value), "0.00"), ",", "."))
+                    xFileCreator.WriteElementString("VALORSEGURO", Replace(Format(CDbl(.Fields("VL_SEGURO").Value), "0.00"), ",", "."))
                     xFileCreator.WriteElementString("EMITENTE", "P")
 
                     If IsDBNull(.Fields("NR_CHAVE_NFE").Value) = False Then
