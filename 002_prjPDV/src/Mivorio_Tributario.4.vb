@@ -32,6 +32,19 @@ Partial Public Class Mivorio_Tributario
         ' Shared by every section that builds a CFOP code. Each section reassigns it before
         ' appending, so no value carries over between sections.
         Dim Ds_Cfop_copia As String = ""
+
+        ' Declared outside the Try so the Catch can close whichever are still open.
+        Dim Rs_Itens As New ADODB.Recordset
+        Dim Rs_Cobranca As New ADODB.Recordset
+        Dim Rs_Materiais As New ADODB.Recordset
+        Dim Rs_Empresas As New ADODB.Recordset
+        Dim Rs_PisCofins As New ADODB.Recordset
+        Dim Rs_St As New ADODB.Recordset
+        Dim Rs_CentroCusto As New ADODB.Recordset
+        Dim Rs_Emitente As New ADODB.Recordset
+        Dim Rs_Config As New ADODB.Recordset
+        Dim Rs_Tributario As New ADODB.Recordset
+        Dim Rs_Tributario_Saida_Cfop As New ADODB.RecordsetClass
         Try
 
             Dim XmlCabDoc As New XmlDocument
@@ -43,16 +56,6 @@ Partial Public Class Mivorio_Tributario
             Dim Qt_Registros_SaidaCFOP As Long = 0
             Dim Qt_Registros_CentroCusto As Long = 0
 
-            Dim Rs_Itens As New ADODB.Recordset
-            Dim Rs_Cobranca As New ADODB.Recordset
-            Dim Rs_Materiais As New ADODB.Recordset
-            Dim Rs_Empresas As New ADODB.Recordset
-
-            Dim Rs_PisCofins As New ADODB.Recordset
-            Dim Rs_St As New ADODB.Recordset
-            Dim Rs_CentroCusto As New ADODB.Recordset
-            Dim Rs_Emitente As New ADODB.Recordset
-
             ' DoEvents lets the status label repaint during this long synchronous run. It also
             ' lets the form process other input in the meantime.
             frm_Principal.st_Status.Text = "Aguarde... Carregando Configurações."
@@ -60,7 +63,6 @@ Partial Public Class Mivorio_Tributario
             '
             ' Carcaterísticas a Serem Enviadas para o XML
             '
-            Dim Rs_Config As New ADODB.Recordset
             ' Only the first row is read. Its X_WEBSERVICE_SAIDA_* flags decide which optional
             ' sections go into the file. The header and CFOP totals are always written.
             StrSql1 = "SELECT * FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE (CD_EMPRESA = " & Codigo_Empresa & ")"
@@ -301,8 +303,6 @@ Partial Public Class Mivorio_Tributario
             frm_Principal.st_Status.Text = "Aguarde... Gerando Cabeçalho do Lançamento."
             Application.DoEvents()
 
-            Dim Rs_Tributario As New ADODB.Recordset
-
             ' Stays "0" when the header query returns no row. The CFOP, item, PIS/COFINS, ST and
             ' centre sections also read this recordset's fields directly, so they need that row as
             ' well.
@@ -335,7 +335,7 @@ Partial Public Class Mivorio_Tributario
 
                 ' With no IPI base, the whole note total is sent as "outras IPI". Ipi_Isenta is
                 ' only ever assigned 0. The total is stored as text in the current culture's
-                ' number format and written unchanged at VALOROUTRASIPI.
+                ' number format and written at VALOROUTRASIPI with a dot for a comma.
                 If Rs_Tributario.Fields("VL_BASE_IPI").Value = 0 Then
                     Ipi_Outras = Rs_Tributario.Fields("VL_TOTAL").Value
                 Else
@@ -379,9 +379,9 @@ Partial Public Class Mivorio_Tributario
                         If Rs_Tributario.Fields("X_CUPOM_REFERENCIADO").Value = True Then
                             .WriteElementString("VALORCONTABIL", "0")
                         Else
-                            ' CStr of a Double uses the current culture's decimal separator and no
-                            ' fixed number of decimals.
-                            .WriteElementString("VALORCONTABIL", CStr(CDbl(Rs_Tributario.Fields("VL_TOTAL").Value)))
+                            ' A Double as text uses the current culture's decimal separator, which
+                            ' becomes a dot, and no fixed number of decimals.
+                            .WriteElementString("VALORCONTABIL", Replace(CDbl(Rs_Tributario.Fields("VL_TOTAL").Value), ",", "."))
                         End If
                     Else
                         .WriteElementString("VALORCONTABIL", "0")
@@ -390,7 +390,7 @@ Partial Public Class Mivorio_Tributario
                     ' Se Nota Cancelada tem que Zerar a Base do IPI
                     '
                     If Rs_Tributario.Fields("CD_STATUS").Value = 2 Then
-                        .WriteElementString("VALORBASEIPI", CStr(CDbl(Rs_Tributario.Fields("VL_BASE_IPI").Value)))
+                        .WriteElementString("VALORBASEIPI", Replace(CDbl(Rs_Tributario.Fields("VL_BASE_IPI").Value), ",", "."))
                     Else
                         .WriteElementString("VALORBASEIPI", "0")
                     End If
@@ -398,13 +398,13 @@ Partial Public Class Mivorio_Tributario
                     ' Se Nota Cancelada tem que Zerar o Valor do IPI
                     '
                     If Rs_Tributario.Fields("CD_STATUS").Value = 2 Then
-                        .WriteElementString("VALORIPI", CStr(CDbl(Rs_Tributario.Fields("VL_IPI").Value)))
+                        .WriteElementString("VALORIPI", Replace(CDbl(Rs_Tributario.Fields("VL_IPI").Value), ",", "."))
                     Else
                         .WriteElementString("VALORIPI", "0")
                     End If
 
                     .WriteElementString("VALORISENTASIPI", Ipi_Isenta)
-                    .WriteElementString("VALOROUTRASIPI", Ipi_Outras)
+                    .WriteElementString("VALOROUTRASIPI", Replace(Ipi_Outras, ",", "."))
                     ' Quando for Contribuinte tem que Enviar 1
                     If Rs_Tributario.Fields("NR_IE").Value = "ISENTO" Then
                         .WriteElementString("CONTRIBUINTE", "0")
@@ -417,11 +417,11 @@ Partial Public Class Mivorio_Tributario
                     .WriteElementString("CODIGOHISTFIS", CStr(Rs_Tributario.Fields("CD_CODIGO_HIST_FIS").Value))
                     .WriteElementString("COMPLHIST", CStr(Rs_Tributario.Fields("DS_CODIGO_HIST_FIS").Value))
                     .WriteElementString("MODELOSINTEGRA", CStr(Rs_Tributario.Fields("CD_SINTEGRA").Value))
-                    .WriteElementString("VALORDESCONTO", CStr(Rs_Tributario.Fields("VL_DESCONTO").Value))
-                    .WriteElementString("VALORABATTRIBUTADO", CStr(Rs_Tributario.Fields("VL_ABTNAOTRIBUTADO").Value))
-                    .WriteElementString("VALORFRETE", CStr(Rs_Tributario.Fields("VL_FRETE").Value))
-                    .WriteElementString("VALOROUTRAS", CStr(Rs_Tributario.Fields("VL_OUTRAS").Value))
-                    .WriteElementString("VALORSEGURO", CStr(Rs_Tributario.Fields("VL_SEGURO").Value))
+                    .WriteElementString("VALORDESCONTO", Replace(Format(CDbl(Rs_Tributario.Fields("VL_DESCONTO").Value), "0.00"), ",", "."))
+                    .WriteElementString("VALORABATTRIBUTADO", Replace(Format(CDbl(Rs_Tributario.Fields("VL_ABTNAOTRIBUTADO").Value), "0.00"), ",", "."))
+                    .WriteElementString("VALORFRETE", Replace(Format(CDbl(Rs_Tributario.Fields("VL_FRETE").Value), "0.00"), ",", "."))
+                    .WriteElementString("VALOROUTRAS", Replace(Format(CDbl(Rs_Tributario.Fields("VL_OUTRAS").Value), "0.00"), ",", "."))
+                    .WriteElementString("VALORSEGURO", Replace(Format(CDbl(Rs_Tributario.Fields("VL_SEGURO").Value), "0.00"), ",", "."))
                     .WriteElementString("EMITENTE", "P")
                     If Not IsDBNull(Rs_Tributario.Fields("NR_CHAVE_NFE").Value) Then
                         .WriteElementString("CHAVENFE", CStr(Rs_Tributario.Fields("NR_CHAVE_NFE").Value))
@@ -465,8 +465,6 @@ Partial Public Class Mivorio_Tributario
             '
             frm_Principal.st_Status.Text = "Aguarde... Gerando Totais por Natureza - CFOP."
             Application.DoEvents()
-
-            Dim Rs_Tributario_Saida_Cfop As New ADODB.RecordsetClass
 
             Dim Ipi_Isenta_Cfop As String = "0"
             Dim Ipi_Outras_Cfop As String = "0"
@@ -1177,10 +1175,30 @@ Partial Public Class Mivorio_Tributario
                 objWriter = Nothing
             Catch ex1 As Exception
             End Try
+            Fechar_Recordset_Saidas(Rs_Config)
+            Fechar_Recordset_Saidas(Rs_Tributario)
+            Fechar_Recordset_Saidas(Rs_Tributario_Saida_Cfop)
+            Fechar_Recordset_Saidas(Rs_Itens)
+            Fechar_Recordset_Saidas(Rs_Cobranca)
+            Fechar_Recordset_Saidas(Rs_Materiais)
+            Fechar_Recordset_Saidas(Rs_Empresas)
+            Fechar_Recordset_Saidas(Rs_PisCofins)
+            Fechar_Recordset_Saidas(Rs_St)
+            Fechar_Recordset_Saidas(Rs_CentroCusto)
+            Fechar_Recordset_Saidas(Rs_Emitente)
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name & vbNewLine &
                              "Retorno WebService: " & StrRetorno, "", Nothing)
 
+        End Try
+    End Sub
+
+    Private Sub Fechar_Recordset_Saidas(ByVal Rs As ADODB.Recordset)
+        Try
+            If Rs IsNot Nothing AndAlso (Rs.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+                Rs.Close()
+            End If
+        Catch ex As Exception
         End Try
     End Sub
 
