@@ -51,6 +51,7 @@ Partial Public Class Mivorio_Tributario
                        "[Menu / Gerenciador Empresa / Configuração Exportação Contábil].", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 Rs_Cfg_Exportacao.Close()
                 Rs_Cfg_Exportacao = Nothing
+                xmlDoc.Close()
                 Return
             End If
 
@@ -294,27 +295,27 @@ Partial Public Class Mivorio_Tributario
                 ' flagged at CDSITUACAO and CANCELADA below.
                 If Rs_Nota_Entrada.Fields("CD_STATUS").Value = 2 Then
 
-                    xmlDoc.WriteElementString("VALORCONTABIL", CDbl(Rs_Nota_Entrada.Fields("VL_TOTAL").Value))
+                    xmlDoc.WriteElementString("VALORCONTABIL", Replace(Format(CDbl(Rs_Nota_Entrada.Fields("VL_TOTAL").Value), "0.00"), ",", "."))
                 Else
                     xmlDoc.WriteElementString("VALORCONTABIL", "0")
                 End If
 
                 If Rs_Nota_Entrada.Fields("CD_STATUS").Value = 2 Then
 
-                    xmlDoc.WriteElementString("VALORBASEIPI", CDbl(Rs_Nota_Entrada.Fields("VL_BASE_IPI").Value))
+                    xmlDoc.WriteElementString("VALORBASEIPI", Replace(Format(CDbl(Rs_Nota_Entrada.Fields("VL_BASE_IPI").Value), "0.00"), ",", "."))
                 Else
                     xmlDoc.WriteElementString("VALORBASEIPI", "0")
                 End If
 
                 If Rs_Nota_Entrada.Fields("CD_STATUS").Value = 2 Then
 
-                    xmlDoc.WriteElementString("VALORIPI", CDbl(Rs_Nota_Entrada.Fields("VL_IPI").Value))
+                    xmlDoc.WriteElementString("VALORIPI", Replace(Format(CDbl(Rs_Nota_Entrada.Fields("VL_IPI").Value), "0.00"), ",", "."))
                 Else
                     xmlDoc.WriteElementString("VALORIPI", "0")
                 End If
 
                 xmlDoc.WriteElementString("VALORISENTASIPI", Vl_Icms_Isentos_Nota)
-                xmlDoc.WriteElementString("VALOROUTRASIPI", Vl_Icms_Outros_Nota)
+                xmlDoc.WriteElementString("VALOROUTRASIPI", Replace(Vl_Icms_Outros_Nota, ",", "."))
 
                 'CONTRIBUINTE SIM NÃO
                 If Rs_Nota_Entrada.Fields("NR_IE").Value = "ISENTO" Then
@@ -335,13 +336,13 @@ Partial Public Class Mivorio_Tributario
                 If CDbl(Rs_Nota_Entrada.Fields("VL_FUNRURAL").Value) > 0 Then
                     xmlDoc.WriteElementString("VALORDESCONTO", "0")
                 Else
-                    xmlDoc.WriteElementString("VALORDESCONTO", Rs_Nota_Entrada.Fields("VL_DESCONTO").Value)
+                    xmlDoc.WriteElementString("VALORDESCONTO", Replace(Format(CDbl(Rs_Nota_Entrada.Fields("VL_DESCONTO").Value), "0.00"), ",", "."))
                 End If
 
-                xmlDoc.WriteElementString("VALORABATTRIBUTADO", Rs_Nota_Entrada.Fields("VL_ABTNAOTRIBUTADO").Value)
-                xmlDoc.WriteElementString("VALORFRETE", Rs_Nota_Entrada.Fields("VL_FRETE").Value)
-                xmlDoc.WriteElementString("VALOROUTRAS", Rs_Nota_Entrada.Fields("VL_OUTRAS").Value)
-                xmlDoc.WriteElementString("VALORSEGURO", Rs_Nota_Entrada.Fields("VL_SEGURO").Value)
+                xmlDoc.WriteElementString("VALORABATTRIBUTADO", Replace(Format(CDbl(Rs_Nota_Entrada.Fields("VL_ABTNAOTRIBUTADO").Value), "0.00"), ",", "."))
+                xmlDoc.WriteElementString("VALORFRETE", Replace(Format(CDbl(Rs_Nota_Entrada.Fields("VL_FRETE").Value), "0.00"), ",", "."))
+                xmlDoc.WriteElementString("VALOROUTRAS", Replace(Format(CDbl(Rs_Nota_Entrada.Fields("VL_OUTRAS").Value), "0.00"), ",", "."))
+                xmlDoc.WriteElementString("VALORSEGURO", Replace(Format(CDbl(Rs_Nota_Entrada.Fields("VL_SEGURO").Value), "0.00"), ",", "."))
                 xmlDoc.WriteElementString("EMITENTE", "P")
 
                 If Not IsDBNull(Rs_Nota_Entrada.Fields("NR_CHAVE_NFE").Value) Then
