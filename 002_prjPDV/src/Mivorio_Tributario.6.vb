@@ -21,6 +21,18 @@ Partial Public Class Mivorio_Tributario
         ' Shared by the CFOP, items and PIS/COFINS sections. Each one rebuilds it from DS_CFOP
         ' before use.
         Dim Lctofis_Cfop_Complemento_Cfop As String = ""
+        ' The recordsets and the loading flag are declared before the Try so the Catch can close
+        ' them and end the loading state.
+        Dim rst_Configuracao_Exportacao As New Recordset
+        Dim rstProduto_1 As New Recordset
+        Dim rstProduto_PI_CO As New Recordset
+        Dim rstProduto_TO_FI_EN_CA As New Recordset
+        Dim rstProduto_IT_EN_CA As New Recordset
+        Dim rstProduto_CE_CU_EN_CA As New Recordset
+        Dim rstProduto_MV_EN_CA As New Recordset
+        Dim rstProduto_CF_EN_CA As New Recordset
+        Dim rstProduto_CA_EN_CA As New Recordset
+        Dim rstProduto_CF_OP_EN_CA As New Recordset
 
         Try
 
@@ -31,20 +43,12 @@ Partial Public Class Mivorio_Tributario
             Dim Item_Sub As Long = 0
             Dim Item_Rateio_Centro_Custo As Long = 0
             Dim Item_Cfop As Long = 0
-            Dim rstProduto_1 As New Recordset
-            Dim rstProduto_PI_CO As New Recordset
-            Dim rstProduto_TO_FI_EN_CA As New Recordset
-            Dim rstProduto_IT_EN_CA As New Recordset
-            Dim rstProduto_CE_CU_EN_CA As New Recordset
-            Dim rstProduto_MV_EN_CA As New Recordset
-            Dim rstProduto_CF_EN_CA As New Recordset
 
             ' DoEvents lets the status label repaint during this long-running export.
             My.Forms.frm_Principal.st_Status.Text = "Aguarde... Carregando Configurações."
             Application.DoEvents()
 
             'Verificando Parametros do Web Service
-            Dim rst_Configuracao_Exportacao As New Recordset
             ' A client-side cursor makes RecordCount reliable. With a server-side cursor, ADO can
             ' report -1.
             With rst_Configuracao_Exportacao
@@ -155,7 +159,9 @@ Partial Public Class Mivorio_Tributario
                         X.WriteEndElement()
                         .Close()
                         rstProduto_1 = Nothing
-
+                    Else
+                        .Close()
+                        rstProduto_1 = Nothing
                     End If
 
                 End With
@@ -230,7 +236,6 @@ Partial Public Class Mivorio_Tributario
             My.Forms.frm_Principal.st_Status.Text = "Aguarde... Gerando Cabeçalho do Lançamento."
             Application.DoEvents()
 
-            Dim rstProduto_CA_EN_CA As New Recordset
             ' Links every section to the header. Example: entry 1234 gives "QEMP_COMP_1234". It
             ' stays "0" when the header view returns no row.
             Dim ChaveOrigem As String = "0"
@@ -286,27 +291,27 @@ Partial Public Class Mivorio_Tributario
                     ' status writes zeros and is reported further down as CDSITUACAO 2 and
                     ' CANCELADA 1.
                     If .Fields("CD_STATUS").Value = 2 Then
-                        ' These CDbl values are converted to text without Format and Replace, so
-                        ' their decimal separator follows the current culture.
-                        X.WriteElementString("VALORCONTABIL", CDbl(.Fields("VL_TOTAL").Value))
+                        ' These values go through Format and Replace, so their decimal separator
+                        ' is always a dot.
+                        X.WriteElementString("VALORCONTABIL", Replace(Format(CDbl(.Fields("VL_TOTAL").Value), "0.00"), ",", "."))
                     Else
                         X.WriteElementString("VALORCONTABIL", "0")
                     End If
 
                     If .Fields("CD_STATUS").Value = 2 Then
-                        X.WriteElementString("VALORBASEIPI", CDbl(.Fields("VL_BASE_IPI").Value))
+                        X.WriteElementString("VALORBASEIPI", Replace(Format(CDbl(.Fields("VL_BASE_IPI").Value), "0.00"), ",", "."))
                     Else
                         X.WriteElementString("VALORBASEIPI", "0")
                     End If
 
                     If .Fields("CD_STATUS").Value = 2 Then
-                        X.WriteElementString("VALORIPI", CDbl(.Fields("VL_IPI").Value))
+                        X.WriteElementString("VALORIPI", Replace(Format(CDbl(.Fields("VL_IPI").Value), "0.00"), ",", "."))
                     Else
                         X.WriteElementString("VALORIPI", "0")
                     End If
 
                     X.WriteElementString("VALORISENTASIPI", Valor_Ipi_Isentas)
-                    X.WriteElementString("VALOROUTRASIPI", Valor_Outras)
+                    X.WriteElementString("VALOROUTRASIPI", Replace(Valor_Outras, ",", "."))
 
                     ' Only the exact text "ISENTO" marks the supplier as a non-contributor.
                     If .Fields("NR_IE").Value = "ISENTO" Then
@@ -320,11 +325,11 @@ Partial Public Class Mivorio_Tributario
                     X.WriteElementString("CODIGOHISTFIS", .Fields("CD_CODIGO_HIST_FIS").Value)
                     X.WriteElementString("COMPLHIST", .Fields("DS_CODIGO_HIST_FIS").Value)
                     X.WriteElementString("MODELOSINTEGRA", .Fields("CD_SINTEGRA").Value)
-                    X.WriteElementString("VALORDESCONTO", .Fields("VL_DESCONTO").Value)
-                    X.WriteElementString("VALORABATTRIBUTADO", .Fields("VL_ABTNAOTRIBUTADO").Value)
-                    X.WriteElementString("VALORFRETE", .Fields("VL_FRETENF").Value)
-                    X.WriteElementString("VALOROUTRAS", .Fields("VL_OUTRAS").Value)
-                    X.WriteElementString("VALORSEGURO", .Fields("VL_SEGURO").Value)
+                    X.WriteElementString("VALORDESCONTO", Replace(Format(CDbl(.Fields("VL_DESCONTO").Value), "0.00"), ",", "."))
+                    X.WriteElementString("VALORABATTRIBUTADO", Replace(Format(CDbl(.Fields("VL_ABTNAOTRIBUTADO").Value), "0.00"), ",", "."))
+                    X.WriteElementString("VALORFRETE", Replace(Format(CDbl(.Fields("VL_FRETENF").Value), "0.00"), ",", "."))
+                    X.WriteElementString("VALOROUTRAS", Replace(Format(CDbl(.Fields("VL_OUTRAS").Value), "0.00"), ",", "."))
+                    X.WriteElementString("VALORSEGURO", Replace(Format(CDbl(.Fields("VL_SEGURO").Value), "0.00"), ",", "."))
                     X.WriteElementString("EMITENTE", "T")
                     If Not IsDBNull(.Fields("NR_CHAVE_NFE").Value) Then
                         X.WriteElementString("CHAVENFE", .Fields("NR_CHAVE_NFE").Value)
@@ -354,7 +359,7 @@ Partial Public Class Mivorio_Tributario
                     Else
                         X.WriteElementString("ALIQFUNRURAL", "0")
                     End If
-                    X.WriteElementString("VALORFUNRURAL", CDbl(.Fields("VL_FUNRURAL").Value))
+                    X.WriteElementString("VALORFUNRURAL", Replace(Format(CDbl(.Fields("VL_FUNRURAL").Value), "0.00"), ",", "."))
                     X.WriteElementString("FRETE", .Fields("CD_FRETE").Value)
                     X.WriteElementString("INDICADORPAGAMENTO", .Fields("CD_TIPO_PAGAMENTO").Value)
 
@@ -387,7 +392,6 @@ Partial Public Class Mivorio_Tributario
             My.Forms.frm_Principal.st_Status.Text = "Aguarde... Gerando Totais por Natureza - CFOP."
             Application.DoEvents()
 
-            Dim rstProduto_CF_OP_EN_CA As New Recordset
             Dim Valor_Isentas_Cfop As String = "0"
             Dim Valor_Outras_Cfop As String = "0"
 
@@ -957,9 +961,28 @@ Partial Public Class Mivorio_Tributario
 
             End Try
 
+            Fecha_Recordset_Compras(rst_Configuracao_Exportacao)
+            Fecha_Recordset_Compras(rstProduto_1)
+            Fecha_Recordset_Compras(rstProduto_PI_CO)
+            Fecha_Recordset_Compras(rstProduto_TO_FI_EN_CA)
+            Fecha_Recordset_Compras(rstProduto_IT_EN_CA)
+            Fecha_Recordset_Compras(rstProduto_CE_CU_EN_CA)
+            Fecha_Recordset_Compras(rstProduto_MV_EN_CA)
+            Fecha_Recordset_Compras(rstProduto_CF_EN_CA)
+            Fecha_Recordset_Compras(rstProduto_CA_EN_CA)
+            Fecha_Recordset_Compras(rstProduto_CF_OP_EN_CA)
+
             ' The report includes the method name and the web service reply, which is empty if the
             ' failure happened before the call.
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & MethodBase.GetCurrentMethod.Name & vbCrLf & "Retorno WebService: " & Retorno_Resultado, "", Nothing)
+        End Try
+    End Sub
+
+    Private Sub Fecha_Recordset_Compras(ByVal rst As Recordset)
+        Try
+            If rst IsNot Nothing AndAlso rst.State = CInt(ADODB.ObjectStateEnum.adStateOpen) Then rst.Close()
+        Catch ex_fecha As Exception
+
         End Try
     End Sub
 
