@@ -306,33 +306,33 @@ Partial Public Class Mivorio_Tributario
                     ' Only status 2 sends real values. Any other status sends zeros here and is
                     ' flagged CDSITUACAO 2 and CANCELADA 1 below.
                     If .Fields("CD_STATUS").Value = 2 Then
-                        ' CDbl converted to String uses the current culture's decimal separator.
-                        ' These header values are not forced to a dot as the detail sections are.
-                        xmlDoc.WriteElementString("VALORCONTABIL", CDbl(.Fields("VL_TOTAL").Value))
+                        ' CDbl converted to String uses the current culture's decimal separator,
+                        ' so the comma is replaced with a dot as in the detail sections.
+                        xmlDoc.WriteElementString("VALORCONTABIL", Replace(CDbl(.Fields("VL_TOTAL").Value), ",", "."))
                     Else
                         xmlDoc.WriteElementString("VALORCONTABIL", "0")
                     End If
 
                     If .Fields("CD_STATUS").Value = 2 Then
-                        xmlDoc.WriteElementString("VALORBASEIPI", CDbl(.Fields("VL_BASE_IPI").Value))
+                        xmlDoc.WriteElementString("VALORBASEIPI", Replace(CDbl(.Fields("VL_BASE_IPI").Value), ",", "."))
                     Else
                         xmlDoc.WriteElementString("VALORBASEIPI", "0")
                     End If
 
 
                     If .Fields("CD_STATUS").Value = 2 Then
-                        xmlDoc.WriteElementString("VALORIPI", CDbl(.Fields("VL_IPI").Value))
+                        xmlDoc.WriteElementString("VALORIPI", Replace(CDbl(.Fields("VL_IPI").Value), ",", "."))
                     Else
                         xmlDoc.WriteElementString("VALORIPI", "0")
                     End If
 
 
                     xmlDoc.WriteElementString("VALORISENTASIPI", Cupom_VlISSQN)
-                    xmlDoc.WriteElementString("VALOROUTRASIPI", Cupom_SubTotal)
+                    xmlDoc.WriteElementString("VALOROUTRASIPI", Replace(Cupom_SubTotal, ",", "."))
 
                     ' Only the exact text "ISENTO" marks the customer as a non-contributor. Any
                     ' other value, including a null, marks it as a contributor.
-                    If .Fields("NR_IE_CLIENTE").Value = "ISENTO" Then
+                    If IsDBNull(.Fields("NR_IE_CLIENTE").Value) = False AndAlso .Fields("NR_IE_CLIENTE").Value = "ISENTO" Then
                         xmlDoc.WriteElementString("CONTRIBUINTE", "0")
                     Else
                         xmlDoc.WriteElementString("CONTRIBUINTE", "1")
@@ -346,11 +346,11 @@ Partial Public Class Mivorio_Tributario
                     xmlDoc.WriteElementString("COMPLHIST", .Fields("DS_CODIGO_HIST_FIS").Value)
                     xmlDoc.WriteElementString("MODELOSINTEGRA", .Fields("CD_MODELO").Value)
 
-                    xmlDoc.WriteElementString("VALORDESCONTO", .Fields("VL_DESCONTO").Value)
-                    xmlDoc.WriteElementString("VALORABATTRIBUTADO", .Fields("VL_ABTNAOTRIBUTADO").Value)
-                    xmlDoc.WriteElementString("VALORFRETE", .Fields("VL_FRETE").Value)
-                    xmlDoc.WriteElementString("VALOROUTRAS", .Fields("VL_OUTRAS").Value)
-                    xmlDoc.WriteElementString("VALORSEGURO", .Fields("VL_SEGURO").Value)
+                    xmlDoc.WriteElementString("VALORDESCONTO", Replace(Format(CDbl(.Fields("VL_DESCONTO").Value), "0.00"), ",", "."))
+                    xmlDoc.WriteElementString("VALORABATTRIBUTADO", Replace(Format(CDbl(.Fields("VL_ABTNAOTRIBUTADO").Value), "0.00"), ",", "."))
+                    xmlDoc.WriteElementString("VALORFRETE", Replace(Format(CDbl(.Fields("VL_FRETE").Value), "0.00"), ",", "."))
+                    xmlDoc.WriteElementString("VALOROUTRAS", Replace(Format(CDbl(.Fields("VL_OUTRAS").Value), "0.00"), ",", "."))
+                    xmlDoc.WriteElementString("VALORSEGURO", Replace(Format(CDbl(.Fields("VL_SEGURO").Value), "0.00"), ",", "."))
 
 
                     xmlDoc.WriteElementString("EMITENTE", "P")
