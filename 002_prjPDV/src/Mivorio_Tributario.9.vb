@@ -50,6 +50,8 @@ Partial Public Class Mivorio_Tributario
                 ' With no rows, the method returns before any web service call.
                 If .RecordCount = 0 Then
                     MsgBox("Nenhuma Material Encontrado. Verifique seus Critérios de Pesquisa.", MsgBoxStyle.Critical, My.Application.Info.Title)
+                    .Close()
+                    xmlw.Close()
                     Exit Sub
                 Else
                     Loading_Inicia()
@@ -76,6 +78,7 @@ Partial Public Class Mivorio_Tributario
                         .MoveNext()
                     End While
                 End If
+                .Close()
             End With
 
             xmlw.WriteEndElement()
