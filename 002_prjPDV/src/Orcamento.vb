@@ -2030,10 +2030,8 @@ Public Class Orcamento
             _st = New Diagnostics.StackTrace(ex, True)
             Call Procedures.Trata_Erros(jalneMex.Erros.TratarErro(GetType(Orcamento).Name, System.Reflection.MethodBase.GetCurrentMethod.Name, ex, _st), "", Nothing)
         Finally
-            ' Close needs an open Recordset. If Open failed, this call raises from inside Finally.
-            ' That error skips this method's Catch and reaches the Catch in OnPropertyChange,
-            ' which also skips its Inicializar call.
-            rsDados.Close()
+            ' Close needs an open Recordset, so it is only called when Open succeeded.
+            If rsDados.State = 1 Then rsDados.Close()
             rsDados = Nothing
         End Try
 
