@@ -987,9 +987,9 @@ Public Class OrcamentoConfiguracao
             ' defaults.
             Call Trata_Erros(strMsg, "", Nothing)
         Finally
-            ' This runs on both the success and the error path, so the recordset is closed whether
-            ' or not loading finished.
-            Reg.Close()
+            ' This runs on both the success and the error path, so the recordset, if it opened, is
+            ' closed whether or not loading finished.
+            If Reg.State = 1 Then Reg.Close()
             ' Drops this method's reference to the recordset once it has been closed.
             Reg = Nothing
         End Try
