@@ -1741,12 +1741,12 @@ Public Class OrcamentoItens
             _st = New StackTrace(ex, True)
             ' The error is passed to Erros.TratarErro and Trata_Erros and then swallowed.
             ' Properties set before the failure keep their new values.
-            Trata_Erros(Erros.TratarErro(GetType(Orcamento).Name,
+            Trata_Erros(Erros.TratarErro(GetType(OrcamentoItens).Name,
                                  System.Reflection.MethodInfo.GetCurrentMethod.Name, ex, _st), "", Nothing)
         Finally
-            ' Runs after both success and failure, so the Recordset is always closed before the
+            ' Runs after both success and failure, so an open Recordset is always closed before the
             ' method returns.
-            Rs.Close()
+            If Rs.State = 1 Then Rs.Close()
             ' Drops the reference to the Recordset.
             Rs = Nothing
         End Try
