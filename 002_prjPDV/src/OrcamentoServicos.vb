@@ -256,11 +256,11 @@ Public Class OrcamentoServicos
             ' If a field fails partway through a row, the properties assigned before it keep their
             ' new values. The remaining properties keep their old ones, so the object can mix two
             ' rows or two quotes.
-            Call Trata_Erros(jalneMex.Erros.TratarErro(GetType(Orcamento).Name, System.Reflection.MethodBase.GetCurrentMethod().Name, ex, _st), "", Nothing)
+            Call Trata_Erros(jalneMex.Erros.TratarErro(GetType(OrcamentoServicos).Name, System.Reflection.MethodBase.GetCurrentMethod().Name, ex, _st), "", Nothing)
         Finally
             ' This runs on success and on failure alike. The recordset is closed and released here
             ' rather than reused.
-            AdoServicos.Close()
+            If AdoServicos.State = 1 Then AdoServicos.Close()
             AdoServicos = Nothing
         End Try
     End Sub
