@@ -330,10 +330,12 @@ Public Class Orcamentos_Itens
 #Region "GRAVAÇÃO DE DADOS"
 
     ''' <summary>
-    ''' Neither failure property is cleared here, so a value left from an earlier call stays. A
-    ''' leftover FALHA_VALIDACAO also skips the insert.
+    ''' FALHA_VALIDACAO is cleared at the start of each call. FALHA is not cleared here, so a
+    ''' value left from an earlier call stays.
     ''' </summary>
     Public Sub Gravar()
+
+        FALHA_VALIDACAO = Nothing
 
         Try
             ' ########################################
@@ -364,8 +366,8 @@ Public Class Orcamentos_Itens
         ' ###############################################################
         If FALHA_VALIDACAO Is Nothing Then
 
+            Dim Protocolo As New ADODB.Recordset
             Try
-                Dim Protocolo As New ADODB.Recordset
                 Dim ComandoSQL As String = ""
 
                 With Protocolo
@@ -446,6 +448,10 @@ Public Class Orcamentos_Itens
 
             Catch ex As Exception
                 FALHA = ex
+            Finally
+                If Protocolo.State <> ObjectStateEnum.adStateClosed Then
+                    Protocolo.Close()
+                End If
             End Try
         End If
 
