@@ -65,11 +65,11 @@ Public Class Orcamentos_Servicos
         CD_ITEM = cdItem
 
         ' When a source quote is given, its discount value and percentage are copied onto this
-        ' line. The filter uses only the copied quote's code, not CD_ITEM. CDbl passes each value
+        ' line. The filter uses the copied quote's code and CD_ITEM. CDbl passes each value
         ' through Double before it is stored as Decimal.
         If CD_ORCAMENTO_COPIA <> 0 Then
-            VL_DESCONTO = CDbl(Funcoes.Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod().Name, GetType(Orcamentos_Servicos).Name, "VL_DESCONTO", "SEL_ORCAMENTOS_SERVICOS", "CD_ORCAMENTO = " & CD_ORCAMENTO_COPIA, "", "", False))
-            PR_DESCONTO = CDbl(Funcoes.Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod().Name, GetType(Orcamentos_Servicos).Name, "PR_DESCONTO", "SEL_ORCAMENTOS_SERVICOS", "CD_ORCAMENTO = " & CD_ORCAMENTO_COPIA, "", "", False))
+            VL_DESCONTO = CDbl(Funcoes.Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod().Name, GetType(Orcamentos_Servicos).Name, "VL_DESCONTO", "SEL_ORCAMENTOS_SERVICOS", "CD_ORCAMENTO = " & CD_ORCAMENTO_COPIA & " AND CD_ITEM = " & CD_ITEM, "", "", False))
+            PR_DESCONTO = CDbl(Funcoes.Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod().Name, GetType(Orcamentos_Servicos).Name, "PR_DESCONTO", "SEL_ORCAMENTOS_SERVICOS", "CD_ORCAMENTO = " & CD_ORCAMENTO_COPIA & " AND CD_ITEM = " & CD_ITEM, "", "", False))
         End If
 
     End Sub
@@ -315,10 +315,12 @@ Public Class Orcamentos_Servicos
 #Region "GRAVAÇÃO DE DADOS"
 
     ''' <summary>
-    ''' Neither failure property is cleared here, so a value left from an earlier call stays. A
-    ''' leftover FALHA_VALIDACAO also skips the insert.
+    ''' FALHA_VALIDACAO is cleared at the start of each call. FALHA is not cleared here, so a
+    ''' value left from an earlier call stays.
     ''' </summary>
     Public Sub Gravar()
+
+        FALHA_VALIDACAO = Nothing
 
         Try
             ' ########################################
@@ -349,8 +351,8 @@ Public Class Orcamentos_Servicos
         ' ###############################################################
         If FALHA_VALIDACAO Is Nothing Then
 
+            Dim Protocolo As New ADODB.Recordset
             Try
-                Dim Protocolo As New ADODB.Recordset
                 Dim ComandoSQL As String = ""
 
                 With Protocolo
@@ -411,6 +413,10 @@ Public Class Orcamentos_Servicos
 
             Catch ex As Exception
                 FALHA = ex
+            Finally
+                If Protocolo.State = ObjectStateEnum.adStateOpen Then
+                    Protocolo.Close()
+                End If
             End Try
         End If
 
