@@ -475,7 +475,7 @@ ByVal Sign As Integer) As Integer
     If sACK = 21 Then
       MsgBox("A Impressora retornou NAK !" & vbCr &
               "Erro de Protocolo de Comunicação !", vbInformation, "Atenção")
-      Return True
+      Return False
     End If
     ' Order matters here. ST1 is decoded before ST2 and ST3, and the first byte that yields a
     ' message stops the check, so later bytes are never shown.
