@@ -278,8 +278,8 @@ Partial Module Procedures
 
                 Select Case frm_Chamou
                     Case "frm_NFe_Gerenciamento_Faturamento",
-                         "frm_NFe_Gerenciamento_Outras"
-                    Case "frm_NFe_Armazena_XML_Faturamento",
+                         "frm_NFe_Gerenciamento_Outras",
+                         "frm_NFe_Armazena_XML_Faturamento",
                          "frm_NFe_Armazena_XML_Outras"
                         ' File.CreateText replaces any earlier distribution file for the same
                         ' key. The output uses the same -ped-can.xml name as the source

@@ -297,8 +297,7 @@ Partial Module Procedures
                     Select Case frm_Chamou
                         Case "frm_NFCe_Gerenciamento_Arquivo_XML"
                             createText = System.IO.File.CreateText(cDiretorio & "\NFe\Distribuicao\" & Chave_Nfe & "-procNFe.xml")
-                        Case "frm_NFe_Gerenciamento_Faturamento", "frm_NFe_Gerenciamento_Outras"
-                        Case "frm_NFe_Armazena_XML_Faturamento", "frm_NFe_Armazena_XML_Outras"
+                        Case "frm_NFe_Gerenciamento_Faturamento", "frm_NFe_Gerenciamento_Outras", "frm_NFe_Armazena_XML_Faturamento", "frm_NFe_Armazena_XML_Outras"
                             createText = System.IO.File.CreateText(cDiretorio & "\NFe\Distribuicao\" & Recibo_Nfe & "-procNFe.xml")
                         Case "frm_SATCFe_Gerenciamento_Arquivo_XML"
                             createText = System.IO.File.CreateText(cDiretorio & String.Format("\{0}\Distribuicao\", vDiretorioImpCupom) & cChave_NFe & ".xml")
