@@ -8,12 +8,12 @@ Partial Module Procedures
     ''' (origin 7).
     ''' </summary>
     Public Sub Gera_Desdobramento_Custos_Automatico(Comando As Long, Cod_Lancamento As String)
+        Dim Rst_Desdob As Recordset = Nothing
+        Dim CustoPerc As Recordset = Nothing
         Try
 
-            Dim Rst_Desdob As Recordset
             Dim Str_SQL As String
             Dim lngItem As Long
-            Dim CustoPerc As Recordset
             Dim Dta_Atual As String
 
             ' Cod_Lancamento is concatenated directly into the SQL text below, so only numeric
@@ -146,11 +146,18 @@ Partial Module Procedures
                             Str_SQL = String.Empty
                             If .RecordCount > 0 Then
                                 ' Verifica se Possui Algum Centro de Custo de Preenchimento Obrigatório
-                                If IsDBNull(.Fields("CD_CENTRO_CUSTO_SAIDA").Value) And
-                                   IsDBNull(.Fields("CD_CENTRO_CUSTO").Value) And
-                                   IsDBNull(.Fields("CD_CENTRO_CUSTO_SAIDA_SUBGRUPO").Value) Then
+                                Dim Possui_Centro_Custo As Boolean = False
+                                Do While Not .EOF
+                                    If Not (IsDBNull(.Fields("CD_CENTRO_CUSTO_SAIDA").Value) And
+                                            IsDBNull(.Fields("CD_CENTRO_CUSTO").Value) And
+                                            IsDBNull(.Fields("CD_CENTRO_CUSTO_SAIDA_SUBGRUPO").Value)) Then Possui_Centro_Custo = True
+                                    .MoveNext()
+                                Loop
+                                .MoveFirst()
+                                If Not Possui_Centro_Custo Then
                                     If .State = 1 Then .Close()
                                     Rst_Desdob = Nothing
+                                    frm_Principal.st_Status.Text = "Pronto."
                                     Exit Sub
                                 End If
 
@@ -322,6 +329,10 @@ Partial Module Procedures
             ' Rows already saved by Update before an error stay in the table. Nothing here removes
             ' them.
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, "", Nothing)
+            If CustoPerc IsNot Nothing AndAlso CustoPerc.State = 1 Then
+                CustoPerc.Close()
+            End If
+            If Rst_Desdob IsNot Nothing AndAlso Rst_Desdob.State = 1 Then Rst_Desdob.Close()
         End Try
 
     End Sub
