@@ -204,6 +204,7 @@ Partial Module Procedures
                     ' Only a "T" tax type fills these. Every other type keeps 0.
                     BST = 0
                     ICMS = 0
+                    CST_x_ECF = "000"
 
                     ' The third character of the tax code is the tax type. For "T", characters 4-7
                     ' are a rate such as "1800", which gives 18,00.
@@ -217,9 +218,8 @@ Partial Module Procedures
 
                     End If
 
-                    ' These checks run after the "T" branch and override it. CST_x_ECF is not
-                    ' reset per item, so a code matching no branch keeps the previous item's
-                    ' value.
+                    ' These checks run after the "T" branch and override it. CST_x_ECF is reset
+                    ' per item, so a code matching no branch keeps "000".
                     If Mid(CST, 1, 1) = "F" Or Trim(Mid(CST, 1, 1)) = "" Then
                         CST_x_ECF = "060"
                     End If
