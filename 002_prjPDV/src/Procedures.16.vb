@@ -362,8 +362,8 @@ TentarNovamenteRST:
         Dim da2 As New OleDb.OleDbDataAdapter
         ' Copies the ADODB recordset into the DataSet under tableName before the recordset is
         ' closed.
-        da2.Fill(dataSet, rst, tableName)
         If rst.State = ADODB.ObjectStateEnum.adStateOpen Then
+            da2.Fill(dataSet, rst, tableName)
             rst.Close()
         End If
         rst = Nothing
