@@ -43,11 +43,12 @@ Partial Module Procedures
         ' Only numeric codes get past this point, and they are concatenated straight into the
         ' WHERE clause. Anything else returns without touching the status bar.
         If IsNumeric(Cod_PDV) = False Then Exit Sub
+        Dim Rst_Registro As ADODB.Recordset = Nothing
         Try
 
             frm_Principal.st_Status.Text = "Aguarde... Verificando Financeiro PDV [" & Cod_PDV & "]."
 
-            Dim Rst_Registro As New ADODB.Recordset
+            Rst_Registro = New ADODB.Recordset
             Dim SqlPDV As String = String.Empty
             Dim Ds_Forma_Pagto_ECF As String = String.Empty
 
@@ -92,6 +93,11 @@ Partial Module Procedures
         Catch Erro As Exception
             ' The status text is reset to "Pronto." only on success; after an error it keeps the
             ' "Aguarde..." message.
+            Try
+                If Rst_Registro IsNot Nothing AndAlso Rst_Registro.State = 1 Then Rst_Registro.Close()
+            Catch
+            End Try
+            Rst_Registro = Nothing
             Trata_Erros(Erro.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, "", Nothing)
         End Try
     End Sub
