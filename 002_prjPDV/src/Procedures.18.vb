@@ -144,6 +144,8 @@ Partial Module Procedures
 
         Catch ex As Exception
 
+            Formulario.Cursor = Cursors.Default
+
             ' Errors are shown with the form name and this method's name, and they are not
             ' rethrown.
             Trata_Erros(TratamentoErros.TratarMensagens(ex) & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Formulario.Name, ex)
