@@ -232,8 +232,8 @@ Partial Module Procedures
 
             'O Status do PDV deve ser Alterado para Cancelado
             Try
-                ' A non-numeric Cd_PDV is reported by the inner handler and leaves codigoPdv at 0.
-                ' Execution still continues to the steps below.
+                ' A non-numeric Cd_PDV or a failed update is reported by the inner handler, and the
+                ' steps below are then skipped.
                 codigoPdv = Long.Parse(Cd_PDV)
                 RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV SET CD_STATUS = 4, CD_STATUS_PDV_STANDALONE = -1, CD_USUARIO_CANCELOU = " & Cod_Usuario_Cancelou_Cupom_Fiscal & " WHERE CD_PDV = " & codigoPdv)
 
@@ -243,6 +243,7 @@ Partial Module Procedures
                 GravarMD5("CD_PDV = " & frm_Principal.st_PDV.Text, "TBL_PDV_ITENS", "")
             Catch ex As Exception
                 Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Formulario.Name, Nothing)
+                Exit Sub
             End Try
 
             'tentativa de garantir que o valor do CANCELADO ALTERNATIVO A MAIOR esteja OK
@@ -272,7 +273,7 @@ Partial Module Procedures
             ' The TBL_PDV hash is recomputed after the cancellation document is recorded, this
             ' time keyed by codigoPdv.
             GravarMD5("CD_PDV = " & codigoPdv, "TBL_PDV", "")
-        Catch ex As Pririro.PririroException
+        Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Formulario.Name, Nothing)
         End Try
 
