@@ -254,6 +254,10 @@ Partial Module Procedures
 
             frm_Principal.st_Status.Text = "Aguarde... Carregando Configurações Financeiras."
 
+            ' Both branches assign Nr_Fabricacao_ECF, and the file read below replaces it when no
+            ' serial is known.
+            BuscarNumeroFabricacaoECF()
+
             ' The file is read only when no serial is already known. Only its first line is used,
             ' and it is decrypted before use.
             If Trim(Nr_Fabricacao) = "" Then
@@ -264,19 +268,15 @@ Partial Module Procedures
 
                     frm_Principal.lbl_Produto.Text = "Verificando Configuração do ECF."
 
-                    Dim re As System.IO.StreamReader
-                    re = New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\ConfigECF.txt")
-                    Nr_Fabricacao_ECF = re.ReadLine
-                    Nr_Fabricacao_ECF = Criptos.clsCrypto(Nr_Fabricacao_ECF, False)
-                    re.Close()
+                    Using re As New System.IO.StreamReader(My.Application.Info.DirectoryPath & "\ConfigECF.txt")
+                        Nr_Fabricacao_ECF = re.ReadLine
+                        Nr_Fabricacao_ECF = Criptos.clsCrypto(Nr_Fabricacao_ECF, False)
+                    End Using
 
                 End If
 
             End If
 
-            ' Both branches assign Nr_Fabricacao_ECF, so whatever the file read above left there
-            ' is replaced before the query below uses it.
-            BuscarNumeroFabricacaoECF()
 
             SQL = "SELECT NR_SERIE, " &
             "NR_CPFCNPJ_FILIAL, " &
