@@ -145,7 +145,7 @@ Module Procedures
                                                                                                "3,                 " &
                                                                                                "CD_FORMA_PAGAMENTO, " &
                                                                                                "DS_FORMA_PAGAMENTO, " &
-                                                                                               "'" & IIf(Trim(Ds_Forma_Pagamento_ECF) = "", "NULL", Replace(Ds_Forma_Pagamento_ECF, "'", "''")) & "', " &
+                                                                                               IIf(Trim(Ds_Forma_Pagamento_ECF) = "", "NULL", "'" & Replace(Ds_Forma_Pagamento_ECF, "'", "''") & "'") & ", " &
                                                                                                "NR_DOCUMENTO, " &
                                                                                                "'" & Replace(Nr_Fabricacao_ECF, "'", "''") & "', " &
                                                                                                "DT_LANCAMENTO, " &
@@ -175,7 +175,7 @@ Module Procedures
                                                                                                "3,                 " &
                                                                                                "0,                  " &
                                                                                                "DS_FORMA_PAGAMENTO, " &
-                                                                                               "'" & IIf(Trim(Ds_Forma_Pagamento_ECF) = "", "NULL", Replace(Ds_Forma_Pagamento_ECF, "'", "''")) & "', " &
+                                                                                               IIf(Trim(Ds_Forma_Pagamento_ECF) = "", "NULL", "'" & Replace(Ds_Forma_Pagamento_ECF, "'", "''") & "'") & ", " &
                                                                                                "NR_DOCUMENTO, " &
                                                                                                "'" & Replace(Nr_Fabricacao_ECF, "'", "''") & "', " &
                                                                                                "DT_LANCAMENTO, " &
@@ -218,7 +218,7 @@ Module Procedures
                                                                                                "'COMPROVANTES NAO FISCAIS',                 " &
                                                                                                "2,                  " &
                                                                                                "0, DS_FORMA_PAGAMENTO, " &
-                                                                                               "'" & IIf(Trim(Ds_Forma_Pagamento_ECF) = "", "NULL", Replace(Ds_Forma_Pagamento_ECF, "'", "''")) & "', " &
+                                                                                               IIf(Trim(Ds_Forma_Pagamento_ECF) = "", "NULL", "'" & Replace(Ds_Forma_Pagamento_ECF, "'", "''") & "'") & ", " &
                                                                                                "NR_DOCUMENTO, " &
                                                                                                "'" & Replace(Nr_Fabricacao_ECF, "'", "''") & "', " &
                                                                                                "DT_LANCAMENTO, " &
@@ -247,7 +247,7 @@ Module Procedures
                                                                                                "3,                 " &
                                                                                                "CD_FORMA_PAGAMENTO, " &
                                                                                                "DS_FORMA_PAGAMENTO, " &
-                                                                                               "'" & IIf(Trim(Ds_Forma_Pagamento_ECF) = "", "NULL", Replace(Ds_Forma_Pagamento_ECF, "'", "''")) & "', " &
+                                                                                               IIf(Trim(Ds_Forma_Pagamento_ECF) = "", "NULL", "'" & Replace(Ds_Forma_Pagamento_ECF, "'", "''") & "'") & ", " &
                                                                                                "NR_DOCUMENTO, " &
                                                                                                "'" & Replace(Nr_Fabricacao_ECF, "'", "''") & "', " &
                                                                                                "DT_LANCAMENTO, " &
@@ -276,7 +276,7 @@ Module Procedures
                                                                                                "3,                 " &
                                                                                                "0,                  " &
                                                                                                "DS_FORMA_PAGAMENTO, " &
-                                                                                               "'" & IIf(Trim(Ds_Forma_Pagamento_ECF) = "", "NULL", Replace(Ds_Forma_Pagamento_ECF, "'", "''")) & "', " &
+                                                                                               IIf(Trim(Ds_Forma_Pagamento_ECF) = "", "NULL", "'" & Replace(Ds_Forma_Pagamento_ECF, "'", "''") & "'") & ", " &
                                                                                                "NR_DOCUMENTO, " &
                                                                                                "'" & Replace(Nr_Fabricacao_ECF, "'", "''") & "', " &
                                                                                                "DT_LANCAMENTO, " &
