@@ -178,7 +178,9 @@ Partial Module Procedures
                         End If
 
                     End With
+                    If rsGeraDesdobra.State = ADODB.ObjectStateEnum.adStateOpen Then rsGeraDesdobra.Close()
                     rsGeraDesdobra = Nothing
+                    If rsGravaDesdobra.State = ADODB.ObjectStateEnum.adStateOpen Then rsGravaDesdobra.Close()
                     rsGravaDesdobra = Nothing
                 End If
             End If
@@ -219,6 +221,8 @@ Partial Module Procedures
             wp = proxyObject
 
         End If
+
+        ChaveProxy.Close()
 
         Get_Proxy = wp
 
