@@ -119,6 +119,8 @@ Partial Module Procedures
 
         Catch ex As Exception
 
+            Variaveis.Gera_Grupo_Difal_NFe = False
+
         End Try
 
     End Sub
@@ -375,7 +377,11 @@ Retorno:
                 End If
             End With
 
-            Call GravarMD5($"CD_LANCAMENTO = {CodLancamento}", "TBL_NOTAS_FATURAMENTO")
+            If Origem = "NFV" Then
+                Call GravarMD5($"CD_LANCAMENTO = {CodLancamento}", "TBL_NOTAS_FATURAMENTO")
+            Else
+                Call GravarMD5($"CD_NOTA = {CodLancamento}", "TBL_NOTAS_EMITIDAS")
+            End If
 
         Catch Err As Exception
             Call Trata_Erros(Err.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name)
@@ -536,6 +542,12 @@ Retorno:
         Catch Err As Exception
 
             ' Cleanup errors are ignored so that the original error is the one reported.
+            Try
+                ConexaoLocal.RollbackTrans()
+            Catch ex As Exception
+
+            End Try
+
             Try
                 ConexaoLocal.Close()
                 ConexaoLocal = Nothing
