@@ -70,14 +70,14 @@ Partial Module Procedures
 
                 End If
 
-                Vl_Impostos = Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF").Value
-                Nr_Aliq_Impostos = Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF").Value
-                Vl_Impostos_Fed = Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_FEDERAL").Value
-                Nr_Aliq_Impostos_Fed = Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_FEDERAL").Value
-                Vl_Impostos_Est = Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_ESTADUAL").Value
-                Nr_Aliq_Impostos_Est = Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_ESTADUAL").Value
-                Vl_Impostos_Mun = Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_MUNICIPAL").Value
-                Nr_Aliq_Impostos_Mun = Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_MUNICIPAL").Value
+                Vl_Impostos = Convert.ToString(Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF").Value)
+                Nr_Aliq_Impostos = Convert.ToString(Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF").Value)
+                Vl_Impostos_Fed = Convert.ToString(Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_FEDERAL").Value)
+                Nr_Aliq_Impostos_Fed = Convert.ToString(Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_FEDERAL").Value)
+                Vl_Impostos_Est = Convert.ToString(Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_ESTADUAL").Value)
+                Nr_Aliq_Impostos_Est = Convert.ToString(Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_ESTADUAL").Value)
+                Vl_Impostos_Mun = Convert.ToString(Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_MUNICIPAL").Value)
+                Nr_Aliq_Impostos_Mun = Convert.ToString(Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_MUNICIPAL").Value)
 
             End If
 
@@ -286,14 +286,14 @@ Partial Module Procedures
 
                 End If
 
-                Vl_Impostos = Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF").Value
-                Nr_Aliq_Impostos = Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF").Value
-                Vl_Impostos_Fed = Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_FEDERAL").Value
-                Nr_Aliq_Impostos_Fed = Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_FEDERAL").Value
-                Vl_Impostos_Est = Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_ESTADUAL").Value
-                Nr_Aliq_Impostos_Est = Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_ESTADUAL").Value
-                Vl_Impostos_Mun = Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_MUNICIPAL").Value
-                Nr_Aliq_Impostos_Mun = Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_MUNICIPAL").Value
+                Vl_Impostos = Convert.ToString(Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF").Value)
+                Nr_Aliq_Impostos = Convert.ToString(Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF").Value)
+                Vl_Impostos_Fed = Convert.ToString(Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_FEDERAL").Value)
+                Nr_Aliq_Impostos_Fed = Convert.ToString(Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_FEDERAL").Value)
+                Vl_Impostos_Est = Convert.ToString(Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_ESTADUAL").Value)
+                Nr_Aliq_Impostos_Est = Convert.ToString(Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_ESTADUAL").Value)
+                Vl_Impostos_Mun = Convert.ToString(Rst_Lei_Transparencia.Fields("VL_TRIBUTOS_NF_MUNICIPAL").Value)
+                Nr_Aliq_Impostos_Mun = Convert.ToString(Rst_Lei_Transparencia.Fields("NR_ALIQUOTA_TRIBUTOS_NF_MUNICIPAL").Value)
 
             End If
 
