@@ -17,9 +17,9 @@ Imports Mivorio.Empresarial.Negocios
 Imports Mivorio.Empresarial.DBO
 Partial Module Procedures
     ''' <summary>
-    ''' Returns False only when the stock check finds a shortage. It stays True when the order has
-    ''' no raw material, when X_Cancelar is set, or when the check is turned off. An exception is
-    ''' passed to Trata_Erros, and the function then returns whatever value it held at that point.
+    ''' Returns False when the stock check finds a shortage or an exception occurs. It stays True
+    ''' when the order has no raw material, when X_Cancelar is set, or when the check is turned
+    ''' off. An exception is passed to Trata_Erros, and the function then returns False.
     ''' </summary>
     Public Function Calcula_Estoque_OS(ByVal Cod_Ordem As Long, _
                                        ByVal Formulario As Form, _
@@ -28,11 +28,12 @@ Partial Module Procedures
 
         Calcula_Estoque_OS = True
 
+        Dim Rst_Ordem_Servico_Materia_Prima As New ADODB.Recordset
+        Dim Rst_Ordem_Servico_Materia_Prima_Soma As ADODB.Recordset = Nothing
+
         Try
 
             frm_Principal.st_Status.Text = "Aguarde... Verificando Matéria Prima."
-
-            Dim Rst_Ordem_Servico_Materia_Prima As New ADODB.Recordset
 
             Dim Sql As String = ""
 
@@ -62,7 +63,7 @@ Partial Module Procedures
 
                         frm_Principal.st_Status.Text = "Aguarde... Verificando Estoque Matéria Prima."
 
-                        Dim Rst_Ordem_Servico_Materia_Prima_Soma As New ADODB.Recordset
+                        Rst_Ordem_Servico_Materia_Prima_Soma = New ADODB.Recordset
                         Rst_Ordem_Servico_Materia_Prima_Soma.ActiveConnection = ConexaoBd.CnBanco
                         Rst_Ordem_Servico_Materia_Prima_Soma.CursorLocation = CursorLocationEnum.adUseClient
                         ' Summing per material catches an order that lists the same material on
@@ -198,12 +199,16 @@ Partial Module Procedures
                 End If
             End If
 
-            ' Reached only when no exception occurred. After an error the recordset is left open.
+            ' Reached only when no exception occurred. After an error the Finally block closes it.
             Rst_Ordem_Servico_Materia_Prima.Close()
             Rst_Ordem_Servico_Materia_Prima = Nothing
 
         Catch ex As Exception
+            Calcula_Estoque_OS = False
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        Finally
+            If Rst_Ordem_Servico_Materia_Prima_Soma IsNot Nothing AndAlso Rst_Ordem_Servico_Materia_Prima_Soma.State <> ObjectStateEnum.adStateClosed Then Rst_Ordem_Servico_Materia_Prima_Soma.Close()
+            If Rst_Ordem_Servico_Materia_Prima IsNot Nothing AndAlso Rst_Ordem_Servico_Materia_Prima.State <> ObjectStateEnum.adStateClosed Then Rst_Ordem_Servico_Materia_Prima.Close()
         End Try
 
     End Function
@@ -259,11 +264,11 @@ Partial Module Procedures
 
                 End While
 
-                ' Closed only when rows were found. An empty result is left open.
-                Rst_Consulta_Aliquotas_ISS.Close()
-                Rst_Consulta_Aliquotas_ISS = Nothing
-
             End If
+
+            ' Closed whether or not rows were found.
+            Rst_Consulta_Aliquotas_ISS.Close()
+            Rst_Consulta_Aliquotas_ISS = Nothing
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
