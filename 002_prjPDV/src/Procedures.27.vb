@@ -125,6 +125,10 @@ Partial Module Procedures
 
                     ' Returns go to iRetorno but are not checked in this branch; success is judged
                     ' only by the files found afterwards.
+                    If File.Exists(My.Application.Info.DirectoryPath & "\PafEcf\Download.MFD") Then
+                        File.Delete(My.Application.Info.DirectoryPath & "\PafEcf\Download.MFD")
+                    End If
+
                     iRetorno = Pririro_FI_DownloadMFD("Download.MFD", "1", CDate(Dt_Inicio), CDate(Dt_Fim), "1")
 
                     If File.Exists("C:\Download.MFD") Then
@@ -145,10 +149,13 @@ Partial Module Procedures
                 Case 3
                     'Daruma
 
+                    Nome_Arquivo_MF = Montar_Nome_Arquivo_ECF()
                     iRetorno = rGerarRelatorio_ECF_Daruma("MF+", "DATAM", Replace(CDate(Dt_Inicio), "/", ""), Replace(CDate(Dt_Fim), "/", ""))
                     ' A return of 1 is treated as success by every Daruma call here.
                     If iRetorno <> 1 Then DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
 
+                    Thread.Sleep(8000)
+                    Nome_Arquivo_MFD = Montar_Nome_Arquivo_ECF()
                     iRetorno = rGerarRelatorio_ECF_Daruma("MFD+", "DATAM", Replace(CDate(Dt_Inicio), "/", ""), Replace(CDate(Dt_Fim), "/", ""))
                     If iRetorno <> 1 Then DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
 
@@ -169,6 +176,7 @@ Partial Module Procedures
                     ' text file from that file, so their order cannot change.
                     iRetorno = DLLReadLeMemorias(Nr_Porta, My.Application.Info.DirectoryPath & "\PafEcf\DOWNLOAD.TDM", Nr_Fabricacao_ECF, "0")
 
+                    Nome_Arquivo_MFD = Montar_Nome_Arquivo_ECF()
                     iRetorno = DLLATO17GeraArquivo(My.Application.Info.DirectoryPath & "\PafEcf\DOWNLOAD.TDM",
                                                 My.Application.Info.DirectoryPath & "\PafEcf\" & Nome_Arquivo_MFD,
                                                 Replace(Format(CDate(Dt_Inicio), "yyyyMMdd"), "/", ""),
@@ -183,6 +191,7 @@ Partial Module Procedures
 
                     If iRetorno <> 0 Then Epson_Verifica_iRetorno_Impressora("Arq MFD - EPSON_Obter_Dados_MF_MFD")
 
+                    Nome_Arquivo_MFD = Montar_Nome_Arquivo_ECF()
                     If File.Exists(My.Application.Info.DirectoryPath & "\PAFECF\ArquivoMFD_CTP.txt") Then
                         File.Move(My.Application.Info.DirectoryPath & "\PAFECF\ArquivoMFD_CTP.txt", My.Application.Info.DirectoryPath & "\PafEcf\" & Nome_Arquivo_MFD)
                     End If
@@ -198,6 +207,7 @@ Partial Module Procedures
                                           1, 0, TotParcial)
                     If iRetorno <> 1 Then Elgin_Verifica_iRetorno_Impressora("Elgin_GeraRFDBinario")
                     '"1= Arquivo Completo (MFD+)."
+                    Nome_Arquivo_MFD = Montar_Nome_Arquivo_ECF()
                     TotParcial = My.Application.Info.DirectoryPath & "\PAFECF\" & Nome_Arquivo_MFD
 
                     If File.Exists(My.Application.Info.DirectoryPath & "\" & Nr_Fabricacao & ".txt") Then
@@ -319,8 +329,11 @@ Partial Module Procedures
                 Case 10
                     'Pririro
 
+                    Nome_Arquivo_MF = Montar_Nome_Arquivo_ECF()
                     iRetorno = Pririro_FI_ArquivoMFDPath("", My.Application.Info.DirectoryPath & "\PafEcf\" & Nome_Arquivo_MF, Dt_Inicio, Dt_Fim, "D", "0", 0, Ds_Chave_Publica, Ds_Chave_Privada, 1)
 
+                    Thread.Sleep(8000)
+                    Nome_Arquivo_MFD = Montar_Nome_Arquivo_ECF()
                     iRetorno = Pririro_FI_ArquivoMFDPath("", My.Application.Info.DirectoryPath & "\PafEcf\" & Nome_Arquivo_MFD, Dt_Inicio, Dt_Fim, "D", "0", 1, Ds_Chave_Publica, Ds_Chave_Privada, 1)
 
             End Select
@@ -344,6 +357,10 @@ Partial Module Procedures
 
                 ' Both files are signed with the same key pair and share the Mensagem_EAD buffer.
                 iRetorno = generateEAD(My.Application.Info.DirectoryPath & "\PafEcf\\" & Nome_Arquivo_MF, Ds_Chave_Publica, Ds_Chave_Privada, Mensagem_EAD, 1)
+
+                If iRetorno = 0 And Nome_Arquivo_MF <> "" Then
+                    MsgBox("Assinatura EAD do Arquivo [ArquivoMF.txt] Falhou!", MsgBoxStyle.Information, "Atenção")
+                End If
 
                 iRetorno = generateEAD(My.Application.Info.DirectoryPath & "\PafEcf\\" & Nome_Arquivo_MFD, Ds_Chave_Publica, Ds_Chave_Privada, Mensagem_EAD, 1)
 
@@ -381,16 +398,22 @@ Partial Module Procedures
 
                 End If
 
+                frm_Principal.st_Status.Text = "Arquivo Redução Z Mensal MF e MFD Gerado com Sucesso."
+                frm_Principal.lbl_Produto.Text = "Arquivo Redução Z Mensal MF e MFD Gerado com Sucesso."
+            Else
+                frm_Principal.st_Status.Text = "Arquivo Redução Z Mensal MF e MFD Não Foi Gerado."
+                frm_Principal.lbl_Produto.Text = "Arquivo Redução Z Mensal MF e MFD Não Foi Gerado."
             End If
-
-            frm_Principal.st_Status.Text = "Arquivo Redução Z Mensal MF e MFD Gerado com Sucesso."
-            frm_Principal.lbl_Produto.Text = "Arquivo Redução Z Mensal MF e MFD Gerado com Sucesso."
 
         Catch Ex As Exception
             Trata_Erros(Ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try
 
     End Sub
+
+    Private Function Montar_Nome_Arquivo_ECF() As String
+        Return Replace(Nr_Fabricacao_ECF & "_" & Format(Busca_DataHora_Servidor(4), "yyyyMMdd HHmmss") & ".txt", " ", "_")
+    End Function
 
 #End Region
 
