@@ -170,9 +170,9 @@ Partial Module Procedures
 
 
                                 If Not IsDBNull(.Fields("CD_VENDEDOR").Value) Then
-                                    Variaveis.Cd_Vendedor = .Fields("CD_VENDEDOR").Value
+                                    Cd_Vendedor = .Fields("CD_VENDEDOR").Value
                                 Else
-                                    Variaveis.Cd_Vendedor = 0
+                                    Cd_Vendedor = "0"
                                 End If
 
                                 If Not IsDBNull(.Fields("DS_VENDEDOR").Value) Then
@@ -223,6 +223,13 @@ Partial Module Procedures
                                         ' This counter gives the "n" in the "n/total" column. It
                                         ' starts again at 1 before the second copy.
                                         Dim CONT_PARCELA As Long = 1
+
+                                        Ds_Extrato = ""
+                                        Str_Parc_Moedas = ""
+                                        Ds_Estoque_Produzido = ""
+                                        Ds_Cabec_Confissao_Divida = ""
+                                        Ds_Cabec_Parc_Moedas_Conf_Divida = ""
+                                        Ds_Rodape_Confissao_Divida = ""
 
                                         'Cabeçalho do cupom
                                         'configurado para impressora de 40 colunas
@@ -454,16 +461,6 @@ Partial Module Procedures
                                                 Call FiscNet_Verifica_iRetorno_Impressora("Gerar Carne - DLLG2_IniciaDriver: AbreGerencial", True)
 
                                                 'Imprime Coisas aqui
-                                                iRetorno = Pririro_FI_RelatorioGerencial(Ds_Extrato)
-                                                iRetorno = Pririro_FI_RelatorioGerencial(Str_Parc_Moedas)
-                                                iRetorno = Pririro_FI_RelatorioGerencial(Ds_Estoque_Produzido)
-
-                                                iRetorno = Pririro_FI_AcionaGuilhotinaMFD(0)
-
-                                                iRetorno = Pririro_FI_RelatorioGerencial(Ds_Cabec_Confissao_Divida)
-                                                iRetorno = Pririro_FI_RelatorioGerencial(Ds_Cabec_Parc_Moedas_Conf_Divida)
-                                                iRetorno = Pririro_FI_RelatorioGerencial(Ds_Rodape_Confissao_Divida)
-
                                                 Call DLLG2_AdicionaParam(iRetorno_FiscNet,
                                                                          "TextoLivre",
                                                                          Ds_Extrato,
