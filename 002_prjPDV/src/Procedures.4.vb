@@ -63,6 +63,7 @@ Partial Module Procedures
             Dim RodapeAssinaturaPRE As String = String.Empty
             Dim RodapeAssinaturaCONT As String = String.Empty
             Dim ContPar As String = String.Empty
+            Dim Imprimiu_Carne As Boolean = False
 
             ' A client-side cursor makes RecordCount return the real row count, where a
             ' server-side forward-only cursor reports -1. It also lets Rst_Vcto be rewound
@@ -180,6 +181,10 @@ Partial Module Procedures
                                             ' values must run 1, 2, 3 in the order this query
                                             ' returns rows.
                                             Dim Atraso As Long = 1
+                                            Imprimiu_Carne = True
+                                            Cabecalho_Cru = String.Empty : Itens_Cru = String.Empty : Pre_Cabecalho = String.Empty : Pre_Itens = String.Empty : Rodape_Pre = String.Empty
+                                            Cabecalho_Cont = String.Empty : Itens_Cont = String.Empty : Dados_Cont = String.Empty : Rodape_Cont = String.Empty : Itens_Assinatura = String.Empty
+                                            RodapeAssinaturaCRU = String.Empty : RodapeAssinaturaPRE = String.Empty : RodapeAssinaturaCONT = String.Empty
                                             ' This recordset is walked twice, once for the
                                             ' booklet stubs and once for the contract table, and
                                             ' each printer case rewinds it again. The
@@ -269,7 +274,7 @@ Partial Module Procedures
                                                 End If
                                                 .Close()
                                             End With
-                                            Rst_Itens = Nothing
+                                            Rst_Itens = New ADODB.Recordset
 
                                             Rodape_Cont = Rodape_Cont & vbCrLf
                                             Rodape_Cont = Rodape_Cont & "+----------------------------------------------+" & vbCrLf
@@ -918,7 +923,7 @@ Partial Module Procedures
             End With
             Rst_Principal = Nothing
 
-            If Not IsNumeric(Cod_Lancamento) = True Or Trim(Cod_Lancamento) <> "" Then
+            If Imprimiu_Carne Then
 
                 Call frm_Principal.Grava_Demais_Documentos("RG", "", "", False, "", "", "", "")
 
