@@ -36,7 +36,8 @@ namespace PririroFiscal.Tests
             var cupom = ecf.Impressora.Cupom;
             int inicio = ecf.Comandos().Length;
 
-            cupom.Abrir();
+            // A customer with CPF and address and no name, as 002 fills one from an import.
+            cupom.Abrir(new Cliente { CpfCgc = "123.456.789-09", Nome = "", Endereco = "RUA UM, 10" });
             cupom.Vender("123", "ARROZ", "01", 2, 5.50m);
             cupom.Vender("456", "FEIJAO", "02", 1, 8.00m);
             cupom.DescontarItem(1, TipoAcrescimoDesconto.Valor, 1.00m);
@@ -49,6 +50,8 @@ namespace PririroFiscal.Tests
             Assert.False(cupom.Status.Aberto);
             Assert.Equal(2, cupom.ItensVendidos.Count);
             var comandos = ecf.ComandosDesde(inicio);
+            // The document fills 29 columns, the name 30 and the address 80.
+            Assert.Equal("00 " + "123.456.789-09".PadRight(59) + "RUA UM, 10".PadRight(80), comandos.First(c => c.StartsWith("00 ")));
             var vendas = comandos.Where(c => c.StartsWith("09 ")).ToArray();
             Assert.Equal(2, vendas.Length);
             Assert.Contains("ARROZ", vendas[0]);
@@ -215,9 +218,15 @@ namespace PririroFiscal.Tests
                 pedido = File.ReadAllText(arquivo);
                 string id = "001-000 = " + solicitacao.Identificacao + "\r\n";
                 File.WriteAllText(Path.Combine(resp, "intpos.sts"), "000-000 = CRT\r\n" + id + "999-999 = 0\r\n");
-                File.WriteAllText(Path.Combine(resp, "intpos.001"), "000-000 = CRT\r\n" + id +
-                    "003-000 = 5000\r\n009-000 = 0\r\n010-000 = REDE\r\n012-000 = 987654\r\n" +
-                    "028-000 = 2\r\n029-001 = \"COMPROVANTE\"\r\n029-002 = \"VALOR 50,00\"\r\n999-999 = 0\r\n");
+                // It holds the reply to itself while it writes it.
+                using (var escrita = new StreamWriter(new FileStream(Path.Combine(resp, "intpos.001"), FileMode.Create, FileAccess.Write, FileShare.None)))
+                {
+                    escrita.Write("000-000 = CRT\r\n" + id);
+                    escrita.Flush();
+                    System.Threading.Thread.Sleep(500);
+                    escrita.Write("003-000 = 5000\r\n009-000 = 0\r\n010-000 = REDE\r\n012-000 = 987654\r\n" +
+                        "028-000 = 2\r\n029-001 = \"COMPROVANTE\"\r\n029-002 = \"VALOR 50,00\"\r\n999-999 = 0\r\n");
+                }
             });
 
             Transacao transacao = tef.EnviarSolicitacao(solicitacao);
