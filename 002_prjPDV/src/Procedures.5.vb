@@ -117,8 +117,8 @@ Partial Module Procedures
                             If .RecordCount > 0 Then
 
                                 ' Status 4 is treated as cancelled, as the message says. Only
-                                ' the first returned row is checked. Exit Sub leaves at once,
-                                ' so on this path the recordsets are not closed and
+                                ' the first returned row is checked. The sale recordset is
+                                ' closed and Exit Sub leaves at once, so on this path
                                 ' Grava_Demais_Documentos is not called.
                                 If Rst_Pesq_Cupom_Fiscal.Fields("CD_STATUS").Value = 4 Then
                                     MsgBox("O CUPOM FISCAL NÚMERO: " & .Fields("NR_CONTADOR_CUPOM_FISCAL").Value & vbNewLine &
@@ -130,6 +130,7 @@ Partial Module Procedures
                                     frm_Principal.st_Status.Text = "Pronto."
                                     frm_Principal.lbl_Produto.Text = "Pronto."
 
+                                    If .State = 1 Then .Close()
                                     Exit Sub
                                 End If
 
@@ -371,7 +372,8 @@ Partial Module Procedures
                                                         DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreGerencial")
 
                                                         ' The printer return is read right after
-                                                        ' AbreGerencial, before any text is sent.
+                                                        ' AbreGerencial, before any text is sent; the
+                                                        ' check also clears the parameters.
                                                         Call FiscNet_Verifica_iRetorno_Impressora("Gera Comprovante Entrega - DLLG2_IniciaDriver: AbreGerencial", True)
 
                                                         DLLG2_AdicionaParam(iRetorno_FiscNet, "TextoLivre", Documento_Total, 7)
@@ -596,6 +598,7 @@ Partial Module Procedures
                             frm_Principal.st_Status.Text = "Pronto."
                             frm_Principal.lbl_Produto.Text = "Pronto."
 
+                            If .State = 1 Then .Close()
                             Exit Sub
                         End If
 
@@ -982,8 +985,8 @@ Partial Module Procedures
                 End If
             End With
 
-            ' Recordsets are closed only when open. This point is not reached when a cancelled
-            ' coupon ends the method early.
+            ' Recordsets are closed only when open. A cancelled coupon closes the sale recordset
+            ' and ends the method before this point.
             If Rst_Pesq_Cupom_Fiscal.State = 1 Then Rst_Pesq_Cupom_Fiscal.Close()
             Rst_Pesq_Cupom_Fiscal = Nothing
 
