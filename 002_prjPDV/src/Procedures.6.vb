@@ -17,6 +17,8 @@ Partial Module Procedures
     ''' </summary>
     Public Sub Gera_Comprovante_Troca_Mercadoria(Optional Cod_Lancamento As String = "", Optional Cod_Cupom As String = "")
 
+        Dim RdStgv As Recordset = Nothing, RdStLc_Itens As Recordset = Nothing
+
         Try
 
             Dim Ds_Ob As String = String.Empty
@@ -41,7 +43,7 @@ Partial Module Procedures
                 Ds_Numero_Documento As String = String.Empty
 
             frm_Principal.st_Status.Text = "AGUARDE... PESQUISANDO DADOS DO LANÇAMENTO [CUPOM FISCAL]."
-            Dim RdStgv As New Recordset, RdStLc_Itens As New Recordset
+            RdStgv = New Recordset : RdStLc_Itens = New Recordset
             ' A client-side cursor is needed because RecordCount is tested below. A server-side
             ' forward-only cursor reports -1 there, which would fail the "> 0" test even when rows
             ' exist.
@@ -117,6 +119,7 @@ Partial Module Procedures
                                 MsgBox("O CUPOM FISCAL NÚMERO: " & .Fields("NR_CONTADOR_CUPOM_FISCAL").Value & vbCrLf & vbCrLf & " NÃO PODE SER IMPRESSO POIS ESTA CANCELADO NO SISTEMA!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                                 frm_Principal.st_Status.Text = "Pronto."
                                 frm_Principal.lbl_Produto.Text = "Pronto."
+                                .Close()
                                 Exit Sub
                             End If
                         End If
@@ -165,6 +168,7 @@ Partial Module Procedures
                                 ' IsNumeric is false for a null field, so a missing code keeps its
                                 ' initial 0 and does not count in the document-number choice
                                 ' below.
+                                Cd_Pre_Venda = 0 : Cd_DAV = 0 : Cd_DAV_OS = 0 : Ds_Numero_Documento = ""
                                 If IsNumeric(RdStgv.Fields("CD_PRE_VENDA").Value) Then Cd_Pre_Venda = RdStgv.Fields("CD_PRE_VENDA").Value
                                 If IsNumeric(RdStgv.Fields("CD_DAV").Value) Then Cd_DAV = RdStgv.Fields("CD_DAV").Value
                                 If IsNumeric(RdStgv.Fields("CD_DAV_OS").Value) Then Cd_DAV_OS = RdStgv.Fields("CD_DAV_OS").Value
@@ -246,6 +250,7 @@ Partial Module Procedures
                                     Sq = ""
                                     If .RecordCount > 0 Then
 
+                                        DsProdutos_1 = "" : DsProdutos_2 = "" : DsProdutos_3 = "" : DsProdutos_4 = "" : DsProdutos_5 = "" : ConsideracoesFianis = ""
                                         DsProdutos_1 = DsProdutos_1 & "+----------------------------------------------+" & vbCrLf
                                         DsProdutos_1 = DsProdutos_1 & "|       Ticket Para Troca de Mercadoria        |" & vbCrLf
                                         DsProdutos_1 = DsProdutos_1 & "+----------------------------------------------+" & vbCrLf
@@ -664,8 +669,10 @@ Partial Module Procedures
             frm_Principal.lbl_Produto.Text = "Pronto."
 
         Catch Exception As System.Exception
-            ' Any failure in the lookup, formatting or printing lands here. The recordset cleanup
-            ' and status reset above are then not run.
+            ' Any failure in the lookup, formatting or printing lands here. The status reset above
+            ' is then not run; open recordsets are closed here.
+            If RdStgv IsNot Nothing AndAlso RdStgv.State = 1 Then RdStgv.Close()
+            If RdStLc_Itens IsNot Nothing AndAlso RdStLc_Itens.State = 1 Then RdStLc_Itens.Close()
             Trata_Erros(Exception.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, "", Nothing)
         End Try
 
