@@ -219,7 +219,7 @@ Partial Module Procedures
                     Dim Vl_Primeiro_Adicional As String = Vl_Adicional_Parcelas
 
                     ' Rows are visited in grid order. The first-installment add-on rule and the
-                    ' cent distribution both use the grid row index, not NR_PARCELA.
+                    ' delete branch's cent distribution use the grid row index, not NR_PARCELA.
                     For Each Linha As DataGridViewRow In Data_Grid.Rows
 
                         If X_Deletou = False Then
@@ -253,9 +253,9 @@ Partial Module Procedures
 
                                     ' Turns the leftover amount into whole cents. Example: 100.00
                                     ' spread over 3 installments gives 33.33 each and a leftover
-                                    ' of 0.01, so Nr_Centavos becomes 1. Int rounds toward
-                                    ' negative infinity, so a negative leftover stays negative.
-                                    Nr_Centavos = Int(Nr_Centavos * 100)
+                                    ' of 0.01, so Nr_Centavos becomes 1. Round goes to the
+                                    ' nearest whole cent, so a negative leftover stays negative.
+                                    Nr_Centavos = Round(Nr_Centavos * 100)
 
                                 End If
 
@@ -280,20 +280,19 @@ Partial Module Procedures
                                 ' throughout.
                                 Dim somarCentavos As Double
 
-                                ' A row gets one extra cent when its zero-based grid index is no
-                                ' greater than the cent count. For example, Nr_Centavos = 1 gives
-                                ' the cent to grid rows 0 and 1. The index counts every grid row,
-                                ' including rows skipped by the NR_PARCELA filter, so it is not
-                                ' the position among the rewritten installments. A negative count
-                                ' takes one cent off the same rows instead.
+                                ' A row gets one extra cent when its place among the rewritten
+                                ' installments, counted from NR_PARCELA, is within the cent count.
+                                ' For example, Nr_Centavos = 1 gives the cent only to the first
+                                ' installment after the changed one. A negative count takes one
+                                ' cent off the same rows instead.
                                 If Nr_Centavos > 0 Then
-                                    If Nr_Centavos >= Linha.Index Then
+                                    If Nr_Centavos >= CDbl(Linha.Cells("NR_PARCELA").Value) - CDbl(Nr_Parcela) Then
                                         somarCentavos = 0.01
                                     Else
                                         somarCentavos = 0
                                     End If
                                 ElseIf Nr_Centavos < 0 Then
-                                    If (Nr_Centavos * -1) >= Linha.Index Then
+                                    If (Nr_Centavos * -1) >= CDbl(Linha.Cells("NR_PARCELA").Value) - CDbl(Nr_Parcela) Then
                                         somarCentavos = -0.01
                                     Else
                                         somarCentavos = 0
@@ -348,7 +347,7 @@ Partial Module Procedures
 
                                 Nr_Centavos = Format(Vl_Total_Parcelas - (Vl_Parcela * Data_Grid.RowCount), "0.00")
 
-                                Nr_Centavos = Int(Nr_Centavos * 100)
+                                Nr_Centavos = Round(Nr_Centavos * 100)
 
                             End If
 
@@ -365,13 +364,13 @@ Partial Module Procedures
                             Dim somarCentavos As Double
 
                             If Nr_Centavos > 0 Then
-                                If Nr_Centavos >= Linha.Index Then
+                                If Nr_Centavos > Linha.Index Then
                                     somarCentavos = 0.01
                                 Else
                                     somarCentavos = 0
                                 End If
                             ElseIf Nr_Centavos < 0 Then
-                                If (Nr_Centavos * -1) >= Linha.Index Then
+                                If (Nr_Centavos * -1) > Linha.Index Then
                                     somarCentavos = -0.01
                                 Else
                                     somarCentavos = 0
@@ -571,7 +570,7 @@ Partial Module Procedures
 
                                         Nr_Centavos = Format(Vl_Total_Parcelas - (Vl_Parcela * (Data_Grid.RowCount - CDbl(Nr_Parcela))), "0.00")
 
-                                        Nr_Centavos = Int(Nr_Centavos * 100)
+                                        Nr_Centavos = Round(Nr_Centavos * 100)
 
                                     End If
 
@@ -587,16 +586,16 @@ Partial Module Procedures
 
                                     Dim somarCentavos As Double
 
-                                    ' Same cent rule as in method 1: it is based on the grid index
-                                    ' across all rows.
+                                    ' Same cent rule as in method 1: it counts from the changed
+                                    ' installment's NR_PARCELA.
                                     If Nr_Centavos > 0 Then
-                                        If Nr_Centavos >= Linha.Index Then
+                                        If Nr_Centavos >= CDbl(Linha.Cells("NR_PARCELA").Value) - CDbl(Nr_Parcela) Then
                                             somarCentavos = 0.01
                                         Else
                                             somarCentavos = 0
                                         End If
                                     ElseIf Nr_Centavos < 0 Then
-                                        If (Nr_Centavos * -1) >= Linha.Index Then
+                                        If (Nr_Centavos * -1) >= CDbl(Linha.Cells("NR_PARCELA").Value) - CDbl(Nr_Parcela) Then
                                             somarCentavos = -0.01
                                         Else
                                             somarCentavos = 0
@@ -642,7 +641,7 @@ Partial Module Procedures
 
                                     Nr_Centavos = Format(Vl_Total_Parcelas - (Vl_Parcela * Data_Grid.RowCount), "0.00")
 
-                                    Nr_Centavos = Int(Nr_Centavos * 100)
+                                    Nr_Centavos = Round(Nr_Centavos * 100)
 
                                 End If
 
@@ -659,13 +658,13 @@ Partial Module Procedures
                                 Dim somarCentavos As Double
 
                                 If Nr_Centavos > 0 Then
-                                    If Nr_Centavos >= Linha.Index Then
+                                    If Nr_Centavos > Linha.Index Then
                                         somarCentavos = 0.01
                                     Else
                                         somarCentavos = 0
                                     End If
                                 ElseIf Nr_Centavos < 0 Then
-                                    If (Nr_Centavos * -1) >= Linha.Index Then
+                                    If (Nr_Centavos * -1) > Linha.Index Then
                                         somarCentavos = -0.01
                                     Else
                                         somarCentavos = 0
@@ -705,14 +704,14 @@ Partial Module Procedures
 
             End If
 
-            Call Loading_Fim()
-
-            Bar_Status.Text = "Pronto."
-
         Catch ex As Exception
             ' Errors are reported through Trata_Erros with the method name and are not rethrown,
             ' so the caller returns normally.
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+        Finally
+            Call Loading_Fim()
+
+            Bar_Status.Text = "Pronto."
         End Try
 
     End Sub

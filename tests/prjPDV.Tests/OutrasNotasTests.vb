@@ -386,6 +386,48 @@ Public Class OutrasNotasTests
                       "Titulo: CD_CLIENTE 21,00, CD_FORMA_PAGAMENTO 3,00, NR_PARCELAS 2,00, VL_TITULO 58,00, NR_PARCELA 2,00, VL_PARCELA 29,00"}, Textos.Where(Function(t) t.StartsWith("Titulo: ")))
     End Sub
 
+    ' A credit note's instalments generated (2 x 29,00), two more saved and the last one deleted: the
+    ' note's 58,00 spread again over the three left (the branch set to recalculation method 1).
+    Private Shared Sub Parcela_Excluida(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET NR_METODO_RECALCULAR_PARCELAS = 1")
+        Quando("frm_Outras_Notas", Sub(Nota)
+                                        Dim Codigo = NotaComDoisItens(Nota, "21", "3", "2")
+                                        Quando("frm_Outras_Notas_Parcelas", Sub(Parcelas)
+                                                                                Botao(Parcelas, "btn_GerarParcelas").PerformClick()
+                                                                                For Each Dias In {90, 120}
+                                                                                    ClientesTests.Tecla(Parcelas, "Cd_Novo")
+                                                                                    ItensTests.Digitar(Parcelas, "txt_VlParcela", "10,00")
+                                                                                    ItensTests.Digitar(Parcelas, "txt_DtVencimento", Date.Today.AddDays(Dias).ToString("dd/MM/yyyy"))
+                                                                                    ClientesTests.Tecla(Parcelas, "Cd_Salvar")
+                                                                                Next
+                                                                                ClientesTests.Tecla(Parcelas, "Cd_Editar")
+                                                                                Programa.Sim.Add("Confirma Exclusão Parcela Nr. : 4?")
+                                                                                ClientesTests.Tecla(Parcelas, "Cd_Excluir")
+                                                                                Programa.Nao.Add("Lançamento Financeiro de  Outras Notas não salvo." & vbCr & "Salvar Registro?")
+                                                                                Fechar(Parcelas)
+                                                                            End Sub)
+                                        Botao(Nota, "btn_Detalhamento_Parcelas").PerformClick()
+                                        VendaTests.AnotarLinhas("Parcela: ", "SELECT NR_PARCELA, VL_PARCELA FROM DBO.TBL_NOTAS_EMITIDAS_PARCELAS WHERE CD_NOTA = " & Val(Codigo) & " ORDER BY NR_PARCELA")
+                                        Fechar(Nota)
+                                    End Sub)
+        Try
+            Abrir()
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET NR_METODO_RECALCULAR_PARCELAS = NULL")
+            Relogio.Dispose()
+            Programa.Sim.Clear()
+            Programa.Nao.Clear()
+        End Try
+    End Sub
+
+    ' 58,00 over three is 19,33 with one cent left, which goes to the first instalment only.
+    <Fact>
+    Public Sub OutraNota_ParcelaExcluida_RestanteSomaOTotal()
+        Dim Textos = Programa.Executar(AddressOf Parcela_Excluida)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: "))
+        Assert.Equal({"Parcela: NR_PARCELA 1,00, VL_PARCELA 19,34", "Parcela: NR_PARCELA 2,00, VL_PARCELA 19,33", "Parcela: NR_PARCELA 3,00, VL_PARCELA 19,33"}, Textos.Where(Function(t) t.StartsWith("Parcela: ")))
+    End Sub
+
     ' The note loaded copied (Copiar): the copy's totals, then in its items window each item of the copy
     ' opened from the grid (its cost shown) and, if asked, the first one deleted; the totals read again.
     Private Shared Sub Copiada(Nota As Form, Excluir As Boolean)
