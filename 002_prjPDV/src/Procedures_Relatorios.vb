@@ -131,17 +131,19 @@ Partial Module Procedures
             SqlTS = String.Empty
 
             If recordSetVendas.RecordCount > 0 Then
-                ' These four values are read from the current row, which at this point is the
-                ' first payment-method group. If a group's sum is NULL, CDbl throws. Control
-                ' then goes to the Catch, and nothing is printed or recorded.
-                Vl_Cancelamentos = CStr(CDbl(recordSetVendas.Fields("VL_CANCELAMENTO").Value))
-                Vl_Descontos = CStr(CDbl(recordSetVendas.Fields("VL_DESCONTO").Value))
-                Vl_Troco = CStr(CDbl(recordSetVendas.Fields("VL_TROCO").Value))
+                ' These four values are summed over every payment-method group in the loop
+                ' below. If a group's sum is NULL, CDbl throws. Control then goes to the
+                ' Catch, and nothing is printed or recorded.
                 ' This overwrites the shared Variaveis.Vl_Acrescimo. In the no-sales branch
                 ' the value is left as it was.
-                Variaveis.Vl_Acrescimo = CStr(CDbl(recordSetVendas.Fields("VL_ACRESCIMO").Value))
+                Variaveis.Vl_Acrescimo = CStr(0)
 
                 While Not recordSetVendas.EOF
+
+                    Vl_Cancelamentos = CStr(CDbl(Vl_Cancelamentos) + CDbl(recordSetVendas.Fields("VL_CANCELAMENTO").Value))
+                    Vl_Descontos = CStr(CDbl(Vl_Descontos) + CDbl(recordSetVendas.Fields("VL_DESCONTO").Value))
+                    Vl_Troco = CStr(CDbl(Vl_Troco) + CDbl(recordSetVendas.Fields("VL_TROCO").Value))
+                    Variaveis.Vl_Acrescimo = CStr(CDbl(Variaveis.Vl_Acrescimo) + CDbl(recordSetVendas.Fields("VL_ACRESCIMO").Value))
 
                     ' Both accumulators add the same column, so gross sales and the coupon
                     ' total always end up equal.
@@ -485,6 +487,7 @@ Partial Module Procedures
                     ' The Daruma calls return 1 on success; any other value is shown through
                     ' DarumaFramework_Mostrar_Retorno_ECF.
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.iRGAbrir_ECF_Daruma("REL. GERENCIAL")
+                    If Variaveis.iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
 
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.iRGImprimirTexto_ECF_Daruma(sb)
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.iRGImprimirTexto_ECF_Daruma(sb2)
