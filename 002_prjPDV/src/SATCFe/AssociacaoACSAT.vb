@@ -109,7 +109,7 @@ Public Class AssociacaoACSAT
                     lDadosAssinatura.Ds_Assinatura = If(IsDBNull(.Fields("DS_ASSINATURA").Value), Nothing, .Fields("DS_ASSINATURA").Value)
                     ' Strips the mask characters, so "12.345.678/0001-90" becomes
                     ' "12345678000190".
-                    lDadosAssinatura.Nr_CnpjCpf = Replace(Replace(Replace(.Fields("NR_CPFCNPJ").Value, ".", ""), "/", ""), "-", "")
+                    lDadosAssinatura.Nr_CnpjCpf = If(IsDBNull(.Fields("NR_CPFCNPJ").Value), Nothing, Replace(Replace(Replace(.Fields("NR_CPFCNPJ").Value, ".", ""), "/", ""), "-", ""))
                     lDadosAssinatura.Cd_Usuario = If(IsDBNull(.Fields("CD_USUARIO").Value), 0, .Fields("CD_USUARIO").Value)
                     lDadosAssinatura.Ds_Login = If(IsDBNull(.Fields("DS_LOGIN").Value), Nothing, .Fields("DS_LOGIN").Value)
                     ' A missing date falls back to the server's current date and time.
@@ -126,6 +126,7 @@ Public Class AssociacaoACSAT
                     lDadosAssinatura.Dt_Atualizacao = Busca_DataHora_Servidor(4)
                 End If
 
+                .Close()
             End With
 
         Catch ex As Exception
@@ -199,6 +200,10 @@ Public Class AssociacaoACSAT
                 .Fields("DT_ATUALIZACAO").Value = DadosAssinatura.Dt_Atualizacao
 
                 .Update()
+                If DadosAssinatura.Cd_Id = 0 Then
+                    DadosAssinatura.Cd_Id = .Fields("CD_ID").Value
+                End If
+                .Close()
             End With
 
         Catch ex As Exception
@@ -227,7 +232,7 @@ Public Class AssociacaoACSAT
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & _
                              "Natureza do Evento: " & MethodInfo.GetCurrentMethod().Name & vbNewLine & _
-                             "Linha: " & New StackTrace(ex, True).GetFrame(0).GetFileLineNumber.ToString, GetType(AtivacaoSAT).Name, Nothing)
+                             "Linha: " & New StackTrace(ex, True).GetFrame(0).GetFileLineNumber.ToString, GetType(AssociacaoACSAT).Name, Nothing)
         End Try
 
         Return lRetorno
@@ -245,7 +250,7 @@ Public Class AssociacaoACSAT
 
             Dim ValidationErrors = Validacao.Validar(Obj)
             If ValidationErrors.Count > 0 Then
-                For Each PropInfo As PropertyInfo In GetType(AtivacaoSAT).GetProperties()
+                For Each PropInfo As PropertyInfo In GetType(AssociacaoACSAT).GetProperties()
                     If PropInfo.Name.Equals(Campo) Then
                         If Not IsNothing(ValidationErrors.Where(Function(err) err.MemberNames.Contains(PropInfo.Name.ToString)).FirstOrDefault()) Then
                             lRetorno = ValidationErrors.Where(Function(err) err.MemberNames.Contains(PropInfo.Name.ToString)).FirstOrDefault().ErrorMessage
@@ -329,7 +334,7 @@ Public Class AssociacaoACSAT
             ' The device receives the emitter CNPJ and the taxpayer CNPJ joined into one string,
             ' in that order.
             CnpjUser = DS_CNPJ_Emissor & cnpjContribuinte
-            retorno = EquipamentoSAT.AssociarAssinatura(intSessao, codAtivacao, CnpjUser, Ds_Assinatura)
+            retorno = EquipamentoSAT.AssociarAssinatura(intSessao, codAtivacao, CnpjUser, assinatura)
 
             msgResult = RetornoMensagem(MethodInfo.GetCurrentMethod().Name, intSessao, retorno)
 
