@@ -159,7 +159,7 @@ Namespace SATCFe
                         Ativador.Cd_UsuarioAt = If(IsDBNull(.Fields("CD_USUARIOAT").Value) = False, .Fields("CD_USUARIOAT").Value, 0)
                         Ativador.Ds_LoginAt = If(IsDBNull(.Fields("DS_LOGINAT").Value) = False, .Fields("DS_LOGINAT").Value, Nothing)
                         Ativador.Dt_Atualizacao = If(IsDBNull(.Fields("DT_ATUALIZACAO").Value) = False, .Fields("DT_ATUALIZACAO").Value, Funcoes.Busca_DataHora_Servidor(4))
-                        Ativador.X_Ativado = If(IsDBNull(.Fields("X_ATIVADO").Value) = False, True, False)
+                        Ativador.X_Ativado = If(IsDBNull(.Fields("X_ATIVADO").Value) = False, CBool(.Fields("X_ATIVADO").Value), False)
                         Ativador.Layout = .Fields("DS_LAYOUT").Value
                         Ativador.Ativo = .Fields("X_ATIVO_MFE").Value
                     Else
@@ -182,6 +182,8 @@ Namespace SATCFe
                                     "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbNewLine &
                                     "Linha: " & msgErro.GetFrame(0).GetFileLineNumber().ToString(), GetType(AtivacaoSAT).Name, Nothing)
                 rs = Nothing
+            Finally
+                If rs IsNot Nothing AndAlso rs.State = 1 Then rs.Close()
             End Try
             Return Ativador
         End Function
@@ -237,6 +239,8 @@ Namespace SATCFe
                                     "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbNewLine &
                                     "Linha: " & msgErro.GetFrame(0).GetFileLineNumber().ToString(), GetType(AtivacaoSAT).Name, Nothing)
                 rs = Nothing
+            Finally
+                If rs IsNot Nothing AndAlso rs.State = 1 Then rs.Close()
             End Try
         End Sub
 
@@ -296,6 +300,7 @@ Namespace SATCFe
                     End If
                     .Fields("DS_LAYOUT").Value = Ativador.Layout
                     .Update()
+                    If (Ativador.Cd_Id = 0) Then Ativador.Cd_Id = .Fields("CD_ID").Value
                     ' History is written after Update and only when a code change took place. A
                     ' failure in Update skips it.
                     If Not IsNothing(Ativador.Cd_Ativacao_Novo) AndAlso Not String.IsNullOrEmpty(Ativador.Cd_Ativacao_Novo) Then
@@ -310,6 +315,8 @@ Namespace SATCFe
                                     "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbNewLine &
                                     "Linha: " & msgErro.GetFrame(0).GetFileLineNumber().ToString(), GetType(AtivacaoSAT).Name, Nothing)
                 rs = Nothing
+            Finally
+                If rs IsNot Nothing AndAlso rs.State = 1 Then rs.Close()
             End Try
         End Sub
 
@@ -660,6 +667,8 @@ Namespace SATCFe
                 Call Trata_Erros(ex.Message & vbNewLine &
                                     "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbNewLine &
                                     "Linha: " & msgErro.GetFrame(0).GetFileLineNumber().ToString(), GetType(AtivacaoSAT).Name, Nothing)
+            Finally
+                Arquivo.Dispose()
             End Try
             Return Mensagem
         End Function
