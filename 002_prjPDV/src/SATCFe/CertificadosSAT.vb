@@ -114,12 +114,14 @@ Public Class CertificadosSAT
                     Obj.Dt_Atualizacao = Busca_DataHora_Servidor(4)
                 End If
             End With
+            If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
         Catch ex As Exception
             ' GetFileLineNumber returns 0 when no debug symbols are deployed, so the logged line
             ' number may be 0.
             Dim StackTrace As New StackTrace(True)
             StackTrace = New StackTrace(ex, True)
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbNewLine & "Linha: " & StackTrace.GetFrame(0).GetFileLineNumber.ToString, GetType(AtivacaoSAT).Name, Nothing)
+            If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
             Rst = Nothing
         End Try
 
@@ -163,8 +165,7 @@ Public Class CertificadosSAT
                 End If
 
                 ' The creation user and date are set only on insert, so updates keep the original
-                ' values. The new CD_ID is not copied back, so Cd_Id on DadosCertificado stays 0
-                ' until it is reloaded through Localizar.
+                ' values. The new CD_ID is copied back to Cd_Id on DadosCertificado after the update.
                 If DadosCertificado.Cd_Id = 0 Then
                     'Dados referentes ao cadastro do certificado
                     .AddNew()
@@ -195,11 +196,14 @@ Public Class CertificadosSAT
                 ' Errors are only passed to Trata_Erros, so the caller gets no sign that the save
                 ' failed.
                 .Update()
+                If DadosCertificado.Cd_Id = 0 AndAlso Not IsDBNull(.Fields("CD_ID").Value) Then DadosCertificado.Cd_Id = CInt(.Fields("CD_ID").Value)
             End With
+            If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
         Catch ex As Exception
             Dim StackTrace As New StackTrace(True)
             StackTrace = New StackTrace(ex, True)
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbNewLine & "Linha: " & StackTrace.GetFrame(0).GetFileLineNumber.ToString, GetType(AtivacaoSAT).Name, Nothing)
+            If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
             Rst = Nothing
         End Try
     End Sub
@@ -295,6 +299,7 @@ Public Class CertificadosSAT
                 ' date check made here.
                 Certificados_Selecionados = Certificados.Find(X509FindType.FindByKeyUsage, X509KeyUsageFlags.DigitalSignature, False)
                 Certificados_Selecionados = X509Certificate2UI.SelectFromCollection(Certificados_Selecionados, "CERTIFICADO(S) DISPONÍVEL(IS)", "SELECIONE UM CERTIFICADO", X509SelectionFlag.SingleSelection)
+                orCert.Close()
                 sProcessamento = "Pronto."
                 ' When the user cancels, the certificate is reset so that its Handle is 0.
                 ' Get_Certificado_SAT reads that as "nothing selected".
@@ -429,8 +434,8 @@ Public Class CertificadosSAT
 #Region "Métodos de Certificado"
 
     ''' <summary>
-    ''' Returns False only when both the certificate service and the dialog yield no certificate. If
-    ''' an exception is logged here, the result stays True.
+    ''' Returns False when both the certificate service and the dialog yield no certificate. If
+    ''' an exception is logged here, the result is False.
     ''' </summary>
     Public Function Get_Certificado_SAT() As Boolean
         Dim Resultado As Boolean = True
@@ -453,6 +458,7 @@ Public Class CertificadosSAT
             End If
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, "", Nothing)
+            Resultado = False
         End Try
 
         Return Resultado
@@ -470,6 +476,7 @@ Public Class CertificadosSAT
             Certificados_Validos = Certificados.Find(X509FindType.FindByTimeValid, DateTime.Now, False)
             Certificados_Selecionados = Certificados.Find(X509FindType.FindByKeyUsage, X509KeyUsageFlags.DigitalSignature, False)
             Certificados_Selecionados = X509Certificate2UI.SelectFromCollection(Certificados_Selecionados, "CERTIFICADO(S) DISPONÍVEL(IS)", "SELECIONE UM CERTIFICADO", X509SelectionFlag.SingleSelection)
+            orCert.Close()
             sProcessamento = "Pronto."
             If Certificados_Selecionados.Count = 0 Then
                 Certificado_Digital.Reset()
@@ -555,6 +562,7 @@ Public Class CertificadosSAT
             Certificados_Validos = Certificados.Find(X509FindType.FindByTimeValid, DateTime.Now, False)
             Certificados_Selecionados = Certificados.Find(X509FindType.FindByKeyUsage, X509KeyUsageFlags.DigitalSignature, False)
             Certificados_Selecionados = X509Certificate2UI.SelectFromCollection(Certificados_Selecionados, "Certificado(s) Digital(is) disponível(is)", "Selecione o Certificado Digital para uso no aplicativo", X509SelectionFlag.SingleSelection)
+            orCert.Close()
             frm_Principal.st_Status.Text = "Pronto."
             Application.DoEvents()
             If Certificados_Selecionados.Count = 0 Then
@@ -578,9 +586,10 @@ Public Class CertificadosSAT
             ' stored name can be passed back there to find the same certificate.
             Busca_Nome_X509 = Certificado.SubjectName.Name
         Catch e As Exception
-            ' On failure the exception text is returned in place of a name, so callers get a
-            ' string either way. An empty string means the user cancelled.
-            Busca_Nome_X509 = e.Message
+            ' On failure the error is logged and an empty string is returned, the same as when
+            ' the user cancels.
+            Call Trata_Erros(e.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, "", Nothing)
+            Busca_Nome_X509 = ""
         End Try
     End Function
 
