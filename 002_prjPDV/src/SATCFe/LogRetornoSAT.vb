@@ -79,7 +79,7 @@ Public Class LogRetornoSAT
                     ' For EnviarDadosVenda the message joins elements 2 and 3, for example "x" and
                     ' "y" become "x-y". The SEFAZ code and text come from elements 4 and 5.
                     If Not Trim(Metodo) = "EnviarDadosVenda" Then
-                        .Fields("DS_MENSAGEM").Value = Retorno(2)
+                        If Retorno.Length > 2 Then .Fields("DS_MENSAGEM").Value = Retorno(2)
 
                         ' For lengths 5, 9 and 28 the SEFAZ fields repeat elements 1 and 2.
                         ' Lengths 2 and 3 leave them unset.
@@ -111,7 +111,7 @@ Public Class LogRetornoSAT
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name & vbNewLine & "Linha: " & objTrace.GetFrame(0).GetFileLineNumber.ToString, GetType(LogRetornoSAT).Name, Nothing)
         Finally
             With _Rst
-                .Close()
+                If .State = 1 Then .Close()
             End With
 
             _Rst = Nothing
