@@ -25,6 +25,7 @@ Public Class Serasa
             Sql = vbNullString
             If Rst.RecordCount <= 0 Then
                 MsgBox("WebService Serasa não Configurado! Verifique o Cadastro de WebService Serasa.", MsgBoxStyle.Critical, My.Application.Info.Title)
+                Rst.Close()
                 Return False
             Else
                 Ds_Schema = Rst.Fields("DS_SCHEMA").Value
@@ -53,9 +54,12 @@ Public Class Serasa
             Sql = vbNullString
             If Rst.RecordCount <= 0 Then
                 MsgBox("Ambiente Serasa não está Configurado para a Filial Atual." & Chr(13) & "[ AMBIENTE DE HOMOLOGAÇÃO ]", MsgBoxStyle.Critical, My.Application.Info.Title)
+                Rst.Close()
                 Return "2"
             Else
-                Return Rst.Fields("NR_AMBIENTE").Value
+                Dim Nr_Ambiente As String = Rst.Fields("NR_AMBIENTE").Value
+                Rst.Close()
+                Return Nr_Ambiente
             End If
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
@@ -83,7 +87,7 @@ Public Class Serasa
             Application.DoEvents()
             Dim XML As New XmlDocument
             XML = Enviar_Soap_XML(Ds_URL, Ds_Resposta_WS, Ds_Metodo)
-            Call Ler_XML_RetornoWS(XML.OuterXml, Ds_Email)
+            If XML IsNot Nothing Then Call Ler_XML_RetornoWS(XML.OuterXml, Ds_Email)
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
@@ -133,9 +137,14 @@ Public Class Serasa
             '------------------------------------------------
             'Faz a leitura da resposta para o Webservice
             Resposta = DirectCast(Requisicao.GetResponse(), HttpWebResponse)
-            Leitor = New StreamReader(Resposta.GetResponseStream)
-            Soap_XML_Resposta = New XmlDocument
-            Soap_XML_Resposta.LoadXml(Leitor.ReadToEnd)
+            Try
+                Leitor = New StreamReader(Resposta.GetResponseStream)
+                Soap_XML_Resposta = New XmlDocument
+                Soap_XML_Resposta.LoadXml(Leitor.ReadToEnd)
+                Leitor.Close()
+            Finally
+                Resposta.Close()
+            End Try
             Return Soap_XML_Resposta
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
@@ -168,29 +177,29 @@ Public Class Serasa
                     If ConsultaSerasa.Name = "Saldo" Then
                         frm_Principal.st_Status.Text = "Aguarde... Verificando Saldo Serasa."
                         Application.DoEvents()
-                        Saldo = ConsultaSerasa.ReadElementString("Saldo")
+                        Saldo = ConsultaSerasa.ReadString()
                     End If
                     If ConsultaSerasa.Name = "Mensagem" Then
                         frm_Principal.st_Status.Text = "Aguarde... Verificando Mensagem Serasa."
                         Application.DoEvents()
-                        MensagemServico = ConsultaSerasa.ReadElementString("Mensagem")
+                        MensagemServico = ConsultaSerasa.ReadString()
                     End If
                     If ConsultaSerasa.Name = "Status" Then
                         frm_Principal.st_Status.Text = "Aguarde... Verificando Status Serasa."
                         Application.DoEvents()
-                        MensagemStatus = ConsultaSerasa.ReadElementString("Status")
+                        MensagemStatus = ConsultaSerasa.ReadString()
                     End If
                     ' CASO SEJA SINTESE EMPRESARIAL
                 ElseIf Tp_Consulta = "ConsultaSinteseEmpresarialSERASAResponse" Then
                     If ConsultaSerasa.Name = "Mensagem" Then
                         frm_Principal.st_Status.Text = "Aguarde... Verificando Mensagem Serasa."
                         Application.DoEvents()
-                        MensagemServico = ConsultaSerasa.ReadElementString("Mensagem")
+                        MensagemServico = ConsultaSerasa.ReadString()
                     End If
                     If ConsultaSerasa.Name = "Status" Then
                         frm_Principal.st_Status.Text = "Aguarde... Verificando Status Serasa."
                         Application.DoEvents()
-                        MensagemStatus = ConsultaSerasa.ReadElementString("Status")
+                        MensagemStatus = ConsultaSerasa.ReadString()
                     End If
                 End If
             End While
