@@ -38,9 +38,12 @@ Public Class TEF
                             ' The integer 26 is converted to the string "26" on assignment.
                             Dim cParam As String = 26
 
-                            ' The return value here is overwritten by the open call below, so only
-                            ' the open call's result reaches the check.
+                            ' The information call must succeed before its buffer is used as the
+                            ' coupon number for the open call below.
                             variaveis.iRetorno = rRetornarInformacao_ECF_Daruma(cParam, cValor)
+                            If Variaveis.iRetorno <> 1 Then
+                                Return False
+                            End If
 
                             Variaveis.iRetorno = iCCDAbrir_ECF_Daruma(TransacaoTEF.FormaPagamento, "1", cValor, TransacaoTEF.Valor, "", "", "")
                         End If
@@ -388,7 +391,9 @@ Public Class TEF
 
             Catch ex As Exception
                 ' Any exception raised while printing, including one caused by TransacaoTEF being
-                ' Nothing, ends here as False without being passed to Trata_Erros.
+                ' Nothing, is recorded in the error history and ends here as False. No dialog is
+                ' shown: the callers hold the keyboard locked until their own retry prompt.
+                Call Gravar_Historico_Erros(ex.Message & vbNewLine & "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod().Name, "")
                 Return False
             End Try
 

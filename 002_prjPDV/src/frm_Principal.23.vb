@@ -23,6 +23,7 @@ Partial Public Class frm_Principal
 
         Dim Atualizar_Coo As Boolean
         Dim NaoImprimirComprovantes As Boolean
+        Dim Gravados As Integer = 0
 
         ImpressoraECF.TEF.TimeoutGerencial = 0
         ImpressoraECF.TEF.TimeoutEntreComprovantes = 2
@@ -325,7 +326,11 @@ Partial Public Class frm_Principal
                 Catch ex As System.Exception
                 End Try
 
-                Grava_Demais_Documentos("CC", "", "", False, "", "", "", "")
+                ' Once a transaction, even when a retry passes it again.
+                If i >= Gravados Then
+                    Grava_Demais_Documentos("CC", "", "", False, "", "", "", "")
+                    Gravados = i + 1
+                End If
 
 
                 i += 1
@@ -381,8 +386,7 @@ reIncializo:
                         ' pass reprints every receipt from TransacoesTEF.xml as one management
                         ' report. NaoImprimirComprovantes then stays True, so every later pass
                         ' skips per-transaction printing and only records the NSU and calls
-                        ' Grava_Demais_Documentos, including for transactions handled before the
-                        ' failure.
+                        ' Grava_Demais_Documentos for transactions not recorded before the failure.
                         gerencial = True
                         Atualizar_Coo = True
                         NaoImprimirComprovantes = True
