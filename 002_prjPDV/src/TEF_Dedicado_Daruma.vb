@@ -4,6 +4,7 @@ Public Class TEF_Dedicado_Daruma
     Dim ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal
     Private TEF As TEF_Dedicado
     Dim X_Gerencial As Boolean = False
+    Dim X_Gravado(9) As Boolean
 
     Public Sub New(ByVal _TEF As TEF_Dedicado, ByVal _ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal)
         TEF = _TEF
@@ -12,6 +13,7 @@ Public Class TEF_Dedicado_Daruma
 
     Public Sub Finaliza()
         Dim bSemErro As Boolean = False
+        X_Gravado = New Boolean(9) {}
         TEF.Bloquear_Teclado(True)
         Do
             Try
@@ -313,13 +315,16 @@ Public Class TEF_Dedicado_Daruma
 
                     End If
 
-                    ' One document is recorded per receipt file found. On a cancellation each file
-                    ' records Vl_Cancelamento, not the payment value.
-                    If TEF.X_Cancelamento = True Then
+                    ' One document is recorded per receipt file found, once per call to Finaliza.
+                    ' On a cancellation each file records Vl_Cancelamento, not the payment value.
+                    If X_Gravado(i) = True Then
+                        'Documento deste comprovante já gravado nesta finalização
+                    ElseIf TEF.X_Cancelamento = True Then
                         frm_Principal.Grava_Demais_Documentos("NC", "CARTAO", TEF.Vl_Cancelamento, False, "", "", "CARTAO", "")
                     Else
                         frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF(i).Ds_Forma_Pagamento, TEF.Pagamentos_TEF(i).Vl_Pagamento, False, "", "", TEF.Pagamentos_TEF(i).Ds_Forma_Pagamento, "")
                     End If
+                    X_Gravado(i) = True
 
                 End If
 
