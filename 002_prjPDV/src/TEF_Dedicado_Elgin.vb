@@ -6,6 +6,7 @@
 Public Class TEF_Dedicado_Elgin
     Private ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal
     Dim X_Gerencial As Boolean = False
+    Dim X_Gravado(9) As Boolean
 
     Private TEF As prj_PDV.TEF_Dedicado
     Sub New(ByVal _TEF As prj_PDV.TEF_Dedicado, ByVal _ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal)
@@ -19,6 +20,7 @@ Public Class TEF_Dedicado_Elgin
     ''' </summary>
     Public Sub Finaliza()
         Dim Ok As Boolean = False
+        X_Gravado = New Boolean(9) {}
 
         TEF.Bloquear_Teclado(True)
         Do
@@ -218,13 +220,16 @@ Public Class TEF_Dedicado_Elgin
                         iRetorno = Elgin_ECF.Elgin_FechaComprovanteNaoFiscalVinculado()
                     End If
 
-                    If TEF.X_Cancelamento Then
-                        ' One document is recorded per slot printed. A cancellation records
-                        ' Vl_Cancelamento, and otherwise the slot's payment method and amount are
-                        ' recorded.
-                        frm_Principal.Grava_Demais_Documentos("NC", "CARTAO", TEF.Vl_Cancelamento, False, "", "", "CARTAO", "")
-                    Else
-                        frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF(_Valor).Ds_Forma_Pagamento, TEF.Pagamentos_TEF(_Valor).Vl_Pagamento, False, "", "", TEF.Pagamentos_TEF(_Valor).Ds_Forma_Pagamento, "")
+                    If Not X_Gravado(_Valor) Then
+                        If TEF.X_Cancelamento Then
+                            ' One document is recorded per slot printed, once even across retries.
+                            ' A cancellation records Vl_Cancelamento, and otherwise the slot's
+                            ' payment method and amount are recorded.
+                            frm_Principal.Grava_Demais_Documentos("NC", "CARTAO", TEF.Vl_Cancelamento, False, "", "", "CARTAO", "")
+                        Else
+                            frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF(_Valor).Ds_Forma_Pagamento, TEF.Pagamentos_TEF(_Valor).Vl_Pagamento, False, "", "", TEF.Pagamentos_TEF(_Valor).Ds_Forma_Pagamento, "")
+                        End If
+                        X_Gravado(_Valor) = True
                     End If
                 End If
 

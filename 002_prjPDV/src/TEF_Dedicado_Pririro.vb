@@ -6,6 +6,7 @@
 Public Class TEF_Dedicado_Pririro
     Private ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal
     Private TEF As prj_PDV.TEF_Dedicado
+    Private X_Gravado(9) As Boolean
 
     Sub New(ByVal _TEF As prj_PDV.TEF_Dedicado, ByVal _ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal)
         TEF = _TEF
@@ -17,6 +18,7 @@ Public Class TEF_Dedicado_Pririro
     ''' </summary>
     Public Sub Finaliza()
         Dim Ok As Boolean = False
+        X_Gravado = New Boolean(9) {}
 
         TEF.Bloquear_Teclado(True)
         Do
@@ -103,11 +105,14 @@ Public Class TEF_Dedicado_Pririro
                         ImpressoraECF.OperacaoNaoFiscal.Relatorio.Imprimir(vbNewLine & System.IO.File.ReadAllText(Pasta & I & "_Segundo.tef"))
                     End If
 
-                    If TEF.X_Cancelamento Then
+                    ' Once a slip, even when a retry prints it again.
+                    If X_Gravado(I) Then
+                    ElseIf TEF.X_Cancelamento Then
                         frm_Principal.Grava_Demais_Documentos("NC", "CARTAO", TEF.Vl_Cancelamento, False, "", "", "CARTAO", "")
                     ElseIf I < TEF.Pagamentos_TEF.Count Then
                         frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF(I).Ds_Forma_Pagamento, TEF.Pagamentos_TEF(I).Vl_Pagamento, False, "", "", TEF.Pagamentos_TEF(I).Ds_Forma_Pagamento, "")
                     End If
+                    X_Gravado(I) = True
 
                 End If
             Next
