@@ -6,6 +6,7 @@
 Public Class TEF_Dedicado_Epson
     Private ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal
     Dim X_Gerencial As Boolean = False
+    Dim X_Gravado(9) As Boolean
 
     Private TEF As prj_PDV.TEF_Dedicado
     Sub New(ByVal _TEF As prj_PDV.TEF_Dedicado, ByVal _ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal)
@@ -19,6 +20,7 @@ Public Class TEF_Dedicado_Epson
     ''' </summary>
     Public Sub Finaliza()
         Dim Ok As Boolean = False
+        X_Gravado = New Boolean(9) {}
 
         TEF.Bloquear_Teclado(True)
         Do
@@ -137,7 +139,7 @@ Public Class TEF_Dedicado_Epson
                             ' spaces.
                             Dim Estado As String = Space(56)
                             iRetorno = Epson_ECF.EPSON_Obter_Estado_Cupom(Estado)
-                            If Mid(Estado, 1, 5) = "05" Then
+                            If Mid(Estado, 1, 2) = "05" Then
                                 iRetorno = Epson_ECF.EPSON_NaoFiscal_Fechar_Relatorio_Gerencial(True)
                             End If
 
@@ -228,13 +230,16 @@ Public Class TEF_Dedicado_Epson
                         End If
                     End If
 
-                    ' One document is recorded per slot printed. A cancellation records
-                    ' Vl_Cancelamento, and otherwise the slot's payment method and amount are
-                    ' recorded.
-                    If TEF.X_Cancelamento Then
-                        frm_Principal.Grava_Demais_Documentos("NC", "CARTAO", TEF.Vl_Cancelamento, False, "", "", "CARTAO", "")
-                    Else
-                        frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF(_Valor).Ds_Forma_Pagamento, TEF.Pagamentos_TEF(_Valor).Vl_Pagamento, False, "", "", TEF.Pagamentos_TEF(_Valor).Ds_Forma_Pagamento, "")
+                    If Not X_Gravado(_Valor) Then
+                        ' One document is recorded per slot printed, once even across retries.
+                        ' A cancellation records Vl_Cancelamento, and otherwise the slot's
+                        ' payment method and amount are recorded.
+                        If TEF.X_Cancelamento Then
+                            frm_Principal.Grava_Demais_Documentos("NC", "CARTAO", TEF.Vl_Cancelamento, False, "", "", "CARTAO", "")
+                        Else
+                            frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF(_Valor).Ds_Forma_Pagamento, TEF.Pagamentos_TEF(_Valor).Vl_Pagamento, False, "", "", TEF.Pagamentos_TEF(_Valor).Ds_Forma_Pagamento, "")
+                        End If
+                        X_Gravado(_Valor) = True
                     End If
                 End If
 
