@@ -8,6 +8,7 @@ Public Class TEF_Dedicado_FiscNet
     Private ImpressoraECF As ImpressoraFiscal
     Private X_Gerencial As Boolean = False
     Private TEF As TEF_Dedicado
+    Private Documentos_Gravados As New System.Collections.Generic.List(Of Long)
 
     Public Sub New(_TEF As TEF_Dedicado, _ImpressoraECF As ImpressoraFiscal)
         TEF = _TEF
@@ -18,6 +19,7 @@ Public Class TEF_Dedicado_FiscNet
         ' The whole sequence repeats until Controle is True. It stays False only when the operator
         ' answers Yes to the retry prompt.
         Dim Controle As Boolean = False
+        Documentos_Gravados.Clear()
         TEF.Bloquear_Teclado(True)
         Do Until Controle = True
             Try
@@ -220,12 +222,16 @@ Public Class TEF_Dedicado_FiscNet
                         FiscNet_Limpa_Parametros()
                         DLLG2_ExecutaComando(iRetorno_FiscNet, "EncerraDocumento")
                     End If
-                    ' A file is recorded only after it printed. Cancellations go in as "NC" with
-                    ' the cancellation value, sales as "CC" with payment i.
-                    If TEF.X_Cancelamento = True Then
-                        frm_Principal.Grava_Demais_Documentos("NC", "CARTAO", TEF.Vl_Cancelamento, False, , , "CARTAO")
-                    Else
-                        frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento, TEF.Pagamentos_TEF.Item(i).Vl_Pagamento, False, , , TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento)
+                    ' A file is recorded only after it printed, once even across retries.
+                    ' Cancellations go in as "NC" with the cancellation value, sales as "CC" with
+                    ' payment i.
+                    If Not Documentos_Gravados.Contains(i) Then
+                        If TEF.X_Cancelamento = True Then
+                            frm_Principal.Grava_Demais_Documentos("NC", "CARTAO", TEF.Vl_Cancelamento, False, , , "CARTAO")
+                        Else
+                            frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento, TEF.Pagamentos_TEF.Item(i).Vl_Pagamento, False, , , TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento)
+                        End If
+                        Documentos_Gravados.Add(i)
                     End If
                 End If
                 If X_Gerencial = True Then

@@ -8,6 +8,7 @@ Public Class TEF_Dedicado_Sweda
     Private ImpressoraECF As ImpressoraFiscal
     Private X_Gerencial As Boolean = False
     Private TEF As TEF_Dedicado
+    Private Documentos_Gravados As New System.Collections.Generic.List(Of Long)
 
     Public Sub New(_TEF As TEF_Dedicado, _ImpressoraECF As ImpressoraFiscal)
         TEF = _TEF
@@ -16,6 +17,7 @@ Public Class TEF_Dedicado_Sweda
     'X_Pendente_Confirmacao - FINALIZA UMA OPERAÇÃO TEF QUE FICOU PENDENTE DEVIDO A UM ERRO NO SISTEMA
     Sub Finaliza()
         Dim Controle As Boolean = False
+        Documentos_Gravados.Clear()
         TEF.Bloquear_Teclado(True)
         ' Repeats until Controle is True. Only a Yes to the retry prompt keeps it False.
         Do Until Controle = True
@@ -188,10 +190,13 @@ Public Class TEF_Dedicado_Sweda
 
                     ' Cancellations are recorded as "CC" with the cancellation value but still
                     ' read payment i's form, so item i must exist.
-                    If TEF.X_Cancelamento = True Then
-                        frm_Principal.Grava_Demais_Documentos("CC", "CARTAO", TEF.Vl_Cancelamento, False, , , TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento)
-                    Else
-                        frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento, TEF.Pagamentos_TEF.Item(i).Vl_Pagamento, False, , , TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento)
+                    If Not Documentos_Gravados.Contains(i) Then
+                        If TEF.X_Cancelamento = True Then
+                            frm_Principal.Grava_Demais_Documentos("CC", "CARTAO", TEF.Vl_Cancelamento, False, , , TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento)
+                        Else
+                            frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento, TEF.Pagamentos_TEF.Item(i).Vl_Pagamento, False, , , TEF.Pagamentos_TEF.Item(i).Ds_Forma_Pagamento)
+                        End If
+                        Documentos_Gravados.Add(i)
                     End If
                 End If
 
