@@ -211,7 +211,14 @@ Public Class TransmissaoNFCe
 
             Dim pdv As Mivorio.Empresarial.Entities.PDV.Pdv
 
+            Dim pdvItem As PdvItens = PopularDadosNFCeItem(0)
+
             pdv = PopularDadosNFCe()
+
+            If pdv.Codigo <= 0 Then
+                MsgBox("Não foi possível gravar a venda.", MsgBoxStyle.Critical, My.Application.Info.Title)
+                Exit Sub
+            End If
 
 
             ' The series is read again and AtualizarSerieCupom is called after the header exists
@@ -221,7 +228,8 @@ Public Class TransmissaoNFCe
             _pdvRepositorio.AtualizarSerieCupom(serie)
 
             ' The item is inserted for both new and reused sales.
-            _pdvRepositorio.InserirPdvItem(PopularDadosNFCeItem(pdv.Codigo))
+            pdvItem.CodigoLancamento = pdv.Codigo
+            _pdvRepositorio.InserirPdvItem(pdvItem)
             ' A payment row is written only for a newly created sale; a reused sale gets none
             ' here.
             If Not CodigoPdv.HasValue OrElse CodigoPdv.Value <= 0 Then
@@ -239,7 +247,7 @@ Public Class TransmissaoNFCe
             If xnfe.Util.Validacoes.Sucesso_Solicitacao = True Then
 
                 ' Only status "100" shows the approval and prints the receipt. Any other outcome
-                ' falls through and the form closes without a message.
+                ' shows the returned status and message before the form closes.
                 If xnfe.Util.Validacoes.Retorno_Protocolo.cStat = "100" Then
 
                     frm_Chamou = Me.Name & "_Danfe_NFCe"
@@ -257,7 +265,15 @@ Public Class TransmissaoNFCe
                                                                        Mid$("1-EMISSÃO NORMAL", 1, 1), _
                                                                        xnfe.Util.Validacoes.Retorno_Protocolo.chNFe, 0))
 
+                Else
+
+                    MsgBox("NFCe não autorizada." & vbCrLf & xnfe.Util.Validacoes.Retorno_Protocolo.cStat & " - " & xnfe.Util.Validacoes.Retorno_Protocolo.Mensagem_Retorno, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+
                 End If
+
+            Else
+
+                MsgBox("A solicitação de autorização da NFCe falhou. A NFCe não foi autorizada.", MsgBoxStyle.Critical, My.Application.Info.Title)
 
             End If
 
