@@ -84,19 +84,18 @@ Module Urano_ECF
                                   ByVal strBaud As String,
                                   ByVal srtStopBits As String, ByRef StrValor As String) As Integer
 
+        Dim Serial As New System.IO.Ports.SerialPort
         Try
-            Dim Serial As New System.IO.Ports.SerialPort
             Serial.PortName = strPorta
             Serial.BaudRate = CInt(strBaud)
             Serial.StopBits = CType(CInt(srtStopBits), System.IO.Ports.StopBits)
             Serial.Open()
 
-            Call System.Threading.Thread.Sleep(CInt(1500))
-
             Dim StrComando As String = ""
 
             StrComando = "" & Chr(4) & ""
             Serial.Write(StrComando)
+            Call System.Threading.Thread.Sleep(CInt(1500))
             StrValor = Serial.ReadExisting()
             StrValor = Mid(StrValor, 32, 7)
             Serial.Close()
@@ -107,6 +106,9 @@ Module Urano_ECF
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbCrLf & _
                   "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, "", Nothing)
+            Return -1
+        Finally
+            If Serial IsNot Nothing AndAlso Serial.IsOpen Then Serial.Close()
         End Try
     End Function
 

@@ -11,22 +11,22 @@ Module Urano_ECF
   ''' Trata_Erros instead of being raised.
   ''' </summary>
   Function Urano_LeBalanca(ByVal strPorta As String, ByVal strBaud As String, ByVal srtStopBits As String, ByRef StrValor As String) As Integer
+    Dim ptrPorta As System.IO.Ports.SerialPort
+    ptrPorta = New System.IO.Ports.SerialPort
     Try
-      Dim ptrPorta As System.IO.Ports.SerialPort
-      ptrPorta = New System.IO.Ports.SerialPort
       ptrPorta.PortName = strPorta
       ptrPorta.BaudRate = CInt(strBaud)
       ' The string is converted to a number and then to the StopBits enum, so it must hold a
       ' number that is a valid StopBits value.
       ptrPorta.StopBits = CInt(srtStopBits)
       ptrPorta.Open()
-      Thread.Sleep(1500)
 
       Dim StrComando As String = ""
       StrComando = Chr(4)
       ptrPorta.Write(StrComando)
       ' ReadExisting returns only bytes that are already buffered and does not wait, so the reply
-      ' must arrive during the pause above.
+      ' must arrive during this pause.
+      Thread.Sleep(1500)
       StrValor = ptrPorta.ReadExisting()
       ' Mid counts from 1, so this keeps characters 32 to 38 of the reply. A reply shorter than 32
       ' characters gives an empty string, and one shorter than 38 gives a shorter value.
@@ -37,6 +37,9 @@ Module Urano_ECF
       Return 0
     Catch ex As Exception
       Trata_Erros(ex.Message)
+      Return -1
+    Finally
+      If ptrPorta IsNot Nothing AndAlso ptrPorta.IsOpen Then ptrPorta.Close()
     End Try
   End Function
 
