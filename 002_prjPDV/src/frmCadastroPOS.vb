@@ -15,10 +15,10 @@ Public Class frmCadastroPOS
 
             'VERIFICA SE COMANDO DEVE SER [SALVAR]
             If e.KeyCode = Cd_Salvar And e.Shift = False Then
-                ' Saving by key needs the X_ALTERAR permission. It is also only offered while
+                ' Saving by key needs the X_ALTERAR or X_INCLUIR permission. It is also only offered while
                 ' btn_Editar is disabled, which Controla_Botoes does in new (1) and edit (3) mode.
                 ' In view mode (4) the key does nothing.
-                If TbPermissoes.Fields("X_ALTERAR").Value = True Then
+                If TbPermissoes.Fields("X_ALTERAR").Value = True Or TbPermissoes.Fields("X_INCLUIR").Value = True Then
                     If btn_Editar.Enabled = False Then
                         If MsgBox("Salvar Registro?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, My.Application.Info.Title) = MsgBoxResult.Yes Then
                             ' Gravar does its own btn_Salvar check, so confirming here does not
@@ -512,7 +512,7 @@ Aqui:
             txt_Codigo.Enabled = False
             txtRequisicao.Enabled = False
             txtChave.Enabled = False
-            txtChave.Text = "00000000-0000-0000-0000-000000000000"
+            If Comando = 1 Then txtChave.Text = "00000000-0000-0000-0000-000000000000"
 
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
@@ -691,7 +691,7 @@ Aqui:
         Catch ex As Exception
             ' Pending field changes are discarded, so tbPos is not left in edit mode for the next
             ' attempt.
-            tbPos.CancelUpdate()
+            If tbPos.State = 1 Then tbPos.CancelUpdate()
             Trata_Erros(ex.Message & vbCrLf & _
                         "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
@@ -729,7 +729,7 @@ Aqui:
                         txtFilial.Text = tbPos.Fields("CD_FILIAL").Value
                         ' The branch name is fetched again here, so the label matches the stored
                         ' code without running Validating.
-                        lbl_Filial.Text = retornarValorConsulta(Of String)($"SELECT DS_FILIAL FROM TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = {txtFilial.Text}", Nothing, False)
+                        lbl_Filial.Text = retornarValorConsulta(Of String)($"SELECT DS_FILIAL FROM TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = {txtFilial.Text} AND CD_EMPRESA = {Codigo_Empresa}", Nothing, False)
                     End If
 
                     If Not IsDBNull(tbPos.Fields("DS_MERCHANTID").Value) Then
