@@ -37,9 +37,11 @@ Public Class frmDigitacaoManualMfe
             listaDados.dataExpiracao = txtDataExpiracao.Text
             listaDados.instituicao = txtAdquirente.Text
             listaDados.ultimosDigitos = txtUltimosDigitos.Text
-            ' CInt throws when PARCELAS is empty or not a whole number, so the handler stops
-            ' before Add and nothing is queued.
-            listaDados.parcelas = CInt(txtParcela.Text)
+            ' An empty PARCELAS keeps the default; CInt throws when it is not a whole number,
+            ' so the handler stops before Add and nothing is queued.
+            If txtParcela.Text <> "" Then
+                listaDados.parcelas = CInt(txtParcela.Text)
+            End If
             listaDados.bin = txtBin.Text
             Call listaDadosEnvioPos.Add(listaDados)
             Me.Close()
