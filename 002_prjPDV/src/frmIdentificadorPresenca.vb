@@ -59,7 +59,7 @@ Public Class frmIdentificadorPresenca
             frm_Principal.txt_VlPagar.Text = frm_Principal.lbl_VlTotal_Venda.Text
             Me.Dispose()
 
-        Catch ex As Pririro.PririroException
+        Catch ex As Exception
             Call Trata_Erros(ex.Message & ControlChars.NewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
@@ -94,9 +94,9 @@ Public Class frmIdentificadorPresenca
             pdvAtual = _pdvRepositorio.ObterPdv(CInt(frm_Principal.st_PDV.Text))
 
             If Not IsNothing(pdvAtual) Then
-                If IsNumeric(pdvAtual.CodigoIndicadorPresenca) Then
-                    ' A stored code missing from the map throws here, which ends Localizar before
-                    ' the carrier and freight are loaded.
+                If IsNumeric(pdvAtual.CodigoIndicadorPresenca) AndAlso ObterIndiceComboBoxIndicadorPresenca().ContainsKey(pdvAtual.CodigoIndicadorPresenca) Then
+                    ' A stored code missing from the map leaves the combo unselected, and the
+                    ' carrier and freight are still loaded.
                     Me.cmbIndicadorPresenca.SelectedIndex = ObterIndiceComboBoxIndicadorPresenca()(pdvAtual.CodigoIndicadorPresenca)
                 End If
 
