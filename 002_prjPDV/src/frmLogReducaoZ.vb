@@ -81,7 +81,7 @@ Public Class frmLogReducaoZ
         ValidarDataFinalReducaoZ()
     End Sub
 
-    Private Sub txtNrReducaoFinallZ_KeyDown(sender As Object, e As KeyEventArgs) Handles txtNrReducaoZ.KeyDown
+    Private Sub txtNrReducaoFinallZ_KeyDown(sender As Object, e As KeyEventArgs) Handles txtDtReducaoZFinal.KeyDown
         If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Tab Then
             If ValidarDataFinalReducaoZ() Then
                 PesquisarReducaoZ()
@@ -93,8 +93,8 @@ Public Class frmLogReducaoZ
     ''' Setting SelectedIndex in code, as InformarStatusTransmissao does, also runs this search.
     ''' </summary>
     Private Sub cmbStatus_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbStatus.SelectedIndexChanged
-        PesquisarReducaoZ()
         LimparErros()
+        PesquisarReducaoZ()
     End Sub
 
     Private Sub btnPesquisar_Click(sender As Object, e As EventArgs) Handles btnPesquisar.Click
@@ -201,6 +201,7 @@ Public Class frmLogReducaoZ
 
             If CDate(txtDtReducaoZFinal.Text) < CDate(txtDtReducaoZInicial.Text) Then
                 Call Provider_Erro(frm_Principal.ErrorProvider, txtDtReducaoZFinal, "A data final da redução deve ser maior que a data inicial.")
+                Return Nothing
             Else
                 Call Provider_Erro(frm_Principal.ErrorProvider, txtDtReducaoZInicial, "")
                 Call Provider_Erro(frm_Principal.ErrorProvider, txtDtReducaoZFinal, "")
@@ -237,7 +238,9 @@ Public Class frmLogReducaoZ
         ' screen.
         Dim reducoesZ = New List(Of ReducaoZ)
 
-        If ValidarCampos() Then
+        Dim camposValidos As Boolean = ValidarCampos()
+
+        If camposValidos Then
             reducoesZ = _repositorioPdv.ObterTodasReducoesZ(
                 CDate(txtDtReducaoZInicial.Text),
                 CDate(txtDtReducaoZFinal.Text),
@@ -247,9 +250,9 @@ Public Class frmLogReducaoZ
 
         AtualizarGrid(reducoesZ)
 
-        ' With the blank status (index 0) no search ran and the status error mark already tells
-        ' the user why, so no message is shown.
-        If reducoesZ.Count = 0 AndAlso cmbStatus.SelectedIndex <> 0 Then
+        ' When validation fails no search ran and the error marks already tell the user why, so
+        ' no message is shown.
+        If reducoesZ.Count = 0 AndAlso camposValidos Then
             MsgBox("Nenhuma redução Z encontrada.", vbInformation, My.Application.Info.Title)
         End If
     End Sub
