@@ -7,6 +7,7 @@ Public Class frmTransmitirMFe
 
     Dim Cod_Lancamento As Long = 0
     Dim codEquipamento As String = String.Empty
+    Dim Nome_Origem As String = String.Empty
     Private Sub frm_SATCFe_Transmitir_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         Try
 
@@ -23,6 +24,7 @@ Public Class frmTransmitirMFe
 
             Libera_Form(Me)
         Catch ex As Exception
+            Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
 
@@ -69,12 +71,12 @@ Public Class frmTransmitirMFe
 
             Dim fInutilizarDanfe As Boolean = True
 
-            Select Case frm_Nome
+            Select Case Nome_Origem
                 Case "frm_Principal_Transmitir"
                     ' Contingency is only asked about when opened from frm_Principal. Answering No
                     ' leaves without sending anything.
                     If cmb_Tipo_Emissao_SATCFe.SelectedIndex = 1 Then
-                        If MsgBox("IMPRIMIR DANFE MFE CF-e EM CONTINGÊNCIA [OFF-LINE]?", vbYesNo + vbCritical + vbQuestion, My.Application.Info.Title) = vbYes Then
+                        If MsgBox("IMPRIMIR DANFE MFE CF-e EM CONTINGÊNCIA [OFF-LINE]?", vbYesNo + vbQuestion, My.Application.Info.Title) = vbYes Then
                             fInutilizarDanfe = False
                         Else
                             Exit Sub
@@ -118,6 +120,7 @@ Public Class frmTransmitirMFe
             ' panel.
             Me.Size = New Size(503, 220)
 
+            Nome_Origem = frm_Nome
             cmb_Modelo_Impressao.SelectedIndex = 0
             cmb_Tipo_Emissao_SATCFe.SelectedIndex = 0
             Select Case frm_Nome
@@ -222,8 +225,8 @@ Public Class frmTransmitirMFe
             Else
                 MsgBox("NENHUM DOCUMENTO LOCALIZADO!" & vbCrLf &
                        "CÓDIGO LANÇAMENTO: " & Cod_Lancamento, vbExclamation + vbOKOnly, My.Application.Info.Title)
-                ' With no matching row, the whole application ends, not just this form.
-                Application.Exit()
+                ' With no matching row, only this form is closed.
+                Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
             End If
 
             RST.Close()
@@ -311,8 +314,8 @@ Public Class frmTransmitirMFe
     End Sub
     Private Sub btn_Frete_Click(sender As Object, e As EventArgs) Handles btn_Frete.Click
         Try
-            ' This overwrites frm_Nome with "frmTransmitirMFe_Frete". After a lookup, the
-            ' contingency prompt in Transmitir_SATCFe no longer matches
+            ' This overwrites frm_Nome with "frmTransmitirMFe_Frete". The contingency prompt
+            ' in Transmitir_SATCFe uses the name saved at Load, so it still matches
             ' "frm_Principal_Transmitir".
             frm_Nome = Me.Name & "_Frete"
             Centra_Pesquisa(frm_PesqPadrao, "")

@@ -99,7 +99,7 @@ Partial Public Class frm_Principal
 
                         If Not Verificar_Status_NFCe_SAT_CFe(Me, st_PDV.Text, True) Then
                             'TENTAR NOVAMENTE A CANCELAÇÃO E CASO FALHE MOSTRAR A MENSAGEM.
-                            If MsgBox("NFC-E NÃO FOI CANCELADA!" & vbNewLine & vbNewLine & "TENTAR CANCELAMENTO NOVAMENTE?", vbCritical + vbQuestion + vbYesNo, My.Application.Info.Title) = vbNo Then
+                            If MsgBox("NFC-E NÃO FOI CANCELADA!" & vbNewLine & vbNewLine & "TENTAR CANCELAMENTO NOVAMENTE?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbNo Then
                                 MsgBox("NFC-e NÃO CANCELADA!" & vbNewLine & "O DOCUMENTO ATUAL ESTÁ AUTORIZADO, PODENDO SER CANCELADO POSTERIORMENTE DE ACORDO COM O PRAZO DA LEGISLAÇÃO EM VIGOR.", vbExclamation, My.Application.Info.Title)
                                 Exit Sub
                             End If
@@ -121,7 +121,7 @@ Partial Public Class frm_Principal
 
                         If Not Verificar_Status_NFCe_SAT_CFe(Me, st_PDV.Text, True) Then
                             'TENTAR NOVAMENTE A CANCELAÇÃO E CASO FALHE MOSTRAR A MENSAGEM.
-                            If MsgBox("SAT CF-e NÃO FOI CANCELADA!" & vbNewLine & vbNewLine & "TENTAR CANCELAMENTO NOVAMENTE?", vbCritical + vbQuestion + vbYesNo, My.Application.Info.Title) = vbNo Then
+                            If MsgBox("SAT CF-e NÃO FOI CANCELADA!" & vbNewLine & vbNewLine & "TENTAR CANCELAMENTO NOVAMENTE?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbNo Then
                                 MsgBox("SAT CF-e NÃO CANCELADA!" & vbNewLine & "O DOCUMENTO ATUAL ESTÁ AUTORIZADO, PODENDO SER CANCELADO POSTERIORMENTE DE ACORDO COM O PRAZO DA LEGISLAÇÃO EM VIGOR.", vbExclamation, My.Application.Info.Title)
                                 Exit Sub
                             Else

@@ -9,6 +9,7 @@ Public Class frm_SATCFe_Transmitir
     ''' </summary>
     Dim Cod_Lancamento As Long = 0
     Dim codEquipamento As String = String.Empty
+    Dim Nome_Origem As String = String.Empty
 
     ''' <summary>
     ''' A non-empty list switches Transmitir_SATCFe to the batch loop instead of the single
@@ -24,11 +25,12 @@ Public Class frm_SATCFe_Transmitir
     Private Sub frm_SATCFe_Transmitir_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
         Try
             ' Mid takes the first character of the emission type, e.g. "1-EMISSÃO NORMAL" gives 1.
-            ' Any error here is ignored so the form can still close.
+            ' An error here is reported and the form still closes.
             ConexaoBd.CnBanco.Execute("UPDATE DBO.TBL_PDV SET NR_TIPO_NFE = " & Mid(cmb_Tipo_Emissao_SATCFe.Text, 1, 1) & ", CD_SERIE_NF = " & Cd_Serie_SAT_CFe & " WHERE CD_PDV = " & Cod_Lancamento)
             GravarMD5($"CD_PDV = {Cod_Lancamento}", "TBL_PDV", "")
             Libera_Form(Me)
         Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
 
@@ -65,12 +67,12 @@ Public Class frm_SATCFe_Transmitir
 
             Dim transmitirCFeNormal As Boolean = True
 
-            Select Case frm_Nome
+            Select Case Nome_Origem
                 Case "frm_Principal_Transmitir"
                     ' Only forms opened as "frm_Principal_Transmitir" ask about contingency.
                     ' Answering No stops before anything is written.
                     If cmb_Tipo_Emissao_SATCFe.SelectedIndex = 1 Then
-                        If MsgBox("IMPRIMIR DANFE SAT CF-e EM CONTINGÊNCIA [OFF-LINE]?", MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.Critical,
+                        If MsgBox("IMPRIMIR DANFE SAT CF-e EM CONTINGÊNCIA [OFF-LINE]?", MsgBoxStyle.YesNo + MsgBoxStyle.Question,
                         My.Application.Info.Title) = MsgBoxResult.Yes Then
                             transmitirCFeNormal = False
                         Else
@@ -615,6 +617,7 @@ Public Class frm_SATCFe_Transmitir
             ' enlarge the form to 418.
             Me.Size = New Size(503, 220)
 
+            Nome_Origem = frm_Nome
             cmb_Modelo_Impressao.SelectedIndex = 0
             cmb_Tipo_Emissao_SATCFe.SelectedIndex = 0
 
@@ -776,8 +779,8 @@ Public Class frm_SATCFe_Transmitir
                 Else
                     MsgBox("NENHUM DOCUMENTO LOCALIZADO!" & vbNewLine &
                            "CÓDIGO LANÇAMENTO: " & Cod_Lancamento, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
-                    ' With no matching row the whole application ends, not just this form.
-                    Application.Exit()
+                    ' With no matching row, only this form is closed.
+                    Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
                 End If
 
                 .Close()
@@ -873,9 +876,8 @@ Public Class frm_SATCFe_Transmitir
 
     Private Sub btn_Frete_Click(sender As Object, e As EventArgs) Handles btn_Frete.Click
         Try
-            ' This overwrites frm_Nome, which Transmitir_SATCFe reads to decide whether to show
-            ' the contingency prompt, so after a freight search that check no longer matches
-            ' "frm_Principal_Transmitir".
+            ' This overwrites frm_Nome. Transmitir_SATCFe decides whether to show the contingency
+            ' prompt by the name saved at Load, so a freight search does not change it.
             frm_Nome = Me.Name & "_Frete" : Centra_Pesquisa(frm_PesqPadrao, "")
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
