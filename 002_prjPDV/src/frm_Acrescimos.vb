@@ -219,7 +219,7 @@ Public Class frm_Acrescimos
                             ' such as "25" becomes "25,00". A result starting with "0," or of any
                             ' other length is left as it is.
                             If Microsoft.VisualBasic.Mid(Variaveis.Vl_Acrescimo, 1, 2) <> "0," Then
-                                If Len(Variaveis.Vl_Acrescimo) >= 2 And Len(Variaveis.Vl_Acrescimo) < 4 Then
+                                If Len(Variaveis.Vl_Acrescimo) >= 2 And Len(Variaveis.Vl_Acrescimo) < 4 And InStr(Variaveis.Vl_Acrescimo, ",") = 0 Then
                                     Variaveis.Vl_Acrescimo = Variaveis.Vl_Acrescimo + ",00"
                                 End If
                             End If
