@@ -164,6 +164,7 @@ Partial Public Class frm_Analise_Credito
                 Deleta_Dados("TBL_ANALISE_CREDITO_CONSULTAS", "(CD_ENTIDADE = " & lbl_Cod.Text & ")")
                 Deleta_Dados("TBL_ANALISE_CREDITO_REFERENCIAS", "(CD_ENTIDADE = " & lbl_Cod.Text & ")")
                 Deleta_Dados("TBL_ANALISE_CREDITO_BENS", "(CD_ENTIDADE = " & lbl_Cod.Text & ")")
+                Deleta_Dados("TBL_ANALISE_CREDITO_GARANTIA", "(CD_ENTIDADE = " & lbl_Cod.Text & ")")
                 Deleta_Dados("TBL_ANALISE_CREDITO", "(CD_ENTIDADE = " & lbl_Cod.Text & ")")
 
             Else
@@ -309,7 +310,7 @@ Partial Public Class frm_Analise_Credito
         Catch ex As Exception
             ' Discards a pending AddNew or field edit so the recordset does not keep a half-filled
             ' row after an error.
-            TbAnalise_Credito.CancelUpdate()
+            If TbAnalise_Credito.State = 1 Then TbAnalise_Credito.CancelUpdate()
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
 
         End Try

@@ -269,6 +269,31 @@ Public Class ClientesTests
         Assert.Equal({"Análise: 01/02/2010, 120000,00, 1500,00, limite de 0,00 a 1500,00 por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Análise: ")))
     End Sub
 
+    Private Shared Sub Excluir_Analise(Logon As Form)
+        Dim Clientes = Cliente()
+        NaJanela("frm_Analise_Credito", Sub(Analise)
+                                            Tecla(Analise, "Cd_Editar")
+                                            Digitar(Analise, "txt_Garantia", "AVAL DO SOCIO")
+                                            Menu(Analise, "btn_Salvar_Garantia")
+                                            Programa.Sim.Add("Confirma Exclusão dos Dados de Análise de Crédito da Entidade : " & Texto(Analise, "lbl_Entidade") & "?" & vbCrLf & "TODAS AS INFORMAÇÕES SERÃO EXCLUÍDAS!")
+                                            Tecla(Analise, "Cd_Excluir")
+                                            Programa.Sim.Clear()
+                                        End Sub)
+        Menu(Clientes, "btn_AnaliseDeCredito")
+        VendaTests.AnotarLinhas("Restam: ", "SELECT (SELECT COUNT(*) FROM DBO.TBL_ANALISE_CREDITO WHERE CD_ENTIDADE = 2) AS ANALISES, (SELECT COUNT(*) FROM DBO.TBL_ANALISE_CREDITO_GARANTIA WHERE CD_ENTIDADE = 2) AS GARANTIAS")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO_GARANTIA")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO")
+    End Sub
+
+    ' A guarantee saved in its tab, then the analysis deleted (Excluir, confirmed): all of it goes,
+    ' the guarantee too.
+    <Fact>
+    Public Sub AnaliseCredito_ExcluiAAnaliseComSuasGarantias()
+        Dim Textos = Programa.Executar(AddressOf Excluir_Analise)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Restam: ANALISES 0,00, GARANTIAS 0,00"}, Textos.Where(Function(t) t.StartsWith("Restam: ")))
+    End Sub
+
     Private Shared Sub Detalhar(Logon As Form)
         Dim Clientes = Cliente()
         NaJanela("frm_Clientes_Comentarios", Sub(Comentarios)
