@@ -42,9 +42,9 @@ Partial Public Class frm_Analise_Credito
                 sSQL = "SELECT * FROM DBO.TBL_ANALISE_CREDITO_BENS WHERE (CD_ID = " & lbl_IDBem.Text & ")"
                 rs.Open(sSQL, , 2, 2)
                 sSQL = ""
+                Try
 
                 If rs.RecordCount > 0 Then
-                    rs.Fields("CD_USUARIO").Value = Codigo_Usuario
                     rs.Fields("CD_USUARIOAT").Value = Codigo_Usuario
                     rs.Fields("DS_ENDERECO").Value = txt_Endereco_Bem.Text
                     rs.Fields("VL_BEM").Value = CDbl(txt_Valor_Bem.Text)
@@ -62,6 +62,9 @@ Partial Public Class frm_Analise_Credito
                     End If
                     rs.Update()
                 End If
+                Finally
+                    rs.Close()
+                End Try
                 rs = Nothing
             Else
                 CnBanco.Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO_BENS (    CD_ENTIDADE,             CD_USUARIO,             CD_USUARIOAT,            DS_TIPO,                        DS_ENDERECO,                       VL_BEM,                                                  DS_LOCALIDADE,                 DS_OBSERVACOES, DS_NOME_PROPRIEDADE )VALUES                                   (" &
@@ -102,9 +105,9 @@ Partial Public Class frm_Analise_Credito
                 sSQL = "SELECT * FROM DBO.TBL_ANALISE_CREDITO_GARANTIA WHERE (CD_ID = " & lbl_IDGarantia.Text & ")"
                 rs.Open(sSQL, , 2, 2)
                 sSQL = ""
+                Try
 
                 If rs.RecordCount > 0 Then
-                    rs.Fields("CD_USUARIO").Value = Codigo_Usuario
                     rs.Fields("CD_USUARIOAT").Value = Codigo_Usuario
                     rs.Fields("DS_GARANTIA").Value = txt_Garantia.Text
                     rs.Fields("VL_GARANTIA").Value = CDbl(txt_Garantia_Valor.Text)
@@ -114,6 +117,9 @@ Partial Public Class frm_Analise_Credito
 
                     rs.Update()
                 End If
+                Finally
+                    rs.Close()
+                End Try
                 rs = Nothing
             Else
                 CnBanco.Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO_GARANTIA (    CD_ENTIDADE,             CD_USUARIO,             CD_USUARIOAT,            DS_TIPO,                             DS_GARANTIA,                    DS_OBS,                            VL_GARANTIA)VALUES                                       (" &
@@ -154,9 +160,9 @@ Partial Public Class frm_Analise_Credito
                 sSQL = "SELECT * FROM DBO.TBL_ANALISE_CREDITO_CONSULTAS WHERE (CD_ID = " & lbl_IDConsulta.Text & ")"
                 rs.Open(sSQL, , 2, 2)
                 sSQL = ""
+                Try
 
                 If rs.RecordCount > 0 Then
-                    rs.Fields("CD_USUARIO").Value = Codigo_Usuario
                     rs.Fields("CD_USUARIOAT").Value = Codigo_Usuario
                     rs.Fields("DT_CONSULTA").Value = txt_DtConsulta.Text
                     rs.Fields("DS_RESULTADO").Value = txt_ResultadoConsulta.Text
@@ -166,6 +172,9 @@ Partial Public Class frm_Analise_Credito
 
                     rs.Update()
                 End If
+                Finally
+                    rs.Close()
+                End Try
                 rs = Nothing
             Else
                 CnBanco.Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO_CONSULTAS (    CD_ENTIDADE,             CD_USUARIO,             CD_USUARIOAT,            DS_RESULTADO,                            DS_ORGAO,                            DS_OBS,                            DT_CONSULTA)VALUES                                        (" &
@@ -220,9 +229,9 @@ Partial Public Class frm_Analise_Credito
                 sSQL = "SELECT * FROM DBO.TBL_ANALISE_CREDITO_CONTAS WHERE (CD_ID = " & lbl_IDConta.Text & ")"
                 rs.Open(sSQL, , 2, 2)
                 sSQL = ""
+                Try
 
                 If rs.RecordCount > 0 Then
-                    rs.Fields("CD_USUARIO").Value = Codigo_Usuario
                     rs.Fields("CD_USUARIOAT").Value = Codigo_Usuario
                     rs.Fields("CD_BACEN").Value = txt_Bacen.Text
                     rs.Fields("DS_GERENTE").Value = txt_Gerente_Conta.Text
@@ -241,9 +250,12 @@ Partial Public Class frm_Analise_Credito
                     rs.Fields("X_UTILIZA_DDA").Value = cmb_Utiliza_DDA.SelectedIndex
                     rs.Update()
                 End If
+                Finally
+                    rs.Close()
+                End Try
                 rs = Nothing
             Else
-                CnBanco.Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO_CONTAS (    CD_ENTIDADE,             CD_USUARIO,             CD_USUARIOAT,           CD_BACEN,                   DS_GERENTE,                          NR_AGENCIA,                          NR_CONTA,                    NR_TELEFONE,                          DT_ABERTURA,                                                    X_UTILIZA_DDA)VALUES                                     (" &
+                CnBanco.Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO_CONTAS (    CD_ENTIDADE,             CD_USUARIO,             CD_USUARIOAT,           CD_BACEN,                   DS_GERENTE,                          NR_AGENCIA,                          NR_CONTA,                    NR_TELEFONE,                          DT_ABERTURA,                                                    DS_OBS, X_UTILIZA_DDA)VALUES                                     (" &
                                 lbl_Cod.Text & ", " &
                                 Codigo_Usuario & ", " &
                                 Codigo_Usuario & ", " &
@@ -252,7 +264,9 @@ Partial Public Class frm_Analise_Credito
                                 Replace(txt_Agencia_Conta.Text, "'", "''") & "', '" &
                                 Replace(txt_Conta.Text, "'", "''") & "', '" &
                                 Replace(txt_Telefone_Conta.Text, "'", "''") & "', '" &
-                                Format(CDate(txt_DtAbertura_Conta.Text), "yyyy-MM-dd") & "', 1 )")
+                                Format(CDate(txt_DtAbertura_Conta.Text), "yyyy-MM-dd") & "', " &
+                                If(Trim(txt_OBS_Conta.Text) <> "", "'" & Replace(txt_OBS_Conta.Text, "'", "''") & "'", "NULL") & ", " &
+                                cmb_Utiliza_DDA.SelectedIndex & " )")
             End If
             Call Carrega_Grid_Contas()
         Catch es As Exception
@@ -286,9 +300,9 @@ Partial Public Class frm_Analise_Credito
                 sSQL = "SELECT * FROM DBO.TBL_ANALISE_CREDITO_REFERENCIAS WHERE (CD_ID = " & lbl_IDReferencia.Text & ")"
                 rs.Open(sSQL, , 2, 2)
                 sSQL = ""
+                Try
 
                 If rs.RecordCount > 0 Then
-                    rs.Fields("CD_USUARIO").Value = Codigo_Usuario
                     rs.Fields("CD_USUARIOAT").Value = Codigo_Usuario
                     rs.Fields("DS_NOME").Value = txt_Nome_Referencia.Text
                     rs.Fields("DS_EMPRESA").Value = txt_Empresa_Referencia.Text
@@ -298,6 +312,9 @@ Partial Public Class frm_Analise_Credito
 
                     rs.Update()
                 End If
+                Finally
+                    rs.Close()
+                End Try
                 rs = Nothing
             Else
                 CnBanco.Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO_REFERENCIAS (    CD_ENTIDADE,             CD_USUARIO,             CD_USUARIOAT,            DS_NOME,                               DS_EMPRESA,                               NR_TELEFONE,                               DS_OBS)VALUES                                          (" &
