@@ -51,8 +51,7 @@ Partial Public Class frm_Analise_Credito
 
                     'Se encontrar algum registro atualizo os valores!
                     If .RecordCount > 0 Then
-                        ' Both user columns receive the current user on every update.
-                        .Fields("CD_USUARIO").Value = Codigo_Usuario
+                        ' Only the updating-user column receives the current user on update.
                         .Fields("CD_USUARIOAT").Value = Codigo_Usuario
                         .Fields("DS_SOCIO").Value = txt_Nome_Socio.Text
                         .Fields("DS_CARGO").Value = txt_Cargo_Socio.Text
@@ -74,6 +73,7 @@ Partial Public Class frm_Analise_Credito
                         .Fields("DT_ATUALIZACAO").Value = Busca_DataHora_Servidor(4)
                         .Update()
                     End If
+                    .Close()
 
                 End With
                 RsSocio = Nothing
