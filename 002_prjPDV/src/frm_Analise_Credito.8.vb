@@ -356,7 +356,7 @@ Partial Public Class frm_Analise_Credito
             If Not IsDBNull(dgv_Garantia.CurrentRow.Cells("CD_ID_GARANTIA").Value) Then
                 lbl_IDGarantia.Text = dgv_Garantia.CurrentRow.Cells("CD_ID_GARANTIA").Value
             Else
-                lbl_IDConsulta.Text = ""
+                lbl_IDGarantia.Text = ""
             End If
 
             If Not IsDBNull(dgv_Garantia.CurrentRow.Cells("DS_GARANTIA").Value) Then
@@ -371,6 +371,8 @@ Partial Public Class frm_Analise_Credito
             End If
             If Not IsDBNull(dgv_Garantia.CurrentRow.Cells("VL_GARANTIA").Value) Then
                 txt_Garantia_Valor.Text = dgv_Garantia.CurrentRow.Cells("VL_GARANTIA").Value
+            Else
+                txt_Garantia_Valor.Text = "0,00"
             End If
             If Not IsDBNull(dgv_Garantia.CurrentRow.Cells("DS_GARANTIA_OBS").Value) Then
                 txt_Garantia_OBS.Text = dgv_Garantia.CurrentRow.Cells("DS_GARANTIA_OBS").Value
