@@ -33,13 +33,14 @@ Public Class frm_Arquivo_MF
 
             frm_Chamou = "frm_Arquivo_MF"
             Dim dt_Fim_MF As Date
-            Dim dt_Inicio_MF As Date = buscarDataUltimaReducao()
+            Dim dt_Inicio_MF As Date? = buscarDataUltimaReducao()
+            If dt_Inicio_MF Is Nothing Then Exit Sub
             dt_Fim_MF = retornarValorConsulta(Of DateTime)("SELECT TOP 1 DT_CUPOM_FISCAL FROM TBL_PDV ORDER BY DT_CUPOM_FISCAL ASC", , False)
 
             ' dt_Fim_MF holds the earliest receipt date and goes first; dt_Inicio_MF holds the
             ' latest daily closing and goes second. The "/" in "dd/MM/yyyy" is the current
             ' culture's date separator, not a fixed slash.
-            Arquivo_MFD("MF", True, False, False, False, dt_Fim_MF.ToString("dd/MM/yyyy"), dt_Inicio_MF.ToString("dd/MM/yyyy"))
+            Arquivo_MFD("MF", True, False, False, False, dt_Fim_MF.ToString("dd/MM/yyyy"), dt_Inicio_MF.Value.ToString("dd/MM/yyyy"))
             frm_Principal.lbl_Produto.Text = "Pronto."
             Exit Sub
 
@@ -58,14 +59,14 @@ Public Class frm_Arquivo_MF
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Private Function buscarDataUltimaReducao() As DateTime
+    Private Function buscarDataUltimaReducao() As DateTime?
         Try
 
             ' Single quotes in the serial number are doubled so it stays inside the SQL string
             ' literal.
             Dim idImpressora As Integer = Busca_Campo_Tabela(Me.Name, Me.Name, "CD_IMPRESSORA", "DBO.TBL_PDV_IMPRESSORAS", "NR_SERIE = '" & Replace(Nr_Fabricacao, "'", "''") & "'", "", "", False)
             ' Takes the most recent daily closing for this printer only. If an error is handled
-            ' below, the function returns the default Date, 01/01/0001.
+            ' below, the function returns Nothing.
             Return retornarValorConsulta(Of DateTime)($"SELECT TOP 1 DT_MOVIMENTO FROM TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = {idImpressora} ORDER BY DT_MOVIMENTO DESC", ,
                    False)
 
