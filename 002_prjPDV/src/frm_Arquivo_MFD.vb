@@ -5,10 +5,11 @@ Public Class frm_Arquivo_MFD
     Private Sub btn_Confirmar_Click(sender As Object, e As EventArgs) Handles btn_Confirmar.Click
         Try
             Variaveis.frm_Chamou = "frm_Arquivo_MFD"
-            Dim dataUltimaReducao As DateTime = buscarDataUltimaReducao()
+            Dim dataUltimaReducao As DateTime? = buscarDataUltimaReducao()
+            If dataUltimaReducao Is Nothing Then Exit Sub
             ' Earliest receipt date across all of TBL_PDV, not filtered by printer.
             Dim dataInicialMovimento As DateTime = Funcoes.retornarValorConsulta(Of DateTime)("SELECT TOP 1 DT_CUPOM_FISCAL FROM TBL_PDV ORDER BY DT_CUPOM_FISCAL ASC")
-            Procedures.Arquivo_MFD("MFD", True, False, False, False, dataInicialMovimento.ToString("dd/MM/yyyy"), dataUltimaReducao.ToString("dd/MM/yyyy"))
+            Procedures.Arquivo_MFD("MFD", True, False, False, False, dataInicialMovimento.ToString("dd/MM/yyyy"), dataUltimaReducao.Value.ToString("dd/MM/yyyy"))
         Catch ex As PririroException
             Procedures.Trata_Erros(ex.Message() & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name())
         End Try
@@ -26,7 +27,7 @@ Public Class frm_Arquivo_MFD
         Me.Dispose()
     End Sub
 
-    Private Function buscarDataUltimaReducao() As DateTime
+    Private Function buscarDataUltimaReducao() As DateTime?
         Try
             Dim codigoImpressora As Integer
             ' Single quotes in the serial number are doubled so it can sit inside the SQL string
@@ -41,8 +42,8 @@ Public Class frm_Arquivo_MFD
                     ) _
                 )
         Catch ex As Exception
-            ' After the error is reported the function ends without Return, so it yields the
-            ' DateTime default value.
+            ' After the error is reported the function ends without Return, so it yields
+            ' Nothing.
             Procedures.Trata_Erros(ex.Message() & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name())
         End Try
     End Function
