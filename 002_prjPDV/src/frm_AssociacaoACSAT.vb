@@ -150,9 +150,9 @@ Public Class frm_AssociacaoACSAT
         Try
             ' Same gate as in Alterar: saving by key is refused unless the button is enabled.
             If btn_Salvar.Enabled = False Then Exit Sub
-            ' Moves focus off the current field. With DoEvents below, this lets the signature's
-            ' Validating handler copy the text into SAT.Ds_Assinatura before anything is saved.
-            SendKeys.Send("{TAB}")
+            ' Moves focus off the current field, so the signature's Validating handler copies the
+            ' text into SAT.Ds_Assinatura before anything is saved.
+            Me.SelectNextControl(Me.ActiveControl, True, True, True, True)
             frm_Principal.st_Status.Text = "Aguarde... Validando Campos Obrigatórios."
             Application.DoEvents()
 
@@ -177,8 +177,8 @@ Public Class frm_AssociacaoACSAT
 
             frm_Principal.st_Status.Text = "Gravação Concluída com Sucesso."
 
-            If Not IsNumeric(lbl_Cod.Text) Then
-                If CDbl(lbl_Cod.Text) > 0 Then
+            If IsNumeric(lbl_Cod.Text) Then
+                If CDbl(lbl_Cod.Text) = 0 Then
                     SAT.Cd_Id = retornarValorConsulta(Of Integer)("SELECT MAX(CD_ID) FROM TBL_SAT_ASSINATURA", 0, False)
                 End If
             End If
@@ -197,7 +197,7 @@ Public Class frm_AssociacaoACSAT
             Loading_Fim()
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
-            TbConfiguracao.CancelUpdate()
+            If TbConfiguracao.State = 1 Then TbConfiguracao.CancelUpdate()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
             Call Loading_Fim()
         End Try
@@ -459,9 +459,9 @@ Public Class frm_AssociacaoACSAT
                         Case Else
                     End Select
                 End If
-                frm_Principal.ErrorProvider.Clear() 'Inicializa ErrorProvider
                 ' Closing is blocked while the ErrorProvider still marks a field.
                 e.Cancel = Verifica_ErrorProvider(Me, frm_Principal.ErrorProvider)
+                If Not e.Cancel Then frm_Principal.ErrorProvider.Clear() 'Inicializa ErrorProvider
             End If
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
@@ -485,14 +485,15 @@ Public Class frm_AssociacaoACSAT
             'Validação
 
             If Trim(txt_Assinatura.Text) <> "" Then
-                ' Only non-empty text is copied. When the box is cleared, SAT keeps the previous
-                ' signature, but the validation message is still shown.
+                ' Non-empty text is copied. When the box is cleared, the signature in SAT is
+                ' cleared too, and the validation message is still shown.
                 SAT.Ds_Assinatura = txt_Assinatura.Text
 
 
                 Call Provider_Erro(frm_Principal.ErrorProvider, txt_Assinatura, SAT.ValidarCampo(SAT, "Ds_Assinatura"))
 
             Else
+                SAT.Ds_Assinatura = ""
                 Call Provider_Erro(frm_Principal.ErrorProvider, txt_Assinatura, SAT.ValidarCampo(SAT, "Ds_Assinatura"))
 
             End If
