@@ -221,8 +221,8 @@ Final_Procedimento:
 
             frm_Principal.st_Status.Text = "Gravação Concluída com Sucesso."
 
-            If Not String.IsNullOrWhiteSpace(lbl_Cod.Text) AndAlso IsNumeric(Convert.ToInt32(lbl_Cod.Text)) Then
-                ' After a save the object takes the identity generated for TBL_SAT_CERTIFICADOS.
+            If String.IsNullOrWhiteSpace(lbl_Cod.Text) OrElse Val(lbl_Cod.Text) = 0 Then
+                ' After a new record is saved the object takes the identity generated for TBL_SAT_CERTIFICADOS.
                 ' That value becomes the searched code and the shown code before the record is
                 ' reloaded.
                 CertificadoSAT.Cd_Id = CInt(Busca_Identity("TBL_SAT_CERTIFICADOS"))
@@ -235,7 +235,8 @@ Final_Procedimento:
             frm_Principal.st_Status.Text = "Pronto."
 
         Catch ex As Exception
-            TbConfiguracao.CancelUpdate()
+            If TbConfiguracao.State = ObjectStateEnum.adStateOpen Then TbConfiguracao.CancelUpdate()
+            Loading_Fim()
             Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
@@ -562,10 +563,9 @@ Final_Procedimento:
                             End If
                     End Select
                 End If
-                frm_Principal.ErrorProvider.Clear()
-
                 ' Closing is refused while the form still shows an error marker.
                 e.Cancel = Verifica_ErrorProvider(Me, frm_Principal.ErrorProvider)
+                If Not e.Cancel Then frm_Principal.ErrorProvider.Clear()
             End If
 
         Catch ex As Exception
@@ -639,6 +639,7 @@ Final_Procedimento:
                     ' The whole file goes into the box. MaxLength 400 limits typing only and does
                     ' not cut text assigned in code.
                     Me.txt_Ds_Certificado.Text = FS.ReadToEnd.ToString()
+                    FS.Close()
 
                     If Trim(txt_Ds_Certificado.Text) <> "" Then
                         ' Ds_Certificado is set on the object only here, when a nonempty file is
@@ -666,10 +667,10 @@ Final_Procedimento:
             ' handles its own errors, so the send below runs whether or not the record was
             ' written.
             Gravar(0)
-            CertificadoSAT.EnviarCertificadoSAT()
+            Dim Resposta As Object = CertificadoSAT.EnviarCertificadoSAT()
 
             'RF001 - PDVU-21
-            MsgBox(CertificadoSAT.EnviarCertificadoSAT, MsgBoxStyle.Information, My.Application.Info.Title)
+            MsgBox(Resposta, MsgBoxStyle.Information, My.Application.Info.Title)
 
         Catch ex As Exception
             Dim Trace As New StackTrace(True)
