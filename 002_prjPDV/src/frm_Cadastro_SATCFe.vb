@@ -245,9 +245,9 @@ TRATA_TOOLBAR:
             ' Saving is possible only in edit or entry mode, when the Salvar button is enabled.
             If btn_Salvar.Enabled = False Then Exit Sub
 
-            ' A TAB is queued so focus leaves the current control and its Validating handler
-            ' copies the value into EquipamentoVinculadoSAT.
-            SendKeys.Send("{TAB}")
+            ' Focus moves on to the next control now, so the Validating handler of the one it
+            ' leaves copies its value into EquipamentoVinculadoSAT before the save.
+            Me.SelectNextControl(Me.ActiveControl, True, True, True, True)
 
             ' Model 12 skips the equipment and certificate-type checks and forces equipment 2.
             ' Every other model takes the equipment from the combo's bound value.
@@ -295,13 +295,9 @@ TRATA_TOOLBAR:
 
             frm_Principal.st_Status.Text = "Gravação Concluída com Sucesso."
 
-            If Not IsNumeric(lbl_Cod.Text) Then
+            If Not IsNumeric(lbl_Cod.Text) OrElse CDbl(lbl_Cod.Text) <= 0.0 Then
 
-                If CDbl(lbl_Cod.Text) > 0.0 Then
-
-                    EquipamentoVinculadoSAT.Cd_Id = Funcoes.retornarValorConsulta(Of Integer)("SELECT MAX(CD_ID) FROM TBL_SAT_ATIVACAO", 0, False)
-
-                End If
+                EquipamentoVinculadoSAT.Cd_Id = Funcoes.retornarValorConsulta(Of Integer)("SELECT MAX(CD_ID) FROM TBL_SAT_ATIVACAO", 0, False)
 
             End If
 
@@ -331,7 +327,7 @@ TRATA_TOOLBAR:
 
         Catch Erro As Exception
 
-            TbConfiguracao.CancelUpdate()
+            If TbConfiguracao.State = 1 Then TbConfiguracao.CancelUpdate()
 
             Call Trata_Erros(Erro.Message & vbCrLf &
                                   "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod.Name,
@@ -835,9 +831,9 @@ TRATA_TOOLBAR:
 
                 End If
 
-                frm_Principal.ErrorProvider.Clear()
-
                 e.Cancel = Verifica_ErrorProvider(Me, frm_Principal.ErrorProvider)
+
+                If Not e.Cancel Then frm_Principal.ErrorProvider.Clear()
 
             End If
 

@@ -261,9 +261,9 @@ Public Class frm_SATCFe_TrocaCodigoAtivacao
             ' Same guard as Alterar. F-key saves are refused outside edit or new mode.
             If Me.btn_Salvar.Enabled = False Then Return
 
-            ' Tabbing out fires Validating on the focused box, which copies its text into SAT
+            ' Moving focus on fires Validating on the focused box, which copies its text into SAT
             ' before ValidarDados runs.
-            SendKeys.Send("{TAB}")
+            Me.SelectNextControl(Me.ActiveControl, True, True, True, True)
 
             frm_Principal.st_Status.Text = "Aguarde... Validando Campos Obrigatórios."
 
@@ -326,7 +326,7 @@ Public Class frm_SATCFe_TrocaCodigoAtivacao
 
         Catch Excecao As Exception
 
-            TbConfiguracao.CancelUpdate()
+            If TbConfiguracao.State = 1 Then TbConfiguracao.CancelUpdate()
 
             Trata_Erros(Excecao.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
 
@@ -642,11 +642,11 @@ Public Class frm_SATCFe_TrocaCodigoAtivacao
                     End Select
                 End If
 
-                frm_Principal.ErrorProvider.Clear()
-
                 ' The close is also cancelled when Verifica_ErrorProvider reports a field still
                 ' flagged.
                 e.Cancel = Verifica_ErrorProvider(Me, frm_Principal.ErrorProvider)
+
+                If Not e.Cancel Then frm_Principal.ErrorProvider.Clear()
 
             End If
 

@@ -412,6 +412,34 @@ Public Class NFCeGerenciamentoTests
         Assert.Contains("Log: DS_METODO AtivarEquipamentoSAT, CD_MENSAGEM 04000, DS_MENSAGEM Ativado corretamente", Textos)
     End Sub
 
+    ' The same window: a new activation code typed into its box and saved at once with the key,
+    ' the box never left.
+    Private Shared Sub Cadastrar_SAT_Direto(Logon As Form)
+        Programa.Principal().Show()
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_SAT_ATIVACAO SET CD_EQUIPAMENTO = 1, NR_SUBCOMANDO = 1, CD_UF_IBGE = 25 WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1")
+        Autorizar()
+        ClientesTests.NaJanela("frm_Cadastro_SATCFe", Sub(f)
+                                                          ClientesTests.Tecla(f, "Cd_Editar")
+                                                          Dim Codigo = f.Controls.Find("txt_Codigo_Ativacao", True).Single()
+                                                          Codigo.Focus()
+                                                          Codigo.Text = "87654321"
+                                                          ClientesTests.Tecla(f, "Cd_Salvar")
+                                                      End Sub)
+        Try
+            CType(VendaTests.Membro(Programa.Principal(), "mnu_Fiscal_SATCFe_Cadastro"), ToolStripMenuItem).PerformClick()
+            VendaTests.AnotarLinhas("Gravado: ", "SELECT CD_ATIVACAO FROM DBO.TBL_SAT_ATIVACAO")
+        Finally
+            Restaurar_SAT()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_SAT_LOGS_RETORNO WHERE DS_METODO = 'AtivarEquipamentoSAT'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CadastroSAT_CodigoDigitadoESalvoDeUmaVezEGravado()
+        Dim Textos = Programa.Executar(AddressOf Cadastrar_SAT_Direto)
+        Assert.Contains("Gravado: CD_ATIVACAO 87654321", Textos)
+    End Sub
+
     ' Fiscal, SAT, Troca do Código de Ativação (behind a password): the current code shown, a new
     ' one typed with its reason, saved and handed to the SAT. The branch's SAT as the Cadastro
     ' window saves it (a device, a certificate type, a state).
