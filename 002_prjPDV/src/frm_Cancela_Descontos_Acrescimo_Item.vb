@@ -301,7 +301,7 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
 
             Me.Dispose()
 
-        Catch ex As Pririro.PririroException
+        Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub

@@ -174,6 +174,8 @@ Public Class frm_Cancelar_Item
             Me.Dispose()
         Catch ex As Pririro.PririroException
             MsgBox(ex.Message)
+        Catch Excecao As Exception
+            Call Trata_Erros(Excecao.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
 
