@@ -64,8 +64,8 @@ Public Class frm_Carne
     End Sub
 
     ''' <summary>
-    ''' Enter moves focus on to the next control. Only digits, Backspace and comma are accepted; all
-    ''' other keys are dropped.
+    ''' Enter moves focus on to the next control. Only digits and Backspace are accepted; all
+    ''' other keys, comma included, are dropped.
     ''' </summary>
     Private Sub txt_Documento_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ed_Lancamento.KeyPress
         Select Case e.KeyChar
@@ -76,7 +76,7 @@ Public Class frm_Carne
             Case Is = Chr(Keys.Back)
                 e.Handled = False
             Case Is = ","
-                e.Handled = False
+                e.Handled = True
             Case Else
                 e.Handled = True
         End Select
