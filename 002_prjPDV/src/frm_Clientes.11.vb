@@ -257,12 +257,12 @@ Partial Public Class frm_Clientes
                 If Trim(txt_IE.Text) <> "" Then
                     X_Consulta = "SELECT CD_ENTIDADE, NR_CPFCNPJ, DS_ENTIDADE, NR_IE " & _
                                  "FROM DBO.TBL_ENTIDADES " & _
-                                 "WHERE DBO.LIMPAR_CNPJ_ALFANUMERICO(NR_CPFCNPJ) = DBO.NUMEROS_STRING('" & Replace(txt_NrCNPJ.Text, "'", "''") & "') AND " & _
+                                 "WHERE DBO.LIMPAR_CNPJ_ALFANUMERICO(NR_CPFCNPJ) = DBO.LIMPAR_CNPJ_ALFANUMERICO('" & Replace(txt_NrCNPJ.Text, "'", "''") & "') AND " & _
                                        "DBO.NUMEROS_STRING(NR_IE) = DBO.NUMEROS_STRING('" & Replace(txt_IE.Text, "'", "''") & "')"
                 Else
                     X_Consulta = "SELECT CD_ENTIDADE, NR_CPFCNPJ, DS_ENTIDADE, NR_IE " & _
                                  "FROM DBO.TBL_ENTIDADES " & _
-                                 "WHERE DBO.LIMPAR_CNPJ_ALFANUMERICO(NR_CPFCNPJ) = DBO.NUMEROS_STRING('" & Replace(txt_NrCNPJ.Text, "'", "''") & "')"
+                                 "WHERE DBO.LIMPAR_CNPJ_ALFANUMERICO(NR_CPFCNPJ) = DBO.LIMPAR_CNPJ_ALFANUMERICO('" & Replace(txt_NrCNPJ.Text, "'", "''") & "')"
                 End If
                 Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, X_Recordset, X_Consulta)
                 X_Consulta = ""
@@ -284,6 +284,7 @@ Partial Public Class frm_Clientes
                         ' returns and acts on the record just located.
                         Call SendKeys.Send("{" & Busca_Descricao_Tecla(Cd_Editar) & "}")
                         Verifica_CNPJ_CPF_Duplicado = True
+                        .Close()
                         Exit Function
                     Else
                         If MsgBox("CNPJ Já Cadastrado. Para a Entidade: " & .Fields("CD_ENTIDADE").Value & " - " & .Fields("DS_ENTIDADE").Value & Chr(13) & Chr(13) & "Pesquisando Registro." & vbCrLf & vbCrLf & "Confirma Localizar o Cadastro?", _
@@ -295,9 +296,11 @@ Partial Public Class frm_Clientes
                             Call Localizar()
                             Call SendKeys.Send("{" & Busca_Descricao_Tecla(Cd_Editar) & "}")
                             Verifica_CNPJ_CPF_Duplicado = True
+                            .Close()
                             Exit Function
                         Else
                             Verifica_CNPJ_CPF_Duplicado = False
+                            .Close()
                             Exit Function
                         End If
                     End If
