@@ -382,17 +382,21 @@ Partial Public Class frm_Clientes
                     Call Procedures.Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Rst, Sql)
                     Sql = String.Empty
 
-                    ' No match keeps focus here, and the description label keeps whatever it
-                    ' showed before.
-                    If .RecordCount = 0 Then
-                        Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_Tipo, "Nenhum Registro com este Código.")
-                        e.Cancel = True
-                    Else
-                        lbl_Tipo.Text = .Fields("DS_TIPO").Value
-                        Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_Tipo, "")
-                    End If
-
-                    .Close()
+                    Try
+                        ' No match keeps focus here, and the description label keeps whatever it
+                        ' showed before.
+                        If .RecordCount = 0 Then
+                            Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_Tipo, "Nenhum Registro com este Código.")
+                            e.Cancel = True
+                        Else
+                            lbl_Tipo.Text = .Fields("DS_TIPO").Value
+                            Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_Tipo, "")
+                        End If
+                    Finally
+                        If (.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+                            .Close()
+                        End If
+                    End Try
 
                 End With
 
@@ -546,7 +550,7 @@ Partial Public Class frm_Clientes
     End Sub
 
     Private Sub txt_Grupo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_Grupo.KeyPress
-        e.KeyChar = Funcoes.Letras(e.KeyChar)
+        e.KeyChar = Convert.ToChar(Funcoes.Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 
     Private Sub txt_Grupo_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Grupo.LostFocus
