@@ -185,9 +185,19 @@ Private Sub btn_Validar_Click(sender As Object, e As EventArgs) Handles btn_Vali
                 ElseIf Len(txt_Telefone.Text) = 11 Then
 
                     ' 11 digits keep a 4-digit prefix, e.g. "12345678901" -> "1234-5678901".
-                    ' Lengths 9, 10 and over 11 stay without a dash, and the error indicator is
-                    ' left as it was.
+                    ' Lengths 10 and over 11 stay without a dash.
                     txt_Telefone.Text = Mid(txt_Telefone.Text, 1, 4) & "-" & Mid(txt_Telefone.Text, 5, 11)
+
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone, "")
+
+                ElseIf Len(txt_Telefone.Text) = 9 Then
+
+                    ' 9 digits split 5-4, e.g. "912345678" -> "91234-5678".
+                    txt_Telefone.Text = Mid(txt_Telefone.Text, 1, 5) & "-" & Mid(txt_Telefone.Text, 6, 4)
+
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone, "")
+
+                Else
 
                     Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone, "")
 

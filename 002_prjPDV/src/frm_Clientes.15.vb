@@ -423,7 +423,7 @@ Partial Public Class frm_Clientes
         End Try
     End Sub
 
-    Private Sub txt_DDD_Trabalho_GotFocus(sender As Object, e As EventArgs) Handles txt_DDD_Trabalho.GotFocus, txt_DDD.GotFocus
+    Private Sub txt_DDD_Trabalho_GotFocus(sender As Object, e As EventArgs) Handles txt_DDD_Trabalho.GotFocus
         Call Procedures.ComFocus(Me.txt_DDD_Trabalho, "Número do DDD de Trabalho.", 0)
     End Sub
 
@@ -431,7 +431,7 @@ Partial Public Class frm_Clientes
         e.KeyChar = Convert.ToChar(Funcoes.Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 
-    Private Sub txt_DDD_Trabalho_LostFocus(sender As Object, e As EventArgs) Handles txt_DDD_Trabalho.LostFocus, txt_DDD.LostFocus
+    Private Sub txt_DDD_Trabalho_LostFocus(sender As Object, e As EventArgs) Handles txt_DDD_Trabalho.LostFocus
         Call Procedures.SemFocus(Me.txt_DDD_Trabalho, 1)
     End Sub
 
@@ -479,6 +479,11 @@ Partial Public Class frm_Clientes
                         Me.txt_Telefone_Trabalho.Text = Mid(Me.txt_Telefone_Trabalho.Text, 1, 4) & "-" &
                                                         Mid(Me.txt_Telefone_Trabalho.Text, 5, 11)
                         Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, Me.txt_Telefone_Trabalho, "")
+                    ElseIf Len(Me.txt_Telefone_Trabalho.Text) = 9 Then
+                        Me.txt_Telefone_Trabalho.Text = Mid(Me.txt_Telefone_Trabalho.Text, 1, 5) & "-" & Mid(Me.txt_Telefone_Trabalho.Text, 6, 4)
+                        Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, Me.txt_Telefone_Trabalho, "")
+                    Else
+                        Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, Me.txt_Telefone_Trabalho, "")
                     End If
                 Else
                     Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, Me.txt_Telefone_Trabalho, "")
@@ -492,7 +497,7 @@ Partial Public Class frm_Clientes
     End Sub
 
     Private Sub txt_NrDDD_Residencia_GotFocus(sender As Object, e As EventArgs) _
-        Handles txt_NrDDD_Residencia.GotFocus, txt_DDD.GotFocus
+        Handles txt_NrDDD_Residencia.GotFocus
         Call Procedures.ComFocus(Me.txt_NrDDD_Residencia, "Número do DDD Residêncial.", 0)
     End Sub
 
@@ -502,7 +507,7 @@ Partial Public Class frm_Clientes
     End Sub
 
     Private Sub txt_NrDDD_Residencia_LostFocus(sender As Object, e As EventArgs) _
-        Handles txt_NrDDD_Residencia.LostFocus, txt_DDD.LostFocus
+        Handles txt_NrDDD_Residencia.LostFocus
         Call Procedures.SemFocus(Me.txt_NrDDD_Residencia, 1)
     End Sub
 
@@ -544,6 +549,11 @@ Partial Public Class frm_Clientes
                     ElseIf Len(Me.txt_Telefone_Residencia.Text) = 11 Then
                         Me.txt_Telefone_Residencia.Text = Mid(Me.txt_Telefone_Residencia.Text, 1, 4) & "-" &
                                                           Mid(Me.txt_Telefone_Residencia.Text, 5, 11)
+                        Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, Me.txt_Telefone_Residencia, "")
+                    ElseIf Len(Me.txt_Telefone_Residencia.Text) = 9 Then
+                        Me.txt_Telefone_Residencia.Text = Mid(Me.txt_Telefone_Residencia.Text, 1, 5) & "-" & Mid(Me.txt_Telefone_Residencia.Text, 6, 4)
+                        Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, Me.txt_Telefone_Residencia, "")
+                    Else
                         Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, Me.txt_Telefone_Residencia, "")
                     End If
                 Else

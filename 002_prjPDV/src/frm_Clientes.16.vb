@@ -402,7 +402,7 @@ Partial Public Class frm_Clientes
         SemFocus(txt_Bairro_Trabalho_Conjuge)
     End Sub
 
-    Private Sub txt_NrDDD_Trabalho_Conjuge_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_NrDDD_Trabalho_Conjuge.GotFocus, txt_DDD.GotFocus
+    Private Sub txt_NrDDD_Trabalho_Conjuge_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_NrDDD_Trabalho_Conjuge.GotFocus
         ComFocus(txt_NrDDD_Trabalho_Conjuge, "Número do DDD Trabalho.")
     End Sub
 
@@ -410,7 +410,7 @@ Partial Public Class frm_Clientes
         e.KeyChar = Convert.ToChar(Numeros(Convert.ToInt32(e.KeyChar)))
     End Sub
 
-    Private Sub txt_NrDDD_Trabalho_Conjuge_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_NrDDD_Trabalho_Conjuge.LostFocus, txt_DDD.LostFocus
+    Private Sub txt_NrDDD_Trabalho_Conjuge_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_NrDDD_Trabalho_Conjuge.LostFocus
         SemFocus(txt_NrDDD_Trabalho_Conjuge)
     End Sub
 
@@ -460,6 +460,11 @@ Partial Public Class frm_Clientes
                         Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone_Trabalho_Conjuge)
                     ElseIf Len(txt_Telefone_Trabalho_Conjuge.Text) = 11 Then
                         txt_Telefone_Trabalho_Conjuge.Text = Mid(txt_Telefone_Trabalho_Conjuge.Text, 1, 4) & "-" & Mid(txt_Telefone_Trabalho_Conjuge.Text, 5, 11)
+                        Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone_Trabalho_Conjuge)
+                    ElseIf Len(txt_Telefone_Trabalho_Conjuge.Text) = 9 Then
+                        txt_Telefone_Trabalho_Conjuge.Text = Mid(txt_Telefone_Trabalho_Conjuge.Text, 1, 5) & "-" & Mid(txt_Telefone_Trabalho_Conjuge.Text, 6, 4)
+                        Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone_Trabalho_Conjuge)
+                    Else
                         Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone_Trabalho_Conjuge)
                     End If
 

@@ -100,6 +100,11 @@ Partial Public Class frm_Ordem_Servico
                 ElseIf Len(txt_NrTelefone.Text) = 11 Then
                     txt_NrTelefone.Text = Mid(txt_NrTelefone.Text, 1, 4) + "-" + Mid(txt_NrTelefone.Text, 5, 11)
                     Call Provider_Erro(My.Forms.frm_Principal.ErrorProvider, txt_NrTelefone, "")
+                ElseIf Len(txt_NrTelefone.Text) = 9 Then
+                    txt_NrTelefone.Text = Mid(txt_NrTelefone.Text, 1, 5) + "-" + Mid(txt_NrTelefone.Text, 6, 4)
+                    Call Provider_Erro(My.Forms.frm_Principal.ErrorProvider, txt_NrTelefone, "")
+                Else
+                    Call Provider_Erro(My.Forms.frm_Principal.ErrorProvider, txt_NrTelefone, "")
                 End If
             Else
                 Call Provider_Erro(My.Forms.frm_Principal.ErrorProvider, txt_NrTelefone, "")
