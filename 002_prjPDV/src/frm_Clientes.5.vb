@@ -158,17 +158,20 @@ Partial Public Class frm_Clientes
                 T_SQL = String.Empty
 
                 With R_TBL_CLIENTES_CLASSIFICACAO
-                    If .RecordCount > 0 Then
-                        ' A classification marked as contributor makes a real IE mandatory, and
-                        ' both blank and "ISENTO" fail. An unknown classification code returns no
-                        ' rows and skips this check.
-                        If .Fields("X_CONTRIBUINTE").Value = True Then
-                            If Trim(txt_IE.Text) = "" Or Trim(txt_IE.Text) = "ISENTO" Then
-                                Provider_Erro(frm_Principal.ErrorProvider, txt_IE, "Inscrição Estadual é Obrigatório de Acordo com a Classificação.")
+                    Try
+                        If .RecordCount > 0 Then
+                            ' A classification marked as contributor makes a real IE mandatory, and
+                            ' both blank and "ISENTO" fail. An unknown classification code returns no
+                            ' rows and skips this check.
+                            If .Fields("X_CONTRIBUINTE").Value = True Then
+                                If Trim(txt_IE.Text) = "" Or Trim(txt_IE.Text) = "ISENTO" Then
+                                    Provider_Erro(frm_Principal.ErrorProvider, txt_IE, "Inscrição Estadual é Obrigatório de Acordo com a Classificação.")
+                                End If
                             End If
                         End If
-                    End If
-                    .Close()
+                    Finally
+                        .Close()
+                    End Try
                 End With
                 R_TBL_CLIENTES_CLASSIFICACAO = Nothing
             End If
@@ -953,7 +956,7 @@ Partial Public Class frm_Clientes
         Catch ex As Exception
             ' CancelUpdate drops field values that were assigned but not yet written, so the
             ' recordset does not stay in edit mode with only some columns set.
-            TbClientes.CancelUpdate()
+            If TbClientes.State <> ObjectStateEnum.adStateClosed Then TbClientes.CancelUpdate()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
