@@ -43,7 +43,10 @@ Partial Public Class frm_Clientes
             Application.DoEvents()
 
             If Comando = 0 Then
-                If btn_Novo.Enabled = False Then Exit Sub
+                If btn_Novo.Enabled = False Then
+                    frm_Principal.st_Status.Text = "Pronto."
+                    Exit Sub
+                End If
 
                 If btn_Editar.Enabled = False Then
                     If MsgBox("Salvar Registro?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.Yes Then Gravar(0)

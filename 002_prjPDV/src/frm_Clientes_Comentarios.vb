@@ -460,6 +460,7 @@ Public Class frm_Clientes_Comentarios
 
             If Comando = 0 Then
                 If Me.btn_Novo.Enabled = False Then
+                    Me.st_Status.Text = "Pronto."
                     Exit Sub
                 End If
 
