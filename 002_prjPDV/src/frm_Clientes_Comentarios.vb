@@ -367,7 +367,9 @@ Public Class frm_Clientes_Comentarios
         Catch Ex As Exception
             ' Discards the pending AddNew or edit so the recordset is not left in the middle of an
             ' update.
-            TbClientes_Comentarios.CancelUpdate()
+            If TbClientes_Comentarios.State = 1 Then
+                TbClientes_Comentarios.CancelUpdate()
+            End If
             Call Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
@@ -577,7 +579,7 @@ Public Class frm_Clientes_Comentarios
                 ' the loop starts.
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-                Str_Sql = "SELECT * FROM DBO.SEL_ENTIDADES_COMENTARIOS WHERE (CD_ENTIDADE = " & CLng(Me.ed_Cliente.Text) & ")"
+                Str_Sql = "SELECT * FROM DBO.SEL_ENTIDADES_COMENTARIOS WHERE (CD_ENTIDADE = " & CLng(Me.ed_Cliente.Text) & ") ORDER BY CD_ITEM"
                 Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, RsAux, Str_Sql)
                 Str_Sql = String.Empty
 

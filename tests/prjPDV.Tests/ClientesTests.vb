@@ -348,6 +348,51 @@ Public Class ClientesTests
         Assert.Equal({"Autorizada: cliente 2, item 1, CONSUMIDOR FINAL, 500,00, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Autorizada: ")))
     End Sub
 
+    ' A comment of the window's list opened as the user opens it, by a double click on its row.
+    Private Shared Sub Abrir_Comentario(Comentarios As Form, Linha As Integer)
+        Dim Grade = CType(Comentarios.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+        Grade.CurrentCell = Grade.Rows(Linha).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+        GetType(DataGridView).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+    End Sub
+
+    ' Three comments of the seed's customer saved, the first one edited and the second one deleted
+    ' in the comments window (Detalhamento > Comentários).
+    Private Shared Sub Renumerar(Logon As Form)
+        Dim Clientes = Cliente()
+        NaJanela("frm_Clientes_Comentarios", Sub(Comentarios)
+                                                 For Each Comentario In {"PRIMEIRO", "SEGUNDO", "TERCEIRO"}
+                                                     Tecla(Comentarios, "Cd_Novo")
+                                                     Digitar(Comentarios, "txt_Comentarios", Comentario)
+                                                     Tecla(Comentarios, "Cd_Salvar")
+                                                 Next
+                                                 Abrir_Comentario(Comentarios, 0)
+                                                 Tecla(Comentarios, "Cd_Editar")
+                                                 Digitar(Comentarios, "txt_Comentarios", "PRIMEIRO EM DIA")
+                                                 Tecla(Comentarios, "Cd_Salvar")
+                                                 Abrir_Comentario(Comentarios, 1)
+                                                 Tecla(Comentarios, "Cd_Editar")
+                                                 Programa.Sim.Add("Confirma Exclusão do Item : SEGUNDO?")
+                                                 Tecla(Comentarios, "Cd_Excluir")
+                                             End Sub)
+        Try
+            Menu(Clientes, "btn_Detalhamento_Comentarios")
+            VendaTests.AnotarLinhas("Comentário: ", "SELECT CD_ITEM, DS_COMENTARIO FROM DBO.TBL_ENTIDADES_COMENTARIOS ORDER BY CD_ITEM, DS_COMENTARIO")
+        Finally
+            Programa.Sim.Clear()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_COMENTARIOS")
+        End Try
+    End Sub
+
+    ' The comments left after the deletion are numbered 1 and 2 in their order, whatever order the
+    ' database returns them in after the edit.
+    <Fact>
+    Public Sub Comentarios_ExcluidoUmItemRenumeraOsDemaisEmOrdem()
+        Dim Textos = Programa.Executar(AddressOf Renumerar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Confirma Exclusão do Item : SEGUNDO?", Textos)
+        Assert.Equal({"Comentário: CD_ITEM 1,00, DS_COMENTARIO PRIMEIRO EM DIA", "Comentário: CD_ITEM 2,00, DS_COMENTARIO TERCEIRO"}, Textos.Where(Function(t) t.StartsWith("Comentário: ")))
+    End Sub
+
     ' The other customer windows as the program opens them: the simplified customer window (the
     ' customers' menu opens it for a user whose NR_TELA_CLIENTES_ABRIR is 1), the received cheques
     ' (as the notes' payment opens them) and the authorisation asked for when a user lacks a right.
