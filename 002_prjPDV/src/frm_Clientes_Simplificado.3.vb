@@ -158,11 +158,11 @@ Partial Public Class frm_Clientes_Simplificado
     ''' Reads the company's automatic customer-advance-account settings for Codigo_Empresa.
     ''' </summary>
     Private Sub Carrega_Configuracoes_Empresa()
+        Dim Tb1 As New ADODB.Recordset
         Try
             frm_Principal.st_Status.Text = "Aguarde... Carregando Configurações Empresa."
             System.Windows.Forms.Application.DoEvents()
 
-            Dim Tb1 As New ADODB.Recordset
             Dim ssql As String
 
             With Tb1
@@ -190,6 +190,10 @@ Partial Public Class frm_Clientes_Simplificado
             End With
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            If Tb1 IsNot Nothing AndAlso Tb1.State = ADODB.ObjectStateEnum.adStateOpen Then
+                Tb1.Close()
+            End If
         End Try
     End Sub
 
@@ -320,6 +324,8 @@ Partial Public Class frm_Clientes_Simplificado
 
                 'Deleta o Cabecalho do Cliente
                 Deleta_Dados("TBL_ENTIDADES", "(CD_ENTIDADE = " & lbl_Cod.Text & ")")
+
+                Loading_Fim()
             Else
                 ' An unsaved record has nothing in the database, so confirming only discards the
                 ' screen.
