@@ -246,6 +246,8 @@ Partial Public Class frm_Clientes_Simplificado
 
                     .Fields("DT_ANIVERSARIO").Value = txt_DtAniversario.Text
 
+                Else
+                    .Fields("DT_ANIVERSARIO").Value = DBNull.Value
                 End If
 
                 ' *** Complemento
@@ -322,7 +324,12 @@ Partial Public Class frm_Clientes_Simplificado
 
             ' Discards pending field changes so the recordset is not left mid-edit. A failure in
             ' the account steps after Update lands here too, with the customer row already saved.
-            TbClientes.CancelUpdate()
+            ' The recordset may be closed or have no edit pending; the error is still reported below.
+            Try
+                TbClientes.CancelUpdate()
+            Catch
+            End Try
+            Call Loading_Fim()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
 
         End Try
