@@ -121,7 +121,7 @@ Partial Public Class frm_Clientes_Simplificado
 
                                 X = String.Empty
 
-                                lbl_Vendedor.Text = .Fields("DS_ENTIDADE").Value
+                                If Not .EOF AndAlso Not IsDBNull(.Fields("DS_ENTIDADE").Value) Then lbl_Vendedor.Text = .Fields("DS_ENTIDADE").Value
 
                                 .Close()
 
@@ -168,6 +168,10 @@ Partial Public Class frm_Clientes_Simplificado
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
 
+        Finally
+
+            Call Loading_Fim()
+
         End Try
 
     End Sub 'Localizar
@@ -203,6 +207,10 @@ Partial Public Class frm_Clientes_Simplificado
                             Case MsgBoxResult.Yes
 
                                 Call Gravar(0)
+
+                                ' A save stopped by a field in error keeps the typed record on
+                                ' screen.
+                                If Verifica_ErrorProvider(Me, frm_Principal.ErrorProvider) = True Then Exit Try
 
                         End Select 'MsgBox
 
