@@ -173,10 +173,14 @@ Partial Public Class frm_Clientes_Simplificado
                 ElseIf Len(txt_Telefone.Text) = 11 Then
 
                     ' With 11 digits the first 4 digits are split from the remaining 7, e.g.
-                    ' "12345678901" gives "1234-5678901". Lengths 9, 10 and above 11 are kept
+                    ' "12345678901" gives "1234-5678901". Lengths 10 and above 11 are kept
                     ' without a dash.
                     txt_Telefone.Text = Mid(txt_Telefone.Text, 1, 4) + "-" + Mid(txt_Telefone.Text, 5, 11)
                     Call Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone, "")
+
+                ElseIf Len(txt_Telefone.Text) = 9 Then
+                    ' With 9 digits the number is split 5 + 4, e.g. "912345678" gives "91234-5678".
+                    txt_Telefone.Text = Mid(txt_Telefone.Text, 1, 5) + "-" + Mid(txt_Telefone.Text, 6, 4)
 
                 End If
             End If
@@ -263,6 +267,7 @@ Partial Public Class frm_Clientes_Simplificado
                         If txt_Codigo.Enabled = True Then txt_Codigo.Focus()
 
                         Codigo_Pesquisado = Rst.Fields("CD_ENTIDADE").Value
+                        Rst.Close()
                         Call Localizar()
 
                         ' The edit key is simulated only after Localizar has loaded the existing
@@ -275,6 +280,7 @@ Partial Public Class frm_Clientes_Simplificado
 
                     Else
 
+                        Rst.Close()
                         Verifica_CNPJ_CPF_Duplicado = False
 
                         Exit Function
