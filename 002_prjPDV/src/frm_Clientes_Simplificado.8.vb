@@ -60,6 +60,7 @@ Partial Public Class frm_Clientes_Simplificado
                 lbl_Vendedor.Text = ""
                 Provider_Erro(frm_Principal.ErrorProvider, txt_Vendedor, "")
             End If
+            frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
@@ -231,6 +232,7 @@ Partial Public Class frm_Clientes_Simplificado
                 lbl_Classificacao.Text = ""
                 Provider_Erro(frm_Principal.ErrorProvider, txt_Classificacao, "")
             End If
+            frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
