@@ -69,6 +69,11 @@ Public Class frm_Comprovante_Entrega
         End If
     End Sub
 
+    Private Sub ed_Lancamento_TextChanged(sender As Object, e As EventArgs) Handles ed_Lancamento.TextChanged
+        ' A typed number no longer matches the register code from an earlier lookup.
+        lbl_Cod_PDV.Text = ""
+    End Sub
+
     Private Sub btn_Pesquisar_Click(sender As Object, e As EventArgs) Handles btn_Pesquisar.Click
         frm_Nome = Me.Name
         Centra_Pesquisa(frm_PesqCupomFiscal, "frm_PesqCupomFiscal")
@@ -121,10 +126,11 @@ Public Class frm_Comprovante_Entrega
                 If IsNumeric(loRs.Fields("CD_PDV").Value) Then
                     lbl_Cod_PDV.Text = loRs.Fields("CD_PDV").Value
                 End If
-                loRs = Nothing
-
-                frm_Principal.st_Status.Text = "Pronto."
             End If
+            loRs.Close()
+            loRs = Nothing
+
+            frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try

@@ -135,6 +135,7 @@ Public Class frm_Troca_Mercadoria
                              ed_Lancamento.Text = Rst.Fields("CD_PDV").Value
                 End Select
             End If
+            If Rst.State = 1 Then Rst.Close()
             Rst = Nothing
             frm_Principal.st_Status.Text = "Pronto."
         Catch Excecao As Exception
