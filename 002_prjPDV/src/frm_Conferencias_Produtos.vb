@@ -335,6 +335,9 @@ Public Class frm_Conferencias_Produtos
                                         Me.txt_Produto.Focus()
                                     End If
 
+                                    .Close()
+                                    Call Loading_Fim()
+
                                     Exit Sub
                                 End If
 
@@ -344,6 +347,9 @@ Public Class frm_Conferencias_Produtos
                                     If (Me.txt_Produto.Enabled) Then
                                         Me.txt_Produto.Focus()
                                     End If
+
+                                    .Close()
+                                    Call Loading_Fim()
 
                                     Exit Sub
                                 End If
@@ -361,6 +367,8 @@ Public Class frm_Conferencias_Produtos
                                 Application.DoEvents()
 
                                 CnBanco.Execute("UPDATE DBO.TMP_CONFERENCIA_TRANSFERENCIAS SET NR_QUANTIDADE_DIFERENCA = NR_QUANTIDADE_LANCAMENTO - NR_QUANTIDADE_COLETOR WHERE CD_MATERIAL = " & .Fields("CD_MATERIAL").Value & " AND CD_USUARIO = " & Codigo_Usuario)
+
+                                Exit For
                             End If
                         Next
 
