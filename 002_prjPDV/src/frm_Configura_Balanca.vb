@@ -121,6 +121,7 @@ Public Class frm_Configura_Balanca
                 FN.Close()
             Catch
             End Try
+            Throw
         End Try
     End Sub
     Public Sub LerArquivoConfiguracao()
