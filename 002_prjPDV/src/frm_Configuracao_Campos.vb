@@ -71,14 +71,14 @@ Public Class frm_Configuracao_Campos
                 Me.dgv_Pesquisa.Focus()
             End If
 
-            Call Loading_Fim()
-
             Dim Totais As String = String.Empty
 
-            st_Pesquisa.Text = "Pronto."
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & _
                              "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            Call Loading_Fim()
+            st_Pesquisa.Text = "Pronto."
         End Try
     End Sub
 
