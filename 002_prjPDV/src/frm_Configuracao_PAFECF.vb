@@ -258,7 +258,7 @@ Public Class frm_Configuracao_PAFECF
             ' Only after an insert is the new identity fetched, so Localizar below can reopen the
             ' row just written.
             If Not IsNumeric(lbl_Cod.Text) Then
-                lbl_Cod.Text = Busca_Identity("TBL_PDV_CONFIGURACOES")
+                lbl_Cod.Text = Busca_Identity("TBL_CONFIGURACOES_PAF_ECF")
             End If
 
             ' Localizar reads Codigo_Pesquisado. Reloading shows the stored values, and its
@@ -272,7 +272,9 @@ Public Class frm_Configuracao_PAFECF
         Catch ex As Exception
             ' Pending field edits are discarded so the recordset is not left mid-edit for the next
             ' save.
-            TbConfiguracao_PAFECF.CancelUpdate()
+            If TbConfiguracao_PAFECF.State = 1 Then
+                TbConfiguracao_PAFECF.CancelUpdate()
+            End If
             Trata_Erros(ex.Message + vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
@@ -588,8 +590,10 @@ Public Class frm_Configuracao_PAFECF
                     End Select
                 End If
 
-                frm_Principal.ErrorProvider.Clear()
                 e.Cancel = Verifica_ErrorProvider(Me, frm_Principal.ErrorProvider)
+                If Not e.Cancel Then
+                    frm_Principal.ErrorProvider.Clear()
+                End If
             End If
         Catch ex As Exception
             Trata_Erros(ex.Message + vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)

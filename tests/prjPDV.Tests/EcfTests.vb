@@ -769,6 +769,40 @@ Public Class EcfTests
         Assert.Contains("MD-5: 0123456789ABCDEF0123456789ABCDEF", File.ReadAllText(Log))
     End Sub
 
+    ' Cadastros, PAF-ECF: the report number emptied while editing, the window closed and its saving
+    ' asked for; the save stops on the empty number, and the window stays open on the edits.
+    Private Shared Sub ConfiguracaoPafEcfSemLaudo(Principal As Form)
+        Responder("frm_Autoriza_Credito", Sub(f)
+                                              f.Controls.Find("txt_Senha", True).Single().Text = "#ECF!@"
+                                              CType(f.Controls.Find("cmd_Confirmar", True).Single(), Button).PerformClick()
+                                          End Sub)
+        Dim Pergunta As String = ""
+        Responder("frm_Configuracao_PAFECF", Sub(f)
+                                                 ClientesTests.Tecla(f, "Cd_Editar")
+                                                 ClientesTests.Digitar(f, "txt_Nro_Laudo", "")
+                                                 Pergunta = f.Text & " não salvo." & vbCr & "Salvar Registro?"
+                                                 Programa.Sim.Add(Pergunta)
+                                                 Dim Fechar As New FormClosingEventArgs(CloseReason.UserClosing, False)
+                                                 GetType(Form).GetMethod("OnFormClosing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {Fechar})
+                                                 Programa.Sim.Remove(Pergunta)
+                                                 Programa.Anotar("Fechamento cancelado: " & Fechar.Cancel)
+                                                 ' Then left without saving.
+                                                 Programa.Nao.Add(Pergunta)
+                                                 ClientesTests.Tecla(f, "Cd_Sair")
+                                             End Sub)
+        CType(VendaTests.Membro(Principal, "mnu_Cadastros_PAF_ECF"), ToolStripMenuItem).PerformClick()
+        Programa.Nao.Remove(Pergunta)
+        VendaTests.AnotarLinhas("Gravado: ", "SELECT DS_LAUDO FROM DBO.TBL_CONFIGURACOES_PAF_ECF WHERE CD_ID = 1")
+    End Sub
+
+    <Fact>
+    Public Sub ConfiguracaoPafEcf_SalvarAoFecharSemLaudoNaoFechaAJanela()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "ConfiguracaoPafEcfSemLaudo")
+        Assert.Contains("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", Textos)
+        Assert.Contains("Fechamento cancelado: True", Textos)
+        Assert.Contains("Gravado: DS_LAUDO LAUDO0001", Textos)
+    End Sub
+
     ' Fiscal, Gerenciamento Bloco X, Log Redução Z: the printer's reductions of the day, a status chosen.
     Private Shared Sub LogReducaoZ(Principal As Form)
         Dim Impressora = CInt(Variavel("Cd_Impressora"))
