@@ -79,8 +79,9 @@ Public Class frm_Configuracoes_Impressao
             Select Case frm_Nome
                 Case "frm_Principal_Transmitir"
                     If Imp_Destino_Usuario = 1 Then           'Padrao Impressora
-                        Imp_Estilo = Imp_Estilo_Usuario
-                        Imp_Destino = Imp_Destino_Usuario
+                        ' The profile's choices are set on the buttons that Imprimir reads.
+                        If Imp_Estilo_Usuario = 2 Then X_Matricial.Checked = True
+                        X_Impressora.Checked = True
                         Imprimir()
                         ' Leaving here skips the reset below, so the values Imprimir just stored
                         ' reach the report that follows.
@@ -100,8 +101,8 @@ Public Class frm_Configuracoes_Impressao
                     ' When the profile does not ask to configure printing, the profile values
                     ' apply without showing the dialog.
                     If Not X_Configurar_Impressao Then
-                        Imp_Estilo = Imp_Estilo_Usuario
-                        Imp_Destino = Imp_Destino_Usuario
+                        If Imp_Estilo_Usuario = 2 Then X_Matricial.Checked = True
+                        If Imp_Destino_Usuario = 1 Then X_Impressora.Checked = True
                         Imprimir()
                         Exit Sub
                     Else
