@@ -268,7 +268,7 @@ Public Class frm_Consulta_Estoque_Lotes
             'INFORMAÇÃO DE TABELAS
             If e.KeyCode = Cd_InfoTab And e.Shift = False Then
                 e.Handled = False
-                Informacao_Tabelas(Me, "", "SEL_MATERIAIS_ESTOQUE_LOTES")
+                Informacao_Tabelas(Me, "", "SEL_MATERIAIS_KARDEX_ESTOQUE_LOTES")
                 Exit Sub
             End If
 
