@@ -510,6 +510,7 @@ Public Class frm_Consulta_Pendencias_Serasa
             ' toolbar buttons send the same keys, so both paths run the same code.
             If e.KeyCode = Cd_Pesquisar And e.Shift = False Then
                 e.Handled = False
+                Me.Validate()
                 Get_Pedencias()
             End If
 
@@ -659,21 +660,24 @@ Public Class frm_Consulta_Pendencias_Serasa
                 ' VERIFICA SE HOUVE RETORNO
                 '-----------------------------------------------------------------------------------
 
-                If TbEntidade.RecordCount = 0 Then
-                    Call Provider_Erro(frm_Principal.ErrorProvider, txt_Entidade, "Nenhuma Entidade com este Código.")
-                    ' Cancelling keeps focus in the box until a known code is entered or the field
-                    ' is cleared.
-                    e.Cancel = True
-                Else
-                    txt_Entidade.Text = TbEntidade("CD_ENTIDADE").Value
-                    lbl_Entidade.Text = TbEntidade("DS_ENTIDADE").Value
-                    lbl_NrCPFCNPJ.Text = TbEntidade("NR_CPFCNPJ").Value
-                    ' The credit limit text is appended after the entity name.
-                    lbl_Entidade.Text = lbl_Entidade.Text & Get_Limite_Credito_Extenso(txt_Entidade.Text)
+                Try
+                    If TbEntidade.RecordCount = 0 Then
+                        Call Provider_Erro(frm_Principal.ErrorProvider, txt_Entidade, "Nenhuma Entidade com este Código.")
+                        ' Cancelling keeps focus in the box until a known code is entered or the field
+                        ' is cleared.
+                        e.Cancel = True
+                    Else
+                        txt_Entidade.Text = TbEntidade("CD_ENTIDADE").Value
+                        lbl_Entidade.Text = TbEntidade("DS_ENTIDADE").Value
+                        lbl_NrCPFCNPJ.Text = TbEntidade("NR_CPFCNPJ").Value
+                        ' The credit limit text is appended after the entity name.
+                        lbl_Entidade.Text = lbl_Entidade.Text & Get_Limite_Credito_Extenso(txt_Entidade.Text)
 
-                    Call Provider_Erro(frm_Principal.ErrorProvider, txt_Entidade, "")
-                End If
-                TbEntidade.Close()
+                        Call Provider_Erro(frm_Principal.ErrorProvider, txt_Entidade, "")
+                    End If
+                Finally
+                    TbEntidade.Close()
+                End Try
                 TbEntidade = Nothing
             Else
                 '-----------------------------------------------------------------------------------------------------------------
