@@ -170,6 +170,9 @@ Partial Public Class frm_Contatos
                 If btn_Editar.Enabled = False Then
                     If MsgBox("Salvar Registro?", 36, My.Application.Info.Title) = vbYes Then
                         Call Gravar(0) 'GRAVAR REGISTRO
+                        If Verifica_ErrorProvider(Me, frm_Principal.ErrorProvider) = True Then
+                            Exit Sub
+                        End If
                     End If
                 End If
                 '
@@ -243,6 +246,7 @@ Partial Public Class frm_Contatos
                 ' Only reached when lbl_Cod is numeric, and the value is placed into the filter as
                 ' it stands.
                 Call Deleta_Dados("TBL_ENTIDADES_CONTATOS", "(CD_CONTATO = " & lbl_Cod.Text & ")")
+                Loading_Fim()
             Else
                 If MsgBox("Cancelar Cadastro?", 4 + 32 + 256, My.Application.Info.Title) = vbNo Then
                     Exit Sub
@@ -381,7 +385,8 @@ Partial Public Class frm_Contatos
         Catch Ex As Exception
             ' Discards the pending AddNew or field changes so the recordset is not left in edit
             ' mode after a failure.
-            TbContatos.CancelUpdate()
+            If TbContatos.State <> ADODB.ObjectStateEnum.adStateClosed Then TbContatos.CancelUpdate()
+            Call Loading_Fim()
             Call Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
