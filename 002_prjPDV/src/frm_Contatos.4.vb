@@ -94,6 +94,8 @@ Partial Public Class frm_Contatos
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        Finally
+            Loading_Fim()
         End Try
     End Sub
 
@@ -150,7 +152,7 @@ Partial Public Class frm_Contatos
 
             Nav_Bar.BindingSource = Bs_Pesquisa
 
-            dgv_Detalhamento.DataSource = Ds_Pesquisa.Tables("SEL_ENTIDADES_CONTATOS").DefaultView
+            dgv_Detalhamento.DataSource = Bs_Pesquisa
 
             Loading_Fim()
 
