@@ -167,9 +167,8 @@ Partial Public Class frm_Contatos
                 ' counted by its digits alone.
                 txt_Telefone.Text = Replace(txt_Telefone.Text, "-", "")
 
-                ' Fewer than 8 digits cancels the move. 9, 10 or more than 11 digits fall through
-                ' all branches: the text stays without a hyphen and the error marker is not
-                ' changed.
+                ' Fewer than 8 digits cancels the move. 8, 9 or 11 digits get a hyphen; any other
+                ' length is kept as typed and clears an earlier error marker.
                 If Len(txt_Telefone.Text) < 8 Then
                     Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone, "Nr. de Telefone Informado é Inválido.")
                     e.Cancel = True
@@ -185,6 +184,14 @@ Partial Public Class frm_Contatos
                     ' 11 digits: "12345678901" becomes "1234-5678901". The hyphen goes after the
                     ' first four digits here as well.
                     txt_Telefone.Text = Mid(txt_Telefone.Text, 1, 4) + "-" + Mid(txt_Telefone.Text, 5, 11)
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone, "")
+
+                ElseIf Len(txt_Telefone.Text) = 9 Then
+                    ' 9 digits: "123456789" becomes "12345-6789".
+                    txt_Telefone.Text = Mid(txt_Telefone.Text, 1, 5) + "-" + Mid(txt_Telefone.Text, 6, 4)
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone, "")
+
+                Else
                     Provider_Erro(frm_Principal.ErrorProvider, txt_Telefone, "")
                 End If
 

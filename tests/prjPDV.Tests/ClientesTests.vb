@@ -139,8 +139,8 @@ Public Class ClientesTests
         Dim Textos = Programa.Executar(AddressOf Contatar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("Aberta: Cadastro de Contatos", Textos)
-        Assert.Contains("Na lista: MARIA COMPRADORA 999990000 COMPRAS", Textos)
-        Assert.Equal({"Contato: MARIA COMPRADORA, CONSUMIDOR FINAL, COMPRAS, agenda 999990000"}, Textos.Where(Function(t) t.StartsWith("Contato: ")))
+        Assert.Contains("Na lista: MARIA COMPRADORA 99999-0000 COMPRAS", Textos)
+        Assert.Equal({"Contato: MARIA COMPRADORA, CONSUMIDOR FINAL, COMPRAS, agenda 99999-0000"}, Textos.Where(Function(t) t.StartsWith("Contato: ")))
     End Sub
 
 
