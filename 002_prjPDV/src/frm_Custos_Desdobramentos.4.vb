@@ -14,9 +14,8 @@ Partial Public Class frm_Custos_Desdobramentos
 
             If Not IsNumeric(txt_Centro_Custo.Text) Then Provider_Erro(frm_Principal.ErrorProvider, txt_Centro_Custo, "Código do Centro de Custo é Obrigatório.")
             If Not IsNumeric(txt_VlCusto.Text) Then Provider_Erro(frm_Principal.ErrorProvider, txt_VlCusto, "O Valor do Custo deve ser Maior que Zero.")
-            ' CDbl throws on non-numeric text here, and the save then ends in the Catch before any
-            ' field is flagged.
-            If CDbl(txt_NrPercentual.Text) <= 0 Then Provider_Erro(frm_Principal.ErrorProvider, txt_NrPercentual, "O Percentual deve ser Maior que Zero.")
+            ' Non-numeric text is flagged here the same way as a value not above zero.
+            If Not IsNumeric(txt_NrPercentual.Text) OrElse CDbl(txt_NrPercentual.Text) <= 0 Then Provider_Erro(frm_Principal.ErrorProvider, txt_NrPercentual, "O Percentual deve ser Maior que Zero.")
             If Not IsDate(txt_DtLancamento.Text) Then Provider_Erro(frm_Principal.ErrorProvider, txt_DtLancamento, "A Data de Lançamento é Obrigatório.")
             If Trim(ed_DtCompetencia.Text) = "" Then Provider_Erro(frm_Principal.ErrorProvider, ed_DtCompetencia, "A Competência é Obrigatório.")
 
@@ -113,7 +112,7 @@ Partial Public Class frm_Custos_Desdobramentos
 
             ' Discards a pending AddNew or field edits so the cursor is not left in edit mode
             ' after a failure.
-            TbDesdobramento.CancelUpdate()
+            If TbDesdobramento.State = ADODB.ObjectStateEnum.adStateOpen Then TbDesdobramento.CancelUpdate()
 
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
 
@@ -423,6 +422,8 @@ Partial Public Class frm_Custos_Desdobramentos
             st_Status.Text = "Pronto."
 
         Catch ex As Exception
+
+            Loading_Fim()
 
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
 
