@@ -24,7 +24,7 @@ Partial Public Class frm_Custos_Desdobramentos
 
             ' CLng throws on empty or non-numeric text. The catch then reports the error and no
             ' row is renumbered.
-            SQL = "SELECT * FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ")"
+            SQL = "SELECT * FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ") ORDER BY CD_ITEM"
 
             Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, RsSelect, SQL)
             SQL = String.Empty

@@ -526,7 +526,7 @@ Public Class frm_Notas_Faturamento_Carta_Correcao
             With TbPre_Venda_Itens_Novo
                 .ActiveConnection = ConexaoBd.CnBanco
                 .CursorLocation = ADODB.CursorLocationEnum.adUseServer
-                TbPre_Venda_Itens_Novo_Sql = "SELECT * FROM DBO.TBL_NOTAS_FATURAMENTO_CARTA_CORRECAO WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ")"
+                TbPre_Venda_Itens_Novo_Sql = "SELECT * FROM DBO.TBL_NOTAS_FATURAMENTO_CARTA_CORRECAO WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ") ORDER BY CD_ITEM"
                 Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbPre_Venda_Itens_Novo, TbPre_Venda_Itens_Novo_Sql)
                 TbPre_Venda_Itens_Novo_Sql = String.Empty
                 If .RecordCount > 0 Then

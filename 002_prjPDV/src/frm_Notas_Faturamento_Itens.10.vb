@@ -87,7 +87,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
             Application.DoEvents()
 
 
-            SQL = "SELECT * FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE (CD_LANCAMENTO = " & CLng(Val(ed_Lancamento.Text)) & ")"
+            SQL = "SELECT * FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE (CD_LANCAMENTO = " & CLng(Val(ed_Lancamento.Text)) & ") ORDER BY CD_ITEM"
             Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, mRs, SQL)
             SQL = String.Empty
 

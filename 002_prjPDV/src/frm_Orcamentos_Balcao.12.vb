@@ -86,7 +86,7 @@ Partial Public Class frm_Orcamentos_Balcao
 			Dim Sql_TbOrcamentoItem As String
 			With TbOrcamentoItem
 
-				Sql_TbOrcamentoItem = "SELECT * FROM DBO.TBL_ORCAMENTOS_ITENS WHERE (CD_ORCAMENTO = " & Cd_Orcamento & ")"
+				Sql_TbOrcamentoItem = "SELECT * FROM DBO.TBL_ORCAMENTOS_ITENS WHERE (CD_ORCAMENTO = " & Cd_Orcamento & ") ORDER BY CD_ITEM"
 				Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, TbOrcamentoItem, Sql_TbOrcamentoItem)
 				Sql_TbOrcamentoItem = String.Empty
 

@@ -76,7 +76,7 @@ Partial Public Class frm_Orcamentos_Itens
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
                 Dim Orcamento As String = NumeroSql(ed_Orcamento.Text)
-                Sql = "SELECT * FROM DBO.TBL_ORCAMENTOS_ITENS WHERE (CD_ORCAMENTO = " & Orcamento & ")"
+                Sql = "SELECT * FROM DBO.TBL_ORCAMENTOS_ITENS WHERE (CD_ORCAMENTO = " & Orcamento & ") ORDER BY CD_ITEM"
                 Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, RsAuxiliar, Sql)
                 Sql = String.Empty
                 If .RecordCount > 0 Then

@@ -390,7 +390,7 @@ Partial Public Class frm_Orcamentos_Servicos
                 Dim Sql_Simples As String = String.Empty
                 Sql_Simples = "SELECT *" & _
                        " FROM DBO.TBL_ORCAMENTOS_SERVICOS" & _
-                       " WHERE (CD_ORCAMENTO = " & CLng(ed_Orcamento.Text) & ")"
+                       " WHERE (CD_ORCAMENTO = " & CLng(ed_Orcamento.Text) & ") ORDER BY CD_ITEM"
                 Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbItens, Sql_Simples)
                 Sql_Simples = String.Empty
 

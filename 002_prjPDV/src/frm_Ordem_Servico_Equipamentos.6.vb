@@ -123,7 +123,7 @@ Partial Public Class frm_Ordem_Servico_Equipamentos
                 ' check below relies on.
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-                StrSQL = "SELECT * FROM DBO.TBL_ORDEM_SERVICO_EQUIPAMENTOS WHERE (CD_ORDEM = " & Codigo_Ordem() & ")"
+                StrSQL = "SELECT * FROM DBO.TBL_ORDEM_SERVICO_EQUIPAMENTOS WHERE (CD_ORDEM = " & Codigo_Ordem() & ") ORDER BY CD_ITEM"
                 Call Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name,
                                      Me.Name, Tb, StrSQL)
                 StrSQL = ""

@@ -262,7 +262,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
             rs_Ped.ActiveConnection = CnBanco
             rs_Ped.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-            strSql_Ped = "SELECT * FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE (CD_ORDEM = " & CLng(Val(ed_Ordem.Text)) & ")"
+            strSql_Ped = "SELECT * FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE (CD_ORDEM = " & CLng(Val(ed_Ordem.Text)) & ") ORDER BY CD_ITEM"
 
             Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Reg_Ped, strSql_Ped)
 
@@ -274,8 +274,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
                 rs_Ped.MoveFirst()
 
-                ' Items are numbered 1, 2, 3 and so on in the order the recordset returns them.
-                ' The SELECT above sets no ORDER BY.
+                ' Items are numbered 1, 2, 3 and so on in the order of their old numbers.
                 Do Until rs_Ped.EOF
 
                     ' Each update is keyed by the item's old CD_ITEM. The client-side cursor keeps

@@ -104,7 +104,7 @@ Partial Public Class frm_Ordem_Servico_Servicos
                 ' loop do not change the CD_ITEM values being read.
                 .CursorLocation = CursorLocationEnum.adUseClient
 
-                Sql_Item = "SELECT * FROM DBO.TBL_ORDEM_SERVICO_SERVICOS WHERE (CD_ORDEM = " & CStr(CLng(ed_Pedido.Text)) & ")"
+                Sql_Item = "SELECT * FROM DBO.TBL_ORDEM_SERVICO_SERVICOS WHERE (CD_ORDEM = " & CStr(CLng(ed_Pedido.Text)) & ") ORDER BY CD_ITEM"
                 Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbItens, Sql_Item)
 
                 Sql_Item = String.Empty

@@ -693,7 +693,7 @@ Public Class frm_Outras_Notas_Carta_Correcao
                 .CursorLocation = CursorLocationEnum.adUseClient
 
                 Consulta = "SELECT * FROM DBO.TBL_NOTAS_EMITIDAS_CARTA_CORRECAO WHERE " &
-                           "(CD_NOTA = " & CLng(ed_Lancamento.Text) & ")"
+                           "(CD_NOTA = " & CLng(ed_Lancamento.Text) & ") ORDER BY CD_ITEM"
                 Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbPre_Venda_Cab, Consulta)
                 Consulta = String.Empty
                 If .RecordCount > 0 Then

@@ -158,7 +158,7 @@ Partial Public Class frm_Outras_Notas_Itens
                 .CursorLocation = CursorLocationEnum.adUseClient
             End With
 
-            Dim sSql As String = "SELECT * FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE (CD_NOTA = " & Val(ed_Nota.Text) & ")"
+            Dim sSql As String = "SELECT * FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE (CD_NOTA = " & Val(ed_Nota.Text) & ") ORDER BY CD_ITEM"
             Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, Rst, sSql)
             sSql = String.Empty
 

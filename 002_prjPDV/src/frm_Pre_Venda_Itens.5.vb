@@ -35,7 +35,7 @@ Partial Public Class frm_Pre_Venda_Itens
                 ' loop do not disturb the walk over CD_ITEM values.
                 .CursorLocation = CursorLocationEnum.adUseClient
 
-                Sql = "SELECT * FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE (CD_PRE_VENDA = " & Codigo_Sql(ed_Pedido.Text) & ")"
+                Sql = "SELECT * FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE (CD_PRE_VENDA = " & Codigo_Sql(ed_Pedido.Text) & ") ORDER BY CD_ITEM"
                 Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbItem, Sql)
             End With
             Sql = ""

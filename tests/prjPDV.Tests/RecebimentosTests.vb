@@ -342,6 +342,44 @@ Public Class RecebimentosTests
         Assert.Equal({"Desdobrado: CD_LANCAMENTO 1,00, CD_ORIGEM 4,00, CD_CENTRO_CUSTO 1,00, CD_CONTA_GERENCIAL 1,00, VL_CUSTO 100,00, DT_PAGAMENTO 10/12/2026"}, Textos.Where(Function(t) t.StartsWith("Desdobrado: ")))
     End Sub
 
+    ' Three splits of the settled title (20, 30 and 50) saved in the split window, the first one
+    ' opened from the list and saved again, the second opened and deleted: the two left are
+    ' numbered 1 and 2 again, in their order.
+    Private Shared Sub ExcluirDesdobro(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 1 WHERE CD_EMPRESA = 1")
+        Programa.Sim.Add("Confirma Exclusão do Item : ADMINISTRATIVO?")
+        Try
+            ClientesTests.NaJanela("frm_Custos_Desdobramentos", Sub(Custos)
+                                                                   Dim Grade = CType(Custos.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                   For Each Valor In {"20", "30", "50"}
+                                                                       ClientesTests.Tecla(Custos, "Cd_Novo")
+                                                                       ClientesTests.Digitar(Custos, "txt_Centro_Custo", "1")
+                                                                       ClientesTests.Digitar(Custos, "txt_VlCusto", Valor)
+                                                                       ClientesTests.Tecla(Custos, "Cd_Salvar")
+                                                                   Next
+                                                                   For Each Item In {1, 2}
+                                                                       Grade.CurrentCell = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_ITEM").Value) = Item).Cells("CD_ITEM")
+                                                                       GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                       ClientesTests.Tecla(Custos, "Cd_Editar")
+                                                                       ClientesTests.Tecla(Custos, If(Item = 1, "Cd_Salvar", "Cd_Excluir"))
+                                                                   Next
+                                                               End Sub)
+            Baixar(Logon)
+            VendaTests.AnotarLinhas("Desdobro: ", "SELECT CD_ITEM, VL_CUSTO FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1 ORDER BY VL_CUSTO")
+        Finally
+            Programa.Sim.Clear()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CUSTOS_DESDOBRADOS WHERE CD_ORIGEM = 4 AND CD_LANCAMENTO = 1")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_EMPRESAS SET X_DESDOBRA_PLANO_GERENCIAL_BAIXAS = 0 WHERE CD_EMPRESA = 1")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Custos_ExcluirUmDesdobroRenumeraOsOutros()
+        Dim Textos = Programa.Executar(AddressOf ExcluirDesdobro)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Desdobro: CD_ITEM 1,00, VL_CUSTO 20,00", "Desdobro: CD_ITEM 2,00, VL_CUSTO 50,00"}, Textos.Where(Function(t) t.StartsWith("Desdobro: ")))
+    End Sub
+
     ' A title of the seed's credit customer sold in CREDIARIO (a form that prints booklets), in two
     ' installments: its booklet asked for from the main window's Fiscal menu (Imprimir Carnê) by its
     ' number. The title is added here, as updating the seed's titles would reorder the unsorted lists
