@@ -69,6 +69,7 @@ Partial Public Class frm_Custos_Desdobramentos
     End Sub
 
     Private Sub txt_VlCusto_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_VlCusto.KeyDown
+        Try
         If e.KeyCode = Keys.Enter Then
             ' Pressing Enter recomputes the percentage from the typed cost before asking to save,
             ' so the saved item carries both values in step. Example: cost 25 over total 200 gives
@@ -80,6 +81,10 @@ Partial Public Class frm_Custos_Desdobramentos
                 Call Gravar(0)
             End If
         End If
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & _
+                        "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
+        End Try
     End Sub
 
     Private Sub txt_VlCusto_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txt_VlCusto.KeyPress
