@@ -175,6 +175,10 @@ Partial Public Class frm_Custos_Desdobramentos
                                             Else
                                                 St_Desconto = 0
                                             End If
+                                            If IsNumeric(St_Desconto) Then
+                                            Else
+                                                St_Desconto = 0
+                                            End If
                                             ' Non-numeric interest text counts as 0.
                                             If IsNumeric(St_Valor) Then
                                             Else
@@ -188,6 +192,10 @@ Partial Public Class frm_Custos_Desdobramentos
                                             ' the CP one.
                                             If X_Deduzir_Desconto_Custo_CR = True Then
                                                 St_Desconto = frm_Financeiro_Baixa_Titulos_Baixa.txt_VlDesconto.Text
+                                            Else
+                                                St_Desconto = 0
+                                            End If
+                                            If IsNumeric(St_Desconto) Then
                                             Else
                                                 St_Desconto = 0
                                             End If
