@@ -1233,7 +1233,7 @@ Public Class frm_Descontos
             Dim Vl_Desconto = Split(Variaveis.Vl_Desconto, ",")
             ' A value with no comma, such as "15", is left as it is.
             If Vl_Desconto.Length > 1 Then
-                If Vl_Desconto(1) > 2 Then
+                If Vl_Desconto(1).Length > 2 Then
                     Variaveis.Vl_Desconto = Vl_Desconto(0) & "," & Mid(Vl_Desconto(1), 1, 2)
                 End If
             End If
@@ -1252,9 +1252,9 @@ Public Class frm_Descontos
             Call MyBase.Dispose()
 
 
-        Catch ex As PririroException
-            ' Only PririroException is caught here. Any other exception, such as a failed CDbl or
-            ' a database error, leaves this handler and goes to its caller.
+        Catch ex As Exception
+            ' Any exception, such as a PririroException, a failed CDbl or a database error, is
+            ' reported here and not rethrown to the caller.
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
 
