@@ -141,7 +141,7 @@ Public Class frm_Descontos_Acrescimo_Item
                             .Open(T_Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
                             Exit Do
                         Catch ex As Exception
-                            If Not Get_DeadLock(System.Reflection.MethodInfo.GetCurrentMethod.Name, "", ex.Message) Then Exit Do
+                            If Not Get_DeadLock(System.Reflection.MethodInfo.GetCurrentMethod.Name, "", ex.Message) Then Exit Sub
                         End Try
                     Loop
                     T_Sql = String.Empty
@@ -152,9 +152,11 @@ Public Class frm_Descontos_Acrescimo_Item
                                 Variaveis.frm_Chamou = Me.Name & "_Descontos_Item_Promoção"
                                 Call Centra_Pesquisa_Sem_Maximizar(frm_Autoriza_Credito)
                                 If Not Variaveis.X_Autorizou_Credito Then
+                                    .Close()
                                     Exit Sub
                                 End If
                             Else
+                                .Close()
                                 Me.Close()
                                 Exit Sub
                             End If
@@ -1155,7 +1157,7 @@ Public Class frm_Descontos_Acrescimo_Item
             Variaveis.frm_Chamou = ""
 
             Me.Dispose()
-        Catch ex As Pririro.PririroException
+        Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
