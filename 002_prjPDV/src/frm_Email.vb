@@ -283,7 +283,7 @@ Public Class frm_Email
                                         ' 0, and ValidaPortaEmail reloads host, port and SSL from
                                         ' the user before sending.
                                         If IsNumeric(.Fields("NR_PORTA_EMAIl_PADRAO").Value) Then Nr_Porta = .Fields("NR_PORTA_EMAIl_PADRAO").Value
-                                        X_SSL = .Fields("X_SSL_EMAIl_PADRAO").Value
+                                        If Not IsDBNull(.Fields("X_SSL_EMAIl_PADRAO").Value) Then X_SSL = .Fields("X_SSL_EMAIl_PADRAO").Value
 
                                         If Not IsDBNull(.Fields("DS_EMAIL_SENHA").Value) Then Ds_Senha = .Fields("DS_EMAIL_SENHA").Value
 
@@ -308,6 +308,7 @@ Public Class frm_Email
                                     End If
 
                                 End If
+                                If .State = 1 Then .Close()
                             End With
                     End Select
 
@@ -562,6 +563,7 @@ Public Class frm_Email
                             Arquivo = New StreamReader(myAssembly.GetManifestResourceStream("dalroLor.email_NFe.htm"),
                                       System.Text.Encoding.UTF7)
                             Texto_Email = Arquivo.ReadToEnd()
+                            Arquivo.Close()
 
                         Case "frm_Notas_Faturamento_Cancelamento",
                              "frm_Outras_Notas_Cancelamento"
@@ -569,12 +571,14 @@ Public Class frm_Email
                             Arquivo = New StreamReader(myAssembly.GetManifestResourceStream("dalroLor.email_NFe_Cancelamento.htm"),
                                       System.Text.Encoding.UTF7)
                             Texto_Email = Arquivo.ReadToEnd()
+                            Arquivo.Close()
 
                         Case "frm_Notas_Faturamento_Carta_Correcao",
                              "frm_Outras_Notas_Carta_Correcao"
                             Arquivo = New StreamReader(myAssembly.GetManifestResourceStream("dalroLor.email_NFe_Carta_Correcao.htm"),
                                       System.Text.Encoding.UTF7)
                             Texto_Email = Arquivo.ReadToEnd()
+                            Arquivo.Close()
 
 
                     End Select
@@ -588,7 +592,7 @@ Public Class frm_Email
                         ' bare prefix if the branch form did not match.
                         Dim Empresa As String = Replace(frm_Principal.Text, "TALNETIX " & Variaveis.Codigo_Filial & "-", "")
                         If X_Enviar_Nome_Fantasia_Email_Nota_Fiscal Then
-                            If Not IsDBNull(Nome_Empresa_Fantasia) Then
+                            If Trim(Nome_Empresa_Fantasia) <> "" Then
                                 Empresa = Replace(Nome_Empresa_Fantasia, "TALNETIX", "")
                             Else
                                 Empresa = Replace(Empresa, "TALNETIX", "")
@@ -657,7 +661,7 @@ Public Class frm_Email
                     Me.Text = Me.Text & " NF-e Venda"
 
                     If X_Enviar_Nome_Fantasia_Email_Nota_Fiscal Then
-                        If Not IsDBNull(Nome_Empresa_Fantasia) Then
+                        If Trim(Nome_Empresa_Fantasia) <> "" Then
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML de Cancelamento da NF-e / Nota Fiscal nr. " & frm_Notas_Faturamento.ed_Documento.Text & vbCrLf & " Emitido por " & Nome_Empresa_Fantasia & "."
                         Else
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML de Cancelamento da NF-e / Nota Fiscal nr. " & frm_Notas_Faturamento.ed_Documento.Text & vbCrLf & " Emitido por " & frm_Principal.st_Empresa.Text & "."
@@ -698,7 +702,7 @@ Public Class frm_Email
                     Me.Text = Me.Text & " NF-e Venda"
 
                     If X_Enviar_Nome_Fantasia_Email_Nota_Fiscal Then
-                        If Not IsDBNull(Nome_Empresa_Fantasia) Then
+                        If Trim(Nome_Empresa_Fantasia) <> "" Then
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML de Cancelamento da NF-e / Nota Fiscal nr. " & frm_Outras_Notas.ed_Documento.Text & vbCrLf & " Emitido por " & Nome_Empresa_Fantasia & "."
                         Else
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML de Cancelamento da NF-e / Nota Fiscal nr. " & frm_Outras_Notas.ed_Documento.Text & vbCrLf & " Emitido por " & frm_Principal.st_Empresa.Text & "."
@@ -730,7 +734,7 @@ Public Class frm_Email
                     Me.Text = Me.Text & " NF-e Carta de Correção"
 
                     If X_Enviar_Nome_Fantasia_Email_Nota_Fiscal Then
-                        If Not IsDBNull(Nome_Empresa_Fantasia) Then
+                        If Trim(Nome_Empresa_Fantasia) <> "" Then
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML da Carta de Correção da NF-e / Nota Fiscal nr. " & frm_Notas_Faturamento.ed_Documento.Text & vbCrLf & " Emitido por " & Nome_Empresa_Fantasia & "."
                         Else
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML da Carta de Correção da NF-e / Nota Fiscal nr. " & frm_Notas_Faturamento.ed_Documento.Text & vbCrLf & " Emitido por " & frm_Principal.st_Empresa.Text & "."
@@ -771,7 +775,7 @@ Public Class frm_Email
                     Me.Text = Me.Text & " NF-e Carta de Correção"
 
                     If X_Enviar_Nome_Fantasia_Email_Nota_Fiscal Then
-                        If Not IsDBNull(Nome_Empresa_Fantasia) Then
+                        If Trim(Nome_Empresa_Fantasia) <> "" Then
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML da Carta de Correção da NF-e / Nota Fiscal nr. " & frm_Outras_Notas.ed_Documento.Text & vbCrLf & " Emitido por " & Nome_Empresa_Fantasia & "."
                         Else
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML da Carta de Correção da NF-e / Nota Fiscal nr. " & frm_Outras_Notas.ed_Documento.Text & vbCrLf & " Emitido por " & frm_Principal.st_Empresa.Text & "."
@@ -808,7 +812,7 @@ Public Class frm_Email
                     Me.Text = Me.Text & " NF-e Venda"
 
                     If X_Enviar_Nome_Fantasia_Email_Nota_Fiscal Then
-                        If Not IsDBNull(Nome_Empresa_Fantasia) Then
+                        If Trim(Nome_Empresa_Fantasia) <> "" Then
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML da Nota Fiscal nr. " & frm_Notas_Faturamento.ed_Documento.Text & vbCrLf & " Emitido por " & Nome_Empresa_Fantasia & "."
                         Else
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML da Nota Fiscal nr. " & frm_Notas_Faturamento.ed_Documento.Text & vbCrLf & " Emitido por " & frm_Principal.st_Empresa.Text & "."
@@ -861,7 +865,7 @@ Public Class frm_Email
                     Me.Text = Me.Text & " NF Venda"
 
                     If X_Enviar_Nome_Fantasia_Email_Nota_Fiscal Then
-                        If Not IsDBNull(Nome_Empresa_Fantasia) Then
+                        If Trim(Nome_Empresa_Fantasia) <> "" Then
                             txt_Mensagem.Text = "Segue em Anexo Arquivo Nota Fiscal nr. " & frm_Notas_Faturamento.ed_Documento.Text & vbCrLf & " Emitido por " & Nome_Empresa_Fantasia & "."
                         Else
                             txt_Mensagem.Text = "Segue em Anexo Arquivo Nota Fiscal nr. " & frm_Notas_Faturamento.ed_Documento.Text & vbCrLf & " Emitido por " & frm_Principal.st_Empresa.Text & "."
@@ -895,7 +899,7 @@ Public Class frm_Email
                     Me.Text = Me.Text & " NF-e Outras Notas"
 
                     If X_Enviar_Nome_Fantasia_Email_Nota_Fiscal Then
-                        If Not IsDBNull(Nome_Empresa_Fantasia) Then
+                        If Trim(Nome_Empresa_Fantasia) <> "" Then
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML da Nota Fiscal nr. " & frm_Outras_Notas.ed_Documento.Text & vbCrLf & " Emitido por " & Nome_Empresa_Fantasia & "."
                         Else
                             txt_Mensagem.Text = "Segue em Anexo Arquivo XML da Nota Fiscal nr. " & frm_Outras_Notas.ed_Documento.Text & vbCrLf & " Emitido por " & frm_Principal.st_Empresa.Text & "."
@@ -1326,6 +1330,7 @@ Public Class frm_Email
                 Next
             End If
 
+            If Rst.State = 1 Then Rst.Close()
             Rst = Nothing
 
             Procedures.Loading_Fim()
@@ -1886,7 +1891,7 @@ Public Class frm_Email
 
                     Call Envia_EmailNFE(Ds_Smtp, Ds_Senha, Nr_Porta, X_SSL, Nome_Entidade, True)
 
-                Case "frm_Orcamentos_Balcao", "frm_Orcamentos_Balcao_DAV"
+                Case "frm_Orcamentos_Balcao", "frm_Orcamentos_Balcao_DAV", "frm_Orcamentos_Balcao_Comissao"
 
                     st_Status.Text = "Aguarde... Buscando Nome da Entidade."
                     Application.DoEvents()
@@ -1895,7 +1900,7 @@ Public Class frm_Email
 
                     Call Envia_EmailNFE(Ds_Smtp, Ds_Senha, Nr_Porta, X_SSL, Nome_Entidade, True)
 
-                Case "reenviar_Email"
+                Case "reenviar_Email", "frm_Financeiro_Baixa_Titulos_Boletos"
 
                     Call Envia_EmailNFE(Ds_Smtp, Ds_Senha, Nr_Porta, X_SSL, txt_Destinatario.Text, True)
 
