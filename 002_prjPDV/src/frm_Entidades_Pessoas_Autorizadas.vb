@@ -429,7 +429,7 @@ Public Class frm_Entidades_Pessoas_Autorizadas
         Catch ex As Exception
             ' This drops a pending AddNew or pending field changes, so the recordset is not left
             ' in edit mode after a failed save.
-            TbVendedorItens.CancelUpdate()
+            If TbVendedorItens.State = 1 Then TbVendedorItens.CancelUpdate()
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -538,7 +538,11 @@ Public Class frm_Entidades_Pessoas_Autorizadas
             ' being edited.
             If Comando = 0 Then
                 If btn_Novo.Enabled = False Then Exit Sub
-                If btn_Editar.Enabled = False Then If MsgBox("Salvar Registro?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbYes Then Gravar(0)
+                If btn_Editar.Enabled = False AndAlso MsgBox("Salvar Registro?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbYes Then
+                    Gravar(0)
+                    ' A save stopped by a field in error keeps the typed entry on screen.
+                    If Verifica_ErrorProvider(Me, frm_Principal.ErrorProvider) = True Then Exit Sub
+                End If
             End If
             ' Comando 2 follows a delete. Closing the recordset makes the next save open a fresh
             ' one and insert instead of updating the deleted row.
@@ -665,7 +669,7 @@ Public Class frm_Entidades_Pessoas_Autorizadas
                 .ActiveConnection = ConexaoBd.CnBanco
                 .CursorLocation = 3
 
-                sSql = "SELECT * FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS WHERE (CD_ENTIDADE = " & Val(ed_Vendedor.Text) & ")"
+                sSql = "SELECT * FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS WHERE (CD_ENTIDADE = " & Val(ed_Vendedor.Text) & ") ORDER BY CD_ITEM"
 
                 Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Tb_Update, sSql)
 
@@ -1147,6 +1151,7 @@ Public Class frm_Entidades_Pessoas_Autorizadas
             GraphBuilder = Nothing
             CaptureGraphBuilder = Nothing
             WM_GRAPHNOTIFY = D + 1
+            CurrentState = PlayState.Stopped
 
             Get_Interfaces()
 
@@ -1166,12 +1171,12 @@ Public Class frm_Entidades_Pessoas_Autorizadas
 
             DsError.ThrowExceptionForHR(hr)
 
-            CaptureGraphBuilder.RenderStream(PinCategory.Preview, MediaType.Video, Filtro_Fonte, Nothing, Nothing)
+            hr = CaptureGraphBuilder.RenderStream(PinCategory.Preview, MediaType.Video, Filtro_Fonte, Nothing, Nothing)
 
             frm_Principal.st_Status.Text = "Aguarde... Iniciando Renderização de Captura do Video."
             Application.DoEvents()
 
-            DsError.ThrowExceptionForHR(0)
+            DsError.ThrowExceptionForHR(hr)
 
             ' The graph keeps its own reference to the source filter after AddFilter, so the local
             ' reference can be released here.
@@ -1215,8 +1220,8 @@ Public Class frm_Entidades_Pessoas_Autorizadas
             VideoWindow = CType(GraphBuilder, IVideoWindow)
             MediaEventEx = CType(GraphBuilder, IMediaEventEx)
 
-            ' Graph events are announced by posting WM_GRAPHNOTIFY to img_Foto's window.
-            DsError.ThrowExceptionForHR(MediaEventEx.SetNotifyWindow(img_Foto.Handle, WM_GRAPHNOTIFY, IntPtr.Zero))
+            ' Graph events are announced by posting WM_GRAPHNOTIFY to the form's window.
+            DsError.ThrowExceptionForHR(MediaEventEx.SetNotifyWindow(Me.Handle, WM_GRAPHNOTIFY, IntPtr.Zero))
 
             frm_Principal.st_Status.Text = "Pronto."
 
@@ -1291,7 +1296,7 @@ Public Class frm_Entidades_Pessoas_Autorizadas
         End Try
     End Sub
 
-    Protected Sub WndProc(ByRef m As Message)
+    Protected Overrides Sub WndProc(ByRef m As Message)
         Try
 
             If m.Msg = WM_GRAPHNOTIFY Then HandleGraphEvent()
@@ -1411,7 +1416,7 @@ Public Class frm_Entidades_Pessoas_Autorizadas
 
     Private Sub btn_Ativar_Click(sender As Object, e As EventArgs) Handles btn_Ativar.Click
         Captura_Video()
-        btn_Capturar.Enabled = True
+        If CurrentState = PlayState.Running Then btn_Capturar.Enabled = True
     End Sub
 
     Private Sub btn_Capturar_Click(sender As Object, e As EventArgs) Handles btn_Capturar.Click
@@ -1445,6 +1450,7 @@ Public Class frm_Entidades_Pessoas_Autorizadas
             lbl_Foto.Text = My.Application.Info.DirectoryPath & "\Imagem_Cam.jpg"
             Fechar_Camera()
         Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
 

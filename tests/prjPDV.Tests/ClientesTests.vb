@@ -393,6 +393,51 @@ Public Class ClientesTests
         Assert.Equal({"Comentário: CD_ITEM 1,00, DS_COMENTARIO PRIMEIRO EM DIA", "Comentário: CD_ITEM 2,00, DS_COMENTARIO TERCEIRO"}, Textos.Where(Function(t) t.StartsWith("Comentário: ")))
     End Sub
 
+    ' Three people authorised for the seed's customer, the first one's limit then changed and the
+    ' second one deleted: the two left are numbered 1 and 2 again, in their order.
+    Private Shared Sub Renumerar_Autorizadas(Logon As Form)
+        Dim Clientes = Cliente()
+        Programa.Sim.Add("Confirma Exclusão do Vendedor : CLIENTE A PRAZO?")
+        NaJanela("frm_Entidades_Pessoas_Autorizadas", Sub(Pessoas)
+                                                          Dim Grade = CType(Pessoas.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                          Dim Item = Sub(Linha As Integer)
+                                                                         Grade.CurrentCell = Grade.Rows(Linha).Cells(Grade.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.Visible).Index)
+                                                                         GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                     End Sub
+                                                          For Each Codigo In {"2", "6", "20"}
+                                                              Tecla(Pessoas, "Cd_Novo")
+                                                              Digitar(Pessoas, "txt_Pessoa_Autorizada", Codigo)
+                                                              Digitar(Pessoas, "txt_vlAutorizado", "100,00")
+                                                              Tecla(Pessoas, "Cd_Salvar")
+                                                          Next
+                                                          Item(0)
+                                                          Tecla(Pessoas, "Cd_Editar")
+                                                          Digitar(Pessoas, "txt_vlAutorizado", "150,00")
+                                                          Tecla(Pessoas, "Cd_Salvar")
+                                                          Item(1)
+                                                          Tecla(Pessoas, "Cd_Editar")
+                                                          Tecla(Pessoas, "Cd_Excluir")
+                                                      End Sub)
+        Menu(Clientes, "btn_Pessoas_Autorizadas_Crediario")
+        Programa.Sim.Clear()
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open("SELECT CD_ENTIDADE_AUTORIZADA, CD_ITEM, VL_PERMITIDO FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS ORDER BY CD_ENTIDADE_AUTORIZADA", VendaTests.Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(String.Format("Autorizada: {0}, item {1}, {2:0.00}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS")
+    End Sub
+
+    <Fact>
+    Public Sub PessoasAutorizadas_RenumeraOsItensAoExcluir()
+        Dim Textos = Programa.Executar(AddressOf Renumerar_Autorizadas)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Confirma Exclusão do Vendedor : CLIENTE A PRAZO?", Textos)
+        Assert.Equal({"Autorizada: 2, item 1, 150,00", "Autorizada: 20, item 2, 100,00"}, Textos.Where(Function(t) t.StartsWith("Autorizada: ")))
+    End Sub
+
     ' The other customer windows as the program opens them: the simplified customer window (the
     ' customers' menu opens it for a user whose NR_TELA_CLIENTES_ABRIR is 1), the received cheques
     ' (as the notes' payment opens them) and the authorisation asked for when a user lacks a right.
