@@ -11,6 +11,8 @@ Partial Public Class frm_Erros
     ''' </summary>
     Private Sub Atualiza_Scripts()
 
+        Dim Rst_Excluir As Recordset = Nothing
+
         Try
 
             Dim Ch_Ate_View As String = ""
@@ -30,7 +32,7 @@ Partial Public Class frm_Erros
             ' message appear.
             Application.DoEvents()
 
-            Dim Rst_Excluir As Recordset = New Recordset
+            Rst_Excluir = New Recordset
 
             Dim Ch_Sql As String
 
@@ -91,11 +93,11 @@ Partial Public Class frm_Erros
 
                         var_Data = Rst_Excluir.Fields("DATA_TYPE").Value
 
-                        If var_Data = "varchar" OrElse var_Data = "char" Then
+                        If var_Data = "varchar" OrElse var_Data = "char" OrElse var_Data = "nvarchar" OrElse var_Data = "nchar" OrElse var_Data = "varbinary" OrElse var_Data = "binary" Then
                             ' Only these types carry a size. For example, varchar with length 50
                             ' gives "varchar(50)" and decimal with precision 18 and scale 2 gives
                             ' "decimal(18, 2)". Every other type uses its bare name.
-                            sColuna_Tipo = Rst_Excluir.Fields("DATA_TYPE").Value & "(" & Rst_Excluir.Fields("CHARACTER_MAXIMUM_LENGTH").Value & ")"
+                            sColuna_Tipo = Rst_Excluir.Fields("DATA_TYPE").Value & "(" & IIf(Rst_Excluir.Fields("CHARACTER_MAXIMUM_LENGTH").Value = -1, "max", Rst_Excluir.Fields("CHARACTER_MAXIMUM_LENGTH").Value) & ")"
                         ElseIf var_Data = "decimal" OrElse var_Data = "numeric" Then
                             sColuna_Tipo = Rst_Excluir.Fields("DATA_TYPE").Value & "(" & Rst_Excluir.Fields("NUMERIC_PRECISION").Value & ", " & Rst_Excluir.Fields("NUMERIC_SCALE").Value & ")"
                         Else
@@ -142,7 +144,7 @@ Partial Public Class frm_Erros
                                 If Not Get_DataType_Coluna_Tabela_Local(sColuna_Tipo, Rst_Excluir.Fields("IS_NULLABLE").Value, IIf(IsDBNull(Rst_Excluir.Fields("COLUMN_DEFAULT").Value), "", Rst_Excluir.Fields("COLUMN_DEFAULT").Value), Vetor_Tabela(I), Rst_Excluir.Fields("COLUMN_NAME").Value, Restricao) Then
 
                                     Ch_Ate_View = Ch_Ate_View & "ALTER TABLE [dbo].[" & Vetor_Tabela(I) & "]" & vbNewLine
-                                    Ch_Ate_View = Ch_Ate_View & "ALTER COLUMN [" & Rst_Excluir.Fields("COLUMN_NAME").Value & "] " & sColuna_Tipo & " " & Rst_Excluir.Fields("IS_NULLABLE").Value & vbNewLine
+                                    Ch_Ate_View = Ch_Ate_View & "ALTER COLUMN [" & Rst_Excluir.Fields("COLUMN_NAME").Value & "] " & Replace(sColuna_Tipo, " IDENTITY(1,1) ", "") & " " & Rst_Excluir.Fields("IS_NULLABLE").Value & vbNewLine
 
                                     If Trim(Restricao) <> "" Then
                                         Ch_Ate_View = Ch_Ate_View & "ALTER TABLE [dbo].[" & Vetor_Tabela(I) & "]" & vbNewLine
@@ -223,7 +225,7 @@ Partial Public Class frm_Erros
 
                 ' Returns one row per key column. A table has at most one primary key, so every
                 ' row carries the same CONSTRAINT_NAME.
-                Ch_Sql = "SELECT DISTINCT INFORMATION_SCHEMA.TABLE_CONSTRAINTS.TABLE_NAME, INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_NAME, INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE, INFORMATION_SCHEMA.KEY_COLUMN_USAGE.COLUMN_NAME FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS INNER JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE ON INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_NAME = INFORMATION_SCHEMA.KEY_COLUMN_USAGE.CONSTRAINT_NAME WHERE INFORMATION_SCHEMA.TABLE_CONSTRAINTS.TABLE_NAME = '" & Vetor_Tabela(I) & "' AND INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE = 'PRIMARY KEY'"
+                Ch_Sql = "SELECT DISTINCT INFORMATION_SCHEMA.TABLE_CONSTRAINTS.TABLE_NAME, INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_NAME, INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE, INFORMATION_SCHEMA.KEY_COLUMN_USAGE.COLUMN_NAME, INFORMATION_SCHEMA.KEY_COLUMN_USAGE.ORDINAL_POSITION FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS INNER JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE ON INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_NAME = INFORMATION_SCHEMA.KEY_COLUMN_USAGE.CONSTRAINT_NAME WHERE INFORMATION_SCHEMA.TABLE_CONSTRAINTS.TABLE_NAME = '" & Vetor_Tabela(I) & "' AND INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE = 'PRIMARY KEY' ORDER BY INFORMATION_SCHEMA.KEY_COLUMN_USAGE.ORDINAL_POSITION"
                 Rst_Excluir.Open(Ch_Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
                 Ch_Sql = String.Empty
 
@@ -279,7 +281,7 @@ Partial Public Class frm_Erros
 
                 ' Child and parent columns are paired by ORDINAL_POSITION, which gives one row per
                 ' column pair of each foreign key.
-                Ch_Sql = "SELECT TBL_FILHO.CONSTRAINT_NAME AS 'FK_NOME', TBL_FILHO.TABLE_NAME AS 'TBL_FILHO', TBL_PAI.TABLE_NAME AS 'TBL_PAI', TBL_FILHO.COLUMN_NAME AS 'TBL_FILHO_COLUNA', TBL_PAI.COLUMN_NAME AS 'TBL_PAI_COLUNA' FROM INFORMATION_SCHEMA.REFERENTIAL_CONSTRAINTS CHAVE JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_FILHO ON TBL_FILHO.CONSTRAINT_CATALOG = CHAVE.CONSTRAINT_CATALOG AND TBL_FILHO.CONSTRAINT_SCHEMA = CHAVE.CONSTRAINT_SCHEMA AND TBL_FILHO.CONSTRAINT_NAME = CHAVE.CONSTRAINT_NAME JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_PAI ON TBL_PAI.CONSTRAINT_CATALOG = CHAVE.UNIQUE_CONSTRAINT_CATALOG AND TBL_PAI.CONSTRAINT_SCHEMA = CHAVE.UNIQUE_CONSTRAINT_SCHEMA AND TBL_PAI.CONSTRAINT_NAME = CHAVE.UNIQUE_CONSTRAINT_NAME AND TBL_PAI.ORDINAL_POSITION = TBL_FILHO.ORDINAL_POSITION WHERE TBL_FILHO.TABLE_NAME = '" & Vetor_Tabela(I) & "'"
+                Ch_Sql = "SELECT TBL_FILHO.CONSTRAINT_NAME AS 'FK_NOME', TBL_FILHO.TABLE_NAME AS 'TBL_FILHO', TBL_PAI.TABLE_NAME AS 'TBL_PAI', TBL_FILHO.COLUMN_NAME AS 'TBL_FILHO_COLUNA', TBL_PAI.COLUMN_NAME AS 'TBL_PAI_COLUNA' FROM INFORMATION_SCHEMA.REFERENTIAL_CONSTRAINTS CHAVE JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_FILHO ON TBL_FILHO.CONSTRAINT_CATALOG = CHAVE.CONSTRAINT_CATALOG AND TBL_FILHO.CONSTRAINT_SCHEMA = CHAVE.CONSTRAINT_SCHEMA AND TBL_FILHO.CONSTRAINT_NAME = CHAVE.CONSTRAINT_NAME JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_PAI ON TBL_PAI.CONSTRAINT_CATALOG = CHAVE.UNIQUE_CONSTRAINT_CATALOG AND TBL_PAI.CONSTRAINT_SCHEMA = CHAVE.UNIQUE_CONSTRAINT_SCHEMA AND TBL_PAI.CONSTRAINT_NAME = CHAVE.UNIQUE_CONSTRAINT_NAME AND TBL_PAI.ORDINAL_POSITION = TBL_FILHO.ORDINAL_POSITION WHERE TBL_FILHO.TABLE_NAME = '" & Vetor_Tabela(I) & "' ORDER BY TBL_FILHO.CONSTRAINT_NAME, TBL_FILHO.ORDINAL_POSITION"
                 Rst_Excluir.Open(Ch_Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
                 Ch_Sql = String.Empty
 
@@ -294,16 +296,26 @@ Partial Public Class frm_Erros
 
                             Ch_Ate_View = String.Empty
 
+                            Dim str_FK_Nome As String = Rst_Excluir.Fields("FK_NOME").Value
+                            Dim str_Tbl_Pai As String = Rst_Excluir.Fields("TBL_PAI").Value
+                            Dim str_Colunas_Filho As String = ""
+                            Dim str_Colunas_Pai As String = ""
+
+                            ' All column pairs of this key are read together, in key order.
+                            Do While Not Rst_Excluir.EOF AndAlso Rst_Excluir.Fields("FK_NOME").Value = str_FK_Nome
+                                str_Colunas_Filho = str_Colunas_Filho & If(str_Colunas_Filho = "", "", ",") & "[" & Rst_Excluir.Fields("TBL_FILHO_COLUNA").Value & "]"
+                                str_Colunas_Pai = str_Colunas_Pai & If(str_Colunas_Pai = "", "", ",") & "[" & Rst_Excluir.Fields("TBL_PAI_COLUNA").Value & "]"
+                                Rst_Excluir.MoveNext()
+                            Loop
+
                             ' WITH CHECK validates the rows already present. If local data
                             ' violates the key, the statement fails and that key is skipped.
                             Ch_Ate_View = Ch_Ate_View & "ALTER TABLE [dbo].[" & Vetor_Tabela(I) & "] WITH CHECK " & vbNewLine
-                            Ch_Ate_View = Ch_Ate_View & "ADD CONSTRAINT [" & Rst_Excluir.Fields("FK_NOME").Value & "]" & " FOREIGN KEY " & "([" & Rst_Excluir.Fields("TBL_FILHO_COLUNA").Value & "])" & " REFERENCES [dbo].[" & Rst_Excluir.Fields("TBL_PAI").Value & "]" & " (" & "[" & Rst_Excluir.Fields("TBL_PAI_COLUNA").Value & "]) ON UPDATE NO ACTION ON DELETE NO ACTION" & vbNewLine
+                            Ch_Ate_View = Ch_Ate_View & "ADD CONSTRAINT [" & str_FK_Nome & "]" & " FOREIGN KEY " & "(" & str_Colunas_Filho & ")" & " REFERENCES [dbo].[" & str_Tbl_Pai & "]" & " (" & str_Colunas_Pai & ") ON UPDATE NO ACTION ON DELETE NO ACTION" & vbNewLine
 
                             Try
                                 ConexaoBd.CnBanco.Execute(Ch_Ate_View)
-                                Rst_Excluir.MoveNext()
                             Catch ex As Exception
-                                Rst_Excluir.MoveNext()
                             End Try
 
                         Else
@@ -335,27 +347,27 @@ Partial Public Class frm_Erros
 
                     If Rst_Excluir.RecordCount > 0 Then
 
-                        long_Trigger = Busca_Count("SYS.TRIGGERS", "NAME = '" & Rst_Excluir.Fields("NOME_TRIGGER").Value & "'")
-
                         Do While Not Rst_Excluir.EOF
+
+                            long_Trigger = Busca_Count("SYS.TRIGGERS", "NAME = '" & Rst_Excluir.Fields("NOME_TRIGGER").Value & "'")
 
                             If long_Trigger > 0 Then
 
                                 st_Status.Text = "Aguarde... Atualizando Gatilho."
                                 Application.DoEvents()
 
-                                ' Mid starts at position 7, so the first six characters of the
-                                ' definition are dropped and replaced. For example, "CREATE
+                                ' Leading whitespace and comments are skipped, then the six
+                                ' characters of CREATE are dropped and replaced. For example, "CREATE
                                 ' TRIGGER t ..." becomes "ALTER " + " TRIGGER t ...". The extra
                                 ' space is harmless.
-                                ConexaoBd.CnBanco.Execute("ALTER " & Mid(Rst_Excluir.Fields("DEFINITION").Value, 7, Len(Rst_Excluir.Fields("DEFINITION").Value)))
+                                ConexaoBd.CnBanco.Execute("ALTER " & Definicao_Sem_Create(Rst_Excluir.Fields("DEFINITION").Value))
 
                             Else
 
                                 st_Status.Text = "Aguarde... Criando Gatilho."
                                 Application.DoEvents()
 
-                                ConexaoBd.CnBanco.Execute("CREATE " & Mid(Rst_Excluir.Fields("DEFINITION").Value, 7, Len(Rst_Excluir.Fields("DEFINITION").Value)))
+                                ConexaoBd.CnBanco.Execute("CREATE " & Definicao_Sem_Create(Rst_Excluir.Fields("DEFINITION").Value))
 
                             End If
 
@@ -437,14 +449,14 @@ Partial Public Class frm_Erros
                             st_Status.Text = "Aguarde... Atualizando Tabela - Views."
                             Application.DoEvents()
 
-                            ' The same six-character replacement as for triggers. Any failure for
+                            ' The same CREATE replacement as for triggers. Any failure for
                             ' a view is caught and the next view is processed.
-                            ConexaoBd.CnBanco.Execute("ALTER " & Mid(Rst_Excluir.Fields("DEFINITION").Value, 7, Len(Rst_Excluir.Fields("DEFINITION").Value)))
+                            ConexaoBd.CnBanco.Execute("ALTER " & Definicao_Sem_Create(Rst_Excluir.Fields("DEFINITION").Value))
                         Else
                             st_Status.Text = "Aguarde... Criando Tabela - Views."
                             Application.DoEvents()
 
-                            ConexaoBd.CnBanco.Execute("CREATE " & Mid(Rst_Excluir.Fields("DEFINITION").Value, 7, Len(Rst_Excluir.Fields("DEFINITION").Value)))
+                            ConexaoBd.CnBanco.Execute("CREATE " & Definicao_Sem_Create(Rst_Excluir.Fields("DEFINITION").Value))
                         End If
 
                     End If
@@ -465,11 +477,38 @@ Partial Public Class frm_Erros
             st_Status.Text = "Pronto."
 
         Catch ex As Exception
+            btn_OK.Enabled = True
+            Me.Cursor = Cursors.Default
             ' The method name is added to the message so the error shows which routine raised it.
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+            If Rst_Excluir IsNot Nothing AndAlso Rst_Excluir.State = 1 Then
+                Rst_Excluir.Close()
+            End If
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' Returns a module definition without its leading whitespace, comments and CREATE keyword.
+    ''' </summary>
+    Private Function Definicao_Sem_Create(ByVal sDefinicao As String) As String
+        Dim p As Integer = 1
+        Do
+            Do While p <= Len(sDefinicao) AndAlso Char.IsWhiteSpace(sDefinicao, p - 1)
+                p += 1
+            Loop
+            If Mid(sDefinicao, p, 2) = "--" Then
+                p = InStr(p, sDefinicao, vbLf)
+            ElseIf Mid(sDefinicao, p, 2) = "/*" Then
+                p = InStr(p + 2, sDefinicao, "*/")
+                If p > 0 Then p += 2
+            Else
+                Exit Do
+            End If
+            If p = 0 Then Return ""
+        Loop
+        Return Mid(sDefinicao, p + 6)
+    End Function
 
 #End Region
 

@@ -105,12 +105,12 @@ Partial Public Class frm_Erros
 
 
                 If .RecordCount > 0 Then
-                    ' Only varchar/char and decimal/numeric get a size suffix; nvarchar and the
-                    ' rest compare by bare type name. For varchar(max) the length column holds -1,
-                    ' giving "varchar(-1)".
+                    ' The same text Atualiza_Scripts builds for the reference column: the
+                    ' character and binary types and decimal/numeric get a size suffix, and a
+                    ' length of -1 is written as max.
                     Select Case .Fields("DATA_TYPE").Value
-                        Case "varchar", "char"
-                            sComando = .Fields("DATA_TYPE").Value & "(" & .Fields("CHARACTER_MAXIMUM_LENGTH").Value & ")"
+                        Case "varchar", "char", "nvarchar", "nchar", "varbinary", "binary"
+                            sComando = .Fields("DATA_TYPE").Value & "(" & IIf(.Fields("CHARACTER_MAXIMUM_LENGTH").Value = -1, "max", .Fields("CHARACTER_MAXIMUM_LENGTH").Value) & ")"
 
                         Case "decimal", "numeric"
                             sComando = .Fields("DATA_TYPE").Value & "(" & .Fields("NUMERIC_PRECISION").Value & ", " & .Fields("NUMERIC_SCALE").Value & ")"

@@ -10,6 +10,8 @@ Partial Public Class frm_Erros
     ''' </summary>
     Private Sub Atualiza_Scripts()
 
+        Dim Rst_Consulta As ADODB.Recordset = Nothing
+
         Try
 
             Dim existeTabela, comando As String
@@ -33,7 +35,7 @@ Partial Public Class frm_Erros
 
             'Processar Tabelas.
 
-            Dim Rst_Consulta As New ADODB.Recordset
+            Rst_Consulta = New ADODB.Recordset
             With Rst_Consulta
                 .ActiveConnection = CnBanco_Limpa
                 ' A client-side cursor makes RecordCount hold the real row count. The checks below
@@ -94,8 +96,8 @@ Partial Public Class frm_Erros
                         ' "varchar(50)"; decimal 18 with scale 2 gives "decimal(18, 2)". Any other
                         ' type is used by its bare name.
                         Select Case Rst_Consulta.Fields("DATA_TYPE").Value
-                            Case "varchar", "char"
-                                Tipo_Dado = Rst_Consulta.Fields("DATA_TYPE").Value & "(" & Rst_Consulta.Fields("CHARACTER_MAXIMUM_LENGTH").Value & ")"
+                            Case "varchar", "char", "nvarchar", "nchar", "varbinary", "binary"
+                                Tipo_Dado = Rst_Consulta.Fields("DATA_TYPE").Value & "(" & IIf(Rst_Consulta.Fields("CHARACTER_MAXIMUM_LENGTH").Value = -1, "max", Rst_Consulta.Fields("CHARACTER_MAXIMUM_LENGTH").Value) & ")"
                             Case "decimal", "numeric"
                                 Tipo_Dado = Rst_Consulta.Fields("DATA_TYPE").Value & "(" & Rst_Consulta.Fields("NUMERIC_PRECISION").Value & ", " & Rst_Consulta.Fields("NUMERIC_SCALE").Value & ")"
                             Case Else
@@ -145,7 +147,7 @@ Partial Public Class frm_Erros
                                 ' name for the default constraint that is added again.
                                 If Not Get_DataType_Coluna_Tabela_Local(Tipo_Dado, Rst_Consulta.Fields("IS_NULLABLE").Value, IIf(IsDBNull(Rst_Consulta.Fields("COLUMN_DEFAULT").Value), "", Rst_Consulta.Fields("COLUMN_DEFAULT").Value), Vetor_Tabela(x), Rst_Consulta.Fields("COLUMN_NAME").Value, Campos) Then
                                     comando = comando & "ALTER TABLE [dbo].[" & Vetor_Tabela(x) & "]" & vbCrLf
-                                    comando = comando & "ALTER COLUMN [" & Rst_Consulta.Fields("COLUMN_NAME").Value & "] " & Tipo_Dado & " " & Rst_Consulta.Fields("IS_NULLABLE").Value & vbCrLf
+                                    comando = comando & "ALTER COLUMN [" & Rst_Consulta.Fields("COLUMN_NAME").Value & "] " & Replace(Tipo_Dado, " IDENTITY(1,1) ", "") & " " & Rst_Consulta.Fields("IS_NULLABLE").Value & vbCrLf
                                     If Trim(Campos) <> "" Then
                                         comando = comando & "ALTER TABLE [dbo].[" & Vetor_Tabela(x) & "]" & vbCrLf
                                         comando = comando & "ADD CONSTRAINT " & Campos & " DEFAULT " & Rst_Consulta.Fields("COLUMN_DEFAULT").Value & " FOR " & Rst_Consulta.Fields("COLUMN_NAME").Value & vbCrLf
@@ -213,7 +215,7 @@ Partial Public Class frm_Erros
                     End If
                 End With
 
-                existeTabela = "SELECT DISTINCT INFORMATION_SCHEMA.TABLE_CONSTRAINTS.TABLE_NAME, INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_NAME, INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE, INFORMATION_SCHEMA.KEY_COLUMN_USAGE.COLUMN_NAME FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS INNER JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE ON INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_NAME = INFORMATION_SCHEMA.KEY_COLUMN_USAGE.CONSTRAINT_NAME WHERE INFORMATION_SCHEMA.TABLE_CONSTRAINTS.TABLE_NAME = '" & Vetor_Tabela(x) & "' AND INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE = 'PRIMARY KEY'"
+                existeTabela = "SELECT DISTINCT INFORMATION_SCHEMA.TABLE_CONSTRAINTS.TABLE_NAME, INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_NAME, INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE, INFORMATION_SCHEMA.KEY_COLUMN_USAGE.COLUMN_NAME, INFORMATION_SCHEMA.KEY_COLUMN_USAGE.ORDINAL_POSITION FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS INNER JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE ON INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_NAME = INFORMATION_SCHEMA.KEY_COLUMN_USAGE.CONSTRAINT_NAME WHERE INFORMATION_SCHEMA.TABLE_CONSTRAINTS.TABLE_NAME = '" & Vetor_Tabela(x) & "' AND INFORMATION_SCHEMA.TABLE_CONSTRAINTS.CONSTRAINT_TYPE = 'PRIMARY KEY' ORDER BY INFORMATION_SCHEMA.KEY_COLUMN_USAGE.ORDINAL_POSITION"
 
                 Rst_Consulta.Open(existeTabela, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
                 existeTabela = String.Empty
@@ -272,7 +274,7 @@ Partial Public Class frm_Erros
 
                 ' Child and parent columns are paired by ORDINAL_POSITION, so each child column
                 ' meets the parent column in the same key position.
-                existeTabela = "SELECT TBL_FILHO.CONSTRAINT_NAME AS 'FK_NOME', TBL_FILHO.TABLE_NAME AS 'TBL_FILHO', TBL_PAI.TABLE_NAME AS 'TBL_PAI', TBL_FILHO.COLUMN_NAME AS 'TBL_FILHO_COLUNA', TBL_PAI.COLUMN_NAME AS 'TBL_PAI_COLUNA' FROM INFORMATION_SCHEMA.REFERENTIAL_CONSTRAINTS CHAVE JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_FILHO ON TBL_FILHO.CONSTRAINT_CATALOG = CHAVE.CONSTRAINT_CATALOG AND TBL_FILHO.CONSTRAINT_SCHEMA = CHAVE.CONSTRAINT_SCHEMA AND TBL_FILHO.CONSTRAINT_NAME = CHAVE.CONSTRAINT_NAME JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_PAI ON TBL_PAI.CONSTRAINT_CATALOG = CHAVE.UNIQUE_CONSTRAINT_CATALOG AND TBL_PAI.CONSTRAINT_SCHEMA = CHAVE.UNIQUE_CONSTRAINT_SCHEMA AND TBL_PAI.CONSTRAINT_NAME = CHAVE.UNIQUE_CONSTRAINT_NAME AND TBL_PAI.ORDINAL_POSITION = TBL_FILHO.ORDINAL_POSITION WHERE TBL_FILHO.TABLE_NAME = '" & Vetor_Tabela(x) & "'"
+                existeTabela = "SELECT TBL_FILHO.CONSTRAINT_NAME AS 'FK_NOME', TBL_FILHO.TABLE_NAME AS 'TBL_FILHO', TBL_PAI.TABLE_NAME AS 'TBL_PAI', TBL_FILHO.COLUMN_NAME AS 'TBL_FILHO_COLUNA', TBL_PAI.COLUMN_NAME AS 'TBL_PAI_COLUNA' FROM INFORMATION_SCHEMA.REFERENTIAL_CONSTRAINTS CHAVE JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_FILHO ON TBL_FILHO.CONSTRAINT_CATALOG = CHAVE.CONSTRAINT_CATALOG AND TBL_FILHO.CONSTRAINT_SCHEMA = CHAVE.CONSTRAINT_SCHEMA AND TBL_FILHO.CONSTRAINT_NAME = CHAVE.CONSTRAINT_NAME JOIN INFORMATION_SCHEMA.KEY_COLUMN_USAGE TBL_PAI ON TBL_PAI.CONSTRAINT_CATALOG = CHAVE.UNIQUE_CONSTRAINT_CATALOG AND TBL_PAI.CONSTRAINT_SCHEMA = CHAVE.UNIQUE_CONSTRAINT_SCHEMA AND TBL_PAI.CONSTRAINT_NAME = CHAVE.UNIQUE_CONSTRAINT_NAME AND TBL_PAI.ORDINAL_POSITION = TBL_FILHO.ORDINAL_POSITION WHERE TBL_FILHO.TABLE_NAME = '" & Vetor_Tabela(x) & "' ORDER BY TBL_FILHO.CONSTRAINT_NAME, TBL_FILHO.ORDINAL_POSITION"
 
                 Rst_Consulta.Open(existeTabela, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
                 existeTabela = String.Empty
@@ -288,17 +290,26 @@ Partial Public Class frm_Erros
 
                             comando = ""
 
+                            Dim FK_Nome As String = Rst_Consulta.Fields("FK_NOME").Value
+                            Dim Tabela_Pai As String = Rst_Consulta.Fields("TBL_PAI").Value
+                            Dim Colunas_Filho As String = ""
+                            Dim Colunas_Pai As String = ""
+
+                            ' All column pairs of this key are read together, in key order.
+                            While Not Rst_Consulta.EOF AndAlso Rst_Consulta.Fields("FK_NOME").Value = FK_Nome
+                                Colunas_Filho = Colunas_Filho & If(Colunas_Filho = "", "", ",") & "[" & Rst_Consulta.Fields("TBL_FILHO_COLUNA").Value & "]"
+                                Colunas_Pai = Colunas_Pai & If(Colunas_Pai = "", "", ",") & "[" & Rst_Consulta.Fields("TBL_PAI_COLUNA").Value & "]"
+                                Rst_Consulta.MoveNext()
+                            End While
+
                             ' WITH CHECK makes SQL Server test the existing rows. If any row
-                            ' breaks the key, the Execute fails and the Catch moves on to the next
-                            ' row.
+                            ' breaks the key, the Execute fails and the next key is processed.
                             comando = comando & "ALTER TABLE [dbo].[" & Vetor_Tabela(x) & "] WITH CHECK " & vbCrLf
-                            comando = comando & "ADD CONSTRAINT [" & Rst_Consulta.Fields("FK_NOME").Value & "] FOREIGN KEY ([" & Rst_Consulta.Fields("TBL_FILHO_COLUNA").Value & "]) REFERENCES [dbo].[" & Rst_Consulta.Fields("TBL_PAI").Value & "] (" & "[" & Rst_Consulta.Fields("TBL_PAI_COLUNA").Value & "]) ON UPDATE NO ACTION ON DELETE NO ACTION" & vbCrLf
+                            comando = comando & "ADD CONSTRAINT [" & FK_Nome & "] FOREIGN KEY (" & Colunas_Filho & ") REFERENCES [dbo].[" & Tabela_Pai & "] (" & Colunas_Pai & ") ON UPDATE NO ACTION ON DELETE NO ACTION" & vbCrLf
 
                             Try
                                 CnBanco.Execute(comando)
-                                Rst_Consulta.MoveNext()
                             Catch ex As Exception
-                                Rst_Consulta.MoveNext()
                             End Try
 
                         Else
@@ -332,30 +343,27 @@ Partial Public Class frm_Erros
 
                     If Rst_Consulta.RecordCount > 0 Then
 
-                        ' QT_Registros is read once, from the first trigger's name, and then
-                        ' decides ALTER or CREATE for every trigger of this table.
-                        QT_Registros = Busca_Count("SYS.TRIGGERS", "NAME = '" & Rst_Consulta.Fields("NOME_TRIGGER").Value & "'")
-
                         While Not Rst_Consulta.EOF
+
+                            ' Each trigger's own name decides ALTER or CREATE.
+                            QT_Registros = Busca_Count("SYS.TRIGGERS", "NAME = '" & Rst_Consulta.Fields("NOME_TRIGGER").Value & "'")
 
                             If QT_Registros > 0 Then
                                 'Alterar Trigger.
 
                                 st_Status.Text = "Aguarde... Atualizando Gatilho."
                                 System.Windows.Forms.Application.DoEvents()
-                                ' Mid from position 7 drops the first six characters, which are
-                                ' the word CREATE. "CREATE TRIGGER T1 ON ..." becomes "ALTER
-                                ' TRIGGER T1 ON ...". This relies on the stored definition
-                                ' starting with exactly CREATE, with no leading blanks or
-                                ' comments.
-                                CnBanco.Execute("ALTER " & Mid(Rst_Consulta.Fields("DEFINITION").Value, 7, Len(Rst_Consulta.Fields("DEFINITION").Value)))
+                                ' Leading blanks and comments are skipped, then the six
+                                ' characters of CREATE are dropped. "CREATE TRIGGER T1 ON ..."
+                                ' becomes "ALTER TRIGGER T1 ON ...".
+                                CnBanco.Execute("ALTER " & Definicao_Sem_Create(Rst_Consulta.Fields("DEFINITION").Value))
 
                             Else
                                 'Criar trigger novo.
 
                                 st_Status.Text = "Aguarde... Criando Gatilho."
                                 System.Windows.Forms.Application.DoEvents()
-                                CnBanco.Execute("CREATE " & Mid(Rst_Consulta.Fields("DEFINITION").Value, 7, Len(Rst_Consulta.Fields("DEFINITION").Value)))
+                                CnBanco.Execute("CREATE " & Definicao_Sem_Create(Rst_Consulta.Fields("DEFINITION").Value))
 
                             End If
 
@@ -451,13 +459,12 @@ Partial Public Class frm_Erros
                         If QT_Registros > 0 Then
                             st_Status.Text = "Aguarde... Atualizando Tabela - Views."
                             System.Windows.Forms.Application.DoEvents()
-                            ' Same as the triggers: the first six characters (CREATE) are swapped
-                            ' for ALTER or CREATE.
-                            CnBanco.Execute("ALTER " & Mid(comando, 7, Len(comando)))
+                            ' Same as the triggers: CREATE is swapped for ALTER or CREATE.
+                            CnBanco.Execute("ALTER " & Definicao_Sem_Create(comando))
                         Else
                             st_Status.Text = "Aguarde... Criando Tabela - Views."
                             System.Windows.Forms.Application.DoEvents()
-                            CnBanco.Execute("CREATE " & Mid(comando, 7, Len(comando)))
+                            CnBanco.Execute("CREATE " & Definicao_Sem_Create(comando))
                         End If
                     End If
 
@@ -480,11 +487,38 @@ Partial Public Class frm_Erros
 
         Catch ex As Exception
 
+            btn_OK.Enabled = True
+            Me.Cursor = Cursors.Default
             ' The message names this method so the error can be traced to it.
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
+            If Rst_Consulta IsNot Nothing AndAlso Rst_Consulta.State = ADODB.ObjectStateEnum.adStateOpen Then
+                Rst_Consulta.Close()
+            End If
 
         End Try
 
     End Sub
+
+    ''' <summary>
+    ''' Returns a module definition without its leading blanks, comments and CREATE keyword.
+    ''' </summary>
+    Private Function Definicao_Sem_Create(ByVal sDefinicao As String) As String
+        Dim p As Integer = 1
+        Do
+            Do While p <= Len(sDefinicao) AndAlso Char.IsWhiteSpace(sDefinicao, p - 1)
+                p += 1
+            Loop
+            If Mid(sDefinicao, p, 2) = "--" Then
+                p = InStr(p, sDefinicao, vbLf)
+            ElseIf Mid(sDefinicao, p, 2) = "/*" Then
+                p = InStr(p + 2, sDefinicao, "*/")
+                If p > 0 Then p += 2
+            Else
+                Exit Do
+            End If
+            If p = 0 Then Return ""
+        Loop
+        Return Mid(sDefinicao, p + 6)
+    End Function
 
 End Class

@@ -48,11 +48,11 @@ Partial Public Class frm_Erros
             Sql = String.Empty
             If Rst.RecordCount > 0 Then
                 ' The built text must equal Data_Type_Atualizao character for character, for
-                ' example "varchar(50)" or "decimal(18, 2)" with a space after the comma. Any
-                ' other type, nvarchar included, is compared by bare name only.
+                ' example "varchar(50)", "nvarchar(max)" or "decimal(18, 2)" with a space after
+                ' the comma. Any other type is compared by bare name only.
                 Select Case Rst.Fields("DATA_TYPE").Value
-                    Case "varchar", "char"
-                        XDataType = Rst.Fields("DATA_TYPE").Value & "(" & Rst.Fields("CHARACTER_MAXIMUM_LENGTH").Value & ")"
+                    Case "varchar", "char", "nvarchar", "nchar", "varbinary", "binary"
+                        XDataType = Rst.Fields("DATA_TYPE").Value & "(" & IIf(Rst.Fields("CHARACTER_MAXIMUM_LENGTH").Value = -1, "max", Rst.Fields("CHARACTER_MAXIMUM_LENGTH").Value) & ")"
 
                     Case "decimal", "numeric"
                         XDataType = Rst.Fields("DATA_TYPE").Value & "(" & Rst.Fields("NUMERIC_PRECISION").Value & ", " & Rst.Fields("NUMERIC_SCALE").Value & ")"
