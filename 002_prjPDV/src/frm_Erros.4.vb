@@ -278,6 +278,7 @@ Partial Public Class frm_Erros
                     Return False
 
                 Else
+                    .Close()
                     Return True
                 End If
             End With

@@ -180,6 +180,7 @@ Partial Public Class frm_Erros
                 Return False
             End If
 
+            If Rst.State = 1 Then Rst.Close()
             Return True
 
         Catch ex As Exception
