@@ -205,11 +205,12 @@ Partial Public Class frm_Erros
     ''' </summary>
     Public Function ConvertBMP(ByVal BMPFullPath As String, ByVal imgFormat As System.Drawing.Imaging.ImageFormat) As Boolean
         Try
-            Dim img As New Bitmap(BMPFullPath)
+            Using img As New Bitmap(BMPFullPath)
             Dim ConvertedFileName As String = System.IO.Path.GetDirectoryName(BMPFullPath)
             ConvertedFileName = System.IO.Path.Combine(ConvertedFileName, System.IO.Path.GetFileNameWithoutExtension(BMPFullPath))
             ConvertedFileName &= "." & imgFormat.ToString()
             img.Save(ConvertedFileName, imgFormat)
+            End Using
             Return True
         Catch
             Return False
@@ -225,20 +226,20 @@ Partial Public Class frm_Erros
 
             ' Captures only the primary screen, at its full resolution. Other monitors are left
             ' out.
-            Dim bmp As New Bitmap(Screen.PrimaryScreen.Bounds.Width, Screen.PrimaryScreen.Bounds.Height, Imaging.PixelFormat.Format32bppArgb)
-            Dim gr As Graphics = Graphics.FromImage(bmp)
+            Using bmp As New Bitmap(Screen.PrimaryScreen.Bounds.Width, Screen.PrimaryScreen.Bounds.Height, Imaging.PixelFormat.Format32bppArgb)
+            Using gr As Graphics = Graphics.FromImage(bmp)
             gr.CopyFromScreen(Screen.PrimaryScreen.Bounds.X, Screen.PrimaryScreen.Bounds.Y, 0, 0, Screen.PrimaryScreen.Bounds.Size, CopyPixelOperation.SourceCopy)
 
-            bmp.Save(My.Application.Info.DirectoryPath & "\Print_Erro.jpeg", Imaging.ImageFormat.Gif)
-            Me.ResizeBitmap(bmp, 800, 600)
+            bmp.Save(My.Application.Info.DirectoryPath & "\Print_Erro.jpeg", Imaging.ImageFormat.Jpeg)
+            Me.ResizeBitmap(bmp, 800, 600).Dispose()
             Threading.Thread.Sleep(500)
 
             Enviar_Relatorio_Erro(Me.txt_Erro.Text, frm_Nome)
 
             Cursor = Cursors.Default
 
-            gr.Dispose()
-            bmp.Dispose()
+            End Using
+            End Using
             ' The dialog closes only after the report is sent. If anything fails, it stays open
             ' and shows the error message instead.
             Me.Dispose()

@@ -199,11 +199,12 @@ Partial Public Class frm_Erros
         Dim strInputFile As String
         ConvertBMP = False
         Try
-            Dim bmpImage As New Bitmap(BMPFullPath)
+            Using bmpImage As New Bitmap(BMPFullPath)
             strInputFile = System.IO.Path.GetDirectoryName(BMPFullPath)
             strInputFile = System.IO.Path.Combine(strInputFile, System.IO.Path.GetFileNameWithoutExtension(BMPFullPath))
             strInputFile += "." + imgFormat.ToString
             bmpImage.Save(strInputFile, imgFormat)
+            End Using
             ConvertBMP = True
         Catch
             ConvertBMP = False
@@ -235,12 +236,13 @@ Partial Public Class frm_Erros
                                     Screen.PrimaryScreen.Bounds.Height, _
                                     Imaging.PixelFormat.Format32bppArgb)
 
-            Dim GrafICO As Graphics = Graphics.FromImage(ScreenShot)
+            Using ScreenShot
+            Using GrafICO As Graphics = Graphics.FromImage(ScreenShot)
             ' Only the primary screen is captured. A dialog shown on another monitor will not
             ' appear in the image.
             GrafICO.CopyFromScreen(Screen.PrimaryScreen.Bounds.X, Screen.PrimaryScreen.Bounds.Y, 0, 0, Screen.PrimaryScreen.Bounds.Size, CopyPixelOperation.SourceCopy)
-            ScreenShot.Save(My.Application.Info.DirectoryPath & "\Print_Erro.jpeg", Imaging.ImageFormat.Gif)
-            ResizeBitmap(ScreenShot, 800, 600)
+            ScreenShot.Save(My.Application.Info.DirectoryPath & "\Print_Erro.jpeg", Imaging.ImageFormat.Jpeg)
+            ResizeBitmap(ScreenShot, 800, 600).Dispose()
 
             System.Threading.Thread.Sleep(500)
 
@@ -249,8 +251,8 @@ Partial Public Class frm_Erros
 
             Me.Cursor = Cursors.Default
 
-            GrafICO.Dispose()
-            ScreenShot.Dispose()
+            End Using
+            End Using
 
             ' The form closes only after the report has been sent. Any exception keeps it open and
             ' shows the message instead.
