@@ -150,10 +150,14 @@ Public Class frm_Espelho_MFD
                         DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "COOInicial", txt_Inicial.Text, 5)
                         DLLG2_ExecutaComando(Variaveis.iRetorno_FiscNet, "EmiteLeituraFitaDetalhe")
                         If Not FiscNet_Verifica_iRetorno_Impressora("Espelho MFD - DLLG2_ExecutaComando: EmiteLeituraFitaDetalhe", True) Then
+                            Loading_Fim()
+                            frm_Principal.lbl_Produto.Text = "Pronto."
                             Exit Sub
                         End If
                         Dim Retornos As String = ""
                         If Not FiscNet_Obtem_Retornos(Retornos, "Espelho MFD", "LeImpressao", "TextoImpressao", "", 7, True) Then
+                            Loading_Fim()
+                            frm_Principal.lbl_Produto.Text = "Pronto."
                             Exit Sub
                         Else
                             ' For this brand the driver returns text instead of a file, so
@@ -175,11 +179,13 @@ Public Class frm_Espelho_MFD
                     Case 6
                         Variaveis.iRetorno = Elgin_DownloadMFD("Download.MFD", "2", Format(CDbl(txt_Inicial.Text), "000000"), Format(CDbl(txt_Final.Text), "000000"), "1")
                         If Variaveis.iRetorno <> 1 Then
-                            If Not Elgin_Verifica_iRetorno_Impressora("Espelho MFD - Elgin_DownloadMFD") Then Exit Sub
+                            If Not Elgin_Verifica_iRetorno_Impressora("Espelho MFD - Elgin_DownloadMFD") Then Loading_Fim() : frm_Principal.lbl_Produto.Text = "Pronto." : Exit Sub
                         End If
                         Variaveis.iRetorno = Elgin_FormatoDadosMFD("Download.MFD", My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho, "2", "", "", "", "")
                         If Variaveis.iRetorno <> 1 Then
                             If Not Elgin_Verifica_iRetorno_Impressora("Espelho MFD - Elgin_DownloadMFD") Then
+                                Loading_Fim()
+                                frm_Principal.lbl_Produto.Text = "Pronto."
                                 Exit Sub
                             End If
                         End If
@@ -252,10 +258,14 @@ Public Class frm_Espelho_MFD
                         DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "DataFinal", txt_Final.Text, 2)
                         DLLG2_ExecutaComando(Variaveis.iRetorno_FiscNet, "EmiteLeituraFitaDetalhe")
                         If Not FiscNet_Verifica_iRetorno_Impressora("Espelho MFD - DLLG2_ExecutaComando: EmiteLeituraFitaDetalhe", True) Then
+                            Loading_Fim()
+                            frm_Principal.lbl_Produto.Text = "Pronto."
                             Exit Sub
                         End If
                         Dim Retornos As String = ""
                         If Not FiscNet_Obtem_Retornos(Retornos, "Espelho MFD", "LeImpressao", "TextoImpressao", "", 7, True) Then
+                            Loading_Fim()
+                            frm_Principal.lbl_Produto.Text = "Pronto."
                             Exit Sub
                         Else
                             LerEspelhoMFDFiscNet(Retornos, NomeAquivoEspelho)
@@ -273,11 +283,11 @@ Public Class frm_Espelho_MFD
                     Case 6
                         Variaveis.iRetorno = Elgin_DownloadMFD("Download.MFD", "1", Replace(CStr(CDate(txt_Inicial.Text)), "/", ""), Replace(CStr(CDate(txt_Final.Text)), "/", ""), "")
                         If Variaveis.iRetorno <> 1 Then
-                            If Not Elgin_Verifica_iRetorno_Impressora("Suprimento/Sangria - Elgin_Sangria") Then Exit Sub
+                            If Not Elgin_Verifica_iRetorno_Impressora("Suprimento/Sangria - Elgin_Sangria") Then Loading_Fim() : frm_Principal.lbl_Produto.Text = "Pronto." : Exit Sub
                         End If
                         Variaveis.iRetorno = Elgin_FormatoDadosMFD("Download.MFD", My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho, "2", "", "", "", "")
                         If Variaveis.iRetorno <> 1 Then
-                            If Not Elgin_Verifica_iRetorno_Impressora("Suprimento/Sangria - Elgin_Sangria") Then Exit Sub
+                            If Not Elgin_Verifica_iRetorno_Impressora("Suprimento/Sangria - Elgin_Sangria") Then Loading_Fim() : frm_Principal.lbl_Produto.Text = "Pronto." : Exit Sub
                         End If
                         If File.Exists("C:\" & NomeAquivoEspelho) Then
                             File.Move("C:\" & NomeAquivoEspelho, My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho)
@@ -331,6 +341,11 @@ Public Class frm_Espelho_MFD
 
         Catch ex As Pririro.PririroException
 
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+
+        Catch ex As Exception
+            Loading_Fim()
+            frm_Principal.lbl_Produto.Text = "Pronto."
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
 
         End Try
@@ -447,7 +462,7 @@ Public Class frm_Espelho_MFD
             End If
             If X_Cupom.Checked Then
                 If Not IsNumeric(txt_Final.Text) Then
-                    Provider_Erro(frm_Principal.ErrorProvider, txt_Inicial, "O Número do COO Final é Obrigatório.")
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_Final, "O Número do COO Final é Obrigatório.")
                     Exit Sub
                 End If
                 ' In receipt mode this only shows an error and never cancels, so the check in
