@@ -108,10 +108,10 @@ Public Class frm_Fechamento_Caixa
 
             frm_Principal.st_Status.Text = "Aguarde... Limpando Tabela Temporária Fechamento de Caixa."
             Application.DoEvents()
-            ' Both work tables are emptied for all users before the rows are rebuilt, in
+            ' This user's work rows are emptied before the rows are rebuilt, in
             ' consultation mode as well.
-            ConexaoBd.CnBanco.Execute("DELETE FROM DBO.SRE_TMP_PDV_FECHAMENTO_CAIXA")
-            ConexaoBd.CnBanco.Execute("DELETE FROM DBO.TMP_PDV_FECHAMENTO_CAIXA")
+            ConexaoBd.CnBanco.Execute("DELETE FROM DBO.SRE_TMP_PDV_FECHAMENTO_CAIXA WHERE CD_USUARIO = " & Codigo_Usuario)
+            ConexaoBd.CnBanco.Execute("DELETE FROM DBO.TMP_PDV_FECHAMENTO_CAIXA WHERE CD_USUARIO = " & Codigo_Usuario)
 
             frm_Principal.st_Status.Text = "Aguarde... Inserindo Moedas."
             Application.DoEvents()
@@ -353,6 +353,7 @@ Public Class frm_Fechamento_Caixa
     Private Sub dgv_Caixa_Moeda_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgv_Caixa_Moeda.EditingControlShowing
         ' ColumnIndex counts hidden columns too, so index 1 is the second column in the designer
         ' order.
+        RemoveHandler e.Control.KeyPress, AddressOf Grid_Numeros_Integer
         If CType(sender, DataGridView).CurrentCell.ColumnIndex = 1 Then
             AddHandler e.Control.KeyPress, AddressOf Grid_Numeros_Integer
         End If
@@ -361,6 +362,7 @@ Public Class frm_Fechamento_Caixa
     Private Sub dgv_Caixa_Forma_Pagamento_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgv_Caixa_Forma_Pagamento.EditingControlShowing
         ' As in the note and coin grid, index 1 includes the hidden CD_TIPO_PAGAMENTO_DETALHAMENTO
         ' column in the count.
+        RemoveHandler e.Control.KeyPress, AddressOf Grid_Numeros_Integer
         If CType(sender, DataGridView).CurrentCell.ColumnIndex = 1 Then
             AddHandler e.Control.KeyPress, AddressOf Grid_Numeros_Integer
         End If
@@ -724,10 +726,9 @@ Public Class frm_Fechamento_Caixa
                     If MsgBox("CONFIRMA O FECHAMENTO DE CAIXA?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbYes Then
                         frm_Principal.st_Status.Text = "Aguarde... Gerando Fechamento de Caixa."
                         Application.DoEvents()
-                        ' DT_FECHAMENTO and DT_LANCAMENTO both take the closing date. The
-                        ' existence check in Carrega_Dados_Padrao and the consultation queries
-                        ' look up DT_LANCAMENTO by the movement date. So a saved closing is found
-                        ' again there only when both dates were the same.
+                        ' DT_FECHAMENTO takes the closing date and DT_LANCAMENTO the movement
+                        ' date. The existence check in Carrega_Dados_Padrao and the consultation
+                        ' queries look up DT_LANCAMENTO by the movement date.
                         ConexaoBd.CnBanco.Execute("INSERT INTO DBO.TBL_PDV_FECHAMENTO_CAIXA(CD_USUARIO, " & _
                                                   "            CD_USUARIOAT, " & _
                                                   "            CD_TIPO_PAGAMENTO, CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, " & _
@@ -736,7 +737,7 @@ Public Class frm_Fechamento_Caixa
                                                   "            NR_QUANTIDADE, VL_TOTAL, VL_TOTAL_DIGITADO, X_MOEDA, CD_IMPRESSORA, DT_ATUALIZACAO) " & _
                                                   "SELECT " & Codigo_Usuario & ", " & Codigo_Usuario & ", CD_TIPO_PAGAMENTO, CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, " & _
                                                   "CONVERT(DATETIME, '" & Format(CDate(txt_DtFechamento.Text), "yyyy-MM-dd") & "', 102), " & _
-                                                  "CONVERT(DATETIME, '" & Format(CDate(txt_DtFechamento.Text), "yyyy-MM-dd") & "', 102), " & _
+                                                  "CONVERT(DATETIME, '" & Format(CDate(txt_DtMovimento.Text), "yyyy-MM-dd") & "', 102), " & _
                                                   "    NR_QUANTIDADE, VL_TOTAL, VL_TOTAL_DIGITADO, X_MOEDA, " & Cd_Impressora & ", GETDATE() " & _
                                                   "    FROM DBO.TMP_PDV_FECHAMENTO_CAIXA " & _
                                                   "WHERE CD_USUARIO = " & Codigo_Usuario)
@@ -1043,6 +1044,8 @@ Public Class frm_Fechamento_Caixa
                                     MsgBox("Função Não Disponível Para NFCe.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                                     frm_Principal.st_Status.Text = "Pronto."
                                     Application.DoEvents()
+                                    If Rst_Detalhe.State = 1 Then Rst_Detalhe.Close()
+                                    If Rst_Moeda.State = 1 Then Rst_Moeda.Close()
                                     Exit Sub
                                 Case 10 'Pririro FI
                                     '-----------------------------------------------------------------------------------------------------
@@ -1065,8 +1068,11 @@ Public Class frm_Fechamento_Caixa
                                     MsgBox("Função Não Disponível Para SAT CFe.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                                     frm_Principal.st_Status.Text = "Pronto."
                                     Application.DoEvents()
+                                    If Rst_Detalhe.State = 1 Then Rst_Detalhe.Close()
+                                    If Rst_Moeda.State = 1 Then Rst_Moeda.Close()
                                     Exit Sub
                             End Select
+                            If Rst_Detalhe.State = 1 Then Rst_Detalhe.Close()
                         End With
                     End If
                 End With

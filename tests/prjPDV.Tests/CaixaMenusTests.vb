@@ -166,10 +166,14 @@ Public Class CaixaMenusTests
                                                   Programa.Anotar(String.Format("Totais: {0} {1} {2}", Campo(Of Label)(f, "lbl_Vl_Total").Text, Campo(Of Label)(f, "lbl_Vl_Total_Digitado").Text, Campo(Of Label)(f, "lbl_Vl_Diferenca").Text))
                                                   Botao(f, "btn_Gerar")
                                                   VendaTests.AnotarLinhas("Fechamento: ", "SELECT DS_FORMA_PAGAMENTO, X_MOEDA, NR_QUANTIDADE, VL_TOTAL, VL_TOTAL_DIGITADO, DT_FECHAMENTO = CURRENT_DATE AS X_HOJE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA WHERE NR_QUANTIDADE > 0 OR X_MOEDA = 0 ORDER BY CD_ID")
-                                                  ' The day's closing made again, with no count.
+                                                  ' The day's closing made again, with no count, dated the next day; the day's
+                                                  ' movement searched again finds it and only shows it.
                                                   VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_FECHAMENTO_CAIXA")
                                                   Botao(f, "btn_Pesquisar")
+                                                  Campo(Of TextBox)(f, "txt_DtFechamento").Text = Today.AddDays(1).ToString("dd/MM/yyyy")
                                                   Botao(f, "btn_Gerar")
+                                                  Botao(f, "btn_Pesquisar")
+                                                  Programa.Anotar("Gerar após o fechamento: " & CType(Campo(Of ToolStrip)(f, "nav_Bar").Items("btn_Gerar"), ToolStripButton).Enabled)
                                                   Botao(f, "btn_Sair")
                                               End Sub)
             Clicar(Principal, "mnu_Outras_Funcoes_FechamentoCaixa")
@@ -282,6 +286,8 @@ Public Class CaixaMenusTests
         Assert.Equal(2, Textos.Where(Function(t) t = "ECF: 14 |DINHEIRO             : 10,00                  |").Count())
         ' The closing with no count prints its notes at 0 and the cash typed as 0,00.
         Assert.Contains("ECF: 14 |DINHEIRO                  10,00           0,00|", Textos)
+        ' Closed on another day, the movement's closing is found by the movement's date.
+        Assert.Contains("Gerar após o fechamento: False", Textos)
         ' The day's supply and withdrawal, and the float.
         Assert.Contains("ECF: \n|(+)SUPRIMENTOS: 50,00                         |", Textos)
         Assert.Contains("ECF: 14 |(-)SANGRIAS...: 20,00                         |", Textos)
