@@ -29,6 +29,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
     End Sub
     Private Sub btn_Executa_Baixa_Click(sender As Object, e As EventArgs) Handles btn_Executa_Baixa.Click
 
+        Dim rsTitulos As Recordset = Nothing
         Try
             'Valida se Alguma Tela da Baixa foi Chamada!
             Dim guiTab = Me.tab_Titulos.SelectedTab.Text
@@ -128,7 +129,6 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             End If
 
             Dim Sql As String = ""
-            Dim rsTitulos As Recordset
 
             Dim NFCe As New TransmissaoNFCe
             Dim guiTab3 = Me.tab_Titulos.SelectedTab.Text
@@ -320,6 +320,10 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine &
                         "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            If rsTitulos IsNot Nothing AndAlso rsTitulos.State = 1 Then
+                rsTitulos.Close()
+            End If
         End Try
 
     End Sub
@@ -349,8 +353,8 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
     ''' </summary>
     Private Sub SaidaAdiantamento(CodigoLancamentoContasReceber As Long, CodigoCliente As Long)
 
+        Dim rsAdiantamentoSaida As Recordset = Nothing
         Try
-            Dim rsAdiantamentoSaida As Recordset
             Dim Sql_Adiantamento As String
             Dim vlParcela As Double = 0D
             Dim nrParcela As Double = 0D
@@ -376,8 +380,6 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                 If CDbl(CStr(cntbl)) > 0 Then
                     Ds_Filiais = Get_Configuracoes_Filial()
 
-                    vlParcela = rsAdiantamentoSaida.Fields("VL_PARCELA").Value
-                    nrParcela = rsAdiantamentoSaida.Fields("NR_PARCELA").Value
                     cdContaCorrenteAdiantamento = ObterContaCorrenteAdiantamentoCliente(CodigoCliente)
 
                     ' Settings come from the first row of the filial configuration. An empty table
@@ -397,6 +399,8 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
 
                 Dim Contator As Integer = 1
                 Do While Not rsAdiantamentoSaida.EOF
+                    vlParcela = rsAdiantamentoSaida.Fields("VL_PARCELA").Value
+                    nrParcela = rsAdiantamentoSaida.Fields("NR_PARCELA").Value
                     Dim vlAdiantamentoUsadoNoTitulo As Double = 0
                     ' The advance per parcel is capped by the parcel value. Example: a 300.00
                     ' balance against a 120.00 parcel uses 120.00 and leaves 180.00.
@@ -425,6 +429,10 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine &
                         "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            If rsAdiantamentoSaida IsNot Nothing AndAlso rsAdiantamentoSaida.State = 1 Then
+                rsAdiantamentoSaida.Close()
+            End If
         End Try
 
     End Sub
