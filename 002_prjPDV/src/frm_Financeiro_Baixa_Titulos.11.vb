@@ -43,7 +43,9 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
 
                     If .RecordCount > 0 Then
                         ' When several accounts share the prefix, the first row returned wins.
-                        Return .Fields("CD_CONTA").Value
+                        Dim Cd_Conta As Long = .Fields("CD_CONTA").Value
+                        .Close()
+                        Return Cd_Conta
 
                     Else
                         .Close()
@@ -71,10 +73,14 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                             Case "Contas a Receber"
                                 ' A NULL in this column cannot convert to Long, so it throws and
                                 ' the caught path returns 0.
-                                Return .Fields("CD_CONTA_CTB_CLI").Value
+                                Dim Cd_Conta_Cli As Long = .Fields("CD_CONTA_CTB_CLI").Value
+                                .Close()
+                                Return Cd_Conta_Cli
 
                             Case "Contas a Pagar"
-                                Return .Fields("CD_CONTA_CTB_FOR").Value
+                                Dim Cd_Conta_For As Long = .Fields("CD_CONTA_CTB_FOR").Value
+                                .Close()
+                                Return Cd_Conta_For
 
                         End Select
 
