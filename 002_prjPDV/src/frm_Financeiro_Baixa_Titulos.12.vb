@@ -7,6 +7,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
 #Region " GERAÇÃO DE PARCELAS CR "
 
     Private Sub Gerar_Parcelas_CR(ByVal Cd_Lancamento As Long, ByVal Vl_Titulo As String)
+        Dim Rst_Financeiro As Recordset = Nothing
         Try
             ' Converts using the current culture; a non-numeric string throws and lands in the
             ' Catch below.
@@ -32,7 +33,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             ' Lets the status text repaint before the blocking inserts start.
             Application.DoEvents()
 
-            Dim Rst_Financeiro As New Recordset
+            Rst_Financeiro = New Recordset
             With Rst_Financeiro
                 .ActiveConnection = CnBanco
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
@@ -127,6 +128,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             ' Each installment is executed on its own, so rows inserted before the error stay in
             ' the table, and the status text is left at the waiting message.
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+            If Rst_Financeiro IsNot Nothing AndAlso Rst_Financeiro.State <> ADODB.ObjectStateEnum.adStateClosed Then Rst_Financeiro.Close()
         End Try
     End Sub
 
@@ -274,7 +276,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         Try
             ' With an empty grid the status panel is never shown.
             If dgv_Contas_AReceber.RowCount <= 0 Then
-                btn_Baixa_Coletiva.Checked = False
+                btn_SituacaoTitulos.Checked = False
                 Exit Sub
             End If
 
