@@ -150,20 +150,27 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                 Case 5 : Ds_String_Where = Ds_String_Where & " AND X_PROTESTADO = 1"
             End Select
 
-            ' Only the final date is tested; the start date goes through CDate, so a valid end
-            ' with an invalid start throws.
+            ' Only the final date is required; a blank start leaves the range open below.
             If IsDate(txt_DtFinal.Text) = True Then
-                Ds_String_Where = Ds_String_Where & " AND (DT_VENCIMENTO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
+                If IsDate(txt_DtInicial.Text) = False Then
+                    Ds_String_Where = Ds_String_Where & " AND (DT_VENCIMENTO <= CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
+                Else
+                    Ds_String_Where = Ds_String_Where & " AND (DT_VENCIMENTO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
+                End If
             End If
             If IsDate(txt_DtEmissao_Final.Text) = True Then
-                Ds_String_Where = Ds_String_Where & " AND (DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtEmissao_Inicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtEmissao_Final.Text), "yyyy-MM-dd") & "', 102))"
+                If IsDate(txt_DtEmissao_Inicial.Text) = False Then
+                    Ds_String_Where = Ds_String_Where & " AND (DT_EMISSAO <= CONVERT(DATETIME, '" & Format(CDate(txt_DtEmissao_Final.Text), "yyyy-MM-dd") & "', 102))"
+                Else
+                    Ds_String_Where = Ds_String_Where & " AND (DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtEmissao_Inicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtEmissao_Final.Text), "yyyy-MM-dd") & "', 102))"
+                End If
             End If
 
             If X_Baixados.Checked = True Then
                 ' Settled rows have zero balance, so this filter uses the installment value. CDbl
                 ' text follows the current culture, so ',' is swapped for '.' for SQL, e.g.
                 ' "1234,5" becomes 1234.5.
-                If CDbl(txt_VlFinal.Text) > 0 Then
+                If String.IsNullOrEmpty(txt_VlFinal.Text) = False AndAlso CDbl(txt_VlFinal.Text) > 0 Then
                     Ds_String_Where = Ds_String_Where & " AND (VL_PARCELA BETWEEN " & Replace(CDbl(txt_VlInicial.Text), ",", ".") & " AND " & Replace(CDbl(txt_VlFinal.Text), ",", ".") & ")"
                 End If
             Else
@@ -174,9 +181,13 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                 End If
             End If
 
-            ' Only the final number is tested; both ends are parsed as Long.
+            ' Only the final number is required; a blank start leaves the range open below.
             If Trim(txt_NrDocumento_Final.Text) <> "" Then
-                Ds_String_Where = Ds_String_Where & " AND (NR_DOCUMENTO BETWEEN " & Long.Parse(txt_NrDocumento_Inicial.Text).ToString() & " AND " & Long.Parse(txt_NrDocumento_Final.Text).ToString() & ")"
+                If Trim(txt_NrDocumento_Inicial.Text) = "" Then
+                    Ds_String_Where = Ds_String_Where & " AND (NR_DOCUMENTO <= " & Long.Parse(txt_NrDocumento_Final.Text).ToString() & ")"
+                Else
+                    Ds_String_Where = Ds_String_Where & " AND (NR_DOCUMENTO BETWEEN " & Long.Parse(txt_NrDocumento_Inicial.Text).ToString() & " AND " & Long.Parse(txt_NrDocumento_Final.Text).ToString() & ")"
+                End If
             End If
 
             ' A list "1;3" becomes "(CD_EMPRESA = 1 OR CD_EMPRESA = 3)". The parentheses keep the
@@ -199,11 +210,11 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                 txt_Cod_Barras_Carne.Text = ""
 
                 For x As Long = 0 To Ds_Conteudo.Length - 1
-                    ' With at least two ';' every numeric entry is kept and followed by ';', and
+                    ' With at least one ';' every numeric entry is kept and followed by ';', and
                     ' non-numeric entries are dropped. Otherwise only 13-character entries are
                     ' kept, with no separator. In both cases a 13-character entry is cut to its
                     ' first 12.
-                    If Ds_Conteudo.Count > 2 Then
+                    If Ds_Conteudo.Count > 1 Then
                         If IsNumeric(Ds_Conteudo(x)) Then
                             If Len(Ds_Conteudo(x)) = 13 Then
                                 txt_Cod_Barras_Carne.Text = txt_Cod_Barras_Carne.Text & Mid(Ds_Conteudo(x), 1, 12) & ";"
@@ -271,6 +282,8 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
 
             Loading_Inicia()
 
+            Try
+
             ' A fresh DataSet and BindingSource are built on every search, so no rows from a
             ' previous query remain bound.
             Ds_Contas_AReceber.Clear() : Ds_Contas_AReceber = Nothing : Ds_Contas_AReceber = New DataSet()
@@ -322,7 +335,9 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             Bs_Contas_AReceber.Clear() : Bs_Contas_AReceber.DataSource = Ds_Contas_AReceber : Bs_Contas_AReceber.DataMember = Ds_Contas_AReceber.Tables("SEL_FINANCEIRO_TITULOS_ARECEBER_PESQUISA").TableName
             nav_Bar.BindingSource = Bs_Contas_AReceber : dgv_Contas_AReceber.DataSource = Bs_Contas_AReceber
 
-            Loading_Fim()
+            Finally
+                Loading_Fim()
+            End Try
 
             Formata_Campos()
 

@@ -83,32 +83,43 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
                     Bl_Filtro = Bl_Filtro & " AND X_LIQUIDACAO_DESCONTO = 1"
             End Select
 
-            ' Only the final date is tested. An invalid initial date makes CDate throw, which ends
-            ' the search in the Catch.
+            ' Only the final date is required; a blank start leaves the range open below.
             If IsDate(txt_DtFinal.Text) = True Then
-                Bl_Filtro = Bl_Filtro & " AND (DT_VENCIMENTO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
+                If IsDate(txt_DtInicial.Text) = False Then
+                    Bl_Filtro = Bl_Filtro & " AND (DT_VENCIMENTO <= CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
+                Else
+                    Bl_Filtro = Bl_Filtro & " AND (DT_VENCIMENTO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
+                End If
             End If
 
             If IsDate(txt_DtEmissao_Final.Text) = True Then
-                Bl_Filtro = Bl_Filtro & " AND (DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtEmissao_Inicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtEmissao_Final.Text), "yyyy-MM-dd") & "', 102))"
+                If IsDate(txt_DtEmissao_Inicial.Text) = False Then
+                    Bl_Filtro = Bl_Filtro & " AND (DT_EMISSAO <= CONVERT(DATETIME, '" & Format(CDate(txt_DtEmissao_Final.Text), "yyyy-MM-dd") & "', 102))"
+                Else
+                    Bl_Filtro = Bl_Filtro & " AND (DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtEmissao_Inicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtEmissao_Final.Text), "yyyy-MM-dd") & "', 102))"
+                End If
             End If
 
             ' Settled titles have VL_SALDO = 0, so the amount range is applied to VL_PARCELA
             ' instead. A final value of 0 or less turns the range off.
             If X_Baixados.Checked = True Then
-                If CDbl(txt_VlFinal.Text) > 0 Then
+                If String.IsNullOrEmpty(txt_VlFinal.Text) = False AndAlso CDbl(txt_VlFinal.Text) > 0 Then
                     ' The number is turned into text in the current culture. The comma is swapped
                     ' for a dot so SQL reads 1234,5 as 1234.5.
                     Bl_Filtro = Bl_Filtro & " AND (VL_PARCELA BETWEEN " & Replace(CDbl(txt_VlInicial.Text), ",", ".") & " AND " & Replace(CDbl(txt_VlFinal.Text), ",", ".") & ")"
                 End If
-            ElseIf CDbl(txt_VlFinal.Text) > 0 Then
+            ElseIf String.IsNullOrEmpty(txt_VlFinal.Text) = False AndAlso CDbl(txt_VlFinal.Text) > 0 Then
                 Bl_Filtro = Bl_Filtro & " AND (VL_SALDO BETWEEN " & Replace(CDbl(txt_VlInicial.Text), ",", ".") & " AND " & Replace(CDbl(txt_VlFinal.Text), ",", ".") & ")"
             End If
 
             If Trim(txt_NrDocumento_Final.Text) <> "" Then
                 ' Numero_Sql accepts only integers, so non-numeric document numbers throw here
-                ' instead of reaching the SQL text.
-                Bl_Filtro = Bl_Filtro & " AND (NR_DOCUMENTO BETWEEN " & Numero_Sql(txt_NrDocumento_Inicial.Text) & " AND " & Numero_Sql(txt_NrDocumento_Final.Text) & ")"
+                ' instead of reaching the SQL text. A blank start leaves the range open below.
+                If Trim(txt_NrDocumento_Inicial.Text) = "" Then
+                    Bl_Filtro = Bl_Filtro & " AND (NR_DOCUMENTO <= " & Numero_Sql(txt_NrDocumento_Final.Text) & ")"
+                Else
+                    Bl_Filtro = Bl_Filtro & " AND (NR_DOCUMENTO BETWEEN " & Numero_Sql(txt_NrDocumento_Inicial.Text) & " AND " & Numero_Sql(txt_NrDocumento_Final.Text) & ")"
+                End If
             End If
 
             If Trim(ed_Empresa.Text) <> "" Then
@@ -269,6 +280,7 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
 
 
         Catch ex As Exception
+            Procedures.Loading_Fim()
             Procedures.Trata_Erros(ex.Message & vbNewLine & _
                                    "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
