@@ -71,7 +71,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                 "       VL_SALDO, " & _
                 "       NR_NUMERO_NFSE, " & _
                 "       CD_ID_BAIXA " & _
-                "", mCd_Usuario, nNr_Dias_Tolerancia, Format(CDate(dDt_Base_Juros), "yyMMdd"), Replace(CStr(CDbl(nPr_Juros_Mensal) / 30), ",", "."), nNr_Dias_Tolerancia, Format(CDate(dDt_Base_Juros), "yyMMdd"), nNr_Dias_Tolerancia, Format(CDate(dDt_Base_Juros), "yyMMdd"), Replace(CStr(CDbl(nPr_Juros_Mensal) / 1), ",", "."), nNr_Dias_Tolerancia, Format(CDate(dDt_Base_Juros), "yyMMdd")))
+                "", mCd_Usuario, nNr_Dias_Tolerancia, Format(CDate(dDt_Base_Juros), "yyMMdd"), Replace(CStr(CDbl(nPr_Juros_Mensal) / 30), ",", "."), nNr_Dias_Tolerancia, Format(CDate(dDt_Base_Juros), "yyMMdd"), nNr_Dias_Tolerancia, Format(CDate(dDt_Base_Juros), "yyMMdd"), Replace(CStr(CDbl(txt_PrMulta_Mensal.Text) / 1), ",", "."), nNr_Dias_Tolerancia, Format(CDate(dDt_Base_Juros), "yyMMdd")))
             mySQL.AppendLine("FROM SEL_FINANCEIRO_TITULOS_ARECEBER_PESQUISA")
             mySQL.AppendLine("WHERE " & Filtro)
             lConnection = CnBanco
