@@ -59,7 +59,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                                 ' With a settlement id, a receipt is keyed by launch, installment,
                                 ' item and settlement id. Without one, only launch and installment
                                 ' identify it, and the item is stored as 1.
-                                If dgv_Contas_AReceber.Rows(ii).Cells("CD_ID_BAIXA").Value IsNot Nothing Then
+                                If dgv_Contas_AReceber.Rows(ii).Cells("CD_ID_BAIXA").Value IsNot Nothing AndAlso Not IsDBNull(dgv_Contas_AReceber.Rows(ii).Cells("CD_ID_BAIXA").Value) Then
                                     'Verifica se existe recibo cadastrado para este título 
                                     If Busca_Count("TBL_FINANCEIRO_RECIBO", "CD_LANCAMENTO_CR = " & Sql_Numero(dgv_Contas_AReceber.Rows(ii).Cells("CD_LANCAMENTO").Value) & " AND NR_PARCELA = " & Sql_Numero(dgv_Contas_AReceber.Rows(ii).Cells("NR_PARCELA").Value) & " AND CD_ITEM = " & Sql_Numero(dgv_Contas_AReceber.Rows(ii).Cells("CD_ITEM").Value) & "AND CD_ID_BAIXA = " & Sql_Numero(dgv_Contas_AReceber.Rows(ii).Cells("CD_ID_BAIXA").Value)) <= 0 Then
                                         'Não existe Recibo para este título, gera um novo recibo
@@ -169,7 +169,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                                 frm_Principal.st_Status.Text = "Aguarde... Montando Filtros."
                                 Application.DoEvents()
 
-                                If dgv_Contas_AReceber.Rows(ii).Cells("CD_ID_BAIXA").Value IsNot Nothing Then
+                                If dgv_Contas_AReceber.Rows(ii).Cells("CD_ID_BAIXA").Value IsNot Nothing AndAlso Not IsDBNull(dgv_Contas_AReceber.Rows(ii).Cells("CD_ID_BAIXA").Value) Then
                                     If Ds_Formula_Relatorio = "" Then
                                         ' Each row contributes one group of AND terms, and groups
                                         ' are joined with OR without parentheses. For example,
