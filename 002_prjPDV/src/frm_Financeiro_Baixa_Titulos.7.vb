@@ -370,7 +370,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                     .CursorLocation = CursorLocationEnum.adUseClient
                     sSql = "SELECT DS_OBS FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE  = " & txt_Entidade.Text
 
-                    Call Abrir_RecordSet(Me.Name, 0, rAlias, sSql)
+                    Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, rAlias, sSql)
 
                     sSql = String.Empty
 
@@ -458,7 +458,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                 Else
                     ' An end date earlier than the start only shows the error. Cancel is not set,
                     ' so the user can move on with the range reversed.
-                    If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
+                    If IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
                         Call Provider_Erro(frm_Principal.ErrorProvider, txt_DtFinal, "A Data Final deve ser Maior que a Data Inicial.")
 
                     Else
@@ -539,7 +539,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                     e.Cancel = True
                     Exit Sub
                 Else
-                    If CDate(txt_DtEmissao_Final.Text) < CDate(txt_DtEmissao_Inicial.Text) Then
+                    If IsDate(txt_DtEmissao_Inicial.Text) AndAlso CDate(txt_DtEmissao_Final.Text) < CDate(txt_DtEmissao_Inicial.Text) Then
                         Call Provider_Erro(frm_Principal.ErrorProvider, txt_DtEmissao_Final, "A Data de Emissão Final deve ser Maior que a Data de Emissão Inicial.")
 
                     Else

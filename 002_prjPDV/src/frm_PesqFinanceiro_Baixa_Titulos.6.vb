@@ -187,10 +187,9 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
         Try
             If Trim(txt_DtFinal.Text) <> "" Then
                 If CBool(Format_Data(txt_DtFinal, txt_DtFinal.Text)) = False Then e.Cancel = True : Exit Sub
-                ' With a blank start date, CDate throws and the Catch takes over, so no range
-                ' error is shown. A reversed range only sets the error icon. e.Cancel stays False,
-                ' so focus is allowed to move on.
-                If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
+                ' A blank start date leaves the range open below. A reversed range only sets the
+                ' error icon. e.Cancel stays False, so focus is allowed to move on.
+                If IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
                     Provider_Erro(frm_Principal.ErrorProvider, txt_DtFinal, "A Data Final Deve Ser Maior Que a Data Inicial.")
                 Else
                     Provider_Erro(frm_Principal.ErrorProvider, txt_DtInicial, "")
@@ -253,9 +252,9 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
         Try
             If Trim(txt_DtEmissao_Final.Text) <> "" Then
                 If CBool(Format_Data(txt_DtEmissao_Final, txt_DtEmissao_Final.Text)) = False Then e.Cancel = True : Exit Sub
-                ' This follows the same rules as the due-date pair. A blank start date throws into
-                ' the Catch, and a reversed range is flagged without cancelling.
-                If CDate(txt_DtEmissao_Final.Text) < CDate(txt_DtEmissao_Inicial.Text) Then
+                ' This follows the same rules as the due-date pair. A blank start date leaves the
+                ' range open, and a reversed range is flagged without cancelling.
+                If IsDate(txt_DtEmissao_Inicial.Text) AndAlso CDate(txt_DtEmissao_Final.Text) < CDate(txt_DtEmissao_Inicial.Text) Then
                     Provider_Erro(frm_Principal.ErrorProvider, txt_DtEmissao_Final, "A Data de Emissão Final Deve Ser Maior Que A Data De Emissão Inicial.")
                 Else
                     Provider_Erro(frm_Principal.ErrorProvider, txt_DtEmissao_Inicial, "")
