@@ -152,13 +152,14 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             gb_BaixaColetiva.Visible = False
             Me.Tag = frm_Chamou
             ' A double-click opens the settlement window without checking for ticked titles.
-            ' Afterwards the grid is reloaded and the saldo, juros and multa totals restart at
-            ' zero.
+            ' Afterwards the grid is reloaded and the saldo, juros, multa and grand totals
+            ' restart at zero.
             Call Centra_Detalhamento(frm_Financeiro_Baixa_Titulos_Baixa, 0)
             Call Contas_AReceber()
             lbl_VlSaldo_Selecionado.Text = "0,00"
             lbl_VlJuros_Selecionado.Text = "0,00"
             lbl_VlMulta_Selecionado.Text = "0,00"
+            lbl_VlSaldo_Total_Selecionado.Text = "0,00"
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
@@ -354,16 +355,19 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
                     Sql = Sql & " AND (X_CONTA_ADIANTAMENTO_CLIENTE = 0)"
                 End If
                 Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Rst_Conta_Corrente, Sql)
-                Sql = String.Empty
-                If Rst_Conta_Corrente.RecordCount = 0 Then
-                    Call Provider_Erro(frm_Principal.ErrorProvider, txt_Conta_Corrente, "Nenhuma Conta Corrente com este Código.")
-                    ' Cancelling keeps focus in the field until a valid account code is entered.
-                    e.Cancel = True
-                Else
-                    lbl_Conta_Corrente.Text = Rst_Conta_Corrente.Fields("DS_CONTA_CORRENTE").Value
-                    Call Provider_Erro(frm_Principal.ErrorProvider, txt_Conta_Corrente, "")
-                End If
-                Rst_Conta_Corrente.Close()
+                Try
+                    Sql = String.Empty
+                    If Rst_Conta_Corrente.RecordCount = 0 Then
+                        Call Provider_Erro(frm_Principal.ErrorProvider, txt_Conta_Corrente, "Nenhuma Conta Corrente com este Código.")
+                        ' Cancelling keeps focus in the field until a valid account code is entered.
+                        e.Cancel = True
+                    Else
+                        lbl_Conta_Corrente.Text = Rst_Conta_Corrente.Fields("DS_CONTA_CORRENTE").Value
+                        Call Provider_Erro(frm_Principal.ErrorProvider, txt_Conta_Corrente, "")
+                    End If
+                Finally
+                    If Rst_Conta_Corrente.State = ADODB.ObjectStateEnum.adStateOpen Then Rst_Conta_Corrente.Close()
+                End Try
                 Rst_Conta_Corrente = Nothing
             Else
                 lbl_Conta_Corrente.Text = ""
