@@ -109,6 +109,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
                                 txt_Moeda.Text = ""
                                 lbl_Moeda.Text = ""
                                 Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_Moeda, "Deve se Cadastrado o Cheque Referente a Baixa Atual.")
+                                Exit Sub
                             End If
                         End If
                         If Trim(txt_NrCheque.Text) <> "" Then
@@ -242,6 +243,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
                 ' Se houver forma de pagamento informada ...
                 If IsNumeric(txt_FrPagto.Text) Then
                     Dim repositorio As New RepositorioBase()
+                    Try
                     ' Busca as informações que precisarei do título
                     Dim tituloAReceberConsulta = repositorio.BuscarPorQuery($"SELECT CD_CLIENTE, CD_FORMA_PAGAMENTO, NR_DOCUMENTO FROM TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_LANCAMENTO = {ed_Lancamento.Text}")
 
@@ -267,6 +269,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
                             tbAreceber.CursorLocation = ADODB.CursorLocationEnum.adUseClient
                             tbAreceber.Open("SELECT * FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE (CD_LANCAMENTO = 0)", , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
 
+                            Try
                             With tbAreceber
                                 .AddNew()
                                 .Fields("CD_USUARIO").Value = Codigo_Usuario
@@ -284,6 +287,10 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
                                 .Fields("DS_ESPECIE").Value = "TEF"
                                 .Update()
                             End With
+                            Catch
+                                tbAreceber.Close()
+                                Throw
+                            End Try
 
                             Dim codigoLancamentoTituloCaixa As Integer = tbAreceber.Fields("CD_LANCAMENTO").Value
 
@@ -344,7 +351,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
                                                                                                                 $"{Codigo_Usuario}, " &
                                                                                                                 $"{Codigo_Usuario}, " &
                                                                                                                 $"{trsFormasPagamentoDias.Fields("Cd_Item").Value}, " &
-                                                                                                                $"'{dataVencimento}', " &
+                                                                                                                $"'{Format(CDate(dataVencimento), "yyyyMMdd")}', " &
                                                                                                                 $"{Replace(valorArredondado + vl_ajuste + CDbl(formaPagamentoTitulo.VL_ADICIONAL_PARCELAS), ",", ".")})")
 
                                             trsFormasPagamentoDias.MoveNext()
@@ -388,7 +395,9 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
 
                         End If
                     End If
+                    Finally
                     repositorio.Dispose()
+                    End Try
                 End If
             End If
 
@@ -415,7 +424,9 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
             st_Status.Text = "Pronto."
 
         Catch ex As Exception
-            TbFinanceiroBaixaTitulos.CancelUpdate()
+            If TbFinanceiroBaixaTitulos.State <> 0 Then
+                TbFinanceiroBaixaTitulos.CancelUpdate()
+            End If
             Trata_Erros(ex.Message & Chr(13) & Chr(10) & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
