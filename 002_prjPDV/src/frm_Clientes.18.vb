@@ -417,6 +417,7 @@ Partial Public Class frm_Clientes
                         e.Cancel = True
                     Else
                         txt_Empresa_Convenio.Text = .Fields("CD_ENTIDADE").Value
+                        lbl_Empresa_Convenio.Text = .Fields("DS_ENTIDADE").Value
                         Call Provider_Erro(frm_Principal.ErrorProvider, txt_Empresa_Convenio, "")
                     End If
 
