@@ -479,6 +479,7 @@ Partial Public Class frm_Clientes
 
 #Region "Utilitários"
     Private Sub btn_Mascara_IE_Click(sender As Object, e As EventArgs) Handles btn_Mascara_IE.Click
+        Dim Rst As New ADODB.Recordset
         Try
             ' No is the default answer here as well, because confirming rewrites NR_IE for every
             ' matching client.
@@ -487,7 +488,6 @@ Partial Public Class frm_Clientes
             frm_Principal.st_Status.Text = "Aguarde... Formatando Mascaras."
             Application.DoEvents()
             Dim sSql As String
-            Dim Rst As New ADODB.Recordset
             With Rst
                 .ActiveConnection = CnBanco
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
@@ -506,10 +506,10 @@ Partial Public Class frm_Clientes
                 sSql = String.Empty
                 If .RecordCount > 0 Then
                     While Not .EOF
-                        ' A row is left unchanged when its IE is "ISENTO" or blank after trimming,
-                        ' or when its city has a blank UF. Mascara_IE receives the UF together
+                        ' A row is left unchanged when its IE is "ISENTO", NULL or blank after
+                        ' trimming, or when its city has a blank UF. Mascara_IE receives the UF together
                         ' with the number.
-                        If Trim(.Fields("NR_IE").Value) <> "ISENTO" And Trim(.Fields("NR_IE").Value) <> "" And Trim(.Fields("DS_UF").Value) <> "" Then
+                        If Trim(Convert.ToString(.Fields("NR_IE").Value)) <> "ISENTO" And Trim(Convert.ToString(.Fields("NR_IE").Value)) <> "" And Trim(Convert.ToString(.Fields("DS_UF").Value)) <> "" Then
                             .Fields("NR_IE").Value = Mascara_IE(.Fields("DS_UF").Value, .Fields("NR_IE").Value)
                             ' Each row is saved as soon as it is reformatted. If a later row
                             ' throws, the earlier rows stay changed and the success message is
@@ -531,6 +531,7 @@ Partial Public Class frm_Clientes
             Trata_Erros(x.Message & vbNewLine &
                         "Natureza do Evento: " &
                         System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+            If Rst IsNot Nothing AndAlso Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
         End Try
     End Sub
 #End Region
