@@ -139,8 +139,8 @@ Public Class ClientesTests
         Dim Textos = Programa.Executar(AddressOf Contatar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("Aberta: Cadastro de Contatos", Textos)
-        Assert.Contains("Na lista: MARIA COMPRADORA 999990000 COMPRAS", Textos)
-        Assert.Equal({"Contato: MARIA COMPRADORA, CONSUMIDOR FINAL, COMPRAS, agenda 999990000"}, Textos.Where(Function(t) t.StartsWith("Contato: ")))
+        Assert.Contains("Na lista: MARIA COMPRADORA 99999-0000 COMPRAS", Textos)
+        Assert.Equal({"Contato: MARIA COMPRADORA, CONSUMIDOR FINAL, COMPRAS, agenda 99999-0000"}, Textos.Where(Function(t) t.StartsWith("Contato: ")))
     End Sub
 
 
@@ -269,6 +269,31 @@ Public Class ClientesTests
         Assert.Equal({"Análise: 01/02/2010, 120000,00, 1500,00, limite de 0,00 a 1500,00 por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Análise: ")))
     End Sub
 
+    Private Shared Sub Excluir_Analise(Logon As Form)
+        Dim Clientes = Cliente()
+        NaJanela("frm_Analise_Credito", Sub(Analise)
+                                            Tecla(Analise, "Cd_Editar")
+                                            Digitar(Analise, "txt_Garantia", "AVAL DO SOCIO")
+                                            Menu(Analise, "btn_Salvar_Garantia")
+                                            Programa.Sim.Add("Confirma Exclusão dos Dados de Análise de Crédito da Entidade : " & Texto(Analise, "lbl_Entidade") & "?" & vbCrLf & "TODAS AS INFORMAÇÕES SERÃO EXCLUÍDAS!")
+                                            Tecla(Analise, "Cd_Excluir")
+                                            Programa.Sim.Clear()
+                                        End Sub)
+        Menu(Clientes, "btn_AnaliseDeCredito")
+        VendaTests.AnotarLinhas("Restam: ", "SELECT (SELECT COUNT(*) FROM DBO.TBL_ANALISE_CREDITO WHERE CD_ENTIDADE = 2) AS ANALISES, (SELECT COUNT(*) FROM DBO.TBL_ANALISE_CREDITO_GARANTIA WHERE CD_ENTIDADE = 2) AS GARANTIAS")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO_GARANTIA")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO")
+    End Sub
+
+    ' A guarantee saved in its tab, then the analysis deleted (Excluir, confirmed): all of it goes,
+    ' the guarantee too.
+    <Fact>
+    Public Sub AnaliseCredito_ExcluiAAnaliseComSuasGarantias()
+        Dim Textos = Programa.Executar(AddressOf Excluir_Analise)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Equal({"Restam: ANALISES 0,00, GARANTIAS 0,00"}, Textos.Where(Function(t) t.StartsWith("Restam: ")))
+    End Sub
+
     Private Shared Sub Detalhar(Logon As Form)
         Dim Clientes = Cliente()
         NaJanela("frm_Clientes_Comentarios", Sub(Comentarios)
@@ -321,6 +346,96 @@ Public Class ClientesTests
                       "Aberta: Importar Dados - SEFAZ", "Aberta: Consulta Pendências Serasa"}, Textos.Where(Function(t) t.StartsWith("Aberta: ")))
         Assert.Equal({"Comentário: cliente 2, item 1, PAGA EM DIA, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Comentário: ")))
         Assert.Equal({"Autorizada: cliente 2, item 1, CONSUMIDOR FINAL, 500,00, por ADMIN"}, Textos.Where(Function(t) t.StartsWith("Autorizada: ")))
+    End Sub
+
+    ' A comment of the window's list opened as the user opens it, by a double click on its row.
+    Private Shared Sub Abrir_Comentario(Comentarios As Form, Linha As Integer)
+        Dim Grade = CType(Comentarios.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+        Grade.CurrentCell = Grade.Rows(Linha).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+        GetType(DataGridView).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+    End Sub
+
+    ' Three comments of the seed's customer saved, the first one edited and the second one deleted
+    ' in the comments window (Detalhamento > Comentários).
+    Private Shared Sub Renumerar(Logon As Form)
+        Dim Clientes = Cliente()
+        NaJanela("frm_Clientes_Comentarios", Sub(Comentarios)
+                                                 For Each Comentario In {"PRIMEIRO", "SEGUNDO", "TERCEIRO"}
+                                                     Tecla(Comentarios, "Cd_Novo")
+                                                     Digitar(Comentarios, "txt_Comentarios", Comentario)
+                                                     Tecla(Comentarios, "Cd_Salvar")
+                                                 Next
+                                                 Abrir_Comentario(Comentarios, 0)
+                                                 Tecla(Comentarios, "Cd_Editar")
+                                                 Digitar(Comentarios, "txt_Comentarios", "PRIMEIRO EM DIA")
+                                                 Tecla(Comentarios, "Cd_Salvar")
+                                                 Abrir_Comentario(Comentarios, 1)
+                                                 Tecla(Comentarios, "Cd_Editar")
+                                                 Programa.Sim.Add("Confirma Exclusão do Item : SEGUNDO?")
+                                                 Tecla(Comentarios, "Cd_Excluir")
+                                             End Sub)
+        Try
+            Menu(Clientes, "btn_Detalhamento_Comentarios")
+            VendaTests.AnotarLinhas("Comentário: ", "SELECT CD_ITEM, DS_COMENTARIO FROM DBO.TBL_ENTIDADES_COMENTARIOS ORDER BY CD_ITEM, DS_COMENTARIO")
+        Finally
+            Programa.Sim.Clear()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_COMENTARIOS")
+        End Try
+    End Sub
+
+    ' The comments left after the deletion are numbered 1 and 2 in their order, whatever order the
+    ' database returns them in after the edit.
+    <Fact>
+    Public Sub Comentarios_ExcluidoUmItemRenumeraOsDemaisEmOrdem()
+        Dim Textos = Programa.Executar(AddressOf Renumerar)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Confirma Exclusão do Item : SEGUNDO?", Textos)
+        Assert.Equal({"Comentário: CD_ITEM 1,00, DS_COMENTARIO PRIMEIRO EM DIA", "Comentário: CD_ITEM 2,00, DS_COMENTARIO TERCEIRO"}, Textos.Where(Function(t) t.StartsWith("Comentário: ")))
+    End Sub
+
+    ' Three people authorised for the seed's customer, the first one's limit then changed and the
+    ' second one deleted: the two left are numbered 1 and 2 again, in their order.
+    Private Shared Sub Renumerar_Autorizadas(Logon As Form)
+        Dim Clientes = Cliente()
+        Programa.Sim.Add("Confirma Exclusão do Vendedor : CLIENTE A PRAZO?")
+        NaJanela("frm_Entidades_Pessoas_Autorizadas", Sub(Pessoas)
+                                                          Dim Grade = CType(Pessoas.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                          Dim Item = Sub(Linha As Integer)
+                                                                         Grade.CurrentCell = Grade.Rows(Linha).Cells(Grade.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.Visible).Index)
+                                                                         GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                     End Sub
+                                                          For Each Codigo In {"2", "6", "20"}
+                                                              Tecla(Pessoas, "Cd_Novo")
+                                                              Digitar(Pessoas, "txt_Pessoa_Autorizada", Codigo)
+                                                              Digitar(Pessoas, "txt_vlAutorizado", "100,00")
+                                                              Tecla(Pessoas, "Cd_Salvar")
+                                                          Next
+                                                          Item(0)
+                                                          Tecla(Pessoas, "Cd_Editar")
+                                                          Digitar(Pessoas, "txt_vlAutorizado", "150,00")
+                                                          Tecla(Pessoas, "Cd_Salvar")
+                                                          Item(1)
+                                                          Tecla(Pessoas, "Cd_Editar")
+                                                          Tecla(Pessoas, "Cd_Excluir")
+                                                      End Sub)
+        Menu(Clientes, "btn_Pessoas_Autorizadas_Crediario")
+        Programa.Sim.Clear()
+        Dim Linhas As New ADODB.Recordset With {.CursorLocation = ADODB.CursorLocationEnum.adUseClient}
+        Linhas.Open("SELECT CD_ENTIDADE_AUTORIZADA, CD_ITEM, VL_PERMITIDO FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS ORDER BY CD_ENTIDADE_AUTORIZADA", VendaTests.Banco())
+        Do Until Linhas.EOF
+            Programa.Anotar(String.Format("Autorizada: {0}, item {1}, {2:0.00}", Linhas.Fields(0).Value, Linhas.Fields(1).Value, Linhas.Fields(2).Value))
+            Linhas.MoveNext()
+        Loop
+        Linhas.Close()
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS")
+    End Sub
+
+    <Fact>
+    Public Sub PessoasAutorizadas_RenumeraOsItensAoExcluir()
+        Dim Textos = Programa.Executar(AddressOf Renumerar_Autorizadas)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Confirma Exclusão do Vendedor : CLIENTE A PRAZO?", Textos)
+        Assert.Equal({"Autorizada: 2, item 1, 150,00", "Autorizada: 20, item 2, 100,00"}, Textos.Where(Function(t) t.StartsWith("Autorizada: ")))
     End Sub
 
     ' The other customer windows as the program opens them: the simplified customer window (the
