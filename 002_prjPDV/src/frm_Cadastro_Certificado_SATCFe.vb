@@ -236,7 +236,6 @@ Final_Procedimento:
 
         Catch ex As Exception
             If TbConfiguracao.State = ObjectStateEnum.adStateOpen Then TbConfiguracao.CancelUpdate()
-            Loading_Fim()
             Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub

@@ -329,7 +329,6 @@ Partial Public Class frm_Clientes_Simplificado
                 TbClientes.CancelUpdate()
             Catch
             End Try
-            Call Loading_Fim()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
 
         End Try

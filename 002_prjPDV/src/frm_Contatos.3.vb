@@ -386,7 +386,6 @@ Partial Public Class frm_Contatos
             ' Discards the pending AddNew or field changes so the recordset is not left in edit
             ' mode after a failure.
             If TbContatos.State <> ADODB.ObjectStateEnum.adStateClosed Then TbContatos.CancelUpdate()
-            Call Loading_Fim()
             Call Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub

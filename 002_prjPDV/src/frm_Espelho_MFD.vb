@@ -344,7 +344,6 @@ Public Class frm_Espelho_MFD
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
 
         Catch ex As Exception
-            Loading_Fim()
             frm_Principal.lbl_Produto.Text = "Pronto."
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
 

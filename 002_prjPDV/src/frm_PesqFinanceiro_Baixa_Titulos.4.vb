@@ -280,7 +280,6 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
 
 
         Catch ex As Exception
-            Procedures.Loading_Fim()
             Procedures.Trata_Erros(ex.Message & vbNewLine & _
                                    "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
