@@ -36,22 +36,23 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
                     .MoveFirst()
                     Do Until .EOF
                         ' The WHERE uses the CD_ITEM read when the recordset was opened, so each
-                        ' row is matched by its old number while being given the new one.
+                        ' row is matched by its old number while being given the new one, negated
+                        ' until every row has moved, so no new number meets an old one.
                         Call CnBanco.Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS " & _
-                                             "SET CD_ITEM = " & Item & " " & _
+                                             "SET CD_ITEM = " & -Item & " " & _
                                              "WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ") AND (NR_PARCELA = " & .Fields("NR_PARCELA").Value & ") AND (CD_ITEM = " & .Fields("CD_ITEM").Value & ")")
                         '
                         If IsDBNull(frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_NOTA_FATURAMENTO").Value) Then
                             ' A title with no billing note keeps its accounting entries under
                             ' origin 6, keyed by this lancamento.
                             Call CnBanco.Execute("UPDATE DBO.TBL_CONTABIL_LANCAMENTOS_CTB " & _
-                                                 "SET CD_ITEM_PARCELA = " & Item & " " & _
+                                                 "SET CD_ITEM_PARCELA = " & -Item & " " & _
                                                  "WHERE (CD_ORIGEM = 6) AND (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ") AND (NR_PARCELA = " & .Fields("NR_PARCELA").Value & ") AND (CD_ITEM_PARCELA = " & .Fields("CD_ITEM").Value & ") AND (CD_FILIAL = " & frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_FILIAL").Value & ") AND (CD_EMPRESA = " & frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_EMPRESA").Value & ")")
                         Else
                             ' A title from a billing note keeps its entries under origin 9, keyed
                             ' by CD_NOTA_FATURAMENTO instead of the lancamento.
                             Call CnBanco.Execute("UPDATE DBO.TBL_CONTABIL_LANCAMENTOS_CTB " & _
-                                                 "SET CD_ITEM_PARCELA = " & Item & " " & _
+                                                 "SET CD_ITEM_PARCELA = " & -Item & " " & _
                                                  "WHERE (CD_ORIGEM = 9) AND (CD_LANCAMENTO = " & frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_NOTA_FATURAMENTO").Value & ") AND (NR_PARCELA = " & .Fields("NR_PARCELA").Value & ") AND (CD_ITEM_PARCELA = " & .Fields("CD_ITEM").Value & ") AND (CD_FILIAL = " & frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_FILIAL").Value & ") AND (CD_EMPRESA = " & frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_EMPRESA").Value & ")")
                         End If
                         '
@@ -59,6 +60,20 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
                         '
                         .MoveNext()
                     Loop
+                    '
+                    ' Restores the sign of the new numbers once every row has moved.
+                    Call CnBanco.Execute("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS " & _
+                                         "SET CD_ITEM = -CD_ITEM " & _
+                                         "WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ") AND (CD_ITEM < 0)")
+                    If IsDBNull(frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_NOTA_FATURAMENTO").Value) Then
+                        Call CnBanco.Execute("UPDATE DBO.TBL_CONTABIL_LANCAMENTOS_CTB " & _
+                                             "SET CD_ITEM_PARCELA = -CD_ITEM_PARCELA " & _
+                                             "WHERE (CD_ORIGEM = 6) AND (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ") AND (CD_ITEM_PARCELA < 0) AND (CD_FILIAL = " & frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_FILIAL").Value & ") AND (CD_EMPRESA = " & frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_EMPRESA").Value & ")")
+                    Else
+                        Call CnBanco.Execute("UPDATE DBO.TBL_CONTABIL_LANCAMENTOS_CTB " & _
+                                             "SET CD_ITEM_PARCELA = -CD_ITEM_PARCELA " & _
+                                             "WHERE (CD_ORIGEM = 9) AND (CD_LANCAMENTO = " & frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_NOTA_FATURAMENTO").Value & ") AND (CD_ITEM_PARCELA < 0) AND (CD_FILIAL = " & frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_FILIAL").Value & ") AND (CD_EMPRESA = " & frm_Financeiro_Baixa_Titulos.dgv_Contas_AReceber.CurrentRow.Cells("CD_EMPRESA").Value & ")")
+                    End If
                 End If
                 .Close()
             End With

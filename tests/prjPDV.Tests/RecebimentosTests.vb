@@ -380,6 +380,54 @@ Public Class RecebimentosTests
         Assert.Equal({"Desdobro: CD_ITEM 1,00, VL_CUSTO 20,00", "Desdobro: CD_ITEM 2,00, VL_CUSTO 50,00"}, Textos.Where(Function(t) t.StartsWith("Desdobro: ")))
     End Sub
 
+    ' A title of the seed's credit customer in two instalments, each settled twice (items 1 and 2,
+    ' each with its accounting entry): the first settlement of the first instalment opened from the
+    ' settling window's list and deleted; the three left are numbered again, with their entries.
+    Private Shared Sub ExcluirBaixa(Logon As Form)
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_CARTEIRA, CD_FORMA_PAGAMENTO, DS_ESPECIE, DT_EMISSAO, DT_LANCAMENTO, NR_DOCUMENTO, NR_PARCELA, NR_PARCELAS, VL_TITULO, X_BOLETO_AGRUPADO, X_MOVIMENTA_LIMITE_CREDITO, CD_USUARIO) " &
+                                   "VALUES (8, 1, 1, 6, 1, 1, 'DM', '2026-12-01', '2026-12-01', 108, 1, 2, 40, 0, 0, 1)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, CD_CARTEIRA, DT_VENCIMENTO, NR_DOCUMENTO, VL_PARCELA, VL_TITULO) VALUES (8, 1, 1, '2027-01-10', '108', 20, 40), (8, 2, 1, '2027-02-10', '108', 20, 40)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS (CD_ID, CD_LANCAMENTO, NR_PARCELA, CD_ITEM, CD_EMPRESA, CD_MOEDA, CD_CONTA_CORRENTE, CD_HISTORICO, DT_PAGAMENTO, VL_PAGAMENTO, CD_USUARIO) " &
+                                   "VALUES (9901, 8, 1, 1, 1, 1, 1, 1, '2026-12-10', 1, 1), (9902, 8, 1, 2, 1, 1, 1, 1, '2026-12-10', 2, 1), (9903, 8, 2, 1, 1, 1, 1, 1, '2026-12-10', 3, 1), (9904, 8, 2, 2, 1, 1, 1, 1, '2026-12-10', 4, 1)")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_CONTABIL_LANCAMENTOS_CTB (CD_ORIGEM, CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, NR_PARCELA, CD_ITEM_PARCELA, VL_LANCAMENTO) " &
+                                   "VALUES (6, 8, 1, 1, 1, 1, 1), (6, 8, 1, 1, 1, 2, 2), (6, 8, 1, 1, 2, 1, 3), (6, 8, 1, 1, 2, 2, 4)")
+        Programa.Sim.Add("Confirma Exclusão do Lançamento : 9901?")
+        Try
+            Listar(Logon)
+            Dim Titulos = ClientesTests.Janela("frm_Financeiro_Baixa_Titulos")
+            Dim Grade = CType(Titulos.Controls.Find("dgv_Contas_AReceber", True).Single(), DataGridView)
+            Dim Linha = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) l.Cells("CD_LANCAMENTO").Value & "/" & l.Cells("NR_PARCELA").Value = "8/1")
+            Linha.Cells("X_BAIXAR").Value = 1
+            Grade.CurrentCell = Linha.Cells("CD_LANCAMENTO")
+            ClientesTests.NaJanela("frm_Financeiro_Baixa_Titulos_Baixa", Sub(Baixa)
+                                                                            Dim Baixas = CType(Baixa.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                            Baixas.CurrentCell = Baixas.Rows.Cast(Of DataGridViewRow).Single(Function(l) CInt(l.Cells("CD_ITEM").Value) = 1).Cells("CD_ITEM")
+                                                                            GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Baixas, {EventArgs.Empty})
+                                                                            ClientesTests.Tecla(Baixa, "Cd_Editar")
+                                                                            ClientesTests.Tecla(Baixa, "Cd_Excluir")
+                                                                        End Sub)
+            CType(Titulos.Controls.Find("nav_Bar", True).Single(), ToolStrip).Items("btn_Baixar").PerformClick()
+            VendaTests.AnotarLinhas("Baixa: ", "SELECT NR_PARCELA, CD_ITEM, VL_PAGAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE CD_LANCAMENTO = 8 ORDER BY VL_PAGAMENTO")
+            VendaTests.AnotarLinhas("Contábil: ", "SELECT NR_PARCELA, CD_ITEM_PARCELA, VL_LANCAMENTO FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO = 8 AND VL_LANCAMENTO > 1 ORDER BY VL_LANCAMENTO")
+        Finally
+            Programa.Sim.Clear()
+            For Each Tabela In {"TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS", "TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "TBL_FINANCEIRO_TITULOS_ARECEBER"}
+                VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_LANCAMENTO = 8")
+            Next
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 6 AND CD_LANCAMENTO = 8")
+        End Try
+    End Sub
+
+    ' Numbered in the order read, across the instalments (the counter is not reset per instalment),
+    ' no two settlements or entries of one instalment end up with the same number.
+    <Fact>
+    Public Sub Recebimentos_ExcluirUmaBaixaRenumeraAsOutras()
+        Dim Textos = Programa.Executar(AddressOf ExcluirBaixa)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Equal({"Baixa: NR_PARCELA 1,00, CD_ITEM 1,00, VL_PAGAMENTO 2,00", "Baixa: NR_PARCELA 2,00, CD_ITEM 2,00, VL_PAGAMENTO 3,00", "Baixa: NR_PARCELA 2,00, CD_ITEM 3,00, VL_PAGAMENTO 4,00"}, Textos.Where(Function(t) t.StartsWith("Baixa: ")))
+        Assert.Equal({"Contábil: NR_PARCELA 1,00, CD_ITEM_PARCELA 1,00, VL_LANCAMENTO 2,00", "Contábil: NR_PARCELA 2,00, CD_ITEM_PARCELA 2,00, VL_LANCAMENTO 3,00", "Contábil: NR_PARCELA 2,00, CD_ITEM_PARCELA 3,00, VL_LANCAMENTO 4,00"}, Textos.Where(Function(t) t.StartsWith("Contábil: ")))
+    End Sub
+
     ' A title of the seed's credit customer sold in CREDIARIO (a form that prints booklets), in two
     ' installments: its booklet asked for from the main window's Fiscal menu (Imprimir Carnê) by its
     ' number. The title is added here, as updating the seed's titles would reorder the unsorted lists
