@@ -253,9 +253,10 @@ Partial Module Procedures
 
             Sql = String.Empty
 
-            If Rst_Tabela.RecordCount > 0 Then
-                Vl_Adiantamento_Saida = Rst_Tabela.Fields("VL_SAIDA").Value
-            End If
+            Do Until Rst_Tabela.EOF
+                Vl_Adiantamento_Saida = CDbl(Vl_Adiantamento_Saida) + CDbl(Rst_Tabela.Fields("VL_SAIDA").Value)
+                Rst_Tabela.MoveNext()
+            Loop
 
             ' Closed here so the same Recordset can be reopened for the entries query.
             If Rst_Tabela.State = 1 Then
@@ -291,9 +292,10 @@ Partial Module Procedures
 
             Sql = String.Empty
 
-            If Rst_Tabela.RecordCount > 0 Then
-                Vl_Adiantamento_Entrada = Rst_Tabela.Fields("VL_ENTRADA").Value
-            End If
+            Do Until Rst_Tabela.EOF
+                Vl_Adiantamento_Entrada = CDbl(Vl_Adiantamento_Entrada) + CDbl(Rst_Tabela.Fields("VL_ENTRADA").Value)
+                Rst_Tabela.MoveNext()
+            Loop
 
             ' The open balance is entries minus exits. Entries of 500 and exits of 200 give 300.
             Vl_Adiantamento = CDbl(Vl_Adiantamento_Entrada) - CDbl(Vl_Adiantamento_Saida)

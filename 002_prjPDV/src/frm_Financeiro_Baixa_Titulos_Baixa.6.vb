@@ -119,19 +119,21 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
                                     ' company.
                                     If Variaveis.X_Exibir_Adiantamentos_Todas_Filiais = True Then
                                         ' Grouping by CD_CONTA_CORRENTE_SAIDA returns one row per
-                                        ' account, and only the first row is read below. Each sum
-                                        ' is therefore the total for that first account, not for
-                                        ' the customer.
+                                        ' account, ordered by balance in both queries so the same
+                                        ' account comes first, and only the first row is read
+                                        ' below. Each sum is therefore the total for that account.
                                         vSQL = "SELECT ISNULL(SUM(VL_SAIDA),0) AS VL_SAIDA, CD_CONTA_CORRENTE_SAIDA FROM dbo.TBL_ENTIDADES_ADIANTAMENTOS WHERE " &
                                                "(CD_EMPRESA = " & Codigo_Empresa & ") AND " &
                                                "(CD_FILIAL = " & Codigo_Filial & ") " &
                                                "GROUP BY CD_CONTA_CORRENTE_SAIDA, CD_ENTIDADE, X_ADTO_CLIENTE " &
-                                               "HAVING CD_ENTIDADE = " & Me.ed_Entidade.Text & " AND X_ADTO_CLIENTE = 1 "
+                                               "HAVING CD_ENTIDADE = " & Me.ed_Entidade.Text & " AND X_ADTO_CLIENTE = 1 " &
+                                               "ORDER BY ISNULL(SUM(VL_ENTRADA),0) - ISNULL(SUM(VL_SAIDA),0) DESC, CD_CONTA_CORRENTE_SAIDA"
                                     Else
                                         vSQL = "SELECT ISNULL(SUM(VL_SAIDA),0) AS VL_SAIDA, CD_CONTA_CORRENTE_SAIDA FROM dbo.TBL_ENTIDADES_ADIANTAMENTOS WHERE " &
                                                "(CD_EMPRESA = " & Codigo_Empresa & ") " &
                                                "GROUP BY CD_CONTA_CORRENTE_SAIDA, CD_ENTIDADE, X_ADTO_CLIENTE " &
-                                               "HAVING CD_ENTIDADE = " & Me.ed_Entidade.Text & " AND X_ADTO_CLIENTE = 1 "
+                                               "HAVING CD_ENTIDADE = " & Me.ed_Entidade.Text & " AND X_ADTO_CLIENTE = 1 " &
+                                               "ORDER BY ISNULL(SUM(VL_ENTRADA),0) - ISNULL(SUM(VL_SAIDA),0) DESC, CD_CONTA_CORRENTE_SAIDA"
                                     End If
 
                                     Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Tabela_Entidade_Adiantamentos, vSQL)
@@ -150,12 +152,14 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
                                                "(CD_EMPRESA = " & Codigo_Empresa & ") AND " &
                                                "(CD_FILIAL = " & Codigo_Filial & ") " &
                                                "GROUP BY CD_CONTA_CORRENTE_SAIDA, CD_ENTIDADE, X_ADTO_CLIENTE " &
-                                               "HAVING CD_ENTIDADE = " & Me.ed_Entidade.Text & " AND X_ADTO_CLIENTE = 1"
+                                               "HAVING CD_ENTIDADE = " & Me.ed_Entidade.Text & " AND X_ADTO_CLIENTE = 1 " &
+                                               "ORDER BY ISNULL(SUM(VL_ENTRADA),0) - ISNULL(SUM(VL_SAIDA),0) DESC, CD_CONTA_CORRENTE_SAIDA"
                                     Else
                                         vSQL = "SELECT ISNULL(SUM(VL_ENTRADA),0) AS VL_ENTRADA, CD_CONTA_CORRENTE_SAIDA FROM dbo.TBL_ENTIDADES_ADIANTAMENTOS WHERE " &
                                              "(CD_EMPRESA = " & Codigo_Empresa & ") " &
                                              "GROUP BY CD_CONTA_CORRENTE_SAIDA, CD_ENTIDADE, X_ADTO_CLIENTE " &
-                                             "HAVING CD_ENTIDADE = " & Me.ed_Entidade.Text & " AND X_ADTO_CLIENTE = 1 "
+                                             "HAVING CD_ENTIDADE = " & Me.ed_Entidade.Text & " AND X_ADTO_CLIENTE = 1 " &
+                                             "ORDER BY ISNULL(SUM(VL_ENTRADA),0) - ISNULL(SUM(VL_SAIDA),0) DESC, CD_CONTA_CORRENTE_SAIDA"
                                     End If
 
                                     Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Tabela_Entidade_Adiantamentos, vSQL)
