@@ -16,6 +16,13 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
             ' Non-numeric input, including empty text, clears the description and error without
             ' querying and lets focus leave.
             If IsNumeric(txt_FrPagto.Text) Then
+                Dim cd_FrPagto As Long
+                If Not Long.TryParse(txt_FrPagto.Text, cd_FrPagto) Then
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_FrPagto, "Nenhuma Forma de Pagamento com este Código")
+                    e.Cancel = True
+                    Exit Sub
+                End If
+
                 frm_Principal.st_Status.Text = "Aguarde... Pesquisando Forma de Pagamento."
                 ' Lets the status text repaint before the query blocks the UI thread.
                 Application.DoEvents()
@@ -29,7 +36,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos_Baixa
                     .CursorLocation = CursorLocationEnum.adUseClient
                 End With
 
-                Sql = "SELECT DS_FORMA_PAGAMENTO FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = " + txt_FrPagto.Text + " AND (X_SOMENTE_VENDA = 1) AND (X_ATIVO = 1)"
+                Sql = "SELECT DS_FORMA_PAGAMENTO FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = " + cd_FrPagto.ToString(System.Globalization.CultureInfo.InvariantCulture) + " AND (X_SOMENTE_VENDA = 1) AND (X_ATIVO = 1)"
                 Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, rs, Sql)
 
                 Sql = ""
