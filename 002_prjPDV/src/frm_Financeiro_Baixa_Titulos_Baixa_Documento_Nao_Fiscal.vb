@@ -103,15 +103,6 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.iCNFEfetuarPagamento_ECF_Daruma(FormaPagamento, iStringValor, bNumeroCupom)
                     If Variaveis.iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
 
-                    Variaveis.iRetorno = Daruma_ECF_FrameWork.iCNFTotalizarComprovantePadrao_ECF_Daruma
-                    If Variaveis.iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
-
-                    iStringValor = ValorRecibo
-                    bNumeroCupom = ""
-
-                    Variaveis.iRetorno = Daruma_ECF_FrameWork.iCNFEfetuarPagamento_ECF_Daruma(FormaPagamento, iStringValor, bNumeroCupom)
-                    If Variaveis.iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
-
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.iCNFEncerrarPadrao_ECF_Daruma
                     If Variaveis.iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
 
@@ -278,9 +269,9 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
                     If Variaveis.iRetorno <> 1 Then Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Recibo Titulo - Pririro_FI_AbreRelatorioGerencialMFD", False)
 
                     iStringTipoPagamento = sbMensagem.ToString
-                    Pririro_ECF.Pririro_FI_RelatorioGerencial(iStringTipoPagamento)
+                    Variaveis.iRetorno = Pririro_ECF.Pririro_FI_RelatorioGerencial(iStringTipoPagamento)
                     iStringTipoPagamento = sMensagem.ToString
-                    Pririro_ECF.Pririro_FI_RelatorioGerencial(iStringTipoPagamento)
+                    Variaveis.iRetorno = Pririro_ECF.Pririro_FI_RelatorioGerencial(iStringTipoPagamento)
                     If Variaveis.iRetorno <> 1 Then Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Recibo Titulo - Pririro_FI_RelatorioGerencial", False)
 
                     Variaveis.iRetorno = Pririro_ECF.Pririro_FI_FechaRelatorioGerencial

@@ -362,25 +362,6 @@ Envia_NC_TEF:
                             '
                         End If
                         '
-                        iRetorno = Daruma_ECF_FrameWork.iCNFTotalizarComprovantePadrao_ECF_Daruma()
-                        '
-                        If iRetorno <> 1 Then
-                            '
-                            DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
-                            '
-                        End If
-                        '
-                        X_Descricao = Trim(vr_Pagamento(1))
-                        X_Valor = CStr(vr_Valor)
-                        X_ECF_ECF = ""
-                        iRetorno = Daruma_ECF_FrameWork.iCNFEfetuarPagamento_ECF_Daruma(X_Descricao, X_Valor, X_ECF_ECF)
-                        '
-                        If iRetorno <> 1 Then
-                            '
-                            DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
-                            '
-                        End If
-                        '
                         iRetorno = Daruma_ECF_FrameWork.iCNFEncerrarPadrao_ECF_Daruma()
                         '
                         If iRetorno <> 1 Then
