@@ -3,6 +3,8 @@ Imports ADODB
 Partial Public Class frm_Financeiro_Cheques_Recebidos
     Inherits System.Windows.Forms.Form
 
+    Private Gravacao_Concluida As Boolean
+
 #Region "Controles"
 
     Private Sub Excluir()
@@ -11,7 +13,7 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
 
             ' Guards calls that reach here without the button being usable.
             If Not btn_Excluir.Enabled = True Then Exit Sub
-            If Funcoes.Get_Situacao_Periodo_Contabil_Fiscal(Variaveis.Codigo_Empresa, CInt(txt_Filial.Text), txt_DtLancamento.Text) Then Exit Sub
+            If IsNumeric(txt_Filial.Text) AndAlso Funcoes.Get_Situacao_Periodo_Contabil_Fiscal(Variaveis.Codigo_Empresa, CInt(txt_Filial.Text), txt_DtLancamento.Text) Then Exit Sub
 
             frm_Principal.st_Status.Text = "Aguarde... Excluíndo Dados."
             Application.DoEvents()
@@ -53,6 +55,7 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
         Try
 
             If Not btn_Salvar.Enabled = True Then Exit Sub
+            Gravacao_Concluida = False
 
             frm_Principal.st_Status.Text = "Aguarde... Validando Campos Obrigatórios."
 
@@ -83,7 +86,7 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
 
             ' Runs after the field checks so their error marks are already set. A True result ends
             ' the save with nothing written.
-            If Funcoes.Get_Situacao_Periodo_Contabil_Fiscal(Variaveis.Codigo_Empresa, CInt(txt_Filial.Text), txt_DtLancamento.Text) Then Exit Sub
+            If IsNumeric(txt_Filial.Text) AndAlso Funcoes.Get_Situacao_Periodo_Contabil_Fiscal(Variaveis.Codigo_Empresa, CInt(txt_Filial.Text), txt_DtLancamento.Text) Then Exit Sub
 
             ' Every field is checked before this point, so all invalid fields are flagged at once
             ' rather than one per attempt.
@@ -144,6 +147,7 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
                 .Fields("X_BAIXADO").Value = cmb_Baixado.SelectedIndex
                 .Fields("DT_ATUALIZACAO").Value = Funcoes.Busca_DataHora_Servidor(4)
                 .Update()
+                Gravacao_Concluida = True
             End With
 
             frm_Principal.st_Status.Text = "Gravação Concluída com Sucesso."
@@ -188,7 +192,7 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
 
             ' Discards pending field edits so the recordset is not left mid-edit for the next
             ' save.
-            TbChequeRecebidos.CancelUpdate()
+            If TbChequeRecebidos.State = 1 Then TbChequeRecebidos.CancelUpdate()
 
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
@@ -282,7 +286,9 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
                 If Not btn_Novo.Enabled = True Then Exit Sub
                 If Not btn_Editar.Enabled = True Then
                     If MsgBox("Salvar Registro?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = vbYes Then
+                        Gravacao_Concluida = True
                         Gravar(0)
+                        If Not Gravacao_Concluida Then Exit Sub
                     End If
                 End If
             End If
