@@ -246,15 +246,19 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
                 sSQL = "SELECT CD_ENTIDADE, DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & txt_Vendedor.Text & " AND X_VENDEDOR = 1" & Get_Filtro_Entidade_Filial(Me)
                 Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbRm, sSQL)
                 sSQL = ""
-                If TbRm.RecordCount = 0 Then
-                    Provider_Erro(frm_Principal.ErrorProvider, txt_Vendedor, "Nenhum Vendedor com este Código.")
-                    e.Cancel = True
-                Else
-                    lbl_Vendedor.Text = TbRm.Fields("DS_ENTIDADE").Value
-                    Provider_Erro(frm_Principal.ErrorProvider, txt_Vendedor, "")
-                End If
-
-                TbRm.Close()
+                Try
+                    If TbRm.RecordCount = 0 Then
+                        Provider_Erro(frm_Principal.ErrorProvider, txt_Vendedor, "Nenhum Vendedor com este Código.")
+                        e.Cancel = True
+                    Else
+                        lbl_Vendedor.Text = TbRm.Fields("DS_ENTIDADE").Value
+                        Provider_Erro(frm_Principal.ErrorProvider, txt_Vendedor, "")
+                    End If
+                Finally
+                    If TbRm.State = ObjectStateEnum.adStateOpen Then
+                        TbRm.Close()
+                    End If
+                End Try
                 TbRm = Nothing
             Else
                 lbl_Vendedor.Text = ""
