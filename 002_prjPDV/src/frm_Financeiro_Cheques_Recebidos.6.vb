@@ -36,28 +36,32 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
                                " FROM DBO.TBL_NOTAS_FATURAMENTO" & _
                                " WHERE CD_LANCAMENTO = " & txt_NFVenda.Text
 
-                    Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rst, Consulta)
+                    Try
+                        Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rst, Consulta)
 
-                    Consulta = ""
+                        Consulta = ""
 
-                    If .RecordCount = 0 Then
-                        Call Provider_Erro(frm_Principal.ErrorProvider, txt_NFVenda, "Nenhum Registro com este Código.")
-                        e.Cancel = True
-                    Else
-                        ' Replaces the typed text with the code as stored in the table.
-                        txt_NFVenda.Text = .Fields("CD_LANCAMENTO").Value
-                        ' Pads the number to seven digits, e.g. 1234 shows as "0001234". A null
-                        ' document number shows as "0000000".
-                        If IsDBNull(.Fields("NR_DOCUMENTO").Value) = False Then lbl_NFVenda.Text = "Nota Fiscal Nr.: " & Format(CDbl(.Fields("NR_DOCUMENTO").Value), "0000000") Else _
-                                                                            lbl_NFVenda.Text = "Nota Fiscal Nr.: 0000000"
-                        Call Provider_Erro(frm_Principal.ErrorProvider, txt_NFVenda, "")
-                    End If
+                        If .RecordCount = 0 Then
+                            Call Provider_Erro(frm_Principal.ErrorProvider, txt_NFVenda, "Nenhum Registro com este Código.")
+                            e.Cancel = True
+                        Else
+                            ' Replaces the typed text with the code as stored in the table.
+                            txt_NFVenda.Text = .Fields("CD_LANCAMENTO").Value
+                            ' Pads the number to seven digits, e.g. 1234 shows as "0001234". A null
+                            ' document number shows as "0000000".
+                            If IsDBNull(.Fields("NR_DOCUMENTO").Value) = False Then lbl_NFVenda.Text = "Nota Fiscal Nr.: " & Format(CDbl(.Fields("NR_DOCUMENTO").Value), "0000000") Else _
+                                                                                lbl_NFVenda.Text = "Nota Fiscal Nr.: 0000000"
+                            Call Provider_Erro(frm_Principal.ErrorProvider, txt_NFVenda, "")
+                        End If
 
-                    ' Closed only on the normal path. An exception skips this and goes to
-                    ' Trata_Erros, and the field then passes validation.
-                    .Close()
+                    Finally
+                        ' Closed on every path. An exception then goes to Trata_Erros, and the
+                        ' field passes validation.
+                        If .State <> ObjectStateEnum.adStateClosed Then .Close()
+                    End Try
                     rst = Nothing
                 End With
+                frm_Principal.st_Status.Text = "Pronto."
             Else
                 lbl_NFVenda.Text = ""
                 Call Provider_Erro(frm_Principal.ErrorProvider, txt_NFVenda, "")
@@ -167,6 +171,7 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
                     .Close()
                     rst = Nothing
                 End With
+                frm_Principal.st_Status.Text = "Pronto."
             Else
                 lbl_Carteira.Text = ""
                 Call Provider_Erro(frm_Principal.ErrorProvider, txt_Carteira, "Código da Carteira é Obrigatório.")
@@ -268,8 +273,8 @@ Partial Public Class frm_Financeiro_Cheques_Recebidos
                 End With
             End If
 
-            ' Only this lookup sets the status back to "Pronto.". The other two leave the waiting
-            ' text in place.
+            ' This lookup sets the status back to "Pronto.", as do the other two after their
+            ' queries.
             frm_Principal.st_Status.Text = "Pronto."
 
 
