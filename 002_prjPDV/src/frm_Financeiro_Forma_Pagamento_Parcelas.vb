@@ -772,7 +772,8 @@ Public Class frm_Financeiro_Forma_Pagamento_Parcelas
                 ' UPDATE is keyed by the old number read from this client-side snapshot. Example:
                 ' after deleting 2 from 1,2,3,4, rows 1,3,4 become 1,2,3.
                 szSQL = "SELECT * FROM DBO.TBL_PDV_PARCELAS " &
-                        " WHERE (CD_PDV = " & CLng(frm_Principal.st_PDV.Text) & ")"
+                        " WHERE (CD_PDV = " & CLng(frm_Principal.st_PDV.Text) & ")" &
+                        " ORDER BY NR_PARCELA"
 
                 Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Name, Tb_Nr_Parcelas, szSQL)
                 szSQL = String.Empty
@@ -1223,13 +1224,15 @@ Public Class frm_Financeiro_Forma_Pagamento_Parcelas
                 If .RecordCount > 0 Then
 
                     If CBool(Percentual) = True Then
-                        ' Cancelling the box returns an empty string, which CDbl cannot convert.
-                        ' The Catch below then ends the routine before any insert.
-                        Valor_Entrada = CDbl(InputBox("Digite o Percentual de Entrada : ", "Percentual de Entrada: ",, -1, -1))
-                        If Not IsNumeric(Valor_Entrada) Then
+                        ' Cancelling the box returns an empty string, which is not numeric, so
+                        ' the schedule is closed and the routine ends before any insert.
+                        Dim Texto_Entrada As String = InputBox("Digite o Percentual de Entrada : ", "Percentual de Entrada: ",, -1, -1)
+                        If Not IsNumeric(Texto_Entrada) Then
                             MsgBox("Percentual de Entrada Inválido!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                            .Close()
                             Exit Sub
                         End If
+                        Valor_Entrada = CDbl(Texto_Entrada)
 
                         Valor_Entrada = CDbl(Format(Valor_Entrada, "Standard"))
 
@@ -1376,6 +1379,8 @@ Public Class frm_Financeiro_Forma_Pagamento_Parcelas
             ' means no permission, and nothing is deleted.
             Call Alterar()
             If btn_Editar.Enabled = True Then Exit Sub
+            ' Deleting every instalment also requires the delete permission.
+            If TbPermissoes.Fields("X_EXCLUIR").Value = False Then Exit Sub
 
             If dgv_Detalhamento.RowCount <= 0 Then Exit Sub
 
