@@ -403,7 +403,7 @@ Public Class frm_Fisco_WebServices
         Catch ex As Exception
             ' Discards a pending AddNew or field edits, so a failed Update does not leave the
             ' recordset in edit mode for the next save.
-            TbNFeConfiguracoes.CancelUpdate()
+            If TbNFeConfiguracoes.State = 1 Then TbNFeConfiguracoes.CancelUpdate()
 
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name,
