@@ -378,7 +378,7 @@ Public Class frm_Importar_Arquivos
         Catch ex As Exception 'Erro Capturado na Camada Interface(PDV)
             ' Drops pending field changes so the recordset is not left mid-edit after a failed
             ' save.
-            TbArquivos.CancelUpdate()
+            If TbArquivos.State = 1 Then TbArquivos.CancelUpdate()
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
@@ -541,10 +541,11 @@ Public Class frm_Importar_Arquivos
     ''' any failure Ativar is enabled again and Capturar disabled.
     ''' </summary>
     Private Sub Captura_Video()
+        Dim cam As IBaseFilter = Nothing
         Try
-            Dim cam As IBaseFilter = Nothing
             btn_Ativar.Enabled = False
             btn_Capturar.Enabled = True
+            Call Fechar_Camera()
             D = Convert.ToInt32("0X8000", 16)
             VideoWindow = Nothing
             MediaControl = Nothing
@@ -572,16 +573,17 @@ Public Class frm_Importar_Arquivos
 
             DsError.ThrowExceptionForHR(hr)
 
-            CaptureGraphBuilder.RenderStream(PinCategory.Preview, MediaType.Video, cam, Nothing, Nothing)
+            hr = CaptureGraphBuilder.RenderStream(PinCategory.Preview, MediaType.Video, cam, Nothing, Nothing)
 
             frm_Principal.st_Status.Text = "Aguarde... Iniciando Renderização de Captura do Video."
             System.Windows.Forms.Application.DoEvents()
 
-            DsError.ThrowExceptionForHR(0)
+            DsError.ThrowExceptionForHR(hr)
 
             ' The filter graph now holds its own reference to the camera filter, so the local one
             ' is released.
             Marshal.ReleaseComObject(cam)
+            cam = Nothing
 
             ' The video window must be owned by pic_Imagem and sized before Run, or the preview
             ' opens as a separate top-level window.
@@ -602,6 +604,7 @@ Public Class frm_Importar_Arquivos
 
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
+            If cam IsNot Nothing Then Marshal.ReleaseComObject(cam)
             btn_Ativar.Enabled = True
             btn_Capturar.Enabled = False
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
@@ -610,7 +613,7 @@ Public Class frm_Importar_Arquivos
 
     ''' <summary>
     ''' Creates the graph and capture builder. Control, window and event interfaces are all taken
-    ''' from the same graph object. Graph events are posted to pic_Imagem's window as
+    ''' from the same graph object. Graph events are posted to this form's window as
     ''' WM_GRAPHNOTIFY.
     ''' </summary>
     Private Sub Get_Interfaces()
@@ -624,7 +627,7 @@ Public Class frm_Importar_Arquivos
             VideoWindow = DirectCast(GraphBuilder, IVideoWindow)
             MediaEventEx = DirectCast(GraphBuilder, IMediaEventEx)
 
-            DsError.ThrowExceptionForHR(MediaEventEx.SetNotifyWindow(pic_Imagem.Handle, WM_GRAPHNOTIFY, IntPtr.Zero))
+            DsError.ThrowExceptionForHR(MediaEventEx.SetNotifyWindow(Me.Handle, WM_GRAPHNOTIFY, IntPtr.Zero))
 
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
@@ -716,7 +719,7 @@ Public Class frm_Importar_Arquivos
         End Try
     End Sub
 
-    Protected Sub WndProc(ByRef m As Message)
+    Protected Overrides Sub WndProc(ByRef m As Message)
         Try
             ' Listen for graph notifications
             If m.Msg = WM_GRAPHNOTIFY Then
@@ -783,8 +786,8 @@ Public Class frm_Importar_Arquivos
             CurrentState = PlayState.Stopped
 
             ' Notifications are unhooked, and the video window is hidden and unparented, before
-            ' the interfaces are released. This stops a released graph from posting to or drawing
-            ' into pic_Imagem.
+            ' the interfaces are released. This stops a released graph from posting to the form or
+            ' drawing into pic_Imagem.
             If MediaEventEx IsNot Nothing Then
                 MediaEventEx.SetNotifyWindow(IntPtr.Zero, WM_GRAPHNOTIFY, IntPtr.Zero)
             End If
@@ -901,6 +904,10 @@ Public Class frm_Importar_Arquivos
                             Exit Sub
                         Case MsgBoxResult.Yes
                             Call Gravar(0)
+                            If btn_Salvar.Enabled = True Then
+                                e.Cancel = True
+                                Exit Sub
+                            End If
                         Case MsgBoxResult.No
                             frm_Principal.ErrorProvider.Clear()
                             If e.CloseReason = CloseReason.MdiFormClosing Then Dispose()
@@ -1255,11 +1262,11 @@ Public Class frm_Importar_Arquivos
     End Sub
 
     ''' <summary>
-    ''' Capturar is enabled here even when Captura_Video failed.
+    ''' Capturar is enabled here only when Captura_Video left the preview running.
     ''' </summary>
     Private Sub btn_Ativar_Click(sender As Object, e As EventArgs) Handles btn_Ativar.Click
         Call Captura_Video()
-        btn_Capturar.Enabled = True
+        btn_Capturar.Enabled = (CurrentState = PlayState.Running)
     End Sub
 
     ''' <summary>
