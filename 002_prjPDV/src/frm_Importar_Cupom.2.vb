@@ -150,9 +150,9 @@ Partial Public Class frm_Importar_Cupom
             ' Get_Cupom takes status 2 only.
             vSql = "(CD_STATUS = 2 OR CD_STATUS = 1) AND (VL_TOTAL_CUPOM > 0)"
 
-            ' Only the final date decides whether the date filter applies; the start date is
-            ' converted as entered.
-            If IsDate(txt_DtFinal.Text) Then
+            ' The date filter applies only when both the start and the final date are valid
+            ' dates.
+            If IsDate(txt_DtInicial.Text) AndAlso IsDate(txt_DtFinal.Text) Then
                 vSql = vSql + " AND (DT_LANCAMENTO BETWEEN CONVERT(DATETIME, '" + Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") + "', 102) AND CONVERT(DATETIME, '" + Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") + "', 102))"
             End If
 
@@ -244,7 +244,7 @@ Partial Public Class frm_Importar_Cupom
             ' Only status 2 receipts with a positive total can be loaded.
             vSql = "(CD_STATUS = 2) AND (VL_TOTAL_CUPOM > 0)"
 
-            If IsDate(txt_DtFinal.Text) Then
+            If IsDate(txt_DtInicial.Text) AndAlso IsDate(txt_DtFinal.Text) Then
                 vSql = vSql + " AND (DT_LANCAMENTO BETWEEN CONVERT(DATETIME, '" + Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") + "', 102) AND CONVERT(DATETIME, '" + Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") + "', 102))"
             End If
 

@@ -20,7 +20,7 @@ Partial Public Class frm_Importar_Cupom
         ' one only shows the error and still lets the user leave the box.
         If Not CBool(Format_Data(txt_DtFinal, txt_DtFinal.Text)) Then
           e.Cancel = True
-        ElseIf CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
+        ElseIf IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
           Provider_Erro(frm_Principal.ErrorProvider, txt_DtFinal, "A Data Final deve ser Maior que a Data Inicial.")
         Else
           Provider_Erro(frm_Principal.ErrorProvider, txt_DtInicial, "")

@@ -191,10 +191,8 @@ Public Class frm_SATCFe_Gerenciamento
                 X_Filtro = X_Filtro & " AND (CD_STATUS_NFE_RETORNO <> 6000 AND CD_STATUS_NFE_RETORNO <> 7000)"
             End If
 
-            ' Only the final date decides whether a date filter is added. The initial date must
-            ' then also be a date, because CDate on blank or invalid text throws and the grid is
-            ' not reloaded.
-            If IsDate(txt_DtFinal.Text) Then
+            ' The date filter is added only when both the initial and the final date are dates.
+            If IsDate(txt_DtInicial.Text) AndAlso IsDate(txt_DtFinal.Text) Then
                 ' Equal dates add only a lower bound, DT_LANCAMENTO >= that day. Different dates
                 ' use BETWEEN on both days. Both are formatted as yyyy-MM-dd, so the Windows date
                 ' format does not reach the SQL text.
@@ -554,7 +552,7 @@ Public Class frm_SATCFe_Gerenciamento
                     e.Cancel = True
                     Exit Sub
                 Else
-                    If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
+                    If IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
                         Provider_Erro(frm_Principal.ErrorProvider, txt_DtFinal, "A Data Final deve ser Maior que a Data Inicial.")
                         Exit Sub
                     Else
