@@ -113,12 +113,14 @@ Partial Public Class frm_Importar_Cupom
 
                     ' Read before Close, because a closed recordset has no count.
                     FG_REGISTROS = TbAux.RecordCount
+                    Dim CD_NOTA_REF As String = String.Empty
+                    If FG_REGISTROS > 0 Then CD_NOTA_REF = TbAux.Fields("CD_NOTA").Value & ""
                     TbAux.Close()
 
                     If FG_REGISTROS > 0 Then
                         Loading_Fim()
                         MsgBox("O Cupom Número " & dgv_Cupom.Rows(X).Cells("NR_CUPOM_FISCAL").Value & " Já Está Referenciado a Outra Nota Fiscal." & vbCrLf &
-                               "Código do Lançamento da Nota : " & Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_NOTA", "TBL_NOTAS_EMITIDAS_CUPONS_REFERENCIADOS", "NR_CUPOM = " & dgv_Cupom.Rows(X).Cells("NR_CUPOM_FISCAL").Value, "", "", False), MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
+                               "Código do Lançamento da Nota : " & CD_NOTA_REF, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
                         Exit Sub
                     End If
 
@@ -342,7 +344,8 @@ Partial Public Class frm_Importar_Cupom
                             ' Verificando se é Devolução de Cupons
                             If CD_TIPO_DEVOLUCAO = 7 Then
 
-                                If Not IsNumeric(CD_CME) Then
+                                If CD_CME = 0 Then
+                                    If TbImporta.State = 1 Then TbImporta.Close()
                                     Loading_Fim()
                                     Transacao_Cancelar(Me)
                                     MsgBox("Natureza do Estoque não Configurado no Tipo de Documento!Verifique as Configurações [Menu / Faturamento / Cadastros / Tipo de Documento].", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, My.Application.Info.Title)
@@ -355,6 +358,7 @@ Partial Public Class frm_Importar_Cupom
 
                                 ' Pesquisando se a Qtde. de Cupons a Devolver é somente um. Devoluções só poderão ter um cupom por vez.
                                 If Busca_Count("TMP_NOTAS_EMITIDAS_CUPONS_REFERENCIADOS", "X_GERAR = 1 AND CD_USUARIO = " & Codigo_Usuario) > 1 Then
+                                    If TbImporta.State = 1 Then TbImporta.Close()
                                     Loading_Fim()
                                     Transacao_Cancelar(Me)
                                     MsgBox("Não é Possível Gerar Devolução de Vários Cupons para a uma Nota Fiscal!" & vbCrLf &
@@ -388,6 +392,7 @@ Partial Public Class frm_Importar_Cupom
                                         MsgBox("Natureza do Estoque não Configurado! Verifique as Configurações.", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, My.Application.Info.Title)
                                         TbNatureza_PDV.Close()
                                         TbNatureza_PDV = Nothing
+                                        If TbImporta.State = 1 Then TbImporta.Close()
                                         Exit Sub
                                     End If
 
@@ -406,6 +411,7 @@ Partial Public Class frm_Importar_Cupom
 
                             ' Verificar CFOP ECF
                             If Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_CFOP_ECF", "TBL_CME", "CD_CME = " & CD_CME, "", "", False) = String.Empty Then
+                                If TbImporta.State = 1 Then TbImporta.Close()
                                 Loading_Fim()
                                 Transacao_Cancelar(Me)
                                 MsgBox("CFOP ECF da Natureza não está Configurado! Verifique as Configurações.", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, My.Application.Info.Title)
