@@ -391,6 +391,16 @@ Partial Public Class frm_Importar_Cupom
 
                 strSQL = String.Empty
 
+                If .RecordCount = 0 Then
+                    txt_Carteira.Text = ""
+                    txt_FrPagto.Text = ""
+                    lbl_Carteira.Text = ""
+                    lbl_FrPagto.Text = ""
+                    .Close()
+                    TbPesquisa = Nothing
+                    Exit Sub
+                End If
+
                 If IsNumeric(.Fields("CD_CARTEIRA").Value) Then
                     txt_Carteira.Text = .Fields("CD_CARTEIRA").Value
                     Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_Carteira, "")
