@@ -434,7 +434,7 @@ Public Class frm_Importar_DAV_OS
         End With
 
       Else '****VERIFICANDO SE DAV JA FOI IMPORTADO.........................................................................
-        If retornarValorConsulta(Of Integer)($"select CD_DAV_OS from TBL_PDV WHERE CD_DAV_OS = {txt_Codigo.Text}", 0, False) > 0 Then
+        If retornarValorConsulta(Of Integer)($"select CD_DAV_OS from TBL_PDV WHERE CD_DAV_OS = {Codigo}", 0, False) > 0 Then
           MsgBox("DAV-OS já Importado Anteriormente!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
           Codigo = Nothing : btn_Confirmar.Enabled = True : btn_Cancelar.Enabled = True
           Exit Sub
@@ -449,7 +449,7 @@ Public Class frm_Importar_DAV_OS
         Dim X_PermitirGerarCupom As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "X_PERMITIR_GERAR_CUPOM", "SEL_ORDEM_SERVICO", "(CD_ORDEM = " & txt_Codigo.Text & ") OR (CD_ORDEM_CODBARRA = '" & EAN13(txt_Codigo.Text) & "')", "", "", False)
         If Trim(X_PermitirGerarCupom) <> "" Then
           If X_PermitirGerarCupom = "True" Then
-            If Not Valida_Estoque_Importacao(txt_Codigo.Text, 2) Then Exit Sub
+            If Not Valida_Estoque_Importacao(Codigo, 2) Then btn_Confirmar.Enabled = True : btn_Cancelar.Enabled = True : Exit Sub
             txt_Codigo.Text = Codigo
             Codigo_Pesquisado = txt_Codigo.Text
           Else
@@ -458,7 +458,8 @@ Public Class frm_Importar_DAV_OS
             Exit Sub
           End If
         Else ' ****VERIFICANDO SE DAV JA FOI IMPORTADO.......................................................................................
-          If Not Valida_Estoque_Importacao(txt_Codigo.Text, 2) Then
+          If Not Valida_Estoque_Importacao(Codigo, 2) Then
+            btn_Confirmar.Enabled = True : btn_Cancelar.Enabled = True
             Exit Sub
           End If
           txt_Codigo.Text = Codigo
@@ -473,7 +474,8 @@ Public Class frm_Importar_DAV_OS
       frm_Principal.lbl_Produto.Text = "Pronto."
       Texto = Nothing : Codigo = Nothing
       Me.Dispose()
-    Catch ex As PririroException
+    Catch ex As Exception
+      btn_Confirmar.Enabled = True : btn_Cancelar.Enabled = True
       Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
     End Try
   End Sub
@@ -541,8 +543,9 @@ Public Class frm_Importar_DAV_OS
         Loop
         Codigo_Pesquisado = 0 : Sql = String.Empty
 
-        If .RecordCount <= 0 Then Sql = Nothing : Exit Sub
+        If .RecordCount <= 0 Then Sql = Nothing : .Close() : Exit Sub
         If IsNumeric(!CD_ORDEM.Value) Then txt_Codigo.Text = !CD_ORDEM.Value
+        .Close()
       End With
       '*******************************************************************************************************************************************************************************************************
       frm_Principal.st_Status.Text = "Pronto." : Sql = Nothing

@@ -227,6 +227,39 @@ Public Class DocumentosTests
         Next
     End Sub
 
+    ' A DAV-OS already sold on a receipt, its 13-digit bar code typed in the import window instead
+    ' of its code: the window refuses it, and no second receipt takes it.
+    Private Shared Sub ImportarDavOsVendidoPeloCodigoDeBarras(Logon As Form)
+        Dim Codigo = OrdemServico()
+        Dim Barras = CStr(2000000000000 + Codigo)
+        Dim Tipo = GetType(prj_PDV.frm_Principal)
+        Try
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_ORDEM_SERVICO SET CD_ORDEM_CODBARRA = '" & CStr(Tipo.Assembly.GetType("prj_PDV.Funcoes").GetMethod("EAN13").Invoke(Nothing, {Barras})) & "' WHERE CD_ORDEM = " & Codigo)
+            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV (CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, NR_CUPOM_FISCAL, DT_LANCAMENTO, CD_CLIENTE, CD_STATUS, CD_DAV_OS) VALUES (1, 1, 1, 79, GETDATE(), 90, 2, " & Codigo & ")")
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            Tipo.Assembly.GetType("prj_PDV.Variaveis").GetField("Ds_Pesquisa_Produto").SetValue(Nothing, "2")
+            Tipo.GetMethod("DefinirLabelPesquisa", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal, Nothing)
+            Responder("frm_Importar_DAV_OS", CLng(Barras))
+            Tecla(Principal, Keys.Control Or Keys.F9)
+            Application.DoEvents()
+            VendaTests.AnotarLinhas("Recibos: ", "SELECT COUNT(*) AS N FROM DBO.TBL_PDV WHERE CD_DAV_OS = " & Codigo)
+        Finally
+            Relogio?.Dispose()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE CD_DAV_OS = " & Codigo & ")")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_DAV_OS = " & Codigo)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = " & Codigo)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DavOs_JaVendido_PeloCodigoDeBarras_Recusado()
+        Dim Textos = Programa.Executar(AddressOf ImportarDavOsVendidoPeloCodigoDeBarras)
+        Assert.Contains("DAV-OS já Importado Anteriormente!", Textos)
+        Assert.Contains("Recibos: N 1,00", Textos)
+    End Sub
+
     ' A box entered, as the user enters it (its GotFocus keeps the text it had, which its Validating
     ' compares), typed into and left.
     Friend Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
