@@ -15,7 +15,7 @@ Public Class frm_Importar_Pre_Venda
 
         Try
 
-            If Not IsNumeric(Me.txt_Codigo.Text) Then
+            If Not Long.TryParse(Me.txt_Codigo.Text, Nothing) Then
                 MsgBox("O Código da Pré-Venda é Obrigatório.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
                 Exit Sub
             End If
@@ -141,12 +141,16 @@ Public Class frm_Importar_Pre_Venda
             Codigo_Pesquisado = Nothing
             Sql_Executa = ""
 
-            If Rst_Registro.RecordCount <= 0 Then Exit Sub
+            If Rst_Registro.RecordCount <= 0 Then
+                Rst_Registro.Close()
+                Exit Sub
+            End If
 
             If IsNumeric(Rst_Registro.Fields("CD_PRE_VENDA").Value) Then
                 Me.txt_Codigo.Text = Rst_Registro.Fields("CD_PRE_VENDA").Value
             End If
 
+            Rst_Registro.Close()
             Rst_Registro = Nothing
             frm_Principal.st_Status.Text = "Pronto."
 
