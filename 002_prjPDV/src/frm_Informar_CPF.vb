@@ -412,7 +412,7 @@ Public Class frm_Informar_CPF
             Nr_CNPJ_Inicia_Venda_Cupom = Nr_CNPJ_Termina_Venda_Cupom
             Informou_Nr_CNPJ_Termina_Venda_Cupom = Nr_CNPJ_Termina_Venda_Cupom
             Informou_Nr_CNPJ_Inicio_Venda_Cupom = Nr_CNPJ_Inicia_Venda_Cupom
-            frm_Principal.Dados_Lancamento_Importar = New Dados_Importar_Cupom(entidade.CpfCnpj, entidade.Nome, String.Format("{0} {1}", entidade.Endereco, entidade.Bairro), entidade.Codigo.ToString(), "INFORMAR_CPF", False)
+            frm_Principal.Dados_Lancamento_Importar = New Dados_Importar_Cupom(entidade.CpfCnpj, entidade.Nome, String.Format("{0} {1}", entidade.Endereco, entidade.Bairro), entidade.Codigo.ToString(), "INFORMAR_CPF", chkEstrangeiro.Checked)
             btn_Confirmar.Focus()
         End If
     End Sub
