@@ -49,7 +49,7 @@ Public Class frm_Informar_NF_Emitida_Manualmente
     End Sub
 
     Private Sub frm_Informar_NF_Emitida_Manualmente_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-
+        Me.KeyPreview = True
     End Sub
 
     Private Sub btn_Cancelar_Click(sender As Object, e As EventArgs) Handles btn_Cancelar.Click
