@@ -13,6 +13,7 @@ Partial Public Class frm_Interface_Rede
 
                 Codigo_Pesquisado = CLng(lbl_Cod.Text)
                 Localizar()
+                Call Loading_Fim()
 
             Else
 
@@ -48,6 +49,8 @@ Partial Public Class frm_Interface_Rede
                 Call Loading_Inicia()
 
                 Call Deleta_RegTabela("DBO.TBL_SAT_CONFIGURACOES_REDE", "CD_ID", CLng(Me.lbl_Cod.Text))
+
+                Call Loading_Fim()
 
             Else
 
@@ -179,7 +182,7 @@ Partial Public Class frm_Interface_Rede
 
             ' Discards pending field changes so a failed save does not leave a half-edited or new
             ' row in the recordset.
-            TbConfiguracoes.CancelUpdate()
+            If TbConfiguracoes.State = ObjectStateEnum.adStateOpen Then TbConfiguracoes.CancelUpdate()
 
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
 
@@ -291,7 +294,7 @@ Partial Public Class frm_Interface_Rede
                 If Me.btn_Novo.Enabled = False Then Exit Sub
                 ' A disabled Editar button is taken to mean input is in progress, so saving is
                 ' offered before the form is cleared.
-                If Me.btn_Editar.Enabled = False Then If MsgBox("Salvar Registro?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, My.Application.Info.Title) = MsgBoxResult.Yes Then Call Gravar(0)
+                If Me.btn_Editar.Enabled = False Then If MsgBox("Salvar Registro?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, My.Application.Info.Title) = MsgBoxResult.Yes Then Call Gravar(0) : If Not IsNumeric(lbl_Cod.Text) Then Exit Sub
             End If
 
             If Comando = 2 Then

@@ -77,6 +77,7 @@ Partial Public Class frm_Interface_Rede
 
                 ' Localizar runs after the search form call returns.
                 Call Localizar()
+                Call Loading_Fim()
             ElseIf e.KeyCode = Cd_Imprimir And e.Shift = 0 Then
                 e.Handled = False
                 Call Relatorio()
@@ -207,7 +208,7 @@ Partial Public Class frm_Interface_Rede
             ' to "CHAMOU_CADASTRO" and a positive Codigo_Pesquisado.
             Select Case frm_Nome
                 Case "CHAMOU_CADASTRO"
-                    If Codigo_Pesquisado > 0 Then Call Localizar()
+                    If Codigo_Pesquisado > 0 Then Call Localizar() : Call Loading_Fim()
             End Select
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine &
@@ -234,6 +235,7 @@ Partial Public Class frm_Interface_Rede
             ' The form is cleared to a new entry before Localizar runs.
             Call Novo(0)
             Call Localizar()
+            Call Loading_Fim()
 
             If txt_Empresa.Enabled Then txt_Empresa.Focus()
         Catch ex As Exception
@@ -498,6 +500,7 @@ Partial Public Class frm_Interface_Rede
                 If RS.RecordCount > 0 Then
                     Codigo_Pesquisado = RS.Fields("CD_ID").Value
                     Call Localizar()
+                    Call Loading_Fim()
                 Else
                     ' A code that is not found is never used to create a record. The field is
                     ' cleared and the form is reset to a new entry.

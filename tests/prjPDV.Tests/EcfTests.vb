@@ -524,6 +524,7 @@ Public Class EcfTests
         Responder("frm_Autoriza_Credito", Senha)
         Responder("frm_Interface_Rede", Sub(f)
                                             Programa.Anotar("IP: " & ClientesTests.Texto(f, "txt_EnderecoIP"))
+                                            Programa.Anotar("Aguarde aberta: " & Application.OpenForms.Cast(Of Form).Any(Function(a) a.Name = "frm_Aguarde_Processamento"))
                                             ClientesTests.Tecla(f, "Cd_Sair")
                                         End Sub)
         Try
@@ -544,6 +545,8 @@ Public Class EcfTests
         Assert.Contains("Gravado: CD_EMPRESA 1,00, CD_FILIAL 1,00, DS_IP_REDE 192.168.0.10", Textos)
         Assert.Contains(Textos, Function(t) t.Contains("Rede configurada com sucesso"))
         Assert.Contains("IP: 192.168.0.10", Textos)
+        ' The saved settings loaded, the waiting window is gone.
+        Assert.Contains("Aguarde aberta: False", Textos)
     End Sub
 
     ' A search window (frm_PesqPadrao_Tres_Colunas, frm_PesqFisco_WebServices…): searched, and the
