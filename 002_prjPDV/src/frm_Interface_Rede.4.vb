@@ -344,6 +344,7 @@ Partial Public Class frm_Interface_Rede
 
                 RS.Close()
                 RS = Nothing
+                frm_Principal.st_Status.Text = "Pronto."
             Else
                 lbl_Filial.Text = ""
                 Call Provider_Erro(frm_Principal.ErrorProvider, txt_Filial, "Código da Filial é Obrigatório.")
@@ -421,6 +422,7 @@ Partial Public Class frm_Interface_Rede
 
                 RS.Close()
                 RS = Nothing
+                frm_Principal.st_Status.Text = "Pronto."
             ElseIf txt_Empresa.Text <> "" Then
                 frm_Nome = Me.Name
                 Call Centra_Pesquisa(frm_PesqEntidades, "frm_Empresa")
