@@ -150,6 +150,7 @@ Partial Public Class frm_Interface_Rede
         ' The session number is generated once and used for both the device call and the log
         ' entry, so the logged reply matches the request.
         Dim nSessao = EquipamentoSAT.GeraNumeroSessao()
+        Dim rs As ADODB.Recordset = Nothing
 
         Try
             frm_Principal.st_Status.Text = "Aguarde... Transferindo configurações."
@@ -164,6 +165,8 @@ Partial Public Class frm_Interface_Rede
             If Not IsNumeric(CodigoDoEquipamentoSAT) Then
                 MsgBox("Código do equipamento não localizado." & vbNewLine &
                        "Verifique ativação do equipamento.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                Loading_Fim()
+                frm_Principal.st_Status.Text = "Pronto."
                 Exit Sub
             End If
 
@@ -176,10 +179,12 @@ Partial Public Class frm_Interface_Rede
             If Trim(s_Ativacao) = "" Then
                 MsgBox("Não encontrada chave de ativação. Configurações não enviadas." & vbNewLine &
                        "Por favor, verifique tela de Ativação!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                Loading_Fim()
+                frm_Principal.st_Status.Text = "Pronto."
                 Exit Sub
             End If
 
-            Dim rs As New ADODB.Recordset
+            rs = New ADODB.Recordset
             If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
             rs.ActiveConnection = CnBanco
             rs.CursorLocation = ADODB.CursorLocationEnum.adUseClient
@@ -201,10 +206,11 @@ Partial Public Class frm_Interface_Rede
 
                 ' Each optional tag is written only when its column is not NULL. A NULL column
                 ' leaves the tag out entirely, while an empty string still writes an empty tag.
-                ' Field values are concatenated as stored, and the tags keep this fixed order.
-                If Not IsDBNull(rs.Fields("DS_REDE_WIFI").Value) Then s_XML &= "<SSID>" & rs.Fields("DS_REDE_WIFI").Value & "</SSID>"
+                ' Free-text values are XML-escaped, others are concatenated as stored, and the tags
+                ' keep this fixed order.
+                If Not IsDBNull(rs.Fields("DS_REDE_WIFI").Value) Then s_XML &= "<SSID>" & System.Security.SecurityElement.Escape(CStr(rs.Fields("DS_REDE_WIFI").Value)) & "</SSID>"
                 If Not IsDBNull(rs.Fields("DS_TIPO_SEGURANCA_WIFI").Value) Then s_XML &= "<seg>" & rs.Fields("DS_TIPO_SEGURANCA_WIFI").Value & "</seg>"
-                If Not IsDBNull(rs.Fields("DS_SENHA_WIFI").Value) Then s_XML &= "<codigo>" & rs.Fields("DS_SENHA_WIFI").Value & "</codigo>"
+                If Not IsDBNull(rs.Fields("DS_SENHA_WIFI").Value) Then s_XML &= "<codigo>" & System.Security.SecurityElement.Escape(CStr(rs.Fields("DS_SENHA_WIFI").Value)) & "</codigo>"
 
                 ' CD_TIPO_REDE 0 maps to "DHCP" and 1 to "PPPoE". Any other value, for example 2,
                 ' maps to "IPFIX". IIf evaluates both branches before choosing, so the inner IIf
@@ -216,22 +222,24 @@ Partial Public Class frm_Interface_Rede
                 If Not IsDBNull(rs.Fields("DS_GATEWAY_PADRAO").Value) Then s_XML &= "<lanGW>" & rs.Fields("DS_GATEWAY_PADRAO").Value & "</lanGW>"
                 If Not IsDBNull(rs.Fields("DS_DNS_PREFERENCIAL").Value) Then s_XML &= "<lanDNS1>" & rs.Fields("DS_DNS_PREFERENCIAL").Value & "</lanDNS1>"
                 If Not IsDBNull(rs.Fields("DS_DNS_ALTERNATIVO").Value) Then s_XML &= "<lanDNS2>" & rs.Fields("DS_DNS_ALTERNATIVO").Value & "</lanDNS2>"
-                If Not IsDBNull(rs.Fields("DS_USUARIO_REDE").Value) Then s_XML &= "<usuario>" & rs.Fields("DS_USUARIO_REDE").Value & "</usuario>"
-                If Not IsDBNull(rs.Fields("DS_SENHA_REDE").Value) Then s_XML &= "<senha>" & rs.Fields("DS_SENHA_REDE").Value & "</senha>"
+                If Not IsDBNull(rs.Fields("DS_USUARIO_REDE").Value) Then s_XML &= "<usuario>" & System.Security.SecurityElement.Escape(CStr(rs.Fields("DS_USUARIO_REDE").Value)) & "</usuario>"
+                If Not IsDBNull(rs.Fields("DS_SENHA_REDE").Value) Then s_XML &= "<senha>" & System.Security.SecurityElement.Escape(CStr(rs.Fields("DS_SENHA_REDE").Value)) & "</senha>"
 
                 ' The proxy tag carries the raw CD_TIPO_PROXY number. Unlike tipoInter and
                 ' tipoLan, it is not mapped to text.
                 If Not IsDBNull(rs.Fields("CD_TIPO_PROXY").Value) Then s_XML &= "<proxy>" & rs.Fields("CD_TIPO_PROXY").Value & "</proxy>"
                 If Not IsDBNull(rs.Fields("DS_IP_PROXY").Value) Then s_XML &= "<proxy_ip>" & rs.Fields("DS_IP_PROXY").Value & "</proxy_ip>"
                 If Not IsDBNull(rs.Fields("CD_PORTA_PROXY").Value) Then s_XML &= "<proxy_porta>" & rs.Fields("CD_PORTA_PROXY").Value & "</proxy_porta>"
-                If Not IsDBNull(rs.Fields("DS_USUARIO_PROXY").Value) Then s_XML &= "<proxy_user>" & rs.Fields("DS_USUARIO_PROXY").Value & "</proxy_user>"
-                If Not IsDBNull(rs.Fields("DS_SENHA_PROXY").Value) Then s_XML &= "<proxy_senha>" & rs.Fields("DS_SENHA_PROXY").Value & "</proxy_senha>"
+                If Not IsDBNull(rs.Fields("DS_USUARIO_PROXY").Value) Then s_XML &= "<proxy_user>" & System.Security.SecurityElement.Escape(CStr(rs.Fields("DS_USUARIO_PROXY").Value)) & "</proxy_user>"
+                If Not IsDBNull(rs.Fields("DS_SENHA_PROXY").Value) Then s_XML &= "<proxy_senha>" & System.Security.SecurityElement.Escape(CStr(rs.Fields("DS_SENHA_PROXY").Value)) & "</proxy_senha>"
 
                 s_XML &= "</config>"
 
                 s_RetornoSAT = EquipamentoSAT.ConfigurarInterfaceDeRede(nSessao, s_Ativacao, s_XML)
 
                 TratarRetorno(nSessao, s_RetornoSAT)
+            Else
+                Loading_Fim()
             End If
 
             rs.Close()
@@ -242,6 +250,7 @@ Partial Public Class frm_Interface_Rede
         Catch ex As Exception
             ' Any error in the sequence, including the device call, is reported with this method's
             ' name.
+            If rs IsNot Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name,
                            Me.Name, Nothing)
         End Try
