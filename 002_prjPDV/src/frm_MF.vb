@@ -587,6 +587,7 @@ Public Class frm_MF
                                 ' matches the range and this Cd_Impressora.
                                 MsgBox("Não foi encontrado nenhum registro de Redução Z para esta ECF. Verifique!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                             End If
+                            .Close()
                         End With
                     End If
                 Else
@@ -766,6 +767,7 @@ Public Class frm_MF
                                     Retorno_Arquivo = ""
                                     Retorno_Arquivo = Sr.ReadToEnd()
                                     Arquivo_MF.Write(Replace(Retorno_Arquivo, Chr(10), Chr(13) + Chr(10)))
+                                    Sr.Close()
                                 End If
                             Case 9
                             Case 10
