@@ -88,6 +88,7 @@ Public Class frm_MF
                     If File.Exists(My.Application.Info.DirectoryPath & "\Retorno.TXT") Then
                         File.Delete(My.Application.Info.DirectoryPath + "\Retorno.TXT")
                     End If
+                    If File.Exists(My.Application.Info.DirectoryPath & "\IMPRESSAO.TXT") Then File.Delete(My.Application.Info.DirectoryPath & "\IMPRESSAO.TXT")
                     ' The name is built from both text boxes with "/" turned into "-". For
                     ' example, reductions 12 to 15 give MFD12_15.txt in the PafEcf folder. The
                     ' same expression is repeated below for reading back, reporting, signing and
@@ -175,6 +176,7 @@ Public Class frm_MF
                             ' A failed check leaves the handler at once, so signing, the status
                             ' reset and the clearing of frm_Chamou at the end are all skipped.
                             If Not FiscNet_Verifica_iRetorno_Impressora("Leitura MFD - DLLG2_ExecutaComando: EmiteLeituraMF", True) Then
+                                Arquivo_MF.Close()
                                 Exit Sub
                             Else
                                 ' This blocks the UI thread for 500 ms between EmiteLeituraMF and
@@ -185,6 +187,7 @@ Public Class frm_MF
                                 ' TextoImpressao is filled by this call. If retrieval fails, the
                                 ' handler exits and nothing is written.
                                 If Not FiscNet_Obtem_Retornos(TextoImpressao, "Espelho MFD", "LeImpressao", "TextoImpressao", "", 7, True) Then
+                                    Arquivo_MF.Close()
                                     Exit Sub
                                 Else
                                     Dim Espelho_MFD = ""
@@ -601,6 +604,9 @@ Public Class frm_MF
                         ' within that second. The "yyyyMMdd HHmmss" format puts a space in the
                         ' name.
                         If File.Exists(My.Application.Info.DirectoryPath + "\PafEcf\" + Local_Arquivo) = True Then File.Delete(My.Application.Info.DirectoryPath + "\PafEcf\" + Local_Arquivo)
+                        If File.Exists("C:\RETORNO.TXT") = True Then File.Delete("C:\RETORNO.TXT")
+                        If File.Exists(My.Application.Info.DirectoryPath & "\Retorno.TXT") Then File.Delete(My.Application.Info.DirectoryPath & "\Retorno.TXT")
+                        If File.Exists(My.Application.Info.DirectoryPath & "\IMPRESSAO.TXT") Then File.Delete(My.Application.Info.DirectoryPath & "\IMPRESSAO.TXT")
                         ' Encoding.UTF8 makes StreamWriter start the new file with a byte order
                         ' mark, while the simplified files use ASCII. The FiscNet branch below
                         ' rewrites this same file as ASCII, so that brand's final copy has no
@@ -653,12 +659,14 @@ Public Class frm_MF
                                 Call DLLG2_ExecutaComando(CInt(iRetorno_FiscNet), "EmiteLeituraMF")
 
                                 If Not FiscNet_Verifica_iRetorno_Impressora("Leitura MFD - DLLG2_ExecutaComando: EmiteLeituraMF", True) Then
+                                    Arquivo_MF.Close()
                                     Exit Sub
                                 Else
                                     Thread.Sleep(500)
 
                                     Dim TextoImpressao = ""
                                     If Not FiscNet_Obtem_Retornos(TextoImpressao, "Espelho MFD", "LeImpressao", "TextoImpressao", "", 7, True) Then
+                                        Arquivo_MF.Close()
                                         Exit Sub
                                     Else
                                         Dim Espelho_MFD = ""
@@ -935,10 +943,10 @@ Public Class frm_MF
                     Call frm_Principal.Grava_Demais_Documentos("MF", "", "", False, "", "", "", "")
                 End If
             End If
-            ' This is reached only when no branch exits early and no PririroException occurs.
+            ' This is reached only when no branch exits early and no exception occurs.
             Variaveis.frm_Chamou = ""
             frm_Principal.lbl_Produto.Text = "Pronto."
-        Catch ex As PririroException
+        Catch ex As Exception
             If Arquivo_MF IsNot Nothing Then Arquivo_MF.Close()
             Arquivo_MF = Nothing
             Call Trata_Erros(ex.Message & Chr(13) & Chr(10) & "Natureza do Evento: " & MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)

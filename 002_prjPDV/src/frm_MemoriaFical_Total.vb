@@ -249,9 +249,9 @@ Public Class frm_MemoriaFical_Total
 
         Try
 
-            ' Date checks run in date mode and also whenever any Cotepe box is ticked, whatever
-            ' the filter.
-            If X_Data.Checked = True Or X_GerarArquivo_Cotepe.Checked = True Or X_GerarArquivo_CotepeMFD.Checked = True Or X_GerarArquivo_CotepeTDM.Checked = True Then
+            ' Date checks run in date mode and also whenever any Cotepe box is ticked outside
+            ' reduction mode.
+            If X_Data.Checked = True Or (X_Reducao.Checked = False And (X_GerarArquivo_Cotepe.Checked = True Or X_GerarArquivo_CotepeMFD.Checked = True Or X_GerarArquivo_CotepeTDM.Checked = True)) Then
                 If IsDate(txt_DtInicial.Text) = False Then
                     MsgBox("A DATA INICIAL É OBRIGATÓRIO.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Exit Sub
@@ -309,7 +309,7 @@ Public Class frm_MemoriaFical_Total
             If X_Completa.Checked = False Then
                 If X_GerarArquivo.Checked Then
 
-                    ' The libraries leave their output in these RETORNO files. Each model later
+                    ' The libraries leave their output in these return files. Each model later
                     ' copies the file only if it exists, so removing old copies first keeps a
                     ' previous reading from being copied in. On Windows, file names ignore case,
                     ' so C:\RETORNO.TXT and C:\Retorno.TXT are the same file.
@@ -323,6 +323,10 @@ Public Class frm_MemoriaFical_Total
 
                     If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\Retorno.TXT") Then
                         System.IO.File.Delete(My.Application.Info.DirectoryPath & "\Retorno.TXT")
+                    End If
+
+                    If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\IMPRESSAO.TXT") Then
+                        System.IO.File.Delete(My.Application.Info.DirectoryPath & "\IMPRESSAO.TXT")
                     End If
 
                     ' The file name is "MFD" plus both range texts, with "/" swapped for "-"
@@ -423,7 +427,7 @@ Public Class frm_MemoriaFical_Total
                             ' On a failed command the handler returns at once. The success
                             ' message, signing, status update and frm_Chamou reset are all
                             ' skipped.
-                            If Not FiscNet_Verifica_iRetorno_Impressora("Leitura MFD - DLLG2_ExecutaComando: EmiteLeituraMF", True) Then Exit Sub
+                            If Not FiscNet_Verifica_iRetorno_Impressora("Leitura MFD - DLLG2_ExecutaComando: EmiteLeituraMF", True) Then VlTxtLMF.Close() : Exit Sub
 
                             ' Half-second pause between issuing the command and fetching its text.
                             System.Threading.Thread.Sleep(500)
@@ -432,7 +436,7 @@ Public Class frm_MemoriaFical_Total
 
                             ' The reading text arrives in VlDadosRemessa. A failed fetch ends the
                             ' handler the same way as a failed command.
-                            If Not FiscNet_Obtem_Retornos(VlDadosRemessa, "Espelho MFD", "LeImpressao", "TextoImpressao", "", 7, True) Then Exit Sub
+                            If Not FiscNet_Obtem_Retornos(VlDadosRemessa, "Espelho MFD", "LeImpressao", "TextoImpressao", "", 7, True) Then VlTxtLMF.Close() : Exit Sub
 
                             Dim LinhasEspelho As String = ""
                             Dim _imprime As Long = 1
@@ -906,6 +910,8 @@ Public Class frm_MemoriaFical_Total
                             MsgBox("Não foi encontrado nenhum registro de Redução Z para esta ECF. Verifique!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         End If
 
+                        .Close()
+
                     End With
 
                 End If
@@ -924,6 +930,18 @@ Public Class frm_MemoriaFical_Total
 
                     If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\PafEcf\" & NomeArquivo) Then
                         System.IO.File.Delete(My.Application.Info.DirectoryPath & "\PafEcf\" & NomeArquivo)
+                    End If
+
+                    If System.IO.File.Exists("C:\RETORNO.TXT") Then
+                        System.IO.File.Delete("C:\RETORNO.TXT")
+                    End If
+
+                    If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\Retorno.TXT") Then
+                        System.IO.File.Delete(My.Application.Info.DirectoryPath & "\Retorno.TXT")
+                    End If
+
+                    If System.IO.File.Exists(My.Application.Info.DirectoryPath & "\IMPRESSAO.TXT") Then
+                        System.IO.File.Delete(My.Application.Info.DirectoryPath & "\IMPRESSAO.TXT")
                     End If
 
                     ' This branch writes UTF-8, which adds a byte-order mark, while the simplified
@@ -999,13 +1017,13 @@ Public Class frm_MemoriaFical_Total
                             DLLG2_AdicionaParam(CInt(iRetorno_FiscNet), "LeituraSimplificada", "0", 9)
                             DLLG2_ExecutaComando(CInt(iRetorno_FiscNet), "EmiteLeituraMF")
 
-                            If Not FiscNet_Verifica_iRetorno_Impressora("Leitura MFD - DLLG2_ExecutaComando: EmiteLeituraMF", True) Then Exit Sub
+                            If Not FiscNet_Verifica_iRetorno_Impressora("Leitura MFD - DLLG2_ExecutaComando: EmiteLeituraMF", True) Then VlTxtLMF.Close() : Exit Sub
 
                             System.Threading.Thread.Sleep(500)
 
                             Dim VlDadosRemessa As String = ""
 
-                            If Not FiscNet_Obtem_Retornos(VlDadosRemessa, "Espelho MFD", "LeImpressao", "TextoImpressao", "", 7, True) Then Exit Sub
+                            If Not FiscNet_Obtem_Retornos(VlDadosRemessa, "Espelho MFD", "LeImpressao", "TextoImpressao", "", 7, True) Then VlTxtLMF.Close() : Exit Sub
 
                             Dim LinhasEspelho As String = ""
                             Dim _imprime As Long = 1
@@ -1360,7 +1378,7 @@ Public Class frm_MemoriaFical_Total
 
             frm_Principal.lbl_Produto.Text = "Pronto."
 
-        Catch ex As Pririro.PririroException
+        Catch ex As Exception
 
             ' Closes the writer if one is open. Any error from Close, including a Nothing writer,
             ' is ignored so the real error still reaches Trata_Erros.

@@ -129,6 +129,14 @@ Public Class MenuFiscalTests
                                                       Next
                                                       VendaTests.AnotarLinhas("Z: ", "SELECT VL_TOTAL_BRUTO, VL_ICMS_ACRESCIMO, VL_ICMS_DESCONTO FROM DBO.TBL_PDV_REDUCAO_Z WHERE TRIM(NR_SERIE) = 'BE030123456789012345' AND DT_MOVIMENTO = CURRENT_DATE")
                                                       MenuFiscal(Principal)
+                                                      ' The complete reading's Cotepe MFD file, by the day's reduction number.
+                                                      Gerar(Principal, "mnu_Outras_Funcoes_Leitura_Memoria_Total", "frm_MemoriaFical_Total", Sub(f)
+                                                                                                                                                CType(f.Controls.Find("X_Reducao", True).Single(), RadioButton).Checked = True
+                                                                                                                                                CType(f.Controls.Find("X_Completa", True).Single(), RadioButton).Checked = True
+                                                                                                                                                f.Controls.Find("txt_DtInicial", True).Single().Text = "1"
+                                                                                                                                                f.Controls.Find("txt_DtFinal", True).Single().Text = "1"
+                                                                                                                                                Marcar(f, "X_GerarArquivo_CotepeMFD")
+                                                                                                                                            End Sub)
                                                       For Each Menu In {"mnu_Programar_ECF_StatusDaImpressora", "mnu_Programar_ECF_Data_Ultimo_Movimento_RZ", "mnu_Programar_ECF_VerificaReducaoZPendente", "mnu_Programar_ECF_RetornaModeloMarcaECF"}
                                                           Clicar(Principal, Menu)
                                                       Next
@@ -167,6 +175,8 @@ Public Class MenuFiscalTests
             Assert.Contains(Textos, Function(t) t.StartsWith(Janela & ": --") AndAlso t.Contains("COO:000000005 REDUCAO Z"))
         Next
         Assert.Contains(Textos, Function(t) t.StartsWith("frm_ArqAC_1704: E14000000002") AndAlso t.EndsWith("CUPOM FISCAL CCF:000002 "))
+        ' By reduction number, the Cotepe MFD file of the complete reading covers the reduction's day.
+        Assert.Contains(Textos, Function(t) t.StartsWith("frm_MemoriaFical_Total: E14000000002") AndAlso t.EndsWith("CUPOM FISCAL CCF:000002 "))
         For Each Janela In {"frm_Arquivo_MF", "frm_MemoriaFical_Total"}
             Assert.Contains(Textos, Function(t) t.StartsWith(Janela & ": CRZ 0001 COO 000005 MOVIMENTO " & Today.ToString("dd/MM/yy") & " GT 15,00 F 15,00 DESCONTO 0,00 ACRESCIMO 0,00"))
         Next
