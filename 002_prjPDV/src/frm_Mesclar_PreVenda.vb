@@ -182,7 +182,7 @@ Public Class frm_Mesclar_PreVenda
             'Monta Clausula Where
             '----------------------------------------------------------------------------
             'Valida os Campos DE/ATE
-            If IsDate(txt_DtFinal.Text) Then Filtro = Filtro & " AND (DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND " & "CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
+            If IsDate(txt_DtInicial.Text) AndAlso IsDate(txt_DtFinal.Text) Then Filtro = Filtro & " AND (DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND " & "CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
             ' The number range is applied only when the final number is filled. The initial number
             ' must then be numeric too, or CLng raises.
             If Trim(txt_NrDocumento_Final.Text) <> "" Then Filtro = Filtro & " AND (CD_PRE_VENDA BETWEEN " & CLng(txt_NrDocumento_Inicial.Text) & " AND " & CLng(txt_NrDocumento_Final.Text) & ")"
@@ -576,7 +576,7 @@ Public Class frm_Mesclar_PreVenda
                 Else
                     ' The error is shown but focus is not cancelled, so the search refuses later
                     ' through Verifica_ErrorProvider.
-                    If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
+                    If IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
                         Provider_Erro(frm_Principal.ErrorProvider, txt_DtFinal, "A Data Final deve ser Maior que a Data Inicial.")
                     Else
                         Provider_Erro(frm_Principal.ErrorProvider, txt_DtInicial, "")
@@ -682,13 +682,16 @@ Public Class frm_Mesclar_PreVenda
     End Sub
 
     ''' <summary>
-    ''' Resets only the staged pre-sale counter; the staging rows are not deleted here.
+    ''' Resets the staged pre-sale counter and deletes the current user's staging rows.
     ''' </summary>
     Private Sub btn_Limpar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Limpar.Click
         Try
             Application.DoEvents()
 
+            CnBanco.Execute("DELETE FROM DBO.TMP_PDV_PRE_VENDA_MESCLADA WHERE CD_USUARIO = " & Codigo_Usuario)
+
             Nr_Mesclagem = 0
+            dgv_Nova_PreVenda.DataSource = Nothing
 
             Type_Cast(Me)
             frm_Principal.st_Status.Text = "Pronto."
@@ -864,21 +867,21 @@ Public Class frm_Mesclar_PreVenda
             End With
             Tb_Recordset_New_PreVenda_info = Nothing
 
-            MsgBox("Nova Pré-Venda Gerada Com Sucesso. Código Gerado: " & cd_pre_venda_nova, _
-                                      MsgBoxStyle.Information, My.Application.Info.Title)
-
             frm_Principal.st_Status.Text = "Aguarde... Limpando Tabelas Temporárias."
             Application.DoEvents()
 
             CnBanco.Execute("DELETE FROM DBO.TMP_PDV_PRE_VENDA_MESCLADA WHERE CD_USUARIO = " & Codigo_Usuario)
 
+            ' finaliza a transação atual
+            If Not Transacao_Finalizar(Me) Then Exit Sub
+
+            MsgBox("Nova Pré-Venda Gerada Com Sucesso. Código Gerado: " & cd_pre_venda_nova, _
+                                      MsgBoxStyle.Information, My.Application.Info.Title)
+
             Me.Close()
 
             ' Hands the new code to frm_Importar_Pre_Venda's code field.
             frm_Importar_Pre_Venda.txt_Codigo.Text = cd_pre_venda_nova
-
-            ' finaliza a transação atual
-            If Not Transacao_Finalizar(Me) Then Exit Sub
 
             frm_Principal.st_Status.Text = "Pronto."
 

@@ -75,10 +75,15 @@ Public Class ImportacoesTests
     ' the new pre-sale's code comes back in the import window, confirmed, and its items sold on a
     ' receipt, which is paid and deleted.
     Private Shared Sub Mesclar(Logon As Form)
-        DocumentosTests.PreVendaNaJanela(Sub(Primeira) DocumentosTests.PreVendaNaJanela(Sub(Segunda) Mesclar(Primeira, Segunda)))
+        DocumentosTests.PreVendaNaJanela(Sub(Primeira) DocumentosTests.PreVendaNaJanela(Sub(Segunda) Mesclar(Primeira, Segunda, False)))
     End Sub
 
-    Private Shared Sub Mesclar(Primeira As Long, Segunda As Long)
+    ' The same, with both pre-sales first chosen and cleared with Limpar, then chosen again.
+    Private Shared Sub MesclarDepoisDeLimpar(Logon As Form)
+        DocumentosTests.PreVendaNaJanela(Sub(Primeira) DocumentosTests.PreVendaNaJanela(Sub(Segunda) Mesclar(Primeira, Segunda, True)))
+    End Sub
+
+    Private Shared Sub Mesclar(Primeira As Long, Segunda As Long, Limpar As Boolean)
         Dim Nova As Object = Nothing
         Try
             Quando("frm_Importar_Pre_Venda", Sub(Importar)
@@ -86,17 +91,25 @@ Public Class ImportacoesTests
                                                  Nova = ClientesTests.Texto(Importar, "txt_Codigo")
                                                  Programa.Anotar("Nova: " & CStr(Nova))
                                                  Clicar(Importar, "btn_Confirmar")
+                                                 If Importar.Visible Then Importar.Close()
                                              End Sub)
             Quando("frm_Mesclar_PreVenda", Sub(Mesclagem)
                                                ClientesTests.Digitar(Mesclagem, "txt_Entidade", "90")
                                                Clicar(Mesclagem, "btn_Pesquisar")
                                                Dim Grade = CType(Mesclagem.Controls.Find("dgv_PreVenda", True).Single(), DataGridView)
                                                Programa.Anotar("Listadas: " & String.Join(", ", Grade.Rows.Cast(Of DataGridViewRow).Select(Function(l) l.Cells("VL_TOTAL_GERAL").FormattedValue)))
-                                               For Each Linha As DataGridViewRow In Grade.Rows
-                                                   Grade.CurrentCell = Linha.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
-                                                   GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                               For Vez = If(Limpar, 1, 2) To 2
+                                                   If Vez = 2 AndAlso Limpar Then
+                                                       Clicar(Mesclagem, "btn_Limpar")
+                                                       ClientesTests.Digitar(Mesclagem, "txt_Entidade", "90")
+                                                   End If
+                                                   For Each Linha As DataGridViewRow In Grade.Rows
+                                                       Grade.CurrentCell = Linha.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                       GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                   Next
                                                Next
                                                Clicar(Mesclagem, "btn_Ratear")
+                                               If Mesclagem.Visible Then Mesclagem.Close()
                                            End Sub)
             Dim Principal = Programa.Principal()
             Principal.Show()
@@ -124,10 +137,16 @@ Public Class ImportacoesTests
     End Sub
 
     ' The merged pre-sale holds both pre-sales' items; the originals are marked merged, and Ctrl+F3
-    ' registers and cancels them (status 4) before it sells the merged one.
+    ' registers and cancels them (status 4) before it sells the merged one. Pre-sales chosen and then
+    ' cleared with Limpar can be chosen again, and are merged once.
     <Fact>
     Public Sub PreVendas_Mescladas_ImportadasComCtrlF3()
-        Dim Textos = Programa.Executar(AddressOf Mesclar)
+        For Each Acao As Programa.AcaoLogon In New Programa.AcaoLogon() {AddressOf Mesclar, AddressOf MesclarDepoisDeLimpar}
+            Conferir(Programa.Executar(Acao))
+        Next
+    End Sub
+
+    Private Shared Sub Conferir(Textos As List(Of String))
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Falha: "))
         Assert.Contains(Textos, Function(t) t.StartsWith("Nova Pré-Venda Gerada Com Sucesso. Código Gerado: "))
         ' The merge window lists each pre-sale with its total.
