@@ -348,7 +348,7 @@ Public Class frm_NFCe_Configuracoes
         Catch ex As System.Exception
             ' Discards a pending AddNew or edit so the shared recordset is not left mid-update for
             ' the next save.
-            TbNFCeConfiguracoes.CancelUpdate()
+            If TbNFCeConfiguracoes.State = 1 Then TbNFCeConfiguracoes.CancelUpdate()
 
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Name, Nothing)
         End Try
