@@ -42,11 +42,10 @@ Public Class frm_NFCe_Gerenciamento_Arquivo_XML
             ' Regerar_XML and Gerar_Arquivos act on.
             ls_Filtro = "(DS_ESPECIE_NF = 'NFCE') AND (CD_PDV > 0) AND (NR_CUPOM_FISCAL > 0) AND (CD_STATUS_NFE_RETORNO = 100 OR CD_STATUS_NFE_RETORNO = 101)"
 
-            ' The date filter applies only when the final date is valid. The initial date is then
-            ' converted with CType, so it must also be a valid date, or the exception ends the
-            ' search before anything is inserted. The bounds cover whole days: 05/03 to 07/03 runs
+            ' The date filter applies only when both the initial and the final dates are valid,
+            ' so the CType conversions below always receive valid dates. The bounds cover whole days: 05/03 to 07/03 runs
             ' from 05/03 00:00:00.000 through 07/03 23:59:59.000.
-            If IsDate(Me.txt_DtFinal.Text) Then
+            If IsDate(Me.txt_DtFinal.Text) AndAlso IsDate(Me.txt_DtInicial.Text) Then
                 ls_Filtro = ls_Filtro & " AND (DT_LANCAMENTO BETWEEN CONVERT(DATETIME, '" & Format(CType(Me.txt_DtInicial.Text, Date), "yyyy-MM-dd 00:00:00.000") & "', 102) AND CONVERT(DATETIME, '" & Format(CType(Me.txt_DtFinal.Text, Date), "yyyy-MM-dd 23:59:59.000") & "', 102))"
             End If
 
@@ -214,6 +213,8 @@ Final_Carrega_Grid:
                     If Trim(Ds_Nome_Certificado) = "" Then
                         ' With no certificate, no XML is regenerated and the grid still loads
                         ' these rows with IM_XML empty.
+                        rss_Dados.Close()
+                        rss_Dados = Nothing
                         Exit Sub
                     End If
                 End If
@@ -812,7 +813,7 @@ Inicio_txt_DtFinal_Validating:
                 Else
                     ' An inverted range is only flagged and e.Cancel is not set, so a search can
                     ' still run. BETWEEN with the bounds reversed matches no rows.
-                    If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
+                    If IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
                         Call Provider_Erro(frm_Principal.ErrorProvider, txt_DtFinal, "A Data Final deve ser Maior que a Data Inicial.")
                     Else
                         Call Provider_Erro(frm_Principal.ErrorProvider, txt_DtInicial, "")

@@ -437,6 +437,9 @@ Public Class MivorioTributarioTests
         Assert.Equal({"1|EMULADOR"}, Linhas(banco, "SELECT CODIGOSAT, NUMEROSERIESAT FROM EQUIPAMENTOSAT WHERE NUMEROSERIESAT = 'EMULADOR'"))
         Assert.Equal({"5102|0.00|30.00|0.00|0.00", "5102|18.00|90.00|90.00|16.20"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, VALORCONTABILIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
                      "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_ECF_9701', 'QEMP_ECF_9702')) ORDER BY CODIGOCFOP, ALIQIMPOSTO"))
+        ' The two receipts, which have no key or XML, go: the till's NFC-e windows list every receipt.
+        Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (?, ?)", 9701, 9702)
+        Executar("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (?, ?)", 9701, 9702)
     End Sub
 
     ' The products a test adds, with their stock and kardex, removed (the till's stock file lists

@@ -124,20 +124,30 @@ Public Class NFCeGerenciamentoTests
             For Each Arquivo In Exportar_Do_Dia()
                 Programa.Anotar("Arquivo: " & IO.Path.GetFileName(Arquivo) & " " & IO.File.ReadAllText(Arquivo))
             Next
+            ' Only the final date typed: the search runs without a period.
+            For Each Arquivo In Exportar_Do_Dia("")
+                Programa.Anotar("Sem data inicial: " & IO.Path.GetFileName(Arquivo))
+            Next
         Finally
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = 990004")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ARMAZENAMENTO_ARQUIVOS WHERE NR_CHAVE_ACESSO = '" & Chave & "'")
         End Try
     End Sub
 
-    Private Shared Function Exportar_Do_Dia() As String()
+    Private Shared Function Exportar_Do_Dia(Optional Inicial As String = Nothing) As String()
         Dim Destino = IO.Path.Combine(IO.Path.GetTempPath(), "pdv_nfce_xml")
         If IO.Directory.Exists(Destino) Then IO.Directory.Delete(Destino, True)
         ClientesTests.NaJanela("frm_NFCe_Gerenciamento_Arquivo_XML", Sub(f)
-                                                                         ClientesTests.Digitar(f, "txt_DtInicial", Format(Date.Today, "dd/MM/yyyy"))
+                                                                         ClientesTests.Digitar(f, "txt_DtInicial", If(Inicial, Format(Date.Today, "dd/MM/yyyy")))
                                                                          ClientesTests.Digitar(f, "txt_DtFinal", Format(Date.Today, "dd/MM/yyyy"))
                                                                          ClientesTests.Tecla(f, "Cd_Pesquisar")
                                                                          Clicar(f, "btn_Todos")
+                                                                         If Inicial IsNot Nothing Then
+                                                                             ' Without a period every earlier receipt is listed too: only the day's one stays ticked.
+                                                                             For Each Linha As DataGridViewRow In CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView).Rows
+                                                                                 Linha.Cells("X_GERAR").Value = (Linha.Cells("NR_CHAVE_NFE").Value.ToString() = Chave)
+                                                                             Next
+                                                                         End If
                                                                          f.Controls.Find("txt_Diretorio", True).Single().Text = Destino
                                                                          CType(f.Controls.Find("ckXML", True).Single(), CheckBox).Checked = True
                                                                          Programa.Sim.Add("Confirma Geração dos Arquivos?")
@@ -153,6 +163,7 @@ Public Class NFCeGerenciamentoTests
         Dim Textos = Programa.Executar(AddressOf Exportar)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("Arquivos Gerados com Sucesso.", Textos)
+        Assert.Contains("Sem data inicial: " & Chave & "-procNFe.xml", Textos)
         Assert.Equal({"Arquivo: " & Chave & "-procNFe.xml <?xml version=""1.0"" ?><NFe xmlns=""http://www.portalfiscal.inf.br/nfe""><infNFe versao=""4.00"" Id=""NFe" & Chave & """><ide><nNF>80</nNF></ide></infNFe></NFe>"}, Textos.Where(Function(t) t.StartsWith("Arquivo: ")))
     End Sub
 
