@@ -112,6 +112,7 @@ Public Class frm_NFCe_Inutilizacao
 
                         ' Fills in the session branch and runs the lookup so lbl_Filial shows its
                         ' name before the user types anything.
+                        txt_DescCampo = ""
                         ed_Filial.Text = Codigo_Filial
                         ed_Filial_Validating(Me, e)
 
