@@ -19,6 +19,8 @@ Partial Public Class frm_Notas_Faturamento
     ''' </summary>
     Private Sub Arquivo_XML_FTP(ByVal X_Gravar_Novamente As Boolean)
 
+        Dim rst_Pesquisa As New ADODB.Recordset
+
         Try
 
             Dim X_Status_Gravacao_XML_FTP As Boolean = 0
@@ -27,7 +29,6 @@ Partial Public Class frm_Notas_Faturamento
             Cursor.Current = Cursors.WaitCursor
             Application.DoEvents()
 
-            Dim rst_Pesquisa As New ADODB.Recordset
             Dim X_Sql As String
 
             With rst_Pesquisa
@@ -67,7 +68,7 @@ Partial Public Class frm_Notas_Faturamento
                         End If
                     End If
 
-                    If X_Status_Gravacao_XML_FTP = 1 Then
+                    If X_Status_Gravacao_XML_FTP Then
                         Cursor.Current = Cursors.Default
                         Exit Sub
                     End If
@@ -201,6 +202,8 @@ Partial Public Class frm_Notas_Faturamento
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
             Exit Sub
+        Finally
+            If rst_Pesquisa IsNot Nothing AndAlso rst_Pesquisa.State = ADODB.ObjectStateEnum.adStateOpen Then rst_Pesquisa.Close()
         End Try
 
     End Sub
@@ -242,6 +245,7 @@ Partial Public Class frm_Notas_Faturamento
             ' The payment wallet must allow trade bills. Otherwise the report is not prepared.
             If rst_Pesquisa!X_DUPLICATA = False Then
                 MsgBox("Não é Permitida a Impressão de Duplicata para a Carteira:" & Chr(13) & Trim(txt_Carteira.Text) & " - " & lbl_Carteira.Text, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                rst_Pesquisa.Close()
                 Exit Sub
             End If
 
