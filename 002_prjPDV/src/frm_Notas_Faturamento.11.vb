@@ -115,11 +115,11 @@ Partial Public Class frm_Notas_Faturamento
                             frm_Principal.st_Status.Text = "Aguarde... Atualizando Última NF Emitida."
                             System.Windows.Forms.Application.DoEvents()
 
-                            cnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NOTA = " & .Fields("NR_DOCUMENTO").Value + 1 & " WHERE (CD_SERIE = " & Cod_Serie_Enviar_Dados_NFSE & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & Lng_Filial & ")")
+                            cnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NOTA = ISNULL(NR_ULTIMA_NOTA,0) + 1 WHERE (CD_SERIE = " & Cod_Serie_Enviar_Dados_NFSE & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & Lng_Filial & ")")
 
                             Exit Do
                         Catch ex As Exception
-                            If Not Get_DeadLock(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, ex.Message) Then Exit Do
+                            If Not Get_DeadLock(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, ex.Message) Then Documento_NotaFiscal_Numero_Enviar_NFSE = False : Exit Do
                         End Try
                     Loop
                 Else
@@ -145,7 +145,7 @@ Partial Public Class frm_Notas_Faturamento
                         frm_Principal.st_Status.Text = "Aguarde... Atualizando Última NF Emitida."
                         System.Windows.Forms.Application.DoEvents()
 
-                        cnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = " & .Fields("NR_NSU").Value + 1 & " WHERE (CD_SERIE = " & Cod_Serie_Enviar_Dados_NFSE & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & Lng_Filial & ")")
+                        cnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = ISNULL(NR_ULTIMA_NSU,0) + 1 WHERE (CD_SERIE = " & Cod_Serie_Enviar_Dados_NFSE & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & Lng_Filial & ")")
                     Else
                         MsgBox("Série Enviar NFS-e da Nota Fiscal Informada no Lançamento Atual não está Vinculada a Filial Atual", MsgBoxStyle.Exclamation, My.Application.Info.Title)
 
@@ -158,6 +158,8 @@ Partial Public Class frm_Notas_Faturamento
 
             RSTNotaFiscal = Nothing
         Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+
             Return False
         End Try
     End Function
@@ -231,7 +233,7 @@ Partial Public Class frm_Notas_Faturamento
 
                             Exit Do
                         Catch ex As Exception
-                            If Not Get_DeadLock(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, ex.Message) Then Exit Do
+                            If Not Get_DeadLock(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, ex.Message) Then Documento_NotaFiscal_Numero_Reprocessar = 0 : Exit Do
                         End Try
                     Loop
                 Else
@@ -247,6 +249,10 @@ Partial Public Class frm_Notas_Faturamento
                 With Rst_Registros
                     If .State = 1 Then .Close()
 
+                    ' The series' last NSU is advanced before it is read, so the row stays locked
+                    ' until the invoicing transaction ends and no other station reads the same value.
+                    cnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = ISNULL(NR_ULTIMA_NSU,0) + 1 WHERE (CD_SERIE = " & Lng_Serie & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & Lng_Filial & ")")
+
                     StrSql = "SELECT ISNULL(NR_ULTIMA_NSU,0) AS NR_NSU FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE (CD_SERIE = " & Lng_Serie & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & Lng_Filial & ")"
 
                     Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Rst_Registros, StrSql)
@@ -257,14 +263,9 @@ Partial Public Class frm_Notas_Faturamento
                         frm_Principal.st_Status.Text = "Aguarde... Gerando NSU."
                         System.Windows.Forms.Application.DoEvents()
 
-                        cnBanco.Execute("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET NR_NSU = " & .Fields("NR_NSU").Value + 1 & ", DT_GERACAO_NSU = GETDATE() WHERE (CD_LANCAMENTO = " & lbl_Cod.Text & ")")
+                        cnBanco.Execute("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET NR_NSU = " & .Fields("NR_NSU").Value & ", DT_GERACAO_NSU = GETDATE() WHERE (CD_LANCAMENTO = " & lbl_Cod.Text & ")")
 
                         GravarMD5(String.Format("CD_LANCAMENTO = {0}", lbl_Cod.Text), "TBL_NOTAS_FATURAMENTO", "")
-
-                        frm_Principal.st_Status.Text = "Aguarde... Atualizando Última NF Emitida."
-                        System.Windows.Forms.Application.DoEvents()
-
-                        cnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = " & .Fields("NR_NSU").Value + 1 & " WHERE (CD_SERIE = " & Lng_Serie & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & Lng_Filial & ")")
                     Else
                         MsgBox("Série da Nota Fiscal Informada no Lançamento Atual não está Vinculada a Filial Atual", MsgBoxStyle.Exclamation, My.Application.Info.Title)
 

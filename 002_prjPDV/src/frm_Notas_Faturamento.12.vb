@@ -121,8 +121,13 @@ Partial Public Class frm_Notas_Faturamento
                 With TbLocal
                     If .State = 1 Then .Close()
 
-                    ' This reads the same series row again, this time for the NSU. A null becomes
-                    ' 0, so the first NSU is 1.
+                    ' The series' last NSU is advanced first, so its row stays locked until the
+                    ' invoicing transaction ends, and then read back for this invoice. A null
+                    ' becomes 0, so the first NSU is 1.
+                    CnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = ISNULL(NR_ULTIMA_NSU,0) + 1" & _
+                                    " WHERE (CD_SERIE = " & Val(txt_SerieNF.Text) & ")" & _
+                            " AND (CD_EMPRESA = " & Codigo_Empresa & ")" & _
+                            " AND (CD_FILIAL = " & Val(ed_Filial.Text) & ")")
                     X_SQLv1 = "SELECT ISNULL(NR_ULTIMA_NSU,0) AS NR_NSU " & _
                               "FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS " & _
                               "WHERE (CD_SERIE = " & Val(txt_SerieNF.Text) & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") " & _
@@ -133,28 +138,11 @@ Partial Public Class frm_Notas_Faturamento
                     If .RecordCount > 0 Then
                         frm_Principal.st_Status.Text = "Aguarde... Gerando NSU."
                         Application.DoEvents()
-                        ' The invoice receives the last NSU plus one, stamped with the database
-                        ' server time. For example, 7 becomes 8.
-                        CnBanco.Execute("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET NR_NSU = " & (.Fields("NR_NSU").Value + 1) & ", DT_GERACAO_NSU = GETDATE()" & _
+                        ' The invoice receives the advanced NSU, stamped with the database server
+                        ' time. For example, 7 becomes 8.
+                        CnBanco.Execute("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET NR_NSU = " & .Fields("NR_NSU").Value & ", DT_GERACAO_NSU = GETDATE()" & _
                                         " WHERE (CD_LANCAMENTO = " & CLng(lbl_Cod.Text) & ")")
                         GravarMD5(String.Format("CD_LANCAMENTO = {0}", CLng(lbl_Cod.Text)), "TBL_NOTAS_FATURAMENTO", "")
-
-                        '#####################################################
-                        '# NUMERO LANCAMENTO 
-                        '#####################################################
-                        frm_Principal.st_Status.Text = "Aguarde... Atualizando Última NF Emitida."
-                        ' The same value is then stored as the series' last NSU, so the next
-                        ' invoice continues from it.
-                        Application.DoEvents()
-
-                        'REM ###################################################
-                        'REM #      GRAVANDO ULTIMO NUMERO DO DOCUMENTO          #
-                        'REM ###################################################
-                        CnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = " & (.Fields("NR_NSU").Value + 1) & _
-                                        " WHERE (CD_SERIE = " & Val(txt_SerieNF.Text) & ")" & _
-                                " AND (CD_EMPRESA = " & Codigo_Empresa & ")" & _
-                                " AND (CD_FILIAL = " & Val(ed_Filial.Text) & ")")
-                        '#################################################################
                     Else
                         MsgBox("Série da Nota Fiscal Informada no Lançamento Atual não está Vinculada a Filial Atual", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         X_Retorno = 0

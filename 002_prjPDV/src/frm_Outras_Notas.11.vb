@@ -152,6 +152,8 @@ Partial Public Class frm_Outras_Notas
                 ' ************************************************************************************
                 With TbSerie
                     If .State = 1 Then .Close()
+                    ' The series' last NSU is advanced before it is read, so no other station reads the same value.
+                    CnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = ISNULL(NR_ULTIMA_NSU,0) + 1 WHERE (CD_SERIE = " & CLng(txt_SerieNF.Text) & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & CLng(ed_Filial.Text) & ")")
                     vSql = "SELECT ISNULL(NR_ULTIMA_NSU,0) AS NR_NSU FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE (CD_SERIE = " & CLng(txt_SerieNF.Text) & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & CLng(ed_Filial.Text) & ")"
                     Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbSerie, vSql)
                     vSql = String.Empty
@@ -160,17 +162,12 @@ Partial Public Class frm_Outras_Notas
                         frm_Principal.st_Status.Text = "Aguarde... Gerando NSU."
                         Application.DoEvents()
 
-                        CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET NR_NSU = " & .Fields("NR_NSU").Value + 1 & ", DT_GERACAO_NSU = GETDATE() WHERE (CD_NOTA = " & lbl_Cod.Text & ")")
+                        CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET NR_NSU = " & .Fields("NR_NSU").Value & ", DT_GERACAO_NSU = GETDATE() WHERE (CD_NOTA = " & lbl_Cod.Text & ")")
 
                         ' ************************************************************************************
                         ' Gravar Informações no MD5
                         ' ************************************************************************************
                         Call GravarMD5(String.Format("CD_NOTA = {0}", lbl_Cod.Text), "TBL_NOTAS_EMITIDAS", "")
-
-                        frm_Principal.st_Status.Text = "Aguarde... Atualizando Última NSU Emitida."
-                        Application.DoEvents()
-
-                        CnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = " & (.Fields("NR_NSU").Value + 1) & " WHERE (CD_SERIE = " & CLng(txt_SerieNF.Text) & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & CLng(ed_Filial.Text) & ")")
 
                     Else
                         MsgBox("Série da Nota Fiscal Informada no Lançamento Atual não está Vinculada a Filial Atual", MsgBoxStyle.Exclamation, My.Application.Info.Title)
@@ -271,6 +268,8 @@ Partial Public Class frm_Outras_Notas
             If xRetorno = 1 Then
                 With TbSerie
                     If .State = 1 Then .Close()
+                    ' The series' last NSU is advanced before it is read, so no other station reads the same value.
+                    CnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = ISNULL(NR_ULTIMA_NSU,0) + 1 WHERE (CD_SERIE = " & CLng(txt_SerieNF.Text) & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & CLng(ed_Filial.Text) & ")")
                     xSql = "SELECT ISNULL(NR_ULTIMA_NSU,0) AS NR_NSU FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE (CD_SERIE = " & CLng(txt_SerieNF.Text) & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & CLng(ed_Filial.Text) & ")"
                     Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbSerie, xSql)
                     xSql = String.Empty
@@ -279,17 +278,12 @@ Partial Public Class frm_Outras_Notas
                         frm_Principal.st_Status.Text = "Aguarde... Gerando NSU."
                         Application.DoEvents()
 
-                        CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET NR_NSU = " & .Fields("NR_NSU").Value + 1 & ", DT_GERACAO_NSU = GETDATE() WHERE (CD_NOTA = " & lbl_Cod.Text & ")")
+                        CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET NR_NSU = " & .Fields("NR_NSU").Value & ", DT_GERACAO_NSU = GETDATE() WHERE (CD_NOTA = " & lbl_Cod.Text & ")")
 
                         ' ************************************************************************************
                         ' Gravar Informações no MD5
                         ' ************************************************************************************
                         Call GravarMD5(String.Format("CD_NOTA = {0}", lbl_Cod.Text), "TBL_NOTAS_EMITIDAS", "")
-
-                        frm_Principal.st_Status.Text = "Aguarde... Atualizando Última NSU Emitida."
-                        Application.DoEvents()
-
-                        CnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = " & (.Fields("NR_NSU").Value + 1) & " WHERE (CD_SERIE = " & CLng(txt_SerieNF.Text) & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & CLng(ed_Filial.Text) & ")")
 
                     Else
                         MsgBox("Série da Nota Fiscal Informada no Lançamento Atual não está Vinculada a Filial Atual", MsgBoxStyle.Exclamation, My.Application.Info.Title)
