@@ -11,7 +11,7 @@ Partial Public Class frm_Notas_Faturamento
             .ActiveConnection = ConexaoBd.CnBanco
             .CursorLocation = CursorLocationEnum.adUseClient
         End With
-        Dim SQL As String = "SELECT X_IMPRIME_BOLETO, X_DUPLICATA FROM DBO.TBL_FINANCEIRO_CARTEIRA WHERE CD_CARTEIRA = " & txt_Carteira.Text
+        Dim SQL As String = "SELECT X_IMPRIME_BOLETO, X_DUPLICATA FROM DBO.TBL_FINANCEIRO_CARTEIRA WHERE CD_CARTEIRA = " & Val(txt_Carteira.Text)
         Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, TbCarteira, SQL)
         SQL = String.Empty
         If TbCarteira.RecordCount > 0 Then
@@ -70,7 +70,7 @@ Partial Public Class frm_Notas_Faturamento
                                   "DT_VENCIMENTO", _
                                   "SEL_FINANCEIRO_TITULOS_ARECEBER_PESQUISA", _
                                   txt_Cliente.Text, _
-                                  "CD_CLIENTE = " & txt_Cliente.Text & " AND VL_SALDO > 0", True, True) Then
+                                  "CD_CLIENTE = " & Val(txt_Cliente.Text) & " AND VL_SALDO > 0", True, True) Then
             Return True
         Else
             Return False
@@ -108,7 +108,7 @@ Partial Public Class frm_Notas_Faturamento
     End Function
 
     Private Overloads Function Tipo_Forma_Pagamento() As Integer
-        Return Busca_Campo_Tabela(MethodBase.GetCurrentMethod().Name, Me.Name, "CD_TIPO_PAGAMENTO", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " & txt_FrPagto.Text, "", "", False)
+        Return Busca_Campo_Tabela(MethodBase.GetCurrentMethod().Name, Me.Name, "CD_TIPO_PAGAMENTO", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " & Val(txt_FrPagto.Text), "", "", False)
     End Function
 
     Private Function Numero_Parcelas_Geradas() As Integer
@@ -346,6 +346,7 @@ Partial Public Class frm_Notas_Faturamento
                 If Numero_Cheques_Recebidos() <= NUMERO_ZERO Then
                     MsgBox("Para a Forma de Pagamento Atual é Necessário Cadastrar os Cheques!" & vbNewLine & _
                            "Processo não Pode Continuar.", vbExclamation + vbOKOnly, My.Application.Info.Title)
+                    R_Ok = False
                     frm_Nome = Me.Name
                     CentraMDIFilho(frm_Principal, frm_Financeiro_Cheques_Recebidos, 0L)
                 ElseIf Valor_Cheques() <= NUMERO_ZERO Then
@@ -362,7 +363,7 @@ Partial Public Class frm_Notas_Faturamento
     End Function
 
     Private Function X_Cheque() As Boolean
-        Return Busca_Campo_Tabela(MethodBase.GetCurrentMethod().Name, Me.Name, "X_CHEQUE", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " & txt_FrPagto.Text, "", "", False)
+        Return Busca_Campo_Tabela(MethodBase.GetCurrentMethod().Name, Me.Name, "X_CHEQUE", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " & Val(txt_FrPagto.Text), "", "", False)
     End Function
 
     Private Function Numero_Cheques_Recebidos() As Integer
