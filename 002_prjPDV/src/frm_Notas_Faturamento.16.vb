@@ -48,7 +48,10 @@ Partial Public Class frm_Notas_Faturamento
                 Sql = String.Empty
 
                 If .RecordCount > 0 Then
-                    Vl_Adto_Saida = .Fields("VL_SAIDA").Value
+                    Do While Not .EOF
+                        Vl_Adto_Saida = CDbl(Vl_Adto_Saida) + CDbl(.Fields("VL_SAIDA").Value)
+                        .MoveNext()
+                    Loop
                 End If
 
                 If .State = 1 Then
@@ -70,7 +73,11 @@ Partial Public Class frm_Notas_Faturamento
                 Sql = String.Empty
 
                 If .RecordCount > 0 Then
-                    Vl_Adto_Entrada = .Fields("VL_ENTRADA").Value
+                    Do While Not .EOF
+                        Vl_Adto_Entrada = CDbl(Vl_Adto_Entrada) + CDbl(.Fields("VL_ENTRADA").Value)
+                        .MoveNext()
+                    Loop
+                    .MoveFirst()
                 End If
 
                 Vl_Adto_Saldo = CDbl(Vl_Adto_Entrada) - CDbl(Vl_Adto_Saida)
