@@ -7,6 +7,7 @@ Partial Public Class frm_Notas_Faturamento
 
     Private Sub Documento_Gera_Parcelas()
         Dim Vl_Parcela, RedondaParcela, AjustaPrimeira As Double
+        Dim Gerando_Parcelas As Boolean = False
 
         Try
 
@@ -232,6 +233,7 @@ Partial Public Class frm_Notas_Faturamento
                     ' 33.33 each and 0.01 left, so this becomes 1; 200.00 over 3 gives 66.67 each
                     ' and -0.01, so -1.
                     AjustaPrimeira = Int(AjustaPrimeira * 100)         'Pega Somente 2 Casas Compara com Int de Variavel
+                    Vl_Parcela = Vl_Parcela + CDbl(Vl_Juros)
                 End If
 
                 ' A total of zero or less after the deductions leaves Vl_Parcela at 0, so only the
@@ -255,6 +257,8 @@ Partial Public Class frm_Notas_Faturamento
                     If IsNumeric(lbl_Convenio.Text) Then
                         Calcula_Melhor_Dia_Convenio(lbl_Convenio.Text, Dia_Fixo_Mes, Diferenca_Dias)
                     End If
+
+                    Gerando_Parcelas = True
 
                     Do While Not rstIntervDias.EOF
 
@@ -295,20 +299,20 @@ Partial Public Class frm_Notas_Faturamento
                                         ' Keeps month and year of the computed date and puts the
                                         ' preferred day in front; the text is day/month/year, so
                                         ' the CDate calls below need a day-first culture.
-                                        Dt_Parcela_Lo = Dia_Fixo_Mes & "/" & DatePart(DateInterval.Month, CDate(Dt_Parcela_Lo)) & "/" & DatePart(DateInterval.Year, CDate(Dt_Parcela_Lo))
+                                        Dt_Parcela_Lo = Monta_Data_Dia_Fixo(Dia_Fixo_Mes, DatePart(DateInterval.Month, CDate(Dt_Parcela_Lo)), DatePart(DateInterval.Year, CDate(Dt_Parcela_Lo)))
 
 
                                         ' Cutoff from Diferenca_Dias: with 20 and an invoice
                                         ' emitted on day 25, the first due date moves to the
                                         ' following month.
                                         If DateAndTime.Day(CDate(txt_DtEmissao.Text)) > Convert.ToInt32(Diferenca_Dias) Then
-                                            Dt_Parcela_Lo = Dia_Fixo_Mes & "/" & DatePart(DateInterval.Month, CDate(Dt_Parcela_Lo).AddMonths(1)) & "/" & DatePart(DateInterval.Year, CDate(Dt_Parcela_Lo).AddMonths(1))
+                                            Dt_Parcela_Lo = Monta_Data_Dia_Fixo(Dia_Fixo_Mes, DatePart(DateInterval.Month, CDate(Dt_Parcela_Lo).AddMonths(1)), DatePart(DateInterval.Year, CDate(Dt_Parcela_Lo).AddMonths(1)))
 
-                                        ElseIf Month(CDate(Dt_Parcela_Lo)) <= Month(CDate(txt_DtEmissao.Text)) Then
+                                        ElseIf Year(CDate(Dt_Parcela_Lo)) * 12 + Month(CDate(Dt_Parcela_Lo)) <= Year(CDate(txt_DtEmissao.Text)) * 12 + Month(CDate(txt_DtEmissao.Text)) Then
                                             ' When the preferred-day date falls in or before the
-                                            ' emission month, the emission month is used with the
-                                            ' year of the computed date.
-                                            Dt_Parcela_Lo = Dia_Fixo_Mes & "/" & DatePart(DateInterval.Month, CDate(txt_DtEmissao.Text)) & "/" & DatePart(DateInterval.Year, CDate(Dt_Parcela_Lo))
+                                            ' emission month, the emission month and year are
+                                            ' used.
+                                            Dt_Parcela_Lo = Monta_Data_Dia_Fixo(Dia_Fixo_Mes, DatePart(DateInterval.Month, CDate(txt_DtEmissao.Text)), DatePart(DateInterval.Year, CDate(txt_DtEmissao.Text)))
                                         End If
 
                                         Dias_Repete_Sub = rstIntervDias.Fields("Nr_Dias").Value
@@ -320,9 +324,8 @@ Partial Public Class frm_Notas_Faturamento
                                                 Dt_Parcela_Lo = CDate(Dt_Entrega).AddDays(rstIntervDias.Fields("Nr_Dias").Value)
                                             Else
                                                 ' In delivery-date mode without a valid delivery
-                                                ' date, the days are added to the previous
-                                                ' installment's due date, not to the emission date.
-                                                Dt_Parcela_Lo = CDate(Dt_Parcela_Lo).AddDays(rstIntervDias.Fields("Nr_Dias").Value)
+                                                ' date, the days are added to the emission date.
+                                                Dt_Parcela_Lo = CDate(txt_DtEmissao.Text).AddDays(rstIntervDias.Fields("Nr_Dias").Value)
                                             End If
 
                                         Else
@@ -341,7 +344,7 @@ Partial Public Class frm_Notas_Faturamento
                                             ' intervals of 30 then 60 days move it 30 days, and
                                             ' the preferred day replaces the day.
                                             Faz_Diferenca = rstIntervDias.Fields("Nr_Dias").Value - Dias_Repete_Sub
-                                            Dt_Parcela_Lo = Dia_Fixo_Mes & "/" & DatePart(DateInterval.Month, CDate(Dt_Parcela_Lo).AddDays(Faz_Diferenca)) & "/" & Ano_Parc_Ant
+                                            Dt_Parcela_Lo = Monta_Data_Dia_Fixo(Dia_Fixo_Mes, DatePart(DateInterval.Month, CDate(Dt_Parcela_Lo).AddDays(Faz_Diferenca)), Ano_Parc_Ant)
                                             Dias_Repete_Sub = rstIntervDias.Fields("Nr_Dias").Value
                                         End If
                                     End If
@@ -481,6 +484,8 @@ Partial Public Class frm_Notas_Faturamento
                             CnBanco.Execute("UPDATE DBO.TBL_NOTAS_FATURAMENTO_PARCELAS SET VL_PARCELA = VL_PARCELA -(" & Replace(CStr(CDbl(ed_VlRetencoes.Text) + CDbl(ed_VlRetencoes_Produtos.Text)), ",", ".") & ") WHERE CD_LANCAMENTO = " & lbl_Cod.Text & " AND NR_PARCELA = 1")
                         End If
                     End If
+
+                    Gerando_Parcelas = False
                 Else
                     MsgBox("Documento sem Valor Financeiro.", vbExclamation, My.Application.Info.Title)
                 End If
@@ -492,10 +497,17 @@ Partial Public Class frm_Notas_Faturamento
 
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
-            ' Each INSERT and UPDATE runs on its own, so rows written before an exception stay in
-            ' the database.
+            ' The callers generate installments only for a launch that has none, so the rows
+            ' written before an exception are deleted; the financial discount update stays in the
+            ' database.
+            If Gerando_Parcelas Then Deleta_Dados("TBL_NOTAS_FATURAMENTO_PARCELAS", "(CD_LANCAMENTO = " & lbl_Cod.Text & ")")
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
+
+    Private Function Monta_Data_Dia_Fixo(ByVal Dia_Fixo As String, ByVal Mes As Integer, ByVal Ano As Integer) As String
+        Dim Dia As Integer = Math.Min(CInt(Dia_Fixo), Date.DaysInMonth(Ano, Mes))
+        Return Format(Dia, "00") & "/" & Mes & "/" & Ano
+    End Function
 
 End Class
