@@ -32,9 +32,11 @@ Partial Public Class frm_Notas_Faturamento
 
                     ' CD_STATUS must fit a Byte (0 to 255); a larger value raises an exception
                     ' handled by the Catch.
-                    CdStatus = .Fields("CD_STATUS").Value
-
-                    .Close()
+                    Try
+                        CdStatus = .Fields("CD_STATUS").Value
+                    Finally
+                        If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
+                    End Try
 
                 End With
 
