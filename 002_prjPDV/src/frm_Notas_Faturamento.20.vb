@@ -21,13 +21,14 @@ Partial Public Class frm_Notas_Faturamento
     ''' once in one call.
     ''' </summary>
     Private Sub Atualiza_Relacionamentos(ByVal Cod_Lancamento As String)
+        Dim Rst_Notas As ADODB.Recordset = Nothing
         Try
             ' CLng rejects non-numeric or out-of-range text by throwing, so that case lands in the
             ' Catch. Numeric text is rewritten in canonical form, e.g. "0042" becomes "42", before
             ' it is concatenated into the SQL below.
             Cod_Lancamento = CLng(Cod_Lancamento).ToString()
 
-            Dim Rst_Notas As New ADODB.Recordset
+            Rst_Notas = New ADODB.Recordset
             Dim SQLr As String = ""
             Dim Auto_Vinculado As Integer = 0
 
@@ -168,7 +169,7 @@ Partial Public Class frm_Notas_Faturamento
                     End If
                 End If
 
-                ' The recordset is closed only on the success path.
+                ' The recordset is closed here on the success path and in the Catch on failure.
                 .Close()
                 Rst_Notas = Nothing
 
@@ -179,6 +180,13 @@ Partial Public Class frm_Notas_Faturamento
             Try
                 Transacao_Cancelar(Me)
             Catch ex2 As Exception
+            End Try
+            Try
+                If Rst_Notas IsNot Nothing AndAlso Rst_Notas.State = ADODB.ObjectStateEnum.adStateOpen Then
+                    Rst_Notas.Close()
+                End If
+                Rst_Notas = Nothing
+            Catch ex3 As Exception
             End Try
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
