@@ -264,15 +264,16 @@ Partial Public Class frm_Notas_Faturamento
             X_Sql = String.Empty
 
             If Tb_Aux.RecordCount > 0 Then
-                MsgBox("REGISTRO DUPLICADO." & vbCr & "Deseja Visualizar o Lançamento?", MsgBoxStyle.Information, My.Application.Info.Title)
-                System.Windows.Forms.Application.DoEvents()
-                'Abre o formulario do registro localizado
-                If txt_Codigo.Enabled Then
-                    txt_Codigo.Focus()
-                End If
+                If MsgBox("REGISTRO DUPLICADO." & vbCr & "Deseja Visualizar o Lançamento?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.Yes Then
+                    System.Windows.Forms.Application.DoEvents()
+                    'Abre o formulario do registro localizado
+                    If txt_Codigo.Enabled Then
+                        txt_Codigo.Focus()
+                    End If
 
-                Codigo_Pesquisado = Tb_Aux.Fields("CD_LANCAMENTO").Value
-                Localizar()
+                    Codigo_Pesquisado = Tb_Aux.Fields("CD_LANCAMENTO").Value
+                    Localizar()
+                End If
             Else
                 GoTo Libera
             End If
