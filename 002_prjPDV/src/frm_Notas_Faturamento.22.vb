@@ -345,7 +345,7 @@ Partial Public Class frm_Notas_Faturamento
                             .MoveNext()
                         End While
 
-                        GravarMD5("CD_LANCAMENTO = " & lbl_Cod.Text & "", "TBL_NOTAS_FATURAMENTO_ITENS", "")
+                        GravarMD5("CD_LANCAMENTO = " & Codigo_Pesquisado & "", "TBL_NOTAS_FATURAMENTO_ITENS", "")
                         ' This runs only when the source had product lines, on the new invoice,
                         ' after every line has been inserted.
                         Funcoes.Verifica_Regra_Impostos(Me, Codigo_Pesquisado, 1)
@@ -575,13 +575,13 @@ Partial Public Class frm_Notas_Faturamento
                 'ATUALIZA OS IMPOSTOS DOS ITENS
                 With Rst1
                     If .State = 1 Then .Close()
-                    Dim Sql As String = "SELECT * FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & lbl_Cod.Text
+                    Dim Sql As String = "SELECT * FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Codigo_Pesquisado
                     Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst1, Sql)
                     Sql = String.Empty
 
                     If .RecordCount > 0 Then
                         While .EOF = False
-                            Funcoes.Regra_Calculo_Impostos(Me, lbl_Cod.Text, .Fields("CD_ITEM").Value, 1)
+                            Funcoes.Regra_Calculo_Impostos(Me, CStr(Codigo_Pesquisado), .Fields("CD_ITEM").Value, 1)
                             .MoveNext()
                         End While
                         Funcoes.Verifica_Regra_Impostos(Me, Codigo_Pesquisado, 1)
