@@ -8,6 +8,8 @@ Partial Public Class frm_Notas_Faturamento
 
         Try
 
+            If TbNotaFaturamento.RecordCount <= 0 OrElse TbNotaFaturamento.EOF Then Exit Sub
+
             If txt_OBS.Text.IndexOf("Cliente: " & TbNotaFaturamento.Fields("CD_CLIENTE").Value & " - ") >= 0 Then Exit Sub
 
             If TbNotaFaturamento.RecordCount > 0 Then
@@ -47,7 +49,7 @@ Partial Public Class frm_Notas_Faturamento
 
                 Dim nr_total_fcp_uf_dest As String
                 nr_total_fcp_uf_dest = Busca_Campo_Tabela(MethodBase.GetCurrentMethod().Name, Me.Name, "vFCPUFDest", "SEL_NFE_FATURAMENTO_TOTAIS_PRODUTOS", "CD_LANCAMENTO = " & lbl_Cod.Text, "", "", False)
-                vFCPUFDest = CDec(IIf(String.IsNullOrEmpty(nr_total_fcp_uf_dest), 0, CDbl(nr_total_fcp_uf_dest)))
+                vFCPUFDest = CDec(If(String.IsNullOrEmpty(nr_total_fcp_uf_dest), 0, CDbl(nr_total_fcp_uf_dest)))
 
                 If CDbl(TbNotaFaturamento.Fields("VL_ICMS_TOTAL_UF_DEST").Value) > 0 Then
                     txt_OBS.Text = Trim(txt_OBS.Text) & " Valor total do ICMS Interestadual para a UF de destino: " & Replace(Format(CDbl(TbNotaFaturamento.Fields("VL_ICMS_TOTAL_UF_DEST").Value), "0.00"), ",", ".") & vbNewLine & "Valor total do ICMS Interestadual para a UF do remetente: " & Replace(Format(CDbl(TbNotaFaturamento.Fields("VL_ICMS_TOTAL_UF_REMET").Value), "0.00"), ",", ".")
@@ -101,6 +103,7 @@ Partial Public Class frm_Notas_Faturamento
             Dim SQL As String = ""
 
             Dim TbTributos As New Recordset
+            Try
             With TbTributos
                 .ActiveConnection = ConexaoBd.CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
@@ -171,9 +174,10 @@ Loop_Manager:
                 End If
 
             End With
-
-            TbTributos.Close()
-            TbTributos = Nothing
+            Finally
+                If TbTributos.State = 1 Then TbTributos.Close()
+                TbTributos = Nothing
+            End Try
 
             If Trim(Obs_Lei_Transparencia) <> "" Then
 
