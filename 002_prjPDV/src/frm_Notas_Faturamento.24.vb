@@ -153,6 +153,7 @@ Partial Public Class frm_Notas_Faturamento
 
                 MsgBox("Nenhuma Série de Nota Fiscal esta Vinculada para a Filial Atual.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                 Me.Dispose()
+                Exit Sub
 
             End If
 

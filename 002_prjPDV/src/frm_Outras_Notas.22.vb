@@ -212,6 +212,7 @@ Partial Public Class frm_Outras_Notas
                 ' Without an active note series for the current company and branch the form cannot
                 ' issue notes, so it is disposed as soon as it is shown.
                 Dispose()
+                Exit Sub
             End If
 
             ' When opened from a register screen with a code already chosen, that record is loaded
