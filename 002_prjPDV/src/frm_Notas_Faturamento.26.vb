@@ -433,6 +433,7 @@ Partial Public Class frm_Notas_Faturamento
             If Not IsNumeric(lbl_Cod.Text) Then
                 Call Gravar(0)
                 If Not IsNumeric(lbl_Cod.Text) Then
+                    btn_Nota.Visible = True
                     Exit Sub
                 End If
             Else
@@ -443,6 +444,7 @@ Partial Public Class frm_Notas_Faturamento
                         If MsgBox("Salvar Registro?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = vbYes Then
                             Call Gravar(0)
                         Else
+                            btn_Nota.Visible = True
                             Exit Sub
                         End If
                     End If
@@ -451,6 +453,7 @@ Partial Public Class frm_Notas_Faturamento
 
             If CDbl(ed_VlTotalNF.Text) <= 0 Then
                 MsgBox("Lançamento Atual Igual a 0 (Zero). Processo não pode ser Realizado.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                btn_Nota.Visible = True
                 Exit Sub
             End If
 
@@ -500,6 +503,7 @@ Partial Public Class frm_Notas_Faturamento
                         btn_Nota.Visible = True
                     Else
                         btn_Nota.Visible = False
+                        Exit Sub
                     End If
 
             End Select

@@ -551,6 +551,7 @@ Partial Public Class frm_Outras_Notas
 
             If IsNumeric(lbl_Cod.Text) = False Then
 
+                btn_Nota.Visible = True
                 Exit Sub
 
             End If
@@ -569,6 +570,7 @@ Partial Public Class frm_Outras_Notas
 
                         ' Declining to save stops the note here, unlike the detail buttons, which
                         ' open anyway.
+                        btn_Nota.Visible = True
                         Exit Sub
 
                     End If
@@ -629,6 +631,7 @@ Partial Public Class frm_Outras_Notas
                 Else
 
                     btn_Nota.Visible = False
+                    Exit Sub
 
                 End If
 
