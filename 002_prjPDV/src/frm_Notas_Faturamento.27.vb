@@ -498,6 +498,7 @@ Partial Public Class frm_Notas_Faturamento
                     End If
 
                     Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Name, RsNFSE_Lote, X_Sql)
+                    Try
 
                     X_Sql = String.Empty
 
@@ -531,7 +532,9 @@ Partial Public Class frm_Notas_Faturamento
                         CnBanco.Execute("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_LOTE_NFSE = " & !NR_LOTE_NFSE.Value + 1 & " WHERE (CD_SERIE = " & Cod_Serie_Enviar_Dados_NFSE & ") AND (CD_EMPRESA = " & Codigo_Empresa & ") AND (CD_FILIAL = " & CLng(ed_Filial.Text) & ")")
                     End If
 
+                    Finally
                     .Close()
+                    End Try
                 End With
 
                 'FIM DA BUSCA DO LOTE.
@@ -619,6 +622,7 @@ Partial Public Class frm_Notas_Faturamento
                             Case Else
 
                                 If NFSE.WebService("ConsultarSituacaoLoteRps", X_Layouts, X_Schemas, True) = False Then
+                                    Call Loading_Fim()
                                     Exit Function
                                 End If
 
@@ -629,11 +633,13 @@ Partial Public Class frm_Notas_Faturamento
 
                                         If Trim(X_Layouts) = "" Then
                                             MsgBox("Arquivo de Schema XSD para Consulta NFS-e não Configurado.", vbExclamation, My.Application.Info.Title)
+                                            Call Loading_Fim()
                                             Exit Function
                                         End If
 
                                         If File.Exists(My.Application.Info.DirectoryPath & "\NFSe\Schemas\" & X_Schemas_XSD & "\" & X_Layouts & ".xsd") = False Then
                                             MsgBox("Arquivo de Schema XSD para Consulta NFS-e não Existe.", vbExclamation, My.Application.Info.Title)
+                                            Call Loading_Fim()
                                             Exit Function
                                         End If
 
@@ -646,6 +652,7 @@ Partial Public Class frm_Notas_Faturamento
                                 ' No protocol after sending means the service did not accept the
                                 ' batch. The run stops with no print.
                                 If IsDBNull(TbNotaFaturamento!NR_PROTOCOLO_NFSE.Value) Then
+                                    Call Loading_Fim()
                                     Exit Function
                                 End If
 
@@ -724,6 +731,7 @@ Partial Public Class frm_Notas_Faturamento
                                     Localizar()
 
                                     If IsDBNull(TbNotaFaturamento!NR_PROTOCOLO_NFSE.Value) Then
+                                        Call Loading_Fim()
                                         Exit Function
                                     End If
 
@@ -766,6 +774,7 @@ Partial Public Class frm_Notas_Faturamento
                                     Localizar()
 
                                     If IsDBNull(TbNotaFaturamento!NR_PROTOCOLO_NFSE.Value) Then
+                                        Call Loading_Fim()
                                         Exit Function
                                     End If
 
@@ -787,6 +796,7 @@ Partial Public Class frm_Notas_Faturamento
                                                     Call NFSE.XML_Consulta_NFSE_Lote(lbl_Cod.Text, ed_Documento.Text, Ds_Software_NFSE)
 
                                                     If NFSE.ValidaXml(My.Application.Info.DirectoryPath & "\NFSe\consSitNFSe.xml", My.Application.Info.DirectoryPath & "\NFSe\Schemas\" & X_Schemas_XSD & "\" & X_Layouts & ".xsd", Ds_Software_NFSE, 0) = False Then
+                                                        Call Loading_Fim()
                                                         Exit Function
                                                     End If
 
@@ -796,6 +806,7 @@ Partial Public Class frm_Notas_Faturamento
                                             Call NFSE.XML_Consulta_NFSE_Lote(lbl_Cod.Text, ed_Documento.Text, Ds_Software_NFSE)
 
                                             If NFSE.ValidaXml(My.Application.Info.DirectoryPath & "\NFSe\consSitNFSe.xml", My.Application.Info.DirectoryPath & "\NFSe\Schemas\" & X_Schemas_XSD & "\" & X_Layouts & ".xsd", Ds_Software_NFSE, 0) = False Then
+                                                Call Loading_Fim()
                                                 Exit Function
                                             End If
 
