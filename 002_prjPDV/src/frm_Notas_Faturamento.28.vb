@@ -12,6 +12,7 @@ Partial Public Class frm_Notas_Faturamento
             If Not IsNumeric(lbl_Cod.Text) Then
                 Gravar(0)
                 If Not IsNumeric(lbl_Cod.Text) Then
+                    btn_NFE.Visible = True
                     Exit Sub
                 End If
             ElseIf TbPermissoes.Fields("X_ALTERAR").Value = True Then
@@ -25,6 +26,7 @@ Partial Public Class frm_Notas_Faturamento
                             Gravar(0)
 
                         Case vbNo
+                            btn_NFE.Visible = True
                             Exit Sub
                     End Select
                 End If

@@ -241,13 +241,17 @@ Partial Public Class frm_Outras_Notas
             '***** Novo Lançamento *****
             If IsNumeric(Me.lbl_Cod.Text) = False Then
                 Call Gravar(0)
-                If IsNumeric(Me.lbl_Cod.Text) = False Then Exit Sub
+                If IsNumeric(Me.lbl_Cod.Text) = False Then
+                    Me.btn_NFE.Visible = True
+                    Exit Sub
+                End If
             Else
                 '***** Alterar Lançamento *****
                 If TbPermissoes.Fields("X_ALTERAR").Value = True AndAlso Me.btn_Editar.Enabled = False Then
                     If MsgBox("Salvar Registro?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, My.Application.Info.Title) = MsgBoxResult.Yes Then
                         Call Gravar(0)
                     Else
+                        Me.btn_NFE.Visible = True
                         Exit Sub
                     End If
                 End If

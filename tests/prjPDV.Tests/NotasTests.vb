@@ -626,6 +626,34 @@ Public Class NotasTests
         Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO , DS_STATUS_NFE_RETORNO , LENGTH ", Textos)
     End Sub
 
+    ' A note being edited, its NF-e button pressed and the offer to save it first answered No: nothing
+    ' is invoiced, and the button is there again to issue it later.
+    Private Shared Sub Emitir_Sem_Salvar(Logon As Form)
+        Programa.Nao.Add("Salvar Registro?")
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Dim Codigo = NotaComDoisItens(Nota)
+                                             ClientesTests.Tecla(Nota, "Cd_Editar")
+                                             Botao(Nota, "btn_NFE").PerformClick()
+                                             Programa.Anotar("Botão NF-e: " & Botao(Nota, "btn_NFE").Available)
+                                             VendaTests.AnotarLinhas("Nfe: ", "SELECT CD_STATUS FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
+                                             Fechar(Nota)
+                                         End Sub)
+        Try
+            AbrirNotas()
+        Finally
+            Relogio.Dispose()
+            Programa.Nao.Remove("Salvar Registro?")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Nota_Nfe_SemSalvarNaoEmiteEOBotaoVolta()
+        Dim Textos = Programa.Executar(AddressOf Emitir_Sem_Salvar)
+        Assert.Contains("Salvar Registro?", Textos)
+        Assert.Contains("Nfe: CD_STATUS 1,00", Textos)
+        Assert.Contains("Botão NF-e: True", Textos)
+    End Sub
+
     ' The authorised note cancelled with the cancel button: the signed cancellation event goes to
     ' SEFAZ, the note's situation is asked again, and the note keeps the cancellation's protocol; the
     ' e-mail to the customer the program then offers carries the cancellation's XML, from the company.
