@@ -66,6 +66,7 @@ Partial Public Class frm_Notas_Faturamento
                 ' calls harmless for the header, but it also returns before any instalment or
                 ' retention step runs.
                 If .RecordCount > 0 Then
+                    .Close()
                     Return True
                 End If
 
@@ -92,10 +93,10 @@ Partial Public Class frm_Notas_Faturamento
 
                         ' The same currency test decides, in four places, whether the currency
                         ' columns are filled. It must stay identical to the test in the instalment
-                        ' loop so that header and instalments agree. "And" evaluates both sides,
-                        ' and an empty txt_VlCotacao fails the conversion to a number, which lands
-                        ' in the Catch.
-                        If IsNumeric(txt_Moeda.Text) And txt_VlCotacao.Text > 0 Then
+                        ' loop so that header and instalments agree. "AndAlso" reads txt_VlCotacao
+                        ' only when txt_Moeda is numeric; an empty quotation with a numeric currency
+                        ' still fails the conversion to a number, which lands in the Catch.
+                        If IsNumeric(txt_Moeda.Text) AndAlso txt_VlCotacao.Text > 0 Then
 
                             ' The INSERT column list and the SELECT list are matched by position.
                             ' A new column must go in at the same place in both lists, and in all
@@ -238,7 +239,7 @@ Partial Public Class frm_Notas_Faturamento
                             ' gives 980, and a 3% fee then gives 980 - 29.4 = 950.6.
                             X_Valor_Total_NF = X_Valor_Total_NF - (X_PR_ADMINISTRADORA_TEF * X_Valor_Total_NF) / 100
 
-                            If IsNumeric(txt_Moeda.Text) And txt_VlCotacao.Text > 0 Then
+                            If IsNumeric(txt_Moeda.Text) AndAlso txt_VlCotacao.Text > 0 Then
 
                                 ' On the TEF path the receivable's debtor is the TEF entity, put
                                 ' in place of CD_CLIENTE, so the card company is billed instead of
@@ -391,6 +392,8 @@ Partial Public Class frm_Notas_Faturamento
             End With
             rsTmp0 = Nothing
 
+            If Cod_Titulo_Receber = 0 Then Return False
+
             Dim Mensagem As String = ""
 
             Dim Ret_PIS As Boolean = False
@@ -531,7 +534,7 @@ Partial Public Class frm_Notas_Faturamento
                     ' sum can differ from VL_TITULO.
                     While Not .EOF
                         If X_Gerar_Titulo_TEF = False Then
-                            If IsNumeric(txt_Moeda.Text) And txt_VlCotacao.Text > 0 Then
+                            If IsNumeric(txt_Moeda.Text) AndAlso txt_VlCotacao.Text > 0 Then
 
                                 ' Unlike the header, VL_PARCELA_MOEDA is divided in VB before
                                 ' being sent. For example, a parcel of 500 at a quotation of 5
@@ -596,7 +599,7 @@ Partial Public Class frm_Notas_Faturamento
                             ' unchanged.
                             X_Valor_Parcela = CStr(CDbl(X_Valor_Parcela) - CDbl(Cd_Entidade_TEF) * CDbl(X_Valor_Parcela) / 100)
 
-                            If IsNumeric(txt_Moeda.Text) And txt_VlCotacao.Text > 0 Then
+                            If IsNumeric(txt_Moeda.Text) AndAlso txt_VlCotacao.Text > 0 Then
 
                                 ' The currency value is taken from the parcel after the fee. For
                                 ' example, 485 at a quotation of 5 stores 97.
