@@ -410,10 +410,10 @@ Partial Public Class frm_Notas_Faturamento
                 frm_Chamou = Me.Name & "_Pre_Nota"
             End If
 
-            Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
-
             Select Case Comando
                 Case 0 '* Série
+                    Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
+
                     ' This layout filters on the SRE_NOTAS_FATURAMENTO view, while the other
                     ' reports filter on SEL_NOTAS_FATURAMENTO.
                     Ds_Formula_Relatorio = "{SRE_NOTAS_FATURAMENTO.CD_LANCAMENTO} = " & lbl_Cod.Text
@@ -447,15 +447,19 @@ Partial Public Class frm_Notas_Faturamento
 
                     Centra_Relatorio(Ds_Relatorio, "DADOS DA NOTA FISCAL DE VENDA.", "Relatório de Nota Fiscal de Venda", False, 0)
                 Case 1 '* Romaneio
-                    ' frm_Chamou is replaced after the print settings dialog was already opened
-                    ' with the status-based name.
+                    ' frm_Chamou replaces the status-based name before the print settings dialog
+                    ' is opened.
                     frm_Chamou = Me.Name & "_Romaneio"
+
+                    Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
 
                     Ds_Formula_Relatorio = "{SEL_NOTAS_FATURAMENTO.CD_LANCAMENTO} = " & lbl_Cod.Text
 
                     Centra_Relatorio("rel_Notas_Faturamento_Romaneio.lay", "ROMANEIO - NOTAS DE FATURAMENTO.", "Relatório Romaneio de Notas de Faturamento", False, 0)
                 Case 2 '* Série
                     frm_Chamou = Me.Name & "_Serie"
+
+                    Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
 
                     Ds_Formula_Relatorio = "{SEL_NOTAS_FATURAMENTO.CD_LANCAMENTO} = " & lbl_Cod.Text
 
