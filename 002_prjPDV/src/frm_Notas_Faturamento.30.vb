@@ -52,6 +52,10 @@ Partial Public Class frm_Notas_Faturamento
 
                 ' Always true at this point, because a non-zero count has already returned.
                 If .RecordCount = 0 Then
+                    ' Client and payment codes are converted before any insert, so a non-numeric
+                    ' value stops the posting while nothing has been written yet.
+                    Dim Cd_Cliente_Valido As Long = CLng(txt_Cliente.Text)
+                    Dim Cd_FrPagto_Valido As Long = CLng(txt_FrPagto.Text)
                     frm_Principal.st_Status.Text = "Aguarde... Gerando Lançamento no Caixa."
                     Application.DoEvents()
 
@@ -350,11 +354,11 @@ Partial Public Class frm_Notas_Faturamento
     Function Verifica_Forma_Pagamento(Cd_Forma_Pagamento As Long) As Boolean
         Dim Achei As Boolean
         Achei = False
+        Dim Rst_Pesquisa As New ADODB.Recordset
         Try
             frm_Principal.st_Status.Text = "Aguarde... Verificando Parcelas."
             Application.DoEvents()
 
-            Dim Rst_Pesquisa As New ADODB.Recordset
             With Rst_Pesquisa
                 .ActiveConnection = CnBanco
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClientBatch
@@ -378,6 +382,7 @@ Partial Public Class frm_Notas_Faturamento
 
             Return Achei
         Catch ex As Exception
+            If Rst_Pesquisa IsNot Nothing AndAlso Rst_Pesquisa.State = 1 Then Rst_Pesquisa.Close()
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
             Return Achei
         End Try
