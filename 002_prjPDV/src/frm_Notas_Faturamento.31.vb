@@ -90,12 +90,17 @@ Partial Public Class frm_Notas_Faturamento
 
                 ' Each settlement is posted on its own with origin 6, keyed by installment and
                 ' item. For example, two installments with one settled twice give three calls.
+                Try
                 While .EOF = False
 
                     ConexaoBd.CnBanco.Execute("SP_CONTABIL_CONTABILIZAR " & .Fields("CD_NOTA_FATURAMENTO").Value & ", 6, " & .Fields("CD_FILIAL").Value & ", " & .Fields("NR_PARCELA").Value & ", " & .Fields("CD_ITEM").Value)
 
                     .MoveNext()
                 End While
+                Catch
+                    .Close()
+                    Throw
+                End Try
 
                 ' Only reached when every settlement was posted; after an error the status bar
                 ' keeps the "Gerando" text.
