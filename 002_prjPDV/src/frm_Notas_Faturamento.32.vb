@@ -635,7 +635,7 @@ Partial Public Class frm_Notas_Faturamento
     Private Sub btn_ImprimirEtiquetaNF_Click(sender As Object, e As System.EventArgs) Handles btn_ImprimirEtiquetaNF.Click
         ' Labels print only for status 2. The text is converted to a number for this comparison,
         ' and the handler has no Try.
-        If ed_Status.Text = 2 Then
+        If Val(ed_Status.Text) = 2 Then
             Call Relatorio_Etiqueta(False)
         End If
     End Sub

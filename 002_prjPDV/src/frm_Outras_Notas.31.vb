@@ -573,7 +573,7 @@ Partial Public Class frm_Outras_Notas
     Private Sub ToolStripMenuItem3_Click(sender As Object, e As EventArgs) Handles btn_ImprimirEtiquetasNF.Click
         ' ed_Status text is converted to a number for this comparison. Labels print only for
         ' status 2.
-        If ed_Status.Text = 2 Then
+        If Val(ed_Status.Text) = 2 Then
             Call Relatorio_Etiqueta()
         End If
     End Sub
