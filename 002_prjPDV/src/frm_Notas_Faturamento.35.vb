@@ -31,6 +31,7 @@ Partial Public Class frm_Notas_Faturamento
                                 " WHERE CD_LANCAMENTO = " & lbl_Cod.Text
                         Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbSelect, TbSQL)
                         TbSQL = ""
+                        Try
                         If .RecordCount > 0 Then
                             Dim VL_BC_ICMS_ST_RET_ULT_ENT, VL_TRIB_Icms, St_Margem_STMaterial, VL_ALQ_INTER_DEST_PART As String
                             VL_BC_ICMS_ST_RET_ULT_ENT = 0
@@ -131,7 +132,9 @@ Partial Public Class frm_Notas_Faturamento
                             End If
 
                         End If
+                        Finally
                         .Close()
+                        End Try
                     End With
 
                 Case 5
@@ -148,10 +151,11 @@ Partial Public Class frm_Notas_Faturamento
                     With TbSelect
                         .ActiveConnection = CnBanco
                         .CursorLocation = 3
-                        TbSQL = "SELECT (NR_QUANTIDADE * VL_UNITARIO_PAUTA_FILIAL) AS VL_BASE_ORIGEM," &
-                                " (NR_QUANTIDADE * VL_UNITARIO_PAUTA_ENTIDADE) AS VL_BASE_DESTINO" &
+                        TbSQL = "SELECT SUM(NR_QUANTIDADE * VL_UNITARIO_PAUTA_FILIAL) AS VL_BASE_ORIGEM," &
+                                " SUM(NR_QUANTIDADE * VL_UNITARIO_PAUTA_ENTIDADE) AS VL_BASE_DESTINO" &
                                 " FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS" &
-                                " WHERE CD_LANCAMENTO = " & lbl_Cod.Text
+                                " WHERE CD_LANCAMENTO = " & lbl_Cod.Text &
+                                " HAVING COUNT(*) > 0"
                         Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbSelect, TbSQL)
                         TbSQL = ""
                         If .RecordCount > 0 Then
@@ -276,7 +280,7 @@ Partial Public Class frm_Notas_Faturamento
     Private Sub btn_Gerar_Financeiro_lick(sender As Object, e As EventArgs) Handles btn_Gerar_Financeiro.Click
         ' Receivables are generated only when the status is 2. Any other status makes the click do
         ' nothing, without a message.
-        If ed_Status.Text = 2 Then
+        If IsNumeric(ed_Status.Text) AndAlso CDbl(ed_Status.Text) = 2 Then
             If MsgBox("Confirma Gerar Financeiro do Lançamento Atual?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.No Then Exit Sub
             Call Gera_Contas_AReceber(True)
         End If
@@ -383,7 +387,7 @@ Partial Public Class frm_Notas_Faturamento
             End If
 
             ' DefaultButton2 makes No the default, so pressing Enter does not resend.
-            If MsgBox("Confirma Re-Enviar Email com o Protocolo de Cancelamento para o Destinatário? " & Me.ed_Documento.Text & "?", MsgBoxStyle.Question + MsgBoxStyle.Critical + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, My.Application.Info.Title) = MsgBoxResult.Yes Then
+            If MsgBox("Confirma Re-Enviar Email com o Protocolo de Cancelamento para o Destinatário? " & Me.ed_Documento.Text & "?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, My.Application.Info.Title) = MsgBoxResult.Yes Then
 
 
                 ' Any PDFs named with this session's id are removed before the e-mail form opens,
