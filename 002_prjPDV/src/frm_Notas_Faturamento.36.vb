@@ -252,6 +252,9 @@ Partial Public Class frm_Notas_Faturamento
                             frm_Principal.st_Status.Text = "Titulo Já Baixado pelo Financeiro."
                             Application.DoEvents()
 
+                            .Close()
+                            Cn_Busca.Close()
+
                             Exit Sub
                         End If
 
@@ -430,7 +433,7 @@ Partial Public Class frm_Notas_Faturamento
     End Sub
 
     Private Sub btn_ImprimirEtiquetaNF_Volumes_Click(sender As Object, e As EventArgs) Handles btn_ImprimirEtiquetaNF_Volumes.Click
-        If ed_Status.Text = 2 Then
+        If Val(ed_Status.Text) = 2 Then
             Call Relatorio_Etiqueta(True)
         End If
     End Sub
