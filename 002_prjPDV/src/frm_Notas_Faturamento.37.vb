@@ -41,13 +41,13 @@ Partial Public Class frm_Notas_Faturamento
                 .CursorLocation = 3
 
                 ' Quantities are summed per group, so two lines of the same material and lot (3
-                ' and 4 units) are checked as one request of 7. GROUP BY uses the raw lot and
-                ' warehouse columns, so NULL and 0 fall into separate groups even though both come
-                ' back as 0. Each group is checked on its own.
+                ' and 4 units) are checked as one request of 7. GROUP BY uses the same ISNULL forms
+                ' for lot and warehouse, so NULL and 0 fall into one group. Each group is checked on
+                ' its own.
                 ssql = "SELECT SUM(NR_QUANTIDADE) AS NR_QUANTIDADE, CD_CME, CD_MATERIAL, ISNULL(CD_LOTE, 0) AS CD_LOTE, ISNULL(CD_ALMOXARIFADO, 0) AS CD_ALMOXARIFADO " &
                        "FROM DBO.SEL_NOTAS_FATURAMENTO_ITENS " &
                        "WHERE CD_LANCAMENTO = " & lbl_Cod.Text & " " &
-                       "GROUP BY CD_CME, CD_MATERIAL, CD_LOTE, CD_ALMOXARIFADO"
+                       "GROUP BY CD_CME, CD_MATERIAL, ISNULL(CD_LOTE, 0), ISNULL(CD_ALMOXARIFADO, 0)"
 
                 Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, rst_Itens, ssql)
                 ssql = String.Empty

@@ -76,7 +76,7 @@ Partial Public Class frm_Outras_Notas
                     ' Lines with the same CME, material, lot and warehouse are summed before
                     ' checking. Two lines of 3 units are checked as 6. A null lot or warehouse is
                     ' sent as 0.
-                    X_Sql = "SELECT SUM(NR_QUANTIDADE) AS NR_QUANTIDADE, CD_CME, CD_MATERIAL, ISNULL(CD_LOTE, 0) AS CD_LOTE, ISNULL(CD_ALMOXARIFADO, 0) AS CD_ALMOXARIFADO FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = " & ToLong(lbl_Cod.Text, 0) & " GROUP BY CD_CME, CD_MATERIAL, CD_LOTE, CD_ALMOXARIFADO"
+                    X_Sql = "SELECT SUM(NR_QUANTIDADE) AS NR_QUANTIDADE, CD_CME, CD_MATERIAL, ISNULL(CD_LOTE, 0) AS CD_LOTE, ISNULL(CD_ALMOXARIFADO, 0) AS CD_ALMOXARIFADO FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = " & ToLong(lbl_Cod.Text, 0) & " GROUP BY CD_CME, CD_MATERIAL, ISNULL(CD_LOTE, 0), ISNULL(CD_ALMOXARIFADO, 0)"
                     Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Tb_Itens_Notas_Fiscais, X_Sql)
                     X_Sql = String.Empty
                     If .RecordCount > 0 Then

@@ -266,7 +266,7 @@ Partial Public Class frm_Outras_Notas
                 Sql = "SELECT SUM(NR_QUANTIDADE) AS NR_QUANTIDADE, CD_CME, CD_MATERIAL, ISNULL(CD_LOTE, 0) AS CD_LOTE, ISNULL(CD_ALMOXARIFADO, 0) AS CD_ALMOXARIFADO " & _
                       "FROM DBO.TBL_NOTAS_EMITIDAS_ITENS " & _
                       "WHERE CD_NOTA = " & lbl_Cod.Text & " " & _
-                      "GROUP BY CD_CME, CD_MATERIAL, CD_LOTE, CD_ALMOXARIFADO"
+                      "GROUP BY CD_CME, CD_MATERIAL, ISNULL(CD_LOTE, 0), ISNULL(CD_ALMOXARIFADO, 0)"
                 Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Tb1, Sql) : Sql = ""
                 If .RecordCount > 0 Then
 
