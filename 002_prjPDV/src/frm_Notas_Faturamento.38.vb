@@ -56,6 +56,7 @@ Partial Public Class frm_Notas_Faturamento
             Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, rst, Ds_SQL)
             Ds_SQL = String.Empty
 
+            Try
             If rst.RecordCount > 0 Then
                 Dim Ds_Observacao As String = "Retenções de Impostos:"
                 Dim Ja_INFO_ADICIONAL_NFE As String = String.Empty
@@ -116,8 +117,10 @@ Partial Public Class frm_Notas_Faturamento
                 End While
             End If
 
+            Finally
             rst.Close()
             rst = Nothing
+            End Try
 
         Catch ex As Exception
             ' Errors are reported here and not rethrown, so the caller carries on.
@@ -206,6 +209,7 @@ Partial Public Class frm_Notas_Faturamento
             Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, rst, Ds_SQL)
             Ds_SQL = String.Empty
 
+            Try
             If rst.RecordCount > 0 Then
                 Dim Ds_Observacao As String = "Retenções de Impostos:"
 
@@ -246,8 +250,10 @@ Partial Public Class frm_Notas_Faturamento
 
             End If
 
+            Finally
             rst.Close()
             rst = Nothing
+            End Try
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
