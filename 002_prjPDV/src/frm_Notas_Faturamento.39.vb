@@ -824,8 +824,8 @@ Partial Public Class frm_Notas_Faturamento
 
         Catch ex As Exception
 
-            ' Any exception ends the function with False. No message is shown from here, and the
-            ' status text keeps its last value.
+            ' Any exception ends the function with False, after the error is reported.
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
             Consulta_Situacao_Lote_NFSE_WS = False
 
         End Try
