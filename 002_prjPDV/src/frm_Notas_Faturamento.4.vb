@@ -259,8 +259,8 @@ Partial Public Class frm_Notas_Faturamento
 
             Call Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
 
-            ' The report filter uses the same CD_LANCAMENTO the rows were inserted under.
-            Variaveis.Ds_Formula_Relatorio = "{TMP_NOTAS_FISCAIS_ETIQUETAS.CD_LANCAMENTO} = " & lbl_Cod.Text
+            ' The report filter uses the same CD_LANCAMENTO and CD_USUARIO the rows were inserted under.
+            Variaveis.Ds_Formula_Relatorio = "{TMP_NOTAS_FISCAIS_ETIQUETAS.CD_LANCAMENTO} = " & lbl_Cod.Text & " AND {TMP_NOTAS_FISCAIS_ETIQUETAS.CD_USUARIO} = " & Variaveis.Codigo_Usuario
 
             ' The layout has to match the fill mode above. The volumes layout is paired with the
             ' one-row-per-label data.
@@ -496,6 +496,8 @@ Partial Public Class frm_Notas_Faturamento
                 ' The header row goes last, after every other table keyed by this CD_LANCAMENTO
                 ' has been cleared.
                 Call Deleta_Dados("TBL_NOTAS_FATURAMENTO", "(CD_LANCAMENTO = " & lbl_Cod.Text & ")")
+
+                Call Loading_Fim()
 
             Else
 

@@ -365,8 +365,8 @@ Partial Public Class frm_Outras_Notas
             frm_Chamou = Me.Name & "_Etiqueta"
             Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
 
-            ' CD_LANCAMENTO holds the note's CD_NOTA from the insert above.
-            Ds_Formula_Relatorio = "{TMP_NOTAS_FISCAIS_ETIQUETAS.CD_LANCAMENTO} = " & lbl_Cod.Text
+            ' CD_LANCAMENTO holds the note's CD_NOTA from the insert above, and CD_USUARIO this user's code.
+            Ds_Formula_Relatorio = "{TMP_NOTAS_FISCAIS_ETIQUETAS.CD_LANCAMENTO} = " & lbl_Cod.Text & " AND {TMP_NOTAS_FISCAIS_ETIQUETAS.CD_USUARIO} = " & Codigo_Usuario
 
             Centra_Relatorio("rel_Etiqueta_Nota_Fiscal.lay", "ETIQUETA NOTA FISCAL.", "Etiqueta Nota Fiscal", False, 0)
 

@@ -341,6 +341,8 @@ Partial Public Class frm_Outras_Notas
 
                 Deleta_Dados("TBL_NOTAS_EMITIDAS", "(CD_NOTA = " & lbl_Cod.Text & ")")
 
+                Loading_Fim()
+
             Else
                 If MsgBox("Cancelar Cadastro?", CType(MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, MsgBoxStyle), My.Application.Info.Title) = MsgBoxResult.No Then
                     Exit Sub

@@ -693,6 +693,7 @@ Public Class NotasTests
                                              ClientesTests.Tecla(Nota, "Cd_Editar")
                                              ClientesTests.Tecla(Nota, "Cd_Excluir")
                                              VendaTests.AnotarLinhas("Excluída: ", "SELECT COUNT(*) FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Outra)
+                                             Programa.Anotar("Aguarde: " & Application.OpenForms.Cast(Of Form).Any(Function(f) f.Name = "frm_Aguarde_Processamento" AndAlso f.Visible))
                                              Fechar(Nota)
                                          End Sub)
         Try
@@ -720,6 +721,8 @@ Public Class NotasTests
         Assert.Equal({"Anexo: <chave>-ped-can.xml procCancNFe envEvento Signature retCancNFe"}, Textos.Where(Function(t) t.StartsWith("Anexo: ")))
         Assert.Contains(Textos, Function(t) t.StartsWith("Mensagem: Segue em Anexo Arquivo XML de Cancelamento da NF-e / Nota Fiscal nr. <nota>" & vbCrLf & " Emitido por EMPRESA PADRAO LTDA."))
         Assert.Contains("Excluída: COUNT 0,00", Textos)
+        ' The deletion's wait window is closed once the note is gone.
+        Assert.Contains("Aguarde: False", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: "))
     End Sub
 
