@@ -67,6 +67,11 @@ Partial Public Class frm_Notas_Faturamento
 
             End If
         Catch ex As Exception
+            btn_Novo.Enabled = True
+            btn_Salvar.Enabled = True
+            btn_Editar.Enabled = True
+            btn_Pesquisar.Enabled = True
+            btn_Excluir.Enabled = True
             Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
