@@ -189,9 +189,11 @@ Partial Public Class frm_Notas_Faturamento
                         If Not X_Autorizou_Credito Then
                             Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_VlDesconto, "Percentual de Desconto Superior ao Permitido para o Usuário Atual.")
                         Else
-                            ' After authorization this clears the flag on txt_VlDesconto, which is
-                            ' the same control used by the discount-over-total check above.
-                            Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_VlDesconto, "")
+                            ' After authorization this clears the flag on txt_VlDesconto unless the
+                            ' discount-over-total check above, which uses the same control, applies.
+                            If Not (CDbl(ed_VlProdutos.Text) + CDbl(ed_VlServicos.Text) > 0 AndAlso CDbl(txt_VlDesconto.Text) >= CDbl(ed_VlProdutos.Text) + CDbl(ed_VlServicos.Text)) Then
+                                Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_VlDesconto, "")
+                            End If
                         End If
 
                     Else
@@ -514,7 +516,9 @@ Partial Public Class frm_Notas_Faturamento
 
         Catch ex As Exception
 
-            TbNotaFaturamento.CancelUpdate()
+            If TbNotaFaturamento.State = 1 AndAlso Not TbNotaFaturamento.EOF Then
+                TbNotaFaturamento.CancelUpdate()
+            End If
 
             Call Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
