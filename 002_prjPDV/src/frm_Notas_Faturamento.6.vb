@@ -121,7 +121,7 @@ Partial Public Class frm_Notas_Faturamento
                 Set_Informacoes_Extras(Me, .Fields("CD_ORIGEM_DADOS").Value, New Opcoes_Informacoes_Extras(True))
 
                 If IsDBNull(.Fields("CD_TABELA_PRECO").Value) <> True Then txt_Tabela_Preco.Text = .Fields("CD_TABELA_PRECO").Value
-                If IsDBNull(.Fields("CD_TABELA_PRECO").Value) <> True Then lbl_Tabela_Preco.Text = .Fields("DS_TABELA_PRECO").Value
+                If IsDBNull(.Fields("DS_TABELA_PRECO").Value) <> True Then lbl_Tabela_Preco.Text = .Fields("DS_TABELA_PRECO").Value
                 If IsDBNull(.Fields("CD_TABELA_CONTABIL").Value) <> True Then txt_TabelaContabil.Text = .Fields("CD_TABELA_CONTABIL").Value
                 If IsDBNull(.Fields("DS_TABELA_CONTABIL").Value) <> True Then lbl_TabelaContabil.Text = .Fields("DS_TABELA_CONTABIL").Value
 
@@ -184,8 +184,8 @@ Partial Public Class frm_Notas_Faturamento
                 ' last. It uses the client code loaded into txt_Cliente.
                 lbl_Cliente.Text = lbl_Cliente.Text & Get_Limite_Credito_Extenso(txt_Cliente.Text)
 
-                ' This expects txt_Tipo_NFe to hold a number, as filled from NR_TIPO_NFE above.
-                lbl_Tipo_NFe.Text = Get_Tipo_NFe(CLng(txt_Tipo_NFe.Text))
+                ' This is filled only when txt_Tipo_NFe holds a number, as filled from NR_TIPO_NFE above.
+                If IsNumeric(txt_Tipo_NFe.Text) = True Then lbl_Tipo_NFe.Text = Get_Tipo_NFe(CLng(txt_Tipo_NFe.Text))
 
                 ' The validation handler is called directly so the fields that depend on the
                 ' loaded UF are filled without a focus change.
@@ -252,7 +252,9 @@ Partial Public Class frm_Notas_Faturamento
                         ' With no series linked to the branch, the user is warned and the form is
                         ' closed.
                         MsgBox("Nenhuma Série de Nota Fiscal esta Vinculada para a Filial Atual.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                        Call Loading_Fim()
                         Me.Close()
+                        Exit Sub
                     End If
 
                 End If

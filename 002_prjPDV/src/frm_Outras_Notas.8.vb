@@ -396,7 +396,9 @@ Partial Public Class frm_Outras_Notas
                         ' user is warned and the form is closed.
                         MsgBox("Nenhuma Série de Nota Fiscal esta Vinculada para a Filial Atual.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
 
+                        Loading_Fim()
                         Me.Close()
+                        Exit Sub
 
                     End If
 
