@@ -123,7 +123,7 @@ Partial Public Class frm_Notas_Faturamento
                         txt_Tabela_Preco.Text = .Fields("CD_TABELA_PRECO").Value
                     End If
 
-                    txt_PrDesconto_Financeiro.Text = TbClientes.Fields("PR_DESCONTO_FINANCEIRO").Value
+                    txt_PrDesconto_Financeiro.Text = TbClientes.Fields("PR_DESCONTO_FINANCEIRO").Value.ToString
 
                     If Not IsDBNull(.Fields("DS_OBS_NF").Value) Then
                         txt_OBS.Text = .Fields("DS_OBS_NF").Value
@@ -301,7 +301,11 @@ Partial Public Class frm_Notas_Faturamento
 
                             Sql = String.Empty
 
-                            lbl_Vendedor_Indicador_Venda.Text = .Fields("DS_ENTIDADE").Value
+                            If .RecordCount > 0 AndAlso Not IsDBNull(.Fields("DS_ENTIDADE").Value) Then
+                                lbl_Vendedor_Indicador_Venda.Text = .Fields("DS_ENTIDADE").Value
+                            Else
+                                lbl_Vendedor_Indicador_Venda.Text = ""
+                            End If
                             .Close()
                             TbVendedorIndicador = Nothing
 
