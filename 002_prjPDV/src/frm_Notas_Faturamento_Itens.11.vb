@@ -33,6 +33,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
             Application.DoEvents()
 
             Dim rst As New ADODB.Recordset
+            Try
             With rst
                 Dim Ds_Sql As String
 
@@ -92,6 +93,9 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                 .Close()
             End With
+            Finally
+                If rst.State = 1 Then rst.Close()
+            End Try
 
             rst = Nothing
 
