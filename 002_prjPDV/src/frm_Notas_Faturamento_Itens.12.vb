@@ -141,7 +141,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                     Dim Perc_Saldo_Liquido As String = ((Saldo_Liquido / txt_VlUnitario.Text) * 100)
 
-                    If Saldo_Liquido < Margem_Minimo_Produto Then
+                    If CDbl(Saldo_Liquido) < CDbl(Margem_Minimo_Produto) Then
+                        rsRC.Close()
                         MsgBox("Valor de Venda não Pode ser Inferior a Margem Mínima de Venda do Produto.Verifique as Configurações do Produto.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         If MsgBox("DESEJA AUTORIZAR VENDA DESTE PRODUTO?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.Yes Then
                             frm_Chamou = Me.Name & "_Valor_Margem"
@@ -228,7 +229,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                         Dim Perc_Saldo_Liquido As String = ((Saldo_Liquido / txt_VlUnitario.Text) * 100)
 
-                        If Saldo_Liquido < Margem_Minimo_Produto_SubGrupo Then
+                        If CDbl(Saldo_Liquido) < CDbl(Margem_Minimo_Produto_SubGrupo) Then
+                            rsRC.Close()
                             MsgBox("Valor de Venda não Pode ser Inferior a Margem Mínima de Venda do Produto.Verifique as Configurações do Produto.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                             If MsgBox("DESEJA AUTORIZAR VENDA DESTE PRODUTO?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.Yes Then
                                 frm_Chamou = Me.Name & "_Valor_Margem"
