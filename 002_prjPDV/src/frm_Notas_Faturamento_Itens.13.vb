@@ -135,9 +135,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
             If Tb.RecordCount > 0 Then
                 With Tb
                     Do While Not .EOF
-                        ' A null VL_VENDA_DOIS makes CDbl throw, which ends the loop in the Catch.
-                        ' Rows updated before it stay updated.
-                        If CDbl(.Fields("VL_VENDA_DOIS").Value) > 0 Then
+                        ' A null VL_VENDA_DOIS is treated like zero, so that item keeps its price.
+                        If Not IsDBNull(.Fields("VL_VENDA_DOIS").Value) AndAlso CDbl(.Fields("VL_VENDA_DOIS").Value) > 0 Then
                             ' CStr uses the current culture, so the comma is replaced by a dot for
                             ' the SQL literal.
                             CnBanco.Execute("UPDATE TBL_NOTAS_FATURAMENTO_ITENS SET VL_UNITARIO = " & Replace(CStr(CDbl(.Fields("VL_VENDA_DOIS").Value)), ",", ".") & " WHERE CD_LANCAMENTO = " & .Fields("CD_LANCAMENTO").Value & " AND CD_ITEM =" & .Fields("CD_ITEM").Value & " AND CD_MATERIAL = " & .Fields("CD_MATERIAL").Value)
