@@ -113,6 +113,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                             Else
 
+                                Try
+
                                 If Get_Produto_Autorizado(ed_Cliente.Text, txt_Produto.Text, txt_Produto, Me) = False Then Exit Sub
 
                                 'Carrega Observação da Nota Fiscal
@@ -280,12 +282,16 @@ Partial Public Class frm_Notas_Faturamento_Itens
                                                 .ActiveConnection = CnBanco
                                                 .CursorLocation = CursorLocationEnum.adUseClient
 
+                                                If Trim(W_Sub_Grupo) <> "" Then
+
                                                 StrSql = "SELECT DS_GRUPO_EMBARQUE, NR_CLASSE_RISCO, NR_ONU FROM DBO.TBL_MATERIAIS_SUBGRUPO WHERE CD_SUBGRUPO = " & W_Sub_Grupo
 
 
                                                 Call Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Rst_Produto_Sub_Grupo, StrSql)
 
                                                 StrSql = String.Empty
+
+                                                If .RecordCount > 0 Then
 
                                                 If IsDBNull(!DS_GRUPO_EMBARQUE.Value) = False Then
                                                     txt_OBS.Text = txt_OBS.Text & "Grupo Embarque. " & Rst_Produto_Sub_Grupo!DS_GRUPO_EMBARQUE.Value & " "
@@ -299,10 +305,14 @@ Partial Public Class frm_Notas_Faturamento_Itens
                                                     txt_OBS.Text = txt_OBS.Text & "ONU: " & Rst_Produto_Sub_Grupo!NR_ONU.Value & " "
                                                 End If
 
+                                                End If
+
+                                                End If
+
 
                                             End With
 
-                                            Rst_Produto_Sub_Grupo.Close()
+                                            If Rst_Produto_Sub_Grupo.State = 1 Then Rst_Produto_Sub_Grupo.Close()
                                             Rst_Produto_Sub_Grupo = Nothing
 
 
@@ -444,9 +454,13 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                                 End If
 
+                                Finally
+                                    If .State = 1 Then .Close()
+                                End Try
+
                             End If
 
-                            .Close()
+                            If .State = 1 Then .Close()
 
                         End With
 
@@ -495,7 +509,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
                                 Call Get_Condicao_Especial()
 
                                 If IsNumeric(frm_Notas_Faturamento.txt_Moeda.Text) Then
-                                    txt_VlUnitario_Moeda.Text = Busca_Campo_Tabela(Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, "VL_COTACAO", "TBL_FINANCEIRO_MOEDAS_COTACAO", "VL_COTACAO > 0 AND CD_MOEDA = " & frm_Notas_Faturamento.txt_Moeda.Text, "TOP 1 VL_COTACAO", "", False)
+                                    txt_VlUnitario_Moeda.Text = Busca_Campo_Tabela(Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, "VL_COTACAO", "TBL_FINANCEIRO_MOEDAS_COTACAO", "VL_COTACAO > 0 AND CD_MOEDA = " & frm_Notas_Faturamento.txt_Moeda.Text, "TOP 1 VL_COTACAO", " ORDER BY DT_COTACAO DESC ", False)
                                 End If
 
                                 If X_Preco_Venda_Custo_Medio = True Then
