@@ -202,6 +202,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                         Consulta = String.Empty
 
+                        Try
                         If .RecordCount = 0 Then
                             Call Provider_Erro(frm_Principal.ErrorProvider, txt_Vendedor, "Nenhum Vendedor com este Código.")
                             e.Cancel = True
@@ -222,8 +223,10 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                         End If
 
+                        Finally
                         .Close()
                         Rst_QConsulta = Nothing
+                        End Try
                     End With
 
                 Else
@@ -339,6 +342,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                         End If
                     End If
+                    .Close()
                 End With
 
                 'CONFIGURADO POR ITEM
@@ -387,6 +391,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                         End If
                     End If
+                    .Close()
                 End With
 
                 'CONFIGURADO POR GRUPO
@@ -434,6 +439,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
                         End If
 
                     End If
+                    .Close()
                 End With
 
                 'CONFIGURADO PARA FILIAL
@@ -475,6 +481,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
                         End If
 
                     End If
+                    .Close()
                 End With
 
             End If
