@@ -27,6 +27,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
             If Tab.RecordCount > 0 Then
                 If Not IsDBNull(Tab.Fields.Item("NR_FCI").Value) Then
                     txt_NrFCI.Text = CStr(Tab.Fields.Item("NR_FCI").Value)
+                Else
+                    txt_NrFCI.Text = ""
                 End If
             Else
                 txt_NrFCI.Text = ""
@@ -206,6 +208,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
         Call SemFocus(txt_Lote, 1)
     End Sub
 
+    Private Obs_Lote_Anterior As String = ""
+
     Private Sub txt_Lote_Validating(sender As Object, e As ComponentModel.CancelEventArgs) Handles txt_Lote.Validating
         Try
             If txt_Lote.Text = "" Then
@@ -237,12 +241,15 @@ Partial Public Class frm_Notas_Faturamento_Itens
                     e.Cancel = True
                 Else
                     lbl_Lote.Text = CStr(Tab.Fields.Item("DS_LOTE").Value)
+                    If Obs_Lote_Anterior <> "" Then txt_OBS.Text = txt_OBS.Text.Replace(Obs_Lote_Anterior, "")
+                    Dim Inicio_Obs_Lote As Integer = txt_OBS.Text.Length
                     txt_OBS.Text &= "Lote: " & Tab.Fields.Item("DS_LOTE").Value & " "
                     txt_OBS.Text &= IIf(IsDBNull(Tab.Fields.Item("CD_SAFRA").Value), "", "Safra: " & Tab.Fields.Item("CD_SAFRA").Value) & " "
                     txt_OBS.Text &= IIf(IsDBNull(Tab.Fields.Item("DS_SAFRA").Value), "", Tab.Fields.Item("DS_SAFRA").Value) & " "
                     txt_OBS.Text &= IIf(IsDBNull(Tab.Fields.Item("DS_ESPECIE").Value), "", "Espécie: " & Tab.Fields.Item("DS_ESPECIE").Value) & " "
                     txt_OBS.Text &= IIf(IsDBNull(Tab.Fields.Item("DS_PENEIRA").Value), "", "Peneira: " & Tab.Fields.Item("DS_PENEIRA").Value) & " "
                     txt_OBS.Text &= IIf(IsDBNull(Tab.Fields.Item("DS_CERTIFICADO").Value), "", "Certificado: " & Tab.Fields.Item("DS_CERTIFICADO").Value) & " "
+                    Obs_Lote_Anterior = txt_OBS.Text.Substring(Inicio_Obs_Lote)
                     Call Provider_Erro(frm_Principal.ErrorProvider, txt_Lote, "")
                     If Verifica_Lote_Vencido(txt_Lote.Text) = True Then
                         Call Provider_Erro(frm_Principal.ErrorProvider, txt_Lote, "Lote Informado Está Vencido.")
