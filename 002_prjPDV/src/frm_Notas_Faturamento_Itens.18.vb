@@ -21,45 +21,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
                     Formata_Campos()
                     Exit Sub
                 Else
-                    frm_Principal.st_Status.Text = "Aguarde... Verificando Valor Máximo Desconto Forma de Pagamento."
-                    ' DoEvents lets the status bar message repaint before the blocking database
-                    ' lookup.
-                    Application.DoEvents()
-
-                    ' The per-payment-method limit comes from the payment method code on the
-                    ' parent invoice screen. Val then CLng turns non-numeric text there into code
-                    ' 0.
-                    Dim X_Pr_Maximo_Desconto = ""
-                    X_Pr_Maximo_Desconto = Busca_Campo_Tabela(Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, "PR_MAXIMO_DESCONTO", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " + CStr(CLng(Val(frm_Notas_Faturamento.txt_FrPagto.Text))), "", "", False)
-                    ' A missing or non-numeric configured limit is treated as 0.
-                    If Not IsNumeric(X_Pr_Maximo_Desconto) Then
-                        X_Pr_Maximo_Desconto = 0
-                    End If
-
-                    ' A limit of zero or less means no limit is configured, so any percentage up
-                    ' to 100 is accepted without authorization.
-                    If CDbl(X_Pr_Maximo_Desconto) > 0 Then
-                        If CDbl(txt_PrDesconto.Text) > CDbl(X_Pr_Maximo_Desconto) Then
-                            MsgBox("O Percentual de Desconto Informado não Autorizado para a Forma de Pagamento Atual." + vbCrLf +
-                                   "Percentual Máximo de Desconto Configurado: " + X_Pr_Maximo_Desconto, vbExclamation, My.Application.Info.Title)
-                            ' frm_Chamou is set to this form name plus "_Desconto_FrPagto" before
-                            ' the authorization screen is shown. The code reads
-                            ' X_Autorizou_Credito right after that call as the authorization
-                            ' outcome.
-                            frm_Chamou = Me.Name + "_Desconto_FrPagto"
-                            Centra_Pesquisa_Sem_Maximizar(frm_Autoriza_Credito)
-                            ' Without authorization, both discount fields go back to zero, so no
-                            ' partial discount is kept.
-                            If Not X_Autorizou_Credito Then
-                                txt_PrDesconto.Text = 0
-                                txt_VlDesconto.Text = 0
-                                txt_PrDesconto.Focus()
-                                Formata_Campos()
-                                Exit Sub
-                            End If
-                        End If
-                    End If
-
+                    ' The payment form's maximum is checked in Validating, which the Tab sent for
+                    ' Enter runs.
                     ' A non-empty cascade label means the discount amount was set by cascading
                     ' percentages, so Enter keeps that amount and only reformats. Otherwise the
                     ' amount is the total times the percentage, e.g. total 250.00 at 10% gives
@@ -111,6 +74,45 @@ Partial Public Class frm_Notas_Faturamento_Itens
                 txt_PrDesconto.Focus()
                 Formata_Campos()
                 Exit Sub
+            End If
+
+            frm_Principal.st_Status.Text = "Aguarde... Verificando Valor Máximo Desconto Forma de Pagamento."
+            ' DoEvents lets the status bar message repaint before the blocking database
+            ' lookup.
+            Application.DoEvents()
+
+            ' The per-payment-method limit comes from the payment method code on the
+            ' parent invoice screen. Val then CLng turns non-numeric text there into code
+            ' 0.
+            Dim X_Pr_Maximo_Desconto = ""
+            X_Pr_Maximo_Desconto = Busca_Campo_Tabela(Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, "PR_MAXIMO_DESCONTO", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " + CStr(CLng(Val(frm_Notas_Faturamento.txt_FrPagto.Text))), "", "", False)
+            ' A missing or non-numeric configured limit is treated as 0.
+            If Not IsNumeric(X_Pr_Maximo_Desconto) Then
+                X_Pr_Maximo_Desconto = 0
+            End If
+
+            ' A limit of zero or less means no limit is configured, so any percentage up
+            ' to 100 is accepted without authorization.
+            If CDbl(X_Pr_Maximo_Desconto) > 0 Then
+                If CDbl(txt_PrDesconto.Text) > CDbl(X_Pr_Maximo_Desconto) Then
+                    MsgBox("O Percentual de Desconto Informado não Autorizado para a Forma de Pagamento Atual." + vbCrLf +
+                           "Percentual Máximo de Desconto Configurado: " + X_Pr_Maximo_Desconto, vbExclamation, My.Application.Info.Title)
+                    ' frm_Chamou is set to this form name plus "_Desconto_FrPagto" before
+                    ' the authorization screen is shown. The code reads
+                    ' X_Autorizou_Credito right after that call as the authorization
+                    ' outcome.
+                    frm_Chamou = Me.Name + "_Desconto_FrPagto"
+                    Centra_Pesquisa_Sem_Maximizar(frm_Autoriza_Credito)
+                    ' Without authorization, both discount fields go back to zero, so no
+                    ' partial discount is kept.
+                    If Not X_Autorizou_Credito Then
+                        txt_PrDesconto.Text = 0
+                        txt_VlDesconto.Text = 0
+                        txt_PrDesconto.Focus()
+                        Formata_Campos()
+                        Exit Sub
+                    End If
+                End If
             End If
 
             ' Unlike the Enter path, this recomputes the amount from the percentage whether or not
@@ -187,7 +189,11 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
             ' The percentage is derived back from the amount, e.g. 25.00 / 250.00 × 100 = 10. The
             ' cascade label is cleared because the percentage no longer comes from a cascade.
-            txt_PrDesconto.Text = txt_VlDesconto.Text / ed_VlTotal.Text * 100
+            If CDbl(ed_VlTotal.Text) <> 0 Then
+                txt_PrDesconto.Text = txt_VlDesconto.Text / ed_VlTotal.Text * 100
+            Else
+                txt_PrDesconto.Text = 0
+            End If
             lbl_PrDesconto_Cascata.Text = ""
 
             Formata_Campos()
