@@ -80,6 +80,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
                 End With
                 ssql = "SELECT * FROM DBO.SEL_MATERIAIS_FICHA_TECNICA WHERE X_GERAR_ITEM_NFE = 1 AND CD_MATERIAL = " & txt_Produto.Text
                 Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Tabela, ssql)
+                Try
                 ssql = String.Empty
 
                 If Tabela.RecordCount > 0 Then
@@ -175,8 +176,10 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                 End If
 
+                Finally
                 Tabela.Close()
                 Tabela = Nothing
+                End Try
 
                 If CDbl(X_NR_GERAR_PRODUTOS_FICHA_TECNICA) = 2 Then
                     st_Status.Text = "Aguarde... Verificando se Gera Obs. Ficha Técnica."
