@@ -11,6 +11,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
     ''' </summary>
     Private Function Verifica_Estoque_Itens_NF() As Boolean
 
+        Dim Tabela As ADODB.Recordset = Nothing
+
         Try
 
             Dim Codigo_CME As Long = 0
@@ -88,7 +90,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
                     frm_Principal.st_Status.Text = "Aguarde... Verificando Estoque Disponível."
                     Application.DoEvents()
 
-                    Dim Tabela As New ADODB.Recordset
+                    Tabela = New ADODB.Recordset
                     Dim SQL As String = ""
 
                     With Tabela
@@ -158,13 +160,13 @@ Partial Public Class frm_Notas_Faturamento_Itens
                             If IsNumeric(Codigo_Lote) Then
 
                                 If Trim(Mensagem) <> "" Then
-                                    Mensagem = Mensagem & vbNewLine & vbNewLine & "Estoque Disponível: " & .Fields("NR_ESTOQUE_DISPONIVEL").Value &
+                                    Mensagem = Mensagem & vbNewLine & vbNewLine & "Estoque Disponível: " & "0,00" &
                                                vbNewLine & "Quantidade Solicitada: " & Quantidade & vbNewLine & "PRODUTO: " &
-                                                .Fields("CD_MATERIAL").Value & " - " & .Fields("DS_MATERIAL").Value & vbNewLine & "LOTE: " & Codigo_Lote
+                                                Codigo_Material & vbNewLine & "LOTE: " & Codigo_Lote
                                 Else
-                                    Mensagem = "Não Existe Estoque para o Lote Solicitado." & vbNewLine & vbNewLine & "Estoque Disponível: " & .Fields("NR_ESTOQUE_DISPONIVEL").Value &
+                                    Mensagem = "Não Existe Estoque para o Lote Solicitado." & vbNewLine & vbNewLine & "Estoque Disponível: " & "0,00" &
                                                vbNewLine & "Quantidade Solicitada: " & Quantidade & vbNewLine & "PRODUTO: " &
-                                                .Fields("CD_MATERIAL").Value & " - " & .Fields("DS_MATERIAL").Value & vbNewLine & "LOTE: " & Codigo_Lote
+                                                Codigo_Material & vbNewLine & "LOTE: " & Codigo_Lote
                                 End If
 
                             End If
@@ -210,9 +212,9 @@ Partial Public Class frm_Notas_Faturamento_Itens
                                 Else
 
                                         If Trim(Mensagem) <> "" Then
-                                            Mensagem = Mensagem & vbNewLine & vbNewLine & "Estoque Disponível: " & .Fields("NR_ESTOQUE_DISPONIVEL").Value &
+                                            Mensagem = Mensagem & vbNewLine & vbNewLine & "Estoque Disponível: " & "0,00" &
                                                    vbNewLine & "Quantidade Solicitada: " & Quantidade & vbNewLine & "PRODUTO: " &
-                                                    .Fields("CD_MATERIAL").Value & " - " & .Fields("DS_MATERIAL").Value & vbNewLine & "ALMOXARIFADO: " & .Fields("CD_ALMOXARIFADO").Value & " - " & .Fields("DS_ALMOXARIFADO").Value
+                                                    Codigo_Material & vbNewLine & "ALMOXARIFADO: " & Codigo_Almoxarifado
                                         Else
                                             ' When the warehouse has no rows, the codes come from
                                             ' the grid and the available figure is written as
@@ -254,6 +256,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
+            If Tabela IsNot Nothing AndAlso Tabela.State = 1 Then Tabela.Close()
         End Try
 
     End Function
