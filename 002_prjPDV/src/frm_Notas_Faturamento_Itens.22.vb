@@ -83,12 +83,12 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                 ' ISNULL turns missing values into 0, so CDbl and the text boxes get a number
                 ' instead of DBNull.
-                SQL = "SELECT NR_QUANTIDADE, ISNULL(VL_PIS,0) AS VL_PIS, ISNULL(VL_COFINS,0) AS VL_COFINS, " &
-                      "ISNULL(VL_TOTAL,0) AS VL_PRODUTOS, ISNULL(VL_BASE_ICMS,0) AS VL_BASE_ICMS, " &
-                      "ISNULL(VL_BASE_ICMS_SUBST,0) AS VL_BASE_ICMS_SUBST, ISNULL(VL_ICMS,0) AS VL_ICMS, " &
-                      "ISNULL(VL_IPI,0) AS VL_IPI, ISNULL(VL_ICMS_SUBST,0)  AS VL_ICMS_SUBST, " &
-                      "ISNULL(VL_DESCONTO_ITEM,0) AS VL_DESCONTO FROM DBO.SEL_NOTAS_FATURAMENTO_ITENS " &
-                      "WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ")" & sCompl_SQL
+                SQL = "SELECT SUM(NR_QUANTIDADE) AS NR_QUANTIDADE, ISNULL(SUM(VL_PIS),0) AS VL_PIS, ISNULL(SUM(VL_COFINS),0) AS VL_COFINS, " &
+                      "ISNULL(SUM(VL_TOTAL),0) AS VL_PRODUTOS, ISNULL(SUM(VL_BASE_ICMS),0) AS VL_BASE_ICMS, " &
+                      "ISNULL(SUM(VL_BASE_ICMS_SUBST),0) AS VL_BASE_ICMS_SUBST, ISNULL(SUM(VL_ICMS),0) AS VL_ICMS, " &
+                      "ISNULL(SUM(VL_IPI),0) AS VL_IPI, ISNULL(SUM(VL_ICMS_SUBST),0)  AS VL_ICMS_SUBST, " &
+                      "ISNULL(SUM(VL_DESCONTO_ITEM),0) AS VL_DESCONTO FROM DBO.SEL_NOTAS_FATURAMENTO_ITENS " &
+                      "WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ")" & sCompl_SQL & " HAVING COUNT(*) > 0"
 
                 .Open(SQL, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
                 SQL = String.Empty
