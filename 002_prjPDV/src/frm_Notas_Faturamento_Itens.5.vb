@@ -445,7 +445,9 @@ Partial Public Class frm_Notas_Faturamento_Itens
         Catch ex As Exception
             ' Cancels only recordset edits not yet sent by Update. Rows already written and UPDATE
             ' statements already run stay in the database.
-            Call TbNotaFaturamentoItens.CancelUpdate()
+            If (TbNotaFaturamentoItens.State And ObjectStateEnum.adStateOpen) <> 0 Then
+                Call TbNotaFaturamentoItens.CancelUpdate()
+            End If
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Name, Nothing)
             Exit Sub
         End Try
