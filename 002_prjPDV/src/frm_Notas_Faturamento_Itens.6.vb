@@ -21,6 +21,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
     ''' from 1.
     ''' </summary>
     Private Sub Comissao_Vendedor_Agrupado()
+        Dim vlTransacao As Boolean = False
         Try
             ' Int64.Parse throws on empty or non-numeric text, so nothing is written and the error
             ' goes to the Catch block.
@@ -30,12 +31,14 @@ Partial Public Class frm_Notas_Faturamento_Itens
                 vlProduto As Int64 = Int64.Parse(txt_Produto.Text),
                 vlVendedor As Int64 = Int64.Parse(Me.txt_Vendedor.Text)
             ' Any existing commission row for this launch and item ends the method, so calling it
-            ' again never adds duplicates. Rows here are not written in a transaction, so if an
-            ' error stops the method partway, the rows already written stay and a retry skips this
-            ' item.
+            ' again never adds duplicates. Rows here are written in a transaction, so if an
+            ' error stops the method partway, the rows already written are undone and a retry
+            ' writes this item again.
             If Funcoes.Busca_Count("TBL_NOTAS_FATURAMENTO_ITENS_COMISSOES", "CD_LANCAMENTO = " & vlLancamento & " AND CD_ITEM_VENDA = " & vlItemVenda) > 0 Then
                 Exit Sub
             End If
+            Call CnBanco.BeginTrans()
+            vlTransacao = True
             Dim vlMax As Int64,
                 vlSubGrupo As String
 
@@ -89,6 +92,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
                                             "            CD_USUARIOAT)" & _
                                          "VALUES" & _
                                             "                                                (" & vlLancamento & ", " & vlItemVenda & ", " & CStr(vlMax + 1) & ", " & vlVendedor & "," & Codigo_Usuario & "," & Codigo_Usuario & ")")
+                    Call CnBanco.CommitTrans()
+                    vlTransacao = False
                     frm_Principal.st_Status.Text = "Pronto."
                     ' When commission is split, the seller's partner table is never consulted.
                     Exit Sub
@@ -171,8 +176,14 @@ Partial Public Class frm_Notas_Faturamento_Itens
                     rs = Nothing
                 End With
             End If
+            Call CnBanco.CommitTrans()
+            vlTransacao = False
             Me.st_Status.Text = "Pronto."
         Catch ex As Exception
+            If vlTransacao Then
+                vlTransacao = False
+                Call CnBanco.RollbackTrans()
+            End If
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
