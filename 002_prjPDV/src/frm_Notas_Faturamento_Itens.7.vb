@@ -95,8 +95,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
                 If IsNumeric(.Fields("CD_TABELA_PRECO_ENTIDADE").Value) = True Then Cod_Tabela_Preco_Validar = CStr(.Fields("CD_TABELA_PRECO_ENTIDADE").Value)
                 If IsNumeric(.Fields("CD_OBRA").Value) = True Then txt_Obra.Text = CStr(.Fields("CD_OBRA").Value)
 
-                Al_PIS = CStr(.Fields("AL_PIS").Value)
-                Al_COFINS = CStr(.Fields("AL_COFINS").Value)
+                If IsNumeric(.Fields("AL_PIS").Value) = True Then Al_PIS = CStr(.Fields("AL_PIS").Value) Else Al_PIS = 0
+                If IsNumeric(.Fields("AL_COFINS").Value) = True Then Al_COFINS = CStr(.Fields("AL_COFINS").Value) Else Al_COFINS = 0
 
                 If IsDBNull(.Fields("DS_INFO_ADICIONAL_NFE").Value) = False Then txt_OBS.Text = CStr(.Fields("DS_INFO_ADICIONAL_NFE").Value)
                 If IsDBNull(.Fields("NR_FICHA_IMPORTACAO").Value) = False Then txt_NrFCI.Text = CStr(.Fields("NR_FICHA_IMPORTACAO").Value)
@@ -157,6 +157,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
             End If
 
             Controla_Botoes(4)
+
+            Loading_Fim()
 
             frm_Principal.st_Status.Text = "Pronto."
 

@@ -142,8 +142,8 @@ Partial Public Class frm_Orcamentos_Itens
                     If IsNumeric(.Fields("CD_DEPARTAMENTO").Value) Then txt_Departamento.Text = .Fields("CD_DEPARTAMENTO").Value
                     If IsNumeric(.Fields("CD_SUBDEPARTAMENTO").Value) Then txt_SubDepartamento.Text = .Fields("CD_SUBDEPARTAMENTO").Value
                     If IsNumeric(.Fields("VL_CUSTO_DIGITADO").Value) Then txt_VlCusto.Text = .Fields("VL_CUSTO_DIGITADO").Value
-                    Al_PIS = .Fields("AL_PIS").Value
-                    Al_COFINS = .Fields("AL_COFINS").Value
+                    If IsNumeric(.Fields("AL_PIS").Value) Then Al_PIS = .Fields("AL_PIS").Value Else Al_PIS = 0
+                    If IsNumeric(.Fields("AL_COFINS").Value) Then Al_COFINS = .Fields("AL_COFINS").Value Else Al_COFINS = 0
                     If IsNumeric(.Fields("VL_UNITARIO_MOEDA").Value) Then txt_VlUnitario_Moeda.Text = .Fields("VL_UNITARIO_MOEDA").Value
                     If IsNumeric(.Fields("VL_TOTAL_MOEDA").Value) Then ed_VlTotal_Moeda.Text = .Fields("VL_TOTAL_MOEDA").Value
                     If IsDate(.Fields("DT_ENTREGA").Value) Then txt_DtEntrega.Text = .Fields("DT_ENTREGA").Value

@@ -385,8 +385,8 @@ Partial Public Class frm_Outras_Notas_Itens
                     If Not IsDBNull(.Fields("DS_LOGINAT").Value) Then lbl_UsuarioAt.Text = CStr(.Fields("DS_LOGINAT").Value)
                     If IsDate(.Fields("DT_CADASTRO").Value) Then lbl_DtCadastro.Text = CStr(.Fields("DT_CADASTRO").Value)
                     If IsDate(.Fields("DT_ATUALIZACAO").Value) Then lbl_DtAtualizacao.Text = CStr(.Fields("DT_ATUALIZACAO").Value)
-                    Al_PIS = CStr(.Fields("AL_PIS").Value)
-                    Al_COFINS = CStr(.Fields("AL_COFINS").Value)
+                    If IsNumeric(.Fields("AL_PIS").Value) Then Al_PIS = CStr(.Fields("AL_PIS").Value) Else Al_PIS = "0"
+                    If IsNumeric(.Fields("AL_COFINS").Value) Then Al_COFINS = CStr(.Fields("AL_COFINS").Value) Else Al_COFINS = "0"
 
                     txt_Motivo_VlUnitario.Text = If(IsDBNull(.Fields("DS_MOTIVO_VL_UNITARIO").Value), "", CStr(.Fields("DS_MOTIVO_VL_UNITARIO").Value))
                     txt_Motivo_VlUnitario.Visible = txt_Motivo_VlUnitario.Text <> ""
