@@ -279,18 +279,21 @@ Partial Public Class frm_Notas_Faturamento_Itens
                                 "';' + TBL_ENTIDADES_1.DS_FILIAIS_ACESSO + ';' LIKE '%;" & Codigo_Filial & ";%')"
                 Call Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst, StrSQL)
                 StrSQL = String.Empty
-                If .RecordCount > 0 Then
-                    ' Only the first matching row is used.
-                    txt_Vendedor.Text = .Fields("CD_VENDEDOR").Value
-                    lbl_Vendedor.Text = .Fields("DS_ENTIDADE").Value
-                    ' The Validating handler is called directly, so the same checks run as when
-                    ' the user leaves the field. The Cancel result is not read.
-                    Dim Cancela As New System.ComponentModel.CancelEventArgs
-                    Call txt_Vendedor_Validating(Me, Cancela)
-                End If
-                ' The recordset is closed only on success. An exception goes straight to the
-                ' handler.
-                .Close()
+                Try
+                    If .RecordCount > 0 Then
+                        ' Only the first matching row is used.
+                        txt_Vendedor.Text = .Fields("CD_VENDEDOR").Value
+                        lbl_Vendedor.Text = .Fields("DS_ENTIDADE").Value
+                        ' The Validating handler is called directly, so the same checks run as when
+                        ' the user leaves the field. The Cancel result is not read.
+                        Dim Cancela As New System.ComponentModel.CancelEventArgs
+                        Call txt_Vendedor_Validating(Me, Cancela)
+                    End If
+                Finally
+                    ' The recordset is closed on every path. An exception then goes to the
+                    ' handler.
+                    .Close()
+                End Try
             End With
             Rst = Nothing
         Catch ex As Exception
