@@ -378,7 +378,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                 sSQL = "SELECT X_DUPLICATA FROM DBO.TBL_FINANCEIRO_CARTEIRA WHERE (CD_CARTEIRA = " & Val(Me.Dados_Cabecalho.Cod_Carteira.Text) & ")"
 
                 ' Val turns an empty or non-numeric wallet code into 0. If no wallet row matches,
-                ' reading X_DUPLICATA raises an error that the catch reports.
+                ' printing is refused as for a wallet that does not allow it.
                 Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbCarteiras, sSQL)
 
                 '=======================================================================================================
@@ -388,9 +388,10 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                 '-----------------------------------------------------------------------------------
                 ' Verificando se Carteira Permite Impressão. 
                 '-----------------------------------------------------------------------------------
-                If .Fields("X_DUPLICATA").Value = False Then
+                If .EOF OrElse .Fields("X_DUPLICATA").Value = False Then
 
                     MsgBox("Não é Permitida a Impressão de Duplicata para a Carteira:" & vbCr & Trim(Me.Dados_Cabecalho.Cod_Carteira.Text) & " - " & Me.Dados_Cabecalho.Ds_Carteira.Text, MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, My.Application.Info.Title)
+                    .Close()
                     Exit Sub
 
                 End If
