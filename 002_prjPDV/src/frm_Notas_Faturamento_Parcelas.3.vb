@@ -59,6 +59,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
     End Sub
 
     Private Sub Gravar(Comando As Byte)
+        Dim Parcela_Nova As Boolean = False
         Try
             'Prepara Status
             If Not btn_Salvar.Enabled Then Exit Sub
@@ -82,7 +83,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
             End If
 
 
-            If IsDate(txt_DtVencimento.Text) Then
+            If IsDate(txt_DtVencimento.Text) AndAlso IsDate(Dados_Cabecalho.Dt_Emissao.Text) Then
                 If CDate(txt_DtVencimento.Text) < CDate(Dados_Cabecalho.Dt_Emissao.Text) Then
                     Provider_Erro(frm_Principal.ErrorProvider, txt_DtVencimento, "A Data de Vencimento não pode ser anterior a Data de Emissão.")
                     Exit Sub
@@ -119,6 +120,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                 If Not IsNumeric(ed_NrParcela.Text) Then
 
                     .AddNew()
+                    Parcela_Nova = True
                     ed_NrParcela.Text = Busca_MaxItem("NR_PARCELA", "TBL_NOTAS_FATURAMENTO_PARCELAS", "CD_LANCAMENTO = " & Dados_Cabecalho.Cod_Lancamento.Text)
 
                     .Fields("NR_PARCELA").Value = ed_NrParcela.Text
@@ -141,6 +143,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                 .Fields("DT_ATUALIZACAO").Value = Busca_DataHora_Servidor(4)
 
                 .Update()
+                Parcela_Nova = False
 
             End With
 
@@ -163,7 +166,10 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
             st_Status.Text = "Pronto."
 
         Catch Ex As Exception
-            TbNotaFaturamentoParcelas.CancelUpdate()
+            If TbNotaFaturamentoParcelas.State = ADODB.ObjectStateEnum.adStateOpen Then
+                If Parcela_Nova Then ed_NrParcela.Text = ""
+                TbNotaFaturamentoParcelas.CancelUpdate()
+            End If
             Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
 
