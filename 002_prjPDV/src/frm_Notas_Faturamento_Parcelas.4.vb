@@ -9,8 +9,8 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Renumbers this invoice's installments as 1..n in the order the client-side snapshot returns
-    ''' them. For example, stored numbers 1, 3, 4 become 1, 2, 3. A non-numeric ed_Lancamento makes
+    ''' Renumbers this invoice's installments as 1..n in the order of their stored numbers. For
+    ''' example, stored numbers 1, 3, 4 become 1, 2, 3. A non-numeric ed_Lancamento makes
     ''' CLng throw, and the error goes to Trata_Erros with nothing updated.
     ''' </summary>
     Private Sub Atualiza_Numero_Parcelas()
@@ -26,7 +26,8 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
                 Dim Sql = "SELECT * FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS " &
-                          "WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ")"
+                          "WHERE (CD_LANCAMENTO = " & CLng(ed_Lancamento.Text) & ") " &
+                          "ORDER BY NR_PARCELA"
 
                 Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, RsTemp, Sql)
 
@@ -448,7 +449,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
         e.KeyChar = Convert.ToChar(Funcoes.NumerosD(Convert.ToInt32(e.KeyChar), Me.ActiveControl.Text))
     End Sub
 
-    Private Sub txt_VlParcela_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_VlParcela.LocationChanged
+    Private Sub txt_VlParcela_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_VlParcela.LostFocus
         SemFocus(txt_VlParcela, 1)
     End Sub
 

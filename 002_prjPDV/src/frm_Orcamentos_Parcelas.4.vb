@@ -20,7 +20,7 @@ Partial Public Class frm_Orcamentos_Parcelas
 
             ' Val gives 0 for non-numeric text, so a blank quote code selects no rows and nothing
             ' is renumbered.
-            SqlOrcProd = "SELECT * FROM DBO.TBL_ORCAMENTOS_PARCELAS WHERE (CD_ORCAMENTO = " & CLng(Val(ed_Orcamento.Text)) & ")"
+            SqlOrcProd = "SELECT * FROM DBO.TBL_ORCAMENTOS_PARCELAS WHERE (CD_ORCAMENTO = " & CLng(Val(ed_Orcamento.Text)) & ") ORDER BY NR_PARCELA"
             Abrir_RecordSet(MethodBase.GetCurrentMethod.Name, Me.Name, TbOrcProd, SqlOrcProd)
             SqlOrcProd = ""
             If TbOrcProd.RecordCount > 0 Then

@@ -892,7 +892,7 @@ Public Class frm_Outras_Notas_Parcelas
                 Dim StrSql As String
                 .ActiveConnection = ConexaoBd.CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
-                StrSql = "SELECT * FROM DBO.TBL_NOTAS_EMITIDAS_PARCELAS WHERE (CD_NOTA = " & CLng(ed_Nota.Text) & ")"
+                StrSql = "SELECT * FROM DBO.TBL_NOTAS_EMITIDAS_PARCELAS WHERE (CD_NOTA = " & CLng(ed_Nota.Text) & ") ORDER BY NR_PARCELA"
                 Call Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbAtualizaParcela, StrSql)
                 StrSql = String.Empty
 

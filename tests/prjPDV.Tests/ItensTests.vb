@@ -103,6 +103,49 @@ Public Class ItensTests
                       "Gravada: NR_PARCELA 1,00, VL_PARCELA 10,00", "Gravada: NR_PARCELA 2,00, VL_PARCELA 12,50"}, Textos.Where(Function(t) t.StartsWith("Gravada: ")))
     End Sub
 
+    ' A note's three instalments saved in its window, the first one's row then rewritten (as any
+    ' change of it does, which puts it last in the table) and the second deleted, confirmed: the two
+    ' left are numbered 1 and 2 again (the branch set to recalculation method 1).
+    Private Shared Sub Renumerar_Nota(Logon As Form)
+        Dim Codigo = ""
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET NR_METODO_RECALCULAR_PARCELAS = 1")
+        Try
+            Codigo = Documento("mnu_Cadastros_NFe", "frm_Notas_Faturamento", {({"txt_Cliente", "20"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_Tipo_NFe", "1"}), ({"txt_Frete", "9"}), ({"txt_SerieNF", "1"})},
+                               Sub(Janela)
+                                   ClientesTests.NaJanela("frm_Notas_Faturamento_Parcelas", Sub(Parcelas)
+                                                                                               For Each Linha In {({"10", "30"}), ({"12,5", "60"}), ({"15", "90"})}
+                                                                                                   ClientesTests.Tecla(Parcelas, "Cd_Novo")
+                                                                                                   Digitar(Parcelas, "txt_VlParcela", Linha(0))
+                                                                                                   Digitar(Parcelas, "txt_DtVencimento", Date.Today.AddDays(CInt(Linha(1))).ToString("dd/MM/yyyy"))
+                                                                                                   ClientesTests.Tecla(Parcelas, "Cd_Salvar")
+                                                                                               Next
+                                                                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_NOTAS_FATURAMENTO_PARCELAS SET VL_PARCELA = VL_PARCELA WHERE CD_LANCAMENTO = " & Val(Codigo) & " AND NR_PARCELA = 1")
+                                                                                               Dim Grade = CType(Parcelas.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                                               Grade.CurrentCell = Grade.Rows(1).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                                               GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                                               Programa.Sim.Add("Confirma Exclusão Parcela Nr. : " & ClientesTests.Texto(Parcelas, "ed_NrParcela") & "?")
+                                                                                               ClientesTests.Tecla(Parcelas, "Cd_Editar")
+                                                                                               ClientesTests.Tecla(Parcelas, "Cd_Excluir")
+                                                                                               Programa.Sim.Clear()
+                                                                                           End Sub)
+                                   Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                                   ClientesTests.Menu(Janela, "btn_Detalhamento_Parcelas")
+                               End Sub)
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET NR_METODO_RECALCULAR_PARCELAS = NULL")
+        End Try
+        VendaTests.AnotarLinhas("Restam: ", "SELECT NR_PARCELA FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS WHERE CD_LANCAMENTO = " & Val(Codigo) & " ORDER BY NR_PARCELA")
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS WHERE CD_LANCAMENTO = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Val(Codigo))
+    End Sub
+
+    <Fact>
+    Public Sub Parcelas_ExcluidaNaNota_AsOutrasRenumeradas1e2()
+        Dim Textos = Programa.Executar(AddressOf Renumerar_Nota)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Equal({"Restam: NR_PARCELA 1,00", "Restam: NR_PARCELA 2,00"}, Textos.Where(Function(t) t.StartsWith("Restam: ")))
+    End Sub
+
     ' A service order's service (Detalhamento Serviços): a service of 2 x 40,00 by the seed's
     ' employee, its subdepartment chosen in its search; saved, found again and in the order's total.
     Private Shared Sub Servir(Logon As Form)
