@@ -220,7 +220,9 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
             Application.DoEvents()
 
             Dim rst_Dias As New ADODB.Recordset
+            Dim Transacao_Aberta As Boolean = False
 
+            Try
             With rst_Dias
                 .ActiveConnection = ConexaoBd.CnBanco
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
@@ -317,6 +319,9 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                             Calcula_Melhor_Dia_Convenio(CLng(Me.Dados_Cabecalho.Cd_Convenio.Text), Dia_Melhor_Data, Data_Parcela)
                         End If
 
+                        ConexaoBd.CnBanco.BeginTrans()
+                        Transacao_Aberta = True
+
                         While Not (.EOF)
 
                             'Gerar Diferença Primeira Parcela...
@@ -393,7 +398,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
 
                                             End If
 
-                                            Ultima_Dt = Dia_Melhor_Data & "/" & DatePart(DateInterval.Month, CDate(Ultima_Dt)) & "/" & DatePart(DateInterval.Year, CDate(Ultima_Dt))
+                                            Ultima_Dt = Monta_Data_Melhor_Dia(Dia_Melhor_Data, CDate(Ultima_Dt))
 
                                             ' If the issue day is past the Data_Parcela cut-off,
                                             ' the first due date moves to the following month.
@@ -401,14 +406,14 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                                             ' base month March gives day 10 of April.
                                             If DateAndTime.Day(CDate(Dados_Cabecalho.Dt_Emissao.Text)) > Convert.ToInt32(Data_Parcela) Then
 
-                                                Ultima_Dt = Dia_Melhor_Data & "/" & DatePart(DateInterval.Month, CDate(Ultima_Dt).AddMonths(1)) & "/" & DatePart(DateInterval.Year, CDate(Ultima_Dt))
+                                                Ultima_Dt = Monta_Data_Melhor_Dia(Dia_Melhor_Data, CDate(Ultima_Dt).AddMonths(1))
 
-                                            ElseIf Month(CDate(Ultima_Dt)) <= Month(CDate(Dados_Cabecalho.Dt_Emissao.Text)) Then
+                                            ElseIf (Year(CDate(Ultima_Dt)) * 12 + Month(CDate(Ultima_Dt))) <= (Year(CDate(Dados_Cabecalho.Dt_Emissao.Text)) * 12 + Month(CDate(Dados_Cabecalho.Dt_Emissao.Text))) Then
 
                                                 ' When the offset did not reach a later month than
                                                 ' the issue month, the first due date stays in the
                                                 ' issue month on the best day.
-                                                Ultima_Dt = Dia_Melhor_Data & "/" & DatePart(DateInterval.Month, CDate(Dados_Cabecalho.Dt_Emissao.Text)) & "/" & DatePart(DateInterval.Year, CDate(Ultima_Dt))
+                                                Ultima_Dt = Monta_Data_Melhor_Dia(Dia_Melhor_Data, CDate(Dados_Cabecalho.Dt_Emissao.Text))
 
                                             End If
 
@@ -426,17 +431,16 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                                                     Ultima_Dt = CDate(Dt_Entrega).AddDays(.Fields("Nr_Dias").Value)
                                                 Else
 
-                                                    Ultima_Dt = CDate(Ultima_Dt).AddDays(.Fields("Nr_Dias").Value)
+                                                    Ultima_Dt = CDate(Dados_Cabecalho.Dt_Emissao.Text).AddDays(.Fields("Nr_Dias").Value)
 
                                                 End If
 
                                             Else
 
                                                 ' Later instalments keep the best day and advance by
-                                                ' the gap in days from the previous item. Ano_Base
-                                                ' only moves forward when the previous due date is
-                                                ' in December, so a 30-day gap from December lands
-                                                ' in January of the next year.
+                                                ' the gap in days from the previous item. The month
+                                                ' and the year both come from the previous due date
+                                                ' plus that gap.
                                                 Data_Base = DatePart(DateInterval.Month, CDate(Ultima_Dt))
                                                 If IsNumeric(Data_Base) Then
                                                     If Convert.ToInt32(Data_Base) = 12 Then
@@ -449,7 +453,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                                                 ' days give a gap of 30.
                                                 Num_Parcela = (.Fields("Nr_Dias").Value - Ajuste_Parcela_Dias)
 
-                                                Ultima_Dt = Dia_Melhor_Data & "/" & DatePart(DateInterval.Month, CDate(Ultima_Dt).AddDays(Num_Parcela)) & "/" & Ano_Base
+                                                Ultima_Dt = Monta_Data_Melhor_Dia(Dia_Melhor_Data, CDate(Ultima_Dt).AddDays(Num_Parcela))
 
                                                 Ajuste_Parcela_Dias = .Fields("Nr_Dias").Value
 
@@ -669,6 +673,9 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
 
                         End If
 
+                        ConexaoBd.CnBanco.CommitTrans()
+                        Transacao_Aberta = False
+
                     Else
                         MsgBox("Documento sem Valor Financeiro.", MsgBoxStyle.Critical, My.Application.Info.Title)
                     End If
@@ -685,12 +692,16 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                 .Close()
                 rst_Dias = Nothing
             End With
+            Finally
+                If Transacao_Aberta Then ConexaoBd.CnBanco.RollbackTrans()
+                If rst_Dias IsNot Nothing AndAlso rst_Dias.State <> ADODB.ObjectStateEnum.adStateClosed Then rst_Dias.Close()
+            End Try
 
             st_Status.Text = "Pronto."
 
         Catch ex As Exception
-            ' Any conversion or database error ends up here. Instalments already inserted by
-            ' earlier Execute calls remain in the table.
+            ' Any conversion or database error ends up here. Instalments inserted by earlier
+            ' Execute calls in this run have already been rolled back.
             Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
@@ -701,6 +712,16 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
     ''' </summary>
     Private Function Codigo_Sql(ByVal Valor As String) As String
         Return CLng(Valor).ToString(System.Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    ''' <summary>
+    ''' Builds a day-first date text with the best day in the month and year of Data_Ref,
+    ''' limited to the last day of that month.
+    ''' </summary>
+    Private Function Monta_Data_Melhor_Dia(ByVal Dia As String, ByVal Data_Ref As Date) As String
+        Dim Qtd_Dias_Mes As Integer = DateTime.DaysInMonth(Data_Ref.Year, Data_Ref.Month)
+        If CInt(Dia) > Qtd_Dias_Mes Then Dia = Format(Qtd_Dias_Mes, "00")
+        Return Dia & "/" & Data_Ref.Month & "/" & Data_Ref.Year
     End Function
 
 #End Region
