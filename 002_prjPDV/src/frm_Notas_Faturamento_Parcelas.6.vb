@@ -6,6 +6,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
     Inherits System.Windows.Forms.Form
 
 #Region "Variaveis Locais"
+    Private Gerando_Parcelas As Boolean = False
 #End Region
 
     ''' <summary>
@@ -232,16 +233,17 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
             End If
 
             '[verificar se tem percentual de entrada semente primeira parcela]
+            If Pr_Entrada = "" Then Pr_Entrada = "False"
             If CBool(Pr_Entrada) Then
                 ' The entry percentage is asked for only when the payment form enables it.
                 ' Installment 1 is that percentage of the total.
-                Percent_Primeira_Parcela = InputBox("Digite o Percentual de Entrada : ", "Percentual de Entrada: ", "")
-                If Not IsNumeric(Percent_Primeira_Parcela) Then
+                Dim Texto_Entrada As String = InputBox("Digite o Percentual de Entrada : ", "Percentual de Entrada: ", "")
+                If Not IsNumeric(Texto_Entrada) Then
                     MsgBox("Percentual de Entrada Inválido!", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
                     Exit Sub
                 Else
-                    Percent_Primeira_Parcela = Format(Percent_Primeira_Parcela, "Standard")
+                    Percent_Primeira_Parcela = Format(CDbl(Texto_Entrada), "Standard")
 
                     '[calcula parcela 1]
                     Valor_Parcela = (Valor_Total * (Format(Percent_Primeira_Parcela, "Standard") / 100))
@@ -445,6 +447,8 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
     ''' generation.
     ''' </summary>
     Private Sub btn_GerarParcelas_Click(sender As System.Object, e As System.EventArgs) Handles btn_GerarParcelas.Click
+        If Gerando_Parcelas Then Exit Sub
+        Gerando_Parcelas = True
         Try
             '[informacao de percentual de divisao para a primeira parcela]
             If Trim(txt_Intervalos_Pagamento.Text) <> "" Then
@@ -457,6 +461,8 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
             End If
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            Gerando_Parcelas = False
         End Try
     End Sub
 
@@ -508,6 +514,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
             '[chama rotina para emitir duplicatas]
             Relatorio_Duplicata()
         Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
 

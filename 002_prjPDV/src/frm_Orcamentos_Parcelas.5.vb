@@ -11,7 +11,11 @@ Imports Mivorio.Empresarial.Utilitarios
 Partial Public Class frm_Orcamentos_Parcelas
     Inherits Form
 
+    Private Gerando_Parcelas As Boolean = False
+
     Private Sub btn_GerarParcelas_Click(sender As Object, e As EventArgs) Handles btn_GerarParcelas.Click
+        If Gerando_Parcelas Then Exit Sub
+        Gerando_Parcelas = True
         Try
             Dim Valor_Total As Double
             Dim Valor_Parcela As Double
@@ -594,6 +598,8 @@ Partial Public Class frm_Orcamentos_Parcelas
             ' There is no transaction here, so rows inserted before an error stay in the table.
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
 
+        Finally
+            Gerando_Parcelas = False
         End Try
 
     End Sub

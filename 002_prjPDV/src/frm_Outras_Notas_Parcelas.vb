@@ -1429,6 +1429,8 @@ Public Class frm_Outras_Notas_Parcelas
         End Try
     End Sub
 
+    Private Gerando_Parcelas As Boolean = False
+
     Private Sub btn_GerarParcelas_Click(sender As System.Object, e As System.EventArgs) Handles btn_GerarParcelas.Click
         '-----------------------------------------------
         'Nome do sub:  btn_GerarParcelas_Click
@@ -1438,6 +1440,8 @@ Public Class frm_Outras_Notas_Parcelas
         Dim X_Valor_Parcela As Double
         Dim X_Valor_SemDiferenca As Double
         '
+        If Gerando_Parcelas Then Exit Sub
+        Gerando_Parcelas = True
         Try
 
             ' Installments are generated only into an empty grid, so existing ones are never
@@ -1697,6 +1701,8 @@ Public Class frm_Outras_Notas_Parcelas
             st_Status.Text = "Pronto."
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            Gerando_Parcelas = False
         End Try
     End Sub
 
