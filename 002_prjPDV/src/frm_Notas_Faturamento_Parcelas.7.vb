@@ -44,6 +44,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
 
                 wSql = String.Empty
 
+                Try
                 If rst_Carteira.RecordCount = 0 Then
                     Call Provider_Erro(frm_Principal.ErrorProvider, txt_Carteira, "Nenhum Registro com este Código.")
                     ' Cancelling keeps focus in the box until a code that exists is typed.
@@ -53,8 +54,10 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                     Call Provider_Erro(frm_Principal.ErrorProvider, txt_Carteira, "")
                 End If
 
+                Finally
                 rst_Carteira.Close()
                 rst_Carteira = Nothing
+                End Try
             Else
                 lbl_Carteira.Text = ""
                 Call Provider_Erro(frm_Principal.ErrorProvider, txt_Carteira, "")
@@ -85,7 +88,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
         Call ComFocus(txt_Intervalos_Pagamento, "Intervalo Vencimentos [Ex: 30/60/90].", 0)
     End Sub
 
-    Private Sub txt_Intervalos_Pagamento_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Intervalos_Pagamento.LocationChanged
+    Private Sub txt_Intervalos_Pagamento_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_Intervalos_Pagamento.LostFocus
         Call SemFocus(txt_Intervalos_Pagamento, 1)
     End Sub
 
