@@ -157,6 +157,7 @@ Partial Public Class frm_Orcamentos
                 .Update()
 
                 Codigo_NotaFiscal = .Fields("CD_LANCAMENTO").Value
+                .Close()
 
             End With
 
