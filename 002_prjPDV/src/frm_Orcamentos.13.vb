@@ -159,6 +159,8 @@ Partial Public Class frm_Orcamentos
                     Else
                         ' A quote without items cancels the whole transaction, so no empty order
                         ' header is left behind. No message is shown in this case.
+                        .Close()
+                        rsitens = Nothing
                         Call Transacao_Cancelar(Me)
                         Exit Sub
                     End If
@@ -239,15 +241,15 @@ Partial Public Class frm_Orcamentos
                                                 ' AJUSTADO PARA CONSUMIR TODAS AS FICHAS TÉCNICAS
                                                 If IsDBNull(.Fields("DS_REGRA_TABELA").Value) = False Then
                                                     ' A rule, when present, overrides that quantity. If
-                                                    ' the rule yields nothing or fails, the produced
-                                                    ' quantity comes back in its place.
-                                                    NR_QUANTIDADE_APONTADA = Get_Regra_Consumo_Sem_Tabela(.Fields("CD_MATERIAL_FICHA_TECNICA").Value, .Fields("DS_REGRA_TABELA").Value, NR_QUANTIDADE_PRODUZIDA)
+                                                    ' the rule yields nothing or fails, the quantity
+                                                    ' above is kept in its place.
+                                                    NR_QUANTIDADE_APONTADA = Get_Regra_Consumo_Sem_Tabela(.Fields("CD_MATERIAL_FICHA_TECNICA").Value, .Fields("DS_REGRA_TABELA").Value, NR_QUANTIDADE_APONTADA)
                                                 End If
 
                                                 frm_Principal.st_Status.Text = "Aguarde... Buscando Custo Médio do Produto - " & .Fields("CD_MATERIAL_FICHA_TECNICA").Value
                                                 Application.DoEvents()
 
-                                                Dim nCusto As String = Replace(Busca_CustoMedio(.Fields("CD_MATERIAL_FICHA_TECNICA").Value, Codigo_Filial), ",", ".")
+                                                Dim nCusto As String = Busca_CustoMedio(.Fields("CD_MATERIAL_FICHA_TECNICA").Value, Codigo_Filial)
 
                                                 frm_Principal.st_Status.Text = "Aguarde... Importando Produto - " & .Fields("CD_MATERIAL_FICHA_TECNICA").Value
                                                 Application.DoEvents()
