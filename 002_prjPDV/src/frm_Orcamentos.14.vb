@@ -36,6 +36,9 @@ Partial Public Class frm_Orcamentos
 
                     Formata_Campos()
 
+                    Tb1.Close()
+                    Tb1 = Nothing
+                    frm_Principal.st_Status.Text = "Pronto."
                     Exit Sub
                 End If
 
@@ -70,7 +73,6 @@ Partial Public Class frm_Orcamentos
                             End If
                         End If
                     End If
-                End If
                 If X_Verifica_Percentual Then
                     If CDbl(Tb1.Fields("PR_MAXIMO_DESCONTO").Value) > 0 Then
                         If CDbl(txt_PrDesconto.Text) > CDbl(Tb1.Fields("PR_MAXIMO_DESCONTO").Value) Then
@@ -89,6 +91,7 @@ Partial Public Class frm_Orcamentos
 
                         End If
                     End If
+                End If
                 End If
 
                 Formata_Campos()
@@ -202,7 +205,7 @@ Partial Public Class frm_Orcamentos
                     With ConexaoBd.CnBanco
                         .Execute("UPDATE TBL_ORCAMENTOS_ITENS SET VL_UNITARIO = " & Replace(X_Total, ",", ".") & ", VL_TOTAL = " & Replace(X_VlTotalComQtde, ",", ".") & " WHERE CD_ORCAMENTO = " & TbOrcamentos_Itens.Fields("CD_ORCAMENTO").Value & " AND CD_ITEM =" & TbOrcamentos_Itens.Fields("CD_ITEM").Value & " AND CD_MATERIAL = " & TbOrcamentos_Itens.Fields("CD_MATERIAL").Value)
                     End With
-                    Procedures.Gravar_Log_Manual(TbOrcamentos_Itens.Fields("CD_ID").Value, "TBL_ORCAMENTOS_ITENS", "txt_VlUnitario", X_VlUnitarioVendaNoCadastro, TbOrcamentos_Itens.Fields("VL_UNITARIO").Value, Me)
+                    Procedures.Gravar_Log_Manual(TbOrcamentos_Itens.Fields("CD_ID").Value, "TBL_ORCAMENTOS_ITENS", "txt_VlUnitario", X_Total, TbOrcamentos_Itens.Fields("VL_UNITARIO").Value, Me)
                     ConexaoBd.CnBanco.Execute("SP_TOTAL_ORCAMENTOS " & TbOrcamentos_Itens.Fields("CD_ORCAMENTO").Value)
 
                     Funcoes.Atualiza_Registro_D4(lbl_Cod.Text, TbOrcamentos_Itens.Fields("CD_ITEM").Value, "ORCAMENTO_ITEM", True, 1)

@@ -262,6 +262,8 @@ Partial Public Class frm_Orcamentos_Balcao
 
                             Formata_Campos()
 
+                            .Close()
+                            frm_Principal.st_Status.Text = "Pronto."
                             Exit Sub
                         End If
                     End If
