@@ -83,7 +83,7 @@ Partial Public Class frm_Orcamentos
                         Cod_Tipo_Orcamento_Padrao = Dt_Configuracoes_Orcamento.Tables(0).Rows(0).Item("CD_TIPO_ORCAMENTO_PADRAO").ToString
                         Ds_Tipo_Orcamento_Padrao = Dt_Configuracoes_Orcamento.Tables(0).Rows(0).Item("DS_TIPO_ORCAMENTO_PADRAO").ToString
 
-                        If Dt_Configuracoes_Orcamento.Tables(0).Rows(0).Item("Vl_FRETE_TIPO_ORCAMENTO").ToString > 0 Then
+                        If IsNumeric(Dt_Configuracoes_Orcamento.Tables(0).Rows(0).Item("Vl_FRETE_TIPO_ORCAMENTO").ToString) AndAlso Dt_Configuracoes_Orcamento.Tables(0).Rows(0).Item("Vl_FRETE_TIPO_ORCAMENTO").ToString > 0 Then
                             Vl_Frete = Dt_Configuracoes_Orcamento.Tables(0).Rows(0).Item("Vl_FRETE_TIPO_ORCAMENTO").ToString
                         End If
 
@@ -211,6 +211,7 @@ Partial Public Class frm_Orcamentos
                     Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, rs, Sql)
                     Sql = String.Empty
 
+                    Try
                     If .RecordCount = 0 Then
                         Provider_Erro(frm_Principal.ErrorProvider, txt_Cliente, "Nenhum Registro com este Código")
                         e.Cancel = True
@@ -220,7 +221,7 @@ Partial Public Class frm_Orcamentos
                         txt_Cliente_Digitado.Text = .Fields("DS_ENTIDADE").Value
 
                         lbl_Cliente_Nome.Text = .Fields("DS_ENTIDADE").Value
-                        lbl_Cliente_Fantasia.Text = .Fields("DS_FANTASIA").Value
+                        lbl_Cliente_Fantasia.Text = .Fields("DS_FANTASIA").Value.ToString
                         lbl_Cliente.Text = .Fields("DS_ENTIDADE").Value & "  CNPJ: " & _
                                            .Fields("NR_CPFCNPJ").Value & "  INSC. ESTADUAL: " & _
                                            .Fields("NR_IE").Value & "  -  " & _
@@ -244,7 +245,9 @@ Partial Public Class frm_Orcamentos
                         End If
                     End If
 
+                    Finally
                     .Close()
+                    End Try
                     rs = Nothing
                 End With
 

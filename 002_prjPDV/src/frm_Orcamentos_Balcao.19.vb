@@ -184,7 +184,7 @@ Partial Public Class frm_Orcamentos_Balcao
             Ds_Tipo_Orcamento_Padrao = Tabela_Configuracao_Orcamento_PDV.Tables(0).Rows(0).Item("DS_TIPO_ORCAMENTO_PADRAO").ToString
             ' The quote type's freight replaces the general VL_FRETE read above only when it is
             ' greater than zero.
-            If Tabela_Configuracao_Orcamento_PDV.Tables(0).Rows(0).Item("Vl_FRETE_TIPO_ORCAMENTO").ToString > 0 Then
+            If IsNumeric(Tabela_Configuracao_Orcamento_PDV.Tables(0).Rows(0).Item("Vl_FRETE_TIPO_ORCAMENTO").ToString) AndAlso Tabela_Configuracao_Orcamento_PDV.Tables(0).Rows(0).Item("Vl_FRETE_TIPO_ORCAMENTO").ToString > 0 Then
               Vl_Frete = Tabela_Configuracao_Orcamento_PDV.Tables(0).Rows(0).Item("Vl_FRETE_TIPO_ORCAMENTO").ToString
             End If
           End If

@@ -174,7 +174,7 @@ Partial Public Class frm_Orcamentos_Balcao
                             txt_Cliente.Text = .Fields("CD_ENTIDADE").Value
                             lbl_Cliente.Text = .Fields("DS_ENTIDADE").Value
                             lbl_Cliente_Nome.Text = .Fields("DS_ENTIDADE").Value
-                            lbl_Cliente_Fantasia.Text = .Fields("DS_FANTASIA").Value
+                            lbl_Cliente_Fantasia.Text = .Fields("DS_FANTASIA").Value.ToString
                             If IsDBNull(.Fields("NR_DDD").Value) = False Then
                                 lbl_Cliente.Text = lbl_Cliente.Text & " (" & .Fields("NR_DDD").Value & ")"
                             End If

@@ -425,6 +425,43 @@ Public Class DocumentosTests
         Assert.Contains("Campo: txt_Vendedor Nenhum Vendedor com este Código.", Textos)
     End Sub
 
+    ' A new quote in the quote (frm_Orcamentos) and the counter quote (frm_Orcamentos_Balcao) windows,
+    ' the quotes' settings giving a default quote type (the seed's 1) with no freight of its own
+    ' (VL_FRETE_TIPO_ORCAMENTO), for the test's customer with no trade name (DS_FANTASIA), as a
+    ' person has.
+    Private Shared Sub OrcarSemFantasia(Logon As Form)
+        Cliente()
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET DS_FANTASIA = NULL WHERE CD_ENTIDADE = 90")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET CD_TIPO_ORCAMENTO_PADRAO = 1, VL_FRETE_TIPO_ORCAMENTO = NULL")
+        Try
+            Programa.Principal().Show()
+            For Each Nome In {"frm_Orcamentos", "frm_Orcamentos_Balcao"}
+                Dim Janela = ClientesTests.Janela(Nome)
+                ClientesTests.Abrir(Janela)
+                Application.DoEvents()
+                ClientesTests.Tecla(Janela, "Cd_Novo")
+                Digitar(Janela, "txt_Cliente", "90")
+                Programa.Anotar("Cliente: " & Nome & " " & ClientesTests.Texto(Janela, "lbl_Cliente"))
+                Programa.Anotar("Tipo: " & Nome & " " & ClientesTests.Texto(Janela, "txt_Tipo_Orcamento"))
+                ClientesTests.Fechar(Janela)
+            Next
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET CD_TIPO_ORCAMENTO_PADRAO = NULL, VL_FRETE_TIPO_ORCAMENTO = 0")
+        End Try
+    End Sub
+
+    ' Both windows open with no error, take the customer and show its record, and the new quote
+    ' has the default type.
+    <Fact>
+    Public Sub Orcamento_ClienteSemNomeFantasiaETipoPadraoSemFrete_Aceitos()
+        Dim Textos = Programa.Executar(AddressOf OrcarSemFantasia)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ")), String.Join(vbLf, Textos))
+        Dim Clientes = Textos.Where(Function(t) t.StartsWith("Cliente: ")).ToArray()
+        Assert.Equal(2, Clientes.Length)
+        Assert.All(Clientes, Sub(t) Assert.Contains("CNPJ: 123.456.789-09", t))
+        Assert.Equal({"Tipo: frm_Orcamentos 1", "Tipo: frm_Orcamentos_Balcao 1"}, Textos.Where(Function(t) t.StartsWith("Tipo: ")))
+    End Sub
+
     ' The counter quote, the window the Cadastros menu opens for quotes when the quotes' setting
     ' NR_TELA_ORCAMENTO_ABRIR is 1, takes its items in its own grid, their price typed by a user
     ' allowed to change it (X_ALTERA_VALOR_ORCAMENTO); found again, its instalments' window opens
