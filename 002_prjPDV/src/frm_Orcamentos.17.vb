@@ -159,9 +159,8 @@ Partial Public Class frm_Orcamentos
                         ' the price refresh below when that refresh runs.
                         Retorno_Atualizacao_Forma_Pagamento = Variaveis.ConfiguracoesDoOrcamento.X_Atualizar_Valores_Tabela_Preco_Alterar_Fr_Pagto
                         FormaPagamento = New FormaDePagamento(Convert.ToInt32(txt_FrPagto.Text))
-                        ' A locked record stops here, so no prices are recalculated for it.
-                        If Set_Registro_Bloqueado(True, 1, TbOrcamentos, Me) Then Exit Sub
-                        If Variaveis.ConfiguracoesDoOrcamento.X_Atualizar_Valores_Tabela_Preco_Alterar_Fr_Pagto = True Then
+                        ' A locked record skips this step, so no prices are recalculated for it.
+                        If Not Set_Registro_Bloqueado(True, 1, TbOrcamentos, Me) AndAlso Variaveis.ConfiguracoesDoOrcamento.X_Atualizar_Valores_Tabela_Preco_Alterar_Fr_Pagto = True Then
                             Retorno_Atualizacao_Forma_Pagamento = Atualizar_Valor_Unitario_Com_Base_Valor_Unitario_Venda_Cad_Produto(True, False)
                         End If
                     End If
