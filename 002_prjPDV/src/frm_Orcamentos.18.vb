@@ -482,6 +482,8 @@ Partial Public Class frm_Orcamentos
                     Abrir_RecordSet(MethodInfo.GetCurrentMethod().Name, Name, TbPrEntrega, Qr_Sql)
                     Qr_Sql = String.Empty
 
+                    Try
+
                     If .RecordCount = 0 Then
 
                         Provider_Erro(frm_Principal.ErrorProvider, txt_PrEntrega, "Nenhum Prazo de Entrega com este Código.")
@@ -497,7 +499,11 @@ Partial Public Class frm_Orcamentos
 
                     End If
 
+                    Finally
+
                     .Close()
+
+                    End Try
 
                 End With
 
