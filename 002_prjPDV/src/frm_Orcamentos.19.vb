@@ -141,7 +141,7 @@ Partial Public Class frm_Orcamentos
 
                         'Grava descrição da Tabela Principal no Label 
                         With Rst_Vendedor
-                            lbl_Vendedor_Indicador_Venda.Text = .Fields("DS_ENTIDADE").Value
+                            If .RecordCount > 0 Then lbl_Vendedor_Indicador_Venda.Text = .Fields("DS_ENTIDADE").Value Else lbl_Vendedor_Indicador_Venda.Text = ""
                             .Close()
                         End With
                         Rst_Vendedor = Nothing
@@ -210,7 +210,7 @@ Partial Public Class frm_Orcamentos
                         Sql = String.Empty
 
                         With Rst_Transportadora
-                            If Not IsDBNull(.Fields("DS_ENTIDADE").Value) Then
+                            If .RecordCount > 0 AndAlso Not IsDBNull(.Fields("DS_ENTIDADE").Value) Then
                                 lbl_Transportador.Text = .Fields("DS_ENTIDADE").Value
                             Else
                                 lbl_Transportador.Text = ""

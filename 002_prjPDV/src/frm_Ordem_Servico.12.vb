@@ -143,7 +143,7 @@ Partial Public Class frm_Ordem_Servico
                     Abrir_Recordset(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, RsVndInd, Sql)
                     Sql = String.Empty
 
-                    lbl_Vendedor_Indicador_Venda.Text = RsVndInd.Fields("DS_ENTIDADE").Value
+                    If RsVndInd.RecordCount > 0 Then lbl_Vendedor_Indicador_Venda.Text = RsVndInd.Fields("DS_ENTIDADE").Value Else lbl_Vendedor_Indicador_Venda.Text = ""
                     RsVndInd.Close()
                     RsVndInd = Nothing
                 Else
