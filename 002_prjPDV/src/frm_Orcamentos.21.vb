@@ -21,6 +21,7 @@ Partial Public Class frm_Orcamentos
                 Sql = String.Empty
                 If .RecordCount > 0 Then
                     MsgBox("Atenção! Ordem de Serviço já Gerada com essa Nota!" & vbNewLine & "Código do Lançamento da Ordem de Serviço: " & .Fields("CD_ORDEM").Value, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                    .Close()
                     Exit Sub
                 End If
                 .Close()
