@@ -15,6 +15,8 @@ Partial Public Class frm_Orcamentos
 #Region "Gerar Ordem de Serviço por Item"
     Private Sub Gerar_Ordem_Servico_Individual_Servico()
 
+        Dim Rst_Delivery_Iten_Servicos As New ADODB.Recordset
+
         Try
 
             If Not IsNumeric(lbl_Cod.Text) Then
@@ -142,8 +144,6 @@ Partial Public Class frm_Orcamentos
 
             '========================================================================================================================================================
             ' Aquisição dos Itens do Delivery.
-
-            Dim Rst_Delivery_Iten_Servicos As New ADODB.Recordset
 
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Serviços Orçamento."
             System.Windows.Forms.Application.DoEvents()
@@ -317,6 +317,12 @@ Partial Public Class frm_Orcamentos
             Catch ex_2 As Exception
 
             End Try
+
+            If Rst_Delivery_Iten_Servicos.State = ADODB.ObjectStateEnum.adStateOpen Then
+
+                Rst_Delivery_Iten_Servicos.Close()
+
+            End If
 
             Call Trata_Erros(ex.Message & ControlChars.NewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
 
