@@ -36,16 +36,18 @@ Partial Public Class frm_Orcamentos
                     Call Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, TbTransp, X_Sql)
                     X_Sql = String.Empty
 
-                    If .RecordCount = 0 Then
-                        Call Provider_Erro(frm_Principal.ErrorProvider, txt_Veiculo, "Nenhum Registro com este Código")
-                        ' Cancelling keeps focus in the field until a code that exists is entered.
-                        e.Cancel = True
-                    Else
-                        lbl_Veiculo.Text = .Fields("DS_VEICULO").Value
-                        Call Provider_Erro(frm_Principal.ErrorProvider, txt_Veiculo, "")
-                    End If
-
-                    .Close()
+                    Try
+                        If .RecordCount = 0 Then
+                            Call Provider_Erro(frm_Principal.ErrorProvider, txt_Veiculo, "Nenhum Registro com este Código")
+                            ' Cancelling keeps focus in the field until a code that exists is entered.
+                            e.Cancel = True
+                        Else
+                            lbl_Veiculo.Text = .Fields("DS_VEICULO").Value
+                            Call Provider_Erro(frm_Principal.ErrorProvider, txt_Veiculo, "")
+                        End If
+                    Finally
+                        .Close()
+                    End Try
                     TbTransp = Nothing
                 End With
             Else
@@ -307,12 +309,12 @@ Partial Public Class frm_Orcamentos
 
                     ' Only the first row of the transfer notes is read.
                     If .RecordCount > 0 Then
-                        If IsNumeric(.Fields("NR_DOCUMENTO").Value) Then X_Cd_Nota_Faturamento = "Outras Notas Nr.: " & .Fields("NR_DOCUMENTO").Value
+                        If IsNumeric(.Fields("NR_DOCUMENTO").Value) Then X_Cd_Nota_Emitida = "Outras Notas Nr.: " & .Fields("NR_DOCUMENTO").Value
 
-                        If Trim(X_Cd_Nota_Faturamento) <> "" Then
-                            If IsNumeric(.Fields("CD_NOTA").Value) Then X_Cd_Nota_Faturamento &= "   Lançamento Nr.: " & .Fields("CD_NOTA").Value
+                        If Trim(X_Cd_Nota_Emitida) <> "" Then
+                            If IsNumeric(.Fields("CD_NOTA").Value) Then X_Cd_Nota_Emitida &= "   Lançamento Nr.: " & .Fields("CD_NOTA").Value
                         Else
-                            If IsNumeric(.Fields("CD_NOTA").Value) Then X_Cd_Nota_Faturamento = "Lançamento Nr.: " & .Fields("CD_NOTA").Value
+                            If IsNumeric(.Fields("CD_NOTA").Value) Then X_Cd_Nota_Emitida = "Lançamento Nr.: " & .Fields("CD_NOTA").Value
                         End If
                     End If
                 End If
