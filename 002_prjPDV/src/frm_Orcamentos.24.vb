@@ -402,8 +402,8 @@ Partial Public Class frm_Orcamentos
 
                 ' The branch filter accepts a material with no branch, an exact branch, or a
                 ' semicolon-separated list holding the branch. For example, with Codigo_Filial
-                ' "3", a CD_FILIAL_MATERIAL of "1;3" matches LIKE '%;3%' and "3;5" matches LIKE
-                ' '%3;%'.
+                ' "3", a CD_FILIAL_MATERIAL of "1;3" matches LIKE '%;3', "3;5" matches LIKE
+                ' '3;%' and "1;3;5" matches LIKE '%;3;%'.
                 oCmd = "SELECT NR_PERCENTUAL_RED_ICMS " & _
                        "FROM DBO.SEL_MATERIAIS " & _
                        "WHERE (X_SERVICO = 0) AND " & _
@@ -412,8 +412,9 @@ Partial Public Class frm_Orcamentos
                        "(" & _
                        "CD_FILIAL_MATERIAL IS NULL OR " & _
                        "CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR " & _
-                       "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR " & _
-                       "CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%'" & _
+                       "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR " & _
+                       "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR " & _
+                       "CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%'" & _
                        ")"
                 Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Mr_Reducao_ICMS, oCmd)
                 oCmd = ""
@@ -435,8 +436,9 @@ Partial Public Class frm_Orcamentos
                            "(" & _
                            "CD_FILIAL_MATERIAL IS NULL OR " & _
                            "CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR " & _
-                           "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR " & _
-                           "CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%'" & _
+                           "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR " & _
+                           "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR " & _
+                           "CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%'" & _
                            ")"
                     Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Mr_Reducao_ICMS, oCmd)
                     oCmd = ""

@@ -211,8 +211,8 @@ Partial Public Class frm_Orcamentos_Balcao
                                                          "(X_ATIVO = 1) AND " & _
                                                          "(CD_FILIAL_MATERIAL IS NULL OR " & _
                                                          "CD_FILIAL_MATERIAL = '" & Variaveis.Codigo_Filial & "' OR " & _
-                                                         "CD_FILIAL_MATERIAL LIKE '%;" & Variaveis.Codigo_Filial & "%' OR " & _
-                                                         "CD_FILIAL_MATERIAL LIKE '%" & Variaveis.Codigo_Filial & ";%')", "", "", False)
+                                                         "CD_FILIAL_MATERIAL LIKE '%;" & Variaveis.Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Variaveis.Codigo_Filial & "' OR " & _
+                                                         "CD_FILIAL_MATERIAL LIKE '" & Variaveis.Codigo_Filial & ";%')", "", "", False)
 
                 ' A positive weight index scales the typed quantity. For example, quantity 3 with
                 ' index 0.5 becomes 1.5. An index of zero leaves the quantity as typed.

@@ -62,7 +62,7 @@ Partial Public Class frm_Orcamentos_Balcao
                         "FROM DBO.SEL_MATERIAIS " + _
                         "WHERE (CD_MATERIAL = ? OR CD_CODBARRA = ? OR CD_IDENTIFICACAO = ?) " + _
                         "AND (CD_TIPO_ITEM <> '07') AND (X_ATIVO = 1) " + _
-                        "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                        "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
                 Do
                     Try
                         rsProduto.Open(Get_Comando_Produto(Cmd, txt_Produto.Text), , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
@@ -88,7 +88,7 @@ Partial Public Class frm_Orcamentos_Balcao
                         "FROM DBO.SEL_MATERIAIS " + _
                         "WHERE (CD_MATERIAL = ? OR CD_CODBARRA = ? OR CD_IDENTIFICACAO = ?" + Get_Materiais_Codigo_Identificacao(txt_Produto.Text, False, "") + ") " + _
                         "AND (CD_TIPO_ITEM <> '07') AND (X_ATIVO = 1) " + _
-                        "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                        "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
                     Do
                         Try
                             rsProduto.Open(Get_Comando_Produto(Cmd, txt_Produto.Text), , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)

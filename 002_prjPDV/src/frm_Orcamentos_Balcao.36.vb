@@ -109,7 +109,7 @@ Partial Public Class frm_Orcamentos_Balcao
                 Cmd = "SELECT NR_PERCENTUAL_RED_ICMS " & _
                       "FROM DBO.SEL_MATERIAIS " & _
                       "WHERE (X_SERVICO = 0) AND (CD_MATERIAL = " & Cod_Material_Sql & " OR CD_CODBARRA = '" & Cod_Produto_Sql & "' OR CD_IDENTIFICACAO = '" & Cod_Produto_Sql & "') " & _
-                      "AND (X_ATIVO = 1) AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                      "AND (X_ATIVO = 1) AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
                 Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, wcon, Cmd)
                 Cmd = ""
 
@@ -124,7 +124,7 @@ Partial Public Class frm_Orcamentos_Balcao
                     Cmd = "SELECT NR_PERCENTUAL_RED_ICMS " & _
                           "FROM DBO.SEL_MATERIAIS " & _
                           "WHERE (X_SERVICO = 0) AND (CD_MATERIAL = " & Cod_Material_Sql & " OR CD_CODBARRA = '" & Cod_Produto_Sql & "' OR CD_IDENTIFICACAO = '" & Cod_Produto_Sql & "'" & Get_Materiais_Codigo_Identificacao(Cod_Produto, False, "") & ") " & _
-                          "AND (X_ATIVO = 1) AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                          "AND (X_ATIVO = 1) AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
                     Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, wcon, Cmd)
                     Cmd = ""
                 End If

@@ -27,8 +27,8 @@ Partial Public Class frm_Orcamentos_Servicos
                 Msg_SQL = "SELECT CD_MATERIAL, DS_MATERIAL AS DS_SERVICO, DS_ABREVIATURA, VL_VENDA, X_CALCULA_METRO_QUADRADO, X_CALCULA_METRO_CUBICO, " &
                     "NR_LARGURA_MINIMA, NR_ALTURA_MINIMA, NR_METRO_QUADRADO_MINIMO " &
                     "FROM DBO.SEL_MATERIAIS WHERE X_SERVICO = 1 AND CD_MATERIAL = " & Codigo_Sql(txt_Servico.Text) & " AND (X_ATIVO = 1) " &
-                    "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' " &
-                    "OR CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                    "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' " &
+                    "OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
 
                 Abrir_RecordSet(MethodBase.GetCurrentMethod.Name, Name, Msm_Rst_Produtos, Msg_SQL)
                 Msg_SQL = ""

@@ -266,7 +266,7 @@ Partial Public Class frm_Ordem_Servico
                                     "FROM DBO.SEL_MATERIAIS " &
                                     "WHERE (X_SERVICO = 0) AND (CD_MATERIAL = " & Sql_Numero(Cod_Produto) & " OR CD_CODBARRA = " & Sql_Texto(Cod_Produto) & " OR CD_IDENTIFICACAO = " & Sql_Texto(Cod_Produto) & ") " &
                                     "AND (X_ATIVO = 1) " &
-                                    "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                                    "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
 
                 Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Rst, SQL)
                 SQL = String.Empty
@@ -277,7 +277,7 @@ Partial Public Class frm_Ordem_Servico
                           "FROM DBO.SEL_MATERIAIS " &
                           "WHERE (X_SERVICO = 0) AND (CD_MATERIAL = " & Sql_Numero(Cod_Produto) & " OR CD_CODBARRA = " & Sql_Texto(Cod_Produto) & " OR CD_IDENTIFICACAO = " & Sql_Texto(Cod_Produto) & Funcoes.Get_Materiais_Codigo_Identificacao(Cod_Produto, False, "") & ") " &
                           "AND (X_ATIVO = 1) " &
-                          "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                          "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
 
                     Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Rst, SQL)
                     SQL = String.Empty

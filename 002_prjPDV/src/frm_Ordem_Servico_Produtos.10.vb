@@ -52,8 +52,8 @@ Partial Public Class frm_Ordem_Servico_Produtos
                 "(X_SERVICO = 0) AND " &
                 "(CD_FILIAL_MATERIAL IS NULL OR " &
                 "CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR " &
-                "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR " &
-                "CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR " &
+                "CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
 
                 Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, rsProduto, Mensagem_SQL)
 
@@ -70,8 +70,8 @@ Partial Public Class frm_Ordem_Servico_Produtos
                 "(X_SERVICO = 0) AND " &
                 "(CD_FILIAL_MATERIAL IS NULL OR " &
                 "CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR " &
-                "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR " &
-                "CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR " &
+                "CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
 
                     Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, rsProduto, Mensagem_SQL)
                     Mensagem_SQL = String.Empty

@@ -86,8 +86,8 @@ Partial Public Class frm_Ordem_Servico_Servicos
                                  "(X_ATIVO = 1) AND " & _
                                  "(CD_FILIAL_MATERIAL IS NULL OR " & _
                                  "CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR " & _
-                                 "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR " & _
-                                 "CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                                 "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR " & _
+                                 "CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
                     Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rst, tSQL)
 
                     tSQL = ""

@@ -49,7 +49,7 @@ Partial Public Class frm_Outras_Notas_Itens
                                        "FROM DBO.SEL_MATERIAIS " &
                                        "WHERE (CD_MATERIAL = " & txt_Produto.Text & " OR CD_CODBARRA = '" & txt_Produto.Text & "' OR CD_IDENTIFICACAO = '" & txt_Produto.Text & "') AND " &
                                        "(X_ATIVO = 1) AND " &
-                                       "(CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & CStr(Codigo_Filial) & "' OR CD_FILIAL_MATERIAL LIKE '%;" & CStr(Codigo_Filial) & "%' OR CD_FILIAL_MATERIAL LIKE '%" & CStr(Codigo_Filial) & ";%')"
+                                       "(CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & CStr(Codigo_Filial) & "' OR CD_FILIAL_MATERIAL LIKE '%;" & CStr(Codigo_Filial) & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & CStr(Codigo_Filial) & "' OR CD_FILIAL_MATERIAL LIKE '" & CStr(Codigo_Filial) & ";%')"
                         Call Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rdoPesquisa, Sql_Pesquisa)
                         Sql_Pesquisa = ""
 
@@ -77,7 +77,7 @@ Partial Public Class frm_Outras_Notas_Itens
                                                "FROM DBO.SEL_MATERIAIS " &
                                                "WHERE (CD_MATERIAL = " & txt_Produto.Text & " OR CD_CODBARRA = '" & txt_Produto.Text & "' OR CD_IDENTIFICACAO = '" & txt_Produto.Text & "'" & Get_Materiais_Codigo_Identificacao(txt_Produto.Text, False, "") & ") AND " &
                                                "(X_ATIVO = 1) AND " &
-                                               "(CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & CStr(Codigo_Filial) & "' OR CD_FILIAL_MATERIAL LIKE '%;" & CStr(Codigo_Filial) & "%' OR CD_FILIAL_MATERIAL LIKE '%" & CStr(Codigo_Filial) & ";%')"
+                                               "(CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & CStr(Codigo_Filial) & "' OR CD_FILIAL_MATERIAL LIKE '%;" & CStr(Codigo_Filial) & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & CStr(Codigo_Filial) & "' OR CD_FILIAL_MATERIAL LIKE '" & CStr(Codigo_Filial) & ";%')"
                                 Call Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rdoPesquisa, Sql_Pesquisa)
                                 Sql_Pesquisa = ""
                             End If

@@ -90,8 +90,8 @@ Partial Public Class frm_PesqMateriais_Gravar_Itens
                 Cls_One_Filtro &= " AND (" &
                                   "CD_FILIAL_MATERIAL IS NULL OR " &
                                   "CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR " &
-                                  "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR " &
-                                  "CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                                  "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR " &
+                                  "CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
             End If
 
             Select Case frm_Chamou

@@ -39,8 +39,8 @@ Partial Public Class frm_Pre_Venda
                                     "(X_ATIVO = 1) AND " &
                                     "(CD_FILIAL_MATERIAL IS NULL OR " &
                                      "CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR " &
-                                     "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR " &
-                                     "CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                                     "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR " &
+                                     "CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
 
                 Call Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Reducao, T_SQL) : T_SQL = String.Empty
 
@@ -62,8 +62,8 @@ Partial Public Class frm_Pre_Venda
                                     "(X_ATIVO = 1) AND " &
                                     "(CD_FILIAL_MATERIAL IS NULL OR " &
                                      "CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR " &
-                                     "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR " &
-                                     "CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                                     "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR " &
+                                     "CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
 
                     Call Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Reducao, T_SQL) : T_SQL = String.Empty
                 End If

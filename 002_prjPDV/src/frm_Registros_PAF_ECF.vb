@@ -300,7 +300,7 @@ Public Class frm_Registros_PAF_ECF
                     ' A material matches this branch when CD_FILIAL_MATERIAL is null, equals
                     ' Codigo_Filial, or lists it in a ';'-separated value, as branch 3 in "1;3" or
                     ' "3;5".
-                    STR = "SELECT DS_MATERIAL FROM DBO.SEL_MATERIAIS WHERE (X_SERVICO = 0) AND (CD_MATERIAL = " & txt_Produto.Text & ") AND (X_ATIVO = 1) AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                    STR = "SELECT DS_MATERIAL FROM DBO.SEL_MATERIAIS WHERE (X_SERVICO = 0) AND (CD_MATERIAL = " & txt_Produto.Text & ") AND (X_ATIVO = 1) AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
                     Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, rst, STR)
                     STR = String.Empty
 

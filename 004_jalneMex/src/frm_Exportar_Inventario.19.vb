@@ -398,7 +398,7 @@ Partial Public Class frm_Exportar_Inventario
                 strSQL = "SELECT DS_MATERIAL FROM DBO.SEL_MATERIAIS WHERE (X_SERVICO = 0) AND " + _
                     "(CD_MATERIAL = " & txt_Produto.Text & ") AND (X_ATIVO = 1) AND " + _
                     "(CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR " + _
-                    "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "%' OR CD_FILIAL_MATERIAL LIKE '%" & Codigo_Filial & ";%')"
+                    "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
                 rst.Open(strSQL, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
 
                 strSQL = String.Empty

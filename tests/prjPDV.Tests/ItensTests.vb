@@ -242,6 +242,35 @@ Public Class ItensTests
         Assert.True(Textos.Contains("Preço: 12,00 tabela 91"), String.Join(vbLf, Textos))
     End Sub
 
+    ' The seed's product 1 set up only for branches 2 and 10 (CD_FILIAL_MATERIAL), typed in a
+    ' quote's item on branch 1.
+    Private Shared Sub Filiais(Logon As Form)
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_MATERIAIS SET CD_FILIAL_MATERIAL = '2;10' WHERE CD_MATERIAL = 1")
+        Try
+            Dim Codigo = Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "91"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                                   Sub(Janela)
+                                       ClientesTests.NaJanela("frm_Orcamentos_Itens", Sub(Itens)
+                                                                                         ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                                         Digitar(Itens, "txt_Produto", "1")
+                                                                                         Dim Provedor = CType(GetType(prj_PDV.frm_Principal).GetProperty("ErrorProvider", BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(Programa.Principal()), ErrorProvider)
+                                                                                         Programa.Anotar("Produto: " & Provedor.GetError(Itens.Controls.Find("txt_Produto", True).Single()))
+                                                                                     End Sub)
+                                       ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                                   End Sub)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Codigo))
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_MATERIAIS SET CD_FILIAL_MATERIAL = NULL WHERE CD_MATERIAL = 1")
+        End Try
+    End Sub
+
+    ' Branch 1 is not among "2;10": the product is no product of the branch.
+    <Fact>
+    Public Sub Orcamento_ProdutoDeOutrasFiliais_Recusado()
+        Dim Textos = Programa.Executar(AddressOf Filiais)
+        Assert.True(Textos.Contains("Produto: Nenhum Produto com este Código."), String.Join(vbLf, Textos))
+    End Sub
+
     ' The documents' window of a quote (Importar Documento): Ativar, with no camera on this machine.
     Private Shared Sub Fotografar(Logon As Form)
         Dim Codigo = Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "91"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
