@@ -64,6 +64,7 @@ Partial Public Class frm_Orcamentos
     Private Sub btn_Nova_Anotacao_Agenda_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Nova_Anotacao_Agenda.Click
         ' The appointment is created only for a quote with a numeric code and a non-blank return
         ' date; otherwise the click does nothing and shows no message.
+        Try
         If IsNumeric(Me.lbl_Cod.Text) Then
             If Trim(Me.txt_DtRetorno.Text) <> "" Then
                 Dim x_Departamento_Usuario As String = ""
@@ -115,6 +116,9 @@ Partial Public Class frm_Orcamentos
                 End If
             End If
         End If
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+        End Try
     End Sub
 
     ''' <summary>
