@@ -431,7 +431,9 @@ MontaSQL:
       Catch ex As Exception
          ' Discards pending field changes on the recordset whatever step failed, so a half-filled
          ' row is not left open for the next save.
-         TbOrcamentos.CancelUpdate()
+         If TbOrcamentos.State = ObjectStateEnum.adStateOpen AndAlso Not TbOrcamentos.EOF Then
+            TbOrcamentos.CancelUpdate()
+         End If
          Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
       End Try
    End Sub
