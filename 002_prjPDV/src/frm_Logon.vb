@@ -38,9 +38,9 @@ Public Class frm_Logon
 
             Loop
 
-            cmb_Conexao.SelectedIndex = 0
-
             X_XML.Close()
+
+            cmb_Conexao.SelectedIndex = 0
 
         Catch Err As Exception : Call Trata_Erros(Err.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
@@ -398,8 +398,10 @@ Public Class frm_Logon
                 sSQL = String.Empty
 
                 If .RecordCount <= 0 Then
+                    .Close()
                     Return False
                 Else
+                    .Close()
                     Return True
                 End If
 
@@ -1179,7 +1181,7 @@ Public Class frm_Logon
 
                             If Ds_Dateformat = "dmy" Then
 
-                                sSQL = "SELECT spid, CONVERT(CHAR(24), login_time, 13) AS login_time, login_time AS login_time_compare, datediff(minute, last_batch, getdate()) as time_stop " &
+                                sSQL = "SELECT spid, hostname, CONVERT(CHAR(24), login_time, 13) AS login_time, login_time AS login_time_compare, datediff(minute, last_batch, getdate()) as time_stop " &
                                 "FROM MASTER.DBO.SYSPROCESSES P JOIN MASTER.DBO.SYSDATABASES D " &
                                 "ON P.DBID = D.DBID " &
                                 "WHERE PROGRAM_NAME = '" & My.Application.Info.Title & "' AND P.SPID = " & Rst_SysProcess.Fields("CD_SPID").Value
