@@ -250,6 +250,7 @@ Public Class frm_Notas_Faturamento_Carta_Correcao
                 ' Carrega_Grid_Itens leaves the default selection.
                 Linha_Atual -= 1
                 Atualiza_Item()
+                Carrega_Grid_Itens()
             Else
                 If MsgBox("Cancelar Cadastro?", MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, My.Application.Info.Title) = MsgBoxResult.No Then
                     Exit Sub
