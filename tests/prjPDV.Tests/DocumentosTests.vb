@@ -227,6 +227,39 @@ Public Class DocumentosTests
         Next
     End Sub
 
+    ' A DAV-OS already sold on a receipt, its 13-digit bar code typed in the import window instead
+    ' of its code: the window refuses it, and no second receipt takes it.
+    Private Shared Sub ImportarDavOsVendidoPeloCodigoDeBarras(Logon As Form)
+        Dim Codigo = OrdemServico()
+        Dim Barras = CStr(2000000000000 + Codigo)
+        Dim Tipo = GetType(prj_PDV.frm_Principal)
+        Try
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_ORDEM_SERVICO SET CD_ORDEM_CODBARRA = '" & CStr(Tipo.Assembly.GetType("prj_PDV.Funcoes").GetMethod("EAN13").Invoke(Nothing, {Barras})) & "' WHERE CD_ORDEM = " & Codigo)
+            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV (CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, NR_CUPOM_FISCAL, DT_LANCAMENTO, CD_CLIENTE, CD_STATUS, CD_DAV_OS) VALUES (1, 1, 1, 79, GETDATE(), 90, 2, " & Codigo & ")")
+            Dim Principal = Programa.Principal()
+            Principal.Show()
+            Tipo.Assembly.GetType("prj_PDV.Variaveis").GetField("Ds_Pesquisa_Produto").SetValue(Nothing, "2")
+            Tipo.GetMethod("DefinirLabelPesquisa", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Principal, Nothing)
+            Responder("frm_Importar_DAV_OS", CLng(Barras))
+            Tecla(Principal, Keys.Control Or Keys.F9)
+            Application.DoEvents()
+            VendaTests.AnotarLinhas("Recibos: ", "SELECT COUNT(*) AS N FROM DBO.TBL_PDV WHERE CD_DAV_OS = " & Codigo)
+        Finally
+            Relogio?.Dispose()
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE CD_DAV_OS = " & Codigo & ")")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_DAV_OS = " & Codigo)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_ITENS WHERE CD_ORDEM = " & Codigo)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORDEM = " & Codigo)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DavOs_JaVendido_PeloCodigoDeBarras_Recusado()
+        Dim Textos = Programa.Executar(AddressOf ImportarDavOsVendidoPeloCodigoDeBarras)
+        Assert.Contains("DAV-OS já Importado Anteriormente!", Textos)
+        Assert.Contains("Recibos: N 1,00", Textos)
+    End Sub
+
     ' A box entered, as the user enters it (its GotFocus keeps the text it had, which its Validating
     ' compares), typed into and left.
     Friend Shared Sub Digitar(Janela As Form, Nome As String, Texto As String)
@@ -390,6 +423,43 @@ Public Class DocumentosTests
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ")), String.Join(vbLf, Textos))
         Assert.Equal({"Gravado: DS_ATENCAO COMPRAS"}, Textos.Where(Function(t) t.StartsWith("Gravado: ")))
         Assert.Contains("Campo: txt_Vendedor Nenhum Vendedor com este Código.", Textos)
+    End Sub
+
+    ' A new quote in the quote (frm_Orcamentos) and the counter quote (frm_Orcamentos_Balcao) windows,
+    ' the quotes' settings giving a default quote type (the seed's 1) with no freight of its own
+    ' (VL_FRETE_TIPO_ORCAMENTO), for the test's customer with no trade name (DS_FANTASIA), as a
+    ' person has.
+    Private Shared Sub OrcarSemFantasia(Logon As Form)
+        Cliente()
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_ENTIDADES SET DS_FANTASIA = NULL WHERE CD_ENTIDADE = 90")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET CD_TIPO_ORCAMENTO_PADRAO = 1, VL_FRETE_TIPO_ORCAMENTO = NULL")
+        Try
+            Programa.Principal().Show()
+            For Each Nome In {"frm_Orcamentos", "frm_Orcamentos_Balcao"}
+                Dim Janela = ClientesTests.Janela(Nome)
+                ClientesTests.Abrir(Janela)
+                Application.DoEvents()
+                ClientesTests.Tecla(Janela, "Cd_Novo")
+                Digitar(Janela, "txt_Cliente", "90")
+                Programa.Anotar("Cliente: " & Nome & " " & ClientesTests.Texto(Janela, "lbl_Cliente"))
+                Programa.Anotar("Tipo: " & Nome & " " & ClientesTests.Texto(Janela, "txt_Tipo_Orcamento"))
+                ClientesTests.Fechar(Janela)
+            Next
+        Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET CD_TIPO_ORCAMENTO_PADRAO = NULL, VL_FRETE_TIPO_ORCAMENTO = 0")
+        End Try
+    End Sub
+
+    ' Both windows open with no error, take the customer and show its record, and the new quote
+    ' has the default type.
+    <Fact>
+    Public Sub Orcamento_ClienteSemNomeFantasiaETipoPadraoSemFrete_Aceitos()
+        Dim Textos = Programa.Executar(AddressOf OrcarSemFantasia)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ")), String.Join(vbLf, Textos))
+        Dim Clientes = Textos.Where(Function(t) t.StartsWith("Cliente: ")).ToArray()
+        Assert.Equal(2, Clientes.Length)
+        Assert.All(Clientes, Sub(t) Assert.Contains("CNPJ: 123.456.789-09", t))
+        Assert.Equal({"Tipo: frm_Orcamentos 1", "Tipo: frm_Orcamentos_Balcao 1"}, Textos.Where(Function(t) t.StartsWith("Tipo: ")))
     End Sub
 
     ' The counter quote, the window the Cadastros menu opens for quotes when the quotes' setting
