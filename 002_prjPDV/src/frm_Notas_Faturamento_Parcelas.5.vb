@@ -300,8 +300,6 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
 
                         Dim Ajuste_Parcela_Dias As Double = 0
 
-                        Dim Data_Base = ""
-                        Dim Ano_Base = ""
 
                         Dim Ultima_Dt = ""
                         Dim Data_Parcela As String = "0"
@@ -421,8 +419,6 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                                             ' item's gap can be measured from it.
                                             Ajuste_Parcela_Dias = .Fields("Nr_Dias").Value
 
-                                            Ano_Base = DatePart(DateInterval.Year, CDate(Ultima_Dt))
-
                                         Else
                                             If X_Gerar_Parcelas_DT_Entrega Then
 
@@ -441,13 +437,6 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                                                 ' the gap in days from the previous item. The month
                                                 ' and the year both come from the previous due date
                                                 ' plus that gap.
-                                                Data_Base = DatePart(DateInterval.Month, CDate(Ultima_Dt))
-                                                If IsNumeric(Data_Base) Then
-                                                    If Convert.ToInt32(Data_Base) = 12 Then
-                                                        Ano_Base = DatePart(DateInterval.Year, CDate(Ultima_Dt).AddYears(1))
-                                                    End If
-                                                End If
-
                                                 ' Num_Parcela holds the day gap between items, not
                                                 ' an instalment number. Example: items at 30 and 60
                                                 ' days give a gap of 30.
