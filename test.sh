@@ -22,8 +22,14 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.cons
 passed=0; failed=0
 # A run that ends with no results (Mono itself crashed, as libgdiplus' font release now and then
 # does, "double free or corruption", and then hangs) runs once more; failed tests are not rerun.
+# The second run starts from the database as the first found it (the crashed one left its rows).
+pg() { if [ "$(id -u)" = 0 ]; then runuser -u postgres -- psql -X -q -p 5432 -d postgres "$@"; else sudo -u postgres psql -X -q -p 5432 -d postgres "$@"; fi; }
 run() {
   for try in 1 2; do
+    if [ $try = 1 ]; then pg -c "DROP DATABASE IF EXISTS pdv_before" -c "CREATE DATABASE pdv_before OWNER pdv TEMPLATE pdv" >/dev/null 2>&1
+    elif [ -n "$(pg -tAc "SELECT 1 FROM pg_database WHERE datname = 'pdv_before'")" ]; then
+      pg -c "DROP DATABASE pdv WITH (FORCE)" -c "ALTER DATABASE pdv_before RENAME TO pdv" && db/setup.sh >/dev/null
+    fi
     xml=$(mktemp)
     timeout -k 30 300 mono "$runner" "$@" -noshadow -xml "$xml" || true
     p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o 'failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
