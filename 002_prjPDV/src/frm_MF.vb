@@ -1041,7 +1041,7 @@ Public Class frm_MF
                     End If
                     ' An end date earlier than the start date cancels validation and keeps the
                     ' focus here.
-                    If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
+                    If IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
                         MsgBox("A DATA FINAL NÃO PODE SER INFERIOR A DATA INICIAL.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         e.Cancel = True
                     End If

@@ -134,7 +134,7 @@ Public Class frm_MemoriaFical_Total
                 Else
                     Call Provider_Erro(frm_Principal.ErrorProvider, txt_DtFinal, "")
                 End If
-                If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
+                If IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
                     MsgBox("A DATA FINAL NÃO PODE SER INFERIOR A DATA INICIAL.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     e.Cancel = True
                 End If

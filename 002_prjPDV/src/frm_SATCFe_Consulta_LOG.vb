@@ -277,7 +277,7 @@ Public Class frm_SATCFe_Consulta_LOG
                 Else
                     ' A final date before the initial date only gets an error mark. Validation is
                     ' not cancelled, so the search can still run.
-                    If CDate(Me.txt_DtFinal.Text) < CDate(Me.txt_DtInicial.Text) Then
+                    If IsDate(Me.txt_DtInicial.Text) AndAlso CDate(Me.txt_DtFinal.Text) < CDate(Me.txt_DtInicial.Text) Then
                         Call Provider_Erro(frm_Principal.ErrorProvider, Me.txt_DtFinal, "A Data Final deve ser Maior que a Data Inicial.")
                     Else
                         Call Provider_Erro(frm_Principal.ErrorProvider, Me.txt_DtInicial, "")

@@ -528,7 +528,7 @@ Public Class frm_SATCFe_Gerenciamento_Arquivo_XML
                 End If
                 ' A final date earlier than the initial one is flagged but not cancelled, so focus
                 ' may still leave the field.
-                If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
+                If IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
                     Provider_Erro(frm_Principal.ErrorProvider, Me.txt_DtFinal, "A Data Final deve ser Maior que a Data Inicial.")
                 Else
                     Provider_Erro(frm_Principal.ErrorProvider, Me.txt_DtInicial, "")
