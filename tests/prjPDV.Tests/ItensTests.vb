@@ -108,32 +108,27 @@ Public Class ItensTests
     ' left are numbered 1 and 2 again (the branch set to recalculation method 1).
     Private Shared Sub Renumerar_Nota(Logon As Form)
         Dim Codigo = ""
-        VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET NR_METODO_RECALCULAR_PARCELAS = 1")
-        Try
-            Codigo = Documento("mnu_Cadastros_NFe", "frm_Notas_Faturamento", {({"txt_Cliente", "20"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_Tipo_NFe", "1"}), ({"txt_Frete", "9"}), ({"txt_SerieNF", "1"})},
-                               Sub(Janela)
-                                   ClientesTests.NaJanela("frm_Notas_Faturamento_Parcelas", Sub(Parcelas)
-                                                                                               For Each Linha In {({"10", "30"}), ({"12,5", "60"}), ({"15", "90"})}
-                                                                                                   ClientesTests.Tecla(Parcelas, "Cd_Novo")
-                                                                                                   Digitar(Parcelas, "txt_VlParcela", Linha(0))
-                                                                                                   Digitar(Parcelas, "txt_DtVencimento", Date.Today.AddDays(CInt(Linha(1))).ToString("dd/MM/yyyy"))
-                                                                                                   ClientesTests.Tecla(Parcelas, "Cd_Salvar")
-                                                                                               Next
-                                                                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_NOTAS_FATURAMENTO_PARCELAS SET VL_PARCELA = VL_PARCELA WHERE CD_LANCAMENTO = " & Val(Codigo) & " AND NR_PARCELA = 1")
-                                                                                               Dim Grade = CType(Parcelas.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
-                                                                                               Grade.CurrentCell = Grade.Rows(1).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
-                                                                                               GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
-                                                                                               Programa.Sim.Add("Confirma Exclusão Parcela Nr. : " & ClientesTests.Texto(Parcelas, "ed_NrParcela") & "?")
-                                                                                               ClientesTests.Tecla(Parcelas, "Cd_Editar")
-                                                                                               ClientesTests.Tecla(Parcelas, "Cd_Excluir")
-                                                                                               Programa.Sim.Clear()
-                                                                                           End Sub)
-                                   Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
-                                   ClientesTests.Menu(Janela, "btn_Detalhamento_Parcelas")
-                               End Sub)
-        Finally
-            VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET NR_METODO_RECALCULAR_PARCELAS = NULL")
-        End Try
+        Codigo = Documento("mnu_Cadastros_NFe", "frm_Notas_Faturamento", {({"txt_Cliente", "20"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_Tipo_NFe", "1"}), ({"txt_Frete", "9"}), ({"txt_SerieNF", "1"})},
+                           Sub(Janela)
+                               ClientesTests.NaJanela("frm_Notas_Faturamento_Parcelas", Sub(Parcelas)
+                                                                                           For Each Linha In {({"10", "30"}), ({"12,5", "60"}), ({"15", "90"})}
+                                                                                               ClientesTests.Tecla(Parcelas, "Cd_Novo")
+                                                                                               Digitar(Parcelas, "txt_VlParcela", Linha(0))
+                                                                                               Digitar(Parcelas, "txt_DtVencimento", Date.Today.AddDays(CInt(Linha(1))).ToString("dd/MM/yyyy"))
+                                                                                               ClientesTests.Tecla(Parcelas, "Cd_Salvar")
+                                                                                           Next
+                                                                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_NOTAS_FATURAMENTO_PARCELAS SET VL_PARCELA = VL_PARCELA WHERE CD_LANCAMENTO = " & Val(Codigo) & " AND NR_PARCELA = 1")
+                                                                                           Dim Grade = CType(Parcelas.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                                           Grade.CurrentCell = Grade.Rows(1).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                                           GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                                           Programa.Sim.Add("Confirma Exclusão Parcela Nr. : " & ClientesTests.Texto(Parcelas, "ed_NrParcela") & "?")
+                                                                                           ClientesTests.Tecla(Parcelas, "Cd_Editar")
+                                                                                           ClientesTests.Tecla(Parcelas, "Cd_Excluir")
+                                                                                           Programa.Sim.Clear()
+                                                                                       End Sub)
+                               Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
+                               ClientesTests.Menu(Janela, "btn_Detalhamento_Parcelas")
+                           End Sub)
         VendaTests.AnotarLinhas("Restam: ", "SELECT NR_PARCELA FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS WHERE CD_LANCAMENTO = " & Val(Codigo) & " ORDER BY NR_PARCELA")
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_PARCELAS WHERE CD_LANCAMENTO = " & Val(Codigo))
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Val(Codigo))

@@ -389,7 +389,6 @@ Public Class OutrasNotasTests
     ' A credit note's instalments generated (2 x 29,00), two more saved and the last one deleted: the
     ' note's 58,00 spread again over the three left (the branch set to recalculation method 1).
     Private Shared Sub Parcela_Excluida(Logon As Form)
-        VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET NR_METODO_RECALCULAR_PARCELAS = 1")
         Quando("frm_Outras_Notas", Sub(Nota)
                                         Dim Codigo = NotaComDoisItens(Nota, "21", "3", "2")
                                         Quando("frm_Outras_Notas_Parcelas", Sub(Parcelas)
@@ -413,7 +412,6 @@ Public Class OutrasNotasTests
         Try
             Abrir()
         Finally
-            VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_CONFIGURACOES SET NR_METODO_RECALCULAR_PARCELAS = NULL")
             Relogio.Dispose()
             Programa.Sim.Clear()
             Programa.Nao.Clear()
