@@ -982,7 +982,7 @@ Public Class frm_Mesclar_PreVenda
     End Sub
 
     ''' <summary>
-    ''' Runs on every selection change, including while a new list is bound. With no rows,
+    ''' Runs on every selection change, including while a new list is bound. With no current row,
     ''' CD_PRE_VENDA = 0 returns an empty item list. Cells(0) is CD_PRE_VENDA by designer order.
     ''' </summary>
     Private Sub Pesquisar_Itens_PreVenda()
@@ -1001,7 +1001,7 @@ Public Class frm_Mesclar_PreVenda
 
             dgv_PreVenda_Itens.DataSource = Nothing
 
-            If dgv_PreVenda.RowCount <= 0 Then
+            If dgv_PreVenda.CurrentRow Is Nothing Then
                 Filtro = "(CD_PRE_VENDA = 0)"
             Else
                 Filtro = "(CD_PRE_VENDA = " & dgv_PreVenda.CurrentRow.Cells(0).Value & ")"

@@ -78,7 +78,7 @@ Public Class ImportacoesTests
         DocumentosTests.PreVendaNaJanela(Sub(Primeira) DocumentosTests.PreVendaNaJanela(Sub(Segunda) Mesclar(Primeira, Segunda, False)))
     End Sub
 
-    ' The same, with both pre-sales first chosen and cleared with Limpar, then chosen again.
+    ' The same, with both pre-sales first chosen and cleared with Limpar, then searched and chosen again.
     Private Shared Sub MesclarDepoisDeLimpar(Logon As Form)
         DocumentosTests.PreVendaNaJanela(Sub(Primeira) DocumentosTests.PreVendaNaJanela(Sub(Segunda) Mesclar(Primeira, Segunda, True)))
     End Sub
@@ -102,6 +102,7 @@ Public Class ImportacoesTests
                                                    If Vez = 2 AndAlso Limpar Then
                                                        Clicar(Mesclagem, "btn_Limpar")
                                                        ClientesTests.Digitar(Mesclagem, "txt_Entidade", "90")
+                                                       Clicar(Mesclagem, "btn_Pesquisar")
                                                    End If
                                                    For Each Linha As DataGridViewRow In Grade.Rows
                                                        Grade.CurrentCell = Linha.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
