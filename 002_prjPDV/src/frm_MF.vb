@@ -641,6 +641,7 @@ Public Class frm_MF
                                     Retorno_Arquivo = ""
                                     Retorno_Arquivo = Sr.ReadToEnd()
                                     Arquivo_MF.Write(Replace(Retorno_Arquivo, Chr(10), Chr(13) + Chr(10)))
+                                    Sr.Close()
                                 End If
                             Case 4, 8 'URANO OU FISCNET
                                 Call FiscNet_Limpa_Parametros()
@@ -725,6 +726,7 @@ Public Class frm_MF
                                     Retorno_Arquivo = ""
                                     Retorno_Arquivo = Sr.ReadToEnd()
                                     Arquivo_MF.Write(Replace(Retorno_Arquivo, Chr(10), Chr(13) + Chr(10)))
+                                    Sr.Close()
                                 End If
                             Case 6 'ELGIN
                                 If X_Data.Checked = True Then
@@ -751,6 +753,7 @@ Public Class frm_MF
                                     iRetorno_MF = ""
                                     iRetorno_MF = Sr.ReadToEnd()
                                     Arquivo_MF.Write(Replace(iRetorno_MF, Chr(10), Chr(13) + Chr(10)))
+                                    Sr.Close()
                                 End If
                             Case 7
                                 If X_Data.Checked = True Then
