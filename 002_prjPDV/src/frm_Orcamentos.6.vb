@@ -38,7 +38,9 @@ Partial Public Class frm_Orcamentos
                 '----------------------------------------------------------------------
                 ' Rateia desconto nos itens do orçamento
                 '----------------------------------------------------------------------
-                repositorioBase.ExecutarComando(String.Format("UPDATE TBL_ORCAMENTOS_ITENS SET VL_DESCONTO_RATEADO = {0} WHERE CD_ORCAMENTO = {1}", Replace(txt_VlDesconto.Text / num_items, ",", "."), codigoOrcamento))
+                If num_items > 0 Then
+                    repositorioBase.ExecutarComando(String.Format("UPDATE TBL_ORCAMENTOS_ITENS SET VL_DESCONTO_RATEADO = {0} WHERE CD_ORCAMENTO = {1}", Replace(txt_VlDesconto.Text / num_items, ",", "."), codigoOrcamento))
+                End If
 
                 '----------------------------------------------------------------------
                 ' Habilita Trigger novamente para MD5 funcionar
@@ -54,8 +56,12 @@ Partial Public Class frm_Orcamentos
                 Procedures.GravarMD5(String.Format("CD_ORCAMENTO = {0}", codigoOrcamento), "TBL_ORCAMENTOS_ITENS_LOG", "")
 
             Catch ex As Exception
-                ' Callers get a new Exception with no message or inner exception.
-                Throw New Exception
+                Try
+                    repositorioBase.ExecutarComando("ALTER TABLE DBO.TBL_ORCAMENTOS_ITENS ENABLE  TRIGGER TRG_TBL_ORCAMENTOS_ITENS_REGATUALIZAR")
+                Catch
+                End Try
+                ' Callers get the original exception.
+                Throw
             End Try
 
         End If
