@@ -138,7 +138,7 @@ Partial Public Class frm_Orcamentos
                 Else
                     ' When no name was typed for this quote, the customer's registered name is
                     ' shown instead.
-                    txt_Cliente_Digitado.Text = .Fields("DS_ENTIDADE").Value
+                    If Not IsDBNull(.Fields("DS_ENTIDADE").Value) Then txt_Cliente_Digitado.Text = .Fields("DS_ENTIDADE").Value
                 End If
                 If Not IsDBNull(.Fields("DS_FILIAL").Value) Then lbl_Filial.Text = .Fields("DS_FILIAL").Value
                 If Not IsDBNull(.Fields("DS_CARTEIRA").Value) Then lbl_Carteira.Text = .Fields("DS_CARTEIRA").Value
