@@ -114,6 +114,7 @@ Partial Public Class frm_Orcamentos
             X_CSLL = False
             Aliquota_INSS = 0
             Aliquota_IRRF = 0
+            Aliquota_CSLL = 0
 
             TbCME = New Recordset
             With TbCME
