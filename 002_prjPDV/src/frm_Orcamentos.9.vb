@@ -6,6 +6,7 @@ Partial Public Class frm_Orcamentos
 #End Region
 #Region "PROCEDIMENTOS"
     Private Sub Copiar_Registro()
+        Dim rst_Produtos As Recordset = Nothing
         Try
             If IsNumeric(lbl_Cod.Text) = False Then
                 MsgBox("Nenhum Registro Carregado.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
@@ -45,7 +46,7 @@ Partial Public Class frm_Orcamentos
                             "SELECT                          CD_EMPRESA, CD_FILIAL, " & Cod_Status & ", " & IIf(Trim(Cd_Situacao) <> "", Cd_Situacao, "NULL") & ", " & IIf(Trim(Data_Validade) <> "", "'" & Data_Validade & "'", "NULL") & ", CD_OBRA, CD_ENTIDADE, CD_FORMA_PAGAMENTO, CD_CARTEIRA, CD_FRETE, CD_TRANSPORTADOR, CD_PRAZO_ENTREGA, CD_VENDEDOR, " & Codigo_Usuario & ", " & Codigo_Usuario & ", DS_IMPOSTOS, DS_CABECALHO, DS_OBS, DS_VALIDADE, GETDATE(),   GETDATE(),      DT_EMISSAO + DATEDIFF(D, DT_EMISSAO, GETDATE()), DT_ENTREGA, VL_FRETE, VL_OUTRAS, DS_ATENCAO, VL_TOTAL, NR_ITENS, DS_ENTIDADE_DIGITADA, VL_ICMS, VL_IPI, VL_SERVICOS, VL_MATERIAIS, 1 ,              CD_VENDEDOR_INDICADOR, VL_DIFERIMENTO_IBS_MUNICIPAL,VL_DIFERIMENTO_IBS_ESTADUAL,VL_DIFERIMENTO_CBS  FROM DBO.TBL_ORCAMENTOS WHERE (CD_ORCAMENTO = " & lbl_Cod.Text & ")")
             Codigo_Pesquisado = Busca_Identity("TBL_ORCAMENTOS")
             GravarMD5(String.Format("CD_ORCAMENTO = {0}", Codigo_Pesquisado), "TBL_ORCAMENTOS", "")
-            Dim rst_Produtos As New Recordset
+            rst_Produtos = New Recordset
             With rst_Produtos
                 .ActiveConnection = ConexaoBd.CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
@@ -113,6 +114,11 @@ Partial Public Class frm_Orcamentos
         Catch ex As Exception
 
             Try
+                If rst_Produtos IsNot Nothing AndAlso rst_Produtos.State = 1 Then rst_Produtos.Close()
+            Catch
+            End Try
+
+            Try
                 Transacao_Cancelar(Me)
             Catch
             End Try
@@ -121,10 +127,11 @@ Partial Public Class frm_Orcamentos
         End Try
     End Sub
     Private Sub Ajusta_NrItens()
+        Dim rstItens As Recordset = Nothing
         Try
             frm_Principal.st_Status.Text = "Aguarde... Ajustando Itens."
             Application.DoEvents()
-            Dim rstItens As New Recordset
+            rstItens = New Recordset
             With rstItens
                 .ActiveConnection = ConexaoBd.CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
@@ -148,6 +155,10 @@ Partial Public Class frm_Orcamentos
             rstItens = Nothing
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
+            Try
+                If rstItens IsNot Nothing AndAlso rstItens.State = 1 Then rstItens.Close()
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
 
