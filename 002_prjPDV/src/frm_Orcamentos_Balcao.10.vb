@@ -38,6 +38,7 @@ Partial Public Class frm_Orcamentos_Balcao
     ''' overridden by entity settings, then checked against authorized payment methods and wallets.
     ''' </summary>
     Private Sub Get_Dados_Padrao_Cliente()
+        Dim Consulta As New ADODB.Recordset
         Try
             '###Busca Mensagem de aviso e dados padrão
 
@@ -46,7 +47,6 @@ Partial Public Class frm_Orcamentos_Balcao
             ' Lets the status text repaint before the blocking queries run.
             Application.DoEvents()
 
-            Dim Consulta As New ADODB.Recordset
             Dim Sql As String
             With Consulta
                 .ActiveConnection = ConexaoBd.CnBanco
@@ -158,7 +158,7 @@ Partial Public Class frm_Orcamentos_Balcao
                             Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Cn1, Sql)
                             Sql = String.Empty
 
-                            If Cn1.RecordCount > 0 Then Me.lbl_Vendedor.Text = .Fields("DS_ENTIDADE").Value
+                            If Cn1.RecordCount > 0 Then Me.lbl_Vendedor.Text = .Fields("DS_ENTIDADE").Value Else Me.lbl_Vendedor.Text = ""
                             .Close()
                             Cn1 = Nothing
                         End With
@@ -267,6 +267,7 @@ Partial Public Class frm_Orcamentos_Balcao
             ' Errors are reported with this method's name and not rethrown, so defaults set before
             ' the failure stay on screen.
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+            If Consulta IsNot Nothing AndAlso (Consulta.State And ObjectStateEnum.adStateOpen) <> 0 Then Consulta.Close()
         End Try
     End Sub
 
