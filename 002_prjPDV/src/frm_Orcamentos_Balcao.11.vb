@@ -232,6 +232,9 @@ Partial Public Class frm_Orcamentos_Balcao
                         ' Fields that fail the check go into the INSERT as NULL.
                         If X_Produto_Promocao = True Then
                             Cd_Promocao = 1
+                            p_CodigoPromocao = String.Empty
+                            p_DataFimPromocao = String.Empty
+                            p_DataInicioPromocao = String.Empty
                             If IsNumeric(Promocao.CodigoPromocao) Then
                                 p_CodigoPromocao = Promocao.CodigoPromocao
                             End If
