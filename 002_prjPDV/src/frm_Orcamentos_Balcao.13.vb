@@ -178,6 +178,7 @@ Partial Public Class frm_Orcamentos_Balcao
                 Str_Sql = String.Empty
 
                 ' Only the first row is read.
+                Try
                 If rsBuscaNatureza.RecordCount > 0 Then
 
                     ' The branch/customer check decides whether the CD_CME_DUF or the CD_CME_FUF
@@ -200,9 +201,11 @@ Partial Public Class frm_Orcamentos_Balcao
                     End If
                 End If
 
+                Finally
                 ' Each recordset is closed before the next level is queried.
-                rsBuscaNatureza.Close()
+                If rsBuscaNatureza.State = 1 Then rsBuscaNatureza.Close()
                 rsBuscaNatureza = Nothing
+                End Try
 
                 ' A null or non-numeric column leaves Natureza empty, so the lookup falls through
                 ' to the next level.
@@ -231,6 +234,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
                 Str_Sql = String.Empty
 
+                Try
                 If rsBuscaNaturezaProduto.RecordCount > 0 Then
 
                     If Verifica_UF_Filial_Entidade(Codigo_Filial, CInt(txt_Cliente.Text)) = True Then
@@ -251,8 +255,10 @@ Partial Public Class frm_Orcamentos_Balcao
 
                 End If
 
-                rsBuscaNaturezaProduto.Close()
+                Finally
+                If rsBuscaNaturezaProduto.State = 1 Then rsBuscaNaturezaProduto.Close()
                 rsBuscaNaturezaProduto = Nothing
+                End Try
 
                 If IsNumeric(Natureza) Then
                     Return CLng(Natureza)
@@ -280,6 +286,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
                 Str_Sql = String.Empty
 
+                Try
                 If rsBuscaNaturezaSubGrupo.RecordCount > 0 Then
 
                     If Verifica_UF_Filial_Entidade(Codigo_Filial, CInt(txt_Cliente.Text)) = True Then
@@ -299,8 +306,10 @@ Partial Public Class frm_Orcamentos_Balcao
                     End If
                 End If
 
-                rsBuscaNaturezaSubGrupo.Close()
+                Finally
+                If rsBuscaNaturezaSubGrupo.State = 1 Then rsBuscaNaturezaSubGrupo.Close()
                 rsBuscaNaturezaSubGrupo = Nothing
+                End Try
 
                 If IsNumeric(Natureza) Then
                     Return CLng(Natureza)
@@ -328,6 +337,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
                 Str_Sql = String.Empty
 
+                Try
                 If rsBuscaNaturezaFilial.RecordCount > 0 Then
                     If Verifica_UF_Filial_Entidade(Codigo_Filial, CInt(txt_Cliente.Text)) = True Then
 
@@ -346,8 +356,10 @@ Partial Public Class frm_Orcamentos_Balcao
                     End If
                 End If
 
-                rsBuscaNaturezaFilial.Close()
+                Finally
+                If rsBuscaNaturezaFilial.State = 1 Then rsBuscaNaturezaFilial.Close()
                 rsBuscaNaturezaFilial = Nothing
+                End Try
 
                 If IsNumeric(Natureza) Then
                     Return CLng(Natureza)
