@@ -253,6 +253,10 @@ Finaliza:
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+            If objTabelaPreco IsNot Nothing AndAlso objTabelaPreco.State = 1 Then
+                objTabelaPreco.Close()
+            End If
+            objTabelaPreco = Nothing
         End Try
     End Sub
 
