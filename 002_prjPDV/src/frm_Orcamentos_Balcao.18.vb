@@ -93,6 +93,8 @@ Partial Public Class frm_Orcamentos_Balcao
             Dim TbRegs As New ADODB.Recordset
             Dim SQL As String = ""
 
+            Try
+
             With TbRegs
                 .ActiveConnection = CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
@@ -151,6 +153,9 @@ Partial Public Class frm_Orcamentos_Balcao
 
                 .Close()
             End With
+            Finally
+                If TbRegs.State = 1 Then TbRegs.Close()
+            End Try
             TbRegs = Nothing
 
             If X_Atualizar_Vencido = False Then
