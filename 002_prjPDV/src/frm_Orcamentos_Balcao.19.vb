@@ -31,6 +31,7 @@ Partial Public Class frm_Orcamentos_Balcao
                          "Verifique as Configurações [Menu / Faturamento / Orçamentos / Configurações].", MsgBoxStyle.Exclamation, My.Application.Info.Title)
 
         Me.Dispose()
+        Exit Sub
       End If
 
       Select Case frm_Nome
