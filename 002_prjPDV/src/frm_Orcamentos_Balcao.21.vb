@@ -20,6 +20,8 @@ Partial Public Class frm_Orcamentos_Balcao
 
                     Exit Sub
                 Else
+                    Provider_Erro(frm_Principal.ErrorProvider, txt_DtVencimento, "")
+
                     If IsDate(txt_DtEmissao.Text) And IsDate(txt_DtVencimento.Text) Then
                         If CDate(txt_DtEmissao.Text) > CDate(txt_DtVencimento.Text) Then
                             Provider_Erro(frm_Principal.ErrorProvider, txt_DtVencimento, "A Data de Vencimento não pode ser Menor que a Data de Emissão.")
@@ -78,6 +80,7 @@ Partial Public Class frm_Orcamentos_Balcao
                     X_Comando = String.Empty
 
                     If .RecordCount = 0 Then
+                        lbl_Status.Text = ""
                         Provider_Erro(frm_Principal.ErrorProvider, ed_Status, "Nenhum Status com este Código")
                     Else
                         lbl_Status.Text = .Fields("DS_STATUS").Value
