@@ -3,6 +3,8 @@ Imports System.ComponentModel
 Partial Public Class frm_Orcamentos_Balcao
     Inherits System.Windows.Forms.Form
 
+    Private X_Qtd_Indice_Aplicado As String = ""
+
 
     ''' <summary>
     ''' Enter here saves the item only when no later field (discount, packaging, cost, commission,
@@ -214,10 +216,13 @@ Partial Public Class frm_Orcamentos_Balcao
                                                          "CD_FILIAL_MATERIAL LIKE '%;" & Variaveis.Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Variaveis.Codigo_Filial & "' OR " & _
                                                          "CD_FILIAL_MATERIAL LIKE '" & Variaveis.Codigo_Filial & ";%')", "", "", False)
 
-                ' A positive weight index scales the typed quantity. For example, quantity 3 with
-                ' index 0.5 becomes 1.5. An index of zero leaves the quantity as typed.
-                If CDbl(Variaveis.Nr_Indice_Calculo_Peso_Produto) > 0 Then
+                ' A positive weight index scales the typed quantity once, until the quantity or
+                ' product changes. For example, quantity 3 with index 0.5 becomes 1.5. An index of
+                ' zero leaves the quantity as typed.
+                If CDbl(Variaveis.Nr_Indice_Calculo_Peso_Produto) > 0 AndAlso X_Qtd_Indice_Aplicado <> txt_Produto.Text & "|" & CDbl(txt_NrQuantidade.Text) Then
                     txt_NrQuantidade.Text = CDbl(txt_NrQuantidade.Text) * CDbl(Variaveis.Nr_Indice_Calculo_Peso_Produto)
+                    Call Formata_Campos()
+                    X_Qtd_Indice_Aplicado = txt_Produto.Text & "|" & CDbl(txt_NrQuantidade.Text)
                 End If
 
                 ' Saving on Enter happens only from the last editable field in the chain. If any
@@ -265,6 +270,10 @@ Partial Public Class frm_Orcamentos_Balcao
         Catch EX As Exception
             Call Procedures.Trata_Erros(EX.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
+    End Sub
+
+    Private Sub txt_NrQuantidade_TextChanged(sender As Object, e As System.EventArgs) Handles txt_NrQuantidade.TextChanged
+        X_Qtd_Indice_Aplicado = ""
     End Sub
 
     Private Sub txt_NrQuantidade_KeyPress(sender As System.Object, e As System.Windows.Forms.KeyPressEventArgs) Handles txt_NrQuantidade.KeyPress
