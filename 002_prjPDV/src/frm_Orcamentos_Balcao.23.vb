@@ -15,8 +15,8 @@ Imports nMivorio.Tools.Rpt
 Imports Mivorio.SuporteOnline.Lib
 Partial Public Class frm_Orcamentos_Balcao
     Private Sub txt_Produto_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Produto.Validating
+        Dim rsProduto As ADODB.Recordset = Nothing
         Try
-            Dim rsProduto As ADODB.Recordset
             Dim Cmd As String
 
             If txt_Produto.Text = Variaveis.txt_DescCampo Then
@@ -109,6 +109,8 @@ Partial Public Class frm_Orcamentos_Balcao
                 Else
                     '*** Chama A Rotina Que Busca Se O Material Autorizado Para A Carteira Selecionada. ***
                     If Get_Produto_Autorizado(txt_Cliente.Text, txt_Produto.Text, txt_Produto, Me) = False Then
+                        rsProduto.Close()
+                        rsProduto = Nothing
                         Exit Sub
                     End If
 
@@ -305,6 +307,7 @@ Partial Public Class frm_Orcamentos_Balcao
             End If
 
         Catch Ex As Exception
+            If rsProduto IsNot Nothing AndAlso rsProduto.State = 1 Then rsProduto.Close()
             Call Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
@@ -399,7 +402,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
     Private Sub dgv_Detalhamento_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles dgv_Detalhamento.CellFormatting
         Try
-            If dgv_Detalhamento.RowCount <= 0 Then Exit Sub
+            If dgv_Detalhamento.RowCount <= 0 OrElse e.RowIndex < 0 Then Exit Sub
 
             '*** Marca a linha do item se for de promoção ***
             If dgv_Detalhamento.Rows(e.RowIndex).Cells("X_PROMOCAO").Value = 1 Then
