@@ -77,7 +77,8 @@ Partial Public Class frm_Orcamentos_Balcao
                 X_Desconto_Valor = Get_Desconto_Valor_Forma_Pagamento(Me, txt_FrPagto.Text, ed_VlProdutos.Text)
                 If CDbl(X_Desconto_Valor) > 0 Then
                     txt_VlDesconto.Text = ed_VlProdutos.Text * (CDbl(X_Desconto_Valor) / 100)
-                    CnBanco.Execute("UPDATE DBO.TBL_PDV_PRE_VENDA SET VL_DESCONTO = " & Replace(txt_VlDesconto.Text, ",", ".") & " WHERE CD_PRE_VENDA = " & lbl_Cod.Text)
+                    CnBanco.Execute("UPDATE DBO.TBL_ORCAMENTOS SET VL_DESCONTO = " & Replace(txt_VlDesconto.Text, ",", ".") & " WHERE CD_ORCAMENTO = " & lbl_Cod.Text)
+                    GravarMD5(String.Format("CD_ORCAMENTO = {0}", lbl_Cod.Text), "TBL_ORCAMENTOS", "")
                     Call Verifica_Regra_Impostos(Me, lbl_Cod.Text, 5)
                     Call Carrega_Totais_NF()
                 End If
@@ -133,7 +134,9 @@ Partial Public Class frm_Orcamentos_Balcao
                 Sql = "SELECT DS_UF FROM DBO.SEL_PESQUISA_UF_CLIENTE_ORCAMENTOS WHERE (CD_ORCAMENTO = " & Cd_Lancamento & ")"
                 Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, RsTabela, Sql)
                 Sql = String.Empty
-                ComandoSql = .Fields("DS_UF").Value
+                If Not .EOF AndAlso Not IsDBNull(.Fields("DS_UF").Value) Then
+                    ComandoSql = .Fields("DS_UF").Value
+                End If
                 .Close()
                 RsTabela = Nothing
                 Return ComandoSql
