@@ -338,9 +338,9 @@ Partial Public Class frm_Orcamentos
                 If IsNumeric(txt_Tabela_Preco.Text) Then .Fields("CD_TABELA_PRECO").Value = txt_Tabela_Preco.Text
 
                 .Fields("CD_TRANSPORTADOR_REDESPACHO").Value = IIf(IsNumeric(Cd_Transportador_Redespacho), Cd_Transportador_Redespacho, DBNull.Value)
-                .Fields("NR_QUANTIDADE").Value = Replace(CDbl(txt_NrVolumes.Text), ",", ".")
-                .Fields("NR_PESO_LIQUIDO").Value = Replace(CDbl(txt_NrPeso_Liquido.Text), ",", ".")
-                .Fields("NR_PESO_BRUTO").Value = Replace(CDbl(txt_NrPeso_Bruto.Text), ",", ".")
+                .Fields("NR_QUANTIDADE").Value = CDbl(txt_NrVolumes.Text)
+                .Fields("NR_PESO_LIQUIDO").Value = CDbl(txt_NrPeso_Liquido.Text)
+                .Fields("NR_PESO_BRUTO").Value = CDbl(txt_NrPeso_Bruto.Text)
                 .Fields("NR_IND_PRES").Value = Nr_Ind_Pres
 
                 .Update()

@@ -375,9 +375,9 @@ MontaSQL:
             End If
             ' The number is turned back into text in the current culture, and a decimal comma is
             ' swapped for a dot. For example, 12,5 is stored as "12.5".
-            .Fields("NR_QUANTIDADE").Value = Replace(CDbl(txt_NrVolumes.Text), ",", ".")
-            .Fields("NR_PESO_LIQUIDO").Value = Replace(CDbl(txt_NrPeso_Liquido.Text), ",", ".")
-            .Fields("NR_PESO_BRUTO").Value = Replace(CDbl(txt_NrPeso_Bruto.Text), ",", ".")
+            .Fields("NR_QUANTIDADE").Value = CDbl(txt_NrVolumes.Text)
+            .Fields("NR_PESO_LIQUIDO").Value = CDbl(txt_NrPeso_Liquido.Text)
+            .Fields("NR_PESO_BRUTO").Value = CDbl(txt_NrPeso_Bruto.Text)
 
             .Fields("VL_COTACAO").Value = CDbl(txt_VlCotacao.Text)
             If Trim(lbl_PrDesconto_Cascata.Text) <> "" Then

@@ -567,12 +567,11 @@ Partial Public Class frm_Orcamentos_Balcao
                     .Fields("DS_DESCONTO_CASCATA").Value = System.DBNull.Value
                 End If
 
-                ' CDbl parses with the current culture, and the result is turned back into text
-                ' with a dot as decimal separator. For example, "12,5" becomes 12.5 and is stored
-                ' as "12.5".
-                .Fields("NR_QUANTIDADE").Value = Replace(CDbl(txt_NrVolumes.Text), ",", ".")
-                .Fields("NR_PESO_LIQUIDO").Value = Replace(CDbl(txt_NrPeso_Liquido.Text), ",", ".")
-                .Fields("NR_PESO_BRUTO").Value = Replace(CDbl(txt_NrPeso_Bruto.Text), ",", ".")
+                ' CDbl parses with the current culture and the field takes the number. For
+                ' example, "12,5" is stored as 12.5.
+                .Fields("NR_QUANTIDADE").Value = CDbl(txt_NrVolumes.Text)
+                .Fields("NR_PESO_LIQUIDO").Value = CDbl(txt_NrPeso_Liquido.Text)
+                .Fields("NR_PESO_BRUTO").Value = CDbl(txt_NrPeso_Bruto.Text)
 
                 .Update()
             End With

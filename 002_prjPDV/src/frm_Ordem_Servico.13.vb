@@ -368,7 +368,7 @@ Partial Public Class frm_Ordem_Servico
                                     .Fields("DS_UNIDADE").Value = "SV"
                                     .Fields("DT_CADASTRO").Value = Busca_DataHora_Servidor(1)
                                     .Fields("DT_ATUALIZACAO").Value = Busca_DataHora_Servidor(1)
-                                    .Fields("AL_ISS").Value = Replace(CDbl(Txt.Text), ",", ".")
+                                    .Fields("AL_ISS").Value = CDbl(Txt.Text)
                                     .Fields("NR_QUANTIDADE").Value = Rst_Dados_Gravar_Orcamento_Servico.Fields("NR_QUANTIDADE").Value
                                     .Fields("VL_UNITARIO").Value = Rst_Dados_Gravar_Orcamento_Servico.Fields("VL_UNITARIO").Value
                                     .Fields("VL_TOTAL").Value = Rst_Dados_Gravar_Orcamento_Servico.Fields("NR_QUANTIDADE").Value * Rst_Dados_Gravar_Orcamento_Servico.Fields("VL_UNITARIO").Value
