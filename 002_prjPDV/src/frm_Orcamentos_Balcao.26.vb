@@ -166,6 +166,7 @@ Partial Public Class frm_Orcamentos_Balcao
             ' invoice used by every later insert and update. If it is not numeric, no lines are
             ' written and the value is still returned in Codigo_Pesquisado.
             Cd_Lancamento = Rst_Dados!CD_LANCAMENTO.Value
+            Rst_Dados.Close()
             Rst_Dados = Nothing
 
             Dim CD_Documento_Anterior As String = ""
@@ -353,7 +354,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
                                 frm_Principal.st_Status.Text = "Aguarde... Atualizando Impostos."
                                 Application.DoEvents()
-                                ConexaoBd.CnBanco.Execute("EXEC SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO_SERVICOS " & Cd_Lancamento & ", " & i & ", " & Cd_Natureza & ", " & Rst_Auxiliar!CD_MATERIAL.Value)
+                                ConexaoBd.CnBanco.Execute("EXEC SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO_SERVICOS " & Cd_Lancamento & ", " & (i - 1) & ", " & Cd_Natureza & ", " & Rst_Auxiliar!CD_MATERIAL.Value)
 
                             End If
 
