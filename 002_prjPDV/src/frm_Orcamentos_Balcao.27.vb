@@ -116,6 +116,9 @@ Partial Public Class frm_Orcamentos_Balcao
                 Else
 
                     Transacao_Cancelar(Me)
+                    Rst_Itens.Close()
+                    Rst_Itens = Nothing
+                    MsgBox("Atenção! Orçamento sem Itens. Ordem de Produção não Gerada.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                     Exit Sub
 
                 End If
