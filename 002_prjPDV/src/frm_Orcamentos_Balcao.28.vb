@@ -26,15 +26,15 @@ Partial Public Class frm_Orcamentos_Balcao
                 .ActiveConnection = CnBanco
                 ' A client-side cursor makes RecordCount reliable for the existence check below.
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
-                ' The lookup uses txt_Codigo through Val, which gives 0 for non-numeric text, so
-                ' the query then matches CD_ORCAMENTO = 0.
-                Cmd_Select = "SELECT CD_ORDEM FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORCAMENTO = " & Val(Me.txt_Codigo.Text)
+                ' The lookup uses the loaded quote code, already checked as numeric above.
+                Cmd_Select = "SELECT CD_ORDEM FROM DBO.TBL_ORDEM_SERVICO WHERE CD_ORCAMENTO = " & lbl_Cod.Text
                 Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rst, Cmd_Select)
                 Cmd_Select = String.Empty
                 ' An existing order for this quote stops generation, so one quote yields at most
                 ' one order through this path.
                 If .RecordCount > 0 Then
                     MsgBox("Atenção! Ordem de Serviço já Gerada com essa Nota!" & vbNewLine & "Código do Lançamento da Ordem de Serviço: " & .Fields!CD_ORDEM.Value, vbExclamation + vbOKOnly, My.Application.Info.Title)
+                    .Close()
                     Exit Sub
                 End If
                 .Close()
