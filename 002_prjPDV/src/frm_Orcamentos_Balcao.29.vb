@@ -11,9 +11,8 @@ Partial Public Class frm_Orcamentos_Balcao
             ' The typed amount and the item discounts in Vl_Desconto_Itens are handed over before
             ' the header discount is checked.
             Call Funcoes.Zerar_Desconto_Cabecalho_Item(txt_VlDesconto.Text, Vl_Desconto_Itens, lbl_Cod.Text, 7)
-            ' The cap uses the quote total, while the percentage below uses the product base
-            ' without promotions. An amount can therefore pass here and still give a percentage
-            ' above 100 of that base.
+            ' The cap here uses the quote total. With promotional items left out, the amount is
+            ' checked again below against the product base without them, which the percentage uses.
             If CDbl(txt_VlDesconto.Text) > CDbl(ed_VlTotalNF.Text) Then
                 MsgBox("Valor do Desconto não pode ser Maior que o Valor Total", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 txt_VlDesconto.Text = 0 : txt_PrDesconto.Text = 0
@@ -66,10 +65,15 @@ Partial Public Class frm_Orcamentos_Balcao
                                vbCrLf & "O DESCONTO SERÁ CALCULADO SOMENTE AOS PRODUTOS SEM PROMOÇÃO!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
             End If
             VL_VALOR_TOTAL -= VL_PROMOCAO
+            If VL_PROMOCAO > 0 AndAlso CDbl(txt_VlDesconto.Text) > CDbl(VL_VALOR_TOTAL) Then
+                MsgBox("Valor do Desconto não pode ser Maior que o Valor dos Produtos sem Promoção", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                txt_VlDesconto.Text = 0 : txt_PrDesconto.Text = 0
+                txt_VlDesconto.Focus() : Call Formata_Campos() : Exit Sub
+            End If
             ' The percentage is taken against the product value minus promotional items, not
             ' against ed_VlTotalNF. For example, products 1000, promotional rows 200 and a
-            ' discount of 80 give a base of 800, so the percentage is 10.
-            txt_PrDesconto.Text = ((txt_VlDesconto.Text / VL_VALOR_TOTAL) * 100)
+            ' discount of 80 give a base of 800, so the percentage is 10. A zero base gives 0.
+            txt_PrDesconto.Text = If(VL_VALOR_TOTAL > 0, ((txt_VlDesconto.Text / VL_VALOR_TOTAL) * 100), 0)
             ' A discount typed as an amount replaces any cascade discount shown.
             lbl_PrDesconto_Cascata.Text = "" : Call Formata_Campos()
             ' The closing check runs only when the authorization window was not shown above.
