@@ -514,6 +514,7 @@ DeadLock:
 
                         .MoveNext()
                     Loop
+                    If Rst_Cad_Solicitacao_Itens.State = ObjectStateEnum.adStateOpen Then : Rst_Cad_Solicitacao_Itens.Close() : End If
                 End If
 
                 .Close()
