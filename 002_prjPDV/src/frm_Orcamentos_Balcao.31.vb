@@ -34,6 +34,7 @@ Partial Public Class frm_Orcamentos_Balcao
                         Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, "", "CD_FILIAL_ORIGEM_TRANSFERENCIA", "TBL_CONFIGURACOES_ORCAMENTOS",
                             "CD_EMPRESA = " & tb1.Fields("CD_EMPRESA").Value & " AND CD_FILIAL = " & tb1.Fields("CD_FILIAL").Value, "", "", False)
                 End If
+                If .State = 1 Then .Close()
             End With
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
@@ -336,7 +337,7 @@ Partial Public Class frm_Orcamentos_Balcao
                     Nr_Indicador_Desconto = 0
                 End If
 
-                If txt_PrDesconto.Text = txt_DescCampo Then
+                If txt_PrDesconto_Item.Text <> txt_DescCampo AndAlso Trim(lbl_PrDesconto_Cascata_Item.Text) = "" Then
                     txt_VlDesconto_Item.Text = Format(CDbl(ed_VlTotal.Text) * (CDbl(txt_PrDesconto_Item.Text) / 100),
                                                        "Standard")
                 End If
