@@ -259,7 +259,7 @@ Partial Public Class frm_Orcamentos
                 .CursorLocation = CursorLocationEnum.adUseClient
 
                 X_Sql = "SELECT CD_LANCAMENTO, NR_DOCUMENTO, CD_ORCAMENTO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE " &
-                        "(CD_ORCAMENTO = " & lbl_Cod.Text & ") OR (CD_ORCAMENTOS_IMPORTADOS LIKE '%" & lbl_Cod.Text & "%')"
+                        "(CD_ORCAMENTO = " & lbl_Cod.Text & ") OR ((' ' + CD_ORCAMENTOS_IMPORTADOS + ' ') LIKE '%[^0-9]" & lbl_Cod.Text & "[^0-9]%')"
                 Call Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, TbNF, X_Sql)
                 X_Sql = String.Empty
 

@@ -30,7 +30,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
             SQL = "SELECT CD_LANCAMENTO, NR_DOCUMENTO, CD_ORCAMENTO " & _
                     "FROM DBO.TBL_NOTAS_FATURAMENTO " & _
-                   "WHERE (CD_ORCAMENTO = " & lbl_Cod.Text & ") OR (CD_ORCAMENTOS_IMPORTADOS LIKE '%" & lbl_Cod.Text & "%')"
+                   "WHERE (CD_ORCAMENTO = " & lbl_Cod.Text & ") OR ((' ' + CD_ORCAMENTOS_IMPORTADOS + ' ') LIKE '%[^0-9]" & lbl_Cod.Text & "[^0-9]%')"
 
             Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rst, SQL) : SQL = String.Empty
             If rst.RecordCount > 0 Then
