@@ -375,10 +375,11 @@ Partial Public Class frm_Orcamentos_Balcao
 
         Dim VL_CUSTO_ITEM As String = 0
 
+        Dim Rst As New Recordset
+
         Try
 
             Dim Cmd As String = String.Empty
-            Dim Rst As New Recordset
 
             With Rst
 
@@ -409,6 +410,7 @@ Partial Public Class frm_Orcamentos_Balcao
             Rst = Nothing
 
         Catch ex As Exception
+            If Rst IsNot Nothing AndAlso Rst.State = 1 Then Rst.Close()
             Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
         End Try
 
