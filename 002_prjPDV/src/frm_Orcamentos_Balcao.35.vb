@@ -13,13 +13,14 @@ Partial Public Class frm_Orcamentos_Balcao
 #Region "Rotinas Internas"
 
     Private Sub Carregar_Estoque_Orcamento_TMP()
+        Dim rs As ADODB.Recordset = Nothing
+        Dim i_rs_Empresa As ADODB.Recordset = Nothing
         Try
 
             frm_Principal.st_Status.Text = "Aguarde... Limpando Tabelas Temporárias."
             Application.DoEvents()
 
             Dim cn_Banco As ADODB.Connection,
-                rs As ADODB.Recordset,
                 Sql As String
 
             cn_Banco = CnBanco
@@ -27,7 +28,7 @@ Partial Public Class frm_Orcamentos_Balcao
             cn_Banco.Execute(Sql)
 
             rs = New ADODB.Recordset
-            Dim i_rs_Empresa As New ADODB.Recordset
+            i_rs_Empresa = New ADODB.Recordset
             With i_rs_Empresa
                 .ActiveConnection = CnBanco
                 .CursorLocation = 3
@@ -116,6 +117,8 @@ Partial Public Class frm_Orcamentos_Balcao
             rs = Nothing
 
         Catch ex As Exception
+            If i_rs_Empresa IsNot Nothing AndAlso i_rs_Empresa.State = ADODB.ObjectStateEnum.adStateOpen AndAlso i_rs_Empresa.EditMode = ADODB.EditModeEnum.adEditNone Then i_rs_Empresa.Close()
+            If rs IsNot Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
@@ -241,6 +244,7 @@ Partial Public Class frm_Orcamentos_Balcao
         Try
 
             If dgv_Orcamentos_Clientes.RowCount <= 0 Then
+                dgv_Pedidos_Itens.DataSource = Nothing
                 Exit Sub
             End If
 
