@@ -248,6 +248,7 @@ Partial Public Class frm_Orcamentos_Balcao
     ''' this event.
     ''' </summary>
     Private Sub txtValorAcrescimo_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtValorAcrescimo.Validating
+        If Not IsNumeric(txtValorAcrescimo.Text) Then Exit Sub
         If CDbl(txtValorAcrescimo.Text) > CDbl(ed_VlTotal.Text) Then
             MsgBox("Valor do acrescimo não pode ser Maior que o Valor Total", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
             txtValorAcrescimo.Text = 0
@@ -268,6 +269,7 @@ Partial Public Class frm_Orcamentos_Balcao
     ''' it resets both fields.
     ''' </summary>
     Private Sub txtPercentualAcrescimo_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txtPercentualAcrescimo.Validating
+        If Not IsNumeric(txtPercentualAcrescimo.Text) Then Exit Sub
         If txtPercentualAcrescimo.Text > 100 Then
             MsgBox("Percentual do Acrescimo não pode ser Maior que o Valor Total", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
             txtPercentualAcrescimo.Text = 0
