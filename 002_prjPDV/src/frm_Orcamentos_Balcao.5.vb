@@ -626,7 +626,9 @@ Partial Public Class frm_Orcamentos_Balcao
 
         Catch ex As Exception
             ' Discards pending recordset edits so a failed save leaves no half-edited row behind.
-            TbCabecalho.CancelUpdate()
+            If TbCabecalho.State = 1 AndAlso TbCabecalho.EditMode <> 0 Then
+                TbCabecalho.CancelUpdate()
+            End If
             Call Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
