@@ -117,7 +117,11 @@ Partial Public Class frm_Orcamentos_Balcao
                 Codigo_Pesquisado = 0
                 Sql = String.Empty
                 ' When no quote matches, the form keeps whatever it was already showing.
-                If .RecordCount <= 0 Then Exit Sub
+                If .RecordCount <= 0 Then
+                    Loading_Fim()
+                    frm_Principal.st_Status.Text = "Pronto."
+                    Exit Sub
+                End If
                 ' IsNumeric is False for a null column, so a null code leaves the control's
                 ' current text untouched rather than blanking it.
                 If IsNumeric(TbCabecalho.Fields("CD_ORCAMENTO").Value) Then txt_Codigo.Text = TbCabecalho.Fields("CD_ORCAMENTO").Value
