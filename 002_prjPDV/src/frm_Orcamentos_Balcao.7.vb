@@ -70,10 +70,11 @@ Partial Public Class frm_Orcamentos_Balcao
     ''' </summary>
     Private Sub Atualizar_Venda_Indice_FrPagto(Codigo_Lancamento As String)
 
+        Dim Tb1 As New ADODB.Recordset
+        Dim Tb2 As New ADODB.Recordset
+
         Try
 
-            Dim Tb1 As New ADODB.Recordset
-            Dim Tb2 As New ADODB.Recordset
             Dim SQL As String = String.Empty
             Dim Pr_Produto As String = String.Empty
             Dim Qt_Quantidade As String = String.Empty
@@ -202,6 +203,14 @@ Partial Public Class frm_Orcamentos_Balcao
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+            If Tb1 IsNot Nothing AndAlso Tb1.State = 1 Then
+                If Tb1.EditMode <> 0 Then Tb1.CancelUpdate()
+                Tb1.Close()
+            End If
+            If Tb2 IsNot Nothing AndAlso Tb2.State = 1 Then
+                If Tb2.EditMode <> 0 Then Tb2.CancelUpdate()
+                Tb2.Close()
+            End If
         End Try
     End Sub
 

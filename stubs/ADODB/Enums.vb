@@ -9,6 +9,12 @@ Namespace ADODB
         adStateFetching = 8
     End Enum
 
+    Public Enum EditModeEnum
+        adEditNone = 0
+        adEditInProgress = 1
+        adEditAdd = 2
+    End Enum
+
     Public Enum CursorLocationEnum
         adUseNone = 1
         adUseServer = 2

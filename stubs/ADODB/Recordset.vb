@@ -110,6 +110,16 @@ Namespace ADODB
             End Get
         End Property
 
+        ''' <summary>adEditAdd for a row from AddNew not yet written, adEditInProgress for a changed one.</summary>
+        Public ReadOnly Property EditMode As EditModeEnum
+            Get
+                MustBeOpen()
+                If _pos < 0 OrElse _pos >= _view.Count Then Return EditModeEnum.adEditNone
+                If _view(_pos).Original Is Nothing Then Return EditModeEnum.adEditAdd
+                Return If(_view(_pos).Changed.Contains(True), EditModeEnum.adEditInProgress, EditModeEnum.adEditNone)
+            End Get
+        End Property
+
         Public Sub Open(Optional Source As Object = Nothing, Optional ActiveConnection As Object = Nothing, Optional CursorType As CursorTypeEnum = CursorTypeEnum.adOpenUnspecified,
                         Optional LockType As LockTypeEnum = LockTypeEnum.adLockUnspecified, Optional Options As Integer = -1)
             If _open Then Throw Ado.Failure("Operation is not allowed when the object is open.")
