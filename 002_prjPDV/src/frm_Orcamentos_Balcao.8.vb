@@ -293,9 +293,9 @@ Partial Public Class frm_Orcamentos_Balcao
 
                 ' Example: quantity 2, area 3, unit price 10 gives a total of 60.
                 Me.ed_VlTotal.Text = CDbl(Me.txt_NrQuantidade.Text) * CDbl(Nr_Metro_Quadrado_Produto_Venda) * CDbl(Me.txt_VlUnitario.Text)
-                ' The total divided by the unit price gives the area billed across the whole
-                ' quantity. In the example, 60 / 10 = 6.
-                Me.lbl_NrMetro_Quadrado_Calculado.Text = CDbl(Me.ed_VlTotal.Text) / CDbl(Me.txt_VlUnitario.Text)
+                ' The quantity times the area gives the area billed across the whole
+                ' quantity. In the example, 2 * 3 = 6.
+                Me.lbl_NrMetro_Quadrado_Calculado.Text = CDbl(Me.txt_NrQuantidade.Text) * CDbl(Nr_Metro_Quadrado_Produto_Venda)
 
                 ' The value discount is recalculated from the percentage only on the area path.
                 ' Example: 10% of 60 gives 6.00. A percentage of zero leaves the typed value
@@ -410,7 +410,7 @@ Partial Public Class frm_Orcamentos_Balcao
                             If (ds.Tables(0).Rows.Count > 0) Then
                                 ' Only a positive service rate overrides the company rate. A
                                 ' service rate of zero keeps the company rate.
-                                If CDbl(ds.Tables(0).Rows(0)("PR_INSS").ToString()) > 0 Then
+                                If IsNumeric(ds.Tables(0).Rows(0)("PR_INSS").ToString()) AndAlso CDbl(ds.Tables(0).Rows(0)("PR_INSS").ToString()) > 0 Then
                                     Aliquota_INSS = ds.Tables(0).Rows(0)("PR_INSS").ToString()
                                 End If
                             End If
@@ -425,7 +425,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
                         If ds.Tables.Count > 0 Then
                             If (ds.Tables(0).Rows.Count > 0) Then
-                                If CDbl(ds.Tables(0).Rows(0)("PR_IRRF").ToString()) > 0 Then
+                                If IsNumeric(ds.Tables(0).Rows(0)("PR_IRRF").ToString()) AndAlso CDbl(ds.Tables(0).Rows(0)("PR_IRRF").ToString()) > 0 Then
                                     Aliquota_IRRF = ds.Tables(0).Rows(0)("PR_IRRF").ToString()
                                 End If
                             End If
@@ -453,6 +453,10 @@ Partial Public Class frm_Orcamentos_Balcao
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            If Rs IsNot Nothing AndAlso Rs.State <> ObjectStateEnum.adStateClosed Then
+                Rs.Close()
+            End If
         End Try
 
     End Sub
