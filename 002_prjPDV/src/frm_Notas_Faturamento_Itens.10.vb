@@ -354,8 +354,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
                 st_Status.Text = "Aguarde... Pesquisando SubGrupo - Condições Especiais."
                 Application.DoEvents()
                 Dim Cd_SubGrupo As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_SUBGRUPO", "TBL_MATERIAIS", "CD_MATERIAL = " & txt_Produto.Text, "", "", False)
-                ' If the material has no numeric subgroup, neither the subgroup nor the general
-                ' condition is tried.
+                ' A material with no numeric subgroup skips the subgroup query and goes on to the
+                ' general condition.
                 If IsNumeric(Cd_SubGrupo) Then
                     ' State 1 is adStateOpen. The recordset is closed only if open, before being
                     ' reused.
@@ -368,8 +368,9 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
                     Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, mRs, SQL)
                     SQL = String.Empty
+                End If
 
-                    If mRs.RecordCount > 0 Then
+                    If IsNumeric(Cd_SubGrupo) AndAlso mRs.RecordCount > 0 Then
                         lbl_Desconto_especial.Text = mRs.Fields("PR_DESCONTO").Value
                     Else
                         If mRs.State = 1 Then mRs.Close()
@@ -386,7 +387,6 @@ Partial Public Class frm_Notas_Faturamento_Itens
                         End If
                     End If
 
-                End If
             End If
 
 

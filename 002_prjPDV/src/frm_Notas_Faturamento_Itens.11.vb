@@ -65,7 +65,8 @@ Partial Public Class frm_Notas_Faturamento_Itens
                         Ds_Sql = "SELECT VL_VENDA, PR_DESCONTO FROM DBO.TBL_ENTIDADES_CONDICOES_ESPECIAIS WHERE (CD_ENTIDADE = " & Valor_Numerico_Sql(frm_Notas_Faturamento.txt_Cliente.Text) & ") AND (CD_FORMA_PAGAMENTO = " & Cd_Forma_Pagamento & ") AND (CD_SUBGRUPO = " & Cd_Subgrupo & ")"
                         Abrir_RecordSet(MethodBase.GetCurrentMethod.Name, Me.Name, rst, Ds_Sql)
                         Ds_Sql = String.Empty
-                        If .RecordCount > 0 Then
+                    End If
+                        If IsNumeric(Cd_Subgrupo) AndAlso .RecordCount > 0 Then
                             If CDbl(.Fields("VL_VENDA").Value) > 0 Then
                                 txt_VlUnitario.Text = .Fields("VL_VENDA").Value
                             End If
@@ -88,7 +89,6 @@ Partial Public Class frm_Notas_Faturamento_Itens
                                 lbl_Desconto_especial.Text = .Fields("PR_DESCONTO").Value
                             End If
                         End If
-                    End If
                 End If
 
                 .Close()

@@ -106,6 +106,8 @@ Partial Public Class frm_Orcamentos_Balcao
     ''' </summary>
     Private Sub Get_Condicao_Especial(Optional X_Somente_Pesquisar As Boolean = False)
 
+        Dim TbCondicao As ADODB.Recordset = Nothing
+
         Try
 
             ' Reset before the early exits below, so every exit without a match leaves the flags
@@ -145,7 +147,7 @@ Partial Public Class frm_Orcamentos_Balcao
             frm_Principal.st_Status.Text = "Aguarde... Condições Especiais Produto."
             System.Windows.Forms.Application.DoEvents()
 
-            Dim TbCondicao As ADODB.Recordset = New ADODB.Recordset
+            TbCondicao = New ADODB.Recordset
             Dim vSQL As String = ""
 
             With TbCondicao
@@ -196,8 +198,8 @@ Partial Public Class frm_Orcamentos_Balcao
                     ' (2) Verifico se o produto está em algum SubGrupo
                     Dim vSubGrupo As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "CD_SUBGRUPO", "TBL_MATERIAIS", "CD_MATERIAL = " & txt_Produto.Text, "", "", False)
 
-                    ' A product without a subgroup stops here, so the all-products condition in
-                    ' step 3 is never checked for it.
+                    ' A product without a subgroup skips the subgroup query and goes on to the
+                    ' all-products condition in step 3.
                     If IsNumeric(vSubGrupo) Then
 
                         ' The recordset is reused for the next query, so it must be closed before
@@ -213,8 +215,9 @@ Partial Public Class frm_Orcamentos_Balcao
 
                         vSQL = String.Empty
 
+                    End If
 
-                        If .RecordCount > 0 Then
+                        If IsNumeric(vSubGrupo) AndAlso .RecordCount > 0 Then
 
 
                             If Not X_Somente_Pesquisar Then
@@ -266,8 +269,6 @@ Partial Public Class frm_Orcamentos_Balcao
 
                         End If
 
-                    End If
-
                 End If
 
                 .Close()
@@ -283,6 +284,8 @@ Partial Public Class frm_Orcamentos_Balcao
             frm_Principal.st_Status.Text = "Pronto."
 
         Catch ex As Exception
+
+            If TbCondicao IsNot Nothing AndAlso TbCondicao.State = 1 Then TbCondicao.Close()
 
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
 

@@ -145,7 +145,8 @@ Partial Public Class frm_Orcamentos_Itens
                     X_Comando_SQL = "SELECT VL_VENDA, PR_DESCONTO FROM DBO.TBL_ENTIDADES_CONDICOES_ESPECIAIS WHERE (CD_ENTIDADE = " & frm_Orcamentos.txt_Cliente.Text & ") AND (CD_FORMA_PAGAMENTO = " & X_FrPagto_Cond_Especial & ") AND (CD_SUBGRUPO = " & CD_SUBGRUPO & ")"
                     Call Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Consulta, X_Comando_SQL)
                     X_Comando_SQL = String.Empty
-                    If Rst_Consulta.RecordCount > 0 Then
+                End If
+                    If IsNumeric(CD_SUBGRUPO) AndAlso Rst_Consulta.RecordCount > 0 Then
                         If Not X_Somente_Pesquisar Then
                             lbl_Desconto_especial.Text = CStr(Rst_Consulta.Fields("PR_DESCONTO").Value)
                         End If
@@ -163,7 +164,6 @@ Partial Public Class frm_Orcamentos_Itens
                             End If
                         End If
                     End If
-                End If
             End If
 
             Rst_Consulta.Close()
@@ -301,7 +301,8 @@ Partial Public Class frm_Orcamentos_Itens
                     X_Comando_SQL = "SELECT VL_VENDA, PR_DESCONTO FROM DBO.TBL_ENTIDADES_CONDICOES_ESPECIAIS WHERE (CD_ENTIDADE = " & frm_Orcamentos.txt_Cliente.Text & ") AND (CD_FORMA_PAGAMENTO = " & X_FrPagto_Cond_Especial & ") AND (CD_SUBGRUPO = " & CD_SUBGRUPO & ")"
                     Call Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Consulta, X_Comando_SQL)
                     X_Comando_SQL = String.Empty
-                    If Rst_Consulta.RecordCount > 0 Then
+                End If
+                    If IsNumeric(CD_SUBGRUPO) AndAlso Rst_Consulta.RecordCount > 0 Then
                         If Not X_Somente_Pesquisar Then
                             If CDbl(Rst_Consulta.Fields("VL_VENDA").Value) > 0 Then
                                 txt_VlUnitario.Text = CStr(Rst_Consulta.Fields("VL_VENDA").Value)
@@ -341,7 +342,6 @@ Partial Public Class frm_Orcamentos_Itens
                             Vl_Unitario_Condicao_Especial = CStr(Rst_Consulta.Fields("VL_VENDA").Value)
                         End If
                     End If
-                End If
             End If
 
             Rst_Consulta.Close()

@@ -189,8 +189,9 @@ Partial Public Class frm_Ordem_Servico_Produtos
                         strSQL = "SELECT VL_VENDA, PR_DESCONTO FROM DBO.TBL_ENTIDADES_CONDICOES_ESPECIAIS WHERE (CD_ENTIDADE = " & ed_Fornecedor.Text & ") AND (CD_FORMA_PAGAMENTO = " & X_CD_Forma_Pagamento & ") AND (CD_SUBGRUPO = " & X_TXT_Cd_SubGrupo & ")"
                         Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, RsDados, strSQL)
                         strSQL = String.Empty
+                    End If
 
-                        If .RecordCount > 0 Then
+                        If IsNumeric(X_TXT_Cd_SubGrupo) AndAlso .RecordCount > 0 Then
                             lbl_Desconto_especial.Text = .Fields("PR_DESCONTO").Value
                         Else
                             'Condição Especial Geral
@@ -203,7 +204,6 @@ Partial Public Class frm_Ordem_Servico_Produtos
                                 lbl_Desconto_especial.Text = .Fields("PR_DESCONTO").Value
                             End If
                         End If
-                    End If
                 End If
                 .Close()
                 RsDados = Nothing
