@@ -193,8 +193,8 @@ Partial Public Class frm_Orcamentos_Itens
     ''' quote's branch, then recomputes each item total.
     ''' </summary>
     Private Sub Atualizar_Valor_Unitario_Com_Base_Custo_Medio()
+        Dim Rst As Recordset = Nothing
         Try
-            Dim Rst As Recordset
             Dim Sql As String
             frm_Principal.st_Status.Text = "Aguarde... Verificando dados do documento atual."
             Application.DoEvents()
@@ -262,6 +262,10 @@ Partial Public Class frm_Orcamentos_Itens
             Carrega_Totais_Itens()
         Catch Ex As Exception
             Procedures.Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Name, Nothing)
+        Finally
+            If Rst IsNot Nothing AndAlso Rst.State = ObjectStateEnum.adStateOpen Then
+                Rst.Close()
+            End If
         End Try
     End Sub
 
