@@ -251,10 +251,10 @@ Partial Public Class frm_Orcamentos_Itens
             End If
             Rst.Close()
             Rst = Nothing
-            ' Sets the code that Localizar uses to reload the form: the quote number when an item
-            ' code is present, otherwise 1.
+            ' Sets the code that Localizar uses to reload the form: the item code when one is
+            ' present, otherwise 1.
             If IsNumeric(ed_Item.Text) Then
-                Codigo_Pesquisado = ed_Orcamento.Text
+                Codigo_Pesquisado = ed_Item.Text
             Else
                 Codigo_Pesquisado = 1
             End If

@@ -133,7 +133,7 @@ Partial Public Class frm_Orcamentos_Itens
             ' This chooses the code Localizar reloads. It is 1 when the item field is not numeric.
             If IsNumeric(ed_Item.Text) Then
 
-                Codigo_Pesquisado = CLng(ed_Orcamento.Text)
+                Codigo_Pesquisado = CLng(ed_Item.Text)
 
             Else
 
@@ -252,9 +252,9 @@ Partial Public Class frm_Orcamentos_Itens
                                MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly,
                                My.Application.Info.Title)
 
-                        If IsNumeric(ed_Orcamento.Text) Then
+                        If IsNumeric(ed_Item.Text) Then
 
-                            Codigo_Pesquisado = CLng(ed_Orcamento.Text)
+                            Codigo_Pesquisado = CLng(ed_Item.Text)
 
                             Localizar()
 
@@ -304,9 +304,9 @@ Partial Public Class frm_Orcamentos_Itens
                                MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly,
                                My.Application.Info.Title)
 
-                        If IsNumeric(ed_Orcamento.Text) Then
+                        If IsNumeric(ed_Item.Text) Then
 
-                            Codigo_Pesquisado = CLng(ed_Orcamento.Text)
+                            Codigo_Pesquisado = CLng(ed_Item.Text)
 
                             Localizar()
 
@@ -363,9 +363,9 @@ Partial Public Class frm_Orcamentos_Itens
                            MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly,
                            My.Application.Info.Title)
 
-                    If IsNumeric(ed_Orcamento.Text) Then
+                    If IsNumeric(ed_Item.Text) Then
 
-                        Codigo_Pesquisado = CLng(ed_Orcamento.Text)
+                        Codigo_Pesquisado = CLng(ed_Item.Text)
 
                         Localizar()
 
@@ -426,9 +426,9 @@ Partial Public Class frm_Orcamentos_Itens
                            MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly,
                            My.Application.Info.Title)
 
-                    If IsNumeric(ed_Orcamento.Text) Then
+                    If IsNumeric(ed_Item.Text) Then
 
-                        Codigo_Pesquisado = CLng(ed_Orcamento.Text)
+                        Codigo_Pesquisado = CLng(ed_Item.Text)
 
                         Localizar()
 
