@@ -6,6 +6,7 @@ Partial Public Class frm_Orcamentos_Itens
     Inherits System.Windows.Forms.Form
 
     Private Sub txt_Produto_Validating(sender As Object, e As CancelEventArgs) Handles txt_Produto.Validating
+        Dim rRg As Recordset = Nothing
         Try
             If txt_Produto.Text = "" Then
                 Provider_Erro(frm_Principal.ErrorProvider, txt_Produto, "Código do Material é Obrigatório.")
@@ -28,7 +29,7 @@ Partial Public Class frm_Orcamentos_Itens
                     System.Windows.Forms.Application.DoEvents()
                     '-----------------------------------------------------------------
 
-                    Dim rRg As New Recordset
+                    rRg = New Recordset
                     With rRg
                         .ActiveConnection = CnBanco
                         .CursorLocation = CursorLocationEnum.adUseClient
@@ -71,6 +72,8 @@ Partial Public Class frm_Orcamentos_Itens
                         Else
 
                             If Not Get_Produto_Autorizado(ed_Cliente.Text, txt_Produto.Text, txt_Produto, Me) Then
+                                rRg.Close()
+                                rRg = Nothing
                                 Loading_Fim()
                                 Exit Sub
                             End If
@@ -335,6 +338,10 @@ Partial Public Class frm_Orcamentos_Itens
             End If
 
         Catch ex As Exception
+            If rRg IsNot Nothing AndAlso rRg.State = 1 Then
+                rRg.Close()
+            End If
+            rRg = Nothing
             Loading_Fim()
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
