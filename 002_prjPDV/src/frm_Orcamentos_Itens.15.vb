@@ -180,7 +180,7 @@ Calcula_Percentual:
     Private Sub txt_PrDesconto_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txt_PrDesconto.GotFocus
         Call ComFocus(txt_PrDesconto, "Percentual de Desconto.", 0)
     End Sub
-    Private Sub txt_PrDesconto_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_PrDesconto.KeyDown
+    Private Sub txt_PrDesconto_KeyDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs)
         If e.KeyCode = Keys.Enter Then
             Call Formata_Campos()
 
@@ -260,11 +260,12 @@ Calcula_Percentual:
         If txt_PrDesconto.Text <> Variaveis.txt_DescCampo Then
             Provider_Erro(frm_Principal.ErrorProvider, txt_PrDesconto, "")
 
+            Call txt_PrDesconto_KeyDown(txt_PrDesconto, New System.Windows.Forms.KeyEventArgs(Keys.Enter))
+
             Call Formata_Campos()
 
-            ' Value is derived from the percentage, e.g. 10% of a total of 200 gives 20. This runs
-            ' on Validating, so Enter in KeyDown only checks limits, and the value is updated when
-            ' focus leaves.
+            ' Value is derived from the percentage, e.g. 10% of a total of 200 gives 20, once the
+            ' limits above were checked as focus leaves.
             txt_VlDesconto.Text = CDbl(ed_VlTotal.Text) * (CDbl(txt_PrDesconto.Text) / 100)
 
             Call Formata_Campos()
@@ -527,7 +528,7 @@ Exit_Sub:
 
             SQL_Cmd = String.Empty
 
-            frm_Principal.st_Status.Text = "Pronto."
+            If dgv_Ultimos_Orcamentos.RowCount > 0 Then frm_Principal.st_Status.Text = "Pronto."
         Catch ex As System.Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
