@@ -317,6 +317,7 @@ Partial Public Class frm_Orcamentos_Itens
                         Dim rsValorLiberado As New ADODB.Recordset
                         Dim snSQL As String = ""
 
+                        Try
                         With rsValorLiberado
                             .ActiveConnection = ConexaoBd.CnBanco
                             ' A client-side cursor is needed so that RecordCount gives a real row
@@ -349,6 +350,9 @@ Partial Public Class frm_Orcamentos_Itens
                             ' branch, so no cursor stays open between tab clicks.
                             rsValorLiberado = Nothing
                         End With
+                        Finally
+                            If rsValorLiberado IsNot Nothing AndAlso rsValorLiberado.State = CInt(ObjectStateEnum.adStateOpen) Then rsValorLiberado.Close()
+                        End Try
                     Else
                         Me.ed_VlLimite_Credito.Text = "0,00"
                         Me.ed_VlSaldo_Limite_Credito.Text = "0,00"
