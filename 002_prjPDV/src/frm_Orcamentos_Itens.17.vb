@@ -62,22 +62,22 @@ Partial Public Class frm_Orcamentos_Itens
         .CursorLocation = ADODB.CursorLocationEnum.adUseClient
         ' ISNULL turns missing values into 0, so the CDbl calls below never receive DBNull.
         ' NR_QUANTIDADE is not wrapped.
-        X_Sql = "SELECT NR_QUANTIDADE, " & _
-                        "ISNULL(VL_PIS,0) AS VL_PIS, " & _
-                        "ISNULL(VL_COFINS,0) AS VL_COFINS, " & _
-                        "ISNULL(VL_TOTAL,0) AS VL_PRODUTOS, " & _
-                        "ISNULL(VL_BASE_ICMS,0) AS VL_BASE_ICMS, " & _
-                        "ISNULL(VL_BASE_ICMS_SUBST,0) AS VL_BASE_ICMS_SUBST, " & _
-                        "ISNULL(VL_ICMS,0) AS VL_ICMS, " & _
-                        "ISNULL(VL_IPI,0) AS VL_IPI, " & _
-                        "ISNULL(VL_ICMS_SUBST,0)  AS VL_ICMS_SUBST, " & _
-                        "ISNULL(VL_DESCONTO,0) AS VL_DESCONTO " & _
+        X_Sql = "SELECT SUM(NR_QUANTIDADE) AS NR_QUANTIDADE, " & _
+                        "SUM(ISNULL(VL_PIS,0)) AS VL_PIS, " & _
+                        "SUM(ISNULL(VL_COFINS,0)) AS VL_COFINS, " & _
+                        "SUM(ISNULL(VL_TOTAL,0)) AS VL_PRODUTOS, " & _
+                        "SUM(ISNULL(VL_BASE_ICMS,0)) AS VL_BASE_ICMS, " & _
+                        "SUM(ISNULL(VL_BASE_ICMS_SUBST,0)) AS VL_BASE_ICMS_SUBST, " & _
+                        "SUM(ISNULL(VL_ICMS,0)) AS VL_ICMS, " & _
+                        "SUM(ISNULL(VL_IPI,0)) AS VL_IPI, " & _
+                        "SUM(ISNULL(VL_ICMS_SUBST,0))  AS VL_ICMS_SUBST, " & _
+                        "SUM(ISNULL(VL_DESCONTO,0)) AS VL_DESCONTO " & _
                 "FROM DBO.SEL_ORCAMENTOS_ITENS " & _
-                "WHERE (CD_ORCAMENTO = " & CLng(ed_Orcamento.Text) & ")" & X_Filtro
+                "WHERE (CD_ORCAMENTO = " & CLng(ed_Orcamento.Text) & ")" & X_Filtro & " HAVING COUNT(*) > 0"
         .Open(X_Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
         X_Sql = String.Empty
 
-        ' Only the current (first) row fills the fields. With no rows, the total boxes keep their
+        ' The single row of sums fills the fields. With no rows, the total boxes keep their
         ' previous text.
         If .RecordCount > 0 Then
           ed_TotalQuantidade.Text = .Fields("NR_QUANTIDADE").Value
