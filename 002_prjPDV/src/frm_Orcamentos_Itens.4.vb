@@ -245,9 +245,8 @@ Partial Public Class frm_Orcamentos_Itens
 
             Return ""
         Catch ex As Exception
-            ' Any failure returns "", the same as "not found", so callers cannot tell the two
-            ' apart.
-            Return ""
+            ' Any failure is passed on to the caller, so it is not mistaken for "not found".
+            Throw
         End Try
     End Function
 
