@@ -542,7 +542,9 @@ Partial Public Class frm_Orcamentos_Itens
         Catch ex As Exception
             ' Discards a pending AddNew or field edit, so the shared recordset is not left
             ' half-filled for the next save.
-            TbOrcamentoItens.CancelUpdate()
+            If TbOrcamentoItens.State = 1 AndAlso TbOrcamentoItens.EditMode <> EditModeEnum.adEditNone Then
+                TbOrcamentoItens.CancelUpdate()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
 
