@@ -197,6 +197,7 @@ Partial Public Class frm_Orcamentos_Itens
             Carrega_Dados_Cabecalho()
             Carrega_Totais_Itens()
             Controla_Botoes(4)
+            Loading_Fim()
             frm_Principal.st_Status.Text = "Pronto."
 
         Catch ex As Exception
