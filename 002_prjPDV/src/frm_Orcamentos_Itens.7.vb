@@ -354,8 +354,10 @@ Partial Public Class frm_Orcamentos_Itens
                 ' Total = quantity x area x unit price, e.g. 3 x 0.60 x 100.00 = 180.00.
                 ed_VlTotal.Text = CDbl(txt_NrQuantidade.Text) * CDbl(Nr_MetroQuadrado) * CDbl(txt_VlUnitario.Text)
                 ' This works back from the total to the area actually charged, e.g. 180.00 /
-                ' 100.00 = 1.8. It replaces the value set just above.
-                lbl_NrMetro_Quadrado_Calculado.Text = CDbl(ed_VlTotal.Text) / CDbl(txt_VlUnitario.Text)
+                ' 100.00 = 1.8. When the unit price is not zero, it replaces the value set just above.
+                If CDbl(txt_VlUnitario.Text) <> 0 Then
+                    lbl_NrMetro_Quadrado_Calculado.Text = CDbl(ed_VlTotal.Text) / CDbl(txt_VlUnitario.Text)
+                End If
 
                 ' With a percentage set, the discount value is recomputed from the area total,
                 ' e.g. 10% of 180.00 = 18.00. With no percentage, the typed discount value is
@@ -440,7 +442,7 @@ Partial Public Class frm_Orcamentos_Itens
                 dgv_Detalhamento.ClearSelection()
 
                 ' A Linha_Atual below 0 means there is no row to restore.
-                If Linha_Atual >= 0 Then
+                If Linha_Atual >= 0 AndAlso Linha_Atual < dgv_Detalhamento.RowCount Then
                     dgv_Detalhamento.Rows(0).Selected = False
                     dgv_Detalhamento.Rows(Linha_Atual).Selected = True
                     dgv_Detalhamento.Rows(Linha_Atual).Cells(0).Selected = True
