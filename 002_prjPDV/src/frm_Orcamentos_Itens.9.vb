@@ -131,6 +131,9 @@ Partial Public Class frm_Orcamentos_Itens
 
                     lbl_Desconto_especial.Text = CStr(Rst_Consulta.Fields("PR_DESCONTO").Value)
                 End If
+
+                X_Produto_Condicao_Especial = True
+                Vl_Unitario_Condicao_Especial = CStr(Rst_Consulta.Fields("VL_VENDA").Value)
             Else
                 'Verifica se o Produto possui Subgrupo
                 st_Status.Text = "Aguarde... Pesquisando SubGrupo - Condições Especiais."
@@ -150,6 +153,9 @@ Partial Public Class frm_Orcamentos_Itens
                         If Not X_Somente_Pesquisar Then
                             lbl_Desconto_especial.Text = CStr(Rst_Consulta.Fields("PR_DESCONTO").Value)
                         End If
+
+                        X_Produto_Condicao_Especial = True
+                        Vl_Unitario_Condicao_Especial = CStr(Rst_Consulta.Fields("VL_VENDA").Value)
                     Else
                         If Rst_Consulta.State = 1 Then
                             Rst_Consulta.Close()
@@ -162,6 +168,9 @@ Partial Public Class frm_Orcamentos_Itens
                             If Not X_Somente_Pesquisar Then
                                 lbl_Desconto_especial.Text = CStr(Rst_Consulta.Fields("PR_DESCONTO").Value)
                             End If
+
+                            X_Produto_Condicao_Especial = True
+                            Vl_Unitario_Condicao_Especial = CStr(Rst_Consulta.Fields("VL_VENDA").Value)
                         End If
                     End If
             End If
@@ -223,6 +232,7 @@ Partial Public Class frm_Orcamentos_Itens
         'Procedimento para o cálculo dos valores Unitários dos Produtos com Percentuais de Desconto
         'de acordo com a Condição Especial do Cliente.
 
+        Dim Rst_Consulta As ADODB.Recordset = Nothing
         Try
             X_Produto_Condicao_Especial = False
             Vl_Unitario_Condicao_Especial = 0
@@ -260,7 +270,7 @@ Partial Public Class frm_Orcamentos_Itens
             frm_Principal.st_Status.Text = "Aguarde... Condições Especiais Produto."
             Application.DoEvents()
 
-            Dim Rst_Consulta As New ADODB.Recordset
+            Rst_Consulta = New ADODB.Recordset
             Dim X_Comando_SQL As String = ""
             With Rst_Consulta
                 .ActiveConnection = ConexaoBd.CnBanco
@@ -354,6 +364,9 @@ Partial Public Class frm_Orcamentos_Itens
 
         Catch ex As Exception
             Call Procedures.Trata_Erros(CStr(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name), Me.Name, Nothing)
+            If Rst_Consulta IsNot Nothing AndAlso Rst_Consulta.State = 1 Then
+                Rst_Consulta.Close()
+            End If
         End Try
     End Sub
 End Class
