@@ -1719,6 +1719,7 @@ Partial Class frm_Notas_Faturamento_Itens
         'stb_Usuarios
         '
         Me.stb_Usuarios.Dock = System.Windows.Forms.DockStyle.Top
+        Me.stb_Usuarios.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ed_DtCadastro, Me.lbl_DtCadastro, Me.ed_Usuario_Cadastro, Me.lbl_Usuario, Me.ed_DtAtualizacao, Me.lbl_DtAtualizacao, Me.ed_Usuario_Atualizou, Me.lbl_UsuarioAt})
         Me.stb_Usuarios.Location = New System.Drawing.Point(0, 13)
         Me.stb_Usuarios.Name = "stb_Usuarios"
         Me.stb_Usuarios.Size = New System.Drawing.Size(1331, 22)

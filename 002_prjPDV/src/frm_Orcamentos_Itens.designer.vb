@@ -1112,6 +1112,7 @@ Partial Class frm_Orcamentos_Itens
         '
         'StatusStrip1
         '
+        Me.StatusStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.st_Status})
         Me.StatusStrip1.Location = New System.Drawing.Point(3, 65)
         Me.StatusStrip1.Name = "StatusStrip1"
         Me.StatusStrip1.Size = New System.Drawing.Size(1582, 22)
@@ -2582,6 +2583,7 @@ Partial Class frm_Orcamentos_Itens
         'stb_Usuarios
         '
         Me.stb_Usuarios.Dock = System.Windows.Forms.DockStyle.Top
+        Me.stb_Usuarios.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.ed_DtCadastro, Me.lbl_DtCadastro, Me.ed_Usuario_Cadastro, Me.lbl_Usuario, Me.ed_DtAtualizacao, Me.lbl_DtAtualizacao, Me.ed_Usuario_Atualizou, Me.lbl_UsuarioAt})
         Me.stb_Usuarios.Location = New System.Drawing.Point(0, 0)
         Me.stb_Usuarios.Name = "stb_Usuarios"
         Me.stb_Usuarios.Size = New System.Drawing.Size(1571, 22)
