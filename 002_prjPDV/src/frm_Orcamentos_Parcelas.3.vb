@@ -140,7 +140,7 @@ Partial Public Class frm_Orcamentos_Parcelas
 
             ' Discards a pending AddNew or edit so the recordset is not left mid-update after a
             ' failure.
-            TbOrcamentoParcelas.CancelUpdate()
+            If TbOrcamentoParcelas.State = ObjectStateEnum.adStateOpen AndAlso TbOrcamentoParcelas.EditMode <> EditModeEnum.adEditNone Then TbOrcamentoParcelas.CancelUpdate()
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
 
         End Try
