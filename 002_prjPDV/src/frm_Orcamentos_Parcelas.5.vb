@@ -154,7 +154,8 @@ Partial Public Class frm_Orcamentos_Parcelas
 
                 Sql = "SELECT CD_ITEM, NR_DIAS " & _
                       "FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO_DIAS " & _
-                      "WHERE (CD_FORMA_PAGAMENTO = " & ed_FrPagto.Text & ")"
+                      "WHERE (CD_FORMA_PAGAMENTO = " & ed_FrPagto.Text & ") " & _
+                      "ORDER BY CD_ITEM"
 
                 Call Abrir_RecordSet(MethodBase.GetCurrentMethod.Name, Me.Name, Rst_FormaPagamento_Dias, Sql)
 
@@ -204,6 +205,7 @@ Partial Public Class frm_Orcamentos_Parcelas
                         If Not IsNumeric(Desconto_Aplicado) Then
 
                             MsgBox("Percentual de Entrada Inválido!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                            .Close()
                             Exit Sub
 
                         End If
@@ -222,6 +224,7 @@ Partial Public Class frm_Orcamentos_Parcelas
                         If Not IsNumeric(Desconto_Aplicado) Then
 
                             MsgBox("Valor de Entrada Inválido!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                            .Close()
                             Exit Sub
 
                         End If
