@@ -224,7 +224,7 @@ Partial Public Class frm_Orcamentos_Servicos
 
             ' Discards a pending AddNew or field edits so half-filled values are not carried into
             ' the next save.
-            TbOrcamentoServicos.CancelUpdate()
+            If TbOrcamentoServicos.State = 1 AndAlso TbOrcamentoServicos.EditMode <> EditModeEnum.adEditNone Then TbOrcamentoServicos.CancelUpdate()
 
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodInfo.GetCurrentMethod.Name,
                              Me.Name, Nothing)
