@@ -33,6 +33,8 @@ Partial Public Class frm_Orcamentos_Servicos
                 Abrir_RecordSet(MethodBase.GetCurrentMethod.Name, Name, Msm_Rst_Produtos, Msg_SQL)
                 Msg_SQL = ""
 
+                Try
+
                 ' Setting e.Cancel keeps focus in the code box until a valid service is entered.
                 If Msm_Rst_Produtos.RecordCount = 0 Then
                     Provider_Erro(frm_Principal.ErrorProvider, txt_Servico, "Nenhum Serviço com este Código.")
@@ -95,8 +97,10 @@ Partial Public Class frm_Orcamentos_Servicos
                     Call Formata_Campos()
                 End If
 
-                Msm_Rst_Produtos.Close()
-                Msm_Rst_Produtos = Nothing
+                Finally
+                    If Msm_Rst_Produtos.State = 1 Then Msm_Rst_Produtos.Close()
+                    Msm_Rst_Produtos = Nothing
+                End Try
             Else
                 ' A non-numeric code clears the description and unit and shows the error. It does
                 ' not set e.Cancel, so focus may still leave the box.
@@ -371,7 +375,11 @@ Partial Public Class frm_Orcamentos_Servicos
         End If
 
         ' The percentage is derived from the value. For example, 15 off a total of 150 gives 10.
-        txt_PrDesconto.Text = ((CDbl(txt_VlDesconto.Text) / CDbl(ed_VlTotal.Text)) * 100)
+        If CDbl(ed_VlTotal.Text) <> 0 Then
+            txt_PrDesconto.Text = ((CDbl(txt_VlDesconto.Text) / CDbl(ed_VlTotal.Text)) * 100)
+        Else
+            txt_PrDesconto.Text = 0
+        End If
         Call Formata_Campos()
     End Sub
 
