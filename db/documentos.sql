@@ -420,9 +420,8 @@ ALTER TABLE TBL_CME ADD COLUMN IF NOT EXISTS X_RETEM_ISS boolean DEFAULT false, 
   ADD COLUMN IF NOT EXISTS X_RETEM_PIS boolean DEFAULT false, ADD COLUMN IF NOT EXISTS X_RETEM_COFINS boolean DEFAULT false;
 
 -- A note's service lines and their taxes (SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO_SERVICOS @CD_LANCAMENTO, @CD_ITEM, @CD_CME,
--- @CD_SERVICO, run by the note's copy and by the orders', quotes' and pre-sales' notes after each service line they write,
--- most with the item number already moved on past it: so the note's lines of that service and nature are reached,
--- whatever their number). Each takes its nature's name and CFOP, as an item does; its ISS base (its own, else its value less its
+-- @CD_SERVICO, run by the note's copy and by the orders', quotes' and pre-sales' notes after each service line they write:
+-- the note's lines of that service and nature are reached, whatever their number). Each takes its nature's name and CFOP, as an item does; its ISS base (its own, else its value less its
 -- discount) and ISS at its rate; its IRRF, INSS, CSLL, PIS and COFINS at its rates on its bases (their own, else its
 -- ISS base); and, where its nature retains them (X_RETEM_*), those amounts retained, 0 elsewhere, with PIS, COFINS
 -- and CSLL retained summed.

@@ -328,7 +328,7 @@ Partial Public Class frm_Orcamentos
                                 frm_Principal.st_Status.Text = "Aguarde... Atualizando Impostos."
                                 Application.DoEvents()
 
-                                CnBanco.Execute("EXEC SP_CALCULA_IMPOSTOS_PEDIDOS_SERVICOS " & Cd_Pedido & ", " & Cd_Item & ", " & Cd_CME & ", " & Rst_Itens.Fields("CD_MATERIAL").Value)
+                                CnBanco.Execute("EXEC SP_CALCULA_IMPOSTOS_PEDIDOS_SERVICOS " & Cd_Pedido & ", " & (Cd_Item - 1) & ", " & Cd_CME & ", " & Rst_Itens.Fields("CD_MATERIAL").Value)
 
                             End If
 

@@ -282,7 +282,7 @@ Partial Public Class frm_Orcamentos
                                 frm_Principal.st_Status.Text = "Aguarde... Atualizando Impostos."
                                 Application.DoEvents()
 
-                                CnBanco.Execute("EXEC SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO_SERVICOS " & Codigo_NotaFiscal & ", " & I & ", " & Codigo_Natureza_Estoque & ", " & .Fields("CD_MATERIAL").Value)
+                                CnBanco.Execute("EXEC SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO_SERVICOS " & Codigo_NotaFiscal & ", " & (I - 1) & ", " & Codigo_Natureza_Estoque & ", " & .Fields("CD_MATERIAL").Value)
 
                             End If
 

@@ -420,7 +420,7 @@ Partial Public Class frm_Ordem_Servico
                                 ' bare number.
                                 CnBanco.Execute("EXEC SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO_SERVICOS " &
                                                           CD_Faturamento_NFS & ", " &
-                                                          CD_ITEM & ", " &
+                                                          (CD_ITEM - 1) & ", " &
                                                           Cd_Natureza_Estoque & ", " &
                                                           Rst_Servicos_A_Importar.Fields("CD_MATERIAL").Value)
                                 ''Reprocessar IRRF

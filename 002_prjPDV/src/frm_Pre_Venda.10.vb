@@ -353,7 +353,7 @@ Partial Public Class frm_Pre_Venda
                                 frm_Principal.st_Status.Text = "Aguarde... Atualizando Impostos."
                                 Application.DoEvents()
                                 CnBanco.Execute("EXEC SP_CALCULA_IMPOSTOS_NOTAS_FATURAMENTO_SERVICOS " &
-                                                CdLancFaturamento & ", " & CD_ITEM & ", " & CdCfop & ", " &
+                                                CdLancFaturamento & ", " & (CD_ITEM - 1) & ", " & CdCfop & ", " &
                                                 rsItens.Fields("CD_MATERIAL").Value)
 
                             End If
