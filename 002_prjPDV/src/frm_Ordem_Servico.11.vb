@@ -248,7 +248,7 @@ Partial Public Class frm_Ordem_Servico
                             frm_Principal.st_Status.Text = "Aguarde... Atualizando Impostos."
                             Application.DoEvents()
 
-                            CnBanco.Execute("EXEC SP_CALCULA_IMPOSTOS_PEDIDOS_SERVICOS " & Codigo_Pedido & ", " & CountItemServico & ", " & _
+                            CnBanco.Execute("EXEC SP_CALCULA_IMPOSTOS_PEDIDOS_SERVICOS " & Codigo_Pedido & ", " & (CountItemServico - 1) & ", " & _
                                             _Cd_CME_DUF & ", " & rs_Pedidos_Servicos.Fields("CD_MATERIAL").Value)
 
                         End If
@@ -453,6 +453,7 @@ Partial Public Class frm_Ordem_Servico
                 Sql = String.Empty
 
                 Busca_UF_Cliente_Pedidos = .Fields("DS_UF").Value
+                .Close()
             End With
 
         Catch ex As Exception
@@ -481,6 +482,7 @@ Partial Public Class frm_Ordem_Servico
                 Sql = String.Empty
 
                 Busca_UF_Filial_Pedidos = .Fields("DS_UF").Value
+                .Close()
             End With
 
         Catch ex As Exception
