@@ -54,6 +54,7 @@ Partial Public Class frm_Ordem_Servico
                     End If
                 End If
             End If
+            Tabela.Close()
             Tabela = Nothing
             Tabela = New ADODB.Recordset
             With Tabela
@@ -84,6 +85,7 @@ Partial Public Class frm_Ordem_Servico
                     End If
                 End If
             End If
+            Tabela.Close()
             Tabela = Nothing
             Tabela = New ADODB.Recordset
             With Tabela
@@ -117,6 +119,7 @@ Partial Public Class frm_Ordem_Servico
                     End If
                 End If
             End If
+            Tabela.Close()
             Tabela = Nothing
         Catch ex As Exception
             ' Errors are reported and swallowed, so the caller gets no exception and may keep
