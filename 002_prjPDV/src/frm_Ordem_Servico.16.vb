@@ -39,13 +39,13 @@ Partial Public Class frm_Ordem_Servico
             Select_Sql = String.Empty
 
             If TbRecordSet.RecordCount > 0 Then
-                Nr_Largura = TbRecordSet.Fields("NR_LARGURA").Value
-                Nr_Altura = TbRecordSet.Fields("NR_ALTURA").Value
-                Nr_IndiceCalcQuantidadePeso = TbRecordSet.Fields("NR_INDICE_CALCULO_QUANTIDADE_PESO").Value
-                Nr_Comprimento = TbRecordSet.Fields("NR_COMPRIMENTO").Value
-                Nr_Densidade = TbRecordSet.Fields("NR_DENSIDADE").Value
-                Nr_Espessura = TbRecordSet.Fields("NR_ESPESSURA").Value
-                Nr_Indice = TbRecordSet.Fields("NR_INDICE").Value
+                If Not IsDBNull(TbRecordSet.Fields("NR_LARGURA").Value) Then Nr_Largura = TbRecordSet.Fields("NR_LARGURA").Value
+                If Not IsDBNull(TbRecordSet.Fields("NR_ALTURA").Value) Then Nr_Altura = TbRecordSet.Fields("NR_ALTURA").Value
+                If Not IsDBNull(TbRecordSet.Fields("NR_INDICE_CALCULO_QUANTIDADE_PESO").Value) Then Nr_IndiceCalcQuantidadePeso = TbRecordSet.Fields("NR_INDICE_CALCULO_QUANTIDADE_PESO").Value
+                If Not IsDBNull(TbRecordSet.Fields("NR_COMPRIMENTO").Value) Then Nr_Comprimento = TbRecordSet.Fields("NR_COMPRIMENTO").Value
+                If Not IsDBNull(TbRecordSet.Fields("NR_DENSIDADE").Value) Then Nr_Densidade = TbRecordSet.Fields("NR_DENSIDADE").Value
+                If Not IsDBNull(TbRecordSet.Fields("NR_ESPESSURA").Value) Then Nr_Espessura = TbRecordSet.Fields("NR_ESPESSURA").Value
+                If Not IsDBNull(TbRecordSet.Fields("NR_INDICE").Value) Then Nr_Indice = TbRecordSet.Fields("NR_INDICE").Value
             End If
             TbRecordSet.Close()
 
