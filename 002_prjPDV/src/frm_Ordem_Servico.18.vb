@@ -21,8 +21,9 @@ Partial Public Class frm_Ordem_Servico
 
     Private Sub txt_Cliente_Validating(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Cliente.Validating
 
-        ' Cd_Moeda stays DBNull on every path except a matched record in the numeric branch. In
-        ' all other cases the block at the end clears the currency fields.
+        ' Cd_Moeda stays DBNull on every path except a matched record in the numeric branch or a
+        ' customer code picked in the lookup. In all other cases the block at the end clears the
+        ' currency fields.
         Dim Cd_Moeda As Object = DBNull.Value
 
         Try
@@ -155,6 +156,14 @@ Partial Public Class frm_Ordem_Servico
 
                     Get_Dados_Padrao_Cliente()
                     lbl_Cliente.Text = lbl_Cliente.Text & Funcoes.Get_Limite_Credito_Extenso(txt_Cliente.Text)
+
+                    Dim rsMoeda As New ADODB.Recordset
+                    rsMoeda.ActiveConnection = ConexaoBd.CnBanco
+                    rsMoeda.CursorLocation = CursorLocationEnum.adUseClient
+                    Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rsMoeda, "SELECT CD_MOEDA FROM DBO.SEL_CLIENTES WHERE CD_ENTIDADE = " & Numero_Sql(txt_Cliente.Text))
+                    If rsMoeda.RecordCount > 0 Then Cd_Moeda = rsMoeda.Fields("CD_MOEDA").Value
+                    rsMoeda.Close()
+                    rsMoeda = Nothing
 
                     If X_Exibir_Pendecia_Financeira Then
 
