@@ -22,14 +22,17 @@ Partial Public Class frm_Ordem_Servico
                     Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Rst, X_Sql)
                     X_Sql = ""
 
-                    If .RecordCount = 0 Then
-                        Call Provider_Erro(My.Forms.frm_Principal.ErrorProvider, txt_Modelo, "Nenhum Registro com este Código")
-                        e.Cancel = True
-                    Else
-                        lbl_Modelo.Text = .Fields("DS_MODELO").Value
-                        Call Provider_Erro(My.Forms.frm_Principal.ErrorProvider, txt_Modelo, "")
-                    End If
-                    .Close()
+                    Try
+                        If .RecordCount = 0 Then
+                            Call Provider_Erro(My.Forms.frm_Principal.ErrorProvider, txt_Modelo, "Nenhum Registro com este Código")
+                            e.Cancel = True
+                        Else
+                            lbl_Modelo.Text = .Fields("DS_MODELO").Value
+                            Call Provider_Erro(My.Forms.frm_Principal.ErrorProvider, txt_Modelo, "")
+                        End If
+                    Finally
+                        .Close()
+                    End Try
                 End With
 
                 Rst = Nothing
@@ -400,11 +403,17 @@ Partial Public Class frm_Ordem_Servico
             My.Forms.frm_Principal.st_Status.Text = "Aguarde... Cancelando Ordem de Serviço."
             System.Windows.Forms.Application.DoEvents()
 
+            Dim X_Status_Atual As String = ed_Status.Text
+
             CnBanco.Execute("UPDATE DBO.TBL_ORDEM_SERVICO SET CD_STATUS = 4 WHERE CD_ORDEM = " & lbl_Cod.Text)
-            Call GravarMD5(String.Format("CD_ORDEM = {0}", lbl_Cod.Text), "TBL_ORDEM_SERVICO", "")
 
             'DEVOLVE OS ESTOQUES UTILIZADOS PELA ORDEM DE SERVIÇO OU ENTRADAS À GARANTIA
-            Call Calcula_Estoque_OS(CLng(lbl_Cod.Text), Me, True, Me.X_Valida_Estoque_Materia_Prima)
+            If Not Calcula_Estoque_OS(CLng(lbl_Cod.Text), Me, True, Me.X_Valida_Estoque_Materia_Prima) Then
+                CnBanco.Execute("UPDATE DBO.TBL_ORDEM_SERVICO SET CD_STATUS = " & X_Status_Atual & " WHERE CD_ORDEM = " & lbl_Cod.Text)
+                Exit Sub
+            End If
+
+            Call GravarMD5(String.Format("CD_ORDEM = {0}", lbl_Cod.Text), "TBL_ORDEM_SERVICO", "")
 
             MsgBox("ORDEM DE SERVIÇO CANCELADA COM SUCESSO!", vbInformation + vbOKOnly, My.Application.Info.Title)
 
