@@ -136,7 +136,7 @@ Partial Public Class frm_Orcamentos
                 .ActiveConnection = ConexaoBd.CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
             End With
-            Dim Criterio As String = "SELECT * FROM DBO.TMP_IMPORTAR_LANCAMENTOS WHERE (CD_USUARIO = " & Codigo_Usuario & ")"
+            Dim Criterio As String = "SELECT * FROM DBO.TMP_IMPORTAR_LANCAMENTOS WHERE (CD_USUARIO = " & Codigo_Usuario & ") ORDER BY CD_ITEM"
             rstItens.Open(Criterio, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
             Codigo_Pesquisado = 0
             Criterio = ""

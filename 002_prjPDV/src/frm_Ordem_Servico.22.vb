@@ -98,6 +98,7 @@ Partial Public Class frm_Ordem_Servico
             Else
                 MsgBox("Nenhum Produto foi Informado na Ordem de Serviço Atual!" & vbNewLine & _
                         "Impossível Gerar Nota Fiscal.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                Call Loading_Fim()
                 Exit Sub
             End If
             frm_Principal.st_Status.Text = "Aguarde... Verificando Produtos / Serviços da OS."
@@ -205,6 +206,8 @@ Partial Public Class frm_Ordem_Servico
                     .Close()
                 End With
                 Rst_Traz_Doc = Nothing
+                Dim CME_Doc As String = CME
+                Dim DSCME_Doc As String = DSCME
 
                 Dim Rst_Itens As New ADODB.Recordset
                 Dim Rst_RF As New ADODB.Recordset
@@ -217,7 +220,7 @@ Partial Public Class frm_Ordem_Servico
                     .ActiveConnection = CnBanco
                     .CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-                    Sql = "SELECT CD_LANCAMENTO, CD_ITEM, CD_IMPORTACAO, CD_TIPO_DOCUMENTO, DS_MATERIAL, CD_MATERIAL, X_SERVICO FROM DBO.TMP_IMPORTAR_LANCAMENTOS WHERE (CD_USUARIO = " & CStr(Codigo_Usuario) & ") ORDER BY CD_IMPORTACAO"
+                    Sql = "SELECT CD_LANCAMENTO, CD_ITEM, CD_IMPORTACAO, CD_TIPO_DOCUMENTO, DS_MATERIAL, CD_MATERIAL, X_SERVICO FROM DBO.TMP_IMPORTAR_LANCAMENTOS WHERE (CD_USUARIO = " & CStr(Codigo_Usuario) & ") ORDER BY CD_IMPORTACAO, CD_ITEM"
 
                     Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Itens, Sql)
 
@@ -227,6 +230,8 @@ Partial Public Class frm_Ordem_Servico
                         Dim Item As Integer = 1
                         .MoveFirst()
                         While Not .EOF
+                            CME = CME_Doc
+                            DSCME = DSCME_Doc
                             If .Fields("X_SERVICO").Value = False Then
 
                                 If Not IsNumeric(CME) Then
@@ -432,7 +437,7 @@ Partial Public Class frm_Ordem_Servico
                                                 "DS_MATERIAL, DS_UNIDADE, DS_NR_SERIE, DS_OBS, NR_QUANTIDADE_ORDEM " & _
                                                 "FROM DBO.TBL_ORDEM_SERVICO_NUMEROS_SERIE " & _
                                                 "WHERE CD_ORDEM = " & lbl_Cod.Text & _
-                                                " AND CD_ITEM_ORDEM = " & Item)
+                                                " AND CD_ITEM_ORDEM = " & Rst_Itens.Fields("CD_ITEM").Value)
 
                                 Item = Item + 1
                             End If

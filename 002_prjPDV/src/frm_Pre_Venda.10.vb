@@ -163,7 +163,7 @@ Partial Public Class frm_Pre_Venda
                     ' The Agrupador check further down depends on that to append the observation
                     ' once per import run.
                     sSql = "SELECT CD_LANCAMENTO, CD_ITEM, CD_IMPORTACAO, CD_TIPO_DOCUMENTO, DS_MATERIAL, CD_MATERIAL, X_SERVICO" &
-                            " FROM DBO.TMP_IMPORTAR_LANCAMENTOS WHERE (CD_USUARIO = " & Codigo_Usuario & ") ORDER BY CD_IMPORTACAO"
+                            " FROM DBO.TMP_IMPORTAR_LANCAMENTOS WHERE (CD_USUARIO = " & Codigo_Usuario & ") ORDER BY CD_IMPORTACAO, CD_ITEM"
 
                     Call Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rsItens, sSql)
                     sSql = String.Empty

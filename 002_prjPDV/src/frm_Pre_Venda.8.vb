@@ -31,7 +31,7 @@ Partial Public Class frm_Pre_Venda
                 ' A client-side cursor is needed so RecordCount gives the real row count rather
                 ' than -1.
                 .CursorLocation = CursorLocationEnum.adUseClient
-                Sql = "SELECT * FROM DBO.TMP_IMPORTAR_LANCAMENTOS WHERE (CD_USUARIO = " & Codigo_Usuario & ")"
+                Sql = "SELECT * FROM DBO.TMP_IMPORTAR_LANCAMENTOS WHERE (CD_USUARIO = " & Codigo_Usuario & ") ORDER BY CD_ITEM"
                 .Open(Sql, System.Reflection.Missing.Value, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
                 Codigo_Pesquisado = 0
                 Sql = String.Empty
