@@ -113,6 +113,7 @@ Partial Public Class frm_Ordem_Servico
 
                 MsgBox("Ordem de Serviço já Lançada no Lançamento de Outras Notas Nr: " & Cod_NF, vbExclamation, My.Application.Info.Title)
                 Loading_Fim()
+                Exit Sub
 
             End If
 
@@ -171,6 +172,7 @@ Partial Public Class frm_Ordem_Servico
             Else
                 MsgBox("Nenhum Produto foi Informado na Ordem de Serviço Atual!" & vbNewLine & _
                        "Impossível Gerar Nota Fiscal.", vbExclamation, My.Application.Info.Title)
+                Loading_Fim()
                 Exit Sub
             End If
 
@@ -741,10 +743,10 @@ Partial Public Class frm_Ordem_Servico
             st_Sql = "EXEC SP_TOTAL_NOTAS_EMITIDAS " & Cod_NF
             ConexaoBd.CnBanco.Execute(st_Sql)
 
-            st_Sql = "EXEC SP_RATEIO_CUSTO_NOTAS_EMITIDAS " & Variaveis.Codigo_Pesquisado
+            st_Sql = "EXEC SP_RATEIO_CUSTO_NOTAS_EMITIDAS " & Cod_NF
             ConexaoBd.CnBanco.Execute(st_Sql)
 
-            st_Sql = "EXEC SP_TOTAL_NOTAS_EMITIDAS " & Variaveis.Codigo_Pesquisado
+            st_Sql = "EXEC SP_TOTAL_NOTAS_EMITIDAS " & Cod_NF
             ConexaoBd.CnBanco.Execute(st_Sql)
 
             Loading_Fim()
