@@ -281,10 +281,10 @@ Partial Public Class frm_Ordem_Servico
                 .ActiveConnection = CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
 
-                ' Matches the order either as the invoice's own CD_ORDEM_SERVICO or as text
-                ' anywhere inside CD_ORDENS_SERVICO_IMPORTADOS.
+                ' Matches the order either as the invoice's own CD_ORDEM_SERVICO or as a whole
+                ' number, not bordered by other digits, inside CD_ORDENS_SERVICO_IMPORTADOS.
                 strSQL = "SELECT CD_LANCAMENTO, NR_DOCUMENTO, CD_ORDEM_SERVICO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE (CD_ORDEM_SERVICO = " & lbl_Cod.Text & ")" & _
-                         " OR (CD_ORDENS_SERVICO_IMPORTADOS LIKE '%" & lbl_Cod.Text & "%')"
+                         " OR ('.' + CD_ORDENS_SERVICO_IMPORTADOS + '.' LIKE '%[^0-9]" & lbl_Cod.Text & "[^0-9]%')"
 
                 Call Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, Rst, strSQL)
 

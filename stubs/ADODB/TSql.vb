@@ -1,7 +1,7 @@
 ' Part of the ADODB stand-in: maps the program's SQLOLEDB connection strings to Npgsql ones and
 ' rewrites the T-SQL syntax PostgreSQL cannot parse (TOP n, [names], table hints, CONVERT, CAST
 ' types, DATEADD/DATEDIFF/DATEPART units, CHAR(n), FORMAT, EXEC and bare procedure calls, @@IDENTITY,
-' 'alias', ? markers, MASTER.DBO. names, DBCC USEROPTIONS, SET DATEFORMAT, 0x… literals, DECLARE @name = value),
+' 'alias', LIKE [...] classes, ? markers, MASTER.DBO. names, DBCC USEROPTIONS, SET DATEFORMAT, 0x… literals, DECLARE @name = value),
 ' and converts a UNION's column whose types PostgreSQL does not match.
 ' T-SQL functions and operators (ISNULL, GETDATE, LEN, text + text, ...) come from db/schema.sql.
 Imports System.Text
@@ -84,6 +84,8 @@ Namespace ADODB
             s = Regex.Replace(s, "\b0x([0-9A-Fa-f]+)\b", "'\x$1'::bytea")
             ' A T-SQL batch of statements on their own lines, without ";" between them.
             s = Regex.Replace(s, "\)[ \t]*(\r?\n\s*)(?=(INSERT|UPDATE|DELETE)\s)", ");$1", RegexOptions.IgnoreCase)
+            ' LIKE '%[^0-9]5[^0-9]%': a pattern with [...] classes, which ILIKE reads as plain text, is SIMILAR TO's.
+            s = Regex.Replace(s, "\bLIKE(\s+" & LitOpen & "(\d+)" & LitClose & ")", Function(m) If(lits(CInt(m.Groups(2).Value)).Contains("["), "SIMILAR TO", "LIKE") & m.Groups(1).Value, RegexOptions.IgnoreCase)
             ' T-SQL's default collation compares text without case.
             s = Regex.Replace(s, "\bLIKE\b", "ILIKE", RegexOptions.IgnoreCase)
             ' AS 'alias' -> AS "alias".
