@@ -17,6 +17,7 @@ Partial Public Class frm_Ordem_Servico
     ''' numeric.
     ''' </summary>
     Private Function Verificar_Itens_Autorizados_Fr_Pgto() As Boolean
+        Dim Rst As New ADODB.Recordset
         Try
             ' Leaves before any query, so the function returns the Boolean default False.
             If Not IsNumeric(lbl_Cod.Text) Then Exit Function
@@ -24,7 +25,6 @@ Partial Public Class frm_Ordem_Servico
             Dim Exibe_Mensagem As Boolean = False
             Dim Data_Hora_Servidor As DateTime = Funcoes.Busca_DataHora_Servidor(1)
             Dim Mensagem_Erro As String = "Forma de Pagamento não autorizada para materiais na lista." & vbNewLine
-            Dim Rst As New ADODB.Recordset
             Dim BuscaSQL As String = ""
 
             Application.DoEvents()
@@ -66,6 +66,7 @@ Partial Public Class frm_Ordem_Servico
 
             Return Exibe_Mensagem
         Catch ex As Exception
+            If Rst IsNot Nothing AndAlso Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
             ' After an error the function still returns False.
             Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
