@@ -212,7 +212,7 @@ Partial Public Class frm_Ordem_Servico
         Dim Sql As String
         Dim Mensagem As String = ""
         Dim Resposta As String
-        Dim Det As Recordset
+        Dim Det As Recordset = Nothing
 
         Try
             ' Exit while the delete button is disabled, so a keyboard or menu path cannot bypass
@@ -372,6 +372,8 @@ Partial Public Class frm_Ordem_Servico
             frm_Principal.st_Status.Text = "Pronto."
         Catch Ex As Exception
             Trata_Erros(Ex.Message & vbCrLf & "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            If Det IsNot Nothing AndAlso Det.State = 1 Then Det.Close()
         End Try
     End Sub
 
