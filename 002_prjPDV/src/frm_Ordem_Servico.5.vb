@@ -123,7 +123,7 @@ Partial Public Class frm_Ordem_Servico
 
                 ' Status "2" writes only the transport observation. Every other column keeps its
                 ' stored value, and DT_ATUALIZACAO is still stamped below.
-                If ed_Status.Text = "2" Then
+                If ed_Status.Text = "2" AndAlso IsNumeric(lbl_Cod.Text) Then
 
                     If Trim(txt_Observacoes_Transporte.Text) <> "" Then
                         .Fields("DS_OBS_TRANSPORTE").Value = txt_Observacoes_Transporte.Text
@@ -419,7 +419,7 @@ Partial Public Class frm_Ordem_Servico
         Catch ex As Exception
             ' Discards any pending AddNew or edit on the recordset. The form fields keep what the
             ' user typed.
-            TbOrdem_Servico.CancelUpdate()
+            If TbOrdem_Servico.State = 1 AndAlso Not TbOrdem_Servico.EOF Then TbOrdem_Servico.CancelUpdate()
             Trata_Erros(ex.Message & vbNewLine & _
                         "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
