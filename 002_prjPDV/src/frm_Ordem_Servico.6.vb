@@ -156,7 +156,7 @@ Partial Public Class frm_Ordem_Servico
             lbl_Cliente.Text += Get_Limite_Credito_Extenso(txt_Cliente.Text)
 
             If Not IsDBNull(TbOrdem_Servico.Fields("CD_TABELA_PRECO").Value) Then txt_Tabela_Preco.Text = TbOrdem_Servico.Fields("CD_TABELA_PRECO").Value
-            If Not IsDBNull(TbOrdem_Servico.Fields("CD_TABELA_PRECO").Value) Then lbl_Tabela_Preco.Text = TbOrdem_Servico.Fields("DS_TABELA_PRECO").Value
+            If Not IsDBNull(TbOrdem_Servico.Fields("CD_TABELA_PRECO").Value) Then lbl_Tabela_Preco.Text = If(Not IsDBNull(TbOrdem_Servico.Fields("DS_TABELA_PRECO").Value), TbOrdem_Servico.Fields("DS_TABELA_PRECO").Value, "")
 
             ' These assignments always run, unlike the guarded lines above. A null shows as 0 for
             ' the numeric columns and as an empty string for the text ones, so these fields never
