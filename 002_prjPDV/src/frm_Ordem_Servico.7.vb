@@ -309,7 +309,7 @@ Partial Public Class frm_Ordem_Servico
 
             Call Application.DoEvents()
 
-            If Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod.Name, "", "NR_IE", "TBL_ENTIDADES", "CD_ENTIDADE = " & txt_Cliente.Text, "", "", False) = "ISENTO" Then
+            If Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod.Name, "", "NR_IE", "TBL_ENTIDADES", "CD_ENTIDADE = " & Sql_Numero(txt_Cliente.Text), "", "", False) = "ISENTO" Then
                 Isento = 0
             Else
                 Isento = 1
