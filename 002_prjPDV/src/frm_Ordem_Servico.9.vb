@@ -473,6 +473,9 @@ Gerar_NF:
                             If RsItemOS.Fields("X_SERVICO").Value = False Then
 
                                 'Valida Aliquota/Situação
+                                Aliquota_ICMS_Subst = 0
+                                Aliquota_MVA = 0
+                                Aliquota_Red_ICMS = 0
                                 Rst = Funcoes.Get_Grade_Tributaria(Me, "", txt_Cliente.Text, RsItemOS.Fields("CD_MATERIAL").Value, UF_Empresa, False, 0, 0)
 
                                 If Rst.Tables.Count > 0 Then
@@ -680,6 +683,7 @@ Gerar_NF:
             'ATUALIZA O LANÇAMENTO DE VENDA COM O ESTOQUE DA VENDA
             If Calcula_Estoque_OS(CLng(lbl_Cod.Text), Me, False, X_Valida_Estoque_Materia_Prima) = False Then
                 Transacao_Cancelar(Me)
+                Loading_Fim()
                 Exit Sub
             End If
 
@@ -719,8 +723,10 @@ Gerar_NF:
             Application.DoEvents()
             ConexaoBd.CnBanco.Execute("EXEC SP_RATEIO_CUSTO_NOTAS_FATURAMENTO " & Cd_Lancamento)
             ConexaoBd.CnBanco.Execute("EXEC SP_TOTAL_NOTAS_FATURAMENTO " & Cd_Lancamento)
-            ConexaoBd.CnBanco.Execute("EXEC SP_RATEIO_CUSTO_NOTAS_FATURAMENTO " & Codigo_Pesquisado)
-            ConexaoBd.CnBanco.Execute("EXEC SP_TOTAL_NOTAS_FATURAMENTO " & Codigo_Pesquisado)
+            If tipo_faturamento = 1 AndAlso Codigo_Pesquisado > 0 Then
+                ConexaoBd.CnBanco.Execute("EXEC SP_RATEIO_CUSTO_NOTAS_FATURAMENTO " & Codigo_Pesquisado)
+                ConexaoBd.CnBanco.Execute("EXEC SP_TOTAL_NOTAS_FATURAMENTO " & Codigo_Pesquisado)
+            End If
 
             Loading_Fim()
 
