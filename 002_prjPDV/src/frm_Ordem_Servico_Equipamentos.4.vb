@@ -299,7 +299,7 @@ Partial Public Class frm_Ordem_Servico_Equipamentos
         Catch ex As Exception
             ' This discards a half-filled AddNew or edit, so the shared recordset is not left in
             ' edit mode for the next save.
-            TbOrdem_ServicoItens.CancelUpdate()
+            If TbOrdem_ServicoItens.State = 1 AndAlso TbOrdem_ServicoItens.EditMode <> EditModeEnum.adEditNone Then TbOrdem_ServicoItens.CancelUpdate()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub

@@ -303,7 +303,7 @@ Partial Public Class frm_Ordem_Servico_Servicos
         Catch ex As Exception
             ' Any error, including a CDbl failure in validation, drops the pending field changes
             ' on the recordset.
-            Call TbOrdem_ServicoItens.CancelUpdate()
+            If TbOrdem_ServicoItens.State = 1 AndAlso TbOrdem_ServicoItens.EditMode <> EditModeEnum.adEditNone Then TbOrdem_ServicoItens.CancelUpdate()
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
