@@ -147,6 +147,7 @@ Partial Public Class frm_Ordem_Servico_Equipamentos
             Carrega_Totais_Itens()
 
             Controla_Botoes(4)
+            Loading_Fim()
             frm_Principal.st_Status.Text = "Pronto."
 
         Catch ex As Exception
