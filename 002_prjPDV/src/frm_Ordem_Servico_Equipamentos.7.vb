@@ -513,32 +513,42 @@ Partial Public Class frm_Ordem_Servico_Equipamentos
 
                         lbl_Veiculo.Text = .Fields("DS_VEICULO").Value
 
-                        ' Each detail field is overwritten only when the column is not NULL. A
-                        ' NULL column leaves the value already on screen, so after picking vehicle
-                        ' A with plate data and then vehicle B with a NULL plate, A's plate still
-                        ' shows.
+                        ' Each detail field takes the column value; a NULL column clears the
+                        ' field, so no value from a previously chosen vehicle stays on screen.
                         If IsDBNull(.Fields("NR_QUILOMETRAGEM").Value) = False Then
                             txt_Quilometragem.Text = .Fields("NR_QUILOMETRAGEM").Value
+                        Else
+                            txt_Quilometragem.Text = ""
                         End If
 
                         If IsDBNull(.Fields("NR_SERIE").Value) = False Then
                             txt_NrSerie.Text = .Fields("NR_SERIE").Value
+                        Else
+                            txt_NrSerie.Text = ""
                         End If
 
                         If IsDBNull(.Fields("NR_PLACA").Value) = False Then
                             txt_NrPlaca.Text = .Fields("NR_PLACA").Value
+                        Else
+                            txt_NrPlaca.Text = ""
                         End If
 
                         If IsDBNull(.Fields("NR_RENAVAM").Value) = False Then
                             txt_NrRenavam.Text = .Fields("NR_RENAVAM").Value
+                        Else
+                            txt_NrRenavam.Text = ""
                         End If
 
                         If IsDBNull(.Fields("NR_ANO_FABRICACAO").Value) = False Then
                             txt_Ano_Fabricacao.Text = .Fields("NR_ANO_FABRICACAO").Value
+                        Else
+                            txt_Ano_Fabricacao.Text = ""
                         End If
 
                         If IsDBNull(.Fields("NR_ANO_MODELO").Value) = False Then
                             txt_Ano_Modelo.Text = .Fields("NR_ANO_MODELO").Value
+                        Else
+                            txt_Ano_Modelo.Text = ""
                         End If
 
                         Provider_Erro(frm_Principal.ErrorProvider, txt_Veiculo, "")
