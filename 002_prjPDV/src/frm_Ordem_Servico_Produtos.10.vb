@@ -10,6 +10,8 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
     Private Sub txt_Produto_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Produto.Validating
 
+        Dim rsProduto As ADODB.Recordset = Nothing
+
         Try
 
             If txt_Produto.Text = "" Then
@@ -33,7 +35,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
                 frm_Principal.st_Status.Text = "Aguarde... Pesquisando Produto."
                 Application.DoEvents()
 
-                Dim rsProduto As New ADODB.Recordset
+                rsProduto = New ADODB.Recordset
 
                 With rsProduto
 
@@ -136,7 +138,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
                     Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, Me.txt_Produto, "")
 
-                    Me.lbl_Estoque.Text = "Vl. Mínimo Venda: " & Format(CDbl(rsProduto.Fields("VL_MINIMO_VENDA").Value), "#,#### #0.00000")
+                    Me.lbl_Estoque.Text = "Vl. Mínimo Venda: " & Format(CDbl(rsProduto.Fields("VL_MINIMO_VENDA").Value), "#,#####0.00000")
 
                     Dim Tb_Produto As New DataSet
 
@@ -223,6 +225,12 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
                         End If
 
+                        If X_Preco_Venda_Custo_Medio Then
+
+                            txt_VlUnitario.Text = Busca_CustoMedio(txt_Produto.Text, Codigo_Filial)
+
+                        End If
+
                         If frm_Chamou_Item = "frm_Ordem_Servico" Then
 
                             txt_VlUnitario.Text = Get_Produto_Promocao(Me, False, txt_Produto.Text, frm_Ordem_Servico.txt_FrPagto.Text, frm_Ordem_Servico.txt_DtEmissao.Text, Me.txt_VlUnitario, Me.X_Produto_Promocao, Me.Ds_Mensagem_Promocao, Me.Pr_Maximo_Desconto_Promocao, True, Me.Promocao)
@@ -232,6 +240,8 @@ Partial Public Class frm_Ordem_Servico_Produtos
                         End If
 
                         Call Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_Produto, "")
+
+                        Me.lbl_Estoque.Text = ""
 
                         Dim Tb_Produto As New DataSet
 
@@ -267,6 +277,10 @@ Partial Public Class frm_Ordem_Servico_Produtos
         Catch ex As Exception
 
             Call Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+
+        Finally
+
+            If rsProduto IsNot Nothing AndAlso rsProduto.State = ObjectStateEnum.adStateOpen Then rsProduto.Close()
 
         End Try
 
