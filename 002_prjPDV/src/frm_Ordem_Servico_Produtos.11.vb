@@ -32,8 +32,8 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
             If txt_PrDesconto.Text > 0 Then
                 If ed_VlTotal.Text > 0 Then
-                    ' Uses the total still shown before CalcularTotal runs at the end of this
-                    ' handler. For example, a total of 200,00 at 10% gives 20.
+                    ' Uses the total that Formata_Campos above recomputed from the quantity and
+                    ' the new unit price. For example, a total of 200,00 at 10% gives 20.
                     txt_VlDesconto.Text = ed_VlTotal.Text * (txt_PrDesconto.Text / 100)
                 Else
                     ' With no total, a percentage cannot give a value, so the value and the
