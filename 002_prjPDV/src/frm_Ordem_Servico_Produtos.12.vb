@@ -133,8 +133,13 @@ Partial Public Class frm_Ordem_Servico_Produtos
             End If
 
             ' Value to percent, the reverse of the percent handler. For example, 30 off a total of
-            ' 200 gives 15. A value equal to the total is allowed and gives 100.
-            txt_PrDesconto.Text = (CDbl(txt_VlDesconto.Text) / CDbl(ed_VlTotal.Text)) * 100
+            ' 200 gives 15. A value equal to a nonzero total is allowed and gives 100; a zero total
+            ' gives 0.
+            If CDbl(ed_VlTotal.Text) = 0 Then
+                txt_PrDesconto.Text = 0
+            Else
+                txt_PrDesconto.Text = (CDbl(txt_VlDesconto.Text) / CDbl(ed_VlTotal.Text)) * 100
+            End If
             Formata_Campos()
         End If
     End Sub
@@ -423,11 +428,12 @@ Partial Public Class frm_Ordem_Servico_Produtos
     ''' </summary>
     Private Function Busca_Valor_Custo_Medio() As Decimal
         Busca_Valor_Custo_Medio = 0
+        Dim RsPsq As ADODB.RecordsetClass = Nothing
 
         Try
             If Not IsNumeric(txt_Produto.Text) Then Exit Function
 
-            Dim RsPsq As New ADODB.RecordsetClass
+            RsPsq = New ADODB.RecordsetClass
             Dim StrSql As String = String.Empty
 
             With RsPsq
@@ -446,9 +452,12 @@ Partial Public Class frm_Ordem_Servico_Produtos
             ' A NULL cost fails conversion to Decimal and ends in the Catch, so the caller gets 0
             ' after the error is reported.
             If RsPsq.RecordCount > 0 Then Busca_Valor_Custo_Medio = RsPsq.Fields("VL_CUSTO_MEDIO").Value
+            RsPsq.Close()
             RsPsq = Nothing
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+        Finally
+            If RsPsq IsNot Nothing AndAlso RsPsq.State <> ADODB.ObjectStateEnum.adStateClosed Then RsPsq.Close()
         End Try
     End Function
 
