@@ -108,7 +108,10 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
         Catch ex As Exception
 
-            Rst_Aux.CancelUpdate()
+            If Rst_Aux IsNot Nothing AndAlso Rst_Aux.State = CInt(ObjectStateEnum.adStateOpen) Then
+                If Rst_Aux.EditMode <> EditModeEnum.adEditNone Then Rst_Aux.CancelUpdate()
+                Rst_Aux.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Name, Nothing)
 
         End Try
