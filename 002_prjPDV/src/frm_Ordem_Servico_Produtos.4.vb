@@ -29,7 +29,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
             If X_PDV Then
                 ' In PDV mode, a non-fiscal document already issued also blocks editing.
-                If Busca_Campo_Tabela("", "", "X_IMPRIMIU_DAV_NAO_FISCAL", "TBL_ORDEM_SERVICO", "CD_ORDEM = " & Numero_SQL(frm_Ordem_Servico.lbl_Cod.Text), "", "", False) Then
+                If Busca_Campo_Tabela("", "", "X_IMPRIMIU_DAV_NAO_FISCAL", "TBL_ORDEM_SERVICO", "CD_ORDEM = " & Numero_SQL(ed_Ordem.Text), "", "", False) Then
                     MsgBox("DAV Atual já foi Emitido! Impossível Alterar.", vbExclamation, My.Application.Info.Title)
                     Exit Sub
                 End If
@@ -135,6 +135,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
     Private Sub Get_lbl_Desconto_Condicao_Especial()
         Try
+            lbl_Desconto_especial.Text = ""
             ' Entity and product are concatenated into the SQL as they stand, so both must be
             ' numeric before any query runs.
             If IsNumeric(txt_Produto.Text) = False Then Exit Sub
@@ -173,8 +174,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
                 strSQL = String.Empty
 
                 If .RecordCount > 0 Then
-                    ' The label is set only on a hit. When no level matches, it keeps its earlier
-                    ' text.
+                    ' The label is set only on a hit. When no level matches, it stays empty.
                     lbl_Desconto_especial.Text = .Fields("PR_DESCONTO").Value
                 Else
                     st_Status.Text = "Aguarde... Pesquisando SubGrupo - Condições Especiais."
