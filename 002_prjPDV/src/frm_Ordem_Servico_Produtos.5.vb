@@ -336,8 +336,8 @@ Partial Public Class frm_Ordem_Servico_Produtos
                 .Fields("VL_CUSTO_MEDIO").Value = Busca_Valor_Custo_Medio()
 
                 'Valores da Moeda:
-                .Fields("VL_UNITARIO_MOEDA").Value = CDbl(txt_Vl_Unitario_Moeda.Text)
-                .Fields("VL_TOTAL_MOEDA").Value = CDbl(ed_Vl_Total_Item_Moeda.Text)
+                If IsNumeric(txt_Vl_Unitario_Moeda.Text) Then .Fields("VL_UNITARIO_MOEDA").Value = CDbl(txt_Vl_Unitario_Moeda.Text)
+                If IsNumeric(ed_Vl_Total_Item_Moeda.Text) Then .Fields("VL_TOTAL_MOEDA").Value = CDbl(ed_Vl_Total_Item_Moeda.Text)
 
                 'De-Para da D4:
                 .Fields("DT_ATUALIZACAO").Value = Funcoes.Busca_DataHora_Servidor(4)
@@ -445,7 +445,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
         Catch Ex As Exception
             ' Discards pending field changes, so the recordset is not left in add or edit mode
             ' after an error.
-            TbOrdem_ServicoItens.CancelUpdate()
+            If TbOrdem_ServicoItens.State = 1 AndAlso TbOrdem_ServicoItens.EditMode <> ADODB.EditModeEnum.adEditNone Then TbOrdem_ServicoItens.CancelUpdate()
             Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
 
