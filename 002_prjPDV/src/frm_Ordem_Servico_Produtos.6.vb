@@ -101,13 +101,16 @@ Partial Public Class frm_Ordem_Servico_Produtos
             End With
 
             ' The header is loaded after the item fields. When the form was opened from
-            ' frm_Ordem_Servico, this replaces the unit currency value read from the item with the
-            ' order's quotation.
+            ' frm_Ordem_Servico, the header load writes the order's quotation into the unit
+            ' currency value, so the value read from the item is kept and put back afterwards.
+            Dim Vl_Unitario_Moeda_Temp As String = txt_Vl_Unitario_Moeda.Text
             Carrega_Dados_Cabecalho()
+            txt_Vl_Unitario_Moeda.Text = Vl_Unitario_Moeda_Temp
             Carrega_Totais_Itens()
 
             Controla_Botoes(4)
             frm_Principal.st_Status.Text = "Pronto."
+            Procedures.Loading_Fim()
 
         Catch ex As Exception
             ' Errors are passed to Trata_Erros with the method name and are not rethrown, so

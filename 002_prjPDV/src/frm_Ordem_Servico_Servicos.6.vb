@@ -126,14 +126,17 @@ Partial Public Class frm_Ordem_Servico_Servicos
             Rst = Nothing
 
             ' The header is loaded before the totals because Carrega_Totais_Itens reads ed_Pedido,
-            ' which the header sets. It also overwrites txt_Vl_Unitario_Moeda with the order's
-            ' quotation, replacing the value just read from the item.
+            ' which the header sets. It also writes the order's quotation into
+            ' txt_Vl_Unitario_Moeda, so the value read from the item is kept and put back afterwards.
+            Dim Vl_Unitario_Moeda_Temp As String = txt_Vl_Unitario_Moeda.Text
             Carrega_Dados_Cabecalho()
+            txt_Vl_Unitario_Moeda.Text = Vl_Unitario_Moeda_Temp
             Carrega_Totais_Itens()
 
             Controla_Botoes(4)
 
             frm_Principal.st_Status.Text = "Pronto."
+            Loading_Fim()
 
         Catch ex As Exception
             Dim st As New StackTrace(True)
