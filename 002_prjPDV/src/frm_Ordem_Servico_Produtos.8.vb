@@ -86,13 +86,13 @@ Partial Public Class frm_Ordem_Servico_Produtos
                     CD_SubGrupo = Funcoes.Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, "CD_SUBGRUPO", "TBL_MATERIAIS",
                                                            "CD_MATERIAL = " & txt_Produto.Text, "", "", False)
 
-                    If IsNumeric(CD_SubGrupo) Then
+                    If .RecordCount = 0 Then
                         ' Reuses the same recordset, so it must be closed before it is reopened.
                         If .State = 1 Then .Close()
                         StrSql = "SELECT VL_VENDA, PR_DESCONTO FROM DBO.TBL_ENTIDADES_CONDICOES_ESPECIAIS" &
                                  " WHERE (CD_ENTIDADE = " & ed_Fornecedor.Text & ")" &
                                  " AND (CD_FORMA_PAGAMENTO = " & Txt_Forma_Pagto_Geral & ")" &
-                                 " AND (CD_SUBGRUPO = " & CD_SubGrupo & ")"
+                                 " AND (CD_SUBGRUPO = " & Codigo_Sql(CD_SubGrupo) & ")"
                         Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, TbPrecos_Especiais, StrSql)
                         StrSql = String.Empty
                         If .RecordCount > 0 Then
@@ -285,7 +285,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
             ' The net unit price is the unit price minus the discount spread over the quantity.
             ' For example, 10.00 - 3.00 / 3 = 9.00.
-            If Not Verifica_Valor_Minimo(CLng(txt_Produto.Text), CDbl(txt_VlUnitario.Text) - CDbl(txt_VlDesconto.Text) / CDbl(txt_NrQuantidade.Text), lbl_Tabela_Preco.Text, frm_Ordem_Servico.txt_Carteira.Text, frm_Ordem_Servico.txt_FrPagto.Text, False, "0") Then
+            If Not Verifica_Valor_Minimo(CLng(txt_Produto.Text), CDbl(txt_VlUnitario.Text) - CDbl(txt_VlDesconto.Text) / CDbl(txt_NrQuantidade.Text), lbl_Tabela_Preco.Text, If(frm_Chamou_Item = "frm_Ordem_Servico", frm_Ordem_Servico.txt_Carteira.Text, ""), If(frm_Chamou_Item = "frm_Ordem_Servico", frm_Ordem_Servico.txt_FrPagto.Text, ""), False, "0") Then
 
                 frm_Chamou = Me.Name & "_Valor_Minimo_Venda"
                 Call prj_PDV.Centra_Pesquisa_Sem_Maximizar(prj_PDV.frm_Autoriza_Credito)
