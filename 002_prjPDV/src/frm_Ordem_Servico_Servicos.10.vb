@@ -599,7 +599,11 @@ Partial Public Class frm_Ordem_Servico_Servicos
                 Formata_Campos()
                 Exit Sub
             End If
-            Me.txt_PrDesconto.Text = Me.txt_VlDesconto.Text / ed_VlTotal.Text * 100
+            If CDbl(ed_VlTotal.Text) = 0 Then
+                Me.txt_PrDesconto.Text = 0
+            Else
+                Me.txt_PrDesconto.Text = Me.txt_VlDesconto.Text / ed_VlTotal.Text * 100
+            End If
             Formata_Campos()
 
         End If
