@@ -156,9 +156,9 @@ Partial Public Class frm_Ordem_Servico_Servicos
                             If CDate(X_txt_Hora_Fim_Manha) <> CDate(X_Data_Soma_Manha_2) Then
                                 X_txt_Hora_Fim_Manha = CDate(X_Data_Soma_Manha_2)
                             End If
-                            ' This branch checks X_Calculou_Horas, not the morning flag, before it
+                            ' This branch checks X_Calculou_Horas or the morning flag before it
                             ' replaces the hours.
-                            If X_Calculou_Horas Then
+                            If X_Calculou_Horas OrElse X_Calculou_Horas_Periodo_Manha Then
                                 Dim X_Minutos_Trabalhados As String
                                 X_Minutos_Trabalhados = DateDiff(DateInterval.Minute, CDate(X_txt_Hora_Inicio_Manha), CDate(X_txt_Hora_Fim_Manha), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
                                 If Not IsNumeric(X_Minutos_Trabalhados) Then
@@ -177,7 +177,7 @@ Partial Public Class frm_Ordem_Servico_Servicos
                             If CDate(X_txt_Hora_Fim_Tarde) <> CDate(X_Data_Soma_Tarde) Then
                                 X_txt_Hora_Fim_Tarde = CDate(X_Data_Soma_Tarde)
                             End If
-                            If X_Calculou_Horas Then
+                            If X_Calculou_Horas OrElse X_Calculou_Horas_Periodo_Tarde Then
                                 Dim X_Minutos_Trabalhados As String
                                 X_Minutos_Trabalhados = DateDiff(DateInterval.Minute, CDate(X_txt_Hora_Inicio_Tarde), CDate(X_txt_Hora_Fim_Tarde), FirstDayOfWeek.Sunday, FirstWeekOfYear.Jan1)
                                 If Not IsNumeric(X_Minutos_Trabalhados) Then
