@@ -285,12 +285,12 @@ L_Sair:
 
                             ' Price and commission are only overwritten by positive values, so an
                             ' existing entry survives a zero price. Commission is only taken when
-                            ' the price is taken too. A NULL price makes CDbl throw, which ends in
-                            ' the Catch.
-                            If CDbl(.Fields("VL_UNITARIO").Value) > 0 Then
+                            ' the price is taken too. A NULL price or commission is skipped like a
+                            ' zero one.
+                            If IsNumeric(.Fields("VL_UNITARIO").Value) AndAlso CDbl(.Fields("VL_UNITARIO").Value) > 0 Then
                                 txt_VlUnitario.Text = .Fields("VL_UNITARIO").Value
 
-                                If CDbl(.Fields("PR_COMISSAO").Value) > 0 Then
+                                If IsNumeric(.Fields("PR_COMISSAO").Value) AndAlso CDbl(.Fields("PR_COMISSAO").Value) > 0 Then
                                     txt_PrComissao.Text = .Fields("PR_COMISSAO").Value
                                 End If
                             End If
@@ -310,7 +310,7 @@ L_Sair:
 
                             If .RecordCount > 0 Then
 
-                                If CDbl(.Fields("VL_UNITARIO").Value) > 0 Then
+                                If IsNumeric(.Fields("VL_UNITARIO").Value) AndAlso CDbl(.Fields("VL_UNITARIO").Value) > 0 Then
 
                                     txt_VlUnitario.Text = .Fields("VL_UNITARIO").Value
 
@@ -327,7 +327,7 @@ L_Sair:
 
                                     End If
 
-                                    If CDbl(.Fields("PR_COMISSAO").Value) > 0 Then
+                                    If IsNumeric(.Fields("PR_COMISSAO").Value) AndAlso CDbl(.Fields("PR_COMISSAO").Value) > 0 Then
                                         txt_PrComissao.Text = .Fields("PR_COMISSAO").Value
                                     End If
 
