@@ -320,11 +320,11 @@ Partial Public Class frm_Ordem_Servico_Servicos
             If IsNumeric(lbl_ID.Text) Then
                 Dim hora_inicio As String = ""
                 If IsDate(TbOrdem_ServicoItens.Fields("HR_INICIO").Value) Then
-                    hora_inicio = CStr(TbOrdem_ServicoItens.Fields("HR_INICIO").Value)
+                    hora_inicio = Format(CDate(TbOrdem_ServicoItens.Fields("HR_INICIO").Value), "HH:mm:ss")
                 End If
                 Dim hora_fim As String = ""
                 If IsDate(TbOrdem_ServicoItens.Fields("HR_FIM").Value) Then
-                    hora_fim = CStr(TbOrdem_ServicoItens.Fields("HR_FIM").Value)
+                    hora_fim = Format(CDate(TbOrdem_ServicoItens.Fields("HR_FIM").Value), "HH:mm:ss")
                 End If
                 ' For a saved item the prompt appears only when either time differs from the one
                 ' stored in the open recordset.
