@@ -83,8 +83,8 @@ Partial Public Class frm_Ordem_Servico_Servicos
                     Dim Horas() As String = Split(Horas_Trabalhadas, ",")
 
                     ' Worked example: a difference of 1.5 becomes 150,00, then 2,50. That splits
-                    ' into 2 and 50, and 50 * 60 = 3000 gives 2 + 0,3000 = 2.3.
-                    Horas_Trabalhadas = CDbl(Horas(0)) + CDbl("0," & CDbl(Horas(1)) * 60)
+                    ' into 2 and 50, and 0,50 * 60 = 30 minutes gives 2 + 0,30 = 2.3.
+                    Horas_Trabalhadas = CDbl(Horas(0)) + CDbl("0," & Horas(1)) * 60 / 100
                     txt_NrQuantidade.Text = Horas_Trabalhadas
                 End If
 
