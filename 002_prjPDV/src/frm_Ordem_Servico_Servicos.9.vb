@@ -89,6 +89,7 @@ Partial Public Class frm_Ordem_Servico_Servicos
                                  "CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR " & _
                                  "CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
                     Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rst, tSQL)
+                    Try
 
                     tSQL = ""
                     If rst_Servico.RecordCount = 0 Then
@@ -158,9 +159,11 @@ Partial Public Class frm_Ordem_Servico_Servicos
                         Provider_Erro(frm_Principal.ErrorProvider, txt_Servico, "")
                     End If
 
+                    Finally
                     rst_Servico.Close()
                     rst = Nothing
                     rst_Servico = Nothing
+                    End Try
                 Else
                     'Provera pesquisa caso não Haja digitação de Valores numéricos.
                     If txt_Servico.Text <> "" Then
