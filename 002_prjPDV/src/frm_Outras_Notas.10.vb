@@ -106,9 +106,9 @@ Partial Public Class frm_Outras_Notas
                         frm_Principal.st_Status.Text = "Aguarde... Atualizando Observações Venda Ordem."
                         System.Windows.Forms.Application.DoEvents()
 
-                        ' The null test reads DS_OBS from the source row just loaded, not from the
-                        ' row being updated.
-                        If IsDBNull(rsNotas.Fields.Item("DS_OBS").Value) = True Then
+                        ' The null test reads DS_OBS from the row being updated, not from the
+                        ' source row just loaded.
+                        If Funcoes.Busca_Count("TBL_NOTAS_FATURAMENTO", "CD_LANCAMENTO = " & Cod_NF & " AND DS_OBS IS NOT NULL") = 0 Then
                             ' Replace doubles single quotes so names with apostrophes stay inside
                             ' the SQL literal.
                             ConexaoBd.CnBanco.Execute("UPDATE DBO.TBL_NOTAS_FATURAMENTO SET DS_OBS = '" & Replace(DS_OBS, "'", "''") & "' WHERE (CD_LANCAMENTO = " & Cod_NF & ")")
@@ -137,6 +137,7 @@ Partial Public Class frm_Outras_Notas
 
                     If rsNotas.RecordCount > 0 Then
 
+                        DS_OBS = ""
                         If Not IsDBNull(rsNotas.Fields.Item("DS_CLIENTE").Value) Then
                             ' The customer on the billing invoice is written as the issuer on the
                             ' sale invoice.
@@ -190,7 +191,7 @@ Partial Public Class frm_Outras_Notas
 
                         frm_Principal.st_Status.Text = "Aguarde... Atualizando Observações Venda Ordem."
                         System.Windows.Forms.Application.DoEvents()
-                        If IsDBNull(rsNotas.Fields.Item("DS_OBS").Value) = True Then
+                        If Funcoes.Busca_Count("TBL_NOTAS_EMITIDAS", "CD_NOTA = " & Me.lbl_Cod.Text & " AND DS_OBS IS NOT NULL") = 0 Then
                             ' Same quoting and append rules as the billing update, applied to
                             ' TBL_NOTAS_EMITIDAS.
                             ConexaoBd.CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET DS_OBS = '" & Replace(DS_OBS, "'", "''") & "'           WHERE (CD_NOTA = " & Me.lbl_Cod.Text & ")")
