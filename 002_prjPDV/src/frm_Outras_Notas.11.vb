@@ -75,11 +75,11 @@ Partial Public Class frm_Outras_Notas
     Private Function Documento_NotaFiscal_Numero_Reprocessar(ByVal X_NFE As Boolean) As Byte
         Dim Nr_Documento As Integer
         Dim xRetorno As Long = 1
+        Dim TbSerie As New Recordset
 
         Try
             Aguarda_Tempo()
 
-            Dim TbSerie As New Recordset
             Dim vSql As String = ""
 
             With TbSerie
@@ -182,6 +182,8 @@ Partial Public Class frm_Outras_Notas
 
             Documento_NotaFiscal_Numero_Reprocessar = xRetorno
         Catch ex As Exception
+            If TbSerie IsNot Nothing AndAlso TbSerie.State = 1 Then TbSerie.Close()
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
             xRetorno = 0
             Documento_NotaFiscal_Numero_Reprocessar = xRetorno
         End Try
