@@ -339,6 +339,7 @@ Partial Public Class frm_Outras_Notas
                                         Do While Not rc_Financeiro.EOF
 
                                             Dim Vl_Parcela_CR As String = rc_Financeiro.Fields("VL_PARCELA").Value
+                                            Nr_Codigo_ItemBX = ""
                                             Vl_Saldo = rc_Financeiro.Fields("VL_SALDO").Value
 
                                             ' Once the remaining amount reaches 0, later
@@ -473,7 +474,7 @@ Partial Public Class frm_Outras_Notas
 
                                             End If
 
-                                            If Variaveis.X_Contabilizar Then
+                                            If Variaveis.X_Contabilizar AndAlso Nr_Codigo_ItemBX <> "" Then
 
                                                 My.Forms.frm_Principal.st_Status.Text = "Aguarde... Gerando Lançamentos Contabeis - Devolução."
                                                 System.Windows.Forms.Application.DoEvents()
