@@ -26,6 +26,7 @@ Partial Public Class frm_Outras_Notas
     Private Sub Gera_Adiantamento_Devolucao(Cod_Lancamento As String, Valor_Adiantamento As String,
                                             Cod_Historico As String, Cod_Conta_Corrente_Saida As String,
                                             Cod_Conta_Corrente_Entrada As String, X_Adiantamento As Boolean)
+        Dim Rst As Recordset = Nothing
         Try
             ' Both early exits are silent: the caller gets no message and no transfer is created.
             If Not IsNumeric(Valor_Adiantamento) Then
@@ -89,7 +90,7 @@ Partial Public Class frm_Outras_Notas
             End If
             frm_Principal.st_Status.Text = "Aguarde ... Gerando Transferência Devolução."
             Application.DoEvents()
-            Dim Rst As New Recordset
+            Rst = New Recordset
             SQL = ""
             With Rst
                 .ActiveConnection = CnBanco
@@ -180,6 +181,12 @@ Partial Public Class frm_Outras_Notas
             ' Errors are reported here and not rethrown. A transfer saved by Update stays saved
             ' when the accounting call or the advance insert fails afterwards.
             Trata_Erros(Ex.Message + Chr(13) + Chr(10) + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            If Rst IsNot Nothing AndAlso Rst.State = 1 Then
+                If Rst.EditMode <> EditModeEnum.adEditNone Then Rst.CancelUpdate()
+                Rst.Close()
+            End If
+            Rst = Nothing
         End Try
     End Sub
 
