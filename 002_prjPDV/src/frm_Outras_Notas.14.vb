@@ -22,7 +22,8 @@ Partial Public Class frm_Outras_Notas
             Application.DoEvents()
             If Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "X_CONFERIDO", "TBL_NOTAS_EMITIDAS", "CD_NOTA = " & ToLong(lbl_Cod.Text, 0), "", "", False) = False Then
                 If MsgBox("Produtos do Lançamento Atual não Conferidos!" & Chr(13) & "Confirma Conferência dos Produtos Agora?", MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2 + MsgBoxStyle.YesNo + MsgBoxStyle.Critical, My.Application.Info.Title) = vbNo Then
-                    Exit Function
+                    frm_Nome = ""
+                    Return True
                 Else
                     Call Centra_Pesquisa_Sem_Maximizar(frm_Conferencias_Produtos)
                 End If
@@ -182,7 +183,7 @@ Partial Public Class frm_Outras_Notas
         X_Status = "Aguarde... Pesquisando Número da Última Nota da Filial."
         Atualizar_Menu_Status(X_Status)
 
-        If X_NotaFiscal = 1 And X_Reprocessar_Faturamento = True Then
+        If (X_NotaFiscal = 1 Or X_NotaFiscal = -1) And X_Reprocessar_Faturamento = True Then
             If Documento_NotaFiscal_Numero_Reprocessar(X_NFe) = 0 Then
                 Return False
             End If
