@@ -67,7 +67,7 @@ Partial Public Class frm_Outras_Notas
                 Dim Atualiza_Tabela_Preco_Edita_Preco_Custo As Boolean = False
                 ' Defaults to True, so ICMS enters the price unless X_ICMS is explicitly false.
                 Dim Aliquota_ICMS As Boolean = True
-                Dim Forma_Calculo As String = ""
+                Dim Forma_Calculo As String = "0"
                 Dim Regra_Markup As String = ""
                 Dim Regra_Markup_Minimo As String = ""
                 Dim Casas_Decimais_Markup As String = String.Empty
@@ -344,10 +344,11 @@ Partial Public Class frm_Outras_Notas
 
                                 'Se o Valor for Maior que 0, Calcula o Valor Mínimo de Venda
                                 If Valor_Percentual_Lucro_Minimo_Estimado > 0 Then
-                                    ' The fallback minimum is a share of the sale price, not a
-                                    ' markup over cost: a sale price of 50 with 30 percent gives
-                                    ' 15.
-                                    Valor_Calculo_Sobre_Valor_Venda_Minimo = Valor_Calculo_Sobre_Valor_Venda * (Valor_Percentual_Lucro_Minimo_Estimado / 100)
+                                    ' The fallback minimum uses the divisor pricing over cost,
+                                    ' with the minimum profit in place of the estimated profit.
+                                    Valor_Percentual_Aliquota_ICMS_Reducao = Valor_Aliquota_ICMS + Valor_Calculo_Aliquota_PIS + Valor_Calculo_Aliquota_COFINS + Valor_Percentual_Despesa_Fixa + Valor_Percentual_Lucro_Minimo_Estimado
+                                    Valor_Custo_Operacao_Total = (100 - Valor_Percentual_Aliquota_ICMS_Reducao) / 100
+                                    Valor_Calculo_Sobre_Valor_Venda_Minimo = Valor_Custo_Medio / Valor_Custo_Operacao_Total
                                 End If
 
                             End If
@@ -360,8 +361,7 @@ Partial Public Class frm_Outras_Notas
 
                         End If
 
-                        ' Rounding happens after the fallback minimum is derived, so that minimum
-                        ' comes from the unrounded sale price.
+                        ' Rounding happens after the fallback minimum is derived.
                         Valor_Calculo_Sobre_Valor_Venda = Arredonda_Valor(Valor_Calculo_Sobre_Valor_Venda, Casas_Decimais_Markup)
                         Valor_Calculo_Sobre_Valor_Venda_Minimo = Arredonda_Valor(Valor_Calculo_Sobre_Valor_Venda_Minimo, Casas_Decimais_Markup)
 
@@ -533,8 +533,10 @@ Partial Public Class frm_Outras_Notas
                               "Confirma Atualizar Tabelas de Preço?", _
                                MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, _
                                My.Application.Info.Title) = MsgBoxResult.No Then
-                        ' Answering No leaves without closing Rst_Valores_Markup or setting the
-                        ' status back to "Pronto.".
+                        ' Answering No closes Rst_Valores_Markup, sets the status back to
+                        ' "Pronto." and leaves.
+                        If Rst_Valores_Markup.State = 1 Then Rst_Valores_Markup.Close()
+                        frm_Principal.st_Status.Text = "Pronto."
                         Exit Sub
                     End If
 
@@ -578,6 +580,7 @@ Partial Public Class frm_Outras_Notas
                                 Else
 
                                     Regra_Markup = Produto_Markup_Tabela_Preco
+                                    Valor_Produto = .Fields("VL_UNITARIO").Value
 
                                     Regra_Markup = Replace(Replace(Regra_Markup, "@VL_OUTRAS_DESPESAS", 0, 1), ",", ".")
                                     Regra_Markup_Minimo = Replace(Replace(Regra_Markup, "@VL_OUTRAS_DESPESAS", 0, 1), ",", ".")
