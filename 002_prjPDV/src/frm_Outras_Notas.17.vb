@@ -60,7 +60,7 @@ Partial Public Class frm_Outras_Notas
 
                 End If
 
-                If VL_ICMS_TOTAL_FCP_UF_DEST > 0 Then txt_OBS.Text = Trim(txt_OBS.Text) & " Valor do ICMS relativo Fundo Combate Pobreza (FCP) da UF destino: " & Replace(Format(CDbl(VL_ICMS_TOTAL_FCP_UF_DEST), "0.00"), ",", ".")
+                If VL_ICMS_TOTAL_FCP_UF_DEST > 0 AndAlso txt_OBS.Text.IndexOf("Valor do ICMS relativo Fundo Combate Pobreza (FCP) da UF destino") < 0 Then txt_OBS.Text = Trim(txt_OBS.Text) & " Valor do ICMS relativo Fundo Combate Pobreza (FCP) da UF destino: " & Replace(Format(CDbl(VL_ICMS_TOTAL_FCP_UF_DEST), "0.00"), ",", ".")
 
                 ' Single quotes are doubled so the remarks can sit inside the SQL literal.
                 ConexaoBd.CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET DS_OBS = '" & Replace(Trim(txt_OBS.Text), "'", "''") & "' WHERE CD_NOTA = " & lbl_Cod.Text)
@@ -216,16 +216,16 @@ Partial Public Class frm_Outras_Notas
 
                         Valor_Inteiro = X_VL_Total / TbFormasPagamento.RecordCount
 
-                        ' Cuts the quotient's text at the position of the decimal comma in its
-                        ' "Standard" format plus two. For shares under 1000 this keeps two
-                        ' decimals without rounding, and the cents lost go to Resto_Valor.
-                        Valor_Inteiro = Strings.Left(Valor_Inteiro, Strings.InStr(1, Format(Valor_Inteiro, "Standard"), ",") + 2)
+                        ' Cuts the quotient's text after the integer digits, the decimal comma
+                        ' and two more characters. This keeps two decimals without rounding,
+                        ' and the cents lost go to Resto_Valor.
+                        Valor_Inteiro = Strings.Left(Valor_Inteiro, Strings.Len(Format(Int(Valor_Inteiro), "0")) + 3)
 
                         ' Example: 100.00 over 3 instalments gives 33.33 each and leaves 0.01,
                         ' which the next line turns into 1 whole cent.
                         Resto_Valor = X_VL_Total - (Valor_Inteiro * TbFormasPagamento.RecordCount)
 
-                        Resto_Valor = Int(Resto_Valor * 100)
+                        Resto_Valor = Math.Round(Resto_Valor * 100)
 
                     End If
 
