@@ -215,6 +215,8 @@ Partial Public Class frm_Outras_Notas
 
                         Loop
 
+                        XmlTextReader_Autorizacao.Close()
+
                         GravarMD5(String.Format("CD_NOTA = {0}", lbl_Cod.Text), "TBL_NOTAS_EMITIDAS")
 
                     End If
@@ -248,14 +250,9 @@ Partial Public Class frm_Outras_Notas
                 TbTitulosReceberBaixas.ActiveConnection = CnBanco
                 TbTitulosReceberBaixas.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-                varSql = "SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE (CD_LANCAMENTO = " & TbTitulosReceber!CD_LANCAMENTO.Value & ")"
+                varSql = "SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS WHERE (CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_NOTA_EMITIDA = " & lbl_Cod.Text & "))"
                 Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, TbTitulosReceberBaixas, varSql)
                 varSql = ""
-
-                If TbTitulosReceberBaixas.RecordCount = 0 Then
-                    Deleta_RegTabela("TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "CD_LANCAMENTO", TbTitulosReceber!CD_LANCAMENTO.Value)
-                    CnBanco.Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE (CD_NOTA_EMITIDA = " & lbl_Cod.Text & ")")
-                End If
 
                 If TbTitulosReceberBaixas.RecordCount > 0 Then
                     MsgBox("Atenção! Titulo já baixado pelo Financeiro Contas a Receber! Para Cancelar Cancele a Baixa do Titulo.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
@@ -299,14 +296,9 @@ Partial Public Class frm_Outras_Notas
                 TbTitulosAPagarBaixas.ActiveConnection = CnBanco
                 TbTitulosAPagarBaixas.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-                varSql = "SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_BAIXAS WHERE (CD_LANCAMENTO = " & TbTitulosAPagar!CD_LANCAMENTO.Value & ")"
+                varSql = "SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_BAIXAS WHERE (CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_NOTA_EMITIDA = " & lbl_Cod.Text & "))"
                 Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, TbTitulosAPagarBaixas, varSql)
                 varSql = ""
-
-                If TbTitulosAPagarBaixas.RecordCount = 0 Then
-                    Deleta_RegTabela("TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS", "CD_LANCAMENTO", TbTitulosAPagar!CD_LANCAMENTO.Value)
-                    CnBanco.Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE (CD_NOTA_EMITIDA = " & lbl_Cod.Text & ")")
-                End If
 
                 If TbTitulosAPagarBaixas.RecordCount > 0 Then
                     MsgBox("Atenção! Titulo já baixado pelo Financeiro Contas a Pagar! Para Cancelar Cancele a Baixa do Titulo.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
@@ -351,6 +343,11 @@ Partial Public Class frm_Outras_Notas
             Atualiza_Status_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, Mid(ed_Status_NFE.Text, 1, 3))
 
             If Not Transacao_Iniciar(Me) Then Exit Sub
+
+            CnBanco.Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE (CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_NOTA_EMITIDA = " & lbl_Cod.Text & "))")
+            CnBanco.Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE (CD_NOTA_EMITIDA = " & lbl_Cod.Text & ")")
+            CnBanco.Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS WHERE (CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_NOTA_EMITIDA = " & lbl_Cod.Text & "))")
+            CnBanco.Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE (CD_NOTA_EMITIDA = " & lbl_Cod.Text & ")")
 
             Dim TbNotaCancelada As New ADODB.Recordset
             TbNotaCancelada.ActiveConnection = CnBanco
@@ -406,7 +403,7 @@ Partial Public Class frm_Outras_Notas
                         CnBanco.Execute("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE         WHERE (CD_ORIGEM = 43) AND (CD_LANCAMENTO = " & lbl_Cod.Text & ")")
                         CnBanco.Execute("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_CUSTO           WHERE (CD_ORIGEM = 43) AND (CD_LANCAMENTO = " & lbl_Cod.Text & ")")
                         CnBanco.Execute("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE_LOTES   WHERE (CD_ORIGEM = 43) AND (CD_LANCAMENTO = " & lbl_Cod.Text & ")")
-                        CnBanco.Execute("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE_ALMOXARIFADO   WHERE (CD_ORIGEM = 2) AND (CD_LANCAMENTO = " & lbl_Cod.Text & ")")
+                        CnBanco.Execute("DELETE FROM DBO.TBL_MATERIAIS_KARDEX_ESTOQUE_ALMOXARIFADO   WHERE (CD_ORIGEM = 43) AND (CD_LANCAMENTO = " & lbl_Cod.Text & ")")
 
                     End If
 
