@@ -86,14 +86,16 @@ Partial Public Class frm_Outras_Notas
             SQL = String.Empty
             With TbNotaEmitida_Dup
                 If .RecordCount > 0 Then
-                    MsgBox("REGISTRO DUPLICADO." & vbCr & "Deseja Visualizar o Lançamento?", vbInformation, My.Application.Info.Title)
-                    Application.DoEvents()
-                    If txt_Codigo.Enabled Then txt_Codigo.Focus()
-                    Codigo_Pesquisado = !CD_NOTA.Value
-                    Call Localizar()
+                    If MsgBox("REGISTRO DUPLICADO." & vbCr & "Deseja Visualizar o Lançamento?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbYes Then
+                        Application.DoEvents()
+                        If txt_Codigo.Enabled Then txt_Codigo.Focus()
+                        Codigo_Pesquisado = !CD_NOTA.Value
+                        Call Localizar()
+                    End If
                 Else
                     .Close()
                     TbNotaEmitida_Dup = Nothing
+                    frm_Principal.st_Status.Text = "Pronto."
                     Exit Sub
                 End If
                 .Close()
@@ -183,7 +185,7 @@ Partial Public Class frm_Outras_Notas
                             SQL = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & TbNFEntrada_Cliente!CD_TRANSPORTADOR.Value & ") AND (X_TRANSPORTADOR = 1)"
                             Call Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbAux, SQL)
                             SQL = String.Empty
-                            If Not IsDBNull(!DS_ENTIDADE.Value) Then
+                            If Not .EOF AndAlso Not IsDBNull(!DS_ENTIDADE.Value) Then
                                 lbl_Transportador.Text = !DS_ENTIDADE.Value
                             Else
                                 lbl_Transportador.Text = ""
