@@ -11,8 +11,8 @@ Partial Public Class frm_Outras_Notas
     ''' it. Each step below uses the new code held in Codigo_Pesquisado.
     ''' </summary>
     Private Sub Copiar_Registro()
+        Dim Rst As ADODB.Recordset = Nothing
         Try
-            Dim Rst As ADODB.Recordset
 
             ' lbl_Cod.Text is concatenated straight into every WHERE clause below, so it must be
             ' numeric. Empty or non-numeric text means no invoice is loaded, and the method stops
@@ -319,6 +319,7 @@ Partial Public Class frm_Outras_Notas
                     ' item is inserted.
                     Procedures.GravarMD5(String.Format("CD_NOTA = {0}", Codigo_Pesquisado), "TBL_NOTAS_EMITIDAS_ITENS")
                 End If
+                If .State = 1 Then .Close()
             End With
 
             frm_Principal.st_Status.Text = "Aguarde... Copiando Registro - Mensagens."
@@ -408,9 +409,10 @@ Partial Public Class frm_Outras_Notas
                     Funcoes.Verifica_Regra_Impostos(Me, Codigo_Pesquisado, 2)
 
                 End If
+                If .State = 1 Then .Close()
             End With
 
-            Procedures.GravarMD5(String.Format("CD_LANCAMENTO = {0} ", Codigo_Pesquisado), "TBL_NOTAS_EMITIDAS_ITENS")
+            Procedures.GravarMD5(String.Format("CD_NOTA = {0} ", Codigo_Pesquisado), "TBL_NOTAS_EMITIDAS_ITENS")
 
             MsgBox("Cópia Efetuada com Sucesso!", MsgBoxStyle.Information, My.Application.Info.Title)
 
@@ -423,6 +425,9 @@ Partial Public Class frm_Outras_Notas
             ' the original error passed to Trata_Erros.
             Try
                 Transacao_Cancelar(Me)
+            Catch : End Try
+            Try
+                If Rst IsNot Nothing AndAlso Rst.State = 1 Then Rst.Close()
             Catch : End Try
             Trata_Erros(ex.Message & vbNewLine & _
                         "Natureza do Evento: " & _
