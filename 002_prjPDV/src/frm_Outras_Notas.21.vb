@@ -61,6 +61,8 @@ Partial Public Class frm_Outras_Notas
 
                     MsgBox("Atenção! Ordem de Serviço já Gerada com essa Nota!" & vbNewLine & "Código do Lançamento da Ordem de Serviço: " & tb_RS_Possui_OS.Fields("CD_ORDEM").Value, MsgBoxStyle.Exclamation, My.Application.Info.Title)
 
+                    tb_RS_Possui_OS.Close()
+
                     ' This exit comes before Transacao_Iniciar, so nothing has to be rolled back.
                     Exit Sub
 
@@ -418,9 +420,9 @@ Partial Public Class frm_Outras_Notas
                             With CnBanco
 
                                 ' Unlike the single-order version, NR_ITENS is not copied. Each
-                                ' header still gets the invoice's VL_TOTAL.
+                                ' header gets the item's VL_UNITARIO as VL_TOTAL.
                                 .Execute("INSERT INTO DBO.TBL_ORDEM_SERVICO(CD_EMPRESA, CD_FILIAL,     CD_USUARIO,              CD_USUARIOAT,           CD_STATUS,                 CD_STATUS_SITUACAO,      CD_ORIGEM_DADOS, DT_CADASTRO, DT_ATUALIZACAO, CD_CLIENTE,  CD_CARTEIRA, CD_FORMA_PAGAMENTO, DT_EMISSAO, DS_CLIENTE,  DS_OBS, NR_TELEFONE,      VL_TOTAL, CD_NOTA, VL_COTACAO)" & _
-                                         "SELECT							   CD_EMPRESA, CD_FILIAL, " & Codigo_Usuario & " , " & Codigo_Usuario & ", " & strAbrirCFe & ", " & strLiberarCFe & ", 15,              GETDATE(),   GETDATE(),      CD_ENTIDADE, CD_CARTEIRA, CD_FORMA_PAGAMENTO, DT_EMISSAO, DS_ENTIDADE, DS_OBS, 1 AS NR_TELEFONE, VL_TOTAL, CD_NOTA, 1 " & _
+                                         "SELECT							   CD_EMPRESA, CD_FILIAL, " & Codigo_Usuario & " , " & Codigo_Usuario & ", " & strAbrirCFe & ", " & strLiberarCFe & ", 15,              GETDATE(),   GETDATE(),      CD_ENTIDADE, CD_CARTEIRA, CD_FORMA_PAGAMENTO, DT_EMISSAO, DS_ENTIDADE, DS_OBS, 1 AS NR_TELEFONE, " & Replace(CDbl(tb_RS_Itens_Venda2000_Servico.Fields("VL_UNITARIO").Value), ",", ".") & " AS VL_TOTAL, CD_NOTA, 1 " & _
                                          "FROM DBO.SEL_NOTAS_EMITIDAS " & _
                                          "WHERE CD_NOTA = " & lbl_Cod.Text)
 
@@ -446,11 +448,11 @@ Partial Public Class frm_Outras_Notas
                             With CnBanco
 
                                 ' VL_TOTAL is filled with VL_UNITARIO, since each order stands for
-                                ' one unit. Quantity and prices go through CDbl, with the comma
+                                ' one unit, and NR_QUANTIDADE is 1. Prices go through CDbl, with the comma
                                 ' replaced by a dot.
                                 .Execute("INSERT INTO DBO.TBL_ORDEM_SERVICO_ITENS(    CD_ORDEM,             CD_USUARIO,             CD_USUARIOAT,           CD_ITEM,           CD_MATERIAL,                           DS_MATERIAL,                            DS_UNIDADE,                          DS_OBS,                                                              DT_CADASTRO, DT_ATUALIZACAO, NR_QUANTIDADE,                                                   VL_UNITARIO,                                                   VL_TOTAL,                                                      CD_TECNICO)" & _
                                              "VALUES 						        (" & Codigo_Ordem_Servico & ",  " & Codigo_Usuario & ", " & Codigo_Usuario & ", " & Contador_Servico & ", " & tb_RS_Itens_Venda2000_Servico.Fields("CD_MATERIAL").Value & ", '" & Replace(tb_RS_Itens_Venda2000_Servico.Fields("DS_MATERIAL").Value & "", "'", "''") & "', '" &
-                                                          Replace(tb_RS_Itens_Venda2000_Servico.Fields("DS_UNIDADE").Value & "", "'", "''") & "', " & IIf(IsDBNull(tb_RS_Itens_Venda2000_Servico.Fields("DS_INFO_ADICIONAL_NFE").Value), "NULL", "'" & Replace(tb_RS_Itens_Venda2000_Servico.Fields("DS_INFO_ADICIONAL_NFE").Value & "", "'", "''") & "'") & ", GETDATE(),   GETDATE(),  " & Replace(CDbl(tb_RS_Itens_Venda2000_Servico.Fields("NR_QUANTIDADE").Value), ",", ".") & ", " & Replace(CDbl(tb_RS_Itens_Venda2000_Servico.Fields("VL_UNITARIO").Value), ",", ".") & ", " & Replace(CDbl(tb_RS_Itens_Venda2000_Servico.Fields("VL_UNITARIO").Value), ",", ".") & ", " & Codigo_Entidade_Empresa & ")")
+                                                          Replace(tb_RS_Itens_Venda2000_Servico.Fields("DS_UNIDADE").Value & "", "'", "''") & "', " & IIf(IsDBNull(tb_RS_Itens_Venda2000_Servico.Fields("DS_INFO_ADICIONAL_NFE").Value), "NULL", "'" & Replace(tb_RS_Itens_Venda2000_Servico.Fields("DS_INFO_ADICIONAL_NFE").Value & "", "'", "''") & "'") & ", GETDATE(),   GETDATE(),  1, " & Replace(CDbl(tb_RS_Itens_Venda2000_Servico.Fields("VL_UNITARIO").Value), ",", ".") & ", " & Replace(CDbl(tb_RS_Itens_Venda2000_Servico.Fields("VL_UNITARIO").Value), ",", ".") & ", " & Codigo_Entidade_Empresa & ")")
 
                             End With
                         Next
