@@ -101,6 +101,7 @@ Partial Public Class frm_Outras_Notas
                       " AND CD_EMPRESA = " & Codigo_Empresa & " AND X_ATIVO = 1"
 
                 Call Abrir_RecordSet(Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, D, SQL)
+                Try
                 SQL = String.Empty
                 If Tabela.RecordCount = 0 Then
                     Call Provider_Erro(frm_Principal.ErrorProvider, txt_TipoDoc, "Nenhum Tipo de Documento com este Código")
@@ -205,9 +206,11 @@ Partial Public Class frm_Outras_Notas
                     Call Provider_Erro(frm_Principal.ErrorProvider, txt_TipoDoc, "")
                 End If
 
+                Finally
                 Tabela.Close()
                 D = Nothing
                 Tabela = Nothing
+                End Try
             Else
                 lbl_TipoDoc.Text = ""
                 lbl_Operacao.Text = ""
@@ -343,7 +346,7 @@ Partial Public Class frm_Outras_Notas
         Try
             If Not IsNumeric(txt_TipoDoc.Text) Then Exit Sub
 
-            Dim X_Cupom_Referenciado As String = ""
+            Dim X_Cupom_Referenciado As Boolean = False
             Dim X_CD_Tipo_Devolucao As Long = 0
 
             Dim D As New Recordset
