@@ -78,10 +78,12 @@ Partial Public Class frm_Outras_Notas
                 Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Recordset_CxPagar, str_SQL)
                 str_SQL = String.Empty
 
-                ' If the view held no row for this entry, no header was inserted, so the
-                ' instalments are written with CD_LANCAMENTO 0.
+                ' If the view held no row for this entry, no header was inserted, so no
+                ' instalments are written.
                 If .RecordCount = 0 Then
                     Cod_Lancamento_Titulo = 0
+                    .Close()
+                    Throw New System.Exception("Cabeçalho do título a pagar não gerado para a entrada " & Cod_Entrada_Numero & ".")
                 Else
                     Cod_Lancamento_Titulo = CLng(.Fields("CD_LANCAMENTO").Value)
                 End If

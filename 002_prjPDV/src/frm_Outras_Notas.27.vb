@@ -467,7 +467,11 @@ Partial Public Class frm_Outras_Notas
                                                            Variaveis.Codigo_Usuario & ", " & _
                                                            Variaveis.Codigo_Usuario & " FROM DBO.TBL_NOTAS_EMITIDAS_PARCELAS WHERE CD_NOTA = " & lbl_Cod.Text)
 
-                                Gera_Contas_APagar_NF_Entrada_Transferencia(CD_ENTRADA)
+                                If Not Gera_Contas_APagar_NF_Entrada_Transferencia(CD_ENTRADA) Then
+                                    .Close()
+                                    Call Transacao_Cancelar(Me)
+                                    Exit Sub
+                                End If
                             End If
 
                             .Close()
