@@ -70,7 +70,7 @@ Partial Public Class frm_Outras_Notas
 
                 If lbl_Cod.Text > 0 Then
 
-                    Dim Tb_Doc As New ADODB.Recordset , Sql As String , CD_CME As Long , DS_CME As String
+                    Dim Tb_Doc As New ADODB.Recordset , Sql As String , CD_CME As Long , DS_CME As String , CD_CME_Trf As Long , DS_CME_Trf As String
 
                     With Tb_Doc
                         .ActiveConnection = ConexaoBd.CnBanco
@@ -92,8 +92,11 @@ Partial Public Class frm_Outras_Notas
                         If IsNumeric(Tb_Doc.Fields("CD_CME_TRANSFERENCIA").Value) Then
                             CD_CME = Tb_Doc.Fields("CD_CME_TRANSFERENCIA").Value
                             DS_CME = Tb_Doc.Fields("DS_CME_TRANSFERENCIA").Value
+                            CD_CME_Trf = CD_CME
+                            DS_CME_Trf = DS_CME
                         Else
                             MsgBox("Atenção! Cme Não Informado no Cadastro de Tipo de Documento. Operação Cancelada.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                            If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
                             Exit Sub
                         End If
 
@@ -251,9 +254,11 @@ Partial Public Class frm_Outras_Notas
                             Do While Not Tb_Doc.EOF
 
                                 ' The tax grid can replace CD_CME and DS_CME with the grid's entry
-                                ' CME. These two are not reset per item, so an item whose grid row
-                                ' has no numeric entry CME keeps the value set by an earlier item.
+                                ' CME. These two are reset per item to the document's transfer CME,
+                                ' so an item whose grid row has no numeric entry CME uses that one.
                                 ' That value also goes to the tax procedure below.
+                                CD_CME = CD_CME_Trf
+                                DS_CME = DS_CME_Trf
                                 If X_Utilizar_Grade_Tributaria_Transferencia_Entrada = True Then
 
                                     Ds_Grade_Tributaria = Funcoes.Get_Grade_Tributaria(Me, CodigoFilial, _
@@ -495,7 +500,7 @@ Partial Public Class frm_Outras_Notas
 
                                     ' Accounting here runs only after the status change, and only
                                     ' when accounting is enabled.
-                                    ConexaoBd.CnBanco.Execute("SP_CONTABIL_CONTABILIZAR " & CD_ENTRADA & ", 30," & CLng(ed_Filial.Text).ToString(Globalization.CultureInfo.InvariantCulture) & ", 1, 1")
+                                    ConexaoBd.CnBanco.Execute("SP_CONTABIL_CONTABILIZAR " & CD_ENTRADA & ", 30," & CLng(CodigoFilial).ToString(Globalization.CultureInfo.InvariantCulture) & ", 1, 1")
                                 End If
                             End If
                         End If
@@ -574,7 +579,7 @@ Partial Public Class frm_Outras_Notas
                         ' Stock moves only for a finalised entry. There is one recalculation per
                         ' item, using the entry date as yyMMdd text. Lot and warehouse balances
                         ' are recalculated only when the item has a numeric lot or warehouse.
-                        If Finaliza_Trf = True Then
+                        If Finaliza_Trf = True AndAlso X_Finaliza_Entrada_TRF_Usuario Then
                             frm_Principal.st_Status.Text = "Aguarde... Atualizando Estoque - Gerando Entrada."
                             Application.DoEvents()
 
@@ -618,6 +623,8 @@ Partial Public Class frm_Outras_Notas
                                 ConexaoBd.CnBanco.Execute("SP_CONTABIL_CONTABILIZAR " & CD_ENTRADA & ", 30," & CodigoFilial & ", 1, 1")
                             End If
                         End If
+
+                        If Tb_Doc.State = ADODB.ObjectStateEnum.adStateOpen Then Tb_Doc.Close()
 
                         ' This commits. If it fails, the method leaves without reloading the note,
                         ' and no message is shown here.
