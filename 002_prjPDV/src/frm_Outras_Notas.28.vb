@@ -161,7 +161,7 @@ Partial Public Class frm_Outras_Notas
                 Call Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, TbNotaEmitida, SQL)
                 SQL = String.Empty
 
-                If IsNumeric(TbTipoDocs_Remessa.Fields("CD_CME").Value) Then
+                If TbTipoDocs_Remessa.RecordCount > 0 AndAlso IsNumeric(TbTipoDocs_Remessa.Fields("CD_CME").Value) Then
                     CD_CME_Devolucao = TbTipoDocs_Remessa.Fields("CD_CME").Value
                     Descricao_CME_Devolucao = TbTipoDocs_Remessa.Fields("DS_CME").Value
                 Else
@@ -416,6 +416,7 @@ Partial Public Class frm_Outras_Notas
                     Call GravarMD5($"CD_NOTA = {lbl_Cod.Text}", "TBL_NOTAS_EMITIDAS_ITENS")
                 End If
 
+                If TbDevolucaoParcial.State = 1 Then TbDevolucaoParcial.Close()
                 TbDevolucaoParcial = Nothing
                 frm_Principal.st_Status.Text = "Aguarde... Buscando Descontos - Devolução Parcial."
                 Application.DoEvents()
@@ -527,7 +528,7 @@ Partial Public Class frm_Outras_Notas
                         Call Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, TbNotaEmitida, SQL)
                         SQL = String.Empty
 
-                        If IsNumeric(TbDocsEmitidos.Fields("CD_CME").Value) Then
+                        If TbDocsEmitidos.RecordCount > 0 AndAlso IsNumeric(TbDocsEmitidos.Fields("CD_CME").Value) Then
                             CD_CME_Devolucao = TbDocsEmitidos.Fields("CD_CME").Value
                             Descricao_CME_Devolucao = TbDocsEmitidos.Fields("DS_CME").Value
                         Else
@@ -2107,11 +2108,15 @@ Partial Public Class frm_Outras_Notas
 
                                         TbDevolucaoParcial.MoveNext()
                                     Loop
+                                    If TbValor_Dupla_Conversao.State = 1 Then TbValor_Dupla_Conversao.Close()
                                 End If
 
                             Next
 
+                            If TbDevolucaoParcial.State = 1 Then TbDevolucaoParcial.Close()
+
                             Dim Valor_Desconto_Parcial As String = Sum_Campo_Tabela("VL_DESCONTO_RATEADO_UNITARIO * NR_QUANTIDADE_IMPORTAR", "TMP_DEVOLUCOES_AUTOMATICAS", "(CD_USUARIO = " & Codigo_Usuario & ")")
+                            If Not IsNumeric(Valor_Desconto_Parcial) Then Valor_Desconto_Parcial = "0"
 
                             If Valor_Desconto_Parcial > 0 Then
                                 CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET VL_DESCONTO = " & Replace(CDbl(Valor_Desconto_Parcial), ",", ".") & " WHERE CD_NOTA = " & lbl_Cod.Text)
