@@ -310,6 +310,8 @@ Partial Public Class frm_Outras_Notas
             ' A header already tied to this note ends the method with success, so installments are
             ' only written on the first run that creates the header.
             If temp.RecordCount > 0 Then 'SE JÁ Existir, sair do processo
+                temp.Close()
+                temp = Nothing
                 Return True
             End If
 
@@ -438,6 +440,8 @@ Partial Public Class frm_Outras_Notas
             ' A title already tied to this note ends the method with success, and no installments
             ' are added.
             If temp.RecordCount > 0 Then 'SE JÁ Existir, sair do processo
+                temp.Close()
+                temp = Nothing
                 Return True
             End If
 
