@@ -291,8 +291,9 @@ Partial Public Class frm_Outras_Notas
             If Trim(txt_Lacres.Text) = txt_DescCampo Then Exit Sub
 
             ' The seal numbers are added to the notes on a new line, or become the notes when
-            ' these are blank. Each time validation passes, the text is appended again, so the
-            ' same seals can appear more than once.
+            ' these are blank. Seals already present in the notes are not added again.
+            If InStr(txt_OBS.Text, txt_Lacres.Text) > 0 Then Exit Sub
+
             If Trim(txt_OBS.Text) = "" Then
                 txt_OBS.Text = txt_Lacres.Text
             Else
@@ -448,7 +449,7 @@ Partial Public Class frm_Outras_Notas
 
             ' Style 112 gives an 8 character yyyymmdd string. This must run before the stock query
             ' below, because the stock procedure reads DT_SAIDA from the row.
-            CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET DT_SAIDA = CONVERT(CHAR(8),GETDATE(),112), HR_SAIDA = CONVERT(CHAR(8),GETDATE(),112) WHERE (CD_NOTA = " & lbl_Cod.Text & ")")
+            CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET DT_SAIDA = CONVERT(CHAR(8),GETDATE(),112), HR_SAIDA = GETDATE() WHERE (CD_NOTA = " & lbl_Cod.Text & ")")
 
             ' Runs after both updates, so it sees the row's final values.
             GravarMD5(String.Format("CD_NOTA = {0}", lbl_Cod.Text), "TBL_NOTAS_EMITIDAS", "")
