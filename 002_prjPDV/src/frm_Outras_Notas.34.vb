@@ -254,6 +254,7 @@ Partial Public Class frm_Outras_Notas
             ' still blank, the no-restrictions message is shown. A note with no items also ends
             ' with that message.
             txt_DescCampo = ""
+            If Not IsNumeric(lbl_Cod.Text) Then Exit Sub
             frm_Principal.st_Status.Text = "Aguarde... Verificando Estoque."
             Application.DoEvents()
             Dim Tb1 As New ADODB.Recordset, Sql As String = ""
