@@ -48,6 +48,7 @@ Partial Public Class frm_Outras_Notas
                 Sql = String.Empty
 
                 ' A note with no items changes nothing, but the loading indicator is still closed.
+                Try
                 If Rst.RecordCount > 0 Then
                     Rst.MoveFirst()
 
@@ -67,6 +68,11 @@ Partial Public Class frm_Outras_Notas
                         Rst.MoveNext()
                     Loop
                 End If
+                Catch
+                    If Rst.EditMode <> EditModeEnum.adEditNone Then Rst.CancelUpdate()
+                    Rst.Close()
+                    Throw
+                End Try
 
                 Rst.Close()
                 Rst = Nothing
