@@ -48,6 +48,7 @@ Partial Public Class frm_Outras_Notas
                     If X_Gravou_XML_FTP = True Then
                         'Se já gravou NÃO Regrava no FTP.
                         Cursor.Current = Cursors.Default
+                        Reg_Especifico.Close()
                         Exit Sub
                     End If
 
@@ -56,18 +57,21 @@ Partial Public Class frm_Outras_Notas
                                "Não é Possível Gravar/Disponibilizar o XML NF-e OnLine." & vbCrLf &
                                "Verifique o Cadastro da Filial.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         Cursor.Current = Cursors.Default
+                        Reg_Especifico.Close()
                         Exit Sub
                     ElseIf IsDBNull(Reg_Especifico.Fields("DS_USUARIO_FTP").Value) Then
                         MsgBox("Usuário FTP para Gravar Arquivos NF-e não está Configurado para a Filial Atual!" & vbCrLf &
                                "Não é Possível Gravar/Disponibilizar o XML NF-e OnLine." & vbCrLf &
                                "Verifique o Cadastro da Filial.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         Cursor.Current = Cursors.Default
+                        Reg_Especifico.Close()
                         Exit Sub
                     ElseIf IsDBNull(Reg_Especifico.Fields("DS_SENHA_FTP").Value) Then
                         MsgBox("Senha FTP para Gravar Arquivos NF-e não está Configurado para a Filial Atual!" & vbCrLf &
                                "Não é Possível Gravar/Disponibilizar o XML NF-e OnLine." & vbCrLf &
                                "Verifique o Cadastro da Filial.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         Cursor.Current = Cursors.Default
+                        Reg_Especifico.Close()
                         Exit Sub
                     End If
 
@@ -120,7 +124,7 @@ Partial Public Class frm_Outras_Notas
 
                     'Carrega arquivo na memória
                     Dim bytesArquivo() As Byte = File.ReadAllBytes(Nome_Arquivo_FTP)
-                    Dim s As System.IO.Stream
+                    Dim s As System.IO.Stream = Nothing
                     Try
                         'Grava o arquivo
                         s = FTP.GetRequestStream()
@@ -136,7 +140,10 @@ Partial Public Class frm_Outras_Notas
                             MsgBox("Não é Possível Disponibilizar o Arquivo XML/NF-e no FTP" & vbCrLf &
                                    "Motivo: " & ex.Message, MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         End If
+                        Reg_Especifico.Close()
                         Exit Sub
+                    Finally
+                        If s IsNot Nothing Then s.Dispose()
                     End Try
 
 
