@@ -103,7 +103,7 @@ Partial Public Class frm_Outras_Notas
 
             If (Trim(txt_Finalidade_NFe.Text) = "2" Or Trim(txt_Finalidade_NFe.Text) = "3") And _
               cmb_Nr_Ind_Pres.SelectedIndex <> 0 Or _
-              Trim(txt_Finalidade_NFe.Text) <> "2" And Trim(txt_Finalidade_NFe.Text) <> 3 And _
+              Trim(txt_Finalidade_NFe.Text) <> "2" And Trim(txt_Finalidade_NFe.Text) <> "3" And _
               cmb_Nr_Ind_Pres.SelectedIndex = 0 Then
                 Provider_Erro(frm_Principal.ErrorProvider, Me.txt_Finalidade_NFe, "Divergência entre Finalidade e Indicador de Presença.")
             End If
