@@ -103,7 +103,7 @@ Partial Public Class frm_Outras_Notas_Itens
                             End If
 
                             If X_Nome_Venda_Produto = True Then
-                                lbl_Produto.Text = .Fields("DS_MATERIAL_NF").Value
+                                lbl_Produto.Text = If(IsDBNull(.Fields("DS_MATERIAL_NF").Value), .Fields("DS_MATERIAL").Value, .Fields("DS_MATERIAL_NF").Value).ToString
                             Else
                                 lbl_Produto.Text = .Fields("DS_MATERIAL").Value
                             End If
@@ -191,9 +191,11 @@ Partial Public Class frm_Outras_Notas_Itens
                                     Call Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rdoPesquisa_Sub, Sql_Sub)
                                     Sql_Sub = ""
 
+                                    If .RecordCount > 0 Then
                                     If IsDBNull(.Fields("DS_GRUPO_EMBARQUE").Value) = False Then txt_OBS.Text = txt_OBS.Text & "Grupo Embarque. " & .Fields("DS_GRUPO_EMBARQUE").Value & " "
                                     If IsDBNull(.Fields("NR_CLASSE_RISCO").Value) = False Then txt_OBS.Text = txt_OBS.Text & "Classe Risco: " & .Fields("NR_CLASSE_RISCO").Value & " "
                                     If IsDBNull(.Fields("NR_ONU").Value) = False Then txt_OBS.Text = txt_OBS.Text & "ONU: " & .Fields("NR_ONU").Value & " "
+                                    End If
 
                                     rdoPesquisa_Sub.Close()
                                     rdoPesquisa_Sub = Nothing
