@@ -3,6 +3,8 @@ Imports System.ComponentModel
 Partial Public Class frm_Outras_Notas_Itens
     Inherits System.Windows.Forms.Form
 
+    Private Obs_Lote_Anterior As String = ""
+
     Private Sub txt_Lote_Validating(ByVal sender As Object, ByVal e As CancelEventArgs) Handles txt_Lote.Validating
         Try
             If txt_Lote.Text = "" Then
@@ -34,8 +36,9 @@ Partial Public Class frm_Outras_Notas_Itens
                         e.Cancel = True
                     Else
                         lbl_Lote.Text = .Fields("DS_LOTE").Value
-                        txt_OBS.Text = txt_OBS.Text &
-                                       " Lote: " & .Fields("DS_LOTE").Value &
+                        If Obs_Lote_Anterior <> "" Then txt_OBS.Text = Replace(txt_OBS.Text, Obs_Lote_Anterior, "")
+                        Obs_Lote_Anterior = ""
+                        Dim Obs_Lote As String = " Lote: " & .Fields("DS_LOTE").Value &
                                        IIf(IsDBNull(.Fields("CD_SAFRA").Value), "", " Safra: " & .Fields("CD_SAFRA").Value) &
                                        IIf(IsDBNull(.Fields("DS_SAFRA").Value), "", " " & .Fields("DS_SAFRA").Value) &
                                        IIf(IsDBNull(.Fields("DS_ESPECIE").Value), "", " Espécie: " & .Fields("DS_ESPECIE").Value) &
@@ -47,6 +50,9 @@ Partial Public Class frm_Outras_Notas_Itens
                         If Verifica_Lote_Vencido(txt_Lote.Text) Then
                             Provider_Erro(frm_Principal.ErrorProvider, txt_Lote, "Lote Informado Está Vencido.")
                             e.Cancel = True
+                        Else
+                            Obs_Lote_Anterior = Obs_Lote
+                            txt_OBS.Text = txt_OBS.Text & Obs_Lote
                         End If
                     End If
                     .Close()
@@ -199,7 +205,11 @@ Partial Public Class frm_Outras_Notas_Itens
             Exit Sub
         End If
 
-        txt_PrDesconto.Text = CDbl(txt_VlDesconto.Text) / CDbl(ed_VlTotal.Text) * 100
+        If CDbl(ed_VlTotal.Text) = 0 Then
+            txt_PrDesconto.Text = 0
+        Else
+            txt_PrDesconto.Text = CDbl(txt_VlDesconto.Text) / CDbl(ed_VlTotal.Text) * 100
+        End If
         Formata_Campos()
     End Sub
 
