@@ -7,10 +7,10 @@ Partial Public Class frm_Outras_Notas_Itens
     ''' moves off it.
     ''' </summary>
     Private Sub btn_Dados_Importacao_DI_Copiar_Click(sender As Object, e As EventArgs) Handles btn_Dados_Importacao_DI_Copiar.Click
+        Dim Rst_Pesq As New ADODB.Recordset
+        Dim Rst_Grv As New ADODB.Recordset
         Try
 
-            Dim Rst_Pesq As New ADODB.Recordset
-            Dim Rst_Grv As New ADODB.Recordset
             Dim SQL As String = ""
             Dim CD_Item As Int32 = 0
 
@@ -146,6 +146,12 @@ Partial Public Class frm_Outras_Notas_Itens
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            If Rst_Pesq.State = ADODB.ObjectStateEnum.adStateOpen Then Rst_Pesq.Close()
+            If Rst_Grv.State = ADODB.ObjectStateEnum.adStateOpen Then
+                If Rst_Grv.EditMode <> ADODB.EditModeEnum.adEditNone Then Rst_Grv.CancelUpdate()
+                Rst_Grv.Close()
+            End If
         End Try
     End Sub
 
@@ -154,10 +160,10 @@ Partial Public Class frm_Outras_Notas_Itens
     ''' follows the same rules: first record as source, no overwrite, and null fields skipped.
     ''' </summary>
     Private Sub btn_Dados_Importacao_Adicao_Copiar_Click(sender As Object, e As EventArgs) Handles btn_Dados_Importacao_Adicao_Copiar.Click
+        Dim Rst_Pesq As New ADODB.Recordset
+        Dim Rst_Grv As New ADODB.Recordset
         Try
 
-            Dim Rst_Pesq As New ADODB.Recordset
-            Dim Rst_Grv As New ADODB.Recordset
             Dim SQL As String = ""
             ' Always replaced by the source's CD_ITEM before the loop uses it.
             Dim CD_Item As Int32 = 1
@@ -272,6 +278,12 @@ Partial Public Class frm_Outras_Notas_Itens
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            If Rst_Pesq.State = ADODB.ObjectStateEnum.adStateOpen Then Rst_Pesq.Close()
+            If Rst_Grv.State = ADODB.ObjectStateEnum.adStateOpen Then
+                If Rst_Grv.EditMode <> ADODB.EditModeEnum.adEditNone Then Rst_Grv.CancelUpdate()
+                Rst_Grv.Close()
+            End If
         End Try
     End Sub
 
