@@ -120,14 +120,17 @@ Partial Public Class frm_Outras_Notas_Itens
 
                 Sql = "SELECT DS_OBRA FROM DBO.TBL_OBRAS WHERE CD_OBRA = " & Codigo_Numerico(txt_Obra.Text)
 
-                ' The open is retried while Get_DeadLock returns True. The loop ends on success or
-                ' when Get_DeadLock returns False.
+                ' The open is retried while Get_DeadLock returns True. The loop ends on success; when
+                ' Get_DeadLock returns False the validation is cancelled and the sub returns.
                 Do
                     Try
                         R_Obra.Open(Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
                         Exit Do
                     Catch ex As Exception
-                        If Not Get_DeadLock(System.Reflection.MethodInfo.GetCurrentMethod().Name, Name, ex.Message + vbNewLine + "Comando: " + Sql) Then Exit Do
+                        If Not Get_DeadLock(System.Reflection.MethodInfo.GetCurrentMethod().Name, Name, ex.Message + vbNewLine + "Comando: " + Sql) Then
+                            e.Cancel = True
+                            Return
+                        End If
                     End Try
                 Loop
 
