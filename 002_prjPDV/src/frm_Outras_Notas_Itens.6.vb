@@ -19,16 +19,13 @@ Partial Public Class frm_Outras_Notas_Itens
                     ' closed first.
                     If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
 
-                    ' The GROUP BY on every value column makes NR_QUANTIDADE the number of item
-                    ' rows sharing those exact values, not a sum of quantities. If the item has
-                    ' rows with different values, several groups come back and only the first one
-                    ' is read. No matching row returns no group at all.
+                    ' NR_QUANTIDADE counts the item's rows; every value column is summed over them,
+                    ' so exactly one row comes back. No matching row returns zeros.
                     SQL = "SELECT ISNULL(COUNT(*),0) AS NR_QUANTIDADE, " _
-                        & "VL_CUSTO_OPERACAO, VL_PIS, VL_COFINS, VL_TOTAL AS VL_PRODUTOS, VL_BASE_ICMS, " _
-                        & "VL_BASE_ICMS_SUBST, VL_ICMS, VL_IPI, VL_ICMS_SUBST, VL_DESCONTO_ITEM AS VL_DESCONTO " _
+                        & "ISNULL(SUM(VL_CUSTO_OPERACAO),0) AS VL_CUSTO_OPERACAO, ISNULL(SUM(VL_PIS),0) AS VL_PIS, ISNULL(SUM(VL_COFINS),0) AS VL_COFINS, ISNULL(SUM(VL_TOTAL),0) AS VL_PRODUTOS, ISNULL(SUM(VL_BASE_ICMS),0) AS VL_BASE_ICMS, " _
+                        & "ISNULL(SUM(VL_BASE_ICMS_SUBST),0) AS VL_BASE_ICMS_SUBST, ISNULL(SUM(VL_ICMS),0) AS VL_ICMS, ISNULL(SUM(VL_IPI),0) AS VL_IPI, ISNULL(SUM(VL_ICMS_SUBST),0) AS VL_ICMS_SUBST, ISNULL(SUM(VL_DESCONTO_ITEM),0) AS VL_DESCONTO " _
                         & "FROM DBO.TBL_NOTAS_EMITIDAS_ITENS " _
-                        & "WHERE (CD_NOTA = " & CLng(ed_Nota.Text) & ") AND (CD_ITEM  = " & ed_Item.Text & ") " _
-                        & "GROUP BY VL_CUSTO_OPERACAO, VL_PIS, VL_COFINS, VL_TOTAL, VL_BASE_ICMS, VL_BASE_ICMS_SUBST, VL_ICMS, VL_IPI, VL_ICMS_SUBST, VL_DESCONTO_ITEM"
+                        & "WHERE (CD_NOTA = " & CLng(ed_Nota.Text) & ") AND (CD_ITEM  = " & ed_Item.Text & ") "
 
 
                     Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbNotaEmitida_Total, SQL)
@@ -41,10 +38,7 @@ Partial Public Class frm_Outras_Notas_Itens
                     .Requery()
                     If .RecordCount > 0 Then
 
-                        ' Only the first returned group is shown. If no row came back, the fields
-                        ' keep the totals from the previous load. A Null column value cannot
-                        ' become text and ends in the Catch, so the grid and formatting steps are
-                        ' skipped.
+                        ' The single summed row is shown; an item without rows shows zeros.
                         ed_TotalQuantidade.Text = .Fields("NR_QUANTIDADE").Value
                         ed_TotalVlBase_ICMS.Text = .Fields("Vl_BASE_ICMS").Value
                         ed_TotalVlBase_ICMSSubst.Text = .Fields("Vl_BASE_ICMS_SUBST").Value
