@@ -463,7 +463,9 @@ Partial Public Class frm_Outras_Notas_Itens
 
                 If .RecordCount > 0 Then
                     NR_Documento = .Fields("NR_CPFCNPJ").Value
-                    AL_Funrural = .Fields("AL_FUNRURAL").Value
+                    If Not IsDBNull(.Fields("AL_FUNRURAL").Value) Then
+                        AL_Funrural = .Fields("AL_FUNRURAL").Value
+                    End If
                 End If
 
                 .Close()
