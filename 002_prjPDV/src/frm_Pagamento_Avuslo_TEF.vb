@@ -277,7 +277,9 @@ Public Class frm_Pagamento_Avuslo_TEF
                 Cod_Pagamento_TEF_Avulso = ""
                 Cod_Pagamento_TEF_Avulso_NFCe = ""
 
-                cmb_Tipo_Pagamento.SelectedIndex = 0
+                If cmb_Tipo_Pagamento.Items.Count > 0 Then
+                    cmb_Tipo_Pagamento.SelectedIndex = 0
+                End If
                 cmb_Rede.SelectedIndex = 0
 
                 Call Formata_Campos()
