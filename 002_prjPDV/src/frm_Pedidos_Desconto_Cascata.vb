@@ -226,14 +226,14 @@ Public Class frm_Pedidos_Desconto_Cascata
                     Case "frm_Orcamentos_Balcao_Itens"
                         Vl_Total = frm_Orcamentos_Balcao.ed_VlTotal.Text
 
-                        ' For counter items the header total is the base when it is filled and not
-                        ' zero. Otherwise the item total is used.
+                        ' For counter items the item total is the base, the same total the
+                        ' discount is applied to.
                         If (String.IsNullOrEmpty(frm_Orcamentos_Balcao.ed_VlTotalNF.Text) OrElse CDbl(frm_Orcamentos_Balcao.ed_VlTotalNF.Text) = 0) Then
                             vl_TotalAtual = CDbl(Vl_Total)
                         Else
                             ' Formatting and reading back rounds the base to 2 decimals before the
                             ' limit checks.
-                            vl_TotalAtual = CDbl(Format(CDbl(frm_Orcamentos_Balcao.ed_VlTotalNF.Text), "#,##0.00"))
+                            vl_TotalAtual = CDbl(Format(CDbl(Vl_Total), "#,##0.00"))
                         End If
 
                         Fpg = New FormaDePagamento(Convert.ToInt32(frm_Orcamentos_Balcao.txt_FrPagto.Text))
@@ -291,9 +291,9 @@ Public Class frm_Pedidos_Desconto_Cascata
                 Dim VlMaximoDesconto As Decimal = Fpg.ValorMaximoDescontoPeloPercentual(vl_TotalAtual)
                 Dim VlDeducao As Decimal = Math.Round((vl_TotalAtual - Math.Round(CDbl(Vl_Total), 2)), 2)
 
-                ' Payment limits are checked only when the payment method has a maximum percentage
-                ' above zero.
-                If (Fpg.Pr_Maximo_Desconto > 0) Then
+                ' Payment limits are checked when the payment method has a maximum percentage above
+                ' zero, or a maximum value above zero and a discount is given.
+                If (Fpg.Pr_Maximo_Desconto > 0 OrElse (Fpg.Vl_Maximo_Desconto > 0 AndAlso VlDeducao > 0)) Then
                     If (Fpg.Pr_Maximo_Desconto > 0 OrElse Fpg.Vl_Maximo_Desconto > 0) Then
                         If (Not Fpg.ValidarDesconto(vl_TotalAtual, Vl_Total)) Then
                             If (Fpg.Pr_Maximo_Desconto = 0) Then
