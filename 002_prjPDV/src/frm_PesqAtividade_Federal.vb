@@ -105,6 +105,7 @@ Public Class frm_PesqAtividade_Federal
             Me.sta_Info.Text = "Pronto."
 
         Catch ex As Exception
+            Me.sta_Info.Text = "Pronto."
             Trata_Erros(ex.Message & _
                         vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, _
                         Me.Name, Nothing)
