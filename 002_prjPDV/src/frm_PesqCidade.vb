@@ -103,6 +103,7 @@ Public Class frm_PesqCidade
             sta_Info.Text = "Pronto."
 
         Catch ex As Exception
+            sta_Info.Text = "Pronto."
             Trata_Erros(ex.Message & vbCrLf &
                         "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
