@@ -441,14 +441,14 @@ Partial Public Class frm_Ordem_Servico
                     e.Cancel = True
                 Else
                     lbl_Veiculo.Text = Rst.Fields("DS_VEICULO").Value
-                    ' A NULL column leaves the field as it was, so a value from an earlier vehicle
-                    ' can remain. The else branch below clears only the description.
-                    If Not IsDBNull(Rst.Fields("NR_QUILOMETRAGEM").Value) Then txt_Quilometragem.Text = Rst.Fields("NR_QUILOMETRAGEM").Value
-                    If Not IsDBNull(Rst.Fields("NR_SERIE").Value) Then txt_NrSerie.Text = Rst.Fields("NR_SERIE").Value
-                    If Not IsDBNull(Rst.Fields("NR_PLACA").Value) Then txt_NrPlaca.Text = Rst.Fields("NR_PLACA").Value
-                    If Not IsDBNull(Rst.Fields("NR_RENAVAM").Value) Then txt_NrRenavam.Text = Rst.Fields("NR_RENAVAM").Value
-                    If Not IsDBNull(Rst.Fields("NR_ANO_FABRICACAO").Value) Then txt_Ano_Fabricacao.Text = Rst.Fields("NR_ANO_FABRICACAO").Value
-                    If Not IsDBNull(Rst.Fields("NR_ANO_MODELO").Value) Then txt_Ano_Modelo.Text = Rst.Fields("NR_ANO_MODELO").Value
+                    ' A NULL column clears the field. The else branch below clears only the
+                    ' description.
+                    If Not IsDBNull(Rst.Fields("NR_QUILOMETRAGEM").Value) Then txt_Quilometragem.Text = Rst.Fields("NR_QUILOMETRAGEM").Value Else txt_Quilometragem.Text = ""
+                    If Not IsDBNull(Rst.Fields("NR_SERIE").Value) Then txt_NrSerie.Text = Rst.Fields("NR_SERIE").Value Else txt_NrSerie.Text = ""
+                    If Not IsDBNull(Rst.Fields("NR_PLACA").Value) Then txt_NrPlaca.Text = Rst.Fields("NR_PLACA").Value Else txt_NrPlaca.Text = ""
+                    If Not IsDBNull(Rst.Fields("NR_RENAVAM").Value) Then txt_NrRenavam.Text = Rst.Fields("NR_RENAVAM").Value Else txt_NrRenavam.Text = ""
+                    If Not IsDBNull(Rst.Fields("NR_ANO_FABRICACAO").Value) Then txt_Ano_Fabricacao.Text = Rst.Fields("NR_ANO_FABRICACAO").Value Else txt_Ano_Fabricacao.Text = ""
+                    If Not IsDBNull(Rst.Fields("NR_ANO_MODELO").Value) Then txt_Ano_Modelo.Text = Rst.Fields("NR_ANO_MODELO").Value Else txt_Ano_Modelo.Text = ""
                     Procedures.Provider_Erro(frm_Principal.ErrorProvider, txt_Veiculo, "")
                 End If
 
