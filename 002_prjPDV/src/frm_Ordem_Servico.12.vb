@@ -156,6 +156,7 @@ Partial Public Class frm_Ordem_Servico
             ' Runs even when no customer row was found.
             Busca_Forma_Carteira_Padrao()
 
+            Rec_Cliente.Close()
             Rec_Cliente = Nothing
 
             ' Entity settings override the customer defaults field by field. A non-numeric code
@@ -179,6 +180,7 @@ Partial Public Class frm_Ordem_Servico
                 If IsNumeric(ds.Tables(0).Rows(0).Item("CD_MOEDA").ToString) Then
                     txt_Moeda.Text = ds.Tables(0).Rows(0).Item("CD_MOEDA").ToString
                     lbl_Moeda.Text = ds.Tables(0).Rows(0).Item("DS_MOEDA").ToString
+                    Get_Cotacao_Moeda()
                 End If
             End If
             ds = Nothing
