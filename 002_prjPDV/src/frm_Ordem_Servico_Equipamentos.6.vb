@@ -128,6 +128,7 @@ Partial Public Class frm_Ordem_Servico_Equipamentos
                                      Me.Name, Tb, StrSQL)
                 StrSQL = ""
 
+                Try
                 If .RecordCount > 0 Then
                     Dim Cont As Int32 = 1
 
@@ -142,7 +143,9 @@ Partial Public Class frm_Ordem_Servico_Equipamentos
                         .MoveNext()
                     End While
                 End If
-                .Close()
+                Finally
+                    If .State = 1 Then .Close()
+                End Try
             End With
             Tb = Nothing
         Catch ex As Exception
