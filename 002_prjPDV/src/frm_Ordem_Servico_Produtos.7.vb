@@ -321,7 +321,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
             rs_Ped.ActiveConnection = CnBanco
             rs_Ped.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-            strSql_Ped = "SELECT * FROM DBO.TBL_AGENDA_COMPROMISSOS WHERE (CD_ORDEM_SERVICO = " & CLng(Val(ed_Ordem.Text)) & ")"
+            strSql_Ped = "SELECT * FROM DBO.TBL_AGENDA_COMPROMISSOS WHERE (CD_ORDEM_SERVICO = " & CLng(Val(ed_Ordem.Text)) & ") ORDER BY CD_ITEM"
 
             Call Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Reg_Ped, strSql_Ped)
 
