@@ -96,8 +96,8 @@ Partial Public Class frm_Ordem_Servico_Servicos
     ''' example, items 1, 3 and 4 become 1, 2 and 3.
     ''' </summary>
     Private Sub Atualiza_Item()
+        Dim TbItens As New ADODB.Recordset, Sql_Item As String
         Try
-            Dim TbItens As New ADODB.Recordset, Sql_Item As String
             With TbItens
                 .ActiveConnection = CnBanco
                 ' The client cursor fetches all rows up front, so the UPDATEs issued inside the
@@ -135,6 +135,10 @@ Partial Public Class frm_Ordem_Servico_Servicos
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & _
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+            If TbItens IsNot Nothing AndAlso TbItens.State = 1 Then
+                TbItens.Close()
+            End If
+            TbItens = Nothing
         End Try
     End Sub
 
