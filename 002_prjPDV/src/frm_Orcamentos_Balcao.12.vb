@@ -50,7 +50,7 @@ Partial Public Class frm_Orcamentos_Balcao
 					Numero_Casas_Decimais_Vl_Unitario = 2
 				End If
 
-				If IsNumeric(.Fields("CD_ALMOXARIFADO_PADRAO").Value) Then
+				If .RecordCount > 0 AndAlso IsNumeric(.Fields("CD_ALMOXARIFADO_PADRAO").Value) Then
 					Cod_Almoxarifado_Padrao = .Fields("CD_ALMOXARIFADO_PADRAO").Value
 				End If
 				' The format is applied only for positive precisions. With 0 the column keeps its
@@ -119,7 +119,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
 			' The same Recordset object is reopened for services after the item query was closed.
 			With TbOrcamentoItem
-				Sql_TbOrcamentoItem = "SELECT * FROM DBO.TBL_ORCAMENTOS_SERVICOS WHERE (CD_ORCAMENTO = " & Cd_Orcamento & ")"
+				Sql_TbOrcamentoItem = "SELECT * FROM DBO.TBL_ORCAMENTOS_SERVICOS WHERE (CD_ORCAMENTO = " & Cd_Orcamento & ") ORDER BY CD_ITEM"
 				Abrir_RecordSet(MethodBase.GetCurrentMethod().Name, Me.Name, TbOrcamentoItem, Sql_TbOrcamentoItem)
 				Sql_TbOrcamentoItem = String.Empty
 
