@@ -533,9 +533,10 @@ Partial Public Class frm_Orcamentos_Balcao
             If dgv_Detalhamento.RowCount > 0 Then
 
                 Dim VL_MINIMO_ORCAMENTOS As String = Funcoes.Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name(), "", "VL_MINIMO_ORCAMENTOS", "TBL_FINANCEIRO_CARTEIRA", "CD_CARTEIRA = " & Literal_Numerico(txt_Carteira.Text), "", "", False)
-                ' If either value is not numeric, CDbl raises. The Catch reports it, the save
+                ' A minimum that is not numeric means none is configured. If the products total is
+                ' not numeric, CDbl raises. The Catch reports it, the save
                 ' prompt below is skipped and the close is not cancelled.
-                If CDbl(VL_MINIMO_ORCAMENTOS) > 0 Then
+                If IsNumeric(VL_MINIMO_ORCAMENTOS) AndAlso CDbl(VL_MINIMO_ORCAMENTOS) > 0 Then
                     If CDbl(ed_VlProdutos.Text) < CDbl(VL_MINIMO_ORCAMENTOS) Then
                         MsgBox("Valor Total do Orçamento é Inferior ao Mínimo Configurado para a Carteira Atual." & vbCrLf & "Verifique o Total do Orçamento!", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, My.Application.Info.Title)
                         e.Cancel = True
