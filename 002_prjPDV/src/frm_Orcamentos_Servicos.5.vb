@@ -212,8 +212,8 @@ Partial Public Class frm_Orcamentos_Servicos
                 ed_VlTotal.Text = CDbl(txt_NrQuantidade.Text) * CDbl(Metro_Quadrado_Calculado) * CDbl(txt_VlUnitario.Text)
 
                 ' This replaces the value set above with the billed total area, minimums included.
-                ' With quantity 3, 60 / 10 gives 6. It depends on a nonzero unit price.
-                lbl_NrMetro_Quadrado_Calculado.Text = CDbl(ed_VlTotal.Text) / CDbl(txt_VlUnitario.Text)
+                ' With quantity 3 and area 2.0 this gives 6.
+                lbl_NrMetro_Quadrado_Calculado.Text = CDbl(txt_NrQuantidade.Text) * CDbl(Metro_Quadrado_Calculado)
 
             Else
 
