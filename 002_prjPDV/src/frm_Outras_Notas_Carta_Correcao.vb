@@ -446,7 +446,9 @@ Public Class frm_Outras_Notas_Carta_Correcao
         Catch Ex As Exception
             ' Discards a pending AddNew or edit so the shared recordset is not left mid-update for
             ' the next save.
-            TbPre_VendaItens.CancelUpdate()
+            If TbPre_VendaItens.State = ObjectStateEnum.adStateOpen AndAlso TbPre_VendaItens.EditMode <> EditModeEnum.adEditNone Then
+                TbPre_VendaItens.CancelUpdate()
+            End If
             Call Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name,
                              Me.Name, Nothing)
         End Try
