@@ -105,7 +105,9 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
 
         Try
 
-            ' Deletion goes ahead only if btn_Editar is disabled after Alterar runs.
+            ' Deletion goes ahead only if btn_Editar is disabled after Alterar runs. With Editar
+            ' already disabled Alterar checks no right, so the right to change is checked here.
+            If btn_Editar.Enabled = False And TbPermissoes.Fields("X_ALTERAR").Value = False Then Exit Sub
             Call Alterar()
 
             If btn_Editar.Enabled Then

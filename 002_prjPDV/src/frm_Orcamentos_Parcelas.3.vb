@@ -369,9 +369,8 @@ Partial Public Class frm_Orcamentos_Parcelas
             Else
                 If dgv_Detalhamento.RowCount > 0 Then
                     dgv_Detalhamento.ClearSelection()
-                    ' Linha_Atual must be a valid row index when it is 0 or more. A negative value
-                    ' leaves the grid unselected.
-                    If Linha_Atual >= 0 Then
+                    ' A negative Linha_Atual, or one past the reloaded rows, leaves the grid unselected.
+                    If Linha_Atual >= 0 And Linha_Atual < dgv_Detalhamento.RowCount Then
                         dgv_Detalhamento.Rows(0).Selected = False
                         dgv_Detalhamento.Rows(Linha_Atual).Selected = True
                         dgv_Detalhamento.Rows(Linha_Atual).Cells(0).Selected = True

@@ -29,6 +29,8 @@ Partial Public Class frm_Orcamentos_Parcelas
 
     Private Sub btn_Excluir_Multiplo_Click(sender As Object, e As EventArgs) Handles btn_Excluir_Multiplo.Click
         Try
+            ' With Editar already disabled Alterar checks no right, so the right to change is checked here.
+            If Me.btn_Editar.Enabled = False And TbPermissoes.Fields.Item("X_ALTERAR").Value = False Then Exit Sub
             Call Alterar()
             ' Deletion continues only when btn_Editar is disabled after Alterar.
             If Me.btn_Editar.Enabled = True Then Exit Sub

@@ -510,7 +510,9 @@ Public Class frm_Outras_Notas_Parcelas
         Catch ex As Exception
             ' Pending field changes on the cursor are dropped, so a failed save is not carried
             ' into the next Update.
-            TbNotaEmitidaParcelas.CancelUpdate()
+            If TbNotaEmitidaParcelas.State = 1 AndAlso TbNotaEmitidaParcelas.EditMode <> EditModeEnum.adEditNone Then
+                TbNotaEmitidaParcelas.CancelUpdate()
+            End If
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
@@ -805,7 +807,7 @@ Public Class frm_Outras_Notas_Parcelas
                     dgv_Detalhamento.ClearSelection()
                     ' Linha_Atual and iTopRow come from the last double-click or delete and
                     ' restore the selection and scroll after the rebind.
-                    If Linha_Atual >= 0 Then
+                    If Linha_Atual >= 0 And Linha_Atual < dgv_Detalhamento.RowCount Then
                         dgv_Detalhamento.Rows(0).Selected = False
                         dgv_Detalhamento.Rows(Linha_Atual).Selected = True
                         dgv_Detalhamento.Rows(Linha_Atual).Cells(0).Selected = True
@@ -1767,7 +1769,9 @@ Public Class frm_Outras_Notas_Parcelas
         '-----------------------------------------------
         Try
             ' Alterar applies the status, permission and date locks. If Editar is still enabled
-            ' afterwards, one of them refused the change and nothing is deleted.
+            ' afterwards, one of them refused the change and nothing is deleted. With Editar
+            ' already disabled Alterar checks no right, so the right to change is checked here.
+            If Me.btn_Editar.Enabled = False And Me.TbPermissoes.Fields("X_ALTERAR").Value = False Then Exit Sub
             Call Alterar()
             If Me.btn_Editar.Enabled = True Then Exit Sub
             '
