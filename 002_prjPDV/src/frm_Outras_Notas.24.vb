@@ -601,11 +601,11 @@ Partial Public Class frm_Outras_Notas
                 ' The last reduction date plus one day is the next movement day. For example, a
                 ' last reduction dated 10/03/2024 gives 11/03/2024, and the coupon count below is
                 ' taken for that day only.
-                Dim C_Data_Movimento As Date = (Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "TOP 1 DT_MOVIMENTO", "TBL_PDV_REDUCAO_Z", "CD_IMPRESSORA = " & Cd_Impressora & " AND CD_FILIAL = " & Codigo_Filial & " AND CD_EMPRESA = " & Codigo_Empresa & " ORDER BY DT_MOVIMENTO DESC", "", "", False))
+                Dim C_Data_Movimento As Date = Data_Reducao(Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "TOP 1 DT_MOVIMENTO", "TBL_PDV_REDUCAO_Z", "CD_IMPRESSORA = " & Cd_Impressora & " AND CD_FILIAL = " & Codigo_Filial & " AND CD_EMPRESA = " & Codigo_Empresa & " ORDER BY DT_MOVIMENTO DESC", "", "", False))
 
                 C_Data_Movimento = C_Data_Movimento.AddDays(1)
 
-                Dim C_Data_Ult_Red_Z As Date = (Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "TOP 1 DT_MOVIMENTO", "TBL_PDV_REDUCAO_Z", "CD_IMPRESSORA = " & Cd_Impressora & " AND CD_FILIAL = " & Codigo_Filial & " AND CD_EMPRESA = " & Codigo_Empresa & " ORDER BY DT_MOVIMENTO DESC", "", "", False))
+                Dim C_Data_Ult_Red_Z As Date = Data_Reducao(Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "TOP 1 DT_MOVIMENTO", "TBL_PDV_REDUCAO_Z", "CD_IMPRESSORA = " & Cd_Impressora & " AND CD_FILIAL = " & Codigo_Filial & " AND CD_EMPRESA = " & Codigo_Empresa & " ORDER BY DT_MOVIMENTO DESC", "", "", False))
 
                 ' The count comes back as text, so "0" is the only value that means no coupon was
                 ' issued on that movement day. The date is sent as yyyy-MM-dd to match CONVERT
@@ -656,5 +656,10 @@ Partial Public Class frm_Outras_Notas
         Call GravarMD5("CD_NOTA = " & lbl_Cod.Text, lArquivo, "")
 
     End Sub
+
+    Private Function Data_Reducao(ByVal Valor As Object) As Date
+        If IsDate(Valor) Then Return CDate(Valor)
+        Return CDate("01/01/1900")
+    End Function
 
 End Class
