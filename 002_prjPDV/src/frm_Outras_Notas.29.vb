@@ -17,10 +17,11 @@ Partial Public Class frm_Outras_Notas
             If Trim(txt_DtSaida.Text) <> "" Then
                 If CBool(Format_Data(Me.txt_DtSaida, Me.txt_DtSaida.Text)) = False Then
                     e.Cancel = True
+                    Exit Sub
                 Else
                     Provider_Erro(frm_Principal.ErrorProvider, txt_DtSaida, "")
                 End If
-                If CType(Me.txt_DtSaida.Text, Date) < CType(Me.txt_DtEmissao.Text, Date) Then
+                If IsDate(Me.txt_DtEmissao.Text) AndAlso CType(Me.txt_DtSaida.Text, Date) < CType(Me.txt_DtEmissao.Text, Date) Then
                     Provider_Erro(frm_Principal.ErrorProvider, txt_DtSaida, "A Data de Saída não pode ser Inferior à Data de Emissão.")
                     e.Cancel = True
                 End If
@@ -307,7 +308,7 @@ Partial Public Class frm_Outras_Notas
             If Me.txt_Tipo_NFe.Text = "1" Or Me.txt_Tipo_NFe.Text = "5" Then
                 Call nfe.WsConsultaRetornoEnvioNfe(Ds_Nome_Certificado, nfe.WS_Endereco("NfeConsultaProtocolo"), Me.ed_NFE.Text, 0, Me.X_Recepcao_NFE_Eventos)
             Else
-                Call nfe.WsConsultaRetornoEnvioNfe(Ds_Nome_Certificado, nfe.WS_Endereco("NfeConsultaProtocolo"), Me.ed_NFE.Text, 0, Me.X_Recepcao_NFE_Eventos)
+                Call nfe.WsConsultaRetornoEnvioNfe(Ds_Nome_Certificado, nfe.WS_Endereco_SCAN(Me.txt_Tipo_NFe.Text, "NfeConsultaProtocolo"), Me.ed_NFE.Text, 0, Me.X_Recepcao_NFE_Eventos)
             End If
             Codigo_Pesquisado = CType(Me.lbl_Cod.Text, Long)
             Call Localizar()
