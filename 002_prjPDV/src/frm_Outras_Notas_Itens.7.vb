@@ -45,6 +45,7 @@ Partial Public Class frm_Outras_Notas_Itens
                 lbl_NrQuantidade_Convertida.Visible = False
                 lbl_VlUnitario_Convertido.Visible = False
                 Nr_Fator_Conversao = 0
+                Rst.Close()
                 Exit Sub
             End If
             Rst.Close()
@@ -234,6 +235,7 @@ Partial Public Class frm_Outras_Notas_Itens
                 If Not IsDBNull(Rst.Fields("DS_CME").Value) Then lbl_CME.Text = Rst.Fields("DS_CME").Value
 
             End If
+            Rst.Close()
             Rst = Nothing
 
             frm_Principal.st_Status.Text = "Pronto."
