@@ -237,6 +237,57 @@ Public Class ItensTests
         Assert.True(Textos.Contains("Preço: 12,00 tabela 91"), String.Join(vbLf, Textos))
     End Sub
 
+    ' A quote's item (product 1, 1 x 10,00) given 150 % of discount, its box left as its user leaves
+    ' it (Tab): refused as the Enter key refuses it, the discount value back to 0.
+    Private Shared Sub Descontar(Logon As Form)
+        Dim Codigo = Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "91"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                               Sub(Janela)
+                                   ClientesTests.NaJanela("frm_Orcamentos_Itens", Sub(Itens)
+                                                                                     ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                                     For Each Campo In {({"txt_Produto", "1"}), ({"txt_NrQuantidade", "1"}), ({"txt_VlUnitario", "10"}), ({"txt_PrDesconto", "150"})}
+                                                                                         Digitar(Itens, Campo(0), Campo(1))
+                                                                                     Next
+                                                                                     Programa.Anotar("Desconto: " & ClientesTests.Texto(Itens, "txt_VlDesconto"))
+                                                                                 End Sub)
+                                   ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                               End Sub)
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+    End Sub
+
+    <Fact>
+    Public Sub Orcamento_ItemRecusaDescontoAcimaDeCemPorCentoAoSairDaCaixa()
+        Dim Textos = Programa.Executar(AddressOf Descontar)
+        Assert.True(Textos.Contains("Percentual do Desconto não pode ser Maior que o Valor Total") AndAlso Textos.Contains("Desconto: 0,00"), String.Join(vbLf, Textos))
+    End Sub
+
+    ' A quote's two items (product 1, 1 x 7,00, and product 20, 2 x 8,00) saved, the second still shown,
+    ' repriced from the products' sale prices: the window shows that second item again, at 10,20.
+    Private Shared Sub Reprecificar(Logon As Form)
+        Dim Codigo = Documento("mnu_Cadastros_Orcamentos", "frm_Orcamentos", {({"txt_Cliente", "91"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_PrEntrega", "1"})},
+                               Sub(Janela)
+                                   ClientesTests.NaJanela("frm_Orcamentos_Itens", Sub(Itens)
+                                                                                     For Each Linha In {({"1", "1", "7"}), ({"20", "2", "8"})}
+                                                                                         ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                                                         For Each Campo In {({"txt_Produto", Linha(0)}), ({"txt_NrQuantidade", Linha(1)}), ({"txt_VlUnitario", Linha(2)})}
+                                                                                             Digitar(Itens, Campo(0), Campo(1))
+                                                                                         Next
+                                                                                         ClientesTests.Tecla(Itens, "Cd_Salvar")
+                                                                                     Next
+                                                                                     CType(Itens.GetType().GetField("_btn_Detalhamento_Atualizar_Valor_Unitario_Valor_Venda_Cad_Produto", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Itens), ToolStripItem).PerformClick()
+                                                                                     Programa.Anotar("Item: " & String.Join(" ", {"ed_Item", "txt_NrQuantidade", "txt_VlUnitario"}.Select(Function(c) ClientesTests.Texto(Itens, c))))
+                                                                                 End Sub)
+                                   ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                               End Sub)
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Codigo))
+        VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Codigo))
+    End Sub
+
+    <Fact>
+    Public Sub Orcamento_ItensReprecificadosVoltamAoItemMostrado()
+        Dim Textos = Programa.Executar(AddressOf Reprecificar)
+        Assert.True(Textos.Contains("Item: 2 2,000 10,20"), String.Join(vbLf, Textos))
+    End Sub
+
     ' The seed's product 1 set up only for branches 2 and 10 (CD_FILIAL_MATERIAL), typed in a
     ' quote's item on branch 1.
     Private Shared Sub Filiais(Logon As Form)

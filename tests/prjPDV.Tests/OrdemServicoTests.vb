@@ -146,6 +146,63 @@ Public Class OrdemServicoTests
                      Textos.Where(Function(t) t.StartsWith("Atualizado: ") OrElse t.StartsWith("Cotação: ")))
     End Sub
 
+    ' An item's price in the currency typed by hand (7,00; the order quoted 5,00) is what the items
+    ' window shows when the item is found again (a double click on its line), not the order's quote.
+    <Fact>
+    Public Sub OrdemServico_ItemEmMoeda_ReabertoComSeuPreco()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS (CD_MOEDA, DS_MOEDA, DS_MOEDA_SINGULAR, CD_USUARIO, DT_CADASTRO, DT_ATUALIZACAO) VALUES (90, 'DOLARES', 'DOLAR', 1, GETDATE(), GETDATE())")
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_MOEDAS_COTACAO (CD_MOEDA, CD_ITEM, DT_COTACAO, VL_COTACAO, CD_USUARIO, DT_CADASTRO) VALUES (90, 1, CURRENT_DATE, 5, 1, GETDATE())")
+                                           Try
+                                               DocumentosTests.Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"}), ({"txt_Moeda", "90"})},
+                                                                         {"lbl_Cod"}, "TBL_ORDEM_SERVICO", "CD_ORDEM", "VL_UNITARIO_MOEDA", "_Produtos", "btn_Detalhamento_Produtos", {({"txt_Tecnico", "3"}), ({"txt_Vl_Unitario_Moeda", "7"})},
+                                                                         Reaberto:=Sub(Janela)
+                                                                                       ClientesTests.NaJanela("frm_Ordem_Servico_Produtos", Sub(Produtos)
+                                                                                                                                               Dim Grade = CType(Produtos.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                                                                                               Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                                                                                               GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                                                                                               Programa.Anotar("Moeda: " & ClientesTests.Texto(Produtos, "txt_Vl_Unitario_Moeda"))
+                                                                                                                                           End Sub)
+                                                                                       Clicar(Janela, "btn_Detalhamento_Produtos")
+                                                                                   End Sub)
+                                           Finally
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_MOEDAS_COTACAO WHERE CD_MOEDA = 90")
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_MOEDAS WHERE CD_MOEDA = 90")
+                                           End Try
+                                       End Sub)
+        SemErros(Textos)
+        Assert.Equal({"Moeda: 7,00", "Item: VL_UNITARIO_MOEDA 7,00"}, Textos.Where(Function(t) t.StartsWith("Moeda: ") OrElse t.StartsWith("Item: ")).Distinct())
+    End Sub
+
+    ' A service's hours from its horimeter (Yes to the window's question): 100 to 100,65 is 65 / 60 =
+    ' 1,08 hours, taken as 1 hour and 0,08 x 60 = 4,8 minutes, 1,048; saved as 1,05, not 1,48.
+    <Fact>
+    Public Sub OrdemServico_ServicoPeloHorimetro_MinutosDaFracao()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, VL_VENDA, X_ATIVO, X_SERVICO, CD_SUBGRUPO) VALUES (91, 'MAO DE OBRA', 1, 40, 1, 1, 1)")
+                                           Dim Codigo = ItensTests.Documento("mnu_Cadastros_DAV_OS", "frm_Ordem_Servico", {({"txt_Cliente", "91"}), ({"txt_Cliente_Digitado", ""}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})},
+                                                                  Sub(Janela)
+                                                                      ClientesTests.NaJanela("frm_Ordem_Servico_Servicos", Sub(Servicos)
+                                                                                                                              ClientesTests.Tecla(Servicos, "Cd_Novo")
+                                                                                                                              Programa.Sim.Add("Calcular Valor Total de Acordo com Horimetro?")
+                                                                                                                              For Each Caixa In {({"txt_Tecnico", "3"}), ({"txt_Servico", "91"}), ({"txt_Horimetro_Inicial", "100"}), ({"txt_Horimetro_Final", "100,65"})}
+                                                                                                                                  ItensTests.Digitar(Servicos, Caixa(0), Caixa(1))
+                                                                                                                              Next
+                                                                                                                              Programa.Sim.Clear()
+                                                                                                                              ClientesTests.Tecla(Servicos, "Cd_Salvar")
+                                                                                                                          End Sub)
+                                                                      ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
+                                                                  End Sub)
+                                           VendaTests.AnotarLinhas("Serviço: ", "SELECT NR_QUANTIDADE FROM DBO.TBL_ORDEM_SERVICO_SERVICOS WHERE CD_ORDEM = " & Val(Codigo))
+                                           For Each Tabela In {"TBL_ORDEM_SERVICO_SERVICOS", "TBL_ORDEM_SERVICO"}
+                                               VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORDEM = " & Val(Codigo))
+                                           Next
+                                           VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = 91")
+                                       End Sub)
+        Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: ")), String.Join(vbLf, Textos))
+        Assert.Equal({"Serviço: NR_QUANTIDADE 1,05"}, Textos.Where(Function(t) t.StartsWith("Serviço: ")))
+    End Sub
+
     ' "Custos": the costs' window opens on the order (its code, customer and total) and closes.
     <Fact>
     Public Sub OrdemServico_Custos_AbreNaOrdemEFecha()
@@ -249,7 +306,8 @@ Public Class OrdemServicoTests
 
     ' The counter quote's cascade discount when payment method 1 caps discounts at 20 % and at 10,00:
     ' 10+5 on the item's 100,00 (14,50, 14,5 %) is within the percentage but above the amount, so the
-    ' window refuses it and asks for an authorisation (not given); 5 (5,00) is within both.
+    ' window refuses it and asks for an authorisation (not given); 5 (5,00) is within both. With the
+    ' amount cap alone (percentage 0), 10+5 is refused too.
     <Fact>
     Public Sub OrcamentoBalcao_DescontoAcimaDoValorMaximoDaForma_Recusado()
         Dim Textos = Programa.Executar(Sub(Logon)
@@ -276,6 +334,11 @@ Public Class OrdemServicoTests
                                                                                                                                                               Programa.Anotar("Recusado: " & ClientesTests.Texto(Cascata, "txt_PrDescontoCascata"))
                                                                                                                                                               DocumentosTests.Digitar(Cascata, "txt_PrDescontoCascata", "5")
                                                                                                                                                               Programa.Anotar("Aceito: " & ClientesTests.Texto(Cascata, "txt_VlDesconto"))
+                                                                                                                                                              ClientesTests.NaJanela("frm_Autoriza_Credito", Sub(f)
+                                                                                                                                                                                                              End Sub)
+                                                                                                                                                              VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO SET PR_MAXIMO_DESCONTO = 0 WHERE CD_FORMA_PAGAMENTO = 1")
+                                                                                                                                                              DocumentosTests.Digitar(Cascata, "txt_PrDescontoCascata", "10+5")
+                                                                                                                                                              Programa.Anotar("Só valor: " & ClientesTests.Texto(Cascata, "txt_PrDescontoCascata"))
                                                                                                                                                           End Sub)
                                                                                                    Try
                                                                                                        VendaTests.Tecla(Janela.Controls.Find("txt_PrDesconto_Item", True).Single(), New KeyPressEventArgs("+"c))
@@ -293,7 +356,131 @@ Public Class OrdemServicoTests
                                        End Sub)
         SemErros(Textos)
         Assert.Contains("O Percentual de Desconto Informado não Autorizado para a Forma de Pagamento Atual." & vbNewLine & "Percentual Máximo de Desconto Configurado: 20,00%.", Textos)
-        Assert.Equal({"Recusado: ", "Aceito: 5,00"}, Textos.Where(Function(t) t.StartsWith("Recusado: ") OrElse t.StartsWith("Aceito: ")))
+        Assert.Contains("O Valor de Desconto Informado não Autorizado para a Forma de Pagamento Atual." & vbNewLine & "Valor Máximo de Desconto Configurado: R$ 10,00", Textos)
+        Assert.Equal({"Recusado: ", "Aceito: 5,00", "Só valor: "}, Textos.Where(Function(t) {"Recusado: ", "Aceito: ", "Só valor: "}.Any(Function(r) t.StartsWith(r))))
+    End Sub
+
+    ' The counter quote when payment method 1 suggests 10 % off: of its two items (100,00 and 51,00)
+    ' the second is cancelled by its Excluir button in the grid, and the quote's discount is taken
+    ' again on what is left: 10,00.
+    <Fact>
+    Public Sub OrcamentoBalcao_ItemCancelado_DescontoDaFormaRefeito()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           Dim Numero = ""
+                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
+                                           VendaTests.Banco().Execute("INSERT INTO DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO_DESCONTOS (CD_FORMA_PAGAMENTO, PR_DESCONTO_SUGERIDO, VL_INICIAL, VL_FINAL) VALUES (1, 10, 0, 100000)")
+                                           DocumentosTests.Cliente()
+                                           Try
+                                               Programa.Principal().Show()
+                                               ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
+                                                                                                   ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                                                                   For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})}
+                                                                                                       DocumentosTests.Digitar(Janela, Campo(0), Campo(1))
+                                                                                                   Next
+                                                                                                   ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                                                   Numero = Codigo(Janela)
+                                                                                                   DocumentosTests.ItensNaJanela(Janela, {"1", "10", "10"}, {"2", "5", "10,20"})
+                                                                                                   Dim Grade = CType(Janela.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                                                   Dim Linha = Grade.Rows.Cast(Of DataGridViewRow).Single(Function(l) CStr(l.Cells("CD_MATERIAL").Value) = "2")
+                                                                                                   Grade.CurrentCell = Linha.Cells("BTN_EXCLUIR_PRODUTO")
+                                                                                                   Programa.Sim.Add("Confirma Cancelamento do Item " & CStr(Linha.Cells(2).Value) & " ?")
+                                                                                                   GetType(DataGridView).GetMethod("OnCellContentClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {New DataGridViewCellEventArgs(Linha.Cells("BTN_EXCLUIR_PRODUTO").ColumnIndex, Linha.Index)})
+                                                                                                   Programa.Sim.Clear()
+                                                                                               End Sub)
+                                               ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+                                               VendaTests.AnotarLinhas("Orçamento: ", "SELECT VL_DESCONTO FROM DBO.TBL_ORCAMENTOS WHERE CD_ORCAMENTO = " & Val(Numero))
+                                           Finally
+                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+                                               VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO_DESCONTOS WHERE CD_FORMA_PAGAMENTO = 1")
+                                               For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                                                   VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Numero))
+                                               Next
+                                           End Try
+                                       End Sub)
+        SemErros(Textos)
+        Assert.Contains("Orçamento: VL_DESCONTO 10,00", Textos)
+    End Sub
+
+    ' The counter quote's item of 100,00 saved with 5 % off (Enter on the percentage), opened again
+    ' from the grid and saved with 10 %: its discount is 10,00.
+    <Fact>
+    Public Sub OrcamentoBalcao_ItemReaberto_NovoPercentualNoDesconto()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           Dim Numero = ""
+                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
+                                           DocumentosTests.Cliente()
+                                           Try
+                                               Programa.Principal().Show()
+                                               ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
+                                                                                                   ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                                                                   For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})}
+                                                                                                       DocumentosTests.Digitar(Janela, Campo(0), Campo(1))
+                                                                                                   Next
+                                                                                                   ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                                                   Numero = Codigo(Janela)
+                                                                                                   DocumentosTests.Digitar(Janela, "txt_Produto", "1")
+                                                                                                   DocumentosTests.Digitar(Janela, "txt_NrQuantidade", "10")
+                                                                                                   DocumentosTests.Digitar(Janela, "txt_VlUnitario", "10")
+                                                                                                   Dim Grade = CType(Janela.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                                                                                   Programa.Sim.Add("Confirma Gravar o Item?")
+                                                                                                   For Each Percentual In {"5", "10"}
+                                                                                                       Dim Caixa = Janela.Controls.Find("txt_PrDesconto_Item", True).Single()
+                                                                                                       GetType(Control).GetMethod("OnGotFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Caixa, {EventArgs.Empty})
+                                                                                                       Caixa.Text = Percentual
+                                                                                                       VendaTests.Tecla(Caixa, New KeyEventArgs(Keys.Enter))
+                                                                                                       Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                                                                                       GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                                                                                   Next
+                                                                                                   Programa.Sim.Clear()
+                                                                                               End Sub)
+                                               ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+                                               VendaTests.AnotarLinhas("Item: ", "SELECT NR_QUANTIDADE, VL_DESCONTO FROM DBO.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Val(Numero))
+                                           Finally
+                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+                                               For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                                                   VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Numero))
+                                               Next
+                                           End Try
+                                       End Sub)
+        SemErros(Textos)
+        Assert.Equal({"Item: NR_QUANTIDADE 10,00, VL_DESCONTO 10,00"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+    End Sub
+
+    ' A header discount of 5,00 on the counter quote's 100,00 when payment method 1 allows discounts
+    ' from a sale of 1.000,00: the window refuses it and clears it, and shows no error.
+    <Fact>
+    Public Sub OrcamentoBalcao_DescontoAbaixoDoMinimoDaForma_Zerado()
+        Dim Textos = Programa.Executar(Sub(Logon)
+                                           Dim Numero = ""
+                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 1")
+                                           VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO SET VL_MINIMO_VENDA_PERMITIR_DESCONTO = 1000 WHERE CD_FORMA_PAGAMENTO = 1")
+                                           DocumentosTests.Cliente()
+                                           Try
+                                               Programa.Principal().Show()
+                                               ClientesTests.NaJanela("frm_Orcamentos_Balcao", Sub(Janela)
+                                                                                                   ClientesTests.Tecla(Janela, "Cd_Novo")
+                                                                                                   For Each Campo In {({"txt_Cliente", "90"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "1"})}
+                                                                                                       DocumentosTests.Digitar(Janela, Campo(0), Campo(1))
+                                                                                                   Next
+                                                                                                   ClientesTests.Tecla(Janela, "Cd_Salvar")
+                                                                                                   Numero = Codigo(Janela)
+                                                                                                   DocumentosTests.ItensNaJanela(Janela, {"1", "10", "10"})
+                                                                                                   ClientesTests.Tecla(Janela, "Cd_Editar")
+                                                                                                   DocumentosTests.Digitar(Janela, "txt_VlDesconto", "5")
+                                                                                                   Programa.Anotar("Desconto: " & ClientesTests.Texto(Janela, "txt_VlDesconto"))
+                                                                                               End Sub)
+                                               ClientesTests.Menu(Programa.Principal(), "mnu_Cadastros_Orcamentos")
+                                           Finally
+                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_ORCAMENTOS SET NR_TELA_ORCAMENTO_ABRIR = 0")
+                                               VendaTests.Banco().Execute("UPDATE DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO SET VL_MINIMO_VENDA_PERMITIR_DESCONTO = 0 WHERE CD_FORMA_PAGAMENTO = 1")
+                                               For Each Tabela In {"TBL_ORCAMENTOS_ITENS_LOG", "TBL_ORCAMENTOS_ITENS", "TBL_ORCAMENTOS"}
+                                                   VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_ORCAMENTO = " & Val(Numero))
+                                               Next
+                                           End Try
+                                       End Sub)
+        SemErros(Textos)
+        Assert.Contains(Textos, Function(t) t.StartsWith("DESCONTO NÃO PERMITIDO!"))
+        Assert.Contains("Desconto: 0,00", Textos)
     End Sub
 
     ' The quote (frm_Orcamentos) of the two items (22,50) with a service typed in its services window
@@ -393,6 +580,28 @@ Public Class OrdemServicoTests
         Dim Gerada = Textos.Single(Function(t) t.StartsWith("Nota: ")).Split(","c)(0).Substring(14)
         Assert.Equal({"Janela da nota: " & Gerada & " 22,50", "Nota: CD_NOTA " & Gerada & ",00, CD_ENTIDADE 91,00, CD_TIPODOCUMENTO 5,00, VL_TOTAL 22,50", "Item da nota: CD_MATERIAL 1,00, NR_QUANTIDADE 1,00, VL_TOTAL 10,00",
                       "Item da nota: CD_MATERIAL 2,00, NR_QUANTIDADE 2,50, VL_TOTAL 12,50"}, Textos.Where(Function(t) t.StartsWith("Janela da nota: ") OrElse t.StartsWith("Nota: ") OrElse t.StartsWith("Item da nota: ")))
+    End Sub
+
+    ' "Gerar Nota Fiscal de Devolução" of an order already in an other note (its entry note): the warning
+    ' names that note and no return note is asked for or made.
+    <Fact>
+    Public Sub OrdemServico_OutrasNotas_DevolucaoDeOrdemJaLancada_Recusada()
+        Dim Textos = Programa.Executar(Sub(Logon) OrdemDeEmpresa(Sub(Janela)
+                                                                     Programa.Sim.Add("Confirma Gerar Nota Fiscal de Entrada da Ordem de Serviço Nr: " & Codigo(Janela) & "?")
+                                                                     Programa.Sim.Add("Confirma Gerar Nota Fiscal de Devolução da Ordem de Serviço Nr: " & Codigo(Janela) & "?")
+                                                                     Clicar(Janela, "btn_Gerar_Nota_Fiscal_Entrada_Outras_NF")
+                                                                     Application.DoEvents()
+                                                                     Clicar(Janela, "btn_Gerar_Nota_Fiscal_Devolucao_Outras_NF")
+                                                                     Programa.Sim.Clear()
+                                                                     VendaTests.AnotarLinhas("Notas: ", "SELECT COUNT(*) AS N FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_ORDEM_SERVICO = " & Codigo(Janela))
+                                                                     For Each Tabela In {"TBL_NOTAS_EMITIDAS_ITENS_NUMEROS_SERIE", "TBL_NOTAS_EMITIDAS_ITENS", "TBL_NOTAS_EMITIDAS"}
+                                                                         VendaTests.Banco().Execute("DELETE FROM DBO." & Tabela & " WHERE CD_NOTA IN (SELECT CD_NOTA FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_ORDEM_SERVICO = " & Codigo(Janela) & ")")
+                                                                     Next
+                                                                 End Sub))
+        SemErros(Textos)
+        Assert.Contains("Notas: N 1,00", Textos)
+        Assert.Single(Textos.Where(Function(t) t.StartsWith("Ordem de Serviço já Lançada no Lançamento de Outras Notas Nr: ")))
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Confirma Gerar Nota Fiscal de Devolução"))
     End Sub
 
     ' The service 90 (5 % ISS in its register, its in-state nature 20) typed in the order's services window

@@ -305,16 +305,27 @@ Public Class OutrasNotasTests
     End Function
 
     Private Shared Sub Emitir(Logon As Form)
+        Emitir(Logon, "1", "2,00")
+    End Sub
+
+    ' Paid with Forma, with the header discount given; the instalments that invoicing makes are read.
+    Private Shared Sub Emitir(Logon As Form, Forma As String, Desconto As String)
         NotasTests.Preparar_Sefaz()
         Dim Licenca = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Nfe_Licenca")
         Licenca.SetValue(Nothing, "True")
+        Dim Codigo As String = ""
         Quando("frm_Outras_Notas", Sub(Nota)
-                                        Emitida(Nota, "20", "1", Desconto:="2,00")
+                                        Codigo = Emitida(Nota, "20", Forma, Desconto:=Desconto)
+                                        VendaTests.AnotarLinhas("Parcela: ", "SELECT NR_PARCELA, VL_PARCELA FROM DBO.TBL_NOTAS_EMITIDAS_PARCELAS WHERE CD_NOTA = " & Val(Codigo) & " ORDER BY NR_PARCELA")
                                         Fechar(Nota)
                                     End Sub)
         Try
             Abrir()
         Finally
+            If Forma <> "1" Then
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_NOTA_EMITIDA = " & Val(Codigo) & ")")
+                VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_NOTA_EMITIDA = " & Val(Codigo))
+            End If
             Licenca.SetValue(Nothing, "")
             Relogio.Dispose()
             Programa.Sim.Clear()
@@ -384,6 +395,13 @@ Public Class OutrasNotasTests
         Assert.Contains(Textos, Function(t) t.StartsWith("Danfe: X_NUMERO True, DS_CLIENTE COMERCIO CONTRIBUINTE LTDA, NR_CPFCNPJ_CLIENTE 33.444.555/0001-81, NR_IE_CLIENTE 110.042.490.114"))
         Assert.Equal({"Titulo: CD_CLIENTE 21,00, CD_FORMA_PAGAMENTO 3,00, NR_PARCELAS 2,00, VL_TITULO 58,00, NR_PARCELA 1,00, VL_PARCELA 29,00",
                       "Titulo: CD_CLIENTE 21,00, CD_FORMA_PAGAMENTO 3,00, NR_PARCELAS 2,00, VL_TITULO 58,00, NR_PARCELA 2,00, VL_PARCELA 29,00"}, Textos.Where(Function(t) t.StartsWith("Titulo: ")))
+    End Sub
+
+    ' Paid with the instalment form (3) and no instalments typed, invoicing splits the note's 65,19 in two, the odd cent on the first.
+    <Fact>
+    Public Sub OutraNota_ParcelasDoFaturamento_SomamOTotal()
+        Dim Textos = Programa.Executar(Sub(Logon) Emitir(Logon, "3", "2,01"))
+        Assert.Equal({"Parcela: NR_PARCELA 1,00, VL_PARCELA 32,60", "Parcela: NR_PARCELA 2,00, VL_PARCELA 32,59"}, Textos.Where(Function(t) t.StartsWith("Parcela: ")))
     End Sub
 
     ' A credit note's instalments generated (2 x 29,00), two more saved and the last one deleted: the
