@@ -338,9 +338,9 @@ Partial Public Class frm_Orcamentos
                 If IsNumeric(txt_Tabela_Preco.Text) Then .Fields("CD_TABELA_PRECO").Value = txt_Tabela_Preco.Text
 
                 .Fields("CD_TRANSPORTADOR_REDESPACHO").Value = IIf(IsNumeric(Cd_Transportador_Redespacho), Cd_Transportador_Redespacho, DBNull.Value)
-                .Fields("NR_QUANTIDADE").Value = Replace(CDbl(txt_NrVolumes.Text), ",", ".")
-                .Fields("NR_PESO_LIQUIDO").Value = Replace(CDbl(txt_NrPeso_Liquido.Text), ",", ".")
-                .Fields("NR_PESO_BRUTO").Value = Replace(CDbl(txt_NrPeso_Bruto.Text), ",", ".")
+                .Fields("NR_QUANTIDADE").Value = CDbl(txt_NrVolumes.Text)
+                .Fields("NR_PESO_LIQUIDO").Value = CDbl(txt_NrPeso_Liquido.Text)
+                .Fields("NR_PESO_BRUTO").Value = CDbl(txt_NrPeso_Bruto.Text)
                 .Fields("NR_IND_PRES").Value = Nr_Ind_Pres
 
                 .Update()
@@ -371,7 +371,7 @@ Partial Public Class frm_Orcamentos
                     .ActiveConnection = CnBanco
                     .CursorLocation = CursorLocationEnum.adUseClient
 
-                    Sql = "SELECT CD_LANCAMENTO, CD_ITEM, CD_IMPORTACAO, CD_TIPO_DOCUMENTO, DS_MATERIAL, CD_MATERIAL, X_SERVICO, ISNULL(DS_OBS, '') AS DS_OBS FROM DBO.TMP_IMPORTAR_LANCAMENTOS WHERE (CD_USUARIO = " & Variaveis.Codigo_Usuario & ") ORDER BY CD_IMPORTACAO"
+                    Sql = "SELECT CD_LANCAMENTO, CD_ITEM, CD_IMPORTACAO, CD_TIPO_DOCUMENTO, DS_MATERIAL, CD_MATERIAL, X_SERVICO, ISNULL(DS_OBS, '') AS DS_OBS FROM DBO.TMP_IMPORTAR_LANCAMENTOS WHERE (CD_USUARIO = " & Variaveis.Codigo_Usuario & ") ORDER BY CD_IMPORTACAO, CD_ITEM"
                     Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, RsItens, Sql)
 
                     Sql = String.Empty

@@ -131,6 +131,9 @@ Partial Public Class frm_Orcamentos_Itens
 
                     lbl_Desconto_especial.Text = CStr(Rst_Consulta.Fields("PR_DESCONTO").Value)
                 End If
+
+                X_Produto_Condicao_Especial = True
+                Vl_Unitario_Condicao_Especial = CStr(Rst_Consulta.Fields("VL_VENDA").Value)
             Else
                 'Verifica se o Produto possui Subgrupo
                 st_Status.Text = "Aguarde... Pesquisando SubGrupo - Condições Especiais."
@@ -145,10 +148,14 @@ Partial Public Class frm_Orcamentos_Itens
                     X_Comando_SQL = "SELECT VL_VENDA, PR_DESCONTO FROM DBO.TBL_ENTIDADES_CONDICOES_ESPECIAIS WHERE (CD_ENTIDADE = " & frm_Orcamentos.txt_Cliente.Text & ") AND (CD_FORMA_PAGAMENTO = " & X_FrPagto_Cond_Especial & ") AND (CD_SUBGRUPO = " & CD_SUBGRUPO & ")"
                     Call Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Consulta, X_Comando_SQL)
                     X_Comando_SQL = String.Empty
-                    If Rst_Consulta.RecordCount > 0 Then
+                End If
+                    If IsNumeric(CD_SUBGRUPO) AndAlso Rst_Consulta.RecordCount > 0 Then
                         If Not X_Somente_Pesquisar Then
                             lbl_Desconto_especial.Text = CStr(Rst_Consulta.Fields("PR_DESCONTO").Value)
                         End If
+
+                        X_Produto_Condicao_Especial = True
+                        Vl_Unitario_Condicao_Especial = CStr(Rst_Consulta.Fields("VL_VENDA").Value)
                     Else
                         If Rst_Consulta.State = 1 Then
                             Rst_Consulta.Close()
@@ -161,9 +168,11 @@ Partial Public Class frm_Orcamentos_Itens
                             If Not X_Somente_Pesquisar Then
                                 lbl_Desconto_especial.Text = CStr(Rst_Consulta.Fields("PR_DESCONTO").Value)
                             End If
+
+                            X_Produto_Condicao_Especial = True
+                            Vl_Unitario_Condicao_Especial = CStr(Rst_Consulta.Fields("VL_VENDA").Value)
                         End If
                     End If
-                End If
             End If
 
             Rst_Consulta.Close()
@@ -223,6 +232,7 @@ Partial Public Class frm_Orcamentos_Itens
         'Procedimento para o cálculo dos valores Unitários dos Produtos com Percentuais de Desconto
         'de acordo com a Condição Especial do Cliente.
 
+        Dim Rst_Consulta As ADODB.Recordset = Nothing
         Try
             X_Produto_Condicao_Especial = False
             Vl_Unitario_Condicao_Especial = 0
@@ -260,7 +270,7 @@ Partial Public Class frm_Orcamentos_Itens
             frm_Principal.st_Status.Text = "Aguarde... Condições Especiais Produto."
             Application.DoEvents()
 
-            Dim Rst_Consulta As New ADODB.Recordset
+            Rst_Consulta = New ADODB.Recordset
             Dim X_Comando_SQL As String = ""
             With Rst_Consulta
                 .ActiveConnection = ConexaoBd.CnBanco
@@ -301,7 +311,8 @@ Partial Public Class frm_Orcamentos_Itens
                     X_Comando_SQL = "SELECT VL_VENDA, PR_DESCONTO FROM DBO.TBL_ENTIDADES_CONDICOES_ESPECIAIS WHERE (CD_ENTIDADE = " & frm_Orcamentos.txt_Cliente.Text & ") AND (CD_FORMA_PAGAMENTO = " & X_FrPagto_Cond_Especial & ") AND (CD_SUBGRUPO = " & CD_SUBGRUPO & ")"
                     Call Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Consulta, X_Comando_SQL)
                     X_Comando_SQL = String.Empty
-                    If Rst_Consulta.RecordCount > 0 Then
+                End If
+                    If IsNumeric(CD_SUBGRUPO) AndAlso Rst_Consulta.RecordCount > 0 Then
                         If Not X_Somente_Pesquisar Then
                             If CDbl(Rst_Consulta.Fields("VL_VENDA").Value) > 0 Then
                                 txt_VlUnitario.Text = CStr(Rst_Consulta.Fields("VL_VENDA").Value)
@@ -341,7 +352,6 @@ Partial Public Class frm_Orcamentos_Itens
                             Vl_Unitario_Condicao_Especial = CStr(Rst_Consulta.Fields("VL_VENDA").Value)
                         End If
                     End If
-                End If
             End If
 
             Rst_Consulta.Close()
@@ -354,6 +364,9 @@ Partial Public Class frm_Orcamentos_Itens
 
         Catch ex As Exception
             Call Procedures.Trata_Erros(CStr(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name), Me.Name, Nothing)
+            If Rst_Consulta IsNot Nothing AndAlso Rst_Consulta.State = 1 Then
+                Rst_Consulta.Close()
+            End If
         End Try
     End Sub
 End Class

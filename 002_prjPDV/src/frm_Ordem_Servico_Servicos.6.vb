@@ -126,14 +126,17 @@ Partial Public Class frm_Ordem_Servico_Servicos
             Rst = Nothing
 
             ' The header is loaded before the totals because Carrega_Totais_Itens reads ed_Pedido,
-            ' which the header sets. It also overwrites txt_Vl_Unitario_Moeda with the order's
-            ' quotation, replacing the value just read from the item.
+            ' which the header sets. It also writes the order's quotation into
+            ' txt_Vl_Unitario_Moeda, so the value read from the item is kept and put back afterwards.
+            Dim Vl_Unitario_Moeda_Temp As String = txt_Vl_Unitario_Moeda.Text
             Carrega_Dados_Cabecalho()
+            txt_Vl_Unitario_Moeda.Text = Vl_Unitario_Moeda_Temp
             Carrega_Totais_Itens()
 
             Controla_Botoes(4)
 
             frm_Principal.st_Status.Text = "Pronto."
+            Loading_Fim()
 
         Catch ex As Exception
             Dim st As New StackTrace(True)
@@ -317,11 +320,11 @@ Partial Public Class frm_Ordem_Servico_Servicos
             If IsNumeric(lbl_ID.Text) Then
                 Dim hora_inicio As String = ""
                 If IsDate(TbOrdem_ServicoItens.Fields("HR_INICIO").Value) Then
-                    hora_inicio = CStr(TbOrdem_ServicoItens.Fields("HR_INICIO").Value)
+                    hora_inicio = Format(CDate(TbOrdem_ServicoItens.Fields("HR_INICIO").Value), "HH:mm:ss")
                 End If
                 Dim hora_fim As String = ""
                 If IsDate(TbOrdem_ServicoItens.Fields("HR_FIM").Value) Then
-                    hora_fim = CStr(TbOrdem_ServicoItens.Fields("HR_FIM").Value)
+                    hora_fim = Format(CDate(TbOrdem_ServicoItens.Fields("HR_FIM").Value), "HH:mm:ss")
                 End If
                 ' For a saved item the prompt appears only when either time differs from the one
                 ' stored in the open recordset.
