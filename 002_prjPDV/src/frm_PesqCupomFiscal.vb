@@ -23,6 +23,7 @@ Public Class frm_PesqCupomFiscal
     Private Sub Pesquisar()
         Dim SSQL As New System.Text.StringBuilder
         Dim SWHERE As New System.Text.StringBuilder
+        Dim vCarregando As Boolean = False
         Try
             ' Without a caller name, Frm_Nome is used so Selecionar still has something to branch
             ' on.
@@ -34,12 +35,14 @@ Public Class frm_PesqCupomFiscal
             If Not Get_Texto_Pesquisa(txt_Texto, False) Then Exit Sub
             ' The printer model decides which column holds the receipt number: models 1, 3 to 8
             ' and 10 use NR_CONTADOR_CUPOM_FISCAL, models 9 and 11 use NR_CUPOM_FISCAL. Any other
-            ' model code appends nothing here.
+            ' model code appends a condition that is always true.
             Select Case Codigo_Modelo_Impressora
                 Case 1, 3, 4, 5, 6, 7, 8, 10
                     SWHERE.AppendLine("(NR_CONTADOR_CUPOM_FISCAL > 0)")
                 Case 9, 11
                     SWHERE.AppendLine("(NR_CUPOM_FISCAL > 0)")
+                Case Else
+                    SWHERE.AppendLine("(1 = 1)")
             End Select
             ' Branch and company are restricted only when Codigo_Usuario is nonzero.
             If Codigo_Usuario <> 0 Then SWHERE.AppendLine($"AND (CD_FILIAL = {Codigo_Filial}) AND (CD_EMPRESA = {Codigo_Empresa})")
@@ -81,7 +84,7 @@ Public Class frm_PesqCupomFiscal
                 SWHERE.AppendLine(Monta_Filtro_Like(vWhere, txt_Texto))
             End If
             SSQL.AppendLine("SELECT CD_PDV, CD_FILIAL, CD_CLIENTE, DS_ENTIDADE, NR_CPFCNPJ_ENTIDADE, DS_ENDERECO_ENTIDADE_PDV, CD_VENDEDOR, DS_VENDEDOR, DT_LANCAMENTO, CD_STATUS,")
-            SSQL.AppendLine($"{IIf(Codigo_Modelo_Impressora = 9, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL")} AS NR_CUPOM, VL_TOTAL_CUPOM ")
+            SSQL.AppendLine($"{IIf(Codigo_Modelo_Impressora = 9 OrElse Codigo_Modelo_Impressora = 11, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL")} AS NR_CUPOM, VL_TOTAL_CUPOM ")
             SSQL.AppendLine("  FROM SEL_PDV")
             ' Rows with CD_STATUS 1 are always excluded, and only receipts whose NR_SERIE equals
             ' this device's Nr_Fabricacao are listed.
@@ -89,6 +92,7 @@ Public Class frm_PesqCupomFiscal
             SSQL.AppendLine("ORDER BY NR_CUPOM_FISCAL DESC")
             sta_Info.Text = "Aguarde... Pesquisando Dados."
             Loading_Inicia()
+            vCarregando = True
             ' Binding below raises SelectionChanged on dgv_Pesquisa; with the flag False those
             ' events skip Pesquisar_Itens, and the items are loaded once at 743 instead.
             X_Pesquisou = False
@@ -106,8 +110,10 @@ Public Class frm_PesqCupomFiscal
             End If
             X_Pesquisou = True
             Loading_Fim()
+            vCarregando = False
             sta_Info.Text = "Pronto."
         Catch ex As Exception
+            If vCarregando Then X_Pesquisou = True
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento:  " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
@@ -127,7 +133,7 @@ Public Class frm_PesqCupomFiscal
                     If dgv_Pesquisa.RowCount <= 0 Then
                         vCUpom = "(NR_CONTADOR_CUPOM_FISCAL = 0)"
                     Else
-                        vCUpom = "(NR_CUPOM_FISCAL = " & dgv_Pesquisa.CurrentRow.Cells("NR_CUPOM").Value & ")"
+                        vCUpom = "(NR_CONTADOR_CUPOM_FISCAL = " & dgv_Pesquisa.CurrentRow.Cells("NR_CUPOM").Value & ")"
                     End If
                 Case 9, 11
                     If dgv_Pesquisa.RowCount <= 0 Then
