@@ -105,7 +105,7 @@ Public Class frm_PesqEntidades_Pessoas_Autorizadas
             Dim query As String = ("UPDATE DBO.TBL_PDV " _
                                    & "SET CD_ENTIDADE_COMPRADORA = " & dgv_Pesquisa.CurrentRow.Cells("CD_ENTIDADE_AUTORIZADA").Value & ", " _
                                    & "CD_ENTIDADE_AUTORIZADA = " & dgv_Pesquisa.CurrentRow.Cells("CD_ENTIDADE_AUTORIZADA").Value _
-                                   & "WHERE CD_PDV = " & frm_Principal.st_PDV.Text)
+                                   & " WHERE CD_PDV = " & frm_Principal.st_PDV.Text)
             Cnx.Execute(query)
             ' The main form label changes only after the database write, so the screen does not
             ' show a buyer that was never saved.
