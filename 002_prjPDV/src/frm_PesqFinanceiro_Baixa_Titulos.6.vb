@@ -112,9 +112,8 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
                     'atualiza o label
                     lbl_Entidade.Text = rcEntidades.Fields.Item("DS_ENTIDADE").Value
                     ' The limit is appended only when it is above zero, so a zero or negative
-                    ' limit shows the name alone. CDbl throws on a null VL_LIMITE. By then the
-                    ' name is already shown, and the Catch leaves the error icon as it was.
-                    If CDbl(rcEntidades.Fields.Item("VL_LIMITE").Value) > 0 Then lbl_Entidade.Text = lbl_Entidade.Text & "         Limite De Crédito: " & rcEntidades.Fields.Item("VL_LIMITE").Value
+                    ' limit shows the name alone. A null VL_LIMITE also shows the name alone.
+                    If Not IsDBNull(rcEntidades.Fields.Item("VL_LIMITE").Value) AndAlso CDbl(rcEntidades.Fields.Item("VL_LIMITE").Value) > 0 Then lbl_Entidade.Text = lbl_Entidade.Text & "         Limite De Crédito: " & rcEntidades.Fields.Item("VL_LIMITE").Value
                     Provider_Erro(frm_Principal.ErrorProvider, txt_Entidade, "")
                 End If
                 rcEntidades.Close()
