@@ -192,9 +192,9 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
 
             Dim Cod_Lancamento As String = ""
             Dim Id As String = ""
-            Dim Valor_Pagamento As String = "0"
-            Dim Saldo As String = "0"
-            Dim Juros As String = "0"
+            Dim Valor_Pagamento As String = ""
+            Dim Saldo As String = ""
+            Dim Juros As String = ""
 
             ' The client and due date come from the double-clicked row, even when several
             ' instalments are selected.
@@ -220,6 +220,9 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
 
                 ' INÍCIO DA CONSULTA DE TÍTULOS
                 If .RecordCount > 0 Then
+                    Valor_Pagamento = "0"
+                    Saldo = "0"
+                    Juros = "0"
                     ' Ids and entry codes are built as dash-terminated lists. For example,
                     ' instalments 10 and 11 give "10-11-".
                     While Not .EOF
@@ -240,14 +243,14 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
                         Saldo = CDbl(Saldo) + CDbl(.Fields("VL_SALDO").Value)
 
                         'Atualiza a Lista de Pagamentos Para TEF Avulso
-                        Lista_Pagamento_TEF_Avulso.Add(New Titulos_Baixa_TEF_Avulso(CStr(.Fields("CD_ID").Value), CStr(CDbl(.Fields("VL_SALDO").Value) + CDbl(.Fields("VL_JURO").Value) + CDbl(.Fields("VL_MULTA").Value)), CStr(CDbl(.Fields("VL_JURO").Value) + CDbl(.Fields("VL_MULTA").Value)), CStr(CDbl(.Fields("VL_SALDO").Value))))
+                        Lista_Pagamento_TEF_Avulso.Add(New Titulos_Baixa_TEF_Avulso(CStr(.Fields("CD_ID_PARCELA").Value), CStr(CDbl(.Fields("VL_SALDO").Value) + CDbl(.Fields("VL_JURO").Value) + CDbl(.Fields("VL_MULTA").Value)), CStr(CDbl(.Fields("VL_JURO").Value) + CDbl(.Fields("VL_MULTA").Value)), CStr(CDbl(.Fields("VL_SALDO").Value))))
 
                         .MoveNext()
                     End While
 
 
-                    .Close()
                 End If
+                .Close()
 
                 ' FIM DA CONSULTA DE TÍTULOS
             End With
