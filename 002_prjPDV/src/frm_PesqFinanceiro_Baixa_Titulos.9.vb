@@ -11,6 +11,7 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
 #Region "CONTROLES"
 
     Private Sub btn_Selecionar_Titulos_Click(sender As Object, e As EventArgs) Handles btn_Selecionar_Titulos.Click
+        Dim Rst As ADODB.Recordset = Nothing
         Try
             ' An empty grid does nothing, and this form stays open.
             If dgv_Contas_AReceber.RowCount <= 0 Then
@@ -28,7 +29,7 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
             frm_Pagamento_Avuslo_TEF.lbl_Cliente.Text = dgv_Contas_AReceber.CurrentRow.Cells.Item("DS_CLIENTE").Value
             frm_Pagamento_Avuslo_TEF.lbl_DtVencimento.Text = dgv_Contas_AReceber.CurrentRow.Cells.Item("DT_VENCIMENTO").Value
 
-            Dim Rst As New ADODB.Recordset
+            Rst = New ADODB.Recordset
             Dim VL_Sql As String = String.Empty
             Rst.ActiveConnection = ConexaoBd.CnBanco
             ' A client-side cursor is needed so RecordCount gives the real row count.
@@ -81,16 +82,16 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
                 CD_ID = dgv_Contas_AReceber.CurrentRow.Cells.Item("CD_ID").Value & "-"
             End If
 
-            ' The current row is used only when a total is not numeric.
-            If Not IsNumeric(VL_TITULO) Then
+            ' The current row is used only when there are no selection rows.
+            If Trim(CD_LANCAMENTO) = "" Then
                 VL_TITULO = dgv_Contas_AReceber.CurrentRow.Cells.Item("VL_SALDO").Value + dgv_Contas_AReceber.CurrentRow.Cells.Item("VL_JUROS_MENSAL").Value + dgv_Contas_AReceber.CurrentRow.Cells.Item("VL_MULTA_MENSAL").Value
             End If
 
-            If Not IsNumeric(VL_JUROS_MULTA) Then
+            If Trim(CD_LANCAMENTO) = "" Then
                 VL_JUROS_MULTA = dgv_Contas_AReceber.CurrentRow.Cells.Item("VL_JUROS_MENSAL").Value + dgv_Contas_AReceber.CurrentRow.Cells.Item("VL_MULTA_MENSAL").Value
             End If
 
-            If Not IsNumeric(VL_RECEBIDO) Then
+            If Trim(CD_LANCAMENTO) = "" Then
                 VL_RECEBIDO = dgv_Contas_AReceber.CurrentRow.Cells.Item("VL_SALDO").Value
             End If
 
@@ -105,6 +106,9 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
             Call Me.Close()
 
         Catch ex As Exception
+            If Rst IsNot Nothing AndAlso (Rst.State And ObjectStateEnum.adStateOpen) <> 0 Then
+                Rst.Close()
+            End If
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
