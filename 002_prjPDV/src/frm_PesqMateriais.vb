@@ -415,16 +415,19 @@ Public Class frm_PesqMateriais
                                 ' with the current culture's date format.
                                 If CDate(frm_Notas_Faturamento.txt_DtEmissao.Text) > CDate(rstDados_Entidade.Fields("DT_LICENCA_PF").Value) Then
                                     Procedures.Provider_Erro(frm_Principal.ErrorProvider, frm_Notas_Faturamento_Itens.txt_Produto, "Data de Emissão da Nota Fiscal é Maior que a Data de Licença da Polícia Federal.")
+                                    rstDados_Entidade.Close()
                                     Me.Close()
                                     Exit Sub
                                 End If
                             Else
                                 Procedures.Provider_Erro(frm_Principal.ErrorProvider, frm_Notas_Faturamento_Itens.txt_Produto, "Data de Licença da Polícia Federal Inválida - Verifique Cadastro do Cliente.")
+                                rstDados_Entidade.Close()
                                 Me.Close()
                                 Exit Sub
                             End If
                         Else
                             Procedures.Provider_Erro(frm_Principal.ErrorProvider, frm_Notas_Faturamento_Itens.txt_Produto, "Data de Licença da Polícia Federal não Localizada - Verifique Cadastro do Cliente.")
+                            rstDados_Entidade.Close()
                             Me.Close()
                             Exit Sub
                         End If
@@ -436,6 +439,7 @@ Public Class frm_PesqMateriais
                             MsgBox("Produto não Autorizado Polícia Federal - Verifique Cadastro do Cliente.", vbExclamation, My.Application.Info.Title)
                             frm_Notas_Faturamento_Itens.txt_Produto.Text = ""
                             frm_Notas_Faturamento_Itens.lbl_Produto.Text = ""
+                            rstDados_Entidade.Close()
                             Exit Sub
                         End If
 
