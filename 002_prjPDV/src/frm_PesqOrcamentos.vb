@@ -159,6 +159,7 @@ Public Class frm_PesqOrcamentos
             sta_Info.Text = "Pronto."
 
         Catch ex As Exception
+            Me.X_Pesquisou = True
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
 
