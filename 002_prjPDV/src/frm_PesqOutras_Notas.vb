@@ -283,7 +283,7 @@ Public Class frm_PesqOutras_Notas
     Private Sub cmb_Campos_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmb_Campos.SelectedIndexChanged
         Try
             Select Case cmb_Campos.SelectedIndex
-                Case 0, 1, 3, 4, 5, 10, 11, 12          'CAMPOS SEM METODO DE PESQUISA
+                Case 0, 1, 3, 4, 5, 6, 10, 11, 12       'CAMPOS SEM METODO DE PESQUISA
                     cmb_Metodo.Enabled = False
                 Case Else
                     cmb_Metodo.Enabled = True
