@@ -69,7 +69,7 @@ Partial Public Class frm_Pre_Venda
             Me.btn_Pesquisar.Image = frm_Principal.img_Menus.Images(3)
             Me.btn_Imprimir.Image = frm_Principal.img_Menus.Images(4)
             Me.btn_Salvar.Image = frm_Principal.img_Menus.Images(5)
-            Me.btn_Cancelar.Image = frm_Principal.img_Menus.Images(22)
+            Me.btn_Cancelar.Image = frm_Principal.img_Menus.Images(6)
             Me.btn_Ajuda.Image = frm_Principal.img_Menus.Images(7)
             Me.btn_Informacao.Image = frm_Principal.img_Menus.Images(8)
             Me.btn_Sair.Image = frm_Principal.img_Menus.Images(9)
