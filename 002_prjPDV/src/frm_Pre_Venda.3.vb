@@ -412,6 +412,12 @@ Partial Public Class frm_Pre_Venda
                 End If
             End If
 
+            If Verifica_ErrorProvider(Me, frm_Principal.ErrorProvider) Then
+                MsgBox("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
+                Seta_Foco_Erro(frm_Principal.ErrorProvider, Me)
+                Exit Sub
+            End If
+
 
             If IsNumeric(txt_Cliente.Text) Then
                 If X_Exibir_Pendecia_Financeira Then
@@ -535,7 +541,9 @@ Partial Public Class frm_Pre_Venda
         Catch ex As Exception
             ' Drops any pending AddNew or field changes so the recordset does not carry a
             ' half-written row into the next save.
-            TbNFEntrada.CancelUpdate()
+            If TbNFEntrada.State = ADODB.ObjectStateEnum.adStateOpen AndAlso TbNFEntrada.EditMode <> ADODB.EditModeEnum.adEditNone Then
+                TbNFEntrada.CancelUpdate()
+            End If
             Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
 

@@ -371,6 +371,7 @@ Partial Public Class frm_Pre_Venda
             If txt_VlDesconto.Text = txt_DescCampo Then
                 Exit Sub
             End If
+            Provider_Erro(frm_Principal.ErrorProvider, txt_VlDesconto, "")
 
             Zerar_Desconto_Cabecalho_Item(txt_VlDesconto.Text, Vl_Desconto_Itens, lbl_Cod.Text, 3)
 
