@@ -237,6 +237,9 @@ Partial Public Class frm_Pre_Venda
                     If .RecordCount > 0 Then
                         If IsNumeric(.Fields("CD_ALMOXARIFADO").Value) Then Cd_Almoxarifado = .Fields("CD_ALMOXARIFADO").Value
                         Call Provider_Erro(frm_Principal.ErrorProvider, txt_Vendedor, "")
+                    Else
+                        lbl_Vendedor.Text = ""
+                        Call Provider_Erro(frm_Principal.ErrorProvider, txt_Vendedor, "Vendedor Não Encontrado.")
                     End If
 
                     .Close()
