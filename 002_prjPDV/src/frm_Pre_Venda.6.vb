@@ -46,6 +46,7 @@ Partial Public Class frm_Pre_Venda
             If Busca_Count("TBL_CONFIGURACOES_PDV_PRE_VENDA", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial) <= 0 Then
                 MsgBox("Configuração de Pré Venda não Configurado para a Filial Atual!" & vbNewLine & "Verifique as Configurações [Menu / Faturamento / Pré Venda / Configurações].", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 Me.Dispose()
+                Exit Sub
             End If
 
             ' When a record screen opened this form with a code, that record is loaded and the
