@@ -237,6 +237,7 @@ Partial Public Class frm_Pre_Venda
                             End If
                         End If
                     End If
+                    .Close()
                 End With
 
                 RsMat = New Recordset
@@ -274,6 +275,7 @@ Partial Public Class frm_Pre_Venda
                             End If
                         End If
                     End If
+                    .Close()
                 End With
 
                 RsSub = New Recordset
@@ -307,6 +309,7 @@ Partial Public Class frm_Pre_Venda
                             End If
                         End If
                     End If
+                    .Close()
                 End With
 
                 RsEmp = New Recordset
@@ -340,6 +343,7 @@ Partial Public Class frm_Pre_Venda
                             End If
                         End If
                     End If
+                    .Close()
                 End With
 
             End If
@@ -398,13 +402,11 @@ Partial Public Class frm_Pre_Venda
                     Pr_Reducao_ICMS = Imposto.Tables(0).Rows(0).Item("NR_PERCENTUAL_RED_ICMS").ToString()
                     Pr_Reducao_ICMSST = Imposto.Tables(0).Rows(0).Item("NR_PERCENTUAL_RED_ICMSST").ToString()
                     ' PIS and COFINS are replaced only when the grid gives a positive rate;
-                    ' otherwise they stay "0". The string is converted for the comparison, so a
-                    ' non-numeric value throws into Trata_Erros after the ICMS fields are already
-                    ' set.
-                    If Imposto.Tables(0).Rows(0).Item("AL_PIS").ToString() > 0 Then
+                    ' otherwise they stay "0". A non-numeric value also leaves the rate at "0".
+                    If IsNumeric(Imposto.Tables(0).Rows(0).Item("AL_PIS").ToString()) AndAlso Imposto.Tables(0).Rows(0).Item("AL_PIS").ToString() > 0 Then
                         Al_PIS = Imposto.Tables(0).Rows(0).Item("AL_PIS").ToString()
                     End If
-                    If Imposto.Tables(0).Rows(0).Item("AL_COFINS").ToString() > 0 Then
+                    If IsNumeric(Imposto.Tables(0).Rows(0).Item("AL_COFINS").ToString()) AndAlso Imposto.Tables(0).Rows(0).Item("AL_COFINS").ToString() > 0 Then
                         Al_COFINS = Imposto.Tables(0).Rows(0).Item("AL_COFINS").ToString()
                     End If
                 Else
