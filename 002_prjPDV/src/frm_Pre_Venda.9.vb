@@ -749,15 +749,19 @@ Partial Public Class frm_Pre_Venda
                     .Execute("EXEC SP_TOTAL_NOTAS_FATURAMENTO " & Lnb_Ultimo_Codigo_Lancamento)
                 End With
 
-                '/// RODA ROTINA PARA ATUALIZAR O RATEIO DE FRETE, OUTRAS DESPESAS E CRÉDITO DE ICMS DAS NOTAS COM VENDAS
-                With CnBanco
-                    .Execute("EXEC SP_RATEIO_CUSTO_NOTAS_FATURAMENTO " & Codigo_Pesquisado)
-                End With
+                If X_Gerou_Servico AndAlso Codigo_Pesquisado > 0 Then
 
-                '/// ATUALIZA TOTAL DA NOTA
-                With CnBanco
-                    .Execute("EXEC SP_TOTAL_NOTAS_FATURAMENTO " & Codigo_Pesquisado)
-                End With
+                    '/// RODA ROTINA PARA ATUALIZAR O RATEIO DE FRETE, OUTRAS DESPESAS E CRÉDITO DE ICMS DAS NOTAS COM VENDAS
+                    With CnBanco
+                        .Execute("EXEC SP_RATEIO_CUSTO_NOTAS_FATURAMENTO " & Codigo_Pesquisado)
+                    End With
+
+                    '/// ATUALIZA TOTAL DA NOTA
+                    With CnBanco
+                        .Execute("EXEC SP_TOTAL_NOTAS_FATURAMENTO " & Codigo_Pesquisado)
+                    End With
+
+                End If
 
                 '/// VERIFICA REGRA DE IMPOSTOS DO LANÇAMENTO
                 Verifica_Regra_Impostos(Me, Lnb_Ultimo_Codigo_Lancamento, 1)
