@@ -199,7 +199,7 @@ Partial Public Class frm_Pre_Venda_Itens
             If Me.dgv_Detalhamento.RowCount > 0 Then
                 Vl_Total_Itens_Pre_Venda = Sum_Campo_Tabela("VL_TOTAL",
                                                  "TBL_PDV_PRE_VENDA_ITENS",
-                                                 "CD_PRE_VENDA = " & CLng(frm_Pre_Venda.lbl_Cod.Text))
+                                                 "CD_PRE_VENDA = " & CLng(frm_Pre_Venda.lbl_Cod.Text) & If(IsNumeric(Me.lbl_ID.Text), " AND CD_ID <> " & CLng(Me.lbl_ID.Text), ""))
 
                 If Not IsNumeric(Vl_Total_Itens_Pre_Venda) Then
                     Vl_Total_Itens_Pre_Venda = 0
@@ -469,7 +469,7 @@ Partial Public Class frm_Pre_Venda_Itens
 
             st_Status.Text = "Pronto."
         Catch ex As Exception
-            TbPre_VendaItens.CancelUpdate()
+            If TbPre_VendaItens.State = 1 AndAlso TbPre_VendaItens.EditMode <> ADODB.EditModeEnum.adEditNone Then TbPre_VendaItens.CancelUpdate()
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
