@@ -79,7 +79,11 @@ Partial Public Class frm_Pre_Venda_Itens
                         e.Cancel = True
                     Else
 
-                        If Not Get_Produto_Autorizado(ed_Fornecedor.Text, txt_Produto.Text, txt_Produto, Me) Then Exit Sub
+                        If Not Get_Produto_Autorizado(ed_Fornecedor.Text, txt_Produto.Text, txt_Produto, Me) Then
+                            rs.Close()
+                            rs = Nothing
+                            Exit Sub
+                        End If
 
                         If .Fields("X_LEMBRETE_VENDA_OBS").Value = True AndAlso IsDBNull(.Fields("DS_OBS").Value) = False Then
                             MsgBox(.Fields("DS_OBS").Value, MsgBoxStyle.Information, My.Application.Info.Title)
