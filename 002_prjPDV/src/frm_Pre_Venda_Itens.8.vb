@@ -15,6 +15,8 @@ Partial Public Class frm_Pre_Venda_Itens
     ''' maximum of 0 means there is no limit.
     ''' </summary>
     Private Sub Get_Verifica_Percentual_Desconto_FrPagto(Optional X_Verifica_Valor As Boolean = False, Optional X_Verifica_Percentual As Boolean = False)
+        Dim RsX As New ADODB.Recordset
+
         Try
             ' Exits before the status text is set, so a blank or non-numeric payment code leaves
             ' both the status bar and the discount fields untouched.
@@ -25,7 +27,6 @@ Partial Public Class frm_Pre_Venda_Itens
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Desconto Forma de Pagamento."
             Application.DoEvents()
 
-            Dim RsX As New ADODB.Recordset
             Dim X As String = ""
 
             With RsX
@@ -122,6 +123,7 @@ Partial Public Class frm_Pre_Venda_Itens
 
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
+            If RsX IsNot Nothing AndAlso RsX.State = 1 Then RsX.Close()
             Trata_Erros(ex.Message & vbNewLine &
                       "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
