@@ -67,6 +67,7 @@ Partial Public Class frm_Principal
 
                     If VL_Cancelamento > 0 Then
                         RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV_DEMAIS_DOCUMENTOS SET VL_CANCELAMENTO = " & Replace(CDbl(VL_Cancelamento), ",", ".") & " WHERE CD_LANCAMENTO = " & Reg.CD_LANCAMENTO)
+                        Procedures.GravarMD5(String.Format("CD_LANCAMENTO = {0}", Reg.CD_LANCAMENTO), "TBL_PDV_DEMAIS_DOCUMENTOS", "")
 
                         If CDbl(Hardware.VL_DESCONTO) > 0 Then
                             RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV_DEMAIS_DOCUMENTOS SET VL_DESCONTO = 0 WHERE CD_LANCAMENTO = " & Reg.CD_LANCAMENTO)
@@ -108,7 +109,7 @@ Partial Public Class frm_Principal
 
                     Variaveis.Vl_Acrescimo = Hardware.VL_ACRESCIMO
                     If Variaveis.Vl_Acrescimo > 0 Then
-                        RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV_DEMAIS_DOCUMENTOS SET VL_ACRESCIMO = " & Variaveis.Vl_Acrescimo.Replace(".", "").Replace(",", ".") & " WHERE CD_LANCAMENTO = " & Reg.CD_LANCAMENTO)
+                        RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TMP_PDV_DEMAIS_DOCUMENTOS SET VL_ACRESCIMO = " & Variaveis.Vl_Acrescimo.Replace(".", "").Replace(",", ".") & " WHERE CD_LANCAMENTO = " & Reg.CD_LANCAMENTO)
                         Procedures.GravarMD5(String.Format("CD_LANCAMENTO = {0}", Reg.CD_LANCAMENTO), "TBL_PDV_DEMAIS_DOCUMENTOS", "")
                     End If
                 End If
@@ -128,7 +129,7 @@ Partial Public Class frm_Principal
                             Procedures.GravarMD5(String.Format("CD_LANCAMENTO = {0}", Reg.CD_LANCAMENTO), "TBL_PDV_DEMAIS_DOCUMENTOS", "")
                         End If
                         If CDbl(Hardware.VL_ACRESCIMO) > 0 Then
-                            RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV_DEMAIS_DOCUMENTOS SET VL_ACRESCIMO = 0 WHERE CD_LANCAMENTO = " & Reg.CD_LANCAMENTO)
+                            RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TMP_PDV_DEMAIS_DOCUMENTOS SET VL_ACRESCIMO = 0 WHERE CD_LANCAMENTO = " & Reg.CD_LANCAMENTO)
                             Procedures.GravarMD5(String.Format("CD_LANCAMENTO = {0}", Reg.CD_LANCAMENTO), "TBL_PDV_DEMAIS_DOCUMENTOS", "")
                         End If
                     Else
