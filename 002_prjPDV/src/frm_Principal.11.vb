@@ -281,6 +281,7 @@ Partial Public Class frm_Principal
             Centra_Pesquisa_Sem_Maximizar(frm_Cancela_Descontos_Acrescimo_Item)
             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text), "#,##0.00")
             Carrega_Grid()
+            CalcularTotalCupom(True)
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
