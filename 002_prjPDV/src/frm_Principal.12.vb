@@ -112,6 +112,7 @@ Partial Public Class frm_Principal
                                 "EXISTE UMA TRANSFERÊNCIA VINCULADA/SANGRIA" & vbCrLf & vbCrLf &
                                 "AO COMPROVANTE NÃO FISCAL NRO. " & sNr_Coo, 48, My.Application.Info.Title)
                     lbl_Produto.Text = ""
+                    .Close()
                     sNr_Coo = Nothing
                     sNr_Coo_Formatado = Nothing
                     sComando_SQL = Nothing
@@ -139,6 +140,7 @@ Partial Public Class frm_Principal
                                 "EXISTE UM LANÇAMENTO VINCULADO/SUPRIMENTO" & vbCrLf & vbCrLf &
                                 "AO COMPROVANTE NÃO FISCAL NRO. " & sNr_Coo, 48, My.Application.Info.Title)
                     lbl_Produto.Text = ""
+                    .Close()
                     sNr_Coo = Nothing
                     sNr_Coo_Formatado = Nothing
                     sComando_SQL = Nothing
@@ -171,6 +173,7 @@ Partial Public Class frm_Principal
                     Variaveis.iRetorno = iCNFCancelar_ECF_Daruma()
                     If Variaveis.iRetorno <> 1 Then
                         Call DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
+                        Exit Sub
                     End If
                 Case 5 ' EPSON
                     Variaveis.iRetorno = EPSON_NaoFiscal_Cancelar_Comprovante()
@@ -204,7 +207,7 @@ Partial Public Class frm_Principal
                     End If
             End Select
 
-            ' Reached for models 1 and 3 whatever their return code. For 5, 6, 7 and 10 it is
+            ' Reached for model 1 whatever its return code. For 3, 5, 6, 7 and 10 it is
             ' reached only when the checks above did not exit. This records the "NC" document
             ' after the printer step.
             Call Grava_Demais_Documentos("NC", "", "", False, "", "", "", "")
@@ -380,7 +383,7 @@ Partial Public Class frm_Principal
                     If Variaveis.iRetorno <> 1 Then
                         Call DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                     End If
-                    Dt_Atual_Hora_ECF = Mid(Data, 1, 2) & "/" & Mid(Data, 3, 2) & "/" & Mid(Data, 5, 2) & " " & Mid(Hora, 1, 2) & ":" & Mid(Hora, 3, 2) & ":" & Mid(Hora, 5, 2)
+                    Dt_Atual_Hora_ECF = Mid(Data, 1, 2) & "/" & Mid(Data, 3, 2) & "/" & Mid(Data, 5, 4) & " " & Mid(Hora, 1, 2) & ":" & Mid(Hora, 3, 2) & ":" & Mid(Hora, 5, 2)
                 Case 4
                     Dt_Atual_Hora_ECF = Date.Now
                 Case 5
