@@ -177,7 +177,7 @@ Partial Public Class frm_Principal
 
                                     Case 7 'Sweda.
                                         Valor_Desconto_Item = Format(CDbl(Rc_Pre_Venda.Fields("VL_DESCONTO").Value), "#,##0.00")
-                                        ECF_AcrescimoDescontoItemMFD(CStr(Nr_Item), "D", "$", Valor_Desconto_Item)
+                                        iRetorno = ECF_AcrescimoDescontoItemMFD(CStr(Nr_Item), "D", "$", Valor_Desconto_Item)
                                         If iRetorno <> 1 Then Sweda_Verifica_iRetorno_Impressora("Localiza Pre_Venda - ECF_AcrescimoDescontoItemMFD")
 
                                     Case 9
@@ -250,7 +250,7 @@ Partial Public Class frm_Principal
                                     DLLG2_AdicionaParam(iRetorno_FiscNet, "Cancelar", "False", 0)
                                     DLLG2_AdicionaParam(iRetorno_FiscNet, "NumItem", CStr(Nr_Item), 0)
 
-                                    DLLG2_AdicionaParam(iRetorno_FiscNet, "ValorAcrescimo", CDbl(Rc_Pre_Venda.Fields("VL_ACRESCIMO").Value) * -1, PhpType.TpFloat)
+                                    DLLG2_AdicionaParam(iRetorno_FiscNet, "ValorAcrescimo", CDbl(Rc_Pre_Venda.Fields("VL_ACRESCIMO").Value), PhpType.TpFloat)
                                     DLLG2_AdicionaParam(iRetorno_FiscNet, "ValorPercentual", 0, PhpType.TpFloat)
                                     DLLG2_ExecutaComando(iRetorno_FiscNet, "AcresceItemFiscal")
 
@@ -272,7 +272,7 @@ Partial Public Class frm_Principal
 
                                 Case 7 'Sweda.
                                     Valor_Acrescimo_Item = Format(CDbl(Rc_Pre_Venda.Fields("VL_ACRESCIMO").Value), "#,##0.00")
-                                    ECF_AcrescimoDescontoItemMFD(CStr(Nr_Item), "A", "$", Valor_Acrescimo_Item)
+                                    iRetorno = ECF_AcrescimoDescontoItemMFD(CStr(Nr_Item), "A", "$", Valor_Acrescimo_Item)
                                     If iRetorno <> 1 Then Sweda_Verifica_iRetorno_Impressora("Localiza Pre_Venda - ECF_AcrescimoDescontoItemMFD")
 
                                 Case 9
