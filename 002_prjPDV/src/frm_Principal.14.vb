@@ -220,10 +220,10 @@ Partial Public Class frm_Principal
             If Not Trim(Cd_CodBarra) = "" Then
                 Me.st_Status.Text = "Aguarde... Buscando CME - DET. EMPRESA."
                 Me.lbl_Produto.Text = "Aguarde... Buscando CME - DET. EMPRESA."
-                ' DS_CME_FUF is aliased DS_CME because the helper reads DS_CME; the code itself
+                ' DS_CME_DUF is aliased DS_CME because the helper reads DS_CME; the code itself
                 ' comes from CD_CME_DUF. Doubling single quotes keeps the code inside the SQL
                 ' literal: O'X is sent as 'O''X'.
-                query = "SELECT CD_CME_DUF, CD_CME_FUF, DS_CME_DUF, DS_CME_FUF AS DS_CME " &
+                query = "SELECT CD_CME_DUF, CD_CME_FUF, DS_CME_FUF, DS_CME_DUF AS DS_CME " &
                            "FROM DBO.SEL_MATERIAIS_CME_EMPRESA WHERE CD_MATERIAL = '" & Replace(Cd_CodBarra, "'", "''") & "' AND CD_EMPRESA = " & Variaveis.Codigo_Empresa
                 If VerificarInformacoesNatureza(
                         ConexaoBanco.RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(query), Cd_CME, Ds_CME) Then
