@@ -9,7 +9,7 @@ Partial Public Class frm_Principal
 
         Try
             Dim X_Sql As String = String.Empty
-            Dim X_Cd_Frm_Pagamento As Integer = cmb_FormaPagamento.SelectedIndex
+            Dim X_Cd_Frm_Pagamento As Integer = Combo_FrPagto.SelectedIndex
             st_Status.Text = "Aguarde... Buscando Formas De Pagamento."
             Dim X_Cont As Long
             Select Case X_Tipo_Consulta
@@ -46,7 +46,7 @@ Partial Public Class frm_Principal
                 Next
             End If
 
-            cmb_FormaPagamento.SelectedIndex = X_Cd_Frm_Pagamento
+            If X_Cd_Frm_Pagamento < Combo_FrPagto.Items.Count Then Combo_FrPagto.SelectedIndex = X_Cd_Frm_Pagamento
             st_Status.Text = "Pronto."
         Catch Ex As Exception
             Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
@@ -74,7 +74,7 @@ Partial Public Class frm_Principal
                 Case "CÓDIGO MÚLTIPLO"
                     If Len(txt_Codigo_Barra.Text) < 11 Then
                         _TipoPesquisar = TipoPesquisarProduto.tcpCodigoIdentificacaoProduto
-                    ElseIf Len(txt_Codigo_Barra.Text) = 13 And CDbl(Mid(txt_Codigo_Barra.Text, 1, 1)) = 2 Then
+                    ElseIf Len(txt_Codigo_Barra.Text) = 13 AndAlso Mid(txt_Codigo_Barra.Text, 1, 1) = "2" Then
                         _TipoPesquisar = TipoPesquisarProduto.tcpCodigoBalanca
                         Pesquisou_Produto_Balanca_Codigo_Multipo = True
                     ElseIf Len(txt_Codigo_Barra.Text) >= 11 Or Len(txt_Codigo_Barra.Text) <= 14 Then 'pesquisar produtos que existe o código de barras ou estejam cadastrados no código de identificação do produto
@@ -116,14 +116,14 @@ Partial Public Class frm_Principal
             X_Sql.AppendLine(String.Format("  AND (CONCAT(';', CD_FILIAL_MATERIAL, ';') LIKE '%;{0};%' OR CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '')", Codigo_Filial))
             produtos = RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Produto)($"{X_Sql.ToString()} {X_Filtro}")
 
-            If produtos Is Nothing AndAlso (lbl_Codigo_Pesquisa.Text = "CÓDIGO BARRAS" Or Pesquisou_Produto_Balanca_Codigo_Multipo) AndAlso X_Pesquisar_Codigo_Identificacao Then
+            If (produtos Is Nothing OrElse produtos.Count = 0) AndAlso (lbl_Codigo_Pesquisa.Text = "CÓDIGO BARRAS" Or Pesquisou_Produto_Balanca_Codigo_Multipo) AndAlso X_Pesquisar_Codigo_Identificacao Then
                 Dim _filtroCodigoIdentificacao As String = Get_Materiais_Codigo_Identificacao(txt_Codigo_Barra.Text, False, "MATERIAIS")
                 If Not String.IsNullOrWhiteSpace(_filtroCodigoIdentificacao) Then
                     produtos = RepositorioBaseEmpresarial.ObterInstancia.BuscarTodosPorQuery(Of Produto)($"{X_Sql} AND ({Mid(_filtroCodigoIdentificacao, 5, Len(_filtroCodigoIdentificacao))})")
                 End If
             End If
 
-            If produtos.Count > 0 Then
+            If produtos IsNot Nothing AndAlso produtos.Count > 0 Then
                 If produtos.Count > 1 Then
                     MsgBox($"EXISTEM MAIS QUE 01 PRODUTO COM O CÓDIGO INFORMADO!{vbNewLine}UMA NOVA PESQUISA SERÁ DISPONIBILIZADA PARA SELECIONAR O MATERIAL.", vbExclamation, My.Application.Info.Title)
                     frm_Nome = Me.Name
@@ -285,6 +285,7 @@ Partial Public Class frm_Principal
 
             x_Codigo_Pre_Venda = Funcoes.Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_PRE_VENDA", "TBL_PDV", "CD_PDV = " & st_PDV.Text, "", "", False)
             If IsNumeric(x_Codigo_Pre_Venda) Then
+                rs = New ADODB.Recordset
                 With rs
                     .ActiveConnection = ConexaoBd.CnBanco
                     .CursorLocation = ADODB.CursorLocationEnum.adUseClient
