@@ -133,7 +133,7 @@ Partial Public Class frm_Principal
                                "Codigo_Filial: " & Codigo_Filial &
                                "Cod_Conta_Corrente_Tarifa_TEF: " & Cod_Conta_Corrente_Tarifa_TEF &
                                IIf(IsNumeric(Cod_Historico_Tarifa_TEF), Cod_Historico_Tarifa_TEF, "NULL") &
-                               IIf(IsNumeric(Cod_Conta_Contabil_Tarifa_TEF), Cod_Conta_Contabil_Tarifa_TEF, "NULL") &
+                               IIf(IsNumeric(codigoContaContabilEntidade), codigoContaContabilEntidade, "NULL") &
                                Replace(ValorTarifaTef.ToString, ",", ".") & " FROM DBO.SEL_GERA_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS_PDV " _
                                                                          & "WHERE CD_PDV = " & st_PDV.Text
                 gravarLogsDireto("", sdsqLog, "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", Cod_Conta_Corrente_Tarifa_TEF, Cod_Conta_Corrente_Tarifa_TEF)
