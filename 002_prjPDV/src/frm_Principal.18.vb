@@ -211,14 +211,16 @@ Partial Public Class frm_Principal
 
                 ' The first row is read without checking RecordCount. An unknown code gives no
                 ' row, the field read raises, and the Catch path returns False.
-                If .Fields("X_TEF").Value = True Then
-                    X_TEF = True
-                Else
-                    X_TEF = False
-                End If
-
-                'Limpa o recordset da memória
-                If rsTEF.State = 1 Then rsTEF.Close()
+                Try
+                    If .Fields("X_TEF").Value = True Then
+                        X_TEF = True
+                    Else
+                        X_TEF = False
+                    End If
+                Finally
+                    'Limpa o recordset da memória
+                    If rsTEF.State = 1 Then rsTEF.Close()
+                End Try
             End With
 
             rsTEF = Nothing
@@ -484,8 +486,8 @@ Partial Public Class frm_Principal
             st_Status.Text = "Pronto."
             lbl_Produto.Text = "PDV LIVRE"
         Catch ex As Exception
-            ' Only the No answer calls Nao_Confirmar_TransacaoTEF. Either answer leaves without
-            ' recording "LX".
+            ' Only the No answer calls Nao_Confirmar_TransacaoTEF. The Yes answer starts the
+            ' X reading again.
             Setar_Foco_Aplicacao(False)
             Dim resultado As DialogResult = MessageBox.Show($"Impressora não responde. Tentar imprimir novamente?{Environment.NewLine}Erro: {ex.Message}{Environment.NewLine}Pilha de Chamadas: {ex.StackTrace}", My.Application.Info.Title, MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
 
@@ -493,6 +495,8 @@ Partial Public Class frm_Principal
                 Nao_Confirmar_TransacaoTEF()
                 Exit Sub
             End If
+
+            LeituraX()
         End Try
     End Sub
 #End Region
