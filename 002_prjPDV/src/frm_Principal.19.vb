@@ -53,7 +53,7 @@ Partial Public Class frm_Principal
             ' This count filters only by status and dates, while the query below also filters by
             ' company and branch. A positive count can therefore still give an empty recordset,
             ' which the RecordCount check handles.
-            Qtd_Pre_Vendas = Busca_Count("TBL_PDV_PRE_VENDA", String.Format("CD_STATUS = 1 AND DT_EMISSAO BETWEEN CONVERT(Date, '{0}') AND CONVERT(DATE, '{1}') ", Dt_Inicio.ToShortDateString, Dt_Fim.ToShortDateString))
+            Qtd_Pre_Vendas = Busca_Count("TBL_PDV_PRE_VENDA", String.Format("CD_STATUS = 1 AND DT_EMISSAO BETWEEN CONVERT(Date, '{0}') AND CONVERT(DATE, '{1}') ", Dt_Inicio.ToString("yyyyMMdd", CultureInfo.InvariantCulture), Dt_Fim.ToString("yyyyMMdd", CultureInfo.InvariantCulture)))
 
             Select Case Codigo_Modelo_Impressora
                 Case 1
@@ -130,11 +130,12 @@ Partial Public Class frm_Principal
                 RsTmp.ActiveConnection = CnBanco
                 RsTmp.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-                Sql = String.Format("SELECT CD_PRE_VENDA, CD_PEDIDO FROM DBO.TBL_PDV_PRE_VENDA WHERE (CD_STATUS = 1) AND (CD_EMPRESA = {0}) AND (CD_FILIAL = {1}) AND DT_EMISSAO BETWEEN CONVERT(Date, '{2}') AND CONVERT(DATE, '{3}')", Codigo_Empresa, Codigo_Filial, Dt_Inicio.ToShortDateString, Dt_Fim.ToShortDateString)
+                Sql = String.Format("SELECT CD_PRE_VENDA, CD_PEDIDO FROM DBO.TBL_PDV_PRE_VENDA WHERE (CD_STATUS = 1) AND (CD_EMPRESA = {0}) AND (CD_FILIAL = {1}) AND DT_EMISSAO BETWEEN CONVERT(Date, '{2}') AND CONVERT(DATE, '{3}')", Codigo_Empresa, Codigo_Filial, Dt_Inicio.ToString("yyyyMMdd", CultureInfo.InvariantCulture), Dt_Fim.ToString("yyyyMMdd", CultureInfo.InvariantCulture))
 
                 Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, RsTmp, Sql)
                 Sql = String.Empty
 
+                Try
                 If RsTmp.RecordCount > 0 Then
 
                     MsgBox("PRÉ-VENDAS PENDENTES!" & vbNewLine & "O SISTEMA REALIZARÁ A EMISSÃO/CANCELAMENTO AUTOMÁTICO DAS PRÉ-VENDAS PENDENTES.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
@@ -232,7 +233,9 @@ Partial Public Class frm_Principal
 
                 End If
 
-                RsTmp.Close()
+                Finally
+                    RsTmp.Close()
+                End Try
                 RsTmp = Nothing
                 Sql = Nothing
 
