@@ -173,6 +173,7 @@ Partial Public Class frm_Principal
                 ' Finds this form's window by its caption, so it depends on Me.Text matching the
                 ' window title.
                 AppHandle = FindWindow(vbNullString, Me.Text)
+                Activate()
 
             End If
 
