@@ -9,6 +9,7 @@ Partial Public Class frm_Principal
     ''' </summary>
     Private Function Documento_NotaFiscal_Numero_NFCe_SAT_CFe() As Byte
         Dim _Retorno As Long = 1
+        Dim _Numero_Reservado As Boolean = False
         Try
             'BUSCA O ÚLTIMO NUMERO DE CUPOM FISCAL CONTROLADO POR FILIAL
             Dim _DataSet As New ADODB.Recordset
@@ -74,6 +75,7 @@ Partial Public Class frm_Principal
                         ' The number shown is the series' last number plus one, so a last note of
                         ' 150 gives 151. Because of ISNULL, a null last number gives 1.
                         st_NrDocumeto.Text = .Fields("NR_DOCUMENTO").Value + 1
+                        _Numero_Reservado = True
 
                     End If
 
@@ -91,7 +93,7 @@ Partial Public Class frm_Principal
                 .Close()
             End With
 
-            If Not IsNumeric(st_NrDocumeto.Text) AndAlso
+            If _Numero_Reservado AndAlso
                 _Retorno = 1 Then
 
                 With _DataSet
@@ -168,7 +170,8 @@ Partial Public Class frm_Principal
             Documento_NotaFiscal_Numero_NFCe_SAT_CFe = _Retorno
 
         Catch ex As Exception
-            ' Any exception ends here with 0 and no message shown.
+            ' Any exception ends here with 0 after Trata_Erros reports it.
+            Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
             _Retorno = 0
             Documento_NotaFiscal_Numero_NFCe_SAT_CFe = _Retorno
         End Try
@@ -310,10 +313,10 @@ Partial Public Class frm_Principal
             End If
             Vl_Total = CalcularValorComPrecisao(CDbl(Nr_Quantidade) * CDbl(Vl_Unitario))
             Dim spt = Split(Vl_Total, ",")
-            ' CDbl(spt(1)) > 2 compares the decimal digits as a number, not their count. So
-            ' "12,345" is cut to "12,34", while "12,02" is kept. The cut truncates, never rounds,
-            ' and it assumes a comma decimal separator.
-            If (spt.Length > 1) AndAlso (CDbl(spt(1)) > 2) Then
+            ' spt(1).Length > 2 checks the count of decimal digits. So "12,345" is cut to
+            ' "12,34" and "12,001" to "12,00", while "12,02" is kept. The cut truncates, never
+            ' rounds, and it assumes a comma decimal separator.
+            If (spt.Length > 1) AndAlso (spt(1).Length > 2) Then
                 _Retorno = spt(0) & "," & Mid(spt(1), 1, 2)
             Else
                 _Retorno = Vl_Total
