@@ -173,8 +173,8 @@ Partial Public Class frm_Principal
                         ' Produces one line such as "Val Aprox Tributos
                         ' R$12.34(18.00%)Fonte:Propria".
                         Variaveis.Mensagem_Padrao_Lei_Transparencia_Um = "Val Aprox Tributos R$" _
-                                                                         & Replace(Format(CDbl(Variaveis.Valor_Tributos_Cupom), "0.00"), ",", ".") & "(" _
-                                                                         & Replace(Format(CDbl(Variaveis.Aliquota_Tributos_Cupom), "0.00"), ",", ".") & "%)Fonte:Propria"
+                                                                         & Replace(Format(CDbl(Variaveis.Valor_Tributos_Cupom_Proprio), "0.00"), ",", ".") & "(" _
+                                                                         & Replace(Format(CDbl(Variaveis.Aliquota_Tributos_Cupom_Proprio), "0.00"), ",", ".") & "%)Fonte:Propria"
 
                 End Select
 
@@ -417,7 +417,7 @@ Partial Public Class frm_Principal
             serieImpressoraCrypto = crypto.clsCrypto(Variaveis.Nr_Fabricacao, True)
             vlGtImpressoraCrypto = crypto.clsCrypto(Vl_GT, True)
 
-            numeroSerieImpressora = crypto.clsCrypto(Vl_GT, False)
+            numeroSerieImpressora = Variaveis.Nr_Fabricacao
 
             ' Recovery path: when this printer's serial, in stored form, is listed under "ECF
             ' Autorizada" but the file lacks a serial or a GT, the current values are written
