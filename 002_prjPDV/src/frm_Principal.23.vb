@@ -165,6 +165,7 @@ Partial Public Class frm_Principal
                     ' ReadLine returns Nothing at end of file, and the body still runs once before
                     ' the check, so every printer also gets one final empty line. Trim(Nothing) is
                     ' "" for the Epson branch.
+                    Try
                     Do
 
                         Linha = TemporarioTEF.ReadLine()
@@ -218,12 +219,14 @@ Partial Public Class frm_Principal
                         End Select
 
                     Loop While Linha IsNot Nothing
+                    Finally
 
                     TemporarioTEF.Close()
 
                     If File.Exists(My.Application.Info.DirectoryPath & "\" & NomeArquivoTemporarioTEF & ".txt") Then
                         File.Delete(My.Application.Info.DirectoryPath & "\" & NomeArquivoTemporarioTEF & ".txt")
                     End If
+                    End Try
 
                     Select Case Codigo_Modelo_Impressora
 
