@@ -52,6 +52,8 @@ Partial Public Class frm_Principal
 
                     MsgBox(transacaoCancelamento.TextoOperador, vbInformation + vbOKOnly, My.Application.Info.Title)
 
+                    ImpressoraECF.TEF.TravarTeclado(False)
+
                     Exit Function
 
                 ElseIf transacaoCancelamento.TextoOperador = "OPERACAO FINALIZADA - OF" Then
@@ -61,6 +63,8 @@ Partial Public Class frm_Principal
                     Me.lbl_Produto.Text = transacaoCancelamento.TextoOperador
 
                     MsgBox(transacaoCancelamento.TextoOperador, vbInformation + vbOKOnly, My.Application.Info.Title)
+
+                    ImpressoraECF.TEF.TravarTeclado(False)
 
                     Exit Function
 
@@ -72,6 +76,8 @@ Partial Public Class frm_Principal
 
                     MsgBox(transacaoCancelamento.TextoOperador, vbInformation + vbOKOnly, My.Application.Info.Title)
 
+                    ImpressoraECF.TEF.TravarTeclado(False)
+
                     Exit Function
 
                 ElseIf transacaoCancelamento.TextoOperador = "OPERACAO CANCELADA" Then
@@ -81,6 +87,8 @@ Partial Public Class frm_Principal
                     Me.lbl_Produto.Text = transacaoCancelamento.TextoOperador
 
                     MsgBox(transacaoCancelamento.TextoOperador, vbInformation + vbOKOnly, My.Application.Info.Title)
+
+                    ImpressoraECF.TEF.TravarTeclado(False)
 
                     Exit Function
 
@@ -92,6 +100,8 @@ Partial Public Class frm_Principal
 
                     MsgBox(transacaoCancelamento.TextoOperador, vbInformation + vbOKOnly, My.Application.Info.Title)
 
+                    ImpressoraECF.TEF.TravarTeclado(False)
+
                     Exit Function
 
                 ElseIf transacaoCancelamento.TextoOperador = "Inicialização___Ok." Then
@@ -101,6 +111,8 @@ Partial Public Class frm_Principal
                     Me.lbl_Produto.Text = transacaoCancelamento.TextoOperador
 
                     MsgBox(transacaoCancelamento.TextoOperador, vbInformation + vbOKOnly, My.Application.Info.Title)
+
+                    ImpressoraECF.TEF.TravarTeclado(False)
 
                     Exit Function
 
@@ -112,6 +124,8 @@ Partial Public Class frm_Principal
 
                     MsgBox(transacaoCancelamento.TextoOperador, vbInformation + vbOKOnly, My.Application.Info.Title)
 
+                    ImpressoraECF.TEF.TravarTeclado(False)
+
                     Exit Function
 
                 ElseIf transacaoCancelamento.TextoOperador = "Senha inválida !" Then
@@ -121,6 +135,8 @@ Partial Public Class frm_Principal
                     Me.lbl_Produto.Text = transacaoCancelamento.TextoOperador
 
                     MsgBox(transacaoCancelamento.TextoOperador, vbInformation + vbOKOnly, My.Application.Info.Title)
+
+                    ImpressoraECF.TEF.TravarTeclado(False)
 
                     Exit Function
 
@@ -227,9 +243,9 @@ Partial Public Class frm_Principal
 
             Case TipoPesquisarProduto.tcpCodigoIdentificacaoProduto
 
-                If X_Pesquisa_Codigo_Identificacao_Vinculados Then
+                If X_Pesquisar_Codigo_Identificacao Then
 
-                    If X_Pesquisar_Codigo_Identificacao Then
+                    If X_Pesquisa_Codigo_Identificacao_Vinculados Then
 
                         Dim tItens_Vinculados As String = Get_Materiais_Codigo_Identificacao(txt_Codigo_Barra.Text, False, "MATERIAIS")
 
