@@ -16,6 +16,8 @@ Partial Public Class frm_Principal
     ''' </summary>
     Private Sub Gerar_Recibo_Adiantamento_TEF()
 
+        Dim RsTRF As New Recordset
+
         Try
 
             ' Zero or a negative code means no pending advance. Nothing is printed or recorded,
@@ -24,7 +26,6 @@ Partial Public Class frm_Principal
 
             st_Status.Text = "Aguarde... Buscando Transferência Adiantamento TEF."
 
-            Dim RsTRF As New Recordset
             Dim Sql As String = String.Empty
             Dim Texto As String = String.Empty
 
@@ -302,6 +303,8 @@ Partial Public Class frm_Principal
 
         Catch ex As Exception
             lbl_Produto.Text = ex.Message
+        Finally
+            If RsTRF.State = ObjectStateEnum.adStateOpen Then RsTRF.Close()
         End Try
 
     End Sub
