@@ -414,7 +414,7 @@ Partial Public Class frm_Principal
                             st_Fiscal = Space(12)
                             iRetorno = rCFSubTotal_ECF_Daruma(st_Fiscal)
                             If iRetorno <> 1 Then DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
-                            st_Fiscal = Val(st_Fiscal)
+                            st_Fiscal = Format(Val(st_Fiscal), "000")
                             st_Fiscal = Format(CDbl(Mid(st_Fiscal, 1, Len(st_Fiscal) - 2) & "," & Microsoft.VisualBasic.Right(st_Fiscal, 2)), "Standard")
                             If st_Fiscal <= 0 Then Exit Sub
                             Centra_Pesquisa_Sem_Maximizar(frm_Descontos)
