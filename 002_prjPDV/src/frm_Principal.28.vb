@@ -6,10 +6,11 @@ Partial Public Class frm_Principal
     Private Sub Recebimento_Avulso_TEF(Optional ByVal X_Adiantamento As Boolean = False)
         '
         Dim i_Qtd_Digitos As Integer
+        Dim Adiantamento_TEF As frm_Adiantamento_TEF = Nothing
         '
         Try
             ' Created on every call, but shown and used only when X_Adiantamento is true.
-            Dim Adiantamento_TEF As New frm_Adiantamento_TEF
+            Adiantamento_TEF = New frm_Adiantamento_TEF
             '
             X_Adiantamento_TEF = X_Adiantamento
             '
@@ -466,6 +467,14 @@ Envia_NC_TEF_Epson:
                         '
                         X_Valor = CStr(vr_Valor)
                         iRetorno = Elgin_RecebimentoNaoFiscal(Ds_Indice_Totalizador_Nao_Fiscal, X_Valor, vr_Pagamento(1))
+                        '
+                        If iRetorno <> 1 Then
+                            '
+                            Elgin_Verifica_iRetorno_Impressora("Recebimento Avulso TEF - Elgin_RecebimentoNaoFiscal")
+                            '
+                            Exit Sub
+                            '
+                        End If
 RETORNA_NUMERO_CUPOM_Sweda720WlsEmbratechG5P:
                         'RETORNA O NUMERO DO CUPOM
                         vr_NumeroCupom = Space(6)
@@ -544,9 +553,6 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                         'RETORNA O NUMERO DO CUPOM
                         vr_NumeroCupom = Space(7)
                         iRetorno = Pririro_FI_NumeroCupom(vr_NumeroCupom)
-                        ' CInt drops the leading zeros of the seven-character buffer, e.g.
-                        ' "0001234" becomes "1234".
-                        vr_NumeroCupom = CInt(vr_NumeroCupom)
                         '
                         If iRetorno <> 1 Then
                             '
@@ -555,6 +561,9 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                             Exit Sub
                             '
                         End If
+                        ' CInt drops the leading zeros of the seven-character buffer, e.g.
+                        ' "0001234" becomes "1234".
+                        vr_NumeroCupom = CInt(vr_NumeroCupom)
                     Case Is = 11
                         Dim dDataEmissao As String = String.Empty
                         Dim dHoraEmissao As String = String.Empty
@@ -601,8 +610,8 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                 If txt_Codigo_Barra.Enabled Then _
                 txt_Codigo_Barra.Focus()
                 '
-                If X_Adiantamento_TEF Then
-                    ' The advance's receivable and transfer rows get the receipt number as their
+                If X_Adiantamento_TEF AndAlso Trim(vr_NumeroCupom) <> "" Then
+                    ' When a receipt number exists, the advance's receivable and transfer rows get it as their
                     ' document number before the card transaction runs. CDbl needs vr_NumeroCupom
                     ' to be numeric.
                     st_Status.Text = "Aguarde... Atualizando Documento Título a Receber."
@@ -977,6 +986,8 @@ RETORNA_NUMERO_CUPOM_Sweda3:
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " &
             System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
             '
+        Finally
+            If Adiantamento_TEF IsNot Nothing Then Adiantamento_TEF.Dispose()
         End Try
         ' 
     End Sub
