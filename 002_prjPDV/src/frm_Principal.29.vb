@@ -125,6 +125,7 @@ Partial Public Class frm_Principal
                 End If
 
                 If Funcoes.verificaEntidadeEstrangeira(codigoEntidade) Then
+                    If queryWhere.Length = 0 Then Return 0
                     queryFinale = $"SELECT CD_CONTA FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE ({queryWhere.ToString}) AND (X_ATRIBUTO = 1) AND (CD_EMPRESA = " & Variaveis.Codigo_Empresa & ")"
                 Else
                     If usaMatriz Then
