@@ -88,7 +88,7 @@ Partial Public Class frm_Principal
                     Exit Sub
                 End If
 
-                If Variaveis.X_Bloquear_Registros_Edicao AndAlso IsNumeric(_orcamentoRepositorio.NumeroRegistroBloqueadoEdicao) AndAlso IsNumeric(_orcamentoRepositorio.CodigoUsuarioEditandoRegistro) AndAlso _orcamentoRepositorio.CodigoUsuarioEditandoRegistro = Variaveis.Codigo_Usuario Then
+                If Variaveis.X_Bloquear_Registros_Edicao AndAlso IsNumeric(_orcamentoRepositorio.NumeroRegistroBloqueadoEdicao) AndAlso IsNumeric(_orcamentoRepositorio.CodigoUsuarioEditandoRegistro) AndAlso _orcamentoRepositorio.CodigoUsuarioEditandoRegistro <> Variaveis.Codigo_Usuario Then
                     st_Status.Text = "Aguarde... Buscando Código Usuário Edição Dados."
 
                     Dim Usuario As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "DS_LOGIN", "TBL_USUARIOS", String.Format("CD_CODUSUARIO = {0}", _orcamentoRepositorio.CodigoUsuarioEditandoRegistro), "", "", False)
@@ -337,8 +337,8 @@ Partial Public Class frm_Principal
                 End If
 
                 ' The lock check needs the lock setting on, both lock fields numeric, and the
-                ' editing user's code equal to Variaveis.Codigo_Usuario.
-                If Variaveis.X_Bloquear_Registros_Edicao AndAlso (IsNumeric(Rst.Fields("NR_REGISTRO_BLOQUEADO_EDICAO").Value) And IsNumeric(Rst.Fields("CD_USUARIO_EDITANDO_REGISTRO").Value)) AndAlso Rst.Fields("CD_USUARIO_EDITANDO_REGISTRO").Value = Variaveis.Codigo_Usuario Then
+                ' editing user's code different from Variaveis.Codigo_Usuario.
+                If Variaveis.X_Bloquear_Registros_Edicao AndAlso (IsNumeric(Rst.Fields("NR_REGISTRO_BLOQUEADO_EDICAO").Value) And IsNumeric(Rst.Fields("CD_USUARIO_EDITANDO_REGISTRO").Value)) AndAlso Rst.Fields("CD_USUARIO_EDITANDO_REGISTRO").Value <> Variaveis.Codigo_Usuario Then
                     st_Status.Text = "Aguarde... Buscando Código Usuário Edição Dados."
                     DavOs = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "DS_LOGIN", "TBL_USUARIOS", "CD_CODUSUARIO = " & Rst.Fields("CD_USUARIO_EDITANDO_REGISTRO").Value, "", "", False)
                     MsgBox("REGISTRO BLOQUEADO!" & ControlChars.NewLine &
@@ -453,11 +453,11 @@ Partial Public Class frm_Principal
                 If utilizaPlacaKmObsOS Then
                     Dim obsOs As String = BuscarPlacaKmOrdemServico(Codigo_DavOs)
                     Dim obsOsSql As String = Replace(obsOs, "'", "''")
-                    ' An empty or NULL DS_OBS takes the OS text. A DS_OBS matching ' - Ordem de
+                    ' An empty or NULL DS_OBS takes the OS text. A DS_OBS containing ' - Ordem de
                     ' Serviço Nr. ' has that text stripped and the OS text added. Anything else
                     ' gets the OS text appended after a CR LF line break. For example, 'X' becomes
                     ' 'X' + CRLF + 'OS:15 PLACA:ABC1234 KM:5200'.
-                    RepositorioBaseEmpresarial.ObterInstancia.Query($"UPDATE TBL_PDV SET DS_OBS = IIF(DS_OBS IS NULL OR DS_OBS = '', '{obsOsSql}', IIF((DS_OBS LIKE ' - Ordem de Serviço Nr. '), REPLACE(DS_OBS, ' - Ordem de Serviço Nr. ', '') +'{obsOsSql}', DS_OBS + CHAR(13)+CHAR(10) + '{obsOsSql}') ) WHERE CD_PDV = {st_PDV.Text}")
+                    RepositorioBaseEmpresarial.ObterInstancia.Query($"UPDATE TBL_PDV SET DS_OBS = IIF(DS_OBS IS NULL OR DS_OBS = '', '{obsOsSql}', IIF((DS_OBS LIKE '% - Ordem de Serviço Nr. %'), REPLACE(DS_OBS, ' - Ordem de Serviço Nr. ', '') +'{obsOsSql}', DS_OBS + CHAR(13)+CHAR(10) + '{obsOsSql}') ) WHERE CD_PDV = {st_PDV.Text}")
                     'valor informado pela entidade de orçamento para gravar no banco quando for finalizado
                     Variaveis.observacaoDav_DavOs = obsOs
                 End If
@@ -475,14 +475,16 @@ Partial Public Class frm_Principal
                 MsgBox("DAV-OS NÃO IMPORTADA!", vbExclamation, My.Application.Info.Title)
             End If
 
-            ' This point is reached only when no early Exit Sub ran. Those exits leave Rst open
-            ' and Codigo_Pesquisado set.
+            ' This point is reached only when no early Exit Sub ran. Those exits leave
+            ' Codigo_Pesquisado set; Rst is closed in the Finally block.
             Rst.Close()
             Rst = Nothing
             Variaveis.Codigo_Pesquisado = Nothing
             Sql = Nothing
         Catch ex As Exception
             Trata_Erros(ex.Message & ControlChars.NewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+        Finally
+            If Rst IsNot Nothing AndAlso (CInt(Rst.State) And CInt(ADODB.ObjectStateEnum.adStateOpen)) <> 0 Then Rst.Close()
         End Try
     End Sub
 
