@@ -15,9 +15,10 @@ Partial Public Class frm_Principal
     ''' </summary>
     Private Sub Gera_Pagamento_Avulso_TEF()
 
+        Dim rs_Tit_A_Receber, rs_Baixa_A_Receber As ADODB.Recordset
+
         Try
 
-            Dim rs_Tit_A_Receber, rs_Baixa_A_Receber As ADODB.Recordset
             Dim Parcela_Documento, SQL, Valor_Juros_Parcela, Total_Valor_Juros, String_Oper, Lancamentos_Gerados As String
             Dim Codigo_Cliente, Codigo_Conta_Contabil_Cliente As Integer
             Dim Item_Baixa, Moeda_Baixa As String
@@ -45,6 +46,7 @@ Partial Public Class frm_Principal
                 Lancamentos_Gerados = String.Empty
 
                 Dim Acumulador_Item As Integer = 0
+                Dim Lancamento_Oper As Object = Nothing
                 Codigo_Conta_Contabil_Cliente = 0
 
                 For z As Integer = 0 To cd_id_baixa_tef.Length - 1
@@ -112,6 +114,7 @@ Partial Public Class frm_Principal
                                 End If
 
                                 Codigo_Cliente = .Fields("CD_CLIENTE").Value
+                                Lancamento_Oper = .Fields("CD_LANCAMENTO").Value
                                 ' The client's ledger account goes on the settlement and is also
                                 ' passed to the operator receivable.
                                 Codigo_Conta_Contabil_Cliente = BuscarContaContabilCliente(Codigo_Cliente)
@@ -285,10 +288,10 @@ Partial Public Class frm_Principal
                 Next
 
                 ' In grouped mode one operator receivable is made after the loop. It uses the
-                ' launch of the last title read, the last ID and the accumulated total.
+                ' launch of the last title found, the last ID and the accumulated total.
                 If Variaveis.X_Agrupar_Lancamentos_Baixa_Multipla_Via_TEF Then
-                    If Variaveis.X_Gerar_CR_Operadora_Cartao_Baixa_Via_TEF Then
-                        Gera_Financeiro_Avulso_TEF(rs_Tit_A_Receber.Fields("CD_LANCAMENTO").Value, String_Oper, Variaveis.Codigo_Conta_Corrente_Recebimento_TEF, Total_Valor_Juros, Lancamentos_Gerados, Codigo_Conta_Contabil_Cliente, Parcela_Documento)
+                    If Variaveis.X_Gerar_CR_Operadora_Cartao_Baixa_Via_TEF AndAlso Lancamento_Oper IsNot Nothing Then
+                        Gera_Financeiro_Avulso_TEF(Lancamento_Oper, String_Oper, Variaveis.Codigo_Conta_Corrente_Recebimento_TEF, Total_Valor_Juros, Lancamentos_Gerados, Codigo_Conta_Contabil_Cliente, Parcela_Documento)
                     End If
                 End If
 
@@ -309,6 +312,8 @@ Partial Public Class frm_Principal
             End If
 
         Catch Erro As Exception
+            If rs_Tit_A_Receber IsNot Nothing AndAlso rs_Tit_A_Receber.State = 1 Then rs_Tit_A_Receber.Close()
+            If rs_Baixa_A_Receber IsNot Nothing AndAlso rs_Baixa_A_Receber.State = 1 Then rs_Baixa_A_Receber.Close()
             ' Any failure stops processing of the remaining IDs and is reported with this method's
             ' name.
             Trata_Erros(Erro.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
