@@ -169,7 +169,7 @@ Partial Public Class frm_Principal
                             If Month(Dt_Vencimento) = 2 Then
                                 Dt_Vencimento = ("28" & "/" & Month(Dt_Vencimento) & "/" & Year(Dt_Vencimento))
                             Else
-                                Dt_Vencimento = (Format(CDbl(Num_Prc), "00") & "/" & Format(Month(Dt_Vencimento), "00") & "/" & Format(Year(Dt_Vencimento), "0000"))
+                                Dt_Vencimento = New Date(Year(Dt_Vencimento), Month(Dt_Vencimento), Math.Min(CInt(Num_Prc), Date.DaysInMonth(Year(Dt_Vencimento), Month(Dt_Vencimento))))
                             End If
                         End If
                         ' The instalment always gets the current value of Vl_Pagamento_TEF_Avulso,
@@ -186,7 +186,7 @@ Partial Public Class frm_Principal
                             If Month(Dt_Vencimento) = 2 Then
                                 Dt_Vencimento = ("28" & "/" & Month(Dt_Vencimento) & "/" & Year(Dt_Vencimento))
                             Else
-                                Dt_Vencimento = (Format(CDbl(Num_Prc), "00") & "/" & Format(Month(Dt_Vencimento), "00") & "/" & Format(Year(Dt_Vencimento), "0000"))
+                                Dt_Vencimento = New Date(Year(Dt_Vencimento), Month(Dt_Vencimento), Math.Min(CInt(Num_Prc), Date.DaysInMonth(Year(Dt_Vencimento), Month(Dt_Vencimento))))
                             End If
                         End If
                         RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS SET VL_PARCELA = " & Replace(Vl_Pagamento_TEF_Avulso, ",", ".") & ", DT_VENCIMENTO = CONVERT(DATETIME, '" & Format(Dt_Vencimento, "yyyy/MM/dd") & "',102) WHERE CD_ID = " & Cd_Titulo_ARec_Prc)
