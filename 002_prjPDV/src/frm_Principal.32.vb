@@ -312,10 +312,10 @@ Partial Public Class frm_Principal
     Private Sub BuscarMelhorDiaVencimento()
         st_Status.Text = "Aguarde... Verificando se usa Melhor Dia Forma de Pagamento."
 
-        ' This filters by branch only, without the company code used in the other queries.
+        ' This filters by company and branch, like the other queries.
         X_Validar_Melhor_Forma_Pagamento = Funcoes.Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name,
                                                                       "X_VALIDAR_MELHOR_DIA_FORMA_PAGAMENTO", "TBL_PDV_CONFIGURACOES",
-                                                                      "CD_FILIAL = " & Codigo_Filial,
+                                                                      "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Codigo_Filial,
                                                                       "", "", False)
     End Sub
 
