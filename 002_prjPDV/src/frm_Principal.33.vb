@@ -121,10 +121,10 @@ Partial Public Class frm_Principal
     End Sub
 
     Private Function ValidarNfceEmContingencia() As Boolean
+        Dim rs_consulta As New ADODB.Recordset
         Try
             st_Status.Text = "AGUARDE... VALIDANDO NFCE(S) EM CONTINGÊNCIA."
 
-            Dim rs_consulta As New ADODB.Recordset
             Dim rs As ADODB.Recordset = rs_consulta
             rs.ActiveConnection = ConexaoBd.CnBanco
             ' A client-side cursor is needed for RecordCount below to return the real number of
@@ -157,6 +157,7 @@ Partial Public Class frm_Principal
             If rs.RecordCount > 0 Then
                 If (MsgBox($"Existem {rs.RecordCount} Cupons Fiscais Emitidos em Contingência, Pendentes de Transmissão.{vbNewLine}{vbNewLine}Verifique na tela de Gerenciamento de NFCe!", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.Yes) Then
                     Procedures.Centra_Detalhamento_Sem_Maximizar(frm_NFCe_Gerenciamento, 1L)
+                    rs_consulta.Close()
                     Return True
                 End If
             End If
@@ -167,6 +168,7 @@ Partial Public Class frm_Principal
 
             Return False
         Catch ex As Exception
+            If rs_consulta IsNot Nothing AndAlso rs_consulta.State <> ADODB.ObjectStateEnum.adStateClosed Then rs_consulta.Close()
             Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Function
@@ -197,7 +199,7 @@ Partial Public Class frm_Principal
                     streamWriterObj.Close()
                     streamWriterObj = Nothing
                 Catch
-                    streamWriterObj.Close()
+                    If streamWriterObj IsNot Nothing Then streamWriterObj.Close()
                     streamWriterObj = Nothing
                 End Try
             End If
