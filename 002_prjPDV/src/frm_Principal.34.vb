@@ -472,13 +472,16 @@ Partial Public Class frm_Principal
 
 			Try
 				Dim iRetorno_Status As String = String.Empty
-				' One-character buffer for the DLL to fill. The comparison below converts it to a
-				' number, and a value of 1 builds the till as closed.
+				' One-character buffer for the DLL to fill. The comparison below reads it as text,
+				' and a value of "1" builds the till as closed.
 				iRetorno_Status = Space(1)
 
 				Variaveis.iRetorno = Pririro_FI_VerificaZPendente(iRetorno_Status)
+				If Variaveis.iRetorno <> 1 Then
+					Pririro_Verifica_iRetorno_Impressora("Load Sistema - Pririro_FI_VerificaZPendente", True)
+				End If
 
-				If iRetorno_Status = 1 Then
+				If Trim(iRetorno_Status) = "1" Then
 					Montar_Caixa_Fechado_Global(False)
 				Else
 					Montar_Caixa_Aberto_Global(False)
