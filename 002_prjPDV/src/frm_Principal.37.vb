@@ -425,7 +425,7 @@ Partial Public Class frm_Principal
                         Sweda_Verifica_iRetorno_Impressora("Codigo Produto - ECF_VerificaEstadoImpressoraMFD")
                         Exit Sub
 
-                    ElseIf Variaveis.iSt1 <> 2 Then
+                    ElseIf (Variaveis.iSt1 And 2) = 0 Then
                         ' Cupom Fechado
                         Abrir_Cupom_Global(False)
 
@@ -657,7 +657,7 @@ Partial Public Class frm_Principal
                     ElseIf Len(txt_Codigo_Barra.Text) = 13 And Mid(txt_Codigo_Barra.Text, 1, 1) = 2 Then
                         Return TipoPesquisarProduto.tcpCodigoBalanca
 
-                    ElseIf Len(txt_Codigo_Barra.Text) >= 11 Or Len(txt_Codigo_Barra.Text <= 14) Then
+                    ElseIf Len(txt_Codigo_Barra.Text) >= 11 AndAlso Len(txt_Codigo_Barra.Text) <= 14 Then
                         Return TipoPesquisarProduto.tcpCodigoBarras
 
                     End If
