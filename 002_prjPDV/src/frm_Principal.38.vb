@@ -54,11 +54,12 @@ Partial Public Class frm_Principal
 
                 ' Re-checked after the advance check. An empty or zero amount stops here without
                 ' finishing the sale.
-                If String.IsNullOrEmpty(txt_VlPagar.Text) OrElse CDbl(txt_VlPagar.Text) = 0 Then Exit Sub
+                If String.IsNullOrEmpty(txt_VlPagar.Text) OrElse CDbl(txt_VlPagar.Text) = 0 Then Loading_Fim() : Exit Sub
 
                 If cbxGerarNFPafSC.Checked Then
                     If (String.IsNullOrWhiteSpace(txtNumeroDocumento.Text) OrElse String.IsNullOrWhiteSpace(txtSerieNota.Text)) Then
                         MsgBox("Não é possível finalizar cupom NF sem informar a série e documento", vbInformation, "Atenção")
+                        Loading_Fim()
                         Exit Sub
                     End If
                 End If
@@ -70,7 +71,7 @@ Partial Public Class frm_Principal
                 Select Case Codigo_Modelo_Impressora
                     Case 4, 8
                         Dim mStr2 As String = String.Empty
-                        If Not FiscNet_Obtem_Retornos(mStr2, "Codigo Produto", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) Then Exit Sub
+                        If Not FiscNet_Obtem_Retornos(mStr2, "Codigo Produto", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) Then Loading_Fim() : Exit Sub
 
                         'Estado da impressora (modo) byte. Regra: $GT 
                         'C n = 0 : Tensão de entrada na faixa de operação 
@@ -107,14 +108,14 @@ Partial Public Class frm_Principal
                         ' stops the sale when the check routine returns False.
                         If iRetorno <> 1 Then
                             'VERIFICO SE HOUVE ALGUM ERRO
-                            If Not Elgin_Verifica_iRetorno_Impressora("Iniciando Pagamento - Elgin_VerificaEstadoImpressoraMFD") Then Exit Sub
+                            If Not Elgin_Verifica_iRetorno_Impressora("Iniciando Pagamento - Elgin_VerificaEstadoImpressoraMFD") Then Loading_Fim() : Exit Sub
                         End If
 
                     Case 7 '"SWEDA/DARUMA"
                         iRetorno = ECF_ECF.ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                         If iRetorno <> 1 Then
                             'VERIFICO SE HOUVE ALGUM ERRO
-                            If Not Sweda_Verifica_iRetorno_Impressora("Iniciando Pagamento - ECF_VerificaEstadoImpressoraMFD") Then Exit Sub
+                            If Not Sweda_Verifica_iRetorno_Impressora("Iniciando Pagamento - ECF_VerificaEstadoImpressoraMFD") Then Loading_Fim() : Exit Sub
                         End If
 
                     Case 10 'PRIRIRO
@@ -124,12 +125,12 @@ Partial Public Class frm_Principal
                         ' failure stops the sale.
                         iRetorno = Pririro_ECF.Pririro_FI_NumeroSerieMFD(Nr_Fabricacao)
 
-                        If Not Pririro_Verifica_iRetorno_Impressora(mStr1, True) Then Exit Sub
+                        If Not Pririro_Verifica_iRetorno_Impressora(mStr1, True) Then Loading_Fim() : Exit Sub
 
                         iRetorno = Pririro_ECF.Pririro_FI_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                         If iRetorno <> 1 Then
                             'VERIFICO SE HOUVE ALGUM ERRO
-                            If Not Pririro_Verifica_iRetorno_Impressora("Iniciando Pagamento - PRIRIRO_FI_VerificaEstadoImpressoraMFD", True) Then Exit Sub
+                            If Not Pririro_Verifica_iRetorno_Impressora("Iniciando Pagamento - PRIRIRO_FI_VerificaEstadoImpressoraMFD", True) Then Loading_Fim() : Exit Sub
                         End If
 
                     Case Else
@@ -158,7 +159,7 @@ Partial Public Class frm_Principal
                 Formata_Campos()
 
                 ' Stone orders are closed only when a Stone key is configured and the total left
-                ' on screen is zero. Any exception here is discarded and never reaches
+                ' on screen is zero. Any exception here is reported through
                 ' Trata_Erros.
                 If Not IsNothing(_configuracaoFaturamento) AndAlso
                         Not String.IsNullOrEmpty(_configuracaoFaturamento.CodigoChaveStone) AndAlso
@@ -171,6 +172,7 @@ Partial Public Class frm_Principal
                             integracao.FechamentoPedidos(CInt(st_PDV.Text), False)
                         End If
                     Catch ex As Exception
+                        Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
                     End Try
                 End If
 
@@ -198,6 +200,7 @@ Partial Public Class frm_Principal
 
             Loading_Fim()
         Catch ex As Exception
+            txt_VlPagar.Enabled = True
             Loading_Fim()
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
@@ -238,11 +241,11 @@ Partial Public Class frm_Principal
             Dim integracaoStonePdvServico As New Mivorio.Empresarial.Negocios.Integracoes.Stone.Pdv.IntegracaoStonePdvServico(CInt(Variaveis.Codigo_Empresa), CInt(Variaveis.Codigo_Filial), Mivorio.Empresarial.DBO.RepositorioBaseEmpresarial.ObterInstancia, CInt(st_PDV.Text), CInt(Codigo_Usuario))
             integracaoStonePdvServico.FechamentoPedidos(CInt(st_PDV.Text), True)
             ' Removes this PDV's multiple-payment rows after the orders are closed. Any exception
-            ' in this block is discarded, and _cancelouPOS is then left unset.
+            ' in this block is reported, and _cancelouPOS is then left unset.
             _integracaoStone.ExlcuirMultiplasFormasPagamento(CInt(st_PDV.Text))
             _cancelouPOS = True
         Catch ex As Exception
-
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
 
