@@ -45,7 +45,7 @@ Partial Public Class frm_Principal
                         Cancelar_Pre_Venda_Mesclada()
                         st_Status.Text = "Aguarde... Cancelando PRÉ-VENDA Mesclados."
                         lbl_Produto.Text = "Aguarde... Cancelando PRÉ-VENDA Mesclados."
-                        RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV_PRE_VENDA SET CD_STATUS = 4 WHERE CD_PRE_VENDA = " & vx_Cd_Pre_Venda_Mescladas(vxy))
+                        If _preVendaMescladaCancelada Then RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV_PRE_VENDA SET CD_STATUS = 4 WHERE CD_PRE_VENDA = " & vx_Cd_Pre_Venda_Mescladas(vxy))
                     End If
                 Next vxy
                 Variaveis.Codigo_Pesquisado = vx_Cancela_Preventa_Aberto
@@ -61,10 +61,13 @@ Partial Public Class frm_Principal
         End Try
     End Sub
 
+    Private _preVendaMescladaCancelada As Boolean
+
     ''' <summary>
     ''' Função para cancelar os pre-vendas na nota
     ''' </summary>
     Private Sub Cancelar_Pre_Venda_Mesclada()
+        _preVendaMescladaCancelada = False
         Try
             If Get_Cupom_Aberto(True) Then Exit Sub
             Importar_Pre_Venda(True)
@@ -98,6 +101,7 @@ Partial Public Class frm_Principal
                     Cancelar_Cupom_Global(True, False)
 
             End Select
+            _preVendaMescladaCancelada = True
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
