@@ -381,7 +381,7 @@ Partial Public Class frm_Principal
                 Dim tipoValor = "$"
                 Dim Valores As String = Format(valorDesconto, "#,##0.00")
 
-                Call ECF_AcrescimoDescontoItemMFD(Item, tipoDesconto, tipoValor, Valores)
+                iRetorno = ECF_AcrescimoDescontoItemMFD(Item, tipoDesconto, tipoValor, Valores)
 
                 If iRetorno <> 1 Then
                     Call Sweda_Verifica_iRetorno_Impressora("Localiza DAV - ECF_AcrescimoDescontoItemMFD")
