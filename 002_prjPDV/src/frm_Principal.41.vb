@@ -216,8 +216,7 @@ Partial Public Class frm_Principal
                 Case 3 ' daruma
                     Variaveis.iRetorno = rStatusImpressora_DUAL_DarumaFramework()
 
-                    ' Any return other than 1 is reported as unexpected.
-                    If Variaveis.iRetorno = 1 Then
+                    ' Any return not listed below is reported as unexpected.
                         Select Case Variaveis.iRetorno
                             Case "0" : MsgBox("[0] - Impressora desligada", MsgBoxStyle.Information, "Daruma DLL Framework")
                             Case "1" : MsgBox("[1] - Impressora OK", MsgBoxStyle.Information, "Daruma DLL Framework")
@@ -228,10 +227,8 @@ Partial Public Class frm_Principal
                             Case "-50" : MsgBox("[-50] - Impressora OFFLINE", MsgBoxStyle.Information, "Daruma DLL Framework")
                             Case "-51" : MsgBox("[-51] - Impressora sem papel!", MsgBoxStyle.Information, "Daruma DLL Framework")
                             Case "-52" : MsgBox("[-52] - Impressora inicializando", MsgBoxStyle.Information, "Daruma DLL Framework")
+                            Case Else : MsgBox("Retorno não esperado", MsgBoxStyle.Information, "Daruma DLL Framework")
                         End Select
-                    Else
-                        MsgBox("Retorno não esperado", MsgBoxStyle.Information, "Daruma DLL Framework")
-                    End If
 
                 Case 10
                     Dim Flags As Integer
@@ -241,13 +238,13 @@ Partial Public Class frm_Principal
                     ' below still run on whatever Flags holds.
                     If Variaveis.iRetorno <> 1 Then Pririro_Verifica_iRetorno_Impressora("Pririro_FI_FlagsFiscais", False)
 
-                    ' Each test compares the whole Flags value with one number, so a value not
-                    ' listed here, including 0, shows no message.
-                    If Flags = 1 Then MsgBox("CUPOM FISCAL ABERTO.", MsgBoxStyle.Information, My.Application.Info.Title)
-                    If Flags = 2 Then MsgBox("Fechamento de formas de pagamento iniciado?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
-                    If Flags = 4 Then MsgBox("Horário de verão selecionado?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
-                    If Flags = 8 Then MsgBox("Já houve redução Z no dia?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
-                    If Flags = 32 Then MsgBox("Permite cancelar cupom fiscal?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
+                    ' The first tests check single bits of Flags; the last ones compare the whole
+                    ' value. A value of 0 shows no message.
+                    If (Flags And 1) = 1 Then MsgBox("CUPOM FISCAL ABERTO.", MsgBoxStyle.Information, My.Application.Info.Title)
+                    If (Flags And 2) = 2 Then MsgBox("Fechamento de formas de pagamento iniciado?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
+                    If (Flags And 4) = 4 Then MsgBox("Horário de verão selecionado?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
+                    If (Flags And 8) = 8 Then MsgBox("Já houve redução Z no dia?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
+                    If (Flags And 32) = 32 Then MsgBox("Permite cancelar cupom fiscal?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
                     If Flags = 33 Then MsgBox("Flag ECF?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
                     If Flags = 34 Then MsgBox("Flag ECF?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
                     If Flags = 35 Then MsgBox("Flag ECF?" & vbNewLine & Flags, MsgBoxStyle.Information, My.Application.Info.Title)
