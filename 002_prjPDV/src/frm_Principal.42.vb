@@ -63,7 +63,7 @@ Partial Public Class frm_Principal
             ' Encoding.ASCII writes every non-ASCII character as "?", so a header such as "DATA
             ' REDUÇÃO Z" comes out as "DATA REDU??O Z". Append is False, so a new run replaces the
             ' old content.
-            Dim sw As New StreamWriter(NomeArquivo, _
+            Using sw As New StreamWriter(NomeArquivo, _
                              False, _
                              Encoding.ASCII)
 
@@ -229,7 +229,7 @@ Partial Public Class frm_Principal
                     sw.WriteLine("TOTALIZADORES GERAIS")
                     sw.WriteLine(DadosUltimaReducao)
                     sw.WriteLine("DATA REDUCAO Z")
-                    sw.WriteLine(DataReducao, Hora_Reducao)
+                    sw.WriteLine(DataReducao & " " & Hora_Reducao)
                     sw.WriteLine("DATA DO MOVIMENTO")
                     sw.WriteLine(DataMovimento)
                     sw.Close()
@@ -296,7 +296,7 @@ Partial Public Class frm_Principal
                     sw.WriteLine(strDadosUltimaReducaoMFD)
 
                     sw.WriteLine("COO INCIAL E COO FINAL")
-                    sw.WriteLine(COO_Final_Reduzido, COO_Inicio_Reducao)
+                    sw.WriteLine(COO_Final_Reduzido & " " & COO_Inicio_Reducao)
 
                     sw.WriteLine("CONTADOR DE REINICIO")
                     sw.WriteLine(Cro)
@@ -305,7 +305,7 @@ Partial Public Class frm_Principal
                     sw.WriteLine(Coo)
 
                     sw.WriteLine("DATA REDUCAO Z")
-                    sw.WriteLine(dtDataReducao, dtHoraReducao)
+                    sw.WriteLine(dtDataReducao & " " & dtHoraReducao)
                     sw.WriteLine("DATA DO MOVIMENTO")
                     sw.WriteLine(DataMovimento)
                     sw.Close()
@@ -392,10 +392,10 @@ Partial Public Class frm_Principal
                     sw.WriteLine(DadosReducaoZ)
 
                     sw.WriteLine("DATA E HORA DO MOVIMENTO")
-                    sw.WriteLine(DataMov, HoraMov)
+                    sw.WriteLine(DataMov & " " & HoraMov)
 
                     sw.WriteLine("DATA REDUÇÃO Z")
-                    sw.WriteLine(DataMov, HoraMov)
+                    sw.WriteLine(DataMov & " " & HoraMov)
 
                     sw.WriteLine("DATA DO MOVIMENTO")
                     sw.WriteLine(sDataMovimentoUltimaReducao)
@@ -456,10 +456,12 @@ Partial Public Class frm_Principal
 
                     DataReducao = Format(CDate(DataReducao), "dd/MM/yyyy")
 
-                    ' If field 56 is anything other than "010101", DATA DO MOVIMENTO is written
-                    ' empty.
+                    ' If field 56 is "010101", DataMov is written as DATA DO MOVIMENTO; otherwise
+                    ' field 56 itself is written.
                     If Array(56) = "010101" Then
                         DataMovimento = DataMov
+                    Else
+                        DataMovimento = Array(56)
                     End If
 
                     sw.WriteLine("NUMERO DE REDUCOES")
@@ -469,10 +471,10 @@ Partial Public Class frm_Principal
                     sw.WriteLine(DadosReducao)
 
                     sw.WriteLine("DATA E HORA DO MOVIMENTO")
-                    sw.WriteLine(DataMov, HoraMov)
+                    sw.WriteLine(DataMov & " " & HoraMov)
 
                     sw.WriteLine("COO INCIAL E COO FINAL")
-                    sw.WriteLine(COOInicialFinal, COOFinalUltimaReducao)
+                    sw.WriteLine(COOInicialFinal & " " & COOFinalUltimaReducao)
 
                     sw.WriteLine("DATA REDUÇÃO Z")
                     sw.WriteLine(DataReducao)
@@ -502,20 +504,22 @@ Partial Public Class frm_Principal
                     sw.WriteLine(DadosReducaoZ)
 
                     sw.WriteLine("DATA E HORA DO MOVIMENTO")
-                    sw.WriteLine(DataMov, HoraMov)
+                    sw.WriteLine(DataMov & " " & HoraMov)
 
                     sw.WriteLine("DATA REDUÇÃO Z")
-                    sw.WriteLine(DataMov, HoraMov)
+                    sw.WriteLine(DataMov & " " & HoraMov)
 
                     sw.WriteLine("DATA DO MOVIMENTO")
                     sw.WriteLine(sDataMovimentoUltimaReducao)
 
                     sw.Close()
             End Select
+            End Using
 
             sRetorno = Busca_DataHora_Servidor(4)
 
             If IO.File.Exists("C:\DADOS_ULTIMA_REDUCAO_Z.txt") Then
+                IO.File.Delete(My.Application.Info.DirectoryPath + "\Arquivos\DADOS_ULTIMA_REDUCAO_Z.txt")
                 IO.File.Move("C:\DADOS_ULTIMA_REDUCAO_Z.txt", My.Application.Info.DirectoryPath + "\Arquivos\DADOS_ULTIMA_REDUCAO_Z.txt")
             End If
 
@@ -610,7 +614,7 @@ Partial Public Class frm_Principal
     End Sub
 
 
-    Private Sub mnu_Outras_Funcoes_ConfigurarIndicadorPresenca_Click(sender As Object, e As EventArgs) Handles mnu_Outras_Funcoes_IniciarVenda.Click
+    Private Sub mnu_Outras_Funcoes_ConfigurarIndicadorPresenca_Click(sender As Object, e As EventArgs) Handles mnu_Outras_Funcoes_ConfigurarIndicadorPresenca.Click
         Try
             If Not mnu_Outras_Funcoes_ConfigurarIndicadorPresenca.Enabled Then Exit Sub
             Call Centra_Pesquisa_Sem_Maximizar(frmIdentificadorPresenca)
