@@ -30,8 +30,8 @@ Partial Public Class frm_Principal
     ''' </summary>
     Public Sub Gera_Desdobramento_Custos_Automatico(Cod_Lancamento As String)
 
-        Dim Rst_Listar As ADODB.Recordset
-        Dim Rst_Gravacao As ADODB.Recordset
+        Dim Rst_Listar As ADODB.Recordset = Nothing
+        Dim Rst_Gravacao As ADODB.Recordset = Nothing
 
         Dim Sql_Cmd As String = String.Empty
         Dim Cod_Custo As Long
@@ -162,6 +162,11 @@ Partial Public Class frm_Principal
             st_Status.Text = "Pronto."
 
         Catch Ex As Exception
+            If Rst_Gravacao IsNot Nothing AndAlso Rst_Gravacao.State = 1 Then
+                If Rst_Gravacao.EditMode <> ADODB.EditModeEnum.adEditNone Then Rst_Gravacao.CancelUpdate()
+                Rst_Gravacao.Close()
+            End If
+            If Rst_Listar IsNot Nothing AndAlso Rst_Listar.State = 1 Then Rst_Listar.Close()
             Call Trata_Erros(Ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try
 
@@ -251,7 +256,7 @@ Partial Public Class frm_Principal
                     ' sequence.
                     Urano_ECF.DLLG2_DefineTimeout(Variaveis.iRetorno_FiscNet, 120)
                     Try
-                        If Not IsNumeric(iRetorno) Or CDbl(iRetorno) = 0 Then
+                        If Not IsNumeric(iRetorno) OrElse CDbl(iRetorno) = 0 Then
                             Call Urano_ECF.FiscNet_Limpa_Parametros()
                             Urano_ECF.DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "NomeGerencial", "P. Configuracao", 7)
                             Urano_ECF.DLLG2_ExecutaComando(Variaveis.iRetorno_FiscNet, "AbreGerencial")
