@@ -128,7 +128,7 @@ Partial Public Class frm_Principal
 
             Else
 
-                Dim nrColunas As Object = listagemConfiguracoesGrid.FirstOrDefault()?.NR_COLUNAS
+                Dim nrColunas As Object = listagemConfiguracoesGrid.FirstOrDefault(Function(c) CStr(c.DS_NOME_GRID) = dgv_Produtos.Name)?.NR_COLUNAS
 
                 ' The layout is rebuilt only when the saved column count differs from the grid's.
                 ' Renaming or reordering columns with the same count is not detected.
