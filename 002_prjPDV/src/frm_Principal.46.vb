@@ -242,9 +242,9 @@ Partial Public Class frm_Principal
             Select Case Variaveis.Codigo_Modelo_Impressora
                 Case 1 ' Pririro
                     Variaveis.iRetorno = pririro_ECF.Pririro_FI_FlagsFiscais(Flags_Fiscais)
-                    ' Only a flags value equal to 4 counts as programmed; any other value,
-                    ' whatever else it holds, shows as not programmed.
-                    If Flags_Fiscais <> 4 Then
+                    ' Only a flags value with bit 4 set counts as programmed, whatever else it
+                    ' holds.
+                    If (Flags_Fiscais And 4) = 0 Then
                         MsgBox("RELÓGIO DA IMPRESSORA NÃO PROGRAMADO PARA HORÁRIO DE VERÃO.", vbInformation,
                                My.Application.Info.Title)
                     Else
@@ -266,10 +266,6 @@ Partial Public Class frm_Principal
                     Cod_Retorno = CStr(108)
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.rRetornarInformacao_ECF_Daruma(Cod_Retorno,
                                                                                             Retorno_Impressora)
-                    If Variaveis.iRetorno = 1 Then
-                    Else
-                        Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
-                    End If
                     If Retorno_Impressora = "0" Then
                         MsgBox("RELÓGIO DA IMPRESSORA NÃO PROGRAMADO PARA HORÁRIO DE VERÃO.", vbInformation,
                                My.Application.Info.Title)
@@ -300,7 +296,7 @@ Partial Public Class frm_Principal
                     End If
                 Case 6 ' Elgin
                     Variaveis.iRetorno = elgin_ecf.Elgin_FlagsFiscais(Flags_Fiscais)
-                    If Flags_Fiscais <> 4 Then
+                    If (Flags_Fiscais And 4) = 0 Then
                         MsgBox("RELÓGIO DA IMPRESSORA NÃO PROGRAMADO PARA HORÁRIO DE VERÃO.", vbInformation,
                                My.Application.Info.Title)
                     Else
@@ -331,7 +327,7 @@ Partial Public Class frm_Principal
                     End If
                 Case 10
                     Variaveis.iRetorno = pririro_ECF.Pririro_FI_FlagsFiscais(Flags_Fiscais)
-                    If Flags_Fiscais <> 4 Then
+                    If (Flags_Fiscais And 4) = 0 Then
                         MsgBox("RELÓGIO DA IMPRESSORA NÃO PROGRAMADO PARA HORÁRIO DE VERÃO.", vbInformation,
                                My.Application.Info.Title)
                     Else
