@@ -132,7 +132,7 @@ Partial Public Class frm_Principal
 
             ' Index 0 is never shown. Indexes 1 and 2 hold the equipment code and text; longer
             ' returns also carry the Sefaz code and text at 3 and 4.
-            If retorno.Length > 3 Then
+            If retorno.Length > 4 Then
                 Mensagem = "Equipamento retornou código: " & retorno(1) & vbNewLine &
                                        "Mensagem: " & retorno(2) & vbNewLine &
                                        "Sefaz retornou código: " & retorno(3) & vbNewLine &
