@@ -109,8 +109,8 @@ Partial Public Class frm_Principal
                     Loop While True
 
                 ' Model 11 follows model 9 but retries only once. On Yes the transmission form
-                ' opens again with no further status check, and execution goes on to the local
-                ' reversal.
+                ' opens again and the status is checked once more. If it still fails, the routine
+                ' ends with the document still authorized, before the local reversal.
                 Case 11
                     If Not Verificar_Status_NFCe_SAT_CFe(Me, st_PDV.Text, True) Then
                         'TENTAR CANCELAÇÃO NOVAMENTE
@@ -127,6 +127,10 @@ Partial Public Class frm_Principal
                             Else
                                 Variaveis.frm_Nome = Me.Name & "_Cancelar"
                                 Centra_Pesquisa_Sem_Maximizar(frm_SATCFe_Transmitir)
+                                If Not Verificar_Status_NFCe_SAT_CFe(Me, st_PDV.Text, True) Then
+                                    MsgBox("SAT CF-e NÃO CANCELADA!" & vbNewLine & "O DOCUMENTO ATUAL ESTÁ AUTORIZADO, PODENDO SER CANCELADO POSTERIORMENTE DE ACORDO COM O PRAZO DA LEGISLAÇÃO EM VIGOR.", vbExclamation, My.Application.Info.Title)
+                                    Exit Sub
+                                End If
                             End If
                         End If
                     Else
@@ -227,9 +231,9 @@ Partial Public Class frm_Principal
                 Case 10
                     iCOO = Space(7)
                     Variaveis.iRetorno = Pririro_FI_NumeroCupom(iCOO)
-                    ' The printer returns 7 characters, converted at once. For example, "0000456"
-                    ' becomes "456".
-                    iCOO = CInt(iCOO)
+                    ' The printer returns 7 characters, converted once the read succeeds. For
+                    ' example, "0000456" becomes "456".
+                    If Variaveis.iRetorno = 1 Then iCOO = CInt(iCOO)
                     If Not Variaveis.iRetorno = 1 Then
                         Loading_Fim()
                         pnl_Dados_Produto.Enabled = True
@@ -366,7 +370,7 @@ Partial Public Class frm_Principal
                     If Variaveis.iSt1 = 2 Then
                         Variaveis.iRetorno = Pririro_FI_CancelaCupom()
                     Else
-                        Pririro_FI_CancelaCupomCV0909(iCOO)
+                        Variaveis.iRetorno = Pririro_FI_CancelaCupomCV0909(iCOO)
                     End If
                     If Not Variaveis.iRetorno = 1 Then
                         Loading_Fim()
