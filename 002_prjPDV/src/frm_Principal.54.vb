@@ -106,8 +106,13 @@ Partial Public Class frm_Principal
                             isAutorizada = True
 
                             lblSucessoTransmissao.Text = nfe.Util.Validacoes.Retorno_Protocolo.Mensagem_Retorno
-                            Thread.Sleep(1000)
-                            lblSucessoTransmissao.Text = String.Empty
+                            Dim timerMensagem As New System.Windows.Forms.Timer With {.Interval = 1000}
+                            AddHandler timerMensagem.Tick, Sub()
+                                                               timerMensagem.Stop()
+                                                               timerMensagem.Dispose()
+                                                               lblSucessoTransmissao.Text = String.Empty
+                                                           End Sub
+                            timerMensagem.Start()
 
                             Variaveis.frm_Chamou = "frmNFCEAutomatica"
                             Dim opcoes As New Opcoes_Danfe(nfe.Util.Validacoes.Retorno_Protocolo.Mensagem_Retorno, 1, nfe.Util.Validacoes.Retorno_Protocolo.chNFe, _configuracaoFaturamento.ImprimirNfce)
