@@ -501,9 +501,9 @@ Partial Public Class frm_Principal
                 Case 7 'Sweda DLL
 
                     retornoRz = 0
-                    Variaveis.iRetorno = ECF_ECF.ECF_VerificaZPendente(CStr(wZPendente))
+                    Variaveis.iRetorno = ECF_ECF.ECF_VerificaZPendente(retornoRz)
 
-                    If wZPendente = 1 Then
+                    If retornoRz = 1 Then
                         Montar_Caixa_Fechado_Global(True)
                     Else
                         Montar_Caixa_Aberto_Global(False)
