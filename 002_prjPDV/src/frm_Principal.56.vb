@@ -195,6 +195,7 @@ Partial Public Class frm_Principal
                     Directory.CreateDirectory(CaminhoArquivoGerar.Replace("\", IO.Path.DirectorySeparatorChar))
 
                     Dim validarEnvio = False
+                    retorno = ""
 
                     ' The web service is only queried when a previous attempt left a status other
                     ' than 1 and a receipt. An answer of "1" marks the closing as already
