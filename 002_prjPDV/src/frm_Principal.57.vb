@@ -123,6 +123,7 @@ Partial Public Class frm_Principal
                 estoque.GerarArquivoEstoque(CInt(codigoImpressora), String.Format("{0}\Estoque Mensal {1}", arquivosEstoque, mesAnoEstoqueMensal), primeiroDiaDoMesAnterior.ToString("yyyy-MM-dd"), ultimoDiaDoMes.ToString("yyyy-MM-dd"), x509Collection)
             End If
 
+            Try
             Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rsMovimentacao, RetornarSqlPesquisaMovimentacaoEstoque(lancamento))
 
             If Not rsMovimentacao.RecordCount <= 0 Then
@@ -167,8 +168,10 @@ Partial Public Class frm_Principal
                     rsMovimentacao.MoveNext()
                 End While
             End If
+            Finally
+                If rsMovimentacao.State = 1 Then rsMovimentacao.Close()
+            End Try
 
-            rsMovimentacao.Close()
             rsMovimentacao = Nothing
             conexao = Nothing
             DadosDesenvolvedor = Nothing
@@ -474,15 +477,17 @@ Partial Public Class frm_Principal
         If Get_Cupom_Aberto(True) = False Then
             ' The printer's code reaches jalneMex.Variaveis.Codigo_Impressora through the connection.
             ArquivosConexao().Conectar(False)
-            Dim logReducaoZ As New frmLogReducaoZ(Variaveis.Codigo_Empresa, Variaveis.Codigo_Filial, jalneMex.Variaveis.Codigo_Impressora)
-            logReducaoZ.ShowDialog()
+            Using logReducaoZ As New frmLogReducaoZ(Variaveis.Codigo_Empresa, Variaveis.Codigo_Filial, jalneMex.Variaveis.Codigo_Impressora)
+                logReducaoZ.ShowDialog()
+            End Using
         End If
     End Sub
 
     Private Sub LogEstoqueToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles LogEstoqueToolStripMenuItem.Click
         If Get_Cupom_Aberto(True) = False Then
-            Dim logEstoque As New frmLogEstoque(Variaveis.Codigo_Empresa, Variaveis.Codigo_Filial)
-            logEstoque.ShowDialog()
+            Using logEstoque As New frmLogEstoque(Variaveis.Codigo_Empresa, Variaveis.Codigo_Filial)
+                logEstoque.ShowDialog()
+            End Using
         End If
     End Sub
 
