@@ -80,6 +80,7 @@ Partial Public Class frm_Principal
                                    "OS DADOS ATUAIS ESTÃO SENDO EDITADOS POR OUTRO USUÁRIO." & vbCrLf & _
                                    "CÓDIGO USUÁRIO: " & Cod_Usuario, MsgBoxStyle.Exclamation, My.Application.Info.Title)
                             Cod_Usuario = Nothing
+                            Rst_DAV.Close() : Rst_DAV = Nothing
                             Exit Sub
                         End If
                     End If
@@ -153,6 +154,7 @@ Partial Public Class frm_Principal
                 If Rst_PDV_IT.RecordCount > 0 Then
                     Dim Vl_Desconto As String = String.Empty
                     Dim Vl_Acrescimo As String = String.Empty
+                    Dim X_SubTotalizado_Cupom As Boolean = False
                     ' Only the first item row's CD_STATUS is checked. Status 2 blocks the import
                     ' only when TBL_PDV already has a numeric receipt number for it. Status 2
                     ' without one falls through and imports again.
@@ -162,12 +164,14 @@ Partial Public Class frm_Principal
                                 MsgBox("PRÉ-VENDA JÁ EMITIDA PARA O CUPOM FISCAL NR.: " & Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "NR_CUPOM_FISCAL", "TBL_PDV", "CD_PRE_VENDA = " & Rst_PDV_IT("CD_PRE_VENDA").Value, "", "", False), MsgBoxStyle.Exclamation, My.Application.Info.Title)
                             End If
                             Cd_Pre_Venda = 0
+                            Rst_PDV_IT.Close() : Rst_DAV.Close()
                             Exit Sub
                         End If
                     ElseIf Rst_PDV_IT("CD_STATUS").Value = 4 Then
                         If X_Reducao_Z = False Then
                             MsgBox("PRÉ-VENDA ENCONTRA-SE CANCELADA.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         End If
+                        Rst_PDV_IT.Close() : Rst_DAV.Close()
                         Exit Sub
                     End If
 
@@ -184,32 +188,34 @@ Partial Public Class frm_Principal
                         Case 1
                             If Not Variaveis.iRetorno = 1 Then
                                 Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - Pririro_FI_AberturaDoDia", False)
+                                Rst_PDV_IT.Close() : Rst_DAV.Close()
                                 Exit Sub
                             End If
                         Case 2
                         Case 3
                             If Not Variaveis.iRetorno = 1 Then DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
-                            If Not Variaveis.iRetorno = 1 Then Exit Sub
+                            If Not Variaveis.iRetorno = 1 Then Rst_PDV_IT.Close() : Rst_DAV.Close() : Exit Sub
                         Case 4
                         Case 5
                             If Not Variaveis.iRetorno = 0 Then Epson_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - EPSON_Obter_Estado_Cupom")
-                            If Not Variaveis.iRetorno = 0 Then Exit Sub
+                            If Not Variaveis.iRetorno = 0 Then Rst_PDV_IT.Close() : Rst_DAV.Close() : Exit Sub
                         Case 6
                             If Not Variaveis.iRetorno = 1 Then Elgin_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - Elgin_VerificaEstadoImpressoraMFD")
-                            If Not Variaveis.iRetorno = 1 Then Exit Sub
+                            If Not Variaveis.iRetorno = 1 Then Rst_PDV_IT.Close() : Rst_DAV.Close() : Exit Sub
                         Case 7
                             If Not Variaveis.iRetorno = 1 Then Sweda_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - ECF_VerificaEstadoImpressoraMFD")
-                            If Not Variaveis.iRetorno = 1 Then Exit Sub
+                            If Not Variaveis.iRetorno = 1 Then Rst_PDV_IT.Close() : Rst_DAV.Close() : Exit Sub
                         Case 8
                         Case 9
                         Case 10
                             If Not Variaveis.iRetorno = 1 Then
                                 Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - Pririro_FI_AberturaDoDia", False)
+                                Rst_PDV_IT.Close() : Rst_DAV.Close()
                                 Exit Sub
                             End If
                     End Select
                     'Verifica se foi aberto cupom Fiscal.
-                    If Not Get_Cupom_Aberto(False) Then Exit Sub
+                    If Not Get_Cupom_Aberto(False) Then Rst_PDV_IT.Close() : Rst_DAV.Close() : Exit Sub
 
                     ' The pre-sale is marked as imported only after the receipt is confirmed open.
                     ' If the opening fails, the pre-sale is left untouched and can be imported
@@ -243,6 +249,7 @@ Partial Public Class frm_Principal
                                     If lbl_VlSubTotal_Venda.Text > 0 Then
                                         Variaveis.iRetorno = Pririro_FI_SubTotalizaCupomMFD()
                                         If Not Variaveis.iRetorno = 1 Then Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar PRE VENDA - Pririro_FI_SubTotalizaCupomMFD", False)
+                                        X_SubTotalizado_Cupom = (Variaveis.iRetorno = 1)
                                     End If
                             End Select
                             RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV SET X_DESCONTO = 1 WHERE CD_PDV = " & st_PDV.Text)
@@ -282,7 +289,7 @@ Partial Public Class frm_Principal
                                                                   & "  WHERE CD_PDV = " & st_PDV.Text)
                                     Variaveis.X_Acrescimo_Importado = True
                                 Case 10
-                                    If lbl_VlSubTotal_Venda.Text > 0 Then
+                                    If lbl_VlSubTotal_Venda.Text > 0 AndAlso Not X_SubTotalizado_Cupom Then
                                         Variaveis.iRetorno = Pririro_FI_SubTotalizaCupomMFD()
                                         If Not Variaveis.iRetorno = 1 Then
                                             Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV - Pririro_FI_SubTotalizaCupomMFD()", False)
