@@ -287,12 +287,12 @@ Partial Public Class frm_Principal
                                                          "#,##0.00") & vbNewLine,
                                                          Pririro.Texto.TextoFormatado.TamanhoCaracter.Pequeno))
 
-                                    ' The payment description is looked up by st_PDV.Text, the
-                                    ' code shown on the form, not by Cod_Lancamento. All printer
+                                    ' The payment description is looked up by _CD_PDV, the code
+                                    ' of the sale being copied. All printer
                                     ' models use this same lookup.
                                     Msg_ECF.Adicionar(
                                                       New Pririro.Texto.TextoFormatado(
-                                                      Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & st_PDV.Text, "", "", False) & vbNewLine,
+                                                      Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & _CD_PDV, "", "", False) & vbNewLine,
                                                       Pririro.Texto.TextoFormatado.TamanhoCaracter.Pequeno))
 
                                     Msg_ECF.Adicionar(New Pririro.Texto.TextoFormatado(DS_CLIENTE & vbNewLine, Pririro.Texto.TextoFormatado.TamanhoCaracter.Pequeno))
@@ -418,7 +418,7 @@ Partial Public Class frm_Principal
                                     Texto = "TOTAL R$ " & Format(CDbl(VL_TOTAL_CUPOM) - CDbl(VL_DESCONTO) + CDbl(VL_ACRESCIMO) - VL_DESCONTO_ITEM + VL_ACRESCIMO_ITEM, "#,##0.00")
                                     iRetorno = iRGImprimirTexto_ECF_Daruma(Texto)
 
-                                    Texto = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & st_PDV.Text, "", "", False)
+                                    Texto = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & _CD_PDV, "", "", False)
                                     iRetorno = iRGImprimirTexto_ECF_Daruma(Texto)
 
                                     iRetorno = iRGImprimirTexto_ECF_Daruma(DS_CLIENTE)
@@ -486,10 +486,11 @@ Partial Public Class frm_Principal
                                     Call Urano_ECF.DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreGerencial")
 
                                     ' The only checked step in this branch. If AbreGerencial
-                                    ' fails, the method returns before any text is sent, leaving
-                                    ' Rst1 open. Later ImprimeTexto and EncerraDocumento results
+                                    ' fails, the method returns before any text is sent, closing
+                                    ' Rst1 first. Later ImprimeTexto and EncerraDocumento results
                                     ' are not checked.
                                     If Not Urano_ECF.FiscNet_Verifica_iRetorno_Impressora("Imprimir Cópia Cupom - DLLG2_ExecutaComando: AbreGerencial", True) Then
+                                        .Close()
                                         Exit Sub
                                     End If
 
@@ -582,7 +583,7 @@ Partial Public Class frm_Principal
                                     Call Urano_ECF.DLLG2_ExecutaComando(iRetorno_FiscNet, "ImprimeTexto")
 
                                     Call Urano_ECF.FiscNet_Limpa_Parametros()
-                                    Call Urano_ECF.DLLG2_AdicionaParam(iRetorno_FiscNet, "TextoLivre", Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & st_PDV.Text, "", "", False), 7)
+                                    Call Urano_ECF.DLLG2_AdicionaParam(iRetorno_FiscNet, "TextoLivre", Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & _CD_PDV, "", "", False), 7)
                                     Call Urano_ECF.DLLG2_ExecutaComando(iRetorno_FiscNet, "ImprimeTexto")
 
                                     Call Urano_ECF.FiscNet_Limpa_Parametros()
@@ -737,7 +738,7 @@ Partial Public Class frm_Principal
                                     Texto = "TOTAL R$ " & Format(CDbl(VL_TOTAL_CUPOM) - CDbl(VL_DESCONTO) + CDbl(VL_ACRESCIMO) - VL_DESCONTO_ITEM + VL_ACRESCIMO_ITEM, "#,##0.00")
                                     iRetorno = EPSON_NaoFiscal_Imprimir_LinhaEX(Texto)
 
-                                    Texto = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & st_PDV.Text, "", "", False)
+                                    Texto = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & _CD_PDV, "", "", False)
                                     iRetorno = EPSON_NaoFiscal_Imprimir_LinhaEX(Texto)
 
                                     iRetorno = EPSON_NaoFiscal_Imprimir_LinhaEX(DS_CLIENTE)
@@ -872,7 +873,7 @@ Partial Public Class frm_Principal
                                     Texto = "TOTAL R$ " & Format(CDbl(VL_TOTAL_CUPOM) - CDbl(VL_DESCONTO) + CDbl(VL_ACRESCIMO) - VL_DESCONTO_ITEM + VL_ACRESCIMO_ITEM, "#,##0.00")
                                     iRetorno = Elgin_UsaComprovanteNaoFiscalVinculado(Texto)
 
-                                    Texto = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & st_PDV.Text, "", "", False)
+                                    Texto = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & _CD_PDV, "", "", False)
                                     iRetorno = Elgin_UsaComprovanteNaoFiscalVinculado(Texto)
 
                                     iRetorno = Elgin_UsaComprovanteNaoFiscalVinculado(DS_CLIENTE)
@@ -1011,7 +1012,7 @@ Partial Public Class frm_Principal
                                     Texto = "TOTAL R$ " & Format(CDbl(VL_TOTAL_CUPOM) - CDbl(VL_DESCONTO) + CDbl(VL_ACRESCIMO) - VL_DESCONTO_ITEM + VL_ACRESCIMO_ITEM, "#,##0.00") & vbNewLine
                                     iRetorno = ECF_UsaComprovanteNaoFiscalVinculado(Texto)
 
-                                    Texto = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & st_PDV.Text, "", "", False) & vbNewLine
+                                    Texto = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & _CD_PDV, "", "", False) & vbNewLine
                                     iRetorno = ECF_UsaComprovanteNaoFiscalVinculado(Texto)
 
                                     ' Client and CPF/CNPJ share one line. DS_CLIENTE already
@@ -1076,6 +1077,8 @@ Partial Public Class frm_Principal
                                             ' message.
                                             If .Fields("CD_STATUS_NFE_RETORNO").Value <> "100" Then
                                                 MsgBox("IMPRESSÃO DE CÓPIA NÃO PERMITIDA" & vbNewLine & "NFC-E DEVE ESTAR AUTORIZADA!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                                                .Close()
+                                                Rst1.Close()
                                                 Exit Sub
                                             End If
 
@@ -1198,7 +1201,7 @@ Partial Public Class frm_Principal
 
                                     TextoImpressora = TextoImpressora & "TOTAL R$ " & Format(CDbl(VL_TOTAL_CUPOM) - CDbl(VL_DESCONTO) + CDbl(VL_ACRESCIMO) - VL_DESCONTO_ITEM + VL_ACRESCIMO_ITEM, "#,##0.00") & vbNewLine
 
-                                    TextoImpressora = TextoImpressora & Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & st_PDV.Text, "", "", False) & vbNewLine
+                                    TextoImpressora = TextoImpressora & Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Name, "DS_FORMA_PAGAMENTO_ECF", "SEL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & _CD_PDV, "", "", False) & vbNewLine
 
                                     TextoImpressora = TextoImpressora & DS_CLIENTE & vbNewLine
                                     TextoImpressora = TextoImpressora & NR_CPFCNPJ_ENTIDADE & vbNewLine
@@ -1252,6 +1255,8 @@ Partial Public Class frm_Principal
 
                                             If .Fields("CD_STATUS_NFE_RETORNO").Value <> "100" Then
                                                 MsgBox("IMPRESSÃO DE CÓPIA NÃO PERMITIDA" & vbNewLine & "SAT CF-E DEVE ESTAR AUTORIZADA!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                                                .Close()
+                                                Rst1.Close()
                                                 Exit Sub
                                             End If
 
