@@ -189,9 +189,9 @@ Partial Public Class frm_Principal
                             Call Procedures.GravarMD5($"CD_IMPRESSORA = {Variaveis.Cd_Impressora}",
                                                 "TBL_PDV", "")
 
-                            Call Procedures.GravarMD5($"CD_IMPRESSORA = {Cd_RZ_PDV}",
+                            Call Procedures.GravarMD5($"CD_IMPRESSORA = {Variaveis.Cd_Impressora}",
                                                 "TBL_PDV_REDUCAO_Z", "")
-                            Call Procedures.GravarMD5($"CD_LANCAMENTO = {Cd_RZ_PDV} AND CD_IMPRESSORA = {Variaveis.Cd_Impressora} AND CONVERT(VARCHAR(10), DT_MOVIMENTO, 120) = '{Format(CDate(Data_Movimento_RZ), "yyyy-MM-dd")}' AND (CD_STATUS_PDV_STANDALONE = 2)",
+                            Call Procedures.GravarMD5($"CD_LANCAMENTO = {Cd_RZ_PDV} AND CD_IMPRESSORA = {Variaveis.Cd_Impressora} AND CONVERT(VARCHAR(10), DT_MOVIMENTO, 120) = '{Format(CDate(Data_Movimento_RZ), "yyyy-MM-dd")}' AND (CD_STATUS_PDV_STANDALONE = 1)",
                                                      "TBL_PDV_REDUCAO_Z", "")
                             st_Status.Text = "Aguarde... Atualizando Número Da Redução Z Nos Lançamentos"
                             lbl_Produto.Text = "Aguarde... Atualizando Número Da Redução Z Nos Lançamentos"
