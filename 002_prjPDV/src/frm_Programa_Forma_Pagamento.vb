@@ -120,8 +120,8 @@ Public Class frm_Programa_Forma_Pagamento
 
                 Case 10
 
-                    ' The Load handler disables X_Tef for code 10. The box is never checked in the
-                    ' designer, so this branch normally sends "0".
+                    ' The Load handler enables X_Tef for code 10, so this branch sends "1" when the
+                    ' box is checked and "0" otherwise.
                     If X_Tef.Checked Then
 
                         iRetorno = Pririro_FI_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "1")    '======> Permitir TEF - Sim
@@ -221,7 +221,7 @@ Public Class frm_Programa_Forma_Pagamento
 
             ' These are the codes whose Confirm branch reads X_Tef. Codes 3 and 7 never send a
             ' card-payment permission.
-            Case 1, 4, 5, 6, 8
+            Case 1, 4, 5, 6, 8, 10
 
                 Me.X_Tef.Enabled = True
 
