@@ -63,6 +63,7 @@ Public Class frm_Programa_Relatorio_Gerencial
                     iRetorno = ECF_ProgramaRelatoriosGerenciais(txt_Nome_Relatorio.Text)
                     If iRetorno <> 1 Then
                         Call Sweda_Verifica_iRetorno_Impressora("Programa Relatório Gerencial - ECF_ProgramaRelatoriosGerenciais")
+                        Exit Sub
                     End If
 
                 Case 10 'VOX
