@@ -1,7 +1,7 @@
 Public Class frm_Programa_Totalizador_Nao_Fiscal
 
     ''' <summary>
-    ''' Set only in Load; if Construir fails there, this stays Nothing.
+    ''' Set in Load; if Construir fails there, this stays Nothing until confirming builds it again.
     ''' </summary>
     Private ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal
 
@@ -29,6 +29,14 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                 ' and Epson returns 0. This branch checks no return code, so only a
                 ' PririroException reaches the Catch below.
                 Case 1 ' Pririro MP4200 TH FI Termica
+                    If ImpressoraECF Is Nothing Then
+                        Try
+                            ImpressoraECF = Pririro.Fiscal.ECF.ImpressoraFiscal.Construir()
+                        Catch ex As Exception
+                            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
+                            Exit Sub
+                        End Try
+                    End If
                     ImpressoraECF.Inicializacao.ProgramarTotalizadorNaoFiscal(CShort(txt_NrTotalizador.Text), txt_Totalizador.Text)
 
                 Case 3  ' Daruma
