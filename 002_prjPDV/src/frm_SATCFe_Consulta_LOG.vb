@@ -55,17 +55,11 @@ Public Class frm_SATCFe_Consulta_LOG
             ' reports it.
             If IsDate(txt_DtFinal.Text) = True Then
 
-                ' When both dates are equal the final date is pushed one day ahead, and the text
-                ' box shows it. The filter sends dates without a time, so day D to D would only
-                ' match midnight; D to D+1 covers the whole day. A repeated search then sees
-                ' different texts and does not shift again.
-                If txt_DtInicial.Text.Equals(txt_DtFinal.Text) Then
-                    txt_DtFinal.Text = CStr(CDate(txt_DtFinal.Text).AddDays(1))
-                End If
-
+                ' The filter sends dates without a time and stops before the day after the final
+                ' date, so the final day is covered whole.
                 ' CDate reads the text with the machine's culture, and Format writes it back as
                 ' yyyy-MM-dd. The time part is dropped.
-                X_Condicao = X_Condicao & " AND (DT_CADASTRO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
+                X_Condicao = X_Condicao & " AND (DT_CADASTRO >= CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND DT_CADASTRO < CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text).AddDays(1), "yyyy-MM-dd") & "', 102))"
             End If
 
             X_Select = "SELECT * FROM DBO.SEL_SAT_LOGS_RETORNO WHERE (" & X_Condicao & ") ORDER BY CD_ID"
