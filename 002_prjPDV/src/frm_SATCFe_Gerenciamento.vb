@@ -193,11 +193,11 @@ Public Class frm_SATCFe_Gerenciamento
 
             ' The date filter is added only when both the initial and the final date are dates.
             If IsDate(txt_DtInicial.Text) AndAlso IsDate(txt_DtFinal.Text) Then
-                ' Equal dates add only a lower bound, DT_LANCAMENTO >= that day. Different dates
+                ' Equal dates cover that whole day, from its start up to the next day. Different dates
                 ' use BETWEEN on both days. Both are formatted as yyyy-MM-dd, so the Windows date
                 ' format does not reach the SQL text.
                 If txt_DtFinal.Text.Equals(txt_DtInicial.Text) Then
-                    X_Filtro = X_Filtro & " AND (DT_LANCAMENTO >= CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102))"
+                    X_Filtro = X_Filtro & " AND (DT_LANCAMENTO >= CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND DT_LANCAMENTO < DATEADD(DAY, 1, CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102)))"
                 Else
                     X_Filtro = X_Filtro & " AND (DT_LANCAMENTO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
                 End If
@@ -1023,10 +1023,11 @@ Public Class frm_SATCFe_Gerenciamento
 
     ''' <summary>
     ''' Removes a launch and all rows keyed by its CD_PDV, dependent tables first and TBL_PDV near
-    ''' the end. The financial titles are handled after that. Any exception goes to Trata_Erros and
-    ''' is not passed to the caller.
+    ''' the end. The financial titles are handled after that. Any exception rolls back the deletes
+    ''' and is passed on to the caller, which reports it.
     ''' </summary>
     Private Sub Excluir_Lancamento(CodigoExcluir As String)
+        CnBanco.BeginTrans()
         Try
             frm_Principal.st_Status.Text = "Aguarde... Iniciando exclusão de lançamento."
             Application.DoEvents()
@@ -1052,10 +1053,12 @@ Public Class frm_SATCFe_Gerenciamento
             ' DESABILITA O DELETE NA TBL_PDV_ITENS (SUBSTITUI A EXCLUSÃO EM CASCATA)
             CnBanco.Execute("ALTER TABLE DBO.TBL_PDV_ITENS DISABLE TRIGGER TRG_TBL_PDV_ITENS_REGDELETAR")
 
-            CnBanco.Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & CodigoExcluir)
-
-            ' HABILITA O DELETE NA TBL_PDV_ITENS (SUBSTITUI A EXCLUSÃO EM CASCATA)
-            CnBanco.Execute("ALTER TABLE DBO.TBL_PDV_ITENS ENABLE TRIGGER TRG_TBL_PDV_ITENS_REGDELETAR")
+            Try
+                CnBanco.Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = " & CodigoExcluir)
+            Finally
+                ' HABILITA O DELETE NA TBL_PDV_ITENS (SUBSTITUI A EXCLUSÃO EM CASCATA)
+                CnBanco.Execute("ALTER TABLE DBO.TBL_PDV_ITENS ENABLE TRIGGER TRG_TBL_PDV_ITENS_REGDELETAR")
+            End Try
 
             ' The TBL_PDV row is deleted only after every table above that refers to the same
             ' CD_PDV.
@@ -1096,12 +1099,14 @@ Public Class frm_SATCFe_Gerenciamento
             ' The titles are deleted after their parcels, which were located through them.
             CnBanco.Execute("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & CodigoExcluir)
 
+            CnBanco.CommitTrans()
+
             frm_Principal.st_Status.Text = "Pronto."
             Application.DoEvents()
 
         Catch ex As Exception
-            Trata_Erros(ex.Message & vbNewLine & _
-                        "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
+            CnBanco.RollbackTrans()
+            Throw
         End Try
     End Sub
 
