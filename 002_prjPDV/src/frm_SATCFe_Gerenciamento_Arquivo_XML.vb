@@ -69,13 +69,13 @@ Public Class frm_SATCFe_Gerenciamento_Arquivo_XML
             End If
 
             'Filtra Pela Data dos Documentos.
-            If IsDate(Me.txt_DtFinal.Text) Then
+            If IsDate(Me.txt_DtInicial.Text) And IsDate(Me.txt_DtFinal.Text) Then
                 _strFiltro = _strFiltro & " AND (DT_LANCAMENTO BETWEEN CONVERT(DATETIME, '" & Format(CDate(Me.txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND " &
                                                                      "CONVERT(DATETIME, '" & Format(CDate(Me.txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))"
             End If
 
             'Filtra Pela Numeração dos Documentos.
-            If Trim(Me.txt_NrDocumento_Final.Text) <> "" Then
+            If Trim(Me.txt_NrDocumento_Inicial.Text) <> "" And Trim(Me.txt_NrDocumento_Final.Text) <> "" Then
                 ' Validation of the initial number copies it into the final one, so typing one
                 ' number searches for that single document.
                 _strFiltro = _strFiltro & " AND (NR_CUPOM_FISCAL BETWEEN " & CLng(Me.txt_NrDocumento_Inicial.Text) & " AND " & CLng(Me.txt_NrDocumento_Final.Text) & ")"
@@ -226,28 +226,6 @@ Public Class frm_SATCFe_Gerenciamento_Arquivo_XML
             ' "C:\PDV\SAT\Distribuicao" with _Pasta "SAT" gives "C:\PDV". A path without those
             ' suffixes is used as the base itself, and the subfolders are made beneath it.
             Dim _Local As String = Replace(Replace(Me.txt_Diretorio.Text, String.Format("\{0}\Distribuicao", _Pasta), ""), "\Arquivos", "")
-            If IO.Directory.Exists(_Local & String.Format("\{0}\Distribuicao", _Pasta)) Then
-                Dim xDirInfo As New IO.DirectoryInfo(_Local & String.Format("\{0}\Distribuicao", _Pasta))
-                ' Delete(True) is recursive. Every file from an earlier export under this folder
-                ' is removed before the new run, and the folder is recreated empty further down.
-                xDirInfo.Delete(True)
-            End If
-
-            If IO.Directory.Exists(_Local & "\Arquivos") Then
-                Dim xDirInfo As New IO.DirectoryInfo(_Local & "\Arquivos")
-                ' The "\Arquivos" folder is wiped and recreated in the same way, so both output
-                ' folders only ever hold the files of the current run.
-                xDirInfo.Delete(True)
-            End If
-
-            If Not IO.Directory.Exists(_Local & "\Arquivos") Then
-                IO.Directory.CreateDirectory(_Local & "\Arquivos")
-            End If
-
-            If Not IO.Directory.Exists(_Local & String.Format("\{0}\Distribuicao", _Pasta)) Then
-                IO.Directory.CreateDirectory(_Local & String.Format("\{0}\Distribuicao", _Pasta))
-            End If
-
             Loading_Inicia()
 
             ' Carrega_Grid(True) below reloads from TMP_SAT_DISTRIBUICAO, so ticks still held only
@@ -277,6 +255,28 @@ Public Class frm_SATCFe_Gerenciamento_Arquivo_XML
             If MsgBox("Confirma Geração dos Arquivos?", vbYesNo + vbQuestion + vbDefaultButton2, My.Application.Info.Title) = vbNo Then
                 Loading_Fim()
                 Exit Sub
+            End If
+
+            If IO.Directory.Exists(_Local & String.Format("\{0}\Distribuicao", _Pasta)) Then
+                Dim xDirInfo As New IO.DirectoryInfo(_Local & String.Format("\{0}\Distribuicao", _Pasta))
+                ' Delete(True) is recursive. Every file from an earlier export under this folder
+                ' is removed before the new run, and the folder is recreated empty further down.
+                xDirInfo.Delete(True)
+            End If
+
+            If IO.Directory.Exists(_Local & "\Arquivos") Then
+                Dim xDirInfo As New IO.DirectoryInfo(_Local & "\Arquivos")
+                ' The "\Arquivos" folder is wiped and recreated in the same way, so both output
+                ' folders only ever hold the files of the current run.
+                xDirInfo.Delete(True)
+            End If
+
+            If Not IO.Directory.Exists(_Local & "\Arquivos") Then
+                IO.Directory.CreateDirectory(_Local & "\Arquivos")
+            End If
+
+            If Not IO.Directory.Exists(_Local & String.Format("\{0}\Distribuicao", _Pasta)) Then
+                IO.Directory.CreateDirectory(_Local & String.Format("\{0}\Distribuicao", _Pasta))
             End If
 
             'Gerando Arquivos das NF-e nas Pastas.
@@ -418,7 +418,11 @@ Public Class frm_SATCFe_Gerenciamento_Arquivo_XML
             ' Dicas_BarraMenu and overrides the designer images.
             Get_Permissao_Usuario(TbPermissoes, Me) : Dicas_BarraMenu(Me, nav_Bar) : Carrega_Imagens()
             Carrega_Configuracoes_Formulario(Me) : Cria_TxtFoco(Me)
-            Me.txt_Diretorio.Text = My.Application.Info.DirectoryPath & "\SAT\Distribuicao"
+            If Codigo_Modelo_Impressora = 12 Then
+                Me.txt_Diretorio.Text = My.Application.Info.DirectoryPath & "\MFE\Distribuicao"
+            Else
+                Me.txt_Diretorio.Text = My.Application.Info.DirectoryPath & "\SAT\Distribuicao"
+            End If
             Alinha_Header()
         Catch Exec As Exception
             Trata_Erros(Exec.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
