@@ -543,9 +543,8 @@ Public Class frm_Sangria_Suprimento
                             Cupom = Space(07)
                             iRetorno = Pririro_FI_NumeroCupom(Cupom)
                             ' CInt turns the padded number buffer into plain integer text, e.g.
-                            ' "0001234" into "1234". A buffer that is not numeric raises an
-                            ' exception here.
-                            Cupom = CInt(Cupom)
+                            ' "0001234" into "1234". A blank buffer becomes "0".
+                            Cupom = CInt(Val(Cupom))
                             If iRetorno <> 1 Then
                                 If Not Pririro_Verifica_iRetorno_Impressora("Suprimento/Sangria - Pririro_FI_NumeroCupom", False) Then
                                     btn_Confirmar.Enabled = True
@@ -1307,9 +1306,8 @@ Public Class frm_Sangria_Suprimento
 
                     frm_Principal.lbl_Produto.Text = "Suprimento de Caixa Efetuado Com Sucesso."
 
-                    ' Report type 1 prints the float receipt. The same flag that controls the
-                    ' withdrawal report decides whether it prints.
-                    If X_Imprime_Relatorio_Sangria = True Then
+                    ' Report type 1 prints the float receipt, under the top-up report's flag.
+                    If X_Imprime_Relatorio_Suprimento = True Then
                         Imprime_Relatorio_Sangria_Suprimento(1) ' Imprime Relatório Gerencial do Suprimento
                     End If
                 End If
@@ -2065,7 +2063,7 @@ Public Class frm_Sangria_Suprimento
             Me.Cursor = Cursors.Default
             frm_Principal.st_Status.Text = "Pronto."
             frm_Principal.lbl_Produto.Text = "PDV LIVRE"
-        Catch bscEx As Pririro.PririroException
+        Catch bscEx As Exception
             Trata_Erros(bscEx.Message & vbNewLine &
                         "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name,
                         Me.Name, Nothing)
@@ -2173,12 +2171,12 @@ Public Class frm_Sangria_Suprimento
             frm_Principal.lbl_Produto.Text = "Aguarde... Verificando se Imprime Relatório Gerencial Sangria."
             Application.DoEvents()
 
-            X_Imprime_Relatorio_Sangria = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "X_EMITIR_RELATORIO_SUPRIMENTO_FUNDO_DE_CAIXA", "TBL_PDV_IMPRESSORAS", "CD_IMPRESSORA = " & Cd_Impressora, "", "", False)
+            X_Imprime_Relatorio_Sangria = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "X_EMITIR_RELATORIO_SANGRIA_FUNDO_DE_CAIXA", "TBL_PDV_IMPRESSORAS", "CD_IMPRESSORA = " & Cd_Impressora, "", "", False)
 
             frm_Principal.lbl_Produto.Text = "Aguarde... Verificando se Imprime Relatório Gerencial Suprimento."
             Application.DoEvents()
 
-            X_Imprime_Relatorio_Suprimento = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "X_EMITIR_RELATORIO_SANGRIA_FUNDO_DE_CAIXA", "TBL_PDV_IMPRESSORAS", "CD_IMPRESSORA = " & Cd_Impressora, "", "", False)
+            X_Imprime_Relatorio_Suprimento = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "X_EMITIR_RELATORIO_SUPRIMENTO_FUNDO_DE_CAIXA", "TBL_PDV_IMPRESSORAS", "CD_IMPRESSORA = " & Cd_Impressora, "", "", False)
 
 
             frm_Principal.lbl_Produto.Text = "Aguarde... Verificando Status da ECF."
