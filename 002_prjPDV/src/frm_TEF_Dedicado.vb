@@ -125,6 +125,8 @@ Public Class frm_TEF_Dedicado
 
                             MsgBox("NENHUM CUPOM LOCALIZADO!", vbExclamation, My.Application.Info.Title)
                             Me.Close()
+                            .Close()
+                            Exit Sub
 
                         End If
 
@@ -156,6 +158,7 @@ Public Class frm_TEF_Dedicado
         Catch ex As Exception
 
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+            Me.Close()
 
         End Try
 
