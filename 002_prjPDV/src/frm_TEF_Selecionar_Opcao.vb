@@ -111,6 +111,7 @@ Public Class frm_TEF_Selecionar_Opcao
 						End If
 
 						' NumPadN selects row N-1; keys beyond the row count are ignored.
+						dgv_Opcoes.CurrentCell = dgv_Opcoes.Rows(0).Cells("CD_OPCAO")
 						dgv_Opcoes.Rows(0).Selected = True
 
 					Case Keys.NumPad2
@@ -118,6 +119,7 @@ Public Class frm_TEF_Selecionar_Opcao
 							Exit Sub
 						End If
 
+						dgv_Opcoes.CurrentCell = dgv_Opcoes.Rows(1).Cells("CD_OPCAO")
 						dgv_Opcoes.Rows(1).Selected = True
 
 					Case Keys.NumPad3
@@ -125,6 +127,7 @@ Public Class frm_TEF_Selecionar_Opcao
 							Exit Sub
 						End If
 
+						dgv_Opcoes.CurrentCell = dgv_Opcoes.Rows(2).Cells("CD_OPCAO")
 						dgv_Opcoes.Rows(2).Selected = True
 
 					Case Keys.NumPad4
@@ -132,6 +135,7 @@ Public Class frm_TEF_Selecionar_Opcao
 							Exit Sub
 						End If
 
+						dgv_Opcoes.CurrentCell = dgv_Opcoes.Rows(3).Cells("CD_OPCAO")
 						dgv_Opcoes.Rows(3).Selected = True
 
 					Case Keys.NumPad5
@@ -139,6 +143,7 @@ Public Class frm_TEF_Selecionar_Opcao
 							Exit Sub
 						End If
 
+						dgv_Opcoes.CurrentCell = dgv_Opcoes.Rows(4).Cells("CD_OPCAO")
 						dgv_Opcoes.Rows(4).Selected = True
 
 					Case Keys.NumPad6
@@ -146,6 +151,7 @@ Public Class frm_TEF_Selecionar_Opcao
 							Exit Sub
 						End If
 
+						dgv_Opcoes.CurrentCell = dgv_Opcoes.Rows(5).Cells("CD_OPCAO")
 						dgv_Opcoes.Rows(5).Selected = True
 
 					Case Keys.NumPad7
@@ -153,6 +159,7 @@ Public Class frm_TEF_Selecionar_Opcao
 							Exit Sub
 						End If
 
+						dgv_Opcoes.CurrentCell = dgv_Opcoes.Rows(6).Cells("CD_OPCAO")
 						dgv_Opcoes.Rows(6).Selected = True
 
 					Case Keys.NumPad8
@@ -160,6 +167,7 @@ Public Class frm_TEF_Selecionar_Opcao
 							Exit Sub
 						End If
 
+						dgv_Opcoes.CurrentCell = dgv_Opcoes.Rows(7).Cells("CD_OPCAO")
 						dgv_Opcoes.Rows(7).Selected = True
 
 					Case Keys.NumPad9
@@ -167,6 +175,7 @@ Public Class frm_TEF_Selecionar_Opcao
 							Exit Sub
 						End If
 
+						dgv_Opcoes.CurrentCell = dgv_Opcoes.Rows(8).Cells("CD_OPCAO")
 						dgv_Opcoes.Rows(8).Selected = True
 
 				End Select
