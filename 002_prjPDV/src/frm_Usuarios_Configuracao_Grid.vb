@@ -162,6 +162,8 @@ Public Class frm_Usuarios_Configuracao_Grid
       Dim Dt_Atualiza As OleDb.OleDbCommandBuilder
 
       ' When nothing changed, no UPDATE is sent, but the message and close below still run.
+      dgv_Pesquisa.EndEdit()
+      Bs_Faturamento.EndEdit()
       If dgv_Pesquisa.IsCurrentCellDirty = True Or Ds_Faturamento.HasChanges = True Then
         ' A checkbox tick stays pending in the cell until the edit is committed. EndEdit must run
         ' before the loop reads Value, or the last click is lost.
