@@ -199,6 +199,7 @@ Public Class frm_Usuarios_Configuracao_Grid_Pesquisas
                     ms.Close()
                     ms = Nothing
                 End If
+                .Close()
             End With
 
             rsConfig = Nothing
@@ -351,10 +352,9 @@ Public Class frm_Usuarios_Configuracao_Grid_Pesquisas
                     ' row per entry of Columns, so both counts are equal.
                     For Y = 0 To (dgv_Pesquisa.RowCount - 1)
                         ' Rows are sorted by HeaderText, so their order differs from Columns and
-                        ' each row is matched by name instead. The cell holds the column's
-                        ' DataPropertyName, so a column is only updated when its Name equals its
-                        ' DataPropertyName.
-                        If Colunas(0).Columns(Y).Name = dgv_Pesquisa.Rows(Col).Cells("DataPropertyName").Value Then
+                        ' each row is matched by name instead, using the Name held in the hidden
+                        ' Name_Coluna cell.
+                        If Colunas(0).Columns(Y).Name = dgv_Pesquisa.Rows(Col).Cells("Name_Coluna").Value Then
                             ' Comando 0 copies each tick from the grid, 1 marks every column
                             ' visible and 2 hides every column.
                             If Comando = 0 Then
@@ -392,7 +392,7 @@ Public Class frm_Usuarios_Configuracao_Grid_Pesquisas
                 If .RecordCount > 0 Then
                     Dim dataGridForm As New SaveDataGridView
 
-                    Dim cxDados As Byte() = dataGridForm.Salvar_Grid(grids).GetBuffer()
+                    Dim cxDados As Byte() = dataGridForm.Salvar_Grid(grids).ToArray()
                     .Fields("CD_CODUSUARIO").Value = Codigo_Usuario
                     ' Formulario is set by Pesquisar only when a stored row was found, so saving
                     ' before such a load raises an error that Trata_Erros reports.
@@ -400,6 +400,7 @@ Public Class frm_Usuarios_Configuracao_Grid_Pesquisas
                     .Fields("IM_CONFIGURACAO").Value = cxDados
                     .Update()
                 End If
+                .Close()
             End With
             rs = Nothing
 
