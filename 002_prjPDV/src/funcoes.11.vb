@@ -338,7 +338,7 @@ Partial Module Funcoes
                             If Trim(Obs_Aux4) = "" Then
                                 Obs_Aux4 = Obs_Retorna
                             Else
-                                Obs_Aux4 = Obs_Aux4 & " " & Obs_Retorna
+                                Obs_Aux4 = Replace(Obs_Aux4, " " & Obs_Aux3, "") & " " & Obs_Aux3
                             End If
 
                         End If
