@@ -16,6 +16,7 @@ Public Class TEF_Dedicado_SAT_CFe
     Dim X_Gerencial As Boolean = False
     Dim TEF As TEF_Dedicado
     Dim tefAut As Boolean
+    Dim Proximo_Comprovante As Long = 0
 
     Sub New(_TEF As TEF_Dedicado, _ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal, tefAutomatico As Boolean)
         TEF = _TEF
@@ -25,9 +26,8 @@ Public Class TEF_Dedicado_SAT_CFe
 
     Private Sub Imprimir_SAT_CFe()
         Try
-            ' Slips print only while no confirmation is pending. Err.Raise only reaches the empty
-            ' Catch, so a print failure skips the confirmation dialog and Finaliza carries on
-            ' without seeing it.
+            ' Slips print only while no confirmation is pending. A print failure skips the
+            ' confirmation dialog and is passed on to Finaliza, which offers a retry.
             If Not TEF.X_Pendente_Confirmacao AndAlso Imprimir_Comprovantes_SITEF() = False Then Err.Raise(1)
 
             If Not tefAut Then
@@ -35,12 +35,13 @@ Public Class TEF_Dedicado_SAT_CFe
             End If
 
         Catch ex As Exception
-
+            Throw
         End Try
     End Sub
 
     Sub Finaliza()
         Dim Imprimiu As Boolean
+        Proximo_Comprovante = 0
 
         ' Every exit path unlocks the keyboard again: automatic mode, the "2" restart, the Catch
         ' and the end of the loop.
@@ -165,7 +166,7 @@ Public Class TEF_Dedicado_SAT_CFe
             If TEF.Funcao = 110 Then X_Gerencial = True
 
             Linha_Comprovante = ""
-            For i = 0 To 9
+            For i = Proximo_Comprovante To 9
 
                 'Abre o arquivo TEF
                 If File.Exists(My.Application.Info.DirectoryPath & "\Sitef\" & i.ToString & ".tef") Then
@@ -265,6 +266,7 @@ Public Class TEF_Dedicado_SAT_CFe
                         ' payment throws, which lands in the Catch and returns False.
                         Call frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF(i).Ds_Forma_Pagamento, TEF.Pagamentos_TEF(i).Vl_Pagamento, False, "", "", TEF.Pagamentos_TEF(i).Ds_Forma_Pagamento, "")
                     End If
+                    Proximo_Comprovante = i + 1
                 End If
 
                 ' Shown at i = 9 even when 9.tef does not exist.
@@ -291,8 +293,7 @@ Public Class TEF_Dedicado_SAT_CFe
             End Try
 
             ' Any failure returns False after the earlier files were already printed and their CC
-            ' or NC documents recorded, so a retry from Finaliza prints and records those files
-            ' again.
+            ' or NC documents recorded; a retry from Finaliza resumes after the last recorded file.
             Return False
         End Try
     End Function
@@ -313,6 +314,7 @@ Public Class TEF_Dedicado_NFCe
     ''' The constructor always overwrites this default.
     ''' </summary>
     Dim tefAut As Boolean = False
+    Dim Proximo_Comprovante As Long = 0
 
     Sub New(_TEF As TEF_Dedicado, _ImpressoraECF As Pririro.Fiscal.ECF.ImpressoraFiscal, tefAutomatico As Boolean)
         TEF = _TEF
@@ -324,8 +326,8 @@ Public Class TEF_Dedicado_NFCe
         Dim ErrGer As Boolean = False
         Try
             If Not TEF.X_Pendente_Confirmacao AndAlso Imprimir_Comprovantes_SITEF() = False Then
-                Err.Raise(1)
                 ErrGer = True
+                Err.Raise(1)
             End If
 
             If Not tefAut Then
@@ -333,7 +335,7 @@ Public Class TEF_Dedicado_NFCe
             End If
 
         Catch ex As Exception
-
+            Throw
         Finally
             ' Runs in Finally, so a row is written on success and failure alike. An exception from
             ' CnBanco.Execute here escapes to Finaliza and brings up the retry prompt.
@@ -348,6 +350,7 @@ Public Class TEF_Dedicado_NFCe
     ''' </summary>
     Sub Finaliza()
         Dim Imprimiu As Boolean
+        Proximo_Comprovante = 0
 
         Call TEF.Bloquear_Teclado(True)
 
@@ -450,7 +453,7 @@ Public Class TEF_Dedicado_NFCe
             If TEF.Funcao = 110 Then X_Gerencial = True
 
             Linha_Comprovante = ""
-            For i = 0 To 9
+            For i = Proximo_Comprovante To 9
 
                 'Abre o arquivo TEF
                 If File.Exists(My.Application.Info.DirectoryPath & "\Sitef\" & i.ToString & ".tef") Then
@@ -542,6 +545,7 @@ Public Class TEF_Dedicado_NFCe
                         Call frm_Principal.Grava_Demais_Documentos("CC", TEF.Pagamentos_TEF(i).Ds_Forma_Pagamento, TEF.Pagamentos_TEF(i).Vl_Pagamento, False, "", "", TEF.Pagamentos_TEF(i).Ds_Forma_Pagamento, "")
                         X_Log.Append("TEF.X_Cancelamento = False|")
                     End If
+                    Proximo_Comprovante = i + 1
                 End If
 
                 If X_Gerencial AndAlso i = 9 Then
@@ -568,8 +572,7 @@ Public Class TEF_Dedicado_NFCe
 
         Finally
             ' An exception from Execute here replaces the True or False result. Called from
-            ' Imprimir_NFCe it is swallowed by the empty Catch there; called from Finaliza it
-            ' brings up the retry prompt.
+            ' Imprimir_NFCe or from Finaliza it brings up the retry prompt.
             Dim SqlString As String = "insert into TBL_LOG(CD_USUARIO, CD_CHAVE_TABELA,   CD_FORMULARIO, DS_FORMULARIO, DS_NOMEFORM, DT_LOG,    DS_CAMPO, DS_DADOS_ATUAIS,       DS_DADOS_ANTERIORES, DS_TABELA) values " &
                                                     String.Format("(0,		   {0}, 0,			 'teste sitefped',   '',          GETDATE(), '',       '{1}',	 '',				  '')", 123123, X_Log.ToString)
             Call CnBanco.Execute(SqlString)
