@@ -24,7 +24,7 @@ Partial Module Daruma_ECF
             ' Every text starts empty so that empty parts of the message box show up as blank
             ' lines.
             Dim StRetorno, Erro_Extendido, Ultimo_Status As String
-            Dim rAck, rSt1, rSt2, rErro As Integer
+            Dim rAck, rSt1, rSt2, rErro, iRetornoComando As Integer
             StRetorno = ""
             Erro_Extendido = ""
             Ultimo_Status = ""
@@ -62,13 +62,14 @@ Partial Module Daruma_ECF
                 rAck = Nothing
                 rSt1 = Nothing
                 rSt2 = Nothing
+                iRetornoComando = iRetorno
 
                 ' This assigns iRetorno, so from here on it holds the result of the status query,
                 ' not the code checked above.
                 iRetorno = Daruma_FI_RetornoImpressora(rAck, rSt1, rSt2)
 
                 'Verifica o Retorno da impressora
-                If StRetorno = "" Then
+                If StRetorno = "" Or iRetornoComando = -27 Then
                     'Captura o Erro Estendido quado iRetorno esta sinalizando o Erro -27
                     Erro_Extendido = Space(4)
                     ' The DLL writes into the string it is given, so the buffer has to exist with
@@ -224,8 +225,8 @@ Partial Module Daruma_ECF
                 ' All four parts are always joined, even when empty. This keeps the layout the
                 ' same whichever lookups ran.
                 MsgBox(StRetorno & vbCrLf & vbCrLf & Ultimo_Status & vbCrLf & vbCrLf & Erro_Extendido & vbCrLf & vbCrLf & "Função: " & Ds_Funcao, vbCritical, My.Application.Info.Title)
-                ' The log label gets only the extended error. It is empty unless StRetorno was
-                ' empty and the extended lookup ran.
+                ' The log label gets only the extended error. It is empty unless the extended
+                ' lookup ran.
                 frm_ConfigECF_PDV.lb_Log.Text = Erro_Extendido
                 Return False
             Else
