@@ -225,10 +225,10 @@ Public Class frm_Registros_PAF_ECF
                     e.Cancel = True
                 Else
                     Call Provider_Erro(frm_Principal.ErrorProvider, txt_DtFinal, "")
-                End If
-                If (IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text)) Then
-                    MsgBox("A DATA FINAL NÃO PODE SER INFERIOR A DATA INICIAL.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                    e.Cancel = True
+                    If (IsDate(txt_DtInicial.Text) AndAlso CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text)) Then
+                        MsgBox("A DATA FINAL NÃO PODE SER INFERIOR A DATA INICIAL.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                        e.Cancel = True
+                    End If
                 End If
             End If
         Catch Ex As Exception
