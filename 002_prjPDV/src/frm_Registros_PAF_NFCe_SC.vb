@@ -207,6 +207,7 @@ Public Class frm_Registros_PAF_NFCe_SC
 
             If Not CBool(Format_Data(txt_DtFinal, txt_DtFinal.Text)) Then
                 e.Cancel = True
+                Exit Sub
             Else
                 Call Provider_Erro(frm_Principal.ErrorProvider, txt_DtFinal, "")
             End If
