@@ -51,7 +51,7 @@ Public Class frm_SATCFe_Transmitir
     End Sub
 
     Private Sub Transmitir_SATCFe()
-        ' A single session number is generated per click and reused for every cupom in a batch.
+        ' A session number is generated per click; the batch loop takes a new one for each cupom.
         Dim numeroSessao As Integer = EquipamentoSAT.GeraNumeroSessao()
 
         Try
@@ -161,14 +161,18 @@ Public Class frm_SATCFe_Transmitir
                             caminhoArquivoEnvio = cfe.Serializar(cfe, chaveAcessoGerada)
 
                             If Trim(caminhoArquivoEnvio) <> "" Then
-                                Dim dadosEnvio As String = New StreamReader(caminhoArquivoEnvio).ReadToEnd().ToString()
-                                retorno = EquipamentoSAT.EnviarDadosVenda(numeroSessao, chaveAtivacao, dadosEnvio)
+                                Dim dadosEnvio As String
+                                numeroSessao = EquipamentoSAT.GeraNumeroSessao()
+                                Using reader As StreamReader = New StreamReader(caminhoArquivoEnvio)
+                                    dadosEnvio = reader.ReadToEnd().ToString()
+                                    retorno = EquipamentoSAT.EnviarDadosVenda(numeroSessao, chaveAtivacao, dadosEnvio)
+                                End Using
 
                                 ' The raw response is kept before it is inspected, whatever the
                                 ' status code.
                                 cfe.GravarRetorno(retorno, chaveAcessoGerada)
 
-                                TratarRetorno(numeroSessao, retorno)
+                                TratarRetorno(numeroSessao, retorno, codCupom)
 
                                 ' Only on "06000" are the other fields used: 6 holds the document
                                 ' in Base64 (UTF-8 text), 8 the access key, 9 the total and 11 the
@@ -356,7 +360,7 @@ Public Class frm_SATCFe_Transmitir
         End Try
     End Sub
 
-    Sub TratarRetorno(ByVal Sessao As Integer, ByRef retorno() As String)
+    Sub TratarRetorno(ByVal Sessao As Integer, ByRef retorno() As String, Optional ByVal Cupom As Long = 0)
         Try
             Dim ChaveConsultaSAT As String = String.Empty
 
@@ -369,15 +373,16 @@ Public Class frm_SATCFe_Transmitir
             ' Every device response is logged before its status is checked.
             SATCFe.LogRetornoSAT.Gravar(Codigo_Empresa, Codigo_Filial, "EnviarDadosVenda", Sessao, retorno, ChaveConsultaSAT)
 
-            If Trim(retorno(1).ToString()) <> "06000" Or Trim(retorno(1).ToString()) <> "07000" Then
-                ' The row's status fields are not overwritten when CD_STATUS is "2". This always
-                ' reads and writes the row for Cod_Lancamento.
-                If Trim(Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_STATUS", "TBL_PDV", "CD_PDV = " & Cod_Lancamento, "", "", False)) <> "2" Then
+            If Trim(retorno(1).ToString()) <> "06000" AndAlso Trim(retorno(1).ToString()) <> "07000" Then
+                ' The row's status fields are not overwritten when CD_STATUS is "2". This reads
+                ' and writes the row of the cupom sent (Cod_Lancamento when none is given).
+                If Cupom = 0 Then Cupom = Cod_Lancamento
+                If Trim(Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_STATUS", "TBL_PDV", "CD_PDV = " & Cupom, "", "", False)) <> "2" Then
                     ' Substring(1, 4) drops the first character of the return code, so "06000" is
                     ' stored as "6000". The same trim is applied when the row is updated after a
                     ' successful send.
-                    ExecutarComando("UPDATE dbo.TBL_PDV SET CD_STATUS_NFE_RETORNO = ?, DS_STATUS_RETORNO_NFE = ? WHERE CD_PDV = " & Cod_Lancamento, retorno(1).ToString().Substring(1, 4), retorno(3).ToString())
-                    GravarMD5($"CD_PDV = {Cod_Lancamento}", "TBL_PDV", "")
+                    ExecutarComando("UPDATE dbo.TBL_PDV SET CD_STATUS_NFE_RETORNO = ?, DS_STATUS_RETORNO_NFE = ? WHERE CD_PDV = " & Cupom, retorno(1).ToString().Substring(1, 4), retorno(3).ToString())
+                    GravarMD5($"CD_PDV = {Cupom}", "TBL_PDV", "")
                 End If
 
                 MsgBox("Retorno: " & retorno(1) &
@@ -725,6 +730,8 @@ Public Class frm_SATCFe_Transmitir
                 If .RecordCount > 0 Then
                     assinatura = .Fields("DS_ASSINATURA").Value
                 End If
+
+                .Close()
 
                 If assinatura = "" Then
                     MsgBox("Assinatura Digital não encontrada." & vbNewLine &
