@@ -490,11 +490,20 @@ Public Class NFCeGerenciamentoTests
     ' Fiscal, SAT, Consulta LOG: the day's answers of the branch's SAT listed (yesterday's left out;
     ' the other windows' answers of the day are listed too).
     Private Shared Sub Consultar_Log(Logon As Form)
+        Consultar_Log_Desde(Date.Today)
+    End Sub
+
+    ' The same from yesterday to today: today's answers listed, the final day whole.
+    Private Shared Sub Consultar_Log_Desde_Ontem(Logon As Form)
+        Consultar_Log_Desde(Date.Today.AddDays(-1))
+    End Sub
+
+    Private Shared Sub Consultar_Log_Desde(Inicio As Date)
         Programa.Principal().Show()
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_SAT_LOGS_RETORNO (CD_EMPRESA, CD_FILIAL, CD_USUARIO, CD_SESSAO, DS_METODO, CD_MENSAGEM, DS_MENSAGEM, DT_CADASTRO) VALUES " &
                                    "(1, 1, 1, 123456, 'ConsultarSAT', '08000', 'SAT em operação', LOCALTIMESTAMP), (1, 1, 1, 654321, 'ConsultarSAT', '08000', 'SAT de ontem', LOCALTIMESTAMP - interval '1 day')")
         ClientesTests.NaJanela("frm_SATCFe_Consulta_LOG", Sub(f)
-                                                              ClientesTests.Digitar(f, "txt_DtInicial", Format(Date.Today, "dd/MM/yyyy"))
+                                                              ClientesTests.Digitar(f, "txt_DtInicial", Format(Inicio, "dd/MM/yyyy"))
                                                               ClientesTests.Digitar(f, "txt_DtFinal", Format(Date.Today, "dd/MM/yyyy"))
                                                               ClientesTests.Tecla(f, "Cd_Pesquisar")
                                                               For Each Linha As DataGridViewRow In CType(f.Controls.Find("dgv_Pesquisa", True).Single(), DataGridView).Rows
@@ -514,6 +523,13 @@ Public Class NFCeGerenciamentoTests
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
         Assert.Contains("Log: 08000 SAT em operação", Textos)
         Assert.DoesNotContain("Log: 08000 SAT de ontem", Textos)
+    End Sub
+
+    <Fact>
+    Public Sub ConsultaLogSAT_DeOntemAHoje_ListaAsRespostasDeHoje()
+        Dim Textos = Programa.Executar(AddressOf Consultar_Log_Desde_Ontem)
+        Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Exceção: "))
+        Assert.Contains("Log: 08000 SAT em operação", Textos)
     End Sub
 
     ' Fiscal, SAT, Cadastro, Associar Assinatura (on a SAT till, behind a password): the branch's
