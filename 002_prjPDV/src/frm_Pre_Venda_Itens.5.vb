@@ -24,10 +24,10 @@ Partial Public Class frm_Pre_Venda_Itens
     ''' items 1, 3 and 4 become 1, 2 and 3.
     ''' </summary>
     Private Sub Atualiza_Item()
+        Dim TbItem As New ADODB.Recordset
         Try
 
             Dim Sql As String
-            Dim TbItem As New ADODB.Recordset
 
             With TbItem
                 .ActiveConnection = ConexaoBd.CnBanco
@@ -58,6 +58,7 @@ Partial Public Class frm_Pre_Venda_Itens
 
         Catch ex As System.Exception
             Call Trata_Erros(ex.Message() & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
+            If TbItem IsNot Nothing AndAlso TbItem.State = 1 Then TbItem.Close()
         End Try
 
     End Sub
