@@ -88,6 +88,9 @@ Public Class VendaTests
                 Itens.MoveNext()
             Loop
             Itens.Close()
+            ' The product's nature of operation is at company level (TBL_MATERIAIS_CME_EMPRESA, CME 1): the item
+            ' keeps its code and its description as TBL_CME holds it.
+            AnotarLinhas("Natureza: ", "SELECT I.CD_CME, I.DS_CME = C.DS_CME AS X_DESCRICAO FROM DBO.TBL_PDV_ITENS I JOIN DBO.TBL_CME C ON C.CD_CME = I.CD_CME WHERE I.CD_PDV = " & Cupom)
             Tecla(Principal, New KeyEventArgs(Keys.F5))
             Programa.Anotar("Pagamento: " & CType(Membro(Principal, "cmb_FormaPagamento"), ComboBox).Text & " " & CType(Membro(Principal, "txt_VlPagar"), TextBox).Text)
             CType(Membro(Principal, "txt_VlPagar"), TextBox).Text = "20,00"
@@ -114,6 +117,7 @@ Public Class VendaTests
         Assert.True(Not Erros.Any(), String.Join(vbLf, Erros))
         Assert.Contains(Textos, Function(t) t.StartsWith("Cupom: ") AndAlso IsNumeric(t.Substring(7)) AndAlso CLng(t.Substring(7)) > 0)
         Assert.Equal({"Item: material 1 PRODUTO PADRAO, quantidade 1, total 10,00, cliente 2, status 1"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+        Assert.Equal({"Natureza: CD_CME 1,00, X_DESCRICAO True"}, Textos.Where(Function(t) t.StartsWith("Natureza: ")))
         Assert.Contains("Pagamento: 1 - DINHEIRO 10,00", Textos)
         Assert.Equal({"Fechado: CD_STATUS 2,00, VL_TOTAL_CUPOM 10,00, VL_TROCO 10,00, CD_FORMA_PAGAMENTO 1,00, NR_TIPO_NFE 9,00, X_CUPOM_CONTINGENCIA True, NR_CHAVE_NFE ",
                       "Pago: CD_FORMA_PAGAMENTO 1,00, VL_PAGAMENTO 20,00, VL_TROCO 10,00"}, Textos.Where(Function(t) t.StartsWith("Fechado: ") OrElse t.StartsWith("Pago: ")))
