@@ -481,7 +481,7 @@ Partial Public Class frm_Principal
                     End If
 
                     ' A pending Z reported as 1 keeps the till closed.
-                    If retornoRz = 1 Then
+                    If Trim(retornoRz) = "1" Then
                         Montar_Caixa_Fechado_Global(True)
                     Else
                         Montar_Caixa_Aberto_Global(False)
@@ -568,7 +568,7 @@ Partial Public Class frm_Principal
             Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Redução Z - Pririro_FI_VerificaZPendente", False)
         End If
 
-        If resultado = 1 Then
+        If Trim(resultado) = "1" Then
             retorno = True
         Else
 
