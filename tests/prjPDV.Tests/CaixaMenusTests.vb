@@ -699,6 +699,19 @@ Public Class CaixaMenusTests
         End Try
     End Sub
 
+    ' Outras Funções: Configurar Indicador Presença opens its window (closed at once).
+    Private Shared Sub IndicadorPresenca(Principal As prj_PDV.frm_Principal)
+        Responder("frmIdentificadorPresenca", Sub(f)
+                                                  Programa.Anotar("Indicador: " & f.Text)
+                                                  f.Close()
+                                              End Sub)
+        Clicar(Principal, "mnu_Outras_Funcoes_ConfigurarIndicadorPresenca")
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_ConfigurarIndicadorPresencaAbreSuaJanela()
+        Assert.Contains("Indicador: INDICADOR PRESENÇA", NoCaixa(9, "IndicadorPresenca"))
+    End Sub
 End Class
 
 ''' <summary>
