@@ -200,7 +200,6 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
             ' 100 = 10.00; a 2% fine gives 20.00; VL_SALDO_JUROS is 1030.00. In DS_SITUACAO the
             ' first flag set wins, and a title with none set gets NULL.
             Procedures.Set_Data_Pesquisa("SELECT 0 AS X_BAIXAR, CD_ID, CD_LANCAMENTO, CD_FILIAL, CD_EMPRESA, " _
-                                        & "DS_ABREVIACAO_CARTEIRA,  " _
                                         & "CD_NOTA_FATURAMENTO, CD_CONTA_CORRENTE, CD_CARTEIRA, CD_FORMA_PAGAMENTO,  " _
                                         & "CD_PORTADOR, NR_ATRASO, DT_PAGAMENTO, DT_EMISSAO, NR_DOCUMENTO, DS_ESPECIE, " _
                                         & "NR_PARCELAS, NR_PARCELA, DT_VENCIMENTO,  " _
