@@ -69,6 +69,7 @@ Partial Public Class Mivorio_Tributario
                             My.Application.Info.Title)
                     .Close()
                     vRs_Cfg_Cta = Nothing
+                    xFileCreator.Close()
                     Exit Sub
                 End If
 
