@@ -332,6 +332,8 @@ Public Class frm_Usuarios_Configuracao_Grid_Pesquisas
         Try
             ' The Visible flags are rewritten only when there is a pending cell edit or the data
             ' set changed since the last load; otherwise the list is written back as loaded.
+            dgv_Pesquisa.EndEdit()
+            Bs_Faturamento.EndEdit()
             If dgv_Pesquisa.IsCurrentCellDirty = True Or Ds_Faturamento.HasChanges Then
 
                 ' Commits a checkbox the user just clicked; until then the cell Value still holds
