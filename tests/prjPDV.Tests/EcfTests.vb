@@ -640,8 +640,9 @@ Public Class EcfTests
                                                         Coluna = CStr(Fila.Cells("CD_ID").Value)
                                                         ' The box unticked, as the grid commits it to the row it shows.
                                                         Dim Linha = CType(Fila.DataBoundItem, DataRowView)
+                                                        If LinhaAberta Then Grade.CurrentCell = Fila.Cells("X_VISIVEL") : Linha.BeginEdit()
                                                         Linha("X_VISIVEL") = False
-                                                        Linha.EndEdit()
+                                                        If Not LinhaAberta Then Linha.EndEdit()
                                                         CType(f.GetType().GetProperty("btn_Salvar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(f), ToolStripItem).PerformClick()
                                                     End Sub)
         Responder("frm_Usuarios_Configuracao_Grid", Sub(f)
@@ -661,6 +662,23 @@ Public Class EcfTests
         Finally
             If Coluna IsNot Nothing Then VendaTests.Banco().Execute("UPDATE DBO.TBL_CONFIGURACOES_GRID SET X_VISIVEL = 1 WHERE CD_ID = " & Coluna)
         End Try
+    End Sub
+
+    ' The same, the box's row still in edit (the user moved to another cell of it before saving).
+    Private Shared LinhaAberta As Boolean
+    Private Shared Sub ConfigurarGridLinhaAberta(Principal As Form)
+        LinhaAberta = True
+        Try
+            ConfigurarGrid(Principal)
+        Finally
+            LinhaAberta = False
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ConfigurarGrid_SalvaComALinhaEmEdicao()
+        Dim Textos = NoCaixa(1, "BE030123456789012345", "ConfigurarGridLinhaAberta")
+        Assert.Contains("Gravado: CD_ID 1,00, X_VISIVEL False", Textos)
     End Sub
 
     <Fact>
