@@ -100,7 +100,7 @@ Partial Public Class frm_Principal
         sql.Append("SELECT ISNULL(NR_TIPO_EMISSAO_NFCE, 0) AS NR_TIPO_EMISSAO_NFCE, ISNULL(NR_IMPRESSAO_NFCESAT, 0) As NR_IMPRESSAO_NFCESAT, ")
         sql.Append("       ISNULL(CD_FRETE, 0) AS CD_FRETE, NR_MODO_CONTINGENCIA ")
         sql.Append("  FROM TBL_PDV_CONFIGURACOES ")
-        sql.Append($"WHERE CD_FILIAL = {Codigo_Filial}")
+        sql.Append($"WHERE CD_EMPRESA = {Codigo_Empresa} AND CD_FILIAL = {Codigo_Filial}")
 
         Try
             Dim objeto As Object = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(sql.ToString())
