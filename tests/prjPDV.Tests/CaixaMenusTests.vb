@@ -317,7 +317,7 @@ Public Class CaixaMenusTests
     ' withdrawal of 20,00, then the operator report (authorised by ADMIN); each slip's source read as
     ' its viewer got it.
     Private Shared Sub SlipsNFCe(Principal As prj_PDV.frm_Principal)
-        VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_SUPRIMENTO_FUNDO_DE_CAIXA = 1, X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 1 WHERE CD_IMPRESSORA = 1")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_SANGRIA_FUNDO_DE_CAIXA = 1, X_EMITIR_RELATORIO_SUPRIMENTO_FUNDO_DE_CAIXA = 1, X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 1 WHERE CD_IMPRESSORA = 1")
         VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 1 WHERE CD_CODUSUARIO = 1")
         Dim Cupom = ""
         Try
@@ -345,7 +345,7 @@ Public Class CaixaMenusTests
             Clicar(Principal, "mnu_Outras_Funcoes_Relatorio_Operador")
             LerRelatorio("DS_ORIGEM, DS_TIPO_DOCUMENTO, DS_FORMA_PAGAMENTO, VL_TOTAL, VL_TOTAL_CUPOM, VL_TROCO")
         Finally
-            VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_SUPRIMENTO_FUNDO_DE_CAIXA = 0, X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 0 WHERE CD_IMPRESSORA = 1")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_EMITIR_RELATORIO_SANGRIA_FUNDO_DE_CAIXA = 0, X_EMITIR_RELATORIO_SUPRIMENTO_FUNDO_DE_CAIXA = 0, X_EMITIR_RELATORIO_RETIRADA_DE_CAIXA = 0 WHERE CD_IMPRESSORA = 1")
             VendaTests.Banco().Execute("UPDATE DBO.TBL_USUARIOS SET X_AUTORIZA_CREDITO = 0 WHERE CD_CODUSUARIO = 1")
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_DEMAIS_DOCUMENTOS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TMP_PDV_DEMAIS_DOCUMENTOS)")
             VendaTests.Banco().Execute("DELETE FROM DBO.TMP_PDV_DEMAIS_DOCUMENTOS")
@@ -699,6 +699,19 @@ Public Class CaixaMenusTests
         End Try
     End Sub
 
+    ' Outras Funções: Configurar Indicador Presença opens its window (closed at once).
+    Private Shared Sub IndicadorPresenca(Principal As prj_PDV.frm_Principal)
+        Responder("frmIdentificadorPresenca", Sub(f)
+                                                  Programa.Anotar("Indicador: " & f.Text)
+                                                  f.Close()
+                                              End Sub)
+        Clicar(Principal, "mnu_Outras_Funcoes_ConfigurarIndicadorPresenca")
+    End Sub
+
+    <Fact>
+    Public Sub NFCe_ConfigurarIndicadorPresencaAbreSuaJanela()
+        Assert.Contains("Indicador: INDICADOR PRESENÇA", NoCaixa(9, "IndicadorPresenca"))
+    End Sub
 End Class
 
 ''' <summary>
