@@ -165,6 +165,39 @@ Public Class CreditoTests
     ' in the grouped boleto (4, a credit form): saved, then its items typed in its items window,
     ' 1 x 10,00 and then 10 x 10,00, which passes the limit.
     Private Shared Sub PreVenderComLimite(Logon As Form)
+        PreVendaComLimite("NR_QUANTIDADE", Sub(Itens)
+                                               For Each Item In {({"1", "1", "10"}), ({"1", "10", "10"})}
+                                                   ClientesTests.Tecla(Itens, "Cd_Novo")
+                                                   Digitar(Itens, "txt_Produto", Item(0))
+                                                   Digitar(Itens, "txt_NrQuantidade", Item(1))
+                                                   Digitar(Itens, "txt_VlUnitario", Item(2))
+                                                   Programa.Anotar("Item: " & Item(1))
+                                                   ClientesTests.Tecla(Itens, "Cd_Salvar")
+                                               Next
+                                           End Sub)
+    End Sub
+
+    ' The same customer's pre-sale with one item of 60,00, saved, then opened from its row and
+    ' raised to 70,00: the check counts the edited item once, so 70,00 of 100,00 asks nothing.
+    Private Shared Sub EditarItemComLimite(Logon As Form)
+        PreVendaComLimite("VL_TOTAL", Sub(Itens)
+                                          ClientesTests.Tecla(Itens, "Cd_Novo")
+                                          Digitar(Itens, "txt_Produto", "1")
+                                          Digitar(Itens, "txt_NrQuantidade", "1")
+                                          Digitar(Itens, "txt_VlUnitario", "60")
+                                          ClientesTests.Tecla(Itens, "Cd_Salvar")
+                                          Dim Grade = CType(Itens.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
+                                          Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                          GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
+                                          ClientesTests.Tecla(Itens, "Cd_Editar")
+                                          Digitar(Itens, "txt_VlUnitario", "70")
+                                          ClientesTests.Tecla(Itens, "Cd_Salvar")
+                                      End Sub)
+    End Sub
+
+    ' The pre-sale saved in its window for customer 46 with a limit of 100,00, its items window
+    ' driven by NosItens; then the items' Coluna as saved.
+    Private Shared Sub PreVendaComLimite(Coluna As String, NosItens As Action(Of Form))
         Cliente()
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO (CD_ENTIDADE, CD_USUARIO, VL_LIMITE) VALUES (46, 1, 100)")
         Dim Serie = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Nr_Fabricacao")
@@ -183,20 +216,13 @@ Public Class CreditoTests
                                                         Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
                                                         Programa.Anotar("Gravada: " & Codigo)
                                                         ClientesTests.NaJanela("frm_Pre_Venda_Itens", Sub(Itens)
-                                                                                                          For Each Item In {({"1", "1", "10"}), ({"1", "10", "10"})}
-                                                                                                              ClientesTests.Tecla(Itens, "Cd_Novo")
-                                                                                                              Digitar(Itens, "txt_Produto", Item(0))
-                                                                                                              Digitar(Itens, "txt_NrQuantidade", Item(1))
-                                                                                                              Digitar(Itens, "txt_VlUnitario", Item(2))
-                                                                                                              Programa.Anotar("Item: " & Item(1))
-                                                                                                              ClientesTests.Tecla(Itens, "Cd_Salvar")
-                                                                                                          Next
+                                                                                                          NosItens(Itens)
                                                                                                           ClientesTests.Fechar(Itens)
                                                                                                       End Sub)
                                                         ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
                                                     End Sub)
             ClientesTests.Menu(Principal, "mnu_Cadastros_Pre_Venda")
-            VendaTests.AnotarLinhas("Salvo: ", "SELECT NR_QUANTIDADE FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Val(Codigo) & " ORDER BY CD_ITEM")
+            VendaTests.AnotarLinhas("Salvo: ", "SELECT " & Coluna & " FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Val(Codigo) & " ORDER BY CD_ITEM")
         Finally
             Serie.SetValue(Nothing, Do_Caixa)
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Val(Codigo))
@@ -216,51 +242,6 @@ Public Class CreditoTests
         Assert.StartsWith("Gravada: ", Avisos(0))
         Assert.Equal({"Item: 1", "Item: 10", "Limite de Crédito Insuficiente!" & vbCrLf & vbCrLf & "Limite de Crédito: " & vbTab & "100,00" & vbCrLf & "Saldo Atual: " & vbTab & "100,00", "DESEJA AUTORIZAR CRÉDITO/VENDA?"}, Avisos.Skip(1))
         Assert.Equal({"Salvo: NR_QUANTIDADE 1,00"}, Textos.Where(Function(t) t.StartsWith("Salvo: ")))
-    End Sub
-
-    ' The same customer's pre-sale with one item of 60,00, saved, then opened from its row and
-    ' raised to 70,00: the check counts the edited item once, so 70,00 of 100,00 asks nothing.
-    Private Shared Sub EditarItemComLimite(Logon As Form)
-        Cliente()
-        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_ANALISE_CREDITO (CD_ENTIDADE, CD_USUARIO, VL_LIMITE) VALUES (46, 1, 100)")
-        Dim Serie = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Nr_Fabricacao")
-        Dim Do_Caixa = Serie.GetValue(Nothing)
-        Serie.SetValue(Nothing, "")
-        Dim Codigo = ""
-        Try
-            Dim Principal = Programa.Principal()
-            Principal.Show()
-            ClientesTests.NaJanela("frm_Pre_Venda", Sub(Janela)
-                                                        ClientesTests.Tecla(Janela, "Cd_Novo")
-                                                        For Each Campo In {({"txt_Cliente", "46"}), ({"txt_Vendedor", "3"}), ({"txt_Carteira", "1"}), ({"txt_FrPagto", "4"})}
-                                                            Digitar(Janela, Campo(0), Campo(1))
-                                                        Next
-                                                        ClientesTests.Tecla(Janela, "Cd_Salvar")
-                                                        Codigo = ClientesTests.Texto(Janela, "lbl_Cod")
-                                                        ClientesTests.NaJanela("frm_Pre_Venda_Itens", Sub(Itens)
-                                                                                                          ClientesTests.Tecla(Itens, "Cd_Novo")
-                                                                                                          Digitar(Itens, "txt_Produto", "1")
-                                                                                                          Digitar(Itens, "txt_NrQuantidade", "1")
-                                                                                                          Digitar(Itens, "txt_VlUnitario", "60")
-                                                                                                          ClientesTests.Tecla(Itens, "Cd_Salvar")
-                                                                                                          Dim Grade = CType(Itens.Controls.Find("dgv_Detalhamento", True).Single(), DataGridView)
-                                                                                                          Grade.CurrentCell = Grade.Rows(0).Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
-                                                                                                          GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Grade, {EventArgs.Empty})
-                                                                                                          ClientesTests.Tecla(Itens, "Cd_Editar")
-                                                                                                          Digitar(Itens, "txt_VlUnitario", "70")
-                                                                                                          ClientesTests.Tecla(Itens, "Cd_Salvar")
-                                                                                                          ClientesTests.Fechar(Itens)
-                                                                                                      End Sub)
-                                                        ClientesTests.Menu(Janela, "btn_Detalhamento_Itens")
-                                                    End Sub)
-            ClientesTests.Menu(Principal, "mnu_Cadastros_Pre_Venda")
-            VendaTests.AnotarLinhas("Salvo: ", "SELECT VL_TOTAL FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Val(Codigo))
-        Finally
-            Serie.SetValue(Nothing, Do_Caixa)
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA_ITENS WHERE CD_PRE_VENDA = " & Val(Codigo))
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_PRE_VENDA WHERE CD_PRE_VENDA = " & Val(Codigo))
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ANALISE_CREDITO WHERE CD_ENTIDADE = 46")
-        End Try
     End Sub
 
     <Fact>
