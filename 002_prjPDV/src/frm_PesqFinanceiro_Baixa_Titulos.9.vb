@@ -106,7 +106,7 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
             Call Me.Close()
 
         Catch ex As Exception
-            If Rst IsNot Nothing AndAlso (Rst.State And ObjectStateEnum.adStateOpen) <> 0 Then
+            If Rst IsNot Nothing AndAlso Rst.State = ADODB.ObjectStateEnum.adStateOpen Then
                 Rst.Close()
             End If
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)

@@ -484,7 +484,7 @@ Partial Public Class frm_Principal
         Catch ex As Exception
             Trata_Erros(ex.Message & ControlChars.NewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         Finally
-            If Rst IsNot Nothing AndAlso (CInt(Rst.State) And CInt(ADODB.ObjectStateEnum.adStateOpen)) <> 0 Then Rst.Close()
+            If Rst IsNot Nothing AndAlso Rst.State = 1 Then Rst.Close()
         End Try
     End Sub
 
