@@ -5,8 +5,8 @@ Partial Module Pririro_ECF
     ''' <summary>
     ''' Checks the outcome of the last printer command. It looks first at the library return code,
     ''' then at the ACK byte, then at the three status values. It shows at most one message box. It
-    ''' returns True only when ST1, ST2 and ST3 are all zero, or when the highest bit found in ST1
-    ''' is the low-paper flag (64). Every other path returns False.
+    ''' returns True only when ST1, ST2 and ST3 are all zero, or when the low-paper flag (64) is
+    ''' the only status bit set. Every other path returns False.
     ''' </summary>
     Public Function Pririro_Verifica_iRetorno_Impressora(ByVal Ds_Funcao As String) As Boolean
 
@@ -60,8 +60,13 @@ Partial Module Pririro_ECF
         End If
 
         sDescricao = ""
-        ' The ACK and ST1 to ST3 checks below read the values as they stand after this call.
+        ' The ACK and ST1 to ST3 checks below read the values as they stand after this call. A
+        ' return of -27 (status other than 6,0,0,0) still fills them; other codes of 0 or less do not.
         iRetorno2 = Pririro_FI_RetornoImpressoraMFD(ACK, ST1, ST2, ST3)
+        If iRetorno2 <= 0 And iRetorno2 <> -27 Then
+            MsgBox("Erro de Comunicação !", MsgBoxStyle.Information, "Atenção")
+            Exit Function
+        End If
 
         ' 21 is the ASCII NAK control code, meaning the printer refused the command frame. In that
         ' case ST1 to ST3 are not decoded and the result is False.
@@ -78,67 +83,78 @@ Partial Module Pririro_ECF
 
                 '(ST1)
                 If ST1 >= 128 Then
-                    ' The tests form one ElseIf chain, so only the highest set bit of ST1 is
-                    ' reported and the lower bits are dropped. For example, ST1 = 66 (64 + 2)
-                    ' shows only "Pouco Papel" and returns True. ST1 = 192 (128 + 64) shows only
-                    ' "Fim de Papel" and the result stays False. Any value of 128 or more lands in
+                    ' The bits are tested one after another, so every set bit of ST1 is
+                    ' reported. For example, ST1 = 66 (64 + 2) shows "Pouco Papel" and "Cupom
+                    ' Fiscal Aberto" and the result stays False. Any value of 128 or more lands in
                     ' this first branch, and a negative value matches no branch.
                     ST1 = (ST1 - 128)
                     sDescricao = sDescricao & "Fim de Papel" & Chr(13)
-                ElseIf ST1 >= 64 Then
+                End If
+                If ST1 >= 64 Then
                     ST1 = (ST1 - 64)
                     sDescricao = sDescricao & "Pouco Papel" & Chr(13)
-                    ' Low paper is the only status flag that still counts as ready. The ST2 and
-                    ' ST3 checks below never set the result back to False. So ST1 = 64 with ST2 =
-                    ' 128 returns True while both lines are shown.
-                    Pririro_Verifica_iRetorno_Impressora = True
-                ElseIf ST1 >= 32 Then
+                    ' Low paper is the only status flag that still counts as ready, and only when
+                    ' no other bit of ST1, ST2 or ST3 is set.
+                    Pririro_Verifica_iRetorno_Impressora = (sDescricao = "Pouco Papel" & Chr(13) And ST1 = 0 And ST2 = 0 And ST3 = 0)
+                End If
+                If ST1 >= 32 Then
                     ST1 = (ST1 - 32)
                     sDescricao = sDescricao & "Erro no Relógio" & Chr(13)
-                ElseIf ST1 >= 16 Then
+                End If
+                If ST1 >= 16 Then
                     ST1 = (ST1 - 16)
                     sDescricao = sDescricao & "Impressora em Erro" & Chr(13)
-                ElseIf ST1 >= 8 Then
+                End If
+                If ST1 >= 8 Then
                     ST1 = (ST1 - 8)
                     sDescricao = sDescricao & "Primeiro Dado do Comando não foi ESC" & Chr(13)
-                ElseIf ST1 >= 4 Then
+                End If
+                If ST1 >= 4 Then
                     ST1 = (ST1 - 4)
                     sDescricao = sDescricao & "Comando Inexistente" & Chr(13)
-                ElseIf ST1 >= 2 Then
+                End If
+                If ST1 >= 2 Then
                     ST1 = (ST1 - 2)
                     sDescricao = sDescricao & "Cupom Fiscal Aberto" & Chr(13)
-                ElseIf ST1 >= 1 Then
+                End If
+                If ST1 >= 1 Then
                     ST1 = (ST1 - 1)
                     sDescricao = sDescricao & "Número de Parâmetros Inválidos" & Chr(13)
                 End If
 
                 '(ST2)
                 If ST2 >= 128 Then
-                    ' This uses the same highest-bit-only rule as ST1. For example, ST2 = 48 (32 +
-                    ' 16) reports only "Erro na CMOS". No ST2 branch changes the result, so an ST2
-                    ' error alone leaves it False, but it does not undo a True set by the
-                    ' low-paper flag.
+                    ' Every set bit of ST2 is reported, as for ST1. For example, ST2 = 48 (32 +
+                    ' 16) reports "Erro na CMOS" and "Alíquota não Programada". No ST2 branch
+                    ' changes the result, so an ST2 error leaves it False.
                     ST2 = (ST2 - 128)
                     sDescricao = sDescricao & "Tipo de Parâmetro de Comando Inválido" & Chr(13)
-                ElseIf ST2 >= 64 Then
+                End If
+                If ST2 >= 64 Then
                     ST2 = (ST2 - 64)
                     sDescricao = sDescricao & "Memória Fiscal Lotada" & Chr(13)
-                ElseIf ST2 >= 32 Then
+                End If
+                If ST2 >= 32 Then
                     ST2 = (ST2 - 32)
                     sDescricao = sDescricao & "Erro na CMOS" & Chr(13)
-                ElseIf ST2 >= 16 Then
+                End If
+                If ST2 >= 16 Then
                     ST2 = (ST2 - 16)
                     sDescricao = sDescricao & "Alíquota não Programada" & Chr(13)
-                ElseIf ST2 >= 8 Then
+                End If
+                If ST2 >= 8 Then
                     ST2 = (ST2 - 8)
                     sDescricao = sDescricao & "Capacidade de Alíquota Programáveis Lotada" & Chr(13)
-                ElseIf ST2 >= 4 Then
+                End If
+                If ST2 >= 4 Then
                     ST2 = (ST2 - 4)
                     sDescricao = sDescricao & "Cancelamento não permitido" & Chr(13)
-                ElseIf ST2 >= 2 Then
+                End If
+                If ST2 >= 2 Then
                     ST2 = (ST2 - 2)
                     sDescricao = sDescricao & "CGC/IE do Proprietário não Programados" & Chr(13)
-                ElseIf ST2 >= 1 Then
+                End If
+                If ST2 >= 1 Then
                     ST2 = (ST2 - 1)
                     sDescricao = sDescricao & "Comando não executado" & Chr(13)
                 End If
