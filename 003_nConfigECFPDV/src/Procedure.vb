@@ -97,6 +97,8 @@ Module Procedure
 
             Formulario.MinimizeBox = False
 
+            Formulario.MaximizeBox = False
+
             Formulario.AutoScroll = True
 
             Formulario.KeyPreview = True
@@ -128,6 +130,8 @@ Module Procedure
             Formulario.ShowInTaskbar = False
 
             Formulario.MinimizeBox = False
+
+            Formulario.MaximizeBox = False
 
             Formulario.AutoScroll = True
 
