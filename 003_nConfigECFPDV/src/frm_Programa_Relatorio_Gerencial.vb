@@ -42,6 +42,7 @@ Public Class frm_Programa_Relatorio_Gerencial
                     iRetorno = confCadastrarPadrao_ECF_Daruma("RG", txt_Nome_Relatorio.Text)
                     If (iRetorno <> 1) Then
                         DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
+                        Exit Sub
                     End If
                     '**************************************URANO***********************************************************************'
                 Case 4, 8
@@ -68,6 +69,7 @@ Public Class frm_Programa_Relatorio_Gerencial
                     iRetorno = ECF_ProgramaRelatoriosGerenciais(txt_Nome_Relatorio.Text)
                     If (iRetorno <> 1) Then
                         Sweda_Verifica_iRetorno_Impressora("Programa Relatório Gerencial - ECF_ProgramaRelatoriosGerenciais")
+                        Exit Sub
                     End If
                 ' Same call as model 1, but failures are reported through
                 ' Pririro_Verifica_iRetorno_Impressora.
