@@ -36,6 +36,11 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
 
                     ' This call reports failure by throwing PririroException, caught below,
                     ' rather than by returning a code.
+                    If ImpressoraECF Is Nothing Then
+                        MsgBox("Impressora Fiscal Não Inicializada!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                        Exit Sub
+                    End If
+
                     ImpressoraECF.Inicializacao.ProgramarTotalizadorNaoFiscal(CShort(txt_NrTotalizador.Text), txt_Totalizador.Text)
 
                 Case 2
