@@ -346,7 +346,7 @@ Partial Public Class Boleto
                 Ds_Motivo_Ocorrencia(23) = "Título já baixado"
                 Ds_Motivo_Ocorrencia(24) = "Código moeda inválido para data emissão"
                 Ds_Motivo_Ocorrencia(25) = "Instrução não acatada pela agência"
-                Ds_Motivo_Ocorrencia(25) = "Rejeitado pelo Gerente"
+                Ds_Motivo_Ocorrencia(26) = "Rejeitado pelo Gerente"
                 Ds_Motivo_Ocorrencia(40) = "Agência/Contrato/CNPJ inválido"
                 Ds_Motivo_Ocorrencia(41) = "Tipo de formulário do contrato inválido"
                 Ds_Motivo_Ocorrencia(42) = "Carteira inválida"
@@ -371,7 +371,7 @@ Partial Public Class Boleto
 
 
             ' Numeric codes above 100 raise IndexOutOfRangeException, and the Catch turns that
-            ' into "". Codes between 26 and 39, 52 to 57 and 60 to 100 have no entry and return
+            ' into "". Codes between 27 and 39, 52 to 57 and 60 to 100 have no entry and return
             ' Nothing.
             Get_Motivo_Ocorrencia_Mercantil = Ds_Motivo_Ocorrencia(Nr_Posicao)
 
@@ -507,9 +507,9 @@ Partial Public Class Boleto
             ' SubD10 is a Byte, so a total above 250 overflows here, and the Catch returns 0.
             Dim SubD10 As Byte
 
-            ' A result of 0 comes only from a two-digit total ending in 0. A single-digit total,
+            ' SubD10 equals the total only for a two-digit total ending in 0. A single-digit total,
             ' including 0, and any three-digit total all round up to the next ten. So a total of 0
-            ' gives 10, and a total of 120 gives 130-120=10.
+            ' or 120 leaves a difference of 10, which the Mod 10 below turns into 0.
             If Len(Total.ToString) = 2 Then
                 If Total.ToString.Substring(1, 1) = 0 Then
                     SubD10 = Total
@@ -521,7 +521,7 @@ Partial Public Class Boleto
             End If
             ' For "79": 9*2=18 becomes 1+8=9, then 7*1=7, total 16. SubD10 is 20, so the digit is
             ' 4.
-            DV_Mod10_Uniprime = SubD10 - Total
+            DV_Mod10_Uniprime = (SubD10 - Total) Mod 10
 
             'fim módulo 10
 
