@@ -549,12 +549,11 @@ Partial Public Class Boleto
             Dim StrAux As String = ""
             Dim DV As String = ""
 
-            ' Unlike CalcularFatorVencimento, this keeps leading zeros and never wraps. A factor
-            ' above 9999 therefore gives five digits and shifts every later position.
+            ' Uses the wrapped factor from CalcularFatorVencimento and keeps leading zeros, so it
+            ' always fills four positions.
             ' Linha_Digitavel_Mercantil uses the same expression, so the barcode and line stay
             ' consistent.
-            StrAux = Banco & Moeda & Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), _
-                                CDate(Fator_Vencimento)), "0000") & Valor & Campo_Livre
+            StrAux = Banco & Moeda & Format(CInt(CalcularFatorVencimento(Fator_Vencimento)), "0000") & Valor & Campo_Livre
 
             DV = CN_DV(StrAux, "389", True, 9)
 
@@ -592,8 +591,7 @@ Partial Public Class Boleto
             B4 = Mid(Ds_CodBarras, 5, 1)
             ' Must stay identical to the factor expression in Codigo_Barras_Mercantil, or the line
             ' and the barcode disagree.
-            B5 = Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), _
-                                CDate(Fator_Vencimento)), "0000")
+            B5 = Format(CInt(CalcularFatorVencimento(Fator_Vencimento)), "0000")
             B5 = B5 & Valor
 
             Dim StrAux As String = B1 & B2 & B3 & B4 & B5
