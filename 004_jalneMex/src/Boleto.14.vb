@@ -24,10 +24,8 @@ Partial Public Class Boleto
             Dim X As String = ""
             Dim Y As String = ""
 
-            ' CDate parses the reference date with the current culture, so the factor depends on
-            ' the machine's date format. The factor is the day count from that date, zero-padded
-            ' to four digits.
-            X = Banco & Moeda & Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(Fator_Vencimento)), "0000") & Valor & "9" & Campo_Livre
+            ' The four-digit factor comes from CalcularFatorVencimento, as for the other banks.
+            X = Banco & Moeda & CalcularFatorVencimento(Fator_Vencimento) & Valor & "9" & Campo_Livre
             Y = CN_DV(X, "033", True, 9)
             ' The check digit goes into position 5, right after bank and currency. Mid returns
             ' only what remains, so its length argument just caps the tail.
@@ -76,7 +74,7 @@ Partial Public Class Boleto
             Campo3 = Campo3 & DV_Campo3
 
             'Campo4
-            Campo4 = Mid(Ds_CodBarras, 5, 1) & Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(Fator_Vencimento)), "0000")    'Fator_Vencimento
+            Campo4 = Mid(Ds_CodBarras, 5, 1) & CalcularFatorVencimento(Fator_Vencimento)    'Fator_Vencimento
             Campo4 = Campo4 & Valor
 
             Dim Campo_Final As String = Campo1 & Campo2 & Campo3 & Campo4
