@@ -476,7 +476,7 @@ Partial Public Class Boleto
 
         Try
 
-            Dim DsCodBarras As String = Banco & Moeda & Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(FatorVencimento)), "0000") & Valor & Chave.Trim.Replace("-", "").Replace(" ", "")
+            Dim DsCodBarras As String = Banco & Moeda & CalcularFatorVencimento(FatorVencimento) & Valor & Chave.Trim.Replace("-", "").Replace(" ", "")
             Dim DV As String = CN_DV(DsCodBarras, Banco, True, 9)
 
             DsCodBarras = DsCodBarras.Insert(4, DV)
