@@ -41,9 +41,8 @@ Partial Public Class Boleto
 
             DacCodBarras = Mid(DsCodBarras, 5, 1)
 
-            ' Days from the literal date to the due date, padded to four digits (1000 days gives
-            ' "1000"). A count over 9999 is not cut and would lengthen the line.
-            Campo5 = Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(FatorVencimento)), "0000")
+            ' Same factor routine as the barcode, so both carry the same due-date factor.
+            Campo5 = CalcularFatorVencimento(FatorVencimento)
             Campo5 = Campo5 & Valor
 
             ' Must total 10+11+11+1+14 = 47 digits to fill every slot of the mask below.
