@@ -25,7 +25,7 @@ Partial Public Class Boleto
             End Select
 
             ' A position outside every case leaves Tipo_Campo at 0. No slot is then filled, and
-            ' any in-range position returns Nothing.
+            ' any in-range motive code returns Nothing.
             Select Case Tipo_Campo
                 Case 1 'Motivos de Ocorrência "02", "03", "26", "30"
                     Vetor_Motivo(1) = "Código do Banco Inválido"
@@ -178,7 +178,7 @@ Partial Public Class Boleto
 
             ' An index below 0 or above 999 throws. The Catch below then reports it and returns ""
             ' instead of Nothing.
-            Return Vetor_Motivo(Nr_Posicao)
+            Return Vetor_Motivo(CLng(Val(Nr_Motivo)))
 
         Catch ex As Exception
 
