@@ -27,8 +27,8 @@ Partial Public Class Boleto
                 Nothing, "Custa de distribuição", "Custa de sustação", "Custa de protesto", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing,
                 Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing,
                 Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing,
-                Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, "Movimentação CIP",
-                Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing}
+                Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing,
+                "Movimentação CIP", Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing}
 
             ' An unused code returns Nothing, not "". A code above 99 or below 0 throws and ends
             ' in the handler below, returning "".
