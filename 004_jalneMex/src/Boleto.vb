@@ -102,7 +102,7 @@ Partial Public Class Boleto
     Public Sub ShowResourceNames()
 
         Dim names As String() = GetEmbeddedResourceNames()
-        Dim sb As New Text.StringBuilder(names.GetUpperBound(0))
+        Dim sb As New Text.StringBuilder(names.Length)
 
         ' Each name goes on its own line, and the last one is also followed by a line break.
         For Each name As String In names
