@@ -150,8 +150,8 @@ Namespace Boletos.Bancos.Cooperativa
 				Else
 
 					If NrNossoNumero.Length > 11 Then
-						' This is caught below and only shown in a message box. The method then
-						' returns an empty digit and processing carries on.
+						' This is caught below, shown in a message box and then thrown again to
+						' the caller.
 						Throw New System.ArgumentException(String.Format("O Nosso Número ultrapassou o tamanho do campo informado pelo Manual do Banco." & vbNewLine &
 														   "Tamanho Máximo: {0}" & vbNewLine &
 														   "Tamanho do Atual: {1}",
@@ -196,6 +196,7 @@ Namespace Boletos.Bancos.Cooperativa
 				End If
 			Catch AEx As ArgumentException
 				MsgBox(AEx.Message, MsgBoxStyle.Critical, My.Application.Info.Title)
+				Throw
 			Catch ex As Exception
 				' A non-digit character ends up here through Integer.Parse, and the original
 				' exception is not kept.
