@@ -187,8 +187,8 @@ Public Class Conexao
 
             Variaveis.Dt_Servidor = CStr(Funcoes.Busca_DataHora_Servidor(1))
 
-            ' PDV values are copied only when X_PDV_Principal is True; otherwise Variaveis keeps
-            ' whatever an earlier call left there.
+            ' PDV values are copied only when X_PDV_Principal is True; otherwise the PDV flag and
+            ' values in Variaveis are cleared.
             If Me.X_PDV_Principal = True Then
                 Variaveis.Ds_Nome_Arquivo = Me.Ds_Nome_Arquivo_Principal
                 Variaveis.Ds_Caminho_Arquivo = Me.Ds_Caminho_Arquivo_Principal
@@ -197,6 +197,14 @@ Public Class Conexao
                 Variaveis.Dt_Final = Me.Dt_Final_Principal
                 Variaveis.Codigo_Impressora = Me.Codigo_Impressora_Principal
                 Variaveis.X_PDV = Me.X_PDV_Principal
+            Else
+                Variaveis.Ds_Nome_Arquivo = Nothing
+                Variaveis.Ds_Caminho_Arquivo = Nothing
+                Variaveis.Dt_Inventario = Nothing
+                Variaveis.Dt_Inicial = Nothing
+                Variaveis.Dt_Final = Nothing
+                Variaveis.Codigo_Impressora = Nothing
+                Variaveis.X_PDV = False
             End If
 
             ' CInt narrows the Long user code, so a value outside the Int32 range throws
