@@ -741,13 +741,14 @@ Public Class ConfiguracaoExportacaoCtb
                         .MoveNext()
                     End While
                 End If
-                ' Closed before the method returns on the normal path; the Catch below does not
-                ' close it.
+                ' Closed before the method returns on the normal path; the Catch below also
+                ' closes it when it is still open.
                 .Close()
             End With
             'Fechando objRecordSet
             objRecordSet = Nothing
         Catch ex As Exception
+            If objRecordSet IsNot Nothing AndAlso objRecordSet.State = 1 Then objRecordSet.Close()
             Dim st As New StackTrace(True)
             ' This replaces the trace built on the line above. Built from the exception, frame 0
             ' is the frame where the exception was thrown, and the line number comes from that
