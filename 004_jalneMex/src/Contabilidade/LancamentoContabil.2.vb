@@ -20,8 +20,8 @@ Namespace Contabilidade
 
         ''' <summary>
         ''' Builds one "C;" line with company, date, document, debit, credit, value, history code
-        ''' and complement, with "~" for an empty field. Errors are logged and the builder is
-        ''' returned as it stands, which is empty when the failure comes before the append.
+        ''' and complement, with "~" for an empty field. Errors are logged and then rethrown to
+        ''' the caller.
         ''' </summary>
         Private Function ProcessarIntegracaoContabilViaArquivo(Lcto As IntegracaoCtb,
                                                                ConsultaSQL As String,
@@ -100,13 +100,14 @@ Namespace Contabilidade
                 LinhaCorpo += CStr(Lcto.CodigoHistCtb) & ";"
 
                 'ajuste 06/04/2022
+                Dim SemNumeroDcto As Boolean = IsDBNull(Lcto.NumeroDcto)
                 If IsDBNull(Lcto.NumeroDcto) Then Lcto.NumeroDcto = 0
                 If IsDBNull(Lcto.Especie) Then Lcto.Especie = ""
                 ' When the complement contains the document number and a species is set, "|" and
                 ' the species are inserted right after the first occurrence. For example, "NF 1234
                 ' CLIENTE" with number 1234 and species "NFE" gives i = 3 + 4 = 7 and "NF 1234|NFE
                 ' CLIENTE".
-                If (Lcto.ComplHist).ToString().Contains(Lcto.NumeroDcto) AndAlso Lcto.Especie <> "" Then
+                If Not SemNumeroDcto AndAlso (Lcto.ComplHist).ToString().Contains(Lcto.NumeroDcto) AndAlso Lcto.Especie <> "" Then
                     Dim i = (Lcto.ComplHist).ToString().IndexOf(Lcto.NumeroDcto) + (Lcto.NumeroDcto).ToString().Count()
                     Lcto.ComplHist = (Lcto.ComplHist).ToString().Insert(i, "|" & Lcto.Especie)
                 End If
@@ -133,15 +134,16 @@ Namespace Contabilidade
                 End If
 
             Catch ex As Exception
-                ' The exception is not rethrown. The caller therefore counts this entry as
-                ' exported and never adds it to the not-exported list. TotalMinutes and
+                ' The exception is rethrown after logging, so the caller adds this entry to the
+                ' not-exported list. TotalMinutes and
                 ' TotalSeconds each hold the whole duration, so 90 s logs as "1.500000 minutos e
                 ' 90.000000 segundos".
                 t_fimArquivo = Now
                 t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
                 Dim TempoDecorrido As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
-                Procedures.Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, frm_Integracao_Mivorio_Tributario.TreeView, ex.Message,
+                Procedures.Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, frm_Exportar_Contabilidade.TreeView, ex.Message,
                                                  System.Reflection.MethodBase.GetCurrentMethod().Name, "Inicio: " & t_inicioArquivo.ToString() & "  Fim: " & t_fimArquivo.ToString() & " Tempo Decorrido: " & TempoDecorrido, False)
+                Throw
             End Try
 
             Return strBuilder
@@ -179,10 +181,9 @@ Namespace Contabilidade
                 ' Read once here because every per-entry call uses these fields.
                 UtilizaPlanoPadraoContabil = ObterPlanoPadraoIntegracaoContabil(Variaveis.Codigo_Empresa, Variaveis.Codigo_Filial)
 
-                ' Configuration comes from the first entry's company. This runs before the count
-                ' check, so an empty list ends in the outer catch instead of the "no records"
-                ' message.
-                Configuracao = ConfiguracaoExportacaoCtb.CarregarConfiguracao(Integracao.FirstOrDefault.DadosDoLancamento.Cd_Empresa)
+                ' Configuration comes from the first entry's company. An empty list skips this
+                ' and reaches the "no records" message.
+                If Integracao.Count > 0 Then Configuracao = ConfiguracaoExportacaoCtb.CarregarConfiguracao(Integracao.FirstOrDefault.DadosDoLancamento.Cd_Empresa)
 
                 ' Colons are not allowed in Windows file names. The same name is reused for the
                 ' not-exported file.
@@ -345,12 +346,14 @@ Namespace Contabilidade
                     Procedures.Gravar_Mensagem_TreeView(frm_Exportar_Contabilidade.TreeView, TextoProcesso, False, "", "", "", True)
                 End If
                 Procedures.Loading_Fim()
+                Return True
             Catch ex As Exception
 
+                Procedures.Loading_Fim()
                 t_fimArquivo = Now
                 t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
                 Dim TempoDecorrido As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
-                Procedures.Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, frm_Integracao_Mivorio_Tributario.TreeView, ex.Message,
+                Procedures.Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, frm_Exportar_Contabilidade.TreeView, ex.Message,
                                                  System.Reflection.MethodBase.GetCurrentMethod().Name, "Inicio: " & t_inicioArquivo.ToString() & "  Fim: " & t_fimArquivo.ToString() & " Tempo Decorrido: " & TempoDecorrido, False)
             End Try
 
