@@ -30,9 +30,15 @@ Namespace Contabilidade
             Dim SqlStringBuilder As New StringBuilder()
             Dim naoIntegrados As New List(Of String)
 
-            Dim lctoItem As New Global.nMivorio.IntegracaoContabil.IntegracaoCtb
+            Dim lctoItem As Global.nMivorio.IntegracaoContabil.IntegracaoCtb = Integracao.FirstOrDefault()
 
             Try
+
+                If Integracao.Count = 0 Then
+                    DsCabec = "Nenhum Registro Localizado para Integração!"
+                    Call Gravar_Mensagem_TreeView(frm_Integracao_Mivorio_Tributario.TreeView, DsCabec, False, "", "", "", True)
+                    Return True
+                End If
 
                 _utilitariosBusca = New UtilitariosBusca(lctoItem.DadosDoLancamento.Cd_Empresa, lctoItem.DadosDoLancamento.Cd_Filial)
 
@@ -108,13 +114,15 @@ Namespace Contabilidade
 
                             ' The Q100 lines, the key update and the counter only run when
                             ' LctoCtb_Integracao returns True. An entry that returns False is
-                            ' neither counted nor written to naoIntegrados.
+                            ' not counted and is written to naoIntegrados.
                             If NMivorioTributario.LctoCtb_Integracao(lctoItem, DesdobrarCentroCusto) Then
                                 IntegrarCctoctbq100(lctoItem)
                                 ' Key updates are collected and sent to CnBanco as one batch after
                                 ' the loop. Nothing is written per entry.
                                 InsertBuilder.AppendLine(AtualizarChaveDaIntegracao(lctoItem))
                                 integrados = integrados + 1
+                            Else
+                                naoIntegrados.Add(ObterOrigemErro("Lançamento não integrado.", lctoItem))
                             End If
 
                         Catch ex As Exception
@@ -144,8 +152,8 @@ Namespace Contabilidade
                     st_Status.Text = "Atualização dos Dados Integrados Concluída. Pronto."
                     Application.DoEvents()
 
-                    ' naoIntegrados holds only entries that threw, so this success branch depends
-                    ' on exceptions alone, not on integrados matching Nr_Registros.
+                    ' naoIntegrados holds entries that threw or returned False, so this success
+                    ' branch runs only when every entry was integrated.
                     If String.IsNullOrEmpty(SqlStringBuilder.ToString()) Then
 
                         DsCabec = "Integração " & Integracao.FirstOrDefault().OrigemDoLancamento.Descricao & " - Gerada com Sucesso!"
@@ -185,13 +193,15 @@ Namespace Contabilidade
 
                 Call Loading_Fim()
 
+                Return naoIntegrados.Count = 0
+
             Catch ex As Exception
                 ' Elapsed time is only measured when an error reaches this Catch. Both totals
                 ' cover the full span, so 90 s reads "1.500000 minutos e 90.000000 segundos".
                 t_fimArquivo = Now()
                 t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
                 Dim Duracao As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
-                Call Gravar_Log_Exportacao(True, Ds_Nome_Arquivo_Log, frm_Exportar_Contabilidade.TreeView, ex.Message, MethodBase.GetCurrentMethod().Name, "Inicio: " & t_inicioArquivo.ToString() & "  Fim: " & t_fimArquivo.ToString() & " Tempo Decorrido: " & Duracao, False)
+                Call Gravar_Log_Exportacao(True, Ds_Nome_Arquivo_Log, frm_Integracao_Mivorio_Tributario.TreeView, ex.Message, MethodBase.GetCurrentMethod().Name, "Inicio: " & t_inicioArquivo.ToString() & "  Fim: " & t_fimArquivo.ToString() & " Tempo Decorrido: " & Duracao, False)
             End Try
 
         End Function
