@@ -142,8 +142,9 @@ Partial Public Class LancamentoContabil
                     Call _Reader.MoveNext()
                 End While
 
-                _Reader.Close()
             End If
+
+            If _Reader.State = 1 Then _Reader.Close()
 
         Catch ex As Exception
             Dim _StackTrace As New StackTrace(True)
@@ -151,6 +152,7 @@ Partial Public Class LancamentoContabil
             ' number reads 0 without debug symbols.
             _StackTrace = New StackTrace(ex, True)
             Call Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name & vbNewLine & "Linha: " & _StackTrace.GetFrame(0).GetFileLineNumber.ToString, GetType(LancamentoContabil).Name)
+            If _Reader.State = 1 Then _Reader.Close()
             _Reader = Nothing
         End Try
         ' The list is never Nothing. After an error it holds the rows loaded before the failure.
