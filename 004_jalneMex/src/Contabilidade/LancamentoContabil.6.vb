@@ -97,6 +97,7 @@ Namespace Contabilidade
                         End While
                     End If
                 End With
+                If Rst.State = 1 Then Rst.Close()
             Catch ex As Exception
                 Dim st As New StackTrace(True)
                 ' The trace is rebuilt from the exception so that frame 0 is the point where the
@@ -107,6 +108,7 @@ Namespace Contabilidade
                                     "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name & vbNewLine &
                                     "Linha: " & st.GetFrame(0).GetFileLineNumber().ToString(),
                                     GetType(LancamentoContabil).Name)
+                If Rst.State = 1 Then Rst.Close()
                 ' The recordset reference is dropped only on the error path.
                 Rst = Nothing
             End Try
