@@ -253,10 +253,10 @@ Partial Public Class LancamentoContabil
         strSql.Append(String.Format(" FROM {0} ", NomeView))
         strSql.Append(String.Format("WHERE {0} ", strCondicao))
         strSql.Append(" GROUP BY CD_CENTRO_CUSTO ")
-        ' Each cost center group is kept only when its own VL_CUSTO sum equals the entry value.
+        ' The cost center groups are kept only when the VL_CUSTO sum over all of them equals the entry value.
         ' The decimal comma is swapped for a dot so the SQL gets a numeric literal, e.g. 1234,56
         ' becomes 1234.56.
-        strSql.Append(String.Format(" HAVING SUM(VL_CUSTO) = {0}", Lancamento.Vl_Lancamento.ToString.Replace(",", ".")))
+        strSql.Append(String.Format(" HAVING (SELECT SUM(VL_CUSTO) FROM {0} WHERE {1}) = {2}", NomeView, strCondicao, Lancamento.Vl_Lancamento.ToString.Replace(",", ".")))
         ' ORDER BY 2 sorts on the summed VL_CUSTO in ascending order, and this order sets the
         ' order of the XX lines in the file.
         strSql.Append(" ORDER BY 2 ")
