@@ -141,6 +141,8 @@ Namespace Contabilidade
                 ' Only unexpected errors reach here; callers get Nothing rather than an empty
                 ' list, while argument errors are rethrown above.
                 RETORNO = Nothing
+            Finally
+                If rs.State = 1 Then rs.Close()
             End Try
 
             Return RETORNO
@@ -164,6 +166,8 @@ Namespace Contabilidade
                 If Not ValidarDados(Mensagem, CdEmpresa) Then Throw New ArgumentException(Mensagem, "Código da Empresa")
 
                 If Not ValidarDados(Mensagem, CdEmpresa, CdConta) Then Throw New ArgumentException(Mensagem, "Código da Conta")
+
+                If IsNothing(objCarregarPlano) Then Return Msgret
 
                 ' A tax ID holding only spaces counts as absent and falls through to the linked
                 ' account.
