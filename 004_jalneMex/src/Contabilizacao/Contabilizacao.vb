@@ -649,9 +649,9 @@ Namespace Contabilizacao
 
                 Catch ex As Exception
 
-                    ' Errors are reported and not rethrown. The caller's loop continues with the
-                    ' next value or rule.
-                    Procedures.Trata_Erros(String.Format("{0} {1}Natureza Do Evento: {2}", ex.Message, vbCrLf, System.Reflection.MethodBase.GetCurrentMethod().Name), "")
+                    ' Errors are rethrown, so ProcessarLancamento reports them once and does not
+                    ' report the posting as done.
+                    Throw
 
                 Finally
 
@@ -788,6 +788,10 @@ Namespace Contabilizacao
                         strWhere.Append(String.Format(" OR NR_CPFCNPJ = '{0}'", nrRegistroInternacional.Replace("'", "''")))
 
                     End If
+
+                Else
+
+                    strWhere.Append("1 = 0")
 
                 End If
 
