@@ -130,9 +130,20 @@ Public Class frm_Exportar_Modelo
         'destinto ao Modelo 21
 
         '--> Verifica se o Caminho do Arquivo Existe e Cria Caso Não Encontre 
-        If Not System.IO.Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            Call System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
+        Try
+            If Not System.IO.Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                Call System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+        Catch Except As Exception
+
+            '--> Tratamento de Erros
+            Call Trata_Erros(Except.Message & vbNewLine &
+                                "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
+
+            '--> Fecha a Rotina Atual
+            Exit Sub
+
+        End Try
 
         '--> Verifica se a Data Inicial foi Preenchida 
         If Not IsDate(txt_DtInicial.Text) Then
@@ -185,13 +196,18 @@ Public Class frm_Exportar_Modelo
 
             nomeArquivo = MontarNomeArquivo()
 
-            volumeGeracao = retornarValorConsulta(Of Integer)(String.Format("SELECT NR_ULTIMO_VOLUME FROM TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_EMPRESA = {0} AND CD_FILIAL = {1} AND CD_SERIE = {2}", Codigo_Empresa, Codigo_Filial, txt_SerieNF.Text), 1, False)
+            volumeGeracao = retornarValorConsulta(Of Integer)(String.Format("SELECT NR_ULTIMO_VOLUME FROM TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_EMPRESA = {0} AND CD_FILIAL = {1} AND CD_SERIE = {2}", txt_Empresa.Text, txt_Filial.Text, txt_SerieNF.Text), 1, False)
+
+            falhaGeracao = False
 
             gerarArquivoMestre()
+            If falhaGeracao Then Exit Sub
 
             gerarArquivoItensFiscal()
+            If falhaGeracao Then Exit Sub
 
             gerarArquivoDadosDestinarario()
+            If falhaGeracao Then Exit Sub
 
             TreeView.Nodes.Add($"Tempo decorrido: {_timer.Elapsed.Minutes} minuto{If(_timer.Elapsed.Minutes >= 2, "s", "")} e {_timer.Elapsed.Seconds} segundo{If(_timer.Elapsed.Seconds >= 2, "s", "")}")
             TreeView.Nodes.Add("Operação Concluída com Sucesso.")
@@ -260,14 +276,14 @@ Public Class frm_Exportar_Modelo
         str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS EMPFILIAL WITH (NOLOCK) ON EMPFILIAL.CD_EMPRESA = FATUR.CD_EMPRESA " & vbNewLine)
         str.Append("	AND EMPFILIAL.CD_FILIAL = FATUR.CD_FILIAL " & vbNewLine)
         str.Append("INNER JOIN TBL_EMPRESAS EMP WITH (NOLOCK) ON EMP.CD_EMPRESA = EMPFILIAL.CD_EMPRESA " & vbNewLine)
-        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = FATUR.CD_SERIE_NF " & vbNewLine)
+        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = FATUR.CD_SERIE_NF AND EMPSERIE.CD_EMPRESA = FATUR.CD_EMPRESA AND EMPSERIE.CD_FILIAL = FATUR.CD_FILIAL " & vbNewLine)
         str.Append(" WHERE (FATUR.CD_EMPRESA = " & txt_Empresa.Text & ") AND (FATUR.CD_FILIAL = " & txt_Filial.Text & ") AND (FATUR.DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) " & vbNewLine)
         str.Append(" AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102)) AND (FATUR.NR_DOCUMENTO is not null ) ")
 
 
         '--> Verifica se o Filtro foi Preenchido 
         If IsNumeric(txt_NrDocumento_Inicial.Text) And IsNumeric(txt_NrDocumento_Final.Text) Then
-            str.Append(" OR (FATUR.NR_DOCUMENTO BETWEEN " & txt_NrDocumento_Inicial.Text & " AND " & txt_NrDocumento_Final.Text & ")")
+            str.Append(" AND (FATUR.NR_DOCUMENTO BETWEEN " & txt_NrDocumento_Inicial.Text & " AND " & txt_NrDocumento_Final.Text & ")")
         End If
 
         str.Append(" AND (FATUR.CD_SERIE_NF = " & txt_SerieNF.Text & ") " & vbNewLine)
@@ -335,13 +351,13 @@ Public Class frm_Exportar_Modelo
         str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS EMPFILIAL WITH (NOLOCK) ON EMPFILIAL.CD_EMPRESA = EMIT.CD_EMPRESA " & vbNewLine)
         str.Append("	AND EMPFILIAL.CD_FILIAL = EMIT.CD_FILIAL " & vbNewLine)
         str.Append("INNER JOIN TBL_EMPRESAS EMP WITH (NOLOCK) ON EMP.CD_EMPRESA = EMPFILIAL.CD_EMPRESA " & vbNewLine)
-        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = EMIT.CD_SERIE_NF " & vbNewLine)
+        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = EMIT.CD_SERIE_NF AND EMPSERIE.CD_EMPRESA = EMIT.CD_EMPRESA AND EMPSERIE.CD_FILIAL = EMIT.CD_FILIAL " & vbNewLine)
         str.Append(" WHERE (EMIT.CD_EMPRESA = " & txt_Empresa.Text & ") AND (EMIT.CD_FILIAL = " & txt_Filial.Text & ") AND (EMIT.DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) " & vbNewLine)
         str.Append(" AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102)) AND (EMIT.NR_DOCUMENTO is not null ) ")
 
         '--> Verifica se o Filtro foi Preenchido 
         If IsNumeric(txt_NrDocumento_Inicial.Text) And IsNumeric(txt_NrDocumento_Final.Text) Then
-            str.Append($" OR (EMIT.NR_DOCUMENTO BETWEEN {txt_NrDocumento_Inicial.Text} AND {txt_NrDocumento_Final.Text})")
+            str.Append($" AND (EMIT.NR_DOCUMENTO BETWEEN {txt_NrDocumento_Inicial.Text} AND {txt_NrDocumento_Final.Text})")
         End If
 
         str.Append($" AND (EMIT.CD_SERIE_NF = {txt_SerieNF.Text}) " & vbNewLine)
@@ -428,13 +444,13 @@ Public Class frm_Exportar_Modelo
         str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS EMPFILIAL WITH (NOLOCK) ON EMPFILIAL.CD_EMPRESA = FATUR.CD_EMPRESA " & vbNewLine)
         str.Append("	AND EMPFILIAL.CD_FILIAL = FATUR.CD_FILIAL " & vbNewLine)
         str.Append("INNER JOIN TBL_EMPRESAS EMP WITH (NOLOCK) ON EMP.CD_EMPRESA = EMPFILIAL.CD_EMPRESA " & vbNewLine)
-        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = FATUR.CD_SERIE_NF " & vbNewLine)
+        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = FATUR.CD_SERIE_NF AND EMPSERIE.CD_EMPRESA = FATUR.CD_EMPRESA AND EMPSERIE.CD_FILIAL = FATUR.CD_FILIAL " & vbNewLine)
         str.Append(" WHERE (FATUR.CD_EMPRESA = " & txt_Empresa.Text & ") AND (FATUR.CD_FILIAL = " & txt_Filial.Text & ") AND (FATUR.DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) " & vbNewLine)
         str.Append(" AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102)) AND (FATUR.NR_DOCUMENTO is not null ) ")
 
         '--> Verifica se o Filtro foi Preenchido 
         If IsNumeric(txt_NrDocumento_Inicial.Text) And IsNumeric(txt_NrDocumento_Final.Text) Then
-            str.Append(" OR (FATUR.NR_DOCUMENTO BETWEEN " & txt_NrDocumento_Inicial.Text & " AND " & txt_NrDocumento_Final.Text & ")")
+            str.Append(" AND (FATUR.NR_DOCUMENTO BETWEEN " & txt_NrDocumento_Inicial.Text & " AND " & txt_NrDocumento_Final.Text & ")")
         End If
 
         str.Append(" AND (FATUR.CD_SERIE_NF = " & txt_SerieNF.Text & ") " & vbNewLine)
@@ -481,13 +497,13 @@ Public Class frm_Exportar_Modelo
         str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS EMPFILIAL WITH (NOLOCK) ON EMPFILIAL.CD_EMPRESA = EMIT.CD_EMPRESA " & vbNewLine)
         str.Append("	AND EMPFILIAL.CD_FILIAL = EMIT.CD_FILIAL " & vbNewLine)
         str.Append("INNER JOIN TBL_EMPRESAS EMP WITH (NOLOCK) ON EMP.CD_EMPRESA = EMPFILIAL.CD_EMPRESA " & vbNewLine)
-        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = EMIT.CD_SERIE_NF " & vbNewLine)
+        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = EMIT.CD_SERIE_NF AND EMPSERIE.CD_EMPRESA = EMIT.CD_EMPRESA AND EMPSERIE.CD_FILIAL = EMIT.CD_FILIAL " & vbNewLine)
         str.Append(" WHERE (EMIT.CD_EMPRESA = " & txt_Empresa.Text & ") AND (EMIT.CD_FILIAL = " & txt_Filial.Text & ") AND (EMIT.DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) " & vbNewLine)
         str.Append(" AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102)) AND (EMIT.NR_DOCUMENTO is not null ) ")
 
         '--> Verifica se o Filtro foi Preenchido 
         If IsNumeric(txt_NrDocumento_Inicial.Text) And IsNumeric(txt_NrDocumento_Final.Text) Then
-            str.Append($" OR (EMIT.NR_DOCUMENTO BETWEEN {txt_NrDocumento_Inicial.Text} AND {txt_NrDocumento_Final.Text})")
+            str.Append($" AND (EMIT.NR_DOCUMENTO BETWEEN {txt_NrDocumento_Inicial.Text} AND {txt_NrDocumento_Final.Text})")
         End If
 
         str.Append($" AND (EMIT.CD_SERIE_NF = {txt_SerieNF.Text}) " & vbNewLine)
@@ -538,13 +554,13 @@ Public Class frm_Exportar_Modelo
         str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS EMPFILIAL WITH (NOLOCK) ON EMPFILIAL.CD_EMPRESA = FATUR.CD_EMPRESA " & vbNewLine)
         str.Append("	AND EMPFILIAL.CD_FILIAL = FATUR.CD_FILIAL " & vbNewLine)
         str.Append("INNER JOIN TBL_EMPRESAS EMP WITH (NOLOCK) ON EMP.CD_EMPRESA = EMPFILIAL.CD_EMPRESA " & vbNewLine)
-        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = FATUR.CD_SERIE_NF " & vbNewLine)
+        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = FATUR.CD_SERIE_NF AND EMPSERIE.CD_EMPRESA = FATUR.CD_EMPRESA AND EMPSERIE.CD_FILIAL = FATUR.CD_FILIAL " & vbNewLine)
         str.Append(" WHERE (FATUR.CD_EMPRESA = " & txt_Empresa.Text & ") AND (FATUR.CD_FILIAL = " & txt_Filial.Text & ") AND (FATUR.DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) " & vbNewLine)
         str.Append(" AND CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102)) AND (FATUR.NR_DOCUMENTO is not null ) ")
 
         '--> Verifica se o Filtro foi Preenchido 
         If IsNumeric(txt_NrDocumento_Inicial.Text) And IsNumeric(txt_NrDocumento_Final.Text) Then
-            str.Append(" OR (FATUR.NR_DOCUMENTO BETWEEN " & txt_NrDocumento_Inicial.Text & " AND " & txt_NrDocumento_Final.Text & ")")
+            str.Append(" AND (FATUR.NR_DOCUMENTO BETWEEN " & txt_NrDocumento_Inicial.Text & " AND " & txt_NrDocumento_Final.Text & ")")
         End If
 
         str.Append(" AND (FATUR.CD_SERIE_NF = " & txt_SerieNF.Text & ") " & vbNewLine)
@@ -607,7 +623,7 @@ Public Class frm_Exportar_Modelo
         str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS EMPFILIAL WITH (NOLOCK) ON EMPFILIAL.CD_EMPRESA = EMIT.CD_EMPRESA " & vbNewLine)
         str.Append("	AND EMPFILIAL.CD_FILIAL = EMIT.CD_FILIAL " & vbNewLine)
         str.Append("INNER JOIN TBL_EMPRESAS EMP WITH (NOLOCK) ON EMP.CD_EMPRESA = EMPFILIAL.CD_EMPRESA " & vbNewLine)
-        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = EMIT.CD_SERIE_NF " & vbNewLine)
+        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = EMIT.CD_SERIE_NF AND EMPSERIE.CD_EMPRESA = EMIT.CD_EMPRESA AND EMPSERIE.CD_FILIAL = EMIT.CD_FILIAL " & vbNewLine)
         str.Append(" " & vbNewLine)
 
         str.Append(" WHERE (EMIT.CD_EMPRESA = " & txt_Empresa.Text & ") AND (EMIT.CD_FILIAL = " & txt_Filial.Text & ") AND (EMIT.DT_EMISSAO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) " & vbNewLine)
@@ -615,7 +631,7 @@ Public Class frm_Exportar_Modelo
 
         '--> Verifica se o Filtro foi Preenchido 
         If IsNumeric(txt_NrDocumento_Inicial.Text) And IsNumeric(txt_NrDocumento_Final.Text) Then
-            str.Append(String.Format(" OR (EMIT.NR_DOCUMENTO BETWEEN {0} AND {1})", txt_NrDocumento_Inicial.Text, txt_NrDocumento_Final.Text))
+            str.Append(String.Format(" AND (EMIT.NR_DOCUMENTO BETWEEN {0} AND {1})", txt_NrDocumento_Inicial.Text, txt_NrDocumento_Final.Text))
         End If
 
         str.Append(" AND (EMIT.CD_SERIE_NF = " & txt_SerieNF.Text & ") " & vbNewLine)
@@ -669,7 +685,7 @@ Public Class frm_Exportar_Modelo
 
                     Dim sb As New StringBuilder()
 
-                    filestream = New System.IO.StreamWriter(txt_Caminho_Arquivo.Text & "\" & nomeArquivo & "M." & PreencherComZerosEsquerda(Me.volumeGeracao.ToString, 3), True, System.Text.Encoding.GetEncoding("iso-8859-1"))
+                    filestream = New System.IO.StreamWriter(txt_Caminho_Arquivo.Text & "\" & nomeArquivo & "M." & PreencherComZerosEsquerda(Me.volumeGeracao.ToString, 3), False, System.Text.Encoding.GetEncoding("iso-8859-1"))
 
                     Dim num_ord As Integer = 0
                     Dim quant_nota As Integer = 0
@@ -717,8 +733,8 @@ Public Class frm_Exportar_Modelo
 
                         sb.Append(PreencherComZerosEsquerda(If(IsDBNull(.Fields("ANOMESREFERENCIA").Value) = False, Mid(.Fields("ANOMESREFERENCIA").Value, 1, 4), 0), 4)) 'Ano e Mês de Referência
 
-                        Dim totalRegistrosItens As Integer = retornarValorConsulta(Of Integer)(String.Format("SELECT COUNT(*) from TBL_NOTAS_EMITIDAS_ITENS INNER JOIN TBL_NOTAS_EMITIDAS ON TBL_NOTAS_EMITIDAS_ITENS.CD_NOTA = TBL_NOTAS_EMITIDAS.CD_NOTA INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = TBL_NOTAS_EMITIDAS.CD_SERIE_NF WHERE TBL_NOTAS_EMITIDAS.CD_NOTA = {0} AND TBL_NOTAS_EMITIDAS.CD_SERIE_NF = {1} AND TBL_NOTAS_EMITIDAS.NR_DOCUMENTO = {2}", .Fields("cd_nota").Value, txt_SerieNF.Text, .Fields("NR_DOCUMENTO").Value), 0, False)
-                        Dim totalRegistrosItensFaturamento As Integer = retornarValorConsulta(Of Integer)(String.Format("SELECT COUNT(*) FROM TBL_NOTAS_FATURAMENTO_ITENS INNER JOIN TBL_NOTAS_FATURAMENTO ON TBL_NOTAS_FATURAMENTO_ITENS.CD_LANCAMENTO = TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = TBL_NOTAS_FATURAMENTO.CD_SERIE_NF WHERE TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO = {0} AND TBL_NOTAS_FATURAMENTO.CD_SERIE_NF = {1} AND TBL_NOTAS_FATURAMENTO.NR_DOCUMENTO = {2}", .Fields("cd_nota").Value, txt_SerieNF.Text, .Fields("NR_DOCUMENTO").Value), 0, False)
+                        Dim totalRegistrosItens As Integer = retornarValorConsulta(Of Integer)(String.Format("SELECT COUNT(*) from TBL_NOTAS_EMITIDAS_ITENS INNER JOIN TBL_NOTAS_EMITIDAS ON TBL_NOTAS_EMITIDAS_ITENS.CD_NOTA = TBL_NOTAS_EMITIDAS.CD_NOTA INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = TBL_NOTAS_EMITIDAS.CD_SERIE_NF AND EMPSERIE.CD_EMPRESA = TBL_NOTAS_EMITIDAS.CD_EMPRESA AND EMPSERIE.CD_FILIAL = TBL_NOTAS_EMITIDAS.CD_FILIAL WHERE TBL_NOTAS_EMITIDAS.CD_NOTA = {0} AND TBL_NOTAS_EMITIDAS.CD_SERIE_NF = {1} AND TBL_NOTAS_EMITIDAS.NR_DOCUMENTO = {2}", .Fields("cd_nota").Value, txt_SerieNF.Text, .Fields("NR_DOCUMENTO").Value), 0, False)
+                        Dim totalRegistrosItensFaturamento As Integer = retornarValorConsulta(Of Integer)(String.Format("SELECT COUNT(*) FROM TBL_NOTAS_FATURAMENTO_ITENS INNER JOIN TBL_NOTAS_FATURAMENTO ON TBL_NOTAS_FATURAMENTO_ITENS.CD_LANCAMENTO = TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE ON EMPSERIE.CD_SERIE = TBL_NOTAS_FATURAMENTO.CD_SERIE_NF AND EMPSERIE.CD_EMPRESA = TBL_NOTAS_FATURAMENTO.CD_EMPRESA AND EMPSERIE.CD_FILIAL = TBL_NOTAS_FATURAMENTO.CD_FILIAL WHERE TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO = {0} AND TBL_NOTAS_FATURAMENTO.CD_SERIE_NF = {1} AND TBL_NOTAS_FATURAMENTO.NR_DOCUMENTO = {2}", .Fields("cd_nota").Value, txt_SerieNF.Text, .Fields("NR_DOCUMENTO").Value), 0, False)
 
                         quant_nota = num_ord + 1
 
@@ -792,7 +808,11 @@ Public Class frm_Exportar_Modelo
                 '--> Tratamento de Erros
                 Call Trata_Erros(ex.Message & vbNewLine & _
                                                 "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
+                falhaGeracao = True
                 Exit Sub
+            Finally
+                '--> Fecha o Recordset
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
             End Try
         End With
     End Sub
@@ -816,7 +836,7 @@ Public Class frm_Exportar_Modelo
 
                     Dim sb As New StringBuilder()
 
-                    filestream = New System.IO.StreamWriter(txt_Caminho_Arquivo.Text & "\" & nomeArquivo & "I." & PreencherComZerosEsquerda(Me.volumeGeracao.ToString, 3), True, System.Text.Encoding.GetEncoding("iso-8859-1"))
+                    filestream = New System.IO.StreamWriter(txt_Caminho_Arquivo.Text & "\" & nomeArquivo & "I." & PreencherComZerosEsquerda(Me.volumeGeracao.ToString, 3), False, System.Text.Encoding.GetEncoding("iso-8859-1"))
 
                     While Not (.EOF)
 
@@ -901,7 +921,11 @@ Public Class frm_Exportar_Modelo
                 Call Trata_Erros(ex.Message & vbNewLine & _
                                         "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
 
+                falhaGeracao = True
                 Exit Sub
+            Finally
+                '--> Fecha o Recordset
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
             End Try
         End With
     End Sub
@@ -926,7 +950,7 @@ Public Class frm_Exportar_Modelo
 
                     Dim sb As New StringBuilder()
 
-                    filestream = New System.IO.StreamWriter(txt_Caminho_Arquivo.Text & "\" & nomeArquivo & "D." & PreencherComZerosEsquerda(Me.volumeGeracao.ToString, 3), True, System.Text.Encoding.GetEncoding("iso-8859-1"))
+                    filestream = New System.IO.StreamWriter(txt_Caminho_Arquivo.Text & "\" & nomeArquivo & "D." & PreencherComZerosEsquerda(Me.volumeGeracao.ToString, 3), False, System.Text.Encoding.GetEncoding("iso-8859-1"))
 
                     While Not (.EOF)
                         sb.Append(PreencherComZerosEsquerda(If(IsDBNull(.Fields("NR_CPFCNPJ").Value) = False, Mid(.Fields("NR_CPFCNPJ").Value.ToString.Replace("/", "").Replace(".", "").Replace("-", ""), 1, 14), 0), 14)) 'CPF/CNPJ do Destinatário
@@ -968,7 +992,7 @@ Public Class frm_Exportar_Modelo
                     filestream.Dispose()
                     TreeView.Nodes.Add("Arquivo DADOS CADASTRAIS DO DESTINATÁRIO DO DOCUMENTO FISCAL Gerado: " & txt_Caminho_Arquivo.Text & "\" & nomeArquivo & "D." & PreencherComZerosEsquerda(Me.volumeGeracao.ToString, 3))
 
-                    CnBanco.Execute($"UPDATE TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMO_VOLUME = {Me.volumeGeracao + 1} WHERE CD_EMPRESA = {Codigo_Empresa} AND CD_FILIAL = {Codigo_Filial} AND CD_SERIE = {txt_SerieNF.Text}")
+                    CnBanco.Execute($"UPDATE TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMO_VOLUME = {Me.volumeGeracao + 1} WHERE CD_EMPRESA = {txt_Empresa.Text} AND CD_FILIAL = {txt_Filial.Text} AND CD_SERIE = {txt_SerieNF.Text}")
 
                 Else
                     TreeView.Nodes.Add("Não há informações do registro DADOS CADASTRAIS DO DESTINATÁRIO DO DOCUMENTO FISCAL para esses parâmetros!")
@@ -988,8 +1012,12 @@ Public Class frm_Exportar_Modelo
                 '--> Tratamento de Erros
                 Call Trata_Erros(ex.Message & vbNewLine & _
                                                 "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
+                falhaGeracao = True
                 Exit Sub
 
+            Finally
+                '--> Fecha o Recordset
+                If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
             End Try
         End With
     End Sub
@@ -1005,7 +1033,9 @@ Public Class frm_Exportar_Modelo
             .Open(buscarConsultaFilial(), CnBanco, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
 
             'Nome do Arquivo = UF + CPF/CNPJ + Espécie + Série DANFE + AAMM + "N01"
-            Return .Fields("DS_UF").Value & .Fields("NR_CPFCNPJ").Value.ToString.Replace("/", "").Replace(".", "").Replace("-", "") & .Fields("CD_SINTEGRA").Value & .Fields("NR_SERIE_DANFE").Value & dataEmissao.ToString("yyMM") & "N01"
+            Dim nome As String = .Fields("DS_UF").Value & .Fields("NR_CPFCNPJ").Value.ToString.Replace("/", "").Replace(".", "").Replace("-", "") & .Fields("CD_SINTEGRA").Value & .Fields("NR_SERIE_DANFE").Value & dataEmissao.ToString("yyMM") & "N01"
+            .Close()
+            Return nome
 
         End With
 
@@ -1025,8 +1055,8 @@ Public Class frm_Exportar_Modelo
         str.Append("	TBL_EMPRESAS_FILIAIS FIL WITH (NOLOCK) " & vbNewLine)
         str.Append("INNER JOIN TBL_ENTIDADES ENT WITH (NOLOCK) ON ENT.CD_ENTIDADE = FIL.CD_ENTIDADE " & vbNewLine)
         str.Append("INNER JOIN TBL_ENDERECO_CIDADES CID WITH (NOLOCK) ON CID.CD_CIDADE = ENT.CD_CIDADE " & vbNewLine)
-        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE WITH (NOLOCK) ON EMPSERIE.CD_SERIE = " & txt_SerieNF.Text & " " & vbNewLine)
-        str.Append("WHERE FIL.CD_FILIAL = " & Codigo_Filial & " " & vbNewLine)
+        str.Append("INNER JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS EMPSERIE WITH (NOLOCK) ON EMPSERIE.CD_SERIE = " & txt_SerieNF.Text & " AND EMPSERIE.CD_EMPRESA = FIL.CD_EMPRESA AND EMPSERIE.CD_FILIAL = FIL.CD_FILIAL " & vbNewLine)
+        str.Append("WHERE FIL.CD_EMPRESA = " & txt_Empresa.Text & " AND FIL.CD_FILIAL = " & txt_Filial.Text & " " & vbNewLine)
         str.Append("GROUP BY " & vbNewLine)
         str.Append("ENT.NR_CPFCNPJ, " & vbNewLine)
         str.Append("CID.DS_UF, " & vbNewLine)
@@ -1048,7 +1078,7 @@ Public Class frm_Exportar_Modelo
         str.Append("	TBL_EMPRESAS_FILIAIS FIL WITH (NOLOCK) " & vbNewLine)
         str.Append("INNER JOIN TBL_EMPRESAS EMP WITH (NOLOCK) ON EMP.CD_EMPRESA = FIL.CD_EMPRESA " & vbNewLine)
         str.Append("INNER JOIN TBL_ENTIDADES ENT WITH (NOLOCK) ON ENT.CD_ENTIDADE = FIL.CD_ENTIDADE " & vbNewLine)
-        str.Append("WHERE FIL.CD_EMPRESA = " & Codigo_Empresa & " AND FIL.CD_FILIAL = " & Codigo_Filial & " " & vbNewLine)
+        str.Append("WHERE FIL.CD_EMPRESA = " & txt_Empresa.Text & " AND FIL.CD_FILIAL = " & txt_Filial.Text & " " & vbNewLine)
 
         Return str.ToString
 
@@ -1103,8 +1133,8 @@ Public Class frm_Exportar_Modelo
         If TreeView.SelectedNode Is Nothing Then Exit Sub
 
         '--> Se o Nó do Menu for Arquivo Gerado então Abre o Arquivo
-        If Mid$(TreeView.Nodes(TreeView.SelectedNode.Index).Text, 1, 16) = "Arquivo Gerado: " Then
-            Call Process.Start(Split(TreeView.Nodes(TreeView.SelectedNode.Index).Text, "Arquivo Gerado: ")(1))
+        If InStr(TreeView.Nodes(TreeView.SelectedNode.Index).Text, " Gerado: ") > 0 Then
+            Call Process.Start(Split(TreeView.Nodes(TreeView.SelectedNode.Index).Text, " Gerado: ")(1))
         End If
 
     End Sub
@@ -1614,5 +1644,6 @@ Public Class frm_Exportar_Modelo
 
     Dim volumeGeracao As Integer
     Dim nomeArquivo As String
+    Dim falhaGeracao As Boolean
 
 End Class

@@ -36,7 +36,7 @@ Public Class ModeloTests
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_SERIE_NF, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (?, 1, 1, 9751, 97, 2, '2025-10-15', 751, 150.25, 100, 18)", 9751)
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_CFOP, NR_QUANTIDADE, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, AL_ICMS, VL_ISENTAS_ICMS, VL_OUTRAS_ICMS) VALUES (?, 1, 9751, 'ASSINATURA 97', '5.303', 1, 100, 100, 18, 18, 0, 0), (?, 2, 9752, 'FRANQUIA 97', '5.303', 1, 50.25, 0, 0, 0, 50.25, 0)", 9751, 9751)
 
-        ' The screen appends to the files it finds.
+        ' A folder of its own, empty at each run.
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_modelo")
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
         Using New FechaMensagens
