@@ -433,10 +433,6 @@ Public Class FrmTransmitirMovimentacoesAgrotoxicos
             Return sql.ToString()
         End If
 
-        ' For Cancelar, this second branch condition uses the session branch. A different branch
-        ' typed in txtFilial therefore matches no rows.
-        sql.AppendLine($"AND Filial = {Variaveis.Codigo_Filial}")
-
         If txtNumeroNota.Text <> String.Empty Then
             Dim numeroNota As String = txtNumeroNota.Text.Replace("'", "''")
             sql.AppendLine($"AND nrNotaFiscal = '{numeroNota}'")
