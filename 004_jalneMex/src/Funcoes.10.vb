@@ -27,7 +27,7 @@ Partial Module Funcoes
 
             ' When true, a CNPJ is matched on its first 10 characters only, so every CNPJ sharing
             ' that prefix resolves to one account.
-            consultaPossuiSufixo = retornarValorConsulta(Of Boolean)($"SELECT X_USA_CONTA_CTB_MATRIZ_FILIAL FROM TBL_EMPRESA WHERE CD_EMPRESA = {Variaveis.Codigo_Empresa}", False, False)
+            consultaPossuiSufixo = retornarValorConsulta(Of Boolean)($"SELECT X_USA_CONTA_CTB_MATRIZ_FILIAL FROM TBL_EMPRESA WHERE CD_EMPRESA = {Cod_Empresa}", False, False)
 
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Configuração do Plano de Contas."
             System.Windows.Forms.Application.DoEvents()
@@ -49,6 +49,7 @@ Partial Module Funcoes
 
                 If .RecordCount = 0 Then
                     MsgBox($"Nenhuma Configuração de Contas Contábeis Encontrada para a Empresa [{Cod_Empresa}] .", vbCritical, My.Application.Info.Title)
+                    .Close()
                     Exit Function
                 End If
 
@@ -136,6 +137,8 @@ Partial Module Funcoes
                                 If .Fields("CD_CONTA").Value = ConfiguracaoCtaFornFim Then
                                     MsgBox($"Não Foi Possível Gerar a Conta Contábil do Fornecedor!{vbCrLf}O Limite da Configuração Inicial/Final excedeu o Limite.", vbExclamation, My.Application.Info.Title)
 
+                                    .Close()
+                                    objRsFornCta.Close()
                                     Exit Function
                                 Else
                                     Codigo_Conta_Contabil = .Fields("CD_CONTA").Value + 1
@@ -163,7 +166,7 @@ Partial Module Funcoes
                         ' The abbreviation is the first letter of each space-separated word after
                         ' punctuation removal, capped at 10. "Alfa Beta-Gama Ltda" gives "ABL".
                         ' Empty words from double spaces add nothing.
-                        Dim ArraySplit = Split(Replace(Replace(Replace(Replace(Replace(TirarAcento(NomeConta), "-", ""), ".", ""), ":", ""), ",", ""), "&", ""), " ")
+                        Dim ArraySplit = Split(Replace(Replace(Replace(Replace(Replace(Replace(TirarAcento(NomeConta), "-", ""), ".", ""), ":", ""), ",", ""), "&", ""), "'", ""), " ")
                         For i = 0 To (ArraySplit.Length - 1)
                             _Split &= Mid(ArraySplit(i), 1, 1)
                         Next
@@ -225,6 +228,8 @@ Partial Module Funcoes
             objRsFornCta = Nothing
 
             cta_ctb = String.Empty
+
+            Gera_Conta_CTB_Fornecedor = True
 
         Catch ex As Exception
             ' Errors are reported here and not rethrown to the caller.
