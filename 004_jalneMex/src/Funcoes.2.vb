@@ -103,7 +103,7 @@ Partial Public Module Funcoes
                                 '-------------------------------------------------------------------------------------------------
                                 'Se o Objeto em questão for Panel->Percorre todos os objetos contidos no Panel dentro do TabPage
                                 '-------------------------------------------------------------------------------------------------
-                                If TypeName(omPanel) = "Panel" Then
+                                If TypeName(omPanel) = "Panel" OrElse TypeName(omPanel) = "GroupBox" Then
                                     For Each omGroup In omPanel.Controls
                                         '--------------------------------------------------
                                         'Se o Objeto dentro do Panel for caixa de Texto
@@ -361,6 +361,7 @@ Partial Public Module Funcoes
         End Try
     End Function
     Public Function Verifica_Permissao_Acesso_Filial() As String
+        Dim tbTemp As New ADODB.Recordset
         Try
 
             If Busca_Count("TBL_USUARIOS_ACESSOS_FILIAIS", "CD_USUARIO = " & Variaveis.Codigo_Usuario) <= 0 Then
@@ -372,7 +373,6 @@ Partial Public Module Funcoes
             Variaveis.st_Status.Text = "Aguarde... Verificando Acesso a Filiais."
             Application.DoEvents()
 
-            Dim tbTemp As New ADODB.Recordset
             Dim DsSql As String = ""
 
             With tbTemp
@@ -410,6 +410,8 @@ Partial Public Module Funcoes
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
             Verifica_Permissao_Acesso_Filial = ""
+        Finally
+            If tbTemp.State = 1 Then tbTemp.Close()
         End Try
     End Function
     Public Function Busca_Count(ByVal Tabela As String, ByVal Filtro As String) As Long
