@@ -137,6 +137,8 @@ Partial Public Module Funcoes
         Catch Ex As Exception
             Trata_Erros(Ex.Message & vbCrLf & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, "")
             Return 0
+        Finally
+            If Tbl.State = ObjectStateEnum.adStateOpen Then Tbl.Close()
         End Try
     End Function
     ''' <summary>
@@ -157,7 +159,10 @@ Partial Public Module Funcoes
 
                 Ln_Sql = String.Empty
 
-                If .Fields("TOTAL").Value = 0 Then
+                Dim Ln_Total As Long = .Fields("TOTAL").Value
+                .Close()
+
+                If Ln_Total = 0 Then
                     MsgBox("Não Existem Dados a Serem Listados." & Chr(13) & "Verifique seus critérios de pesquisa.", MsgBoxStyle.Critical, My.Application.Info.Title)
                     Return False
                 Else
@@ -515,6 +520,8 @@ Partial Public Module Funcoes
             Copia_Arquivo_Invalido(frm_Importar_Arquivo_MFD_PDV_Cotepe.NomeArquivos)
 
             Return Ds_Dados
+        Finally
+            bCon.Close()
         End Try
     End Function
 
