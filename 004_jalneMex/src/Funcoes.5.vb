@@ -4,8 +4,8 @@ Partial Module Funcoes
         ' A non-numeric code skips the whole check without a message, because the code is written
         ' straight into the query as a number.
         If IsNumeric(Cod_Lancamento) Then
+            Dim rsRegras As New ADODB.Recordset
             Try
-                Dim rsRegras As New ADODB.Recordset
                 Dim SQL_Regras As String = ""
 
                 frm_Principal.st_Status.Text = "Aguarde... Pesquisando Itens - Regra Impostos Rateio."
@@ -49,6 +49,7 @@ Partial Module Funcoes
                                 ' source.
                                 Select Case Nr_Origem
                                     Case 0 '  Compras ( Notas Fiscais )
+                                        Regra_Calculo_Impostos(Cod_Lancamento, .Fields("CD_ITEM").Value, 0)
                                     Case 1 '  Itens Notas de Faturamento 
                                         Regra_Calculo_Impostos(Cod_Lancamento, .Fields("CD_ITEM").Value, 1)
                                     Case 2 '  Itens Notas Emitidas 
@@ -61,9 +62,12 @@ Partial Module Funcoes
                         End If
                     End If
                 End With
+                If rsRegras.State = 1 Then rsRegras.Close()
                 rsRegras = Nothing
             Catch ex As Exception
                 Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, "")
+            Finally
+                If rsRegras IsNot Nothing AndAlso rsRegras.State = 1 Then rsRegras.Close()
             End Try
         End If
 
