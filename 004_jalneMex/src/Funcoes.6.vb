@@ -14,6 +14,7 @@ Partial Public Module Funcoes
         Dim Ds_Regra_Base_Icms_St As String = ""
         Dim Ds_Regra_Valor_Icms As String = ""
         Dim Ds_Regra_Valor_Icms_St As String = ""
+        Dim Rst_Regra As New ADODB.Recordset
 
         Try
 
@@ -22,7 +23,6 @@ Partial Public Module Funcoes
             ' error.
             If Not IsNumeric(Cod_Lancamento) Or Not IsNumeric(Cod_Item) Then Exit Sub
 
-            Dim Rst_Regra As New ADODB.Recordset
             Dim Rst_Lancamentos As New ADODB.Recordset
 
             Dim Ds_Sql As String = ""
@@ -329,6 +329,7 @@ Partial Public Module Funcoes
             ' Any failure is reported with the method name appended to the message. This method
             ' opens no transaction of its own, so UPDATEs executed before the failure remain, and
             ' the totals may not have been refreshed.
+            If Rst_Regra IsNot Nothing AndAlso Rst_Regra.State = 1 Then Rst_Regra.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod.Name, "")
         End Try
     End Sub
