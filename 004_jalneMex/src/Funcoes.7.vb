@@ -282,6 +282,7 @@ Partial Public Module Funcoes
             Return Ds
 
         Catch Ex As Exception
+            If Rs_Configuracoes IsNot Nothing AndAlso Rs_Configuracoes.State = 1 Then Rs_Configuracoes.Close()
             Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, "")
             Return Ds
         End Try
@@ -349,6 +350,7 @@ Partial Public Module Funcoes
             Return Ds
 
         Catch Ex As Exception
+            If Rs_Filial IsNot Nothing AndAlso Rs_Filial.State = 1 Then Rs_Filial.Close()
             Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, "")
             Return Ds
         End Try
