@@ -185,6 +185,8 @@ Partial Public Module Funcoes
                     Retorno = String.Empty
                 End If
             End With
+            TbComplemento.Close()
+            TbComplemento = Nothing
             Return Retorno
         Catch ex As Exception
             Return String.Empty
