@@ -33,7 +33,7 @@ Partial Public Module Funcoes
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Configuração Empresa."
             Application.DoEvents()
 
-            Dim usaContaCTBMatrizFilial = retornarValorConsulta(Of Boolean)(String.Format("SELECT X_USA_CONTA_CTB_MATRIZ_FILIAL FROM TBL_EMPRESA WHERE CD_EMPRESA = {0}", Codigo_Empresa), False, False)
+            Dim usaContaCTBMatrizFilial = retornarValorConsulta(Of Boolean)(String.Format("SELECT X_USA_CONTA_CTB_MATRIZ_FILIAL FROM TBL_EMPRESA WHERE CD_EMPRESA = {0}", Cod_Empresa), False, False)
 
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Configuração do Plano de Contas."
             Application.DoEvents()
@@ -51,6 +51,8 @@ Partial Public Module Funcoes
             ' stops before touching the chart of accounts.
             If Rst_PlanoDeContas_Configuracao.RecordCount = 0 Then
                 MsgBox("Nenhuma Configuração de Contas Contábeis Encontrada para a Empresa [" & Cod_Empresa & "] .", MsgBoxStyle.Critical, My.Application.Info.Title)
+                Rst_PlanoDeContas_Configuracao.Close()
+                Rst_PlanoDeContas_Configuracao = Nothing
                 Exit Function
             End If
 
@@ -126,6 +128,10 @@ Partial Public Module Funcoes
                             MsgBox(String.Format("Não Foi Possível Gerar a Conta Contábil do Cliente! {0} O Limite da Configuração Inicial/Final excedeu o Limite.", vbNewLine),
                                    MsgBoxStyle.Exclamation,
                                    My.Application.Info.Title)
+                            Rst_Cliente.Close()
+                            Rst_Cliente = Nothing
+                            Rst_PlanoDeContas.Close()
+                            Rst_PlanoDeContas = Nothing
                             Exit Function
                         End If
                         Codigo_Conta_Proximo = Rst_Cliente.Fields("CD_CONTA").Value + 1
