@@ -505,8 +505,8 @@ Abrir:
                         Dt_Servidor = Format(.Fields("DT_SERVIDOR").Value, "dd/MM/yyyy HH:mm:ss")
                     Case 5 'Data e Hora completo do servidor
                         Dt_Servidor = .Fields("DT_SERVIDOR").Value
-                    Case 6 'Apenas Data no formato dd_MM_yyyy
-                        Dt_Servidor = Format(.Fields("DT_SERVIDOR").Value, "dd_MM_yyyy")
+                    Case 6 'Apenas Data (o retorno em Date não guarda o formato dd_MM_yyyy)
+                        Dt_Servidor = Format(.Fields("DT_SERVIDOR").Value, "dd/MM/yyyy")
                     Case Else
                         Dt_Servidor = .Fields("DT_SERVIDOR").Value
                 End Select
