@@ -740,7 +740,7 @@ Module Funcoes_Firebird
 
         Catch ex As Exception
             Trata_Erros(String.Format("{0}{1}Natureza do Evento: {2}", ex.Message, vbNewLine, System.Reflection.MethodInfo.GetCurrentMethod.Name), "")
-            Return String.Format("Function: Get_Estado_Entidade {0}", ex.Message)
+            Return 0
         End Try
     End Function
 
@@ -781,7 +781,7 @@ Module Funcoes_Firebird
 
         Catch ex As Exception
             Trata_Erros(String.Format("{0}{1}Natureza do Evento: {2}", ex.Message, vbNewLine, System.Reflection.MethodInfo.GetCurrentMethod.Name), "")
-            Return String.Format("Function: Get_Max_Chave_Cobranca_Sai_FB {0}", ex.Message)
+            Return 0
         End Try
     End Function
     ''' <summary>
@@ -887,7 +887,7 @@ Module Funcoes_Firebird
 
         Catch ex As Exception
             Trata_Erros(String.Format("{0}{1}Natureza do Evento: {2}", ex.Message, vbNewLine, System.Reflection.MethodInfo.GetCurrentMethod.Name), "")
-            Get_Max_Lcto_Fis_Sai_Compl = String.Format("Function: Get_Max_Lcto_Fis_Sai_Compl {0}", ex.Message)
+            Get_Max_Lcto_Fis_Sai_Compl = 0
         End Try
     End Function
     ''' <summary>
@@ -928,7 +928,7 @@ Module Funcoes_Firebird
 
         Catch ex As Exception
             Trata_Erros(String.Format("{0}{1}Natureza do Evento: {2}", ex.Message, vbNewLine, System.Reflection.MethodInfo.GetCurrentMethod.Name), "")
-            Get_Max_Lcto_Fis_Ent_Compl = String.Format("Function: Get_Max_Lcto_Fis_Ent_Compl {0}", ex.Message)
+            Get_Max_Lcto_Fis_Ent_Compl = 0
         End Try
     End Function
     Public Function Get_Codigo_Conta_CTB_Firebird(ByVal Cod_ContaCTB As String, ByVal CodigoEmpresa As Int64)
@@ -1011,7 +1011,7 @@ Module Funcoes_Firebird
                             Case (Mid(Cod_ContaCTB, 1, 1) = Cta_Classif)
                                 Valor = "1"
                                 Exit For
-                            Case (IsNumeric(Cta_Classif) AndAlso (Mid(Cod_ContaCTB, 1, Cta_Classif) = Cta_Classif))
+                            Case (IsNumeric(Cta_Classif) AndAlso (Mid(Cod_ContaCTB, 1, Math.Min(CDbl(Cta_Classif), Integer.MaxValue)) = Cta_Classif))
                                 Valor = "1"
                                 Exit For
                             ' This is a plain prefix test on the classification's own length.
