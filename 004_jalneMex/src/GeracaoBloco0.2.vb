@@ -172,6 +172,8 @@ Partial Public Class GeracaoBloco0
 
             TextoSQL.Clear()
 
+            TextoSQL.AppendLine("SELECT DS_UNIDADE_CONVERSAO_ABREVIATURA, MIN(DS_UNIDADE) AS DS_UNIDADE FROM (")
+
             If X_PDV = False Then
                 ' Only items with a positive conversion factor and a non-empty conversion
                 ' description contribute a conversion unit. Abbreviations already written are
@@ -182,6 +184,8 @@ Partial Public Class GeracaoBloco0
             Else
                 TextoSQL.AppendLine(String.Format("SELECT DS_UNIDADE_CONVERSAO_ABREVIATURA, DS_UNIDADE_CONVERSAO AS DS_UNIDADE FROM DBO.SEL_EXPORTA_SPED_FISCAL_NOTAS_FATURAMENTO_ITENS      WHERE ({0}) AND (DS_UNIDADE_CONVERSAO_ABREVIATURA NOT IN ({1})) AND (NR_FATOR_CONVERSAO > 0) AND (DS_UNIDADE_CONVERSAO IS NOT NULL) AND (DS_UNIDADE_CONVERSAO <> '') AND (CD_SINTEGRA <> 55) GROUP BY DS_UNIDADE_CONVERSAO_ABREVIATURA, DS_UNIDADE_CONVERSAO", Filtro, FiltroUnidades))
             End If
+
+            TextoSQL.AppendLine(") AS UnidadesConversao GROUP BY DS_UNIDADE_CONVERSAO_ABREVIATURA")
 
             Funcoes.Abrir_RecordSet(TbExportarUnidades, TextoSQL.ToString())
 
@@ -202,7 +206,7 @@ Partial Public Class GeracaoBloco0
                     TextSped.Append("|")
                     TextSped.Append(RTrim(Trim(System.Text.RegularExpressions.Regex.Replace(CStr(TbExportarUnidades.Fields("DS_UNIDADE_CONVERSAO_ABREVIATURA").Value), " +", " "))))
                     TextSped.Append("|")
-                    TextSped.Append(Trim(System.Text.RegularExpressions.Regex.Replace(CStr(TbExportarUnidades.Fields("DS_UNIDADE").Value), " +", " ")))
+                    TextSped.Append(Trim(System.Text.RegularExpressions.Regex.Replace(CStr(TbExportarUnidades.Fields("DS_UNIDADE").Value), " +", " ")).Replace(vbCrLf, ""))
                     TextSped.Append("|")
                     TextSped.AppendLine()
 
@@ -236,7 +240,7 @@ Partial Public Class GeracaoBloco0
                 ' values into empty strings, so CStr below receives text rather than DBNull.
                 TextoSQL.AppendLine(String.Format("SELECT ISNULL(DS_UNIDADE_ABREVIATURA, '') AS DS_UNIDADE_ABREVIATURA, ISNULL(MIN(DS_UNIDADE), '') AS DS_UNIDADE FROM DBO.SEL_EXPORTA_SPED_FISCAL_H010 WHERE (CD_USUARIO = {0}) AND (CD_FILIAL = {1}) AND (CD_EMPRESA = {2}) AND (NR_ESTOQUE_POSICAO > 0) AND DS_UNIDADE_ABREVIATURA NOT IN({3}) GROUP BY DS_UNIDADE_ABREVIATURA", Codigo_Usuario, Me.ParametroPesquisa.CodigoFilial, Me.ParametroPesquisa.CodigoEmpresa, FiltroUnidades))
             Else
-                TextoSQL.AppendLine(String.Format("SELECT ISNULL(DS_UNIDADE_ABREVIATURA, '') AS DS_UNIDADE_ABREVIATURA, MIN(ISNULL(DS_UNIDADE, '')) AS DS_UNIDADE FROM DBO.SEL_EXPORTA_SPED_FISCAL_H010 WHERE (CD_USUARIO = {0}) AND (CD_FILIAL = {1}) AND (CD_EMPRESA = {2}) AND (NR_ESTOQUE_POSICAO > 0) GROUP BY DS_UNIDADE_ABREVIATURA", Codigo_Usuario, Me.ParametroPesquisa.CodigoFilial, Me.ParametroPesquisa.CodigoEmpresa))
+                TextoSQL.AppendLine(String.Format("SELECT ISNULL(DS_UNIDADE_ABREVIATURA, '') AS DS_UNIDADE_ABREVIATURA, ISNULL(MIN(DS_UNIDADE), '') AS DS_UNIDADE FROM DBO.SEL_EXPORTA_SPED_FISCAL_H010 WHERE (CD_USUARIO = {0}) AND (CD_FILIAL = {1}) AND (CD_EMPRESA = {2}) AND (NR_ESTOQUE_POSICAO > 0) GROUP BY DS_UNIDADE_ABREVIATURA", Codigo_Usuario, Me.ParametroPesquisa.CodigoFilial, Me.ParametroPesquisa.CodigoEmpresa))
             End If
 
             Funcoes.Abrir_RecordSet(TbExportarUnidades, TextoSQL.ToString())
@@ -258,7 +262,7 @@ Partial Public Class GeracaoBloco0
                     TextSped.Append("|")
                     TextSped.Append(Trim(System.Text.RegularExpressions.Regex.Replace(CStr(TbExportarUnidades.Fields("DS_UNIDADE_ABREVIATURA").Value), " +", " ")))
                     TextSped.Append("|")
-                    TextSped.Append(Trim(System.Text.RegularExpressions.Regex.Replace(CStr(TbExportarUnidades.Fields("DS_UNIDADE").Value), " +", " ")))
+                    TextSped.Append(Trim(System.Text.RegularExpressions.Regex.Replace(CStr(TbExportarUnidades.Fields("DS_UNIDADE").Value), " +", " ")).Replace(vbCrLf, ""))
                     TextSped.Append("|")
                     TextSped.AppendLine()
 
