@@ -268,7 +268,7 @@ Partial Public Class GeracaoBloco0
             sqlServico.AppendLine($"SELECT CD_MATERIAL, DS_MATERIAL, CD_IDENTIFICACAO, ISNULL(CD_CODBARRA,'') AS CD_CODBARRA, ISNULL(CD_IMPORTACAO,'') AS CD_IMPORTACAO, ISNULL(DS_UNIDADE_ABREVIATURA, '') AS DS_UNIDADE_ABREVIATURA, ISNULL(CD_TIPO_ITEM,'') AS CD_TIPO_ITEM, " &
                                   $"ISNULL(CD_NCM,'') AS CD_NCM, ISNULL(CD_EX,'') AS CD_EX, ISNULL(CD_GENERO,'') AS CD_GENERO, AL_ICMS_DENTRO_UF, CD_CEST, DS_MATERIAL_NF FROM DBO.SEL_EXPORTA_SPED_FISCAL_NOTAS_FATURAMENTO_ITENS WHERE ({Filtro}) UNION")
             sqlServico.AppendLine($"SELECT CD_MATERIAL, DS_MATERIAL, CD_IDENTIFICACAO, ISNULL(CD_CODBARRA,'') AS CD_CODBARRA, ISNULL(CD_IMPORTACAO,'') AS CD_IMPORTACAO, ISNULL(DS_UNIDADE_ABREVIATURA, '') AS DS_UNIDADE_ABREVIATURA, ISNULL(CD_TIPO_ITEM,'') AS CD_TIPO_ITEM, " &
-                                  $"ISNULL(CD_NCM,'') AS CD_NCM, ISNULL(CD_EX,'') AS CD_EX, ISNULL(CD_GENERO,'') AS CD_GENERO, AL_ICMS_DENTRO_UF, CD_CEST, DS_MATERIAL_NF FROM DBO.SEL_EXPORTA_SPED_FISCAL_PDV_ITENS_MODELO_65     WHERE ({Filtro}) UNION")
+                                  $"ISNULL(CD_NCM,'') AS CD_NCM, ISNULL(CD_EX,'') AS CD_EX, ISNULL(CD_GENERO,'') AS CD_GENERO, AL_ICMS_DENTRO_UF, CD_CEST, DS_MATERIAL_NF FROM DBO.SEL_EXPORTA_SPED_FISCAL_PDV_ITENS_MODELO_65     WHERE ({FiltroPDV}) UNION")
             sqlServico.AppendLine($"SELECT CD_MATERIAL, DS_MATERIAL, CD_IDENTIFICACAO, ISNULL(CD_CODBARRA,'') AS CD_CODBARRA, ISNULL(CD_IMPORTACAO,'') AS CD_IMPORTACAO, ISNULL(DS_UNIDADE_ABREVIATURA, '') AS DS_UNIDADE_ABREVIATURA, ISNULL(CD_TIPO_ITEM,'') AS CD_TIPO_ITEM, " &
                                   $"ISNULL(CD_NCM,'') AS CD_NCM, ISNULL(CD_EX,'') AS CD_EX, ISNULL(CD_GENERO,'') AS CD_GENERO, AL_ICMS_DENTRO_UF, CD_CEST, DS_MATERIAL_NF FROM DBO.SEL_EXPORTA_SPED_FISCAL_PDV_ITENS               WHERE ({FiltroPDV}) GROUP BY CD_MATERIAL, DS_MATERIAL, CD_IDENTIFICACAO, CD_CODBARRA, CD_IMPORTACAO, DS_UNIDADE_ABREVIATURA, CD_TIPO_ITEM, CD_NCM, CD_EX, CD_GENERO, AL_ICMS_DENTRO_UF, CD_CEST, DS_MATERIAL_NF")
         Else
@@ -397,8 +397,7 @@ Partial Public Class GeracaoBloco0
                 TextSped.Append("|")
                 ' Convert.ToInt16 turns "011" into 11, so layouts above 10 write the CEST and
                 ' "010" leaves the field empty. A VersaoLayout that is not a number throws
-                ' FormatException here. The inventory pass at 464 tests only "011", "012" and
-                ' "013", so a later layout writes CEST here but not there.
+                ' FormatException here. The inventory pass at 464 applies the same test.
                 If Convert.ToInt16(VersaoLayout) > 10 Then
                     ' Dots are stripped, so "01.001.00" becomes "0100100". A null or blank
                     ' CEST leaves the field empty.
@@ -525,7 +524,7 @@ Partial Public Class GeracaoBloco0
                         End If
 
                         TextSped.Append("|")
-                        TextSped.Append(Trim(Regex.Replace(CStr(TbExportarProdutos.Fields("DS_MATERIAL").Value), " +", " ")))
+                        TextSped.Append(Trim(Regex.Replace(CStr(TbExportarProdutos.Fields("DS_MATERIAL").Value), " +", " ")).Replace("|", ""))
                         TextSped.Append("|")
 
                         If Len(TbExportarProdutos.Fields("CD_CODBARRA").Value) = 13 Then
@@ -564,9 +563,9 @@ Partial Public Class GeracaoBloco0
                         TextSped.Append("|")
                         TextSped.Append(TbExportarProdutos.Fields("AL_ICMS_DENTRO_UF").Value)
                         TextSped.Append("|")
-                        ' CEST is written only for these three exact layout strings. The
+                        ' CEST is written for layouts above 10, as in the movement pass. The
                         ' separator after it is written for every layout.
-                        If VersaoLayout = "011" OrElse VersaoLayout = "012" OrElse VersaoLayout = "013" Then
+                        If Convert.ToInt16(VersaoLayout) > 10 Then
                             TextSped.Append(Replace(TbExportarProdutos.Fields("CD_CEST").Value, ".", ""))
                         End If
                         TextSped.Append("|")
