@@ -73,7 +73,7 @@ Partial Public Class GeracaoBloco0
                 _TotalLinhasRegistro0150 += 1
             Next
         Catch ex As Exception
-            Exit Sub
+            Throw
         End Try
     End Sub
 
@@ -115,6 +115,7 @@ Partial Public Class GeracaoBloco0
         For Each l In logs
             ' IE changes whose previous value was ISENTO produce no record.
             If l.NomeCampo = "txt_IE" AndAlso l.ValorAnterior = "ISENTO" Then Continue For
+            text.Append("|")
             text.Append("0175")
             text.Append("|")
             text.Append(Format(l.DataLog, "ddMMyyyy"))
@@ -122,18 +123,20 @@ Partial Public Class GeracaoBloco0
             Select Case l.NomeCampo
                 Case "txt_Entidade"
                     text.Append("03")
-                ' COD_PAIS and COD_MUN append no code, so the field stays empty.
+                ' COD_PAIS appends code 04 and COD_MUN appends code 08.
                 Case "COD_PAIS"
+                    text.Append("04")
                 Case "txt_NrCNPJ"
                     ' This rewrites the log object itself, not only the output.
                     l.ValorAnterior = l.ValorAnterior.Replace(".", "").Replace("-", "").Replace("/", "")
-                    ' A current value longer than 11 characters gets code 05, and anything else
-                    ' gets 06.
-                    text.Append(If(Len(l.ValorAtual) > 11, "05", "06"))
+                    ' A current value longer than 11 characters once dots, hyphens and slashes are
+                    ' removed gets code 05, and anything else gets 06.
+                    text.Append(If(Len(Replace(Replace(Replace(l.ValorAtual, ".", ""), "-", ""), "/", "")) > 11, "05", "06"))
                 Case "txt_IE"
                     l.ValorAnterior = l.ValorAnterior.Replace(".", "").Replace("-", "").Replace("/", "")
                     text.Append("07")
                 Case "COD_MUN"
+                    text.Append("08")
                 Case "txt_Suframa"
                     text.Append("09")
                 Case "txt_Endereco"
@@ -151,8 +154,9 @@ Partial Public Class GeracaoBloco0
             text.Append(If(Trim(l.ValorAnterior) <> "", Trim(Mid(l.ValorAnterior, 1, 100)), "SEM INFORMACAO ANTERIOR"))
             text.Append("|")
             text.AppendLine()
+            _TotalLinhasRegistro0175 += 1
         Next
-        _TotalLinhasRegistro0175 += logs.Count
+        TextSped.Append(text.ToString())
     End Sub
 
     Private TbExportarProdutos As ADODB.Recordset
