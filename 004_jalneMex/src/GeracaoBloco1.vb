@@ -277,6 +277,8 @@ Public Class GeracaoBloco1
                     TextSped.Append("|")
                 End If
 
+                TextSped.AppendLine()
+
                 ' Counted here because GerarBloco1010, which normally counts this record, is
                 ' skipped in this branch.
                 Me._TotalLinhasRegistro1010 += 1
@@ -498,8 +500,8 @@ Public Class GeracaoBloco1
                     Me.TextSped.Append("|")
                     Me.TextSped.Append(Me.TbExportar1100NFFaturamento.Fields("CD_PAIS_DESTINO").Value)
                     Me.TextSped.Append("|")
-                    Me.TextSped.AppendLine()
                 End If
+                Me.TextSped.AppendLine()
                 Me._TotalLinhasRegistro1100 += 1
                 Me.TbExportar1100NFFaturamento.MoveNext()
             End While
@@ -568,8 +570,8 @@ Public Class GeracaoBloco1
                     Me.TextSped.Append("|")
                     Me.TextSped.Append(Me.TbExportar1100NFOutras.Fields("CD_PAIS_DESTINO").Value)
                     Me.TextSped.Append("|")
-                    Me.TextSped.AppendLine()
                 End If
+                Me.TextSped.AppendLine()
                 Me._TotalLinhasRegistro1100 += 1
                 Me.TbExportar1100NFOutras.MoveNext()
             End While
