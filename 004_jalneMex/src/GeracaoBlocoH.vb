@@ -467,7 +467,7 @@ Public Class GeracaoBlocoH
                         Dim IdPropriedade As String = "0"
                         Dim logCstNat As New LogCstNatureza
                         Dim natMat As Integer = 0
-                        Dim CstNat As String
+                        Dim CstNat As String = Nothing
 
                         ' A null or non-numeric indicator is written as 0, which also leaves
                         ' the participant field empty.
@@ -530,10 +530,14 @@ Public Class GeracaoBlocoH
                                     "ORDER BY DATA_ALTERACAO DESC", Variaveis.Codigo_Empresa, ParametroPesquisa.DataInicio, ParametroPesquisa.DataFinal, TbExportarH010.Fields("CD_MATERIAL").Value)
 
                                 Funcoes.Abrir_RecordSet(TbLogCstNat, sqlLogCstNat)
+                                Dim temLogCstNat As Boolean = TbLogCstNat.RecordCount > 0
+                                If TbLogCstNat.State = 1 Then
+                                    TbLogCstNat.Close()
+                                End If
 
                                 ' Items with a logged change get H010 plus H020. The rest are
                                 ' written below as H010 only.
-                                If TbLogCstNat.RecordCount > 0 Then
+                                If temLogCstNat Then
                                     textoH010MotivoOutroContemComTerceiros.Append("|")
                                     textoH010MotivoOutroContemComTerceiros.Append("H010")
                                     textoH010MotivoOutroContemComTerceiros.Append("|")
@@ -610,6 +614,10 @@ Public Class GeracaoBlocoH
                                             ValorUnitarioProduto = Decimal.Divide(TbICMSST.Fields("VL_BASE_ICMS_SUBST").Value, TbICMSST.Fields("NR_QUANTIDADE").Value)
                                         End If
 
+                                    End If
+
+                                    If TbICMSST.State = 1 Then
+                                        TbICMSST.Close()
                                     End If
 
                                     textoH010MotivoOutroContemComTerceiros.Append("|")
@@ -690,12 +698,11 @@ Public Class GeracaoBlocoH
                             If logCstNat?.CstNatureza <> "" Then
 
                                 sqlLogCstNat = String.Empty
-                                ' DataInicio and DataFinal go in through their default string
-                                ' form here, not as the whole-day bounds used by the 02/04
-                                ' query.
+                                ' The period covers whole days, with the same bounds as the
+                                ' 02/04 query.
                                 sqlLogCstNat = String.Format("SELECT TOP(1) CODIGO_MATERIAL, DADO_NOVO AS DS_SITTRIBUTARIA " &
                                                               "FROM TBL_LOG_CST_NATUREZA " &
-                                                              "WHERE TBL_LOG_CST_NATUREZA.CODIGO_EMPRESA = {0} And TBL_LOG_CST_NATUREZA.DATA_ALTERACAO BETWEEN '{1}' And '{2}' " &
+                                                              "WHERE TBL_LOG_CST_NATUREZA.CODIGO_EMPRESA = {0} And TBL_LOG_CST_NATUREZA.DATA_ALTERACAO BETWEEN '{1:yyyyMMdd 00:00:00}' And '{2:yyyyMMdd 23:59:59}' " &
                                                               "And TBL_LOG_CST_NATUREZA.CODIGO_MATERIAL = {3} " &
                                                               "ORDER BY DATA_ALTERACAO DESC", Variaveis.Codigo_Empresa, ParametroPesquisa.DataInicio, ParametroPesquisa.DataFinal, TbExportarH010.Fields("CD_MATERIAL").Value)
                                 ' The first column is CODIGO_MATERIAL, which
@@ -744,7 +751,7 @@ Public Class GeracaoBlocoH
                                                                  "FROM SEL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS " &
                                                                  "WHERE CD_MATERIAL = {0} " &
                                                                  " AND CD_EMPRESA = {1} AND CD_FILIAL = {2} AND VL_BASE_ICMS_SUBST <> 0 " &
-                                                                 " AND DT_EMISSAO <='{3}' " &
+                                                                 " AND DT_EMISSAO <='{3:yyyyMMdd}' " &
                                                                  "ORDER BY DT_EMISSAO DESC", TbExportarH010.Fields("CD_MATERIAL").Value, Variaveis.Codigo_Empresa, Variaveis.Codigo_Filial, ParametroPesquisa.DataInventario)
 
                                     Funcoes.Abrir_RecordSet(TbICMSST, sqlLogCstNat)
@@ -756,6 +763,10 @@ Public Class GeracaoBlocoH
                                             ValorUnitarioProduto = Decimal.Divide(TbICMSST.Fields("VL_BASE_ICMS_SUBST").Value, TbICMSST.Fields("NR_QUANTIDADE").Value)
                                         End If
 
+                                    End If
+
+                                    If TbICMSST.State = 1 Then
+                                        TbICMSST.Close()
                                     End If
 
                                     textoH010MotivoOutroContemComTerceiros.Append("|")
@@ -874,6 +885,10 @@ Public Class GeracaoBlocoH
 
                             End If
 
+                            If TbICMSST.State = 1 Then
+                                TbICMSST.Close()
+                            End If
+
                             ' The logged CST wins over the nature code's CST. Both the
                             ' reduction below and the H020 record use this value.
                             Dim CstNaturezaCodigoInterno As String = If(logCstNat Is Nothing, CstNat, logCstNat?.CstNatureza)
@@ -974,6 +989,11 @@ Public Class GeracaoBlocoH
                         TextSped.Append(textoH010MotivoOutroContemComTerceiros.ToString())
                     End If
                 End If
+
+                ' When no item was written, H001 must say the block has no data.
+                If TotalLinhasRegistroH010 = 0 Then
+                    TextSped.Replace("|H001|0|", "|H001|1|")
+                End If
             End If
 
             ' Written even when there is no inventory date, so the block always starts with
@@ -1073,7 +1093,7 @@ Public Class GeracaoBlocoH
     ''' For each material in the H010 view with a positive position, takes the log row with the
     ''' highest CD_ID changed between DataInicio and DataFinal. "Latest" here means highest
     ''' CD_ID, not latest DATA_ALTERACAO. A null DADO_NOVO becomes 0. It filters by the
-    ''' Variaveis company and branch, while RetornaSqlRegistros uses ParametroPesquisa.
+    ''' ParametroPesquisa company and branch, as RetornaSqlRegistros does.
     ''' </summary>
     Private Function RetornarSqlCstNatureza() As String
         Dim textoSql As New StringBuilder()
@@ -1084,8 +1104,8 @@ Public Class GeracaoBlocoH
         textoSql.AppendLine("INNER JOIN (SELECT CD_FILIAL, CD_MATERIAL, CD_USUARIO, CD_EMPRESA, CD_GRADE_TRIBUTARIA,CD_CME_DUF, CD_SUBGRUPO ")
         textoSql.AppendLine("FROM DBO.SEL_EXPORTA_SPED_FISCAL_H010 ")
         textoSql.AppendLine(String.Format("WHERE (CD_USUARIO = {0}) AND ", Variaveis.Codigo_Usuario))
-        textoSql.AppendLine(String.Format("(CD_FILIAL = {0}) AND ", Variaveis.Codigo_Filial))
-        textoSql.AppendLine(String.Format("(CD_EMPRESA = {0}) AND ", Variaveis.Codigo_Empresa))
+        textoSql.AppendLine(String.Format("(CD_FILIAL = {0}) AND ", ParametroPesquisa.CodigoFilial))
+        textoSql.AppendLine(String.Format("(CD_EMPRESA = {0}) AND ", ParametroPesquisa.CodigoEmpresa))
         textoSql.AppendLine("(NR_ESTOQUE_POSICAO > 0) ")
         textoSql.AppendLine("GROUP BY CD_FILIAL, CD_EMPRESA, CD_MATERIAL, CD_IDENTIFICACAO, CD_USUARIO, ")
         textoSql.AppendLine("DS_MATERIAL, DS_UNIDADE_ABREVIATURA, NR_ESTOQUE_ATUAL, VL_CUSTO_MEDIO_POSICAO, ")
@@ -1095,8 +1115,8 @@ Public Class GeracaoBlocoH
         textoSql.AppendLine("TBL_LOG_CST_NATUREZA.CODIGO_MATERIAL= PRODUTO.CD_MATERIAL ")
         textoSql.AppendLine("INNER JOIN  (SELECT MAX(CD_ID) as CD_ID, CODIGO_MATERIAL, CODIGO_EMPRESA ")
         textoSql.AppendLine("FROM TBL_LOG_CST_NATUREZA ")
-        textoSql.AppendLine(String.Format("WHERE CODIGO_EMPRESA = {0} ", Variaveis.Codigo_Empresa))
-        textoSql.AppendLine(String.Format(" AND DATA_ALTERACAO BETWEEN '{0}' And '{1}'", ParametroPesquisa.DataInicio, ParametroPesquisa.DataFinal))
+        textoSql.AppendLine(String.Format("WHERE CODIGO_EMPRESA = {0} ", ParametroPesquisa.CodigoEmpresa))
+        textoSql.AppendLine(String.Format(" AND DATA_ALTERACAO BETWEEN '{0:yyyyMMdd 00:00:00}' And '{1:yyyyMMdd 23:59:59}'", ParametroPesquisa.DataInicio, ParametroPesquisa.DataFinal))
         textoSql.AppendLine("GROUP BY CODIGO_MATERIAL,CODIGO_EMPRESA) LOGS ")
         textoSql.AppendLine("ON LOGS.CODIGO_EMPRESA = TBL_LOG_CST_NATUREZA.CODIGO_EMPRESA AND ")
         textoSql.AppendLine("LOGS.CD_ID = TBL_LOG_CST_NATUREZA.CD_ID AND ")
@@ -1132,8 +1152,8 @@ Public Class GeracaoBlocoH
         textoSql.AppendLine("FROM (SELECT CD_FILIAL, CD_MATERIAL, CD_USUARIO, CD_EMPRESA, CD_GRADE_TRIBUTARIA,CD_CME_DUF, CD_SUBGRUPO			      ")
         textoSql.AppendLine("			FROM DBO.SEL_EXPORTA_SPED_FISCAL_H010 ")
         textoSql.AppendLine(String.Format("			WHERE (CD_USUARIO = {0}) AND ", Variaveis.Codigo_Usuario))
-        textoSql.AppendLine(String.Format("			      (CD_FILIAL = {0}) AND ", Variaveis.Codigo_Filial))
-        textoSql.AppendLine(String.Format("					(CD_EMPRESA = {0}) AND ", Variaveis.Codigo_Empresa))
+        textoSql.AppendLine(String.Format("			      (CD_FILIAL = {0}) AND ", ParametroPesquisa.CodigoFilial))
+        textoSql.AppendLine(String.Format("					(CD_EMPRESA = {0}) AND ", ParametroPesquisa.CodigoEmpresa))
         textoSql.AppendLine("					(NR_ESTOQUE_POSICAO > 0) ")
         textoSql.AppendLine("			GROUP BY CD_FILIAL, CD_EMPRESA, CD_MATERIAL, CD_IDENTIFICACAO, CD_USUARIO, ")
         textoSql.AppendLine("			         DS_MATERIAL, DS_UNIDADE_ABREVIATURA, NR_ESTOQUE_ATUAL, VL_CUSTO_MEDIO_POSICAO, ")
