@@ -28,8 +28,13 @@ Public Class H020
         Me.DataFinal = dataFinal
 
         Me.PopularTabelaTemporaria()
-        Me.MateriaisInventarios = _
-            New RepositorioBase().BuscarTodosPorQuery(Of InventarioH020)(ObterSqlProdutosBlocoH020())
+        Dim repositorio As New RepositorioBase
+        Try
+            Me.MateriaisInventarios = _
+                repositorio.BuscarTodosPorQuery(Of InventarioH020)(ObterSqlProdutosBlocoH020())
+        Finally
+            repositorio.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
@@ -227,7 +232,7 @@ Public Class H020
                     ' 500 at a rate of 18 gives 90, written as "90.00".
                     Variaveis.ConexaoBancoDadosFireBird.AdicionarParametro(cmd,
                                                                            "@VALORIMPOSTO",
-                                                                           Replace(Format(Convert.ToDouble(Item.ValorCustoMedioPosicao) * (nrValorAliquota / 100), "#,##0.00"), ",", "."),
+                                                                           Replace(Format(Convert.ToDouble(Item.ValorCustoMedioPosicao) * (nrValorAliquota / 100), "0.00"), ",", "."),
                                                                            dt)
 
                     ' SEQ is always 1, so there is one entry per product and inventory date.
@@ -269,15 +274,27 @@ Public Class H020
         Catch ex As Exception
             retornoIntegracao.Add(ex.Message)
             Return retornoIntegracao
+        Finally
+            repositorio.Dispose()
         End Try
 
     End Function
 
     Private Function RetornarListaCstNatureza() As List(Of LogCstNatureza)
-        Return New RepositorioBase().BuscarTodosPorQuery(Of LogCstNatureza)(RetornarSqlCstNatureza())
+        Dim repositorio As New RepositorioBase
+        Try
+            Return repositorio.BuscarTodosPorQuery(Of LogCstNatureza)(RetornarSqlCstNatureza())
+        Finally
+            repositorio.Dispose()
+        End Try
     End Function
     Private Function RetornarListaNaturezaMaterial() As List(Of NaturezaMaterial)
-        Return New RepositorioBase().BuscarTodosPorQuery(Of NaturezaMaterial)(RetornarSqlNaturezaMaterial)
+        Dim repositorio As New RepositorioBase
+        Try
+            Return repositorio.BuscarTodosPorQuery(Of NaturezaMaterial)(RetornarSqlNaturezaMaterial)
+        Finally
+            repositorio.Dispose()
+        End Try
     End Function
 
     ''' <summary>
@@ -599,7 +616,7 @@ Public Class H020
         sql.AppendLine("LEFT JOIN TBL_MATERIAIS_ICMS_EMPRESA_FILIAL ON TBL_MATERIAIS_ICMS_EMPRESA_FILIAL.CD_EMPRESA = PRODUTO.CD_EMPRESA AND")
         sql.AppendLine("                                               TBL_MATERIAIS_ICMS_EMPRESA_FILIAL.CD_FILIAL = PRODUTO.CD_FILIAL AND")
         sql.AppendLine("											   TBL_MATERIAIS_ICMS_EMPRESA_FILIAL.CD_MATERIAL = PRODUTO.CD_MATERIAL")
-        sql.AppendLine("LEFT JOIN TBL_MATERIAIS_SUBGRUPO ON TBL_MATERIAIS_SUBGRUPO.CD_SUBGRUPO = PRODUTO.CD_USUARIO")
+        sql.AppendLine("LEFT JOIN TBL_MATERIAIS_SUBGRUPO ON TBL_MATERIAIS_SUBGRUPO.CD_SUBGRUPO = PRODUTO.CD_SUBGRUPO")
 
 
         Return sql.ToString
