@@ -105,12 +105,10 @@ Public Class Importar_Pedido
 
     Private Sub Get_Produtos()
         Try
-            ' A query result is never Nothing, so the check below always passes; with no
-            ' produtos element, resultado(0) is Nothing and the next call throws into the
-            ' Catch.
+            ' With no produtos element no items are read and the list is left as it was.
             Dim resultado = (From xml_linq As XElement In _Arquivo_XML.Descendants(_ns + "produtos")
                              Select xml_linq)
-            If resultado IsNot Nothing Then
+            If resultado.Any Then
 
                 ' Only the first produtos element is read; produto elements in later ones are
                 ' ignored.
@@ -123,18 +121,17 @@ Public Class Importar_Pedido
                         ' Pedido_Produtos holds the last item read.
                         Pedido_Produtos = New nPedido_Produtos
                         Pedido_Produtos.pedido_codigo = Pedido_Cabecalho.pedido_codigo
-                        ' Value is read straight from FirstOrDefault, so every produto must
-                        ' have all nine tags; one missing tag aborts the read, leaving the
-                        ' items already added in Produtos_Lista.
-                        Pedido_Produtos.produto_codigo = produtos(i).Descendants(_ns + "produto_codigo").FirstOrDefault.Value
-                        Pedido_Produtos.produto_nome = produtos(i).Descendants(_ns + "produto_nome").FirstOrDefault.Value
-                        Pedido_Produtos.produto_quantidade = produtos(i).Descendants(_ns + "produto_quantidade").FirstOrDefault.Value
-                        Pedido_Produtos.produto_preco = produtos(i).Descendants(_ns + "produto_preco").FirstOrDefault.Value
-                        Pedido_Produtos.produto_preco_custo = produtos(i).Descendants(_ns + "produto_preco_custo").FirstOrDefault.Value
-                        Pedido_Produtos.produto_preco_total = produtos(i).Descendants(_ns + "produto_preco_total").FirstOrDefault.Value
-                        Pedido_Produtos.produto_codigo_variacao = produtos(i).Descendants(_ns + "produto_codigo_variacao").FirstOrDefault.Value
-                        Pedido_Produtos.produto_variacao_informacao = produtos(i).Descendants(_ns + "produto_variacao_informacao").FirstOrDefault.Value
-                        Pedido_Produtos.produto_referencia = produtos(i).Descendants(_ns + "produto_referencia").FirstOrDefault.Value
+                        ' The text of each tag is read through CStr, so a missing tag gives
+                        ' Nothing for that field instead of aborting the read.
+                        Pedido_Produtos.produto_codigo = CStr(produtos(i).Descendants(_ns + "produto_codigo").FirstOrDefault)
+                        Pedido_Produtos.produto_nome = CStr(produtos(i).Descendants(_ns + "produto_nome").FirstOrDefault)
+                        Pedido_Produtos.produto_quantidade = CStr(produtos(i).Descendants(_ns + "produto_quantidade").FirstOrDefault)
+                        Pedido_Produtos.produto_preco = CStr(produtos(i).Descendants(_ns + "produto_preco").FirstOrDefault)
+                        Pedido_Produtos.produto_preco_custo = CStr(produtos(i).Descendants(_ns + "produto_preco_custo").FirstOrDefault)
+                        Pedido_Produtos.produto_preco_total = CStr(produtos(i).Descendants(_ns + "produto_preco_total").FirstOrDefault)
+                        Pedido_Produtos.produto_codigo_variacao = CStr(produtos(i).Descendants(_ns + "produto_codigo_variacao").FirstOrDefault)
+                        Pedido_Produtos.produto_variacao_informacao = CStr(produtos(i).Descendants(_ns + "produto_variacao_informacao").FirstOrDefault)
+                        Pedido_Produtos.produto_referencia = CStr(produtos(i).Descendants(_ns + "produto_referencia").FirstOrDefault)
                         Pedido_Produtos.cliente_estado = Pedido_Cabecalho.cliente_estado
                         Produtos_Lista.Add(Pedido_Produtos)
                     End If
