@@ -85,7 +85,9 @@ Public Class InventarioEstoqueTerceiro
             Return LancamentosRetorno
         Finally
             SQL = String.Empty
-            rsSelect.Close()
+            If rsSelect.State = 1 Then
+                rsSelect.Close()
+            End If
             rsSelect = Nothing
         End Try
     End Function
@@ -142,7 +144,9 @@ Public Class InventarioEstoqueTerceiro
             Return Nothing
         Finally
             SQL = String.Empty
-            rsSelect.Close()
+            If rsSelect.State = 1 Then
+                rsSelect.Close()
+            End If
             rsSelect = Nothing
         End Try
     End Function
