@@ -171,7 +171,9 @@ Public Class InventarioEstoqueTerceiroItem
             Return ListaRetorno
         Finally
             SQL = String.Empty
-            rsSelect.Close()
+            If rsSelect.State = 1 Then
+                rsSelect.Close()
+            End If
             rsSelect = Nothing
         End Try
     End Function
