@@ -67,6 +67,7 @@ Partial Public Class Mivorio_Tributario
 
                 If .RecordCount > 0 Then
                     Do While .EOF = False
+                        Ultimo_Codigo_Pessoa = .Fields("NR_CPFCNPJ").Value.ToString
                         st_Status.Text = "Aguarde... Gerando Conta Contábil " & Ultimo_Codigo_Pessoa & "."
                         Application.DoEvents()
 
@@ -74,12 +75,12 @@ Partial Public Class Mivorio_Tributario
                             XmlTextWriter.WriteStartElement("PESSOA")
                             XmlTextWriter.WriteElementString("CODIGOEMPRESA", CStr(Codigo_Empresa_Mivorio_Tributario))
                             XmlTextWriter.WriteElementString("CNPJCPF", Ultimo_Codigo_Pessoa)
-                            ' CStr on a DBNull account throws, which ends the whole export in the
-                            ' Catch block.
-                            XmlTextWriter.WriteElementString("CONTACLIENTE", CStr(.Fields("CD_CONTA_CTB_CLI").Value))
-                            XmlTextWriter.WriteElementString("CONTAFORNECEDOR", CStr(.Fields("CD_CONTA_CTB_FOR").Value))
+                            ' A DBNull account is sent as an empty element, not left out.
+                            XmlTextWriter.WriteElementString("CONTACLIENTE", If(IsDBNull(.Fields("CD_CONTA_CTB_CLI").Value), "", CStr(.Fields("CD_CONTA_CTB_CLI").Value)))
+                            XmlTextWriter.WriteElementString("CONTAFORNECEDOR", If(IsDBNull(.Fields("CD_CONTA_CTB_FOR").Value), "", CStr(.Fields("CD_CONTA_CTB_FOR").Value)))
                             XmlTextWriter.WriteEndElement()
                         Else
+                            pessoaCTb = Nothing
                             If Not IsDBNull(.Fields("CD_CONTA_CTB_CLI").Value) Then
                                 pessoaCTb = nMivorio.IntegracaoContabil.Contabilidade.TipoDeEntidade.Cliente
                                 CadastrarPlanoEspeficicoContaContabil(Codigo_Empresa_Mivorio_Tributario, .Fields("CD_CONTA_CTB_CLI").Value, .Fields("CD_CONTA_CTB_CLI").Value, pessoaCTb)
@@ -310,7 +311,7 @@ Partial Public Class Mivorio_Tributario
                         XmlTextWriter.WriteElementString("CONTACTBCRED", CStr(.Fields("CD_CONTA_CREDITO").Value))
                         XmlTextWriter.WriteElementString("CODIGOHISTCTB", CStr(.Fields("CD_HISTORICO").Value))
                         ' This keeps at most the first 299 characters of the complement.
-                        XmlTextWriter.WriteElementString("COMPLHIST", Mid(.Fields("DS_COMPLEMENTO").Value, 1, 299))
+                        XmlTextWriter.WriteElementString("COMPLHIST", If(IsDBNull(.Fields("DS_COMPLEMENTO").Value), "", Mid(.Fields("DS_COMPLEMENTO").Value, 1, 299)))
                         ' Format uses the current culture's decimal separator, and the service
                         ' expects a dot. In a comma culture 1234.5 becomes "1234,50", then
                         ' "1234.50". "0.00" adds no thousands separator, so only the decimal comma
