@@ -108,7 +108,7 @@ Partial Public Class Mivorio_Tributario
 
         ' Only the first row of the union is used. It decides which source view is read below, and
         ' its key and branch are used for every message.
-        If .RecordCount > 0 Then
+        If .RecordCount > 0 AndAlso (IsNumeric(.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) OrElse IsNumeric(.Fields("CD_LANCAMENTO_DEVOLUCAO").Value) OrElse IsNumeric(.Fields("CD_NOTA_ENTRADA_IMPORTADA").Value)) Then
           With rst
             ' Branch precedence is an imported billing note first, then a return, otherwise an
             ' imported entry note. The same order is repeated for the C110 query, the C113 lookup
@@ -212,7 +212,7 @@ Partial Public Class Mivorio_Tributario
                     .Open(vSQL, , 2, 1)
                     vSQL = String.Empty
                     If .RecordCount > 0 Then
-                      vSQL_NFe_Mensagem = Trim(rst_Ref.Fields("DS_MENSAGEM").Value)
+                      vSQL_NFe_Mensagem = Trim(rst_Ref.Fields("DS_MENSAGEM").Value & "")
                       vChvLctoFisSai_Ref_NFer = rst_Ref.Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value
                     Else
                       vSQL_NFe_Mensagem = ""
@@ -228,7 +228,7 @@ Partial Public Class Mivorio_Tributario
 
                     If Not X_Integracao_WebService Then
                       ' The existing-row check uses the same branch as the parameters below. The
-                      ' entry branch matches on CHAVELCTOFISENTREF instead of CHAVELCTOFISSAIREF.
+                      ' return and entry branches match on CHAVELCTOFISENTREF instead of CHAVELCTOFISSAIREF.
                       If IsNumeric(rst_MENSAGEM.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) Then
                         vSQL = "SELECT * FROM LCTOFISSAISPEDC113 WHERE " & _
                                 "CODIGOEMPRESA = " & Variaveis.Codigo_Empresa_Mivorio_Tributario & " AND " & _
@@ -239,7 +239,7 @@ Partial Public Class Mivorio_Tributario
                         vSQL = "SELECT * FROM LCTOFISSAISPEDC113 WHERE " & _
                                 "CODIGOEMPRESA = " & Variaveis.Codigo_Empresa_Mivorio_Tributario & " AND " & _
                                 "CHAVELCTOFISSAI = " & rst_MENSAGEM.Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value & " AND " & _
-                                "CHAVELCTOFISSAIREF = " & rst.Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value & _
+                                "CHAVELCTOFISENTREF " & If(IsNumeric(vChvLctoFisSai_Ref_NFe), "= " & vChvLctoFisSai_Ref_NFe, "IS NULL") & _
                                 " AND CODIGOINFCOMPL = '" & Replace(rst.Fields("CD_MENSAGEM").Value & "", "'", "''") & "' AND INDOPER = 0"
                       Else
                         vSQL = "SELECT * FROM LCTOFISSAISPEDC113 WHERE " & _
@@ -269,7 +269,7 @@ Partial Public Class Mivorio_Tributario
                             " COMPLINFCOMPL)" & _
                             "VALUES 		    	          (@CODIGOEMPRESA, @CODIGOESTAB, @CHAVELCTOFISSAI, @SEQSAISPEDC113, @DATALCTOFIS, @INDOPER, @CHAVELCTOFISSAIREF, @CHAVELCTOFISENTREF, @CODIGOINFCOMPL, @COMPLINFCOMPL)"
                       Else
-                        vSQL = "UPDATE LCTOFISSAISPEDC113 SET CODIGOINFCOMPL = @CODIGOINFCOMPL, COMPLINFCOMPL = @COMPLINFCOMPL WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND CODIGOINFCOMPL = @CODIGOINFCOMPL"
+                        vSQL = "UPDATE LCTOFISSAISPEDC113 SET CODIGOINFCOMPL = @CODIGOINFCOMPL, COMPLINFCOMPL = @COMPLINFCOMPL WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND CHAVELCTOFISSAI = @CHAVELCTOFISSAI AND CODIGOINFCOMPL = @CODIGOINFCOMPL"
                       End If
 
                       Dim cmdLctoFisSaiSPED As System.Data.Common.DbCommand = Variaveis.ConexaoBancoDadosFireBird.CriarComando(vSQL)
@@ -346,6 +346,12 @@ Partial Public Class Mivorio_Tributario
         Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name & vbNewLine & "Retorno WebService: " & Msg_Erro, "frm_Integracao_WS_Mivorio_Tributario")
 
       End If
+
+    Finally
+
+      If rst IsNot Nothing AndAlso rst.State = 1 Then rst.Close()
+      If rst_Ref.State = 1 Then rst_Ref.Close()
+      If rst_MENSAGEM IsNot Nothing AndAlso rst_MENSAGEM.State = 1 Then rst_MENSAGEM.Close()
 
     End Try
 
