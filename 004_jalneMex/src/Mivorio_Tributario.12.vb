@@ -388,8 +388,9 @@ Partial Public Class Mivorio_Tributario
             End If
 
             ' This placeholder is replaced after both branches, so it applies to items with and
-            ' without a referenced receipt.
-            Comando = Comando.Replace("@CSTSTICMS", If(IsNumeric(itensCoFinsIcms.VL_ICMS_SUBST), "null", itensCoFinsIcms.CD_SITTRIBUTARIA))
+            ' without a referenced receipt. The ST situation is written only for an item with ST,
+            ' as the other exports write it.
+            Comando = Comando.Replace("@CSTSTICMS", If(itensCoFinsIcms.VL_ICMS_SUBST = 0 OrElse Not IsNumeric(itensCoFinsIcms.CD_SITTRIBUTARIA), "null", itensCoFinsIcms.CD_SITTRIBUTARIA))
             Comando = Comando.Replace("@QTDESELOIPI", "null")
 
             ' Freight, insurance, discount and expense are computed per item from the local launch
