@@ -436,9 +436,9 @@ Partial Public Class Mivorio_Tributario
                         If X_Integracao_WebService Then
 
                         Else
-                            ' Only the current row of this recordset is used, and there is no
-                            ' loop, so just the first C110 message of the document is written. The
-                            ' branch, message code and text all come from that same row.
+                            ' Every C110 message of the document is written in turn. The branch,
+                            ' message code and text all come from the current row.
+                            While Not .EOF
                             seq = Get_Max_Lcto_Fis_Sai_Compl(Codigo_Empresa_Mivorio_Tributario,
                                                              rsCaptacao_sp_4.Fields("CD_FILIAL_MIVORIO").Value,
                                                              Chave_Gerada)
@@ -477,15 +477,16 @@ Partial Public Class Mivorio_Tributario
                             vbTab & vbTab & "    " & vbTab & "       " &
                             "(@CODIGOEMPRESA, @CODIGOESTAB, @CODIGOOPERACAOFIS, @CHAVELCTOFISSAI, @DATALCTOFIS, @CODOBS0450, @COMPLOBS0450, @BASECALCULOCOMPL, @ALIQCOMPL, @VALORCOMPL, @SEQ)"
                             Else
-                                ' On update only COMPLOBS0450 changes. The operation, date, base,
-                                ' rate and value already stored are kept. The row is matched by
-                                ' CODOBS0450 rather than by operation code.
+                                ' On update only COMPLOBS0450 and CODOBS0450 change. The operation,
+                                ' date, base, rate and value already stored are kept. The row is
+                                ' matched by operation code, as in the lookup above.
                                 sComando = "UPDATE LCTOFISSAICOMPL SET " &
-                            "COMPLOBS0450 = @COMPLOBS0450 " &
+                            "COMPLOBS0450 = @COMPLOBS0450, " &
+                            "CODOBS0450 = @CODOBS0450 " &
                             "WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND " &
                             "CODIGOESTAB = @CODIGOESTAB AND " &
                             "CHAVELCTOFISSAI = @CHAVELCTOFISSAI AND " &
-                            "CODOBS0450 = @CODOBS0450 AND " &
+                            "CODIGOOPERACAOFIS = " & 1789 & " AND " &
                             "SEQ = @SEQ"
                             End If
 
@@ -544,6 +545,9 @@ Partial Public Class Mivorio_Tributario
 
                             ConexaoBancoDadosFireBird.ExecutarComando(oCmd_LCTOFISSAICOMPL)
 
+                            .MoveNext()
+                            End While
+
                         End If
 
                     End If
@@ -573,12 +577,13 @@ Partial Public Class Mivorio_Tributario
                         If X_Integracao_WebService Then
 
                         Else
+                            While Not .EOF
                             seq = Get_Max_Lcto_Fis_Sai_Compl(Codigo_Empresa_Mivorio_Tributario,
                                                              rsCaptacao_sp_3.Fields("CD_FILIAL_MIVORIO").Value,
                                                              Chave_Gerada)
 
                             ' The C195 lookup filters on operation 1788 and on the document key,
-                            ' but the update below does not filter on either.
+                            ' as does the update below.
                             sComando = "SELECT * FROM LCTOFISSAICOMPL " &
                                         "WHERE CODIGOEMPRESA = " & Codigo_Empresa_Mivorio_Tributario & " AND " &
                                         "CODIGOESTAB = " & rsCaptacao_sp_3.Fields("CD_FILIAL_MIVORIO").Value & " AND " &
@@ -617,13 +622,14 @@ Partial Public Class Mivorio_Tributario
             vbTab & vbTab & "    " & vbTab & "       " &
             "(@CODIGOEMPRESA, @CODIGOESTAB, @CODIGOOPERACAOFIS, @CHAVELCTOFISSAI, @DATALCTOFIS, @CODIGOOBS, @COMPLOBS, @BASECALCULOCOMPL, @ALIQCOMPL, @VALORCOMPL, @SEQ)"
                             Else
-                                ' This UPDATE has no CHAVELCTOFISSAI or operation filter. It
-                                ' matches on company, branch, CODIGOOBS and SEQ only. That is why
-                                ' the key below is bound only in the insert branch.
+                                ' This UPDATE matches on company, branch, document key, operation
+                                ' 1788, CODIGOOBS and SEQ.
                                 sComando = "UPDATE LCTOFISSAICOMPL SET " &
             "COMPLOBS = @COMPLOBS " &
             "WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND " &
             "CODIGOESTAB = @CODIGOESTAB AND " &
+            "CHAVELCTOFISSAI = @CHAVELCTOFISSAI AND " &
+            "CODIGOOPERACAOFIS = " & 1788 & " AND " &
             "CODIGOOBS = @CODIGOOBS AND " &
             "SEQ = @SEQ"
                             End If
@@ -657,6 +663,11 @@ Partial Public Class Mivorio_Tributario
                                          "@VALORCOMPL",
                                          0,
                                          dt_LCTOFISSAICOMPL)
+                            Else
+                                ConexaoBancoDadosFireBird.AdicionarParametro(oCmd_LCTOFISSAICOMPL,
+                                         "@CHAVELCTOFISSAI",
+                                         Chave_Gerada,
+                                         dt_LCTOFISSAICOMPL)
                             End If
 
                             ' SEQ, company and branch are bound in both branches, since both the
@@ -684,6 +695,9 @@ Partial Public Class Mivorio_Tributario
                                          dt_LCTOFISSAICOMPL)
 
                             ConexaoBancoDadosFireBird.ExecutarComando(oCmd_LCTOFISSAICOMPL)
+
+                            .MoveNext()
+                            End While
 
                         End If
 
