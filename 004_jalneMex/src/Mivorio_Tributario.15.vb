@@ -280,12 +280,13 @@ FechaTabelaRegistroC197:
                     .Open(Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
 
                     Sql = String.Empty
-                    ' No loop follows. Only the first row of the C110 recordset is read, and Seq
-                    ' and the branch come from that row.
+                    ' Every row of the C110 recordset is read, and Seq and the branch come from
+                    ' the current row.
                     If .RecordCount > 0 Then
                         If X_Integracao_WebService = True Then
                             GoTo FechaTabelaC194
                         End If
+                        Do While Not .EOF
                         Seq = Get_Max_Lcto_Fis_Ent_Compl(Codigo_Empresa_Mivorio_Tributario, .Fields("CD_FILIAL_MIVORIO").Value, Chave_Gerada)
                         Sql = "SELECT * " & _
                               "FROM LCTOFISENTCOMPL " & _
@@ -348,6 +349,8 @@ FechaTabelaRegistroC197:
 
                         ConexaoBancoDadosFireBird.ExecutarComando(cmdSqlRegistroLctoFisEntCompl)
 
+                        .MoveNext()
+                        Loop
                     End If
                 End With
 
@@ -366,7 +369,7 @@ FechaTabelaC194:
                     .Open(Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
 
                     Sql = String.Empty
-                    ' As with C110, only the first C195 row is read.
+                    ' Only the first C195 row is read.
                     If .RecordCount > 0 Then
                         If X_Integracao_WebService = True Then
                             GoTo FechaTabelaC198
@@ -399,11 +402,12 @@ FechaTabelaC194:
                                 "VALUES " + vbTab + vbTab + "    " + vbTab + "       " +
                                 "(@CODIGOEMPRESA, @CODIGOESTAB, @CODIGOOPERACAOFIS, @CHAVELCTOFISENT, @DATALCTOFIS, @CODIGOOBS, @COMPLOBS, @BASECALCULOCOMPL, @ALIQCOMPL, @VALORCOMPL, @SEQ)"
                         Else
-                            ' The update matches on company, branch, CODIGOOBS and SEQ, and
-                            ' changes only COMPLOBS.
+                            ' The update matches on company, branch, note key, CODIGOOBS and SEQ,
+                            ' and changes only COMPLOBS.
                             Sql = "UPDATE LCTOFISENTCOMPL " +
                                   "SET COMPLOBS = @COMPLOBS " +
                                   "WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND CODIGOESTAB = @CODIGOESTAB AND " +
+                                  "CHAVELCTOFISENT = @CHAVELCTOFISENT AND " +
                                   "CODIGOOBS = @CODIGOOBS AND SEQ=@SEQ"
                         End If
 
