@@ -172,9 +172,9 @@ Partial Public Class Mivorio_Tributario
 
                                     ' IsNumeric is False for a DBNull value, so a null
                                     ' sales-invoice code sends the lookup to the purchase-entry
-                                    ' table. Any numeric value, including zero, picks the
+                                    ' table. Any non-zero numeric value picks the
                                     ' sales-invoice table.
-                                    If IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) Then
+                                    If IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0 Then
 
                                         x_sql = "SELECT CD_LANCAMENTO, " _
                                               & "CD_CHAVE_MIVORIO_TRIBUTARIO " _
@@ -217,12 +217,12 @@ Partial Public Class Mivorio_Tributario
                                     ' INDOPER 1 pairs with CHAVELCTOFISSAIREF and INDOPER 0 pairs
                                     ' with CHAVELCTOFISENTREF. This existence check and the insert
                                     ' below use the same pairing and the same IsNumeric test.
-                                    If IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) Then
+                                    If IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0 Then
                                         x_sql = "SELECT * " _
                                               & "FROM LCTOFISENTSPEDC113 " _
                                               & "WHERE CODIGOEMPRESA = " & Codigo_Empresa_Mivorio_Tributario & " " _
                                               & "AND CHAVELCTOFISENT = " & Dcmto3.Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value & " " _
-                                              & "AND CHAVELCTOFISSAIREF = " & .Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value & " " _
+                                              & "AND CHAVELCTOFISSAIREF = " & x_ChaveMivorioTributario_Nota & " " _
                                               & "AND CODIGOINFCOMPL = '" & Replace(.Fields("CD_MENSAGEM").Value & "", "'", "''") & "' " _
                                               & "AND INDOPER = 1"
                                     Else
@@ -230,7 +230,7 @@ Partial Public Class Mivorio_Tributario
                                               & "FROM LCTOFISENTSPEDC113 " _
                                               & "WHERE CODIGOEMPRESA = " & Codigo_Empresa_Mivorio_Tributario & " " _
                                               & "AND CHAVELCTOFISENT = " & Dcmto3.Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value & " " _
-                                              & "AND CHAVELCTOFISENTREF = " & .Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value & " " _
+                                              & "AND CHAVELCTOFISENTREF = " & x_ChaveMivorioTributario_Nota & " " _
                                               & "AND CODIGOINFCOMPL = '" & Replace(.Fields("CD_MENSAGEM").Value & "", "'", "''") & "' " _
                                               & "AND INDOPER = 0"
                                     End If
@@ -271,7 +271,10 @@ Partial Public Class Mivorio_Tributario
                                               & "SET CODIGOINFCOMPL = @CODIGOINFCOMPL, " _
                                               & "COMPLINFCOMPL = @COMPLINFCOMPL " _
                                               & "WHERE CODIGOEMPRESA = @CODIGOEMPRESA " _
-                                              & "AND CODIGOINFCOMPL = @CODIGOINFCOMPL"
+                                              & "AND CODIGOINFCOMPL = @CODIGOINFCOMPL " _
+                                              & "AND CHAVELCTOFISENT = " & Dcmto3.Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value & " " _
+                                              & "AND " & IIf(IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0, "CHAVELCTOFISSAIREF = ", "CHAVELCTOFISENTREF = ") & x_ChaveMivorioTributario_Nota & " " _
+                                              & "AND INDOPER = " & IIf(IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0, "1", "0")
                                     End If
 
                                     Dim OutrasNotasCommand As System.Data.Common.DbCommand = ConexaoBancoDadosFireBird.CriarComando(x_sql)
@@ -284,7 +287,7 @@ Partial Public Class Mivorio_Tributario
                                         ConexaoBancoDadosFireBird.AdicionarParametro(OutrasNotasCommand, "@SEQENTSPEDC113", "1", OutrasNotasDataTable)
 
                                         'Verifica se é NF de Faturamento ou NF de Entrada
-                                        If IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) Then
+                                        If IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0 Then
                                             ConexaoBancoDadosFireBird.AdicionarParametro(OutrasNotasCommand, "@INDOPER", "1", OutrasNotasDataTable)
                                             ConexaoBancoDadosFireBird.AdicionarParametro(OutrasNotasCommand, "@CHAVELCTOFISSAIREF", x_ChaveMivorioTributario_Nota, OutrasNotasDataTable)
                                             ConexaoBancoDadosFireBird.AdicionarParametro(OutrasNotasCommand, "@CHAVELCTOFISENTREF", System.DBNull.Value, OutrasNotasDataTable)
@@ -377,6 +380,10 @@ Partial Public Class Mivorio_Tributario
                 Call Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name & vbCrLf & "Retorno WebService: " & b_validacao_webservice, "frm_Integracao_WS_Mivorio_Tributario")
 
             End If
+        Finally
+            If Dcmto1 IsNot Nothing AndAlso Dcmto1.State = 1 Then Dcmto1.Close()
+            If Dcmto2 IsNot Nothing AndAlso Dcmto2.State = 1 Then Dcmto2.Close()
+            If Dcmto3 IsNot Nothing AndAlso Dcmto3.State = 1 Then Dcmto3.Close()
         End Try
 
     End Sub
