@@ -373,18 +373,17 @@ Pula_Mensagens_Lcto_Fis_C197_Entrada_Mivorio:
 
                     ds_SQL = String.Empty
 
-                    ' There is no loop here: only the row the recordset opens on is written.
-                    ' Further rows from the grouped query are never visited, so an entry with
-                    ' three C110 messages stores only the first.
+                    ' Each row from the grouped query is visited in turn and written.
                     If .RecordCount > 0 Then
                         If X_Integracao_WebService Then
                             'Sai fora!
                             GoTo Pula_Mensagens_C110_Entrada_Mivorio_Tributario
                         End If
 
+                        Do While Not .EOF
 
-                        ' seq is fetched once, from the first row's branch, and applies to the
-                        ' single row this step writes.
+                        ' seq is fetched for each row, from that row's branch, and applies to the
+                        ' row being written.
                         seq = Get_Max_Lcto_Fis_Ent_Compl(Codigo_Empresa_Mivorio_Tributario, .Fields("CD_FILIAL_MIVORIO").Value, Chave_Gerada)
 
                         ds_SQL = "SELECT * FROM LCTOFISENTCOMPL WHERE CODIGOEMPRESA = " & Codigo_Empresa_Mivorio_Tributario & " AND CHAVELCTOFISENT = " & Chave_Gerada & " AND " +
@@ -458,6 +457,9 @@ Pula_Mensagens_Lcto_Fis_C197_Entrada_Mivorio:
 
                         ConexaoBancoDadosFireBird.ExecutarComando(_Comando_SQL_Firebird)
 
+                        .MoveNext()
+                        Loop
+
                     End If
 Pula_Mensagens_C110_Entrada_Mivorio_Tributario:
 
@@ -489,8 +491,7 @@ Pula_Mensagens_C110_Entrada_Mivorio_Tributario:
 
                     ds_SQL = String.Empty
 
-                    ' As in the C110 step, only the first grouped row is written; the rest are not
-                    ' visited.
+                    ' As in the C110 step, each grouped row is visited in turn and written.
                     If .RecordCount > 0 Then
 
                         If X_Integracao_WebService Then
@@ -498,8 +499,10 @@ Pula_Mensagens_C110_Entrada_Mivorio_Tributario:
                             GoTo Pula_Mensagens_C195_Entrada_Mivorio_Tributario
                         End If
 
-                        ' As in the C110 step, seq is taken from the first row's branch and used
-                        ' for the one row written.
+                        Do While Not .EOF
+
+                        ' As in the C110 step, seq is taken from each row's branch and used
+                        ' for the row being written.
                         seq = Get_Max_Lcto_Fis_Ent_Compl(Codigo_Empresa_Mivorio_Tributario, .Fields("CD_FILIAL_MIVORIO").Value, Chave_Gerada)
 
                         ds_SQL = "SELECT * FROM LCTOFISENTCOMPL WHERE CODIGOEMPRESA = " & Codigo_Empresa_Mivorio_Tributario & " AND " +
@@ -570,6 +573,9 @@ Pula_Mensagens_C110_Entrada_Mivorio_Tributario:
                         ConexaoBancoDadosFireBird.AdicionarParametro(_Comando_SQL_Firebird, "@COMPLOBS", Left(rst_Mensagens_C195_Entrada_Mivorio.Fields("DS_MENSAGEM").Value.ToString, 300), Tabela_Mensagens_C195_Entrada_Mivorio_Tributario)
 
                         ConexaoBancoDadosFireBird.ExecutarComando(_Comando_SQL_Firebird)
+
+                        .MoveNext()
+                        Loop
 
                     End If
 
