@@ -246,7 +246,7 @@ Partial Public Class Mivorio_Tributario
 															   "CODIGOINFCOMPL = '" & Replace(.Fields("CD_MENSAGEM").Value & "", "'", "''") & "' AND " & _
 															   "INDOPER = 1"
 
-										ElseIf rec_LFiscalEnt.Fields("CD_OPERACAO").Value = 0 Then
+										ElseIf rec_LFiscalEnt.RecordCount > 0 AndAlso rec_LFiscalEnt.Fields("CD_OPERACAO").Value = 0 Then
 											Ds_SQL_SPED_C113 = "SELECT * FROM LCTOFISENTSPEDC113 " & _
 															   "WHERE CODIGOEMPRESA = " & Codigo_Empresa_Mivorio_Tributario & " AND " & _
 															   "CHAVELCTOFISENT = " & rec_Itens_Entsaida.Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value & " AND " & _
@@ -304,9 +304,9 @@ Partial Public Class Mivorio_Tributario
 
 											Ds_SQL = "UPDATE LCTOFISENTSPEDC113 " & _
 											"SET " & _
-											"CODIGOINFCOMPL = @CODIGOINFCOMPL " & _
+											"CODIGOINFCOMPL = @CODIGOINFCOMPL, " & _
 											"COMPLINFCOMPL = @COMPLINFCOMPL " & _
-											"WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND CODIGOINFCOMPL = @CODIGOINFCOMPL"
+											"WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND CHAVELCTOFISENT = @CHAVELCTOFISENT AND SEQENTSPEDC113 = @SEQENTSPEDC113 AND CODIGOINFCOMPL = @CODIGOINFCOMPL"
 
 										End If
 
@@ -314,8 +314,9 @@ Partial Public Class Mivorio_Tributario
 										comando = ConexaoBancoDadosFireBird.CriarComando(Ds_SQL)
 
 										' Company, establishment, entry key, sequence, indicator,
-										' reference keys and date are bound only for the insert.
-										' The update statement receives just the code and
+										' reference keys and date are bound for the insert.
+										' The update statement receives the company, entry key
+										' and found row's sequence, plus the code and
 										' complement parameters added after this block.
 										If dt.Rows.Count <= 0 Then
 
@@ -333,7 +334,7 @@ Partial Public Class Mivorio_Tributario
 												' following the same branch rule as the lookup
 												' above.
 												ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CHAVELCTOFISENTREF", DBNull.Value, dt)
-											ElseIf rec_LFiscalEnt.Fields("CD_OPERACAO").Value = 0 Then
+											ElseIf rec_LFiscalEnt.RecordCount > 0 AndAlso rec_LFiscalEnt.Fields("CD_OPERACAO").Value = 0 Then
 												ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@INDOPER", "0", dt)
 												ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CHAVELCTOFISENTREF", rec_LFiscalSai.Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value, dt)
 												ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CHAVELCTOFISSAIREF", DBNull.Value, dt)
@@ -346,6 +347,10 @@ Partial Public Class Mivorio_Tributario
 											' The record date is the referenced invoice's emission
 											' date, not the purchase entry's date.
 											ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@DATALCTOFIS", rec_LFiscalSai.Fields("DT_EMISSAO").Value, dt)
+										Else
+											ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOEMPRESA", Codigo_Empresa_Mivorio_Tributario, dt)
+											ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CHAVELCTOFISENT", rec_Itens_Entsaida.Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value, dt)
+											ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@SEQENTSPEDC113", dt.Rows(0)("SEQENTSPEDC113"), dt)
 										End If
 
 										ConexaoBancoDadosFireBird.AdicionarParametro(comando, "@CODIGOINFCOMPL", .Fields("CD_MENSAGEM").Value, dt)
@@ -406,6 +411,10 @@ Partial Public Class Mivorio_Tributario
 				Procedures.Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name & vbNewLine & "Retorno WebService: " & Retorno_Envio, "frm_Integracao_WS_Mivorio_Tributario")
 			End If
 
+		Finally
+			If rec_LFiscalEnt IsNot Nothing AndAlso rec_LFiscalEnt.State = ADODB.ObjectStateEnum.adStateOpen Then rec_LFiscalEnt.Close()
+			If rec_LFiscalSai IsNot Nothing AndAlso rec_LFiscalSai.State = ADODB.ObjectStateEnum.adStateOpen Then rec_LFiscalSai.Close()
+			If rec_Itens_Entsaida IsNot Nothing AndAlso rec_Itens_Entsaida.State = ADODB.ObjectStateEnum.adStateOpen Then rec_Itens_Entsaida.Close()
 		End Try
 
 	End Sub
