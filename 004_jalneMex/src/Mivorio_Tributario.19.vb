@@ -119,7 +119,7 @@ WHERE EQNEI.CD_NOTA = {codigoNotaLancamento}"
                 itemNotaFiscal.CD_MATERIAL)
             Dim codigoValorSituacaoTributariaIpi = If(IsNumeric(itemNotaFiscal.CodigoSituacaoTributariaIpi),
                 itemNotaFiscal.CodigoSituacaoTributariaIpi,
-                DBNull.Value)
+                "NULL")
             Dim aliquotaIbsTotal As Double = CDbl(itemNotaFiscal.AL_IBS_ESTADUAL) + CDbl(itemNotaFiscal.AL_IBS_MUNICIPAL)
             Dim valorIbsTotal As Double = CDbl(itemNotaFiscal.VL_IBS_ESTADUAL) + CDbl(itemNotaFiscal.VL_IBS_MUNICIPAL)
 
@@ -195,6 +195,8 @@ WHERE EQNEI.CD_NOTA = {codigoNotaLancamento}"
             ObterInstancia.
             BuscarTodosPorQuery(Of Produto)(comandoSQL).
             FirstOrDefault()
+
+        If produto Is Nothing Then Return Nothing
 
         comandoSQL = $"SELECT CODIGONATUREZARENDIMENTO FROM PRODUTO WHERE CODIGOEMPRESA = {Variaveis.Codigo_Empresa_Mivorio_Tributario} AND {If(integraProdutoReferencia, $"REFERENPRODUTO='{produto.CD_REFERENCIA}'", $"CODIGOPRODUTO={produto.CD_MATERIAL}")}"
 
