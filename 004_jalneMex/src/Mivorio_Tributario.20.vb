@@ -30,6 +30,10 @@ Partial Public Class Mivorio_Tributario
                                                    "\WsMivorio\redz.xml", System.Text.Encoding.UTF8)
 
         Dim Ds_Erro As String = ""
+        Dim AdoRs_Impressora As ADODB.Recordset = Nothing
+        Dim AdoRs_Reducao_Z As ADODB.Recordset = Nothing
+        Dim AdoRs_Reducao_Z_TotaisICMS As ADODB.Recordset = Nothing
+        Dim AdoRs_Reducao_Z_TotaisISSQN As ADODB.Recordset = Nothing
 
         Libera_Memoria()
 
@@ -59,7 +63,7 @@ Partial Public Class Mivorio_Tributario
             ObjXML.WriteAttributeString("ID", "INTEGRACAO")
             ObjXML.WriteAttributeString("VERSAO", "1.0")
 
-            Dim AdoRs_Impressora As New ADODB.Recordset
+            AdoRs_Impressora = New ADODB.Recordset
             AdoRs_Impressora.ActiveConnection = CnBanco
             AdoRs_Impressora.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
@@ -190,7 +194,7 @@ Partial Public Class Mivorio_Tributario
             Application.DoEvents()
 
 
-            Dim AdoRs_Reducao_Z As New ADODB.Recordset
+            AdoRs_Reducao_Z = New ADODB.Recordset
             AdoRs_Reducao_Z.ActiveConnection = CnBanco
             AdoRs_Reducao_Z.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
@@ -432,7 +436,7 @@ Partial Public Class Mivorio_Tributario
             Application.DoEvents()
 
 
-            Dim AdoRs_Reducao_Z_TotaisICMS As New ADODB.Recordset
+            AdoRs_Reducao_Z_TotaisICMS = New ADODB.Recordset
             AdoRs_Reducao_Z_TotaisICMS.ActiveConnection = CnBanco
             AdoRs_Reducao_Z_TotaisICMS.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
@@ -550,7 +554,7 @@ Partial Public Class Mivorio_Tributario
             Application.DoEvents()
 
 
-            Dim AdoRs_Reducao_Z_TotaisISSQN As New ADODB.Recordset
+            AdoRs_Reducao_Z_TotaisISSQN = New ADODB.Recordset
             AdoRs_Reducao_Z_TotaisISSQN.ActiveConnection = CnBanco
             AdoRs_Reducao_Z_TotaisISSQN.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
@@ -734,6 +738,11 @@ Partial Public Class Mivorio_Tributario
                 ObjXML = Nothing
             Catch f As Exception
             End Try
+
+            If AdoRs_Impressora IsNot Nothing AndAlso AdoRs_Impressora.State = 1 Then AdoRs_Impressora.Close()
+            If AdoRs_Reducao_Z IsNot Nothing AndAlso AdoRs_Reducao_Z.State = 1 Then AdoRs_Reducao_Z.Close()
+            If AdoRs_Reducao_Z_TotaisICMS IsNot Nothing AndAlso AdoRs_Reducao_Z_TotaisICMS.State = 1 Then AdoRs_Reducao_Z_TotaisICMS.Close()
+            If AdoRs_Reducao_Z_TotaisISSQN IsNot Nothing AndAlso AdoRs_Reducao_Z_TotaisISSQN.State = 1 Then AdoRs_Reducao_Z_TotaisISSQN.Close()
 
             ' Only Firebird mode writes the export log with timings. In web service mode the error
             ' goes through Trata_Erros together with whatever the service returned, which is empty
