@@ -14,6 +14,8 @@ Partial Public Class Mivorio_Tributario
     ''' </summary>
     Public Sub SPED_1600(ByVal Cd_Entidade As Integer, ByVal Dt_Lancamento As String, ByVal Cod_Empresa As String,
                          ByVal Cod_Filial As String, ByVal Cod_Filial_Mivorio As String)
+        Dim Rst_Nota_Entrada As New ADODB.Recordset
+        Dim RstRel As New ADODB.RecordsetClass
         Try
             ' DoEvents lets the status label repaint before the database work blocks the UI
             ' thread.
@@ -22,8 +24,6 @@ Partial Public Class Mivorio_Tributario
 
             Dim vSigla As String = String.Empty
             Dim Comando As String = String.Empty
-            Dim Rst_Nota_Entrada As New ADODB.Recordset
-            Dim RstRel As New ADODB.RecordsetClass
 
             With Rst_Nota_Entrada
                 .ActiveConnection = Variaveis.CnBanco
@@ -41,7 +41,7 @@ Partial Public Class Mivorio_Tributario
                     If .Fields("CD_PAIS_BACEN").Value = 1058 Then
                         If Not IsDBNull(.Fields("DS_UF").Value) Then
                             ' When DS_UF is null, vSigla stays empty and the lookup searches for
-                            ' SIGLAESTADO = ''.
+                            ' SIGLAESTADO IS NULL, as the partner is stored.
                             vSigla = Left(.Fields("DS_UF").Value, 2)
                         End If
                     Else
@@ -50,8 +50,8 @@ Partial Public Class Mivorio_Tributario
                     ' A partner is keyed by INSCRFEDERAL, SEQUENCIA and SIGLAESTADO. The UPDATE
                     ' below uses the same three columns, so a change here must be mirrored there.
                     ' Quotes are doubled because the values are spliced into the SQL text.
-                    Comando = String.Format("SELECT * FROM PESSOA WHERE INSCRFEDERAL = '{0}' AND SEQUENCIA = {1} AND SIGLAESTADO = '{2}'", _
-                                            Replace(Convert.ToString(Rst_Nota_Entrada.Fields("NR_CPFCNPJ").Value), "'", "''"), Rst_Nota_Entrada.Fields("NR_SEQUENCIAL").Value, Replace(vSigla, "'", "''"))
+                    Comando = String.Format("SELECT * FROM PESSOA WHERE INSCRFEDERAL = '{0}' AND SEQUENCIA = {1} AND {2}", _
+                                            Replace(Convert.ToString(Rst_Nota_Entrada.Fields("NR_CPFCNPJ").Value), "'", "''"), Rst_Nota_Entrada.Fields("NR_SEQUENCIAL").Value, If(.Fields("CD_PAIS_BACEN").Value = 1058 AndAlso IsDBNull(.Fields("DS_UF").Value), "SIGLAESTADO IS NULL", "SIGLAESTADO = '" & Replace(vSigla, "'", "''") & "'"))
 
                     Dim VBD_OLD_DataAdapter As System.Data.Common.DbDataAdapter
                     Dim VBD_OLD_DataSet As System.Data.DataSet
@@ -153,7 +153,7 @@ Partial Public Class Mivorio_Tributario
                                   "PRODUTRURAL = @PRODUTRURAL, " & _
                                   "INSCRPROD = @INSCRPROD, " & _
                                   "INSCRESTAD = @INSCRESTAD " & _
-                                  "WHERE INSCRFEDERAL = @INSCRFEDERAL AND SEQUENCIA = @SEQUENCIA AND SIGLAESTADO = @SIGLAESTADO"
+                                  "WHERE INSCRFEDERAL = @INSCRFEDERAL AND SEQUENCIA = @SEQUENCIA AND SIGLAESTADO IS NOT DISTINCT FROM @SIGLAESTADO"
                     End If
 
                     VBD_OLD_Command = Variaveis.ConexaoBancoDadosFireBird.CriarComando(Comando)
@@ -372,7 +372,7 @@ Partial Public Class Mivorio_Tributario
                     Variaveis.ConexaoBancoDadosFireBird.AdicionarParametro(VBD_OLD_Command, "@CODIGOPESSOA", vCodigoPessoa, VBD_OLD_DataTable)
                     ' The lookup above matches day 01 of the month. This value must fall on that
                     ' same day, or the UPDATE finds no row.
-                    Variaveis.ConexaoBancoDadosFireBird.AdicionarParametro(VBD_OLD_Command, "@DATALCTOFIS", Format(CDate(.Fields("DT_EMISSAO").Value), "dd-MM-yyyy"), VBD_OLD_DataTable)
+                    Variaveis.ConexaoBancoDadosFireBird.AdicionarParametro(VBD_OLD_Command, "@DATALCTOFIS", Format(CDate(.Fields("DT_EMISSAO").Value), "yyyy-MM") & "-01", VBD_OLD_DataTable)
                     ' Format "0.00" rounds to two decimals and adds no thousands separator, so
                     ' only the decimal mark changes. Under a comma-decimal culture 1234.5 becomes
                     ' "1234,50" and then "1234.50".
@@ -385,6 +385,10 @@ Partial Public Class Mivorio_Tributario
 
 
         Catch ex As Exception
+            Throw
+        Finally
+            If (Rst_Nota_Entrada.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then Rst_Nota_Entrada.Close()
+            If (RstRel.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then RstRel.Close()
         End Try
     End Sub
 
