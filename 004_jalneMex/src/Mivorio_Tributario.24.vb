@@ -178,7 +178,7 @@ Partial Public Class Mivorio_Tributario
                 End If
 
                 If (Not String.IsNullOrEmpty(produto.CodigoTabelaDebitoPisCofinsNatureza)) Then
-                    produto.CodigoTabelaSpedCreditoPisCofins = produto.CodigoTabelaDebitoPisCofinsNatureza
+                    produto.CodigoTabelaSpedDebitoPisCofins = produto.CodigoTabelaDebitoPisCofinsNatureza
                 End If
 
                 If (Not String.IsNullOrEmpty(produto.CodigoTabelaSpedDebitoPisCofins)) Then
