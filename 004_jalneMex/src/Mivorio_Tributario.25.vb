@@ -16,9 +16,10 @@ Partial Public Class Mivorio_Tributario
     ''' </summary>
     Private Sub GravarProdutoBlocoK(ByVal parametrosBlocoKConsumo As ParametrosBlocoKConsumo, ByRef Ds_Referencia_Produto As String, Optional ByVal integrarProdutoPorReferencia As Boolean = False)
 
+        Dim rs_registro As New ADODB.Recordset
+
         Try
 
-            Dim rs_registro As New ADODB.Recordset
             Dim Ds_Sql_Produto As String = ""
             Dim Ds_Sql_Materiais_Consumo As String = ""
 
@@ -37,7 +38,7 @@ Partial Public Class Mivorio_Tributario
                 Ds_Sql_Produto = "SELECT * FROM DBO.SEL_MATERIAIS WHERE CD_MATERIAL =  " & parametrosBlocoKConsumo.IntegracaoConsumo.Cod_Material_Produzir & Ds_Sql_Materiais_Consumo
 
             Else
-                Ds_Sql_Produto = "SELECT * FROM DBO.SEL_MATERIAIS WHERE CD_REFERENCIA =  " & parametrosBlocoKConsumo.IntegracaoConsumo.Cod_Material_Produzir & Ds_Sql_Materiais_Consumo
+                Ds_Sql_Produto = "SELECT * FROM DBO.SEL_MATERIAIS WHERE CD_REFERENCIA =  '" & Replace(CStr(parametrosBlocoKConsumo.IntegracaoConsumo.Cod_Material_Produzir), "'", "''") & "'" & Ds_Sql_Materiais_Consumo
 
             End If
 
@@ -362,6 +363,11 @@ Partial Public Class Mivorio_Tributario
             ' Any failure ends the loop at the current material. Products written by earlier
             ' iterations stay as written, because nothing here undoes them.
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, "frm_Integracao_Mivorio_Tributario")
+
+        Finally
+            If rs_registro IsNot Nothing AndAlso rs_registro.State = ObjectStateEnum.adStateOpen Then
+                rs_registro.Close()
+            End If
 
         End Try
 
