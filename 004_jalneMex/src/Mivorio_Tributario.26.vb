@@ -192,9 +192,6 @@ Partial Public Class Mivorio_Tributario
 
             Dim Ds_Sql As String = ""
 
-            ' Keyed by Codigo_Empresa, not by Codigo_Empresa_Mivorio_Tributario, which keys the
-            ' tax tables below.
-            Dim X_WebService_Saida_Produto_Referencia As Boolean = Funcoes.retornarValorConsulta(Of Boolean)(String.Format("SELECT X_WEBSERVICE_SAIDA_PRODUTO_REFERENCIA FROM TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = {0}", Codigo_Empresa), False, False)
             Dim Comando_Aux_Firebird As String = "0"
 
             GravarProdutoBlocoK(parametrosBlocoKConsumo, Ds_Erro, False)
@@ -265,11 +262,9 @@ Partial Public Class Mivorio_Tributario
                 ConexaoBancoDadosFireBird.AdicionarParametro(cmbTributario, "@CODIGOEMPRESA", Codigo_Empresa_Mivorio_Tributario, dtTributario)
                 ConexaoBancoDadosFireBird.AdicionarParametro(cmbTributario, "@DATALCTOFIS", Format(parametrosBlocoKConsumo.IntegracaoConsumo.Dt_Lacto, "yyyy-MM-dd"), dtTributario)
 
-                ' The product code written here is chosen by X_WebService_Saida_Produto_Referencia
-                ' from the company's export configuration, while the lookup above used
-                ' SaidaProdutoReferencia. The UPDATE only reaches the row that was found when both
-                ' flags pick the same form of the code.
-                If X_WebService_Saida_Produto_Referencia = False Then
+                ' The product code written here is chosen by SaidaProdutoReferencia, the same flag
+                ' the lookup above used, so the UPDATE reaches the row that was found.
+                If parametrosBlocoKConsumo.SaidaProdutoReferencia = False Then
                     ConexaoBancoDadosFireBird.AdicionarParametro(cmbTributario, "@CODIGOPRODUTO", parametrosBlocoKConsumo.IntegracaoConsumo.Cod_Material_Produzir, dtTributario)
                 Else
                     Comando_Aux_Firebird = Funcoes_Firebird.Get_Codigo_Produto_Firebird(parametrosBlocoKConsumo.IntegracaoConsumo.Cod_Material_Produzir)
