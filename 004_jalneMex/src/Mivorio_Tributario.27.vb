@@ -352,12 +352,14 @@ Partial Public Class Mivorio_Tributario
                     End If
                 Else
                     Trata_Erros("Falha no WebService de Pessoa Conta Ctb.!" & vbCrLf & retorno, "frm_Integracao_WS_Mivorio_Tributario")
-                    ' Leaves the method on a web service failure. This method never sets the
-                    ' status to Pronto.
+                    ' Leaves the method on a web service failure, before the status is set to
+                    ' Pronto.
                     Exit Sub
                 End If
             End If
 
+            Variaveis.st_Status.Text = "Pronto."
+            Application.DoEvents()
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name & vbCrLf & "Retorno WebService: " & retorno, "frm_Integracao_WS_Mivorio_Tributario")
         End Try
