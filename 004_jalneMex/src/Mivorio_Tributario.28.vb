@@ -44,7 +44,7 @@ Partial Public Class Mivorio_Tributario
                 Else
                     AdicionarParametroConsultaBlocoK(AdapterSPEDFISK255.SelectCommand, "@CODIGOPRODUTO", Get_Codigo_Produto_Firebird(parametrosBlocoKConsumo.IntegracaoConsumo.Cod_Material_Produzir))
                 End If
-                AdicionarParametroConsultaBlocoK(AdapterSPEDFISK255.SelectCommand, "@DATACONSUMO", Format(parametrosBlocoKConsumo.IntegracaoConsumo.Dt_Lacto_Fim, "yyyy-MM-dd"))
+                AdicionarParametroConsultaBlocoK(AdapterSPEDFISK255.SelectCommand, "@DATACONSUMO", Format(parametrosBlocoKConsumo.IntegracaoConsumo.Dt_Lacto, "yyyy-MM-dd"))
                 If parametrosBlocoKConsumo.SaidaProdutoReferencia = False Then
                     AdicionarParametroConsultaBlocoK(AdapterSPEDFISK255.SelectCommand, "@CODIGOINSUMO", parametrosBlocoKConsumo.IntegracaoConsumo.Cod_Material_Consumo)
                 Else
