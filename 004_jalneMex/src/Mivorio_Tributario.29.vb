@@ -25,6 +25,8 @@ Partial Public Class Mivorio_Tributario
                                 ByVal X_Integracao_WebService As Boolean)
         Dim resultado_delete As Long = 0
         Dim retorno_envio_cfe As String = ""
+        Dim Rs_Select As ADODB.Recordset = Nothing
+        Dim rs_ecf As ADODB.Recordset = Nothing
 
         Call Libera_Memoria()
 
@@ -60,7 +62,7 @@ Partial Public Class Mivorio_Tributario
             ' half done.
             System.Windows.Forms.Application.DoEvents()
 
-            Dim Rs_Select As New ADODB.Recordset
+            Rs_Select = New ADODB.Recordset
 
             With Rs_Select
                 .ActiveConnection = Variaveis.CnBanco
@@ -143,7 +145,7 @@ Partial Public Class Mivorio_Tributario
                         ' carry DBNull.
                         Call AdicionarParametroConsulta(adpPessoa, "@INSCRFEDERAL", rs_pessoa.Fields("NR_CPFCNPJ").Value & "")
                         Call AdicionarParametroConsulta(adpPessoa, "@SEQUENCIA", rs_pessoa.Fields("NR_SEQUENCIAL").Value)
-                        Call AdicionarParametroConsulta(adpPessoa, "@SIGLAESTADO", rs_pessoa.Fields("DS_UF").Value & "")
+                        Call AdicionarParametroConsulta(adpPessoa, "@SIGLAESTADO", Ds_Siglaestado)
 
                         Dim dsPessoa As New DataSet
                         ' FillSchema loads the PESSOA column metadata into the table before the
@@ -637,7 +639,7 @@ Partial Public Class Mivorio_Tributario
             ' rs_ecf stays open until after the tax-substitution section. PIS/COFINS lines read
             ' DT_EMISSAO and DT_MOVIMENTO from it, and tax-substitution lines read DT_EMISSAO and
             ' DS_UF_ORIGEM, so closing it any earlier breaks those sections.
-            Dim rs_ecf As New ADODB.Recordset
+            rs_ecf = New ADODB.Recordset
 
             'Cabeçalho Cupom Fiscal
             Dim Ds_Chave_Lcto_Fis_Sai As String = "0"
@@ -3114,6 +3116,9 @@ Partial Public Class Mivorio_Tributario
                 Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodInfo.GetCurrentMethod.Name & vbNewLine _
                                 & "Retorno WebService: " & retorno_envio_cfe, "frm_Integracao_WS_Mivorio_Tributario")
             End If
+        Finally
+            If Rs_Select IsNot Nothing AndAlso (Rs_Select.State And ObjectStateEnum.adStateOpen) <> 0 Then Rs_Select.Close()
+            If rs_ecf IsNot Nothing AndAlso (rs_ecf.State And ObjectStateEnum.adStateOpen) <> 0 Then rs_ecf.Close()
         End Try
 
 
