@@ -236,9 +236,10 @@ Partial Public Class Mivorio_Tributario
                                 ' Whichever center comes last in the grouped list absorbs the
                                 ' rounding gap between ValorLctoCtb and the rounded shares already
                                 ' summed. With 100.00 split 33.3333% three ways, each share is
-                                ' 33.33 and the sum is 99.99, so the last center gets 33.34. Only
-                                ' centers without an existing LCTOGER row are added to the sum,
-                                ' and if the last center already has a row, no balancing happens.
+                                ' 33.33 and the sum is 99.99, so the last center gets 33.34.
+                                ' Centers that already have an LCTOGER row add their stored value
+                                ' to the sum, and if the last center already has a row, no
+                                ' balancing happens.
                                 If objDesdobramento Is dadosDesdobramento.Last AndAlso Integrar.ValorLctoCtb <> valorSomadorRateio Then
                                     Dim valorDiferenca = Integrar.ValorLctoCtb - valorSomadorRateio
                                     valorDesdobramento += valorDiferenca
@@ -298,6 +299,10 @@ Partial Public Class Mivorio_Tributario
                         Variaveis.ConexaoBancoDadosFireBird.AdicionarParametro(cmd, "@ORIGEMDADO", "3", Dt_LCTOGER)
                         Variaveis.ConexaoBancoDadosFireBird.ExecutarComando(cmd)
 
+                    Else
+                        If Not Variaveis.X_DistribuirCentroCustoPlanoContasGerencial AndAlso (objDesdobramento.CodigoContaCTB <= 0 OrElse CBool(paramIntegrarDesdobramentoCCCExatoVlrLctoContabil)) Then
+                            valorSomadorRateio += CDec(Dt_LCTOGER.Compute("SUM(VALORLCTOGER)", ""))
+                        End If
                     End If
 
 
@@ -332,6 +337,7 @@ Partial Public Class Mivorio_Tributario
     End Sub
 
     Public Sub Importar_Historico_contabil()
+        Dim Rs As ADODB.Recordset = Nothing
         Try
 
             ' Answering No leaves before Loading_Inicia, so there is no loading state to close.
@@ -341,8 +347,8 @@ Partial Public Class Mivorio_Tributario
             Application.DoEvents()
 
             Loading_Inicia()
+            t_inicioArquivo = Now
 
-            Dim Rs As ADODB.Recordset
             Dim str_Sql As String = String.Empty
 
             str_Sql = " SELECT CODIGOHISTCTB, " &
@@ -450,6 +456,8 @@ Partial Public Class Mivorio_Tributario
             Dim t_duracaoArquivo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
             Gravar_Log_Exportacao(False, Variaveis.Ds_Nome_Arquivo_Log, My.Forms.frm_Integracao_Mivorio_Tributario.TreeView, ex.Message, System.Reflection.MethodBase.GetCurrentMethod.Name, "Inicio: " & t_inicioArquivo.ToString & "  Fim: " & t_fimArquivo.ToString & " Tempo Decorido: " & t_duracaoArquivo, False)
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name & vbCrLf, "frm_Integracao_WS_Mivorio_Tributario")
+        Finally
+            If Rs IsNot Nothing AndAlso Rs.State = 1 Then Rs.Close()
         End Try
     End Sub
 
