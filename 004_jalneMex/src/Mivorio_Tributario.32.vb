@@ -126,7 +126,7 @@ Partial Public Class Mivorio_Tributario
 
             ' This is True only for an outgoing launch with this NF-e key whose CHAVEORIGEM is
             ' still empty. Once the note is linked below, it is not linked again.
-            Dim buscarNotaFiscalSaida As Boolean = VerificarExistenciaNotaFiscalSaidaFireBird(BuscarChaveNotaFiscalFaturamento(retornoViewExportaC113.CodigoNotaFaturamentoImportada))
+            Dim buscarNotaFiscalSaida As Boolean = IsNumeric(retornoViewExportaC113.CodigoNotaFaturamentoImportada) AndAlso VerificarExistenciaNotaFiscalSaidaFireBird(BuscarChaveNotaFiscalFaturamento(retornoViewExportaC113.CodigoNotaFaturamentoImportada))
 
             ' chaveNotaPossuiTributario can still be empty past this point when only the
             ' outgoing-note check passed. It is then passed as is to retornarSQLSpedC113.
@@ -257,7 +257,8 @@ Partial Public Class Mivorio_Tributario
             Dim chaveMivorioTributario As String = ObterChaveMivorioTributarioOutrasSaidas(retornoViewExportaBlocoC113)
             QueryExecucaoFirebird = MontarQueryInsertFireBirdGerarOutrasSaidas(retornoViewExportaBlocoC113, retornoViewExportaSpedOutrasNotas0450, retornoViewExportaSpedC110, chaveMivorioTributario)
         Else
-            QueryExecucaoFirebird = MontarQueryUpdateFireBirdGerarOutrasSaidas(retornoViewExportaSpedOutrasNotas0450, retornoViewExportaSpedC110)
+            QueryExecucaoFirebird = CStr(MontarQueryUpdateFireBirdGerarOutrasSaidas(retornoViewExportaSpedOutrasNotas0450, retornoViewExportaSpedC110)) &
+                String.Format("AND CHAVELCTOFISSAI = {0}", retornoViewExportaBlocoC113.CodigoChaveMivorioTributario)
         End If
 
         Return QueryExecucaoFirebird
@@ -408,7 +409,7 @@ Partial Public Class Mivorio_Tributario
         Else
             SQl_PesquisaC113.AppendLine(String.Format("WHERE CODIGOEMPRESA = {0} AND CHAVELCTOFISENT = {1} AND CHAVELCTOFISENTREF = {2} AND CODIGOINFCOMPL = '{3}' AND INDOPER = 0",
                                                       Variaveis.Codigo_Empresa_Mivorio_Tributario, retornoViewExportaSpedC113.CodigoChaveMivorioTributario,
-                                                      retornoViewExportaSpedC113.CodigoChaveMivorioTributarioFaturamento, retornoViewExportaSpedOutrasNotas0450.CodigoMensagem))
+                                                      ObterChaveMivorioTributarioOutrasEntradas(retornoViewExportaSpedC113), retornoViewExportaSpedOutrasNotas0450.CodigoMensagem))
         End If
 
         Return SQl_PesquisaC113.ToString()
