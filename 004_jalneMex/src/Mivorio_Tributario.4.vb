@@ -144,7 +144,7 @@ Partial Public Class Mivorio_Tributario
                             ' stored as its first 300; shorter ones are kept whole.
                             Dim complementoObservacao = .Fields("DS_MENSAGEM").Value.ToString.Substring(
                                 0,
-                                Math.Min(300, .Fields("DS_MENSAGEM").Value.Length))
+                                Math.Min(300, .Fields("DS_MENSAGEM").Value.ToString.Length))
 
                             St_Sql = String.Format("SELECT * FROM SPEDFIS0460 WHERE CODIGOEMPRESA = {0} AND CODIGOOBS = '{1}'",
                                                Variaveis.Codigo_Empresa_Mivorio_Tributario,
@@ -379,8 +379,42 @@ Partial Public Class Mivorio_Tributario
                             Dim Tabela = Dataset_Galileo.Tables("LCTOFISSAICOMPL")
                             'Controle para verificar se considera atualiza
                             Dim St_Sql_Linha_Tabela_Existe_Observacao_Nota As Boolean = If(Tabela.Rows.Count > 0, True, False)
+                            Dim St_Sql_Linha_Tabela = If(St_Sql_Linha_Tabela_Existe_Observacao_Nota,
+                                 "UPDATE LCTOFISSAICOMPL SET " &
+                                     "CODOBS0450 = @CODOBS0450" &
+                                     ", COMPLOBS0450 = @COMPLOBS0450" &
+                                 " WHERE CODIGOEMPRESA = @CODIGOEMPRESA" &
+                                     " AND CODIGOESTAB = @CODIGOESTAB" &
+                                     " AND CHAVELCTOFISSAI = @CHAVELCTOFISSAI" &
+                                     " AND CODIGOOPERACAOFIS = 1789" &
+                                     " AND SEQ = @SEQ",
+                                 "INSERT INTO LCTOFISSAICOMPL (" &
+                                     "CODIGOEMPRESA" &
+                                     ", CODIGOESTAB" &
+                                     ", CODIGOOPERACAOFIS" &
+                                     ", CHAVELCTOFISSAI" &
+                                     ", DATALCTOFIS" &
+                                     ", CODOBS0450" &
+                                     ", COMPLOBS0450" &
+                                     ", BASECALCULOCOMPL" &
+                                     ", ALIQCOMPL" &
+                                     ", VALORCOMPL" &
+                                     ", SEQ" &
+                                 ") VALUES (" &
+                                     "@CODIGOEMPRESA" &
+                                     ", @CODIGOESTAB" &
+                                     ", @CODIGOOPERACAOFIS" &
+                                     ", @CHAVELCTOFISSAI" &
+                                     ", @DATALCTOFIS" &
+                                     ", @CODOBS0450" &
+                                     ", @COMPLOBS0450" &
+                                     ", @BASECALCULOCOMPL" &
+                                     ", @ALIQCOMPL" &
+                                     ", @VALORCOMPL" &
+                                     ", @SEQ" &
+                                 ")")
 
-                            Using Cmd = Variaveis.ConexaoBancoDadosFireBird.CriarComando(St_Sql)
+                            Using Cmd = Variaveis.ConexaoBancoDadosFireBird.CriarComando(St_Sql_Linha_Tabela)
 
                                 If Tabela.Rows.Count <= 0 Then
                                     'Inclusao da Nota
@@ -441,6 +475,8 @@ Partial Public Class Mivorio_Tributario
                                      "COMPLOBS = @COMPLOBS" &
                                  " WHERE CODIGOEMPRESA = @CODIGOEMPRESA" &
                                      " AND CODIGOESTAB = @CODIGOESTAB" &
+                                     " AND CHAVELCTOFISSAI = @CHAVELCTOFISSAI" &
+                                     " AND CODIGOOPERACAOFIS = 1788" &
                                      " AND CODIGOOBS = @CODIGOOBS" &
                                      " AND SEQ = @SEQ",
                                  "INSERT INTO LCTOFISSAICOMPL (" &
@@ -510,6 +546,10 @@ Partial Public Class Mivorio_Tributario
         Catch ex As Exception
 
             Try
+
+                If Rst_Operacao_Fiscal_Standard.State = ADODB.ObjectStateEnum.adStateOpen Then
+                    Rst_Operacao_Fiscal_Standard.Close()
+                End If
 
                 If Not IsNothing(Grava_XML) Then
                     Grava_XML.Close()
