@@ -49,7 +49,7 @@ Partial Public Class Mivorio_Tributario
             ' literal intact.
             Consulta = "SELECT * " & _
                        "FROM LCTOCTB " & _
-                       "WHERE CODIGOEMPRESA = " & Lcto.CodigoEmpresa & (If(Lcto.ChaveOrigem = Nothing, " And CHAVEORIGEM Is NULL ", " And CHAVEORIGEM = '" & Replace(Lcto.ChaveOrigem, "'", "''") & "'"))
+                       "WHERE CODIGOEMPRESA = " & Lcto.CodigoEmpresa & (If(Lcto.ChaveOrigem Is Nothing, " And CHAVEORIGEM Is NULL ", " And CHAVEORIGEM = '" & Replace(Lcto.ChaveOrigem, "'", "''") & "'"))
 
             Dim da As DbDataAdapter = ConexaoBancoDadosFireBird.ObterAdapter(Consulta)
             DS = New DataSet
@@ -502,8 +502,13 @@ Partial Public Class Mivorio_Tributario
             ConexaoBancoDadosFireBird.AdicionarParametro(comandoLocal, "@CONTACTBFOR", PlanoContas.CodigoContaTributarioFuncionario, DT_PESSOACONTACTB)
             ConexaoBancoDadosFireBird.ExecutarComando(comandoLocal)
         Else
-            ' Both columns are rewritten here, so a code already stored in the other column is
-            ' replaced by the new reservation.
+            ' Both columns are rewritten here, but a positive code already stored in the other
+            ' column is kept.
+            If PessoaTipoCliente Then
+                If ToInteger(DT_PESSOACONTACTB.Rows(0)("CONTACTBFOR").ToString, 0) > 0 Then PlanoContas.CodigoContaTributarioFuncionario = ToInteger(DT_PESSOACONTACTB.Rows(0)("CONTACTBFOR").ToString, 0)
+            Else
+                If ToInteger(DT_PESSOACONTACTB.Rows(0)("CONTACTBCLI").ToString, 0) > 0 Then PlanoContas.CodigoContaTributarioCliente = ToInteger(DT_PESSOACONTACTB.Rows(0)("CONTACTBCLI").ToString, 0)
+            End If
             Str_Select_CONTACTB = "UPDATE PESSOACONTACTB SET CONTACTBCLI = @CONTACTBCLI, CONTACTBFOR = @CONTACTBFOR WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND CODIGOPESSOA = @CODIGOPESSOA"
             Dim comandoLocal As DbCommand = ConexaoBancoDadosFireBird.CriarComando(Str_Select_CONTACTB)
             ConexaoBancoDadosFireBird.AdicionarParametro(comandoLocal, "@CODIGOEMPRESA", Codigo_Empresa_Mivorio_Tributario, DT_PESSOACONTACTB)
