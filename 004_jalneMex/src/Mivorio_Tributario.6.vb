@@ -52,7 +52,8 @@ Partial Public Class Mivorio_Tributario
                 ' The register row is keyed by INSCRFEDERAL, SEQUENCIA and SIGLAESTADO together.
                 ' The UPDATE's WHERE uses the same three values, so changing how any of them is
                 ' built changes which row is matched.
-                sql = String.Format("SELECT * FROM PESSOA WHERE INSCRFEDERAL = '{0}' AND SEQUENCIA = {1} AND SIGLAESTADO = '{2}'", Replace(cnpjRegistro, "'", "''"), rec.Fields("NR_SEQUENCIAL").Value, Replace(Siglaestado, "'", "''"))
+                Dim filtroEstado As String = If(IsDBNull(rec.Fields("DS_UF").Value), "SIGLAESTADO IS NULL", String.Format("SIGLAESTADO = '{0}'", Replace(Siglaestado, "'", "''")))
+                sql = String.Format("SELECT * FROM PESSOA WHERE INSCRFEDERAL = '{0}' AND SEQUENCIA = {1} AND {2}", Replace(cnpjRegistro, "'", "''"), rec.Fields("NR_SEQUENCIAL").Value, filtroEstado)
             Else
                 Siglaestado = Strings.Left(Get_Estado_Entidade_Firebird(rec.Fields("CD_PAIS_BACEN").Value), 2)
                 sql = String.Format("SELECT * FROM PESSOA WHERE INSCRFEDERAL = '{0}' AND SEQUENCIA = {1} AND SIGLAESTADO = '{2}'", Replace(cnpjRegistro, "'", "''"), rec.Fields("NR_SEQUENCIAL").Value, Replace(Siglaestado, "'", "''"))
@@ -110,7 +111,7 @@ Partial Public Class Mivorio_Tributario
                 comando.Append("       ALIQSIMPLESNACIONAL = @ALIQSIMPLESNACIONAL ")
                 comando.Append(" WHERE INSCRFEDERAL = @INSCRFEDERAL ")
                 comando.Append("   AND SEQUENCIA = @SEQUENCIA ")
-                comando.Append("   AND SIGLAESTADO = @SIGLAESTADO")
+                comando.Append("   AND SIGLAESTADO IS NOT DISTINCT FROM @SIGLAESTADO")
             End If
 
             Dim objCmd As Common.DbCommand = ConexaoBancoDadosFireBird.CriarComando(comando.ToString())
