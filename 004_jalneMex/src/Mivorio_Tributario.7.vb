@@ -82,7 +82,7 @@ Partial Public Class Mivorio_Tributario
     Dim ModuloOrigemLancamento As nMivorio.IntegracaoContabil.Contabilidade.OrigemDoLancamento
 
     ModuloOrigemLancamento = integrar.OrigemDoLancamento.Origem
-    Ds_Nome_Arquivo_Log = "Log_Desdobrar_Centro_Custos_" & TimeString & "_.txt"
+    Ds_Nome_Arquivo_Log = "Log_Desdobrar_Centro_Custos_" & Replace(TimeString, ":", "") & "_.txt"
     ' Movimentações Bancárias
     If ModuloOrigemLancamento = nMivorio.IntegracaoContabil.Contabilidade.OrigemDoLancamento.MovimentacoesBancarias Then
       inserirDadosLctoGer(integrar, "SEL_EXPORTAR_MIVORIO_CONTABILIDADE_TRANSFERENCIAS_CENTRO_CUSTOS")
@@ -147,6 +147,7 @@ Partial Public Class Mivorio_Tributario
 
     ' The start time is read only when a failure is logged.
     t_inicioArquivo = Now
+    Dim Tabela_Lancamentos As ADODB.Recordset = Nothing
 
     Try
 
@@ -174,7 +175,7 @@ Partial Public Class Mivorio_Tributario
       Variaveis.st_Status.Text = "Aguarde... Pesquisando Lançamentos Diários"
       Application.DoEvents()
 
-      Dim Tabela_Lancamentos As New ADODB.Recordset
+      Tabela_Lancamentos = New ADODB.Recordset
       With Tabela_Lancamentos
         .ActiveConnection = CnBanco
         ' A client-side cursor makes RecordCount return the real row count checked below. A
@@ -319,6 +320,14 @@ Partial Public Class Mivorio_Tributario
 
       End Try
 
+      Try
+        If Tabela_Lancamentos IsNot Nothing AndAlso Tabela_Lancamentos.State = ADODB.ObjectStateEnum.adStateOpen Then
+          Tabela_Lancamentos.Close()
+        End If
+      Catch ex3 As Exception
+
+      End Try
+
       ' Without the web service, the failure goes to the export log with timings. With it, the
       ' failure is shown through Trata_Erros along with any reply text.
       If Not X_Integracao_WebService Then
@@ -419,6 +428,10 @@ Partial Public Class Mivorio_Tributario
       st = New StackTrace(ex, True)
       Trata_Erros($"{ex.Message}{vbNewLine}Natureza do Evento: {Reflection.MethodBase.GetCurrentMethod().Name}{vbNewLine}Linha: {st.GetFrame(0).GetFileLineNumber().ToString}",
                         GetType(Mivorio_Tributario).Name)
+    Finally
+      If rs.State = ADODB.ObjectStateEnum.adStateOpen Then
+        rs.Close()
+      End If
     End Try
     Return plano
   End Function
