@@ -63,16 +63,16 @@ Partial Public Class Mivorio_Tributario
 
                 For contador As Integer = 0 To dtPlano.Rows.Count - 1
 
-                    ' A NULL in CONTACTB, DESCRCONTA, CLASSIFCONTA, NR_NATUREZA or X_ATRIBUTO
-                    ' makes its cast throw, which ends the loop. Cd_Empresa is the local company,
-                    ' not the Firebird CODIGOEMPRESA.
+                    ' A NULL in CONTACTB, NR_NATUREZA or X_ATRIBUTO makes its cast throw, which
+                    ' ends the loop. A NULL DESCRCONTA or CLASSIFCONTA becomes an empty string.
+                    ' Cd_Empresa is the local company, not the Firebird CODIGOEMPRESA.
                     _planoDeContas.Add(New PlanoDeContasQE With {
                                                                 .Cd_Conta = CType(dtPlano.Rows(contador)("CONTACTB"), Integer),
                                                                 .Cd_Empresa = Variaveis.Codigo_Empresa,
                                                                 .Cd_Usuario = Variaveis.Codigo_Usuario,
                                                                 .Cd_Usuarioat = Variaveis.Codigo_Usuario,
-                                                                .Ds_Conta = CType(dtPlano.Rows(contador)("DESCRCONTA"), String),
-                                                                .Ds_Classificacao = CType(dtPlano.Rows(contador)("CLASSIFCONTA"), String),
+                                                                .Ds_Conta = dtPlano.Rows(contador)("DESCRCONTA").ToString(),
+                                                                .Ds_Classificacao = dtPlano.Rows(contador)("CLASSIFCONTA").ToString(),
                                                                 .Ds_Abreviacao = dtPlano.Rows(contador)("APELIDOCONTA"),
                                                                 .Dt_Cadastro = dtGeracao,
                                                                 .Dt_Atualizacao = dtGeracao,
@@ -94,10 +94,9 @@ Partial Public Class Mivorio_Tributario
             ' "1.500000 minutos e 90.000000 segundos".
             Dim contadorTotalTempo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
             Procedures.Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, frm_Integracao_Mivorio_Tributario.TreeView, ex.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name, "Inicio: " & t_inicioArquivo.ToString() & "  Fim: " & t_fimArquivo.ToString() & " Tempo Decorido: " & contadorTotalTempo, False)
-            ' The caller receives a plain Exception with the Firebird message and inner exception,
-            ' not an FbException. In the public methods it therefore reaches the general handler,
-            ' not the Firebird one.
-            Throw New Exception(ex.Message, ex.InnerException)
+            ' The caller receives the original FbException. In the public methods it therefore
+            ' reaches the Firebird handler, not the general one.
+            Throw
         Catch ex As Exception
             Dim _stExc As New System.Diagnostics.StackTrace(True)
 
