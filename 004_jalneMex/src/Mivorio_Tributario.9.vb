@@ -121,6 +121,7 @@ Partial Public Class Mivorio_Tributario
             Dim st_Trace As New StackTrace(ex, True)
 
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name & vbNewLine & "Linha: " & st_Trace.GetFrame(0).GetFileLineNumber().ToString(), GetType(Mivorio_Tributario).Name)
+            Throw
 
         End Try
     End Sub
@@ -141,10 +142,11 @@ Partial Public Class Mivorio_Tributario
 
         t_inicioArquivo = Now()
 
+        Dim Rst_Fornecedor As New ADODB.Recordset
+
         Try
 
             Dim StSQL As String = ""
-            Dim Rst_Fornecedor As New ADODB.Recordset
             Dim Rst_Empresa As New ADODB.Recordset
             Dim Docc_Schema As New XmlDocument
             Dim X_CPF_CNPJ As String
@@ -171,7 +173,9 @@ Partial Public Class Mivorio_Tributario
             StSQL = String.Empty
 
             Dim cnpjcpf As String = ""
-            If (retornaEstrangeira(CType(Rst_Fornecedor.Fields("CD_ENTIDADE").Value, Integer))) Then
+            If Rst_Fornecedor.EOF Then
+                ' No row: cnpjcpf stays empty and the RecordCount check below skips the work.
+            ElseIf (retornaEstrangeira(CType(Rst_Fornecedor.Fields("CD_ENTIDADE").Value, Integer))) Then
                 If (CType(Rst_Fornecedor.Fields("NR_REGISTRO_INTERNACIONAL").Value, String) <> "") Then
                     cnpjcpf = CType(Rst_Fornecedor.Fields("NR_REGISTRO_INTERNACIONAL").Value, String)
                 Else
@@ -326,6 +330,10 @@ Partial Public Class Mivorio_Tributario
             End If
 
 
+        Finally
+            If Rst_Fornecedor.State <> ADODB.ObjectStateEnum.adStateClosed Then
+                Rst_Fornecedor.Close()
+            End If
         End Try
 
     End Sub
