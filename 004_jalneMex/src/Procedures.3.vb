@@ -132,6 +132,7 @@ Partial Module Procedures
 
                         ' One permission row per company/branch pair. For example, three rows in
                         ' TBL_EMPRESAS_FILIAIS lead to three inserts for the same form.
+                        Try
                         Do Until .EOF
                             frm_Principal.st_Status.Text = "Aguarde... Gravando Permissão Usuário/Filial."
                             Application.DoEvents()
@@ -149,7 +150,9 @@ Partial Module Procedures
                             .MoveNext()
                         Loop
 
-                        .Close()
+                        Finally
+                            .Close()
+                        End Try
                     End With
                 End If
             End If
@@ -203,27 +206,31 @@ Partial Module Procedures
                     If Cod_Modulo > 0 Then
                         Call Verifica_Modulo(Form_Filho, Cod_Modulo)
                         ' The recordset is closed before the second lookup replaces it.
-                        If .State = 1 Then .Close()
+                        If TbPermissoes.State = 1 Then TbPermissoes.Close()
                         Call Get_Permissao_Usuario(TbPermissoes, Form_Filho)
                         If TbPermissoes.RecordCount = 0 Then
                             MsgBox("PROGRAMA NÃO CADASTRADO." & vbCrLf & vbCrLf & "Nome da Tela: " & Form_Filho.Text & vbCrLf & "Nome do Programa: " & Form_Filho.Name, MsgBoxStyle.Exclamation, My.Application.Info.Title)
                             MsgBox("Deseja Cadastrar o Programa? " & Form_Filho.Text, MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, My.Application.Info.Title)
+                            If TbPermissoes.State = 1 Then TbPermissoes.Close()
                             Exit Sub
                         ElseIf TbPermissoes.Fields![X_ACESSO].Value = False Then
                             MsgBox("USUÁRIO SEM PERMISSÃO DE ACESSO A ESSE PROGRAMA.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                             st_Status.Text = "Pronto."
                             Application.DoEvents()
+                            If TbPermissoes.State = 1 Then TbPermissoes.Close()
                             Exit Sub
                         End If
                     Else
                         MsgBox("PROGRAMA NÃO CADASTRADO." & vbCrLf & vbCrLf & "Nome da Tela: " & Form_Filho.Text & vbCrLf & "Nome do Programa: " & Form_Filho.Name, MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         MsgBox("Deseja Cadastrar o Programa? " & Form_Filho.Text, MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, My.Application.Info.Title)
+                        If TbPermissoes.State = 1 Then TbPermissoes.Close()
                         Exit Sub
                     End If
                 ElseIf TbPermissoes.Fields("X_ACESSO").Value = False Then
                     MsgBox("USUÁRIO SEM PERMISSÃO DE ACESSO A ESSE PROGRAMA.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     st_Status.Text = "Pronto."
                     Application.DoEvents()
+                    If TbPermissoes.State = 1 Then TbPermissoes.Close()
                     Exit Sub
                 End If
 
