@@ -33,6 +33,8 @@ Partial Public Module Procedures
                     dgv_Pesquisa = Objeto
                     ' Mono paints no text in a row lower than 18 pixels (the search grids' 16).
                     If dgv_Pesquisa.RowTemplate.Height < 18 Then dgv_Pesquisa.RowTemplate.Height = 18
+                    RemoveHandler dgv_Pesquisa.ColumnHeaderMouseClick, New System.Windows.Forms.DataGridViewCellMouseEventHandler(AddressOf dgv_Pesquisa_ColumnHeaderMouseClick)
+                    RemoveHandler dgv_Pesquisa.CellFormatting, New System.Windows.Forms.DataGridViewCellFormattingEventHandler(AddressOf dgv_Pesquisa_CellFormatting)
                     AddHandler dgv_Pesquisa.ColumnHeaderMouseClick, New System.Windows.Forms.DataGridViewCellMouseEventHandler(AddressOf dgv_Pesquisa_ColumnHeaderMouseClick)
                     AddHandler dgv_Pesquisa.CellFormatting, New System.Windows.Forms.DataGridViewCellFormattingEventHandler(AddressOf dgv_Pesquisa_CellFormatting)
                     ' MultiSelect is decided by frm_Nome, not by Nome_Formulario. Any name
