@@ -84,11 +84,12 @@ Partial Public Module Procedures
                     If .RecordCount > 0 Then
                         For Each Controle_Tela As Object In Formulario_Pesquisa.Controls
                             If TypeName(Controle_Tela) = "DataGridView" Then
+                                .MoveFirst()
                                 Do While Not .EOF
                                     NR_Coluna = .Fields("CD_INDICE_COLUNA").Value
-                                    ' Rows whose index is past this grid's last column are skipped
-                                    ' rather than raising an out-of-range error.
-                                    If Not NR_Coluna > (Controle_Tela.Columns.Count - 1) Then
+                                    ' Rows whose index is past this grid's last column, or that name
+                                    ' another column, are skipped rather than raising an out-of-range error.
+                                    If Not NR_Coluna > (Controle_Tela.Columns.Count - 1) AndAlso Controle_Tela.Columns(NR_Coluna).Name = CStr(.Fields("DS_COLUNA").Value) Then
                                         If .Fields("X_VISIVEL").Value = True Then
                                             Controle_Tela.Columns(NR_Coluna).Visible = True
                                         Else
@@ -199,9 +200,10 @@ Partial Public Module Procedures
                         If RS.RecordCount > 0 Then
                             For Each Controle_Tela As Object In Formulario_Pesquisa.Controls
                                 If TypeName(Controle_Tela) = "DataGridView" Then
+                                    .MoveFirst()
                                     Do While Not .EOF
                                         NR_Coluna = RS.Fields("CD_INDICE_COLUNA").Value
-                                        If Not NR_Coluna > (Controle_Tela.Columns.Count - 1) Then
+                                        If Not NR_Coluna > (Controle_Tela.Columns.Count - 1) AndAlso Controle_Tela.Columns(NR_Coluna).Name = CStr(RS.Fields("DS_COLUNA").Value) Then
                                             If RS.Fields("X_VISIVEL").Value = True Then
                                                 Controle_Tela.Columns(NR_Coluna).Visible = True
                                             Else
@@ -218,9 +220,10 @@ Partial Public Module Procedures
                         ' the recordset already open.
                         For Each Controle_Tela As Object In Formulario_Pesquisa.Controls
                             If TypeName(Controle_Tela) = "DataGridView" Then
+                                .MoveFirst()
                                 Do While Not .EOF
                                     NR_Coluna = RS.Fields("CD_INDICE_COLUNA").Value
-                                    If Not NR_Coluna > (Controle_Tela.Columns.Count - 1) Then
+                                    If Not NR_Coluna > (Controle_Tela.Columns.Count - 1) AndAlso Controle_Tela.Columns(NR_Coluna).Name = CStr(RS.Fields("DS_COLUNA").Value) Then
                                         If RS.Fields("X_VISIVEL").Value = True Then
                                             Controle_Tela.Columns(NR_Coluna).Visible = True
                                         Else
