@@ -235,6 +235,12 @@ Partial Public Module Procedures
                     Campos = Nothing
                     Atributos_Campos = Nothing
                     Loading_Fim()
+                Case "frm_Notas_Faturamento_Danfe", "frm_Pre_Venda"
+                    Relatorio.DataDefinition.RecordSelectionFormula = Ds_Formula_Relatorio
+                    Vizualizador.ReportSource = Relatorio
+                    x_Form.Controls.Add(Vizualizador)
+                    x_Form.ShowDialog()
+                    x_Form.Dispose()
             End Select
 
         Catch erro As Exception
