@@ -441,6 +441,7 @@ Partial Public Module Procedures
             mensagem.Dispose()
             mensagem = Nothing
 
+            SMTP.Dispose()
             SMTP = Nothing
 
             Ds_Formulario = String.Empty
