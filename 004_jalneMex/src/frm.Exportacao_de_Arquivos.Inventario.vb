@@ -85,7 +85,8 @@ Partial Public Class frm_Exportar_Inventario
                 Rst_Cursor_Filiais = Nothing
                 ' The branch list becomes an OR chain: "1;3;7" gives "(CD_FILIAL = 1 OR
                 ' CD_FILIAL = 3 OR CD_FILIAL = 7)".
-                Nm_Sql = "(CD_FILIAL = " & Replace(Ds_Filial, ";", " OR CD_FILIAL = ") & ")"
+                Nm_Sql = "(CD_FILIAL = " & Replace(Ds_Filial, ";", " OR CD_FILIAL = ") & ") AND " & _
+                        "(CD_EMPRESA = " & CLng(txt_Empresa.Text) & ")"
                 Rst_Dados_Filiais = Nothing
             Else
                 Nm_Sql = " (CD_FILIAL = " & CLng(txt_Filial.Text) & ") AND " & _
@@ -135,7 +136,7 @@ Partial Public Class frm_Exportar_Inventario
             Variaveis.CnBanco.Execute(NmSql1)
 
             'Gera dados de Adiantamentos
-            Nm_Sql = "(CD_ID > 0) AND (X_ADTO_FORNECEDOR = 1)"
+            Nm_Sql = "(CD_ID > 0) AND (X_ADTO_FORNECEDOR = 1) AND (CD_EMPRESA = " & CLng(txt_Empresa.Text) & ")"
             ' This needs Ds_Filial to still hold the branch list built above. It must run
             ' before the installment loop reuses Ds_Filial for the "n/total" text.
             Nm_Sql = Nm_Sql & " AND " & _
@@ -195,6 +196,7 @@ Partial Public Class frm_Exportar_Inventario
             Ds_Sql = "SELECT DS_ENTIDADE AS DS_FORNECEDOR, CD_FORNECEDOR FROM " & _
                      "TBL_ENTIDADES AS ENT INNER JOIN TMP_FINANCEIRO_CONTAS_APAGAR AS CP " & _
                      "ON CP.CD_FORNECEDOR = ENT.CD_ENTIDADE " & _
+                     "WHERE CP.CD_USUARIO = " & Variaveis.Codigo_Usuario & " " & _
                      "GROUP BY DS_ENTIDADE, CD_FORNECEDOR " & _
                      "ORDER BY DS_ENTIDADE"
 
@@ -245,7 +247,8 @@ Partial Public Class frm_Exportar_Inventario
                 Rst_Cursor_Filiais = Rst_Parcela
                 ' Rst_Parcela is reopened for every supplier, so it must be closed before the
                 ' next Open.
-                Ds_Sql = "SELECT * FROM TMP_FINANCEIRO_CONTAS_APAGAR WHERE CD_FORNECEDOR = " & Rst_Dados.Fields("CD_FORNECEDOR").Value & ""
+                Ds_Sql = "SELECT * FROM TMP_FINANCEIRO_CONTAS_APAGAR WHERE CD_FORNECEDOR = " & Rst_Dados.Fields("CD_FORNECEDOR").Value & _
+                         " AND CD_USUARIO = " & Variaveis.Codigo_Usuario & ""
 
                 Rst_Parcela.Open(Ds_Sql)
 
@@ -305,8 +308,8 @@ Partial Public Class frm_Exportar_Inventario
                     Ds_Inicio = Ds_Inicio & "|"
 
                     ' These supplier sums feed the type 3 line and then the grand totals.
-                    VL_Total_Parcela_Entidade = VL_Total_Parcela_Entidade + Rst_Parcela.Fields("VL_PARCELA").Value
-                    VL_Total_Pagamento_Entidade = VL_Total_Pagamento_Entidade + Rst_Parcela.Fields("VL_PAGAMENTO").Value
+                    VL_Total_Parcela_Entidade = VL_Total_Parcela_Entidade + If(IsDBNull(Rst_Parcela.Fields("VL_PARCELA").Value), 0D, CDec(Rst_Parcela.Fields("VL_PARCELA").Value))
+                    VL_Total_Pagamento_Entidade = VL_Total_Pagamento_Entidade + If(IsDBNull(Rst_Parcela.Fields("VL_PAGAMENTO").Value), 0D, CDec(Rst_Parcela.Fields("VL_PAGAMENTO").Value))
                     VL_Saldo_Total_Entidade = VL_Saldo_Total_Entidade + Rst_Parcela.Fields("VL_SALDO").Value
 
 
@@ -356,6 +359,7 @@ Partial Public Class frm_Exportar_Inventario
             dt_Fim = Now()
             dt_Dados = dt_Fim.Subtract(dt_Inicio)
 
+            Rst_Dados.Close()
             Rst_Cursor = Nothing
 
             Call MsgBox("Processo Concluído Com Sucesso.", MsgBoxStyle.Information, "Mivorio Empresarial")
