@@ -115,10 +115,9 @@ Public Class frmImportarRetornoRpsNFSe
                                 ' Fields are zero-based after splitting on ";". Field 6 holds the
                                 ' number and field 3 the verification code. For
                                 ' "a;b;c;XYZ9;d;e;1234", field 3 is "XYZ9" and field 6 is "1234".
-                                ' A line with fewer than seven fields raises here, which ends the
-                                ' loop in the Catch below. Non-numeric field 6, such as a header
-                                ' line, is skipped.
-                                If IsNumeric(strArquivoSplit(6)) Then
+                                ' A line with fewer than seven fields is skipped, as is a
+                                ' non-numeric field 6, such as a header line.
+                                If strArquivoSplit.Length > 6 AndAlso IsNumeric(strArquivoSplit(6)) Then
 
                                     ' Field 6 goes into the SQL unquoted, so it is used only after
                                     ' passing IsNumeric. The lookup is by document number, branch
@@ -155,7 +154,7 @@ Public Class frmImportarRetornoRpsNFSe
             End If
 
         Catch ex As Exception
-            ' Any exception, including a short CSV line, ends processing at that point. The
+            ' Any exception ends processing at that point. The
             ' message appears as a node, and the loading state is closed the same way as on
             ' success.
             Me.TreeView.Nodes.Add($"Falha: {ex.Message}")
@@ -225,7 +224,7 @@ Public Class frmImportarRetornoRpsNFSe
                         Call Provider_Erro(ErrorProvider, txtFilial, "")
                     End If
 
-                    If IsNumeric(CD_Empresa) Then
+                    If CD_Empresa > 0 Then
                         Dim DsEmpresa = retornarValorConsulta(Of String)($"SELECT DS_EMPRESA FROM TBL_EMPRESAS WHERE CD_EMPRESA = {CD_Empresa}", Nothing, False)
                         txtEmpresa.Text = CD_Empresa
                         lblEmpresa.Text = DsEmpresa
