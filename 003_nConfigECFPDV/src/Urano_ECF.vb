@@ -129,9 +129,9 @@ Module Urano_ECF
         Case "LeNaoFiscal", "LeMeioPagamento"
 
         Case Else
-          ' X_Mostrar_MSG is not passed here, so a failed check at this step always shows its
-          ' message box.
-          If Not FiscNet_Verifica_iRetorno_Impressora(Funcao & vbNewLine & Comando & ": " & Variavel) Then Return False
+          ' X_Mostrar_MSG is passed here, so a failed check at this step shows its message box
+          ' only when the caller asks for it.
+          If Not FiscNet_Verifica_iRetorno_Impressora(Funcao & vbNewLine & Comando & ": " & Variavel, X_Mostrar_MSG) Then Return False
       End Select
 
       Select Case Comando
@@ -172,15 +172,15 @@ Module Urano_ECF
           Dim ValorTextoImpressao As String = ""
 
           ' Output is read in chunks of up to 256 characters, and the command is run again for
-          ' each chunk. The loop ends only when a chunk of exactly 2 characters comes back or an
-          ' exception occurs.
+          ' each chunk. The loop ends when a chunk of exactly 2 characters or an empty chunk comes
+          ' back, or an exception occurs.
           Do
             frm_ConfigECF_PDV.st_Status.Text = "Aguarde... Lendo Retorno Serial ECF."
             Application.DoEvents()
 
             ValorTextoImpressao = DLLG2_ObtemRetornos(iRetorno_FiscNet, "", 256)    'Neste caso 256 caracteres é o maximo permitido para essa funçao
             ValorTextoImpressao = Replace(ValorTextoImpressao, "TextoImpressao=", "")
-            If Len(ValorTextoImpressao) = 2 Then Exit Do
+            If Len(ValorTextoImpressao) = 2 OrElse Len(ValorTextoImpressao) = 0 Then Exit Do
 
             ' Retorno is ByRef and is appended to, so any text the caller passes in stays at the
             ' front.
