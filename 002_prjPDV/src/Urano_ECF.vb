@@ -189,7 +189,7 @@ Module Urano_ECF
             Select Case Comando
                 Case "LeNaoFiscal", "LeMeioPagamento"
                 Case Else
-                    If FiscNet_Verifica_iRetorno_Impressora(Funcao & vbCrLf & Comando & ": " & Variavel) = False Then
+                    If FiscNet_Verifica_iRetorno_Impressora(Funcao & vbCrLf & Comando & ": " & Variavel, X_Mostrar_MSG) = False Then
                         Exit Function
                     End If
             End Select
