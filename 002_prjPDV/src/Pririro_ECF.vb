@@ -974,29 +974,43 @@ ByVal Sign As Integer) As Integer
     End If
   End Function
   ''' <summary>
-  ''' Applies the same highest-bit-only rule as AnalisariST1, here to ST2. For example, ST2 = 5 (4 +
-  ''' 1) reports "Cancelamento não permitido" and never mentions bit 1. Any value from 1 to 255
-  ''' yields a message and False.
+  ''' Reports every set bit of ST2 in one box. For example, ST2 = 5 (4 + 1) reports "Cancelamento
+  ''' não permitido" and "Comando não executado". Any value from 1 to 255 yields a message and False.
   ''' </summary>
   Private Function AnalisariST12(ByVal iST2 As Integer) As Boolean
 
     Dim sMsg As String = ""
     If iST2 >= 128 Then
-      sMsg = "Tipo de Parâmetro de Comando Inválido"
-    ElseIf iST2 >= 64 Then
-      sMsg = "Memória Fiscal Lotada"
-    ElseIf iST2 >= 32 Then
-      sMsg = "Erro na CMOS"
-    ElseIf iST2 >= 16 Then
-      sMsg = "Alíquota não Programada"
-    ElseIf iST2 >= 8 Then
-      sMsg = "Capacidade de Alíquota Programáveis Lotada"
-    ElseIf iST2 >= 4 Then
-      sMsg = "Cancelamento não permitido"
-    ElseIf iST2 >= 2 Then
-      sMsg = "CGC/IE do Proprietário não Programados"
-    ElseIf iST2 >= 1 Then
-      sMsg = "Comando não executado"
+      iST2 -= 128
+      sMsg &= "Tipo de Parâmetro de Comando Inválido" & vbCr
+    End If
+    If iST2 >= 64 Then
+      iST2 -= 64
+      sMsg &= "Memória Fiscal Lotada" & vbCr
+    End If
+    If iST2 >= 32 Then
+      iST2 -= 32
+      sMsg &= "Erro na CMOS" & vbCr
+    End If
+    If iST2 >= 16 Then
+      iST2 -= 16
+      sMsg &= "Alíquota não Programada" & vbCr
+    End If
+    If iST2 >= 8 Then
+      iST2 -= 8
+      sMsg &= "Capacidade de Alíquota Programáveis Lotada" & vbCr
+    End If
+    If iST2 >= 4 Then
+      iST2 -= 4
+      sMsg &= "Cancelamento não permitido" & vbCr
+    End If
+    If iST2 >= 2 Then
+      iST2 -= 2
+      sMsg &= "CGC/IE do Proprietário não Programados" & vbCr
+    End If
+    If iST2 >= 1 Then
+      iST2 -= 1
+      sMsg &= "Comando não executado" & vbCr
     End If
 
     If sMsg <> "" Then MsgBox(sMsg, vbInformation, "Atenção")
@@ -1051,8 +1065,8 @@ ByVal Sign As Integer) As Integer
   End Function
 
   ''' <summary>
-  ''' Decodes every set bit of ST1 and ST2 into one combined message, unlike AnalisariST1 and
-  ''' AnalisariST12, which report only the highest bit. Reads the shared iRetorno left by the
+  ''' Decodes every set bit of ST1 and ST2 into one combined message, unlike AnalisariST1, which
+  ''' reports only the highest bit. Reads the shared iRetorno left by the
   ''' caller's last command and returns True only when it is 1.
   ''' </summary>
   Public Function Pririro_VerificaRetornoImpressora_OLD2(Ds_Funcao As String) As Boolean
