@@ -56,12 +56,14 @@ Public Class frm_Programa_Aliquotas_ICMS
                         ' matching the radio buttons.
                         If Variaveis.iRetorno <> 1 Then
                             Pririro_Verifica_iRetorno_Impressora("Programa Aliquota ICMS - Pririro_FI_ProgramaAliquota")
+                            Exit Sub
                         End If
                     Else
                         Dim PrAliquota As String = Replace(Format(CDbl(txt_PrAliquota.Text), "##00.00"), ",", "")
                         Variaveis.iRetorno = Pririro_FI_ProgramaAliquota(PrAliquota, 1)
                         If Variaveis.iRetorno <> 1 Then
                             Pririro_Verifica_iRetorno_Impressora("Programa Aliquota ISSQN - Pririro_FI_ProgramaAliquota")
+                            Exit Sub
                         End If
                     End If
                 Case 2
@@ -157,12 +159,14 @@ Public Class frm_Programa_Aliquotas_ICMS
                         Variaveis.iRetorno = Pririro_FI_ProgramaAliquota(PrAliquota, 0)
                         If Variaveis.iRetorno <> 1 Then
                             Pririro_Verifica_iRetorno_Impressora("Programa Aliquota ICMS - Pririro_FI_ProgramaAliquota")
+                            Exit Sub
                         End If
                     Else
                         Dim PrAliquota As String = Replace(Format(CDbl(txt_PrAliquota.Text), "##00.00"), ",", "")
                         Variaveis.iRetorno = Pririro_FI_ProgramaAliquota(PrAliquota, 1)
                         If Variaveis.iRetorno <> 1 Then
                             Pririro_Verifica_iRetorno_Impressora("Programa Aliquota ISSQN - Pririro_FI_ProgramaAliquota")
+                            Exit Sub
                         End If
                     End If
 
