@@ -57,11 +57,9 @@ Partial Public Class Boleto
             sLinhaDig = sLinhaDig & sNrCampo & sNrDV & sCampo5
 
             'Sexta Parte - Fator Vencimento + Nosso Valor
-            sNrCampoL = Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(Fator_Vencimento)), "0000")
-            ' The factor above counts days from the base date; 3 July 2000 gives "1000". CDate
-            ' reads the literal with the current culture, so it means 7 October 1997, the base in
-            ' RetornarFatorVencimento, only under a day-first culture. A factor of 10000 or more
-            ' gives five digits and a date before the base gives a minus sign. Either one shifts
+            sNrCampoL = CalcularFatorVencimento(Fator_Vencimento)
+            ' The factor above counts days from the base date; 3 July 2000 gives "1000", and past
+            ' 9999 it starts again at 1000. A date before the base gives a minus sign, which shifts
             ' the 14-digit tail off the mask.
             sNrCampoL = sNrCampoL & Valor
 
@@ -331,7 +329,7 @@ Partial Public Class Boleto
 
             sFatorValor = ""
 
-            sFatorValor = Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(Dt_Vencimento)), "0000")
+            sFatorValor = CalcularFatorVencimento(Dt_Vencimento)
 
             sDsCodBarras = Banco & Moeda & sFatorValor & Valor & Campo_Livre
 
@@ -422,7 +420,7 @@ Partial Public Class Boleto
             ' Composição:
             ' Número DV do Código de Barras - Fator Vencimento - Valor Documento ( 15 campos )
             sFatorValor = ""
-            sFatorValor = Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(Dt_Vencimento)), "0000")
+            sFatorValor = CalcularFatorVencimento(Dt_Vencimento)
 
             ' The tail becomes: third-group DV (prepended below), barcode DV from position 5, a
             ' 4-digit factor and a 10-digit value, 16 digits in all. With 11 + 20 + 16 = 47, it
@@ -534,9 +532,8 @@ Partial Public Class Boleto
             sDsCodBarras = ""
             sNrDV = ""
 
-            ' The bank code for CN_DV comes from Banco, not a literal, and the factor is computed
-            ' here with the culture-dependent base date instead of CalcularFatorVencimento.
-            sDsCodBarras = Banco & Moeda & Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(Fator_Vencimento)), "0000") & Valor & Carteira & Nr_Nosso_Numero & Nr_Agencia & Nr_Conta_Corrente
+            ' The bank code for CN_DV comes from Banco, not a literal.
+            sDsCodBarras = Banco & Moeda & CalcularFatorVencimento(Fator_Vencimento) & Valor & Carteira & Nr_Nosso_Numero & Nr_Agencia & Nr_Conta_Corrente
 
             'Digito verificador Geral
             sNrDV = CN_DV(sDsCodBarras, Banco, True, 9)
@@ -574,7 +571,7 @@ Partial Public Class Boleto
             sLinhaDig = sLinhaDig & sNrCampo & sNrDV & sCampo5
 
             'Sexta Parte - Fator Vencimento + Nosso Valor
-            sNrCampoL = Format(DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(Fator_Vencimento)), "0000")
+            sNrCampoL = CalcularFatorVencimento(Fator_Vencimento)
             sNrCampoL = sNrCampoL & Valor
 
             'Concatena
