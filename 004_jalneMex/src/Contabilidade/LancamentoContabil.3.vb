@@ -196,6 +196,7 @@ Namespace Contabilidade
                 Return naoIntegrados.Count = 0
 
             Catch ex As Exception
+                Call Loading_Fim()
                 ' Elapsed time is only measured when an error reaches this Catch. Both totals
                 ' cover the full span, so 90 s reads "1.500000 minutos e 90.000000 segundos".
                 t_fimArquivo = Now()
