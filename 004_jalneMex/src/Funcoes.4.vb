@@ -16,6 +16,7 @@ Partial Module Funcoes
                                          ";User ID=" & User_DB &
                                          ";Password=" & Senha_DB & "")
         CnTeste.Open()
+        CnTeste.Close()
 
 
 
@@ -60,6 +61,7 @@ Partial Module Funcoes
                                          ";User ID=" & User_DB &
                                          ";Password=" & Senha_DB & "")
         CnTeste.Open()
+        CnTeste.Close()
 
         Try
             'Carrega Filtro DataSet
@@ -102,6 +104,7 @@ Partial Module Funcoes
                                          ";User ID=" & User_DB &
                                          ";Password=" & Senha_DB & "")
         CnTeste.Open()
+        CnTeste.Close()
 
         Try
             'Carrega Filtro DataSet
@@ -318,8 +321,9 @@ Partial Module Funcoes
                 Comando = String.Empty
                 'ACIMA CARREGA CONFORME PAGINACAO DE FILTRO
                 If .RecordCount > 0 Then
-                    Dim Al_Icms_Dentro_UF As String = CStr(.Fields("AL_ICMS_DENTRO_UF").Value)
+                    Dim Al_Icms_Dentro_UF As String = Convert.ToString(.Fields("AL_ICMS_DENTRO_UF").Value)
                     If Not IsNumeric(.Fields("CD_GRADE_TRIBUTARIA").Value) And Not IsNumeric(.Fields("CD_GRADE_TRIBUTARIA_SUBGRUPO").Value) Then
+                        .Close()
                         Return Ds
                     Else
                         If IsNumeric(.Fields("CD_GRADE_TRIBUTARIA").Value) Then
@@ -331,6 +335,7 @@ Partial Module Funcoes
                         End If
                     End If
                 Else
+                    .Close()
                     Return Ds
                 End If
                 .Close()
@@ -357,8 +362,8 @@ Partial Module Funcoes
                 'ACIMA CARREGA CONFORME PAGINACAO DE FILTRO
 
                 If .RecordCount > 0 Then
-                    Dim X_Ie_Isento As Boolean = If(.Fields("NR_IE").Value = "ISENTO", True, False)
-                    Dim Al_Icms_Dentro As String = CStr(.Fields("AL_ICMS_DENTRO").Value)
+                    Dim X_Ie_Isento As Boolean = If(Convert.ToString(.Fields("NR_IE").Value) = "ISENTO", True, False)
+                    Dim Al_Icms_Dentro As String = Convert.ToString(.Fields("AL_ICMS_DENTRO").Value)
 
                     If X_Entrada = False Then   'SE SAIDA
                         If Not IsDBNull(.Fields("X_GRADE_TRIBUTARIA_CLASSIFICACAO").Value) Then
