@@ -126,7 +126,7 @@ Partial Module Funcoes
                                 Comando)
                 Comando = String.Empty
                 If .RecordCount > 0 Then
-                    Dim Aliquota_Icms As String = .Fields("AL_ICMS_DENTRO_UF").Value
+                    Dim Aliquota_Icms As String = Convert.ToString(.Fields("AL_ICMS_DENTRO_UF").Value)
 
                     If Not (IsNumeric(.Fields("CD_GRADE_TRIBUTARIA").Value)) And _
                        Not (IsNumeric(.Fields("CD_GRADE_TRIBUTARIA_SUBGRUPO").Value)) Then
@@ -182,8 +182,8 @@ Partial Module Funcoes
                     Dim Al_Icms_Dentro As String
 
 
-                    X_Isento = (.Fields("NR_IE").Value = "ISENTO")
-                    Al_Icms_Dentro = .Fields("AL_ICMS_DENTRO").Value
+                    X_Isento = (Convert.ToString(.Fields("NR_IE").Value) = "ISENTO")
+                    Al_Icms_Dentro = Convert.ToString(.Fields("AL_ICMS_DENTRO").Value)
                     ' Outgoing documents use the customer classification and incoming ones use the
                     ' supplier classification. Each applies only when its flag column is True and
                     ' the classification is not NULL.
