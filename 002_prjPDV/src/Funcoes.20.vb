@@ -208,6 +208,8 @@ Partial Module Funcoes
             vConsulta_Conta_Ctb_Existe = Nothing
             vClassificacao = String.Empty
 
+            Gera_Conta_CTB_Clientes = True
+
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try

@@ -218,6 +218,8 @@ Partial Public Module Funcoes
 
             Cd_Classificacao = String.Empty
 
+            Gera_Conta_CTB_Clientes = True
+
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, "")
         End Try
