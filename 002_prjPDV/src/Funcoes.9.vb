@@ -579,6 +579,7 @@ Partial Module Funcoes
             Return lDs_Config_Filial
 
         Catch ex As Exception
+            If lRs_Config_Filial IsNot Nothing AndAlso lRs_Config_Filial.State = 1 Then lRs_Config_Filial.Close()
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, "", Nothing)
             Return lDs_Config_Filial
         End Try
