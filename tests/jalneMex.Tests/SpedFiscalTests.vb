@@ -132,6 +132,35 @@ Public Class SpedFiscalTests
         Assert.Equal("|9999|" & linhas.Length & "|", linhas.Last())
     End Sub
 
+    ' Run by the till (X_PDV), with the host's period, folder and file: block 1 gives 1010 with
+    ' its fixed flags on its own line, then 1990.
+    <Fact>
+    Public Sub Exportacao_PeloPDV_Grava1010NaSuaLinha()
+        Dim sessao = ConexaoTests.Sessao("frm_Exportar_SPED_Fiscal", "01/01/2024 a 31/01/2024")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_sped_pdv")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        sessao.X_PDV_Principal = True
+        sessao.Ds_Caminho_Arquivo_Principal = pasta
+        sessao.Ds_Nome_Arquivo_Principal = "LAUDO.txt"
+        sessao.Dt_Inicial_Principal = "01/01/2024"
+        sessao.Dt_Final_Principal = "31/01/2024"
+        Try
+            Using New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+        Finally
+            Variaveis.X_PDV = False
+        End Try
+
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "LAUDO.txt"), Text.Encoding.GetEncoding("ISO-8859-1"))
+        Assert.Equal({"|1001|0|", "|1010|N|N|N|N|N|N|", "|1990|3|"}, linhas.SkipWhile(Function(l) Not l.StartsWith("|1001|")).Take(3))
+        Bloco9_Conta(linhas)
+    End Sub
+
     ' A company that names its products by their identification code (NR_CODIGO_PRODUTO_NFE 1):
     ' the inventory's H010 lines carry the codes of its 0200 lines, with the seed's stock.
     <Fact>
