@@ -387,22 +387,22 @@ Partial Public Class frm_Exportar_SPED_Fiscal
             sb.Append("|")
             sb.Append(Format(log.DataLog, "ddMMyyyy"))  'DT_ALT (2)
             sb.Append("|")
-            ' COD_PAIS and COD_MUN write no field number, which leaves field 3 empty. An unlisted
-            ' NomeCampo behaves the same way.
+            ' An unlisted NomeCampo writes no field number, which leaves field 3 empty.
             Select Case log.NomeCampo
                 Case "txt_Entidade" 'NOME (3)
                     sb.Append("03")
                 Case "COD_PAIS"
-                    'NOP_PAIS (4)
+                    sb.Append("04") 'NOP_PAIS (4)
                 Case "txt_NrCNPJ"   'COD_PART (5)
                     log.ValorAnterior = log.ValorAnterior.Replace(".", "").Replace("-", "").Replace("/", "")
-                    ' Only ValorAnterior is stripped of punctuation. ValorAtual is measured as
-                    ' stored, so any length above 11 writes "05" and shorter values write "06".
-                    sb.Append(If(Len(log.ValorAtual) > 11, "05", "06"))
+                    ' ValorAtual is measured without its punctuation: above 11 digits writes "05"
+                    ' (CNPJ) and shorter values write "06" (CPF).
+                    sb.Append(If(Len(Replace(Replace(Replace(log.ValorAtual, ".", ""), "-", ""), "/", "")) > 11, "05", "06"))
                 Case "txt_IE"
                     log.ValorAnterior = log.ValorAnterior.Replace(".", "").Replace("-", "").Replace("/", "")
                     sb.Append("07")
                 Case "COD_MUN"  'COD_MUN (7)
+                    sb.Append("08")
                 Case "txt_Suframa"  'SUFRAMA (8)
                     sb.Append("09")
                 Case "txt_Endereco" 'END (9)
