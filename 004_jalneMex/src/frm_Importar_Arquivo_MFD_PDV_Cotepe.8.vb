@@ -625,9 +625,9 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
                                     ' ICMS NO ITEM COTEPE 2.0 FORMA DE ARMAZENAR E REALIZAR OS CALCULOS 3 CASAS DECIMAIS
                                     If cmb_Decimais_ICMS.SelectedIndex = 1 Then
-                                        VL_ICMS1_ECF = Replace(Format(CDbl(VL_ICMS1_ECF), "#,###0.000"), ",", ".")
+                                        VL_ICMS1_ECF = Replace(Format(CDbl(VL_ICMS1_ECF), "0.000"), ",", ".")
                                     Else
-                                        VL_ICMS1_ECF = Replace(Format(CDbl(VL_ICMS1_ECF), "#,##0.00"), ",", ".")
+                                        VL_ICMS1_ECF = Replace(Format(CDbl(VL_ICMS1_ECF), "0.00"), ",", ".")
                                     End If
 
                                     rst_ItemPedido.Fields("AL_ICMS").Value = VL_TAXA1_ECF
