@@ -132,9 +132,9 @@ Partial Class frm_Exportar_Inventario
                             "WHERE " & _
                             "(" & where & ")")
 
-            ' Advances are filtered by branch only. The due-date range and the company filter
-            ' built above do not apply to them.
-            where = "(CD_ID > 0) AND (X_ADTO_CLIENTE = 1) AND (CD_FILIAL = " & Replace(tmp_Filial, ";", " OR CD_FILIAL = ") & ")"
+            ' Advances are filtered by branch and company. The due-date range built above does
+            ' not apply to them.
+            where = "(CD_ID > 0) AND (X_ADTO_CLIENTE = 1) AND (CD_FILIAL = " & Replace(tmp_Filial, ";", " OR CD_FILIAL = ") & ") AND (CD_EMPRESA = " & CLng(txt_Empresa.Text) & ")"
 
             frm_Principal.st_Status.Text = "Aguarde... Gerando Dados de Adiantamentos."
             Application.DoEvents()
@@ -184,6 +184,7 @@ Partial Class frm_Exportar_Inventario
             ' Sorting by name and then code keeps each customer's rows together. The per-customer
             ' loop below relies on that to detect when the customer changes.
             tmp = "SELECT * FROM SRE_TMP_FINANCEIRO_CONTAS_ARECEBER " & _
+                  "WHERE CD_USUARIO = " & Codigo_Usuario & " " & _
                   "ORDER BY DS_CLIENTE, CD_CLIENTE"
 
             With FinancAR_Clientes
@@ -300,8 +301,8 @@ Partial Class frm_Exportar_Inventario
 
                         ' This sums VL_PARCELA, so the first field of the type 3 and type 9
                         ' records is a value total, not a count.
-                        x_Qtdade_Parcelas_Cliente += FinancAR_Clientes.Fields("VL_PARCELA").Value
-                        x_Vl_Total_Receberimento_Cliente += FinancAR_Clientes.Fields("VL_RECEBIMENTO").Value
+                        x_Qtdade_Parcelas_Cliente += If(IsDBNull(FinancAR_Clientes.Fields("VL_PARCELA").Value), 0D, CDec(FinancAR_Clientes.Fields("VL_PARCELA").Value))
+                        x_Vl_Total_Receberimento_Cliente += If(IsDBNull(FinancAR_Clientes.Fields("VL_RECEBIMENTO").Value), 0D, CDec(FinancAR_Clientes.Fields("VL_RECEBIMENTO").Value))
                         x_Saldo_Total_Cliente += FinancAR_Clientes.Fields("VL_SALDO").Value
 
                         Arquivo.WriteLine(Registro)
