@@ -192,6 +192,31 @@ Public Class InventarioTests
         Assert.Equal("|3|150,0000|40,0000|110,0000|", String.Join("|", parcelas(2)))
     End Sub
 
+    ' Another user's rows left in the shared temporary table, for the same supplier, stay out of
+    ' this user's file and totals.
+    <Fact>
+    Public Sub ContasAPagar_DeixaForaAsLinhasDeOutroUsuario()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TMP_FINANCEIRO_CONTAS_APAGAR WHERE CD_USUARIO = ?", 97)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS WHERE CD_LANCAMENTO = ?", 9722)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_LANCAMENTO = ?", 9722)
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9722)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE) VALUES (?, 'FORNECEDOR 98')", 9722)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_APAGAR (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS, DS_REFERENTE) VALUES (?, 1, 1, 9722, '2025-10-01', 98, 1, 'SERVICOS')", 9722)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS (CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (?, 1, '2025-10-10', 100)", 9722)
+        Executar("INSERT INTO DBO.TMP_FINANCEIRO_CONTAS_APAGAR (CD_USUARIO, CD_LANCAMENTO, NR_PARCELA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, DT_EMISSAO, DT_VENCIMENTO, NR_DOCUMENTO, NR_PARCELAS, VL_PARCELA, VL_SALDO) " &
+                 "VALUES (97, ?, 1, 1, 1, 9722, '2025-10-01', '2025-10-20', '99', 1, 30, 30)", 9799)
+
+        Dim linhas = Exportar(3, Path.Combine(Path.GetTempPath(), "jalneMex_apagar_usuario"), "01/10/2025")
+        limpar()
+
+        Dim fornecedor = Array.IndexOf(linhas, "|1|9722|FORNECEDOR 98|")
+        Assert.Equal("|3|100,0000|0,0000|100,0000|", linhas(fornecedor + 2))
+    End Sub
+
     ' A customer's two instalments due in the period, one partly received, give a line each with
     ' what was received and what is left, and the customer's totals.
     <Fact>
