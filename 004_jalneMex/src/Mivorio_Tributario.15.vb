@@ -369,12 +369,13 @@ FechaTabelaC194:
                     .Open(Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
 
                     Sql = String.Empty
-                    ' Only the first C195 row is read.
+                    ' Every C195 row is read, as for C110.
                     If .RecordCount > 0 Then
                         If X_Integracao_WebService = True Then
                             GoTo FechaTabelaC198
                         End If
 
+                        Do While Not .EOF
                         Seq = Get_Max_Lcto_Fis_Ent_Compl(Codigo_Empresa_Mivorio_Tributario, .Fields("CD_FILIAL_MIVORIO").Value, Chave_Gerada)
                         ' The operation code here must equal the one passed to the INSERT below.
                         Sql = "SELECT * FROM LCTOFISENTCOMPL WHERE CODIGOEMPRESA = " & Variaveis.Codigo_Empresa_Mivorio_Tributario & " AND CODIGOESTAB = " & .Fields("CD_FILIAL_MIVORIO").Value & " AND CHAVELCTOFISENT = " & Chave_Gerada & " AND CODIGOOPERACAOFIS = " & 1788 & " AND SEQ = " & Seq
@@ -431,6 +432,8 @@ FechaTabelaC194:
 
                         ConexaoBancoDadosFireBird.ExecutarComando(cmdSqlRegistroLctoFisEntCompl)
 
+                        .MoveNext()
+                        Loop
                     End If
                 End With
 
