@@ -89,7 +89,7 @@ Partial Public Class Mivorio_Tributario
                     p_dados.WriteElementString("CONTACTBCRED", R_Lancamento!CD_CONTA_CREDITO.Value)
                     p_dados.WriteElementString("CODIGOHISTCTB", R_Lancamento!CD_HISTORICO.Value)
                     ' Truncates the complement to its first 299 characters.
-                    p_dados.WriteElementString("COMPLHIST", Mid(R_Lancamento!DS_COMPLEMENTO.Value, 1, 299))
+                    p_dados.WriteElementString("COMPLHIST", If(IsDBNull(R_Lancamento!DS_COMPLEMENTO.Value), "", Mid(R_Lancamento!DS_COMPLEMENTO.Value, 1, 299)))
                     ' Format gives a fixed two-decimal string without thousands separators, and
                     ' Replace turns a culture decimal comma into a dot. For example, 1234.5 under
                     ' a comma culture becomes "1234,50" and is sent as "1234.50".
@@ -484,7 +484,7 @@ Partial Public Class Mivorio_Tributario
                     p_dados.WriteElementString("CONTACTBDEB", R_Lancamento!CD_CONTA_DEBITO.Value)
                     p_dados.WriteElementString("CONTACTBCRED", R_Lancamento!CD_CONTA_CREDITO.Value)
                     p_dados.WriteElementString("CODIGOHISTCTB", R_Lancamento!CD_HISTORICO.Value)
-                    p_dados.WriteElementString("COMPLHIST", Mid(R_Lancamento!DS_COMPLEMENTO.Value, 1, 299))
+                    p_dados.WriteElementString("COMPLHIST", If(IsDBNull(R_Lancamento!DS_COMPLEMENTO.Value), "", Mid(R_Lancamento!DS_COMPLEMENTO.Value, 1, 299)))
                     ' Same conversion as the daily entries: 1234.5 is sent as "1234.50" whatever
                     ' the culture's decimal separator.
                     p_dados.WriteElementString("VALORLCTOCTB", Replace(Format(CDbl(R_Lancamento!VL_LANCAMENTO.Value), "0.00"), ",", "."))
