@@ -242,7 +242,8 @@ Partial Public Class Mivorio_Tributario
             Dim chaveMivorioTributario As String = ObterChaveMivorioTributarioOutrasEntradas(retornoViewExportaBlocoC113)
             QueryExecucaoFirebird = MontarQueryInsertFireBirdGerarOutrasEntradas(retornoViewExportaBlocoC113, retornoViewExportaSpedOutrasNotas0450, chaveMivorioTributario)
         Else
-            QueryExecucaoFirebird = MontarQueryUpdateFireBirdGerarOutrasEntradas(retornoViewExportaSpedOutrasNotas0450)
+            QueryExecucaoFirebird = CStr(MontarQueryUpdateFireBirdGerarOutrasEntradas(retornoViewExportaSpedOutrasNotas0450)) &
+                String.Format("AND CHAVELCTOFISENT = {0}", retornoViewExportaBlocoC113.CodigoChaveMivorioTributario)
         End If
 
         Return QueryExecucaoFirebird
@@ -292,8 +293,8 @@ Partial Public Class Mivorio_Tributario
 
     Private Function MontarQueryUpdateFireBirdGerarOutrasEntradas(ByVal retornoViewExportaSpedOutrasNotas0450 As Mivorio.Empresarial.Dominio.Entidades.ViewExportaSpedFiscalOutrasNotas0450) As Object
         Dim QueryInsertFireBirdC113 As New System.Text.StringBuilder
-        ' The filter is company plus message code, not the note's launch key. Every C113 entry row
-        ' of the company with this code is touched. CODIGOINFCOMPL keeps its value, and only
+        ' The filter is company plus message code; the caller appends the note's launch key, so
+        ' only that note's C113 entry row is touched. CODIGOINFCOMPL keeps its value, and only
         ' COMPLINFCOMPL is emptied.
         QueryInsertFireBirdC113.AppendLine("UPDATE LCTOFISENTSPEDC113")
         QueryInsertFireBirdC113.AppendLine("SET")
