@@ -598,6 +598,41 @@ Public Class MivorioTributarioTests
         RemoverMateriais(98101, 98102, 98103)
     End Sub
 
+    ' "Inventário" with a product whose nature (its CME) names the PIS/COFINS debit table: the
+    ' product goes with that table as its COFINS debit type, its COFINS credit type kept.
+    <Fact>
+    Public Sub IntegrarInventario_NaturezaComTabelaDeDebito_GravaODebitoDaCofins()
+        Dim banco = Conectar()
+        Tributario(banco, "DELETE FROM LCTOINV WHERE CODIGOPRODUTO = '98104'")
+        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO = 98104")
+        Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
+        RemoverMateriais(98104)
+        Executar("DELETE FROM DBO.TBL_CME WHERE CD_CME = ?", 98104)
+        Executar("INSERT INTO DBO.TBL_CME (CD_CME, DS_CME, CD_TABELA_SPED_TIPO_DEBITO_PIS_COFINS) VALUES (98104, 'VENDA 981', 410)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, CD_TIPO_ITEM, X_ATIVO, NR_ESTOQUE_DISPONIVEL, CD_CME_DUF) VALUES (98104, 'CALCARIO 981', 1, 1, 0, true, 6, 98104)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, VL_CUSTO_MEDIO) VALUES (1, 1, 98104, 2)")
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 98104)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 98104)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_EMISSAO) VALUES (98104, 1, 1, 2, '2028-04-10')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE) VALUES (98104, 1, 98104, 1)")
+        Dim item = Variaveis.CnBanco.Execute("SELECT CD_ID FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = 98104")
+        Variaveis.CnBanco.Execute("PROCEDURE_CALCULA_ESTOQUE 1, 41, 98104, " & item.Fields("CD_ID").Value & ", '280410', 1, 98104")
+        Dim integracao = Tela("01/04/2028", "30/04/2028")
+
+        Using New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Inventario", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
+        End Using
+        integracao.Close()
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 98104)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 98104)
+        RemoverMateriais(98104)
+        Executar("DELETE FROM DBO.TBL_CME WHERE CD_CME = ?", 98104)
+
+        Assert.Equal({"98104|410|4.3.07.00"}, Linhas(banco, "SELECT CODIGOPRODUTO, TIPODEBITOCOFINS, TIPOCREDITOCOFINS FROM PRODUTO WHERE CODIGOPRODUTO = 98104"))
+    End Sub
+
     ' "Complementares E111 - E113": the adjustments of the period's issued notes and purchases, summed
     ' per operation code, go to the state's E111 table (OUTRAOPERACAOICMS<UF>, branch SP), numbered
     ' from 1 within each operation, dated on the final date; each note's adjustment goes to its E113
