@@ -21,6 +21,18 @@ Partial Public Class Mivorio_Tributario
         ' message. It stays empty if the failure happens before the call.
         Dim TagRetorno As String = ""
         Dim EnvProduto As String = ""
+        Dim vRs_Cabec As New Recordset
+        Dim vRs_Prod As New Recordset
+        Dim vRs_Produtos As New Recordset
+        Dim vRs_faturas As New Recordset
+        Dim vRs_Itens As New Recordset
+        Dim vRs_pis_cofins As New Recordset
+        Dim vRs_subst_tributaria As New Recordset
+        Dim vRs_centro_custo As New Recordset
+        Dim vRs_combustiveis As New Recordset
+        Dim vRs_Cfg_Cta As New Recordset
+        Dim vRs_Dado_Fatura As New Recordset
+        Dim vRs_Cfop As New Recordset
 
         Try
 
@@ -34,22 +46,12 @@ Partial Public Class Mivorio_Tributario
             Dim vSeq_Subst As Long = 0
             Dim vSeq_Cfop As Long = 0
 
-            Dim vRs_Cabec As New Recordset
-            Dim vRs_Prod As New Recordset
-            Dim vRs_Produtos As New Recordset
-            Dim vRs_faturas As New Recordset
-            Dim vRs_Itens As New Recordset
-            Dim vRs_pis_cofins As New Recordset
-            Dim vRs_subst_tributaria As New Recordset
-            Dim vRs_centro_custo As New Recordset
-            Dim vRs_combustiveis As New Recordset
 
             frm_Principal.st_Status.Text = "Aguarde... Carregando Configurações."
             ' DoEvents lets the status bar repaint during this synchronous export. It also
             ' processes any pending user input on the form.
             Application.DoEvents()
 
-            Dim vRs_Cfg_Cta As New Recordset
 
             With vRs_Cfg_Cta
                 ' A client-side cursor makes RecordCount return the real row count, which the
@@ -255,7 +257,6 @@ Partial Public Class Mivorio_Tributario
             frm_Principal.st_Status.Text = "Aguarde... Gerando Cabeçalho do Lançamento."
             Application.DoEvents()
 
-            Dim vRs_Dado_Fatura As New Recordset
 
             ' The key stays "0" when no invoice row is found. Otherwise it is "QEMP_FV_" plus the
             ' entry number, for example "QEMP_FV_1520", and every later section links to the
@@ -406,7 +407,6 @@ Partial Public Class Mivorio_Tributario
             frm_Principal.st_Status.Text = "Aguarde... Gerando Totais por Natureza - CFOP."
             Application.DoEvents()
 
-            Dim vRs_Cfop As New Recordset
             Dim vL_Total_ISENTAS As String = "0"
             Dim vL_Total_OUTRAS As String = "0"
 
@@ -1081,6 +1081,10 @@ Partial Public Class Mivorio_Tributario
                 xFileCreator = Nothing
             Catch ef As Exception
             End Try
+
+            For Each vRs As Recordset In {vRs_Cabec, vRs_Prod, vRs_Produtos, vRs_faturas, vRs_Itens, vRs_pis_cofins, vRs_subst_tributaria, vRs_centro_custo, vRs_combustiveis, vRs_Cfg_Cta, vRs_Dado_Fatura, vRs_Cfop}
+                If vRs IsNot Nothing AndAlso vRs.State = 1 Then vRs.Close()
+            Next
 
             ' The message names this method and includes the web service reply, which is empty if
             ' the failure came before the call.
