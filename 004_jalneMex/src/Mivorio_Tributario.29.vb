@@ -138,14 +138,14 @@ Partial Public Class Mivorio_Tributario
                         ' Customer identity is the triple of document, sequence and state. The
                         ' same document with another sequence or state is a separate PESSOA row.
                         Ds_Sql = "SELECT * FROM PESSOA WHERE INSCRFEDERAL = @INSCRFEDERAL AND SEQUENCIA = @SEQUENCIA" & _
-                        " AND SIGLAESTADO = @SIGLAESTADO"
+                        " AND SIGLAESTADO IS NOT DISTINCT FROM @SIGLAESTADO"
 
                         Dim adpPessoa As DbDataAdapter = Variaveis.ConexaoBancoDadosFireBird.ObterAdapter(Ds_Sql)
                         ' & "" turns a NULL field into a string, so these lookup parameters never
                         ' carry DBNull.
                         Call AdicionarParametroConsulta(adpPessoa, "@INSCRFEDERAL", rs_pessoa.Fields("NR_CPFCNPJ").Value & "")
                         Call AdicionarParametroConsulta(adpPessoa, "@SEQUENCIA", rs_pessoa.Fields("NR_SEQUENCIAL").Value)
-                        Call AdicionarParametroConsulta(adpPessoa, "@SIGLAESTADO", Ds_Siglaestado)
+                        Call AdicionarParametroConsulta(adpPessoa, "@SIGLAESTADO", If(rs_pessoa.Fields("CD_PAIS_BACEN").Value = 1058 AndAlso IsDBNull(rs_pessoa.Fields("DS_UF").Value), DBNull.Value, CObj(Ds_Siglaestado)))
 
                         Dim dsPessoa As New DataSet
                         ' FillSchema loads the PESSOA column metadata into the table before the
@@ -251,7 +251,7 @@ Partial Public Class Mivorio_Tributario
                                                       "TIPOFORNECEDOR = @TIPOFORNECEDOR, " & _
                                                       "ALIQSIMPLESNACIONAL = @ALIQSIMPLESNACIONAL, " & _
                                                       "INSCRESTAD = @INSCRESTAD " & _
-                                                    "WHERE INSCRFEDERAL = @INSCRFEDERAL AND SEQUENCIA = @SEQUENCIA AND SIGLAESTADO = @SIGLAESTADO"
+                                                    "WHERE INSCRFEDERAL = @INSCRFEDERAL AND SEQUENCIA = @SEQUENCIA AND SIGLAESTADO IS NOT DISTINCT FROM @SIGLAESTADO"
                             ' Marks an existing customer, so the write below can be skipped when
                             ' X_Atualiza_Cliente is False.
                             X_Existe_Pessoa = 1
