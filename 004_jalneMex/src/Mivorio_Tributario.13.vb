@@ -113,8 +113,8 @@ Partial Public Class Mivorio_Tributario
                         ' comes from Get_Estado_Entidade_Firebird. The same rule is repeated for
                         ' @SIGLAESTADO further down, and the two must stay in step, because the
                         ' UPDATE matches on the parameter while this lookup matched on the
-                        ' computed state. A null DS_UF leaves the state empty, so the lookup
-                        ' searches SIGLAESTADO = ''.
+                        ' computed state. A null DS_UF is stored as NULL, so the lookup
+                        ' searches SIGLAESTADO IS NULL.
                         If .Fields("CD_PAIS_BACEN").Value = 1058 Then
                             If Not IsDBNull(.Fields("DS_UF").Value) Then
                                 Estado_Municipio_IBGE = Left(.Fields("DS_UF").Value, 2)
@@ -122,10 +122,10 @@ Partial Public Class Mivorio_Tributario
                             ' Single quotes are doubled so the values stay inside their SQL
                             ' literals. NR_SEQUENCIAL is concatenated unquoted and must therefore
                             ' be numeric.
-                            SQL = String.Format("Select * FROM PESSOA WHERE INSCRFEDERAL = '{0}' AND SEQUENCIA = {1} AND SIGLAESTADO = '{2}'",
+                            SQL = String.Format("Select * FROM PESSOA WHERE INSCRFEDERAL = '{0}' AND SEQUENCIA = {1} AND {2}",
                                                                Replace(Convert.ToString(Registros_Notas_Fiscais_Itens.Fields("NR_CPFCNPJ").Value), "'", "''"),
                                                                Registros_Notas_Fiscais_Itens.Fields("NR_SEQUENCIAL").Value,
-                                                               Replace(Convert.ToString(Estado_Municipio_IBGE), "'", "''")
+                                                               If(IsDBNull(.Fields("DS_UF").Value), "SIGLAESTADO IS NULL", "SIGLAESTADO = '" & Replace(Convert.ToString(Estado_Municipio_IBGE), "'", "''") & "'")
                                                            )
                         Else
                             Estado_Municipio_IBGE = Left(Get_Estado_Entidade_Firebird(.Fields("CD_PAIS_BACEN").Value), 2)
@@ -239,7 +239,7 @@ Partial Public Class Mivorio_Tributario
                                   "INSCRESTAD = @INSCRESTAD " &
                                   "WHERE INSCRFEDERAL = @INSCRFEDERAL " &
                                   "AND SEQUENCIA = @SEQUENCIA " &
-                                  "AND SIGLAESTADO = @SIGLAESTADO"
+                                  "AND SIGLAESTADO IS NOT DISTINCT FROM @SIGLAESTADO"
                         End If
 
 
