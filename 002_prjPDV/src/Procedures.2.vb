@@ -199,6 +199,7 @@ Partial Module Procedures
             ' file.
             myMessage.Dispose()
             myMessage = Nothing
+            mySmtpClient.Dispose()
             mySmtpClient = Nothing
 
             Ds_Formulario = String.Empty
