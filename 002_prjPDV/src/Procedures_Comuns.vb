@@ -314,9 +314,11 @@ Partial Module Procedures
 
             If TbPermissoes.RecordCount = 0 Then
                 MsgBox("PROGRAMA NÃO CADASTRADO." & vbCrLf & vbCrLf & "Nome da Tela: " & Formulario.Text & vbCrLf & "Nome do Programa: " & Formulario.Name, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                TbPermissoes.Close()
                 Return False
             ElseIf TbPermissoes.Fields("X_ACESSO").Value = False Then
                 MsgBox("USUÁRIO SEM PERMISSÃO DE ACESSO A ESSE PROGRAMA.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                TbPermissoes.Close()
                 Return False
             End If
 
