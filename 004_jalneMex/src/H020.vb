@@ -28,8 +28,13 @@ Public Class H020
         Me.DataFinal = dataFinal
 
         Me.PopularTabelaTemporaria()
-        Me.MateriaisInventarios = _
-            New RepositorioBase().BuscarTodosPorQuery(Of InventarioH020)(ObterSqlProdutosBlocoH020())
+        Dim repositorio As New RepositorioBase
+        Try
+            Me.MateriaisInventarios = _
+                repositorio.BuscarTodosPorQuery(Of InventarioH020)(ObterSqlProdutosBlocoH020())
+        Finally
+            repositorio.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
@@ -227,7 +232,7 @@ Public Class H020
                     ' 500 at a rate of 18 gives 90, written as "90.00".
                     Variaveis.ConexaoBancoDadosFireBird.AdicionarParametro(cmd,
                                                                            "@VALORIMPOSTO",
-                                                                           Replace(Format(Convert.ToDouble(Item.ValorCustoMedioPosicao) * (nrValorAliquota / 100), "#,##0.00"), ",", "."),
+                                                                           Replace(Format(Convert.ToDouble(Item.ValorCustoMedioPosicao) * (nrValorAliquota / 100), "0.00"), ",", "."),
                                                                            dt)
 
                     ' SEQ is always 1, so there is one entry per product and inventory date.
@@ -269,15 +274,27 @@ Public Class H020
         Catch ex As Exception
             retornoIntegracao.Add(ex.Message)
             Return retornoIntegracao
+        Finally
+            repositorio.Dispose()
         End Try
 
     End Function
 
     Private Function RetornarListaCstNatureza() As List(Of LogCstNatureza)
-        Return New RepositorioBase().BuscarTodosPorQuery(Of LogCstNatureza)(RetornarSqlCstNatureza())
+        Dim repositorio As New RepositorioBase
+        Try
+            Return repositorio.BuscarTodosPorQuery(Of LogCstNatureza)(RetornarSqlCstNatureza())
+        Finally
+            repositorio.Dispose()
+        End Try
     End Function
     Private Function RetornarListaNaturezaMaterial() As List(Of NaturezaMaterial)
-        Return New RepositorioBase().BuscarTodosPorQuery(Of NaturezaMaterial)(RetornarSqlNaturezaMaterial)
+        Dim repositorio As New RepositorioBase
+        Try
+            Return repositorio.BuscarTodosPorQuery(Of NaturezaMaterial)(RetornarSqlNaturezaMaterial)
+        Finally
+            repositorio.Dispose()
+        End Try
     End Function
 
     ''' <summary>
@@ -536,8 +553,8 @@ Public Class H020
         sql.AppendLine("INNER JOIN (SELECT CD_FILIAL, CD_MATERIAL, CD_USUARIO, CD_EMPRESA, CD_GRADE_TRIBUTARIA,CD_CME_DUF, CD_SUBGRUPO ")
         sql.AppendLine("FROM DBO.SEL_EXPORTA_SPED_FISCAL_H010 ")
         sql.AppendLine(String.Format("WHERE (CD_USUARIO = {0}) AND ", Variaveis.Codigo_Usuario))
-        sql.AppendLine(String.Format("(CD_FILIAL = {0}) AND ", Variaveis.Codigo_Filial))
-        sql.AppendLine(String.Format("(CD_EMPRESA = {0}) AND ", Variaveis.Codigo_Empresa))
+        sql.AppendLine(String.Format("(CD_FILIAL = {0}) AND ", Me.CodigoFilial))
+        sql.AppendLine(String.Format("(CD_EMPRESA = {0}) AND ", Me.CodigoEmpresa))
         sql.AppendLine("(NR_ESTOQUE_POSICAO > 0) ")
         sql.AppendLine("GROUP BY CD_FILIAL, CD_EMPRESA, CD_MATERIAL, CD_IDENTIFICACAO, CD_USUARIO, ")
         sql.AppendLine("DS_MATERIAL, DS_UNIDADE_ABREVIATURA, NR_ESTOQUE_ATUAL, VL_CUSTO_MEDIO_POSICAO, ")
@@ -547,7 +564,7 @@ Public Class H020
         sql.AppendLine("TBL_LOG_CST_NATUREZA.CODIGO_MATERIAL= PRODUTO.CD_MATERIAL ")
         sql.AppendLine("INNER JOIN  (SELECT MAX(CD_ID) as CD_ID, CODIGO_MATERIAL, CODIGO_EMPRESA ")
         sql.AppendLine("FROM TBL_LOG_CST_NATUREZA ")
-        sql.AppendLine(String.Format("WHERE CODIGO_EMPRESA = {0} ", Variaveis.Codigo_Empresa))
+        sql.AppendLine(String.Format("WHERE CODIGO_EMPRESA = {0} ", Me.CodigoEmpresa))
         sql.AppendLine("GROUP BY CODIGO_MATERIAL,CODIGO_EMPRESA) LOGS ")
         sql.AppendLine("ON LOGS.CODIGO_EMPRESA = TBL_LOG_CST_NATUREZA.CODIGO_EMPRESA AND ")
         sql.AppendLine("LOGS.CD_ID = TBL_LOG_CST_NATUREZA.CD_ID AND ")
@@ -580,8 +597,8 @@ Public Class H020
         sql.AppendLine("FROM (SELECT CD_FILIAL, CD_MATERIAL, CD_USUARIO, CD_EMPRESA, CD_GRADE_TRIBUTARIA,CD_CME_DUF, CD_SUBGRUPO			      ")
         sql.AppendLine("			FROM DBO.SEL_EXPORTA_SPED_FISCAL_H010 ")
         sql.AppendLine(String.Format("			WHERE (CD_USUARIO = {0}) AND ", Variaveis.Codigo_Usuario))
-        sql.AppendLine(String.Format("			      (CD_FILIAL = {0}) AND ", Variaveis.Codigo_Filial))
-        sql.AppendLine(String.Format("					(CD_EMPRESA = {0}) AND ", Variaveis.Codigo_Empresa))
+        sql.AppendLine(String.Format("			      (CD_FILIAL = {0}) AND ", Me.CodigoFilial))
+        sql.AppendLine(String.Format("					(CD_EMPRESA = {0}) AND ", Me.CodigoEmpresa))
         sql.AppendLine("					(NR_ESTOQUE_POSICAO > 0) ")
         sql.AppendLine("			GROUP BY CD_FILIAL, CD_EMPRESA, CD_MATERIAL, CD_IDENTIFICACAO, CD_USUARIO, ")
         sql.AppendLine("			         DS_MATERIAL, DS_UNIDADE_ABREVIATURA, NR_ESTOQUE_ATUAL, VL_CUSTO_MEDIO_POSICAO, ")
@@ -599,7 +616,7 @@ Public Class H020
         sql.AppendLine("LEFT JOIN TBL_MATERIAIS_ICMS_EMPRESA_FILIAL ON TBL_MATERIAIS_ICMS_EMPRESA_FILIAL.CD_EMPRESA = PRODUTO.CD_EMPRESA AND")
         sql.AppendLine("                                               TBL_MATERIAIS_ICMS_EMPRESA_FILIAL.CD_FILIAL = PRODUTO.CD_FILIAL AND")
         sql.AppendLine("											   TBL_MATERIAIS_ICMS_EMPRESA_FILIAL.CD_MATERIAL = PRODUTO.CD_MATERIAL")
-        sql.AppendLine("LEFT JOIN TBL_MATERIAIS_SUBGRUPO ON TBL_MATERIAIS_SUBGRUPO.CD_SUBGRUPO = PRODUTO.CD_USUARIO")
+        sql.AppendLine("LEFT JOIN TBL_MATERIAIS_SUBGRUPO ON TBL_MATERIAIS_SUBGRUPO.CD_SUBGRUPO = PRODUTO.CD_SUBGRUPO")
 
 
         Return sql.ToString

@@ -126,7 +126,7 @@ Partial Public Class Mivorio_Tributario
 
             ' This is True only for an outgoing launch with this NF-e key whose CHAVEORIGEM is
             ' still empty. Once the note is linked below, it is not linked again.
-            Dim buscarNotaFiscalSaida As Boolean = VerificarExistenciaNotaFiscalSaidaFireBird(BuscarChaveNotaFiscalFaturamento(retornoViewExportaC113.CodigoNotaFaturamentoImportada))
+            Dim buscarNotaFiscalSaida As Boolean = IsNumeric(retornoViewExportaC113.CodigoNotaFaturamentoImportada) AndAlso VerificarExistenciaNotaFiscalSaidaFireBird(BuscarChaveNotaFiscalFaturamento(retornoViewExportaC113.CodigoNotaFaturamentoImportada))
 
             ' chaveNotaPossuiTributario can still be empty past this point when only the
             ' outgoing-note check passed. It is then passed as is to retornarSQLSpedC113.
@@ -242,7 +242,8 @@ Partial Public Class Mivorio_Tributario
             Dim chaveMivorioTributario As String = ObterChaveMivorioTributarioOutrasEntradas(retornoViewExportaBlocoC113)
             QueryExecucaoFirebird = MontarQueryInsertFireBirdGerarOutrasEntradas(retornoViewExportaBlocoC113, retornoViewExportaSpedOutrasNotas0450, chaveMivorioTributario)
         Else
-            QueryExecucaoFirebird = MontarQueryUpdateFireBirdGerarOutrasEntradas(retornoViewExportaSpedOutrasNotas0450)
+            QueryExecucaoFirebird = CStr(MontarQueryUpdateFireBirdGerarOutrasEntradas(retornoViewExportaSpedOutrasNotas0450)) &
+                String.Format("AND CHAVELCTOFISENT = {0}", retornoViewExportaBlocoC113.CodigoChaveMivorioTributario)
         End If
 
         Return QueryExecucaoFirebird
@@ -257,7 +258,8 @@ Partial Public Class Mivorio_Tributario
             Dim chaveMivorioTributario As String = ObterChaveMivorioTributarioOutrasSaidas(retornoViewExportaBlocoC113)
             QueryExecucaoFirebird = MontarQueryInsertFireBirdGerarOutrasSaidas(retornoViewExportaBlocoC113, retornoViewExportaSpedOutrasNotas0450, retornoViewExportaSpedC110, chaveMivorioTributario)
         Else
-            QueryExecucaoFirebird = MontarQueryUpdateFireBirdGerarOutrasSaidas(retornoViewExportaSpedOutrasNotas0450, retornoViewExportaSpedC110)
+            QueryExecucaoFirebird = CStr(MontarQueryUpdateFireBirdGerarOutrasSaidas(retornoViewExportaSpedOutrasNotas0450, retornoViewExportaSpedC110)) &
+                String.Format("AND CHAVELCTOFISSAI = {0}", retornoViewExportaBlocoC113.CodigoChaveMivorioTributario)
         End If
 
         Return QueryExecucaoFirebird
@@ -291,8 +293,8 @@ Partial Public Class Mivorio_Tributario
 
     Private Function MontarQueryUpdateFireBirdGerarOutrasEntradas(ByVal retornoViewExportaSpedOutrasNotas0450 As Mivorio.Empresarial.Dominio.Entidades.ViewExportaSpedFiscalOutrasNotas0450) As Object
         Dim QueryInsertFireBirdC113 As New System.Text.StringBuilder
-        ' The filter is company plus message code, not the note's launch key. Every C113 entry row
-        ' of the company with this code is touched. CODIGOINFCOMPL keeps its value, and only
+        ' The filter is company plus message code; the caller appends the note's launch key, so
+        ' only that note's C113 entry row is touched. CODIGOINFCOMPL keeps its value, and only
         ' COMPLINFCOMPL is emptied.
         QueryInsertFireBirdC113.AppendLine("UPDATE LCTOFISENTSPEDC113")
         QueryInsertFireBirdC113.AppendLine("SET")
@@ -408,7 +410,7 @@ Partial Public Class Mivorio_Tributario
         Else
             SQl_PesquisaC113.AppendLine(String.Format("WHERE CODIGOEMPRESA = {0} AND CHAVELCTOFISENT = {1} AND CHAVELCTOFISENTREF = {2} AND CODIGOINFCOMPL = '{3}' AND INDOPER = 0",
                                                       Variaveis.Codigo_Empresa_Mivorio_Tributario, retornoViewExportaSpedC113.CodigoChaveMivorioTributario,
-                                                      retornoViewExportaSpedC113.CodigoChaveMivorioTributarioFaturamento, retornoViewExportaSpedOutrasNotas0450.CodigoMensagem))
+                                                      ObterChaveMivorioTributarioOutrasEntradas(retornoViewExportaSpedC113), retornoViewExportaSpedOutrasNotas0450.CodigoMensagem))
         End If
 
         Return SQl_PesquisaC113.ToString()
