@@ -11,18 +11,17 @@ Public Class ModeloTests
     End Sub
 
     Private Shared Sub Limpar()
-        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9751)
-        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9751)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO IN (?, ?)", 9751, 9753)
+        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9751, 9753)
         Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL IN (?, ?)", 9751, 9752)
         Executar("DELETE FROM DBO.TBL_MATERIAIS_CLASSIFICACAO_ITEM WHERE CD_CLASSIFICACAO = ?", 97)
         Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 97)
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9751)
     End Sub
 
-    ' A communication-service note of series 21 with two items gives a master line with the note's
-    ' total, ICMS base and ICMS in cents, and an item line each with its total, base, tax and rate.
-    <Fact>
-    Public Sub Modelo21_GravaMestreEItensComValoresEmCentavos()
+    ' The seed's session for company 1, branch 1, with the subscriber, series 97 (model 21) and its
+    ' two items.
+    Private Shared Sub Preparar()
         Variaveis.CnBanco = New ADODB.Connection
         Variaveis.CnBanco.Open(Conexao)
         Variaveis.st_Status = New ToolStripStatusLabel
@@ -33,11 +32,11 @@ Public Class ModeloTests
         Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, NR_SERIE_DANFE, NR_ULTIMO_VOLUME) VALUES (1, 1, ?, 21, 'MODELO 21', 'U', 1)", 97)
         Executar("INSERT INTO DBO.TBL_MATERIAIS_CLASSIFICACAO_ITEM (CD_CLASSIFICACAO, DS_CLASSIFICACAO_ITEM) VALUES (?, '0101')", 97)
         Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_CLASSIFICACAO_ITEM, NR_TIPO_ASSINATURA, NR_TIPO_UTILIZACAO) VALUES (?, 'ASSINATURA 97', 97, 1, 2), (?, 'FRANQUIA 97', 97, 1, 2)", 9751, 9752)
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_SERIE_NF, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (?, 1, 1, 9751, 97, 2, '2025-10-15', 751, 150.25, 100, 18)", 9751)
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_CFOP, NR_QUANTIDADE, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, AL_ICMS, VL_ISENTAS_ICMS, VL_OUTRAS_ICMS) VALUES (?, 1, 9751, 'ASSINATURA 97', '5.303', 1, 100, 100, 18, 18, 0, 0), (?, 2, 9752, 'FRANQUIA 97', '5.303', 1, 50.25, 0, 0, 0, 50.25, 0)", 9751, 9751)
+    End Sub
 
-        ' A folder of its own, empty at each run.
-        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_modelo")
+    ' The screen as a user fills it for series 97 and October 2025, in a folder of its own that is
+    ' empty at each run; a number range goes in its two fields when given.
+    Private Shared Sub Exportar(pasta As String, Optional numeroInicial As String = "", Optional numeroFinal As String = "")
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
         Using New FechaMensagens
             Dim tela As New frm_Exportar_Modelo
@@ -46,9 +45,23 @@ Public Class ModeloTests
             Campo(Of TextBox)(tela, "txt_SerieNF").Text = "97"
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
+            Campo(Of TextBox)(tela, "txt_NrDocumento_Inicial").Text = numeroInicial
+            Campo(Of TextBox)(tela, "txt_NrDocumento_Final").Text = numeroFinal
             Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
             Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
         End Using
+    End Sub
+
+    ' A communication-service note of series 21 with two items gives a master line with the note's
+    ' total, ICMS base and ICMS in cents, and an item line each with its total, base, tax and rate.
+    <Fact>
+    Public Sub Modelo21_GravaMestreEItensComValoresEmCentavos()
+        Preparar()
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_SERIE_NF, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (?, 1, 1, 9751, 97, 2, '2025-10-15', 751, 150.25, 100, 18)", 9751)
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_CFOP, NR_QUANTIDADE, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, AL_ICMS, VL_ISENTAS_ICMS, VL_OUTRAS_ICMS) VALUES (?, 1, 9751, 'ASSINATURA 97', '5.303', 1, 100, 100, 18, 18, 0, 0), (?, 2, 9752, 'FRANQUIA 97', '5.303', 1, 50.25, 0, 0, 0, 50.25, 0)", 9751, 9751)
+
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_modelo")
+        Exportar(pasta)
         Limpar()
 
         Dim arquivos = Directory.GetFiles(pasta)
@@ -70,37 +83,12 @@ Public Class ModeloTests
     ' and range issued before the period stays out of the file.
     <Fact>
     Public Sub Modelo21_FaixaDeNumeros_SoNotasDoPeriodo()
-        Variaveis.CnBanco = New ADODB.Connection
-        Variaveis.CnBanco.Open(Conexao)
-        Variaveis.st_Status = New ToolStripStatusLabel
-        Variaveis.ErrorProvider = New ErrorProvider
-        Variaveis.Codigo_Usuario = 1 : Variaveis.Codigo_Empresa = 1 : Variaveis.Codigo_Filial = 1
-        Limpar()
-        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9753)
-        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9753)
-        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_IE, CD_CIDADE, NR_TIPO_CLIENTE_SERVICO_COMUNICACAO) VALUES (?, 'ASSINANTE 97', '33.444.555/0001-66', '123456789', 3550308, 3)", 9751)
-        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, NR_SERIE_DANFE, NR_ULTIMO_VOLUME) VALUES (1, 1, ?, 21, 'MODELO 21', 'U', 1)", 97)
-        Executar("INSERT INTO DBO.TBL_MATERIAIS_CLASSIFICACAO_ITEM (CD_CLASSIFICACAO, DS_CLASSIFICACAO_ITEM) VALUES (?, '0101')", 97)
-        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_CLASSIFICACAO_ITEM, NR_TIPO_ASSINATURA, NR_TIPO_UTILIZACAO) VALUES (?, 'ASSINATURA 97', 97, 1, 2)", 9751)
+        Preparar()
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, CD_SERIE_NF, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS) VALUES (?, 1, 1, 9751, 97, 2, '2025-10-15', 751, 100, 100, 18), (?, 1, 1, 9751, 97, 2, '2025-09-15', 752, 100, 100, 18)", 9751, 9753)
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_CFOP, NR_QUANTIDADE, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, AL_ICMS, VL_ISENTAS_ICMS, VL_OUTRAS_ICMS) VALUES (?, 1, 9751, 'ASSINATURA 97', '5.303', 1, 100, 100, 18, 18, 0, 0), (?, 1, 9751, 'ASSINATURA 97', '5.303', 1, 100, 100, 18, 18, 0, 0)", 9751, 9753)
 
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_modelo_faixa")
-        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
-        Using New FechaMensagens
-            Dim tela As New frm_Exportar_Modelo
-            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
-            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
-            Campo(Of TextBox)(tela, "txt_SerieNF").Text = "97"
-            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
-            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
-            Campo(Of TextBox)(tela, "txt_NrDocumento_Inicial").Text = "700"
-            Campo(Of TextBox)(tela, "txt_NrDocumento_Final").Text = "800"
-            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
-            Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
-        End Using
-        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 9753)
-        Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 9753)
+        Exportar(pasta, "700", "800")
         Limpar()
 
         Dim mestre = File.ReadAllLines(Directory.GetFiles(pasta).Single(Function(a) a.EndsWith("M.001")))
