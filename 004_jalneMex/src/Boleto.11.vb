@@ -711,10 +711,9 @@ Partial Public Class Boleto
 
             ' The due-date factor is days since 07/10/1997, which needs the current culture to
             ' read dates as dd/MM/yyyy. For example, 17/10/1997 gives "0010". Factors above 9999
-            ' wrap back to 1000, so the factor always has four digits.
-            Dim Fator As Long = DateDiff(DateInterval.Day, CDate("07/10/1997"), CDate(Fator_Vencimento))
-            If Fator > 9999 Then Fator = ((Fator - 1000) Mod 9000) + 1000
-            Linha = Banco & Moeda & Format(Fator, "0000") & Valor & Campo_Livre
+            ' wrap back to 1000 in CalcularFatorVencimento, as on the Citibank line, so the factor
+            ' always has four digits.
+            Linha = Banco & Moeda & Format(CInt(CalcularFatorVencimento(Fator_Vencimento)), "0000") & Valor & Campo_Livre
             ' Code 745 has no case in the second Select of CN_DV, so the Citibank routine's result
             ' is used unchanged.
             DV_Geral = CN_DV(Linha, "745", True, 9)

@@ -161,6 +161,10 @@ Partial Public Class Mivorio_Tributario
                                 ConexaoBancoDadosFireBird.AdicionarParametro(Mestre0450Command, "@DESCRINFCOMPL", .Fields("DS_MENSAGEM").Value, Mestre0450DataTable)
                                 ConexaoBancoDadosFireBird.ExecutarComando(Mestre0450Command)
 
+                                ' IsNumeric is False for a DBNull value, so only a non-zero number
+                                ' counts as a sales-invoice code.
+                                Dim X_Nota_Faturamento As Boolean = IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0
+
                                 With Dcmto2
 
                                     ' 1 is adStateOpen. Dcmto2 is reused for every message, and
@@ -170,11 +174,10 @@ Partial Public Class Mivorio_Tributario
                                         .Close()
                                     End If
 
-                                    ' IsNumeric is False for a DBNull value, so a null
-                                    ' sales-invoice code sends the lookup to the purchase-entry
-                                    ' table. Any non-zero numeric value picks the
+                                    ' A null or zero sales-invoice code sends the lookup to the
+                                    ' purchase-entry table; any other number picks the
                                     ' sales-invoice table.
-                                    If IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0 Then
+                                    If X_Nota_Faturamento Then
 
                                         x_sql = "SELECT CD_LANCAMENTO, " _
                                               & "CD_CHAVE_MIVORIO_TRIBUTARIO " _
@@ -217,7 +220,7 @@ Partial Public Class Mivorio_Tributario
                                     ' INDOPER 1 pairs with CHAVELCTOFISSAIREF and INDOPER 0 pairs
                                     ' with CHAVELCTOFISENTREF. This existence check and the insert
                                     ' below use the same pairing and the same IsNumeric test.
-                                    If IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0 Then
+                                    If X_Nota_Faturamento Then
                                         x_sql = "SELECT * " _
                                               & "FROM LCTOFISENTSPEDC113 " _
                                               & "WHERE CODIGOEMPRESA = " & Codigo_Empresa_Mivorio_Tributario & " " _
@@ -273,8 +276,8 @@ Partial Public Class Mivorio_Tributario
                                               & "WHERE CODIGOEMPRESA = @CODIGOEMPRESA " _
                                               & "AND CODIGOINFCOMPL = @CODIGOINFCOMPL " _
                                               & "AND CHAVELCTOFISENT = " & Dcmto3.Fields("CD_CHAVE_MIVORIO_TRIBUTARIO").Value & " " _
-                                              & "AND " & IIf(IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0, "CHAVELCTOFISSAIREF = ", "CHAVELCTOFISENTREF = ") & x_ChaveMivorioTributario_Nota & " " _
-                                              & "AND INDOPER = " & IIf(IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0, "1", "0")
+                                              & "AND " & IIf(X_Nota_Faturamento, "CHAVELCTOFISSAIREF = ", "CHAVELCTOFISENTREF = ") & x_ChaveMivorioTributario_Nota & " " _
+                                              & "AND INDOPER = " & IIf(X_Nota_Faturamento, "1", "0")
                                     End If
 
                                     Dim OutrasNotasCommand As System.Data.Common.DbCommand = ConexaoBancoDadosFireBird.CriarComando(x_sql)
@@ -287,7 +290,7 @@ Partial Public Class Mivorio_Tributario
                                         ConexaoBancoDadosFireBird.AdicionarParametro(OutrasNotasCommand, "@SEQENTSPEDC113", "1", OutrasNotasDataTable)
 
                                         'Verifica se é NF de Faturamento ou NF de Entrada
-                                        If IsNumeric(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) AndAlso CDbl(Dcmto3.Fields("CD_NOTA_FATURAMENTO_IMPORTADA").Value) <> 0 Then
+                                        If X_Nota_Faturamento Then
                                             ConexaoBancoDadosFireBird.AdicionarParametro(OutrasNotasCommand, "@INDOPER", "1", OutrasNotasDataTable)
                                             ConexaoBancoDadosFireBird.AdicionarParametro(OutrasNotasCommand, "@CHAVELCTOFISSAIREF", x_ChaveMivorioTributario_Nota, OutrasNotasDataTable)
                                             ConexaoBancoDadosFireBird.AdicionarParametro(OutrasNotasCommand, "@CHAVELCTOFISENTREF", System.DBNull.Value, OutrasNotasDataTable)
