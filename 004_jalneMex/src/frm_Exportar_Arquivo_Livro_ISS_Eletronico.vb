@@ -133,7 +133,7 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
 
     Private Sub TreeView_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TreeView.DoubleClick
 
-        If Mid(treeView.Nodes.Item(treeView.SelectedNode.Index).Text, 1, 16) = "Arquivo Gerado: " Then
+        If treeView.SelectedNode IsNot Nothing AndAlso Mid(treeView.Nodes.Item(treeView.SelectedNode.Index).Text, 1, 16) = "Arquivo Gerado: " Then
             System.Diagnostics.Process.Start(Split(treeView.Nodes.Item(treeView.SelectedNode.Index).Text, "Arquivo Gerado: ")(1))
         End If
 
@@ -463,7 +463,7 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
                 Str_Sql = "SELECT DS_FILIAL " & _
                           "FROM DBO.TBL_EMPRESAS_FILIAIS " & _
                           "WHERE CD_FILIAL = " & txt_Filial.Text & _
-                          " AND CD_EMPRESA = " & Codigo_Empresa
+                          " AND CD_EMPRESA = " & txt_Empresa.Text
 
                 rst_Consulta.Open(Str_Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
 
@@ -673,8 +673,6 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
 
             Try
 
-                Arquivo_Txt = New StreamWriter(Arquivo_Saida, False, Encoding.ASCII)
-
                 '» Verificacao antes da pesquisa
 
                 If IsDate(txt_DtInicial.Text) = False Then
@@ -693,19 +691,20 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
                     Call Provider_Erro(ErrorProvider, txt_Filial, "O Código da Filial é Obrigatório.")
                 End If
 
-                If Verifica_ErrorProvider(Me, ErrorProvider) Then
-
-                    MsgBox("Existem Campos que ainda não Foram Validados. Favor Corrigir!", vbExclamation, My.Application.Info.Title)
-                    Call Seta_Foco_Erro(ErrorProvider, Me)
-                    Arquivo_Txt.Close()
-                    Exit Sub
-                End If
-
                 If IsDate(txt_DtInicial.Text) And IsDate(txt_DtFinal.Text) Then
                     If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
                         Call Provider_Erro(ErrorProvider, txt_DtInicial, "Data Final deve ser Maior do que a Data Inicial.")
                     End If
                 End If
+
+                If Verifica_ErrorProvider(Me, ErrorProvider) Then
+
+                    MsgBox("Existem Campos que ainda não Foram Validados. Favor Corrigir!", vbExclamation, My.Application.Info.Title)
+                    Call Seta_Foco_Erro(ErrorProvider, Me)
+                    Exit Sub
+                End If
+
+                Arquivo_Txt = New StreamWriter(Arquivo_Saida, False, Encoding.ASCII)
 
                 Dim rst_Documentos As New ADODB.Recordset
                 Dim rst_Servicos As New ADODB.Recordset
@@ -714,7 +713,7 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
                 Dim Str_Sql As String = ""
                 Dim Str_Where As String = ""
                 Dim vCont As Long = 1
-                Static Inicio As Date = Now
+                Dim Inicio As Date = Now
                 Static Fim As Date
 
                 rst_Documentos.ActiveConnection = CnBanco
@@ -808,7 +807,7 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
                         If Len(Cnpj_Filial) = 14 Then
                             Arquivo_Txt.Write(Cnpj_Filial)                              ' CPF/CNPJ do Estabelecimento
                         Else
-                            Arquivo_Txt.Write(String.Format("{0,-50}", Mid(Cnpj_Filial, 1, 14))) ' CPF/CNPJ do Estabelecimento
+                            Arquivo_Txt.Write(String.Format("{0,-14}", Mid(Cnpj_Filial, 1, 14))) ' CPF/CNPJ do Estabelecimento
                         End If
                         Arquivo_Txt.Write(String.Format("{0,-50}", Mid(CStr(rst_Documentos("DS_FILIAL").Value), 1, 50))) ' Raz. Soc. do Estabelecimento
                         Arquivo_Txt.Write(Format(CDate(txt_DtInicial.Text), "ddMMyyyy"))                                 ' Data Inicial
@@ -942,7 +941,7 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
                                                     Arquivo_Txt.Write("0000000")
                                                 End If
                                                 'ALIQUOTA COM SOMENTE DUAS CASAS INTEIRAS
-                                                If IsNumeric(txt_Cidade.Text) = "4458" Then
+                                                If txt_Cidade.Text = "4458" Then
                                                     If rst_Servicos("AL_ISS").Value < "10" Then
                                                         valor = rst_Servicos("AL_ISS").Value
                                                         valor = Replace(Format(CDbl(rst_Servicos("AL_ISS").Value), "##.00"), ",", "")
@@ -975,7 +974,7 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
                                                 Arquivo_Txt.Write("0000000")
                                             End If
                                             'ALIQUOTA COM SOMENTE DUAS CASAS INTEIRAS
-                                            If IsNumeric(txt_Cidade.Text) = "4458" Then
+                                            If txt_Cidade.Text = "4458" Then
                                                 If rst_Servicos("AL_ISS").Value < "10" Then
                                                     valor = rst_Servicos("AL_ISS").Value
                                                     valor = Replace(Format(CDbl(rst_Servicos("AL_ISS").Value), "##.00"), ",", "")
@@ -1056,7 +1055,9 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
 
             Catch exc_erro As Exception
 
+                If Arquivo_Txt IsNot Nothing Then Arquivo_Txt.Close()
                 Arquivo_Txt = Nothing
+                Call Loading_Fim()
 
                 Call Trata_Erros(exc_erro.Message & vbNewLine & _
                                  "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
@@ -1550,7 +1551,9 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
 
             Catch exc_erro As Exception
 
+                If Arquivo_Txt IsNot Nothing Then Arquivo_Txt.Close()
                 Arquivo_Txt = Nothing
+                Call Loading_Fim()
 
                 Call Trata_Erros(exc_erro.Message & vbNewLine & _
                                  "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
