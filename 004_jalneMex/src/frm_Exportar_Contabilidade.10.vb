@@ -55,14 +55,14 @@ Partial Public Class frm_Exportar_Contabilidade
         ' Append is False, so the file is truncated. Encoding.Default is the machine's ANSI code
         ' page, so accented text depends on the Windows locale.
         Dim ts_Texto_Arquivo As New StreamWriter(st_File_Name, False, System.Text.Encoding.Default)
+        Dim rs_Saidas_Cupom_Fiscal As New ADODB.Recordset
+        Dim rs_Saidas_Cupom_Fiscal_Totais_Aliquota As New ADODB.Recordset
         Try
-            Dim rs_Saidas_Cupom_Fiscal As New ADODB.Recordset
-            Dim rs_Saidas_Cupom_Fiscal_Totais_Aliquota As New ADODB.Recordset
 
             Dim st_sql As String = ""
             Dim st_Filtro As String = ""
 
-            Static it_Inicio As DateTime = Now
+            Dim it_Inicio As DateTime = Now
             Dim it_Tempo_Total As TimeSpan
             Static it_Final As DateTime
 
@@ -151,8 +151,7 @@ Partial Public Class frm_Exportar_Contabilidade
                             If .RecordCount > 0 Then
 
                                 ProgressBar.Visible = True
-                                ProgressBar.Value = 0
-                                ProgressBar.Maximum = .RecordCount
+                                ProgressBar.Maximum = rs_Saidas_Cupom_Fiscal.RecordCount
 
                                 while .EOF = False
                                     st_Status.Text = "Aguarde... Cupom Fiscal Totais Aliquotas."
@@ -174,6 +173,7 @@ Partial Public Class frm_Exportar_Contabilidade
                             End If
                         end with
 
+                        ProgressBar.Value += 1
                         .MoveNext()
                     end while
                 end if
@@ -210,6 +210,9 @@ Partial Public Class frm_Exportar_Contabilidade
             ' Releases the file handle so the next run can overwrite it. Whatever was written
             ' before the error stays in the file.
             ts_Texto_Arquivo.Close()
+            If rs_Saidas_Cupom_Fiscal IsNot Nothing AndAlso rs_Saidas_Cupom_Fiscal.State = 1 Then rs_Saidas_Cupom_Fiscal.Close()
+            If rs_Saidas_Cupom_Fiscal_Totais_Aliquota IsNot Nothing AndAlso rs_Saidas_Cupom_Fiscal_Totais_Aliquota.State = 1 Then rs_Saidas_Cupom_Fiscal_Totais_Aliquota.Close()
+            Loading_Fim()
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
@@ -234,8 +237,8 @@ Partial Public Class frm_Exportar_Contabilidade
             Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
         End If
 
-        If IsDate(txt_DtFinal.Text) = False Then
-            Provider_Erro(ErrorProvider, txt_DtFinal, "O Data Inicial é Obrigatória.")
+        If IsDate(txt_DtInicial.Text) = False Then
+            Provider_Erro(ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
         End If
         If IsDate(txt_DtFinal.Text) = False Then
             Provider_Erro(ErrorProvider, txt_DtFinal, "O Data Final é Obrigatória.")
@@ -264,13 +267,13 @@ Partial Public Class frm_Exportar_Contabilidade
         ' during the export has no effect until the next run.
         Dim b_Desdobrar_Cto_Custos As Boolean = Busca_Campo_Tabela(Me.Name, "X_REGISTRO_O", "TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB", "CD_EMPRESA = " & txt_Empresa.Text, "")
         Dim ts_Texto_Arquivo As New StreamWriter(st_File_Name, False, System.Text.Encoding.Default)
+        Dim rs_Lancamentos_CTB As New ADODB.Recordset
+        Dim rs_Lancamentos_CTB_Desdobramento_Cto As New ADODB.Recordset
         Try
-            Dim rs_Lancamentos_CTB As New ADODB.Recordset
-            Dim rs_Lancamentos_CTB_Desdobramento_Cto As New ADODB.Recordset
             Dim st_sql As String = ""
             Dim st_Filtro As String = ""
 
-            Static it_Inicio As DateTime = Now
+            Dim it_Inicio As DateTime = Now
             Dim it_Tempo_Total As TimeSpan
             Static it_Final As DateTime
             Dim il_Historico_Contabil As Long
@@ -471,6 +474,10 @@ Partial Public Class frm_Exportar_Contabilidade
 
         Catch ex As Exception
             ts_Texto_Arquivo.Close()
+            If rs_Lancamentos_CTB IsNot Nothing AndAlso rs_Lancamentos_CTB.State = 1 Then rs_Lancamentos_CTB.Close()
+            If rs_Lancamentos_CTB_Desdobramento_Cto IsNot Nothing AndAlso rs_Lancamentos_CTB_Desdobramento_Cto.State = 1 Then rs_Lancamentos_CTB_Desdobramento_Cto.Close()
+            ProgressBar.Visible = False
+            Loading_Fim()
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
