@@ -55,13 +55,14 @@ Partial Public Class frm_Exportar_Contabilidade
         Call Loading_Inicia()
 
         ' False overwrites any previous file, and Encoding.Default writes in the system ANSI code
-        ' page. The writer is opened outside the Try block so the Catch block can still close it.
-        Dim _Writer As New StreamWriter(_NameOfFile, False, Encoding.Default)
+        ' page. The writer is declared outside the Try block so the Catch block can still close it.
+        Dim _Writer As StreamWriter = Nothing
+        Dim _rsLancContabil As New ADODB.Recordset
+        Dim _rsCustos As New ADODB.Recordset
 
         Try
 
-            Dim _rsLancContabil As New ADODB.Recordset
-            Dim _rsCustos As New ADODB.Recordset
+            _Writer = New StreamWriter(_NameOfFile, False, Encoding.Default)
 
             ' When this company setting is true, each entry is followed by its cost-centre lines.
             Dim _Flag_utilizaVlRateio As Boolean = CBool(Busca_Campo_Tabela(Me.Name,
@@ -387,7 +388,13 @@ Partial Public Class frm_Exportar_Contabilidade
 
             ' Closing the writer releases the file handle. Lines already written stay in the file,
             ' so it may be incomplete after an error.
-            _Writer.Close()
+            If _Writer IsNot Nothing Then _Writer.Close()
+
+            If _rsCustos IsNot Nothing AndAlso _rsCustos.State = 1 Then _rsCustos.Close()
+            If _rsLancContabil IsNot Nothing AndAlso _rsLancContabil.State = 1 Then _rsLancContabil.Close()
+
+            ProgressBar.Visible = False
+            Call Loading_Fim()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
 
