@@ -99,7 +99,7 @@ Partial Public Class frm_Exportar_Contabilidade
             Dim c_Cfop As String = ""
             Dim c_Observacao As String = ""
 
-            Static st_Inicio As Date = Now
+            Dim st_Inicio As Date = Now
             Static d_Fim As Date
             Dim d_Tempo As TimeSpan
 
@@ -190,6 +190,7 @@ Partial Public Class frm_Exportar_Contabilidade
                             c_Cpf_Cnpj = Replace(.Fields("NR_CPFCNPJ").Value, ".", "")
                             c_Cpf_Cnpj = Replace(c_Cpf_Cnpj, "-", "")
                             c_Cpf_Cnpj = Replace(c_Cpf_Cnpj, "/", "")
+                            c_Telefone = String.Empty
                             If Not IsDBNull(.Fields("NR_TELEFONE").Value) Then
                                 ' The phone number loses its hyphen and is cut to its first 8
                                 ' characters. For example, "3333-4444" becomes "33334444".
@@ -348,7 +349,7 @@ Partial Public Class frm_Exportar_Contabilidade
                         txt_Arquivo.Write(";")
                         txt_Arquivo.Write("")
                         txt_Arquivo.Write(";")
-                        txt_Arquivo.Write(Format(.Fields("DT_EMISSAO").Value, ""), "dd-MM-yyyy")
+                        txt_Arquivo.Write(Format(.Fields("DT_EMISSAO").Value, "dd-MM-yyyy"))
                         txt_Arquivo.Write(";")
                         ' Only status 2 exports the total, IPI base and IPI amount. Every other
                         ' status writes "0" in these three fields.
@@ -519,7 +520,7 @@ Partial Public Class frm_Exportar_Contabilidade
                                     txt_Arquivo.Write("1")
                                     txt_Arquivo.Write(";")
 
-                                    Dim vl_valor = If(rs_Cte.Fields("VL_CONTABIL").Value = 0, 0, rs_Cte.Fields("VL_CONTABIL").Value)
+                                    Dim vl_valor = If(.Fields("VL_CONTABIL").Value = 0, 0, .Fields("VL_CONTABIL").Value)
                                     If rs_Cte.Fields("CD_STATUS").Value = 2 Then
                                         ' A zero accounting value is written as a bare "0", not a
                                         ' formatted "0,0000".
@@ -819,7 +820,7 @@ Partial Public Class frm_Exportar_Contabilidade
                                         txt_Arquivo.Write(";")
                                         txt_Arquivo.Write(c_Ie_Nota)
                                         txt_Arquivo.Write(";")
-                                        txt_Arquivo.Write(Format(.Fields("DT_EMISSAO_NOTA").Value, ""), "dd-MM-yyyy")
+                                        txt_Arquivo.Write(Format(.Fields("DT_EMISSAO_NOTA").Value, "dd-MM-yyyy"))
                                         txt_Arquivo.Write(";")
                                         txt_Arquivo.Write(.Fields("CD_SINTEGRA_NOTA").Value)
                                         txt_Arquivo.Write(";")
@@ -885,7 +886,7 @@ Partial Public Class frm_Exportar_Contabilidade
             TreeView.Nodes.Add("Informações Arquivo Saída Conhecimento Frete.")
             TreeView.Nodes.Add("Arquivo Gerado: " & txt_Caminho_Arquivo.Text & "\" & c_Nome_Txt & ".txt")
             TreeView.Nodes.Add("Tempo decorrido: " & d_Tempo.TotalMinutes.ToString("0.000000") & " minutos e " & d_Tempo.TotalSeconds.ToString("0.000000") & " segundos")
-            TreeView.Nodes.Add("Número de Notas Geradas: " & rs_Cte.RecordCount + rs_Cte.RecordCount)
+            TreeView.Nodes.Add("Número de Notas Geradas: " & rs_Cte.RecordCount)
             TreeView.Nodes.Add("Operação Concluída com Sucesso.")
             TreeView.Nodes.Add("")
 
@@ -926,6 +927,9 @@ Partial Public Class frm_Exportar_Contabilidade
             ' The writer is closed on failure so the file handle is released. Lines written before
             ' the error remain in the file.
             txt_Arquivo.Close()
+            ProgressBar.Visible = False
+            Loading_Fim()
+            st_Status.Text = "Pronto."
             Trata_Erros(ex.Message & vbNewLine & _
                         "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
