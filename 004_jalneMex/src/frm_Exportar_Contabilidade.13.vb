@@ -103,7 +103,7 @@ Partial Public Class frm_Exportar_Contabilidade
                     e.Cancel = True
                 Else
                     ' When several rows match, only the first row's description is shown.
-                    lbl_SerieNF.Text = CnPesqTela("DS_SERIE").Value
+                    lbl_SerieNF.Text = Convert.ToString(CnPesqTela("DS_SERIE").Value)
                     Call Provider_Erro(Variaveis.ErrorProvider, txt_SerieNF, "")
                 End If
 
