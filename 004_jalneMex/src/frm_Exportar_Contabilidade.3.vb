@@ -29,7 +29,8 @@ Partial Public Class frm_Exportar_Contabilidade
             Dim RsDados As New ADODB.Recordset
             Dim RsPlano As New ADODB.Recordset
             Dim TcSQL As String = ""
-            Static TpInicio As DateTime = Now
+            Dim TpInicio As DateTime = Now
+            Dim TnGeradas As Integer = 0
             Static TpFinal As DateTime
             Dim TpCalculo As TimeSpan
 
@@ -94,6 +95,7 @@ Partial Public Class frm_Exportar_Contabilidade
                     RsPlano.Open(TcSQL, , 2, 1)
                     TcSQL = String.Empty
                     If RsPlano.RecordCount > 0 Then
+                        TnGeradas += 1
                         st_Status.Text = "Aguarde... Gerando Conta Contábil " + TcCNPJ & "."
                         Application.DoEvents()
 
@@ -126,7 +128,7 @@ Partial Public Class frm_Exportar_Contabilidade
             TreeView.Nodes.Add("Informações Arquivo Plano de Contas.")
             TreeView.Nodes.Add("Arquivo Gerado: " + txt_Caminho_Arquivo.Text + "\" + tNm_Arquivo + ".txt")
             TreeView.Nodes.Add("Tempo decorrido: " + TpCalculo.TotalMinutes.ToString("0.000000") + " minutos e " + TpCalculo.TotalSeconds.ToString("0.000000") + " segundos")
-            TreeView.Nodes.Add("Número de Entidades Geradas: " + CStr(RsDados.RecordCount))
+            TreeView.Nodes.Add("Número de Entidades Geradas: " + CStr(TnGeradas))
             TreeView.Nodes.Add("Operação Concluída com Sucesso.")
             TreeView.Nodes.Add("")
 
@@ -151,6 +153,8 @@ Partial Public Class frm_Exportar_Contabilidade
             st_Status.Text = "Pronto."
         Catch ERRO As Exception
             TwFile.Close()
+            ProgressBar.Visible = False
+            Call Loading_Fim()
             MsgBox("Ocorreu uma Falha [CNPJ/CPF]: " + TcCNPJ, vbCritical, My.Application.Info.Title)
             Call Trata_Erros(ERRO.Message & vbNewLine + "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
@@ -164,7 +168,7 @@ Partial Public Class frm_Exportar_Contabilidade
         End If
 
 
-        Dim TwFile As StreamWriter = New StreamWriter(TcFileBuy, False, System.Text.Encoding.Default)
+        Dim TwFile As StreamWriter = Nothing
         Try
             If Not IsDate(txt_DtInicial.Text) Then
                 Provider_Erro(ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
@@ -183,7 +187,6 @@ Partial Public Class frm_Exportar_Contabilidade
             If Verifica_ErrorProvider(Me, ErrorProvider) = True Then
                 MsgBox("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", vbExclamation, My.Application.Info.Title)
                 Call Seta_Foco_Erro(ErrorProvider, Me)
-                TwFile.Close()
                 Exit Sub
             End If
 
@@ -191,7 +194,7 @@ Partial Public Class frm_Exportar_Contabilidade
             Dim TcSQL As String = ""
             Dim TcCondicao As String = ""
 
-            Static TpInicio As DateTime = Now
+            Dim TpInicio As DateTime = Now
             Static TpFinal As DateTime
             Dim TpCalculo As TimeSpan
 
@@ -211,9 +214,10 @@ Partial Public Class frm_Exportar_Contabilidade
                 TcSQL = String.Empty
                 If .RecordCount = 0 Then
                     MsgBox("Nenhum Registro Encontrado. Verifique seus Critérios de Pesquisa.", vbCritical, My.Application.Info.Title)
-                    TwFile.Close()
                     Exit Sub
                 End If
+
+                TwFile = New StreamWriter(TcFileBuy, False, System.Text.Encoding.Default)
 
                 Call Loading_Inicia()
 
@@ -290,7 +294,7 @@ Partial Public Class frm_Exportar_Contabilidade
             Call Loading_Fim()
             st_Status.Text = "Pronto."
         Catch ERRO As Exception
-            TwFile.Close()
+            If TwFile IsNot Nothing Then TwFile.Close()
             Call Trata_Erros(ERRO.Message & vbNewLine + "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
