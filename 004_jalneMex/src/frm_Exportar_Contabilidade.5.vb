@@ -85,12 +85,12 @@ Partial Public Class frm_Exportar_Contabilidade
                 Dim st_DS_Observacao_RegC As String = ""
 
                 Dim ts As TimeSpan
-                ' Static keeps this value between calls on the same form. It is set to Now only on
-                ' the first call and set again at the end of each completed run. The elapsed time
-                ' shown therefore counts from the first call, or from the end of the previous
-                ' completed run.
+                ' Static keeps this value between calls on the same form. It is set to Now at the
+                ' start of every call, so the elapsed time shown counts from the start of this
+                ' run.
                 Static dt_Inicio As DateTime = Now
                 Static dt_Fim As DateTime
+                dt_Inicio = Now
 
                 ' Client-side cursors make RecordCount hold the real row count. The empty checks,
                 ' the progress-bar maximums and the final note count all read it. Under
@@ -367,9 +367,9 @@ Partial Public Class frm_Exportar_Contabilidade
                             strWriter.Write(";") 'Delimitador
                             strWriter.Write(.Fields("DS_SUBSERIE").Value) 'RegC_DS_SubSerie
                             strWriter.Write(";") 'Delimitador
-                            strWriter.Write(Format(.Fields("DT_ENTRADA").Value, ""), "dd-MM-yyyy")
+                            strWriter.Write(Format(.Fields("DT_ENTRADA").Value, "dd-MM-yyyy"))
                             strWriter.Write(";") 'Delimitador
-                            strWriter.Write(Format(.Fields("DT_EMISSAO").Value, ""), "dd-MM-yyyy")
+                            strWriter.Write(Format(.Fields("DT_EMISSAO").Value, "dd-MM-yyyy"))
                             strWriter.Write(";") 'Delimitador
                             strWriter.Write(.Fields("VL_TOTAL").Value) 'RegC_VL_Total
                             strWriter.Write(";") 'Delimitador
@@ -596,6 +596,7 @@ Partial Public Class frm_Exportar_Contabilidade
                                                 st_Vl_BaseICMS_OutrosIsentos_F_IMPOSTO_RETIDO = .Fields("VL_TOTAL").Value
                                             Else
                                                 st_Vl_Despesas_RegC = 0
+                                                st_Vl_BaseICMS_OutrosIsentos_F_IMPOSTO_RETIDO = 0
                                             End If
 
                                             ' This runs after the IPI check, so a status-4 note
@@ -907,9 +908,9 @@ Partial Public Class frm_Exportar_Contabilidade
                             strWriter.Write(";") 'Delimitador
                             strWriter.Write(.Fields("DS_SUBSERIE").Value) 'RegC_DS_SubSerie
                             strWriter.Write(";") 'Delimitador
-                            strWriter.Write(Format(CDate(.Fields("DT_ENTRADA").Value), ""), "ddMMyyyy")
+                            strWriter.Write(Format(CDate(.Fields("DT_ENTRADA").Value), "ddMMyyyy"))
                             strWriter.Write(";") 'Delimitador
-                            strWriter.Write(Format(CDate(.Fields("DT_EMISSAO").Value), ""), "ddMMyyyy")
+                            strWriter.Write(Format(CDate(.Fields("DT_EMISSAO").Value), "ddMMyyyy"))
                             strWriter.Write(";") 'Delimitador
                             ' For issued notes, only CD_STATUS 2 writes the real total, IPI base
                             ' and IPI value. Any other status writes "0" in these three columns.
@@ -1043,6 +1044,9 @@ Partial Public Class frm_Exportar_Contabilidade
 
                                                 st_Vl_BaseICMS_OutrosIsentos = 0
                                             End If
+                                        Else
+                                            st_Vl_BaseICMS_OutrosIsentos = 0
+                                            st_Vl_Excedente_BaseICMS = 0
                                         End If
 
                                         ' This sits after the split so that CD_STATUS 4 always
@@ -1193,6 +1197,7 @@ Partial Public Class frm_Exportar_Contabilidade
                                                 st_Vl_BaseICMS_OutrosIsentos_F_IMPOSTO_RETIDO = .Fields("VL_TOTAL").Value
                                             Else
                                                 st_Vl_Despesas_RegC = 0
+                                                st_Vl_BaseICMS_OutrosIsentos_F_IMPOSTO_RETIDO = 0
                                             End If
 
                                             strWriter.Write("F") 'Intervalo entre 1 a 1
@@ -1344,8 +1349,8 @@ Partial Public Class frm_Exportar_Contabilidade
                 TreeView.Nodes.Add("Operação Concluída com Sucesso.")
                 TreeView.Nodes.Add("")
 
-                ' Since dt_Inicio is Static, this sets the point the next call on this form
-                ' measures from.
+                ' Since dt_Inicio is Static, this value is kept until the next call on this form
+                ' sets it again at its start.
                 dt_Inicio = Now
 
                 ts = dt_Inicio.Subtract(dt_Inicio)
