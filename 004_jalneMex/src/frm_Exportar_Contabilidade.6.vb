@@ -41,6 +41,7 @@ Partial Public Class frm_Exportar_Contabilidade
     End Sub
 
     Private Function Busca_Codigo_Empresa_Mivorio_Filial() As Integer
+        Dim RsArquivo_Texto As New Recordset ''Define o objeto Recordset como um novo objeto do ADO
         Try
 
             Variaveis.st_Status.Text = "Aguarde... Buscando Código da Empresa Mivorio."
@@ -48,7 +49,6 @@ Partial Public Class frm_Exportar_Contabilidade
             Application.DoEvents()
 
             Dim MSQL As String                   ''Comando a ser executado no banco de dados
-            Dim RsArquivo_Texto As New Recordset ''Define o objeto Recordset como um novo objeto do ADO
 
             ''Dimensiona o objeto Recordset para só leitura
             RsArquivo_Texto.ActiveConnection = Variaveis.CnBanco
@@ -70,6 +70,8 @@ Partial Public Class frm_Exportar_Contabilidade
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
             ' After an error the function returns 0, the same as when no company is found.
             Exit Function
+        Finally
+            If RsArquivo_Texto.State <> ObjectStateEnum.adStateClosed Then RsArquivo_Texto.Close()
         End Try
     End Function
 
