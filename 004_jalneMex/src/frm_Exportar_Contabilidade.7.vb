@@ -86,18 +86,18 @@ Partial Public Class frm_Exportar_Contabilidade
         ' file as it was. False overwrites an existing Saidas.txt. Encoding.Default is the system
         ' ANSI code page, not UTF-8.
         Dim sw_Arquivo As New StreamWriter(st_Arquivo_Entidades, False, System.Text.Encoding.Default)
+        Dim rs As New Recordset
+        Dim Rst_Notas As New Recordset
+        Dim Rst_Notas_C As New Recordset
+        Dim Rst_Notas_D As New Recordset
+        Dim Rst_Notas_Itens As New Recordset
+        Dim Rst_Notas_Itens_Servicos As New Recordset
+        Dim Rst_Notas_F As New Recordset
+        Dim Rst_Registro_H As New Recordset
+        Dim Rst_Registro_O As New Recordset
+        Dim Rst_Registro_R As New Recordset
 
         Try
-            Dim rs As New Recordset
-            Dim Rst_Notas As New Recordset
-            Dim Rst_Notas_C As New Recordset
-            Dim Rst_Notas_D As New Recordset
-            Dim Rst_Notas_Itens As New Recordset
-            Dim Rst_Notas_Itens_Servicos As New Recordset
-            Dim Rst_Notas_F As New Recordset
-            Dim Rst_Registro_H As New Recordset
-            Dim Rst_Registro_O As New Recordset
-            Dim Rst_Registro_R As New Recordset
 
             Dim st_SQL As String = ""
             Dim st_Filtro As String = ""
@@ -117,9 +117,8 @@ Partial Public Class frm_Exportar_Contabilidade
             Dim st_CFOP As String = ""
             Dim st_Complemento_Notas As String = ""
 
-            ' Static: the start time is set on the first call only. After that it keeps whatever
-            ' the method last stored in it, across calls.
-            Static dt_Inicio As Date = Now
+            ' The start time is taken at each call.
+            Dim dt_Inicio As Date = Now
             Static dt_Fim As Date
             Dim ts As TimeSpan
 
@@ -229,6 +228,7 @@ Partial Public Class frm_Exportar_Contabilidade
                             st_NrCnpj_Baixa = Replace(st_NrCnpj_Baixa, "-", "")
                             st_NrCnpj_Baixa = Replace(st_NrCnpj_Baixa, "/", "")
 
+                            st_NrTelefone_Baixa = String.Empty
                             If Not IsDBNull(.Fields("NR_TELEFONE").Value) Then
                                 ' Dashes are removed and the number is cut to its first 8
                                 ' characters. "3333-4444" becomes "33334444", and "99999-8888"
@@ -2105,6 +2105,9 @@ Partial Public Class frm_Exportar_Contabilidade
             If Rst_Notas_C.State = ADODB.ObjectStateEnum.adStateOpen Then Rst_Notas_C.Close()
             Rst_Notas_C = Nothing
 
+            If Rst_Notas_D.State = ADODB.ObjectStateEnum.adStateOpen Then Rst_Notas_D.Close()
+            Rst_Notas_D = Nothing
+
             If Rst_Notas_Itens.State = ADODB.ObjectStateEnum.adStateOpen Then Rst_Notas_Itens.Close()
             Rst_Notas_Itens = Nothing
 
@@ -2123,6 +2126,9 @@ Partial Public Class frm_Exportar_Contabilidade
             If Rst_Registro_O.State = ADODB.ObjectStateEnum.adStateOpen Then Rst_Registro_O.Close()
             Rst_Registro_O = Nothing
 
+            If Rst_Registro_R.State = ADODB.ObjectStateEnum.adStateOpen Then Rst_Registro_R.Close()
+            Rst_Registro_R = Nothing
+
             '-----------------------------------------------------
             'Seta Variáveis de Tempo de Execução.
             '-----------------------------------------------------
@@ -2134,6 +2140,12 @@ Partial Public Class frm_Exportar_Contabilidade
             ' Closing here flushes the lines already written, so a failed run leaves a partial
             ' Saidas.txt behind.
             sw_Arquivo.Close()
+            For Each rst As Recordset In New Recordset() {rs, Rst_Notas, Rst_Notas_C, Rst_Notas_D, Rst_Notas_Itens, Rst_Notas_Itens_Servicos, Rst_Notas_F, Rst_Registro_H, Rst_Registro_O, Rst_Registro_R}
+                If rst IsNot Nothing AndAlso rst.State = ADODB.ObjectStateEnum.adStateOpen Then rst.Close()
+            Next
+            ProgressBar.Visible = False
+            Call Loading_Fim()
+            st_Status.Text = "Pronto."
             ' The method name is added to the message so the error can be traced to this export.
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
