@@ -114,8 +114,8 @@ Partial Public Class frm_Exportar_Contabilidade
 
                     Exit Sub
                 Else
-                    If Not IsDate(Me.txt_DtFinal.Text) Then
-                        Me.txt_DtFinal.Text = Me.txt_DtFinal.Text
+                    If Not IsDate(Me.txt_DtInicial.Text) Then
+                        Me.txt_DtInicial.Text = Me.txt_DtFinal.Text
                     End If
                 End If
             Else
