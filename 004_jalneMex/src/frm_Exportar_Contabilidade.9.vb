@@ -60,11 +60,12 @@ Partial Public Class frm_Exportar_Contabilidade
         End If
 
         ' False overwrites the file on every run. Encoding.Default is the system ANSI code page.
-        ' This line sits outside the Try, so a failure to open the file is not handled by the
-        ' Catch below.
-        Dim objArquivoSaidas As StreamWriter = New StreamWriter(st_Diretorio, False, Encoding.Default)
+        ' The file is opened inside the Try, so a failure to open it is handled by the Catch
+        ' below.
+        Dim objArquivoSaidas As StreamWriter = Nothing
 
         Try
+            objArquivoSaidas = New StreamWriter(st_Diretorio, False, Encoding.Default)
             Dim rs_cupom_fiscal_cabecalho As ADODB.Recordset = New ADODB.Recordset
             Dim rs_cupom_fiscal_detalhe As ADODB.Recordset = New ADODB.Recordset
             Dim rs_cupom_fiscal_detalhe_itens As ADODB.Recordset = New ADODB.Recordset
@@ -84,10 +85,8 @@ Partial Public Class frm_Exportar_Contabilidade
             Dim st_DS_CPF_CNPJ_Empresa As String = ""
             Dim st_Reducao_Z As String = ""
 
-            ' Static: the initializer runs only on the first call for this form instance. Later
-            ' calls start from the value stored at the end of the previous run, which is why it is
-            ' reassigned there.
-            Static dt_InicioImportacao As Date = Now
+            ' The start time is taken at the beginning of every call.
+            Dim dt_InicioImportacao As Date = Now
             Static dt_TerminoImportacao As Date
             Dim ts_TempoDecorrido As TimeSpan
 
@@ -386,16 +385,16 @@ Partial Public Class frm_Exportar_Contabilidade
 
                                 If rs_cupom_fiscal_detalhe_itens.Fields("VL_BASE_ICMS").Value <> rs_cupom_fiscal_detalhe_itens.Fields("VL_TOTAL").Value Then
                                     If rs_cupom_fiscal_detalhe_itens.Fields("CD_INTF_BASE_ICMS").Value = 1 Then
-                                        IntBaseICMS = rs_cupom_fiscal_detalhe_itens.Fields("VL_CONTABIL").Value - rs_cupom_fiscal_detalhe_itens.Fields("VL_BASE_ICMS").Value
-                                        IntIsentasICMS = 0
+                                        IntBaseICMS_PDV = rs_cupom_fiscal_detalhe_itens.Fields("VL_CONTABIL").Value - rs_cupom_fiscal_detalhe_itens.Fields("VL_BASE_ICMS").Value
+                                        IntIsentasICMS_PDV = 0
                                     Else
-                                        IntIsentasICMS = rs_cupom_fiscal_detalhe_itens.Fields("VL_CONTABIL").Value - rs_cupom_fiscal_detalhe_itens.Fields("VL_BASE_ICMS").Value
-                                        IntBaseICMS = 0
+                                        IntIsentasICMS_PDV = rs_cupom_fiscal_detalhe_itens.Fields("VL_CONTABIL").Value - rs_cupom_fiscal_detalhe_itens.Fields("VL_BASE_ICMS").Value
+                                        IntBaseICMS_PDV = 0
                                     End If
                                 End If
 
                                 If rs_cupom_fiscal_cabecalho.Fields("CD_STATUS").Value = 4 Then
-                                    IntIsentasICMS_PDV = 0
+                                    IntBaseICMS_PDV = 0
                                     IntIsentasICMS_PDV = 0
                                 End If
                                 'Fim PDV
@@ -404,6 +403,7 @@ Partial Public Class frm_Exportar_Contabilidade
                                     IntBaseIPI_PDV = rs_cupom_fiscal_detalhe_itens.Fields("VL_TOTAL").Value
                                 Else
                                     IntIPIIsentas_PDV = 0
+                                    IntBaseIPI_PDV = 0
                                 End If
 
                                 ' A header with CD_STATUS 4 zeroes both IPI fields for every item
@@ -625,7 +625,7 @@ Partial Public Class frm_Exportar_Contabilidade
             TreeView.Nodes.Add("Operação Concluída com Sucesso.")
             TreeView.Nodes.Add("")
 
-            ' The Static start time is reset here, so the next call measures from this moment.
+            ' The start time is reset here.
             dt_InicioImportacao = Now
             ts_TempoDecorrido = dt_InicioImportacao.Subtract(dt_InicioImportacao)
             ts_TempoDecorrido = New TimeSpan
@@ -666,7 +666,10 @@ Partial Public Class frm_Exportar_Contabilidade
             st_Status.Text = "Pronto."
         Catch ex As Exception
             ' Whatever was written before the error stays in the file, which is left incomplete.
-            objArquivoSaidas.Close()
+            If objArquivoSaidas IsNot Nothing Then
+                objArquivoSaidas.Close()
+            End If
+            Call Loading_Fim()
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
