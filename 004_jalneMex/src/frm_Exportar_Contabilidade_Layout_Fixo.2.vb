@@ -8,8 +8,9 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
 
     Private Sub btn_PesqArquivo_Click(sender As Object, e As EventArgs) Handles btn_PesqArquivo.Click
         Try
-            fdb_DestinoArquivo.ShowDialog()
-            txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+            If fdb_DestinoArquivo.ShowDialog() = DialogResult.OK Then
+                txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+            End If
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
@@ -135,6 +136,7 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
     End Sub
 
     Private Function Busca_Codigo_Empresa_Mivorio_Filial() As Integer
+        Dim Tabela As New ADODB.Recordset
         Try
 
             st_Status.Text = "Aguarde... Buscando Código da Empresa Mivorio."
@@ -143,7 +145,6 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
 
             Dim Mensagem As String 'Agora esta variavel servira para armazenar o comando sql
 
-            Dim Tabela As New ADODB.Recordset
 
 
             Tabela.ActiveConnection = CnBanco
@@ -167,6 +168,8 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+        Finally
+            If Tabela.State = 1 Then Tabela.Close()
         End Try
 
     End Function
