@@ -24,12 +24,6 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
 
         Dim Caminho_Arquivo = (txt_Caminho_Arquivo.Text & "\" & NomeArquivo & ".txt")
 
-        ' The folder is created before the fields are validated, so a run rejected below can still
-        ' leave the directory behind.
-        If System.IO.Directory.Exists(txt_Caminho_Arquivo.Text) = False Then
-            System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
         If Not IsDate(txt_DtInicial.Text) Then Core.Procedures.Provider_Erro(Variaveis.ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
         If Not IsDate(txt_DtFinal.Text) Then Core.Procedures.Provider_Erro(Variaveis.ErrorProvider, txt_DtFinal, "O Data Final é Obrigatória.")
         If Not IsNumeric(txt_Empresa.Text) Then Core.Procedures.Provider_Erro(Variaveis.ErrorProvider, txt_Empresa, "O Código da Empresa é Obrigatório.")
@@ -51,38 +45,43 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
 
         Core.Procedures.Loading_Inicia()
 
-        ' False overwrites any file of the same name, so a run that fails part way leaves only
-        ' what was written before the failure. Encoding.UTF8 puts a byte order mark at the start
-        ' of the file. Field widths below are counted in characters; an accented letter takes two
-        ' bytes in UTF-8, so a line's byte length can be larger than its character width.
-        Dim file As New IO.StreamWriter(Caminho_Arquivo, False, System.Text.Encoding.UTF8)
+        Dim file As IO.StreamWriter = Nothing
+        Dim rst_Lancamentos_Diarios_Saidas As New Recordset,
+            rst_Lancamentos_Diarios_Entradas As New Recordset,
+            rst_Cheques_Recebidos_Movimentacao As New Recordset,
+            rst_Lancamentos_Diarios As New Recordset,
+            rst_Contas_APagar_Baixas As New Recordset,
+            rst_Contas_AReceber_Baixas_Juros As New Recordset,
+            rst_Contas_APagar As New Recordset,
+            rst_Contas_AReceber As New Recordset,
+            rst_Empresa As New Recordset,
+            rst_Plano_Contas As New Recordset,
+            rst_Conta As New Recordset,
+            rst_Terceiros As New Recordset,
+            rst_Entidades As New Recordset,
+            str_SQL As String,
+            str_Complemento_SQL As String,
+            str_Codigo_Historico As String = String.Empty,
+            lng_Codigo_Historico As Long,
+            lng_Quantidade_Lancamentos As Long,
+            sp_Tempo As TimeSpan
 
         Try
-            Dim rst_Lancamentos_Diarios_Saidas As New Recordset,
-                rst_Lancamentos_Diarios_Entradas As New Recordset,
-                rst_Cheques_Recebidos_Movimentacao As New Recordset,
-                rst_Lancamentos_Diarios As New Recordset,
-                rst_Contas_APagar_Baixas As New Recordset,
-                rst_Contas_AReceber_Baixas_Juros As New Recordset,
-                rst_Contas_APagar As New Recordset,
-                rst_Contas_AReceber As New Recordset,
-                rst_Empresa As New Recordset,
-                rst_Plano_Contas As New Recordset,
-                rst_Conta As New Recordset,
-                rst_Terceiros As New Recordset,
-                rst_Entidades As New Recordset,
-                str_SQL As String,
-                str_Complemento_SQL As String,
-                str_Codigo_Historico As String = String.Empty,
-                lng_Codigo_Historico As Long,
-                lng_Quantidade_Lancamentos As Long,
-                sp_Tempo As TimeSpan
+            ' The folder is created only after the fields are validated, so a rejected run does
+            ' not leave the directory behind.
+            If System.IO.Directory.Exists(txt_Caminho_Arquivo.Text) = False Then
+                System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            ' False overwrites any file of the same name, so a run that fails part way leaves only
+            ' what was written before the failure. Encoding.UTF8 puts a byte order mark at the start
+            ' of the file. Field widths below are counted in characters; an accented letter takes two
+            ' bytes in UTF-8, so a line's byte length can be larger than its character width.
+            file = New IO.StreamWriter(Caminho_Arquivo, False, System.Text.Encoding.UTF8)
 
             Dim lng_Sequencial As Long = 1, str_CPFCNPJ As String = String.Empty, valor As String = String.Empty
 
-            ' Static keeps cm between calls on this form instance; the initializer runs only on
-            ' the first call.
-            Static cm As DateTime = Now
+            Dim cm As DateTime = Now
             Static cm_Final As DateTime
 
             ' Client-side cursors make RecordCount return the real row count. The `.RecordCount >
@@ -1478,6 +1477,12 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
             If rst_Contas_APagar.State = 1 Then rst_Contas_APagar.Close()
             rst_Contas_APagar = Nothing
 
+            If rst_Contas_AReceber.State = 1 Then rst_Contas_AReceber.Close()
+            rst_Contas_AReceber = Nothing
+
+            If rst_Cheques_Recebidos_Movimentacao.State = 1 Then rst_Cheques_Recebidos_Movimentacao.Close()
+            rst_Cheques_Recebidos_Movimentacao = Nothing
+
             If rst_Plano_Contas.State = 1 Then rst_Plano_Contas.Close()
             rst_Plano_Contas = Nothing
 
@@ -1507,7 +1512,13 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
         Catch ex As Exception
             ' Closing releases the file handle, and the lines written before the error stay in the
             ' file.
-            file.Close()
+            If file IsNot Nothing Then file.Close()
+            For Each rst As Recordset In New Recordset() {rst_Lancamentos_Diarios_Saidas, rst_Lancamentos_Diarios_Entradas, rst_Cheques_Recebidos_Movimentacao, rst_Lancamentos_Diarios, rst_Contas_APagar_Baixas, rst_Contas_AReceber_Baixas_Juros, rst_Contas_APagar, rst_Contas_AReceber, rst_Empresa, rst_Plano_Contas, rst_Conta, rst_Terceiros, rst_Entidades}
+                If rst IsNot Nothing AndAlso rst.State = 1 Then rst.Close()
+            Next
+            ProgressBar.Visible = False
+            Core.Procedures.Loading_Fim()
+            Variaveis.st_Status.Text = "Pronto."
             ' The method name is added to the message so the error handler shows where it came
             ' from.
             Core.Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
