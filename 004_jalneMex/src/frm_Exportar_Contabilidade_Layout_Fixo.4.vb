@@ -434,7 +434,7 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
             End If
             ' Append is False, so an existing file of the same name is overwritten.
             ' Encoding.Default writes in the machine's ANSI code page, not UTF-8.
-            Dim objStream As New StreamWriter(arquivoExportacao, False, Encoding.Default)
+            Using objStream As New StreamWriter(arquivoExportacao, False, Encoding.Default)
 
             ' The field texts go in as typed; the dates are in the shape Format_Data left them.
             Dim prosoft = New TalneTix.Negocios.Exportacoes.Prosoft.Prosoft(origens, txt_Empresa.Text, txt_Filial.Text, txt_DtInicial.Text, txt_DtFinal.Text)
@@ -461,6 +461,7 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
 
             dataHoraInicio = Now()
             tempDecorrido = dataHoraInicio.Subtract(dataHoraInicio)
+            End Using
 
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & MethodBase.GetCurrentMethod.Name, Me.Name)
