@@ -13,10 +13,11 @@ Public Class frm_Exportar_FCI
     Private Sub btn_PesqArquivo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_PesqArquivo.Click
         Try
 
-            fdb_DestinoArquivo.ShowDialog()
-            ' The dialog result is not checked. After Cancel, SelectedPath keeps its previous
-            ' value, which is empty before the first choice.
-            txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+            ' The path is taken only when a folder is confirmed. After Cancel, the current path
+            ' stays as it is.
+            If fdb_DestinoArquivo.ShowDialog() = DialogResult.OK Then
+                txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+            End If
         Catch excecao As Exception
             Trata_Erros(excecao.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
@@ -317,7 +318,7 @@ Public Class frm_Exportar_FCI
                     Rst.ActiveConnection = Variaveis.CnBanco
                     Rst.CursorLocation = CursorLocationEnum.adUseClient
 
-                    Sql = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa
+                    Sql = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & txt_Empresa.Text
 
                     Rst.Open(Sql, , 2, 1)
                     Sql = String.Empty
@@ -521,19 +522,27 @@ Public Class frm_Exportar_FCI
         Dim Nm_Arquivo As String = "FCI"
         Dim Caminho As String = txt_Caminho_Arquivo.Text & "\" & Nm_Arquivo & ".txt"
 
-        ' CreateDirectory also creates any missing parent folders in the path.
-        If Not IO.Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
-        ' Opening with append False empties any existing FCI.txt at once, before any query runs.
-        ' Encoding.UTF8 makes the writer put a byte-order mark at the start. The writer is created
-        ' before the Try, so an error while opening it is not caught in this method.
-        Dim oWrite As System.IO.StreamWriter = New System.IO.StreamWriter(Caminho, False, System.Text.Encoding.UTF8)
+        Dim oWrite As System.IO.StreamWriter = Nothing
 
         Try
-            Dim Rst_1 = New Recordset
-            Dim rst_Count = New Recordset
+            ' CreateDirectory also creates any missing parent folders in the path.
+            If Not IO.Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            ' Opening with append False empties any existing FCI.txt at once, before any query runs.
+            ' Encoding.UTF8 makes the writer put a byte-order mark at the start. An error while
+            ' creating the folder or opening the writer is reported and ends the export.
+            oWrite = New System.IO.StreamWriter(Caminho, False, System.Text.Encoding.UTF8)
+        Catch excecao As Exception
+            Trata_Erros(excecao.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+            Exit Sub
+        End Try
+
+        Dim Rst_1 = New Recordset
+        Dim rst_Count = New Recordset
+
+        Try
 
             Dim Sql As String
 
@@ -576,11 +585,11 @@ Public Class frm_Exportar_FCI
             If IsNumeric(txt_Produto.Text) Then sWhere_5020 = sWhere_5020 & " AND (CD_MATERIAL = " & txt_Produto.Text & ") "
 
             Dim sWhere_Data As String = String.Empty
-            ' The start date begins at 00:00 and the end date at 23:59, so both whole days are
-            ' included. The dates are written year first, so the SQL text does not depend on the
-            ' screen's date order.
+            ' The start date begins at 00:00 and the end date runs up to the start of the next day,
+            ' so both whole days are included. The dates are written year first, so the SQL text
+            ' does not depend on the screen's date order.
             sWhere_Data = " AND (DT_ATUALIZACAO >= CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text & " 00:00"), "yyyy-MM-dd HH:mm") & "', 102) ) AND "
-            sWhere_Data = sWhere_Data & " (DT_ATUALIZACAO <= CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text & " 23:59"), "yyyy-MM-dd HH:mm") & "', 102) )"
+            sWhere_Data = sWhere_Data & " (DT_ATUALIZACAO < CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text).AddDays(1), "yyyy-MM-dd HH:mm") & "', 102) )"
 
             sWhere_5020 = sWhere_5020 & sWhere_Data
 
@@ -697,15 +706,15 @@ Public Class frm_Exportar_FCI
             oWrite.Write("|")
             oWrite.Write("0000")
             oWrite.Write("|")
-            ' One 0000 line and one 0010 line are written per file.
-            oWrite.Write(1)
+            ' One 0000 line and one 0010 line are written when block 0 is written.
+            oWrite.Write(If(TotLinhas_5020 > 0, 1, 0))
             oWrite.WriteLine()
 
             oWrite.Write("9900")
             oWrite.Write("|")
             oWrite.Write("0010")
             oWrite.Write("|")
-            oWrite.Write(1)
+            oWrite.Write(If(TotLinhas_5020 > 0, 1, 0))
             oWrite.WriteLine()
 
             oWrite.Write("9900")
@@ -713,7 +722,7 @@ Public Class frm_Exportar_FCI
             oWrite.Write("5020")
             oWrite.Write("|")
             ' Subtracting the 5001 and 5990 lines leaves the number of 5020 lines.
-            oWrite.Write(TotLinhas_5020 - 2)
+            oWrite.Write(If(TotLinhas_5020 > 0, TotLinhas_5020 - 2, 0))
             oWrite.WriteLine()
 
             oWrite.Write("9990")
@@ -725,8 +734,8 @@ Public Class frm_Exportar_FCI
             oWrite.Write("9999")
             oWrite.Write("|")
             ' Whole file: 4 (block 0) + TotLinhas_5020 (block 5) + 6 (the five block-9 lines and
-            ' this 9999). With 3 products that is 4 + 5 + 6 = 15.
-            oWrite.Write(TotLinhas + TotLinhas_5020 + 6)
+            ' this 9999). With 3 products that is 4 + 5 + 6 = 15. Without blocks 0 and 5 it is 6.
+            oWrite.Write(If(TotLinhas_5020 > 0, TotLinhas + TotLinhas_5020, 0) + 6)
             oWrite.WriteLine()
 
             TreeView.Nodes.Add("Informações Arquivo.")
@@ -745,6 +754,7 @@ Public Class frm_Exportar_FCI
 
             If Rst_1.State = 1 Then Rst_1.Close()
             Rst_1 = Nothing
+            If rst_Count.State = 1 Then rst_Count.Close()
 
             Sql = String.Empty
             sWhere_5020 = String.Empty
@@ -758,6 +768,8 @@ Public Class frm_Exportar_FCI
             ' Releases the file handle after a failure. Whatever was written before the error
             ' stays in FCI.txt.
             oWrite.Close()
+            If Rst_1 IsNot Nothing AndAlso Rst_1.State = 1 Then Rst_1.Close()
+            If rst_Count.State = 1 Then rst_Count.Close()
             Trata_Erros(excecao.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
