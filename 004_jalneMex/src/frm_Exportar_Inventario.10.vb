@@ -274,7 +274,7 @@ Partial Public Class frm_Exportar_Inventario
                     ' follow.
                     ds_Texto = "|0|1|----UF----|"
 
-                    ds_Texto += "|0|2|DATA_SAIDA|NOTA_FISCAL-NUMERO_SERIE|CODIGO_PRODUTO|DESC_PRODUTO|QUANTIA|VL_PRODUTOS_SERVICOS|"
+                    ds_Texto += vbNewLine & "|0|2|DATA_SAIDA|NOTA_FISCAL-NUMERO_SERIE|CODIGO_PRODUTO|DESC_PRODUTO|QUANTIA|VL_PRODUTOS_SERVICOS|"
 
                     ds_Texto += vbNewLine & "|0|3|DATA_ULTIMA_COMPRA|NR_FISCAL-NR_SERIE|CNPJ|VL_ULTIMA_COMPRA|ALIQ_DO_IPI|ALIQ_MARGEM_SUBST|VALOR_ICMS|VALOR_ICMS_SUBST|VALOR_RESTITUICAO|"
 
@@ -285,6 +285,9 @@ Partial Public Class frm_Exportar_Inventario
                 Else
                     ' With no state, no header is written and the routine stops after the message.
                     rs_Pai.Close()
+                    sr_Arquivo.Close()
+                    rs_OutrasNotas.Close()
+                    RS.Close()
 
                     Loading_Fim()
 
@@ -411,6 +414,8 @@ Partial Public Class frm_Exportar_Inventario
                                             ' hide every later match.
                                             rs_OutrasNotas.MoveFirst()
                                             RS.MoveFirst()
+                                            ds_emissao = String.Empty
+                                            ds_ultima_comp = String.Empty
 
                                             rs_OutrasNotas.Find("CD_ENTRADA = " & .Fields("CD_LANCAMENTO").Value & "", , , 0)
 
