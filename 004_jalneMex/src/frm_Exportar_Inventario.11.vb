@@ -50,6 +50,8 @@ Partial Public Class frm_Exportar_Inventario
 
             If Trim(txt_Empresa.Text).Length > 0 Then
                 Ds_Query = Ds_Query & " (CD_EMPRESA = " & CLng(Trim(txt_Empresa.Text)) & ")"
+            Else
+                Ds_Query = Ds_Query & " (1 = 1)"
             End If
 
             'Rotina de Lancamento Diarios - FINANCEIRO
