@@ -1109,13 +1109,13 @@ Partial Public Class frm_Exportar_Inventario
             End With
 
             With Rst_TMP_Custos_Centro_custo
-                ' Grouping by code and description together gives one row per distinct pair. A
-                ' code stored with two different descriptions therefore gets two header rows. The
-                ' detail query filters by code alone, so that center's entries are written, and
-                ' added to the grand totals, once per pair.
-                SQL = " SELECT CD_CENTRO_CUSTO, DS_CENTRO_CUSTO FROM TMP_CUSTOS " &
+                ' Grouping by code alone gives one row per center, and MAX picks one description
+                ' when a code is stored with two different descriptions. The detail query filters
+                ' by code alone, so each center's entries are written, and added to the grand
+                ' totals, once.
+                SQL = " SELECT CD_CENTRO_CUSTO, MAX(DS_CENTRO_CUSTO) AS DS_CENTRO_CUSTO FROM TMP_CUSTOS " &
                       "WHERE CD_USUARIO = " & Codigo_Usuario & " " &
-                      "GROUP BY CD_CENTRO_CUSTO, DS_CENTRO_CUSTO " &
+                      "GROUP BY CD_CENTRO_CUSTO " &
                       "ORDER BY CD_CENTRO_CUSTO"
 
                 ' For a client-side cursor ADO supplies a static snapshot whatever cursor type is
@@ -1144,6 +1144,7 @@ Partial Public Class frm_Exportar_Inventario
                     ' filters. The loading indicator is ended before the message so it does not
                     ' stay on screen behind it.
                     .Close()
+                    TextFile.Close()
                     Call Loading_Fim()
                     Call MsgBox("Não Foram Encontrados Dados no Período Informado.", vbInformation, "Mivorio Empresarial")
                     Exit Sub
@@ -1224,6 +1225,8 @@ Partial Public Class frm_Exportar_Inventario
                     ' be reopened with new SQL. Open on a recordset that is already open raises an
                     ' error.
                     Rst_Custos_Mov_QTD_A_VL.Close()
+                    Progress_Bar.Value += 1
+                    Application.DoEvents()
                     .MoveNext()
                 End While
             End With
