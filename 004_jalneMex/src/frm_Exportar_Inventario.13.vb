@@ -197,6 +197,7 @@ Partial Public Class frm_Exportar_Inventario
                             "DS_UNIDADE_CONSUMO, SUM(NR_QUANTIDADE_CONSUMO) QUANTIA_CONSUMO, " & _
                             "SUM(VL_CUSTO_CONSUMO) SOMA_CUSTO_CONSUMO " & _
                             "FROM SRE_TMP_ORDEM_PRODUCAO  WHERE CD_MATERIAL = " & Tb_Principal.Fields("CD_MATERIAL").Value & _
+                            " AND CD_USUARIO = " & Variaveis.Codigo_Usuario & _
                             " AND CD_MATERIAL_CONSUMO IS NOT NULL " & _
                             " GROUP BY CD_MATERIAL_CONSUMO, DS_MATERIAL_CONSUMO, DS_UNIDADE_CONSUMO " & _
                             " ORDER BY CD_MATERIAL_CONSUMO "
