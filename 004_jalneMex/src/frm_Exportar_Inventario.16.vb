@@ -939,6 +939,9 @@ Partial Public Class frm_Exportar_Inventario
 
                 rst_Itens.Close()
 
+                NewFile.Close()
+                File.Delete(Ds_Nome_Arquivo)
+
                 Loading_Fim()
 
                 MsgBox("Não Foram Encontrados Dados no Período Informado.", MsgBoxStyle.Information, "Mivorio Empresarial")
@@ -1126,7 +1129,7 @@ Partial Public Class frm_Exportar_Inventario
             If rst_Inventario_Itens.RecordCount > 0 Then
 
                 Tx_String = "|0|--DEVOLUCOES--|"
-                Tx_String = Tx_String & "|0|11|CODIGO_MATERIAL|DESCRICAO_MATERIAL|"
+                Tx_String = Tx_String & vbNewLine & "|0|11|CODIGO_MATERIAL|DESCRICAO_MATERIAL|"
                 Tx_String = Tx_String & vbNewLine & _
                             "|0|12|CODIGO_DO_LANCAMENTO|DATA_EMISSAO|NUMERO_DOCUMENTO|COD_CLIENTE|DESC_CLIENTE|DESC_CFOP|VALOR_DOCUMENTO|BASE_ICMS|ALIQ_ICMS|VALOR_ICMS|VALOR_PIS|VALOR_COFINS|"
                 Tx_String = Tx_String & vbNewLine & _
@@ -1137,15 +1140,19 @@ Partial Public Class frm_Exportar_Inventario
                             "|0|20|VALOR_DOCUMENTOS_TOTAL|VALOR_DOCUMENTOS_DEVOLUCOES|VALOR FINAL: DOCUMENTOS - DOCUMENTOS_DEVOLUCAO|"
 
                 NewFile.WriteLine(Tx_String)
-                NewFile.WriteLine(Tx_String)
 
                 Progress_Bar.Maximum = rst_Inventario_Itens.RecordCount
 
                 rst_Inventario_Itens.MoveFirst()
 
-                ' Only the document total is reset here. The sales figure is already saved in
+                ' The grand totals are reset here. The sales figure is already saved in
                 ' W_VL_TOTAL_DOCUMENTOS_MATERIAL_DEVOLUCAO.
                 total_cupons_total = 0
+                total_Base_ICMS_total = 0
+                total_Aliq_ICMS_total = 0
+                total_ICMS_Acres_Subst_total = 0
+                total_PIS_Total = 0
+                total_COFINS_total = 0
 
                 Do While Not rst_Inventario_Itens.EOF
 
