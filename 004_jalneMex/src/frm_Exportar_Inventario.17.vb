@@ -89,7 +89,8 @@ Partial Public Class frm_Exportar_Inventario
 
                 ' The branch list becomes an OR chain, so "1;2;3" gives "(CD_FILIAL = 1 OR
                 ' CD_FILIAL = 2 OR CD_FILIAL = 3)".
-                CriterioFilial = "(CD_FILIAL = " & Replace(CD_Filial, ";", " OR CD_FILIAL = ") & ")"
+                CriterioFilial = "(CD_FILIAL = " & Replace(CD_Filial, ";", " OR CD_FILIAL = ") & ") AND " &
+                                 "(CD_EMPRESA =  " & CLng(txt_Empresa.Text) & ")"
             Else
                 ' For a single branch, the company is filtered here as well.
                 CriterioFilial = " (CD_FILIAL = " & CLng(txt_Filial.Text) & ") AND " &
@@ -219,6 +220,7 @@ Partial Public Class frm_Exportar_Inventario
                     Call Loading_Fim()
 
                     MsgBox("Não Foram Encontrados Dados no Período Informado.", MsgBoxStyle.Information, "Mivorio Empresarial")
+                    StreamW.Close()
                     Exit Sub
                 End If
 
