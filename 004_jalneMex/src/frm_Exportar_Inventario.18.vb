@@ -77,11 +77,11 @@ Partial Public Class frm_Exportar_Inventario
                 rsDados = Nothing
 
                 'Monta Filtro da Filial.
-                ds_Filtro = "(CD_FILIAL = " & Replace(ds_Filiais, ";", " OR CD_FILIAL = ") & ")"
+                ds_Filtro = "(CD_FILIAL = " & Replace(ds_Filiais, ";", " OR CD_FILIAL = ") & ") AND (CD_EMPRESA =  " & Val(txt_Empresa.Text) & ")"
                 ' The semicolons become OR terms. For example, "1;2;3" gives (CD_FILIAL = 1 OR
-                ' CD_FILIAL = 2 OR CD_FILIAL = 3). The company is not repeated here because the
-                ' codes came from that company's own branch list.
-                ds_Filtro_Servicos = "(CD_FILIAL = " & Replace(ds_Filiais, ";", " OR CD_FILIAL = ") & ")"
+                ' CD_FILIAL = 2 OR CD_FILIAL = 3). The company is added as well, because other
+                ' companies may use the same branch codes.
+                ds_Filtro_Servicos = "(CD_FILIAL = " & Replace(ds_Filiais, ";", " OR CD_FILIAL = ") & ") AND (CD_EMPRESA =  " & Val(txt_Empresa.Text) & ")"
             Else
                 'Monta Filtro da Filial.
                 ds_Filtro = " (CD_FILIAL = " & Val(txt_Filial.Text) & ") AND (CD_EMPRESA =  " & Val(txt_Empresa.Text) & ")"
@@ -308,8 +308,8 @@ Partial Public Class frm_Exportar_Inventario
             Application.DoEvents()
 
             ' This insert names no CD_ALMOXARIFADO, DS_ALMOXARIFADO, CD_LOTE or DS_LOTE, so those
-            ' columns take the table defaults. The per-lot loop then groups these rows under
-            ' whatever CD_LOTE that default is. It reads with ds_Filtro_Servicos, which never
+            ' columns take the table defaults. The material and lot reads skip rows without a
+            ' positive CD_LOTE, so these rows stay out of the file. It reads with ds_Filtro_Servicos, which never
             ' received the CD_LOTE condition.
             CnBanco.Execute("INSERT INTO dbo.TMP_KARDEX(CD_USUARIO,         CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_CME, CD_GRUPO, CD_SUBGRUPO, DS_GRUPO, DS_SUBGRUPO, CD_MATERIAL, CD_IDENTIFICACAO, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, CD_CONTADOR, DS_ORIGEM, DS_EMPRESA, DS_FILIAL, DS_ENTIDADE, DS_ENDERECO_ENTIDADE, DS_BAIRRO_ENTIDADE, DS_CME, DS_ENDERECO_FILIAL, DS_BAIRRO_FILIAL, NR_CEP_FILIAL, NR_NUMERO_FILIAL, DS_COMPLEMENTO_FILIAL, NR_DDD_FILIAL, NR_TELEFONE_FILIAL, NR_CPFCNPJ_FILIAL, NR_IE_FILIAL, DS_CIDADE_FILIAL, DS_UF_FILIAL, DS_DOSAGEM, DS_INGREDIENTE_ATIVO_LIVROS, DS_FORMULACAO_LIVROS, DS_CLASSE_LIVROS, DS_CONCENTRACAO_LIVROS, DS_MATERIAL, DS_MATERIAL_NF, DS_MATERIAL_ITEM, DS_UNIDADE, DT_LANCAMENTO, DT_CADASTRO,      DT_KARDEX,                                           NR_DOCUMENTO, NR_SEAPA, NR_SALDO_ANTERIOR, NR_ENTRADA, NR_SAIDA, VL_UNITARIO, VL_CUSTO_OPERACAO, VL_CUSTO_MEDIO, NR_RECEITA, DS_CONVERSAO, VL_CUSTO_FINAL_MEDIO, VL_CUSTO_FINAL) " & _
                           "SELECT 			   " & Codigo_Usuario & " , CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_CME, CD_GRUPO, CD_SUBGRUPO, DS_GRUPO, DS_SUBGRUPO, CD_MATERIAL, CD_IDENTIFICACAO, CD_ORIGEM, CD_LANCAMENTO, CD_ITEM, CD_CONTADOR, DS_ORIGEM, DS_EMPRESA, DS_FILIAL, DS_ENTIDADE, DS_ENDERECO_ENTIDADE, DS_BAIRRO_ENTIDADE, DS_CME, DS_ENDERECO_FILIAL, DS_BAIRRO_FILIAL, NR_CEP_FILIAL, NR_NUMERO_FILIAL, DS_COMPLEMENTO_FILIAL, NR_DDD_FILIAL, NR_TELEFONE_FILIAL, NR_CPFCNPJ_FILIAL, NR_IE_FILIAL, DS_CIDADE_FILIAL, DS_UF_FILIAL, DS_DOSAGEM, DS_INGREDIENTE_ATIVO_LIVROS, DS_FORMULACAO_LIVROS, DS_CLASSE_LIVROS, DS_CONCENTRACAO_LIVROS, DS_MATERIAL, DS_MATERIAL_NF, DS_MATERIAL_ITEM, DS_UNIDADE, DT_LANCAMENTO, DT_CADASTRO, '" & Format(CDate(txt_DtInicial.Text), "yyMMdd") & "', NR_DOCUMENTO, NR_SEAPA, NR_ANTERIOR, 	     NR_ENTRADA, NR_SAIDA, VL_UNITARIO, VL_CUSTO_OPERACAO, VL_CUSTO_MEDIO, NR_RECEITA, DS_CONVERSAO, VL_CUSTO_FINAL_MEDIO, VL_CUSTO_FINAL " & _
@@ -328,7 +328,7 @@ Partial Public Class frm_Exportar_Inventario
             End If
 
             ' CreateText writes UTF-8 and is the only writer. It stays open through the whole loop
-            ' and is closed at 416 or in the Catch.
+            ' and is closed at 416, at the no-data exit or in the Catch.
             objStreamWriter = System.IO.File.CreateText(Ds_Nome_Arquivo)
 
             Dim rsDadosMaterial As New ADODB.Recordset
@@ -353,7 +353,7 @@ Partial Public Class frm_Exportar_Inventario
             End With
 
             With rsDadosMaterial
-                ds_Filtro_Sql_Conexao = " SELECT CD_MATERIAL, MAX(DS_MATERIAL) DESC_MATERIAL FROM TMP_KARDEX WHERE CD_USUARIO = " & Codigo_Usuario & " GROUP BY CD_MATERIAL ORDER BY CD_MATERIAL"
+                ds_Filtro_Sql_Conexao = " SELECT CD_MATERIAL, MAX(DS_MATERIAL) DESC_MATERIAL FROM TMP_KARDEX WHERE CD_USUARIO = " & Codigo_Usuario & " AND CD_LOTE > 0 GROUP BY CD_MATERIAL ORDER BY CD_MATERIAL"
                 ' Cursor type 2 with lock type 1 opens read-only. There is one row per material
                 ' code; MAX picks one description where staged rows differ.
                 .Open(ds_Filtro_Sql_Conexao, , 2, 1)
@@ -375,6 +375,8 @@ Partial Public Class frm_Exportar_Inventario
                     ' No staged rows means no source matched the filters. The run stops here after
                     ' the file has been created but before any line is written.
                     .Close()
+                    objStreamWriter.Close()
+                    System.IO.File.Delete(Ds_Nome_Arquivo)
 
                     Call Loading_Fim()
                     MsgBox("Não Foram Encontrados Dados no Período Informado.", MsgBoxStyle.Information, "Mivorio Empresarial")
@@ -393,7 +395,7 @@ Partial Public Class frm_Exportar_Inventario
                     With rsDadosLote
                         ' Lots are read per material in code order, with one description each
                         ' chosen by MAX.
-                        ds_Filtro_Sql_Conexao = " SELECT CD_LOTE, MAX(DS_LOTE) DESC_LOTE FROM TMP_KARDEX WHERE CD_MATERIAL = " & rsDadosMaterial.Fields("CD_MATERIAL").Value & " AND CD_USUARIO = " & Codigo_Usuario & " GROUP BY CD_LOTE ORDER BY CD_LOTE "
+                        ds_Filtro_Sql_Conexao = " SELECT CD_LOTE, MAX(DS_LOTE) DESC_LOTE FROM TMP_KARDEX WHERE CD_MATERIAL = " & rsDadosMaterial.Fields("CD_MATERIAL").Value & " AND CD_USUARIO = " & Codigo_Usuario & " AND CD_LOTE > 0 GROUP BY CD_LOTE ORDER BY CD_LOTE "
                         .Open(ds_Filtro_Sql_Conexao, , 2, 1)
                         .MoveFirst()
 
