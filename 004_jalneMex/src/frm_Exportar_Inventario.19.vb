@@ -20,6 +20,8 @@ Partial Public Class frm_Exportar_Inventario
         ' Declared outside the Try so the Catch block can close it if an error occurs after the
         ' file was created.
         Dim gravatxt As StreamWriter = Nothing
+        Dim rst_Estoque As Recordset = Nothing
+        Dim rst_Kardex As Recordset = Nothing
         Try
             Procedures.Loading_Inicia()
             ' The local is Static and keeps its value between calls, so it is reassigned on every
@@ -84,11 +86,11 @@ Partial Public Class frm_Exportar_Inventario
             gravatxt = File.CreateText(Ds_Nome_Arquivo)
             ' Valida Estoque atual de Materiais
             ' Verificando Razão de Entrada e Saídas Confrontando Saldo Acumulado x Estoque
-            Dim rst_Estoque As Recordset = New Recordset
+            rst_Estoque = New Recordset
             rst_Estoque.ActiveConnection = CnBanco
             rst_Estoque.CursorLocation = CursorLocationEnum.adUseClient
 
-            Dim rst_Kardex As Recordset = New Recordset
+            rst_Kardex = New Recordset
             rst_Kardex.ActiveConnection = CnBanco
             rst_Kardex.CursorLocation = CursorLocationEnum.adUseClient
 
@@ -211,6 +213,8 @@ Partial Public Class frm_Exportar_Inventario
             If gravatxt IsNot Nothing Then
                 gravatxt.Close()
             End If
+            If rst_Kardex IsNot Nothing AndAlso rst_Kardex.State = 1 Then rst_Kardex.Close()
+            If rst_Estoque IsNot Nothing AndAlso rst_Estoque.State = 1 Then rst_Estoque.Close()
             Procedures.Loading_Fim()
             ' GetCurrentMethod.Name adds the name of the running method to the error text.
             Call Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
@@ -268,15 +272,15 @@ Partial Public Class frm_Exportar_Inventario
             ' --- Arquivo a Ser Gerado, Ocorre a Mensagem e Sai da Tela --- '
             ' ------------------------------------------------------------- '
             If Trim(txt_Caminho.Text) <> "" Then
-                ' Dir returns an empty string when nothing matches the path, and VB string
-                ' comparison treats Nothing as equal to an empty string.
-                If Dir(txt_Caminho.Text) = Nothing Then
+                ' An existing folder is taken whether or not it holds files or ends with a
+                ' separator.
+                If Not Directory.Exists(txt_Caminho.Text) Then
                     MsgBox("O Caminho de Destino é Inválido!", MsgBoxStyle.Critical, "Mivorio Empresarial")
                     Exit Sub
                 Else
                     ' Ds_Caminho_Padrao is only assigned after this check, and every export builds
-                    ' its file name from it.
-                    Ds_Caminho_Padrao = txt_Caminho.Text
+                    ' its file name from it, so it ends with one separator.
+                    Ds_Caminho_Padrao = txt_Caminho.Text.TrimEnd("\"c, "/"c) & Path.DirectorySeparatorChar
                 End If
             Else
                 MsgBox(" Selecione um Caminho de Destino Para Salvar Seu Arquivo. ", MsgBoxStyle.Exclamation, "Mivorio Empresarial")
@@ -596,9 +600,9 @@ Partial Public Class frm_Exportar_Inventario
                 rst = New ADODB.Recordset
                 rst.ActiveConnection = CnBanco
                 rst.CursorLocation = ADODB.CursorLocationEnum.adUseClient
-                ' The branch is looked up under Codigo_Empresa, not under the code typed in
-                ' txt_Empresa.
-                strSQL = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " + txt_Filial.Text + " AND CD_EMPRESA = " & Codigo_Empresa
+                ' The branch is looked up under the code typed in txt_Empresa, or under
+                ' Codigo_Empresa when no numeric company code was typed.
+                strSQL = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " + txt_Filial.Text + " AND CD_EMPRESA = " & If(IsNumeric(txt_Empresa.Text), CStr(CLng(txt_Empresa.Text)), CStr(Codigo_Empresa))
                 rst.Open(strSQL, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
 
                 strSQL = String.Empty
