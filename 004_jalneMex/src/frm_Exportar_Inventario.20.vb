@@ -88,7 +88,7 @@ Partial Public Class frm_Exportar_Inventario
                     Tab_Aux.MoveNext()
                 Loop
                 Ds_String_Aux = Mid(Ds_String_Aux, 1, Len(Ds_String_Aux) - 1)
-            Else
+            ElseIf Not Tab_Aux.EOF Then
                 Ds_String_Aux = Tab_Aux("CD_FILIAL").Value
             End If
             .Close()
@@ -119,7 +119,7 @@ Partial Public Class frm_Exportar_Inventario
 
         Try
 
-            If Me.txt_DtInicial.Text = "" Then
+            If Trim(Me.txt_DtInicial.Text) = "" Then
                 Provider_Erro(ErrorProvider, txt_DtInicial, "A Data Inicial é Obrigatória.")
             ElseIf Trim(Me.txt_DtInicial.Text) <> "" Then
                 If Format_Data(txt_DtInicial, txt_DtInicial.Text) = False Then
@@ -165,8 +165,8 @@ Partial Public Class frm_Exportar_Inventario
                 If Format_Data(txt_DtFinal, txt_DtFinal.Text) = False Then
                     e.Cancel = True
                 Else
-                    If IsDate(txt_DtFinal.Text) = False Then
-                        Me.txt_DtFinal.Text = Me.txt_DtFinal.Text
+                    If IsDate(txt_DtInicial.Text) = False Then
+                        Me.txt_DtInicial.Text = Me.txt_DtFinal.Text
                     End If
                 End If
             Else
@@ -204,8 +204,9 @@ Partial Public Class frm_Exportar_Inventario
     Private Sub btn_Caminho_Click(sender As Object, e As EventArgs) Handles btn_Caminho.Click
 
         Try
-            fdb_DestinoArquivo.ShowDialog()
-            txt_Caminho.Text = fdb_DestinoArquivo.SelectedPath.ToString() & "\"
+            If fdb_DestinoArquivo.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                txt_Caminho.Text = fdb_DestinoArquivo.SelectedPath.ToString() & "\"
+            End If
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
