@@ -207,6 +207,7 @@ Partial Public Class frm_Exportar_Inventario
 
                     'FECHA E SALVA O ARQUIVO
                     arq.Close()
+                    Obj_Recordset.Close()
 
                     'RESETA A VARIÁVEL DE TESTE DE HORA
                     Dt_Inicial_Ok = Nothing
