@@ -18,6 +18,8 @@ Partial Public Class frm_Exportar_Inventario
     ''' </summary>
     Private Sub Mov_Kardex()
 
+        Dim Dest As IO.StreamWriter = Nothing
+
         Try
 
             Dt_Inicio = Now
@@ -267,6 +269,7 @@ Partial Public Class frm_Exportar_Inventario
             ' line, so the increment per line stays within range.
             Progress_Bar.Maximum = Rst_Itens_Arquivo.RecordCount
 
+            Rst_Itens_Arquivo.Close()
             Rst_Itens_Arquivo = Nothing
 
             Dim Rst_Itens_Arquivo1 As New ADODB.Recordset
@@ -303,7 +306,6 @@ Partial Public Class frm_Exportar_Inventario
 
             End If
 
-            Dim Dest As IO.StreamWriter
             Dest = IO.File.CreateText(Caminho_Arquivo)
 
             Dim Saldo_Atual As Decimal = 0
@@ -505,6 +507,10 @@ Partial Public Class frm_Exportar_Inventario
             Dt_Inicio = Nothing
 
         Catch ex As Exception
+
+            If Dest IsNot Nothing Then
+                Dest.Close()
+            End If
 
             ' After the Catch, execution also reaches the Loading_Fim at the end of the method.
             Procedures.Loading_Fim()
