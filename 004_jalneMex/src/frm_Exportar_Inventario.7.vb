@@ -177,6 +177,8 @@ Partial Public Class frm_Exportar_Inventario
                     str16 = str16 & "                                   AND (CD_FILIAL_CONTA_CORRENTE = " & str_Filiais
                     str25 = str25 & " AND (CD_FILIAL_CONTA_CORRENTE = " & str_Filiais
                     str26 = str26 & "     AND (CD_FILIAL_CONTA_CORRENTE = " & str_Filiais
+                    str27 = str27 & " AND (CD_FILIAL_CONTA_CORRENTE = " & str_Filiais
+                    str28 = str28 & "   AND (CD_FILIAL_CONTA_CORRENTE = " & str_Filiais
 
                 End With
 
@@ -201,6 +203,8 @@ Partial Public Class frm_Exportar_Inventario
                 str16 = str16 & "                                     AND (CD_FILIAL_CONTA_CORRENTE = " & CLng(txt_Filial.Text) & ")"
                 str25 = str25 & "   AND (CD_FILIAL_CONTA_CORRENTE = " & CLng(txt_Filial.Text) & ")"
                 str26 = str26 & "       AND (CD_FILIAL_CONTA_CORRENTE = " & CLng(txt_Filial.Text) & ")"
+                str27 = str27 & "   AND (CD_FILIAL_CONTA_CORRENTE = " & CLng(txt_Filial.Text) & ")"
+                str28 = str28 & "     AND (CD_FILIAL_CONTA_CORRENTE = " & CLng(txt_Filial.Text) & ")"
 
             End If
 
@@ -221,6 +225,8 @@ Partial Public Class frm_Exportar_Inventario
             str16 = str16 & "                                   AND (CD_EMPRESA_CONTA_CORRENTE = " & CLng(txt_Empresa.Text) & ")"
             str25 = str25 & " AND (CD_EMPRESA_CONTA_CORRENTE = " & CLng(txt_Empresa.Text) & ")"
             str26 = str26 & "     AND (CD_EMPRESA_CONTA_CORRENTE = " & CLng(txt_Empresa.Text) & ")"
+            str27 = str27 & " AND (CD_EMPRESA_CONTA_CORRENTE = " & CLng(txt_Empresa.Text) & ")"
+            str28 = str28 & "   AND (CD_EMPRESA_CONTA_CORRENTE = " & CLng(txt_Empresa.Text) & ")"
             '*******************************************************************************************
             ' LIMPA TABELAS TEMPORÁRIAS
             frm_Principal.st_Status.Text = "Aguarde... Limpando Tabelas Temporárias."
@@ -412,7 +418,7 @@ Partial Public Class frm_Exportar_Inventario
             CnBanco.Execute("UPDATE DBO.TMP_FINANCEIRO_EXTRATO_CONTA_CORRENTE SET DS_HISTORICO = DS_HISTORICO + ' ' + CONVERT(CHAR(9), NR_DOCUMENTO)                                            WHERE (CD_USUARIO = " & Codigo_Usuario & ") AND (CD_HISTORICO IS NOT NULL) AND (NR_DOCUMENTO IS NOT NULL) AND ((SELECT X_DOCUMENTO    FROM DBO.TBL_CONTABIL_HISTORICO WHERE (CD_HISTORICO = DBO.TMP_FINANCEIRO_EXTRATO_CONTA_CORRENTE.CD_HISTORICO)) = 1)")
             CnBanco.Execute("UPDATE DBO.TMP_FINANCEIRO_EXTRATO_CONTA_CORRENTE SET DS_HISTORICO = DS_HISTORICO + ' ' + CONVERT(CHAR(9), NR_CHEQUE)                                               WHERE (CD_USUARIO = " & Codigo_Usuario & ") AND (CD_HISTORICO IS NOT NULL) AND (NR_CHEQUE    IS NOT NULL) AND ((SELECT X_CHEQUE       FROM DBO.TBL_CONTABIL_HISTORICO WHERE (CD_HISTORICO = DBO.TMP_FINANCEIRO_EXTRATO_CONTA_CORRENTE.CD_HISTORICO)) = 1)")
             ' CHAR(2) pads one-digit values, so installment 3 of 12 appends " PARC. 3 /12".
-            CnBanco.Execute("UPDATE DBO.TMP_FINANCEIRO_EXTRATO_CONTA_CORRENTE SET DS_HISTORICO = DS_HISTORICO + ' PARC. ' + CONVERT(CHAR(2), NR_PARCELA) + '/' + CONVERT(CHAR(2), NR_PARCELAS)  WHERE (CD_USUARIO = " & Codigo_Usuario & ") AND (CD_HISTORICO IS NOT NULL) AND (NR_DOCUMENTO IS NOT NULL) AND ((SELECT X_PARCELA      FROM DBO.TBL_CONTABIL_HISTORICO WHERE (CD_HISTORICO = DBO.TMP_FINANCEIRO_EXTRATO_CONTA_CORRENTE.CD_HISTORICO)) = 1)")
+            CnBanco.Execute("UPDATE DBO.TMP_FINANCEIRO_EXTRATO_CONTA_CORRENTE SET DS_HISTORICO = DS_HISTORICO + ' PARC. ' + CONVERT(CHAR(2), NR_PARCELA) + '/' + CONVERT(CHAR(2), NR_PARCELAS)  WHERE (CD_USUARIO = " & Codigo_Usuario & ") AND (CD_HISTORICO IS NOT NULL) AND (NR_DOCUMENTO IS NOT NULL) AND (NR_PARCELA IS NOT NULL) AND (NR_PARCELAS IS NOT NULL) AND ((SELECT X_PARCELA      FROM DBO.TBL_CONTABIL_HISTORICO WHERE (CD_HISTORICO = DBO.TMP_FINANCEIRO_EXTRATO_CONTA_CORRENTE.CD_HISTORICO)) = 1)")
             CnBanco.Execute("UPDATE DBO.TMP_FINANCEIRO_EXTRATO_CONTA_CORRENTE SET DS_HISTORICO = DS_HISTORICO + ' ' + DS_ENTIDADE                                                               WHERE (CD_USUARIO = " & Codigo_Usuario & ") AND (CD_HISTORICO IS NOT NULL)                                AND ((SELECT X_ENTIDADE     FROM DBO.TBL_CONTABIL_HISTORICO WHERE (CD_HISTORICO = DBO.TMP_FINANCEIRO_EXTRATO_CONTA_CORRENTE.CD_HISTORICO)) = 1)")
 
             '*******************************************************************************************
@@ -689,6 +695,8 @@ Partial Public Class frm_Exportar_Inventario
             ' Closing the writer releases the file handle. Whatever was written before the error
             ' stays in the file.
             If Pasta IsNot Nothing Then Pasta.Close()
+            If mySQL IsNot Nothing AndAlso mySQL.State <> ADODB.ObjectStateEnum.adStateClosed Then mySQL.Close()
+            If rs IsNot Nothing AndAlso rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
 
             Call Loading_Fim()
 
