@@ -132,6 +132,7 @@ Partial Public Class frm_Exportar_Inventario
 
                 Else
                     .Close()
+                    StreamWriter.Close()
                     Call Loading_Fim()
                     MsgBox("Não Foram Encontrados Dados no Período Informado.", MsgBoxStyle.Information, "Mivorio Empresarial")
                     Exit Sub
@@ -157,9 +158,9 @@ Partial Public Class frm_Exportar_Inventario
                                     " ON FORMPAG.CD_FORMA_PAGAMENTO = COMP.CD_FORMA_PAGAMENTO " & _
                                     "INNER JOIN TBL_FINANCEIRO_CARTEIRA CART" & _
                                    " ON CART.CD_CARTEIRA = COMP.CD_CARTEIRA " & _
-                                   " WHERE CD_FORNECEDOR = " & Rst_Tabela_Pai_Aux.Fields("CD_FORNECEDOR").Value & "" & " ORDER BY NR_DOCUMENTO "
+                                   " WHERE COMP.CD_USUARIO = " & Codigo_Usuario & " AND CD_FORNECEDOR = " & Rst_Tabela_Pai_Aux.Fields("CD_FORNECEDOR").Value & "" & " ORDER BY NR_DOCUMENTO "
                         .Open(Ds_SQL, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
-                        .MoveFirst()
+                        If .RecordCount > 0 Then .MoveFirst()
                         ' Both sums restart for each supplier, so each type 3 line covers only
                         ' that supplier.
                         Vl_Entrada_Aux = 0
@@ -351,6 +352,7 @@ Partial Public Class frm_Exportar_Inventario
 
                 Else
                     .Close()
+                    StreamWriter.Close()
                     Call Loading_Fim()
                     MsgBox("Não Foram Encontrados Dados no Período Informado.", MsgBoxStyle.Information, "Mivorio Empresarial")
                     Exit Sub
@@ -367,9 +369,9 @@ Partial Public Class frm_Exportar_Inventario
                     With Rst_Tabela_Filha_Aux
                         Ds_SQL = " SELECT * FROM TMP_COMPRAS_ORDEM_COMPRA A" & _
                                  " INNER JOIN TBL_ENTIDADES B ON A.CD_ENTIDADE = B.CD_ENTIDADE" & _
-                                 " WHERE CD_MATERIAL = " & Rst_Tabela_Pai_Aux.Fields("CD_MATERIAL").Value & " ORDER BY CD_MATERIAL "
+                                 " WHERE A.CD_USUARIO = " & Codigo_Usuario & " AND CD_MATERIAL = " & Rst_Tabela_Pai_Aux.Fields("CD_MATERIAL").Value & " ORDER BY CD_MATERIAL "
                         .Open(Ds_SQL, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
-                        .MoveFirst()
+                        If .RecordCount > 0 Then .MoveFirst()
                         Qt_Produto_Aux = 0
                         Vl_Entrada = 0
                         Do While Not .EOF
