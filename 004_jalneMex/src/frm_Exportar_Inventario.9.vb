@@ -237,6 +237,8 @@ Partial Public Class frm_Exportar_Inventario
                         ' The type-1 document header takes its values from the first item row of
                         ' the document.
                         Ds_Linha = "|1|"
+                        Ds_Linha &= .Fields("CD_FILIAL").Value
+                        Ds_Linha += "|"
                         Ds_Linha &= .Fields("NR_DOCUMENTO").Value
                         Ds_Linha += "|"
                         Ds_Linha &= .Fields("DS_ORIGEM").Value
@@ -244,8 +246,6 @@ Partial Public Class frm_Exportar_Inventario
                         Ds_Linha &= .Fields("DT_EMISSAO").Value
                         Ds_Linha += "|"
                         Ds_Linha &= .Fields("DS_ENTIDADE").Value
-                        Ds_Linha += "|"
-                        Ds_Linha &= .Fields("DS_UNIDADE").Value
                         Ds_Linha += "|"
                         Txt.WriteLine(Ds_Linha)
                         While Not .EOF
@@ -259,6 +259,8 @@ Partial Public Class frm_Exportar_Inventario
                             Ds_Linha &= .Fields("DS_UNIDADE").Value
                             Ds_Linha += "|"
                             Ds_Linha &= .Fields("VL_UNITARIO").Value
+                            Ds_Linha += "|"
+                            Ds_Linha &= .Fields("NR_QUANTIDADE").Value
                             Ds_Linha += "|"
                             Ds_Linha &= .Fields("VL_DESCONTO").Value
                             Ds_Linha += "|"

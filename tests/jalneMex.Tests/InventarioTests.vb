@@ -465,20 +465,20 @@ Public Class InventarioTests
         Dim linhas = Exportar(9, Path.Combine(Path.GetTempPath(), "jalneMex_fiscal"), "01/10/2025")
         limpar()
 
-        Dim venda = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|821|"))
-        Dim compra = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|822|ENC|"))
+        Dim venda = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|1|821|"))
+        Dim compra = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|1|822|ENC|"))
         ' The note's items come in no order of their own (the program's query has no ORDER BY).
-        Assert.Equal({"|1|821|NFV|21/10/2025|CONSUMIDOR FINAL|UN|",
-                      "|2||9821|CANETA 98|UN|5,0000|0,0000|3,6000|0,0000|0,3300|1,5200|0,0000|",
-                      "|2||9822|LAPIS 98|UN|1,0000|0,0000|1,8000|0,0000|0,0000|0,0000|0,0000|",
+        Assert.Equal({"|1|1|821|NFV|21/10/2025|CONSUMIDOR FINAL|",
+                      "|2||9821|CANETA 98|UN|5,0000|4,0000|0,0000|3,6000|0,0000|0,3300|1,5200|0,0000|",
+                      "|2||9822|LAPIS 98|UN|1,0000|10,0000|0,0000|1,8000|0,0000|0,0000|0,0000|0,0000|",
                       "|3|5,4000|0,0000|0,3300|1,5200|0,0000|0,0000|1,0000|0,0000|0,0000|14,0000|30,0000|0,0000|31,0000|"},
                      linhas.Skip(venda).Take(1).Concat(linhas.Skip(venda + 1).Take(2).OrderBy(Function(l) l, StringComparer.Ordinal)).Concat(linhas.Skip(venda + 3).Take(1)))
-        Assert.Equal({"|1|822|ENC|03/10/2025|ESCRITORIO CONTABIL PADRAO|CX|",
-                      "|2||9821|CANETA 98|CX|30,0000|0,0000|7,2000|0,0000|0,0000|0,0000|0,0000|",
+        Assert.Equal({"|1|1|822|ENC|03/10/2025|ESCRITORIO CONTABIL PADRAO|",
+                      "|2||9821|CANETA 98|CX|30,0000|2,0000|0,0000|7,2000|0,0000|0,0000|0,0000|0,0000|",
                       "|3|7,2000|0,0000|0,0000|0,0000|0,0000|5,0000|0,0000|0,0000|0,0000|2,0000|60,0000|0,0000|65,0000|"}, linhas.Skip(compra).Take(3))
-        Assert.Contains("|1|823|ENO|22/10/2025|ESCRITORIO CONTABIL PADRAO|UN|", linhas)
-        Assert.Contains("|1|822|OUS|23/10/2025|CONSUMIDOR FINAL|UN|", linhas)
-        Assert.Contains("|1|824|PDV|31/10/2025|CONSUMIDOR FINAL|UN|", linhas)
+        Assert.Contains("|1|1|823|ENO|22/10/2025|ESCRITORIO CONTABIL PADRAO|", linhas)
+        Assert.Contains("|1|1|822|OUS|23/10/2025|CONSUMIDOR FINAL|", linhas)
+        Assert.Contains("|1|1|824|PDV|31/10/2025|CONSUMIDOR FINAL|", linhas)
     End Sub
 
     ' A sale of 3 of a product whose last purchase, before the period, paid ICMS ST on 10 gives the
