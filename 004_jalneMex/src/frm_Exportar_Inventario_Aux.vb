@@ -55,13 +55,13 @@ Partial Public Class frm_Exportar_Inventario
             Dim Rs_Arq As Recordset
             Dim Rs_Detalhes As Recordset
 
-            ' Both date bounds are midnight, so entries timed later on the final day fall outside
-            ' the BETWEEN. The text boxes are parsed with CDate under the current culture.
+            ' The upper bound is midnight of the day after the final date, so every entry of the
+            ' final day is included. The text boxes are parsed with CDate under the current culture.
             Dim Ds_SQL_Filtro As String
 
             ' Filtra Parâmetros
 
-            Ds_SQL_Filtro = "(CD_LANCAMENTO > 0)" & " AND " & "(DT_LANCAMENTO BETWEEN CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND " & "CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102))" & " "
+            Ds_SQL_Filtro = "(CD_LANCAMENTO > 0)" & " AND " & "(DT_LANCAMENTO >= CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyy-MM-dd") & "', 102) AND " & "DT_LANCAMENTO < DATEADD(DAY, 1, CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyy-MM-dd") & "', 102)))" & " "
 
             ' Val stops at the first non-digit, so "12a" filters on 12 and text with no leading
             ' digits filters on 0.
@@ -139,7 +139,7 @@ Partial Public Class frm_Exportar_Inventario
 
                 ' Informações a serem geradas no Arquivo de Exportação
 
-                Ds_Sql = " SELECT DT_LANCAMENTO FROM TMP_CONTABIL_LANCAMENTOS_CTB " & "WHERE CD_USUARIO = " & Codigo_Usuario & " GROUP BY DT_LANCAMENTO ORDER BY DT_LANCAMENTO"
+                Ds_Sql = " SELECT CONVERT(DATE, DT_LANCAMENTO) AS DT_LANCAMENTO FROM TMP_CONTABIL_LANCAMENTOS_CTB " & "WHERE CD_USUARIO = " & Codigo_Usuario & " GROUP BY CONVERT(DATE, DT_LANCAMENTO) ORDER BY CONVERT(DATE, DT_LANCAMENTO)"
 
                 .Open(Ds_Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
 
@@ -206,14 +206,14 @@ Partial Public Class frm_Exportar_Inventario
                     With Rs_Detalhes
 
                         ' The date is parsed back with CDate under the same culture, so the time
-                        ' part is gone. The equality only matches rows whose DT_LANCAMENTO has a
-                        ' zero time part.
+                        ' part is gone. The range matches every row of that day, whatever its
+                        ' time part.
                         Ds_Sql = " SELECT " & _
                                       " * " & _
                                  " FROM TMP_CONTABIL_LANCAMENTOS_CTB" &
                                  " WHERE CD_USUARIO = " & " " & Codigo_Usuario &
                                    " AND " &
-                                        "(DT_LANCAMENTO = CONVERT(DATETIME, '" & Format(CDate(Dt_Data_Emissao), "yyyy-MM-dd") & "', 102))" &
+                                        "(DT_LANCAMENTO >= CONVERT(DATETIME, '" & Format(CDate(Dt_Data_Emissao), "yyyy-MM-dd") & "', 102) AND DT_LANCAMENTO < DATEADD(DAY, 1, CONVERT(DATETIME, '" & Format(CDate(Dt_Data_Emissao), "yyyy-MM-dd") & "', 102)))" &
                                      " ORDER BY NR_DOCUMENTO "
 
                         .Open(Ds_Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
