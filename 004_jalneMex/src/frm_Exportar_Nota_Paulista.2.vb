@@ -210,7 +210,7 @@ Partial Public Class frm_Exportar_Nota_Paulista
         End Try
     End Sub
 
-    Private Sub txt_Empresa_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_Empresa.Validating, txt_SerieNF.Validating
+    Private Sub txt_Empresa_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_Empresa.Validating
         Try
             Dim Rst As ADODB.Recordset
             Dim Sql As String
@@ -237,22 +237,23 @@ Partial Public Class frm_Exportar_Nota_Paulista
                     & "WHERE CD_EMPRESA = " & txt_Empresa.Text
                 Rst.Open(Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
                 Sql = String.Empty
-
-                ' With no matching row, e.Cancel keeps focus in the box until a known code is
-                ' typed or picked from the lookup.
-                If Rst.RecordCount = 0 Then
-                    Provider_Erro(ErrorProvider, txt_Empresa, "Nenhuma Empresa com este Código.")
-                    e.Cancel = True
-                Else
-                    ' The company name is shown only after the code is found; the error icon is
-                    ' then cleared with an empty message.
-                    lbl_Empresa.Text = Rst.Fields("DS_EMPRESA").Value
-                    Provider_Erro(ErrorProvider, txt_Empresa, "")
-                End If
-
-                ' The recordset is closed only on this path; an exception raised earlier goes to
-                ' Trata_Erros without reaching this line.
-                Rst.Close()
+                Try
+                    ' With no matching row, e.Cancel keeps focus in the box until a known code is
+                    ' typed or picked from the lookup.
+                    If Rst.RecordCount = 0 Then
+                        Provider_Erro(ErrorProvider, txt_Empresa, "Nenhuma Empresa com este Código.")
+                        e.Cancel = True
+                    Else
+                        ' The company name is shown only after the code is found; the error icon is
+                        ' then cleared with an empty message.
+                        lbl_Empresa.Text = Rst.Fields("DS_EMPRESA").Value
+                        Provider_Erro(ErrorProvider, txt_Empresa, "")
+                    End If
+                Finally
+                    ' The recordset is closed on every path, also when an exception is raised
+                    ' above, before it goes to Trata_Erros.
+                    Rst.Close()
+                End Try
                 Rst = Nothing
             Else
                 lbl_Empresa.Text = ""
@@ -325,7 +326,7 @@ Partial Public Class frm_Exportar_Nota_Paulista
                 Sql = "SELECT " _
                         & "DS_FILIAL " _
                     & "FROM DBO.TBL_EMPRESAS_FILIAIS " _
-                    & "WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa
+                    & "WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & txt_Empresa.Text
                 Rst.Open(Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
                 Sql = String.Empty
 
@@ -407,7 +408,7 @@ Partial Public Class frm_Exportar_Nota_Paulista
         End Try
     End Sub
 
-    Private Sub txt_SerieNF_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs)
+    Private Sub txt_SerieNF_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_SerieNF.Validating
         Try
             Dim Rst As ADODB.Recordset
             Dim Sql As String
