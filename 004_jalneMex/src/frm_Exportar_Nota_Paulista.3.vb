@@ -262,6 +262,8 @@ Partial Public Class frm_Exportar_Nota_Paulista
                         Else
                             If Len(Rst_Emitente.Fields("IM").Value) > 0 Then
                                 vLinha = vLinha & Rst_Emitente.Fields("IM").Value & "|"
+                            Else
+                                vLinha = vLinha & "|"
                             End If
                         End If
                     Else
@@ -492,18 +494,15 @@ Partial Public Class frm_Exportar_Nota_Paulista
                             End If
 
                             ' A zero or non-numeric net weight leaves its field empty.
-                            If IsNumeric(Rst_Transporte.Fields("pesoL").Value) And CDbl(Rst_Transporte.Fields("pesoL").Value) > 0 Then
+                            If IsNumeric(Rst_Transporte.Fields("pesoL").Value) AndAlso CDbl(Rst_Transporte.Fields("pesoL").Value) > 0 Then
                                 vLinha = vLinha & Rst_Transporte.Fields("pesoL").Value & "|"
                             Else
                                 vLinha = vLinha & "|"
                             End If
 
-                            If IsNumeric(Rst_Transporte.Fields("pesoB").Value) And CDbl(Rst_Transporte.Fields("pesoB").Value) > 0 Then
-                                ' Gross weight is the last field of record 50, so no pipe follows
-                                ' it when it is present.
+                            If IsNumeric(Rst_Transporte.Fields("pesoB").Value) AndAlso CDbl(Rst_Transporte.Fields("pesoB").Value) > 0 Then
+                                ' Gross weight is the last field of record 50, so no pipe follows it.
                                 vLinha = vLinha & Rst_Transporte.Fields("pesoB").Value
-                            Else
-                                vLinha = vLinha & "|"
                             End If
 
                             contador_registro_50 += 1
@@ -578,8 +577,6 @@ Partial Public Class frm_Exportar_Nota_Paulista
                         vLinha = vLinha & Mid(Mensagem, 1, 256) & "|"
                         If Trim(Observacao) <> "" Then
                             vLinha = vLinha & Mid(Observacao, 1, 5000)
-                        Else
-                            vLinha = vLinha & "|"
                         End If
 
                         ' A 60 record is written for every status 2 invoice, even when it has no
@@ -900,13 +897,13 @@ Partial Public Class frm_Exportar_Nota_Paulista
                                 vLinha = vLinha & "|"
                             End If
 
-                            If IsNumeric(Rst_Transporte.Fields("pesoL").Value) And CDbl(Rst_Transporte.Fields("pesoL").Value) > 0 Then
+                            If IsNumeric(Rst_Transporte.Fields("pesoL").Value) AndAlso CDbl(Rst_Transporte.Fields("pesoL").Value) > 0 Then
                                 vLinha = vLinha & Rst_Transporte.Fields("pesoL").Value & "|"
                             Else
                                 vLinha = vLinha & "|"
                             End If
 
-                            If IsNumeric(Rst_Transporte.Fields("pesoB").Value) And CDbl(Rst_Transporte.Fields("pesoB").Value) > 0 Then
+                            If IsNumeric(Rst_Transporte.Fields("pesoB").Value) AndAlso CDbl(Rst_Transporte.Fields("pesoB").Value) > 0 Then
                                 vLinha = vLinha & Rst_Transporte.Fields("pesoB").Value
                             Else
                                 vLinha = vLinha & "|"
