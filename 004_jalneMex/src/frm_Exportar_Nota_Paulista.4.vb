@@ -138,6 +138,8 @@ Partial Public Class frm_Exportar_Nota_Paulista
             frm_Principal.st_Status.Text = "Pronto."
 
         Catch ex As Exception
+            Loading_Fim()
+            frm_Principal.st_Status.Text = "Pronto."
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
 
