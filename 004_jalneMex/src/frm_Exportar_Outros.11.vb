@@ -33,7 +33,7 @@ Partial Public Class frm_Exportar_Outros
 
         Dim repositorio As New Mivorio.Empresarial.Repositorio.RepositorioBase()
 
-        Static dataHoraInicio As Date = Now()
+        Dim dataHoraInicio As Date = Now()
         Static dataHoraFim As Date
         Dim tempoEstimado As TimeSpan
         Dim contador As Integer = 0
