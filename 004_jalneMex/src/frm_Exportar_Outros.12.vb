@@ -76,6 +76,7 @@ Partial Public Class frm_Exportar_Outros
         Dim ArquivoNome As String = "Estoque.txt"
         Dim CaminhoArquivo As String = txt_Caminho_Arquivo.Text
         Dim Arquivo As StreamWriter
+        Dim RsEstoque As Recordset = Nothing
 
         Try
             ' Opening with append False truncates any existing Estoque.txt before validation runs,
@@ -156,13 +157,12 @@ Partial Public Class frm_Exportar_Outros
             ' When no rows match, the file is closed empty and nothing is logged.
             If Busca_RecordCount("TMP_PEGASUS_ESTOQUE", "CD_USUARIO = " & Codigo_Usuario) Then
 
-                Dim RsEstoque As Recordset = New Recordset
+                RsEstoque = New Recordset
                 Dim SQL As String = ""
 
-                ' A Static initializer runs only on the first call for this form. Later runs start
-                ' from the Now stored at the end of the previous successful run, so their elapsed
-                ' time also covers the time in between.
-                Static DtInicio As Date = Now
+                ' The start time is taken afresh on every run, so the elapsed time covers only
+                ' this run.
+                Dim DtInicio As Date = Now
 
                 RsEstoque.ActiveConnection = CnBanco
                 ' A client-side cursor makes RecordCount the real row count, because ADO then uses
@@ -212,7 +212,7 @@ Partial Public Class frm_Exportar_Outros
                 Dim TS As TimeSpan = DtFim.Subtract(DtInicio)
 
                 TreeView.Nodes.Add("Informações Arquivo Estoque.")
-                TreeView.Nodes.Add("Arquivo Gerado: " & txt_Caminho_Arquivo.Text & "\" & ArquivoNome & ".txt")
+                TreeView.Nodes.Add("Arquivo Gerado: " & txt_Caminho_Arquivo.Text & "\" & ArquivoNome)
                 ' Both figures are the whole duration, not minutes plus the remaining seconds: 90
                 ' seconds shows "1.500000 minutos e 90.000000 segundos".
                 TreeView.Nodes.Add("Tempo decorrido: " & TS.TotalMinutes.ToString("0.000000") & " minutos e " & TS.TotalSeconds.ToString("0.000000") & " segundos") 'Msg com o tempo decorrido.
@@ -245,6 +245,8 @@ Partial Public Class frm_Exportar_Outros
             ' Arquivo is still Nothing if the StreamWriter constructor itself threw.
             If Arquivo IsNot Nothing Then Arquivo.Dispose()
             Arquivo = Nothing
+            If RsEstoque IsNot Nothing AndAlso RsEstoque.State = ConnectionState.Open Then RsEstoque.Close()
+            RsEstoque = Nothing
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
 
