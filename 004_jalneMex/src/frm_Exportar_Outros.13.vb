@@ -104,7 +104,7 @@ Partial Public Class frm_Exportar_Outros
         sqlQuey.AppendLine("Select  TBL_ENTIDADES.NR_CPFCNPJ_SEM_FORMATO ")
         sqlQuey.AppendLine("from TBL_ENTIDADES")
         sqlQuey.AppendLine("INNER JOIN TBL_EMPRESAS_FILIAIS on TBL_EMPRESAS_FILIAIS.CD_ENTIDADE = TBL_ENTIDADES.CD_ENTIDADE")
-        sqlQuey.AppendLine($"WHERE TBL_EMPRESAS_FILIAIS.CD_FILIAL  = {Variaveis.Codigo_Filial}")
+        sqlQuey.AppendLine($"WHERE TBL_EMPRESAS_FILIAIS.CD_FILIAL  = {CLng(txt_Filial.Text)}")
 
         Return retornarValorConsulta(Of String)(sqlQuey.ToString)
     End Function
@@ -114,13 +114,19 @@ Partial Public Class frm_Exportar_Outros
         Dim Caminho_Arquivo As String = txt_Caminho_Arquivo.Text & "\" & Nome_Arquivo & ".txt"
         ' Creates the target folder if it does not exist, so the StreamWriter does not fail on a
         ' missing directory.
-        If IO.Directory.Exists(txt_Caminho_Arquivo.Text) = False Then
-            IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-        ' Opening with append False empties any existing file at once, before validation, so every
-        ' early exit below must close this writer. ASCII keeps one byte per character, so the
-        ' fixed widths hold; characters outside ASCII are written as '?'.
-        Dim SW_Arquivo As New IO.StreamWriter(Caminho_Arquivo, False, System.Text.Encoding.ASCII)
+        Dim SW_Arquivo As IO.StreamWriter = Nothing
+        Try
+            If IO.Directory.Exists(txt_Caminho_Arquivo.Text) = False Then
+                IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+            ' Opening with append False empties any existing file at once, before validation, so every
+            ' early exit below must close this writer. ASCII keeps one byte per character, so the
+            ' fixed widths hold; characters outside ASCII are written as '?'.
+            SW_Arquivo = New IO.StreamWriter(Caminho_Arquivo, False, System.Text.Encoding.ASCII)
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodInfo.GetCurrentMethod.Name, Me.Name)
+            Exit Sub
+        End Try
         If IsDate(txt_DtInicial.Text) = False Then Provider_Erro(ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
         If IsDate(txt_DtFinal.Text) = False Then Provider_Erro(ErrorProvider, txt_DtFinal, "O Data Final é Obrigatória.")
         If IsNumeric(txt_Empresa.Text) = False Then Provider_Erro(ErrorProvider, txt_Empresa, "O Código da Empresa é Obrigatório.")
@@ -129,9 +135,9 @@ Partial Public Class frm_Exportar_Outros
             MsgBox("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
             Seta_Foco_Erro(ErrorProvider, Me)
         Else
+            Dim Recordset As New ADODB.Recordset
             Try
-                Dim Recordset As New ADODB.Recordset
-                Static Tempo_Inicio As Date = Now
+                Dim Tempo_Inicio As Date = Now
                 Static Tempo_Fim As Date
                 Dim Tempo_Total As TimeSpan
                 Dim Filtro_Select As String = ""
@@ -153,6 +159,7 @@ Partial Public Class frm_Exportar_Outros
                 If Recordset.RecordCount = 0 Then
                     MsgBox("Atenção! Nenhum Registro Encontrado.", MsgBoxStyle.Critical, My.Application.Info.Title)
                     SW_Arquivo.Close()
+                    Recordset.Close()
                     Exit Sub
                 Else
                     Loading_Inicia()
@@ -227,6 +234,11 @@ Partial Public Class frm_Exportar_Outros
                 Application.DoEvents()
             Catch ex As Exception
                 SW_Arquivo.Close()
+                If Recordset IsNot Nothing AndAlso Recordset.State = ADODB.ObjectStateEnum.adStateOpen Then
+                    Recordset.Close()
+                End If
+                ProgressBar.Visible = False
+                Loading_Fim()
                 Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodInfo.GetCurrentMethod.Name, Me.Name)
             End Try
         End If
