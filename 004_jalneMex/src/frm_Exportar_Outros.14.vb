@@ -22,10 +22,6 @@ Partial Public Class frm_Exportar_Outros
             System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
         End If
 
-        ' False overwrites any earlier export with the same name. ASCII encoding writes characters
-        ' outside ASCII, such as accented letters, as "?".
-        Obj_Cria_Arquivo = New System.IO.StreamWriter(st_Caminho_Arquivo, False, System.Text.Encoding.ASCII)
-
         If Not IsDate(txt_DtInicial.Text) Then
             Provider_Erro(ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
         End If
@@ -50,16 +46,20 @@ Partial Public Class frm_Exportar_Outros
             Exit Sub
         End If
 
-        Try
+        ' False overwrites any earlier export with the same name. ASCII encoding writes characters
+        ' outside ASCII, such as accented letters, as "?".
+        Obj_Cria_Arquivo = New System.IO.StreamWriter(st_Caminho_Arquivo, False, System.Text.Encoding.ASCII)
 
-            ' With As New, each of the four variables gets its own Recordset.
-            Dim rs, rs_Itens, rs_Exportar_Participantes, rs_Exportar_Basf_Culturas As New ADODB.Recordset
+        ' With As New, each of the four variables gets its own Recordset.
+        Dim rs, rs_Itens, rs_Exportar_Participantes, rs_Exportar_Basf_Culturas As New ADODB.Recordset
+
+        Try
 
             Dim st_SQL, st_Where, st_Cidade As String
 
             Dim nr_Reg_10_Vendas, nr_Reg_11, nr_Reg_12_Vendas, nr_Tot_Produtos As Long
 
-            Static Inicio As Date = Now()
+            Dim Inicio As Date = Now()
 
             Dim Final As TimeSpan
 
@@ -175,22 +175,22 @@ Partial Public Class frm_Exportar_Outros
                 CNPJ_Cliente = ""
                 CNPJ_Vendedor = ""
 
+                ProgressBar.Value = 0
+                ProgressBar.Visible = True
+                ProgressBar.Maximum = rs.RecordCount
+
                 Do While Not rs.EOF
 
                     st_Status.Text = "Aguarde... Gerando Registro 10 - NF Venda."
                     Application.DoEvents()
-
-                    ProgressBar.Value = 0
-                    ProgressBar.Visible = True
-                    ProgressBar.Maximum = rs.RecordCount
 
                     CNPJ_Vendedor = Replace(rs.Fields("NR_CPFCNPJ_VENDEDOR").Value, ".", "") 'Retira o Ponto "."
                     CNPJ_Vendedor = Replace(CNPJ_Vendedor, "-", "") 'Retira o Traço "-".
                     CNPJ_Vendedor = Replace(CNPJ_Vendedor, "/", "") 'Retira a Barra "/".
 
                     ' Split on single spaces: only words 0 and 1 are written. For example, "ALFA
-                    ' BETA GAMA" yields "ALFA" and "BETA". DS_VENDEDOR must contain at least one
-                    ' space, or element 1 does not exist and the run ends in the Catch block.
+                    ' BETA GAMA" yields "ALFA" and "BETA". When DS_VENDEDOR has no space, element
+                    ' 1 does not exist and the second field is written blank.
                     Dim Nome_Vendedor() As String = Split(rs.Fields("DS_VENDEDOR").Value, " ")
 
                     'Grava Registro 10 - Notas de Entrada ou Saída de Produtos.
@@ -210,7 +210,7 @@ Partial Public Class frm_Exportar_Outros
                     Obj_Cria_Arquivo.Write(Format(CDate(rs.Fields("DT_EMISSAO").Value), "yyyyMMdd")) 'Data da Emissão.
                     Obj_Cria_Arquivo.Write(String.Format("{0,-14}", Format(CNPJ_Vendedor, "00000000000000"))) 'CNPJ da Revenda.
                     Obj_Cria_Arquivo.Write(String.Format("{0,-30}", Nome_Vendedor(0))) 'Razão Social da Revenda.
-                    Obj_Cria_Arquivo.Write(String.Format("{0,-20}", Nome_Vendedor(1))) 'Razão Social da Revenda.
+                    Obj_Cria_Arquivo.Write(String.Format("{0,-20}", If(Nome_Vendedor.Length > 1, Nome_Vendedor(1), ""))) 'Razão Social da Revenda.
                     Obj_Cria_Arquivo.WriteLine()
 
                     st_Status.Text = "Aguarde... Gerando Registro 11 - NF Venda."
@@ -292,7 +292,7 @@ Partial Public Class frm_Exportar_Outros
                             If Not IsDBNull(rs_Itens.Fields("DS_CULTURA").Value) Then
                                 Obj_Cria_Arquivo.Write(String.Format("{0,-40}", Mid(rs_Itens.Fields("DS_CULTURA").Value, 1, 40))) 'Descrição da Cultura.
                             Else
-                                Obj_Cria_Arquivo.Write("000000000000000") 'Descrição da Cultura.
+                                Obj_Cria_Arquivo.Write(String.Format("{0,-40}", "000000000000000")) 'Descrição da Cultura.
                             End If
                             Obj_Cria_Arquivo.Write(Space(15)) 'Classificação Fiscal.
                             Obj_Cria_Arquivo.Write(Space(50)) 'Complemento do Cadastro Fiscal.
@@ -349,14 +349,14 @@ Partial Public Class frm_Exportar_Outros
                 CNPJ_Cliente = ""
                 CNPJ_Vendedor = ""
 
+                ProgressBar.Value = 0
+                ProgressBar.Visible = True
+                ProgressBar.Maximum = rs.RecordCount
+
                 Do While Not rs.EOF
 
                     st_Status.Text = "Aguarde... Gerando Registro 10 - NF Outras."
                     Application.DoEvents()
-
-                    ProgressBar.Value = 0
-                    ProgressBar.Visible = True
-                    ProgressBar.Maximum = rs.RecordCount
 
                     CNPJ_Vendedor = Replace(rs.Fields("NR_CPFCNPJ_VENDEDOR").Value, ".", "") 'Retira o Ponto "."
                     CNPJ_Vendedor = Replace(CNPJ_Vendedor, "-", "") 'Retira o Traço "-".
@@ -378,7 +378,7 @@ Partial Public Class frm_Exportar_Outros
                     Obj_Cria_Arquivo.Write(Format(CDate(rs.Fields("DT_EMISSAO").Value), "yyyyMMdd")) 'Data da Emissão.
                     Obj_Cria_Arquivo.Write(String.Format("{0,-14}", Format(CNPJ_Vendedor, "00000000000000"))) 'CNPJ da Revenda.
                     Obj_Cria_Arquivo.Write(String.Format("{0,-30}", Nome_Vendedor(0))) 'Razão Social da Revenda.
-                    Obj_Cria_Arquivo.Write(String.Format("{0,-20}", Nome_Vendedor(1))) 'Razão Social da Revenda.
+                    Obj_Cria_Arquivo.Write(String.Format("{0,-20}", If(Nome_Vendedor.Length > 1, Nome_Vendedor(1), ""))) 'Razão Social da Revenda.
                     Obj_Cria_Arquivo.WriteLine()
 
                     st_Status.Text = "Aguarde... Gerando Registro 11 - NF Outras."
@@ -448,7 +448,7 @@ Partial Public Class frm_Exportar_Outros
                             If Not IsDBNull(rs_Itens.Fields("DS_CULTURA").Value) Then
                                 Obj_Cria_Arquivo.Write(String.Format("{0,-40}", Mid(rs_Itens.Fields("DS_CULTURA").Value, 1, 40))) 'Descrição da Cultura.
                             Else
-                                Obj_Cria_Arquivo.Write("000000000000000") 'Descrição da Cultura.
+                                Obj_Cria_Arquivo.Write(String.Format("{0,-40}", "000000000000000")) 'Descrição da Cultura.
                             End If
                             Obj_Cria_Arquivo.Write(Space(15)) 'Classificação Fiscal.
                             Obj_Cria_Arquivo.Write(Space(50)) 'Complemento do Cadastro Fiscal.
@@ -503,14 +503,14 @@ Partial Public Class frm_Exportar_Outros
 
             If rs_Itens.RecordCount > 0 Then
                 rs_Itens.MoveFirst()
+                ProgressBar.Value = 0
+                ProgressBar.Visible = True
+                ProgressBar.Maximum = rs_Itens.RecordCount
+
                 Do While Not rs_Itens.EOF
 
                     st_Status.Text = "Aguarde... Gerando Registro 20."
                     Application.DoEvents()
-
-                    ProgressBar.Value = 0
-                    ProgressBar.Visible = True
-                    ProgressBar.Maximum = rs_Itens.RecordCount
 
                     'Grava Registro 20 - Itens de Estoque.
                     Obj_Cria_Arquivo.Write("20") 'Código da Operação.
@@ -574,6 +574,10 @@ Partial Public Class frm_Exportar_Outros
 
                 rs_Exportar_Participantes.MoveFirst()
 
+                ProgressBar.Value = 0
+                ProgressBar.Visible = True
+                ProgressBar.Maximum = rs_Exportar_Participantes.RecordCount
+
                 Do While Not rs_Exportar_Participantes.EOF
 
                     Dim CNPJ_Entidade As String = Replace(rs_Exportar_Participantes.Fields("NR_CPFCNPJ_ENTIDADE").Value, ".", "")
@@ -581,10 +585,6 @@ Partial Public Class frm_Exportar_Outros
                     CNPJ_Entidade = Replace(CNPJ_Entidade, "/", "")
 
                     CNPJ_Entidade = Replace(CNPJ_Entidade, "-", "")
-
-                    ProgressBar.Value = 0
-                    ProgressBar.Visible = True
-                    ProgressBar.Maximum = rs_Exportar_Participantes.RecordCount
 
                     st_Status.Text = "Aguarde... Gerando Registro 30."
                     Application.DoEvents()
@@ -758,6 +758,12 @@ Partial Public Class frm_Exportar_Outros
         Catch ex As Exception
             ' A failed run closes the file with the lines written so far still in it.
             Obj_Cria_Arquivo.Close()
+            If rs IsNot Nothing AndAlso rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
+            If rs_Itens IsNot Nothing AndAlso rs_Itens.State = ADODB.ObjectStateEnum.adStateOpen Then rs_Itens.Close()
+            If rs_Exportar_Participantes IsNot Nothing AndAlso rs_Exportar_Participantes.State = ADODB.ObjectStateEnum.adStateOpen Then rs_Exportar_Participantes.Close()
+            If rs_Exportar_Basf_Culturas IsNot Nothing AndAlso rs_Exportar_Basf_Culturas.State = ADODB.ObjectStateEnum.adStateOpen Then rs_Exportar_Basf_Culturas.Close()
+            ProgressBar.Visible = False
+            Loading_Fim()
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
 
