@@ -19,7 +19,7 @@ Partial Public Class frm_Exportar_Outros
             Exit Sub
         End If
 
-        Dim TW As StreamWriter
+        Dim TW As StreamWriter = Nothing
         Dim ArquivoGerar As String = "Saidas"
         Dim Arquivo As String = txt_Caminho_Arquivo.Text & "\" & ArquivoGerar & ".txt"
 
@@ -29,6 +29,10 @@ Partial Public Class frm_Exportar_Outros
         Dim TotalRegistrosTipo_03 As Long = 0
         Dim TotalRegistrosTipo_04 As Long = 0
         Dim TotalRegistrosTipo_05 As Long = 0
+
+        Dim DtsNotas As Recordset = Nothing
+        Dim DtsItens As Recordset = Nothing
+        Dim DtsParcelas As Recordset = Nothing
 
         Try
 
@@ -41,6 +45,12 @@ Partial Public Class frm_Exportar_Outros
             If Not IsNumeric(txt_Empresa.Text) Then Call Provider_Erro(ErrorProvider, txt_Empresa, "O Código da Empresa é Obrigatório.")
             If Not IsNumeric(txt_Filial.Text) Then Call Provider_Erro(ErrorProvider, txt_Filial, "O Código da Filial é Obrigatório.")
 
+            If IsDate(txt_DtInicial.Text) And IsDate(txt_DtFinal.Text) Then
+                If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
+                    Call Provider_Erro(ErrorProvider, txt_DtInicial, "Data Final deve ser Maior do que a Data Inicial.")
+                End If
+            End If
+
             If Verifica_ErrorProvider(Me, ErrorProvider) Then
                 MsgBox("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 Call Seta_Foco_Erro(ErrorProvider, Me)
@@ -50,24 +60,17 @@ Partial Public Class frm_Exportar_Outros
                 Exit Sub
             End If
 
-            If IsDate(txt_DtInicial.Text) And IsDate(txt_DtFinal.Text) Then
-                If CDate(txt_DtFinal.Text) < CDate(txt_DtInicial.Text) Then
-                    Call Provider_Erro(ErrorProvider, txt_DtInicial, "Data Final deve ser Maior do que a Data Inicial.")
-                End If
-            End If
-
-            Dim DtsNotas As New Recordset
-            Dim DtsItens As New Recordset
-            Dim DtsParcelas As New Recordset
+            DtsNotas = New Recordset
+            DtsItens = New Recordset
+            DtsParcelas = New Recordset
 
             Dim ComandoSql As String = ""
             Dim ChvEmpresa As String = ""
 
             Dim Seq As Int64 = 1
 
-            ' Static is initialized only on the first call for this form; later runs start from
-            ' the value set at the end of the previous run.
-            Static StartTime As Date = Now
+            ' Start of this run, used for the elapsed time shown at the end.
+            Dim StartTime As Date = Now
 
             DtsNotas.ActiveConnection = CnBanco
             ' A client-side cursor is always static, whatever cursor type is requested, so
@@ -189,6 +192,9 @@ Partial Public Class frm_Exportar_Outros
                             TW.Write("03")                          'Tipo Registro Item
                             TW.Write(Format(CDbl(.Fields("NR_DOCUMENTO").Value), "000000"))       'Numero Nota
                             TW.Write(Format(CDate(.Fields("DT_EMISSAO").Value), "ddMMyyyy"))       'Data Emissao
+                            CNPJ = Replace(.Fields("NR_CPFCNPJ_CLIENTE").Value, ".", "")
+                            CNPJ = Replace(CNPJ, "/", "")
+                            CNPJ = Replace(CNPJ, "-", "")
                             TW.Write(CNPJ.PadLeft(14, "0"))
                             TW.Write("D")                           'Tipo Registro Item
                             ' The description is fixed at 15 characters, with trailing spaces
@@ -262,10 +268,8 @@ Partial Public Class frm_Exportar_Outros
                         ' CFOP is written with its dots removed and no padding, so its width
                         ' follows the stored value.
                         TW.Write(Replace(.Fields("DS_CFOP").Value, ".", ""))       'CFOP
-                        ' The margin is converted to a number, then to text, with commas replaced
-                        ' by dots, and then converted to a number again before being written as 12
-                        ' digits.
-                        TW.Write(Format(CDbl(Replace(CDbl(.Fields("AL_MARGEM_SUBST").Value), ",", ".")), "000000000000"))       'Margem Subst
+                        ' The margin is converted to a number before being written as 12 digits.
+                        TW.Write(Format(CDbl(.Fields("AL_MARGEM_SUBST").Value), "000000000000"))       'Margem Subst
 
                         TW.Write(Format(CDbl(.Fields("VL_BASE_ICMS").Value), "00000000000000000"))       'Valor Base ICMS
                         TW.Write(Format(CDbl(.Fields("VL_BASE_ICMS_SUBST").Value), "00000000000000000"))       'Valor Base ICMS Subst
@@ -382,7 +386,7 @@ Partial Public Class frm_Exportar_Outros
             TreeView.Nodes.Add("Operação Concluída com Sucesso.")
             TreeView.Nodes.Add("")
 
-            ' Resets the static start time, so the next export measures from this point.
+            ' Resets the start time.
             StartTime = Now
 
             'Limpa Variaveis
@@ -419,7 +423,11 @@ Partial Public Class frm_Exportar_Outros
             Call Loading_Fim()
 
         Catch ex As Exception
+            If TW IsNot Nothing Then TW.Close()
             TW = Nothing
+            If DtsNotas IsNot Nothing AndAlso DtsNotas.State = 1 Then DtsNotas.Close()
+            If DtsItens IsNot Nothing AndAlso DtsItens.State = 1 Then DtsItens.Close()
+            If DtsParcelas IsNot Nothing AndAlso DtsParcelas.State = 1 Then DtsParcelas.Close()
 
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
