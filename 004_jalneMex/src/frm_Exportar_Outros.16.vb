@@ -161,6 +161,7 @@ Partial Public Class frm_Exportar_Outros
     ''' are left untouched.
     ''' </summary>
     Public Sub Gerar_Estoque_Diario_BASF()
+        Dim rsDados As New ADODB.Recordset
         Try
             Loading_Inicia()
 
@@ -181,7 +182,6 @@ Partial Public Class frm_Exportar_Outros
             End With
 
             Dim stSql As String = String.Empty
-            Dim rsDados As New ADODB.Recordset
             With rsDados
                 .ActiveConnection = CnBanco
                 ' A client-side cursor makes ADO open a static cursor even though adOpenDynamic is
@@ -217,6 +217,7 @@ Partial Public Class frm_Exportar_Outros
             Application.DoEvents()
             Loading_Fim()
         Catch ex As Exception
+            If rsDados IsNot Nothing AndAlso rsDados.State = ADODB.ObjectStateEnum.adStateOpen Then rsDados.Close()
             Loading_Fim()
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
