@@ -79,7 +79,7 @@ Partial Public Class frm_Exportar_Outros
       Exit Sub
     End If
 
-    Static jq As Date = Now()
+    Dim jq As Date = Now()
 
     Dim caixa_2 As TimeSpan
 
@@ -551,7 +551,7 @@ Partial Public Class frm_Exportar_Outros
           Else
             swTxt.Write(rsEmpresa.Fields("NR_INSCMUNICIPAL").Value)
           End If
-
+          swTxt.Write("|")
           If IsDBNull(rsEmpresa.Fields("NR_INSCRICAO_JUNTA_COMERCIAL").Value) Then
             swTxt.Write("")
           Else
@@ -791,6 +791,7 @@ Partial Public Class frm_Exportar_Outros
           swTxt.WriteLine()
           qt_I510 += 1
         End If
+        rsEmpresa.Close()
         rsEmpresa = Nothing
 
         Do While Not rsConsulta.EOF
@@ -1227,6 +1228,7 @@ Partial Public Class frm_Exportar_Outros
     Catch ex As Exception
       ' Releases the file handle; whatever was written before the error stays on disk.
       swTxt.Close()
+      Call Loading_Fim()
       Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
     End Try
 
