@@ -9,6 +9,7 @@ Partial Public Class frm_Exportar_Outros
     Inherits System.Windows.Forms.Form
 
     Private Sub VerificaMovimentacaoBasf(ByVal codigoProduto)
+        Dim rsBasf As ADODB.Recordset = Nothing
         Try
             st_Status.Text = "Aguarde... Verificando Movimentação Produto: " & codigoProduto & "."
             Application.DoEvents()
@@ -33,7 +34,7 @@ Partial Public Class frm_Exportar_Outros
             Dim lote_pro As String = String.Empty
             Dim primeiroRegistro As Boolean = True
 
-            Dim rsBasf As New ADODB.Recordset
+            rsBasf = New ADODB.Recordset
             With rsBasf
                 .ActiveConnection = Variaveis.CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
@@ -48,7 +49,7 @@ Partial Public Class frm_Exportar_Outros
                     .MoveFirst()
                     Do While Not .EOF
                         If DateTime.Compare(CDate(.Fields("date_pro").Value), txt_DtInicial.Text) >= 0 Then
-                            If DateTime.Compare(CDate(.Fields("date_pro").Value), DtIni.AddDays(1)) > 0 Then
+                            If DateTime.Compare(CDate(.Fields("date_pro").Value), DtIni.AddDays(If(primeiroRegistro, 0, 1))) > 0 Then
                                 If primeiroRegistro Then
                                     DtIni = txt_DtInicial.Text.ToDateTime("dd/MM/yyyy")
                                 Else
@@ -174,7 +175,7 @@ Partial Public Class frm_Exportar_Outros
                         .MoveNext()
                     Loop
 
-                    If DateTime.Compare(dtFim, DtIni.AddDays(1)) > 0 Then
+                    If DateTime.Compare(dtFim, DtIni.AddDays(1)) >= 0 Then
                         If DtIni < CDate(txt_DtInicial.Text) Then
                             DtIni = txt_DtInicial.Text.ToDateTime("dd/MM/yyyy")
                         Else
@@ -227,6 +228,8 @@ Partial Public Class frm_Exportar_Outros
             End With
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, Me.Name)
+        Finally
+            If rsBasf IsNot Nothing AndAlso rsBasf.State = 1 Then rsBasf.Close()
         End Try
     End Sub
 
