@@ -205,9 +205,7 @@ Partial Public Class frm_Exportar_Outros
 
                                     Sql = String.Empty
                                     If .RecordCount > 0 Then
-                                        Documento = Replace(.Fields("NR_CPFCNPJ").Value, ".", "")
-                                        Documento = Replace(Documento, "-", "")
-                                        Documento = Replace(Documento, "/", "")
+                                        Documento = .Fields("NR_CPFCNPJ").Value.ToString.Replace(".", "").Replace("-", "").Replace("/", "")
 
                                         ' Punctuation is stripped first. More than 11 digits means
                                         ' a CNPJ (14 digits), written as "J". Otherwise it is a
@@ -243,9 +241,9 @@ Partial Public Class frm_Exportar_Outros
                                         End If
                                         SW.Write(Resultado)
                                         SW.WriteLine()
-
-                                        CdCliente = rst_Saida.Fields("CD_CLIENTE").Value
                                     End If
+
+                                    CdCliente = rst_Saida.Fields("CD_CLIENTE").Value
                                 End With
                             Else
                                 ' For the same customer, each further product goes on its own
