@@ -6,11 +6,13 @@ Partial Public Class frm_Exportar_Outros
     Private Sub btn_PesqArquivo_Click(sender As Object, e As EventArgs) Handles btn_PesqArquivo.Click
         Try
 
-            ' The dialog result is not checked, so on Cancel the box still receives SelectedPath,
-            ' which keeps the last folder picked on this form or stays empty.
-            fdb_DestinoArquivo.ShowDialog()
+            ' The box receives SelectedPath only when the dialog is confirmed with OK;
+            ' on Cancel the path already in the box is kept.
+            If fdb_DestinoArquivo.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
 
-            txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+                txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+
+            End If
 
         Catch ex As Exception
 
