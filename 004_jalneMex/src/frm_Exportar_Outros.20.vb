@@ -60,6 +60,8 @@ Partial Public Class frm_Exportar_Outros
     End Sub
 
     Private Sub GerarArquivoFaturamento()
+        Dim sw As System.IO.StreamWriter = Nothing
+        Dim DbCmd As ADODB.Recordset = Nothing
         Try
 
             Dim DtInicial As Date = Now
@@ -80,7 +82,7 @@ Partial Public Class frm_Exportar_Outros
 
             ' False overwrites any file of the same name from an earlier run for the same revenda
             ' and start date.
-            Dim sw = New System.IO.StreamWriter(caminhoFinal, False, System.Text.Encoding.UTF8)
+            sw = New System.IO.StreamWriter(caminhoFinal, False, System.Text.Encoding.UTF8)
 
             Dim Campos, Sql_Consulta As String
             Campos = String.Empty
@@ -108,9 +110,8 @@ Partial Public Class frm_Exportar_Outros
             If Trim(txt_Produto.Text) <> "" Then filtro.AppendLine(String.Format(" AND (CD_MATERIAL = {0})", Replace(ListaNumerica(txt_Produto.Text), ";", " OR CD_MATERIAL = ")))
             If Trim(txt_SubGrupo.Text) <> "" Then filtro.AppendLine(String.Format(" AND (CD_SUBGRUPO = {0})", Replace(ListaNumerica(txt_SubGrupo.Text), ";", " OR CD_SUBGRUPO = ")))
             If Trim(txt_Marca.Text) <> "" Then filtro.AppendLine(String.Format(" AND (CD_MARCA = {0})", Replace(ListaNumerica(txt_Marca.Text), ";", " OR CD_MARCA = ")))
-            If Not txt_Grupo.Text.Trim() = "" Then filtro.AppendLine($" AND (TBL_MATERIAIS_GRUPO.CD_GRUPO = {Replace(ListaNumerica(txt_Grupo.Text), ";", " OR TBL_ENTIDADES.CD_GRUPO = ")})")
+            If Not txt_Grupo.Text.Trim() = "" Then filtro.AppendLine($" AND (TBL_MATERIAIS_GRUPO.CD_GRUPO = {Replace(ListaNumerica(txt_Grupo.Text), ";", " OR TBL_MATERIAIS_GRUPO.CD_GRUPO = ")})")
 
-            Dim DbCmd As ADODB.Recordset
             DbCmd = New ADODB.Recordset
 
             DbCmd.ActiveConnection = CnBanco
@@ -161,7 +162,7 @@ Partial Public Class frm_Exportar_Outros
                     builder.Append(String.Format("{0};{1};", Mid(Trim(DbCmd.Fields.Item("DS_EMAIL").Value).ToString.Replace(";", " "), 1, 100), Mid(DbCmd.Fields.Item("VENDEDOR").Value.ToString.Replace(";", " "), 1, 100)))
                     ' Notes also lose line breaks so the record stays on one line, and they are
                     ' cut to 500 characters.
-                    builder.Append(String.Format("{0};{1};{2}", Mid(Trim(DbCmd.Fields.Item("OBS").Value).ToString.Replace(";", " ").Replace(vbCrLf, " ").Replace(",", "."), 1, 500), DbCmd.Fields.Item("DOCUMENTO").Value, DbCmd.Fields.Item("CD_ITEM").Value))
+                    builder.Append(String.Format("{0};{1};{2}", Mid(Trim(DbCmd.Fields.Item("OBS").Value).ToString.Replace(";", " ").Replace(vbCrLf, " ").Replace(vbCr, " ").Replace(vbLf, " ").Replace(",", "."), 1, 500), DbCmd.Fields.Item("DOCUMENTO").Value, DbCmd.Fields.Item("CD_ITEM").Value))
                     linha = builder.ToString()
 
                     listaGeral.Add(linha)
@@ -179,6 +180,7 @@ Partial Public Class frm_Exportar_Outros
                 sw.WriteLine(nota)
             Next
 
+            If DbCmd.State = 1 Then DbCmd.Close()
             DbCmd = Nothing
 
             sw.Close()
@@ -199,10 +201,14 @@ Partial Public Class frm_Exportar_Outros
 
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+        Finally
+            If sw IsNot Nothing Then sw.Close()
+            If DbCmd IsNot Nothing AndAlso DbCmd.State = 1 Then DbCmd.Close()
         End Try
     End Sub
 
     Private Sub GerarArquivoEstoque()
+        Dim sw As System.IO.StreamWriter = Nothing
 
         Try
 
@@ -221,7 +227,7 @@ Partial Public Class frm_Exportar_Outros
                 System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
             End If
 
-            Dim sw = New System.IO.StreamWriter(caminhoFinal, False, System.Text.Encoding.UTF8)
+            sw = New System.IO.StreamWriter(caminhoFinal, False, System.Text.Encoding.UTF8)
 
             Dim Campos, Sql_Consulta As String
             Campos = String.Empty
@@ -287,6 +293,7 @@ Partial Public Class frm_Exportar_Outros
             For Each estoque In listaGeral
                 sw.WriteLine(estoque)
             Next
+            If DbCmd.State = 1 Then DbCmd.Close()
             DbCmd = Nothing
             sw.Close()
             listaGeral.Clear()
@@ -307,6 +314,8 @@ Partial Public Class frm_Exportar_Outros
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
 
+        Finally
+            If sw IsNot Nothing Then sw.Close()
         End Try
 
     End Sub
