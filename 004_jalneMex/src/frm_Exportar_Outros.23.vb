@@ -205,9 +205,9 @@ Partial Public Class frm_Exportar_Outros
         ' ASCII keeps one byte per character, so the fixed widths hold in bytes too. Accented
         ' letters in descriptions are written as "?". The writer is created before the Try, so a
         ' failure opening the file goes to the caller rather than to Trata_Erros.
+        Dim RsSped As New Recordset
         Dim Arquivo As New StreamWriter(Caminho, False, System.Text.Encoding.ASCII)
         Try
-            Dim RsSped As New Recordset
             Dim StSql As String = String.Empty
             Dim Interacao As Integer = 0
             Dim StCampo As String = String.Empty
@@ -350,6 +350,7 @@ Partial Public Class frm_Exportar_Outros
                 End If
             End With
 
+            If RsSped.State = 1 Then RsSped.Close()
             RsSped = Nothing
 
             Arquivo.Close()
@@ -359,6 +360,7 @@ Partial Public Class frm_Exportar_Outros
             TreeView.Nodes.Add("Operação Concluída com Sucesso.")
             TreeView.Nodes.Add("")
         Catch Ex As Exception
+            If RsSped IsNot Nothing AndAlso RsSped.State = 1 Then RsSped.Close()
             Arquivo.Close()
             Call Trata_Erros(Ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
@@ -379,10 +381,9 @@ Partial Public Class frm_Exportar_Outros
             Dim St As String
             Dim Sql As String
             Dim Campo As String
-            ' Static values survive between calls. Inicio is set only on the first call and is
-            ' then reset after each export, so a later export's time counts from the end of the
-            ' previous one.
-            Static Inicio As Date = Now
+            ' Static values survive between calls. Inicio is set at the start of each call, so
+            ' the time counts only this export.
+            Dim Inicio As Date = Now
             Static Fim As Date
             Dim Tempo As TimeSpan
 
