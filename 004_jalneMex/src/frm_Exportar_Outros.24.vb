@@ -43,16 +43,17 @@ Partial Public Class frm_Exportar_Outros
         ' each character stays one byte and the column widths hold.
         Dim FS = New StreamWriter(str_Caminho, False, System.Text.Encoding.ASCII)
 
+        Dim Tb As Recordset = Nothing
+
         Try
 
-            Dim Tb As New Recordset
+            Tb = New Recordset
             Dim Sql, s_Sql As String
             Dim Dv_cpfcnpj As String = ""
             Dim Dv_Rg As String = ""
 
-            ' Static, so it is set to Now only on the first call; each later run measures from the
-            ' value reset at the end of the previous completed run.
-            Static Dim dtInicio As Date = Now()
+            ' Set to Now at the start of each run.
+            Dim dtInicio As Date = Now()
             Static dtFim As Date
             Dim TempoDecorrido As TimeSpan
 
@@ -103,7 +104,7 @@ Partial Public Class frm_Exportar_Outros
                         ' Mid cuts the text to the column width, so a longer value cannot push the
                         ' later columns along.
                         FS.Write(String.Format("{0,42}", Mid(.Fields("DS_ENTIDADE").Value, 1, 42)))
-                        FS.Write(String.Format("{0,39}", Mid(.Fields("DS_FANTASIA").Value, 1, 39)))
+                        FS.Write(String.Format("{0,39}", Mid(If(IsDBNull(.Fields("DS_FANTASIA").Value), "", .Fields("DS_FANTASIA").Value), 1, 39)))
 
                         ' Only a number with 14 digits left is treated as a legal entity (J) and
                         ' paired with NR_IE. Any other length, including empty, is written as F
@@ -139,10 +140,11 @@ Partial Public Class frm_Exportar_Outros
                         FS.Write(String.Format("{0,26}", Dv_Rg))
                         FS.Write(Format(CDate(.Fields("DT_CADASTRO").Value), "dd/MM/yyyy"))
                         FS.Write("1")
-                        ' The street is cut to 35 characters and the number is padded to 4 digits,
-                        ' giving at most 39 characters in a 40-wide column. For example, 12
+                        ' The street is cut to 35 characters and a numeric house number is padded to
+                        ' 4 digits (any other value is cut to 4), giving at most 39 characters in a
+                        ' 40-wide column. For example, 12
                         ' becomes "0012". A number above 9999 makes the text longer.
-                        FS.Write(String.Format("{0,40}", Mid(.Fields("DS_ENDERECO").Value, 1, 35) & Format(CDbl(.Fields("NR_NUMERO").Value), "0000")))
+                        FS.Write(String.Format("{0,40}", Mid(.Fields("DS_ENDERECO").Value, 1, 35) & If(IsNumeric(.Fields("NR_NUMERO").Value), Format(CDbl(.Fields("NR_NUMERO").Value), "0000"), If(IsDBNull(.Fields("NR_NUMERO").Value), "", Mid(CStr(.Fields("NR_NUMERO").Value), 1, 4)))))
                         FS.Write(String.Format("{0,30}", Mid(.Fields("DS_BAIRRO").Value, 1, 26)))
                         ' The CEP has no width. Only the dash is removed, so "01310-100" becomes 8
                         ' characters, and the width of this column depends on the stored value.
@@ -194,18 +196,21 @@ Partial Public Class frm_Exportar_Outros
                 If IsDBNull(TbFTP.Fields("DS_ENDERECO_FTP_DEMAIS_ARQUIVOS").Value) Then
                     MsgBox("Endereço FTP para Gravar Arquivos não está Configurado para a Filial Atual!" & vbNewLine & "Não é Possível Gravar/Disponibilizar o Arquivo OnLine." & vbNewLine & "Verifique o Cadastro da Filial.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Cursor.Current = Cursors.Default
+                    TbFTP.Close() : ProgressBar.Visible = False : Loading_Fim()
                     Exit Sub
                 End If
 
                 If IsDBNull(TbFTP.Fields("DS_USUARIO_FTP").Value) Then
                     MsgBox("Usuário FTP para Gravar Arquivos NF-e não está Configurado para a Filial Atual!" & vbNewLine & "Não é Possível Gravar/Disponibilizar o Arquivo OnLine." & vbNewLine & "Verifique o Cadastro da Filial.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Cursor.Current = Cursors.Default
+                    TbFTP.Close() : ProgressBar.Visible = False : Loading_Fim()
                     Exit Sub
                 End If
 
                 If IsDBNull(TbFTP.Fields("DS_SENHA_FTP").Value) Then
                     MsgBox("Senha FTP para Gravar Arquivos NF-e não está Configurado para a Filial Atual!" & vbNewLine & "Não é Possível Gravar/Disponibilizar o Arquivo OnLine." & vbNewLine & "Verifique o Cadastro da Filial.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Cursor.Current = Cursors.Default
+                    TbFTP.Close() : ProgressBar.Visible = False : Loading_Fim()
                     Exit Sub
                 End If
 
@@ -247,10 +252,11 @@ Partial Public Class frm_Exportar_Outros
 
                 Try
 
-                    Dim reqStream As Stream = ftpRequest.GetRequestStream()
-                    reqStream.Write(bfile, 0, bfile.Length)
-                    reqStream.Close()
-                    reqStream.Dispose()
+                    Using reqStream As Stream = ftpRequest.GetRequestStream()
+                        reqStream.Write(bfile, 0, bfile.Length)
+                        reqStream.Close()
+                        reqStream.Dispose()
+                    End Using
 
                 Catch ex As WebException
 
@@ -262,18 +268,21 @@ Partial Public Class frm_Exportar_Outros
                         MsgBox("Não é Possível Disponibilizar o Arquivo no FTP" & vbNewLine & "Motivo: " & ex.Message, MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     End If
 
+                    TbFTP.Close() : ProgressBar.Visible = False : Loading_Fim()
+                    Cursor.Current = Cursors.Default
                     Exit Sub
 
                 End Try
 
                 '---------------------------------------------------------------------------
 
+                MsgBox("ARQUIVO FOI ENVIADO PARA O FTP COM SUCESSO!", MsgBoxStyle.Information, My.Application.Info.Title)
+
             End If
 
             TbFTP.Close()
             TbFTP = Nothing
 
-            MsgBox("ARQUIVO FOI ENVIADO PARA O FTP COM SUCESSO!", MsgBoxStyle.Information, My.Application.Info.Title)
             st_Status.Text = "Pronto."
 
             Cursor.Current = Cursors.Default
@@ -284,7 +293,7 @@ Partial Public Class frm_Exportar_Outros
 
             'Gerencia Arquivo Treeview
             TreeView.Nodes.Add("Informações Arquivo.")
-            TreeView.Nodes.Add("Arquivo Gerado: " & txt_Caminho_Arquivo.Text & "\" & str_NomeArquivo & ".txt")
+            TreeView.Nodes.Add("Arquivo Gerado: " & str_Caminho)
             ' Both values are totals of the same span. For example, 90 seconds shows as 1.500000
             ' minutes and 90.000000 seconds.
             TreeView.Nodes.Add("Tempo decorrido: " & TempoDecorrido.TotalMinutes.ToString("0.000000") & " minutos e " & TempoDecorrido.TotalSeconds.ToString("0.000000") & " segundos")
@@ -308,6 +317,9 @@ Partial Public Class frm_Exportar_Outros
 
         Catch ex As Exception
             FS.Close()
+            If Tb IsNot Nothing AndAlso Tb.State = ObjectStateEnum.adStateOpen Then Tb.Close()
+            ProgressBar.Visible = False
+            Loading_Fim()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
 
