@@ -66,6 +66,7 @@ Partial Public Class frm_Exportar_Outros
             If oRecordset.RecordCount = 0 Then
                 MsgBox("Nenhum Cliente Encontrado. Verifique seus Critérios de Pesquisa.", MsgBoxStyle.Critical, My.Application.Info.Title)
                 oFileStreamWriter.Close()
+                oRecordset.Close()
                 Return
             End If
 
@@ -84,7 +85,7 @@ Partial Public Class frm_Exportar_Outros
 
                     ' Stripping the punctuation leaves only the digits, and the digit count
                     ' decides the person type below. Example: "12.345.678/0001-90" becomes 14
-                    ' digits and gives "2". "123.456.789-09" becomes 11 digits and gives "1".
+                    ' digits and gives "1". "123.456.789-09" becomes 11 digits and gives "2".
                     Str_CNPJ = Replace(oRecordset.Fields("NR_CPFCNPJ").Value, ".", "")
                     Str_CNPJ = Replace(Str_CNPJ, "-", "")
                     Str_CNPJ = Replace(Str_CNPJ, "/", "")
@@ -103,7 +104,7 @@ Partial Public Class frm_Exportar_Outros
                     oFileStreamWriter.Write(Strings.Left(oRecordset.Fields("DS_ENTIDADE").Value, 50))
                     oFileStreamWriter.Write(";")
                     'TP_PESSOA_CLIENTE 1 2 Física e 1 Juridica Numérico
-                    oFileStreamWriter.Write(IIf(Len(Str_CNPJ) = 14, "2", "1"))
+                    oFileStreamWriter.Write(IIf(Len(Str_CNPJ) = 14, "1", "2"))
                     oFileStreamWriter.Write(";")
                     'CNPJ_CPF_CLIENTE 14 Numérico Preencher dígitos verificadores
                     oFileStreamWriter.Write(Str_CNPJ)
@@ -206,6 +207,9 @@ Partial Public Class frm_Exportar_Outros
         Catch ex As Exception
             'Mata variáveis
             oFileStreamWriter.Close()
+            If oRecordset IsNot Nothing AndAlso oRecordset.State = ADODB.ObjectStateEnum.adStateOpen Then : oRecordset.Close() : End If
+            ProgressBar.Visible = False
+            Call Procedures.Loading_Fim()
             Call Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
 
@@ -297,6 +301,8 @@ Partial Public Class frm_Exportar_Outros
                     If Not IsDBNull(oRecordset.Fields("CD_NCM").Value) Then : oFileStreamWriter.Write(Mid(oRecordset.Fields("CD_NCM").Value, 1, 2) & "." & Mid(oRecordset.Fields("CD_NCM").Value, 3, 3) & "." & Mid(oRecordset.Fields("CD_NCM").Value, 6, 3)) : End If
                     oFileStreamWriter.Write(";")
                     oFileStreamWriter.WriteLine()
+
+                    ProgressBar.Value += 1
 
                     oRecordset.MoveNext()
 

@@ -108,8 +108,8 @@ Public Class OutrosTests
             tela.Dispose()
         End Using
 
-        Assert.Equal({"A;9931;MERCADO 993;2;44555666000107; ;RUA UM;10;;CENTRO;SP;SAO PAULO;01001-000;11;33334444;N; ;111222333444;mercado@exemplo.com;;3550308;",
-                      "A;9932;SITIO 993;1;12345678909; ;ESTRADA DOIS;200;;RURAL;SP;SAO PAULO;01002-000;11;55556666;S; ;ISENTO;;;3550308;"},
+        Assert.Equal({"A;9931;MERCADO 993;1;44555666000107; ;RUA UM;10;;CENTRO;SP;SAO PAULO;01001-000;11;33334444;N; ;111222333444;mercado@exemplo.com;;3550308;",
+                      "A;9932;SITIO 993;2;12345678909; ;ESTRADA DOIS;200;;RURAL;SP;SAO PAULO;01002-000;11;55556666;S; ;ISENTO;;;3550308;"},
                      File.ReadAllLines(Path.Combine(pasta, "Clientes.txt")))
         Assert.Equal({"B;9931;40,0000;18,7500;25,9000;ARROZ 993;10.063.021;", "B;9932;12,0000;6,0000;8,5000;FEIJAO 993;;"}, File.ReadAllLines(Path.Combine(pasta, "Produtos.txt")))
     End Sub
