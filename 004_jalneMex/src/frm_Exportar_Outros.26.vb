@@ -12,15 +12,15 @@ Partial Public Class frm_Exportar_Outros
 
         Dim ln_NR_DOC As String = String.Empty
 
+        Dim rs_Origem As New ADODB.Recordset
+        Dim rs_Origem_Itens As New ADODB.Recordset
+        Dim wr_Arquivo As IO.StreamWriter = Nothing
+
         Try
 
-            Dim rs_Origem As New ADODB.Recordset
-            Dim rs_Origem_Itens As New ADODB.Recordset
-
-            ' Static locals start at Now only on the first call for this form instance and keep
-            ' their value between calls. After that the start time is reset only after each file,
-            ' so the first file of a later run is timed from the last file of the previous run.
-            Static dt_ini As DateTime = Now
+            ' The start time is set at the start of each run and reset after each file, so each
+            ' file is timed from its own start.
+            Dim dt_ini As DateTime = Now
             Static dt_Fim As DateTime
 
             Dim ln_SQL As String
@@ -65,6 +65,7 @@ Partial Public Class frm_Exportar_Outros
                 ' undo.
                 If .RecordCount = 0 Then
                     MsgBox("Nenhum Pedido Encontrado. Verifique seus Critérios de Pesquisa.", MsgBoxStyle.Critical, My.Application.Info.Title)
+                    .Close()
                     Exit Sub
                 End If
 
@@ -83,10 +84,10 @@ Partial Public Class frm_Exportar_Outros
                         ln_NR_DOC = "PEDIDOS_" & .Fields("CD_PEDIDO").Value
                         ln_Arquivo = Me.txt_Caminho_Arquivo.Text & "\" & ln_NR_DOC & ".txt"
                         If Not Directory.Exists(Me.txt_Caminho_Arquivo.Text) Then Directory.CreateDirectory(Me.txt_Caminho_Arquivo.Text)
-                        ' Encoding.ASCII writes every non-ASCII character as '?', including the
-                        ' accented letters in the literal values below. Passing False replaces any
+                        ' Encoding.Default writes the accented letters, including those in the
+                        ' literal values below, with the system code page. Passing False replaces any
                         ' earlier file for the same order.
-                        Dim wr_Arquivo As New IO.StreamWriter(ln_Arquivo, False, System.Text.Encoding.ASCII)
+                        wr_Arquivo = New IO.StreamWriter(ln_Arquivo, False, System.Text.Encoding.Default)
                         ' Only the digits of the document are kept. For example, "123.456.789-09"
                         ' becomes "12345678909" and "12.345.678/0001-90" becomes "12345678000190".
                         ln_NR_CPFCNPJ = Replace(.Fields("NR_CPFCNPJ").Value, ".", "", 1, -1, CompareMethod.Binary)
@@ -105,7 +106,7 @@ Partial Public Class frm_Exportar_Outros
                         wr_Arquivo.Write("cliente_codigo=" & .Fields("CD_CLIENTE").Value) 'cliente_codigo
 
                         ' An email that is blank or only spaces is written as an empty value.
-                        If Trim(.Fields("DS_EMAIL_ENTIDADE").Value) <> "" Then
+                        If Not IsDBNull(.Fields("DS_EMAIL_ENTIDADE").Value) AndAlso Trim(.Fields("DS_EMAIL_ENTIDADE").Value) <> "" Then
                             wr_Arquivo.Write("cliente_email=" & .Fields("DS_EMAIL_ENTIDADE").Value) 'cliente_email
                         Else
                             wr_Arquivo.Write("cliente_email=")
@@ -137,7 +138,7 @@ Partial Public Class frm_Exportar_Outros
 
                         ' Only the exact value "ISENTO" switches to the RG branch. A null RG is
                         ' then written as "0".
-                        If .Fields("NR_IE_ENTIDADE").Value <> "ISENTO" Then
+                        If IsDBNull(.Fields("NR_IE_ENTIDADE").Value) OrElse .Fields("NR_IE_ENTIDADE").Value <> "ISENTO" Then
                             wr_Arquivo.Write("cliente_ie_rg=" & "IE") 'cliente_ie_rg,
                             wr_Arquivo.Write("cliente_ie_rg_documento=" & .Fields("NR_IE_ENTIDADE").Value) 'cliente_ie_rg_documento
                         Else
@@ -276,6 +277,9 @@ Partial Public Class frm_Exportar_Outros
             System.Windows.Forms.Application.DoEvents()
 
         Catch ex As Exception
+            If wr_Arquivo IsNot Nothing Then wr_Arquivo.Close()
+            If rs_Origem_Itens IsNot Nothing AndAlso rs_Origem_Itens.State = ObjectStateEnum.adStateOpen Then rs_Origem_Itens.Close()
+            If rs_Origem IsNot Nothing AndAlso rs_Origem.State = ObjectStateEnum.adStateOpen Then rs_Origem.Close()
             Call Loading_Fim()
             ' The message carries the method name so the error report shows where it came from.
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
