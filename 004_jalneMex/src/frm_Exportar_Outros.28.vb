@@ -102,8 +102,8 @@ Partial Public Class frm_Exportar_Outros
                                         'INCLUÍ UM NOVO REGISTRO
                                         With rsCommandoCusto
                                             ' The Try covers both reopening and writing, so any
-                                            ' failure here drops this row silently and the loop
-                                            ' goes on with the next group.
+                                            ' failure here is reported and the loop goes on with
+                                            ' the next group.
                                             Try
                                                 If .State = 1 Then .Close()
                                                 ' Filtering on CD_LANCAMENTO = 0 serves only to get
@@ -152,15 +152,16 @@ Partial Public Class frm_Exportar_Outros
                                                 End If
                                                 .Fields("DT_ATUALIZACAO").Value = DataHoraAtual
                                                 .Update()
+                                                ItemDesdobramento += 1
                                             Catch ex As Exception
+                                                If .EditMode = EditModeEnum.adEditAdd Then .CancelUpdate()
+                                                Call Procedures.Trata_Erros("Lançamento: " & Cod_Lancamento & ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
                                             End Try
 
                                         End With
 
-                                        ' This runs even when the inner Try swallowed a failure,
-                                        ' so a failed row leaves a gap in CD_ITEM instead of its
-                                        ' number being reused.
-                                        ItemDesdobramento += 1
+                                        ' The counter moves only after a successful Update, so a
+                                        ' failed row leaves no gap in CD_ITEM.
                                         ' After End With this dot refers to rsCustos again, so the
                                         ' source query advances. rsCommandoCusto is simply
                                         ' reopened on the next pass.
@@ -189,12 +190,9 @@ Partial Public Class frm_Exportar_Outros
                                 ' Unlike the products query, the services query has no cost-centre
                                 ' filter; the check below stands in for it.
                                 If .RecordCount > 0 Then
-                                    ' Only the first row of the services result is tested here. If
-                                    ' that row has all three cost-centre columns null, the whole
-                                    ' services section is skipped, even when later rows have a
-                                    ' centre. If it has any of them, every row is written,
-                                    ' including rows with no centre at all.
-                                    If IsDBNull(.Fields("CD_CENTRO_CUSTO_SAIDA").Value) And IsDBNull(.Fields("CD_CENTRO_CUSTO").Value) And IsDBNull(.Fields("CD_CENTRO_CUSTO_SAIDA_SUBGRUPO").Value) Then
+                                    ' Each row of the services result is tested in the loop below,
+                                    ' and rows with all three cost-centre columns null are skipped.
+                                    If .EOF Then
                                         If .State = 1 Then .Close()
                                     Else
                                         'Prepara consulta e dados para gravação
@@ -204,6 +202,10 @@ Partial Public Class frm_Exportar_Outros
                                         Dim DataHoraAtual As String = Funcoes.Busca_DataHora_Servidor(4)
 
                                         Do While Not .EOF
+                                            If IsDBNull(.Fields("CD_CENTRO_CUSTO_SAIDA").Value) And IsDBNull(.Fields("CD_CENTRO_CUSTO").Value) And IsDBNull(.Fields("CD_CENTRO_CUSTO_SAIDA_SUBGRUPO").Value) Then
+                                                .MoveNext()
+                                                Continue Do
+                                            End If
                                             Variaveis.st_Status.Text = "Aguarde... Gravando Desdobramento de Custo Automático - Serviços."
                                             Call Application.DoEvents()
 
@@ -271,6 +273,8 @@ Partial Public Class frm_Exportar_Outros
                                                     .Fields("DT_ATUALIZACAO").Value = DataHoraAtual
                                                     .Update()
                                                 Catch ex As Exception
+                                                    If .EditMode = EditModeEnum.adEditAdd Then .CancelUpdate()
+                                                    Call Procedures.Trata_Erros("Lançamento: " & Cod_Lancamento & ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
                                                 End Try
 
                                             End With
@@ -393,10 +397,13 @@ Partial Public Class frm_Exportar_Outros
                                                     .Fields("DT_ATUALIZACAO").Value = DataHoraAtual
                                                     .Update()
                                                     ' Here the counter moves only after a successful
-                                                    ' Update, unlike the products and services loops, so
-                                                    ' a failed tax record leaves no gap in CD_ITEM.
+                                                    ' Update, as in the products loop and unlike the
+                                                    ' services loop, so a failed tax record leaves no
+                                                    ' gap in CD_ITEM.
                                                     ItemDesdobramento += 1
                                                 Catch ex As Exception
+                                                    If .EditMode = EditModeEnum.adEditAdd Then .CancelUpdate()
+                                                    Call Procedures.Trata_Erros("Lançamento: " & Cod_Lancamento & ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
                                                 End Try
                                             End If
 
@@ -434,6 +441,8 @@ Partial Public Class frm_Exportar_Outros
                                                     .Update()
                                                     ItemDesdobramento += 1
                                                 Catch ex As Exception
+                                                    If .EditMode = EditModeEnum.adEditAdd Then .CancelUpdate()
+                                                    Call Procedures.Trata_Erros("Lançamento: " & Cod_Lancamento & ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
                                                 End Try
                                             End If
 
@@ -470,6 +479,8 @@ Partial Public Class frm_Exportar_Outros
                                                     .Update()
                                                     ItemDesdobramento += 1
                                                 Catch ex As Exception
+                                                    If .EditMode = EditModeEnum.adEditAdd Then .CancelUpdate()
+                                                    Call Procedures.Trata_Erros("Lançamento: " & Cod_Lancamento & ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
                                                 End Try
                                             End If
 
@@ -506,6 +517,8 @@ Partial Public Class frm_Exportar_Outros
                                                     .Update()
                                                     ItemDesdobramento += 1
                                                 Catch ex As Exception
+                                                    If .EditMode = EditModeEnum.adEditAdd Then .CancelUpdate()
+                                                    Call Procedures.Trata_Erros("Lançamento: " & Cod_Lancamento & ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
                                                 End Try
                                             End If
 
@@ -542,6 +555,8 @@ Partial Public Class frm_Exportar_Outros
                                                     .Update()
                                                     ItemDesdobramento += 1
                                                 Catch ex As Exception
+                                                    If .EditMode = EditModeEnum.adEditAdd Then .CancelUpdate()
+                                                    Call Procedures.Trata_Erros("Lançamento: " & Cod_Lancamento & ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
                                                 End Try
                                             End If
 
@@ -578,6 +593,8 @@ Partial Public Class frm_Exportar_Outros
                                                     .Update()
                                                     ItemDesdobramento += 1
                                                 Catch ex As Exception
+                                                    If .EditMode = EditModeEnum.adEditAdd Then .CancelUpdate()
+                                                    Call Procedures.Trata_Erros("Lançamento: " & Cod_Lancamento & ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "")
                                                 End Try
                                             End If
 
