@@ -228,6 +228,7 @@ Partial Public Class frm_Exportar_Outros
 
             Call Loading_Fim()
         Catch erro As Exception
+            Call Loading_Fim()
             Call Trata_Erros(erro.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
@@ -417,11 +418,11 @@ Partial Public Class frm_Exportar_Outros
                         FileNum.Write(.Fields("DS_REFERENTE").Value.ToString.PadRight(25, " ")) '--- Complemento do Titulo
                         FileNum.Write("          ")
                         FileNum.Write("00000" & ns.ToString.PadRight(11, " "))  '-- Nr do Cliente ???
-                        FileNum.Write(.Fields("DS_REFERENTE").Value.ToString.PadLeft(10, "0")) '-- Nr do Titulo 
-                        ' Only the four-digit year is written into this field.
-                        FileNum.Write(Year(CDate(.Fields("DT_LANCAMENTO").Value))) '-- Data de Emissao
+                        FileNum.Write(.Fields("NR_DOCUMENTO").Value.ToString.PadLeft(10, "0")) '-- Nr do Titulo 
+                        ' The date is written as ddMMyyyy, like the due date above.
+                        FileNum.Write(Format(CDate(.Fields("DT_LANCAMENTO").Value), "ddMMyyyy")) '-- Data de Emissao
                         FileNum.Write("          ")
-                        FileNum.Write(Year(CDate(.Fields("DT_LANCAMENTO").Value))) '-- Data Original do Vecto
+                        FileNum.Write(Format(CDate(.Fields("DT_LANCAMENTO").Value), "ddMMyyyy")) '-- Data Original do Vecto
                         ' The type code is zero-padded to 2 digits. PadLeft never truncates, so a
                         ' longer code stays longer.
                         FileNum.Write(.Fields("CD_TIPO_DOCUMENTO_FER").Value.ToString.PadLeft(2, "0")) '-- Tipo do Titulo

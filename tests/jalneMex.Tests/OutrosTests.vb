@@ -311,8 +311,8 @@ Public Class OutrosTests
         Assert.Equal(4, linhas.Length)
         Assert.StartsWith("1     1ZFIO003         ", linhas(0))
         ' The detail lines follow no order of their own: each is compared past its line number.
-        Assert.Equal({"02032028          350.50BRL            350.50BOLETO 1     501/1                              000004006       00000501/12028          202807RO ",
-                      "03032028         1200.00BRL           1200.00BOLETO 2     502/1                              000004020       00000502/12028          202812RGR"},
+        Assert.Equal({"02032028          350.50BRL            350.50BOLETO 1     501/1                              000004006       000000050102032028          0203202807RO ",
+                      "03032028         1200.00BRL           1200.00BOLETO 2     502/1                              000004020       000000050203032028          0303202812RGR"},
                      linhas.Skip(1).Take(2).Select(Function(l) l.Substring(7)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
         Assert.Equal({"2     2", "2     3", "3     4"}, linhas.Skip(1).Select(Function(l) l.Substring(0, 7)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
     End Sub
