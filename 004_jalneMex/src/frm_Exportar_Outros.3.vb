@@ -46,14 +46,14 @@ Partial Public Class frm_Exportar_Outros
 
         Dim wArquivoTexto As New StreamWriter(st_CaminhoArquivo, False, System.Text.Encoding.ASCII)
 
+        Dim sql_Empresa As New Recordset
+        Dim sql_Material As New Recordset
+
+        Dim sql_TMP_Produtos As New Recordset
+        Dim sql_MovimentacaoProduto As New Recordset
+        Dim sql_Filtro_Estoque As New Recordset
+
         Try
-
-            Dim sql_Empresa As New Recordset
-            Dim sql_Material As New Recordset
-
-            Dim sql_TMP_Produtos As New Recordset
-            Dim sql_MovimentacaoProduto As New Recordset
-            Dim sql_Filtro_Estoque As New Recordset
 
             Dim st_ComplementoSQL As String
             Dim st_SQL As String
@@ -68,7 +68,7 @@ Partial Public Class frm_Exportar_Outros
 
             Dim st_Estoque_Posicao As String
 
-            Static dm_HoraInicial As Date = Now
+            Dim dm_HoraInicial As Date = Now
             Static dm_HoraFinal As Date
             Dim dm_TempoExecucao As TimeSpan
 
@@ -253,7 +253,7 @@ Partial Public Class frm_Exportar_Outros
                         wArquivoTexto.Write(Space(40))
                     End If
 
-                    wArquivoTexto.Write(st_Responsavel_CPF)
+                    wArquivoTexto.Write(String.Format("{0,-11}", st_Responsavel_CPF))
                     wArquivoTexto.Write(String.Format("{0,-11}", Mid(st_Responsavel_RG, 1, 11)))
 
                     If Not IsDBNull(.Fields("DS_ORGAO_EXPEDIDOR_RG_RESPONSAVEL").Value) Then
@@ -968,6 +968,14 @@ Partial Public Class frm_Exportar_Outros
 
             sql_Filtro_Estoque = Nothing
 
+            If sql_TMP_Produtos.State = 1 Then
+                sql_TMP_Produtos.Close()
+            End If
+
+            If sql_MovimentacaoProduto.State = 1 Then
+                sql_MovimentacaoProduto.Close()
+            End If
+
             st_SQL = String.Empty
             st_ComplementoSQL = String.Empty
             st_CNPJ = String.Empty
@@ -981,6 +989,14 @@ Partial Public Class frm_Exportar_Outros
         Catch ex As Exception
 
             wArquivoTexto.Close()
+
+            If sql_Empresa IsNot Nothing AndAlso sql_Empresa.State = 1 Then sql_Empresa.Close()
+            If sql_Material IsNot Nothing AndAlso sql_Material.State = 1 Then sql_Material.Close()
+            If sql_TMP_Produtos IsNot Nothing AndAlso sql_TMP_Produtos.State = 1 Then sql_TMP_Produtos.Close()
+            If sql_MovimentacaoProduto IsNot Nothing AndAlso sql_MovimentacaoProduto.State = 1 Then sql_MovimentacaoProduto.Close()
+            If sql_Filtro_Estoque IsNot Nothing AndAlso sql_Filtro_Estoque.State = 1 Then sql_Filtro_Estoque.Close()
+
+            Call Loading_Fim()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
