@@ -102,7 +102,7 @@ Partial Public Class frm_Exportar_Outros
                 ' Opening the writer creates the file right away, so a query with no rows still
                 ' leaves an empty file. ASCII encoding turns any non-ASCII character, such as an
                 ' accented letter, into '?'.
-                Dim oSW As New StreamWriter(path:=v_Caminho_Completo,
+                Using oSW As New StreamWriter(path:=v_Caminho_Completo,
                         append:=False,
                         encoding:=System.Text.Encoding.ASCII)
 
@@ -127,13 +127,13 @@ Partial Public Class frm_Exportar_Outros
                     If .State = 1 Then .Close()
 
                     ' The test on EXP.NR_REGISTRO_EXPORTACAO keeps only invoices with an export
-                    ' registration, so that LEFT JOIN acts as an inner join. The year comes from
-                    ' DT_CADASTRO and the month from DT_COMPETENCIA, padded to two digits, so
+                    ' registration, so that LEFT JOIN acts as an inner join. The year and month
+                    ' come from DT_CADASTRO, the month padded to two digits, so
                     ' month 7 is written as "07" after the four year digits. The series is padded
                     ' to three digits, so 1 becomes "001".
                     Sql_Cmd = "SELECT DISTINCT
                                     ENT.NR_CPFCNPJ, 
-                                    CAST(YEAR(NF.DT_CADASTRO) AS VARCHAR(4)) + RIGHT('0' + CAST(MONTH(NF.DT_COMPETENCIA) AS VARCHAR(2)), 2) AS ANO_MES_CADASTRO, 
+                                    CAST(YEAR(NF.DT_CADASTRO) AS VARCHAR(4)) + RIGHT('0' + CAST(MONTH(NF.DT_CADASTRO) AS VARCHAR(2)), 2) AS ANO_MES_CADASTRO, 
                                     NF.NR_DOCUMENTO,
                                     RIGHT('000' + CAST(SER.NR_SERIE_DANFE AS VARCHAR), 3) AS NR_SERIE_DANFE, 
                                     CONVERT(VARCHAR, CONVERT(DATE, NF.DT_EMISSAO),103) AS DT_EMISSAO, 
@@ -187,18 +187,21 @@ Partial Public Class frm_Exportar_Outros
 
                         oSW.Close()
                     Else
-                        ' With no rows, Exit Sub also skips the DCPA2 file, even when option 1 is
-                        ' checked.
+                        ' With no rows, the DCPA2 file is still generated when option 1 is
+                        ' checked; otherwise the method ends here.
                         oSW.Close()
                         Me.TreeView.Nodes.Add("Informações do Arquivo.")
                         Me.TreeView.Nodes.Add("Nenhuma informação encontrada para geração do arquivo! Verifique!")
                         Variaveis.st_Status.Text = "Pronto."
                         Application.DoEvents()
                         Loading_Fim()
+                        If ckd_Opcoes.GetItemChecked(1) Then GoTo Gerar_DCPA2
                         Exit Sub
                     End If
                 End With
+                End Using
 
+                Rst_Dados.Close()
                 Rst_Dados = Nothing
 
                 ' hr_inicio is taken once before both files, so the time shown for DCPA2 includes
@@ -221,6 +224,7 @@ Partial Public Class frm_Exportar_Outros
             End If
 
 
+Gerar_DCPA2:
             If ckd_Opcoes.GetItemChecked(1) Then
                 Variaveis.st_Status.Text = "Aguarde... Gerando Arquivo."
                 Application.DoEvents()
@@ -240,7 +244,7 @@ Partial Public Class frm_Exportar_Outros
                     Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
                 End If
 
-                Dim oSW As New StreamWriter(path:=v_Caminho_Completo,
+                Using oSW As New StreamWriter(path:=v_Caminho_Completo,
                         append:=False,
                         encoding:=System.Text.Encoding.ASCII)
 
@@ -265,7 +269,7 @@ Partial Public Class frm_Exportar_Outros
                     Sql_Cmd = "SELECT DISTINCT
                                 ENT.NR_CPFCNPJ,
                                 EXP.NR_REGISTRO_EXPORTACAO, 
-                                CAST(YEAR(NF.DT_CADASTRO) AS VARCHAR(4)) + RIGHT('0' + CAST(MONTH(NF.DT_COMPETENCIA) AS VARCHAR(2)), 2) AS ANO_MES_CADASTRO, 
+                                CAST(YEAR(NF.DT_CADASTRO) AS VARCHAR(4)) + RIGHT('0' + CAST(MONTH(NF.DT_CADASTRO) AS VARCHAR(2)), 2) AS ANO_MES_CADASTRO, 
                                 CLI.DS_ENTIDADE, 
                                 LEFT(EXP.CD_PAIS_DESTINO,3) CD_PAIS_DESTINO,
                                 EXP.NR_DECLARACAO, 
@@ -332,7 +336,9 @@ Partial Public Class frm_Exportar_Outros
                         Exit Sub
                     End If
                 End With
+                End Using
 
+                Rst_Dados.Close()
                 Rst_Dados = Nothing
 
                 hr_fim = Now
