@@ -10,10 +10,10 @@ Partial Public Class frm_Exportar_Outros
 #Region "[Funçoes Tela]"
 
     Private Function Busca_Estoque_Posicao(ByVal Cd_Material As Integer) As String
+        Dim Rst As New ADODB.Recordset
         Try
 
             Dim Ssql As String = String.Empty
-            Dim Rst As New ADODB.Recordset
             Dim Saldo As String
             Saldo = "0"
 
@@ -48,6 +48,7 @@ Partial Public Class frm_Exportar_Outros
             Rst = Nothing
             Busca_Estoque_Posicao = Saldo
         Catch Erro As Exception
+            If Rst.State = 1 Then Rst.Close()
             Trata_Erros(Erro.Message & vbCrLf & _
                         "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
