@@ -37,30 +37,31 @@ Partial Public Class frm_Exportar_Outros
             Exit Sub
         End If
 
-        ' CreateDirectory also creates any missing parent folders in the path.
-        If Not System.IO.Directory.Exists(Me.txt_Caminho_Arquivo.Text) Then
-            System.IO.Directory.CreateDirectory(Me.txt_Caminho_Arquivo.Text)
-        End If
-
-        ' Append is False, so an existing file with the same name is overwritten. ASCII encoding
-        ' writes '?' in place of any character outside ASCII, which includes accented letters in
-        ' names and addresses. The writer is created before the Try, so a failure to open the file
-        ' is not handled by the Catch below.
-        Dim vWomField As New System.IO.StreamWriter(vArquivoTXT, False, Encoding.ASCII)
+        Dim vWomField As System.IO.StreamWriter = Nothing
+        Dim TBL_TIPO_10 As New ADODB.Recordset
+        Dim TBL_TIPO_20 As New ADODB.Recordset
+        Dim TBL_TIPO_40_NOTAS_FATURAMENTO As New ADODB.Recordset
+        Dim TBL_TIPO_45_NOTAS_FATURAMENTO As New ADODB.Recordset
+        Dim TBL_TIPO_45_NOTASENTRADA As New ADODB.Recordset
+        Dim TBL_TIPO_45_OUTRASENTRADAS As New ADODB.Recordset
 
         Try
+            ' CreateDirectory also creates any missing parent folders in the path.
+            If Not System.IO.Directory.Exists(Me.txt_Caminho_Arquivo.Text) Then
+                System.IO.Directory.CreateDirectory(Me.txt_Caminho_Arquivo.Text)
+            End If
+
+            ' Append is False, so an existing file with the same name is overwritten. ASCII encoding
+            ' writes '?' in place of any character outside ASCII, which includes accented letters in
+            ' names and addresses. The writer is created inside the Try, so a failure to open the file
+            ' is handled by the Catch below.
+            vWomField = New System.IO.StreamWriter(vArquivoTXT, False, Encoding.ASCII)
+
             Dim vTipoEmpresa As String = String.Empty
 
             ' The company type is read as text and compared with "5" to choose which ICMS base the
             ' sales and purchase records report.
             vTipoEmpresa = Funcoes.Busca_Campo_Tabela(Me.Name, "NR_TIPO_EMPRESA", "TBL_EMPRESAS", "CD_EMPRESA = " & Me.txt_Empresa.Text, "")
-
-            Dim TBL_TIPO_10 As New ADODB.Recordset
-            Dim TBL_TIPO_20 As New ADODB.Recordset
-            Dim TBL_TIPO_40_NOTAS_FATURAMENTO As New ADODB.Recordset
-            Dim TBL_TIPO_45_NOTAS_FATURAMENTO As New ADODB.Recordset
-            Dim TBL_TIPO_45_NOTASENTRADA As New ADODB.Recordset
-            Dim TBL_TIPO_45_OUTRASENTRADAS As New ADODB.Recordset
 
             Dim TBL_Pavimentacao As New ADODB.Recordset
             Dim TBL_ESTQ_SAIDA As New ADODB.Recordset
@@ -90,7 +91,7 @@ Partial Public Class frm_Exportar_Outros
             ' and is counted in the grand total.
             Dim vContTIPO90 As Int64 = 1
 
-            Static vHoraInicial As DateTime = Now
+            Dim vHoraInicial As DateTime = Now
             Static vHoraFinal As DateTime
             Dim vTempoDecorrido As TimeSpan
 
@@ -357,6 +358,7 @@ Partial Public Class frm_Exportar_Outros
                         ' The street is cut to 35 characters, the number is appended as is, and
                         ' the complement is cut to 20, all with no separator. For example "RUA A",
                         ' 100 and "SALA 2" become "RUA A100SALA 2".
+                        vEndereco = String.Empty
                         If Not IsDBNull(.Fields("DS_ENDERECO").Value) Then
                             vEndereco = Mid(.Fields("DS_ENDERECO").Value, 1, 35)
                         End If
@@ -1563,6 +1565,8 @@ Partial Public Class frm_Exportar_Outros
             TBL_TIPO_20 = Nothing
             If TBL_TIPO_40_NOTAS_FATURAMENTO.State = 1 Then TBL_TIPO_40_NOTAS_FATURAMENTO.Close()
             TBL_TIPO_40_NOTAS_FATURAMENTO = Nothing
+            If TBL_TIPO_45_NOTAS_FATURAMENTO.State = 1 Then TBL_TIPO_45_NOTAS_FATURAMENTO.Close()
+            TBL_TIPO_45_NOTAS_FATURAMENTO = Nothing
             If TBL_TIPO_45_NOTASENTRADA.State = 1 Then TBL_TIPO_45_NOTASENTRADA.Close()
             TBL_TIPO_45_NOTASENTRADA = Nothing
             If TBL_TIPO_45_OUTRASENTRADAS.State = 1 Then TBL_TIPO_45_OUTRASENTRADAS.Close()
@@ -1593,7 +1597,12 @@ Partial Public Class frm_Exportar_Outros
             Call Procedures.Loading_Fim()
             ' Closing here flushes whatever was written before the error. The partial file stays
             ' on disk under the same name.
-            vWomField.Close()
+            If vWomField IsNot Nothing Then vWomField.Close()
+
+            If TBL_TIPO_10 IsNot Nothing AndAlso TBL_TIPO_10.State = 1 Then TBL_TIPO_10.Close()
+            If TBL_TIPO_20 IsNot Nothing AndAlso TBL_TIPO_20.State = 1 Then TBL_TIPO_20.Close()
+            If TBL_TIPO_40_NOTAS_FATURAMENTO IsNot Nothing AndAlso TBL_TIPO_40_NOTAS_FATURAMENTO.State = 1 Then TBL_TIPO_40_NOTAS_FATURAMENTO.Close()
+            If TBL_TIPO_45_NOTAS_FATURAMENTO IsNot Nothing AndAlso TBL_TIPO_45_NOTAS_FATURAMENTO.State = 1 Then TBL_TIPO_45_NOTAS_FATURAMENTO.Close()
 
             ' GetCurrentMethod.Name adds this method's name to the message, so the error shows
             ' where the export failed.
