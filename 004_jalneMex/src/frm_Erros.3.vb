@@ -447,11 +447,11 @@ Partial Public Class frm_Erros
                         comando = ""
                         ' Only the first row is used; a view name gives one definition.
                         comando = Rst_Consulta.Fields("DEFINITION").Value
-                        ' Every bracket in the definition is removed, not only those around the
-                        ' name. This lets the plain text "CREATE VIEW DBO.<name>" be matched
-                        ' below.
-                        comando = Replace(comando, "[", "")
-                        comando = Replace(comando, "]", "")
+                        ' Only the brackets around the schema and the view name are removed, so
+                        ' other bracketed identifiers stay valid. This lets the plain text
+                        ' "CREATE VIEW DBO.<name>" be matched below.
+                        comando = Replace(comando, "[dbo].", "dbo.", , , CompareMethod.Text)
+                        comando = Replace(comando, "[" & Rst_Consulta.Fields("NAME").Value & "]", Rst_Consulta.Fields("NAME").Value)
                         ' Replace compares case by case here. WITH ENCRYPTION is only inserted
                         ' when the text reads exactly "CREATE VIEW DBO.<name>" in these capitals.
                         comando = Replace(comando, "CREATE VIEW DBO." & Rst_Consulta.Fields("NAME").Value, "CREATE VIEW DBO." & Rst_Consulta.Fields("NAME").Value & vbCrLf & " WITH ENCRYPTION " & vbCrLf)
