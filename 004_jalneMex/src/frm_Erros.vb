@@ -199,7 +199,9 @@ Partial Public Class frm_Erros
         Dim strInputFile As String
         ConvertBMP = False
         Try
-            Using bmpImage As New Bitmap(BMPFullPath)
+            ' Read from memory, so the source file is free to be overwritten when the format
+            ' gives the same name.
+            Using bmpImage As New Bitmap(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(BMPFullPath)))
             strInputFile = System.IO.Path.GetDirectoryName(BMPFullPath)
             strInputFile = System.IO.Path.Combine(strInputFile, System.IO.Path.GetFileNameWithoutExtension(BMPFullPath))
             strInputFile += "." + imgFormat.ToString
