@@ -205,7 +205,9 @@ Partial Public Class frm_Erros
     ''' </summary>
     Public Function ConvertBMP(ByVal BMPFullPath As String, ByVal imgFormat As System.Drawing.Imaging.ImageFormat) As Boolean
         Try
-            Using img As New Bitmap(BMPFullPath)
+            ' Read from memory, so the source file is free to be overwritten when the format
+            ' gives the same name.
+            Using img As New Bitmap(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(BMPFullPath)))
             Dim ConvertedFileName As String = System.IO.Path.GetDirectoryName(BMPFullPath)
             ConvertedFileName = System.IO.Path.Combine(ConvertedFileName, System.IO.Path.GetFileNameWithoutExtension(BMPFullPath))
             ConvertedFileName &= "." & imgFormat.ToString()
