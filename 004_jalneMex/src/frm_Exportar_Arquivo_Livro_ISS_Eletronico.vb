@@ -1090,8 +1090,6 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
 
             Try
 
-                Arquivo_Txt = New StreamWriter(Arquivo_Saida, False, Encoding.ASCII)
-
                 '» Verificacao antes da pesquisa
 
                 If IsDate(txt_DtInicial.Text) = False Then
@@ -1110,19 +1108,20 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
                     Call Provider_Erro(ErrorProvider, txt_Filial, "O Código da Filial é Obrigatório.")
                 End If
 
-                If Verifica_ErrorProvider(Me, ErrorProvider) Then
-
-                    MsgBox("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", vbExclamation, My.Application.Info.Title)
-                    Call Seta_Foco_Erro(ErrorProvider, Me)
-                    Arquivo_Txt.Close()
-                    Exit Sub
-                End If
-
                 If IsDate(txt_DtInicial.Text) And IsDate(txt_DtFinal.Text) Then
                     If CDate(Me.txt_DtFinal.Text) < CDate(Me.txt_DtInicial.Text) Then
                         Call Provider_Erro(ErrorProvider, txt_DtInicial, "Data Final deve ser Maior do que a Data Inicial.")
                     End If
                 End If
+
+                If Verifica_ErrorProvider(Me, ErrorProvider) Then
+
+                    MsgBox("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", vbExclamation, My.Application.Info.Title)
+                    Call Seta_Foco_Erro(ErrorProvider, Me)
+                    Exit Sub
+                End If
+
+                Arquivo_Txt = New StreamWriter(Arquivo_Saida, False, Encoding.ASCII)
 
                 Dim rst_Documentos As New ADODB.Recordset
                 Dim rst_Servicos As New ADODB.Recordset
@@ -1131,7 +1130,7 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
                 Dim Str_Sql As String = ""
                 Dim Str_Where As String = ""
                 Dim vCont As Long = 1
-                Static Inicio As Date = Now
+                Dim Inicio As Date = Now
                 Static Fim As Date
 
                 rst_Documentos.ActiveConnection = CnBanco

@@ -85,7 +85,7 @@ Partial Public Class frm_Exportar_Sintegra
 			Dim Ic_Parceiro As String = ""
 			Dim Ds_Serie_Nota As String = ""
 
-			Static Inicio As DateTime = Now
+			Dim Inicio As DateTime = Now
 			Static Final As DateTime
 			Dim Tempo As TimeSpan
 
