@@ -1454,7 +1454,7 @@ Public Class frm_Exportar_Modelo
                 With RsPesq_FILIAL
                     .ActiveConnection = CnBanco
                     .CursorLocation = CursorLocationEnum.adUseClient
-                    SqlPesq = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa
+                    SqlPesq = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & txt_Empresa.Text
                     .Open(SqlPesq, CursorType:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockReadOnly)
                     SqlPesq = String.Empty
 

@@ -408,7 +408,7 @@ Public Class frm_Exportar_SERASA
                     rr_reader.ActiveConnection = CnBanco
                     rr_reader.CursorLocation = CursorLocationEnum.adUseClient
 
-                    sSql = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa
+                    sSql = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & txt_Empresa.Text
 
                     rr_reader.Open(sSql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
 

@@ -108,7 +108,7 @@ Partial Public Class frm_Exportar_Outros
                 Rstemp.CursorLocation = CursorLocationEnum.adUseClient
                 ' The branch lookup is scoped to Codigo_Empresa. A branch code that exists only
                 ' under another company is reported as not found.
-                Rs_Filial_Titulo = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa
+                Rs_Filial_Titulo = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & txt_Empresa.Text
                 Rstemp.Open(Rs_Filial_Titulo, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
                 Rs_Filial_Titulo = String.Empty
                 If Rstemp.RecordCount = 0 Then

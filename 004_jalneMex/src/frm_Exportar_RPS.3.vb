@@ -297,7 +297,7 @@ Partial Public Class frm_Exportar_RPS
                 Tabela.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
                 Sql = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS " & _
-                      "WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa
+                      "WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & txt_Empresa.Text
                 Tabela.Open(Sql, , 2, 1)
 
                 Sql = String.Empty

@@ -125,10 +125,8 @@ Partial Public Class frm_Exportar_Sintegra
                 Rs.ActiveConnection = Variaveis.CnBanco
                 Rs.CursorLocation = 3
 
-                ' The branch is matched within Variaveis.Codigo_Empresa, not within the text
-                ' currently in txt_Empresa.
                 SQL = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS " & _
-                      "WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & Variaveis.Codigo_Empresa
+                      "WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & txt_Empresa.Text
 
 
                 Rs.Open(SQL, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)

@@ -183,9 +183,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                         rSQL = New Recordset
                         rSQL.ActiveConnection = CnBanco
                         rSQL.CursorLocation = CursorLocationEnum.adUseClient
-                        ' The branch is looked up under Codigo_Empresa, not the text in
-                        ' txt_Empresa. The same branch code under another company is not found.
-                        SQL = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa
+                        SQL = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & txt_Empresa.Text
                         rSQL.Open(SQL, Missing.Value, CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
                         SQL = String.Empty
                         If rSQL.RecordCount = 0 Then
