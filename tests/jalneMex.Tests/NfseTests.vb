@@ -183,7 +183,8 @@ Public Class LivroIssTests
     ' city hall's and the branch's records; in the IPM book, a master record (10) each with number,
     ' period, branch, taker, date and total, a service record (20) each with list code, rate, value
     ' and city, and a taker record (30) each. The second note's service is a material of the LC 116
-    ' list's item 14.01, whose code the books write instead of the note's.
+    ' list's item 14.01, whose code the books write instead of the note's. The Betha book of the
+    ' takers' city, chosen on the screen, is the same book.
     <Fact>
     Public Sub BethaEIpm_GravamCadaNotaDeServicoESeuServico()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
@@ -209,14 +210,15 @@ Public Class LivroIssTests
         Directory.CreateDirectory(pasta)
 
         Using New FechaMensagens
-            For Each modelo In {0, 1}
+            For Each modelo In {0, 1, 2}
                 Dim tela As New frm_Exportar_Arquivo_Livro_ISS_Eletronico
                 Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
                 Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
                 Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/10/2025"
                 Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
                 Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
-                Campo(Of ComboBox)(tela, "cmb_Boleto").SelectedIndex = modelo
+                Campo(Of ComboBox)(tela, "cmb_Boleto").SelectedIndex = modelo Mod 2
+                If modelo = 2 Then Campo(Of TextBox)(tela, "txt_Cidade").Text = "3550308"
                 Campo(Of ComboBox)(tela, "cmb_Considerar_Servico_Aliquota_Zero").SelectedIndex = 0
                 Campo(Of ComboBox)(tela, "cmb_GeraLC_CNAE").SelectedIndex = 0
                 tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
@@ -233,6 +235,7 @@ Public Class LivroIssTests
                       "2" & tomador & "000009761" & Space(9) & "15102025NN000000000010000D3550308 ", "31701   00000000001000035503080005",
                       "2" & tomador & "000009762" & Space(9) & "20102025NN000000000025050D3550308 ", "314.01  00000000002505035503080002"},
                      File.ReadAllLines(Path.Combine(pasta, "Livro_ISS_Betha.txt")))
+        Assert.Equal(File.ReadAllLines(Path.Combine(pasta, "Livro_ISS_Betha.txt")), File.ReadAllLines(Path.Combine(pasta, "Livro_ISS_Betha_CIDADE.txt")))
         Dim prestadorTomador = "10/2025;J;11222333000181;J;22333444000105;"
         Dim tomadorIpm = "30;J;22333444000105;" & "ESCRITORIO CONTABIL PADRAO".PadRight(40) & ";" & "RUA DIREITA".PadRight(40) & ";10    ;" & Space(20) & ";" & "SE".PadRight(20) & ";" &
             "SAO PAULO".PadRight(30) & ";SP;01002000;11-3333-5555;" & Space(12)
