@@ -295,6 +295,8 @@ Partial Public Class frm_Exportar_Contabilidade
             st_Status.Text = "Pronto."
         Catch ERRO As Exception
             If TwFile IsNot Nothing Then TwFile.Close()
+            ProgressBar.Visible = False
+            Call Loading_Fim()
             Call Trata_Erros(ERRO.Message & vbNewLine + "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub

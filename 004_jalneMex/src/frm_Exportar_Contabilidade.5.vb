@@ -1408,6 +1408,8 @@ Partial Public Class frm_Exportar_Contabilidade
             Catch ex As Exception
                 ' Releases the file. Everything written before the error stays in Entradas.txt.
                 strWriter.Close()
+                ProgressBar.Visible = False
+                Call Procedures.Loading_Fim()
                 ' The current method's name is appended so the error report shows which export
                 ' failed.
                 Call Procedures.Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
