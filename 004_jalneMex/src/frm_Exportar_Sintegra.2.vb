@@ -241,8 +241,8 @@ Partial Public Class frm_Exportar_Sintegra
                     Exit Sub
                 End If
 
-                If Not IsDate(Me.txt_DtFinal.Text) Then
-                    Me.txt_DtFinal.Text = Me.txt_DtFinal.Text
+                If Not IsDate(Me.txt_DtInicial.Text) Then
+                    Me.txt_DtInicial.Text = Me.txt_DtFinal.Text
                 End If
             Else
                 Me.txt_DtFinal.Text = ""
