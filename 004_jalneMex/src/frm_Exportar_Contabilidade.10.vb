@@ -54,10 +54,11 @@ Partial Public Class frm_Exportar_Contabilidade
 
         ' Append is False, so the file is truncated. Encoding.Default is the machine's ANSI code
         ' page, so accented text depends on the Windows locale.
-        Dim ts_Texto_Arquivo As New StreamWriter(st_File_Name, False, System.Text.Encoding.Default)
+        Dim ts_Texto_Arquivo As StreamWriter = Nothing
         Dim rs_Saidas_Cupom_Fiscal As New ADODB.Recordset
         Dim rs_Saidas_Cupom_Fiscal_Totais_Aliquota As New ADODB.Recordset
         Try
+            ts_Texto_Arquivo = New StreamWriter(st_File_Name, False, System.Text.Encoding.Default)
 
             Dim st_sql As String = ""
             Dim st_Filtro As String = ""
@@ -209,7 +210,7 @@ Partial Public Class frm_Exportar_Contabilidade
         Catch ex As Exception
             ' Releases the file handle so the next run can overwrite it. Whatever was written
             ' before the error stays in the file.
-            ts_Texto_Arquivo.Close()
+            If ts_Texto_Arquivo IsNot Nothing Then ts_Texto_Arquivo.Close()
             If rs_Saidas_Cupom_Fiscal IsNot Nothing AndAlso rs_Saidas_Cupom_Fiscal.State = 1 Then rs_Saidas_Cupom_Fiscal.Close()
             If rs_Saidas_Cupom_Fiscal_Totais_Aliquota IsNot Nothing AndAlso rs_Saidas_Cupom_Fiscal_Totais_Aliquota.State = 1 Then rs_Saidas_Cupom_Fiscal_Totais_Aliquota.Close()
             Loading_Fim()
@@ -266,10 +267,11 @@ Partial Public Class frm_Exportar_Contabilidade
         ' The cost-centre setting is read once per run for the chosen company. A change made
         ' during the export has no effect until the next run.
         Dim b_Desdobrar_Cto_Custos As Boolean = Busca_Campo_Tabela(Me.Name, "X_REGISTRO_O", "TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB", "CD_EMPRESA = " & txt_Empresa.Text, "")
-        Dim ts_Texto_Arquivo As New StreamWriter(st_File_Name, False, System.Text.Encoding.Default)
+        Dim ts_Texto_Arquivo As StreamWriter = Nothing
         Dim rs_Lancamentos_CTB As New ADODB.Recordset
         Dim rs_Lancamentos_CTB_Desdobramento_Cto As New ADODB.Recordset
         Try
+            ts_Texto_Arquivo = New StreamWriter(st_File_Name, False, System.Text.Encoding.Default)
             Dim st_sql As String = ""
             Dim st_Filtro As String = ""
 
@@ -473,7 +475,7 @@ Partial Public Class frm_Exportar_Contabilidade
             st_Status.Text = "Pronto."
 
         Catch ex As Exception
-            ts_Texto_Arquivo.Close()
+            If ts_Texto_Arquivo IsNot Nothing Then ts_Texto_Arquivo.Close()
             If rs_Lancamentos_CTB IsNot Nothing AndAlso rs_Lancamentos_CTB.State = 1 Then rs_Lancamentos_CTB.Close()
             If rs_Lancamentos_CTB_Desdobramento_Cto IsNot Nothing AndAlso rs_Lancamentos_CTB_Desdobramento_Cto.State = 1 Then rs_Lancamentos_CTB_Desdobramento_Cto.Close()
             ProgressBar.Visible = False
