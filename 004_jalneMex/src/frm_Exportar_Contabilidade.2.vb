@@ -8,12 +8,9 @@ Partial Public Class frm_Exportar_Contabilidade
   Private Sub btn_PesqArquivo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_PesqArquivo.Click
     Try
 
-      ' The dialog result is not checked, so on Cancel the path box still receives whatever
-      ' SelectedPath already held. Because the same dialog instance is reused, that is the
-      ' previous choice.
-      fdb_DestinoArquivo.ShowDialog()
-
-      txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+      If fdb_DestinoArquivo.ShowDialog() = DialogResult.OK Then
+        txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+      End If
 
 
     Catch ex As Exception
