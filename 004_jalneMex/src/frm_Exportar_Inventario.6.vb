@@ -6,6 +6,7 @@ Partial Class frm_Exportar_Inventario
     Sub Contas_a_Receber()
 
         Dim Arquivo As System.IO.StreamWriter
+        Dim FinancAR_Vencidos_Filial As Recordset = Nothing
 
         Try
             Call Loading_Inicia()
@@ -13,7 +14,6 @@ Partial Class frm_Exportar_Inventario
             d1 = Now()
 
             Dim FinancAR_Vencidos As Recordset
-            Dim FinancAR_Vencidos_Filial As Recordset
             Dim FinancAR_Clientes As Recordset
 
             Static Dt_Final_da_Busca As Date = Nothing
@@ -365,6 +365,7 @@ Partial Class frm_Exportar_Inventario
 
             ' Closes the partly written file so it is not left locked after an error.
             If Arquivo IsNot Nothing Then Arquivo.Close()
+            If FinancAR_Vencidos_Filial IsNot Nothing AndAlso FinancAR_Vencidos_Filial.State = 1 Then FinancAR_Vencidos_Filial.Close()
             Call Loading_Fim()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
 
