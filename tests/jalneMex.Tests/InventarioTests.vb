@@ -301,6 +301,30 @@ Public Class InventarioTests
         Assert.Equal("|9|45,0000|", linhas.Last())
     End Sub
 
+    ' Another user's purchase rows left in the shared temporary table, for the same supplier, stay
+    ' out of this user's file and totals.
+    <Fact>
+    Public Sub ComprasFornecedor_DeixaForaAsLinhasDeOutroUsuario()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TMP_COMPRAS WHERE CD_USUARIO = ?", 97)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9773)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9773)
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9773)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE) VALUES (?, 'ATACADISTA 98')", 9773)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_CARTEIRA, CD_FORMA_PAGAMENTO, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO) VALUES (?, 1, 1, 9773, 1, 1, 2, '2025-10-02', '2025-10-03', 573)", 9773)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (?, 1, 9771, 10, 2.5, 25)", 9773)
+        Executar("INSERT INTO DBO.TMP_COMPRAS (CD_USUARIO, CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_CARTEIRA, CD_FORMA_PAGAMENTO, NR_DOCUMENTO, NR_QUANTIDADE, VL_TOTAL_PRODUTOS) VALUES (97, ?, 1, 1, 9773, 1, 1, 599, 3, 30)", 9799)
+
+        Dim linhas = Exportar(6, Path.Combine(Path.GetTempPath(), "jalneMex_compras_usuario"), "01/10/2025")
+        limpar()
+
+        Dim fornecedor = Array.IndexOf(linhas, "|1|9773|ATACADISTA 98")
+        Assert.Equal("|3|10,0000|25,0000", linhas(fornecedor + 2))
+    End Sub
+
     ' A purchase of 10 into a warehouse and a sale of 4 from it give the product's line, the
     ' warehouse's line with its name, a line per movement and the warehouse's entries, exits and balance.
     <Fact>
