@@ -208,8 +208,7 @@ Partial Public Class frm_Exportar_Inventario
                     With Rst_Rel_Totais
                         ' The inner join leaves out any staged row whose CD_ENTIDADE has no match
                         ' in TBL_ENTIDADES. Those rows are then missing from both the item lines
-                        ' and the totals. If no row of a document matches, MoveFirst on the empty
-                        ' recordset raises an error and the run ends in the Catch.
+                        ' and the totals. A document none of whose rows matches is left out.
                         Ds_Sql_Consulta = " SELECT A.*, DS_ENTIDADE FROM TMP_REL_FISCAL A INNER JOIN TBL_ENTIDADES B ON A.CD_ENTIDADE = B.CD_ENTIDADE " &
                              " WHERE A.CD_USUARIO = " & Variaveis.Codigo_Usuario & " AND A.NR_DOCUMENTO = " & Rst_Rel.Fields("NR_DOCUMENTO").Value & " AND CD_LANCAMENTO = " & Rst_Rel.Fields("CD_LANCAMENTO").Value & " AND A.DS_ORIGEM = ?"
                         Dim Cmd As New ADODB.Command
@@ -217,6 +216,11 @@ Partial Public Class frm_Exportar_Inventario
                         Cmd.CommandText = Ds_Sql_Consulta
                         Cmd.Parameters.Append(Cmd.CreateParameter("DS_ORIGEM", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 3, Rst_Rel.Fields("DS_ORIGEM").Value))
                         .Open(Cmd, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
+                        If .RecordCount = 0 Then
+                            .Close()
+                            Rst_Rel.MoveNext()
+                            Continue While
+                        End If
 
                         'Zera as Variáveis da Nota.
                         Ns_Total_Produtos_NF = 0
