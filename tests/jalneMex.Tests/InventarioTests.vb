@@ -505,6 +505,26 @@ Public Class InventarioTests
         Assert.Contains("|1|1|824|PDV|31/10/2025|CONSUMIDOR FINAL|", linhas)
     End Sub
 
+    ' An entry note whose entity is not registered is left out, and the file still ends with the
+    ' grand totals.
+    <Fact>
+    Public Sub RelatorioFiscal_DeixaForaANotaSemEntidade()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9825)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9825)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, CD_TIPODOCUMENTO, NR_TIPO_NFE) VALUES (?, 1, 1, 9899, 2, '2025-10-22', 825, 5, 1)", 9825)
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (?, 1, 9821, 'CANETA 98', 'UN', 10, 5, 50)", 9825)
+
+        Dim linhas = Exportar(9, Path.Combine(Path.GetTempPath(), "jalneMex_fiscal_entidade"), "01/10/2025")
+        limpar()
+
+        Assert.DoesNotContain(linhas, Function(l) l.Contains("|825|ENO|"))
+        Assert.StartsWith("|9|", linhas.Last())
+    End Sub
+
     ' A sale of 3 of a product whose last purchase, before the period, paid ICMS ST on 10 gives the
     ' customer's state, the sale's line with that purchase and the ST to refund for the 3 sold.
     <Fact>
