@@ -159,7 +159,7 @@ Partial Public Class frm_Exportar_Inventario
 
         Try
 
-            If Me.txt_DtFinal.Text = "" Then
+            If Trim(Me.txt_DtFinal.Text) = "" Then
                 Provider_Erro(ErrorProvider, txt_DtFinal, "A Data Final é Obrigatória.")
             ElseIf Trim(Me.txt_DtFinal.Text) <> "" Then
                 If Format_Data(txt_DtFinal, txt_DtFinal.Text) = False Then
