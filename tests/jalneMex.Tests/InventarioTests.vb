@@ -14,8 +14,6 @@ Public Class InventarioTests
         For Each arquivo In Directory.GetFiles(pasta)
             File.Delete(arquivo)
         Next
-        ' The screen takes a folder only when Dir finds a file in it.
-        File.WriteAllText(Path.Combine(pasta, "leia.txt"), "")
         Using New FechaMensagens
             Dim tela As New frm_Exportar_Inventario
             Campo(Of ComboBox)(tela, "cmb_Tipo").SelectedIndex = tipo
@@ -26,7 +24,7 @@ Public Class InventarioTests
             Campo(Of TextBox)(tela, "txt_Caminho").Text = pasta & Path.DirectorySeparatorChar
             tela.btn_Executar_Click(Nothing, EventArgs.Empty)
         End Using
-        Return Directory.GetFiles(pasta).Where(Function(a) Not a.EndsWith("leia.txt")).SelectMany(Function(a) File.ReadAllLines(a)).ToArray()
+        Return Directory.GetFiles(pasta).SelectMany(Function(a) File.ReadAllLines(a)).ToArray()
     End Function
 
     Private Shared Sub Conectar()
