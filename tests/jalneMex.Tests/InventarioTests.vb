@@ -450,6 +450,7 @@ Public Class InventarioTests
         Dim devolucao = Array.IndexOf(linhas, "|11|9811|DETERGENTE 98")
         Assert.Equal({"|12|9811|18/10/2025|813|2|CONSUMIDOR FINAL|1.202|10,0000|10,0000|18,0000|1,8000|0,0000|0,0000|",
                       "|13|10,0000|10,0000|18,0000|1,8000|0,0000|0,0000|"}, linhas.Skip(devolucao + 1).Take(2))
+        Assert.Equal("|14|10,0000|10,0000|18,0000|1,8000|0,0000|0,0000|", linhas(linhas.Length - 2))
         Assert.Equal("|20|30,0000|10,0000|20,0000|", linhas.Last())
     End Sub
 
