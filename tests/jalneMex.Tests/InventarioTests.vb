@@ -88,6 +88,21 @@ Public Class InventarioTests
         Assert.Equal("|3|170,2500", linhas.Last())
     End Sub
 
+    ' An entry of the final day posted at 10:30 is in that day's block and total.
+    <Fact>
+    Public Sub LancamentosContabeis_GravaLancamentoDoUltimoDiaComHora()
+        Conectar()
+        Executar("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_LANCAMENTO = ?", 9703)
+        Executar("INSERT INTO DBO.TBL_CONTABIL_LANCAMENTOS_CTB (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CONTA_DEBITO, CD_CONTA_CREDITO, DT_LANCAMENTO, NR_DOCUMENTO, VL_LANCAMENTO) VALUES (?, 1, 1, 9701, 9702, '2025-10-31 10:30', 13, 5)", 9703)
+
+        Dim linhas = Exportar(8, Path.Combine(Path.GetTempPath(), "jalneMex_lancamentos"))
+        Executar("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_LANCAMENTO = ?", 9703)
+
+        Assert.Contains("|1|31/10/2025", linhas)
+        Assert.Equal({"|2|13|9701||9702||5,0000|"}, linhas.Where(Function(l) l.StartsWith("|2|")))
+        Assert.Equal("|3|5,0000", linhas.Last())
+    End Sub
+
     ' A purchase of 10 and a sale of 4 of one product in the period give two movement lines, the
     ' sale's balance following the purchase's from the kardex's opening line of 100 (no movement),
     ' and the product's totals line; a note not yet invoiced (status 1) moves nothing. Each line's
