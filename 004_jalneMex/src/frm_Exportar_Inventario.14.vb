@@ -108,7 +108,7 @@ Partial Public Class frm_Exportar_Inventario
 
             With Rst_Tabela_Temp
                 sSQL_Tab_Temp = "SELECT CD_ENTIDADE, MAX(DS_ENTIDADE) DESC_ENTIDADE FROM SRE_TMP_REQUISICAO " &
-                        "GROUP BY CD_ENTIDADE ORDER BY CD_ENTIDADE "
+                        "WHERE CD_USUARIO = " & Codigo_Usuario & " GROUP BY CD_ENTIDADE ORDER BY CD_ENTIDADE "
 
                 ' Cursor type 2 is dynamic and lock type 1 is read-only. The client-side cursor
                 ' gives a RecordCount that can be used for the progress bar.
@@ -154,7 +154,7 @@ Partial Public Class frm_Exportar_Inventario
                         sSQL_Tab_Temp = " SELECT CD_FILIAL, CD_REQUISICAO, MAX(DT_EMISSAO) DATA_EMISSAO, MAX(DT_ENTREGA) DATA_ENTREGA, " &
                                 "  MAX(CD_STATUS) COD_STATUS, MAX(DS_STATUS) DESC_STATUS , SUM(NR_QUANTIDADE) QUANTIDADE, " &
                                 " SUM(VL_TOTAL) VALOR_TOTAL " &
-                                " FROM SRE_TMP_REQUISICAO WHERE CD_ENTIDADE = " & Rst_Tabela_Temp.Fields("CD_ENTIDADE").Value &
+                                " FROM SRE_TMP_REQUISICAO WHERE CD_ENTIDADE = " & Rst_Tabela_Temp.Fields("CD_ENTIDADE").Value & " AND CD_USUARIO = " & Codigo_Usuario &
                                 " GROUP BY CD_FILIAL, CD_ENTIDADE, CD_REQUISICAO"
                         .Open(sSQL_Tab_Temp, , 2, 1)
                         ' The client code was grouped from this same table, so this set has at

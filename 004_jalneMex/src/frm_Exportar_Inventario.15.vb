@@ -394,9 +394,10 @@ Partial Public Class frm_Exportar_Inventario
 
             ' Empty boxes add no filter, and a non-numeric entry makes CLng throw. These filters
             ' limit only the printer list. The reduction, product and document queries below
-            ' filter by printer and reduction alone.
+            ' filter by printer and reduction alone, and all by this user's rows.
+            sb_Sql = " WHERE (CD_USUARIO = " & Codigo_Usuario & ")"
             If Trim(txt_Empresa.Text).Length > 0 Then
-                sb_Sql = " WHERE (CD_EMPRESA =  " & CLng(txt_Empresa.Text) & ")"
+                sb_Sql = sb_Sql & " AND (CD_EMPRESA =  " & CLng(txt_Empresa.Text) & ")"
             End If
 
             If Trim(txt_Filial.Text).Length > 0 Then
@@ -451,7 +452,7 @@ Partial Public Class frm_Exportar_Inventario
                     " SELECT CD_REDUCAO_Z, MAX(DT_MOVIMENTO_REDUCAO_Z) DT_MOV_Z, " &
                     "MAX(VL_VENDA_LIQUIDA_REDUCAO_Z )  VL_VENDA_LIQ_Z " &
                     "FROM SRE_TMP_FATURAMENTO " &
-                    "WHERE CD_IMPRESSORA =  " & tb_Empresas.Fields("CD_IMPRESSORA").Value &
+                    "WHERE CD_IMPRESSORA =  " & tb_Empresas.Fields("CD_IMPRESSORA").Value & " AND CD_USUARIO = " & Codigo_Usuario &
                     " " &
                     "GROUP BY CD_REDUCAO_Z " &
                     "ORDER BY CD_REDUCAO_Z ASC"
@@ -491,7 +492,7 @@ Partial Public Class frm_Exportar_Inventario
 
                         sb_Registro =
                             " SELECT CD_MATERIAL, MAX(DS_MATERIAL) DESC_MATERIAL FROM SRE_TMP_FATURAMENTO WHERE CD_IMPRESSORA = " &
-                            tb_Empresas.Fields("CD_IMPRESSORA").Value & sb_CodReducao &
+                            tb_Empresas.Fields("CD_IMPRESSORA").Value & " AND CD_USUARIO = " & Codigo_Usuario & sb_CodReducao &
                             " GROUP BY CD_MATERIAL ORDER BY CD_MATERIAL "
                         tb_DadosItens.Open(sb_Registro, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
 
@@ -540,7 +541,7 @@ Partial Public Class frm_Exportar_Inventario
                                           " MAX(DS_ORIGEM) DESC_ORIGEM, " &
                                           " SUM(VL_DESCONTO_RETENCOES) VALOR_DESCONTO_RETENCOES " &
                                           " FROM SRE_TMP_FATURAMENTO WHERE CD_IMPRESSORA = " &
-                                          tb_Empresas.Fields("CD_IMPRESSORA").Value & " " & sb_CodReducao &
+                                          tb_Empresas.Fields("CD_IMPRESSORA").Value & " AND CD_USUARIO = " & Codigo_Usuario & " " & sb_CodReducao &
                                           " AND CD_MATERIAL =  " & tb_DadosItens.Fields("CD_MATERIAL").Value &
                                           "" &
                                           " GROUP BY CD_FILIAL, NR_DOCUMENTO"
@@ -709,7 +710,7 @@ Partial Public Class frm_Exportar_Inventario
                             ") " &
                             " END as VALOR_IT " &
                             " FROM SRE_TMP_FATURAMENTO " &
-                            " WHERE CD_IMPRESSORA = " & tb_Empresas.Fields("CD_IMPRESSORA").Value & "" & sb_CodReducao &
+                            " WHERE CD_IMPRESSORA = " & tb_Empresas.Fields("CD_IMPRESSORA").Value & " AND CD_USUARIO = " & Codigo_Usuario & sb_CodReducao &
                             "  GROUP BY AL_ICMS, DS_ORIGEM "
                         ' The CASE in this query repeats the per-document net formula split by
                         ' origin, so change both together or type 8 will stop matching the net

@@ -907,10 +907,11 @@ Partial Public Class frm_Exportar_Inventario
             rst_Empresa.ActiveConnection = CnBanco
             rst_Empresa.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-            ' No CD_USUARIO condition is added here or in the detail query, so the rows read are
-            ' whatever SRE_TMP_FATURAMENTO returns.
+            ' Here and in the detail query only this user's rows are read, as the DELETE above
+            ' clears only those.
             sSql = " SELECT CD_MATERIAL, MAX(DS_MATERIAL) DESC_MATERIAL " & _
                    "FROM SRE_TMP_FATURAMENTO " & _
+                   "WHERE CD_USUARIO = " & Codigo_Usuario & " " & _
                    "GROUP BY CD_MATERIAL " & _
                    "ORDER BY CD_MATERIAL "
 
@@ -1011,7 +1012,7 @@ Partial Public Class frm_Exportar_Inventario
                        " SUM(VL_PIS) VALOR_PIS, " & _
                        " SUM(VL_COFINS) VALOR_COFINS " & _
                        "FROM SRE_TMP_FATURAMENTO " & _
-                       " WHERE CD_MATERIAL = " & rst_Itens.Fields("CD_MATERIAL").Value & " " & _
+                       " WHERE CD_MATERIAL = " & rst_Itens.Fields("CD_MATERIAL").Value & " AND CD_USUARIO = " & Codigo_Usuario & " " & _
                        " GROUP BY DS_ORIGEM, CD_MATERIAL, NR_DOCUMENTO" & _
                        " ORDER BY NR_DOCUMENTO "
 
@@ -1121,6 +1122,7 @@ Partial Public Class frm_Exportar_Inventario
 
             sSql = " SELECT CD_MATERIAL, MAX(DS_MATERIAL) DESC_MATERIAL " & _
                    "FROM SRE_TMP_FATURAMENTO_DEVOLUCOES " & _
+                   "WHERE CD_USUARIO = " & Codigo_Usuario & " " & _
                    "GROUP BY CD_MATERIAL " & _
                    "ORDER BY CD_MATERIAL "
 
@@ -1206,7 +1208,7 @@ Partial Public Class frm_Exportar_Inventario
                            " SUM(VL_PIS) VALOR_PIS, " & _
                            " SUM(VL_COFINS) VALOR_COFINS " & _
                            "FROM SRE_TMP_FATURAMENTO_DEVOLUCOES " & _
-                           " WHERE CD_MATERIAL = " & rst_Inventario_Itens.Fields("CD_MATERIAL").Value & " " & _
+                           " WHERE CD_MATERIAL = " & rst_Inventario_Itens.Fields("CD_MATERIAL").Value & " AND CD_USUARIO = " & Codigo_Usuario & " " & _
                            " GROUP BY DS_ORIGEM, CD_MATERIAL, NR_DOCUMENTO" & _
                            " ORDER BY NR_DOCUMENTO "
 
