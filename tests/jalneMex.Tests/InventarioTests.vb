@@ -9,7 +9,7 @@ Public Class InventarioTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    Private Shared Function Exportar(tipo As Integer, pasta As String, Optional inicio As String = "31/10/2025") As String()
+    Private Shared Function Exportar(tipo As Integer, pasta As String, Optional inicio As String = "31/10/2025", Optional filial As String = "1") As String()
         Directory.CreateDirectory(pasta)
         For Each arquivo In Directory.GetFiles(pasta)
             File.Delete(arquivo)
@@ -18,7 +18,7 @@ Public Class InventarioTests
             Dim tela As New frm_Exportar_Inventario
             Campo(Of ComboBox)(tela, "cmb_Tipo").SelectedIndex = tipo
             Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
-            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = filial
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = inicio
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
             Campo(Of TextBox)(tela, "txt_Caminho").Text = pasta & Path.DirectorySeparatorChar
@@ -286,6 +286,30 @@ Public Class InventarioTests
                       "|3|1|1|NF ENTRADA||561|05/10/2025|N|2,5000|4|ESCRITORIO CONTABIL PADRAO|10,0000|0,0000|",
                       "|3|1|1|NF VENDA||762|20/10/2025|N|7,0000|1|EMPRESA PADRAO LTDA|0,0000|4,0000|",
                       "|9|9761|9761|10,0000|4,0000|6,0000|"}, linhas.Skip(produto + 1).Take(4))
+    End Sub
+
+    ' With the branch box empty, another company's purchase of the lot at a branch of the same
+    ' code stays out: the lot holds only this company's entry of 10.
+    <Fact>
+    Public Sub KardexLote_DeixaForaOutraEmpresaDeMesmaFilial()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (?, ?)", 9762, 9763)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA IN (?, ?)", 9762, 9763)
+                         Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = ?", 9762)
+                         Executar("DELETE FROM DBO.TBL_LOTES WHERE CD_LOTE = ?", 9762)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_LOTES (CD_LOTE, DS_LOTE) VALUES (?, 'LOTE 97B')", 9762)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, X_ATIVO) VALUES (?, 'SORO 97', 1)", 9762)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_STATUS, CD_FORNECEDOR, DT_ENTRADA, NR_DOCUMENTO) VALUES " &
+                 "(?, 1, 1, 2, 4, '2025-10-05', 562), (?, 2, 1, 2, 4, '2025-10-06', 563)", 9762, 9763)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, CD_LOTE, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, 1, 9762, 9762, 10, 2.5), (?, 1, 9762, 9762, 3, 2.5)", 9762, 9763)
+
+        Dim linhas = Exportar(18, Path.Combine(Path.GetTempPath(), "jalneMex_lotes"), "01/10/2025", "")
+        limpar()
+
+        Assert.Equal("|9|9762|9762|10,0000|0,0000|10,0000|", linhas.Single(Function(l) l.StartsWith("|9|9762|")))
     End Sub
 
     ' Two purchase notes of a supplier in the period give the supplier's line, a line per note item
