@@ -905,8 +905,6 @@ Partial Public Class frm_Exportar_Nota_Paulista
 
                             If IsNumeric(Rst_Transporte.Fields("pesoB").Value) AndAlso CDbl(Rst_Transporte.Fields("pesoB").Value) > 0 Then
                                 vLinha = vLinha & Rst_Transporte.Fields("pesoB").Value
-                            Else
-                                vLinha = vLinha & "|"
                             End If
 
                             contador_registro_50 += 1
@@ -976,8 +974,6 @@ Partial Public Class frm_Exportar_Nota_Paulista
                         vLinha = vLinha & Mid(Mensagem, 1, 256) & "|"
                         If Trim(Observacao) <> "" Then
                             vLinha = vLinha & Mid(Observacao, 1, 5000)
-                        Else
-                            vLinha = vLinha & "|"
                         End If
 
                         ' A 60 record is written for every status 2 invoice, even when it has no
