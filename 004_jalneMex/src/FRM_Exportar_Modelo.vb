@@ -13,8 +13,7 @@ Public Class frm_Exportar_Modelo
 
         Try
 
-            fdb_DestinoArquivo.ShowDialog()
-            txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+            If fdb_DestinoArquivo.ShowDialog() = DialogResult.OK Then txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
 
 
         Catch Except As Exception

@@ -295,10 +295,7 @@ Partial Public Class frm_Exportar_Nota_Paulista
     Private Sub btn_PesqArquivo_Click(sender As Object, e As EventArgs) Handles btn_PesqArquivo.Click
 
         Try
-            fdb_DestinoArquivo.ShowDialog()
-            ' Cancelling the dialog leaves SelectedPath as it was, so the text box gets the
-            ' earlier folder again.
-            txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+            If fdb_DestinoArquivo.ShowDialog() = DialogResult.OK Then txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try

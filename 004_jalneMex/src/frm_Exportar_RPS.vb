@@ -6,10 +6,7 @@ Partial Public Class frm_Exportar_RPS
 
     Private Sub btn_PesqArquivo_Click(sender As System.Object, e As System.EventArgs) Handles btn_PesqArquivo.Click
         Try
-            ' The text box takes SelectedPath after the dialog closes, whichever button closed it,
-            ' so a cancelled dialog still writes the previous or initial path.
-            fdb_DestinoArquivo.ShowDialog()
-            txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+            If fdb_DestinoArquivo.ShowDialog() = DialogResult.OK Then txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
         Catch ex As Exception
             ' The error text is the exception message, a new line, then the handler's own name,
             ' for example "Natureza do Evento: btn_PesqArquivo_Click", and the form's name is

@@ -6,8 +6,7 @@ Partial Public Class frm_Exportar_SPED_Fiscal
 
     Private Sub btn_PesqArquivo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_PesqArquivo.Click
         Try
-            fdb_DestinoArquivo.ShowDialog()
-            txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
+            If fdb_DestinoArquivo.ShowDialog() = DialogResult.OK Then txt_Caminho_Arquivo.Text = fdb_DestinoArquivo.SelectedPath.ToString
         Catch ex As Exception
             ' The handler name is added to the message so the error report shows which event
             ' failed.

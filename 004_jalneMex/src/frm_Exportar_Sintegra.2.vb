@@ -6,10 +6,7 @@ Partial Public Class frm_Exportar_Sintegra
 #Region " btn_PesqArquivo_Click "
     Private Sub btn_PesqArquivo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_PesqArquivo.Click
         Try
-            Me.fdb_DestinoArquivo.ShowDialog()
-            ' ShowDialog's result is not checked, so on Cancel the box receives whatever
-            ' SelectedPath already holds.
-            Me.txt_Caminho_Arquivo.Text = Me.fdb_DestinoArquivo.SelectedPath.ToString
+            If Me.fdb_DestinoArquivo.ShowDialog() = DialogResult.OK Then Me.txt_Caminho_Arquivo.Text = Me.fdb_DestinoArquivo.SelectedPath.ToString
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & _
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
