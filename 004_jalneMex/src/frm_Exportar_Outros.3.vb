@@ -40,11 +40,7 @@ Partial Public Class frm_Exportar_Outros
 
         Dim st_CaminhoArquivo As String = txt_Caminho_Arquivo.Text & "\" & st_NomeArquivo & ".txt"
 
-        If Not System.IO.Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
-        Dim wArquivoTexto As New StreamWriter(st_CaminhoArquivo, False, System.Text.Encoding.ASCII)
+        Dim wArquivoTexto As StreamWriter = Nothing
 
         Dim sql_Empresa As New Recordset
         Dim sql_Material As New Recordset
@@ -54,6 +50,12 @@ Partial Public Class frm_Exportar_Outros
         Dim sql_Filtro_Estoque As New Recordset
 
         Try
+
+            If Not System.IO.Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            wArquivoTexto = New StreamWriter(st_CaminhoArquivo, False, System.Text.Encoding.ASCII)
 
             Dim st_ComplementoSQL As String
             Dim st_SQL As String
@@ -988,7 +990,7 @@ Partial Public Class frm_Exportar_Outros
 
         Catch ex As Exception
 
-            wArquivoTexto.Close()
+            If wArquivoTexto IsNot Nothing Then wArquivoTexto.Close()
 
             If sql_Empresa IsNot Nothing AndAlso sql_Empresa.State = 1 Then sql_Empresa.Close()
             If sql_Material IsNot Nothing AndAlso sql_Material.State = 1 Then sql_Material.Close()
