@@ -313,9 +313,7 @@ Partial Public Class frm_Exportar_Outros
 
         Dim repositorio As New RepositorioBase
 
-        ' Static, so this is set on the first call only. This method never resets it, so every
-        ' later run reports the time since that first call.
-        Static DataInicio As Date = Now
+        Dim DataInicio As Date = Now
 
         Try
 

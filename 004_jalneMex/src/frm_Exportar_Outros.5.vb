@@ -82,11 +82,7 @@ Partial Public Class frm_Exportar_Outros
             'Iniciando Variáveis de Contagem
             contador = 0
 
-            ' Static: the initializer runs only the first time this line is reached for this form
-            ' instance. On later runs the variable keeps its last assigned value, which is the one
-            ' set near the end of this method. The elapsed time reported in the tree view is
-            ' measured from it.
-            Static dHoraInicio As DateTime = Now
+            Dim dHoraInicio As DateTime = Now
 
             'Abrindo QUERY
             rsExporta.ActiveConnection = CnBanco
@@ -1795,8 +1791,7 @@ Partial Public Class frm_Exportar_Outros
             End With
 
             dHoraFinal = Now
-            ' dHoraFinal is assigned just above and is not declared in this method. The elapsed
-            ' time depends on whatever dHoraInicio held when this run started.
+            ' dHoraFinal is assigned just above and is not declared in this method.
             dTempo = dHoraFinal.Subtract(dHoraInicio)
 
             TreeView.Nodes.Add("Informações Arquivo.")

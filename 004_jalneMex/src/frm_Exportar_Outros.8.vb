@@ -36,10 +36,7 @@ Partial Public Class frm_Exportar_Outros
         Try
 
             Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
-            ' Static: it is assigned Now only the first time this method runs on this form
-            ' instance, then reset after each successful run. Elapsed time is measured from that
-            ' value.
-            Static DA_START_EXECUCAO As Date = Now
+            Dim DA_START_EXECUCAO As Date = Now
             Static DA_END_EXECUCAO As Date
             Dim DA_DIFF_EXECUCAO As TimeSpan
             Dim ST_FILTRO As String
@@ -268,7 +265,7 @@ Partial Public Class frm_Exportar_Outros
 
             Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
             Dim RS_DADOS As ADODB.Recordset = New ADODB.Recordset
-            Static DA_START_EXECUCAO As Date = Now
+            Dim DA_START_EXECUCAO As Date = Now
             Static DA_END_EXECUCAO As Date
             Dim DA_DIFF_EXECUCAO As TimeSpan
             Dim ST_FILTRO As String
@@ -505,7 +502,7 @@ Partial Public Class frm_Exportar_Outros
         Try
 
             Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
-            Static DA_START_EXECUCAO As Date = Now
+            Dim DA_START_EXECUCAO As Date = Now
             Static DA_END_EXECUCAO As Date
             Dim DA_DIFF_EXECUCAO As TimeSpan
             Dim ST_FILTRO As String

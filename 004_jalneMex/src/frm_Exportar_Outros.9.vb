@@ -127,7 +127,7 @@ Partial Public Class frm_Exportar_Outros
 
             ' Every "Tempo decorrido" log entry is measured from this single start value. Each
             ' figure is therefore cumulative from here, not timed from that file's own start.
-            Static Dt_Inicial As DateTime = Now
+            Dim Dt_Inicial As DateTime = Now
             Dim flag_NF_Generada As Boolean = False
             Dim RC_Recordset As New ADODB.Recordset
             RC_Recordset.ActiveConnection = CnBanco
