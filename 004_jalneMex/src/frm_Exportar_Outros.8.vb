@@ -23,17 +23,18 @@ Partial Public Class frm_Exportar_Outros
         Dim ST_ARQUIVO As String = "TXITENS"
         Dim ST_NOME_COMPLETO_ARQUIVO As String = txt_Caminho_Arquivo.Text + "\" + ST_ARQUIVO + ".txt"
 
-        If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
-        ' The file is created or truncated here, before any query, so a run that finds no rows
-        ' leaves an empty TXITENS.txt. ASCII encoding writes any non-ASCII character of a
-        ' description as "?". This line and the directory creation sit outside the Try, so their
-        ' exceptions reach the caller instead of Trata_Erros.
-        Dim SW_ARQUIVO As StreamWriter = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
+        Dim SW_ARQUIVO As StreamWriter = Nothing
 
         Try
+
+            If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            ' The file is created or truncated here, before any query, so a run that finds no rows
+            ' leaves an empty TXITENS.txt. ASCII encoding writes any non-ASCII character of a
+            ' description as "?".
+            SW_ARQUIVO = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
 
             Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
             Dim DA_START_EXECUCAO As Date = Now
@@ -238,7 +239,7 @@ Partial Public Class frm_Exportar_Outros
 
             ' This releases the file handle. Whatever was written before the error stays in the
             ' file.
-            SW_ARQUIVO.Close()
+            If SW_ARQUIVO IsNot Nothing Then SW_ARQUIVO.Close()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
 
@@ -255,13 +256,15 @@ Partial Public Class frm_Exportar_Outros
         Dim ST_ARQUIVO As String = "CADTXT"
         Dim ST_NOME_COMPLETO_ARQUIVO As String = txt_Caminho_Arquivo.Text + "\" + ST_ARQUIVO + ".txt"
 
-        If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
-        Dim SW_ARQUIVO As StreamWriter = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
+        Dim SW_ARQUIVO As StreamWriter = Nothing
 
         Try
+
+            If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            SW_ARQUIVO = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
 
             Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
             Dim RS_DADOS As ADODB.Recordset = New ADODB.Recordset
@@ -451,7 +454,7 @@ Partial Public Class frm_Exportar_Outros
 
         Catch ex As Exception
 
-            SW_ARQUIVO.Close()
+            If SW_ARQUIVO IsNot Nothing Then SW_ARQUIVO.Close()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
 
@@ -493,13 +496,15 @@ Partial Public Class frm_Exportar_Outros
         Dim ST_ARQUIVO As String = "PRICETAB"
         Dim ST_NOME_COMPLETO_ARQUIVO As String = txt_Caminho_Arquivo.Text + "\" + ST_ARQUIVO + ".txt"
 
-        If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
-        Dim SW_ARQUIVO As StreamWriter = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
+        Dim SW_ARQUIVO As StreamWriter = Nothing
 
         Try
+
+            If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            SW_ARQUIVO = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
 
             Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
             Dim DA_START_EXECUCAO As Date = Now
@@ -623,7 +628,7 @@ Partial Public Class frm_Exportar_Outros
 
         Catch ex As Exception
 
-            SW_ARQUIVO.Close()
+            If SW_ARQUIVO IsNot Nothing Then SW_ARQUIVO.Close()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
 
