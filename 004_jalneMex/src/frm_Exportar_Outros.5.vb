@@ -31,13 +31,6 @@ Partial Public Class frm_Exportar_Outros
 
         Dim tpRepositorioBase As RepositorioBase = New RepositorioBase()
 
-        'Criando Diretório
-        If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            ' The folder is created before the fields are validated, so it exists even when the
-            ' export stops at validation.
-            Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
         'Validando Campos
         If Not IsDate(txt_DtInicial.Text) Then
             Provider_Erro(Variaveis.ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
@@ -65,14 +58,19 @@ Partial Public Class frm_Exportar_Outros
             Exit Sub
         End If
 
-        'Instanciando Objetos
-        objArquivoTexto = New System.IO.StreamWriter(strNomeArquivo, False, System.Text.Encoding.ASCII)
-
-        Dim tpProgramaRepositorio As EmpresaRepositorio = New EmpresaRepositorio(tpRepositorioBase)
-        ' RamoAtividade is read once here and compared only in the invoice section.
-        Dim ramoAtividade As Mivorio.Empresarial.Entities.Empresa.[Enum].RamoAtividade = tpProgramaRepositorio.ObterEmpresa(txt_Empresa.Text).RamoAtividade
-
         Try
+
+            'Criando Diretório
+            If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            'Instanciando Objetos
+            objArquivoTexto = New System.IO.StreamWriter(strNomeArquivo, False, System.Text.Encoding.ASCII)
+
+            Dim tpProgramaRepositorio As EmpresaRepositorio = New EmpresaRepositorio(tpRepositorioBase)
+            ' RamoAtividade is read once here and compared only in the invoice section.
+            Dim ramoAtividade As Mivorio.Empresarial.Entities.Empresa.[Enum].RamoAtividade = tpProgramaRepositorio.ObterEmpresa(txt_Empresa.Text).RamoAtividade
 
             ' rsExporta serves only the control record. rsMovimento is reopened for every later
             ' query.
@@ -1887,7 +1885,7 @@ Partial Public Class frm_Exportar_Outros
 
             ' Closing a StreamWriter that is already closed does nothing, so this line also runs
             ' cleanly when the failure comes after the first pass has closed it.
-            objArquivoTexto.Close()
+            If objArquivoTexto IsNot Nothing Then objArquivoTexto.Close()
 
             ' Errors are reported with this method's name. Whatever was written up to the failure
             ' stays in the file.
