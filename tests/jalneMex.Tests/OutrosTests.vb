@@ -583,6 +583,16 @@ Public Class OutrosTests
                       "90,11222333000181,10,1,20,1,40,1,45,0,60,0,62,0,70,0,80,0,90,1,99,4"}, File.ReadAllLines(arquivo))
     End Sub
 
+    ' SCANC (6) with the folder box left blank: the export reports the error in its own window
+    ' instead of letting the exception out of the click.
+    <Fact>
+    Public Sub Scanc_PastaEmBranco_RelataOErro()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Preencher = Sub(tela) Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = ""
+        Gerar(6, Path.Combine(Path.GetTempPath(), "jalneMex_outros_scanc"), "01/05/2029", "31/05/2029")
+    End Sub
+
     ' BASF (11), from rows in its sources (plain tables: crops and areas to treat live in no table):
     ' a sales note of the period with its item and the customer's crop.
     <Fact>
