@@ -106,8 +106,6 @@ Partial Public Class frm_Exportar_Outros
                 Rstemp = New ADODB.Recordset
                 Rstemp.ActiveConnection = Variaveis.CnBanco
                 Rstemp.CursorLocation = CursorLocationEnum.adUseClient
-                ' The branch lookup is scoped to Codigo_Empresa. A branch code that exists only
-                ' under another company is reported as not found.
                 Rs_Filial_Titulo = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & txt_Empresa.Text
                 Rstemp.Open(Rs_Filial_Titulo, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
                 Rs_Filial_Titulo = String.Empty
