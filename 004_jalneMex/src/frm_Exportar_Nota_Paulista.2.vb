@@ -329,18 +329,20 @@ Partial Public Class frm_Exportar_Nota_Paulista
                     & "WHERE CD_FILIAL = " & txt_Filial.Text & " AND CD_EMPRESA = " & txt_Empresa.Text
                 Rst.Open(Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
                 Sql = String.Empty
-
-                ' Same rule as the company box: an unknown branch code cancels validation and
-                ' keeps focus here.
-                If Rst.RecordCount = 0 Then
-                    Provider_Erro(ErrorProvider, txt_Filial, "Nenhuma Filial com este Código")
-                    e.Cancel = True
-                Else
-                    ' The branch name shown comes from the row that matched the branch code.
-                    lbl_Filial.Text = Rst.Fields("DS_FILIAL").Value
-                    Provider_Erro(ErrorProvider, txt_Filial, "")
-                End If
-                Rst.Close()
+                Try
+                    ' Same rule as the company box: an unknown branch code cancels validation and
+                    ' keeps focus here.
+                    If Rst.RecordCount = 0 Then
+                        Provider_Erro(ErrorProvider, txt_Filial, "Nenhuma Filial com este Código")
+                        e.Cancel = True
+                    Else
+                        ' The branch name shown comes from the row that matched the branch code.
+                        lbl_Filial.Text = Rst.Fields("DS_FILIAL").Value
+                        Provider_Erro(ErrorProvider, txt_Filial, "")
+                    End If
+                Finally
+                    Rst.Close()
+                End Try
                 Rst = Nothing
             Else
                 lbl_Filial.Text = ""
@@ -430,15 +432,17 @@ Partial Public Class frm_Exportar_Nota_Paulista
                     & "WHERE CD_SERIE = " & txt_SerieNF.Text & " AND X_ATIVO = 1"
                 Rst.Open(Sql, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockReadOnly)
                 Sql = String.Empty
-
-                If Rst.RecordCount = 0 Then
-                    Provider_Erro(ErrorProvider, txt_SerieNF, "Nenhum Registro com este Código")
-                    e.Cancel = True
-                Else
-                    lbl_SerieNF.Text = Rst.Fields("DS_SERIE").Value
-                    Provider_Erro(ErrorProvider, txt_SerieNF, "")
-                End If
-                Rst.Close()
+                Try
+                    If Rst.RecordCount = 0 Then
+                        Provider_Erro(ErrorProvider, txt_SerieNF, "Nenhum Registro com este Código")
+                        e.Cancel = True
+                    Else
+                        lbl_SerieNF.Text = Rst.Fields("DS_SERIE").Value
+                        Provider_Erro(ErrorProvider, txt_SerieNF, "")
+                    End If
+                Finally
+                    Rst.Close()
+                End Try
                 Rst = Nothing
             Else
                 lbl_SerieNF.Text = ""
