@@ -144,10 +144,7 @@ Partial Public Class frm_Exportar_Outros
             Dim rsExportacao As New Recordset
             Dim strSql As String = ""
 
-            ' A Static initialiser runs only on the first call for this form instance. Later runs
-            ' start from the value reset at the end of the method, so their elapsed time counts
-            ' from the previous completion.
-            Static data_inicial_layout As Date = Now
+            Dim data_inicial_layout As Date = Now
 
             rsExportacao.ActiveConnection = CnBanco
             ' A client-side cursor makes RecordCount return the real row count, which the progress
@@ -230,7 +227,7 @@ Partial Public Class frm_Exportar_Outros
             TreeView.Nodes.Add("Operação Concluída com Sucesso.")
             TreeView.Nodes.Add("")
 
-            ' Resets the Static start so the next run measures from here.
+            ' Resets the start time.
             data_inicial_layout = Now
             diferenca_layout = data_inicial_layout.Subtract(data_inicial_layout)
             diferenca_layout = Nothing

@@ -277,7 +277,7 @@ Partial Public Class frm_Exportar_Outros
 
             Dim geradorAccera As New GeradorAccera With {.CaminhoArquivos = txt_Caminho_Arquivo.Text}
 
-            Static DtInicio As Date = Now
+            Dim DtInicio As Date = Now
 
             Call Loading_Inicia()
 
@@ -365,7 +365,7 @@ Partial Public Class frm_Exportar_Outros
 
             Dim cnpj As String
 
-            Static DtInicio As Date = Now
+            Dim DtInicio As Date = Now
 
             ' Punctuation is stripped so only digits remain, e.g. "11.222.333/0001-44" becomes
             ' "11222333000144".
