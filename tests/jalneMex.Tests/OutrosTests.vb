@@ -625,6 +625,34 @@ Public Class OutrosTests
         Assert.StartsWith("122929                                    FUNGICIDA 29                            000000000000004000LT             0000000000001500000000000000001000", linhas.Single(Function(l) l.StartsWith("12")))
     End Sub
 
+    ' BASF (11) of a sale by a seller of one name whose item has no crop: the note's 10 line with
+    ' the name and a blank second field, and the item's 12 line with the crop description field
+    ' filled to its 40 columns.
+    <Fact>
+    Public Sub Basf_VendedorDeUmNomeEItemSemCultura_GravaOsCamposNaLargura()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        For Each fonte In {"", "_ITENS"}
+            Executar("DELETE FROM DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO" & fonte & " WHERE CD_EMPRESA = 1 AND DT_EMISSAO = '2029-06-13'")
+        Next
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO (CD_EMPRESA, CD_FILIAL, CD_LANCAMENTO, CD_ENTIDADE, CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, DS_ENTIDADE, NR_CEP_ENTIDADE, NR_CPFCNPJ_ENTIDADE, " &
+                 "DS_VENDEDOR, NR_CPFCNPJ_VENDEDOR, DS_NATUREZA, DT_EMISSAO, DT_VENCIMENTO, NR_DOCUMENTO, NR_SERIE_DANFE) " &
+                 "VALUES (1, 1, 2930, 9293, 1, 'A PRAZO', 'FAZENDA 29', '13000-000', '123.456.789-09', 'VENDEDOR', '987.654.321-00', 'VENDA', '2029-06-13', '2029-07-13', 2930, '1')")
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO_ITENS (CD_EMPRESA, CD_FILIAL, CD_LANCAMENTO, CD_ENTIDADE, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_CODIGO_CULTURA, NR_QUANTIDADE, VL_UNITARIO, VL_DESCONTO, DT_EMISSAO) " &
+                 "VALUES (1, 1, 2930, 9293, 2930, 'HERBICIDA 29', 'LT', '29', 2, 80, 0, '2029-06-13')")
+        Try
+            Gerar(11, Path.Combine(Path.GetTempPath(), "jalneMex_outros_basf"), "01/06/2029", "30/06/2029")
+        Finally
+            For Each fonte In {"", "_ITENS"}
+                Executar("DELETE FROM DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO" & fonte & " WHERE CD_EMPRESA = 1 AND DT_EMISSAO = '2029-06-13'")
+            Next
+        End Try
+
+        Dim linhas = File.ReadAllLines(Directory.GetFiles(Path.Combine(Path.GetTempPath(), "jalneMex_outros_basf"), "*.txt").Single())
+        Assert.EndsWith("20290613" & "98765432100".PadLeft(14, "0"c) & "VENDEDOR".PadRight(30) & Space(20), linhas.Single(Function(l) l.StartsWith("10")))
+        Assert.EndsWith("29".PadRight(15) & "000000000000000".PadRight(40) & Space(65) & "000000000000000000", linhas.Single(Function(l) l.StartsWith("12")))
+    End Sub
+
     ' The Federal Police maps (7), from rows in their sources (plain tables: the licence, the
     ' controlled products' concentration and density live in no table): the branch with its
     ' technical manager, a purchase and a sale of a controlled product in the period.
