@@ -83,4 +83,51 @@ Public Class FarmaciaTests
                       "000007" & "99" & "00000000000001235" & "000001" & "000001" & "000001" & "000001"}, linhas)
     End Sub
 
+    ' May 2023: notes 4331 and 4332 to two customers, each with a discount: each discount 03 carries
+    ' its own note's customer.
+    <Fact>
+    Public Sub Exportacao_DescontosDeDoisClientes_GravaOClienteDeCadaNota()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO IN (?, ?)", 9702, 9703)
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (?, ?)", 9702, 9703)
+                         Executar("UPDATE DBO.TBL_EMPRESAS SET CD_MODELO = NULL WHERE CD_EMPRESA = ?", 1)
+                     End Sub
+        limpar()
+        Executar("UPDATE DBO.TBL_EMPRESAS SET CD_MODELO = ? WHERE CD_EMPRESA = ?", 55, 1)
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ) VALUES (9702, 'CLIENTE A', '123.456.789-09'), (9703, 'CLIENTE B', '44.555.666/0001-07')")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, NR_DOCUMENTO, DT_EMISSAO, VL_TOTAL, VL_BASE_ICMS, VL_ICMS, " &
+                 "VL_BASE_ICMS_SUBST, VL_ICMS_SUBST, VL_IPI, VL_PRODUTOS, VL_DESCONTO) VALUES (9702, 1, 1, 9702, 4331, '2023-05-10', 95, 0, 0, 0, 0, 0, 100, 5), " &
+                 "(9703, 1, 1, 9703, 4332, '2023-05-11', 90, 0, 0, 0, 0, 0, 100, 10)")
+
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_farmacia_descontos")
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Directory.CreateDirectory(pasta)
+        Try
+            Using New FechaMensagens
+                Dim tela As New frm_Exportar_Outros
+                tela.Show()
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+                Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+                Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+                Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/05/2023"
+                Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/05/2023"
+                Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 1
+                Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(0, True)
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                tela.Close()
+                tela.Dispose()
+            End Using
+        Finally
+            limpar()
+        End Try
+
+        Assert.Equal({"03" & "004331" & "10052023" & "00012345678909" & "D" & "DESCONTO       " & "00000000000000005",
+                      "03" & "004332" & "11052023" & "44555666000107" & "D" & "DESCONTO       " & "00000000000000010"},
+                     File.ReadAllLines(Path.Combine(pasta, "Saidas.txt")).Select(Function(l) l.Substring(6)).Where(Function(l) l.StartsWith("03")).OrderBy(Function(l) l, StringComparer.Ordinal))
+    End Sub
+
 End Class
