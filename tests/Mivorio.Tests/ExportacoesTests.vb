@@ -106,6 +106,25 @@ Public Class ExportacoesTests
                      File.ReadAllLines(Path.Combine(_pasta, "SIGA_Receituarios_RT_12345678909_20190301_20190331.txt")))
     End Sub
 
+    ' Prescriptions (option 1) of branch 1 exported from a session on branch 2: the file carries
+    ' branch 1's CNPJ.
+    <Fact>
+    Public Sub Siga_ReceituariosDaFilialInformada_LevamOCnpjDessaFilial()
+        Dim cnpj = "UPDATE DBO.TBL_ENTIDADES SET NR_CPFCNPJ_SEM_FORMATO = {0} WHERE CD_ENTIDADE = (SELECT CD_ENTIDADE FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = 1)"
+        _repositorio.ExecutarComando(String.Format(cnpj, "'11222333000181'"))
+        Variaveis.Codigo_Filial = 2
+        Dim tela = AbrirTela(22)
+        Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(1, True)
+        Try
+            Executar(tela, "GerarArquivoSiga")
+        Finally
+            _repositorio.ExecutarComando(String.Format(cnpj, "NULL"))
+        End Try
+
+        Assert.Equal({"555;05/03/2019;123;22333444000105;ESCRITORIO CONTABIL PADRAO;9101;HERBICIDA TESTE;2.00;AGRONOMO TESTE;12345678909"},
+                     File.ReadAllLines(Path.Combine(_pasta, "SIGA_Receituarios_11222333000181_20190301_20190331.txt")))
+    End Sub
+
     ' A branch without a technical manager: the screen reports it and writes no file.
     <Fact>
     Public Sub Siga_FilialSemResponsavelTecnico_InformaENaoGravaArquivo()
