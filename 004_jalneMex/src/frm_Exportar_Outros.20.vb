@@ -136,7 +136,7 @@ Partial Public Class frm_Exportar_Outros
                 While Not DbCmd.EOF
                     ' Stripping ".", "-" and "/" leaves the bare document digits. A CPF has 11 of
                     ' them and a CNPJ has 14, which is what the J/F test below relies on.
-                    cnpj = Replace(DbCmd.Fields.Item("NR_CPFCNPJ").Value, ".", "")
+                    cnpj = Replace(DbCmd.Fields.Item("NR_CPFCNPJ").Value.ToString, ".", "")
                     cnpj = Replace(cnpj, "-", "")
                     cnpj = Replace(cnpj, "/", "")
 
@@ -148,7 +148,7 @@ Partial Public Class frm_Exportar_Outros
                     builder.Append(String.Format("{0};{1};", DbCmd.Fields.Item("CD_IDENTIFICACAO").Value, CInt(DbCmd.Fields.Item("NR_QUANTIDADE").Value)))
                     ' Format uses the current culture and may produce a decimal comma, so this
                     ' forces a dot. For example, 1234.5 gives "1234,50" and then "1234.50".
-                    builder.Append(String.Format("{0};{1};{2};", Format(CDbl(DbCmd.Fields.Item("VL_UNITARIO").Value), "0.00").Replace(",", "."), If(cnpj.Length > 11, "J", "F"), cnpj))
+                    builder.Append(String.Format("{0};{1};{2};", Format(CDbl(DbCmd.Fields.Item("VL_UNITARIO").Value), "0.00").Replace(",", "."), If(Len(cnpj) > 11, "J", "F"), cnpj))
                     builder.Append(String.Format("{0};{1};", Mid(Trim(DbCmd.Fields.Item("DS_ENTIDADE").Value), 1, 100), DbCmd.Fields.Item("DS_ESTADO").Value))
                     builder.Append(String.Format("{0};{1};", DbCmd.Fields.Item("CIDADE").Value, DbCmd.Fields.Item("CEP").Value))
                     builder.Append(String.Format("{0};{1};", Trim(DbCmd.Fields.Item("DS_ENDERECO").Value), Trim(DbCmd.Fields.Item("DS_COMPLEMENTO").Value)))

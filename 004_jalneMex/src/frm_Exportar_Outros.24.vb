@@ -93,7 +93,7 @@ Partial Public Class frm_Exportar_Outros
 
                         Dv_Rg = ""
 
-                        Dv_cpfcnpj = Replace(.Fields("NR_CPFCNPJ").Value, ".", "", 1, -1, vbBinaryCompare)
+                        Dv_cpfcnpj = Replace(.Fields("NR_CPFCNPJ").Value.ToString, ".", "", 1, -1, vbBinaryCompare)
                         Dv_cpfcnpj = Replace(Dv_cpfcnpj, "-", "", 1, -1, vbBinaryCompare)
                         Dv_cpfcnpj = Replace(Dv_cpfcnpj, "/", "", 1, -1, vbBinaryCompare)
 
