@@ -197,18 +197,27 @@ Public Class OutrosTests
 
     ' "ENTIDADES - NFE" (10): the entities of the period's sales and other notes, once each, in
     ' yyMMdd_Q.txt: code, name, trade name, J with the IE or F with the RG, the document, the
-    ' registration date, the address with its number, district, CEP, city and state.
+    ' registration date, the address with its number, district, CEP, city and state; an entity
+    ' with no trade name and no house number as well.
     <Fact>
     Public Sub EntidadesNFe_GravaCadaEntidadeDasNotasDoPeriodo()
         ProdutosENotasDeMarco()
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 98013")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, DT_CADASTRO, X_CLIENTE) VALUES " &
+                 "(98013, 'MARIA 980', '987.654.321-00', 'RUA TRES', NULL, 'CENTRO', '01003-000', 3550308, '2027-07-08', true)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, DT_EMISSAO) VALUES (98002, 1, 1, 98013, '2028-03-08')")
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_entidades")
         Gerar(10, pasta, "01/03/2028", "31/03/2028")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98002")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 98013")
 
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, Now.ToString("yyMMdd") & "_Q.txt")).Where(Function(l) l.Contains(" 980")).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray()
         Assert.Equal({"   98011" & "AGROPECUARIA 980".PadLeft(42) & "AGRO 980".PadLeft(39) & "J" & "44555666000107".PadLeft(19) & "111222333444".PadLeft(26) & "04/05/2027" & "1" &
                       "RUA UM0010".PadLeft(40) & "CENTRO".PadLeft(30) & "01001000" & "SAO PAULO".PadLeft(25) & "SP",
                       "   98012" & "JOSE 980".PadLeft(42) & "SITIO 980".PadLeft(39) & "F" & "12345678909".PadLeft(19) & "123456789".PadLeft(26) & "07/06/2027" & "1" &
-                      "ESTRADA DOIS0200".PadLeft(40) & "RURAL".PadLeft(30) & "01002000" & "SAO PAULO".PadLeft(25) & "SP"}, linhas)
+                      "ESTRADA DOIS0200".PadLeft(40) & "RURAL".PadLeft(30) & "01002000" & "SAO PAULO".PadLeft(25) & "SP",
+                      "   98013" & "MARIA 980".PadLeft(42) & Space(39) & "F" & "98765432100".PadLeft(19) & Space(26) & "08/07/2027" & "1" &
+                      "RUA TRES".PadLeft(40) & "CENTRO".PadLeft(30) & "01003000" & "SAO PAULO".PadLeft(25) & "SP"}, linhas)
     End Sub
 
     ' "TABELA DE PREÇOS" (14): a TB line per item of each price table: table, product, unit,
