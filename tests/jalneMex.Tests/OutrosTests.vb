@@ -374,10 +374,12 @@ Public Class OutrosTests
 
     ' "MICHELIN" (16): the day's sales less returns per client and product code: a blank line, the
     ' dealer and date, then each client (person type, document, name, address, district, city,
-    ' CEP, state, phone) with its products' codes and quantities, the clients parted by "$".
+    ' CEP, state, phone) with its products' codes and quantities, the clients parted by "$"; a
+    ' client with no CPF with an empty document.
     <Fact>
     Public Sub Michelin_GravaAsVendasDoDiaMenosDevolucoesPorCliente()
         NotasDoDiaComDevolucao()
+        Executar("UPDATE DBO.TBL_ENTIDADES SET NR_CPFCNPJ = NULL WHERE CD_ENTIDADE = 98012")
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_michelin")
         Gerar(16, pasta, "05/03/2028", "05/03/2028")
 
@@ -386,7 +388,7 @@ Public Class OutrosTests
                       End Function
         Assert.Equal({Space(470), "    432105032028",
                       Cliente("J", "44555666000107", "AGROPECUARIA 980", "RUA UM, 10", "CENTRO", "01001-000"), "123401  8$", "",
-                      Cliente("F", "12345678909", "JOSE 980", "ESTRADA DOIS, 200", "RURAL", "01002-000"), "123402  8$"},
+                      Cliente("F", "", "JOSE 980", "ESTRADA DOIS, 200", "RURAL", "01002-000"), "123402  8$"},
                      File.ReadAllLines(Path.Combine(pasta, "432105032028.txt")))
     End Sub
 
