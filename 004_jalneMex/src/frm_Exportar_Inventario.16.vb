@@ -907,10 +907,11 @@ Partial Public Class frm_Exportar_Inventario
             rst_Empresa.ActiveConnection = CnBanco
             rst_Empresa.CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
-            ' No CD_USUARIO condition is added here or in the detail query, so the rows read are
-            ' whatever SRE_TMP_FATURAMENTO returns.
+            ' Here and in the detail query only this user's rows are read, as the DELETE above
+            ' clears only those.
             sSql = " SELECT CD_MATERIAL, MAX(DS_MATERIAL) DESC_MATERIAL " & _
                    "FROM SRE_TMP_FATURAMENTO " & _
+                   "WHERE CD_USUARIO = " & Codigo_Usuario & " " & _
                    "GROUP BY CD_MATERIAL " & _
                    "ORDER BY CD_MATERIAL "
 
@@ -938,6 +939,9 @@ Partial Public Class frm_Exportar_Inventario
             Else
 
                 rst_Itens.Close()
+
+                NewFile.Close()
+                File.Delete(Ds_Nome_Arquivo)
 
                 Loading_Fim()
 
@@ -1008,7 +1012,7 @@ Partial Public Class frm_Exportar_Inventario
                        " SUM(VL_PIS) VALOR_PIS, " & _
                        " SUM(VL_COFINS) VALOR_COFINS " & _
                        "FROM SRE_TMP_FATURAMENTO " & _
-                       " WHERE CD_MATERIAL = " & rst_Itens.Fields("CD_MATERIAL").Value & " " & _
+                       " WHERE CD_MATERIAL = " & rst_Itens.Fields("CD_MATERIAL").Value & " AND CD_USUARIO = " & Codigo_Usuario & " " & _
                        " GROUP BY DS_ORIGEM, CD_MATERIAL, NR_DOCUMENTO" & _
                        " ORDER BY NR_DOCUMENTO "
 
@@ -1118,6 +1122,7 @@ Partial Public Class frm_Exportar_Inventario
 
             sSql = " SELECT CD_MATERIAL, MAX(DS_MATERIAL) DESC_MATERIAL " & _
                    "FROM SRE_TMP_FATURAMENTO_DEVOLUCOES " & _
+                   "WHERE CD_USUARIO = " & Codigo_Usuario & " " & _
                    "GROUP BY CD_MATERIAL " & _
                    "ORDER BY CD_MATERIAL "
 
@@ -1126,7 +1131,7 @@ Partial Public Class frm_Exportar_Inventario
             If rst_Inventario_Itens.RecordCount > 0 Then
 
                 Tx_String = "|0|--DEVOLUCOES--|"
-                Tx_String = Tx_String & "|0|11|CODIGO_MATERIAL|DESCRICAO_MATERIAL|"
+                Tx_String = Tx_String & vbNewLine & "|0|11|CODIGO_MATERIAL|DESCRICAO_MATERIAL|"
                 Tx_String = Tx_String & vbNewLine & _
                             "|0|12|CODIGO_DO_LANCAMENTO|DATA_EMISSAO|NUMERO_DOCUMENTO|COD_CLIENTE|DESC_CLIENTE|DESC_CFOP|VALOR_DOCUMENTO|BASE_ICMS|ALIQ_ICMS|VALOR_ICMS|VALOR_PIS|VALOR_COFINS|"
                 Tx_String = Tx_String & vbNewLine & _
@@ -1137,15 +1142,19 @@ Partial Public Class frm_Exportar_Inventario
                             "|0|20|VALOR_DOCUMENTOS_TOTAL|VALOR_DOCUMENTOS_DEVOLUCOES|VALOR FINAL: DOCUMENTOS - DOCUMENTOS_DEVOLUCAO|"
 
                 NewFile.WriteLine(Tx_String)
-                NewFile.WriteLine(Tx_String)
 
                 Progress_Bar.Maximum = rst_Inventario_Itens.RecordCount
 
                 rst_Inventario_Itens.MoveFirst()
 
-                ' Only the document total is reset here. The sales figure is already saved in
+                ' The grand totals are reset here. The sales figure is already saved in
                 ' W_VL_TOTAL_DOCUMENTOS_MATERIAL_DEVOLUCAO.
                 total_cupons_total = 0
+                total_Base_ICMS_total = 0
+                total_Aliq_ICMS_total = 0
+                total_ICMS_Acres_Subst_total = 0
+                total_PIS_Total = 0
+                total_COFINS_total = 0
 
                 Do While Not rst_Inventario_Itens.EOF
 
@@ -1199,7 +1208,7 @@ Partial Public Class frm_Exportar_Inventario
                            " SUM(VL_PIS) VALOR_PIS, " & _
                            " SUM(VL_COFINS) VALOR_COFINS " & _
                            "FROM SRE_TMP_FATURAMENTO_DEVOLUCOES " & _
-                           " WHERE CD_MATERIAL = " & rst_Inventario_Itens.Fields("CD_MATERIAL").Value & " " & _
+                           " WHERE CD_MATERIAL = " & rst_Inventario_Itens.Fields("CD_MATERIAL").Value & " AND CD_USUARIO = " & Codigo_Usuario & " " & _
                            " GROUP BY DS_ORIGEM, CD_MATERIAL, NR_DOCUMENTO" & _
                            " ORDER BY NR_DOCUMENTO "
 

@@ -31,13 +31,6 @@ Partial Public Class frm_Exportar_Outros
 
         Dim tpRepositorioBase As RepositorioBase = New RepositorioBase()
 
-        'Criando Diretório
-        If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            ' The folder is created before the fields are validated, so it exists even when the
-            ' export stops at validation.
-            Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
         'Validando Campos
         If Not IsDate(txt_DtInicial.Text) Then
             Provider_Erro(Variaveis.ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
@@ -65,14 +58,19 @@ Partial Public Class frm_Exportar_Outros
             Exit Sub
         End If
 
-        'Instanciando Objetos
-        objArquivoTexto = New System.IO.StreamWriter(strNomeArquivo, False, System.Text.Encoding.ASCII)
-
-        Dim tpProgramaRepositorio As EmpresaRepositorio = New EmpresaRepositorio(tpRepositorioBase)
-        ' RamoAtividade is read once here and compared only in the invoice section.
-        Dim ramoAtividade As Mivorio.Empresarial.Entities.Empresa.[Enum].RamoAtividade = tpProgramaRepositorio.ObterEmpresa(txt_Empresa.Text).RamoAtividade
-
         Try
+
+            'Criando Diretório
+            If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            'Instanciando Objetos
+            objArquivoTexto = New System.IO.StreamWriter(strNomeArquivo, False, System.Text.Encoding.ASCII)
+
+            Dim tpProgramaRepositorio As EmpresaRepositorio = New EmpresaRepositorio(tpRepositorioBase)
+            ' RamoAtividade is read once here and compared only in the invoice section.
+            Dim ramoAtividade As Mivorio.Empresarial.Entities.Empresa.[Enum].RamoAtividade = tpProgramaRepositorio.ObterEmpresa(txt_Empresa.Text).RamoAtividade
 
             ' rsExporta serves only the control record. rsMovimento is reopened for every later
             ' query.
@@ -82,11 +80,7 @@ Partial Public Class frm_Exportar_Outros
             'Iniciando Variáveis de Contagem
             contador = 0
 
-            ' Static: the initializer runs only the first time this line is reached for this form
-            ' instance. On later runs the variable keeps its last assigned value, which is the one
-            ' set near the end of this method. The elapsed time reported in the tree view is
-            ' measured from it.
-            Static dHoraInicio As DateTime = Now
+            Dim dHoraInicio As DateTime = Now
 
             'Abrindo QUERY
             rsExporta.ActiveConnection = CnBanco
@@ -1795,8 +1789,7 @@ Partial Public Class frm_Exportar_Outros
             End With
 
             dHoraFinal = Now
-            ' dHoraFinal is assigned just above and is not declared in this method. The elapsed
-            ' time depends on whatever dHoraInicio held when this run started.
+            ' dHoraFinal is assigned just above and is not declared in this method.
             dTempo = dHoraFinal.Subtract(dHoraInicio)
 
             TreeView.Nodes.Add("Informações Arquivo.")
@@ -1892,7 +1885,7 @@ Partial Public Class frm_Exportar_Outros
 
             ' Closing a StreamWriter that is already closed does nothing, so this line also runs
             ' cleanly when the failure comes after the first pass has closed it.
-            objArquivoTexto.Close()
+            If objArquivoTexto IsNot Nothing Then objArquivoTexto.Close()
 
             ' Errors are reported with this method's name. Whatever was written up to the failure
             ' stays in the file.

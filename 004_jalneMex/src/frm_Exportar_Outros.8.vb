@@ -23,23 +23,21 @@ Partial Public Class frm_Exportar_Outros
         Dim ST_ARQUIVO As String = "TXITENS"
         Dim ST_NOME_COMPLETO_ARQUIVO As String = txt_Caminho_Arquivo.Text + "\" + ST_ARQUIVO + ".txt"
 
-        If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
-        ' The file is created or truncated here, before any query, so a run that finds no rows
-        ' leaves an empty TXITENS.txt. ASCII encoding writes any non-ASCII character of a
-        ' description as "?". This line and the directory creation sit outside the Try, so their
-        ' exceptions reach the caller instead of Trata_Erros.
-        Dim SW_ARQUIVO As StreamWriter = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
+        Dim SW_ARQUIVO As StreamWriter = Nothing
 
         Try
 
+            If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            ' The file is created or truncated here, before any query, so a run that finds no rows
+            ' leaves an empty TXITENS.txt. ASCII encoding writes any non-ASCII character of a
+            ' description as "?".
+            SW_ARQUIVO = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
+
             Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
-            ' Static: it is assigned Now only the first time this method runs on this form
-            ' instance, then reset after each successful run. Elapsed time is measured from that
-            ' value.
-            Static DA_START_EXECUCAO As Date = Now
+            Dim DA_START_EXECUCAO As Date = Now
             Static DA_END_EXECUCAO As Date
             Dim DA_DIFF_EXECUCAO As TimeSpan
             Dim ST_FILTRO As String
@@ -241,7 +239,7 @@ Partial Public Class frm_Exportar_Outros
 
             ' This releases the file handle. Whatever was written before the error stays in the
             ' file.
-            SW_ARQUIVO.Close()
+            If SW_ARQUIVO IsNot Nothing Then SW_ARQUIVO.Close()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
 
@@ -258,17 +256,19 @@ Partial Public Class frm_Exportar_Outros
         Dim ST_ARQUIVO As String = "CADTXT"
         Dim ST_NOME_COMPLETO_ARQUIVO As String = txt_Caminho_Arquivo.Text + "\" + ST_ARQUIVO + ".txt"
 
-        If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
-        Dim SW_ARQUIVO As StreamWriter = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
+        Dim SW_ARQUIVO As StreamWriter = Nothing
 
         Try
 
+            If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            SW_ARQUIVO = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
+
             Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
             Dim RS_DADOS As ADODB.Recordset = New ADODB.Recordset
-            Static DA_START_EXECUCAO As Date = Now
+            Dim DA_START_EXECUCAO As Date = Now
             Static DA_END_EXECUCAO As Date
             Dim DA_DIFF_EXECUCAO As TimeSpan
             Dim ST_FILTRO As String
@@ -454,7 +454,7 @@ Partial Public Class frm_Exportar_Outros
 
         Catch ex As Exception
 
-            SW_ARQUIVO.Close()
+            If SW_ARQUIVO IsNot Nothing Then SW_ARQUIVO.Close()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
 
@@ -496,16 +496,18 @@ Partial Public Class frm_Exportar_Outros
         Dim ST_ARQUIVO As String = "PRICETAB"
         Dim ST_NOME_COMPLETO_ARQUIVO As String = txt_Caminho_Arquivo.Text + "\" + ST_ARQUIVO + ".txt"
 
-        If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
-            System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
-        End If
-
-        Dim SW_ARQUIVO As StreamWriter = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
+        Dim SW_ARQUIVO As StreamWriter = Nothing
 
         Try
 
+            If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then
+                System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            End If
+
+            SW_ARQUIVO = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
+
             Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
-            Static DA_START_EXECUCAO As Date = Now
+            Dim DA_START_EXECUCAO As Date = Now
             Static DA_END_EXECUCAO As Date
             Dim DA_DIFF_EXECUCAO As TimeSpan
             Dim ST_FILTRO As String
@@ -626,7 +628,7 @@ Partial Public Class frm_Exportar_Outros
 
         Catch ex As Exception
 
-            SW_ARQUIVO.Close()
+            If SW_ARQUIVO IsNot Nothing Then SW_ARQUIVO.Close()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
 

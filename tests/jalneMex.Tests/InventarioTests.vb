@@ -9,24 +9,22 @@ Public Class InventarioTests
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
     End Sub
 
-    Private Shared Function Exportar(tipo As Integer, pasta As String, Optional inicio As String = "31/10/2025") As String()
+    Private Shared Function Exportar(tipo As Integer, pasta As String, Optional inicio As String = "31/10/2025", Optional filial As String = "1") As String()
         Directory.CreateDirectory(pasta)
         For Each arquivo In Directory.GetFiles(pasta)
             File.Delete(arquivo)
         Next
-        ' The screen takes a folder only when Dir finds a file in it.
-        File.WriteAllText(Path.Combine(pasta, "leia.txt"), "")
         Using New FechaMensagens
             Dim tela As New frm_Exportar_Inventario
             Campo(Of ComboBox)(tela, "cmb_Tipo").SelectedIndex = tipo
             Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
-            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = filial
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = inicio
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/10/2025"
             Campo(Of TextBox)(tela, "txt_Caminho").Text = pasta & Path.DirectorySeparatorChar
             tela.btn_Executar_Click(Nothing, EventArgs.Empty)
         End Using
-        Return Directory.GetFiles(pasta).Where(Function(a) Not a.EndsWith("leia.txt")).SelectMany(Function(a) File.ReadAllLines(a)).ToArray()
+        Return Directory.GetFiles(pasta).SelectMany(Function(a) File.ReadAllLines(a)).ToArray()
     End Function
 
     Private Shared Sub Conectar()
@@ -88,6 +86,21 @@ Public Class InventarioTests
         Assert.Contains("|1|31/10/2025", linhas)
         Assert.Equal({"|2|11|9701|CAIXA 97|9702|VENDAS 97|150,2500|", "|2|12|9702|VENDAS 97|9701|CAIXA 97|20,0000|"}, linhas.Where(Function(l) l.StartsWith("|2|")))
         Assert.Equal("|3|170,2500", linhas.Last())
+    End Sub
+
+    ' An entry of the final day posted at 10:30 is in that day's block and total.
+    <Fact>
+    Public Sub LancamentosContabeis_GravaLancamentoDoUltimoDiaComHora()
+        Conectar()
+        Executar("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_LANCAMENTO = ?", 9703)
+        Executar("INSERT INTO DBO.TBL_CONTABIL_LANCAMENTOS_CTB (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CONTA_DEBITO, CD_CONTA_CREDITO, DT_LANCAMENTO, NR_DOCUMENTO, VL_LANCAMENTO) VALUES (?, 1, 1, 9701, 9702, '2025-10-31 10:30', 13, 5)", 9703)
+
+        Dim linhas = Exportar(8, Path.Combine(Path.GetTempPath(), "jalneMex_lancamentos"))
+        Executar("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_LANCAMENTO = ?", 9703)
+
+        Assert.Contains("|1|31/10/2025", linhas)
+        Assert.Equal({"|2|13|9701||9702||5,0000|"}, linhas.Where(Function(l) l.StartsWith("|2|")))
+        Assert.Equal("|3|5,0000", linhas.Last())
     End Sub
 
     ' A purchase of 10 and a sale of 4 of one product in the period give two movement lines, the
@@ -275,6 +288,30 @@ Public Class InventarioTests
                       "|9|9761|9761|10,0000|4,0000|6,0000|"}, linhas.Skip(produto + 1).Take(4))
     End Sub
 
+    ' With the branch box empty, another company's purchase of the lot at a branch of the same
+    ' code stays out: the lot holds only this company's entry of 10.
+    <Fact>
+    Public Sub KardexLote_DeixaForaOutraEmpresaDeMesmaFilial()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (?, ?)", 9762, 9763)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA IN (?, ?)", 9762, 9763)
+                         Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL = ?", 9762)
+                         Executar("DELETE FROM DBO.TBL_LOTES WHERE CD_LOTE = ?", 9762)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_LOTES (CD_LOTE, DS_LOTE) VALUES (?, 'LOTE 97B')", 9762)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, X_ATIVO) VALUES (?, 'SORO 97', 1)", 9762)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_STATUS, CD_FORNECEDOR, DT_ENTRADA, NR_DOCUMENTO) VALUES " &
+                 "(?, 1, 1, 2, 4, '2025-10-05', 562), (?, 2, 1, 2, 4, '2025-10-06', 563)", 9762, 9763)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, CD_LOTE, NR_QUANTIDADE, VL_UNITARIO) VALUES (?, 1, 9762, 9762, 10, 2.5), (?, 1, 9762, 9762, 3, 2.5)", 9762, 9763)
+
+        Dim linhas = Exportar(18, Path.Combine(Path.GetTempPath(), "jalneMex_lotes"), "01/10/2025", "")
+        limpar()
+
+        Assert.Equal("|9|9762|9762|10,0000|0,0000|10,0000|", linhas.Single(Function(l) l.StartsWith("|9|9762|")))
+    End Sub
+
     ' Two purchase notes of a supplier in the period give the supplier's line, a line per note item
     ' with its wallet, payment form, dates and quantity, the supplier's totals and the grand total.
     <Fact>
@@ -299,6 +336,30 @@ Public Class InventarioTests
                       "|2|1|9772|572|CARTEIRA|DINHEIRO|10/10/2025|11/10/2025|4,0000|",
                       "|3|14,0000|45,0000"}, linhas.Skip(fornecedor + 1).Take(3))
         Assert.Equal("|9|45,0000|", linhas.Last())
+    End Sub
+
+    ' Another user's purchase rows left in the shared temporary table, for the same supplier, stay
+    ' out of this user's file and totals.
+    <Fact>
+    Public Sub ComprasFornecedor_DeixaForaAsLinhasDeOutroUsuario()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TMP_COMPRAS WHERE CD_USUARIO = ?", 97)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA = ?", 9773)
+                         Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA = ?", 9773)
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9773)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE) VALUES (?, 'ATACADISTA 98')", 9773)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_CARTEIRA, CD_FORMA_PAGAMENTO, CD_STATUS, DT_EMISSAO, DT_ENTRADA, NR_DOCUMENTO) VALUES (?, 1, 1, 9773, 1, 1, 2, '2025-10-02', '2025-10-03', 573)", 9773)
+        Executar("INSERT INTO DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS (CD_ENTRADA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (?, 1, 9771, 10, 2.5, 25)", 9773)
+        Executar("INSERT INTO DBO.TMP_COMPRAS (CD_USUARIO, CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_FORNECEDOR, CD_CARTEIRA, CD_FORMA_PAGAMENTO, NR_DOCUMENTO, NR_QUANTIDADE, VL_TOTAL_PRODUTOS) VALUES (97, ?, 1, 1, 9773, 1, 1, 599, 3, 30)", 9799)
+
+        Dim linhas = Exportar(6, Path.Combine(Path.GetTempPath(), "jalneMex_compras_usuario"), "01/10/2025")
+        limpar()
+
+        Dim fornecedor = Array.IndexOf(linhas, "|1|9773|ATACADISTA 98")
+        Assert.Equal("|3|10,0000|25,0000", linhas(fornecedor + 2))
     End Sub
 
     ' A purchase of 10 into a warehouse and a sale of 4 from it give the product's line, the
@@ -428,6 +489,7 @@ Public Class InventarioTests
         Dim devolucao = Array.IndexOf(linhas, "|11|9811|DETERGENTE 98")
         Assert.Equal({"|12|9811|18/10/2025|813|2|CONSUMIDOR FINAL|1.202|10,0000|10,0000|18,0000|1,8000|0,0000|0,0000|",
                       "|13|10,0000|10,0000|18,0000|1,8000|0,0000|0,0000|"}, linhas.Skip(devolucao + 1).Take(2))
+        Assert.Equal("|14|10,0000|10,0000|18,0000|1,8000|0,0000|0,0000|", linhas(linhas.Length - 2))
         Assert.Equal("|20|30,0000|10,0000|20,0000|", linhas.Last())
     End Sub
 
@@ -465,20 +527,40 @@ Public Class InventarioTests
         Dim linhas = Exportar(9, Path.Combine(Path.GetTempPath(), "jalneMex_fiscal"), "01/10/2025")
         limpar()
 
-        Dim venda = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|821|"))
-        Dim compra = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|822|ENC|"))
+        Dim venda = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|1|821|"))
+        Dim compra = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|1|822|ENC|"))
         ' The note's items come in no order of their own (the program's query has no ORDER BY).
-        Assert.Equal({"|1|821|NFV|21/10/2025|CONSUMIDOR FINAL|UN|",
-                      "|2||9821|CANETA 98|UN|5,0000|0,0000|3,6000|0,0000|0,3300|1,5200|0,0000|",
-                      "|2||9822|LAPIS 98|UN|1,0000|0,0000|1,8000|0,0000|0,0000|0,0000|0,0000|",
+        Assert.Equal({"|1|1|821|NFV|21/10/2025|CONSUMIDOR FINAL|",
+                      "|2||9821|CANETA 98|UN|5,0000|4,0000|0,0000|3,6000|0,0000|0,3300|1,5200|0,0000|",
+                      "|2||9822|LAPIS 98|UN|1,0000|10,0000|0,0000|1,8000|0,0000|0,0000|0,0000|0,0000|",
                       "|3|5,4000|0,0000|0,3300|1,5200|0,0000|0,0000|1,0000|0,0000|0,0000|14,0000|30,0000|0,0000|31,0000|"},
                      linhas.Skip(venda).Take(1).Concat(linhas.Skip(venda + 1).Take(2).OrderBy(Function(l) l, StringComparer.Ordinal)).Concat(linhas.Skip(venda + 3).Take(1)))
-        Assert.Equal({"|1|822|ENC|03/10/2025|ESCRITORIO CONTABIL PADRAO|CX|",
-                      "|2||9821|CANETA 98|CX|30,0000|0,0000|7,2000|0,0000|0,0000|0,0000|0,0000|",
+        Assert.Equal({"|1|1|822|ENC|03/10/2025|ESCRITORIO CONTABIL PADRAO|",
+                      "|2||9821|CANETA 98|CX|30,0000|2,0000|0,0000|7,2000|0,0000|0,0000|0,0000|0,0000|",
                       "|3|7,2000|0,0000|0,0000|0,0000|0,0000|5,0000|0,0000|0,0000|0,0000|2,0000|60,0000|0,0000|65,0000|"}, linhas.Skip(compra).Take(3))
-        Assert.Contains("|1|823|ENO|22/10/2025|ESCRITORIO CONTABIL PADRAO|UN|", linhas)
-        Assert.Contains("|1|822|OUS|23/10/2025|CONSUMIDOR FINAL|UN|", linhas)
-        Assert.Contains("|1|824|PDV|31/10/2025|CONSUMIDOR FINAL|UN|", linhas)
+        Assert.Contains("|1|1|823|ENO|22/10/2025|ESCRITORIO CONTABIL PADRAO|", linhas)
+        Assert.Contains("|1|1|822|OUS|23/10/2025|CONSUMIDOR FINAL|", linhas)
+        Assert.Contains("|1|1|824|PDV|31/10/2025|CONSUMIDOR FINAL|", linhas)
+    End Sub
+
+    ' An entry note whose entity is not registered is left out, and the file still ends with the
+    ' grand totals.
+    <Fact>
+    Public Sub RelatorioFiscal_DeixaForaANotaSemEntidade()
+        Conectar()
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS_ITENS WHERE CD_NOTA = ?", 9825)
+                         Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = ?", 9825)
+                     End Sub
+        limpar()
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_STATUS, DT_EMISSAO, NR_DOCUMENTO, CD_TIPODOCUMENTO, NR_TIPO_NFE) VALUES (?, 1, 1, 9899, 2, '2025-10-22', 825, 5, 1)", 9825)
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS_ITENS (CD_NOTA, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL) VALUES (?, 1, 9821, 'CANETA 98', 'UN', 10, 5, 50)", 9825)
+
+        Dim linhas = Exportar(9, Path.Combine(Path.GetTempPath(), "jalneMex_fiscal_entidade"), "01/10/2025")
+        limpar()
+
+        Assert.DoesNotContain(linhas, Function(l) l.Contains("|825|ENO|"))
+        Assert.StartsWith("|9|", linhas.Last())
     End Sub
 
     ' A sale of 3 of a product whose last purchase, before the period, paid ICMS ST on 10 gives the

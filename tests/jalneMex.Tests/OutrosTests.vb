@@ -108,8 +108,8 @@ Public Class OutrosTests
             tela.Dispose()
         End Using
 
-        Assert.Equal({"A;9931;MERCADO 993;2;44555666000107; ;RUA UM;10;;CENTRO;SP;SAO PAULO;01001-000;11;33334444;N; ;111222333444;mercado@exemplo.com;;3550308;",
-                      "A;9932;SITIO 993;1;12345678909; ;ESTRADA DOIS;200;;RURAL;SP;SAO PAULO;01002-000;11;55556666;S; ;ISENTO;;;3550308;"},
+        Assert.Equal({"A;9931;MERCADO 993;1;44555666000107; ;RUA UM;10;;CENTRO;SP;SAO PAULO;01001-000;11;33334444;N; ;111222333444;mercado@exemplo.com;;3550308;",
+                      "A;9932;SITIO 993;2;12345678909; ;ESTRADA DOIS;200;;RURAL;SP;SAO PAULO;01002-000;11;55556666;S; ;ISENTO;;;3550308;"},
                      File.ReadAllLines(Path.Combine(pasta, "Clientes.txt")))
         Assert.Equal({"B;9931;40,0000;18,7500;25,9000;ARROZ 993;10.063.021;", "B;9932;12,0000;6,0000;8,5000;FEIJAO 993;;"}, File.ReadAllLines(Path.Combine(pasta, "Produtos.txt")))
     End Sub
@@ -197,18 +197,27 @@ Public Class OutrosTests
 
     ' "ENTIDADES - NFE" (10): the entities of the period's sales and other notes, once each, in
     ' yyMMdd_Q.txt: code, name, trade name, J with the IE or F with the RG, the document, the
-    ' registration date, the address with its number, district, CEP, city and state.
+    ' registration date, the address with its number, district, CEP, city and state; an entity
+    ' with no trade name and no house number as well.
     <Fact>
     Public Sub EntidadesNFe_GravaCadaEntidadeDasNotasDoPeriodo()
         ProdutosENotasDeMarco()
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 98013")
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, DS_ENDERECO, NR_NUMERO, DS_BAIRRO, NR_CEP, CD_CIDADE, DT_CADASTRO, X_CLIENTE) VALUES " &
+                 "(98013, 'MARIA 980', '987.654.321-00', 'RUA TRES', NULL, 'CENTRO', '01003-000', 3550308, '2027-07-08', true)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_EMITIDAS (CD_NOTA, CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, DT_EMISSAO) VALUES (98002, 1, 1, 98013, '2028-03-08')")
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_entidades")
         Gerar(10, pasta, "01/03/2028", "31/03/2028")
+        Executar("DELETE FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = 98002")
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 98013")
 
         Dim linhas = File.ReadAllLines(Path.Combine(pasta, Now.ToString("yyMMdd") & "_Q.txt")).Where(Function(l) l.Contains(" 980")).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray()
         Assert.Equal({"   98011" & "AGROPECUARIA 980".PadLeft(42) & "AGRO 980".PadLeft(39) & "J" & "44555666000107".PadLeft(19) & "111222333444".PadLeft(26) & "04/05/2027" & "1" &
                       "RUA UM0010".PadLeft(40) & "CENTRO".PadLeft(30) & "01001000" & "SAO PAULO".PadLeft(25) & "SP",
                       "   98012" & "JOSE 980".PadLeft(42) & "SITIO 980".PadLeft(39) & "F" & "12345678909".PadLeft(19) & "123456789".PadLeft(26) & "07/06/2027" & "1" &
-                      "ESTRADA DOIS0200".PadLeft(40) & "RURAL".PadLeft(30) & "01002000" & "SAO PAULO".PadLeft(25) & "SP"}, linhas)
+                      "ESTRADA DOIS0200".PadLeft(40) & "RURAL".PadLeft(30) & "01002000" & "SAO PAULO".PadLeft(25) & "SP",
+                      "   98013" & "MARIA 980".PadLeft(42) & Space(39) & "F" & "98765432100".PadLeft(19) & Space(26) & "08/07/2027" & "1" &
+                      "RUA TRES".PadLeft(40) & "CENTRO".PadLeft(30) & "01003000" & "SAO PAULO".PadLeft(25) & "SP"}, linhas)
     End Sub
 
     ' "TABELA DE PREÇOS" (14): a TB line per item of each price table: table, product, unit,
@@ -311,8 +320,8 @@ Public Class OutrosTests
         Assert.Equal(4, linhas.Length)
         Assert.StartsWith("1     1ZFIO003         ", linhas(0))
         ' The detail lines follow no order of their own: each is compared past its line number.
-        Assert.Equal({"02032028          350.50BRL            350.50BOLETO 1     501/1                              000004006       00000501/12028          202807RO ",
-                      "03032028         1200.00BRL           1200.00BOLETO 2     502/1                              000004020       00000502/12028          202812RGR"},
+        Assert.Equal({"02032028          350.50BRL            350.50BOLETO 1     501/1                              000004006       000000050102032028          0203202807RO ",
+                      "03032028         1200.00BRL           1200.00BOLETO 2     502/1                              000004020       000000050203032028          0303202812RGR"},
                      linhas.Skip(1).Take(2).Select(Function(l) l.Substring(7)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
         Assert.Equal({"2     2", "2     3", "3     4"}, linhas.Skip(1).Select(Function(l) l.Substring(0, 7)).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
     End Sub
@@ -365,10 +374,12 @@ Public Class OutrosTests
 
     ' "MICHELIN" (16): the day's sales less returns per client and product code: a blank line, the
     ' dealer and date, then each client (person type, document, name, address, district, city,
-    ' CEP, state, phone) with its products' codes and quantities, the clients parted by "$".
+    ' CEP, state, phone) with its products' codes and quantities, the clients parted by "$"; a
+    ' client with no CPF with an empty document.
     <Fact>
     Public Sub Michelin_GravaAsVendasDoDiaMenosDevolucoesPorCliente()
         NotasDoDiaComDevolucao()
+        Executar("UPDATE DBO.TBL_ENTIDADES SET NR_CPFCNPJ = NULL WHERE CD_ENTIDADE = 98012")
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_michelin")
         Gerar(16, pasta, "05/03/2028", "05/03/2028")
 
@@ -377,7 +388,7 @@ Public Class OutrosTests
                       End Function
         Assert.Equal({Space(470), "    432105032028",
                       Cliente("J", "44555666000107", "AGROPECUARIA 980", "RUA UM, 10", "CENTRO", "01001-000"), "123401  8$", "",
-                      Cliente("F", "12345678909", "JOSE 980", "ESTRADA DOIS, 200", "RURAL", "01002-000"), "123402  8$"},
+                      Cliente("F", "", "JOSE 980", "ESTRADA DOIS, 200", "RURAL", "01002-000"), "123402  8$"},
                      File.ReadAllLines(Path.Combine(pasta, "432105032028.txt")))
     End Sub
 
@@ -502,6 +513,7 @@ Public Class OutrosTests
             Executar("DELETE FROM DBO." & tabela & " WHERE CD_LANCAMENTO IN (98101, 98102, 98103)")
         Next
         Assert.Equal("0000|LECD|01032028|31032028|EMPRESA PADRAO LTDA|11222333000181|SP|ISENTO|3550308|1234567|0|", linhas(0))
+        Assert.Contains("0020|11222333000181|SP|ISENTO|3550308|1234567||", linhas)
         Assert.Contains("I015|1.1.2.01|", linhas)
         Assert.Contains("I030|TERMO DE ABERTURA|7|RAZAO AUXILIAR|2|EMPRESA PADRAO LTDA||11222333000181||SAO PAULO|", linhas)
         Assert.Equal({"I550|98021|CLIENTE RAZAO 1|44555666000107|", "I550|SALDO|0,00|", "I550|98022|CLIENTE RAZAO 2|12345678909|", "I550|SALDO|900,00|",
@@ -583,6 +595,16 @@ Public Class OutrosTests
                       "90,11222333000181,10,1,20,1,40,1,45,0,60,0,62,0,70,0,80,0,90,1,99,4"}, File.ReadAllLines(arquivo))
     End Sub
 
+    ' SCANC (6) with the folder box left blank: the export reports the error in its own window
+    ' instead of letting the exception out of the click.
+    <Fact>
+    Public Sub Scanc_PastaEmBranco_RelataOErro()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Preencher = Sub(tela) Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = ""
+        Gerar(6, Path.Combine(Path.GetTempPath(), "jalneMex_outros_scanc"), "01/05/2029", "31/05/2029")
+    End Sub
+
     ' BASF (11), from rows in its sources (plain tables: crops and areas to treat live in no table):
     ' a sales note of the period with its item and the customer's crop.
     <Fact>
@@ -613,6 +635,34 @@ Public Class OutrosTests
                       "33000000000000029SOJA                                    0000000120MEDIA"},
                      linhas.Where(Function(l) l.StartsWith("11") OrElse l.StartsWith("30") OrElse l.StartsWith("33")).Select(Function(l) l.TrimEnd()))
         Assert.StartsWith("122929                                    FUNGICIDA 29                            000000000000004000LT             0000000000001500000000000000001000", linhas.Single(Function(l) l.StartsWith("12")))
+    End Sub
+
+    ' BASF (11) of a sale by a seller of one name whose item has no crop: the note's 10 line with
+    ' the name and a blank second field, and the item's 12 line with the crop description field
+    ' filled to its 40 columns.
+    <Fact>
+    Public Sub Basf_VendedorDeUmNomeEItemSemCultura_GravaOsCamposNaLargura()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        For Each fonte In {"", "_ITENS"}
+            Executar("DELETE FROM DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO" & fonte & " WHERE CD_EMPRESA = 1 AND DT_EMISSAO = '2029-06-13'")
+        Next
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO (CD_EMPRESA, CD_FILIAL, CD_LANCAMENTO, CD_ENTIDADE, CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, DS_ENTIDADE, NR_CEP_ENTIDADE, NR_CPFCNPJ_ENTIDADE, " &
+                 "DS_VENDEDOR, NR_CPFCNPJ_VENDEDOR, DS_NATUREZA, DT_EMISSAO, DT_VENCIMENTO, NR_DOCUMENTO, NR_SERIE_DANFE) " &
+                 "VALUES (1, 1, 2930, 9293, 1, 'A PRAZO', 'FAZENDA 29', '13000-000', '123.456.789-09', 'VENDEDOR', '987.654.321-00', 'VENDA', '2029-06-13', '2029-07-13', 2930, '1')")
+        Executar("INSERT INTO DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO_ITENS (CD_EMPRESA, CD_FILIAL, CD_LANCAMENTO, CD_ENTIDADE, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_CODIGO_CULTURA, NR_QUANTIDADE, VL_UNITARIO, VL_DESCONTO, DT_EMISSAO) " &
+                 "VALUES (1, 1, 2930, 9293, 2930, 'HERBICIDA 29', 'LT', '29', 2, 80, 0, '2029-06-13')")
+        Try
+            Gerar(11, Path.Combine(Path.GetTempPath(), "jalneMex_outros_basf"), "01/06/2029", "30/06/2029")
+        Finally
+            For Each fonte In {"", "_ITENS"}
+                Executar("DELETE FROM DBO.SEL_EXPORTAR_BASF_NOTAS_FATURAMENTO" & fonte & " WHERE CD_EMPRESA = 1 AND DT_EMISSAO = '2029-06-13'")
+            Next
+        End Try
+
+        Dim linhas = File.ReadAllLines(Directory.GetFiles(Path.Combine(Path.GetTempPath(), "jalneMex_outros_basf"), "*.txt").Single())
+        Assert.EndsWith("20290613" & "98765432100".PadLeft(14, "0"c) & "VENDEDOR".PadRight(30) & Space(20), linhas.Single(Function(l) l.StartsWith("10")))
+        Assert.EndsWith("29".PadRight(15) & "000000000000000".PadRight(40) & Space(65) & "000000000000000000", linhas.Single(Function(l) l.StartsWith("12")))
     End Sub
 
     ' The Federal Police maps (7), from rows in their sources (plain tables: the licence, the
