@@ -19,6 +19,29 @@ Public Class FarmaciaTests
         Executar("UPDATE DBO.TBL_EMPRESAS SET CD_MODELO = NULL WHERE CD_EMPRESA = ?", 1)
     End Sub
 
+    ' The screen's steps into an empty folder: company 1, branch 1, the period, FARMACIAS SESI with
+    ' Saidas, Executar. Returns how many message boxes the run showed.
+    Private Shared Function Exportar(pasta As String, inicio As String, fim As String) As Integer
+        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
+        Directory.CreateDirectory(pasta)
+        Using mensagens As New FechaMensagens
+            Dim tela As New frm_Exportar_Outros
+            tela.Show()
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
+            Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
+            Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
+            Campo(Of TextBox)(tela, "txt_DtInicial").Text = inicio
+            Campo(Of TextBox)(tela, "txt_DtFinal").Text = fim
+            Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 1
+            Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(0, True)
+            Dim abertas = mensagens.Fechadas
+            Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+            tela.Close()
+            tela.Dispose()
+            Return mensagens.Fechadas - abertas
+        End Using
+    End Function
+
     ' April 2023: note 4321 to a CPF customer, 2 x 619.78 with a discount of 5 (18% ICMS), one
     ' installment. Header 01 (the branch's CNPJ, the server's date), the note 02 and its discount
     ' 03, the item 04 and its discount 05, the installment 06, the trailer 99 with the total and
@@ -43,26 +66,9 @@ Public Class FarmaciaTests
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_PARCELAS (CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (9701, 1, '2023-05-12', 1234.56)")
 
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_farmacia")
-        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
-        Directory.CreateDirectory(pasta)
         Try
-            Using mensagens As New FechaMensagens
-                Dim tela As New frm_Exportar_Outros
-                tela.Show()
-                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
-                Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
-                Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
-                Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/04/2023"
-                Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/04/2023"
-                Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 1
-                Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(0, True)
-                Dim abertas = mensagens.Fechadas
-                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
-                tela.Close()
-                tela.Dispose()
-                ' The confirmation only (an error would add its own box).
-                Assert.Equal(abertas + 1, mensagens.Fechadas)
-            End Using
+            ' The confirmation only (an error would add its own box).
+            Assert.Equal(1, Exportar(pasta, "01/04/2023", "30/04/2023"))
         Finally
             Limpar()
         End Try
@@ -104,23 +110,8 @@ Public Class FarmaciaTests
                  "(9703, 1, 1, 9703, 4332, '2023-05-11', 90, 0, 0, 0, 0, 0, 100, 10)")
 
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_farmacia_descontos")
-        If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
-        Directory.CreateDirectory(pasta)
         Try
-            Using New FechaMensagens
-                Dim tela As New frm_Exportar_Outros
-                tela.Show()
-                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
-                Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
-                Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
-                Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/05/2023"
-                Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/05/2023"
-                Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 1
-                Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(0, True)
-                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
-                tela.Close()
-                tela.Dispose()
-            End Using
+            Exportar(pasta, "01/05/2023", "31/05/2023")
         Finally
             limpar()
         End Try
