@@ -35,6 +35,7 @@ Partial Public Class frm_Exportar_RPS
             Dim objCertCollection As New X509Certificate2Collection
 
             objCertCollection = objStore.Certificates
+            objStore.Close()
 
             ' Filtra os certificados validos e os coloca em
             'objCertValidCollection
@@ -211,6 +212,7 @@ Partial Public Class frm_Exportar_RPS
                 store.Open(OpenFlags.OpenExistingOnly)
 
                 Dim scollection As X509Certificate2Collection = New X509Certificate2Collection(store.Certificates)
+                store.Close()
 
                 ' The certificate is looked up again in CurrentUser\MY by its subject
                 ' distinguished name. No match means a message and an empty result.
@@ -284,7 +286,7 @@ Partial Public Class frm_Exportar_RPS
                     ' The signature becomes the last child of the root element.
                     XMLDoc.DocumentElement.AppendChild(XMLDoc.ImportNode(xmlDigitalSignature, True))
                 Catch ex As Exception
-
+                    Throw
                 End Try
 
                 If File.Exists(Variaveis.Ds_Nome_Arquivo) Then
@@ -452,6 +454,7 @@ Partial Public Class frm_Exportar_RPS
                 store.Open(OpenFlags.OpenExistingOnly)
 
                 Dim scollection As X509Certificate2Collection = New X509Certificate2Collection(store.Certificates)
+                store.Close()
 
                 Dim fcollection As X509Certificate2Collection = New X509Certificate2Collection(scollection.Find(X509FindType.FindBySubjectDistinguishedName, issuer, False))
 
@@ -567,6 +570,7 @@ Partial Public Class frm_Exportar_RPS
                 Ds_Sql = String.Empty
 
                 If .RecordCount <= 0 Then
+                    .Close()
                     'Controle de Ambiente não parametrizado.
                     MsgBox("Ambiente NFSE não está Configurado para a Filial Atual." & Chr(13) & _
                            "[ AMBIENTE DE HOMOLOGAÇÃO ]", _
@@ -574,7 +578,9 @@ Partial Public Class frm_Exportar_RPS
                     Return "2"
                 End If
 
-                Return .Fields("NR_AMBIENTE").Value
+                Dim Ds_Ambiente As String = .Fields("NR_AMBIENTE").Value
+                .Close()
+                Return Ds_Ambiente
 
             End With
 
