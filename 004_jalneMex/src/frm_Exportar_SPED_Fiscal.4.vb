@@ -28,7 +28,7 @@ Partial Public Class frm_Exportar_SPED_Fiscal
         Dim lista As HashSet(Of String) = New HashSet(Of String)
 
         ' Rewinds so that rows the caller has already read are included.
-        recordset.MoveFirst()
+        If Not (recordset.BOF AndAlso recordset.EOF) Then recordset.MoveFirst()
 
         While Not recordset.EOF
             lista.Add(recordset.Fields("CD_LANCAMENTO").Value.ToString())
@@ -101,7 +101,8 @@ Partial Public Class frm_Exportar_SPED_Fiscal
                 While Not rs.EOF
                     ' Only items whose material is tied to the message through the item's CME are
                     ' written. Other rows are skipped, but the loop still advances past them.
-                    If ValidarMaterialVinculadoMensagemNatureza(codigoMensagem,
+                    If IsNumeric(tbExportar_C197_NF_Faturamento.Fields("CD_MATERIAL").Value) AndAlso
+                       ValidarMaterialVinculadoMensagemNatureza(codigoMensagem,
                                                                 codigoLancamentoC100,
                                                                 tbExportar_C197_NF_Faturamento.Fields("CD_MATERIAL").Value,
                                                                 CInt(tbExportar_C197_NF_Faturamento.Fields("CD_ITEM").Value)) Then

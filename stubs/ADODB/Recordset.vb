@@ -100,6 +100,13 @@ Namespace ADODB
             End Get
         End Property
 
+        Public ReadOnly Property BOF As Boolean
+            Get
+                MustBeOpen()
+                Return _view.Count = 0 OrElse _pos < 0
+            End Get
+        End Property
+
         ''' <summary>1-based position of the current record (-2 before the first, -3 after the last).</summary>
         Public ReadOnly Property AbsolutePosition As Integer
             Get
