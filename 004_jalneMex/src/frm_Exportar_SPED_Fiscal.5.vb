@@ -112,11 +112,13 @@ Partial Public Class frm_Exportar_SPED_Fiscal
             ' The head office is taken to be the branch whose CNPJ has the order number /0001, the
             ' number a CNPJ gives to a company's head office.
             Dim X_Codigo_Filial As String = Busca_Campo_Tabela(Me.Name, "CD_FILIAL", "dbo.SEL_EMPRESAS_FILIAIS", "NR_CPFCNPJ LIKE '%/0001%' AND CD_EMPRESA = " & CLng(txt_Empresa.Text), "")
+            If Trim(X_Codigo_Filial) = "" Then X_Codigo_Filial = "NULL"
 
             ' The head office's average cost as of the inventory date is used when it has one.
             ' When the head office has no cost entry, or its latest cost is zero, the branch's own
             ' cost is used instead. Stock quantities always come from this branch. X_Codigo_Filial
-            ' is concatenated unquoted into the SQL, so it must hold a numeric branch code.
+            ' is concatenated unquoted into the SQL, so it holds a numeric branch code, or NULL
+            ' when no head office is found, which matches no cost entry.
             CnBanco.Execute("INSERT INTO DBO.TMP_INVENTARIO (CD_USUARIO,         " & _
                                                                     "CD_EMPRESA, " & _
                                                                     "CD_MATERIAL, " & _
