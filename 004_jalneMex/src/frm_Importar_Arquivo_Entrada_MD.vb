@@ -313,6 +313,8 @@ Public Class frm_Importar_Arquivo_Entrada_MD
                 ProgressBar.Value = ProgressBar.Value + 1
             End While
 
+            Arquivo.Close()
+
             ProgressBar.Value = QtdeRegistros
 
             st_Status.Text = "Pronto."
@@ -331,6 +333,7 @@ Public Class frm_Importar_Arquivo_Entrada_MD
         ' No transaction spans the run. Every Update and Execute is committed as it happens, so
         ' rows written before an exception stay written and a re-run skips them through the
         ' existence checks.
+        Dim Arquivo_Erro As StreamWriter = Nothing
         Try
             Call Loading_Inicia()
 
@@ -403,7 +406,7 @@ Public Class frm_Importar_Arquivo_Entrada_MD
 
             ' The log path is fixed and the file is overwritten on every run. It is opened at the
             ' end only when at least one invoice was logged.
-            Dim Arquivo_Erro As New StreamWriter("C:\nMivorioEmp\ArquivoInconsistencias_Importacao_ControlaveisMD.txt")
+            Arquivo_Erro = New StreamWriter("C:\nMivorioEmp\ArquivoInconsistencias_Importacao_ControlaveisMD.txt")
 
             Dim Contador_Erros As String = "0"
             Dim Linha_Erro As String = ""
@@ -451,6 +454,7 @@ Public Class frm_Importar_Arquivo_Entrada_MD
                         DadosLidos = False
 
                         'PEGAR O CFOP PARA SABER SE A NOTA É DE TODO ESTADO OU NÃO
+                        ArquivoItens.Close()
                         ArquivoItens = New System.IO.StreamReader(Me.txt_Caminho_Notas_Fiscais.Text)
                         ConteudoDoArquivoEntradaItens = ArquivoItens.ReadLine()
 
@@ -549,14 +553,14 @@ Public Class frm_Importar_Arquivo_Entrada_MD
                                         .Fields("DT_EMISSAO").Value = Mid(ConteudoDoArquivoEntrada, 62, 10)
                                         .Fields("DT_ENTRADA").Value = Mid(ConteudoDoArquivoEntrada, 52, 10)
                                         ' The integer part comes from columns 82-94 and the
-                                        ' decimals from columns 94-95. The same pair of slices is
+                                        ' decimals from columns 95-96. The same pair of slices is
                                         ' reused for the installment, payable and payable
                                         ' installment values.
-                                        .Fields("VL_TOTAL").Value = Mid(ConteudoDoArquivoEntrada, 82, 13) & "." & Mid(ConteudoDoArquivoEntrada, 94, 2)
+                                        .Fields("VL_TOTAL").Value = Mid(ConteudoDoArquivoEntrada, 82, 13) & "." & Mid(ConteudoDoArquivoEntrada, 95, 2)
                                         .Fields("VL_DESCONTO").Value = 0
-                                        .Fields("Vl_ICMS").Value = Mid(ConteudoDoArquivoEntrada, 97, 13) & "." & Mid(ConteudoDoArquivoEntrada, 109, 2)
+                                        .Fields("Vl_ICMS").Value = Mid(ConteudoDoArquivoEntrada, 97, 13) & "." & Mid(ConteudoDoArquivoEntrada, 110, 2)
                                         .Fields("Vl_ICMS_SUBST").Value = Mid(ConteudoDoArquivoEntrada, 125, 13) & "." & Mid(ConteudoDoArquivoEntrada, 139, 2)
-                                        .Fields("Vl_IPI").Value = Mid(ConteudoDoArquivoEntrada, 112, 13) & "." & Mid(ConteudoDoArquivoEntrada, 124, 2)
+                                        .Fields("Vl_IPI").Value = Mid(ConteudoDoArquivoEntrada, 112, 13) & "." & Mid(ConteudoDoArquivoEntrada, 125, 2)
                                         .Fields("VL_MATERIAIS").Value = 0
                                         .Fields("VL_FRETENF").Value = 0
                                         .Fields("VL_SEGURO").Value = 0
@@ -627,7 +631,7 @@ Public Class frm_Importar_Arquivo_Entrada_MD
                                         ' converts it under the current culture.
                                         Emissao = Mid(ConteudoDoArquivoEntrada, 72, 10)
                                         .Fields("DT_VENCIMENTO").Value = Emissao
-                                        .Fields("VL_PARCELA").Value = Mid(ConteudoDoArquivoEntrada, 82, 13) & "." & Mid(ConteudoDoArquivoEntrada, 94, 2)
+                                        .Fields("VL_PARCELA").Value = Mid(ConteudoDoArquivoEntrada, 82, 13) & "." & Mid(ConteudoDoArquivoEntrada, 95, 2)
                                         .Fields("DT_ATUALIZACAO").Value = HorarioBanco
                                         .Fields("CD_USUARIO").Value = Codigo_Usuario
                                         .Fields("CD_USUARIOAT").Value = Codigo_Usuario
@@ -654,7 +658,7 @@ Public Class frm_Importar_Arquivo_Entrada_MD
 
                                     ' The payable is matched by document and supplier only,
                                     ' without the series.
-                                    SqlPesq = "SELECT * FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE (NR_DOCUMENTO = '" & Texto_Sql(Documento) & "' AND CD_FORNECEDOR =" & CD_ENTIDADE & ")"
+                                    SqlPesq = "SELECT * FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE (NR_DOCUMENTO = '" & Texto_Sql(Trim(Mid(ConteudoDoArquivoEntrada, 7, 10))) & "' AND CD_FORNECEDOR =" & CD_ENTIDADE & ")"
                                     .Open(SqlPesq, , 2, 2)
                                     SqlPesq = String.Empty
                                     If .RecordCount <= 0 Then
@@ -670,7 +674,7 @@ Public Class frm_Importar_Arquivo_Entrada_MD
                                         .Fields("DS_REFERENTE").Value = "Nro Título : " & Trim(Mid(ConteudoDoArquivoEntrada, 7, 10))
                                         .Fields("NR_PARCELAS").Value = 1
                                         .Fields("DS_ESPECIE").Value = "NF"
-                                        .Fields("VL_TITULO").Value = Mid(ConteudoDoArquivoEntrada, 82, 13) & "." & Mid(ConteudoDoArquivoEntrada, 94, 2)
+                                        .Fields("VL_TITULO").Value = Mid(ConteudoDoArquivoEntrada, 82, 13) & "." & Mid(ConteudoDoArquivoEntrada, 95, 2)
                                         .Fields("X_GEROU_PARCELAS").Value = 1
                                         .Fields("DT_EMISSAO").Value = Mid(ConteudoDoArquivoEntrada, 62, 10)
                                         .Fields("DT_LANCAMENTO").Value = Mid(ConteudoDoArquivoEntrada, 62, 10)
@@ -714,7 +718,7 @@ Public Class frm_Importar_Arquivo_Entrada_MD
                                         .Fields("NR_PARCELA").Value = 1
                                         Emissao = Mid(ConteudoDoArquivoEntrada, 72, 10)
                                         .Fields("DT_VENCIMENTO").Value = Emissao
-                                        .Fields("VL_PARCELA").Value = Mid(ConteudoDoArquivoEntrada, 82, 13) & "." & Mid(ConteudoDoArquivoEntrada, 94, 2)
+                                        .Fields("VL_PARCELA").Value = Mid(ConteudoDoArquivoEntrada, 82, 13) & "." & Mid(ConteudoDoArquivoEntrada, 95, 2)
                                         .Fields("DT_ATUALIZACAO").Value = HorarioBanco
                                         .Fields("CD_USUARIO").Value = Codigo_Usuario
                                         .Fields("CD_USUARIOAT").Value = Codigo_Usuario
@@ -859,8 +863,8 @@ Public Class frm_Importar_Arquivo_Entrada_MD
                                                 .Fields("VL_BASE_ICMS_SUBST").Value = 0
                                                 .Fields("VL_BASE_IPI").Value = 0
                                                 ' The integer part is columns 150-162 and the
-                                                ' decimals are columns 164-165.
-                                                .Fields("VL_OUTROS").Value = Mid(ConteudoDoArquivoEntrada, 150, 13) & "." & Mid(ConteudoDoArquivoEntrada, 164, 2)
+                                                ' decimals are columns 163-164.
+                                                .Fields("VL_OUTROS").Value = Mid(ConteudoDoArquivoEntrada, 150, 13) & "." & Mid(ConteudoDoArquivoEntrada, 163, 2)
                                                 .Fields("AL_IPI").Value = 0
                                                 .Fields("VL_IPI").Value = Mid(ConteudoDoArquivoEntrada, 135, 13) & "." & Mid(ConteudoDoArquivoEntrada, 148, 2)
                                                 .Fields("VL_PIS").Value = 0
@@ -872,7 +876,7 @@ Public Class frm_Importar_Arquivo_Entrada_MD
                                                 ' same point-free form.
                                                 .Fields("DS_CFOP").Value = Trim(Replace(Mid(ConteudoDoArquivoEntrada, 240, 5), ".", ""))
 
-                                                If CDbl(Mid(ConteudoDoArquivoEntrada, 240, 1)) = 1 Or Mid(ConteudoDoArquivoEntrada, 240, 5) Then
+                                                If CDbl(Mid(ConteudoDoArquivoEntrada, 240, 1)) = 1 Then
                                                     .Fields("DS_NATUREZA").Value = Busca_Campo_Tabela(Me.Name, "DS_NATUREZA_RESUMIDA", "TBL_CFOP", "DS_CFOP_DENTRO = '" & Texto_Sql(Replace(Mid(ConteudoDoArquivoEntrada, 240, 5), ".", "")) & "'", "")
                                                 Else
                                                     .Fields("DS_NATUREZA").Value = Busca_Campo_Tabela(Me.Name, "DS_NATUREZA_RESUMIDA", "TBL_CFOP", "DS_CFOP_FORA = '" & Texto_Sql(Replace(Mid(ConteudoDoArquivoEntrada, 240, 5), ".", "")) & "'", "")
@@ -914,6 +918,8 @@ Public Class frm_Importar_Arquivo_Entrada_MD
             st_Status.Text = "Pronto."
             Application.DoEvents()
 
+            Arquivo.Close()
+            ArquivoItens.Close()
             Arquivo_Erro.Close()
 
             Call Loading_Fim()
@@ -929,12 +935,14 @@ Public Class frm_Importar_Arquivo_Entrada_MD
 
 
         Catch ex As Exception
+            If Arquivo_Erro IsNot Nothing Then Arquivo_Erro.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
     Private Sub TreeView_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TreeView.DoubleClick
         ' The text is read from the root node at the selected node's index. The path is whatever
         ' follows the prefix.
+        If TreeView.SelectedNode Is Nothing Then Exit Sub
         If Mid(TreeView.Nodes(TreeView.SelectedNode.Index).Text, 1, 16) = "Arquivo Gerado: " Then
             Dim Caminho As String = Split(TreeView.Nodes(TreeView.SelectedNode.Index).Text, "Arquivo Gerado: ")(1)
             If System.IO.File.Exists(Caminho) Then
