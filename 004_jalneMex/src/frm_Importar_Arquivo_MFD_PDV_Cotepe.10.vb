@@ -55,9 +55,9 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
     Private Sub TreeView_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TreeView.DoubleClick
         ' 16 is the length of the "Arquivo Gerado: " prefix. Only nodes carrying that prefix hold
         ' a file path; other nodes are ignored on double-click.
-        If Mid(TreeView.Nodes(TreeView.SelectedNode.Index).Text, 1, 16) = "Arquivo Gerado: " Then
+        If TreeView.SelectedNode IsNot Nothing AndAlso Mid(TreeView.SelectedNode.Text, 1, 16) = "Arquivo Gerado: " Then
             ' Takes the text after the first occurrence of the prefix as the path.
-            Dim CaminhoArquivo As String = Split(TreeView.Nodes(TreeView.SelectedNode.Index).Text, "Arquivo Gerado: ")(1)
+            Dim CaminhoArquivo As String = Split(TreeView.SelectedNode.Text, "Arquivo Gerado: ")(1)
 
             ' The file may have been moved or deleted since the node was added. Without this
             ' check, Process.Start would throw.
@@ -471,7 +471,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
     Private Sub txt_Natureza_ST_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Natureza_ST.Validating
         Try
-            If txt_Natureza.Text = txt_DescCampo Then Exit Sub
+            If txt_Natureza_ST.Text = txt_DescCampo Then Exit Sub
 
             ' The lookup runs on the ST box's own text; the description and error below belong to
             ' txt_Natureza_ST.
