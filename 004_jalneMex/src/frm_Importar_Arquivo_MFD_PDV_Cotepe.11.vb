@@ -531,7 +531,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             cmb_Decimais_ICMS.Enabled = True
             cmb_ValidaProdutos.Enabled = True
             cmb_GeraTransferencia_Caixa.Enabled = True
-            cmb_Financeiro_E18.Enabled = True
+            cmb_Financeiro_E18.Enabled = (cmb_GeraFinanceiro.SelectedIndex = 1)
             btn_Importar_Arquivo_Auxiliar.Visible = False
         End If
 
