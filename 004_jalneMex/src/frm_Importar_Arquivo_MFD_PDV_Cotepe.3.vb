@@ -5,11 +5,12 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
     Private Sub Gravar_Treeview_ArquivoTexto()
         ' The summary is written to this fixed path, and each save replaces the previous summary.
-        Dim inf_arquivo As New StreamWriter("C:\nMivorioEmp\ArquivoResumo_Cotepe.txt")
+        Dim inf_arquivo As StreamWriter = Nothing
         Dim node As TreeNode
 
         Try
             Loading_Inicia()
+            inf_arquivo = New StreamWriter("C:\nMivorioEmp\ArquivoResumo_Cotepe.txt")
             node = New TreeNode
             ' Only top-level nodes are written, one line each; the import summary adds all its
             ' lines at the root, so none are lost.
@@ -23,6 +24,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             ' This opens the file with whatever program Windows has set for .txt files.
             Process.Start("C:\nMivorioEmp\ArquivoResumo_Cotepe.txt")
         Catch ex As Exception
+            If inf_arquivo IsNot Nothing Then inf_arquivo.Close()
             Loading_Fim()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
@@ -206,6 +208,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             End If
 
         Catch ex As Exception
+            Loading_Fim()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
