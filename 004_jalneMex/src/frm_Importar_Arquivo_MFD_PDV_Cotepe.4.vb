@@ -18,6 +18,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
         ' entries. False keeps those and clears their CD_PDV link. Closing reports tied to the
         ' deleted coupons are removed as well. The Catch re-enables the triggers and reports the
         ' error; it does not restore rows already deleted.
+        Dim X_Loading_Ativo As Boolean = False
         Try
 
             Dim X_CDFORM As String
@@ -145,6 +146,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             '----------------------------------------------------------
 
             Loading_inicia()
+            X_Loading_Ativo = True
 
             ' Two passes run only when both a printer and a Z number are given. The first pass
             ' removes the coupons of that Z. The second removes that printer's coupons in the date
@@ -595,6 +597,9 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
             Next y
 
+            If (X_REC_PESQ.State = 1) Then X_REC_PESQ.Close()
+            If (X_REC_FINANCEIRO.State = 1) Then X_REC_FINANCEIRO.Close()
+
             ' The message reflects only whether anything was found, counting coupons and, on the
             ' Else path, closing reports.
             If X_Existe_Dados = True Then
@@ -606,6 +611,8 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             Call Loading_Fim()
 
         Catch ex As Exception
+
+            If X_Loading_Ativo = True Then Call Loading_Fim()
 
             ' Re-enabling here covers a failure after the triggers were disabled. If the error
             ' happened earlier, these statements just target triggers that are already enabled.
