@@ -14,6 +14,10 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
     ''' again.
     ''' </summary>
     Private Sub Excluir_Movimentos_Pedidos(Optional Data_Lancamento As String = "")
+        Dim Rst_Pedidos As New ADODB.Recordset
+        Dim Rst_Itempedido As New ADODB.Recordset
+        Dim Rst_Requisicao As New ADODB.Recordset
+        Dim Rst_Itemrequisicao As New ADODB.Recordset
         Try
             Dim str_Erro As String
             Dim str_Observacao As String
@@ -37,10 +41,6 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                 End If
             End If
 
-            Dim Rst_Pedidos As New ADODB.Recordset
-            Dim Rst_Itempedido As New ADODB.Recordset
-            Dim Rst_Requisicao As New ADODB.Recordset
-            Dim Rst_Itemrequisicao As New ADODB.Recordset
             Dim Existe_Nota As Boolean
 
             Existe_Nota = False
@@ -114,7 +114,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                             If .State = 1 Then .Close()
                             .Open(SqlPesq, , 2, 2)
 
-                            str_Observacao = SqlPesq
+                            str_Observacao = str_Observacao & " " & Rst_Pedidos.Fields("CD_PEDIDO").Value
 
                             SqlPesq = String.Empty
 
@@ -195,6 +195,11 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             CnBanco.Execute("ALTER TABLE TBL_PEDIDOS_ITENS ENABLE TRIGGER TRG_TBL_PEDIDOS_ITENS_REGDELETAR")
 
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Name)
+        Finally
+            If Rst_Pedidos.State = 1 Then Rst_Pedidos.Close()
+            If Rst_Itempedido.State = 1 Then Rst_Itempedido.Close()
+            If Rst_Requisicao.State = 1 Then Rst_Requisicao.Close()
+            If Rst_Itemrequisicao.State = 1 Then Rst_Itemrequisicao.Close()
         End Try
     End Sub
 
@@ -319,10 +324,11 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                     TreeView.SelectedNode = Nodo
 
                     ' Every message part ends with "]", so splitting on "]" gives one piece per
-                    ' missing block. The "]" is added back when each node is created.
+                    ' missing block plus an empty last piece, which is skipped. The "]" is added
+                    ' back when each node is created.
                     Dados = Split(Mensagem, "]")
 
-                    For x = 0 To Dados.Length - 1
+                    For x = 0 To Dados.Length - 2
                         Nodo = Me.TreeView.Nodes.Add(Dados(x) & "]")
                         TreeView.SelectedNode = Nodo
                     Next
@@ -422,7 +428,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
                                 Dados = Split(Mensagem, "]")
 
-                                For x = 0 To Dados.Length - 1
+                                For x = 0 To Dados.Length - 2
                                     Nodo = Me.TreeView.Nodes.Add(Dados(x) & "]")
                                     TreeView.SelectedNode = Nodo
                                 Next
