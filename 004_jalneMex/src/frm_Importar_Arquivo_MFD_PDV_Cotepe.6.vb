@@ -80,6 +80,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             If Not IsNumeric(Cd_ReducaoFinal) Then Cd_ReducaoFinal = 0
 
         Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Name)
         End Try
     End Sub
 
@@ -114,7 +115,9 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                 .Open(SqlPesq, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
                 SqlPesq = String.Empty
 
-                If .RecordCount > 0 Then
+                Dim Tem_Cupom As Boolean = .RecordCount > 0
+                .Close()
+                If Tem_Cupom Then
                     Return False
                 End If
             End With
