@@ -72,7 +72,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                                     ' This must run after the header insert and before the items,
                                     ' since every item row, the totals and the stock pass use this
                                     ' value.
-                                    Codigo_Requisicao = Funcoes.Busca_Identity("TBL_PEDIDOS")
+                                    Codigo_Requisicao = Funcoes.Busca_Identity("TBL_REQUISICAO")
 
                                     frm_Principal.st_Status.Text = "Aguarde... Pesquisando Produtos da Ordem de Serviço."
                                     System.Windows.Forms.Application.DoEvents()
