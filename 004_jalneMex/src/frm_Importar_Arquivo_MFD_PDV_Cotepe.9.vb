@@ -43,49 +43,52 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
         t_inicioArquivo = Now
 
+        Dim Fl_Trigger_Desabilitada As Boolean = False
+        Dim ArquivoInconsistencias_ImportacaoMFD As StreamWriter = Nothing
+        Dim Rst_Pesquisa As New ADODB.Recordset
+        Dim Rst_Pesquisa_2 As New ADODB.Recordset
+        Dim Rst_Grava_PDV_Reducao_Z_ICMS As New ADODB.Recordset
+        Dim Rst_Grava_PDV As New ADODB.Recordset
+        Dim Rst_Grava_PDV_Itens As New ADODB.Recordset
+        Dim Rst_Grava_PDV_Reducao_Z_ISSQN As New ADODB.Recordset
+        Dim Rst_Grava_PDV_Financeiro As New ADODB.Recordset
+        Dim Rst_Grava_PDV_Demais_Documentos As New ADODB.Recordset
+        Dim Rst_Grava_PDV_Titulos_AReceber_Parcelas As New ADODB.Recordset
+        Dim Rst_Grava_PDV_Formas_Pagamentos_Multiplas As New ADODB.Recordset
+        Dim Rst_Grava_PDV_Transferencia_Conta_Corrente As New ADODB.Recordset
+
         Try
 
-            Dim Rst_Pesquisa As New ADODB.Recordset
             Rst_Pesquisa.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Pesquisa.ActiveConnection = CnBanco
 
-            Dim Rst_Pesquisa_2 As New ADODB.Recordset
             Rst_Pesquisa_2.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Pesquisa_2.ActiveConnection = CnBanco
 
-            Dim Rst_Grava_PDV_Reducao_Z_ICMS As New ADODB.Recordset
             Rst_Grava_PDV_Reducao_Z_ICMS.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Grava_PDV_Reducao_Z_ICMS.ActiveConnection = CnBanco
 
-            Dim Rst_Grava_PDV As New ADODB.Recordset
             Rst_Grava_PDV.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Grava_PDV.ActiveConnection = CnBanco
 
-            Dim Rst_Grava_PDV_Itens As New ADODB.Recordset
             Rst_Grava_PDV_Itens.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Grava_PDV_Itens.ActiveConnection = CnBanco
 
-            Dim Rst_Grava_PDV_Reducao_Z_ISSQN As New ADODB.Recordset
             Rst_Grava_PDV_Reducao_Z_ISSQN.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Grava_PDV_Reducao_Z_ISSQN.ActiveConnection = CnBanco
 
-            Dim Rst_Grava_PDV_Financeiro As New ADODB.Recordset
             Rst_Grava_PDV_Financeiro.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Grava_PDV_Financeiro.ActiveConnection = CnBanco
 
-            Dim Rst_Grava_PDV_Demais_Documentos As New ADODB.Recordset
             Rst_Grava_PDV_Demais_Documentos.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Grava_PDV_Demais_Documentos.ActiveConnection = CnBanco
 
-            Dim Rst_Grava_PDV_Titulos_AReceber_Parcelas As New ADODB.Recordset
             Rst_Grava_PDV_Titulos_AReceber_Parcelas.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Grava_PDV_Titulos_AReceber_Parcelas.ActiveConnection = CnBanco
 
-            Dim Rst_Grava_PDV_Formas_Pagamentos_Multiplas As New ADODB.Recordset
             Rst_Grava_PDV_Formas_Pagamentos_Multiplas.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Grava_PDV_Formas_Pagamentos_Multiplas.ActiveConnection = CnBanco
 
-            Dim Rst_Grava_PDV_Transferencia_Conta_Corrente As New ADODB.Recordset
             Rst_Grava_PDV_Transferencia_Conta_Corrente.CursorLocation = CursorLocationEnum.adUseClient
             Rst_Grava_PDV_Transferencia_Conta_Corrente.ActiveConnection = CnBanco
 
@@ -143,7 +146,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             Dim St_DtaInic As String = ""
             Dim St_RazaoSocial As String = ""
             Dim St_Mensagem_Arquivo As String = ""
-            Dim ArquivoInconsistencias_ImportacaoMFD As StreamWriter = CriarArquivo()
+            ArquivoInconsistencias_ImportacaoMFD = CriarArquivo()
             Dim St_CFCNPJ As String = ""
             Dim St_cpfcnpj_Anterior As String = ""
             Dim mskdCnpj As New MaskedTextProvider("AA\.AAA\.AAA\/AAAA\-AA")
@@ -260,6 +263,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
             If cmb_DesabiltarTrigger_PDV.SelectedIndex = 1 Then
                 CnBanco.Execute("ALTER TABLE DBO.TBL_PDV_ITENS DISABLE TRIGGER TRG_TBL_PDV_ITENS_REGINSERIR")
+                Fl_Trigger_Desabilitada = True
             End If
 
             st_Status.Text = "Aguarde... Validando Entidades no arquivo " & CaminhoArquivo
@@ -380,7 +384,11 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                     st_Status.Text = $"Aguarde... Pesquisando Material - {St_CodigoMaterial}"
                     Application.DoEvents()
 
-                    Dv_Materiais.RowFilter = $" CD_MATERIAL = {St_CodigoMaterial} OR CD_CODBARRA = '{St_CodigoMaterial}'"
+                    If IsNumeric(St_CodigoMaterial) Then
+                        Dv_Materiais.RowFilter = $" CD_MATERIAL = {St_CodigoMaterial} OR CD_CODBARRA = '{St_CodigoMaterial}'"
+                    Else
+                        Dv_Materiais.RowFilter = $" CD_CODBARRA = '{St_CodigoMaterial.Replace("'", "''")}'"
+                    End If
 
                     If Trim(Dv_Materiais.Count) <= 0 Then
 
@@ -858,6 +866,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                                 st_Status.Text = "Aguarde... Buscando Código Redução Z " & St_Movimento_Data
                                 Application.DoEvents()
                                 Cd_Ultima_Reducao_Z = Busca_Campo_Tabela(Me.Name, "CD_LANCAMENTO", "TBL_PDV_REDUCAO_Z", "(CD_IMPRESSORA = " & st_Codigo_Impressora & ") AND (DT_MOVIMENTO = CONVERT(DATETIME , '" & Format(CDate(St_Movimento_Data), "yyyy-MM-dd") & "', 102))", "")
+                                St_Valor_Bruto_Calculado_Anterior = CDbl(Strings.Mid(Linha, 87, 12) & "," & Strings.Mid(Linha, 99, 2))
 
                             End If
                             If .State = 1 Then .Close()
@@ -927,7 +936,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                                 Cd_Item_Reducao_Z = Busca_MaxItem("CD_ITEM", "TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN", "(CD_LANCAMENTO = " & Cd_Reducao_Z_Aliquota & ")")
 
                                 If .State = 1 Then .Close()
-                                SqlPesq = "SELECT * FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN WHERE (CD_LANCAMENTO = " & Cd_Reducao_Z_Aliquota & ") AND (CD_ITEM =" & Cd_Item_Reducao_Z & ")"
+                                SqlPesq = "SELECT * FROM DBO.TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN WHERE (CD_LANCAMENTO = " & Cd_Reducao_Z_Aliquota & ") AND (NR_INDICE_ECF = " & Valor_Sql(Strings.Mid(st_sittributaria, 1, 2)) & ") AND (NR_ALIQUOTA = " & Valor_Sql(St_Aliquota_Reducao_Z) & ")"
                                 .Open(SqlPesq, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
                                 SqlPesq = String.Empty
 
@@ -1426,6 +1435,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                                                                         .Fields("DS_OBS").Value = St_Ds_Forma_Pagamento.ToUpper() & " - Troco de R$ " & Replace(Format(CDbl(St_Valor_Troco), "#,##0.00"), ".", "") & " - Importação Dados via Ato/Cotepe 17/04"
 
                                                                         St_Valor_Pagamento_Caixa = St_Valor_Pagamento_Caixa + (CDbl((Strings.Trim(Strings.Mid(St_Linha, 80, 11)) & "," & Strings.Trim(Strings.Mid(St_Linha, 91, 2)))) - CDbl(St_Valor_Troco))
+                                                                        St_Valor_Troco = "0"
                                                                     Else
                                                                         .Fields("DS_OBS").Value = St_Ds_Forma_Pagamento.ToUpper() & " - Importação Dados via Ato/Cotepe 17/04"
                                                                         .Fields("VL_ENTRADA").Value = (Strings.Trim(Strings.Mid(St_Linha, 80, 11)) & "." & Strings.Trim(Strings.Mid(St_Linha, 91, 2)))
@@ -1607,6 +1617,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                                                                                         .Fields("VL_PARCELA").Value =
                                                                                             CDbl((Strings.Trim(Strings.Mid(St_Linha, 80, 11)) & "," &
                                                                                                  Strings.Trim(Strings.Mid(St_Linha, 91, 2)))) - CDbl(St_Valor_Troco)
+                                                                                        St_Valor_Troco = "0"
                                                                                     Else
                                                                                         .Fields("VL_PARCELA").Value =
                                                                                             Strings.Trim(Strings.Mid(St_Linha, 80, 11)) &
@@ -1685,6 +1696,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                                                                             .Fields("DS_OBS").Value = St_Ds_Forma_Pagamento.ToUpper() & " - Troco de R$ " & Replace(Format(CDbl(St_Valor_Troco), "#,##0.00"), ".", "") & " - Importação Dados via Ato/Cotepe 17/04"
 
                                                                             St_Valor_Pagamento_Caixa = St_Valor_Pagamento_Caixa + CDbl(Strings.Trim(Strings.Mid(St_Linha, 80, 11)) & "," & Strings.Trim(Strings.Mid(St_Linha, 91, 2))) - CDbl(St_Valor_Troco)
+                                                                            St_Valor_Troco = "0"
                                                                         Else
                                                                             .Fields("DS_OBS").Value = St_Ds_Forma_Pagamento.ToUpper() & " - Importação Dados via Ato/Cotepe 17/04"
                                                                             .Fields("VL_ENTRADA").Value = Strings.Trim(Strings.Mid(St_Linha, 80, 11)) & "." & Strings.Trim(Strings.Mid(St_Linha, 91, 2))
@@ -1845,7 +1857,11 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                                     .Fields("CD_PDV").Value = St_Codigo_Pdv_Item
                                     .Fields("CD_ITEM").Value = Contador_Itens_2
 
-                                    Dv_Materiais.RowFilter = $" CD_CODBARRA = '{Strings.Trim(Strings.Mid(Linha, 62, 14))}' OR CD_MATERIAL = {Strings.Trim(Strings.Mid(Linha, 62, 14))}"
+                                    If IsNumeric(Strings.Trim(Strings.Mid(Linha, 62, 14))) Then
+                                        Dv_Materiais.RowFilter = $" CD_CODBARRA = '{Strings.Trim(Strings.Mid(Linha, 62, 14))}' OR CD_MATERIAL = {Strings.Trim(Strings.Mid(Linha, 62, 14))}"
+                                    Else
+                                        Dv_Materiais.RowFilter = $" CD_CODBARRA = '{Strings.Trim(Strings.Mid(Linha, 62, 14)).Replace("'", "''")}'"
+                                    End If
 
                                     If Dv_Materiais.Count > 0 Then
                                         .Fields("CD_MATERIAL").Value = Dv_Materiais(0).Row.Item("CD_MATERIAL").ToString()
@@ -2169,6 +2185,12 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             If Rst_Grava_PDV_Titulos_AReceber_Parcelas.State = 1 Then Rst_Grava_PDV_Titulos_AReceber_Parcelas.Close()
             Rst_Grava_PDV_Titulos_AReceber_Parcelas = Nothing
 
+            If Rst_Grava_PDV_Formas_Pagamentos_Multiplas.State = 1 Then Rst_Grava_PDV_Formas_Pagamentos_Multiplas.Close()
+            Rst_Grava_PDV_Formas_Pagamentos_Multiplas = Nothing
+
+            If Rst_Grava_PDV_Transferencia_Conta_Corrente.State = 1 Then Rst_Grava_PDV_Transferencia_Conta_Corrente.Close()
+            Rst_Grava_PDV_Transferencia_Conta_Corrente = Nothing
+
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             t_fimTotal = Now
@@ -2200,6 +2222,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
             If cmb_DesabiltarTrigger_PDV.SelectedIndex = 1 Then
                 CnBanco.Execute("ALTER TABLE DBO.TBL_PDV_ITENS ENABLE TRIGGER TRG_TBL_PDV_ITENS_REGINSERIR")
+                Fl_Trigger_Desabilitada = False
             End If
 
             st_Status.Text = "Pronto."
@@ -2219,6 +2242,17 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             TreeView.SelectedNode = nTreeNode
             nTreeNode = TreeView.Nodes.Add("")
             TreeView.SelectedNode = nTreeNode
+        Finally
+            If ArquivoInconsistencias_ImportacaoMFD IsNot Nothing Then ArquivoInconsistencias_ImportacaoMFD.Close()
+            For Each Rst As ADODB.Recordset In {Rst_Pesquisa, Rst_Pesquisa_2, Rst_Grava_PDV_Reducao_Z_ICMS, Rst_Grava_PDV, Rst_Grava_PDV_Itens, Rst_Grava_PDV_Reducao_Z_ISSQN, Rst_Grava_PDV_Financeiro, Rst_Grava_PDV_Demais_Documentos, Rst_Grava_PDV_Titulos_AReceber_Parcelas, Rst_Grava_PDV_Formas_Pagamentos_Multiplas, Rst_Grava_PDV_Transferencia_Conta_Corrente}
+                If Rst IsNot Nothing AndAlso Rst.State = 1 Then
+                    If Rst.EditMode <> EditModeEnum.adEditNone Then Rst.CancelUpdate()
+                    Rst.Close()
+                End If
+            Next
+            If Fl_Trigger_Desabilitada Then
+                CnBanco.Execute("ALTER TABLE DBO.TBL_PDV_ITENS ENABLE TRIGGER TRG_TBL_PDV_ITENS_REGINSERIR")
+            End If
         End Try
     End Sub
 
