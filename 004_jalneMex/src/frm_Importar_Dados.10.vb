@@ -119,11 +119,11 @@ Partial Public Class frm_Importar_Dados
 
                             Rr.Fields("DS_ENTIDADE").Value = Trim(Ln_Produtos(1))
                             Rr.Fields("DS_FANTASIA").Value = Trim(Ln_Produtos(2))
-                            ' The length is taken on the field as read, before punctuation is
+                            ' The length is taken on the field after punctuation is
                             ' removed. More than 11 characters selects the 14-position CNPJ mask,
                             ' otherwise the 11-digit CPF mask. The stored value carries the mask
                             ' literals, for example 12345678901 becomes 123.456.789-01.
-                            If Len(Trim(Ln_Produtos(3))) > 11 Then
+                            If Len(Trim(Dt_Nascimento)) > 11 Then
                                 Mk.Set(Trim(Ln_Produtos(3)))
                                 Cnpj = Mk.ToString
                             Else
@@ -341,6 +341,9 @@ Partial Public Class frm_Importar_Dados
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
             Call Loading_Fim()
 
+        Finally
+            If Rr.State = 1 Then Rr.Close()
+            If Rr_EnderEmprestimo.State = 1 Then Rr_EnderEmprestimo.Close()
         End Try
 
     End Sub
