@@ -58,11 +58,15 @@ Partial Public Class frm_Importar_Dados
 
             Else
 
-                rs_Cadastro = Nothing
+                Id_Unidade = .Fields("CD_UNIDADE").Value
 
             End If
 
+            .Close()
+
         End With
+
+        rs_Cadastro = Nothing
 
         Return Id_Unidade
 
@@ -299,16 +303,21 @@ Partial Public Class frm_Importar_Dados
 
                 If .RecordCount > 0 Then
 
+                    .MoveFirst()
+
+                    Do While Not .EOF
+
+                    vs_Contato = String.Empty
+
                     With rs_Contatos_Dest
 
                         st_Status.Text = "Aguarde... Carregando Contatos."
                         Application.DoEvents()
                         If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
                         ' Appending "" turns a null name into empty text before the quotes are
-                        ' doubled. The name is matched with LIKE '%name%', so an existing contact
-                        ' whose name contains it is updated. An empty name matches every contact
-                        ' of the entity.
-                        ST = "SELECT * FROM dbo.TBL_ENTIDADES_CONTATOS WHERE CD_ENTIDADE = " & codCliente & " AND DS_CONTATO LIKE '%" & Replace(rsContOri.Fields("NOME_CONT").Value & "", "'", "''") & "%'"
+                        ' doubled. The name is matched exactly, so only an existing contact with
+                        ' the same name is updated.
+                        ST = "SELECT * FROM dbo.TBL_ENTIDADES_CONTATOS WHERE CD_ENTIDADE = " & codCliente & " AND DS_CONTATO = '" & Replace(rsContOri.Fields("NOME_CONT").Value & "", "'", "''") & "'"
                         .Open(ST, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockOptimistic)
                         ST = String.Empty
 
@@ -340,12 +349,16 @@ Partial Public Class frm_Importar_Dados
                         .Update()
 
                     End With
+
+                    .MoveNext()
+
+                    Loop
                     rs_Contatos_Dest.Close()
                     rs_Contatos_Dest = Nothing
                     Dim rsExec As ADODB.Connection
                     rsExec = CnBanco
                     ' Removes the request's staging contacts once they have been written.
-                    Dim SQL As String = "DELETE FROM dbo.SGV_CADASTRO_CONT WHERE NRO_SOLIC = " & rsContOri.Fields("NRO_SOLIC").Value
+                    Dim SQL As String = "DELETE FROM dbo.SGV_CADASTRO_CONT WHERE NRO_SOLIC = " & nrSolicitacao
                     rsExec.Execute(SQL)
 
                 End If
