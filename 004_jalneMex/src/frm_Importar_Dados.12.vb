@@ -13,10 +13,12 @@ Partial Public Class frm_Importar_Dados
 
         ' Imports every SGV_PEDIDO row as a new TBL_PEDIDOS order using txt_Empresa and
         ' txt_Filial, then imports its items and removes its staging rows.
+        Dim Rst As New ADODB.Recordset, Rst_Aux As ADODB.Recordset
+        Dim Rst_Itens As ADODB.Recordset = Nothing
+
         Try
 
             Dim Sql As String = String.Empty
-            Dim Rst As New ADODB.Recordset, Rst_Aux As ADODB.Recordset
 
             ' Rst_Aux is the same object as Rst, not a copy, so Rst.Fields and Rst_Aux.Fields
             ' always read the current staging row.
@@ -48,7 +50,7 @@ Partial Public Class frm_Importar_Dados
                 Dim cd_pedido As String = String.Empty
                 Dim cd_carteira As String = String.Empty
                 Dim cd_cond_pagto As String = String.Empty
-                Dim Rst_Itens As New ADODB.Recordset
+                Rst_Itens = New ADODB.Recordset
 
                 With Rst_Itens
                     .ActiveConnection = Variaveis.CnBanco
@@ -185,6 +187,16 @@ Partial Public Class frm_Importar_Dados
         Catch ex As Exception
 
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+
+        Finally
+
+            If Rst_Itens IsNot Nothing AndAlso Rst_Itens.State = ADODB.ObjectStateEnum.adStateOpen Then
+                Rst_Itens.Close()
+            End If
+
+            If Rst IsNot Nothing AndAlso Rst.State = ADODB.ObjectStateEnum.adStateOpen Then
+                Rst.Close()
+            End If
 
         End Try
 
