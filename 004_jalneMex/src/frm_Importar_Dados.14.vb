@@ -10,6 +10,7 @@ Partial Public Class frm_Importar_Dados
 #Region "Validating"
 
     Private Sub txt_Carteira_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_Carteira.Validating
+        Dim RST_A As New ADODB.Recordset
         Try
             If txt_Carteira.Text = "" Then
                 ' Avisa ao Usuário que o campo foi deixado em branco
@@ -22,7 +23,6 @@ Partial Public Class frm_Importar_Dados
             ElseIf IsNumeric(txt_Carteira.Text) = True Then
                 st_Status.Text = "Aguarde... Pesquisando Carteira."
                 Application.DoEvents()
-                Dim RST_A As New ADODB.Recordset
                 Dim SQL_A As String
                 RST_A.ActiveConnection = CnBanco
                 RST_A.CursorLocation = 3
@@ -45,11 +45,13 @@ Partial Public Class frm_Importar_Dados
                 Provider_Erro(ErrorProvider, txt_Carteira, "Código da Carteira é Obrigatório.")
             End If
         Catch ex As Exception
+            If RST_A.State = 1 Then RST_A.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Name)
         End Try
     End Sub
 
     Private Sub txt_FormaPagamento_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_FormaPagamento.Validating
+        Dim RST_A As New ADODB.Recordset
         Try
             If txt_FormaPagamento.Text = "" Then
                 ' Avisa ao Usuário que o campo foi deixado em branco
@@ -62,7 +64,6 @@ Partial Public Class frm_Importar_Dados
             ElseIf IsNumeric(txt_FormaPagamento.Text) = True Then
                 st_Status.Text = "Aguarde... Pesquisando Forma de Pagamento."
                 Application.DoEvents()
-                Dim RST_A As New ADODB.Recordset
                 Dim SQL_A As String
                 RST_A.ActiveConnection = CnBanco
                 RST_A.CursorLocation = 3
@@ -86,18 +87,19 @@ Partial Public Class frm_Importar_Dados
                 Provider_Erro(ErrorProvider, txt_FormaPagamento, "Código da Forma de Pagamento é Obrigatório.")
             End If
         Catch ex As Exception
+            If RST_A.State = 1 Then RST_A.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Name)
         End Try
     End Sub
 
     Private Sub txt_Natureza_Servicos_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_Natureza_Servicos.Validating
+        Dim RST_A As New ADODB.Recordset
         Try
-            If txt_Natureza_Saida.Text = txt_DescCampo Then
+            If txt_Natureza_Servicos.Text = txt_DescCampo Then
                 Exit Sub
             ElseIf IsNumeric(txt_Natureza_Servicos.Text) = True Then
                 st_Status.Text = "Aguarde... Pesquisando Natureza."
                 Application.DoEvents()
-                Dim RST_A As New ADODB.Recordset
                 Dim SQL_A As String
                 RST_A.ActiveConnection = CnBanco
                 RST_A.CursorLocation = 3
@@ -119,11 +121,13 @@ Partial Public Class frm_Importar_Dados
                 Provider_Erro(ErrorProvider, txt_Natureza_Servicos, "")
             End If
         Catch ex As Exception
+            If RST_A.State = 1 Then RST_A.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Name)
         End Try
     End Sub
 
     Private Sub txt_Vendedor_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_Vendedor.Validating
+        Dim RST_A As New ADODB.Recordset
         Try
             If txt_Vendedor.Text = "" Then
                 ' Avisa ao Usuário que o campo foi deixado em branco
@@ -136,7 +140,6 @@ Partial Public Class frm_Importar_Dados
             ElseIf IsNumeric(txt_Vendedor.Text) = True Then
                 st_Status.Text = "Aguarde... Pesquisando Vendedor."
                 Application.DoEvents()
-                Dim RST_A As New ADODB.Recordset
                 Dim SQL_A As String
                 RST_A.ActiveConnection = CnBanco
                 RST_A.CursorLocation = 3
@@ -160,6 +163,7 @@ Partial Public Class frm_Importar_Dados
                 Provider_Erro(ErrorProvider, txt_Vendedor, "Código do Vendedor é Obrigatório.")
             End If
         Catch ex As Exception
+            If RST_A.State = 1 Then RST_A.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Name)
         End Try
     End Sub
@@ -366,6 +370,7 @@ Partial Public Class frm_Importar_Dados
                 wr = Nothing
             Catch
             End Try
+            Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Name)
         End Try
     End Sub
 
