@@ -100,19 +100,26 @@ Partial Public Class frm_Importar_Dados
                         requestArquivo.Method = Net.WebRequestMethods.Ftp.DownloadFile
                         requestArquivo.Proxy = Nothing
                         sr = New IO.StreamReader(requestArquivo.GetResponse.GetResponseStream)
-                        response = sr.ReadToEnd
-                        sr.Close()
+                        Try
+                            response = sr.ReadToEnd
+                        Finally
+                            sr.Close()
+                        End Try
 
                         writer = New IO.StreamWriter(caminhoArquivo)
-                        writer.Write(response)
-                        ' Download failures are swallowed. The parse below still runs, and its
-                        ' failure is also swallowed, so a bad entry only adds no row.
-                        writer.Close()
+                        Try
+                            writer.Write(response)
+                            ' Download failures are swallowed. The parse below still runs, and its
+                            ' failure is also swallowed, so a bad entry only adds no row.
+                        Finally
+                            writer.Close()
+                        End Try
                     Catch
+                        caminhoArquivo = Nothing
                     End Try
                     Try
                         ' Create an instance of StreamReader to read from a file.
-                        Using leitor As New IO.StreamReader(caminhoArquivo, System.Text.Encoding.GetEncoding("ASCII"))
+                        Using leitor As New IO.StreamReader(caminhoArquivo, System.Text.Encoding.UTF8)
 
                             xml = XDocument.Load(leitor)
 
@@ -313,11 +320,11 @@ Partial Public Class frm_Importar_Dados
 
             Dim noPai As New TreeNode
 
-            TreeView.Nodes.Add("Informações Arquivo: " & txt_Caminho_Arquivo.Text)
+            noPai = TreeView.Nodes.Add("Informações Arquivo: " & txt_Caminho_Arquivo.Text)
 
-            TreeView.SelectedNode = TreeView.Nodes.Add("Informações Arquivo: " & txt_Caminho_Arquivo.Text)
+            TreeView.SelectedNode = noPai
 
-            Dim linhas = IO.File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.UTF7)
+            Dim linhas = IO.File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.Default)
 
             ProgressBar.Value = 0
 
@@ -398,9 +405,9 @@ Partial Public Class frm_Importar_Dados
 
                                             Dim valorParcela As Double = parcelas
 
-                                            ' Only a positive rounding remainder is added, and
-                                            ' only to the first instalment.
-                                            If (i = 1 AndAlso diferenca > 0) Then
+                                            ' The rounding remainder, positive or negative, is
+                                            ' added only to the first instalment.
+                                            If (i = 1 AndAlso diferenca <> 0) Then
                                                 valorParcela = CDec(Format(valorParcela + diferenca, "0.00"))
 
                                             End If
