@@ -25,7 +25,7 @@ Partial Public Class frm_Importar_Dados
 
             Lancamento_Local.informacaoReferente = numDocumento
 
-            If CDbl(numDocumento) > Integer.MaxValue Then
+            If IsNumeric(numDocumento) AndAlso CDbl(numDocumento) > Integer.MaxValue Then
                 Lancamento_Local.numeroDocumento = Strings.Right(numDocumento, 8)
             Else
                 Lancamento_Local.numeroDocumento = numDocumento
@@ -115,9 +115,11 @@ Partial Public Class frm_Importar_Dados
             desdobramentoLocal.codigoUsuarioAT = Codigo_Usuario
             desdobramentoLocal.origem = OrigemDesdobramentoCusto.Financeiro_ContasAReceber
         Else
+            rs.Close()
             Return Nothing
         End If
 
+        rs.Close()
         Return desdobramentoLocal
 
     End Function
