@@ -143,7 +143,7 @@ Partial Public Class frm_Importar_Dados
 
         Dim Texto As String()
 
-        If Mid(TreeView.Nodes(TreeView.SelectedNode.Index).Text, 1, 16) = "Arquivo Gerado: " Then
+        If TreeView.SelectedNode IsNot Nothing AndAlso Mid(TreeView.Nodes(TreeView.SelectedNode.Index).Text, 1, 16) = "Arquivo Gerado: " Then
 
             Texto = Split(TreeView.Nodes(TreeView.SelectedNode.Index).Text, "Arquivo Gerado: ")
 
@@ -244,6 +244,7 @@ Partial Public Class frm_Importar_Dados
                         If (lancamento IsNot Nothing) Then
 
                             servicoImportacao.inserirLancamento(lancamento, origemDados, CodigoLancamentoContabil)
+                            LancamentosImportados += 1
 
                             'Gera a contabilização do lançamento
                             If Not lancamento.codigoTabelaContabil = "" Then
@@ -274,7 +275,7 @@ Partial Public Class frm_Importar_Dados
 
                     Case "C2"
                         Dim valorRateio As String = txtModeloRateio.Text
-                        If Not IsNumeric(valorRateio) Then
+                        If Not IsNumeric(valorRateio) AndAlso inserirDetalhamentoCusto Then
 
                             Dim desdobramentoParcela = carregarDadosDesdobramentoCustos(caracteresRemover, 2, OrigemDesdobramentoCusto.ContasPagar, codigoFilialLancamento, CInt(separador))
                             If Not desdobramentoParcela Is Nothing AndAlso inserirDetalhamentoCusto Then
@@ -415,6 +416,9 @@ Partial Public Class frm_Importar_Dados
         If filialEntidadeHabilitada AndAlso cd_Cliente = Nothing Then
             Call MsgBox($"Entidade {Cd_ClienteRepository} Não Liberada Para A Filial Logada.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
             Exit Function
+        End If
+        If cd_Cliente = Nothing Then
+            cd_Cliente = Cd_ClienteRepository
         End If
 
         'Validação para importar as Parcelas do Título a Receber (Caso já exista o número do Documento a Idem não irá ser Importado)
