@@ -28,9 +28,9 @@ Partial Public Class frm_Importar_Dados
         End If
 
         Dim colunaCodigoTitulo As String = If(cmb_IgnorarLancamentosExistentes.Text = "Sim", "MAX(CD_LANCAMENTO)", "CD_LANCAMENTO")
-        Dim CodigoTitulo As Long = retornarValorConsulta(Of Long)($"SELECT {colunaCodigoTitulo} FROM {NM_Tabela} WHERE NR_DOCUMENTO = '{conteudoLinha(1)}' AND CD_EMPRESA = {txt_Empresa.Text} AND {DS_Coluna} = {Cd_Cliente} AND CD_FILIAL = {codigoFilial}", 0L, False)
+        Dim CodigoTitulo As Long = retornarValorConsulta(Of Long)($"SELECT {colunaCodigoTitulo} FROM {NM_Tabela} WHERE NR_DOCUMENTO = '{conteudoLinha(1).Replace("'", "''")}' AND CD_EMPRESA = {txt_Empresa.Text} AND {DS_Coluna} = {Cd_Cliente} AND CD_FILIAL = {codigoFilial}", 0L, False)
 
-        If cmb_IgnorarLancamentosExistentes.Text = "Sim" OrElse retornarValorConsulta(Of Integer)($"SELECT COUNT(CD_LANCAMENTO) FROM {NM_Tabela}_PARCELAS WHERE (CD_LANCAMENTO = {CodigoTitulo}) AND NR_PARCELA = {conteudoLinha(2)}", 0, False) <= 0 AndAlso CodigoTitulo <> 0 Then
+        If (cmb_IgnorarLancamentosExistentes.Text = "Sim" OrElse retornarValorConsulta(Of Integer)($"SELECT COUNT(CD_LANCAMENTO) FROM {NM_Tabela}_PARCELAS WHERE (CD_LANCAMENTO = {CodigoTitulo}) AND NR_PARCELA = '{conteudoLinha(2).Replace("'", "''")}'", 0, False) <= 0) AndAlso CodigoTitulo <> 0 Then
 
             Dim Parcela As New ImportacaoLancamentoParcelas
             Dim TT_Aux As String
@@ -76,9 +76,9 @@ Partial Public Class frm_Importar_Dados
             consultaSQL.AppendLine("INNER JOIN TBL_FINANCEIRO_CONTA_CORRENTE_BACEN ON TBL_ANALISE_CREDITO_CONTAS.CD_BACEN = TBL_FINANCEIRO_CONTA_CORRENTE_BACEN.CD_BACEN")
             consultaSQL.AppendLine("INNER JOIN TBL_ENTIDADES ON TBL_ANALISE_CREDITO_CONTAS.CD_ENTIDADE = TBL_ENTIDADES.CD_ENTIDADE")
             consultaSQL.AppendLine($"WHERE (TBL_ANALISE_CREDITO_CONTAS.CD_ENTIDADE = '{codigoCliente}')")
-            consultaSQL.AppendLine($"AND (TBL_FINANCEIRO_CONTA_CORRENTE_BACEN.NR_BANCO = {conteudoLinha(5)})")
-            consultaSQL.AppendLine($"AND (TBL_ANALISE_CREDITO_CONTAS.NR_AGENCIA = {conteudoLinha(6)})")
-            consultaSQL.AppendLine($"AND (TBL_ANALISE_CREDITO_CONTAS.NR_CONTA = {conteudoLinha(7)}) ")
+            consultaSQL.AppendLine($"AND (TBL_FINANCEIRO_CONTA_CORRENTE_BACEN.NR_BANCO = {CLng(conteudoLinha(5))})")
+            consultaSQL.AppendLine($"AND (TBL_ANALISE_CREDITO_CONTAS.NR_AGENCIA = {CLng(conteudoLinha(6))})")
+            consultaSQL.AppendLine($"AND (TBL_ANALISE_CREDITO_CONTAS.NR_CONTA = {CLng(conteudoLinha(7))}) ")
 
             Return RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(consultaSQL.ToString())
         Catch ex As Exception
@@ -90,7 +90,7 @@ Partial Public Class frm_Importar_Dados
         Try
             Dim consultaSQL As New Text.StringBuilder(215)
             consultaSQL.AppendLine("INSERT INTO TBL_ANALISE_CREDITO_CONTAS(CD_ENTIDADE,     CD_USUARIO,       CD_USUARIOAT,     CD_BACEN,            DS_GERENTE,       NR_TELEFONE, NR_AGENCIA, NR_CONTA, DT_ABERTURA, DT_CADASTRO, DT_ATUALIZACAO, NR_DV, NR_MODALIDADE_PAGAMENTO)")
-            consultaSQL.AppendLine($"VALUES                               ({codigoCliente}, {Codigo_Usuario}, {Codigo_Usuario}, {conteudoLinha.banco}, 'NÃO INFORMADO',   '0',        {conteudoLinha.agencia}, {conteudoLinha.conta}, '{Busca_DataHora_Servidor(4).ToString("s")}', '{Busca_DataHora_Servidor(4).ToString("s")}', '{Busca_DataHora_Servidor(4).ToString("s")}', '{DBNull.Value}', '{DBNull.Value}' )")
+            consultaSQL.AppendLine($"VALUES                               ({codigoCliente}, {Codigo_Usuario}, {Codigo_Usuario}, {conteudoLinha.banco}, 'NÃO INFORMADO',   '0',        {CLng(conteudoLinha.agencia)}, {CLng(conteudoLinha.conta)}, '{Busca_DataHora_Servidor(4).ToString("s")}', '{Busca_DataHora_Servidor(4).ToString("s")}', '{Busca_DataHora_Servidor(4).ToString("s")}', NULL, NULL )")
 
             RepositorioBaseEmpresarial.ObterInstancia.Query(consultaSQL.ToString())
         Catch ex As Exception
@@ -119,7 +119,7 @@ Partial Public Class frm_Importar_Dados
             colunaEntidade = "CD_FORNECEDOR"
         End If
 
-        codigoLancamento = Busca_Campo_Tabela("frm_Importar_Dados", "CD_LANCAMENTO", $"{nomeTabelaBanco}", $"NR_DOCUMENTO = {conteudoLinha(1)} AND CD_EMPRESA = {txt_Empresa.Text} AND CD_FILIAL = {codigoFilial} AND {colunaEntidade} = {codigoEntidade}", "")
+        codigoLancamento = Busca_Campo_Tabela("frm_Importar_Dados", "CD_LANCAMENTO", $"{nomeTabelaBanco}", $"NR_DOCUMENTO = '{conteudoLinha(1).Replace("'", "''")}' AND CD_EMPRESA = {txt_Empresa.Text} AND CD_FILIAL = {codigoFilial} AND {colunaEntidade} = {codigoEntidade}", "")
 
         If codigoLancamento = "" Then Exit Function
         If retornarValorConsulta(Of Integer)($"SELECT COUNT(CD_LANCAMENTO) FROM TBL_CUSTOS_DESDOBRADOS WHERE CD_LANCAMENTO = {codigoLancamento} AND CD_ORIGEM = {CInt(origemDesdobramento)} ", 0, False) > 0 Then Exit Function
@@ -205,7 +205,7 @@ Partial Public Class frm_Importar_Dados
             nomeTabelaBanco = "TBL_FINANCEIRO_TITULOS_APAGAR"
         End If
 
-        codigoLancamento = Busca_Campo_Tabela("frm_Importar_Dados", "CD_LANCAMENTO", $"{nomeTabelaBanco}", "NR_DOCUMENTO = '" & conteudoLinha(1) & "' AND CD_EMPRESA =" & txt_Empresa.Text & " AND CD_FILIAL = " & codigoFilial, "")
+        codigoLancamento = Busca_Campo_Tabela("frm_Importar_Dados", "CD_LANCAMENTO", $"{nomeTabelaBanco}", "NR_DOCUMENTO = '" & conteudoLinha(1).Replace("'", "''") & "' AND CD_EMPRESA =" & txt_Empresa.Text & " AND CD_FILIAL = " & codigoFilial, "")
 
         If codigoLancamento = "" Then Exit Function
         If retornarValorConsulta(Of Integer)($"SELECT COUNT(CD_LANCAMENTO) FROM TBL_CUSTOS_DESDOBRADOS WHERE CD_LANCAMENTO = {codigoLancamento} AND CD_ORIGEM = {CInt(origemDesdobramento)} AND NR_PARCELA = {conteudoLinha(2)} ", 0, False) > 0 Then Exit Function
