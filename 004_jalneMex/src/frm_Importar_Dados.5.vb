@@ -47,10 +47,10 @@ Partial Public Class frm_Importar_Dados
             Call Loading_Inicia()
             Dim noArquivoModelo As TreeNode = New TreeNode
             noArquivoModelo = TreeView.Nodes.Add("Informações Arquivo: " & txt_Caminho_Arquivo.Text)
-            TreeView.SelectedNode = TreeView.Nodes.Add("Informações Arquivo: " & txt_Caminho_Arquivo.Text)
+            TreeView.SelectedNode = noArquivoModelo
 
-            ' The whole file is read into memory with UTF-7 decoding before any row is processed.
-            Dim Arquivo() As String = File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.UTF7)
+            ' The whole file is read into memory with the system's default code page before any row is processed.
+            Dim Arquivo() As String = File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.Default)
             ProgressBar.Value = 0
             ' The maximum is the line count because every line, including skipped and unknown
             ' ones, advances the bar by exactly one.
@@ -93,6 +93,7 @@ Partial Public Class frm_Importar_Dados
 
                         If objImportacaoLancamento IsNot Nothing Then
                             importarDados.inserirLancamento(objImportacaoLancamento, versao, CodigoLancamentoContabil)
+                            ContCaractere += 1
                             ' The branch and the flag carry over to the following C2, D and D2
                             ' lines. Those lines always belong to the most recent C line.
                             codigoFilial = objImportacaoLancamento.codigoFilial
@@ -529,6 +530,7 @@ vai_Proximo:
             ' Rolls back every line of the file before closing whichever recordset was left open
             ' by the failure.
             Call Transacao_Cancelar(Me)
+            Call Loading_Fim()
             If regTitulosAReceber.State = ADODB.ObjectStateEnum.adStateOpen Then
                 regTitulosAReceber.Close()
             End If
