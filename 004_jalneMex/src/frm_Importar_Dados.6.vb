@@ -110,14 +110,15 @@ Partial Public Class frm_Importar_Dados
 
                             rs_Rec.Fields("DS_ENTIDADE").Value = Trim(Vetor(1))
                             rs_Rec.Fields("DS_FANTASIA").Value = Trim(Vetor(2))
-                            ' Text longer than 11 characters gets the 14-position
+                            ' A number longer than 11 characters once its punctuation is
+                            ' removed gets the 14-position
                             ' AA.AAA.AAA/AAAA-AA mask. Anything else gets the 11-digit
                             ' 999.999.999-99 mask.
-                            If Len(Trim(Vetor(3))) > 11 Then
-                                MskCPFCNPJA.Set(Trim(Vetor(3)))
+                            If Len(Trim(NR_CNPJ_TMP)) > 11 Then
+                                MskCPFCNPJA.Set(Trim(NR_CNPJ_TMP))
                                 Vl_NR_CPFCNPJ = MskCPFCNPJA.ToString
                             Else
-                                MskCPFCNPJN.Set(Trim(Vetor(3)))
+                                MskCPFCNPJN.Set(Trim(NR_CNPJ_TMP))
                                 Vl_NR_CPFCNPJ = MskCPFCNPJN.ToString
                             End If
                             rs_Rec.Fields("NR_CPFCNPJ").Value = Vl_NR_CPFCNPJ
@@ -282,7 +283,7 @@ Partial Public Class frm_Importar_Dados
                         DT_Lancamento = Replace(Replace(Vetor(5), "/", ""), ".", "")
                         ' An empty contract field means the charge is saved without a contract
                         ' link.
-                        Dim IM As String = If(Not Vetor(7) = Nothing, Vetor(7), "")
+                        Dim IM As String = If(Vetor.Length > 7 AndAlso Not Vetor(7) = Nothing, Vetor(7), "")
                         ' The stored number is cleaned by LIMPAR_CNPJ_ALFANUMERICO, but field 2 is
                         ' only trimmed. Field 2 must therefore arrive without dots, slashes or
                         ' dashes to match the client saved by record A.
@@ -381,6 +382,14 @@ Partial Public Class frm_Importar_Dados
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         Finally
             Loading_Fim()
+            If rs_Rec.State = 1 Then
+                If rs_Rec.EditMode <> EditModeEnum.adEditNone Then rs_Rec.CancelUpdate()
+                rs_Rec.Close()
+            End If
+            If rs_Item.State = 1 Then
+                If rs_Item.EditMode <> EditModeEnum.adEditNone Then rs_Item.CancelUpdate()
+                rs_Item.Close()
+            End If
 
         End Try
 
