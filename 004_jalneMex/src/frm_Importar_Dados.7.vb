@@ -277,7 +277,7 @@ Partial Public Class frm_Importar_Dados
                             rs1.Fields("DS_MATERIAL").Value = Trim(obj_CamposSplit(5))
                             rs1.Fields("DS_MATERIAL_NF").Value = Trim(obj_CamposSplit(5))
                             rs1.Fields("VL_VENDA").Value = Replace(obj_CamposSplit(7), ",", ".")
-                            If Trim(obj_CamposSplit(8)) = 0 Or Trim(obj_CamposSplit(8)) = "" Then
+                            If Trim(obj_CamposSplit(8)) = "" OrElse Trim(obj_CamposSplit(8)) = 0 Then
                                 rs1.Fields("CD_TIPO_ITEM").Value = txt_Tipo_Item.Text
                             Else
                                 rs1.Fields("CD_TIPO_ITEM").Value = obj_CamposSplit(8)
@@ -344,6 +344,7 @@ Partial Public Class frm_Importar_Dados
                     Case "C" ' Jogando Informações Pedido
                         ' *** Tratamentos
                         If rs2.State = 1 Then rs2.Close()
+                        If Cod_Pedido <> "" Then Call New ImportacaoPedidoArquivoServico(RepositorioBaseEmpresarial.ObterInstancia, Cod_Pedido).CalcularPesosItens(Codigo_Empresa)
 
                         ' *** Atualiza Barra de Status
                         st_Status.Text = "Aguarde... Pesquisando Pedido Integração - " & Trim(obj_CamposSplit(2))
@@ -353,7 +354,7 @@ Partial Public Class frm_Importar_Dados
 
                         Dim ss As String
 
-                        ss = Replace(Replace(obj_CamposSplit(7), "/", ""), ".", "")
+                        ss = Replace(Replace(obj_CamposSplit(6), "/", ""), ".", "")
 
                         Datazinha = New Date(Mid(Trim(ss), 1, 4), Mid(Trim(ss), 5, 2), Mid(Trim(ss), 7, 2))
 
@@ -469,10 +470,10 @@ Partial Public Class frm_Importar_Dados
                                     End If
                                 End If
 
-                                rs2.Fields("CD_FILIAL").Value = If(obj_CamposSplit(14) <> "", Trim(obj_CamposSplit(14)), txt_Filial.Text)
-                                rs2.Fields("NR_QUANTIDADE").Value = If(obj_CamposSplit(15) <> "", CDbl(Trim(obj_CamposSplit(15))), 0)
-                                rs2.Fields("NR_PESO_BRUTO").Value = If(obj_CamposSplit(16) <> "", CDbl(Trim(obj_CamposSplit(16))), 0)
-                                rs2.Fields("NR_PESO_LIQUIDO").Value = If(obj_CamposSplit(17) <> "", CDbl(Trim(obj_CamposSplit(17))), 0)
+                                rs2.Fields("CD_FILIAL").Value = If(obj_CamposSplit.Length > 14 AndAlso obj_CamposSplit(14) <> "", Trim(obj_CamposSplit(14)), txt_Filial.Text)
+                                rs2.Fields("NR_QUANTIDADE").Value = If(obj_CamposSplit.Length > 15 AndAlso obj_CamposSplit(15) <> "", CDbl(Trim(obj_CamposSplit(15))), 0)
+                                rs2.Fields("NR_PESO_BRUTO").Value = If(obj_CamposSplit.Length > 16 AndAlso obj_CamposSplit(16) <> "", CDbl(Trim(obj_CamposSplit(16))), 0)
+                                rs2.Fields("NR_PESO_LIQUIDO").Value = If(obj_CamposSplit.Length > 17 AndAlso obj_CamposSplit(17) <> "", CDbl(Trim(obj_CamposSplit(17))), 0)
                             End If
 
                             rs2.Update()
@@ -749,6 +750,12 @@ Partial Public Class frm_Importar_Dados
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
             Loading_Fim()
+        Finally
+            If rs.State = 1 Then rs.Close()
+            If rs1.State = 1 Then rs1.Close()
+            If rs2.State = 1 Then rs2.Close()
+            If rs3.State = 1 Then rs3.Close()
+            If rs4.State = 1 Then rs4.Close()
         End Try
     End Sub
 
