@@ -79,8 +79,8 @@ Partial Public Class frm_Importar_Dados
             End With
             TreeView.SelectedNode = TreeView.Nodes(TreeView.Nodes.Count - 1)
 
-            ' The file is decoded as UTF-7.
-            Dim linhasArquivo() As String = File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.UTF7)
+            ' The file is decoded with the system default code page.
+            Dim linhasArquivo() As String = File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.Default)
             ProgressBar.Value = 0
             ProgressBar.Maximum = linhasArquivo.Length
             ' A file is accepted only if it has at least one "C" line and at least one "E" line.
@@ -202,7 +202,7 @@ Partial Public Class frm_Importar_Dados
             .NumeroCPFCNPJSemFormatacao = numeroCpfCnpj,
             .NumeroCPFCNPJ = numeroCPFCNPJComFormatacao,
             .Endereco = endereco,
-            .NumeroEndereco = CType(numeroEndereco, Integer?),
+            .NumeroEndereco = If(numeroEndereco Is Nothing, Nothing, CType(numeroEndereco, Integer?)),
             .DescricaoComplemento = complemento,
             .Bairro = bairro,
             .NomeFantasia = nomeFantasia,
@@ -266,7 +266,7 @@ Partial Public Class frm_Importar_Dados
             .CodigoContaCorrenteEntrada = CType(codigoContaEntrada, Integer),
             .CodigoContaCorrenteSaida = CType(codigoContaSaida, Integer),
             .CodigoHistorico = CType(codigoHistorico, Integer),
-            .CodigoMoeda = CType(codigoMoeda, Integer?),
+            .CodigoMoeda = If(codigoMoeda Is Nothing, Nothing, CType(codigoMoeda, Integer?)),
             .ValorMoeda = CType(valorMoeda, Decimal),
             .DataCadastro = Dt_Atual,
             .DataAtualizacao = Dt_Atual,
