@@ -332,7 +332,7 @@ Partial Public Class frm_Importar_Dados
                                     .Fields("NR_TELEFONE").Value = Mid(Trim(Cabecalho(i).cliente_telefone_1), 3, 15)
 
                                     If Trim(Cabecalho(i).cliente_telefone_2) <> "" Then
-                                        .Fields("DS_OBS").Value = "DDD(" & Mid(Trim(Cabecalho(i).cliente_telefone_2), 1, 2) & ") FONE: " & Mid(Trim(Cabecalho(i).cliente_telefone_2), 3, 10)
+                                        .Fields("DS_OBS").Value = Trim(.Fields("DS_OBS").Value & " DDD(" & Mid(Trim(Cabecalho(i).cliente_telefone_2), 1, 2) & ") FONE: " & Mid(Trim(Cabecalho(i).cliente_telefone_2), 3, 10))
                                     End If
                                 End If
 
@@ -508,6 +508,7 @@ Partial Public Class frm_Importar_Dados
                                 request.UseBinary = True
                                 request.Method = WebRequestMethods.Ftp.DeleteFile
                                 Dim response As System.Net.FtpWebResponse = request.GetResponse()
+                                response.Close()
 
                                 Deleta_Arquivos_XML(Cabecalho(i).pedido_codigo)
                             Catch
