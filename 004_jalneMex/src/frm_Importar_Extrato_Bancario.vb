@@ -8,6 +8,7 @@ Public Class frm_Importar_Extrato_Bancario
 
 
     Dim SqlPesq As String = ""
+    Dim dtInicioImportacao As Date = Now
 
     Private Sub btn_PesqArquivo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_PesqArquivo.Click
         Try
@@ -146,6 +147,8 @@ Public Class frm_Importar_Extrato_Bancario
     Private Sub TreeView_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles TreeView.DoubleClick
 
 
+        If TreeView.SelectedNode Is Nothing Then Exit Sub
+
         ' The path is whatever follows the prefix in the node text. Process.Start opens it with
         ' its associated program.
         If Mid(TreeView.Nodes(TreeView.SelectedNode.Index).Text, 1, 16) = "Arquivo Gerado: " Then
@@ -212,6 +215,7 @@ Public Class frm_Importar_Extrato_Bancario
                 ' The cases follow the item order of cmb_Tipo_Arquivo, so reordering those items
                 ' changes which importer runs. With nothing selected (-1) no case matches and
                 ' nothing happens.
+                dtInicioImportacao = Now
                 Select Case cmb_Tipo_Arquivo.SelectedIndex
 
 
@@ -716,7 +720,7 @@ Public Class frm_Importar_Extrato_Bancario
         tvNo = TreeView.Nodes.Add("Informações Arquivo: " & txt_Caminho_Arquivo.Text)
         TreeView.SelectedNode = tvNo
 
-        Static dtInicial As Date = Now
+        Dim dtInicial As Date = dtInicioImportacao
         Static dtFinal As Date
 
         Dim tsTempo As TimeSpan
@@ -741,7 +745,7 @@ Public Class frm_Importar_Extrato_Bancario
 
         Dim stringConexao As String = VerificarXlsOuXlsx()
 
-        If stringConexao = "0" OrElse stringConexao = ".xlsx" Then
+        If stringConexao = "0" OrElse stringConexao = "12.0" Then
             Exit Sub
         End If
 
@@ -829,8 +833,8 @@ Public Class frm_Importar_Extrato_Bancario
 
                     Else
 
-                        ' The statement below puts this in quotes, so it is stored as the text
-                        ' NULL.
+                        ' The statement below writes this without quotes, so the date is stored
+                        ' as a database NULL.
                         dataLancamento = "NULL"
 
                     End If
@@ -839,12 +843,12 @@ Public Class frm_Importar_Extrato_Bancario
 
                     stb.AppendLine(" INSERT INTO TBL_FINANCEIRO_EXTRATO_BANCARIO")
                     stb.AppendLine("             (CD_EMPRESA, CD_FILIAL, CD_USUARIO, CD_USUARIOAT, DT_CADASTRO, DT_ATUALIZACAO, CD_CONTA_CORRENTE, NR_DOCUMENTO, ")
-                    stb.AppendLine("			 NR_IDENTIFICADOR, VL_LANCAMENTO, DS_OBS, DS_NATUREZA_OPERACAO, X_IMPORTADO, DS_BANCARIA, X_LANCAMENTO_CONCILIADO)")
+                    stb.AppendLine("			 NR_IDENTIFICADOR, VL_LANCAMENTO, DT_LANCAMENTO, DS_NATUREZA_OPERACAO, X_IMPORTADO, DS_BANCARIA, X_LANCAMENTO_CONCILIADO)")
                     stb.AppendLine("	   VALUES")
                     stb.AppendLine(String.Format("			({0},{1},{2},{3},GETDATE(), GETDATE(),{4}, '{5}',", Codigo_Empresa, intCodigoFilial, Codigo_Usuario, Codigo_Usuario, intContaCorrente, TextoSql(nrDocumento)))
                     ' The values are positional: the order of the placeholders is what maps each
                     ' value to a column in the list above.
-                    stb.AppendLine(String.Format("            '{0}','{1}','{2}','{3}',{4}, '{5}', 0)", TextoSql(historico), TextoSql(valorImportado), TextoSql(dataLancamento), TextoSql(tipoMovimentacao), 1, TextoSql(nrIdentificador)))
+                    stb.AppendLine(String.Format("            '{0}','{1}',{2},'{3}',{4}, '{5}', 0)", TextoSql(historico), TextoSql(valorImportado), If(dataLancamento = "NULL", "NULL", "'" & TextoSql(dataLancamento) & "'"), TextoSql(tipoMovimentacao), 1, TextoSql(nrIdentificador)))
                     CnBanco.Execute(stb.ToString)
 
                 End If
@@ -997,6 +1001,8 @@ Public Class frm_Importar_Extrato_Bancario
                                 Call Loading_Fim()
                                 ' Rows saved before this point stay in the table. The check only
                                 ' prevents writes when the account line comes before the entries.
+                                objRead.Close()
+                                rstContaCorrente.Close()
                                 Exit Sub
                             End If
 
@@ -1004,6 +1010,8 @@ Public Class frm_Importar_Extrato_Bancario
                                 MsgBox("Importação não pode ser concluída! o Número da Conta informada na Conta Corrente não condiz com o Número da Conta do Arquivo!" & vbCrLf & _
                                 "Verifique o cadastro da conta corrente no Menu FINANCEIRO - CADASTROS - CONTA CORRENTE", MsgBoxStyle.Information, My.Application.Info.Title)
                                 Call Loading_Fim()
+                                objRead.Close()
+                                rstContaCorrente.Close()
                                 Exit Sub
                             End If
 
@@ -1107,7 +1115,8 @@ Public Class frm_Importar_Extrato_Bancario
                     Exit Do
                 End If
 
-                strLinha = Trim(objRead.ReadLine)
+                strLinha = objRead.ReadLine
+                If strLinha IsNot Nothing Then strLinha = Trim(strLinha)
                 ProgressBar.Value = ProgressBar.Value + 1
 
             Loop
@@ -1136,6 +1145,7 @@ Public Class frm_Importar_Extrato_Bancario
             MsgBox("Arquivo de Extrato importado com sucesso!", MsgBoxStyle.Information, My.Application.Info.Title)
 
         Catch Exc As Exception
+            Call Loading_Fim()
             Call Trata_Erros(Exc.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
 
@@ -1535,6 +1545,7 @@ Public Class frm_Importar_Extrato_Bancario
                                 Call Loading_Fim()
                                 ' Rows already saved stay in the table, because nothing here is
                                 ' wrapped in a transaction.
+                                objRead.Close()
                                 Exit Sub
                             End If
 
