@@ -73,13 +73,13 @@ Partial Public Class frm_Importar_Mivorio_Box
 
                         ' The key is written only on insert, so an existing row keeps its key.
                         .Fields("CD_ENTRADA").Value = Registro.CD_ENTRADA
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
 
                     End If
 
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
 
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("CD_EMPRESA").Value = Variaveis.Codigo_Empresa
                     .Fields("CD_FILIAL").Value = Variaveis.Codigo_Filial
@@ -188,6 +188,13 @@ Partial Public Class frm_Importar_Mivorio_Box
         Catch ex As Exception
             ' The message carries the method name so the log shows which import step failed.
             Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> EditModeEnum.adEditNone Then
+                    TbGravar_Dados.CancelUpdate()
+                End If
+                TbGravar_Dados.Close()
+            End If
+            TbGravar_Dados = Nothing
         End Try
     End Sub
 
