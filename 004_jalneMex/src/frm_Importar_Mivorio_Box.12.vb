@@ -175,6 +175,12 @@ Partial Public Class frm_Importar_Mivorio_Box
             ' continues with the next step.
             Trata_Erros(ex.Message & vbNewLine & _
                         "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = ADODB.ObjectStateEnum.adStateOpen Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then
+                    TbGravar_Dados.CancelUpdate()
+                End If
+                TbGravar_Dados.Close()
+            End If
         End Try
 
 
