@@ -153,12 +153,13 @@ Partial Public Class frm_Importar_Mivorio_Box
 
                 .Close()
 
-                ' The recordset is released only on the success path.
+                ' The recordset reference is cleared only on the success path.
                 TbPesquisa_Dados = Nothing
 
             End With
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
             ' When an error occurs, the list keeps whatever rows were added before the failure.
             ' The message adds the method name so the report shows where the failure happened.
             Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
