@@ -83,6 +83,8 @@ Partial Public Class frm_Importar_Mivorio_Box
             ' The error is reported, not rethrown. The caller carries on with whatever rows were
             ' added before the failure.
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
+            If TbPesquisa_Dados IsNot Nothing AndAlso (TbPesquisa_Dados.State And ObjectStateEnum.adStateOpen) <> 0 Then TbPesquisa_Dados.Close()
+            TbPesquisa_Dados = Nothing
         End Try
     End Sub
 
