@@ -213,6 +213,11 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
+            TbGravar_Dados = Nothing
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
@@ -244,11 +249,13 @@ Partial Public Class frm_Importar_Mivorio_Box
                     .Open(Comando, Missing.Value, ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
                     Comando = String.Empty
 
-                    If .RecordCount <= 0 Then .AddNew()
+                    If .RecordCount <= 0 Then
+                        .AddNew()
+                        .Fields("DT_CADASTRO").Value = Dt_Servidor
+                    End If
 
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Dt_Servidor
 
                     ' Written on update too, with the same value the row was matched by.
