@@ -60,6 +60,14 @@ Partial Public Class frm_Importar_Mivorio_Box
         Catch ex As Exception
             ' The first error ends the loop; it is reported, not rethrown.
             Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
+            Try
+                If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                    If TbGravar_Dados.EditMode <> EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                    TbGravar_Dados.Close()
+                End If
+            Catch
+            End Try
+            TbGravar_Dados = Nothing
         End Try
     End Sub
 
