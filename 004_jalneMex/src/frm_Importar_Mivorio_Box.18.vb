@@ -123,7 +123,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If Trim(item.VL_MINIMO_RETENCAO_INSS) <> "" Then .Fields("VL_MINIMO_RETENCAO_INSS").Value = CDbl(item.VL_MINIMO_RETENCAO_INSS)
                     If Trim(item.VL_MINIMO_RETENCAO_INSS_PF) <> "" Then .Fields("VL_MINIMO_RETENCAO_INSS_PF").Value = CDbl(item.VL_MINIMO_RETENCAO_INSS_PF)
                     If Trim(item.VL_MINIMO_RETENCAO_ISS) <> "" Then .Fields("VL_MINIMO_RETENCAO_ISS").Value = CDbl(item.VL_MINIMO_RETENCAO_ISS)
-                    If Trim(item.VL_MINIMO_RETENCAO_IRRF) <> "" Then .Fields("VL_MINIMO_RETENCAO_ISS_PF").Value = CDbl(item.VL_MINIMO_RETENCAO_IRRF)
+                    If Trim(item.VL_MINIMO_RETENCAO_ISS_PF) <> "" Then .Fields("VL_MINIMO_RETENCAO_ISS_PF").Value = CDbl(item.VL_MINIMO_RETENCAO_ISS_PF)
                     If Trim(item.VL_MINIMO_RETENCAO_IRRF) <> "" Then .Fields("VL_MINIMO_RETENCAO_IRRF").Value = CDbl(item.VL_MINIMO_RETENCAO_IRRF)
 
                     If Trim(item.VL_MINIMO_RETENCAO_IRRF_PF) <> "" Then .Fields("VL_MINIMO_RETENCAO_IRRF_PF").Value = CDbl(item.VL_MINIMO_RETENCAO_IRRF_PF)
@@ -159,6 +159,10 @@ Partial Public Class frm_Importar_Mivorio_Box
         Catch ex As Exception
             ' Any failure stops the remaining items. Rows already updated stay saved.
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Name)
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = ObjectStateEnum.adStateOpen Then
+                If TbGravar_Dados.EditMode <> EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
         End Try
     End Sub
     ''' <summary>
