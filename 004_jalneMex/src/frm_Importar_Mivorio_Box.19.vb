@@ -297,6 +297,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            Try
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_MATERIAIS_CLASSIFICACAO OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
 
@@ -515,6 +519,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            Try
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
 
