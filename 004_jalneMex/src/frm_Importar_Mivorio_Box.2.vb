@@ -125,8 +125,9 @@ Partial Public Class frm_Importar_Mivorio_Box
             ' Chain of lookups: the branch gives the accounting office entity, that entity gives
             ' the office CNPJ, and the branch view gives the company CNPJ.
             If Not IsNumeric(Busca_Campo_Tabela(Me.Name, "CD_ENTIDADE_ESCRITORIO_CTB", "TBL_EMPRESAS_FILIAIS", "CD_FILIAL = " & Codigo_Filial)) Then
-                MsgBox("Atenção! Escritório de Contábilidade não configurado no cadastro da filial corrente.", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title)
+                MsgBox("Atenção! Escritório de Contábilidade não configurado no cadastro da filial corrente.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 Me.Close()
+                Exit Sub
             Else
                 Cd_Entidade_Escritorio = Busca_Campo_Tabela(Me.Name, "CD_ENTIDADE_ESCRITORIO_CTB", "TBL_EMPRESAS_FILIAIS", "CD_FILIAL = " & Codigo_Filial)
                 Cnpj_Escritorio_Mivorio = Busca_Campo_Tabela(Me.Name, "NR_CPFCNPJ", "TBL_ENTIDADES", "CD_ENTIDADE = " & Cd_Entidade_Escritorio)
