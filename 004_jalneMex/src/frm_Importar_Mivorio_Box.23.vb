@@ -255,6 +255,11 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
+            TbGravar_Dados = Nothing
             CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE OFF")
             ' Reports the error together with the method name. The documents already updated are
             ' not rolled back.
@@ -264,10 +269,10 @@ Partial Public Class frm_Importar_Mivorio_Box
     Private Sub TreeView_DoubleClick(sender As Object, e As System.EventArgs) Handles TreeView.DoubleClick
         ' Only nodes whose text starts with the 16-character prefix "Arquivo Gerado: " point to a
         ' generated file.
-        If TreeView.SelectedNode IsNot Nothing AndAlso Mid(TreeView.Nodes(TreeView.SelectedNode.Index).Text, 1, 16) = "Arquivo Gerado: " Then
+        If TreeView.SelectedNode IsNot Nothing AndAlso Mid(TreeView.SelectedNode.Text, 1, 16) = "Arquivo Gerado: " Then
             ' The text after the prefix is the file path. Process.Start opens it with the program
             ' associated with its type.
-            Process.Start(Split(TreeView.Nodes(TreeView.SelectedNode.Index).Text, "Arquivo Gerado: ")(1))
+            Process.Start(Split(TreeView.SelectedNode.Text, "Arquivo Gerado: ")(1))
         End If
     End Sub
     Private Sub btn_Sair_Click(sender As System.Object, e As System.EventArgs) Handles btn_Sair.Click
