@@ -28,6 +28,8 @@ Partial Public Class frm_Importar_Mivorio_Box
                 cItens = cItens & ItemCli.CD_FORMA_PAGAMENTO & ","
             Next
 
+            If Len(cItens) = 0 Then Exit Sub
+
             ' Drops the trailing comma left by the loop, e.g. codes 1, 4, 7 build "1,4,7," and
             ' become "1,4,7" for the IN clause.
             cItens = Mid(cItens, 1, Len(cItens) - 1)
@@ -201,6 +203,9 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then
+                TbPesquisa_Dados.Close()
+            End If
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
