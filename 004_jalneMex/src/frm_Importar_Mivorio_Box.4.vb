@@ -70,6 +70,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             End With
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ADODB.ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
             ' Lista_CFOP was created before the loop, so after an error it keeps the rows read up
             ' to that point. The method name is added to the message to show which load failed.
             Trata_Erros(ex.Message & vbNewLine &
@@ -154,6 +155,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             End With
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ADODB.ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
             ' After an error, Lista_Natureza keeps only the rows read before the failure.
             Trata_Erros(ex.Message & vbNewLine &
                                   "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
