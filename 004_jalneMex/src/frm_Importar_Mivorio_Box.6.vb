@@ -71,6 +71,7 @@ Partial Public Class frm_Importar_Mivorio_Box
 				TbPesquisa_Dados = Nothing
 			End With
 		Catch ex As Exception
+			If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
 			' The current method's name is appended so the error handler can show which loader
 			' failed.
 			Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
@@ -118,6 +119,7 @@ Partial Public Class frm_Importar_Mivorio_Box
 				TbPesquisa_Dados = Nothing
 			End With
 		Catch ex As Exception
+			If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
 			Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
 		End Try
 	End Sub
@@ -198,6 +200,7 @@ Partial Public Class frm_Importar_Mivorio_Box
 				TbPesquisa_Dados = Nothing
 			End With
 		Catch ex As Exception
+			If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
 			Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
 		End Try
 	End Sub
@@ -238,6 +241,7 @@ Partial Public Class frm_Importar_Mivorio_Box
 				TbPesquisa_Dados = Nothing
 			End With
 		Catch ex As Exception
+			If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
 			Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
 		End Try
 	End Sub
@@ -279,6 +283,7 @@ Partial Public Class frm_Importar_Mivorio_Box
 				TbPesquisa_Dados = Nothing
 			End With
 		Catch ex As Exception
+			If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
 			Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
 		End Try
 	End Sub
