@@ -83,6 +83,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbPesquisa_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso (TbPesquisa_Dados.State And ObjectStateEnum.adStateOpen) <> 0 Then TbPesquisa_Dados.Close()
             ' The error is reported, not rethrown, so the caller goes on with whatever rows were
             ' added before the failure.
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
@@ -127,6 +128,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbPesquisa_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso (TbPesquisa_Dados.State And ObjectStateEnum.adStateOpen) <> 0 Then TbPesquisa_Dados.Close()
             ' As above, the caller continues with the rows loaded so far.
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
