@@ -132,6 +132,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbPesquisa_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso (TbPesquisa_Dados.State And ObjectStateEnum.adStateOpen) <> 0 Then TbPesquisa_Dados.Close()
             ' The error is reported with this method's name appended and is not rethrown. The
             ' caller carries on with whatever Lista_Produtos contains at that point.
             Call Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
