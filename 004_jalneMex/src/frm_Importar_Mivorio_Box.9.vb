@@ -473,7 +473,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             End If
 
         Catch ex As Exception
-
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
 
     End Sub
