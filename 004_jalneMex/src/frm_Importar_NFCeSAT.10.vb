@@ -413,7 +413,7 @@ Partial Public Class frm_Importar_NFCeSAT
                 infProtNFe.cStat = NCabec.Descendants("{http://www.portalfiscal.inf.br/nfe}cStat").FirstOrDefault
                 infProtNFe.dhRecbto = NCabec.Descendants("{http://www.portalfiscal.inf.br/nfe}dhRecbto").FirstOrDefault
                 infProtNFe.digValStr = NCabec.Descendants("{http://www.portalfiscal.inf.br/nfe}digVal").FirstOrDefault
-                infProtNFe.Id = NCabec.Descendants("{http://www.portalfiscal.inf.br/nfe}Id").FirstOrDefault
+                infProtNFe.Id = CStr(NCabec.Attribute("Id"))
                 infProtNFe.nProt = NCabec.Descendants("{http://www.portalfiscal.inf.br/nfe}nProt").FirstOrDefault
                 ' Only the text "1" maps to TAmb.Producao; any other value, or a missing tpAmb,
                 ' becomes TAmb.Homologacao.
