@@ -315,7 +315,7 @@ Partial Public Class frm_Importar_NFCeSAT
                                     xIPI_Dados.vBC = oItens.Descendants("{http://www.portalfiscal.inf.br/nfe}vBC").FirstOrDefault
                                     xIPI_Dados.vIPI = oItens.Descendants("{http://www.portalfiscal.inf.br/nfe}vIPI").FirstOrDefault
                                     xIPI_Dados.vUnid = oItens.Descendants("{http://www.portalfiscal.inf.br/nfe}vUnid").FirstOrDefault
-                                    xIPI_Dados.cEnq = oItens.Descendants("{http://www.portalfiscal.inf.br/nfe}cEnq").FirstOrDefault
+                                    xIPI_Dados.cEnq = oIPI.Descendants("{http://www.portalfiscal.inf.br/nfe}cEnq").FirstOrDefault
                                 End If
                             End If
 
