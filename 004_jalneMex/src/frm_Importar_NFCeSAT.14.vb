@@ -238,8 +238,8 @@ Partial Public Class frm_Importar_NFCeSAT
                     Exit Sub
                 End If
 
-                If Not IsDate(txt_DtFinal.Text) Then
-                    txt_DtFinal.Text = txt_DtFinal.Text
+                If Not IsDate(txt_DtInicial.Text) Then
+                    txt_DtInicial.Text = txt_DtFinal.Text
                 End If
             Else
                 txt_DtFinal.Text = ""
@@ -263,9 +263,9 @@ Partial Public Class frm_Importar_NFCeSAT
 
     Private Sub txt_Impressora_Movimento_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_Impressora_Movimento.Validating
         Try
-            ' Non-numeric text, including empty, leaves at once, touching neither the label nor
-            ' the error indicator.
-            If Not IsNumeric(txt_Impressora_Movimento.Text) Then
+            ' Non-numeric text other than an empty box leaves at once, touching neither the label
+            ' nor the error indicator.
+            If txt_Impressora_Movimento.Text <> "" AndAlso Not IsNumeric(txt_Impressora_Movimento.Text) Then
                 Exit Sub
             End If
 
