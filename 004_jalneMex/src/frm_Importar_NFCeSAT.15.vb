@@ -295,6 +295,7 @@ Partial Public Class frm_Importar_NFCeSAT
             Procedures.Loading_Fim()
 
         Catch ex As Exception
+            Procedures.Loading_Fim()
             ' These re-enable statements run even if the failure happened before the triggers were
             ' disabled.
             Variaveis.CnBanco.Execute("ALTER TABLE TBL_PDV_ITENS ENABLE TRIGGER TRG_TBL_PDV_ITENS_REGDELETAR")
@@ -302,6 +303,9 @@ Partial Public Class frm_Importar_NFCeSAT
             Variaveis.CnBanco.Execute("ALTER TABLE dbo.TBL_FINANCEIRO_TITULOS_ARECEBER ENABLE TRIGGER TRG_TBL_FINANCEIRO_TITULOS_ARECEBER_REGDELETAR")
             Variaveis.CnBanco.Execute("ALTER TABLE dbo.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS ENABLE TRIGGER TRG_TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS_REGDELETAR")
             Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+        Finally
+            If X_Rs_Pesq_Financeiro IsNot Nothing AndAlso X_Rs_Pesq_Financeiro.State = 1 Then X_Rs_Pesq_Financeiro.Close()
+            If X_Rs_PDV IsNot Nothing AndAlso X_Rs_PDV.State = 1 Then X_Rs_PDV.Close()
         End Try
     End Sub
 
