@@ -157,6 +157,13 @@ Partial Public Class frm_Importar_NFCeSAT
 
             Next
 
+            If Nr_Arquivos = 0 Then
+                MsgBox("Nenhum Arquivo encontrado no diretório!")
+                TreeView.Nodes.Add("Nenhum Arquivo encontrado no diretório!")
+                Call Loading_Fim()
+                Exit Sub
+            End If
+
             impressoraStr = CarregarImpressora()
 
             If impressoraStr.SerieCodigo = 0 Then
@@ -204,7 +211,14 @@ Partial Public Class frm_Importar_NFCeSAT
                             Descendants("infCFe").FirstOrDefault()?.Attribute("Id")?.Value
                     End If
 
-                    Dim documento_Nao_Importado As Boolean = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Boolean)("SELECT CASE WHEN EXISTS (SELECT 1 FROM TBL_PDV WHERE NR_CUPOM_FISCAL = " & nrcupom & " AND NR_CHAVE_NFE = '" & Replace(chave, "'", "''") & "') THEN 1 ELSE 0 END AS JaCadastrado")
+                    Dim nrcupomValor As Long
+                    If Not Long.TryParse(nrcupom, nrcupomValor) Then
+                        TreeView.Nodes.Add("O arquivo " & nota_CFe.caminho & " não pertence a CFe (SAT) ou está com dados incorretos.")
+                        Copia_Arquivo_Invalido(nota_CFe.caminho)
+                        Continue For
+                    End If
+
+                    Dim documento_Nao_Importado As Boolean = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Boolean)("SELECT CASE WHEN EXISTS (SELECT 1 FROM TBL_PDV WHERE NR_CUPOM_FISCAL = " & nrcupomValor & " AND NR_CHAVE_NFE = '" & Replace(chave, "'", "''") & "') THEN 1 ELSE 0 END AS JaCadastrado")
 
                     If documento_Nao_Importado = True Then
                         naoImportados.Add(nrcupom)
@@ -224,6 +238,9 @@ Partial Public Class frm_Importar_NFCeSAT
             End If
 
             TreeView.Nodes.Add("")
+
+            t_fimTotal = Now
+            t_diferencaTotal = t_fimTotal.Subtract(t_inicioTotal)
 
             TreeView.Nodes.Add("Tempo decorrido: " & t_diferencaTotal.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaTotal.TotalSeconds.ToString("0.000000") & " segundos")
 
