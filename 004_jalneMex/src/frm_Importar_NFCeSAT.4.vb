@@ -88,8 +88,9 @@ Partial Public Class frm_Importar_NFCeSAT
             End If
 
         Catch ex As Exception
-            ' On a load or parse error the function returns its value at that point, which is True
-            ' unless a missing product was already found. The file is not set aside in that case.
+            ' On a load or parse error the function returns False. The file is not set aside in
+            ' that case.
+            ArquivoNFCeValido = False
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Name)
         End Try
 
@@ -172,8 +173,9 @@ Partial Public Class frm_Importar_NFCeSAT
             End If
 
         Catch ex As Exception
-            ' On a load or parse error the function returns its value at that point, which is True
-            ' unless a missing product was already found. The file is not set aside in that case.
+            ' On a load or parse error the function returns False. The file is not set aside in
+            ' that case.
+            ArquivoCFeValido = False
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Name)
         End Try
 
