@@ -230,7 +230,7 @@ Partial Public Class frm_Importar_NFCeSAT
                                     Case "CFeInfCFeDetImpostoPISPISQtde"
                                         Dim pisQTDE As CFeInfCFeDetImpostoPISPISQtde = det.imposto.PIS.Item
                                         Al_PIS = Replace(pisQTDE.vAliqProd, ".", ",")
-                                        Bs_PIS = Replace(CDbl(pisQTDE.vAliqProd) * CDbl(pisQTDE.qBCProd), ".", ",")
+                                        Vl_PIS = Replace(Al_PIS * CDbl(Replace(pisQTDE.qBCProd, ".", ",")), ".", ",")
                                     ' These PIS groups leave rate, base and value at zero.
                                     Case "CFeInfCFeDetImpostoPISPISNT"
                                     Case "CFeInfCFeDetImpostoPISPISSN"
@@ -249,7 +249,7 @@ Partial Public Class frm_Importar_NFCeSAT
                                     Case "CFeInfCFeDetImpostoCOFINSCOFINSQtde"
                                         Dim cofinsQTDE As CFeInfCFeDetImpostoCOFINSCOFINSQtde = det.imposto.COFINS.Item
                                         Al_COFINS = Replace(cofinsQTDE.vAliqProd, ".", ",")
-                                        Vl_COFINS = Replace(Al_COFINS * cofinsQTDE.qBCProd, ".", ",")
+                                        Vl_COFINS = Replace(Al_COFINS * CDbl(Replace(cofinsQTDE.qBCProd, ".", ",")), ".", ",")
                                     ' These COFINS groups leave rate, base and value at zero.
                                     Case "CFeInfCFeDetImpostoCOFINSCOFINSNT"
                                     Case "CFeInfCFeDetImpostoCOFINSCOFINSSN"
@@ -268,7 +268,7 @@ Partial Public Class frm_Importar_NFCeSAT
                                         Al_ISS = Replace(issqn.vAliq, ".", ",")
                                         ' The ISS base is the item value minus the ISSQN
                                         ' deduction.
-                                        Bs_ISS = Replace(det.produto_.vItem - issqn.vDeducISSQN, ".", ",")
+                                        Bs_ISS = Replace(CDbl(Replace(det.produto_.vItem, ".", ",")) - CDbl(Replace(issqn.vDeducISSQN, ".", ",")), ".", ",")
                                         Vl_ISS = Replace(Bs_ISS * Al_ISS, ".", ",")
                                     Case "CFeInfCFeDetImpostoICMS"
                                         ' Only ICMS00 and SN900 carry a rate. Their value is vItem
@@ -281,6 +281,7 @@ Partial Public Class frm_Importar_NFCeSAT
                                             strSitTributaria = String.Format("{0}{1}", icms.Orig, icms.CST)
 
                                             Al_ICMS = Replace(icms.pICMS, ".", ",")
+                                            Bs_ICMS = Convert.ToDecimal(det.produto_.vItem.Replace(".", ","))
                                             Vl_ICMS = Convert.ToDecimal(det.produto_.vItem.Replace(".", ",")) * Al_ICMS / 100
                                         ElseIf det.imposto.Item.IcmsNormaleST.GetType().Name = "CFeInfCFeDetImpostoICMSICMS40" Then
                                             strSitTributaria = String.Format("{0}{1}", det.imposto.Item.IcmsNormaleST.Orig, det.imposto.Item.IcmsNormaleST.CST)
@@ -293,6 +294,7 @@ Partial Public Class frm_Importar_NFCeSAT
                                             strSitTributaria = String.Format("{0}{1}", icms.Orig, icms.CSOSN)
 
                                             Al_ICMS = Replace(icms.pICMS, ".", ",")
+                                            Bs_ICMS = Convert.ToDecimal(det.produto_.vItem.Replace(".", ","))
                                             Vl_ICMS = Convert.ToDecimal(det.produto_.vItem.Replace(".", ",")) * Al_ICMS / 100
                                         End If
                                 End Select
@@ -565,7 +567,7 @@ Partial Public Class frm_Importar_NFCeSAT
                 Dim idTitulo = Funcoes.Busca_Campo_Tabela(Name, "CD_LANCAMENTO", "TBL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & strRegistro, "")
 
                 If IsNumeric(idTitulo) Then
-                    Variaveis.CnBanco.Execute("DELETE FROM dbo.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = " & idTitulo)
+                    Variaveis.CnBanco.Execute("DELETE FROM dbo.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM dbo.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & strRegistro & ")")
                 End If
 
                 Variaveis.CnBanco.Execute("DELETE FROM dbo.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & strRegistro)
@@ -588,7 +590,7 @@ Partial Public Class frm_Importar_NFCeSAT
                 Dim idTitulo = Funcoes.Busca_Campo_Tabela(Name, "CD_LANCAMENTO", "TBL_FINANCEIRO_TITULOS_ARECEBER", "CD_PDV = " & strRegistro, "")
 
                 If IsNumeric(idTitulo) Then
-                    Variaveis.CnBanco.Execute("DELETE FROM dbo.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO = " & idTitulo)
+                    Variaveis.CnBanco.Execute("DELETE FROM dbo.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM dbo.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & strRegistro & ")")
                 End If
 
                 Variaveis.CnBanco.Execute("DELETE FROM dbo.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_PDV = " & strRegistro)
