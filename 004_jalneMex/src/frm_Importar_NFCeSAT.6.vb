@@ -38,7 +38,7 @@ Partial Public Class frm_Importar_NFCeSAT
         Query.AppendLine("SELECT TBL_FINANCEIRO_TITULOS_ARECEBER.CD_LANCAMENTO FROM TBL_FINANCEIRO_TITULOS_ARECEBER")
         Query.AppendLine("INNER JOIN TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS ON TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS.CD_LANCAMENTO = TBL_FINANCEIRO_TITULOS_ARECEBER.CD_LANCAMENTO")
         Query.AppendLine($"WHERE CD_PDV = {CInt(pdvCodigoGerado)} AND CD_FORMA_PAGAMENTO = {Integer.Parse(cMP, System.Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture)}")
-        Return CInt(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Boolean)(Query.ToString))
+        Return RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(Query.ToString)
     End Function
     Private Function ObterPadraoTipoPagamento(codigoPadrao As Integer) As FormaPagamento
         Return _financeiroRepositorio.ObterFormaPagamentoPorTipoPadraoImportacao(codigoPadrao)
