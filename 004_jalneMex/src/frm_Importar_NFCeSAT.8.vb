@@ -79,7 +79,12 @@ Partial Public Class frm_Importar_NFCeSAT
 
             If RsAux.State = 1 Then RsAux.Close()
         Catch ex As Exception
-            Throw New Exception
+            Throw
+        Finally
+            If RsAux.State = 1 Then
+                If RsAux.EditMode <> ADODB.EditModeEnum.adEditNone Then RsAux.CancelUpdate()
+                RsAux.Close()
+            End If
         End Try
     End Sub
 
@@ -167,10 +172,11 @@ Partial Public Class frm_Importar_NFCeSAT
         End If
 
         ' A numeric cProd of 10 or more digits is treated as a barcode and replaces the cEAN
-        ' result, e.g. "7891234567890"; shorter codes like "12345" go to the
+        ' result when it finds a material, e.g. "7891234567890"; shorter codes like "12345" go to the
         ' identification-code lookup.
         If IsNumeric(prodDet.cProd) AndAlso prodDet.cProd.ToString.Length >= 10 Then
-            material = _materialRepositorio.BuscarMaterialPorCodigoBarra(prodDet.cProd)
+            Dim materialCodigoBarra As Material = _materialRepositorio.BuscarMaterialPorCodigoBarra(prodDet.cProd)
+            If Not IsNothing(materialCodigoBarra) Then material = materialCodigoBarra
         End If
 
         If IsNumeric(prodDet.cProd) AndAlso IsNothing(material) Then
@@ -235,6 +241,7 @@ Partial Public Class frm_Importar_NFCeSAT
     Private Function CarregarCliente(dest As Object, xmlNfce As Boolean) As Cliente
 
         Dim clienteStr As New Cliente
+        Dim RsPesq As New ADODB.Recordset
 
         Try
             Dim strCnpjCPF As String = String.Empty
@@ -300,7 +307,6 @@ Partial Public Class frm_Importar_NFCeSAT
                 SqlPesq = "SELECT * FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & If(cmbTipoPagamento.SelectedIndex = 0, ObterClientePadraoEcf(), CLng(Val(txt_Entidade.Text)))
             End If
 
-            Dim RsPesq As New ADODB.Recordset
             RsPesq.CursorLocation = ADODB.CursorLocationEnum.adUseClient
             RsPesq.ActiveConnection = CnBanco
 
@@ -352,6 +358,11 @@ Partial Public Class frm_Importar_NFCeSAT
 
         Catch ex As Exception
             Procedures.Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+        Finally
+            If RsPesq IsNot Nothing AndAlso RsPesq.State = 1 Then
+                If RsPesq.EditMode <> ADODB.EditModeEnum.adEditNone Then RsPesq.CancelUpdate()
+                RsPesq.Close()
+            End If
         End Try
 
         ' On error this returns whatever was filled so far, possibly an empty Cliente.
