@@ -59,17 +59,17 @@ Partial Public Class frm_Importar_NFCeSAT
             End If
 
             ' File.Move throws if a file with that name is already in the archive folder; the
-            ' empty Catch then leaves the source file where it was, with no message.
+            ' Catch then notes it in the tree and the source file stays where it was.
             File.Move(CaminhoArquivo, (diretory_name & "\ArquivosImportados\" & file_name))
         Catch ex As Exception
-
+            TreeView.Nodes.Add("O arquivo " & CaminhoArquivo & " não foi movido para a pasta ArquivosImportados: " & ex.Message)
         End Try
     End Sub
 
     Private Sub TreeView_DoubleClick(sender As Object, e As EventArgs) Handles TreeView.DoubleClick
-        ' This indexes the root node collection, so it finds the selected node only when that node
-        ' is top-level; SelectedNode.Index counts only among that node's siblings.
-        Dim item_Texto = TreeView.Nodes(TreeView.SelectedNode.Index).Text
+        ' The text is read from the selected node itself, whatever its level in the tree.
+        If TreeView.SelectedNode Is Nothing Then Exit Sub
+        Dim item_Texto = TreeView.SelectedNode.Text
 
         ' The prefix "Arquivo Gerado: " is exactly 16 characters, so the length here must change
         ' whenever that text changes.
@@ -344,7 +344,7 @@ Partial Public Class frm_Importar_NFCeSAT
 
     Private Sub txt_Natureza_ST_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_Natureza_ST.Validating
         Try
-            If txt_Natureza.Text = Variaveis.txt_DescCampo Then Exit Sub
+            If txt_Natureza_ST.Text = Variaveis.txt_DescCampo Then Exit Sub
             If IsNumeric(txt_Natureza_ST.Text) Then
                 Variaveis.st_Status.Text = "Aguarde... Pesquisando Natureza."
                 Application.DoEvents()
@@ -519,7 +519,7 @@ Partial Public Class frm_Importar_NFCeSAT
 
     Private Sub txt_FormaPagamento_KeyDown(sender As Object, e As KeyEventArgs) Handles txt_FormaPagamento.KeyDown
         Try
-            If e.KeyCode = Variaveis.Cd_Campo_Pesq Then btn_Entidade_Click(sender, e)
+            If e.KeyCode = Variaveis.Cd_Campo_Pesq Then btn_FormaPagamento_Click(sender, e)
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
