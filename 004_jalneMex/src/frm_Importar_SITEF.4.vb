@@ -183,6 +183,8 @@ Partial Public Class frm_Importar_SITEF
 
         ProgressBar.Value = ProgressBar.Value + 1
 
+        CnBanco.BeginTrans()
+
         Try
 
             'Muda o Status
@@ -887,7 +889,7 @@ Partial Public Class frm_Importar_SITEF
                                                "AND (CD_FILIAL = " & txt_Filial.Text & ") " & _
                                                "AND (VL_SAIDA = " & Replace(RsTabelasTemporarias.Fields("VL_SAIDA").Value, ",", ".") & ") " & _
                                                "AND (CD_ENTIDADE =" & txt_Cliente.Text & ") " & _
-                                               "AND (DT_LANCAMENTO = CONVERT(DATETIME,'" & Format(CDate(RsTabelasTemporarias.Fields("DT_LANCAMENTO").Value), "yyyyMMdd") & "',103)) " & _
+                                               "AND (DT_LANCAMENTO = CONVERT(DATETIME,'" & Format(CDate(RsTabelasTemporarias.Fields("DT_EMISSAO").Value), "yyyyMMdd") & "',103)) " & _
                                                "AND (DS_OBS = 'Importacao Dados Via Arquivo SITEF (" & Replace(Trim(txt_Caminho_Arquivo.Text), "'", "''") & "). " & _
                                                                 "LANÇAMENTOS SITEF AGRUPADOS. " & Complemento_Historico & "')"
 
@@ -992,6 +994,8 @@ Partial Public Class frm_Importar_SITEF
 
             End If
 
+            CnBanco.CommitTrans()
+
             Call Loading_Fim()
 
             MsgBox("Importação Concluída com sucesso!" & vbCrLf & vbCrLf & _
@@ -1005,11 +1009,25 @@ Partial Public Class frm_Importar_SITEF
 
         Catch ex As Exception
             arquivo.Close()
+            Call Loading_Fim()
+            CnBanco.RollbackTrans()
             Trata_Erros(ex.Message & vbCrLf & _
                  "Natureza do Evento: " & _
                   System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
+        Finally
+            Fecha_Recordset(RsDocumentoRecebimento)
+            Fecha_Recordset(RsDocumentoRecebimentoParcelas)
+            Fecha_Recordset(RsDocumentoRecebimentoCaixaDiario)
+            Fecha_Recordset(RsTabelasTemporarias)
         End Try
 
+    End Sub
+
+    Private Sub Fecha_Recordset(ByVal Rs As ADODB.Recordset)
+        If Rs.State = 1 Then
+            If Not (Rs.BOF Or Rs.EOF) AndAlso Rs.EditMode <> EditModeEnum.adEditNone Then Rs.CancelUpdate()
+            Rs.Close()
+        End If
     End Sub
 
 #End Region
