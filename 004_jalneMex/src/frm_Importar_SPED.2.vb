@@ -135,6 +135,7 @@ Partial Public Class frm_Importar_SPED
         Dim Ind_Emitente As Integer = 99
         Dim CD_LANCAMENTO_ARECEBER As Integer = 0
         Dim NotaFiscalItemEntrada As String = ""
+        Dim Registro_Pendente As Boolean = False
 
         '' ====================================================================================
         '' = DECLARAÇÃO DE VARIÁVEIS PARA ATUALIZAR OS DADOS DE VENDA E COMPRAS DA ENTIDADE =
@@ -253,7 +254,12 @@ Partial Public Class frm_Importar_SPED
                                 ' LIMPAR_CNPJ_ALFANUMERICO and compared with the unmasked value
                                 ' from the file. This search must run before CPF_CNPJ is
                                 ' reformatted below.
-                                Strsql = "SELECT * FROM DBO.TBL_ENTIDADES WHERE (DBO.LIMPAR_CNPJ_ALFANUMERICO(NR_CPFCNPJ) = '" & Replace(CPF_CNPJ, "'", "''") & "')"
+                                ' A partner without document is matched by its import code.
+                                If CPF_CNPJ <> "" Then
+                                    Strsql = "SELECT * FROM DBO.TBL_ENTIDADES WHERE (DBO.LIMPAR_CNPJ_ALFANUMERICO(NR_CPFCNPJ) = '" & Replace(CPF_CNPJ, "'", "''") & "')"
+                                Else
+                                    Strsql = "SELECT * FROM DBO.TBL_ENTIDADES WHERE (DBO.LIMPAR_CNPJ_ALFANUMERICO(NR_CPFCNPJ) = '' AND CD_IMPORTACAO = '" & Replace(Trim(Informacao(2)), "'", "''") & "')"
+                                End If
                                 .Open(Strsql, , 2, 2)
                                 Strsql = String.Empty
 
@@ -367,12 +373,12 @@ Partial Public Class frm_Importar_SPED
                             ' against CD_IDENTIFICACAO.
                             If cmb_CodIdentificacao.SelectedIndex = 0 Then
                                 If IsNumeric(Informacao(2)) = True Then
-                                    Strsql = "SELECT CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_IMPORTACAO, CD_CODBARRA, CD_UNIDADE, CD_TIPO_ITEM, CD_NCM, CD_GENERO, AL_ICMS_DENTRO_UF, CD_SUBGRUPO, NR_SITTRIBUTARIA_ECF, DT_ATUALIZACAO, CD_USUARIO, CD_USUARIOAT FROM DBO.TBL_MATERIAIS WHERE (CD_IMPORTACAO = " & Informacao(2) & ") AND (DS_MATERIAL = '" & Replace(Informacao(3), "'", "''") & "')"
+                                    Strsql = "SELECT CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_IMPORTACAO, CD_CODBARRA, CD_UNIDADE, CD_TIPO_ITEM, CD_NCM, CD_GENERO, AL_ICMS_DENTRO_UF, CD_SUBGRUPO, NR_SITTRIBUTARIA_ECF, DT_ATUALIZACAO, CD_USUARIO, CD_USUARIOAT FROM DBO.TBL_MATERIAIS WHERE (CD_IMPORTACAO = " & Informacao(2) & ") AND (DS_MATERIAL = '" & Trim(Replace(Informacao(3), "'", "")) & "')"
                                 Else
-                                    Strsql = "SELECT CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_IMPORTACAO, CD_CODBARRA, CD_UNIDADE, CD_TIPO_ITEM, CD_NCM, CD_GENERO, AL_ICMS_DENTRO_UF, CD_SUBGRUPO, NR_SITTRIBUTARIA_ECF, DT_ATUALIZACAO, CD_USUARIO, CD_USUARIOAT FROM DBO.TBL_MATERIAIS WHERE (DS_MATERIAL = '" & Replace(Informacao(3), "'", "''") & "')"
+                                    Strsql = "SELECT CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_IMPORTACAO, CD_CODBARRA, CD_UNIDADE, CD_TIPO_ITEM, CD_NCM, CD_GENERO, AL_ICMS_DENTRO_UF, CD_SUBGRUPO, NR_SITTRIBUTARIA_ECF, DT_ATUALIZACAO, CD_USUARIO, CD_USUARIOAT FROM DBO.TBL_MATERIAIS WHERE (DS_MATERIAL = '" & Trim(Replace(Informacao(3), "'", "")) & "')"
                                 End If
                             Else
-                                Strsql = "SELECT CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_IMPORTACAO, CD_CODBARRA, CD_UNIDADE, CD_TIPO_ITEM, CD_NCM, CD_GENERO, AL_ICMS_DENTRO_UF, CD_SUBGRUPO, NR_SITTRIBUTARIA_ECF, DT_ATUALIZACAO, CD_USUARIO, CD_USUARIOAT FROM DBO.TBL_MATERIAIS WHERE (CD_IDENTIFICACAO = '" & Replace(Informacao(2), "'", "''") & "')"
+                                Strsql = "SELECT CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_IMPORTACAO, CD_CODBARRA, CD_UNIDADE, CD_TIPO_ITEM, CD_NCM, CD_GENERO, AL_ICMS_DENTRO_UF, CD_SUBGRUPO, NR_SITTRIBUTARIA_ECF, DT_ATUALIZACAO, CD_USUARIO, CD_USUARIOAT, CD_IDENTIFICACAO FROM DBO.TBL_MATERIAIS WHERE (CD_IDENTIFICACAO = '" & Replace(Informacao(2), "'", "''") & "')"
                             End If
                             .Open(Strsql, , 2, 2)
                             Strsql = String.Empty
@@ -385,6 +391,9 @@ Partial Public Class frm_Importar_SPED
                                 Application.DoEvents()
                                 .AddNew()
                                 .Fields!CD_MATERIAL.Value = Funcoes.Busca_MaxItem("CD_MATERIAL", "TBL_MATERIAIS", "")
+                                If cmb_CodIdentificacao.SelectedIndex <> 0 Then
+                                    .Fields!CD_IDENTIFICACAO.Value = Informacao(2)
+                                End If
                                 If IsNumeric(Informacao(2)) Then
                                     .Fields!CD_IMPORTACAO.Value = Informacao(2)
                                 End If
@@ -462,6 +471,7 @@ Partial Public Class frm_Importar_SPED
                         ' in this run. When the note already exists, the key stays 0 and the C170
                         ' records under it are not written.
                         Cd_LancamentoNFiscal = 0
+                        CD_LANCAMENTO_PAGAR = 0
 
                         Variaveis.st_Status.Text = "Aguarde... Pesquisando Entidade - " & Trim(Informacao(4))
                         Application.DoEvents()
@@ -562,7 +572,7 @@ Partial Public Class frm_Importar_SPED
                                     ' uses the NF series code. The same choice sets the stored
                                     ' CD_SERIE_NF below, so the search and the insert stay
                                     ' consistent.
-                                    If CDbl(Trim(Informacao(5))) = 55 Then
+                                    If Trim(Informacao(5)) = "55" Then
                                         Strsql = "SELECT * FROM DBO.TBL_NOTAS_EMITIDAS WHERE (NR_DOCUMENTO = '" & Replace(Trim(Informacao(8)), "'", "''") & "' AND CD_SERIE_NF = '" & Replace(Cod_Serie_NFE, "'", "''") & "')"
                                     Else
                                         Strsql = "SELECT * FROM DBO.TBL_NOTAS_EMITIDAS WHERE (NR_DOCUMENTO = '" & Replace(Trim(Informacao(8)), "'", "''") & "' AND CD_SERIE_NF = '" & Replace(Cod_Serie_NF, "'", "''") & "')"
@@ -576,7 +586,7 @@ Partial Public Class frm_Importar_SPED
                                         .AddNew()
 
                                         .Fields!CD_SINTEGRA.Value = Trim(Informacao(5))
-                                        If CDbl(Trim(Informacao(5))) = 55 Then
+                                        If Trim(Informacao(5)) = "55" Then
                                             .Fields!CD_SERIE_NF.Value = Cod_Serie_NFE
                                         Else
                                             .Fields!CD_SERIE_NF.Value = Cod_Serie_NF
@@ -636,9 +646,9 @@ Partial Public Class frm_Importar_SPED
                             Informacao = Split(srStreamNew.ReadLine(), "|")
                             ProgressBar.Value = ProgressBar.Value + 1
 
-                            ' Consumes the records that follow this note. C140, C141, C170 and
-                            ' C176 belong to it, and the first record of any other type ends the
-                            ' note.
+                            ' Consumes the records that follow this note. C140, C141 and C170 are
+                            ' stored, other C1 records are skipped, and the first record outside
+                            ' them ends the note and is dispatched by the outer loop.
                             Do Until srStreamNew Is Nothing
 
                                 Select Case Informacao(1)
@@ -693,8 +703,8 @@ Partial Public Class frm_Importar_SPED
                                             If .State = 1 Then .Close()
 
                                             ' Nothing is written until this run has created a
-                                            ' payable title, and the instalment goes to the last
-                                            ' one created.
+                                            ' payable title for this note, and the instalment goes
+                                            ' to that title.
                                             If CD_LANCAMENTO_PAGAR > 0 Then
                                                 Strsql = "SELECT * FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS WHERE (CD_LANCAMENTO = '" & CD_LANCAMENTO_PAGAR & "' AND NR_PARCELA ='" & Replace(Trim(Informacao(2)), "'", "''") & "')"
                                                 .Open(Strsql, , 2, 2)
@@ -747,7 +757,7 @@ Partial Public Class frm_Importar_SPED
                                                         ' apostrophes removed. This is the same cleaning the
                                                         ' 0200 record applied when it stored DS_MATERIAL, so
                                                         ' the two must stay in step.
-                                                        Cd_Material = Funcoes.Busca_Campo_Tabela(Me.Name, "CD_MATERIAL", "TBL_MATERIAIS", "DS_MATERIAL = '" & Descricao_Material & "'", "")
+                                                        Cd_Material = Val(Funcoes.Busca_Campo_Tabela(Me.Name, "CD_MATERIAL", "TBL_MATERIAIS", "DS_MATERIAL = '" & Descricao_Material & "'", ""))
 
                                                         ' The unit price is the item value divided by the
                                                         ' quantity: 150,00 for 3 units gives 50. CDbl parses
@@ -832,7 +842,7 @@ Partial Public Class frm_Importar_SPED
                                                         .AddNew()
 
                                                         Descricao_Material = Replace(Trim(Informacao(4)), "'", "")
-                                                        Cd_Material = Funcoes.Busca_Campo_Tabela(Me.Name, "CD_MATERIAL", "TBL_MATERIAIS", "DS_MATERIAL = '" & Descricao_Material & "'", "")
+                                                        Cd_Material = Val(Funcoes.Busca_Campo_Tabela(Me.Name, "CD_MATERIAL", "TBL_MATERIAIS", "DS_MATERIAL = '" & Descricao_Material & "'", ""))
 
                                                         If IsNumeric(Informacao(7)) And IsNumeric(Informacao(5)) Then
                                                             NotaFiscalItemEntrada = CDbl(Informacao(7)) / CDbl(Informacao(5))
@@ -896,7 +906,10 @@ Partial Public Class frm_Importar_SPED
                                     ' stored.
                                     Case "C176"
                                     Case Else
-                                        Exit Do
+                                        If Not (Informacao(1) Like "C1##" AndAlso Informacao(1) <> "C100") Then
+                                            Registro_Pendente = True
+                                            Exit Do
+                                        End If
                                 End Select
 
                                 Informacao = Split(srStreamNew.ReadLine(), "|")
@@ -916,7 +929,7 @@ Partial Public Class frm_Importar_SPED
                                 ' situation 00 or 01; the emitter flag is not checked. They are
                                 ' identified by number, series code, company and branch, and the
                                 ' series follows the same model-55 rule as the search.
-                                If CDbl(Trim(Informacao(5))) = 55 Then
+                                If Trim(Informacao(5)) = "55" Then
                                     Strsql = "SELECT * FROM DBO.TBL_NOTAS_FATURAMENTO WHERE (NR_DOCUMENTO = '" & Replace(Trim(Informacao(8)), "'", "''") & "' AND CD_SERIE_NF = '" & Cod_Serie_NFE & "' AND CD_EMPRESA = '" & Variaveis.Codigo_Empresa & "' AND CD_FILIAL =" & Variaveis.Codigo_Filial & ")"
                                 Else
                                     Strsql = "SELECT * FROM DBO.TBL_NOTAS_FATURAMENTO WHERE (NR_DOCUMENTO = '" & Replace(Trim(Informacao(8)), "'", "''") & "' AND CD_SERIE_NF = '" & Cod_Serie_NF & "' AND CD_EMPRESA = '" & Variaveis.Codigo_Empresa & "' AND CD_FILIAL =" & Variaveis.Codigo_Filial & ")"
@@ -931,7 +944,7 @@ Partial Public Class frm_Importar_SPED
                                     .AddNew()
 
                                     .Fields!CD_SINTEGRA.Value = Trim(Informacao(5))
-                                    If CDbl(Trim(Informacao(5))) = 55 Then
+                                    If Trim(Informacao(5)) = "55" Then
                                         .Fields!CD_SERIE_NF.Value = Cod_Serie_NFE
                                     Else
                                         .Fields!CD_SERIE_NF.Value = Cod_Serie_NF
@@ -1092,7 +1105,7 @@ Partial Public Class frm_Importar_SPED
                                                     Application.DoEvents()
                                                     .AddNew()
                                                     Descricao_Material = Replace(Trim(Informacao(4)), "'", "")
-                                                    Cd_Material = Funcoes.Busca_Campo_Tabela(Me.Name, "CD_MATERIAL", "TBL_MATERIAIS", "DS_MATERIAL = '" & Descricao_Material & "'", "")
+                                                    Cd_Material = Val(Funcoes.Busca_Campo_Tabela(Me.Name, "CD_MATERIAL", "TBL_MATERIAIS", "DS_MATERIAL = '" & Descricao_Material & "'", ""))
 
                                                     .Fields!CD_LANCAMENTO.Value = Cd_LancamentoNFiscal
                                                     .Fields!CD_MATERIAL.Value = Cd_Material
@@ -1105,6 +1118,8 @@ Partial Public Class frm_Importar_SPED
                                                     ' blank or non-numeric values are stored as 0.
                                                     If IsNumeric(Informacao(7)) And IsNumeric(Informacao(5)) Then
                                                         NotaFiscalItemEntrada = CDbl(Informacao(7)) / CDbl(Informacao(5))
+                                                    Else
+                                                        NotaFiscalItemEntrada = ""
                                                     End If
                                                     If IsNumeric(NotaFiscalItemEntrada) Then
                                                         .Fields!VL_UNITARIO.Value = CDbl(NotaFiscalItemEntrada)
@@ -1219,7 +1234,10 @@ Partial Public Class frm_Importar_SPED
                                         End With
                                     Case "C176"
                                     Case Else
-                                        Exit Do
+                                        If Not (Informacao(1) Like "C1##" AndAlso Informacao(1) <> "C100") Then
+                                            Registro_Pendente = True
+                                            Exit Do
+                                        End If
                                 End Select
 
                                 Informacao = Split(srStreamNew.ReadLine(), "|")
@@ -1235,8 +1253,12 @@ Partial Public Class frm_Importar_SPED
 
                 End Select
 
-                Informacao = Split(srStreamNew.ReadLine(), "|")
-                ProgressBar.Value = ProgressBar.Value + 1
+                If Registro_Pendente Then
+                    Registro_Pendente = False
+                Else
+                    Informacao = Split(srStreamNew.ReadLine(), "|")
+                    ProgressBar.Value = ProgressBar.Value + 1
+                End If
 
             Loop
 
@@ -1262,6 +1284,17 @@ Partial Public Class frm_Importar_SPED
             Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
 
             Call Procedures.Loading_Fim()
+        Finally
+            srStreamNew.Close()
+            If rsREG.State = 1 Then rsREG.Close()
+            If rsIM.State = 1 Then rsIM.Close()
+            If rsIT.State = 1 Then rsIT.Close()
+            If rsLE.State = 1 Then rsLE.Close()
+            If rsLP.State = 1 Then rsLP.Close()
+            If rsLIT.State = 1 Then rsLIT.Close()
+            If rsLVencP.State = 1 Then rsLVencP.Close()
+            If rsLVencR.State = 1 Then rsLVencR.Close()
+            If rsCIDADE.State = 1 Then rsCIDADE.Close()
         End Try
 
     End Sub
