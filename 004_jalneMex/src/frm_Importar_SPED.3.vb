@@ -71,6 +71,7 @@ Partial Public Class frm_Importar_SPED
                       " FROM DBO.TBL_MATERIAIS_SUBGRUPO" +
                       " WHERE CD_SUBGRUPO = " & txt_SubGrupo.Text
                 Rst.Open(Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
+                Try
                 Sql = String.Empty
 
                 If Rst.RecordCount = 0 Then
@@ -83,7 +84,9 @@ Partial Public Class frm_Importar_SPED
                     lbl_SubGrupo.Text = Rst("DS_SUBGRUPO").Value
                     Call Provider_Erro(ErrorProvider, txt_SubGrupo, "")
                 End If
+                Finally
                 Rst.Close()
+                End Try
                 Rst = Nothing
             Else
                 lbl_SubGrupo.Text = ""
@@ -164,6 +167,7 @@ Partial Public Class frm_Importar_SPED
                       " X_DESABILITA_CALCULO_IMPOSTOS = 1" & " AND " &
                       "CD_TRANSACAO = 1"
                 Rst.Open(Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
+                Try
                 Sql = String.Empty
 
                 If Rst.RecordCount = 0 Then
@@ -173,7 +177,9 @@ Partial Public Class frm_Importar_SPED
                     lbl_Natureza.Text = Rst("DS_CME").Value
                     Call Provider_Erro(ErrorProvider, txt_Natureza, "")
                 End If
+                Finally
                 Rst.Close()
+                End Try
                 Rst = Nothing
             Else
                 lbl_Natureza.Text = ""
@@ -247,6 +253,7 @@ Partial Public Class frm_Importar_SPED
                       " FROM DBO.TBL_MATERIAIS_GENERO" +
                       " WHERE CD_GENERO = " & txt_Genero.Text
                 Rst.Open(Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
+                Try
                 Sql = String.Empty
 
                 If Rst.RecordCount = 0 Then
@@ -256,7 +263,9 @@ Partial Public Class frm_Importar_SPED
                     lbl_Genero.Text = Rst("DS_GENERO").Value
                     Call Provider_Erro(ErrorProvider, txt_Genero, "")
                 End If
+                Finally
                 Rst.Close()
+                End Try
                 Rst = Nothing
             Else
                 lbl_Genero.Text = ""
@@ -330,6 +339,7 @@ Partial Public Class frm_Importar_SPED
                       " FROM DBO.TBL_TIPO_DOCUMENTOS" +
                       " WHERE CD_TIPODOCUMENTO = " & txt_Tpo_Documento.Text
                 Rst.Open(Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
+                Try
                 Sql = String.Empty
 
                 If Rst.RecordCount = 0 Then
@@ -339,7 +349,9 @@ Partial Public Class frm_Importar_SPED
                     lbl_Tpo_Documento.Text = Rst("DS_TIPODOCUMENTO").Value
                     Call Provider_Erro(ErrorProvider, txt_Tpo_Documento, "")
                 End If
+                Finally
                 Rst.Close()
+                End Try
                 Rst = Nothing
             Else
                 lbl_Tpo_Documento.Text = ""
@@ -419,6 +431,7 @@ Partial Public Class frm_Importar_SPED
                       " X_DESABILITA_CALCULO_IMPOSTOS = 1" & " AND " &
                       "CD_TRANSACAO = 2"
                 Rst.Open(Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
+                Try
                 Sql = String.Empty
 
                 If Rst.RecordCount = 0 Then
@@ -428,7 +441,9 @@ Partial Public Class frm_Importar_SPED
                     lbl_Natureza_Saida.Text = Rst("DS_CME").Value
                     Call Provider_Erro(ErrorProvider, txt_Natureza_Saida, "")
                 End If
+                Finally
                 Rst.Close()
+                End Try
                 Rst = Nothing
             Else
                 lbl_Natureza_Saida.Text = ""
@@ -508,6 +523,7 @@ Partial Public Class frm_Importar_SPED
 
                 Sql = "SELECT DS_CARTEIRA FROM DBO.TBL_FINANCEIRO_CARTEIRA WHERE CD_CARTEIRA = " & txt_Carteira.Text
                 Rst.Open(Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
+                Try
                 Sql = String.Empty
 
                 If Rst.RecordCount = 0 Then
@@ -517,7 +533,9 @@ Partial Public Class frm_Importar_SPED
                     lbl_Carteira.Text = Rst("DS_CARTEIRA").Value
                     Call Provider_Erro(ErrorProvider, txt_Carteira, "")
                 End If
+                Finally
                 Rst.Close()
+                End Try
                 Rst = Nothing
             Else
                 lbl_Carteira.Text = ""
