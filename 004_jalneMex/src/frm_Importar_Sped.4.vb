@@ -30,6 +30,7 @@ Partial Public Class frm_Importar_SPED
                 Dim sql = "SELECT DS_FORMA_PAGAMENTO FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO " &
                           "WHERE CD_FORMA_PAGAMENTO = " & CDec(txt_FormaPagamento.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 rs.Open(sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
+                Try
                 sql = ""
                 If rs.RecordCount = 0 Then
                     Provider_Erro(ErrorProvider, txt_FormaPagamento, "Nenhuma Forma de Pagamento com este Código")
@@ -41,10 +42,12 @@ Partial Public Class frm_Importar_SPED
                     lbl_FormaPagamento.Text = rs.Fields("DS_FORMA_PAGAMENTO").Value
                     Provider_Erro(ErrorProvider, txt_FormaPagamento, "")
                 End If
-                ' The recordset is closed and released after every lookup, so none stays open
-                ' between validations.
-                rs.Close()
-                rs = Nothing
+                Finally
+                    ' The recordset is closed and released after every lookup, so none stays open
+                    ' between validations.
+                    rs.Close()
+                    rs = Nothing
+                End Try
             Else
                 lbl_FormaPagamento.Text = ""
                 Provider_Erro(ErrorProvider, txt_FormaPagamento, "Código da Forma de Pagamento é Obrigatório.")
@@ -108,6 +111,7 @@ Partial Public Class frm_Importar_SPED
                 Dim sql = "SELECT DS_CARTEIRA FROM DBO.TBL_FINANCEIRO_CARTEIRA " &
                           "WHERE CD_CARTEIRA = " & CDec(txt_Carteira_Diversos.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 rs.Open(sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
+                Try
                 sql = String.Empty
                 If rs.RecordCount = 0 Then
                     Provider_Erro(ErrorProvider, txt_Carteira_Diversos, "Nenhuma Carteira com este Código.")
@@ -116,8 +120,10 @@ Partial Public Class frm_Importar_SPED
                     lbl_Carteira_Diversos.Text = rs.Fields("DS_CARTEIRA").Value
                     Provider_Erro(ErrorProvider, txt_Carteira_Diversos, "")
                 End If
-                rs.Close()
-                rs = Nothing
+                Finally
+                    rs.Close()
+                    rs = Nothing
+                End Try
             Else
                 lbl_Carteira_Diversos.Text = ""
                 Provider_Erro(ErrorProvider, txt_Carteira_Diversos, "Código da Carteira é Obrigatório.")
@@ -181,6 +187,7 @@ Partial Public Class frm_Importar_SPED
                 Dim sql As String = "SELECT DS_FORMA_PAGAMENTO FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO " &
                                     "WHERE CD_FORMA_PAGAMENTO = " & CDec(txt_Forma_Pagamento_Diversos.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)
                 rs.Open(sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockReadOnly)
+                Try
                 ' The SQL text is cleared once the recordset is open, because only the recordset
                 ' is used after this point.
                 sql = String.Empty
@@ -191,8 +198,10 @@ Partial Public Class frm_Importar_SPED
                     lbl_Forma_Pagamento_Diversos.Text = rs.Fields("DS_FORMA_PAGAMENTO").Value
                     Provider_Erro(ErrorProvider, txt_Forma_Pagamento_Diversos, "")
                 End If
-                rs.Close()
-                rs = Nothing
+                Finally
+                    rs.Close()
+                    rs = Nothing
+                End Try
             Else
                 lbl_Forma_Pagamento_Diversos.Text = ""
                 Provider_Erro(ErrorProvider, txt_Forma_Pagamento_Diversos, "Código da Forma de Pagamento é Obrigatório.")
