@@ -151,7 +151,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                 If IsNumeric(txt_NrDocumento_Final.Text) Then
                     Sb_SQL_Where = Sb_SQL_Where & " AND " &
                                                   "(NR_CUPOM_FISCAL " &
-                                                  "BETWEEN " & CLng(txt_NrDocumento_Inicial.Text) & " AND " & txt_NrDocumento_Final.Text & ")"
+                                                  "BETWEEN " & If(IsNumeric(txt_NrDocumento_Inicial.Text), CLng(txt_NrDocumento_Inicial.Text), 0) & " AND " & txt_NrDocumento_Final.Text & ")"
                 End If
             End If
             Call Loading_Inicia()
@@ -236,6 +236,10 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             End With
             Call Loading_Fim()
         Catch ex As Exception
+            If Rst_CupomFiscal IsNot Nothing Then
+                If Rst_CupomFiscal.State = ObjectStateEnum.adStateOpen Then Rst_CupomFiscal.Close()
+                Call Loading_Fim()
+            End If
             ' Timing is computed and logged only on this error path. Both figures are totals of
             ' the same span, not minutes plus seconds: 90 seconds reads "1.500000 minutos e
             ' 90.000000 segundos".
@@ -332,6 +336,10 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             End With
             Call Loading_Fim()
         Catch ex As Exception
+            If Rst_CupomFiscal IsNot Nothing Then
+                If Rst_CupomFiscal.State = ObjectStateEnum.adStateOpen Then Rst_CupomFiscal.Close()
+                Call Loading_Fim()
+            End If
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim Dados As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
@@ -389,7 +397,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             If IsNumeric(txt_NrDocumento_Final.Text) Then
                 Sb_SQL_Where = Sb_SQL_Where & " AND " &
                                               "(NR_CONHECIMENTO " &
-                                              "BETWEEN " & CLng(txt_NrDocumento_Inicial.Text) & " AND " & txt_NrDocumento_Final.Text & ")"
+                                              "BETWEEN " & If(IsNumeric(txt_NrDocumento_Inicial.Text), CLng(txt_NrDocumento_Inicial.Text), 0) & " AND " & txt_NrDocumento_Final.Text & ")"
             End If
             Call Loading_Inicia()
             Rst_Conhecimento = New Recordset
@@ -434,6 +442,10 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                 .Close()
             End With
         Catch ex As Exception
+            If Rst_Conhecimento IsNot Nothing Then
+                If Rst_Conhecimento.State = ObjectStateEnum.adStateOpen Then Rst_Conhecimento.Close()
+                Call Loading_Fim()
+            End If
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim Dados As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
