@@ -72,6 +72,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             For Each item As IPlanoDeContasQE In ListaDePlanos
 
                 Dim li_AtualizacaoTipo As Long = 0
+                Dim rsPlanoDeConta As Recordset = Nothing
 
                 Try
 
@@ -79,7 +80,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                     ' path.
                     If Not IsDBNull(item.Nr_CpfCnpj) AndAlso Trim(item.Nr_CpfCnpj) <> "" Then
 
-                        Dim rsPlanoDeConta = New Recordset
+                        rsPlanoDeConta = New Recordset
 
                         rsPlanoDeConta.ActiveConnection = CnBanco
                         rsPlanoDeConta.CursorLocation = CursorLocationEnum.adUseClient
@@ -107,7 +108,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                                     ' Only rows with the same attribute count as a match. Rows
                                     ' with the same CPF/CNPJ but another attribute do not stop the
                                     ' insert.
-                                    If .Fields("X_ATRIBUTO").Value = item.X_Atributo Then
+                                    If Not IsDBNull(.Fields("X_ATRIBUTO").Value) AndAlso .Fields("X_ATRIBUTO").Value = item.X_Atributo Then
 
                                         If (IsDBNull(.Fields("CD_CONTA_VINCULADA").Value)) Then
 
@@ -190,15 +191,24 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                     End If
 
                 Catch Ex As Exception
-                    ' Only a primary-key violation is recorded as not integrated. Any other
-                    ' failure leaves the account in neither list, so it shows up in no log.
-                    rs.CancelUpdate()
-                    rs.Close()
+                    If rsPlanoDeConta IsNot Nothing AndAlso rsPlanoDeConta.State <> 0 Then rsPlanoDeConta.Close()
+                    ' A primary-key violation is recorded as not integrated. Any other failure is
+                    ' also recorded as not integrated, together with its error message.
+                    If rs.State = ObjectStateEnum.adStateOpen Then
+                        rs.CancelUpdate()
+                        rs.Close()
+                    End If
                     If Ex.Message.Contains("PK_TBL_CONTABIL_PLANO_CONTAS") Then
 
                         NaoIntegrados.Add(String.Format("Código da Conta: {0}, Descrição: {1}, Abreviatura: {2}, Tipo da Conta: {3}{4}",
                             item.Cd_Conta, item.Ds_Conta, item.Ds_Abreviacao, item.TipoDeConta.GetEnumDescription(),
                             DadosComplementares(item.Nr_CpfCnpj)))
+
+                    Else
+
+                        NaoIntegrados.Add(String.Format("Código da Conta: {0}, Descrição: {1}, Abreviatura: {2}, Tipo da Conta: {3}{4}, Erro: {5}",
+                            item.Cd_Conta, item.Ds_Conta, item.Ds_Abreviacao, item.TipoDeConta.GetEnumDescription(),
+                            DadosComplementares(item.Nr_CpfCnpj), Ex.Message))
 
                     End If
 
@@ -386,7 +396,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
                 Next
 
-                t_fimArquivo = Now
+                t_fimArquivo = Busca_DataHora_Servidor(4)
                 t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
                 tick = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
 
@@ -411,9 +421,9 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                         sw.Dispose()
                     End Using
 
-                    ' The success message appears only when every account selected for import was
-                    ' inserted.
-                    If integrados.Count = contasRemanecentes AndAlso contasRemanecentes > 0 Then
+                    ' The success message appears when no account selected for import was
+                    ' rejected.
+                    If naoIntegrados.Count = 0 AndAlso contasRemanecentes > 0 Then
                         ls_msg = tituloIntegracao & " - Gerada com Sucesso!"
                         Gravar_Mensagem_TreeView(Me.TreeView, ls_msg, False, "", "Contas Importadas: " & pathLogsSucesso, "", True)
                         Gravar_Mensagem_TreeView(Me.TreeView, ObterTempoTotalProcesso(t_inicioArquivo, t_fimArquivo), False, "", "", "", True)
@@ -452,6 +462,10 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                 End If
 
             Else
+
+                t_fimArquivo = Busca_DataHora_Servidor(4)
+                t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
+                tick = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
 
                 NaoImportados(t_inicioArquivo.ToString(), t_fimArquivo.ToString(), tick)
 
