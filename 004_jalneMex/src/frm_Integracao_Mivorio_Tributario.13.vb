@@ -35,9 +35,10 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
         ' The log name is set before the Try, so the Catch writes to the same file.
         Variaveis.Ds_Nome_Arquivo_Log = "Complementares_E111_" & TimeString & "_.txt"
 
+        Dim RC As ADODB.RecordSet = Nothing
+
         Try
 
-            Dim RC As ADODB.RecordSet
             Dim Sql As String
             Variaveis.frm_Chamou = Me.Name
             t_inicioArquivo = Now
@@ -129,6 +130,10 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             ' e 90.000000 segundos".
             Dim Tempo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") + " minutos e " + t_diferencaArquivo.TotalSeconds.ToString("0.000000") + " segundos"
             Call Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, TreeView, ex.Message, System.Reflection.MethodBase.GetCurrentMethod().Name, "Inicio: " + t_inicioArquivo.ToString + "  Fim: " + t_fimArquivo.ToString + " Tempo Decorido: " + Tempo, False)
+            If RC IsNot Nothing Then
+                If (RC.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then RC.Close()
+                Call Loading_Fim()
+            End If
         End Try
 
     End Sub
@@ -232,9 +237,10 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Variaveis.Ds_Nome_Arquivo_Log = "Complementares_E113_" & TimeString & "_.txt"
 
+        Dim RC As ADODB.RecordSet = Nothing
+
         Try
 
-            Dim RC As ADODB.RecordSet
             Dim Sql As String
             Variaveis.frm_Chamou = Me.Name
             t_inicioArquivo = Now
@@ -322,6 +328,10 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim Tempo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") + " minutos e " + t_diferencaArquivo.TotalSeconds.ToString("0.000000") + " segundos"
             Call Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, TreeView, ex.Message, System.Reflection.MethodBase.GetCurrentMethod().Name, "Inicio: " + t_inicioArquivo.ToString + "  Fim: " + t_fimArquivo.ToString + " Tempo Decorido: " + Tempo, False)
+            If RC IsNot Nothing Then
+                If (RC.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then RC.Close()
+                Call Loading_Fim()
+            End If
         End Try
 
     End Sub
