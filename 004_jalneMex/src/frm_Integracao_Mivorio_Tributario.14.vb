@@ -27,7 +27,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
         ' The range applies only when both bounds are numeric. If either is blank, all document
         ' numbers are included. NR_DOCUMENTO is unqualified and resolves inside each subquery.
         If IsNumeric(txt_NrDocumento_Inicial.Text) And IsNumeric(txt_NrDocumento_Final.Text) Then
-            sqlFiltros.Append(String.Format(" AND NR_DOCUMENTO >= {0} AND NR_DOCUMENTO <= {1} ", txt_NrDocumento_Inicial.Text, txt_NrDocumento_Final.Text))
+            sqlFiltros.Append(String.Format(" AND NR_DOCUMENTO >= {0} AND NR_DOCUMENTO <= {1} ", CDbl(txt_NrDocumento_Inicial.Text).ToString(System.Globalization.CultureInfo.InvariantCulture), CDbl(txt_NrDocumento_Final.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)))
         End If
 
 
