@@ -279,6 +279,12 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                 End If
             End If
         Catch ex As Exception
+            If Rst IsNot Nothing Then
+                If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
+                Rst = Nothing
+                Call Loading_Fim()
+            End If
+
             ' Elapsed time is only computed and logged here, when the query or a record throws;
             ' the success path records no end time.
             Me.t_fimArquivo = Now
@@ -396,6 +402,12 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                 End If
             End If
         Catch ex As Exception
+            If Rst IsNot Nothing Then
+                If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
+                Rst = Nothing
+                Call Loading_Fim()
+            End If
+
             Me.t_fimArquivo = Now
             Me.t_diferencaArquivo = Me.t_fimArquivo.Subtract(t_inicioArquivo)
 
