@@ -243,6 +243,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     Private Sub Gerar_Arquivo_Saidas_Vendas()
         ' The log name is set before Try so the catch block can write to the same file.
         Ds_Nome_Arquivo_Log = "NFV_Exp_" & TimeString & "_.txt"
+        Dim rSQL As Recordset = Nothing
         Try
             ' Declining stops before any validation, log entry or query.
             If MsgBox("Confirma Integração Saídas?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.No Then
@@ -308,7 +309,6 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             Loading_Inicia()
 
-            Dim rSQL As Recordset
             Dim SQL As String
 
             rSQL = New Recordset
@@ -371,6 +371,11 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             Loading_Fim()
         Catch ex As Exception
+            If rSQL IsNot Nothing Then
+                If rSQL.State = ObjectStateEnum.adStateOpen Then rSQL.Close()
+                rSQL = Nothing
+                Loading_Fim()
+            End If
             ' Elapsed time is computed and logged only when the run fails.
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
@@ -399,6 +404,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     Private Sub Gerar_Arquivo_Saidas_Outras(ByVal Comando As Long)
 
         Ds_Nome_Arquivo_Log = "NFVO_Exp_" & TimeString & "_.txt"
+        Dim rSQL As Recordset = Nothing
 
         Try
             ' Only Comando 0 prompts. With 1 the run starts at once and no result message is
@@ -460,7 +466,6 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             Loading_Inicia()
 
-            Dim rSQL As Recordset
             Dim SQL As String
 
             rSQL = New Recordset
@@ -521,6 +526,11 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             Loading_Fim()
         Catch ex As Exception
+            If rSQL IsNot Nothing Then
+                If rSQL.State = ObjectStateEnum.adStateOpen Then rSQL.Close()
+                rSQL = Nothing
+                Loading_Fim()
+            End If
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim _time As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
