@@ -24,6 +24,7 @@ Partial Public Class frm_Exportar_Outros
         Dim ST_NOME_COMPLETO_ARQUIVO As String = txt_Caminho_Arquivo.Text + "\" + ST_ARQUIVO + ".txt"
 
         Dim SW_ARQUIVO As StreamWriter = Nothing
+        Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
 
         Try
 
@@ -36,7 +37,6 @@ Partial Public Class frm_Exportar_Outros
             ' description as "?".
             SW_ARQUIVO = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
 
-            Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
             Dim DA_START_EXECUCAO As Date = Now
             Static DA_END_EXECUCAO As Date
             Dim DA_DIFF_EXECUCAO As TimeSpan
@@ -118,11 +118,13 @@ Partial Public Class frm_Exportar_Outros
 
                 Dim valor = String.Empty
 
-                ' The writer is closed so the empty file is released before leaving. Loading and
-                ' the progress bar have not been started yet, so nothing else needs undoing.
+                ' The writer and the recordset are closed so the empty file is released before
+                ' leaving. Loading and the progress bar have not been started yet, so nothing else
+                ' needs undoing.
                 If (.RecordCount = 0) Then
                     MsgBox("Atenção! Nenhum Registro Encontrado.", MsgBoxStyle.Critical, My.Application.Info.Title)
                     SW_ARQUIVO.Close()
+                    .Close()
                     Exit Sub
                 End If
 
@@ -240,6 +242,7 @@ Partial Public Class frm_Exportar_Outros
             ' This releases the file handle. Whatever was written before the error stays in the
             ' file.
             If SW_ARQUIVO IsNot Nothing Then SW_ARQUIVO.Close()
+            If RS_CADASTROS IsNot Nothing AndAlso RS_CADASTROS.State = 1 Then RS_CADASTROS.Close()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
 
