@@ -260,6 +260,8 @@ Partial Public Class frm_Exportar_Outros
         Dim ST_NOME_COMPLETO_ARQUIVO As String = txt_Caminho_Arquivo.Text + "\" + ST_ARQUIVO + ".txt"
 
         Dim SW_ARQUIVO As StreamWriter = Nothing
+        Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
+        Dim RS_DADOS As ADODB.Recordset = New ADODB.Recordset
 
         Try
 
@@ -269,8 +271,6 @@ Partial Public Class frm_Exportar_Outros
 
             SW_ARQUIVO = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
 
-            Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
-            Dim RS_DADOS As ADODB.Recordset = New ADODB.Recordset
             Dim DA_START_EXECUCAO As Date = Now
             Static DA_END_EXECUCAO As Date
             Dim DA_DIFF_EXECUCAO As TimeSpan
@@ -345,6 +345,7 @@ Partial Public Class frm_Exportar_Outros
 
                     MsgBox("Atenção! Nenhum Registro Encontrado.", MsgBoxStyle.Critical, My.Application.Info.Title)
                     SW_ARQUIVO.Close()
+                    .Close()
                     Exit Sub
                 End If
 
@@ -458,6 +459,8 @@ Partial Public Class frm_Exportar_Outros
         Catch ex As Exception
 
             If SW_ARQUIVO IsNot Nothing Then SW_ARQUIVO.Close()
+            If RS_CADASTROS IsNot Nothing AndAlso RS_CADASTROS.State = 1 Then RS_CADASTROS.Close()
+            If RS_DADOS.State = 1 Then RS_DADOS.Close()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
 
@@ -500,6 +503,7 @@ Partial Public Class frm_Exportar_Outros
         Dim ST_NOME_COMPLETO_ARQUIVO As String = txt_Caminho_Arquivo.Text + "\" + ST_ARQUIVO + ".txt"
 
         Dim SW_ARQUIVO As StreamWriter = Nothing
+        Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
 
         Try
 
@@ -509,7 +513,6 @@ Partial Public Class frm_Exportar_Outros
 
             SW_ARQUIVO = New StreamWriter(ST_NOME_COMPLETO_ARQUIVO, False, System.Text.Encoding.ASCII)
 
-            Dim RS_CADASTROS As ADODB.Recordset = New ADODB.Recordset
             Dim DA_START_EXECUCAO As Date = Now
             Static DA_END_EXECUCAO As Date
             Dim DA_DIFF_EXECUCAO As TimeSpan
@@ -537,6 +540,7 @@ Partial Public Class frm_Exportar_Outros
                 If (.RecordCount = 0) Then
                     MsgBox("Atenção! Nenhum Registro Encontrado.", MsgBoxStyle.Critical, My.Application.Info.Title)
                     SW_ARQUIVO.Close()
+                    .Close()
                     Exit Sub
                 End If
 
@@ -632,6 +636,7 @@ Partial Public Class frm_Exportar_Outros
         Catch ex As Exception
 
             If SW_ARQUIVO IsNot Nothing Then SW_ARQUIVO.Close()
+            If RS_CADASTROS IsNot Nothing AndAlso RS_CADASTROS.State = 1 Then RS_CADASTROS.Close()
 
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
 
