@@ -99,7 +99,7 @@ Public Class frm_Exportar_Modelo
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
                 .Open(String.Format("SELECT MIN(DATAEMISSAO) AS DATA_INICIAL, MAX(DATAEMISSAO) AS DATA_FINAL FROM DBO.SEL_NFSE_FATURAMENTO WHERE {0}", Filtro), CursorType:=ADODB.CursorTypeEnum.adOpenDynamic, LockType:=ADODB.LockTypeEnum.adLockReadOnly)
 
-                If .RecordCount > 0 Then
+                If .RecordCount > 0 AndAlso Not IsDBNull(.Fields("DATA_INICIAL").Value) Then
                     DataInicial = Format(CDate(.Fields("DATA_INICIAL").Value), "dd/MM/yyyy")
                     DataFinal = Format(CDate(.Fields("DATA_FINAL").Value), "dd/MM/yyyy")
                 End If
