@@ -1466,6 +1466,7 @@ Retorno:
             storeMY.Open(OpenFlags.OpenExistingOnly)
 
             certsMY = storeMY.Certificates
+            storeMY.Close()
 
             'Encontrar todos os certificados atualmente válidos
             certsMY1 = certsMY.Find( _

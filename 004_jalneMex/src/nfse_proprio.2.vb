@@ -162,12 +162,14 @@ Partial Public Class nfse_proprio
 
             If Qr_Busca_Cfg_NFSE.RecordCount <= 0 Then
 
+                Qr_Busca_Cfg_NFSE.Close()
                 MsgBox("Ambiente NFSE não está Configurado para a Filial Atual." & vbCr &
                        "[ AMBIENTE DE HOMOLOGAÇÃO ]", vbCritical + vbOKOnly, My.Application.Info.Title)
                 Ambiente_NFSE = "2" : Exit Function
 
             Else
                 Ambiente_NFSE = Qr_Busca_Cfg_NFSE.Fields("NR_AMBIENTE").Value
+                Qr_Busca_Cfg_NFSE.Close()
             End If
 
         Catch ex As Exception
