@@ -253,9 +253,8 @@ Partial Public Class frm_Exportar_SPED_Fiscal
             sb.AppendLine()
             'Optei em gerar o bloco Auxiliar aqui, para ficar agrupado logo abaixo do bloco principal, para facilitar conferências
             sb.Append(If(gerarBlocoAuxiliar, GerarLinhasBloco205Auxiliar(logAlteracao), ""))
-            ' CInt(True) is -1 in VB, so this adds 0 when the counter equals 1 and 1 otherwise (1
-            ' stays 1, 5 becomes 6). The auxiliary line appended above is never counted here.
-            contadorLinhas += 1 + CInt(contadorLinhas = 1)
+            ' One line for the main record, plus one when the auxiliary line is appended above.
+            contadorLinhas += If(gerarBlocoAuxiliar, 2, 1)
             Return sb.ToString()
         Else
             Return ""
