@@ -151,6 +151,7 @@ Public Class GeracaoBlocoH
             "dbo.SEL_EMPRESAS_FILIAIS", _
             "NR_CPFCNPJ LIKE '%/0001%' AND " & _
             "CD_EMPRESA = " & ParametroPesquisa.CodigoEmpresa, "")
+            If Trim(FiliMatriz) = "" Then FiliMatriz = "NULL"
 
             Dim SubGrupos As String = ""
             ' When set, the unit cost comes from the head office's cost history, with the

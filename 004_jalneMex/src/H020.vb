@@ -338,6 +338,7 @@ Public Class H020
                                                                       "dbo.SEL_EMPRESAS_FILIAIS", _
                                                                       "NR_CPFCNPJ LIKE '%/0001%' AND CD_EMPRESA = " & Me.CodigoEmpresa, _
                                                                       "")
+            If Trim(cdFilialMatriz) = "" Then cdFilialMatriz = "NULL"
 
             Dim nomeCampoCusto As String = Me.ObterNomeCampoCusto(configuracoes.nrPadraoValorUnitarioInventario)
             ' With cost pattern 1, only kardex rows with CD_ORIGEM = 1 count. The filter ends in
