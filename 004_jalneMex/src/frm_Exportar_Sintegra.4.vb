@@ -44,7 +44,12 @@ Partial Public Class frm_Exportar_Sintegra
 			End If
 		End If
 
-		If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+		If Trim(txt_Caminho_Arquivo.Text) = "" Then
+			Provider_Erro(ErrorProvider, txt_Caminho_Arquivo, "O Caminho do Arquivo é Obrigatório.")
+		Else
+			Provider_Erro(ErrorProvider, txt_Caminho_Arquivo, "")
+			If Not Directory.Exists(txt_Caminho_Arquivo.Text) Then Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+		End If
 
 		If Not IsDate(txt_DtInicial.Text) Then
 			Provider_Erro(ErrorProvider, txt_DtInicial, "A Data Inicial é Obrigatória.")
@@ -70,13 +75,14 @@ Partial Public Class frm_Exportar_Sintegra
 
 		spw = New System.IO.StreamWriter(Arquivo_Atual, False, Encoding.ASCII)
 
+		Dim Rst_Registro_10_11, Rst_Registro_50, Rst_Registro_51 As New ADODB.Recordset
+		Dim Rst_Registro_53, Rst_Registro_54, Rst_Registro_60 As New ADODB.Recordset
+		Dim Rst_Registro_60A, Rst_Registro_60D, Rst_Registro_60I As New ADODB.Recordset
+		Dim Rst_Registro_60R, Rst_Registro_70, Rst_Registro_71 As New ADODB.Recordset
+		Dim Rst_Registro_74, Rst_Registro_75 As New ADODB.Recordset
+		Dim Rst_Registro_85, Rst_Registro_86 As New ADODB.Recordset
+
 		Try
-			Dim Rst_Registro_10_11, Rst_Registro_50, Rst_Registro_51 As New ADODB.Recordset
-			Dim Rst_Registro_53, Rst_Registro_54, Rst_Registro_60 As New ADODB.Recordset
-			Dim Rst_Registro_60A, Rst_Registro_60D, Rst_Registro_60I As New ADODB.Recordset
-			Dim Rst_Registro_60R, Rst_Registro_70, Rst_Registro_71 As New ADODB.Recordset
-			Dim Rst_Registro_74, Rst_Registro_75 As New ADODB.Recordset
-			Dim Rst_Registro_85, Rst_Registro_86 As New ADODB.Recordset
 			Dim Ds_SQL As String = ""
 			Dim Cd_filtro_filial As String = ""
 			Dim Nr_CnpjCpf As String = ""
@@ -1100,6 +1106,7 @@ Partial Public Class frm_Exportar_Sintegra
 							End While
 
 						End If
+						If rst_Registro_61.State = 1 Then rst_Registro_61.Close()
 					End If
 				End If
 
@@ -1125,6 +1132,7 @@ Partial Public Class frm_Exportar_Sintegra
 								Ln_Registro_61 += 1
 							End While
 						End If
+						If rst_Registro_61R.State = 1 Then rst_Registro_61R.Close()
 					End If
 				End If
 
@@ -1277,7 +1285,7 @@ Partial Public Class frm_Exportar_Sintegra
 							rst_CTE.MoveNext()
 						End While
 
-						Ln_Registro_70 = rst_CTE.RecordCount
+						Ln_Registro_70 += rst_CTE.RecordCount
 
 					End If
 
@@ -2111,6 +2119,23 @@ Partial Public Class frm_Exportar_Sintegra
 		Catch ex As Exception
 			spw.Close()
 			Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodBase.GetCurrentMethod().Name, Me.Name)
+		Finally
+			If Rst_Registro_10_11 IsNot Nothing AndAlso Rst_Registro_10_11.State = 1 Then Rst_Registro_10_11.Close()
+			If Rst_Registro_50 IsNot Nothing AndAlso Rst_Registro_50.State = 1 Then Rst_Registro_50.Close()
+			If Rst_Registro_51 IsNot Nothing AndAlso Rst_Registro_51.State = 1 Then Rst_Registro_51.Close()
+			If Rst_Registro_53 IsNot Nothing AndAlso Rst_Registro_53.State = 1 Then Rst_Registro_53.Close()
+			If Rst_Registro_54 IsNot Nothing AndAlso Rst_Registro_54.State = 1 Then Rst_Registro_54.Close()
+			If Rst_Registro_60 IsNot Nothing AndAlso Rst_Registro_60.State = 1 Then Rst_Registro_60.Close()
+			If Rst_Registro_60A IsNot Nothing AndAlso Rst_Registro_60A.State = 1 Then Rst_Registro_60A.Close()
+			If Rst_Registro_60D IsNot Nothing AndAlso Rst_Registro_60D.State = 1 Then Rst_Registro_60D.Close()
+			If Rst_Registro_60I IsNot Nothing AndAlso Rst_Registro_60I.State = 1 Then Rst_Registro_60I.Close()
+			If Rst_Registro_60R IsNot Nothing AndAlso Rst_Registro_60R.State = 1 Then Rst_Registro_60R.Close()
+			If Rst_Registro_70 IsNot Nothing AndAlso Rst_Registro_70.State = 1 Then Rst_Registro_70.Close()
+			If Rst_Registro_71 IsNot Nothing AndAlso Rst_Registro_71.State = 1 Then Rst_Registro_71.Close()
+			If Rst_Registro_74 IsNot Nothing AndAlso Rst_Registro_74.State = 1 Then Rst_Registro_74.Close()
+			If Rst_Registro_75 IsNot Nothing AndAlso Rst_Registro_75.State = 1 Then Rst_Registro_75.Close()
+			If Rst_Registro_85 IsNot Nothing AndAlso Rst_Registro_85.State = 1 Then Rst_Registro_85.Close()
+			If Rst_Registro_86 IsNot Nothing AndAlso Rst_Registro_86.State = 1 Then Rst_Registro_86.Close()
 		End Try
 
 	End Sub
