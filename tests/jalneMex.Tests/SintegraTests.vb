@@ -357,12 +357,15 @@ Public Class SintegraTests
             Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS_CONFIGURACOES_SINTEGRA SET X_REGISTRO_70 = 0 WHERE CD_EMPRESA = ? AND CD_FILIAL = ?", 1, 1)
         End Using
 
-        Dim registros = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt")).Where(Function(l) l.StartsWith("70") OrElse l.StartsWith("71")).ToList()
+        Dim linhas = File.ReadAllLines(Path.Combine(pasta, "Sintegra_EMPRESA_Filial_1.txt"))
+        Dim registros = linhas.Where(Function(l) l.StartsWith("70") OrElse l.StartsWith("71")).ToList()
         Assert.All(registros, Sub(linha) Assert.Equal(126, linha.Length))
         Assert.Equal({"7022333444000105ISENTO        20250812SP571  234567" & "0000" & "0000000015000" & "00000000015000" & "00000000001800" & "00000000000000" & "00000000000000" & "1N",
                       "7000052998224725ISENTO        20250820SP571  000077" & "5353" & "0000000008000" & "00000000008000" & "00000000000960" & "00000000000000" & "00000000000000" & "2S",
                       "7122333444000105ISENTO        20250820SP571  000077" & "RJ" & "00052998224725" & Space(14) & "20250819" & "55" & "2  " & "000311" & "00000000100000" & Space(12),
                       "7122333444000105ISENTO        20250820SP571  000077" & "RJ" & "00052998224725" & Space(14) & "20250819" & "55" & "2  " & "000312" & "00000000025050" & Space(12)}, registros)
+        ' Record 90 counts both 70s, the bought CT-e's and the issued one's.
+        Assert.Contains("70" & "00000002", linhas.First(Function(l) l.StartsWith("90")))
     End Sub
 
     ' Records 85 and 86 on: two export sales notes of July 2025 (model 55, series 1), each with its
