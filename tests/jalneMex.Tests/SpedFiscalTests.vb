@@ -82,6 +82,24 @@ Public Class SpedFiscalTests
                       "|H010|28|UN|100,000|2,700000|270,00|0|||0||"}, linhas.Where(Function(l) l.StartsWith("|H010|")).OrderBy(Function(l) CInt(l.Split("|"c)(2))))
     End Sub
 
+    ' The system setting "custo médio da matriz no inventário" on, with the branch's entity's CNPJ
+    ' stored without punctuation, so no branch is taken for the head office: H010 takes the branch's own cost.
+    <Fact>
+    Public Sub Exportacao_InventarioComCustoDaMatrizSemMatriz_GravaH010ComOCustoDaFilial()
+        Dim linhas As String()
+        Try
+            linhas = ExportarInventario("jalneMex_sped_matriz", False, Sub()
+                                                                         Executar("UPDATE DBO.TBL_CONFIGURACOES_PADRAO_SISTEMA SET X_UTILIZA_CUSTO_MEDIO_MATRIZ_INVENTARIO = ?", True)
+                                                                         Executar("UPDATE DBO.TBL_ENTIDADES SET NR_CPFCNPJ = ? WHERE CD_ENTIDADE = ?", "11222333000181", 1)
+                                                                     End Sub)
+        Finally
+            Executar("UPDATE DBO.TBL_CONFIGURACOES_PADRAO_SISTEMA SET X_UTILIZA_CUSTO_MEDIO_MATRIZ_INVENTARIO = NULL")
+            Executar("UPDATE DBO.TBL_ENTIDADES SET NR_CPFCNPJ = ? WHERE CD_ENTIDADE = ?", "11.222.333/0001-81", 1)
+        End Try
+        Assert.Equal({"|H010|1|UN|100,000|6,000000|600,00|0|||0||", "|H010|2|UN|100,000|3,000000|300,00|0|||0||", "|H010|20|UN|100,000|6,000000|600,00|0|||0||",
+                      "|H010|28|UN|100,000|2,700000|270,00|0|||0||"}, linhas.Where(Function(l) l.StartsWith("|H010|")).OrderBy(Function(l) CInt(l.Split("|"c)(2))))
+    End Sub
+
     ' The window for June 2023 with "Gerar Registro Inventário" Sim at 30/06/2023 (and "Gerar Inventário
     ' Estoque Terceiros" Sim when asked), run into its own folder after preparar (once the window is
     ' open): no message is shown, and the file's lines come back.
