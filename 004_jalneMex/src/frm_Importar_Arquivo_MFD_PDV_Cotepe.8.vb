@@ -24,17 +24,19 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
         ' Per-file timing starts here. The total uses t_inicioTotal, which this method does not
         ' set.
         t_inicioArquivo = Now
+        Dim SQL_INVALID As IO.StreamWriter = Nothing
+        Dim tr_Aux As ADODB.Recordset = Nothing, th_Aux As ADODB.Recordset = Nothing
 
         Try
             Dim rst_Aux As New ADODB.Recordset
             rst_Aux.CursorLocation = CursorLocationEnum.adUseClient
             rst_Aux.ActiveConnection = CnBanco
 
-            Dim tr_Aux As New ADODB.Recordset
+            tr_Aux = New ADODB.Recordset
             tr_Aux.CursorLocation = CursorLocationEnum.adUseClient
             tr_Aux.ActiveConnection = CnBanco
 
-            Dim th_Aux As New ADODB.Recordset
+            th_Aux = New ADODB.Recordset
             th_Aux.CursorLocation = CursorLocationEnum.adUseClient
             th_Aux.ActiveConnection = CnBanco
 
@@ -59,8 +61,8 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             Dim DsEntidades As New DataSet
             Dim l_Chave As String = ""
             ' Opening the writer creates or truncates the file. It is closed before the early
-            ' return and after validation.
-            Dim SQL_INVALID As New IO.StreamWriter("C:\nMivorioEmp\ArquivoInconsistencias_ImportacaoMFD_Pedido.txt")
+            ' return, after validation, and when the import fails.
+            SQL_INVALID = New IO.StreamWriter("C:\nMivorioEmp\ArquivoInconsistencias_ImportacaoMFD_Pedido.txt")
             Dim i_data_arquivo_entrada As String = ""
             Dim l_CD_IDENT_FABRICANTE As String = String.Empty
             ' Line counter kept as a String. It starts at 1, so after the first pass it holds the
@@ -103,9 +105,9 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                 new_node = Me.TreeView.Nodes.Add("Arquivo Cotepe [" & CaminhoArquivo & "] -  [ " & Nr_Arquivos_Corrente & " - " & Nr_Arquivos & " ] Inválido! - [Tempo Total Decorrido: " & t_diferencaTotal.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaTotal.TotalSeconds.ToString("0.000000") & " segundos]")
                 TreeView.SelectedNode = new_node
                 ' Every message ends with "]", so splitting on it gives one node per message, with
-                ' the "]" put back.
+                ' the "]" put back, plus an empty last piece, which is skipped.
                 vTemp = Split(vResultadoString, "]")
-                For x As Integer = 0 To vTemp.Length - 1
+                For x As Integer = 0 To vTemp.Length - 2
                     new_node = Me.TreeView.Nodes.Add(vTemp(x) & "]")
                     Me.TreeView.SelectedNode = new_node
                 Next
@@ -129,7 +131,11 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                     st_Status.Text = "Aguarde... Pesquisando Material - " & Trim(Mid(Linha, 62, 14)) : Application.DoEvents()
 
                     ' CLng throws on a non-numeric code, which sends the whole file to the Catch.
-                    tProduto.RowFilter = " CD_MATERIAL = " & CLng(Trim(Mid(Linha, 62, 14)))
+                    If Len(Trim(Mid(Linha, 62, 14))) > 10 Then
+                        tProduto.RowFilter = "CD_CODBARRA = '" & Replace(Trim(Mid(Linha, 62, 14)), "'", "''") & "'"
+                    Else
+                        tProduto.RowFilter = " CD_MATERIAL = " & CLng(Trim(Mid(Linha, 62, 14)))
+                    End If
                     If Trim(tProduto.Count) <= 0 Then
                         st_Status.Text = "Aguarde... Pesquisando Unidade - " & Mid(Linha, 183, 3) : Application.DoEvents()
                         Cd_Unidade = Busca_Campo_Tabela(Me.Name, "CD_UNIDADE", "TBL_MATERIAIS_UNIDADE", "DS_ABREVIATURA = '" & Replace(Mid(Linha, 183, 3), "'", "''") & "'", "")
@@ -323,6 +329,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                                     End If
 
                                     'VERIFICAR SE O CLIENTE CONSUMIDOR É PESSOA JURÍDICA OU FÍSICA PARA ENCONTRAR CORRETAMENTE SEU CÓDIGO
+                                    l_Cliente_CPF_CNPJ = "000.000.000-00"
                                     If IsNumeric(Mid(Linha, 178, 14)) Then
 
                                         l_Cliente_CPF_CNPJ = CDbl(Mid(Linha, 178, 14))
@@ -379,7 +386,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
                                     rst_Busca.Fields("CD_CLIENTE").Value = Cd_Entidade ' CLIENTE FINAL DO CUPOM FISCAL
 
-                                    c_Nro_Registros_Arquivo = 0 : c_VL_ICMS_Normal = "0"
+                                    c_Nro_Registros_Arquivo = 0 : c_VL_ICMS_Normal = "0" : l_Leiaute = ""
 
                                     ' The whole file is scanned again for every coupon to collect
                                     ' its E21 payment records, so the cost grows with coupons
@@ -502,7 +509,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                         VL_Total_Itens = VL_Total_Itens + CDbl(Mid(Linha, 210, 12) & "," & Mid(Linha, 222, 2))
 
                         'localiza NF ja importada
-                        If DsNF_Saida.Tables(0).Rows.Count > 0 Then
+                        If tNF_Saida.Count > 0 Then
                             CD_ITEM_ECF = tNF_Saida(0).Row("CD_PEDIDO").ToString
                             ' Items already stored with this order and the file's item number are
                             ' not inserted again.
@@ -713,6 +720,13 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
 
         Catch ex As Exception
             ' Rows written before the exception are not rolled back in this method.
+            If SQL_INVALID IsNot Nothing Then SQL_INVALID.Close()
+            For Each rst As ADODB.Recordset In {tr_Aux, th_Aux}
+                If rst IsNot Nothing AndAlso rst.State = 1 Then
+                    If rst.EditMode <> EditModeEnum.adEditNone Then rst.CancelUpdate()
+                    rst.Close()
+                End If
+            Next
             Copia_Arquivo_Invalido(CaminhoArquivo)
 
             t_fimTotal = Now
