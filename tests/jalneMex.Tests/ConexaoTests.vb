@@ -171,7 +171,7 @@ Public Class ConexaoTests
         IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp")) ' the ERP's folder, where the import logs the notes it refuses
         Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_md.txt")
         IO.File.WriteAllLines(arquivo, {
-            Colunas("H", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1.102", 52, "12/11/2026", 62, "10/11/2026", 72, "10/12/2026", 82, "0000000000100", 162, "Normal              "}),
+            Colunas("H", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1.102", 52, "12/11/2026", 62, "10/11/2026", 72, "10/12/2026", 82, "0000000000100", 95, "50", 162, "Normal              "}),
             Colunas("I", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1    ", 42, "00009191", 65, "00200", 70, "000000000010000", 90, "0000000000100", 105, "0000000000018", 195, "0000000000100", 240, "1.102", 285, "1", 300, "ITEM CONTROLAVEL".PadRight(40)})})
         Try
             Using mensagens As New FechaMensagens
@@ -196,6 +196,8 @@ Public Class ConexaoTests
             Assert.Equal(9191, CInt(nota.Fields("CD_MATERIAL").Value))
             Assert.Equal(2D, CDec(nota.Fields("NR_QUANTIDADE").Value))
             Assert.Equal(50D, CDec(nota.Fields("VL_UNITARIO").Value))
+            ' The header's total, 13 integer digits and 2 decimals, is the payable's value.
+            Assert.Equal(100.5D, CDec(Variaveis.CnBanco.Execute("SELECT VL_TITULO FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_FORNECEDOR = 9191").Fields("VL_TITULO").Value))
         Finally
             Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_MATERIAL = ?", 9191)
             Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_PARCELAS WHERE CD_ENTRADA IN (SELECT CD_ENTRADA FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR = ?)", 9191)
