@@ -398,6 +398,12 @@ Public Class ConexaoTests
                 Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
                 Dim nos = Campo(Of TreeView)(tela, "TreeView").Nodes.Cast(Of TreeNode)().Select(Function(no) no.Text).ToList()
                 Assert.True(nos.Any(Function(no) no.StartsWith("Arquivo Importado: ")), String.Join(" | ", nos.Concat(mensagens.Textos)))
+                ' Imported again, the reduction Z already stored still matches the items' gross total.
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = IO.Path.Combine(pasta, "ArquivosImportados", "cotepe.txt")
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                nos = Campo(Of TreeView)(tela, "TreeView").Nodes.Cast(Of TreeNode)().Select(Function(no) no.Text).ToList()
+                Assert.True(nos.Any(Function(no) no.StartsWith("Arquivo Importado: ")), String.Join(" | ", nos.Concat(mensagens.Textos)))
+                Assert.DoesNotContain(nos, Function(no) no.Contains("está diferente"))
                 tela.Close()
                 sessao.frm_Pai_Principal.Close()
             End Using
