@@ -176,7 +176,7 @@ Partial Public Class frm_Importar_Dados
         maskedConfiguration.Set(Trim(ConteudoLinha(4)))
         Entidade_Importacao.descricaoCep = maskedConfiguration.ToString
 
-        tamanhoCampoCPFCNPJ = Len(Trim(ConteudoLinha(3)))
+        tamanhoCampoCPFCNPJ = Len(Replace(Replace(Replace(Trim(ConteudoLinha(3)), ".", ""), "-", ""), "/", ""))
         If tamanhoCampoCPFCNPJ > 11 Then
             maskedConfiguration = New MaskedTextProvider("AA\.AAA\.AAA\/AAAA\-AA")
             maskedConfiguration.Set(Trim(ConteudoLinha(3)))

@@ -155,7 +155,7 @@ Partial Public Class frm_Importar_Dados
                             rs.Fields("DS_FANTASIA").Value = Trim(obj_CamposSplit(2))
 
                             ' *** Verifica o que Vem
-                            If Len(Trim(obj_CamposSplit(3))) > 11 Then
+                            If Len(Trim(documentoLimpo)) > 11 Then
                                 'CNPJ
                                 mskTexto.Set(Trim(obj_CamposSplit(3)))
                                 codEntidade = mskTexto.ToString
@@ -451,7 +451,7 @@ Partial Public Class frm_Importar_Dados
 
 
                                     ' *** Verifica o que Vem
-                                    If Len(Trim(obj_CamposSplit(13))) > 11 Then
+                                    If Len(Replace(Replace(Replace(Trim(obj_CamposSplit(13)), ".", ""), "-", ""), "/", "")) > 11 Then
                                         'CNPJ
                                         mskTexto.Set(Trim(obj_CamposSplit(13)))
                                         docClearTransportador = mskTexto.ToString
