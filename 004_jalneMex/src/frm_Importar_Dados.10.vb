@@ -74,7 +74,7 @@ Partial Public Class frm_Importar_Dados
             'Adciona no 'treeview' a identificação da filial que está sendo importada.
             Node_Filial = TreeView.Nodes.Add("Informações Arquivo: " & txt_Caminho_Arquivo.Text)
             TreeView.SelectedNode = Node_Filial
-            Ln_Produtos = IO.File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.UTF7)
+            Ln_Produtos = IO.File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.Default)
             Dim CodCidade As String = "0"
             Dim Dt_Nascimento As String = String.Empty
 

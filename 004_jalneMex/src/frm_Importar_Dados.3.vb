@@ -218,7 +218,7 @@ Partial Public Class frm_Importar_Dados
             TreeView.SelectedNode = NodeArquivo
 
             '--// Lê todas as linhas do arquivo Texto
-            lines = IO.File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.UTF7)
+            lines = IO.File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.Default)
 
             ProgressBar.Value = 0
             ProgressBar.Maximum = lines.Length

@@ -379,7 +379,7 @@ vai_Proximo:
         'Lê todas as linhas do arquivo
         Dim Arquivo() As String
         Try
-            Arquivo = File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.UTF7)
+            Arquivo = File.ReadAllLines(txt_Caminho_Arquivo.Text, System.Text.Encoding.Default)
         Catch excecao As Exception
             Call Trata_Erros(String.Format("Erro ao ler o arquivo.{0}{1}{2}Natureza Do Evento: {3}", vbNewLine, excecao.Message, vbNewLine, System.Reflection.MethodInfo.GetCurrentMethod.Name), Me.Name)
             Exit Sub

@@ -50,7 +50,7 @@ Partial Public Class frm_Importar_Dados
             Info_Arquivo = TreeView.Nodes.Add("Informações Arquivo: " & txt_Caminho_Arquivo.Text)
             TreeView.SelectedNode = Info_Arquivo
 
-            Dim Linhas_Arquivo As String() = File.ReadAllLines(txt_Caminho_Arquivo.Text, Encoding.UTF7)
+            Dim Linhas_Arquivo As String() = File.ReadAllLines(txt_Caminho_Arquivo.Text, Encoding.Default)
 
             Dim Cd_CidadeIBGE As String = "0"
             Dim NR_CNPJ_TMP As String = String.Empty
