@@ -55,7 +55,7 @@ Partial Public Class frm_Importar_Dados
                 If banco <> 0 Then
                     Parcela.banco = banco
                 Else
-                    Parcela.banco = Busca_Campo_Tabela(Name, "CD_BACEN", "TBL_FINANCEIRO_CONTA_CORRENTE_BACEN", $"NR_BANCO = '{conteudoLinha(5)}'", "")
+                    Parcela.banco = Busca_Campo_Tabela(Name, "CD_BACEN", "TBL_FINANCEIRO_CONTA_CORRENTE_BACEN", $"NR_BANCO = '{conteudoLinha(5).Replace("'", "''")}'", "")
                     InserirContaFornecedor(Parcela, Cd_Cliente)
 
                     Parcela.banco = BuscarCodigoBancoFornecedor(conteudoLinha, Cd_Cliente)
@@ -208,7 +208,7 @@ Partial Public Class frm_Importar_Dados
         codigoLancamento = Busca_Campo_Tabela("frm_Importar_Dados", "CD_LANCAMENTO", $"{nomeTabelaBanco}", "NR_DOCUMENTO = '" & conteudoLinha(1).Replace("'", "''") & "' AND CD_EMPRESA =" & txt_Empresa.Text & " AND CD_FILIAL = " & codigoFilial, "")
 
         If codigoLancamento = "" Then Exit Function
-        If retornarValorConsulta(Of Integer)($"SELECT COUNT(CD_LANCAMENTO) FROM TBL_CUSTOS_DESDOBRADOS WHERE CD_LANCAMENTO = {codigoLancamento} AND CD_ORIGEM = {CInt(origemDesdobramento)} AND NR_PARCELA = {conteudoLinha(2)} ", 0, False) > 0 Then Exit Function
+        If retornarValorConsulta(Of Integer)($"SELECT COUNT(CD_LANCAMENTO) FROM TBL_CUSTOS_DESDOBRADOS WHERE CD_LANCAMENTO = {codigoLancamento} AND CD_ORIGEM = {CInt(origemDesdobramento)} AND NR_PARCELA = '{conteudoLinha(2).Replace("'", "''")}' ", 0, False) > 0 Then Exit Function
 
         If origemDados = 1 Then
             ImpDesdCusto.nomeFormulario = "frm_Financeiro_Titulos_AReceber_Parcelas"
