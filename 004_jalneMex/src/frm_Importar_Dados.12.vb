@@ -209,10 +209,12 @@ Partial Public Class frm_Importar_Dados
     ''' </summary>
     Public Sub Importar_Bluelynx_Pedidos_Itens(ByRef nrPedidoEmp As Object, ByVal nrPedidoSgv As Object)
 
+        Dim Rst As New ADODB.Recordset, Rst_Aux As ADODB.Recordset
+        Dim Rst_Itens As ADODB.Recordset = Nothing
+
         Try
 
             Dim Sql As String = String.Empty
-            Dim Rst As New ADODB.Recordset, Rst_Aux As ADODB.Recordset
 
             Rst_Aux = Rst
 
@@ -241,7 +243,7 @@ Partial Public Class frm_Importar_Dados
                 Dim contador As Integer = 0
                 Dim codigoUnidade As String = String.Empty
                 ' One recordset is reused for every item and is closed before each reopen.
-                Dim Rst_Itens As New ADODB.Recordset
+                Rst_Itens = New ADODB.Recordset
 
                 With Rst_Itens
                     .ActiveConnection = Variaveis.CnBanco
@@ -333,6 +335,16 @@ Partial Public Class frm_Importar_Dados
         Catch ex As Exception
 
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+
+        Finally
+
+            If Rst_Itens IsNot Nothing AndAlso Rst_Itens.State = ADODB.ObjectStateEnum.adStateOpen Then
+                Rst_Itens.Close()
+            End If
+
+            If Rst IsNot Nothing AndAlso Rst.State = ADODB.ObjectStateEnum.adStateOpen Then
+                Rst.Close()
+            End If
 
         End Try
 
