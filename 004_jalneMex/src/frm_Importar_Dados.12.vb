@@ -424,6 +424,8 @@ Partial Public Class frm_Importar_Dados
 
     Private Sub txt_SubGrupo_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_SubGrupo.Validating
 
+        Dim Rst As New ADODB.Recordset
+
         Try
 
             ' When the box holds Variaveis.txt_DescCampo, validation is skipped and the label and
@@ -437,7 +439,6 @@ Partial Public Class frm_Importar_Dados
             If IsNumeric(txt_SubGrupo.Text) Then
 
                 Dim Sql As String
-                Dim Rst As New ADODB.Recordset
 
                 Variaveis.st_Status.Text = "Aguarde... Pesquisando SubGrupo."
 
@@ -487,6 +488,7 @@ Partial Public Class frm_Importar_Dados
             End If
 
         Catch ex As Exception
+            If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
 
@@ -535,6 +537,8 @@ Partial Public Class frm_Importar_Dados
 
     Private Sub txt_Natureza_Saida_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Natureza_Saida.Validating
 
+        Dim Rst As New ADODB.Recordset
+
         Try
 
             If txt_Natureza_Saida.Text = Variaveis.txt_DescCampo Then
@@ -544,7 +548,6 @@ Partial Public Class frm_Importar_Dados
             If IsNumeric(txt_Natureza_Saida.Text) Then
 
                 Dim Sql As String
-                Dim Rst As New ADODB.Recordset
 
                 Variaveis.st_Status.Text = "Aguarde... Pesquisando Natureza."
 
@@ -594,6 +597,7 @@ Partial Public Class frm_Importar_Dados
             End If
 
         Catch ex As Exception
+            If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
 
