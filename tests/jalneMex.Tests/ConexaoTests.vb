@@ -349,6 +349,36 @@ Public Class ConexaoTests
         End Try
     End Sub
 
+    ' LANÇAMENTOS DIÁRIOS: a customer line (A) whose CPF is written with its dots and dash
+    ' (14 characters) registers the customer under the CPF mask, not the CNPJ one.
+    <Fact>
+    Public Sub ImportarLancamentosDiarios_CpfPontuado_GravaCpfComMascaraDeCpf()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_Dados", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Dim limpar = Sub()
+                         Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE DS_CONTA = ?", "CLIENTE LD 9733")
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE DS_ENTIDADE = ?", "CLIENTE LD 9733")
+                     End Sub
+        limpar()
+        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_lancamentos_diarios_cpf.txt")
+        IO.File.WriteAllLines(arquivo, {"A|CLIENTE LD 9733|LD 9733|973.320.321-09|01001000|3550308|RUA LD|12||CENTRO|ISENTO||11|33334444|ld@x.com"})
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 5
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("IMPORTAÇÃO REALIZADA COM SUCESSO!", mensagens.Textos.Last())
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Assert.Equal("973.320.321-09", CStr(Variaveis.CnBanco.Execute("SELECT NR_CPFCNPJ FROM DBO.TBL_ENTIDADES WHERE DS_ENTIDADE = 'CLIENTE LD 9733'").Fields(0).Value))
+        Finally
+            limpar()
+        End Try
+    End Sub
+
     ' The COTEPE file of type 0 (PDV/Cupons) of the seed's printer (EMULADOR): its reduction Z (E12,
     ' with its rate E13) is stored, each receipt (E14, with its payment E21) becomes a coupon of that
     ' reduction for the customer of its CNPJ, each with its item (E15).
