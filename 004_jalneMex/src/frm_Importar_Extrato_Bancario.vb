@@ -268,7 +268,7 @@ Public Class frm_Importar_Extrato_Bancario
 
             Dim stringConexao As String = VerificarXlsOuXlsx()
 
-            If stringConexao = "0" OrElse stringConexao = ".xlsx" Then
+            If stringConexao = "0" OrElse stringConexao = "12.0" Then
                 Exit Sub
             End If
 
@@ -498,7 +498,7 @@ Public Class frm_Importar_Extrato_Bancario
 
         Dim stringConexao As String = VerificarXlsOuXlsx()
 
-        If stringConexao = "0" OrElse stringConexao = ".xlsx" Then
+        If stringConexao = "0" OrElse stringConexao = "12.0" Then
             Exit Sub
         End If
 
@@ -1267,6 +1267,8 @@ Public Class frm_Importar_Extrato_Bancario
                             "Agência Informada no Arquivo: " & Mid(strLinha, 53, 5), MsgBoxStyle.Information, My.Application.Info.Title)
                             Call Loading_Fim()
 
+                            objRead.Close()
+                            rstContaCorrente.Close()
                             Exit Sub
                         End If
 
@@ -1274,6 +1276,8 @@ Public Class frm_Importar_Extrato_Bancario
                             MsgBox("Importação não pode ser concluída! o Número da Conta informada na Conta Corrente não condiz com o Número da Conta do Arquivo!" & vbCrLf & _
                             "Verifique o cadastro da conta corrente no Menu FINANCEIRO - CADASTROS - CONTA CORRENTE", MsgBoxStyle.Information, My.Application.Info.Title)
                             Call Loading_Fim()
+                            objRead.Close()
+                            rstContaCorrente.Close()
                             Exit Sub
                         End If
 
@@ -1362,7 +1366,8 @@ Public Class frm_Importar_Extrato_Bancario
                     Exit Do
                 End If
 
-                strLinha = Trim(objRead.ReadLine)
+                strLinha = objRead.ReadLine
+                If strLinha IsNot Nothing Then strLinha = Trim(strLinha)
                 ProgressBar.Value = ProgressBar.Value + 1
             Loop
 
@@ -1390,6 +1395,7 @@ Public Class frm_Importar_Extrato_Bancario
 
 
         Catch Exc As Exception
+            Call Loading_Fim()
             Call Trata_Erros(Exc.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
@@ -1986,6 +1992,8 @@ Public Class frm_Importar_Extrato_Bancario
                                 MsgBox("Importação não pode ser concluída! A Agência informada na Conta Corrente não condiz com a Conta Corrente do Arquivo!" & vbCrLf & _
                                 "Verifique o cadastro da conta corrente no Menu FINANCEIRO - CADASTROS - CONTA CORRENTE", MsgBoxStyle.Information, My.Application.Info.Title)
                                 Call Loading_Fim()
+                                objRead.Close()
+                                rstContaCorrente.Close()
                                 Exit Sub
                             End If
 
@@ -1993,6 +2001,8 @@ Public Class frm_Importar_Extrato_Bancario
                                 MsgBox("Importação não pode ser concluída! o Número da Conta informada na Conta Corrente não condiz com o Número da Conta do Arquivo!" & vbCrLf & _
                                 "Verifique o cadastro da conta corrente no Menu FINANCEIRO - CADASTROS - CONTA CORRENTE", MsgBoxStyle.Information, My.Application.Info.Title)
                                 Call Loading_Fim()
+                                objRead.Close()
+                                rstContaCorrente.Close()
                                 Exit Sub
                             End If
 
@@ -2069,7 +2079,8 @@ Public Class frm_Importar_Extrato_Bancario
                     Exit Do
                 End If
 
-                strLinha = Trim(objRead.ReadLine)
+                strLinha = objRead.ReadLine
+                If strLinha IsNot Nothing Then strLinha = Trim(strLinha)
                 ProgressBar.Value = ProgressBar.Value + 1
 
             Loop
@@ -2096,6 +2107,7 @@ Public Class frm_Importar_Extrato_Bancario
             MsgBox("Arquivo de Extrato importado com sucesso!", MsgBoxStyle.Information, My.Application.Info.Title)
 
         Catch Exc As Exception
+            Call Loading_Fim()
             Call Trata_Erros(Exc.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
