@@ -74,6 +74,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             ' The list keeps whatever rows were added before the error, so a failed load can leave
             ' it partially filled.
             Call Trata_Erros(ex.Message & vbNewLine &
@@ -263,6 +264,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
@@ -315,6 +317,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
@@ -367,6 +370,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
@@ -420,6 +424,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
