@@ -231,13 +231,13 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .RecordCount <= 0 Then
 
                         .AddNew()
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
 
                     End If
 
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
 
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     ' CD_ENTRADA is written on every pass because an inserted row needs it as part
                     ' of its key.
@@ -330,6 +330,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             End With
         Catch ex As Exception
             Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
         End Try
 
     End Sub
@@ -367,13 +371,13 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .RecordCount <= 0 Then
 
                         .AddNew()
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
 
                     End If
 
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
 
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("CD_ENTRADA").Value = Registro.CD_ENTRADA
 
@@ -401,6 +405,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             End With
         Catch ex As Exception
             Procedures.Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
         End Try
 
     End Sub
