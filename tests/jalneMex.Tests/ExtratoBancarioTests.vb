@@ -55,13 +55,13 @@ Public Class ExtratoBancarioTests
         Assert.Equal(40.1D, CDec(extrato.Fields("VL_LANCAMENTO").Value))
     End Sub
 
-    Private Shared Sub Importar(arquivo As String)
+    Private Shared Sub Importar(arquivo As String, Optional tipoArquivo As Integer = 0)
         Dim tela As New frm_Importar_Extrato_Bancario
         Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
         Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
         Campo(Of TextBox)(tela, "txt_Conta_Corrente").Text = "1"
         Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
-        Campo(Of ComboBox)(tela, "cmb_Tipo_Arquivo").SelectedIndex = 0
+        Campo(Of ComboBox)(tela, "cmb_Tipo_Arquivo").SelectedIndex = tipoArquivo
         Campo(Of ComboBox)(tela, "cmb_Importar_Reg_Duplicados").SelectedIndex = 0
         Campo(Of ComboBox)(tela, "cmb_Verificar_ContaCorrente").SelectedIndex = 0
         Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
@@ -93,6 +93,33 @@ Public Class ExtratoBancarioTests
         Assert.Equal("C", linhas.Fields("DS_NATUREZA_OPERACAO").Value)
         Assert.Equal(#1/15/2024#, CDate(linhas.Fields("DT_LANCAMENTO").Value))
         Executar("DELETE FROM DBO.TBL_FINANCEIRO_EXTRATO_BANCARIO WHERE CD_CONTA_CORRENTE = ? AND NR_DOCUMENTO = ?", 1, 9001)
+    End Sub
+
+    ' A REAL/SANTANDER file (CNAB, 200 columns) whose last line is its one entry, with no trailer
+    ' record: the import ends at the end of the file and keeps the entry's date, amount and nature.
+    <Fact>
+    Public Sub ImportacaoRealSantander_SemRegistroFinal_TerminaNoFimDoArquivo()
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Usuario = 1
+        Executar("DELETE FROM DBO.TBL_FINANCEIRO_EXTRATO_BANCARIO WHERE CD_CONTA_CORRENTE = ?", 1)
+        Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_extrato.ret")
+        Dim entrada = "1".PadRight(41, "0"c) & "1001002 " & "DEPOSITO".PadRight(25) & "000123150124" & "0000000000000150" & "25" & "C"
+        File.WriteAllLines(arquivo, {"0".PadRight(200), entrada.PadRight(194) & "000001"})
+
+        Using mensagens As New FechaMensagens
+            Importar(arquivo, 4)
+            Assert.Equal({"Arquivo de Extrato importado com sucesso!"}, mensagens.Textos)
+        End Using
+
+        Dim linhas As New ADODB.Recordset
+        linhas.Open("SELECT DT_LANCAMENTO, VL_LANCAMENTO, DS_NATUREZA_OPERACAO FROM DBO.TBL_FINANCEIRO_EXTRATO_BANCARIO WHERE CD_CONTA_CORRENTE = 1", Variaveis.CnBanco)
+        Assert.Equal(1, linhas.RecordCount)
+        Assert.Equal(#1/15/2024#, CDate(linhas.Fields("DT_LANCAMENTO").Value))
+        Assert.Equal(150.25D, CDec(linhas.Fields("VL_LANCAMENTO").Value))
+        Assert.Equal("C", linhas.Fields("DS_NATUREZA_OPERACAO").Value)
     End Sub
 
 End Class
