@@ -218,6 +218,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados.Close()
             End If
             TbGravar_Dados = Nothing
+            Try
+                CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_CFOP OFF")
+            Catch
+            End Try
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub

@@ -73,6 +73,14 @@ Partial Public Class frm_Importar_Mivorio_Box
 
             TbGravar_Dados = Nothing
         Catch ex As Exception
+            Try
+                If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                    If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                    TbGravar_Dados.Close()
+                End If
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_ENTIDADES_VEICULOS OFF")
+            Catch
+            End Try
             ' Errors are reported with the method name and not rethrown, so the caller carries on
             ' with its next step.
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
@@ -129,6 +137,14 @@ Partial Public Class frm_Importar_Mivorio_Box
 
             TbGravar_Dados = Nothing
         Catch ex As Exception
+            Try
+                If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                    If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                    TbGravar_Dados.Close()
+                End If
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_USUARIOS OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         Finally
 
@@ -270,6 +286,14 @@ Partial Public Class frm_Importar_Mivorio_Box
 
             TbGravar_Dados = Nothing
         Catch ex As Exception
+            Try
+                If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                    If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                    TbGravar_Dados.Close()
+                End If
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         Finally
 
