@@ -66,14 +66,12 @@ Partial Public Class frm_Importar_Mivorio_Box
                     ' overwrite the first matching row.
                     If .RecordCount <= 0 Then
                         .AddNew()
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
 
 
-                    ' These four are assigned on both insert and update, so an existing row also
-                    ' gets DT_CADASTRO reset to Variaveis.Dt_Servidor.
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
 
                     If Registro.NR_OPERACAO = "1" Then
@@ -229,12 +227,12 @@ Partial Public Class frm_Importar_Mivorio_Box
 
                         If .RecordCount <= 0 Then
                             .AddNew()
+                            .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                         End If
 
 
                         .Fields("CD_USUARIO").Value = 0
                         .Fields("CD_USUARIOAT").Value = 0
-                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                         .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
 
                         If Registro.NR_OPERACAO = "1" Then
@@ -368,12 +366,12 @@ Partial Public Class frm_Importar_Mivorio_Box
 
                     If .RecordCount <= 0 Then
                         .AddNew()
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
 
 
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
 
                     ' CD_CARTEIRA and VL_PARCELA_MOEDA are written only to the billing table, so

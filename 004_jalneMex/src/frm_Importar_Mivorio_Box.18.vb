@@ -55,13 +55,13 @@ Partial Public Class frm_Importar_Mivorio_Box
                     ' A found row is edited in place; otherwise AddNew starts a new one. Each item
                     ' reopens the query after the previous Update, so a duplicate CD_MATERIAL in
                     ' the list updates the row the first copy saved.
-                    If .RecordCount <= 0 Then .AddNew()
+                    If .RecordCount <= 0 Then
+                        .AddNew()
+                        .Fields("DT_CADASTRO").Value = Dt_Servidor
+                    End If
                     .Fields("CD_MATERIAL").Value = item.CD_MATERIAL
-                    ' These four columns are overwritten on updates as well as inserts, so an
-                    ' updated row gets user 0 and the server date in both date fields.
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Dt_Servidor
 
                     ' Blank or whitespace-only values skip the write, so an existing row keeps its

@@ -48,14 +48,12 @@ Partial Public Class frm_Importar_Mivorio_Box
                     ' in place.
                     If .RecordCount <= 0 Then
                         .AddNew()
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
 
                     .Fields("CD_GENERO").Value = item_grupos.CD_GENERO
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    ' DT_CADASTRO is rewritten on every save, so after an update it equals
-                    ' DT_ATUALIZACAO.
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_GENERO").Value = item_grupos.DS_GENERO
                     ' Trim turns Nothing into an empty string, so a blank or missing note leaves
@@ -267,11 +265,11 @@ Partial Public Class frm_Importar_Mivorio_Box
                         ' to an identity column. Existing rows keep their key and get the other
                         ' fields overwritten.
                         .Fields("CD_CLASSIFICACAO").Value = item_grupos.CD_CLASSIFICACAO
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
 
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_CLASSIFICACAO").Value = item_grupos.DS_CLASSIFICACAO
 
@@ -470,11 +468,11 @@ Partial Public Class frm_Importar_Mivorio_Box
                         ' CD_SERIE is set only on insert, since an existing identity value cannot
                         ' be updated.
                         .Fields("CD_SERIE").Value = item_grupos.CD_SERIE
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
 
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_SERIE").Value = item_grupos.DS_SERIE
 

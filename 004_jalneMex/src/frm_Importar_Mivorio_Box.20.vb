@@ -42,13 +42,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .RecordCount <= 0 Then
                         .AddNew()
                         .Fields("CD_VEICULO").Value = Veiculos.CD_VEICULO
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
-                    ' Author fields become 0 on both insert and update, and DT_CADASTRO is reset
-                    ' to the server date as well. Re-running the import therefore replaces the
-                    ' creation date.
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_VEICULO").Value = Veiculos.DS_VEICULO
 
@@ -180,10 +177,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .RecordCount <= 0 Then
                         .AddNew()
                         .Fields("CD_CARTEIRA").Value = Carteira.CD_CARTEIRA
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_CARTEIRA").Value = Carteira.DS_CARTEIRA
                     .Fields("DS_ABREVIACAO").Value = Carteira.DS_ABREVIACAO
@@ -253,10 +250,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .RecordCount <= 0 Then
                         .AddNew()
                         .Fields("CD_FORMA_PAGAMENTO").Value = FormaPagamento.CD_FORMA_PAGAMENTO
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_FORMA_PAGAMENTO").Value = FormaPagamento.DS_FORMA_PAGAMENTO
                     .Fields("DS_ABREVIACAO").Value = FormaPagamento.DS_ABREVIACAO
