@@ -139,6 +139,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbPesquisa_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ADODB.ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
             ' The method name is added to the message so the report shows which loader failed. The
             ' caller still continues.
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
@@ -182,6 +183,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbPesquisa_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ADODB.ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -220,6 +222,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbPesquisa_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ADODB.ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -257,6 +260,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbPesquisa_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = ADODB.ObjectStateEnum.adStateOpen Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
