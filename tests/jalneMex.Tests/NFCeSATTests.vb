@@ -68,7 +68,7 @@ Public Class NFCeSATTests
 
     ' Two SAT CF-e of the folder, imported from the screen as the host opens it: the anonymous
     ' consumer's (no CPF) goes to the till's default customer (the seed's CONSUMIDOR FINAL), the
-    ' other to the customer of its CPF.
+    ' other to the customer of its CPF; the ICMS00 item keeps its ICMS base (the item's value).
     <Fact>
     Public Sub Importar_CupomSemCpfEComCpf_GravaCadaUmComSeuCliente()
         Const Chave As String = "352611112223330001815900090012929"
@@ -112,13 +112,13 @@ Public Class NFCeSATTests
                 sessao.frm_Pai_Principal.Close()
             End Using
             Dim cupons As New ADODB.Recordset
-            cupons.Open("SELECT CD_CLIENTE, NR_CPFCNPJ FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE 'CFe" & Chave & "%' ORDER BY NR_CUPOM_FISCAL", Variaveis.CnBanco)
+            cupons.Open("SELECT CD_CLIENTE, NR_CPFCNPJ, (SELECT SUM(I.VL_BASE_ICMS) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) FROM DBO.TBL_PDV P WHERE NR_CHAVE_NFE LIKE 'CFe" & Chave & "%' ORDER BY NR_CUPOM_FISCAL", Variaveis.CnBanco)
             Dim lidos As New List(Of String)
             Do Until cupons.EOF
-                lidos.Add(cupons.Fields("CD_CLIENTE").Value & " " & cupons.Fields("NR_CPFCNPJ").Value)
+                lidos.Add(cupons.Fields("CD_CLIENTE").Value & " " & cupons.Fields("NR_CPFCNPJ").Value & " " & cupons.Fields(2).Value)
                 cupons.MoveNext()
             Loop
-            Assert.Equal({"2 000.000.000-00", "9292 929.292.929-29"}, lidos)
+            Assert.Equal({"2 000.000.000-00 5,0000", "9292 929.292.929-29 5,0000"}, lidos)
         Finally
             Executar("UPDATE DBO.TBL_PDV_IMPRESSORAS SET X_SAT_CFE = false WHERE CD_IMPRESSORA = ?", 2)
             Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", "CFe" & Chave & "%")
