@@ -472,6 +472,7 @@ Partial Public Class frm_Importar_SPED
                         ' records under it are not written.
                         Cd_LancamentoNFiscal = 0
                         CD_LANCAMENTO_PAGAR = 0
+                        CD_LANCAMENTO_ARECEBER = 0
 
                         Variaveis.st_Status.Text = "Aguarde... Pesquisando Entidade - " & Trim(Informacao(4))
                         Application.DoEvents()
@@ -1060,8 +1061,8 @@ Partial Public Class frm_Importar_SPED
                                             If .State = 1 Then .Close()
 
                                             ' Nothing is written until this run has created a
-                                            ' receivable title, and the instalment goes to the
-                                            ' last one created.
+                                            ' receivable title for this note, and the instalment
+                                            ' goes to that title.
                                             If CD_LANCAMENTO_ARECEBER > 0 Then
                                                 Strsql = "SELECT * FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE (CD_LANCAMENTO = '" & CD_LANCAMENTO_ARECEBER & "' AND NR_PARCELA ='" & Replace(Trim(Informacao(2)), "'", "''") & "')"
                                                 .Open(Strsql, , 2, 2)
