@@ -82,4 +82,57 @@ Public Class SitefTaxasTests
         Assert.Equal({"98601|2,0000|3|1|2,0000", "98602|1,0000|3|1|1,0000"}, taxas)
     End Sub
 
+    ' Grouped ("Agrupar Lançamentos" Sim), a day's fees go to the cash book once: the same file
+    ' imported again, its sale launched a month after its emission, adds no second entry.
+    <Fact>
+    Public Sub ImportacaoAgrupada_Repetida_NaoDuplicaATaxaNoCaixa()
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_sitef_agrupado.txt")
+        File.WriteAllLines(arquivo, {"0;SITEF", "1;1;1;20251029;R1;X;98701;987001;10000;0;9800;20251129;1;C;0;0;0;0;0;0;200", "9"})
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Usuario = 1
+        Dim importados = " WHERE DS_OBS LIKE 'Importacao Dados Via Arquivo SITEF (" & arquivo & ")%'"
+        Dim apagar = Sub()
+                         Executar("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 2 AND CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS" & importados & ")")
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS" & importados)
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER" & importados & ")")
+                         Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER" & importados)
+                     End Sub
+        apagar()
+
+        Dim respostas As New Timer With {.Interval = 50}
+        AddHandler respostas.Tick, Sub()
+                                       For Each janela As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                           If janela.Modal Then janela.DialogResult = DialogResult.Yes
+                                       Next
+                                   End Sub
+        respostas.Start()
+        Try
+            Dim tela As New frm_Importar_SITEF
+            For Each nome In {"txt_Empresa", "txt_Filial", "txt_Carteira", "txt_FormaPagamento", "txt_Carteira_Debito", "txt_Forma_Pagamento_Debito", "txt_Carteira_Diversos", "txt_Forma_Pagamento_Diversos",
+                              "txt_Conta_Corrente", "txt_Conta_Corrente_Debito", "txt_Conta_Corrente_Diversos", "txt_Historico_Contabil"}
+                Campo(Of TextBox)(tela, nome).Text = "1"
+            Next
+            Campo(Of TextBox)(tela, "txt_Conta_Contabil").Text = "3"
+            Campo(Of TextBox)(tela, "txt_Cliente").Text = "2"
+            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+            Campo(Of ComboBox)(tela, "cmb_AgruparLcto").SelectedIndex = 1
+            Campo(Of ComboBox)(tela, "cmb_GeraTaxasCaixaDiario").SelectedIndex = 0
+            For vez = 1 To 2
+                tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
+            Next
+        Finally
+            respostas.Stop()
+        End Try
+        Dim caixa = CInt(Variaveis.CnBanco.Execute("SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS" & importados).Fields(0).Value)
+        Dim titulos = CInt(Variaveis.CnBanco.Execute("SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER" & importados).Fields(0).Value)
+        apagar()
+
+        Assert.Equal(1, titulos)
+        Assert.Equal(1, caixa)
+    End Sub
+
 End Class
