@@ -249,6 +249,47 @@ Public Class ConexaoTests
         End Try
     End Sub
 
+    ' A note's complementary information (C110) before its items does not end the note, and its item,
+    ' without a complementary description as most are, is written under it.
+    <Fact>
+    Public Sub ImportarSped_NotaComInformacaoComplementar_GravaSeuItem()
+        Dim sessao = ConexaoTests.Sessao("frm_Importar_SPED", "01/11/2026 a 30/11/2026")
+        Variaveis.CnBanco = sessao.CnBanco_Principal
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, DS_ESPECIE_NF, X_ATIVO) VALUES (1, 1, ?, 1, 'NF SERIE 1', 'NF', true)", 9193)
+        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_sped_item.txt")
+        IO.File.WriteAllLines(arquivo, {"|0000|015|0|01112026|30112026|EMPRESA PADRAO LTDA|11222333000181||SP|110042490114|3550308|||A|1|",
+                                        "|0150|9193|FORNECEDOR SPED ITEM|1058|19193919000193||110042490116|3550308||RUA B|20||CENTRO|",
+                                        "|C100|0|1|9193|55|00|1|9193|35261119193919000193550010000091931000091930|10112026|12112026|100,00|0|0,00|0,00|100,00|9|0,00|0,00|0,00|100,00|18,00|0,00|0,00|0,00|0,00|0,00|0,00|0,00|",
+                                        "|C110|1|PEDIDO 9193|",
+                                        "|C170|1|9193||2|UN|100,00|0,00|0|000|1102||100,00|18,00|18,00|0,00|0,00|0,00|0|||0,00|0,00|0,00|50|0,00|0,00|||0,00|50|0,00|0,00|||0,00||0|",
+                                        "|C990|5|", "|9999|6|"}, Text.Encoding.GetEncoding("ISO-8859-1"))
+        Dim notas = "SELECT CD_ENTRADA FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR IN (SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = 9193)"
+        Try
+            Using mensagens As New FechaMensagens
+                sessao.Conectar()
+                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
+                For Each caixa In {"txt_SubGrupo", "txt_Natureza", "txt_Natureza_Saida", "txt_Genero", "txt_Tpo_Documento", "txt_FormaPagamento", "txt_Carteira"}
+                    Campo(Of TextBox)(tela, caixa).Text = "1"
+                Next
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                Assert.Equal("IMPORTAÇÃO REALIZADA COM SUCESSO!", mensagens.Textos.Last())
+                tela.Close()
+                sessao.frm_Pai_Principal.Close()
+            End Using
+            Dim item = Variaveis.CnBanco.Execute("SELECT CD_ITEM, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (" & notas & ")")
+            Assert.False(item.EOF)
+            Assert.Equal(1, CInt(item.Fields("CD_ITEM").Value))
+            Assert.Equal(50D, CDec(item.Fields("VL_UNITARIO").Value))
+            Assert.Equal(100D, CDec(item.Fields("VL_TOTAL").Value))
+        Finally
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (" & notas & ")")
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA IN (" & notas & ")")
+            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?", 9193)
+            Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9193)
+        End Try
+    End Sub
+
     ' A SAT CF-e of the folder is written as a till receipt of the printer, its item found by its
     ' barcode, and, with the import set to move stock, the item's stock is booked in the kardex under
     ' the receipt (origin 44).
