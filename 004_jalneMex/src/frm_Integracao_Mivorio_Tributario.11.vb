@@ -216,6 +216,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 #Region "Saida SAT - CFe"
     Private Sub Gerar_Arquivo_Saida_SAT_CFe()
         Ds_Nome_Arquivo_Log = "PDV_Exp_" & TimeString & "_.txt"
+        Dim Tabela As ADODB.Recordset = Nothing
         Try
             If MsgBox("Confirma Integração Saídas - SAT/CF-e (Cupom Fiscal Eletrônico - SAT)?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbNo Then
                 Exit Sub
@@ -263,7 +264,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             Call Loading_Inicia()
 
-            Dim Tabela As New ADODB.Recordset
+            Tabela = New ADODB.Recordset
 
             Tabela.ActiveConnection = CnBanco
             Tabela.CursorLocation = ADODB.CursorLocationEnum.adUseClient
@@ -309,6 +310,11 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Call Loading_Fim()
 
         Catch ex As Exception
+            If Tabela IsNot Nothing Then
+                If Tabela.State <> ADODB.ObjectStateEnum.adStateClosed Then Tabela.Close()
+                Tabela = Nothing
+                Call Loading_Fim()
+            End If
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim tempoDecorrido As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " &
