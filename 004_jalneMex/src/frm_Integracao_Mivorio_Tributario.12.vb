@@ -478,6 +478,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Catch Ex As Exception
 
+            Loading_Fim()
+
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             tick = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
