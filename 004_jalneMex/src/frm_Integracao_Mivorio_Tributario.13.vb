@@ -164,7 +164,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
         If IsNumeric(txt_NrDocumento_Inicial.Text) And
            IsNumeric(txt_NrDocumento_Final.Text) Then
 
-            FiltroBase.Append(String.Format(" AND NR_DOCUMENTO >= {0} AND NR_DOCUMENTO <= {1} ", txt_NrDocumento_Inicial.Text, txt_NrDocumento_Final.Text))
+            FiltroBase.Append(String.Format(" AND NR_DOCUMENTO >= {0} AND NR_DOCUMENTO <= {1} ", CDbl(txt_NrDocumento_Inicial.Text).ToString(System.Globalization.CultureInfo.InvariantCulture), CDbl(txt_NrDocumento_Final.Text).ToString(System.Globalization.CultureInfo.InvariantCulture)))
 
         End If
 
