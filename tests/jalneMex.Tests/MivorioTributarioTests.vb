@@ -363,6 +363,24 @@ Public Class MivorioTributarioTests
     ' LCTOFISSAICFOP; the header carries the CT-e's access key.
     <Fact>
     Public Sub ExportarConhecimentosTransporte_GravaCabecalhoECfop()
+        Dim banco = ExportarConhecimentos("")
+
+        Assert.Equal({"331|CTE|1|57|300.00|QEMP_SAI_CTE_9911|35270201234567000195570010000003311000003310", "332|CTE|1|57|80.00|QEMP_SAI_CTE_9912|"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, CDMODELO, VALORCONTABIL, CHAVEORIGEM, CHAVENFESAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
+        Assert.Equal({"5353|12.00|300.00|36.00", "6353|7.00|80.00|5.60"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
+                     "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912')) ORDER BY CODIGOCFOP"))
+        Assert.Equal({"REMETENTE|SP|2", "REMETENTE|SP|2"}, Linhas(banco, "SELECT p.NOMEPESSOA, p.SIGLAESTADO, p.TIPOINSCR FROM LCTOFISSAI l JOIN PESSOA p ON p.CODIGOPESSOA = l.CODIGOPESSOA " &
+                     "WHERE l.CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') AND p.INSCRFEDERAL = '01.425.787/0001-04'"))
+    End Sub
+
+    ' Only the final number typed (the initial left blank) sends the bills up to it: 331 goes, 332 does not.
+    <Fact>
+    Public Sub ExportarConhecimentosTransporte_SoNumeroFinal_EnviaAteEle()
+        Dim banco = ExportarConhecimentos("331")
+        Assert.Equal({"331"}, Linhas(banco, "SELECT NUMERONF FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
+    End Sub
+
+    ' The two bills, run through the export with this final document number.
+    Private Shared Function ExportarConhecimentos(numeroFinal As String) As GerenciadorFirebirdPostgreSql
         Dim banco = Conectar()
         RemoverLancamentos(banco, "LCTOFISSAI", "CHAVELCTOFISSAI", "QEMP_SAI_CTE_9911", "QEMP_SAI_CTE_9912")
         Tributario(banco, "DELETE FROM PESSOA WHERE INSCRFEDERAL = '01.425.787/0001-04'")
@@ -385,15 +403,12 @@ Public Class MivorioTributarioTests
             Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/02/2027"
             Campo(Of TextBox)(tela, "txt_DtFinal").Text = "28/02/2027"
             Campo(Of ComboBox)(tela, "cmb_Agrupar_Saidas_Cupom_Fiscal").SelectedIndex = 0
+            Campo(Of TextBox)(tela, "txt_NrDocumento_Final").Text = numeroFinal
             GetType(frm_Integracao_Mivorio_Tributario).GetMethod("Gerar_Arquivo_Saidas_Conhecimento_Transporte", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tela, Nothing)
         End Using
 
-        Assert.Equal({"331|CTE|1|57|300.00|QEMP_SAI_CTE_9911|35270201234567000195570010000003311000003310", "332|CTE|1|57|80.00|QEMP_SAI_CTE_9912|"}, Linhas(banco, "SELECT NUMERONF, ESPECIENF, SERIENF, CDMODELO, VALORCONTABIL, CHAVEORIGEM, CHAVENFESAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') ORDER BY NUMERONF"))
-        Assert.Equal({"5353|12.00|300.00|36.00", "6353|7.00|80.00|5.60"}, Linhas(banco, "SELECT CODIGOCFOP, ALIQIMPOSTO, BASECALCULOIMPOSTO, VALORIMPOSTO FROM LCTOFISSAICFOP WHERE CHAVELCTOFISSAI IN " &
-                     "(SELECT CHAVELCTOFISSAI FROM LCTOFISSAI WHERE CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912')) ORDER BY CODIGOCFOP"))
-        Assert.Equal({"REMETENTE|SP|2", "REMETENTE|SP|2"}, Linhas(banco, "SELECT p.NOMEPESSOA, p.SIGLAESTADO, p.TIPOINSCR FROM LCTOFISSAI l JOIN PESSOA p ON p.CODIGOPESSOA = l.CODIGOPESSOA " &
-                     "WHERE l.CHAVEORIGEM IN ('QEMP_SAI_CTE_9911', 'QEMP_SAI_CTE_9912') AND p.INSCRFEDERAL = '01.425.787/0001-04'"))
-    End Sub
+        Return banco
+    End Function
 
     ' An NFC-e of the PDV (TBL_PDV, series of species NFCE) with a cancelled item and a SAT CF-e
     ' (series of species SAT, its device registered in EQUIPAMENTOSAT; its item as the till saves it,
