@@ -53,6 +53,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                     ' imported value. The <= 0 test also covers a count of -1.
                     If .RecordCount <= 0 Then
                         .AddNew()
+                        .Fields("DT_CADASTRO").Value = Dt_Servidor
 
                         If ItemProduto.NR_OPERACAO = "1" Then
                             .Fields("CD_LANCAMENTO").Value = ItemProduto.CD_LANCAMENTO
@@ -61,11 +62,8 @@ Partial Public Class frm_Importar_Mivorio_Box
                         End If
                     End If
 
-                    ' These run on both insert and update, so an existing row also gets its
-                    ' DT_CADASTRO reset to Dt_Servidor.
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Dt_Servidor
                     .Fields("CD_EMPRESA").Value = Codigo_Empresa
                     .Fields("CD_FILIAL").Value = Codigo_Filial

@@ -33,13 +33,11 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .RecordCount <= 0 Then
                         .AddNew()
                         .Fields("CD_ENTIDADE").Value = PL_Entidade.CD_ENTIDADE
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
                     ' Imported rows always get 0 in both user columns, on insert and on update.
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    ' Both dates get the server date on insert and on update alike, so an existing
-                    ' entity's DT_CADASTRO is replaced as well.
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("CD_CIDADE").Value = PL_Entidade.CD_CIDADE
                     .Fields("CD_FILIAL").Value = PL_Entidade.CD_FILIAL
