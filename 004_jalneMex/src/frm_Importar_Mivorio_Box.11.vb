@@ -314,6 +314,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             ' The method name is appended so the error report shows where the import stopped.
             Call Trata_Erros(ex.Message & NewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try

@@ -100,6 +100,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             ' Any exception ends the load early. Rows added before the failure stay in the list.
             Call Procedures.Trata_Erros(ex.Message & ControlChars.NewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
@@ -184,6 +185,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Procedures.Trata_Erros(ex.Message & ControlChars.NewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
@@ -256,6 +258,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Procedures.Trata_Erros(ex.Message & ControlChars.NewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub

@@ -83,9 +83,11 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
-            ' Any exception lands here, including a Nothing list in For Each. The close and the
-            ' statements after the loop are then skipped, and TbGravar_Dados stays open until the
-            ' next Gravar_ method replaces it.
+            ' Any exception lands here, including a Nothing list in For Each.
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -145,6 +147,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -184,6 +190,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -226,6 +236,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -265,6 +279,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
