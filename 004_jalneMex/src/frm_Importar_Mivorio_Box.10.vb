@@ -195,6 +195,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados.Close()
             End If
             TbGravar_Dados = Nothing
+            Try
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA OFF")
+            Catch
+            End Try
         End Try
     End Sub
 

@@ -318,6 +318,11 @@ Partial Public Class frm_Importar_Mivorio_Box
                 If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
                 TbGravar_Dados.Close()
             End If
+            Try
+                CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_NOTAS_FATURAMENTO OFF")
+                CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_NOTAS_EMITIDAS OFF")
+            Catch
+            End Try
             ' The method name is appended so the error report shows where the import stopped.
             Call Trata_Erros(ex.Message & NewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try

@@ -88,6 +88,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
                 TbGravar_Dados.Close()
             End If
+            Try
+                CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_ENTIDADES OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -151,6 +155,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
                 TbGravar_Dados.Close()
             End If
+            Try
+                CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE_COMPLEMENTAR OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -194,6 +202,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
                 TbGravar_Dados.Close()
             End If
+            Try
+                CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE_COMPLEMENTAR_VALORES OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
