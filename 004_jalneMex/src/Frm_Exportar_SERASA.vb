@@ -236,9 +236,9 @@ Public Class frm_Exportar_SERASA
 
                     Else
 
-                        If IsDate(Me.txt_DtFinal.Text) = False Then
+                        If IsDate(Me.txt_DtInicial.Text) = False Then
 
-                            txt_DtFinal.Text = txt_DtFinal.Text
+                            txt_DtInicial.Text = txt_DtFinal.Text
 
                         End If
 

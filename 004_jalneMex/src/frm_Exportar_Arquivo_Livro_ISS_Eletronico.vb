@@ -247,8 +247,8 @@ Public Class frm_Exportar_Arquivo_Livro_ISS_Eletronico
 
                     Else
 
-                        If IsDate(txt_DtFinal.Text) = False Then
-                            txt_DtFinal.Text = txt_DtFinal.Text
+                        If IsDate(txt_DtInicial.Text) = False Then
+                            txt_DtInicial.Text = txt_DtFinal.Text
                         End If
 
                     End If

@@ -135,9 +135,9 @@ Partial Public Class frm_Exportar_Contabilidade_Layout_Fixo
 
                 Else
 
-                    If Not IsDate(txt_DtFinal.Text) Then
+                    If Not IsDate(txt_DtInicial.Text) Then
 
-                        txt_DtFinal.Text = txt_DtFinal.Text
+                        txt_DtInicial.Text = txt_DtFinal.Text
 
                     End If
 

@@ -187,8 +187,8 @@ Public Class frm_Exportar_FCI
                     Exit Sub
                 End If
 
-                If Not IsDate(txt_DtFinal.Text) Then
-                    txt_DtFinal.Text = txt_DtFinal.Text
+                If Not IsDate(txt_DtInicial.Text) Then
+                    txt_DtInicial.Text = txt_DtFinal.Text
                 End If
             Else
                 txt_DtFinal.Text = ""

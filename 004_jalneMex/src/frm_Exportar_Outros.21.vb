@@ -426,7 +426,7 @@ Partial Public Class frm_Exportar_Outros
                     e.Cancel = True
                     Exit Sub
                 Else
-                    If IsDate(txt_DtFinal.Text) = False Then txt_DtFinal.Text = txt_DtFinal.Text
+                    If IsDate(txt_DtInicial.Text) = False Then txt_DtInicial.Text = txt_DtFinal.Text
                 End If
             Else
                 txt_DtFinal.Text = ""

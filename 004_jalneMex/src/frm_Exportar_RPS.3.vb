@@ -131,8 +131,8 @@ Partial Public Class frm_Exportar_RPS
             ElseIf Trim(txt_DtFinal.Text) <> "" Then
                 If Not Format_Data(txt_DtFinal, txt_DtFinal.Text) Then
                     e.Cancel = True
-                ElseIf Not IsDate(txt_DtFinal.Text) Then
-                    txt_DtFinal.Text = txt_DtFinal.Text
+                ElseIf Not IsDate(txt_DtInicial.Text) Then
+                    txt_DtInicial.Text = txt_DtFinal.Text
                 End If
 
             Else

@@ -411,8 +411,8 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                     Exit Sub
                 End If
 
-                If Not IsDate(txt_DtFinal.Text) Then
-                    txt_DtFinal.Text = txt_DtFinal.Text
+                If Not IsDate(txt_DtInicial.Text) Then
+                    txt_DtInicial.Text = txt_DtFinal.Text
                 End If
             Else
                 txt_DtFinal.Text = ""
