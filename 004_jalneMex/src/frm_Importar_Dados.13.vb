@@ -26,6 +26,7 @@ Partial Public Class frm_Importar_Dados
     ''' box holds a known code, non-numeric text or txt_DescCampo.
     ''' </summary>
     Private Sub txt_Empresa_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Empresa.Validating
+        Dim Rst_Empresa As New Recordset
         Try
             ' While the box holds txt_DescCampo, no lookup runs and the error mark is left as it
             ' was.
@@ -44,7 +45,6 @@ Partial Public Class frm_Importar_Dados
             ' Lets the status text paint before the query blocks the UI thread.
             Application.DoEvents()
 
-            Dim Rst_Empresa As New Recordset
             Dim st_SqlEmpresa As String
 
             Rst_Empresa.ActiveConnection = CnBanco
@@ -74,6 +74,7 @@ Partial Public Class frm_Importar_Dados
 
         Catch ex As Exception
             ' The exception is reported and e.Cancel stays unset, so focus may leave the box.
+            If Rst_Empresa.State = 1 Then Rst_Empresa.Close()
             Call Trata_Erros(ex.Message & vbCrLf & _
                              "Natureza do Evento: " & _
                              System.Reflection.MethodBase.GetCurrentMethod().Name, _
@@ -128,6 +129,7 @@ Partial Public Class frm_Importar_Dados
     ''' Same lookup as the company box, made against TBL_EMPRESAS_FILIAIS by CD_FILIAL.
     ''' </summary>
     Private Sub txt_Filial_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Filial.Validating
+        Dim Rst_Empresa As New Recordset
         Try
             If txt_Filial.Text = txt_DescCampo Then Exit Sub
 
@@ -140,7 +142,6 @@ Partial Public Class frm_Importar_Dados
             st_Status.Text = "Aguarde... Pesquisando Empresa."
             Application.DoEvents()
 
-            Dim Rst_Empresa As New Recordset
             Dim st_SqlEmpresa As String
 
             Rst_Empresa.ActiveConnection = CnBanco
@@ -167,6 +168,7 @@ Partial Public Class frm_Importar_Dados
             Rst_Empresa = Nothing
 
         Catch ex As Exception
+            If Rst_Empresa.State = 1 Then Rst_Empresa.Close()
             Call Trata_Erros(ex.Message & vbCrLf & _
                              "Natureza do Evento: " & _
                              System.Reflection.MethodBase.GetCurrentMethod().Name, _
@@ -219,6 +221,7 @@ Partial Public Class frm_Importar_Dados
     ''' the same as in the company lookup.
     ''' </summary>
     Private Sub txt_Tipo_Item_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Tipo_Item.Validating
+        Dim Rst_Tipo_Item As New Recordset
         Try
             If txt_Tipo_Item.Text = txt_DescCampo Then Exit Sub
 
@@ -231,7 +234,6 @@ Partial Public Class frm_Importar_Dados
             st_Status.Text = "Aguarde... Pesquisando Tipo de Item."
             Application.DoEvents()
 
-            Dim Rst_Tipo_Item As New Recordset
             Dim st_SQL_Tipo_Item As String
 
             Rst_Tipo_Item.ActiveConnection = CnBanco
@@ -258,6 +260,7 @@ Partial Public Class frm_Importar_Dados
             Rst_Tipo_Item = Nothing
 
         Catch ex As Exception
+            If Rst_Tipo_Item.State = 1 Then Rst_Tipo_Item.Close()
             Call Trata_Erros(ex.Message & vbCrLf & _
                              "Natureza do Evento: " & _
                              System.Reflection.MethodBase.GetCurrentMethod().Name, _
@@ -311,6 +314,7 @@ Partial Public Class frm_Importar_Dados
     ''' Gênero lookup. Unlike the other boxes, a match also rewrites the box text.
     ''' </summary>
     Private Sub txt_Genero_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Genero.Validating
+        Dim Rst_Genero As New Recordset
         Try
             If txt_Genero.Text = txt_DescCampo Then Exit Sub
 
@@ -323,7 +327,6 @@ Partial Public Class frm_Importar_Dados
             st_Status.Text = "Aguarde... Pesquisando Gênero."
             Application.DoEvents()
 
-            Dim Rst_Genero As New Recordset
             Dim st_SQL_Genero As String
 
             Rst_Genero.ActiveConnection = CnBanco
@@ -352,6 +355,7 @@ Partial Public Class frm_Importar_Dados
             Rst_Genero = Nothing
 
         Catch ex As Exception
+            If Rst_Genero.State = 1 Then Rst_Genero.Close()
             Call Trata_Erros(ex.Message & vbCrLf & _
                              "Natureza do Evento: " & _
                              System.Reflection.MethodBase.GetCurrentMethod().Name, _
