@@ -1866,7 +1866,7 @@ Public Class frm_Exportar_SERASA
             tmp_dr_Pefin.ActiveConnection = CnBanco
             tmp_dr_Pefin.CursorLocation = CursorLocationEnum.adUseClient
 
-            Dim ArrStringRead() As String = IO.File.ReadAllLines(txt_CaminhoRetorno.Text, System.Text.Encoding.UTF7)
+            Dim ArrStringRead() As String = IO.File.ReadAllLines(txt_CaminhoRetorno.Text, System.Text.Encoding.Default)
             Dim Tronco As New TreeNode
 
             Tronco = TreeView.Nodes.Add("Informações Arquivo.")

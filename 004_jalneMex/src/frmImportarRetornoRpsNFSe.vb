@@ -33,9 +33,9 @@ Public Class frmImportarRetornoRpsNFSe
             Dialogo.Filter = "(*.csv*)|*.csv*"
 
             If Dialogo.ShowDialog = DialogResult.OK Then
-                ' The whole file is read into memory once, using UTF-7 decoding. It is read here,
+                ' The whole file is read into memory once, in the system code page. It is read here,
                 ' not when Executar runs.
-                ArrayArquivo = IO.File.ReadAllLines(Dialogo.FileName, System.Text.Encoding.UTF7)
+                ArrayArquivo = IO.File.ReadAllLines(Dialogo.FileName, System.Text.Encoding.Default)
 
                 txtCaminhoArquivo.Text = Dialogo.FileName
             End If
