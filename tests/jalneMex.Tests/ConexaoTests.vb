@@ -211,7 +211,9 @@ Public Class ConexaoTests
 
     ' The SPED's partners and notes: the partner (0150) is written from its CNPJ, the entry note it
     ' supplied (C100, entrada, third party's) is written, and, once the file is read, the partner's
-    ' last purchase is that note's date and total.
+    ' last purchase is that note's date and total. The note's complementary information (C110) before
+    ' its items does not end the note, and its item (C170), without a complementary description as
+    ' most are, is written under it.
     <Fact>
     Public Sub ImportarSped_GravaParceiroENotaECalculaUltimaCompra()
         Dim sessao = ConexaoTests.Sessao("frm_Importar_SPED", "01/11/2026 a 30/11/2026")
@@ -221,7 +223,10 @@ Public Class ConexaoTests
         IO.File.WriteAllLines(arquivo, {"|0000|015|0|01112026|30112026|EMPRESA PADRAO LTDA|11222333000181||SP|110042490114|3550308|||A|1|",
                                         "|0150|9192|FORNECEDOR SPED|1058|19192919000192||110042490115|3550308||RUA A|10||CENTRO|",
                                         "|C100|0|1|9192|55|00|1|9192|35261119192919000192550010000091921000091920|10112026|12112026|150,00|0|0,00|0,00|150,00|9|0,00|0,00|0,00|150,00|27,00|0,00|0,00|0,00|0,00|0,00|0,00|0,00|",
-                                        "|C990|3|", "|9999|4|"}, Text.Encoding.GetEncoding("ISO-8859-1"))
+                                        "|C110|1|PEDIDO 9192|",
+                                        "|C170|1|9193||2|UN|100,00|0,00|0|000|1102||100,00|18,00|18,00|0,00|0,00|0,00|0|||0,00|0,00|0,00|50|0,00|0,00|||0,00|50|0,00|0,00|||0,00||0|",
+                                        "|C990|5|", "|9999|6|"}, Text.Encoding.GetEncoding("ISO-8859-1"))
+        Dim notas = "SELECT CD_ENTRADA FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR IN (SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = 9192)"
         Try
             Using mensagens As New FechaMensagens
                 sessao.Conectar()
@@ -242,41 +247,6 @@ Public Class ConexaoTests
             Assert.Equal(9192, CInt(parceiro.Fields("NR_DOCUMENTO").Value))
             Assert.Equal(New Date(2026, 11, 10), CDate(parceiro.Fields("DT_ULTIMA_COMPRA").Value))
             Assert.Equal(150D, CDec(parceiro.Fields("VL_ULTIMA_COMPRA").Value))
-        Finally
-            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR IN (SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?)", 9192)
-            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?", 9192)
-            Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9192)
-        End Try
-    End Sub
-
-    ' A note's complementary information (C110) before its items does not end the note, and its item,
-    ' without a complementary description as most are, is written under it.
-    <Fact>
-    Public Sub ImportarSped_NotaComInformacaoComplementar_GravaSeuItem()
-        Dim sessao = ConexaoTests.Sessao("frm_Importar_SPED", "01/11/2026 a 30/11/2026")
-        Variaveis.CnBanco = sessao.CnBanco_Principal
-        Executar("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS (CD_EMPRESA, CD_FILIAL, CD_SERIE, CD_SINTEGRA, DS_SERIE, DS_ESPECIE_NF, X_ATIVO) VALUES (1, 1, ?, 1, 'NF SERIE 1', 'NF', true)", 9193)
-        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_sped_item.txt")
-        IO.File.WriteAllLines(arquivo, {"|0000|015|0|01112026|30112026|EMPRESA PADRAO LTDA|11222333000181||SP|110042490114|3550308|||A|1|",
-                                        "|0150|9193|FORNECEDOR SPED ITEM|1058|19193919000193||110042490116|3550308||RUA B|20||CENTRO|",
-                                        "|C100|0|1|9193|55|00|1|9193|35261119193919000193550010000091931000091930|10112026|12112026|100,00|0|0,00|0,00|100,00|9|0,00|0,00|0,00|100,00|18,00|0,00|0,00|0,00|0,00|0,00|0,00|0,00|",
-                                        "|C110|1|PEDIDO 9193|",
-                                        "|C170|1|9193||2|UN|100,00|0,00|0|000|1102||100,00|18,00|18,00|0,00|0,00|0,00|0|||0,00|0,00|0,00|50|0,00|0,00|||0,00|50|0,00|0,00|||0,00||0|",
-                                        "|C990|5|", "|9999|6|"}, Text.Encoding.GetEncoding("ISO-8859-1"))
-        Dim notas = "SELECT CD_ENTRADA FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR IN (SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = 9193)"
-        Try
-            Using mensagens As New FechaMensagens
-                sessao.Conectar()
-                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
-                For Each caixa In {"txt_SubGrupo", "txt_Natureza", "txt_Natureza_Saida", "txt_Genero", "txt_Tpo_Documento", "txt_FormaPagamento", "txt_Carteira"}
-                    Campo(Of TextBox)(tela, caixa).Text = "1"
-                Next
-                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
-                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
-                Assert.Equal("IMPORTAÇÃO REALIZADA COM SUCESSO!", mensagens.Textos.Last())
-                tela.Close()
-                sessao.frm_Pai_Principal.Close()
-            End Using
             Dim item = Variaveis.CnBanco.Execute("SELECT CD_ITEM, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (" & notas & ")")
             Assert.False(item.EOF)
             Assert.Equal(1, CInt(item.Fields("CD_ITEM").Value))
@@ -284,9 +254,9 @@ Public Class ConexaoTests
             Assert.Equal(100D, CDec(item.Fields("VL_TOTAL").Value))
         Finally
             Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (" & notas & ")")
-            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_ENTRADA IN (" & notas & ")")
-            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?", 9193)
-            Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9193)
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR IN (SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?)", 9192)
+            Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?", 9192)
+            Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9192)
         End Try
     End Sub
 
@@ -350,20 +320,22 @@ Public Class ConexaoTests
 
     ' LANÇAMENTOS DIÁRIOS: a customer line (A) of a document no entity has registers the customer
     ' and gives it an account of company 1's customer range and classification; its entry line (C)
-    ' is stored on the cash account with its value and date.
+    ' is stored on the cash account with its value and date. A customer whose CPF is written with its
+    ' dots and dash (14 characters) is registered under the CPF mask, not the CNPJ one.
     <Fact>
     Public Sub ImportarLancamentosDiarios_ClienteNovo_GravaContaContabilELancamento()
         Dim sessao = ConexaoTests.Sessao("frm_Importar_Dados", "01/11/2026 a 30/11/2026")
         Variaveis.CnBanco = sessao.CnBanco_Principal
         Dim limpar = Sub()
                          Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO = ?", 973201)
-                         Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE NR_CPFCNPJ = ?", "97.320.320/0001-00")
-                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ = ?", "97.320.320/0001-00")
+                         Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE NR_CPFCNPJ = ? OR DS_CONTA = ?", "97.320.320/0001-00", "CLIENTE LD 9733")
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ = ? OR DS_ENTIDADE = ?", "97.320.320/0001-00", "CLIENTE LD 9733")
                      End Sub
         limpar()
         Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_lancamentos_diarios.txt")
         IO.File.WriteAllLines(arquivo, {"A|CLIENTE LD 9732|LD 9732|97320320000100|01001000|3550308|RUA LD|12||CENTRO|ISENTO||11|33334444|ld@x.com",
-                                        "C|97320320000100|1|1|20261110|20261110|150,75||1||973201|ENTRADA LD"})
+                                        "C|97320320000100|1|1|20261110|20261110|150,75||1||973201|ENTRADA LD",
+                                        "A|CLIENTE LD 9733|LD 9733|973.320.321-09|01001000|3550308|RUA LD|12||CENTRO|ISENTO||11|33334444|ld@x.com"})
         Try
             Using mensagens As New FechaMensagens
                 sessao.Conectar()
@@ -385,35 +357,6 @@ Public Class ConexaoTests
             Assert.Equal(150.75D, CDec(lancamento.Fields("VL_ENTRADA").Value))
             Assert.Equal(#11/10/2026#, CDate(lancamento.Fields("DT_LANCAMENTO").Value))
             Assert.Equal("CLIENTE LD 9732", CStr(lancamento.Fields("DS_ENTIDADE").Value))
-        Finally
-            limpar()
-        End Try
-    End Sub
-
-    ' LANÇAMENTOS DIÁRIOS: a customer line (A) whose CPF is written with its dots and dash
-    ' (14 characters) registers the customer under the CPF mask, not the CNPJ one.
-    <Fact>
-    Public Sub ImportarLancamentosDiarios_CpfPontuado_GravaCpfComMascaraDeCpf()
-        Dim sessao = ConexaoTests.Sessao("frm_Importar_Dados", "01/11/2026 a 30/11/2026")
-        Variaveis.CnBanco = sessao.CnBanco_Principal
-        Dim limpar = Sub()
-                         Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE DS_CONTA = ?", "CLIENTE LD 9733")
-                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE DS_ENTIDADE = ?", "CLIENTE LD 9733")
-                     End Sub
-        limpar()
-        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_lancamentos_diarios_cpf.txt")
-        IO.File.WriteAllLines(arquivo, {"A|CLIENTE LD 9733|LD 9733|973.320.321-09|01001000|3550308|RUA LD|12||CENTRO|ISENTO||11|33334444|ld@x.com"})
-        Try
-            Using mensagens As New FechaMensagens
-                sessao.Conectar()
-                Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
-                Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 5
-                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
-                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
-                Assert.Equal("IMPORTAÇÃO REALIZADA COM SUCESSO!", mensagens.Textos.Last())
-                tela.Close()
-                sessao.frm_Pai_Principal.Close()
-            End Using
             Assert.Equal("973.320.321-09", CStr(Variaveis.CnBanco.Execute("SELECT NR_CPFCNPJ FROM DBO.TBL_ENTIDADES WHERE DS_ENTIDADE = 'CLIENTE LD 9733'").Fields(0).Value))
         Finally
             limpar()
