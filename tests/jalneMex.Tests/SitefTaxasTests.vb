@@ -7,19 +7,55 @@ Imports jalneMex
 ' exclusion of the sales' day then removes the titles (credited later), the fees' entries and their postings.
 Public Class SitefTaxasTests
 
-    <Fact>
-    Public Sub Importacao_GeraTaxas_LancaEContabilizaATaxaDeCadaVenda()
+    Public Sub New()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
-        Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_sitef_taxas.txt")
-        File.WriteAllLines(arquivo, {"0;SITEF",
-            "1;1;1;20251030;R1;X;98601;986001;10000;0;9800;20251130;1;C;0;0;0;0;0;0;200",
-            "1;1;1;20251030;R1;X;98602;986002;5000;0;4900;20251031;1;D;0;0;0;0;0;0;100",
-            "9"})
         Variaveis.CnBanco = New ADODB.Connection
         Variaveis.CnBanco.Open(Conexao)
         Variaveis.st_Status = New ToolStripStatusLabel
         Variaveis.ErrorProvider = New ErrorProvider
         Variaveis.Codigo_Usuario = 1
+    End Sub
+
+    ' The screen as a user fills it for the file: company, branch, wallets, payment forms, cash
+    ' accounts and history 1, the fees' account 3, customer 2, "Gera Taxas no Caixa Diário" Sim and
+    ' "Agrupar Lançamentos" at the given index.
+    Private Shared Function Preencher(arquivo As String, agrupar As Integer) As frm_Importar_SITEF
+        Dim tela As New frm_Importar_SITEF
+        For Each nome In {"txt_Empresa", "txt_Filial", "txt_Carteira", "txt_FormaPagamento", "txt_Carteira_Debito", "txt_Forma_Pagamento_Debito", "txt_Carteira_Diversos", "txt_Forma_Pagamento_Diversos",
+                          "txt_Conta_Corrente", "txt_Conta_Corrente_Debito", "txt_Conta_Corrente_Diversos", "txt_Historico_Contabil"}
+            Campo(Of TextBox)(tela, nome).Text = "1"
+        Next
+        Campo(Of TextBox)(tela, "txt_Conta_Contabil").Text = "3"
+        Campo(Of TextBox)(tela, "txt_Cliente").Text = "2"
+        Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
+        Campo(Of ComboBox)(tela, "cmb_AgruparLcto").SelectedIndex = agrupar
+        Campo(Of ComboBox)(tela, "cmb_GeraTaxasCaixaDiario").SelectedIndex = 0
+        Return tela
+    End Function
+
+    ' Runs one of the screen's buttons as its click does, answering Yes to each question it asks.
+    Private Shared Sub Clicar(tela As Form, metodo As String)
+        Dim respostas As New Timer With {.Interval = 50}
+        AddHandler respostas.Tick, Sub()
+                                       For Each janela As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                           If janela.Modal Then janela.DialogResult = DialogResult.Yes
+                                       Next
+                                   End Sub
+        respostas.Start()
+        Try
+            tela.GetType().GetMethod(metodo, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
+        Finally
+            respostas.Stop()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Importacao_GeraTaxas_LancaEContabilizaATaxaDeCadaVenda()
+        Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_sitef_taxas.txt")
+        File.WriteAllLines(arquivo, {"0;SITEF",
+            "1;1;1;20251030;R1;X;98601;986001;10000;0;9800;20251130;1;C;0;0;0;0;0;0;200",
+            "1;1;1;20251030;R1;X;98602;986002;5000;0;4900;20251031;1;D;0;0;0;0;0;0;100",
+            "9"})
         Dim apagar = Sub()
                          Executar("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 2 AND CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (98601, 98602))")
                          Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (98601, 98602)")
@@ -28,28 +64,8 @@ Public Class SitefTaxasTests
                      End Sub
         apagar()
 
-        Dim respostas As New Timer With {.Interval = 50}
-        AddHandler respostas.Tick, Sub()
-                                       For Each janela As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                           If janela.Modal Then janela.DialogResult = DialogResult.Yes
-                                       Next
-                                   End Sub
-        respostas.Start()
-        Dim tela As New frm_Importar_SITEF
-        Try
-            For Each nome In {"txt_Empresa", "txt_Filial", "txt_Carteira", "txt_FormaPagamento", "txt_Carteira_Debito", "txt_Forma_Pagamento_Debito", "txt_Carteira_Diversos", "txt_Forma_Pagamento_Diversos",
-                              "txt_Conta_Corrente", "txt_Conta_Corrente_Debito", "txt_Conta_Corrente_Diversos", "txt_Historico_Contabil"}
-                Campo(Of TextBox)(tela, nome).Text = "1"
-            Next
-            Campo(Of TextBox)(tela, "txt_Conta_Contabil").Text = "3"
-            Campo(Of TextBox)(tela, "txt_Cliente").Text = "2"
-            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
-            Campo(Of ComboBox)(tela, "cmb_AgruparLcto").SelectedIndex = 0
-            Campo(Of ComboBox)(tela, "cmb_GeraTaxasCaixaDiario").SelectedIndex = 0
-            tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
-        Finally
-            respostas.Stop()
-        End Try
+        Dim tela = Preencher(arquivo, 0)
+        Clicar(tela, "btn_Executar_Click")
         Dim taxas As New List(Of String)
         Dim gravados As New ADODB.Recordset
         gravados.Open("SELECT d.NR_DOCUMENTO, d.VL_SAIDA, c.CD_CONTA_DEBITO, c.CD_CONTA_CREDITO, c.VL_LANCAMENTO FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS d " &
@@ -63,14 +79,9 @@ Public Class SitefTaxasTests
         ' Excluding the sales' day (Excluir Dados, Executar) leaves none of the import's rows.
         Dim caixa = Variaveis.CnBanco.Execute("SELECT MIN(CD_LANCAMENTO), MAX(CD_LANCAMENTO) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (98601, 98602)")
         Dim lancamentos = caixa.Fields(0).Value & " AND " & caixa.Fields(1).Value
-        respostas.Start()
-        Try
-            Campo(Of TextBox)(tela, "txt_DtInicial").Text = "30/10/2025"
-            Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/10/2025"
-            tela.GetType().GetMethod("btn_ExecutarExclusao_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
-        Finally
-            respostas.Stop()
-        End Try
+        Campo(Of TextBox)(tela, "txt_DtInicial").Text = "30/10/2025"
+        Campo(Of TextBox)(tela, "txt_DtFinal").Text = "30/10/2025"
+        Clicar(tela, "btn_ExecutarExclusao_Click")
         Dim restantes = CInt(Variaveis.CnBanco.Execute("SELECT (SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_SITEF_NSU IN (986001, 986002)) + " &
                                                         "(SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (98601, 98602)) + " &
                                                         "(SELECT COUNT(*) FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 2 AND CD_LANCAMENTO BETWEEN " & lancamentos & ")").Fields(0).Value)
@@ -86,14 +97,8 @@ Public Class SitefTaxasTests
     ' imported again, its sale launched a month after its emission, adds no second entry.
     <Fact>
     Public Sub ImportacaoAgrupada_Repetida_NaoDuplicaATaxaNoCaixa()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
         Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_sitef_agrupado.txt")
         File.WriteAllLines(arquivo, {"0;SITEF", "1;1;1;20251029;R1;X;98701;987001;10000;0;9800;20251129;1;C;0;0;0;0;0;0;200", "9"})
-        Variaveis.CnBanco = New ADODB.Connection
-        Variaveis.CnBanco.Open(Conexao)
-        Variaveis.st_Status = New ToolStripStatusLabel
-        Variaveis.ErrorProvider = New ErrorProvider
-        Variaveis.Codigo_Usuario = 1
         Dim importados = " WHERE DS_OBS LIKE 'Importacao Dados Via Arquivo SITEF (" & arquivo & ")%'"
         Dim apagar = Sub()
                          Executar("DELETE FROM DBO.TBL_CONTABIL_LANCAMENTOS_CTB WHERE CD_ORIGEM = 2 AND CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS" & importados & ")")
@@ -103,30 +108,9 @@ Public Class SitefTaxasTests
                      End Sub
         apagar()
 
-        Dim respostas As New Timer With {.Interval = 50}
-        AddHandler respostas.Tick, Sub()
-                                       For Each janela As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                           If janela.Modal Then janela.DialogResult = DialogResult.Yes
-                                       Next
-                                   End Sub
-        respostas.Start()
-        Try
-            Dim tela As New frm_Importar_SITEF
-            For Each nome In {"txt_Empresa", "txt_Filial", "txt_Carteira", "txt_FormaPagamento", "txt_Carteira_Debito", "txt_Forma_Pagamento_Debito", "txt_Carteira_Diversos", "txt_Forma_Pagamento_Diversos",
-                              "txt_Conta_Corrente", "txt_Conta_Corrente_Debito", "txt_Conta_Corrente_Diversos", "txt_Historico_Contabil"}
-                Campo(Of TextBox)(tela, nome).Text = "1"
-            Next
-            Campo(Of TextBox)(tela, "txt_Conta_Contabil").Text = "3"
-            Campo(Of TextBox)(tela, "txt_Cliente").Text = "2"
-            Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
-            Campo(Of ComboBox)(tela, "cmb_AgruparLcto").SelectedIndex = 1
-            Campo(Of ComboBox)(tela, "cmb_GeraTaxasCaixaDiario").SelectedIndex = 0
-            For vez = 1 To 2
-                tela.GetType().GetMethod("btn_Executar_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, {Nothing, EventArgs.Empty})
-            Next
-        Finally
-            respostas.Stop()
-        End Try
+        Dim tela = Preencher(arquivo, 1)
+        Clicar(tela, "btn_Executar_Click")
+        Clicar(tela, "btn_Executar_Click")
         Dim caixa = CInt(Variaveis.CnBanco.Execute("SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS" & importados).Fields(0).Value)
         Dim titulos = CInt(Variaveis.CnBanco.Execute("SELECT COUNT(*) FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER" & importados).Fields(0).Value)
         apagar()
