@@ -8,6 +8,11 @@ Public Class ExtratoBancarioTests
 
     Public Sub New()
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-BR")
+        Variaveis.CnBanco = New ADODB.Connection
+        Variaveis.CnBanco.Open(Conexao)
+        Variaveis.st_Status = New ToolStripStatusLabel
+        Variaveis.ErrorProvider = New ErrorProvider
+        Variaveis.Codigo_Usuario = 1
     End Sub
 
     ' Two movements of October 2025 whose FITIDs are text: each is kept with its date, value,
@@ -20,11 +25,6 @@ Public Class ExtratoBancarioTests
             "<STMTTRN>", "<TRNTYPE>CREDIT", "<DTPOSTED>20251010", "<TRNAMT>150.25", "<FITID>ABC-2025-0001", "<CHECKNUM>0001001", "<MEMO>DEPOSITO", "</STMTTRN>",
             "<STMTTRN>", "<TRNTYPE>DEBIT", "<DTPOSTED>20251015", "<TRNAMT>-40.10", "<FITID>ABC-2025-0002", "<CHECKNUM>0001002", "<MEMO>TARIFA", "</STMTTRN>",
             "</BANKTRANLIST>", "</STMTRS>", "</STMTTRNRS>", "</BANKMSGSRSV1>", "</OFX>"})
-        Variaveis.CnBanco = New ADODB.Connection
-        Variaveis.CnBanco.Open(Conexao)
-        Variaveis.st_Status = New ToolStripStatusLabel
-        Variaveis.ErrorProvider = New ErrorProvider
-        Variaveis.Codigo_Usuario = 1
         Executar("DELETE FROM DBO.TBL_FINANCEIRO_EXTRATO_BANCARIO WHERE CD_CONTA_CORRENTE = ?", 1)
 
         Using mensagens As New FechaMensagens
@@ -71,11 +71,6 @@ Public Class ExtratoBancarioTests
     ' account, date and amount) and adds nothing.
     <Fact>
     Public Sub ImportacaoOFX_GravaValorComDecimaisEIgnoraDuplicado()
-        Variaveis.CnBanco = New ADODB.Connection
-        Variaveis.CnBanco.Open(Conexao)
-        Variaveis.st_Status = New ToolStripStatusLabel
-        Variaveis.ErrorProvider = New ErrorProvider
-        Variaveis.Codigo_Usuario = 1
         Executar("DELETE FROM DBO.TBL_FINANCEIRO_EXTRATO_BANCARIO WHERE CD_CONTA_CORRENTE = ? AND NR_DOCUMENTO = ?", 1, 9001)
         Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_extrato.ofx")
         File.WriteAllLines(arquivo, {"OFXHEADER:100", "<OFX>", "<BANKACCTFROM>", "<BANKID>001", "<ACCTID>12345-6", "</BANKACCTFROM>",
@@ -99,11 +94,6 @@ Public Class ExtratoBancarioTests
     ' record: the import ends at the end of the file and keeps the entry's date, amount and nature.
     <Fact>
     Public Sub ImportacaoRealSantander_SemRegistroFinal_TerminaNoFimDoArquivo()
-        Variaveis.CnBanco = New ADODB.Connection
-        Variaveis.CnBanco.Open(Conexao)
-        Variaveis.st_Status = New ToolStripStatusLabel
-        Variaveis.ErrorProvider = New ErrorProvider
-        Variaveis.Codigo_Usuario = 1
         Executar("DELETE FROM DBO.TBL_FINANCEIRO_EXTRATO_BANCARIO WHERE CD_CONTA_CORRENTE = ?", 1)
         Dim arquivo = Path.Combine(Path.GetTempPath(), "jalneMex_extrato.ret")
         Dim entrada = "1".PadRight(41, "0"c) & "1001002 " & "DEPOSITO".PadRight(25) & "000123150124" & "0000000000000150" & "25" & "C"
