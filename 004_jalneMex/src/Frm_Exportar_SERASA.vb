@@ -236,9 +236,9 @@ Public Class frm_Exportar_SERASA
 
                     Else
 
-                        If IsDate(Me.txt_DtFinal.Text) = False Then
+                        If IsDate(Me.txt_DtInicial.Text) = False Then
 
-                            txt_DtFinal.Text = txt_DtFinal.Text
+                            txt_DtInicial.Text = txt_DtFinal.Text
 
                         End If
 
@@ -1866,7 +1866,7 @@ Public Class frm_Exportar_SERASA
             tmp_dr_Pefin.ActiveConnection = CnBanco
             tmp_dr_Pefin.CursorLocation = CursorLocationEnum.adUseClient
 
-            Dim ArrStringRead() As String = IO.File.ReadAllLines(txt_CaminhoRetorno.Text, System.Text.Encoding.UTF7)
+            Dim ArrStringRead() As String = IO.File.ReadAllLines(txt_CaminhoRetorno.Text, System.Text.Encoding.Default)
             Dim Tronco As New TreeNode
 
             Tronco = TreeView.Nodes.Add("Informações Arquivo.")

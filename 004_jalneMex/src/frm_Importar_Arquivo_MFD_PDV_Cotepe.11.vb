@@ -411,8 +411,8 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                     Exit Sub
                 End If
 
-                If Not IsDate(txt_DtFinal.Text) Then
-                    txt_DtFinal.Text = txt_DtFinal.Text
+                If Not IsDate(txt_DtInicial.Text) Then
+                    txt_DtInicial.Text = txt_DtFinal.Text
                 End If
             Else
                 txt_DtFinal.Text = ""
@@ -531,7 +531,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
             cmb_Decimais_ICMS.Enabled = True
             cmb_ValidaProdutos.Enabled = True
             cmb_GeraTransferencia_Caixa.Enabled = True
-            cmb_Financeiro_E18.Enabled = True
+            cmb_Financeiro_E18.Enabled = (cmb_GeraFinanceiro.SelectedIndex = 1)
             btn_Importar_Arquivo_Auxiliar.Visible = False
         End If
 

@@ -13,10 +13,12 @@ Partial Public Class frm_Importar_Dados
 
         ' Imports every SGV_PEDIDO row as a new TBL_PEDIDOS order using txt_Empresa and
         ' txt_Filial, then imports its items and removes its staging rows.
+        Dim Rst As New ADODB.Recordset, Rst_Aux As ADODB.Recordset
+        Dim Rst_Itens As ADODB.Recordset = Nothing
+
         Try
 
             Dim Sql As String = String.Empty
-            Dim Rst As New ADODB.Recordset, Rst_Aux As ADODB.Recordset
 
             ' Rst_Aux is the same object as Rst, not a copy, so Rst.Fields and Rst_Aux.Fields
             ' always read the current staging row.
@@ -48,7 +50,7 @@ Partial Public Class frm_Importar_Dados
                 Dim cd_pedido As String = String.Empty
                 Dim cd_carteira As String = String.Empty
                 Dim cd_cond_pagto As String = String.Empty
-                Dim Rst_Itens As New ADODB.Recordset
+                Rst_Itens = New ADODB.Recordset
 
                 With Rst_Itens
                     .ActiveConnection = Variaveis.CnBanco
@@ -186,6 +188,16 @@ Partial Public Class frm_Importar_Dados
 
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
 
+        Finally
+
+            If Rst_Itens IsNot Nothing AndAlso Rst_Itens.State = ADODB.ObjectStateEnum.adStateOpen Then
+                Rst_Itens.Close()
+            End If
+
+            If Rst IsNot Nothing AndAlso Rst.State = ADODB.ObjectStateEnum.adStateOpen Then
+                Rst.Close()
+            End If
+
         End Try
 
     End Sub
@@ -197,10 +209,12 @@ Partial Public Class frm_Importar_Dados
     ''' </summary>
     Public Sub Importar_Bluelynx_Pedidos_Itens(ByRef nrPedidoEmp As Object, ByVal nrPedidoSgv As Object)
 
+        Dim Rst As New ADODB.Recordset, Rst_Aux As ADODB.Recordset
+        Dim Rst_Itens As ADODB.Recordset = Nothing
+
         Try
 
             Dim Sql As String = String.Empty
-            Dim Rst As New ADODB.Recordset, Rst_Aux As ADODB.Recordset
 
             Rst_Aux = Rst
 
@@ -229,7 +243,7 @@ Partial Public Class frm_Importar_Dados
                 Dim contador As Integer = 0
                 Dim codigoUnidade As String = String.Empty
                 ' One recordset is reused for every item and is closed before each reopen.
-                Dim Rst_Itens As New ADODB.Recordset
+                Rst_Itens = New ADODB.Recordset
 
                 With Rst_Itens
                     .ActiveConnection = Variaveis.CnBanco
@@ -322,6 +336,16 @@ Partial Public Class frm_Importar_Dados
 
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
 
+        Finally
+
+            If Rst_Itens IsNot Nothing AndAlso Rst_Itens.State = ADODB.ObjectStateEnum.adStateOpen Then
+                Rst_Itens.Close()
+            End If
+
+            If Rst IsNot Nothing AndAlso Rst.State = ADODB.ObjectStateEnum.adStateOpen Then
+                Rst.Close()
+            End If
+
         End Try
 
     End Sub
@@ -400,6 +424,8 @@ Partial Public Class frm_Importar_Dados
 
     Private Sub txt_SubGrupo_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_SubGrupo.Validating
 
+        Dim Rst As New ADODB.Recordset
+
         Try
 
             ' When the box holds Variaveis.txt_DescCampo, validation is skipped and the label and
@@ -413,7 +439,6 @@ Partial Public Class frm_Importar_Dados
             If IsNumeric(txt_SubGrupo.Text) Then
 
                 Dim Sql As String
-                Dim Rst As New ADODB.Recordset
 
                 Variaveis.st_Status.Text = "Aguarde... Pesquisando SubGrupo."
 
@@ -463,6 +488,7 @@ Partial Public Class frm_Importar_Dados
             End If
 
         Catch ex As Exception
+            If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
 
@@ -511,6 +537,8 @@ Partial Public Class frm_Importar_Dados
 
     Private Sub txt_Natureza_Saida_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Natureza_Saida.Validating
 
+        Dim Rst As New ADODB.Recordset
+
         Try
 
             If txt_Natureza_Saida.Text = Variaveis.txt_DescCampo Then
@@ -520,7 +548,6 @@ Partial Public Class frm_Importar_Dados
             If IsNumeric(txt_Natureza_Saida.Text) Then
 
                 Dim Sql As String
-                Dim Rst As New ADODB.Recordset
 
                 Variaveis.st_Status.Text = "Aguarde... Pesquisando Natureza."
 
@@ -570,6 +597,7 @@ Partial Public Class frm_Importar_Dados
             End If
 
         Catch ex As Exception
+            If Rst.State = ADODB.ObjectStateEnum.adStateOpen Then Rst.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
 

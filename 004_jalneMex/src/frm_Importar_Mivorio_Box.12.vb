@@ -66,14 +66,12 @@ Partial Public Class frm_Importar_Mivorio_Box
                     ' overwrite the first matching row.
                     If .RecordCount <= 0 Then
                         .AddNew()
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
 
 
-                    ' These four are assigned on both insert and update, so an existing row also
-                    ' gets DT_CADASTRO reset to Variaveis.Dt_Servidor.
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
 
                     If Registro.NR_OPERACAO = "1" Then
@@ -175,6 +173,12 @@ Partial Public Class frm_Importar_Mivorio_Box
             ' continues with the next step.
             Trata_Erros(ex.Message & vbNewLine & _
                         "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = ADODB.ObjectStateEnum.adStateOpen Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then
+                    TbGravar_Dados.CancelUpdate()
+                End If
+                TbGravar_Dados.Close()
+            End If
         End Try
 
 
@@ -223,12 +227,12 @@ Partial Public Class frm_Importar_Mivorio_Box
 
                         If .RecordCount <= 0 Then
                             .AddNew()
+                            .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                         End If
 
 
                         .Fields("CD_USUARIO").Value = 0
                         .Fields("CD_USUARIOAT").Value = 0
-                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                         .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
 
                         If Registro.NR_OPERACAO = "1" Then
@@ -316,6 +320,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbNewLine & _
                         "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
@@ -362,12 +370,12 @@ Partial Public Class frm_Importar_Mivorio_Box
 
                     If .RecordCount <= 0 Then
                         .AddNew()
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
 
 
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
 
                     ' CD_CARTEIRA and VL_PARCELA_MOEDA are written only to the billing table, so
@@ -414,6 +422,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbNewLine & _
                         "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try

@@ -55,13 +55,13 @@ Partial Public Class frm_Importar_Mivorio_Box
                     ' A found row is edited in place; otherwise AddNew starts a new one. Each item
                     ' reopens the query after the previous Update, so a duplicate CD_MATERIAL in
                     ' the list updates the row the first copy saved.
-                    If .RecordCount <= 0 Then .AddNew()
+                    If .RecordCount <= 0 Then
+                        .AddNew()
+                        .Fields("DT_CADASTRO").Value = Dt_Servidor
+                    End If
                     .Fields("CD_MATERIAL").Value = item.CD_MATERIAL
-                    ' These four columns are overwritten on updates as well as inserts, so an
-                    ' updated row gets user 0 and the server date in both date fields.
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Dt_Servidor
 
                     ' Blank or whitespace-only values skip the write, so an existing row keeps its
@@ -123,7 +123,7 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If Trim(item.VL_MINIMO_RETENCAO_INSS) <> "" Then .Fields("VL_MINIMO_RETENCAO_INSS").Value = CDbl(item.VL_MINIMO_RETENCAO_INSS)
                     If Trim(item.VL_MINIMO_RETENCAO_INSS_PF) <> "" Then .Fields("VL_MINIMO_RETENCAO_INSS_PF").Value = CDbl(item.VL_MINIMO_RETENCAO_INSS_PF)
                     If Trim(item.VL_MINIMO_RETENCAO_ISS) <> "" Then .Fields("VL_MINIMO_RETENCAO_ISS").Value = CDbl(item.VL_MINIMO_RETENCAO_ISS)
-                    If Trim(item.VL_MINIMO_RETENCAO_IRRF) <> "" Then .Fields("VL_MINIMO_RETENCAO_ISS_PF").Value = CDbl(item.VL_MINIMO_RETENCAO_IRRF)
+                    If Trim(item.VL_MINIMO_RETENCAO_ISS_PF) <> "" Then .Fields("VL_MINIMO_RETENCAO_ISS_PF").Value = CDbl(item.VL_MINIMO_RETENCAO_ISS_PF)
                     If Trim(item.VL_MINIMO_RETENCAO_IRRF) <> "" Then .Fields("VL_MINIMO_RETENCAO_IRRF").Value = CDbl(item.VL_MINIMO_RETENCAO_IRRF)
 
                     If Trim(item.VL_MINIMO_RETENCAO_IRRF_PF) <> "" Then .Fields("VL_MINIMO_RETENCAO_IRRF_PF").Value = CDbl(item.VL_MINIMO_RETENCAO_IRRF_PF)
@@ -159,6 +159,10 @@ Partial Public Class frm_Importar_Mivorio_Box
         Catch ex As Exception
             ' Any failure stops the remaining items. Rows already updated stay saved.
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Name)
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = ObjectStateEnum.adStateOpen Then
+                If TbGravar_Dados.EditMode <> EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
         End Try
     End Sub
     ''' <summary>
@@ -200,6 +204,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             End With
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Name)
         End Try
     End Sub

@@ -48,14 +48,12 @@ Partial Public Class frm_Importar_Mivorio_Box
                     ' in place.
                     If .RecordCount <= 0 Then
                         .AddNew()
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
 
                     .Fields("CD_GENERO").Value = item_grupos.CD_GENERO
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    ' DT_CADASTRO is rewritten on every save, so after an update it equals
-                    ' DT_ATUALIZACAO.
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_GENERO").Value = item_grupos.DS_GENERO
                     ' Trim turns Nothing into an empty string, so a blank or missing note leaves
@@ -76,6 +74,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
 
@@ -167,6 +169,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
 
@@ -227,6 +233,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
 
@@ -267,11 +277,11 @@ Partial Public Class frm_Importar_Mivorio_Box
                         ' to an identity column. Existing rows keep their key and get the other
                         ' fields overwritten.
                         .Fields("CD_CLASSIFICACAO").Value = item_grupos.CD_CLASSIFICACAO
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
 
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_CLASSIFICACAO").Value = item_grupos.DS_CLASSIFICACAO
 
@@ -297,6 +307,14 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
+            Try
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_MATERIAIS_CLASSIFICACAO OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
 
@@ -355,6 +373,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
 
@@ -425,6 +447,10 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
 
@@ -466,11 +492,11 @@ Partial Public Class frm_Importar_Mivorio_Box
                         ' CD_SERIE is set only on insert, since an existing identity value cannot
                         ' be updated.
                         .Fields("CD_SERIE").Value = item_grupos.CD_SERIE
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
 
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_SERIE").Value = item_grupos.DS_SERIE
 
@@ -515,6 +541,14 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbGravar_Dados = Nothing
 
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
+            Try
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
 

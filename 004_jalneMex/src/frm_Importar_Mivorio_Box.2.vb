@@ -125,8 +125,9 @@ Partial Public Class frm_Importar_Mivorio_Box
             ' Chain of lookups: the branch gives the accounting office entity, that entity gives
             ' the office CNPJ, and the branch view gives the company CNPJ.
             If Not IsNumeric(Busca_Campo_Tabela(Me.Name, "CD_ENTIDADE_ESCRITORIO_CTB", "TBL_EMPRESAS_FILIAIS", "CD_FILIAL = " & Codigo_Filial)) Then
-                MsgBox("Atenção! Escritório de Contábilidade não configurado no cadastro da filial corrente.", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title)
+                MsgBox("Atenção! Escritório de Contábilidade não configurado no cadastro da filial corrente.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 Me.Close()
+                Exit Sub
             Else
                 Cd_Entidade_Escritorio = Busca_Campo_Tabela(Me.Name, "CD_ENTIDADE_ESCRITORIO_CTB", "TBL_EMPRESAS_FILIAIS", "CD_FILIAL = " & Codigo_Filial)
                 Cnpj_Escritorio_Mivorio = Busca_Campo_Tabela(Me.Name, "NR_CPFCNPJ", "TBL_ENTIDADES", "CD_ENTIDADE = " & Cd_Entidade_Escritorio)
@@ -369,6 +370,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
         End Try
 
@@ -429,6 +431,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
         End Try
 
@@ -506,6 +509,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
         End Try
 

@@ -42,13 +42,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .RecordCount <= 0 Then
                         .AddNew()
                         .Fields("CD_VEICULO").Value = Veiculos.CD_VEICULO
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
-                    ' Author fields become 0 on both insert and update, and DT_CADASTRO is reset
-                    ' to the server date as well. Re-running the import therefore replaces the
-                    ' creation date.
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_VEICULO").Value = Veiculos.DS_VEICULO
 
@@ -73,6 +70,14 @@ Partial Public Class frm_Importar_Mivorio_Box
 
             TbGravar_Dados = Nothing
         Catch ex As Exception
+            Try
+                If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                    If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                    TbGravar_Dados.Close()
+                End If
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_ENTIDADES_VEICULOS OFF")
+            Catch
+            End Try
             ' Errors are reported with the method name and not rethrown, so the caller carries on
             ' with its next step.
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
@@ -129,6 +134,14 @@ Partial Public Class frm_Importar_Mivorio_Box
 
             TbGravar_Dados = Nothing
         Catch ex As Exception
+            Try
+                If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                    If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                    TbGravar_Dados.Close()
+                End If
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_USUARIOS OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         Finally
 
@@ -164,10 +177,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .RecordCount <= 0 Then
                         .AddNew()
                         .Fields("CD_CARTEIRA").Value = Carteira.CD_CARTEIRA
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_CARTEIRA").Value = Carteira.DS_CARTEIRA
                     .Fields("DS_ABREVIACAO").Value = Carteira.DS_ABREVIACAO
@@ -194,6 +207,14 @@ Partial Public Class frm_Importar_Mivorio_Box
 
             TbGravar_Dados = Nothing
         Catch ex As Exception
+            Try
+                If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                    If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                    TbGravar_Dados.Close()
+                End If
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_FINANCEIRO_CARTEIRA OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         Finally
 
@@ -229,10 +250,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .RecordCount <= 0 Then
                         .AddNew()
                         .Fields("CD_FORMA_PAGAMENTO").Value = FormaPagamento.CD_FORMA_PAGAMENTO
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("DS_FORMA_PAGAMENTO").Value = FormaPagamento.DS_FORMA_PAGAMENTO
                     .Fields("DS_ABREVIACAO").Value = FormaPagamento.DS_ABREVIACAO
@@ -262,6 +283,14 @@ Partial Public Class frm_Importar_Mivorio_Box
 
             TbGravar_Dados = Nothing
         Catch ex As Exception
+            Try
+                If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                    If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                    TbGravar_Dados.Close()
+                End If
+                Variaveis.CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         Finally
 
@@ -314,6 +343,10 @@ Partial Public Class frm_Importar_Mivorio_Box
 
             TbGravar_Dados = Nothing
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         Finally
 

@@ -33,13 +33,11 @@ Partial Public Class frm_Importar_Mivorio_Box
                     If .RecordCount <= 0 Then
                         .AddNew()
                         .Fields("CD_ENTIDADE").Value = PL_Entidade.CD_ENTIDADE
+                        .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     End If
                     ' Imported rows always get 0 in both user columns, on insert and on update.
                     .Fields("CD_USUARIO").Value = 0
                     .Fields("CD_USUARIOAT").Value = 0
-                    ' Both dates get the server date on insert and on update alike, so an existing
-                    ' entity's DT_CADASTRO is replaced as well.
-                    .Fields("DT_CADASTRO").Value = Variaveis.Dt_Servidor
                     .Fields("DT_ATUALIZACAO").Value = Variaveis.Dt_Servidor
                     .Fields("CD_CIDADE").Value = PL_Entidade.CD_CIDADE
                     .Fields("CD_FILIAL").Value = PL_Entidade.CD_FILIAL
@@ -85,9 +83,15 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
-            ' Any exception lands here, including a Nothing list in For Each. The close and the
-            ' statements after the loop are then skipped, and TbGravar_Dados stays open until the
-            ' next Gravar_ method replaces it.
+            ' Any exception lands here, including a Nothing list in For Each.
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
+            Try
+                CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_ENTIDADES OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -147,6 +151,14 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
+            Try
+                CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE_COMPLEMENTAR OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -186,6 +198,14 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
+            Try
+                CnBanco.Execute("SET IDENTITY_INSERT DBO.TBL_TRANSPORTES_CONHECIMENTO_FRETE_COMPLEMENTAR_VALORES OFF")
+            Catch
+            End Try
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -228,6 +248,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -267,6 +291,10 @@ Partial Public Class frm_Importar_Mivorio_Box
                 TbGravar_Dados = Nothing
             End With
         Catch ex As Exception
+            If TbGravar_Dados IsNot Nothing AndAlso TbGravar_Dados.State = 1 Then
+                If TbGravar_Dados.EditMode <> ADODB.EditModeEnum.adEditNone Then TbGravar_Dados.CancelUpdate()
+                TbGravar_Dados.Close()
+            End If
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub

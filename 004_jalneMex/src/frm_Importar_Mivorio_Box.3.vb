@@ -28,6 +28,8 @@ Partial Public Class frm_Importar_Mivorio_Box
                 cItens = cItens & ItemCli.CD_FORMA_PAGAMENTO & ","
             Next
 
+            If Len(cItens) = 0 Then Exit Sub
+
             ' Drops the trailing comma left by the loop, e.g. codes 1, 4, 7 build "1,4,7," and
             ' become "1,4,7" for the IN clause.
             cItens = Mid(cItens, 1, Len(cItens) - 1)
@@ -72,6 +74,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             ' The list keeps whatever rows were added before the error, so a failed load can leave
             ' it partially filled.
             Call Trata_Erros(ex.Message & vbNewLine &
@@ -201,6 +204,9 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then
+                TbPesquisa_Dados.Close()
+            End If
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
@@ -258,6 +264,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
@@ -310,6 +317,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
@@ -362,6 +370,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
@@ -415,6 +424,7 @@ Partial Public Class frm_Importar_Mivorio_Box
             TbPesquisa_Dados = Nothing
 
         Catch ex As Exception
+            If TbPesquisa_Dados IsNot Nothing AndAlso TbPesquisa_Dados.State = 1 Then TbPesquisa_Dados.Close()
             Call Trata_Erros(ex.Message & vbNewLine &
                              "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try

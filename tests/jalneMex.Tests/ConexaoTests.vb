@@ -171,7 +171,7 @@ Public Class ConexaoTests
         IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp")) ' the ERP's folder, where the import logs the notes it refuses
         Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_md.txt")
         IO.File.WriteAllLines(arquivo, {
-            Colunas("H", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1.102", 52, "12/11/2026", 62, "10/11/2026", 72, "10/12/2026", 82, "0000000000100", 162, "Normal              "}),
+            Colunas("H", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1.102", 52, "12/11/2026", 62, "10/11/2026", 72, "10/12/2026", 82, "0000000000100", 95, "50", 162, "Normal              "}),
             Colunas("I", {2, "     ", 7, "9191      ", 17, "1    ", 22, " ", 23, "19191919000191", 37, "1    ", 42, "00009191", 65, "00200", 70, "000000000010000", 90, "0000000000100", 105, "0000000000018", 195, "0000000000100", 240, "1.102", 285, "1", 300, "ITEM CONTROLAVEL".PadRight(40)})})
         Try
             Using mensagens As New FechaMensagens
@@ -196,6 +196,8 @@ Public Class ConexaoTests
             Assert.Equal(9191, CInt(nota.Fields("CD_MATERIAL").Value))
             Assert.Equal(2D, CDec(nota.Fields("NR_QUANTIDADE").Value))
             Assert.Equal(50D, CDec(nota.Fields("VL_UNITARIO").Value))
+            ' The header's total, 13 integer digits and 2 decimals, is the payable's value.
+            Assert.Equal(100.5D, CDec(Variaveis.CnBanco.Execute("SELECT VL_TITULO FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_FORNECEDOR = 9191").Fields("VL_TITULO").Value))
         Finally
             Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_MATERIAL = ?", 9191)
             Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_PARCELAS WHERE CD_ENTRADA IN (SELECT CD_ENTRADA FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR = ?)", 9191)
@@ -209,7 +211,9 @@ Public Class ConexaoTests
 
     ' The SPED's partners and notes: the partner (0150) is written from its CNPJ, the entry note it
     ' supplied (C100, entrada, third party's) is written, and, once the file is read, the partner's
-    ' last purchase is that note's date and total.
+    ' last purchase is that note's date and total. The note's complementary information (C110) before
+    ' its items does not end the note, and its item (C170), without a complementary description as
+    ' most are, is written under it.
     <Fact>
     Public Sub ImportarSped_GravaParceiroENotaECalculaUltimaCompra()
         Dim sessao = ConexaoTests.Sessao("frm_Importar_SPED", "01/11/2026 a 30/11/2026")
@@ -219,7 +223,10 @@ Public Class ConexaoTests
         IO.File.WriteAllLines(arquivo, {"|0000|015|0|01112026|30112026|EMPRESA PADRAO LTDA|11222333000181||SP|110042490114|3550308|||A|1|",
                                         "|0150|9192|FORNECEDOR SPED|1058|19192919000192||110042490115|3550308||RUA A|10||CENTRO|",
                                         "|C100|0|1|9192|55|00|1|9192|35261119192919000192550010000091921000091920|10112026|12112026|150,00|0|0,00|0,00|150,00|9|0,00|0,00|0,00|150,00|27,00|0,00|0,00|0,00|0,00|0,00|0,00|0,00|",
-                                        "|C990|3|", "|9999|4|"}, Text.Encoding.GetEncoding("ISO-8859-1"))
+                                        "|C110|1|PEDIDO 9192|",
+                                        "|C170|1|9193||2|UN|100,00|0,00|0|000|1102||100,00|18,00|18,00|0,00|0,00|0,00|0|||0,00|0,00|0,00|50|0,00|0,00|||0,00|50|0,00|0,00|||0,00||0|",
+                                        "|C990|5|", "|9999|6|"}, Text.Encoding.GetEncoding("ISO-8859-1"))
+        Dim notas = "SELECT CD_ENTRADA FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR IN (SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = 9192)"
         Try
             Using mensagens As New FechaMensagens
                 sessao.Conectar()
@@ -240,7 +247,13 @@ Public Class ConexaoTests
             Assert.Equal(9192, CInt(parceiro.Fields("NR_DOCUMENTO").Value))
             Assert.Equal(New Date(2026, 11, 10), CDate(parceiro.Fields("DT_ULTIMA_COMPRA").Value))
             Assert.Equal(150D, CDec(parceiro.Fields("VL_ULTIMA_COMPRA").Value))
+            Dim item = Variaveis.CnBanco.Execute("SELECT CD_ITEM, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (" & notas & ")")
+            Assert.False(item.EOF)
+            Assert.Equal(1, CInt(item.Fields("CD_ITEM").Value))
+            Assert.Equal(50D, CDec(item.Fields("VL_UNITARIO").Value))
+            Assert.Equal(100D, CDec(item.Fields("VL_TOTAL").Value))
         Finally
+            Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA_ITENS WHERE CD_ENTRADA IN (" & notas & ")")
             Executar("DELETE FROM DBO.TBL_COMPRAS_NOTAFISCAL_ENTRADA WHERE CD_FORNECEDOR IN (SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?)", 9192)
             Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_IMPORTACAO = ?", 9192)
             Executar("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_SERIE = ?", 9192)
@@ -307,20 +320,22 @@ Public Class ConexaoTests
 
     ' LANÇAMENTOS DIÁRIOS: a customer line (A) of a document no entity has registers the customer
     ' and gives it an account of company 1's customer range and classification; its entry line (C)
-    ' is stored on the cash account with its value and date.
+    ' is stored on the cash account with its value and date. A customer whose CPF is written with its
+    ' dots and dash (14 characters) is registered under the CPF mask, not the CNPJ one.
     <Fact>
     Public Sub ImportarLancamentosDiarios_ClienteNovo_GravaContaContabilELancamento()
         Dim sessao = ConexaoTests.Sessao("frm_Importar_Dados", "01/11/2026 a 30/11/2026")
         Variaveis.CnBanco = sessao.CnBanco_Principal
         Dim limpar = Sub()
                          Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO = ?", 973201)
-                         Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE NR_CPFCNPJ = ?", "97.320.320/0001-00")
-                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ = ?", "97.320.320/0001-00")
+                         Executar("DELETE FROM DBO.TBL_CONTABIL_PLANO_CONTAS WHERE NR_CPFCNPJ = ? OR DS_CONTA = ?", "97.320.320/0001-00", "CLIENTE LD 9733")
+                         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE NR_CPFCNPJ = ? OR DS_ENTIDADE = ?", "97.320.320/0001-00", "CLIENTE LD 9733")
                      End Sub
         limpar()
         Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_lancamentos_diarios.txt")
         IO.File.WriteAllLines(arquivo, {"A|CLIENTE LD 9732|LD 9732|97320320000100|01001000|3550308|RUA LD|12||CENTRO|ISENTO||11|33334444|ld@x.com",
-                                        "C|97320320000100|1|1|20261110|20261110|150,75||1||973201|ENTRADA LD"})
+                                        "C|97320320000100|1|1|20261110|20261110|150,75||1||973201|ENTRADA LD",
+                                        "A|CLIENTE LD 9733|LD 9733|973.320.321-09|01001000|3550308|RUA LD|12||CENTRO|ISENTO||11|33334444|ld@x.com"})
         Try
             Using mensagens As New FechaMensagens
                 sessao.Conectar()
@@ -342,6 +357,7 @@ Public Class ConexaoTests
             Assert.Equal(150.75D, CDec(lancamento.Fields("VL_ENTRADA").Value))
             Assert.Equal(#11/10/2026#, CDate(lancamento.Fields("DT_LANCAMENTO").Value))
             Assert.Equal("CLIENTE LD 9732", CStr(lancamento.Fields("DS_ENTIDADE").Value))
+            Assert.Equal("973.320.321-09", CStr(Variaveis.CnBanco.Execute("SELECT NR_CPFCNPJ FROM DBO.TBL_ENTIDADES WHERE DS_ENTIDADE = 'CLIENTE LD 9733'").Fields(0).Value))
         Finally
             limpar()
         End Try
@@ -396,6 +412,12 @@ Public Class ConexaoTests
                 Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
                 Dim nos = Campo(Of TreeView)(tela, "TreeView").Nodes.Cast(Of TreeNode)().Select(Function(no) no.Text).ToList()
                 Assert.True(nos.Any(Function(no) no.StartsWith("Arquivo Importado: ")), String.Join(" | ", nos.Concat(mensagens.Textos)))
+                ' Imported again, the reduction Z already stored still matches the items' gross total.
+                Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = IO.Path.Combine(pasta, "ArquivosImportados", "cotepe.txt")
+                Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
+                nos = Campo(Of TreeView)(tela, "TreeView").Nodes.Cast(Of TreeNode)().Select(Function(no) no.Text).ToList()
+                Assert.True(nos.Any(Function(no) no.StartsWith("Arquivo Importado: ")), String.Join(" | ", nos.Concat(mensagens.Textos)))
+                Assert.DoesNotContain(nos, Function(no) no.Contains("está diferente"))
                 tela.Close()
                 sessao.frm_Pai_Principal.Close()
             End Using
