@@ -18,6 +18,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
         ' The name is set before the Try so that the start entry and any error entry from the
         ' Catch go to the same log.
         Variaveis.Ds_Nome_Arquivo_Log = "NFOE_Exp_" + TimeString + "_.txt"
+        Dim RS_Retorno_OUTRAS_ENTRADAS As ADODB.Recordset = Nothing
 
         Try
 
@@ -89,7 +90,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Call Loading_Inicia()
 
             Dim INSTRUCAO_SQL As String
-            Dim RS_Retorno_OUTRAS_ENTRADAS As New ADODB.Recordset
+            RS_Retorno_OUTRAS_ENTRADAS = New ADODB.Recordset
             RS_Retorno_OUTRAS_ENTRADAS.ActiveConnection = Variaveis.CnBanco
             ' A client-side cursor makes ADO build a static copy of the result, so RecordCount
             ' below holds the real row count instead of -1; the dynamic cursor type asked for in
@@ -169,6 +170,12 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Catch ex As Exception
 
+            If RS_Retorno_OUTRAS_ENTRADAS IsNot Nothing Then
+                If RS_Retorno_OUTRAS_ENTRADAS.State <> ObjectStateEnum.adStateClosed Then RS_Retorno_OUTRAS_ENTRADAS.Close()
+                RS_Retorno_OUTRAS_ENTRADAS = Nothing
+                Call Loading_Fim()
+            End If
+
             ' Any exception, including one raised for a single record inside the loop, ends the
             ' whole run here, and records after the failing one are not sent.
             t_fimArquivo = Now()
@@ -197,6 +204,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     Private Sub Gerar_Arquivo_Entradas_Compras(ByVal Comando As Long)
 
         Variaveis.Ds_Nome_Arquivo_Log = "NFE_Exp_" + TimeString + "_.txt"
+        Dim RS_Retorno_Compras As ADODB.Recordset = Nothing
 
         Try
 
@@ -255,7 +263,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             Call Loading_Inicia()
 
-            Dim RS_Retorno_Compras As New ADODB.Recordset
+            RS_Retorno_Compras = New ADODB.Recordset
             RS_Retorno_Compras.ActiveConnection = Variaveis.CnBanco
             RS_Retorno_Compras.CursorLocation = CursorLocationEnum.adUseClient
             ' The sending order follows the entry date.
@@ -314,6 +322,12 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Catch ex As Exception
 
+            If RS_Retorno_Compras IsNot Nothing Then
+                If RS_Retorno_Compras.State <> ObjectStateEnum.adStateClosed Then RS_Retorno_Compras.Close()
+                RS_Retorno_Compras = Nothing
+                Call Loading_Fim()
+            End If
+
             t_fimArquivo = Now()
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim t_DecorridoEmMinutos As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
@@ -340,6 +354,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     Private Sub Gerar_Arquivo_Pessoa_Conta_Ctb_Cliente()
 
         Variaveis.Ds_Nome_Arquivo_Log = "CTB_CLI_Exp_" + TimeString + "_.txt"
+        Dim RS_Retorno_Promocoes As ADODB.Recordset = Nothing
 
         Try
 
@@ -385,7 +400,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Call Loading_Inicia()
 
             Dim INSTRUCAO_SQL As String
-            Dim RS_Retorno_Promocoes As New ADODB.Recordset
+            RS_Retorno_Promocoes = New ADODB.Recordset
             RS_Retorno_Promocoes.ActiveConnection = Variaveis.CnBanco
             RS_Retorno_Promocoes.CursorLocation = CursorLocationEnum.adUseClient
 
@@ -445,6 +460,12 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Catch ex As Exception
 
+            If RS_Retorno_Promocoes IsNot Nothing Then
+                If RS_Retorno_Promocoes.State <> ObjectStateEnum.adStateClosed Then RS_Retorno_Promocoes.Close()
+                RS_Retorno_Promocoes = Nothing
+                Call Loading_Fim()
+            End If
+
             t_fimArquivo = Now()
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim t_DecorridoEmMinutos As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
@@ -467,6 +488,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     Private Sub Gerar_Arquivo_Pessoa_Conta_Ctb_Fornecedor()
 
         Variaveis.Ds_Nome_Arquivo_Log = "CTB_FOR_Exp_" + TimeString + "_.txt"
+        Dim RS_Retorno_Promocoes As ADODB.Recordset = Nothing
 
         Try
 
@@ -512,7 +534,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Call Loading_Inicia()
 
             Dim INSTRUCAO_SQL As String
-            Dim RS_Retorno_Promocoes As New ADODB.Recordset
+            RS_Retorno_Promocoes = New ADODB.Recordset
             RS_Retorno_Promocoes.ActiveConnection = Variaveis.CnBanco
             RS_Retorno_Promocoes.CursorLocation = CursorLocationEnum.adUseClient
 
@@ -564,6 +586,12 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Call Loading_Fim()
 
         Catch ex As Exception
+
+            If RS_Retorno_Promocoes IsNot Nothing Then
+                If RS_Retorno_Promocoes.State <> ObjectStateEnum.adStateClosed Then RS_Retorno_Promocoes.Close()
+                RS_Retorno_Promocoes = Nothing
+                Call Loading_Fim()
+            End If
 
             t_fimArquivo = Now()
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
