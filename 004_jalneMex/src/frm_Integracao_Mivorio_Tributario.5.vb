@@ -18,6 +18,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
     Private Sub Gerar_Arquivo_SPED_1600()
 
+        Dim Tabela As ADODB.Recordset = Nothing
+
         Try
 
             If MsgBox("Confirma Integração Registro SPED 1600 ?", vbYesNo + vbQuestion, My.Application.Info.Title) = vbNo Then Exit Sub
@@ -67,7 +69,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             Dim cmd As String
 
-            Dim Tabela As New ADODB.Recordset
+            Tabela = New ADODB.Recordset
             Tabela.ActiveConnection = CnBanco
             ' A client-side cursor makes RecordCount return the real row count. The progress bar
             ' maximum and the empty check below depend on it.
@@ -158,6 +160,10 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Tabela = Nothing
 
         Catch EX As Exception
+
+            If Tabela IsNot Nothing AndAlso Tabela.State <> CInt(ObjectStateEnum.adStateClosed) Then Tabela.Close()
+            Tabela = Nothing
+            Call Loading_Fim()
 
             '----------------------------------------------
             t_fimArquivo = Now
@@ -295,9 +301,9 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                 codigosMateriais.AddRange(codigosMateriaisParticipacao)
             End If
 
-            ' Rebuilt from listaInventario alone, so codigosMateriais holds exactly the distinct
-            ' materials that passed the stock and cost filter.
-            codigosMateriais = listaInventario.Select(Function(x) x.CodigoMaterial).Distinct().ToList()
+            ' Made distinct again, so codigosMateriais holds each material that passed the stock and
+            ' cost filter, plus the H020 participation materials, only once.
+            codigosMateriais = codigosMateriais.Distinct().ToList()
 
             Dim listaProduto As New List(Of IntegracaoTributarioProdutoInventario)
 
