@@ -11,7 +11,9 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
     Private Sub BlocoK_Consumo_Especifico()
 
-        Ds_Nome_Arquivo_Log = "Bloco_k_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "Bloco_k_" & Replace(TimeString, ":", "") & "_.txt"
+
+        Dim rs As ADODB.Recordset = Nothing
 
         Try
             If MsgBox("Confirma Integração Consumo Específico?", vbYesNo + vbQuestion, My.Application.Info.Title) = vbNo Then
@@ -52,7 +54,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             Loading_Inicia()
 
-            Dim rs As New ADODB.Recordset
+            rs = New ADODB.Recordset
             Dim ds_comando As String
 
             With rs
@@ -139,6 +141,11 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Loading_Fim()
 
         Catch ex As Exception
+            If rs IsNot Nothing Then
+                If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+                rs = Nothing
+                Loading_Fim()
+            End If
             ' Any error, including one partway through the loop, stops the remaining rows. Rows
             ' already sent by earlier calls are not undone here.
             t_fimArquivo = Now
@@ -155,7 +162,9 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
     Private Sub BlocoK_Estoque_Escriturado()
 
-        Ds_Nome_Arquivo_Log = "Bloco_k_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "Bloco_k_" & Replace(TimeString, ":", "") & "_.txt"
+
+        Dim rs As ADODB.Recordset = Nothing
 
         Try
             If MsgBox("Confirma Integração Estoque Escriturado ?", vbYesNo + vbQuestion, My.Application.Info.Title) = vbNo Then
@@ -264,7 +273,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Comando_Parametrizado(ds_insert_estoque.ToString, txt_Filial.Text, txt_Empresa.Text).Execute()
 
 
-            Dim rs As New ADODB.Recordset
+            rs = New ADODB.Recordset
             Dim ds_comando As String
 
             With rs
@@ -332,6 +341,11 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Loading_Fim()
 
         Catch ex As Exception
+            If rs IsNot Nothing Then
+                If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+                rs = Nothing
+                Loading_Fim()
+            End If
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim tempoExecucaoArquivo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") + " minutos e " + t_diferencaArquivo.TotalSeconds.ToString("0.000000") + " segundos"
@@ -343,7 +357,9 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
     Private Sub BlocoK_Fracionamento_Mov_Interna()
 
-        Ds_Nome_Arquivo_Log = "Bloco_k_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "Bloco_k_" & Replace(TimeString, ":", "") & "_.txt"
+
+        Dim rs As ADODB.Recordset = Nothing
 
         Try
             If MsgBox("Confirma Integração Fracionamento/Mov.Interna ?", vbYesNo + vbQuestion, My.Application.Info.Title) = vbNo Then
@@ -380,7 +396,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             Loading_Inicia()
 
-            Dim rs As New ADODB.Recordset
+            rs = New ADODB.Recordset
             Dim ds_comando As String
 
             With rs
@@ -456,6 +472,11 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Loading_Fim()
 
         Catch ex As Exception
+            If rs IsNot Nothing Then
+                If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
+                rs = Nothing
+                Loading_Fim()
+            End If
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim tempoExecucaoArquivo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") + " minutos e " + t_diferencaArquivo.TotalSeconds.ToString("0.000000") + " segundos"
