@@ -18,6 +18,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
         ' Each run writes to its own log file, named with the time of day it started.
         Ds_Nome_Arquivo_Log = "Bloco_k_" & TimeString & "_.txt"
 
+        Dim Recordset As Recordset = Nothing
+
         Try
 
             ' Answering No returns before any log file is started.
@@ -53,7 +55,6 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Loading_Inicia()
 
             Dim Sql As String
-            Dim Recordset As Recordset
 
             Recordset = New Recordset
             With Recordset
@@ -149,7 +150,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                     Recordset.MoveNext()
                 End While
                 ' Consumption (K235) is sent only after every produced row, and only when the K230
-                ' query returned rows. It handles its own errors and shared fields, so it resets
+                ' query returned rows. It logs its own errors before passing them on, and it resets
                 ' Ds_Nome_Arquivo_Log, t_inicioArquivo, Nr_Registro and the progress bar. An error
                 ' raised here after that point is logged under the consumption file name and start
                 ' time.
@@ -162,8 +163,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             End If
 
 
-            ' This is reached only when no exception occurs. The catch blocks log the error but do
-            ' not close the recordset or call Loading_Fim.
+            ' This is reached only when no exception occurs. On an exception, the catch block logs
+            ' the error, closes the recordset and calls Loading_Fim.
             Recordset.Close()
             Recordset = Nothing
 
@@ -178,6 +179,12 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Dim Tempo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
 
             Gravar_Log_Exportacao(True, Ds_Nome_Arquivo_Log, TreeView, ex.Message, System.Reflection.MethodBase.GetCurrentMethod().Name, "Inicio: " & t_inicioArquivo.ToString() & "  Fim: " & t_fimArquivo.ToString() & " Tempo Decorido: " & Tempo, False)
+
+            If Recordset IsNot Nothing Then
+                If Recordset.State = ObjectStateEnum.adStateOpen Then Recordset.Close()
+                Recordset = Nothing
+                Loading_Fim()
+            End If
         End Try
 
     End Sub
@@ -190,6 +197,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Sub BlocoK_Ordem_Producao_Consumo()
         Ds_Nome_Arquivo_Log = "Bloco_k_consumo" & TimeString & "_.txt"
+
+        Dim Recordset As Recordset = Nothing
 
         Try
             frm_Chamou = Me.Name
@@ -209,7 +218,6 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Application.DoEvents()
 
             Dim Sql As String
-            Dim Recordset As Recordset
 
             Recordset = New Recordset
             With Recordset
@@ -274,13 +282,17 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
                     ' A missing substitute is sent as 0, not as null.
                     If Not IsDBNull(Recordset.Fields("CD_ITEM_SUBSTITUTO").Value) Then
-                        integracaoConsumo.Cod_Material_Substituto = Recordset.Fields("CD_ITEM_SUBSTITUTO").Value
+                        If Me.integrarProdutoPorReferencia = False Then
+                            integracaoConsumo.Cod_Material_Substituto = Recordset.Fields("CD_ITEM_SUBSTITUTO").Value
+                        Else
+                            integracaoConsumo.Cod_Material_Substituto = retornarValorConsulta(Of Integer)(String.Format("SELECT CD_REFERENCIA FROM TBL_MATERIAIS WHERE CD_MATERIAL = {0}", Recordset.Fields("CD_ITEM_SUBSTITUTO").Value), 0, False)
+                        End If
                     Else
                         integracaoConsumo.Cod_Material_Substituto = 0
                     End If
 
                     parametros.IntegracaoConsumo = integracaoConsumo
-                    ' When the reference flag is on, both codes were already replaced by
+                    ' When the reference flag is on, all codes were already replaced by
                     ' CD_REFERENCIA above, and False is passed here.
                     Integracao_Mivorio_Tributario.BlocoK_Ordem_Producao_Consumo(parametros, False)
 
@@ -306,6 +318,13 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Dim Tempo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
 
             Gravar_Log_Exportacao(True, Ds_Nome_Arquivo_Log, TreeView, ex.Message, System.Reflection.MethodBase.GetCurrentMethod().Name, "Inicio: " & t_inicioArquivo.ToString() & "  Fim: " & t_fimArquivo.ToString() & " Tempo Decorido: " & Tempo, False)
+
+            If Recordset IsNot Nothing Then
+                If Recordset.State = ObjectStateEnum.adStateOpen Then Recordset.Close()
+                Recordset = Nothing
+                Loading_Fim()
+            End If
+            Throw
         End Try
 
     End Sub
@@ -317,6 +336,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Sub BlocoK_Ordem_Producao_Terceiros()
         Ds_Nome_Arquivo_Log = "Bloco_k_" & TimeString & "_.txt"
+
+        Dim Recordset As Recordset = Nothing
 
         Try
 
@@ -353,7 +374,6 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Application.DoEvents()
 
             Dim Sql As String
-            Dim Recordset As Recordset
 
             Recordset = New Recordset
             With Recordset
@@ -437,6 +457,12 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Dim Tempo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
 
             Gravar_Log_Exportacao(True, Ds_Nome_Arquivo_Log, TreeView, ex.Message, System.Reflection.MethodBase.GetCurrentMethod().Name, "Inicio: " & t_inicioArquivo.ToString() & "  Fim: " & t_fimArquivo.ToString() & " Tempo Decorido: " & Tempo, False)
+
+            If Recordset IsNot Nothing Then
+                If Recordset.State = ObjectStateEnum.adStateOpen Then Recordset.Close()
+                Recordset = Nothing
+                Loading_Fim()
+            End If
         End Try
 
     End Sub
