@@ -15,6 +15,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Sub BlocoK_Ordem_Producao_Terceiros_Consumo()
         Variaveis.Ds_Nome_Arquivo_Log = "Bloco_k_consumo" & TimeString & "_.txt"
+        Dim db_Local As New ADODB.Recordset
 
         Try
             Variaveis.frm_Chamou = Me.Name
@@ -37,7 +38,6 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Variaveis.st_Status.Text = "Aguarde... Verificando Dados Para Integração."
             Application.DoEvents()
 
-            Dim db_Local As New ADODB.Recordset
             Dim tSQL As String
 
             db_Local.ActiveConnection = Variaveis.CnBanco
@@ -126,6 +126,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Call Procedures.Loading_Fim()
 
         Catch ex As Exception
+            If db_Local IsNot Nothing AndAlso db_Local.State <> ObjectStateEnum.adStateClosed Then db_Local.Close()
+            Call Procedures.Loading_Fim()
             ' Elapsed time is measured only when an exception is caught, from t_inicioArquivo set
             ' at the start of the Try.
             t_fimArquivo = Now
@@ -147,6 +149,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Sub BlocoKEstoqueCorrecoesApontamento()
         Variaveis.Ds_Nome_Arquivo_Log = "Bloco_k_Correcao_Apontamento" & TimeString & "_.txt"
+        Dim db_Local As New ADODB.Recordset
 
         Try
             ' Only the K280 export asks for confirmation; K255 starts without a prompt.
@@ -173,7 +176,6 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Variaveis.st_Status.Text = "Aguarde... Verificando Dados Para Integração."
             Application.DoEvents()
 
-            Dim db_Local As New ADODB.Recordset
             Dim tSQL As String
 
             db_Local.ActiveConnection = Variaveis.CnBanco
@@ -247,6 +249,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Call Procedures.Loading_Fim()
 
         Catch ex As Exception
+            If db_Local IsNot Nothing AndAlso db_Local.State <> ObjectStateEnum.adStateClosed Then db_Local.Close()
+            Call Procedures.Loading_Fim()
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim tTempo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
@@ -286,6 +290,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             ' exists. Without it the method exits here.
             If Busca_Count("TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB", "CD_EMPRESA = " & Variaveis.Codigo_Empresa) = 0 Then
                 MsgBox("Configurações de Exportação Contábil NÃO CONFIGURADAS!" & vbNewLine & "Favor configurar pelo menu: [ GERENCIADOR EMPRESAS / CONFIGURAÇÃO EXPORTAÇÃO CONTÁBIL ].", vbExclamation, My.Application.Info.Title)
+                Variaveis.RepositorioFirebird.Dispose()
                 Exit Sub
             End If
 
@@ -301,9 +306,14 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             Variaveis.RepositorioFirebird.Dispose()
 
         Catch ex As Exception
-            ' Every exception in this block, including one raised inside
-            ' ExecutarIntegracaoContabil, shows this connection message.
-            MsgBox("Falha ao conectar com a base do tributário, verifique os dados de conexão.", vbInformation, "Atenção")
+            ' A failure of the tax database (Firebird or PostgreSQL) shows the connection message with
+            ' its own text; any other exception shows its own message.
+            If Variaveis.RepositorioFirebird IsNot Nothing Then Variaveis.RepositorioFirebird.Dispose()
+            If TypeOf ex Is System.Data.Common.DbException Then
+                MsgBox("Falha ao conectar com a base do tributário, verifique os dados de conexão." & vbNewLine & ex.Message, vbInformation, "Atenção")
+            Else
+                MsgBox(ex.Message, vbExclamation, "Atenção")
+            End If
         End Try
     End Sub
 
