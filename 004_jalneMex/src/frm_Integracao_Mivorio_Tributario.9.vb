@@ -19,8 +19,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' <summary>
     ''' Runs every option checked in ckd_Opcoes and then every option checked in ckd_Importacao,
     ''' both in list order. Each option is matched by its exact display text, so renaming an item in
-    ''' the designer makes it silently do nothing. Any exception stops the remaining options and
-    ''' skips the connection close below.
+    ''' the designer makes it silently do nothing. Any exception stops the remaining options, but
+    ''' the connections are still closed.
     ''' </summary>
     Private Sub ExecutarIntegracaoContabil()
         Try
@@ -188,12 +188,6 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                 End If
             Next i
 
-            '*** ENCERRA A CONEXAO COM O BANCO DE DADOS ***
-            ConexaoBancoDadosFireBird.FecharConexao()
-            ' Both connections are closed only after all options have run, so every integration
-            ' above needs them still open.
-            cFirebird.Close()
-
             ' A blank node is added first as a spacer, so the warning stands apart from the
             ' totals.
             If possuiErroIntegração Then
@@ -220,6 +214,12 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Catch ex As Exception
             Trata_Erros(ex.Message & Chr(13) & Chr(10) & "Local do Erro: " & GetType(frm_Integracao_Mivorio_Tributario).Name & Chr(13) & Chr(10) & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, "")
+        Finally
+            '*** ENCERRA A CONEXAO COM O BANCO DE DADOS ***
+            ConexaoBancoDadosFireBird.FecharConexao()
+            ' Both connections are closed only after all options have run or one has failed, so
+            ' every integration above finds them still open.
+            cFirebird.Close()
         End Try
     End Sub
 
@@ -242,15 +242,15 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             _Where_Documento = String.Format(" AND (NR_DOCUMENTO >= '{0}') AND (NR_DOCUMENTO <= '{1}')", txt_NrDocumento_Inicial.Text, txt_NrDocumento_Final.Text)
         End If
 
-        ' Built outside the Try, so an invalid date in either box makes CDate throw to the
-        ' caller's handler. Val turns non-numeric company or branch text into 0. Style 112 reads
-        ' the date as yyyyMMdd. The upper bound is the day after the final date, so entries at any
-        ' time on the final day are included.
-        Dim SelLancamentos As String = "SELECT * FROM SEL_LANCAMENTOS_CONTABEIS WHERE (CD_EMPRESA = " & Val(txt_Empresa.Text) & ") AND (CD_FILIAL = " & Val(txt_Filial.Text) & ") AND (CD_LANCAMENTO > 0) AND (DT_LANCAMENTO >= CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyyMMdd") & "', 112)) AND (DT_LANCAMENTO < DATEADD(DAY, 1, CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyyMMdd") & "', 112))) " & _Where_Documento
-
         Try
             '*** VALIDAR DADOS OBRIGATÓRIOS ***
             If Not ValidarDadosObrigatorios() Then Exit Sub
+
+            ' Built inside the Try, after validation, so an invalid date is reported by this
+            ' method's handler. Val turns non-numeric company or branch text into 0. Style 112 reads
+            ' the date as yyyyMMdd. The upper bound is the day after the final date, so entries at any
+            ' time on the final day are included.
+            Dim SelLancamentos As String = "SELECT * FROM SEL_LANCAMENTOS_CONTABEIS WHERE (CD_EMPRESA = " & Val(txt_Empresa.Text) & ") AND (CD_FILIAL = " & Val(txt_Filial.Text) & ") AND (CD_LANCAMENTO > 0) AND (DT_LANCAMENTO >= CONVERT(DATETIME, '" & Format(CDate(txt_DtInicial.Text), "yyyyMMdd") & "', 112)) AND (DT_LANCAMENTO < DATEADD(DAY, 1, CONVERT(DATETIME, '" & Format(CDate(txt_DtFinal.Text), "yyyyMMdd") & "', 112))) " & _Where_Documento
 
             ' A disabled group counts as nothing selected. Or evaluates both sides, which is
             ' harmless here.
