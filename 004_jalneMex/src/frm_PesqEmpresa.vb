@@ -63,6 +63,7 @@ Public Class frm_PesqEmpresa
             ' An empty filter from Verifica_Acesso_Empresa becomes this all-positive-codes
             ' condition, so the WHERE clause is never empty.
             If Empresa = "" Then Empresa = "(TBL_EMPRESAS.CD_EMPRESA > 0)"
+            Empresa = "(" & Empresa & ")"
 
             ' Single quotes are removed from the text box itself, so the user sees the edited
             ' text.
@@ -160,6 +161,7 @@ Public Class frm_PesqEmpresa
                     st_Status.Text = "Pronto."
                     ' This is a condition meant to match no company, so the search returns an
                     ' empty grid instead of the unfiltered list.
+                    Ado.Close()
                     Return "CD_EMPRESA = -999"
                 End If
 
@@ -174,6 +176,7 @@ Public Class frm_PesqEmpresa
                 Loop
 
                 st_Status.Text = "Pronto."
+                Ado.Close()
                 Return TODAS
             Else
                 st_Status.Text = "Pronto."
@@ -322,7 +325,7 @@ Public Class frm_PesqEmpresa
                 Case "frm_Exportar_Modelo"
                     frm_Exportar_Modelo.txt_Empresa.Text = dgv_Pesquisa.CurrentRow.Cells("CD_EMPRESA").Value
                     frm_Exportar_Modelo.lbl_Empresa.Text = dgv_Pesquisa.CurrentRow.Cells("DS_EMPRESA").Value
-                    Provider_Erro(ErrorProvider, frm_Exportar_Modelo.txt_SerieNF, "")
+                    Provider_Erro(ErrorProvider, frm_Exportar_Modelo.txt_Empresa, "")
                     SendKeys.Send("{TAB}")
             End Select
 
