@@ -121,6 +121,8 @@ Public Class frm_PesqFilial
 
             sta_Info.Text = "Pronto."
         Catch ex As Exception
+            Call Loading_Fim()
+            sta_Info.Text = "Pronto."
             Call Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
