@@ -130,7 +130,7 @@ Partial Class frm_PesqMateriais
         '
         Me.Nav_Bar.AddNewItem = Nothing
         Me.Nav_Bar.BackColor = System.Drawing.SystemColors.ButtonFace
-        Me.Nav_Bar.CountItem = Me.BindingNavigatorMoveFirstItem
+        Me.Nav_Bar.CountItem = Me.BindingNavigatorCountItem
         Me.Nav_Bar.DeleteItem = Nothing
         Me.Nav_Bar.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.btn_Ajuda, Me.btn_Pesquisar, Me.btn_MultiSelecao, Me.ToolStripSeparator1, Me.BindingNavigatorMoveFirstItem, Me.BindingNavigatorMovePreviousItem, Me.BindingNavigatorSeparator, Me.BindingNavigatorPositionItem, Me.BindingNavigatorCountItem, Me.BindingNavigatorSeparator1, Me.BindingNavigatorMoveNextItem, Me.BindingNavigatorMoveLastItem, Me.BindingNavigatorSeparator2, Me.btn_Informacao, Me.btn_Sair})
         Me.Nav_Bar.Location = New System.Drawing.Point(0, 0)
