@@ -229,6 +229,8 @@ Public Class frm_PesqMateriais
             Me.sta_Info.Text = "Pronto."
 
         Catch ex As Exception
+            Loading_Fim()
+            Me.sta_Info.Text = "Pronto."
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
         End Try
 
