@@ -92,6 +92,7 @@ Public Class gnre
             ' and XML_Configura_UF write as xmlns. Changing either side alone breaks
             ' validation.
             xsc.Add("http://www.gnre.pe.gov.br", xsdReader)
+            xsdReader.Close()
 
             ' The file text is read first and validated from the string, so the file is
             ' already closed while it is read.
@@ -193,6 +194,7 @@ Public Class gnre
             oStore.Open(System.Security.Cryptography.X509Certificates.OpenFlags.OpenExistingOnly)
             Dim oX509Col As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection()
             oX509Col = oStore.Certificates
+            oStore.Close()
             Dim oX509ColSel As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection()
             oX509ColSel = oX509Col.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByTimeValid, DateTime.Now, False)
 
@@ -304,6 +306,7 @@ Public Class gnre
         ' The proxy is taken from the current user's Internet Settings. ProxyServer must be a
         ' single host:port pair: "proxy.local:8080" gives the host proxy.local and port 8080.
         ' The part after the first colon is converted to Integer.
+        Try
         Dim rkRegistro As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings")
 
         If rkRegistro.GetValue("ProxyEnable") = 1 Then
@@ -321,7 +324,6 @@ Public Class gnre
             WSGnre.Proxy = Meu_Proxy
         End If
 
-        Try
             st_Status.Text = "Aguarde... WebService de Envio GNRE."
             Application.DoEvents()
 
@@ -332,7 +334,7 @@ Public Class gnre
             Dim oX509Col As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection(oStore.Certificates)
             Dim oX509ColSel As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection()
             oX509ColSel = oX509Col.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByTimeValid, DateTime.Now, False)
-            oX509ColSel = oX509Col.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByKeyUsage, Security.Cryptography.X509Certificates.X509KeyUsageFlags.DigitalSignature, False)
+            oX509ColSel = oX509ColSel.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByKeyUsage, Security.Cryptography.X509Certificates.X509KeyUsageFlags.DigitalSignature, False)
 
             If Ds_Nome_Certificado = " " Then
                 Dim oX509Sel As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection(System.Security.Cryptography.X509Certificates.X509Certificate2UI.SelectFromCollection(oX509ColSel, "Certificado(s) Digital(is) disponível(is)", "Selecione o Certificado Digital para uso no aplicativo", System.Security.Cryptography.X509Certificates.X509SelectionFlag.SingleSelection))
@@ -417,7 +419,7 @@ Public Class gnre
         Dim oArq As System.IO.StreamWriter
         Dim Ds_Resposta_WS As String = ""
 
-        Dim url As String = "http://www.gnre.pe.gov.br/gnre/wsdl/GnreResultadoLote.wsdl"
+        Dim url As String = "https://www.gnre.pe.gov.br/gnreWS/services/GnreResultadoLote?WSDL"
         Dim WSGnre As New gnre_Consulta.GnreResultadoLote
 
         Dim cabec As New gnre_Consulta.gnreCabecMsg
@@ -547,7 +549,7 @@ Public Class gnre
         Dim oArq As System.IO.StreamWriter
         Dim Ds_Resposta_WS As String = ""
 
-        Dim url As String = "http://www.gnre.pe.gov.br/gnre/wsdl/GnreConfigUF.wsdl"
+        Dim url As String = "https://www.gnre.pe.gov.br/gnreWS/services/GnreConfigUF?WSDL"
         Dim WSGnre As New gnre_Configura_UF.GnreConfigUF
 
         Dim cabec As New gnre_Configura_UF.gnreCabecMsg
@@ -699,6 +701,7 @@ Public Class gnre
             Dim Ds_Informacao As String = ""
             Dim Nr_Codigo As Long = 0
 
+            Try
             While reader.Read()
                 st_Status.Text = "Aguarde... Lendo Retorno de Envio da GNRE."
                 Application.DoEvents()
@@ -715,8 +718,9 @@ Public Class gnre
                     Ds_Resposta = Ds_Resposta & Ds_Informacao & vbCr
                 End If
             End While
-
+            Finally
             reader.Close()
+            End Try
 
             ' Nr_Codigo holds only the last code read, so when the answer has several codes
             ' the final one picks the icon. When no code is found it stays 0, which shows as
