@@ -12,13 +12,15 @@ Partial Public Class nfse_proprio
     ''' </summary>
     Sub Get_Configuracoes_NFSE()
 
+        Dim Qr_Busca_Cfg_NFSE As ADODB.Recordset = Nothing
+
         Try
 
             st_Status.Text = "Aguarde... Consultando Configurações NFS-e."
             ' Lets the status text repaint before the query blocks the UI thread.
             Application.DoEvents()
 
-            Dim Qr_Busca_Cfg_NFSE As ADODB.Recordset : Dim Ds_Sql As String
+            Dim Ds_Sql As String
 
             Qr_Busca_Cfg_NFSE = New ADODB.Recordset
             Qr_Busca_Cfg_NFSE.ActiveConnection = CnBanco
@@ -90,6 +92,10 @@ Partial Public Class nfse_proprio
                 Ds_Senha_NFSE = ""
                 Ds_Codigo_Cidade_NFSE = ""
                 Nr_IM_Filial = ""
+                Ds_Cidade_NFSE = ""
+                Ds_UF_NFSE = ""
+                Ds_Chave_Acesso_NFSE = ""
+                Ds_URL_NFSE = ""
             End If
 
             ' City and state are trimmed, passed through TirarAcento, stripped of spaces and
@@ -101,9 +107,9 @@ Partial Public Class nfse_proprio
             Ds_UF_NFSE = Trim(Ds_UF_NFSE)
             Ds_UF_NFSE = TirarAcento(Ds_UF_NFSE)
             Ds_UF_NFSE = Replace(Ds_UF_NFSE, " ", "")
-            Ds_UF_NFSE = Ds_UF_NFSE.ToLower
+            Ds_UF_NFSE = If(Ds_UF_NFSE, "").ToLower
 
-            Ds_Cidade_NFSE = Ds_Cidade_NFSE.ToLower
+            Ds_Cidade_NFSE = If(Ds_Cidade_NFSE, "").ToLower
 
             Ds_Codigo_Cidade_NFSE = Trim(Ds_Codigo_Cidade_NFSE)
             ' Punctuation is dropped from the city code, so "12.345-6" becomes "123456".
@@ -134,6 +140,10 @@ Partial Public Class nfse_proprio
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name)
+        Finally
+            If Qr_Busca_Cfg_NFSE IsNot Nothing AndAlso (Qr_Busca_Cfg_NFSE.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then
+                Qr_Busca_Cfg_NFSE.Close()
+            End If
         End Try
 
     End Sub
