@@ -574,23 +574,30 @@ Public Class MivorioTributarioTests
     ' product without stock left out) to PRODUTO, with its NCM, unit and type, and its position to
     ' LCTOINV, dated on the final month's first day. The stock and cost are those the note window
     ' books when it invoices a note (PROCEDURE_CALCULA_ESTOQUE, origin 41, for each item): the
-    ' product's stock less the note's quantity, at the branch's average cost.
+    ' product's stock less the note's quantity, at the branch's average cost. With the presentation
+    ' movement (H020) set, a product of a subgroup the settings leave out of the inventory still goes
+    ' to PRODUTO, as its H020 entry names it, with no position in LCTOINV.
     <Fact>
     Public Sub IntegrarInventario_GravaProdutosEPosicaoDoEstoque()
         Dim banco = Conectar()
-        Tributario(banco, "DELETE FROM LCTOINV WHERE CODIGOPRODUTO IN ('98101', '98102', '98103')")
-        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO IN (98101, 98102, 98103)")
+        Tributario(banco, "DELETE FROM LCTOINV WHERE CODIGOPRODUTO IN ('98101', '98102', '98103', '98105')")
+        Tributario(banco, "DELETE FROM PRODUTO WHERE CODIGOPRODUTO IN (98101, 98102, 98103, 98105)")
         Executar("DELETE FROM DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB WHERE CD_EMPRESA = ?", 1)
-        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA) VALUES (?)", 1)
+        Executar("INSERT INTO DBO.TBL_EMPRESAS_CONFIGURACAO_EXPORTACAO_CTB (CD_EMPRESA, CD_MOVIMENTO_APRESENTACAO_INVENTARIO, DS_SUBGRUPO_NAO_MOSTRAR_INVENTARIO) VALUES (1, 2, '98105')")
+        ' The settings screen saves every flag, so the two settings above load (a NULL flag stops the load).
+        Executar("DO $$ DECLARE c record; BEGIN FOR c IN SELECT column_name, data_type FROM information_schema.columns WHERE table_name = 'tbl_empresas_configuracao_exportacao_ctb' AND data_type IN ('boolean', 'integer') LOOP " &
+                 "EXECUTE format('UPDATE dbo.tbl_empresas_configuracao_exportacao_ctb SET %I = COALESCE(%I, %s)', c.column_name, c.column_name, CASE c.data_type WHEN 'boolean' THEN 'false' ELSE '0' END); END LOOP; END $$")
         Executar("UPDATE DBO.TBL_EMPRESAS_FILIAIS SET CD_FILIAL_MIVORIO = 1 WHERE CD_FILIAL = 1")
-        RemoverMateriais(98101, 98102, 98103)
+        RemoverMateriais(98101, 98102, 98103, 98105)
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_SUBGRUPO WHERE CD_SUBGRUPO = ?", 98105)
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_SUBGRUPO (CD_SUBGRUPO, CD_GRUPO, DS_SUBGRUPO) VALUES (98105, 1, 'CORRETIVOS 981')")
         Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_SUBGRUPO, CD_NCM, CD_TIPO_ITEM, X_ATIVO, NR_ESTOQUE_DISPONIVEL) VALUES " &
-                 "(98101, 'ADUBO 981', 1, 1, '31052000', 0, true, 50), (98102, 'SEMENTE 981', 1, 1, NULL, 0, true, 8), (98103, 'SEM ESTOQUE 981', 1, 1, NULL, 0, true, 4)")
-        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, VL_CUSTO_MEDIO) VALUES (1, 1, 98101, 12.5), (1, 1, 98102, 3.25), (1, 1, 98103, 9)")
+                 "(98101, 'ADUBO 981', 1, 1, '31052000', 0, true, 50), (98102, 'SEMENTE 981', 1, 1, NULL, 0, true, 8), (98103, 'SEM ESTOQUE 981', 1, 1, NULL, 0, true, 4), (98105, 'CORRETIVO 981', 1, 98105, NULL, 0, true, 6)")
+        Executar("INSERT INTO DBO.TBL_MATERIAIS_ESTOQUE (CD_EMPRESA, CD_FILIAL, CD_MATERIAL, VL_CUSTO_MEDIO) VALUES (1, 1, 98101, 12.5), (1, 1, 98102, 3.25), (1, 1, 98103, 9), (1, 1, 98105, 2)")
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 98101)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 98101)
         Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_EMISSAO) VALUES (98101, 1, 1, 2, '2028-03-10')")
-        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE) VALUES (98101, 1, 98101, 10), (98101, 2, 98102, 1), (98101, 3, 98103, 4)")
+        Executar("INSERT INTO DBO.TBL_NOTAS_FATURAMENTO_ITENS (CD_LANCAMENTO, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE) VALUES (98101, 1, 98101, 10), (98101, 2, 98102, 1), (98101, 3, 98103, 4), (98101, 4, 98105, 1)")
         Dim itens = Variaveis.CnBanco.Execute("SELECT CD_ID, CD_MATERIAL FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = 98101")
         Do Until itens.EOF
             Variaveis.CnBanco.Execute("PROCEDURE_CALCULA_ESTOQUE 1, 41, 98101, " & itens.Fields("CD_ID").Value & ", '280310', 1, " & itens.Fields("CD_MATERIAL").Value)
@@ -606,11 +613,12 @@ Public Class MivorioTributarioTests
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = ?", 98101)
         Executar("DELETE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = ?", 98101)
 
-        Assert.Equal({"98101|ADUBO 981|3105.20.00|UN|0", "98102|SEMENTE 981||UN|0"},
-                     Linhas(banco, "SELECT CODIGOPRODUTO, DESCRPRODUTO, CODIGONCM, UNIDADEMEDIDA, INDICADORTIPO FROM PRODUTO WHERE CODIGOPRODUTO IN (98101, 98102, 98103) ORDER BY CODIGOPRODUTO"))
+        Assert.Equal({"98101|ADUBO 981|3105.20.00|UN|0", "98102|SEMENTE 981||UN|0", "98105|CORRETIVO 981||UN|0"},
+                     Linhas(banco, "SELECT CODIGOPRODUTO, DESCRPRODUTO, CODIGONCM, UNIDADEMEDIDA, INDICADORTIPO FROM PRODUTO WHERE CODIGOPRODUTO IN (98101, 98102, 98103, 98105) ORDER BY CODIGOPRODUTO"))
         Assert.Equal({"1|98101|2028-03-01|40.00000|12.50000", "1|98102|2028-03-01|7.00000|3.25000"},
-                     Linhas(banco, "SELECT CODIGOESTAB, CODIGOPRODUTO, TO_CHAR(DATAINVENT, 'YYYY-MM-DD'), QTDEESTOQUE, PRECOUNIT FROM LCTOINV WHERE CODIGOPRODUTO IN ('98101', '98102', '98103') ORDER BY CODIGOPRODUTO"))
-        RemoverMateriais(98101, 98102, 98103)
+                     Linhas(banco, "SELECT CODIGOESTAB, CODIGOPRODUTO, TO_CHAR(DATAINVENT, 'YYYY-MM-DD'), QTDEESTOQUE, PRECOUNIT FROM LCTOINV WHERE CODIGOPRODUTO IN ('98101', '98102', '98103', '98105') ORDER BY CODIGOPRODUTO"))
+        RemoverMateriais(98101, 98102, 98103, 98105)
+        Executar("DELETE FROM DBO.TBL_MATERIAIS_SUBGRUPO WHERE CD_SUBGRUPO = ?", 98105)
     End Sub
 
     ' "Inventário" with a product whose nature (its CME) names the PIS/COFINS debit table: the
