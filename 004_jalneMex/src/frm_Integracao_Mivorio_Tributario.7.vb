@@ -16,7 +16,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Sub BlocoK_Ordem_Producao()
         ' Each run writes to its own log file, named with the time of day it started.
-        Ds_Nome_Arquivo_Log = "Bloco_k_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "Bloco_k_" & Replace(TimeString, ":", "") & "_.txt"
 
         Dim Recordset As Recordset = Nothing
 
@@ -196,7 +196,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' checked all four fields. It shows no success message of its own.
     ''' </summary>
     Private Sub BlocoK_Ordem_Producao_Consumo()
-        Ds_Nome_Arquivo_Log = "Bloco_k_consumo" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "Bloco_k_consumo" & Replace(TimeString, ":", "") & "_.txt"
 
         Dim Recordset As Recordset = Nothing
 
@@ -335,7 +335,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' sequence as own production.
     ''' </summary>
     Private Sub BlocoK_Ordem_Producao_Terceiros()
-        Ds_Nome_Arquivo_Log = "Bloco_k_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "Bloco_k_" & Replace(TimeString, ":", "") & "_.txt"
 
         Dim Recordset As Recordset = Nothing
 
