@@ -799,6 +799,25 @@ Public Class MivorioTributarioTests
                      Linhas(banco, "SELECT CODIGOORDEMPRODUCAO, CODIGOPRODUTO, TO_CHAR(DATASAIDA, 'YYYY-MM-DD'), CODIGOINSUMO, QUANTIDADE, CODIGOINSUMOSUBSTITUIDO FROM SPEDFISK235 WHERE CODIGOORDEMPRODUCAO IN ('98141', '98142') ORDER BY CODIGOORDEMPRODUCAO"))
     End Sub
 
+    ' An order whose item has no quantity pointed yet stops its consumption step (K235), and the run
+    ' does not tell of success.
+    <Fact>
+    Public Sub BlocoKOrdemProducao_ConsumoQueFalha_NaoAvisaSucesso()
+        Conectar()
+        RemoverOrdens(98145)
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO (CD_ENTRADA, CD_EMPRESA, CD_FILIAL, CD_STATUS, DT_ENTRADA, DT_ENTREGA) VALUES (98145, 1, 1, 1, '2028-11-03', NULL)")
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO (CD_ENTRADA, CD_ITEM, CD_MATERIAL, NR_QUANTIDADE_PRODUZIDA) VALUES (98145, 1, 98145, 4)")
+        Executar("INSERT INTO DBO.TBL_ORDEM_PRODUCAO_CONSUMO (CD_ENTRADA, CD_ITEM, CD_ITEM_PRODUZIDO, CD_MATERIAL, NR_QUANTIDADE_FT) VALUES (98145, 1, 1, 98146, 2)")
+        Dim integracao = Tela("01/11/2028", "30/11/2028")
+
+        Using mensagens As New FechaMensagens
+            GetType(frm_Integracao_Mivorio_Tributario).GetMethod("BlocoK_Ordem_Producao", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(integracao, Nothing)
+            integracao.Close()
+            RemoverOrdens(98145)
+            Assert.DoesNotContain("Integração - Ordem de Produção com Sucesso!", mensagens.Textos)
+        End Using
+    End Sub
+
     ' The production orders a test adds, with what they made and consumed, removed.
     Private Shared Sub RemoverOrdens(ParamArray codigos() As Integer)
         For Each tabela In {"TBL_ORDEM_PRODUCAO_CONSUMO", "TBL_ORDEM_PRODUCAO_PRODUTO_PRODUZIDO", "TBL_ORDEM_PRODUCAO"}
