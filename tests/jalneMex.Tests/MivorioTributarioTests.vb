@@ -522,6 +522,21 @@ Public Class MivorioTributarioTests
         Assert.Equal(0, RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)("SELECT COUNT(*) FROM DBO.TBL_CONTABIL_HISTORICO WHERE CD_HISTORICO = ?", 98104))
     End Sub
 
+    ' An empty initial date fails the tax system's period query: Executar shows the connection
+    ' message with the tax database's own error beneath it, not the connection message alone.
+    <Fact>
+    Public Sub Executar_SemDataInicial_MostraOErroDoTributario()
+        Conectar()
+        Dim integracao = Tela("", "31/01/2026")
+
+        Dim mensagens = Integrar(integracao, "ckd_Importacao", "Histórico Contábil")
+        integracao.Close()
+
+        Dim linhas = mensagens.Single().Split({vbCrLf, vbLf}, StringSplitOptions.None)
+        Assert.Equal("Falha ao conectar com a base do tributário, verifique os dados de conexão.", linhas(0))
+        Assert.Contains("date", linhas(1))
+    End Sub
+
     ' "Histórico Contábil" imports the tax system's accounting histories (HISTORICOCTB) not yet in
     ' TBL_CONTABIL_HISTORICO, each linked to its code, and leaves the ones already there.
     <Fact>
