@@ -130,6 +130,8 @@ Public Class frm_PesqEmpresa
             Sql = String.Empty
             sta_Info.Text = "Pronto."
         Catch ex As Exception
+            Loading_Fim()
+            sta_Info.Text = "Pronto."
             Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + MethodInfo.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
