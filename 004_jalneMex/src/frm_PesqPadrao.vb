@@ -110,6 +110,8 @@ Public Class frm_PesqPadrao
 
             st_Pesquisa.Text = "Pronto."
         Catch ex As Exception
+            Call Loading_Fim()
+            st_Pesquisa.Text = "Pronto."
             Call Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod().Name, Me.Name)
         End Try
     End Sub
