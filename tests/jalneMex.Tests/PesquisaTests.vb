@@ -24,6 +24,7 @@ Public Class PesquisaTests
         Dim tela As New frm_PesqMateriais
         Dim produtos As New List(Of String)
         Dim altura As Integer
+        Dim contagem As String = ""
         ' The window is modal: the search runs once it shows, then it is closed.
         Dim relogio As New Timer With {.Interval = 100}
         AddHandler relogio.Tick, Sub()
@@ -35,6 +36,7 @@ Public Class PesquisaTests
                                      produtos.AddRange(Campo(Of DataGridView)(tela, "dgv_Pesquisa").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("DS_MATERIAL").Value)))
                                      produtos.Add("fim")
                                      altura = Campo(Of DataGridView)(tela, "dgv_Pesquisa").Rows(0).Height
+                                     contagem = Campo(Of BindingNavigator)(tela, "Nav_Bar").Items("BindingNavigatorCountItem").Text
                                      tela.Close()
                                  End Sub
         relogio.Start()
@@ -42,6 +44,7 @@ Public Class PesquisaTests
         relogio.Dispose()
 
         Assert.Equal({"PRODUTO PADRAO", "fim"}, produtos)
+        Assert.Equal("of 1", contagem) ' the navigator's count label, not its placeholder
         Assert.True(altura >= 18, "Mono paints no text in a lower row: " & altura) ' the designer's 16
         Dim colunas As New ADODB.Recordset
         colunas.Open("SELECT COUNT(*) AS N FROM DBO.TBL_CONFIGURACOES_PESQUISAS WHERE DS_FORM_PESQUISA = 'frm_PesqMateriais' AND CD_CODUSUARIO = 1 AND X_VISIVEL = 1", Variaveis.CnBanco)
