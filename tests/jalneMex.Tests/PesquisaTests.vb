@@ -6,11 +6,9 @@ Imports jalneMex
 ' product through the OLE DB stand-in.
 Public Class PesquisaTests
 
-    ' Opening stores the user's visible grid columns (TBL_CONFIGURACOES_PESQUISAS); "PROD" typed with
-    ' "contains" on the description lists the seed's PRODUTO PADRAO of branch 1, in a row tall enough
-    ' for Mono to paint its text.
-    <Fact>
-    Public Sub PesqMateriais_GuardaColunasEListaProdutoDigitado()
+    ' Each test's connection, status bar, error marker, seed user and the menus' images, as the
+    ' ERP's main window holds them.
+    Public Sub New()
         Variaveis.CnBanco = New ADODB.Connection
         Variaveis.CnBanco.Open(Conexao)
         Variaveis.st_Status = New ToolStripStatusLabel
@@ -20,6 +18,13 @@ Public Class PesquisaTests
         For i = 0 To 164
             Variaveis.img_Menus.Images.Add(New Drawing.Bitmap(16, 16))
         Next
+    End Sub
+
+    ' Opening stores the user's visible grid columns (TBL_CONFIGURACOES_PESQUISAS); "PROD" typed with
+    ' "contains" on the description lists the seed's PRODUTO PADRAO of branch 1, in a row tall enough
+    ' for Mono to paint its text.
+    <Fact>
+    Public Sub PesqMateriais_GuardaColunasEListaProdutoDigitado()
         Executar("DELETE FROM DBO.TBL_CONFIGURACOES_PESQUISAS WHERE DS_FORM_PESQUISA = ? AND CD_CODUSUARIO = ?", "frm_PesqMateriais", 1)
         Dim tela As New frm_PesqMateriais
         Dim produtos As New List(Of String)
@@ -49,6 +54,38 @@ Public Class PesquisaTests
         Dim colunas As New ADODB.Recordset
         colunas.Open("SELECT COUNT(*) AS N FROM DBO.TBL_CONFIGURACOES_PESQUISAS WHERE DS_FORM_PESQUISA = 'frm_PesqMateriais' AND CD_CODUSUARIO = 1 AND X_VISIVEL = 1", Variaveis.CnBanco)
         Assert.True(CInt(colunas.Fields("N").Value) > 0)
+    End Sub
+
+    ' The seed's ADMIN given a second company (access rows 1 and 2): a name search lists only the
+    ' allowed company whose name holds the text, not every company of the access list.
+    <Fact>
+    Public Sub PesqEmpresa_UsuarioComDuasEmpresasBuscaPeloNome()
+        Executar("INSERT INTO DBO.TBL_EMPRESAS (CD_EMPRESA, DS_EMPRESA) VALUES (2, 'OUTRA EMPRESA')")
+        Executar("INSERT INTO DBO.TBL_USUARIOS_ACESSOS_EMPRESAS (CD_USUARIO, CD_EMPRESA) VALUES (1, 2)")
+        Dim tela As New frm_PesqEmpresa
+        Dim empresas As New List(Of String)
+        Dim relogio As New Timer With {.Interval = 100}
+        AddHandler relogio.Tick, Sub()
+                                     If Not tela.Visible OrElse empresas.Count > 0 Then Return
+                                     Campo(Of ComboBox)(tela, "cmb_Campos").SelectedIndex = 1
+                                     Campo(Of ComboBox)(tela, "cmb_Metodo").SelectedIndex = 1
+                                     Campo(Of TextBox)(tela, "txt_Texto").Text = "OUTRA"
+                                     tela.GetType().GetMethod("Pesquisar", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(tela, Nothing)
+                                     empresas.AddRange(Campo(Of DataGridView)(tela, "dgv_Pesquisa").Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("DS_EMPRESA").Value)))
+                                     empresas.Add("fim")
+                                     tela.Close()
+                                 End Sub
+        relogio.Start()
+        Try
+            Variaveis.frm_Nome = "frm_Exportar_Modelo"
+            Procedures.Centra_Pesquisa(tela, "frm_Empresa", False)
+        Finally
+            relogio.Dispose()
+            Executar("DELETE FROM DBO.TBL_USUARIOS_ACESSOS_EMPRESAS WHERE CD_EMPRESA = 2")
+            Executar("DELETE FROM DBO.TBL_EMPRESAS WHERE CD_EMPRESA = 2")
+        End Try
+
+        Assert.Equal({"OUTRA EMPRESA", "fim"}, empresas)
     End Sub
 
 End Class
