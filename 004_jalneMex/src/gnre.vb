@@ -447,6 +447,7 @@ Public Class gnre
             Exit Sub
         End If
 
+        Try
         Dim rkRegistro As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings")
 
         If rkRegistro.GetValue("ProxyEnable") = 1 Then
@@ -463,7 +464,6 @@ Public Class gnre
             WSGnre.Proxy = Meu_Proxy
         End If
 
-        Try
             st_Status.Text = "Aguarde... WebService de Envio GNRE."
             Application.DoEvents()
 
@@ -577,6 +577,7 @@ Public Class gnre
             Exit Sub
         End If
 
+        Try
         Dim rkRegistro As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Internet Settings")
 
         If rkRegistro.GetValue("ProxyEnable") = 1 Then
@@ -593,7 +594,6 @@ Public Class gnre
             WSGnre.Proxy = Meu_Proxy
         End If
 
-        Try
             st_Status.Text = "Aguarde... WebService de Envio GNRE."
             Application.DoEvents()
 
