@@ -1401,7 +1401,7 @@ Retorno:
                             X509FindType.FindByTimeValid, DateTime.Now, False))
 
             'Em vez de usar o .Select. Refine sua pesquisa usando .Find 
-            certsMY2 = New X509Certificate2Collection(certsMY.Find( _
+            certsMY2 = New X509Certificate2Collection(certsMY1.Find( _
                 X509FindType.FindByKeyUsage, X509KeyUsageFlags.DigitalSignature, False))
 
             ' A blank or whitespace name opens the picker. Any other value must match a subject

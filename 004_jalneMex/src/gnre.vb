@@ -144,10 +144,9 @@ Public Class gnre
             oStore.Open(System.Security.Cryptography.X509Certificates.OpenFlags.OpenExistingOnly)
             Dim oX509Col As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection(oStore.Certificates)
             Dim oX509ColSel As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection()
-            ' Only the result of the key-usage search is kept in oX509ColSel. The candidates
-            ' are therefore the store certificates that allow digital signature.
+            ' The candidates are the store certificates valid now that allow digital signature.
             oX509ColSel = oX509Col.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByTimeValid, DateTime.Now, False)
-            oX509ColSel = oX509Col.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByKeyUsage, Security.Cryptography.X509Certificates.X509KeyUsageFlags.DigitalSignature, False)
+            oX509ColSel = oX509ColSel.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByKeyUsage, Security.Cryptography.X509Certificates.X509KeyUsageFlags.DigitalSignature, False)
 
             ' The marker for asking the user is a single space. An empty string goes to the
             ' name search below.
@@ -472,7 +471,7 @@ Public Class gnre
             Dim oX509Col As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection(oStore.Certificates)
             Dim oX509ColSel As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection()
             oX509ColSel = oX509Col.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByTimeValid, DateTime.Now, False)
-            oX509ColSel = oX509Col.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByKeyUsage, Security.Cryptography.X509Certificates.X509KeyUsageFlags.DigitalSignature, False)
+            oX509ColSel = oX509ColSel.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByKeyUsage, Security.Cryptography.X509Certificates.X509KeyUsageFlags.DigitalSignature, False)
 
             If Ds_Nome_Certificado = " " Then
                 Dim oX509Sel As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection(System.Security.Cryptography.X509Certificates.X509Certificate2UI.SelectFromCollection(oX509ColSel, "Certificado(s) Digital(is) disponível(is)", "Selecione o Certificado Digital para uso no aplicativo", System.Security.Cryptography.X509Certificates.X509SelectionFlag.SingleSelection))
@@ -602,7 +601,7 @@ Public Class gnre
             Dim oX509Col As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection(oStore.Certificates)
             Dim oX509ColSel As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection()
             oX509ColSel = oX509Col.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByTimeValid, DateTime.Now, False)
-            oX509ColSel = oX509Col.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByKeyUsage, Security.Cryptography.X509Certificates.X509KeyUsageFlags.DigitalSignature, False)
+            oX509ColSel = oX509ColSel.Find(System.Security.Cryptography.X509Certificates.X509FindType.FindByKeyUsage, Security.Cryptography.X509Certificates.X509KeyUsageFlags.DigitalSignature, False)
 
             If Ds_Nome_Certificado = " " Then
                 Dim oX509Sel As New System.Security.Cryptography.X509Certificates.X509Certificate2Collection(System.Security.Cryptography.X509Certificates.X509Certificate2UI.SelectFromCollection(oX509ColSel, "Certificado(s) Digital(is) disponível(is)", "Selecione o Certificado Digital para uso no aplicativo", System.Security.Cryptography.X509Certificates.X509SelectionFlag.SingleSelection))
