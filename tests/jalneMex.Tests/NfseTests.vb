@@ -55,8 +55,9 @@ Public Class NfseTests
     ' A self-signed signing certificate made with openssl; Mono's certmgr puts its key in the
     ' user's key store, where the certificate store finds it again.
     ' Mono's store does not give back the key of some of the keys openssl makes (about one in
-    ' forty, always the same for a key): such a certificate is made again.
-    Private Shared Function Certificado_Teste() As X509Certificate2
+    ' forty, always the same for a key): such a certificate is made again. An expired one
+    ' (January 2020) is signed by openssl ca, as req -x509 takes no past dates.
+    Private Shared Function Certificado_Teste(Optional vencido As Boolean = False) As X509Certificate2
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_nfse_certificado")
         Directory.CreateDirectory(pasta)
         If Directory.Exists(Chaves) Then Chaves_Antes = Directory.GetFiles(Chaves)
@@ -69,7 +70,14 @@ Public Class NfseTests
         Next
         Dim certificado As X509Certificate2 = Nothing
         For tentativa = 1 To 5
-            Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFSE TESTE jalneMex/O=PDV"" -addext keyUsage=digitalSignature", pasta)
+            If vencido Then
+                File.WriteAllText(Path.Combine(pasta, "ca.cnf"), "[ca]" & vbLf & "default_ca=d" & vbLf & "[d]" & vbLf & "database=index.txt" & vbLf & "new_certs_dir=." & vbLf & "rand_serial=yes" & vbLf & "policy=p" & vbLf & "default_md=sha256" & vbLf & "x509_extensions=e" & vbLf & "[p]" & vbLf & "commonName=supplied" & vbLf & "[e]" & vbLf & "keyUsage=digitalSignature" & vbLf)
+                File.WriteAllText(Path.Combine(pasta, "index.txt"), "")
+                Rodar("openssl", "req -new -newkey rsa:2048 -nodes -keyout chave.pem -out req.pem -subj ""/CN=NFSE TESTE jalneMex""", pasta)
+                Rodar("openssl", "ca -batch -selfsign -config ca.cnf -keyfile chave.pem -in req.pem -out cert.pem -startdate 20200101000000Z -enddate 20200201000000Z -notext", pasta)
+            Else
+                Rodar("openssl", "req -x509 -newkey rsa:2048 -nodes -keyout chave.pem -out cert.pem -days 30 -subj ""/CN=NFSE TESTE jalneMex/O=PDV"" -addext keyUsage=digitalSignature", pasta)
+            End If
             Rodar("openssl", "pkcs12 -export -in cert.pem -inkey chave.pem -out cert.pfx -passout pass:teste -keypbe PBE-SHA1-3DES -certpbe PBE-SHA1-3DES -macalg sha1", pasta)
             Rodar("certmgr", "-importKey -c -p teste My cert.pfx", pasta)
             certificado = New X509Certificate2(Path.Combine(pasta, "cert.pfx"), "teste")
@@ -157,18 +165,24 @@ Public Class NfseTests
         End Try
     End Sub
 
-    ' A certificate that is not in the store signs nothing: the warning is shown, "" comes back
-    ' and no file reaches Assinadas.
+    ' A certificate that is not in the store, or is there but expired, signs nothing: the warning
+    ' is shown, "" comes back and no file reaches Assinadas.
     <Fact>
     Public Sub Assinar_XML_SemCertificadoNaLoja_NaoAssina()
         Dim nfse = Preparar()
         Assert.True(nfse.XML_RPS(CStr(Lancamento), "15", "GINFES", Cnpj_Filial, "", "3550308"))
         If File.Exists(Arquivo("Assinadas")) Then File.Delete(Arquivo("Assinadas"))
 
-        Using mensagens As New FechaMensagens
-            Assert.Equal("", nfse.Assinar_XML("15", Arquivo("Geradas"), "CN=CERTIFICADO AUSENTE", "Assinadas", "Id", 0, Cnpj_Filial))
-            Assert.Equal(1, mensagens.Fechadas)
-        End Using
+        Dim vencido = Certificado_Teste(True)
+        Try
+            Using mensagens As New FechaMensagens
+                Assert.Equal("", nfse.Assinar_XML("15", Arquivo("Geradas"), "CN=CERTIFICADO AUSENTE", "Assinadas", "Id", 0, Cnpj_Filial))
+                Assert.Equal("", nfse.Assinar_XML("15", Arquivo("Geradas"), vencido.Subject, "Assinadas", "Id", 0, Cnpj_Filial))
+                Assert.Equal(2, mensagens.Fechadas)
+            End Using
+        Finally
+            Remover(vencido)
+        End Try
         Assert.False(File.Exists(Arquivo("Assinadas")))
     End Sub
 
