@@ -100,7 +100,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
         Dim Sb_SQL_Where As String
 
         ' The log name is set before the Try so the catch block writes into this run's log.
-        Ds_Nome_Arquivo_Log = "PDV_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "PDV_Exp_" & Replace(TimeString, ":", "") & "_.txt"
         Try
             If MsgBox("Confirma Integração Saídas - Cupom Fiscal?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.No Then Exit Sub
             If Not IsDate(txt_DtInicial.Text) Then Call Provider_Erro(ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
@@ -259,7 +259,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
         Dim Rst_CupomFiscal As Recordset, Sb_SQL As String
         Dim Sb_SQL_Where As String
 
-        Ds_Nome_Arquivo_Log = "PDV_RZ_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "PDV_RZ_Exp_" & Replace(TimeString, ":", "") & "_.txt"
         Try
             If MsgBox("Confirma Integração Redução Z?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.No Then Exit Sub
             If Not IsDate(txt_DtInicial.Text) Then Call Provider_Erro(ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
@@ -363,7 +363,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
         Dim Rst_Conhecimento As Recordset, Sb_SQL As String
         Dim Sb_SQL_Where As String
 
-        Ds_Nome_Arquivo_Log = "CTe_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "CTe_Exp_" & Replace(TimeString, ":", "") & "_.txt"
         Try
             If MsgBox("Confirma Integração Saídas - Conhecimento de Transporte?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, My.Application.Info.Title) = MsgBoxResult.No Then Exit Sub
             If Not IsDate(txt_DtInicial.Text) Then Call Provider_Erro(ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")

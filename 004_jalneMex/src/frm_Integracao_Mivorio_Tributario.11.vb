@@ -101,7 +101,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     End Sub
 
     Private Sub Gerar_Arquivo_Saidas_NFCe()
-        Ds_Nome_Arquivo_Log = "PDV_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "PDV_Exp_" & Replace(TimeString, ":", "") & "_.txt"
         Dim Tabela As ADODB.Recordset = Nothing
         Try
             If MsgBox("Confirma Integração Saídas - NFC-e (Nota-Fiscal de Consumidor Eletrônico)?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbNo Then
@@ -215,7 +215,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
 #Region "Saida SAT - CFe"
     Private Sub Gerar_Arquivo_Saida_SAT_CFe()
-        Ds_Nome_Arquivo_Log = "PDV_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "PDV_Exp_" & Replace(TimeString, ":", "") & "_.txt"
         Dim Tabela As ADODB.Recordset = Nothing
         Try
             If MsgBox("Confirma Integração Saídas - SAT/CF-e (Cupom Fiscal Eletrônico - SAT)?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbNo Then

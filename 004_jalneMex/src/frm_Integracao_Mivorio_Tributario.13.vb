@@ -33,7 +33,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     Private Sub IntegrarComplementaresE111()
 
         ' The log name is set before the Try, so the Catch writes to the same file.
-        Variaveis.Ds_Nome_Arquivo_Log = "Complementares_E111_" & TimeString & "_.txt"
+        Variaveis.Ds_Nome_Arquivo_Log = "Complementares_E111_" & Replace(TimeString, ":", "") & "_.txt"
 
         Dim RC As ADODB.RecordSet = Nothing
 
@@ -235,7 +235,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Sub IntegrarComplementaresE113()
 
-        Variaveis.Ds_Nome_Arquivo_Log = "Complementares_E113_" & TimeString & "_.txt"
+        Variaveis.Ds_Nome_Arquivo_Log = "Complementares_E113_" & Replace(TimeString, ":", "") & "_.txt"
 
         Dim RC As ADODB.RecordSet = Nothing
 

@@ -159,7 +159,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         ' The name is set from the time of day before confirmation, so runs started in different
         ' seconds write to different log files.
-        Ds_Nome_Arquivo_Log = "LD_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "LD_Exp_" & Replace(TimeString, ":", "") & "_.txt"
 
         Try
             If MsgBox("Confirma Integração Lançamentos Contábeis LD.?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbNo Then
@@ -308,7 +308,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Dim Rst As ADODB.Recordset
 
-        Ds_Nome_Arquivo_Log = "TRF_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "TRF_Exp_" & Replace(TimeString, ":", "") & "_.txt"
 
         Try
             If MsgBox("Confirma Integração Lançamentos Contábeis Transferências.?", vbQuestion + vbYesNo, My.Application.Info.Title) = vbNo Then

@@ -242,7 +242,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 #Region "Arquivos NFVendas_Exp - Arquivo de Saída NFV Vendas "
     Private Sub Gerar_Arquivo_Saidas_Vendas()
         ' The log name is set before Try so the catch block can write to the same file.
-        Ds_Nome_Arquivo_Log = "NFV_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "NFV_Exp_" & Replace(TimeString, ":", "") & "_.txt"
         Dim rSQL As Recordset = Nothing
         Try
             ' Declining stops before any validation, log entry or query.
@@ -403,7 +403,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Sub Gerar_Arquivo_Saidas_Outras(ByVal Comando As Long)
 
-        Ds_Nome_Arquivo_Log = "NFVO_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "NFVO_Exp_" & Replace(TimeString, ":", "") & "_.txt"
         Dim rSQL As Recordset = Nothing
 
         Try

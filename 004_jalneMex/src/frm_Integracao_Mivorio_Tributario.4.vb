@@ -17,7 +17,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         ' The name is set before the Try so that the start entry and any error entry from the
         ' Catch go to the same log.
-        Variaveis.Ds_Nome_Arquivo_Log = "NFOE_Exp_" + TimeString + "_.txt"
+        Variaveis.Ds_Nome_Arquivo_Log = "NFOE_Exp_" + Replace(TimeString, ":", "") + "_.txt"
         Dim RS_Retorno_OUTRAS_ENTRADAS As ADODB.Recordset = Nothing
 
         Try
@@ -203,7 +203,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Sub Gerar_Arquivo_Entradas_Compras(ByVal Comando As Long)
 
-        Variaveis.Ds_Nome_Arquivo_Log = "NFE_Exp_" + TimeString + "_.txt"
+        Variaveis.Ds_Nome_Arquivo_Log = "NFE_Exp_" + Replace(TimeString, ":", "") + "_.txt"
         Dim RS_Retorno_Compras As ADODB.Recordset = Nothing
 
         Try
@@ -353,7 +353,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Sub Gerar_Arquivo_Pessoa_Conta_Ctb_Cliente()
 
-        Variaveis.Ds_Nome_Arquivo_Log = "CTB_CLI_Exp_" + TimeString + "_.txt"
+        Variaveis.Ds_Nome_Arquivo_Log = "CTB_CLI_Exp_" + Replace(TimeString, ":", "") + "_.txt"
         Dim RS_Retorno_Promocoes As ADODB.Recordset = Nothing
 
         Try
@@ -487,7 +487,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Sub Gerar_Arquivo_Pessoa_Conta_Ctb_Fornecedor()
 
-        Variaveis.Ds_Nome_Arquivo_Log = "CTB_FOR_Exp_" + TimeString + "_.txt"
+        Variaveis.Ds_Nome_Arquivo_Log = "CTB_FOR_Exp_" + Replace(TimeString, ":", "") + "_.txt"
         Dim RS_Retorno_Promocoes As ADODB.Recordset = Nothing
 
         Try

@@ -196,7 +196,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Dim configuracaoCTB As New ConfiguracaoExportacaoCtb()
         ' The log file name is set before Try so the Catch block can always write to it.
-        Ds_Nome_Arquivo_Log = "INV_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "INV_Exp_" & Replace(TimeString, ":", "") & "_.txt"
         Dim codigosMateriais As New List(Of Integer)
         Dim listaInventario As New List(Of IntegracaoTributarioInventario)
         Dim errosIntegracao As New List(Of String)

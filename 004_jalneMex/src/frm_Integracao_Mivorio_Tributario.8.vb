@@ -14,7 +14,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     '''    EXPORTAÇÃO DOS DADOS DE CONSUMO POR ORDEM DE PRODUÇÃO
     ''' </summary>
     Private Sub BlocoK_Ordem_Producao_Terceiros_Consumo()
-        Variaveis.Ds_Nome_Arquivo_Log = "Bloco_k_consumo" & TimeString & "_.txt"
+        Variaveis.Ds_Nome_Arquivo_Log = "Bloco_k_consumo" & Replace(TimeString, ":", "") & "_.txt"
         Dim db_Local As New ADODB.Recordset
 
         Try
@@ -148,7 +148,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     '''    EXPORTAÇÃO DOS DADOS DE ESTOQUE CORRECOES DO APONTAMENTO
     ''' </summary>
     Private Sub BlocoKEstoqueCorrecoesApontamento()
-        Variaveis.Ds_Nome_Arquivo_Log = "Bloco_k_Correcao_Apontamento" & TimeString & "_.txt"
+        Variaveis.Ds_Nome_Arquivo_Log = "Bloco_k_Correcao_Apontamento" & Replace(TimeString, ":", "") & "_.txt"
         Dim db_Local As New ADODB.Recordset
 
         Try

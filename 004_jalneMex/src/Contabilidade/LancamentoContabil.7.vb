@@ -93,7 +93,7 @@ Namespace Contabilidade
 
 			' The log name is kept in shared state, and the catch block writes to that same name.
 			' Each call replaces it with one built from the current time.
-			Ds_Nome_Arquivo_Log = "CTB_CLI_Exp_" & TimeString & "_.txt"
+			Ds_Nome_Arquivo_Log = "CTB_CLI_Exp_" & Replace(TimeString, ":", "") & "_.txt"
 
 			Try
 
@@ -137,7 +137,7 @@ Namespace Contabilidade
 			Dim ConsultaSQL As String = String.Empty
 			Dim condicao As String = ""
 
-			Ds_Nome_Arquivo_Log = "CTB_FOR_Exp_" & TimeString & "_.txt"
+			Ds_Nome_Arquivo_Log = "CTB_FOR_Exp_" & Replace(TimeString, ":", "") & "_.txt"
 
 			Try
 
