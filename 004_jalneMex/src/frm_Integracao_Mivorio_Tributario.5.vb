@@ -336,6 +336,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             ' then.
             If errosIntegracao.Count > 0 Then Throw New Exception
         Catch ex As Exception
+            Call Loading_Fim()
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
 
