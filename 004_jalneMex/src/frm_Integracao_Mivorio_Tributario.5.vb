@@ -18,6 +18,8 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
     Private Sub Gerar_Arquivo_SPED_1600()
 
+        Dim Tabela As ADODB.Recordset = Nothing
+
         Try
 
             If MsgBox("Confirma Integração Registro SPED 1600 ?", vbYesNo + vbQuestion, My.Application.Info.Title) = vbNo Then Exit Sub
@@ -67,7 +69,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
             Dim cmd As String
 
-            Dim Tabela As New ADODB.Recordset
+            Tabela = New ADODB.Recordset
             Tabela.ActiveConnection = CnBanco
             ' A client-side cursor makes RecordCount return the real row count. The progress bar
             ' maximum and the empty check below depend on it.
@@ -159,6 +161,10 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Catch EX As Exception
 
+            If Tabela IsNot Nothing AndAlso Tabela.State <> CInt(ObjectStateEnum.adStateClosed) Then Tabela.Close()
+            Tabela = Nothing
+            Call Loading_Fim()
+
             '----------------------------------------------
             t_fimArquivo = Now
             ' Start, end and elapsed time are recorded only on the failure path.
@@ -190,7 +196,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         Dim configuracaoCTB As New ConfiguracaoExportacaoCtb()
         ' The log file name is set before Try so the Catch block can always write to it.
-        Ds_Nome_Arquivo_Log = "INV_Exp_" & TimeString & "_.txt"
+        Ds_Nome_Arquivo_Log = "INV_Exp_" & Replace(TimeString, ":", "") & "_.txt"
         Dim codigosMateriais As New List(Of Integer)
         Dim listaInventario As New List(Of IntegracaoTributarioInventario)
         Dim errosIntegracao As New List(Of String)
@@ -295,9 +301,9 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                 codigosMateriais.AddRange(codigosMateriaisParticipacao)
             End If
 
-            ' Rebuilt from listaInventario alone, so codigosMateriais holds exactly the distinct
-            ' materials that passed the stock and cost filter.
-            codigosMateriais = listaInventario.Select(Function(x) x.CodigoMaterial).Distinct().ToList()
+            ' Made distinct again, so codigosMateriais holds each material that passed the stock and
+            ' cost filter, plus the H020 participation materials, only once.
+            codigosMateriais = codigosMateriais.Distinct().ToList()
 
             Dim listaProduto As New List(Of IntegracaoTributarioProdutoInventario)
 
@@ -330,6 +336,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             ' then.
             If errosIntegracao.Count > 0 Then Throw New Exception
         Catch ex As Exception
+            Call Loading_Fim()
             t_fimArquivo = Now
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
 
