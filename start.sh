@@ -7,8 +7,8 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 case "${1:-}" in
-  pdv)    proj=002_prjPDV/src/prjPDV.vbproj; exe=prjPDV.exe ;;
-  config) proj=003_nConfigECFPDV/src/nConfigECFPDV.vbproj; exe=nConfigECFPDV.exe ;;
+  pdv)    proj=prjPDV/src/prjPDV.vbproj; exe=prjPDV.exe ;;
+  config) proj=nConfigECFPDV/src/nConfigECFPDV.vbproj; exe=nConfigECFPDV.exe ;;
   modulos) proj=examples/jalneMexHost/jalneMexHost.vbproj; exe=jalneMexHost.exe ;;
   *) echo "usage: $0 pdv|config|modulos TAG" >&2; exit 2 ;;
 esac

@@ -99,7 +99,7 @@ CREATE OPERATOR <> (LEFTARG = boolean, RIGHTARG = integer, FUNCTION = bit_ne, NE
 
 -- ---------------------------------------------------------------------------------------------
 -- Tables: the login, the settings it loads, the PDV sale path, 004's Sintegra and SPED Fiscal
--- exports and the 005_Mivorio repositories (columns as their SQL names them).
+-- exports and the Mivorio repositories (columns as their SQL names them).
 -- ---------------------------------------------------------------------------------------------
 CREATE TABLE TBL_ANALISE_CREDITO (
   CD_ENTIDADE integer,

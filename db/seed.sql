@@ -2,7 +2,7 @@
 -- register) with its printer model, and the settings rows the login reads.
 -- Passwords are stored as the program compares them: Cryptografia.clsCrypto(text, True)
 -- (frm_Logon.Conectar; 005's CriptografiaServico.Cifra is the same cipher). The values below
--- were produced by running the program's own 002_prjPDV/src/Cryptografia.vb.
+-- were produced by running the program's own prjPDV/src/Cryptografia.vb.
 -- User ADMIN, password admin.
 
 INSERT INTO TBL_ENDERECO_ESTADOS (CD_ESTADO, DS_ESTADO, DS_UF, CD_PAIS) VALUES (1, 'SAO PAULO', 'SP', 1058);
