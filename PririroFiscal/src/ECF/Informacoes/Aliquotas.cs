@@ -97,39 +97,39 @@ namespace Pririro.Fiscal.ECF.Informacoes
 			// followed by 16 rates of 2 bytes each.
 			if (aliquotas != null && aliquotas.Length == TAMANHO_RESPOSTA_IMPRESSORA)
 			{
-				int num = aliquotas[0];
-				int num2 = 0;
-				int num3 = 0;
-				int num4 = 0;
-				int num5 = 0;
-				while (num2 < num)
+				int quantidade = aliquotas[0];
+				int posicao = 0;
+				int byteFlag = 0;
+				int bitFlag = 0;
+				int indice = 0;
+				while (posicao < quantidade)
 				{
-					Aliquota obj = new Aliquota();
+					Aliquota aliquota = new Aliquota();
 					// Indexes start at 1 and follow the order of the rates in the response.
-					obj.indice = ++num5;
-					byte[] array = new byte[2];
-					Array.Copy(aliquotas, num2 * 2 + 1, array, 0, 2);
+					aliquota.indice = ++indice;
+					byte[] dado = new byte[2];
+					Array.Copy(aliquotas, posicao * 2 + 1, dado, 0, 2);
 					// Each rate is 4 BCD digits with two decimals. For example, bytes that give
 					// "1800" become 18.00.
-					obj.valor = decimal.Parse(ParametroRetorno.BCDtoString(array)) / 100m;
-					obj.valorAcumulado = valorAcumuladoAliquotas[num2];
+					aliquota.valor = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+					aliquota.valorAcumulado = valorAcumuladoAliquotas[posicao];
 					// The ISS flags are one bit per rate, starting from the high bit. Rates 1 to 8
 					// use flagIss[0] and rates 9 to 16 use flagIss[1].
-					if (num2 == 8)
+					if (posicao == 8)
 					{
-						num3 = 1;
-						num4 = 0;
+						byteFlag = 1;
+						bitFlag = 0;
 					}
-					if ((flagIss[num3] & (128 >> num4++)) != 0)
+					if ((flagIss[byteFlag] & (128 >> bitFlag++)) != 0)
 					{
-						obj.tipo = Aliquota.TipoAliquota.ISS;
+						aliquota.tipo = Aliquota.TipoAliquota.ISS;
 					}
 					else
 					{
-						obj.tipo = Aliquota.TipoAliquota.ICMS;
+						aliquota.tipo = Aliquota.TipoAliquota.ICMS;
 					}
-					AdicionarAliquota(obj);
-					num2++;
+					AdicionarAliquota(aliquota);
+					posicao++;
 				}
 			}
 		}
@@ -154,14 +154,14 @@ namespace Pririro.Fiscal.ECF.Informacoes
 		{
 			// Expects 16 BCD fields of 7 bytes each, at least 112 bytes. A shorter array makes
 			// Array.Copy throw.
-			decimal[] array = new decimal[16];
-			byte[] array2 = new byte[7];
+			decimal[] valores = new decimal[16];
+			byte[] dado = new byte[7];
 			for (int i = 0; i < 16; i++)
 			{
-				Array.Copy(valorAcumuladoAliquotas, i * 7, array2, 0, 7);
-				array[i] = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
+				Array.Copy(valorAcumuladoAliquotas, i * 7, dado, 0, 7);
+				valores[i] = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
 			}
-			return array;
+			return valores;
 		}
 
 		/// <summary>Retorna o número de alíquotas cadastradas na impressora</summary>
