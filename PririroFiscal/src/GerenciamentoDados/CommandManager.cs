@@ -117,11 +117,11 @@ namespace Pririro.Fiscal.GerenciamentoDados
 					this.Gerenciador = this.sintegra;
 				}
 				string mensagem = null;
-				Exception ex2 = ex;
-				while(ex2 != null)
+				Exception excecao = ex;
+				while(excecao != null)
 				{
-					mensagem += ex2.Message + "\n";
-					ex2 = ex2.InnerException;
+					mensagem += excecao.Message + "\n";
+					excecao = excecao.InnerException;
 				}
 				throw new GerenciadorDadosException(PririroException.OrigemException.DATA_MANAGER, PririroException.CodigoErro.ERRO_EXECUTANDO_COMANDO, mensagem, ex);
 			}

@@ -96,32 +96,32 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
 		{
 			get
 			{
-				string text = "";
+				string descricao = "";
 				// Marks the first capital, which is kept as it is and gets no space before it.
-				bool flag = true;
+				bool primeiraMaiuscula = true;
 				// Splits the enum name at each capital after the first and lowercases it, so
 				// AliquotaNaoInicializada becomes "Aliquota nao inicializada".
-				char[] array = motivo.ToString().ToCharArray();
-				foreach (char c in array)
+				char[] letras = motivo.ToString().ToCharArray();
+				foreach (char c in letras)
 				{
 					if (char.IsUpper(c))
 					{
-						if (!flag)
+						if (!primeiraMaiuscula)
 						{
-							text = string.Concat(text, ' ', char.ToLower(c));
+							descricao = string.Concat(descricao, ' ', char.ToLower(c));
 						}
 						else
 						{
-							flag = false;
-							text = string.Concat(text, c);
+							primeiraMaiuscula = false;
+							descricao = string.Concat(descricao, c);
 						}
 					}
 					else
 					{
-						text = string.Concat(text, c);
+						descricao = string.Concat(descricao, c);
 					}
 				}
-				return text;
+				return descricao;
 			}
 		}
 

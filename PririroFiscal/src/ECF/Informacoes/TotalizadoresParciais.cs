@@ -130,85 +130,84 @@ namespace Pririro.Fiscal.ECF.Informacoes
 			{
 				return;
 			}
-			decimal[] array = informacao.BuscarValorTotalizadoresTributados();
-			valorTotalizadoresTributados = array;
-			totalizadoresTributados = new Aliquotas(aliquotas, array, informacao.BuscarFlagAliquotasISS());
-			byte[] array2 = new byte[7];
+			valorTotalizadoresTributados = informacao.BuscarValorTotalizadoresTributados();
+			totalizadoresTributados = new Aliquotas(aliquotas, valorTotalizadoresTributados, informacao.BuscarFlagAliquotasISS());
+			byte[] dado = new byte[7];
 			// The two layouts differ in their offsets and in the description width of the non-ICMS
 			// totalizers, which is 28 here and 50 in the other layout.
 			if (tamanhoDados == TAMANHO_TOTALIZADORES_PARCIAIS_CONVENIO_85)
 			{
 				totalizadoresNaoSujeitosICMS = new TotalizadoresNaoSujeitosICMS(informacao.BuscarDescricaoTotalizadoresNaoSujeitosICMS(), informacao.BuscarValorTotalizadoresNaoSujeitosICMS(), informacao.BuscarContadoresTotalizadoresNaoSujeitosICMS(), 28);
-				Array.Copy(dados, 112, array2, 0, 7);
-				isencaoICMS = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 119, array2, 0, 7);
-				naoIncidenciaICMS = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 126, array2, 0, 7);
-				substituicaoICMS = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 133, array2, 0, 7);
-				isencaoISSQN = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 140, array2, 0, 7);
-				naoIncidenciaISSQN = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 147, array2, 0, 7);
-				substituicaoISSQN = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
+				Array.Copy(dados, 112, dado, 0, 7);
+				isencaoICMS = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 119, dado, 0, 7);
+				naoIncidenciaICMS = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 126, dado, 0, 7);
+				substituicaoICMS = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 133, dado, 0, 7);
+				isencaoISSQN = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 140, dado, 0, 7);
+				naoIncidenciaISSQN = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 147, dado, 0, 7);
+				substituicaoISSQN = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
 				// The total amounts are not read from the printer in this layout. Each is the sum
 				// of its ICMS and ISSQN parts.
 				isencaoTotal = isencaoICMS + isencaoISSQN;
 				naoIncidenciaTotal = naoIncidenciaICMS + naoIncidenciaISSQN;
 				substituicaoTotal = substituicaoICMS + substituicaoISSQN;
-				Array.Copy(dados, 154, array2, 0, 7);
-				descontoICMS = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 161, array2, 0, 7);
-				acrescimoICMS = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 168, array2, 0, 7);
-				cancelamentoICMS = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 175, array2, 0, 7);
-				descontoISSQN = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 182, array2, 0, 7);
-				acrescimoISSQN = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 189, array2, 0, 7);
-				cancelamentoISSQN = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
+				Array.Copy(dados, 154, dado, 0, 7);
+				descontoICMS = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 161, dado, 0, 7);
+				acrescimoICMS = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 168, dado, 0, 7);
+				cancelamentoICMS = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 175, dado, 0, 7);
+				descontoISSQN = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 182, dado, 0, 7);
+				acrescimoISSQN = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 189, dado, 0, 7);
+				cancelamentoISSQN = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
 				descontoTotal = descontoICMS + descontoISSQN;
 				acrescimoTotal = acrescimoICMS + acrescimoISSQN;
 				cancelamentoTotal = cancelamentoICMS + cancelamentoISSQN;
-				Array.Copy(dados, 392, array2, 0, 7);
-				sangria = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 399, array2, 0, 7);
-				suprimento = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 406, array2, 0, 7);
-				descontosNaoFiscais = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 413, array2, 0, 7);
-				acrescimosNaoFiscais = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 420, array2, 0, 7);
-				cancelamentosNaoFiscais = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
+				Array.Copy(dados, 392, dado, 0, 7);
+				sangria = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 399, dado, 0, 7);
+				suprimento = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 406, dado, 0, 7);
+				descontosNaoFiscais = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 413, dado, 0, 7);
+				acrescimosNaoFiscais = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 420, dado, 0, 7);
+				cancelamentosNaoFiscais = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
 				// The grand total is 9 bytes, or 18 digits, at offset 427, and ends the 436-byte
 				// block exactly.
-				array2 = new byte[9];
-				Array.Copy(dados, 427, array2, 0, 9);
-				grandeTotal = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
+				dado = new byte[9];
+				Array.Copy(dados, 427, dado, 0, 9);
+				grandeTotal = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
 			}
 			else
 			{
 				totalizadoresNaoSujeitosICMS = new TotalizadoresNaoSujeitosICMS(informacao.BuscarDescricaoTotalizadoresNaoSujeitosICMS(), informacao.BuscarValorTotalizadoresNaoSujeitosICMS(), informacao.BuscarContadoresTotalizadoresNaoSujeitosICMS(), 50);
-				Array.Copy(dados, 112, array2, 0, 7);
-				isencaoTotal = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 119, array2, 0, 7);
-				naoIncidenciaTotal = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 126, array2, 0, 7);
-				substituicaoTotal = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
+				Array.Copy(dados, 112, dado, 0, 7);
+				isencaoTotal = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 119, dado, 0, 7);
+				naoIncidenciaTotal = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 126, dado, 0, 7);
+				substituicaoTotal = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
 				// This layout has no discount, surcharge or cancellation fields, so these totals
 				// come from informacao, and the ICMS and ISSQN parts stay zero.
 				descontoTotal = informacao.Descontos;
 				acrescimoTotal = informacao.Acrescimos;
 				cancelamentoTotal = informacao.Cancelamentos;
-				Array.Copy(dados, 196, array2, 0, 7);
-				sangria = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
-				Array.Copy(dados, 203, array2, 0, 7);
-				suprimento = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
+				Array.Copy(dados, 196, dado, 0, 7);
+				sangria = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
+				Array.Copy(dados, 203, dado, 0, 7);
+				suprimento = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
 				// A 9-byte grand total at offset 210 needs a block of at least 219 bytes.
-				array2 = new byte[9];
-				Array.Copy(dados, 210, array2, 0, 9);
-				grandeTotal = decimal.Parse(ParametroRetorno.BCDtoString(array2)) / 100m;
+				dado = new byte[9];
+				Array.Copy(dados, 210, dado, 0, 9);
+				grandeTotal = decimal.Parse(ParametroRetorno.BCDtoString(dado)) / 100m;
 			}
 		}
 
