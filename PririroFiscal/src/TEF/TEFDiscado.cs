@@ -122,8 +122,8 @@ namespace Pririro.Fiscal.TEF
         {
             try
             {
-                bool flag = true;
-                while (flag)
+                bool aguardando = true;
+                while (aguardando)
                 {
                     while (!File.Exists(arquivoResposta))
                     {
@@ -143,22 +143,22 @@ namespace Pririro.Fiscal.TEF
                             Thread.Sleep(1000);
                         }
                     }
-                    string str = "";
+                    string linha = "";
                     using (reader)
-                    while (str != null)
+                    while (linha != null)
                     {
-                        str = reader.ReadLine();
-                        if ((str != null) && (str.Substring(0, 3) == "001"))
+                        linha = reader.ReadLine();
+                        if ((linha != null) && (linha.Substring(0, 3) == "001"))
                         {
-                            if (str.Substring(10) != this.identificacao.ToString())
+                            if (linha.Substring(10) != this.identificacao.ToString())
                             {
                                 break;
                             }
-                            flag = false;
+                            aguardando = false;
                             break;
                         }
                     }
-                    if (flag)
+                    if (aguardando)
                     {
                         this.ApagarArquivo(arquivoResposta);
                     }
@@ -550,8 +550,7 @@ namespace Pririro.Fiscal.TEF
                 {
                     if (i >= 1)
                     {
-                        string str = "\n";
-                        fechamento.Imprimir(str.PadLeft(this.linhasEntreComprovantes, '\n'));
+                        fechamento.Imprimir("\n".PadLeft(this.linhasEntreComprovantes, '\n'));
                         if (this.corteParcialEntreComprovantes && ((this.printer.Modelo == ModeloImpressora.MP2000FI) || (this.printer.Modelo == ModeloImpressora.MP4200TH) || (this.printer.Modelo == ModeloImpressora.MP2100TH) || (this.printer.Modelo == ModeloImpressora.NCR7167) || (this.printer.Modelo == ModeloImpressora.NCR7196)))
                         {
                             fechamento.AcionarGuilhotina(Relatorio.CorteGuilhotina.parcial);
@@ -563,17 +562,17 @@ namespace Pririro.Fiscal.TEF
                     }
                     for (int j = 0; j < transacao.LinhasComprovante.Count; j += this.linhasPorImpressao)
                     {
-                        string str2;
+                        string trecho;
                         if ((j + this.linhasPorImpressao) > transacao.LinhasComprovante.Count)
                         {
                             int count = transacao.LinhasComprovante.Count - j;
-                            str2 = Conversoes.ArrayListToString(transacao.LinhasComprovante.GetRange(j, count));
+                            trecho = Conversoes.ArrayListToString(transacao.LinhasComprovante.GetRange(j, count));
                         }
                         else
                         {
-                            str2 = Conversoes.ArrayListToString(transacao.LinhasComprovante.GetRange(j, this.linhasPorImpressao));
+                            trecho = Conversoes.ArrayListToString(transacao.LinhasComprovante.GetRange(j, this.linhasPorImpressao));
                         }
-                        fechamento.Imprimir(str2);
+                        fechamento.Imprimir(trecho);
                     }
                 }
                 fechamento.Fechar();
@@ -610,11 +609,11 @@ namespace Pririro.Fiscal.TEF
                 builder.Append("\nNSU:  ");
                 builder.Append(transacao.NSU);
             }
-            decimal num = Conversoes.StringNumericToDecimal(transacao.Valor);
-            if (num > 0M)
+            decimal valor = Conversoes.StringNumericToDecimal(transacao.Valor);
+            if (valor > 0M)
             {
                 builder.Append("\nValor: ");
-                builder.Append(num);
+                builder.Append(valor);
             }
             return builder.ToString();
         }
@@ -624,13 +623,12 @@ namespace Pririro.Fiscal.TEF
             try
             {
                 this.EnviarArquivoSolicitacao(solicitacaoNaoConfirmacao.Buffer, solicitacaoNaoConfirmacao.ArquivoSolicitacao, solicitacaoNaoConfirmacao.ArquivoResposta, solicitacaoNaoConfirmacao.ArquivoStatus);
-                string str = null;
-                str = this.MontarMensagemNaoConfirmacao(this.transacoesAprovadas[this.transacoesAprovadas.Count - 1]);
+                string mensagem = this.MontarMensagemNaoConfirmacao(this.transacoesAprovadas[this.transacoesAprovadas.Count - 1]);
                 this.transacoesAprovadas.Remover(this.transacoesAprovadas.Count - 1);
                 this.transacaoNaoConfirmada = false;
                 this.SerializarTransacao();
                 this.ApagarArquivo(solicitacaoNaoConfirmacao.ArquivoResposta);
-                return str;
+                return mensagem;
             }
             catch (TEFException exception)
             {
@@ -663,14 +661,14 @@ namespace Pririro.Fiscal.TEF
             document.DocumentElement.AppendChild(newChild);
             XmlNode parentNode = document.DocumentElement.LastChild;
             StreamReader reader = new StreamReader(arquivoResposta, this.encoding);
-            string str = "";
+            string linha = "";
             using (reader)
-            for (str = reader.ReadLine(); str != null; str = reader.ReadLine())
+            for (linha = reader.ReadLine(); linha != null; linha = reader.ReadLine())
             {
-                int startIndex = str.IndexOf("=") + 1;
-                string str2 = "c" + str.Substring(0, 7);
-                string innerText = str.Substring(startIndex).Trim();
-                XmlElement element = document.CreateElement(str2);
+                int startIndex = linha.IndexOf("=") + 1;
+                string nomeCampo = "c" + linha.Substring(0, 7);
+                string innerText = linha.Substring(startIndex).Trim();
+                XmlElement element = document.CreateElement(nomeCampo);
                 element.InnerText = innerText;
                 parentNode.AppendChild(element);
             }
@@ -684,15 +682,15 @@ namespace Pririro.Fiscal.TEF
         internal void SerializarTransacao()
         {
             Stream serializationStream = null;
-            Stream stream2 = null;
+            Stream streamSistema = null;
             try
             {
                 IFormatter formatter = new BinaryFormatter();
-                IFormatter formatter2 = new BinaryFormatter();
+                IFormatter formatterSistema = new BinaryFormatter();
                 serializationStream = new FileStream("tefdisctmp.bin", FileMode.Create, FileAccess.Write, FileShare.None);
-                stream2 = new FileStream(Environment.SystemDirectory + @"\nmivoriotef.bin", FileMode.Create, FileAccess.Write, FileShare.None);
+                streamSistema = new FileStream(Environment.SystemDirectory + @"\nmivoriotef.bin", FileMode.Create, FileAccess.Write, FileShare.None);
                 formatter.Serialize(serializationStream, this);
-                formatter2.Serialize(stream2, this);
+                formatterSistema.Serialize(streamSistema, this);
             }
             finally
             {
@@ -700,9 +698,9 @@ namespace Pririro.Fiscal.TEF
                 {
                     serializationStream.Close();
                 }
-                if (stream2 != null)
+                if (streamSistema != null)
                 {
-                    stream2.Close();
+                    streamSistema.Close();
                 }
             }
         }
