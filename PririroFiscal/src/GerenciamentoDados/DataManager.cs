@@ -37,7 +37,7 @@ namespace Pririro.Fiscal.GerenciamentoDados
 				{
 					CommandManager temp = (CommandManager)commands.Dequeue();
 					SerializarCommandManager();
-					return (CommandManager)temp;
+					return temp;
 				}
 			}
 

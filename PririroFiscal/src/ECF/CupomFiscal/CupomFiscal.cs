@@ -129,7 +129,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
             this.countersRefreshed = (RefreshStatus)info.GetUInt32("countersRefreshed");
             this.itens = (Itens)info.GetValue("itens", this.itens.GetType());
             this.pagamentos = (PagamentosEfetuados)info.GetValue("pagamentos", this.pagamentos.GetType());
-            this.numero = (int)info.GetInt32("numero");
+            this.numero = info.GetInt32("numero");
             this.dirtyData = info.GetBoolean("dirtyData");
             this.numeroItensValidos = info.GetInt32("numeroItensValidos");
             this.totalVendido = info.GetDecimal("totalVendido");
