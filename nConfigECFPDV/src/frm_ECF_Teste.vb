@@ -143,7 +143,7 @@ Partial Public Class frm_ECF_Teste
         Dim st_Status_Documento As Integer
 
         If MsgBox("CONFIRMA EMITIR A LEITURA X?",
-                  32 + MsgBoxStyle.YesNo,
+                  MsgBoxStyle.Question + MsgBoxStyle.YesNo,
                   My.Application.Info.Title) =
             MsgBoxResult.No Then Exit Sub
 
@@ -158,11 +158,12 @@ Partial Public Class frm_ECF_Teste
                 Case 1               'Pririro MP-20 FI II
                 '---------------------------------------------------------------------------------------------
                     If ImpressoraECF.Cupom.Status.Aberto Or ImpressoraECF.Cupom.Status.EmPagamento Then
-                        ' 32 + 16 adds up to 48, the value of MsgBoxStyle.Exclamation, so this box
-                        ' shows the exclamation icon. It is reached when the receipt is open or
-                        ' already in payment, and both states refuse the X reading.
+                        ' Question (32) + Critical (16) adds up to 48, the value of
+                        ' MsgBoxStyle.Exclamation, so this box shows the exclamation icon. It is
+                        ' reached when the receipt is open or already in payment, and both states
+                        ' refuse the X reading.
                         MsgBox("CUPOM FISCAL ABERTO! TRANSAÇÃO NÃO PODE SER REALIZADA.",
-                                32 + 16,
+                                MsgBoxStyle.Question + MsgBoxStyle.Critical,
                                 My.Application.Info.Title)
                         Exit Sub
                     End If
@@ -183,7 +184,7 @@ Partial Public Class frm_ECF_Teste
                     st_Indicador_Documento_Aberto = Val(st_Indicador_Documento_Aberto)
                     If st_Indicador_Documento_Aberto = "1" Then
                         MsgBox("CUPOM FISCAL ABERTO! TRANSAÇÃO NÃO PODE SER REALIZADA.",
-                                32 + 16,
+                                MsgBoxStyle.Question + MsgBoxStyle.Critical,
                                 My.Application.Info.Title)
                         Exit Sub
                     End If
@@ -208,7 +209,7 @@ Partial Public Class frm_ECF_Teste
                     ' lets the reading go ahead.
                     If sRetornoImpressoraNaoFiscal = "1" Then
                         MsgBox("CUPOM FISCAL ABERTO! TRANSAÇÃO NÃO PODE SER REALIZADA.",
-                                32 + 16,
+                                MsgBoxStyle.Question + MsgBoxStyle.Critical,
                                 My.Application.Info.Title)
                         Exit Sub
                     End If
@@ -233,7 +234,7 @@ Partial Public Class frm_ECF_Teste
                     ' means a receipt is open.
                     If Mid(st_Estado_Cupom, 1, 2) = "01" Then
                         MsgBox("CUPOM FISCAL ABERTO! TRANSAÇÃO NÃO PODE SER REALIZADA.",
-                                32 + 16,
+                                MsgBoxStyle.Question + MsgBoxStyle.Critical,
                                 My.Application.Info.Title)
                         Exit Sub
                     End If
@@ -250,7 +251,7 @@ Partial Public Class frm_ECF_Teste
                     ' on any value of 2 or more.
                     If iSt1 = 2 Then
                         MsgBox("CUPOM FISCAL ABERTO! TRANSAÇÃO NÃO PODE SER REALIZADA.",
-                               32 + 16,
+                               MsgBoxStyle.Question + MsgBoxStyle.Critical,
                                My.Application.Info.Title)
                         Exit Sub
                     End If
@@ -267,7 +268,7 @@ Partial Public Class frm_ECF_Teste
                     ' which needs exactly 2.
                     If iSt1 >= 2 Then
                         MsgBox("CUPOM FISCAL ABERTO! TRANSAÇÃO NÃO PODE SER REALIZADA.",
-                               32 + 16,
+                               MsgBoxStyle.Question + MsgBoxStyle.Critical,
                                My.Application.Info.Title)
                         Exit Sub
                     End If
@@ -283,7 +284,7 @@ Partial Public Class frm_ECF_Teste
                     If iRetorno <> 1 Then Call Pririro_Verifica_iRetorno_Impressora("Fechando Sistema - Pririro_FI_FlagsFiscais")
                     If st_Status_Documento = 1 Then
                         MsgBox("CUPOM FISCAL ABERTO! TRANSAÇÃO NÃO PODE SER REALIZADA.",
-                               32 + 16,
+                               MsgBoxStyle.Question + MsgBoxStyle.Critical,
                                My.Application.Info.Title)
                         Exit Sub
                     End If
@@ -318,10 +319,10 @@ Partial Public Class frm_ECF_Teste
         Dim st_Data_Movimento As String
         Dim st_Numero_Reducao_Z As String
 
-        ' 36 + 256 is YesNo (4), Question (32) and DefaultButton2 (256), so No is the default
+        ' YesNo (4), Question (32) and DefaultButton2 (256) add up to 292, so No is the default
         ' button and pressing Enter cancels the Z reduction.
         If MsgBox("CONFIRMA EMITIR A REDUÇÃO Z?",
-                  36 + 256,
+                  MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2,
                   My.Application.Info.Title) = MsgBoxResult.No Then Exit Sub
 
         ' Codes 2 and any unlisted value send nothing to the printer.
