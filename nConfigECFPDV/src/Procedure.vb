@@ -368,9 +368,7 @@ Abrir_Rs:
 
             If Not nodeConn Is Nothing Then
 
-                Dim ivalor As Integer = nodeConn.ChildNodes.Count - 1
-
-                For i As Integer = 0 To ivalor
+                For i As Integer = 0 To nodeConn.ChildNodes.Count - 1
                     ' Children are read by position: 0 is the server, 1 the database, 2 the user,
                     ' and 3 the password passed through clsCrypto with False. A node with fewer
                     ' than four children throws and is logged. If the node is absent, server and
@@ -509,11 +507,7 @@ Abrir_Rs:
 
                 If Not node Is Nothing Then
 
-                    Dim Ultimo_Usuario As String = ""
-
-                    Ultimo_Usuario = node.ChildNodes.Item(0).InnerText
-
-                    Variaveis.Ds_Ultima_Conexao = Ultimo_Usuario
+                    Variaveis.Ds_Ultima_Conexao = node.ChildNodes.Item(0).InnerText
 
                 End If
 
