@@ -388,7 +388,7 @@ Abrir_Rs:
                               "Data Source = " & Servidor
 
             'Fecha a connect se estiver aberta
-            If ConexaoBd.CnBanco.State = 1 Then ConexaoBd.CnBanco.Close()
+            If ConexaoBd.CnBanco.State = ADODB.ObjectStateEnum.adStateOpen Then ConexaoBd.CnBanco.Close()
 
             'Ajusta o tempo de conexão
             ConexaoBd.CnBanco.ConnectionTimeout = 120
