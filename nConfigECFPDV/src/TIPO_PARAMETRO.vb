@@ -1,6 +1,6 @@
 ''' <summary>
 ''' Type codes of the parameters passed to DLLG2_AdicionaParam. The calls that pass literals use 4
-''' for integers, 7 for text and 9 for booleans.
+''' for integers and 9 for booleans.
 ''' </summary>
 Public Enum TIPO_PARAMETRO As Integer
     ACBrDbl = 5

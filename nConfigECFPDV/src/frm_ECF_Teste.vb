@@ -199,7 +199,7 @@ Partial Public Class frm_ECF_Teste
                     'Aguardar o Termino do comando anterior. 
                     If FiscNet_Obtem_Retornos(sRetornoImpressoraNaoFiscal, "Suprimento/Sangria", "LeIndicador",
                                           "NomeIndicador", "DocumentoAberto",
-                                          7, True) = False Then
+                                          TIPO_PARAMETRO.ACBrStr, True) = False Then
                         ' The indicator read failed, so nothing is printed. Like every early exit
                         ' here, this leaves the waiting text on the status bar.
                         Exit Sub

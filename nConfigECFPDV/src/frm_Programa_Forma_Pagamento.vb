@@ -64,7 +64,7 @@ Public Class frm_Programa_Forma_Pagamento
                                 Urano_ECF.DLLG2_AdicionaParam(CInt(Variaveis.iRetorno_FiscNet), "PermiteVinculado", "True", 9)
                             End If
 
-                            Urano_ECF.DLLG2_AdicionaParam(CInt(Variaveis.iRetorno_FiscNet), "NomeMeioPagamento", txt_Forma_Pagamento.Text, 7)
+                            Urano_ECF.DLLG2_AdicionaParam(CInt(Variaveis.iRetorno_FiscNet), "NomeMeioPagamento", txt_Forma_Pagamento.Text, TIPO_PARAMETRO.ACBrStr)
                             Urano_ECF.DLLG2_ExecutaComando(CInt(Variaveis.iRetorno_FiscNet), "DefineMeioPagamento")
 
                             If Urano_ECF.FiscNet_Verifica_iRetorno_Impressora("Programa Forma De Pagamento - DLLG2_ExecutaComando: DefineMeioPagamento", True) = False Then

@@ -50,8 +50,8 @@ Public Class frm_Programa_Relatorio_Gerencial
                     ' The name is sent twice below, as both the description and the name
                     ' parameter.
                     Call DLLG2_AdicionaParam(iRetorno_FiscNet, "CodGerencial", txt_Numero_Relatorio.Text, 10)
-                    Call DLLG2_AdicionaParam(iRetorno_FiscNet, "DescricaoGerencial", txt_Nome_Relatorio.Text, 7)
-                    Call DLLG2_AdicionaParam(iRetorno_FiscNet, "NomeGerencial", txt_Nome_Relatorio.Text, 7)
+                    Call DLLG2_AdicionaParam(iRetorno_FiscNet, "DescricaoGerencial", txt_Nome_Relatorio.Text, TIPO_PARAMETRO.ACBrStr)
+                    Call DLLG2_AdicionaParam(iRetorno_FiscNet, "NomeGerencial", txt_Nome_Relatorio.Text, TIPO_PARAMETRO.ACBrStr)
                     Call DLLG2_ExecutaComando(iRetorno_FiscNet, "DefineGerencial")
                     '**************************************EPSON***********************************************************************'
                 Case 5

@@ -63,8 +63,8 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                     Call FiscNet_Limpa_Parametros()
 
                     Call DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "CodNaoFiscal", txt_NrTotalizador.Text, 4)
-                    Call DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "DescricaoNaoFiscal", txt_Totalizador.Text, 7)
-                    Call DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "NomeNaoFiscal", txt_Totalizador.Text, 7)
+                    Call DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "DescricaoNaoFiscal", txt_Totalizador.Text, TIPO_PARAMETRO.ACBrStr)
+                    Call DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "NomeNaoFiscal", txt_Totalizador.Text, TIPO_PARAMETRO.ACBrStr)
                     Call DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "TipoNaoFiscal", "True", 9)
                     Call DLLG2_ExecutaComando(Variaveis.iRetorno_FiscNet, "DefineNaoFiscal")
 
