@@ -11,7 +11,7 @@ Public Class frm_ConfigECF_PDV
     End Sub
 
     ''' <summary>
-    ''' Reads the printer model as 002's login does (the first child of pdv in config_pdv.xml,
+    ''' Reads the printer model as prjPDV's login does (the first child of pdv in config_pdv.xml,
     ''' beside the exe) and, for model 1, builds the PririroFiscal printer the forms use.
     ''' </summary>
     Private Sub Get_Impressora()

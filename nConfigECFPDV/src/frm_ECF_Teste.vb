@@ -449,7 +449,7 @@ Partial Public Class frm_ECF_Teste
         Try
             Select Case Codigo_Modelo_Impressora
                 Case 1
-                    ' 001 reads no drawer state from this printer: its answer for what the model does not support.
+                    ' PririroFiscal reads no drawer state from this printer: its answer for what the model does not support.
                     MsgBox("Gaveta Aberta: " & Pririro.PririroException.CodigoErro.NaoSuportado.ToString(), MsgBoxStyle.Information, My.Application.Info.Title)
                 Case 7               'Sweda
                     Dim st_Estado_Gaveta As String = Space(1)
