@@ -41,7 +41,7 @@ namespace Pririro.Fiscal.ECF
 			m_cpfcgc = "";
 			m_nome = "";
 			m_endereco = "";
-			m_cpfcgc = (null == cpfcgc) ? "" : cpfcgc.Substring(0, Math.Min(cpfcgc.Length, (int)CPF_MAX_SIZE));
+			m_cpfcgc = (null == cpfcgc) ? "" : cpfcgc.Substring(0, Math.Min(cpfcgc.Length, CPF_MAX_SIZE));
 		}
 
 		/// <summary>Inicializa os dados da classe atualizando-os de acordo com os parametros passados.</summary>
@@ -52,8 +52,8 @@ namespace Pririro.Fiscal.ECF
 			m_cpfcgc = "";
 			m_nome = "";
 			m_endereco = "";
-			m_cpfcgc = (null == cpfcgc) ? "" : cpfcgc.Substring(0, Math.Min(cpfcgc.Length, (int)CPF_MAX_SIZE));
-			m_nome = (null == nome) ? "" : nome.Substring(0, Math.Min(nome.Length, (int)NOME_MAX_SIZE));
+			m_cpfcgc = (null == cpfcgc) ? "" : cpfcgc.Substring(0, Math.Min(cpfcgc.Length, CPF_MAX_SIZE));
+			m_nome = (null == nome) ? "" : nome.Substring(0, Math.Min(nome.Length, NOME_MAX_SIZE));
 		}
 
 		/// <summary>Inicializa os dados da classe atualizando-os de acordo com os parametros passados.</summary>
@@ -65,9 +65,9 @@ namespace Pririro.Fiscal.ECF
 			m_cpfcgc = "";
 			m_nome = "";
 			m_endereco = "";
-			m_cpfcgc = (null == cpfcgc) ? "" : cpfcgc.Substring(0, Math.Min(cpfcgc.Length, (int)CPF_MAX_SIZE));
-			m_nome = (null == nome) ? "" : nome.Substring(0, Math.Min(nome.Length, (int)NOME_MAX_SIZE));
-			m_endereco = (null == endereco) ? "" : endereco.Substring(0, Math.Min(endereco.Length, (int)ENDERECO_MAX_SIZE));
+			m_cpfcgc = (null == cpfcgc) ? "" : cpfcgc.Substring(0, Math.Min(cpfcgc.Length, CPF_MAX_SIZE));
+			m_nome = (null == nome) ? "" : nome.Substring(0, Math.Min(nome.Length, NOME_MAX_SIZE));
+			m_endereco = (null == endereco) ? "" : endereco.Substring(0, Math.Min(endereco.Length, ENDERECO_MAX_SIZE));
 		}
 
 		/// <summary>Implementacao do metodo to string.</summary>
