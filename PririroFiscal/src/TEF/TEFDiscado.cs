@@ -285,9 +285,9 @@ namespace Pririro.Fiscal.TEF
             {
                 throw exception;
             }
-            catch (Exception exception2)
+            catch (Exception exception)
             {
-                throw new TEFException(exception2.Message, exception2.InnerException);
+                throw new TEFException(exception.Message, exception.InnerException);
             }
         }
 
@@ -449,9 +449,9 @@ namespace Pririro.Fiscal.TEF
             {
                 throw exception;
             }
-            catch (Exception exception2)
+            catch (Exception exception)
             {
-                throw new TEFException(exception2.Message, exception2);
+                throw new TEFException(exception.Message, exception);
             }
         }
 
@@ -634,9 +634,9 @@ namespace Pririro.Fiscal.TEF
             {
                 throw exception;
             }
-            catch (Exception exception2)
+            catch (Exception exception)
             {
-                throw new TEFException(exception2.Message, exception2.InnerException);
+                throw new TEFException(exception.Message, exception.InnerException);
             }
         }
 
