@@ -102,15 +102,15 @@ Partial Public Class frm_Exportar_Contabilidade
             Dim st_SQL As String = ""
             Dim st_Filtro As String = ""
             ' These variables are Strings. A numeric assignment stores the number's text, and that
-            ' text is what gets written; CInt(0) stores "0".
-            Dim vl_Credito_D_I As String = CInt(0)
-            Dim vl_Credito_D2_I As String = CInt(0)
-            Dim vl_Credito_B_I As String = CInt(0)
-            Dim vl_Credito_B_U As String = CInt(0)
-            Dim vl_Debito_D_I As String = CInt(0)
-            Dim vl_Debito_D2_I As String = CInt(0)
-            Dim vl_Credito_Itens_U As String = CInt(0)
-            Dim vl_Credito_Itens_I As String = CInt(0)
+            ' text is what gets written; 0 stores "0".
+            Dim vl_Credito_D_I As String = 0
+            Dim vl_Credito_D2_I As String = 0
+            Dim vl_Credito_B_I As String = 0
+            Dim vl_Credito_B_U As String = 0
+            Dim vl_Debito_D_I As String = 0
+            Dim vl_Debito_D2_I As String = 0
+            Dim vl_Credito_Itens_U As String = 0
+            Dim vl_Credito_Itens_I As String = 0
             Dim st_NrCnpj_Baixa As String = ""
             Dim st_NrCnpj_Assinatura_Graficas As String = ""
             Dim st_NrTelefone_Baixa As String = ""
@@ -451,12 +451,12 @@ Partial Public Class frm_Exportar_Contabilidade
                             If .Fields("VL_BASE_IPI").Value = 0 Then
                                 vl_Credito_B_U = .Fields("VL_TOTAL").Value
                             Else
-                                vl_Credito_B_I = CInt(0)
+                                vl_Credito_B_I = 0
                             End If
 
                             If .Fields("CD_STATUS").Value = 4 Then
-                                vl_Credito_B_U = CInt(0)
-                                vl_Credito_B_I = CInt(0)
+                                vl_Credito_B_U = 0
+                                vl_Credito_B_I = 0
                             End If
 
                             '------------------------------------------
@@ -580,8 +580,8 @@ Partial Public Class frm_Exportar_Contabilidade
                             ' The U column is set only when the IPI base is zero. Without this
                             ' reset, a following note with a non-zero base would repeat the total
                             ' of the last note that had a zero base.
-                            vl_Credito_B_U = CInt(0)
-                            vl_Credito_B_I = CInt(0)
+                            vl_Credito_B_U = 0
+                            vl_Credito_B_I = 0
 
                             With Rst_Notas_C
                                 If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
@@ -637,10 +637,10 @@ Partial Public Class frm_Exportar_Contabilidade
                                             '-----------------------------------
                                             If .Fields("CD_INTF_BASE_ICMS").Value = 1 Then
                                                 vl_Credito_D_I = .Fields("VL_CONTABIL").Value - .Fields("VL_BASE_ICMS").Value
-                                                vl_Credito_D2_I = CInt(0)
+                                                vl_Credito_D2_I = 0
                                             Else
                                                 vl_Credito_D2_I = .Fields("VL_CONTABIL").Value - .Fields("VL_BASE_ICMS").Value
-                                                vl_Credito_D_I = CInt(0)
+                                                vl_Credito_D_I = 0
                                             End If
                                         End If
 
@@ -872,8 +872,8 @@ Partial Public Class frm_Exportar_Contabilidade
                                             'Trata Cliente com Isenções
                                             '-----------------------------------
                                             If .Fields("VL_BASE_ICMS").Value = .Fields("VL_TOTAL").Value Then
-                                                vl_Debito_D_I = CInt(0)
-                                                vl_Debito_D2_I = CInt(0)
+                                                vl_Debito_D_I = 0
+                                                vl_Debito_D2_I = 0
                                             End If
 
                                             If .Fields("VL_BASE_ICMS").Value <> .Fields("VL_TOTAL").Value Then
@@ -882,10 +882,10 @@ Partial Public Class frm_Exportar_Contabilidade
                                                 '-----------------------------------
                                                 If .Fields("CD_INTF_BASE_ICMS").Value = 1 Then
                                                     vl_Debito_D_I = .Fields("VL_CONTABIL").Value - .Fields("VL_BASE_ICMS").Value
-                                                    vl_Debito_D2_I = CInt(0)
+                                                    vl_Debito_D2_I = 0
                                                 Else
                                                     vl_Debito_D2_I = .Fields("VL_CONTABIL").Value - .Fields("VL_BASE_ICMS").Value
-                                                    vl_Debito_D_I = CInt(0)
+                                                    vl_Debito_D_I = 0
                                                 End If
                                             End If
 
@@ -893,8 +893,8 @@ Partial Public Class frm_Exportar_Contabilidade
                                             ' were computed, so this must stay below the
                                             ' calculation.
                                             If rs.Fields("CD_STATUS").Value = 4 Then
-                                                vl_Debito_D2_I = CInt(0)
-                                                vl_Debito_D_I = CInt(0)
+                                                vl_Debito_D2_I = 0
+                                                vl_Debito_D_I = 0
                                             End If
 
                                             '------------------------------------------
@@ -903,12 +903,12 @@ Partial Public Class frm_Exportar_Contabilidade
                                             If .Fields("VL_BASE_IPI").Value = 0 Then
                                                 vl_Credito_Itens_U = .Fields("VL_TOTAL").Value
                                             Else
-                                                vl_Credito_Itens_I = CInt(0)
+                                                vl_Credito_Itens_I = 0
                                             End If
 
                                             If rs.Fields("CD_STATUS").Value = 4 Then
-                                                vl_Credito_Itens_U = CInt(0)
-                                                vl_Credito_Itens_I = CInt(0)
+                                                vl_Credito_Itens_U = 0
+                                                vl_Credito_Itens_I = 0
                                             End If
 
                                             st_CFOP = Replace(.Fields("DS_CFOP").Value, ".", "")
@@ -1021,10 +1021,10 @@ Partial Public Class frm_Exportar_Contabilidade
                                 ' Within one note's goods items the values are not cleared between
                                 ' rows; they are cleared here, once all item lines of the note are
                                 ' out.
-                                vl_Credito_Itens_I = CInt(0)
-                                vl_Credito_Itens_U = CInt(0)
-                                vl_Debito_D2_I = CInt(0)
-                                vl_Debito_D_I = CInt(0)
+                                vl_Credito_Itens_I = 0
+                                vl_Credito_Itens_U = 0
+                                vl_Debito_D2_I = 0
+                                vl_Debito_D_I = 0
                                 '--------------------------------------
                                 'Grava Dados Referente a Serviços
                                 '--------------------------------------
@@ -1513,12 +1513,12 @@ Partial Public Class frm_Exportar_Contabilidade
                             If .Fields("VL_BASE_IPI").Value = 0 Then
                                 vl_Credito_B_U = .Fields("VL_TOTAL").Value
                             Else
-                                vl_Credito_B_I = CInt(0)
+                                vl_Credito_B_I = 0
                             End If
 
                             If .Fields("CD_STATUS").Value = 4 Then
-                                vl_Credito_B_I = CInt(0)
-                                vl_Credito_B_U = CInt(0)
+                                vl_Credito_B_I = 0
+                                vl_Credito_B_U = 0
                             End If
 
                             '------------------------------------------
@@ -1619,8 +1619,8 @@ Partial Public Class frm_Exportar_Contabilidade
                             Call sw_Arquivo.Write(.Fields("CD_TIPO_PAGAMENTO").Value)
                             Call sw_Arquivo.WriteLine()
 
-                            vl_Credito_B_I = CInt(0)
-                            vl_Credito_B_U = CInt(0)
+                            vl_Credito_B_I = 0
+                            vl_Credito_B_U = 0
 
                             With Rst_Notas_C
                                 If .State = ADODB.ObjectStateEnum.adStateOpen Then .Close()
@@ -1645,8 +1645,8 @@ Partial Public Class frm_Exportar_Contabilidade
                                         st_CFOP = st_CFOP & .Fields("DS_EXTENSAO_CONTABIL").Value
 
                                         If .Fields("VL_BASE_ICMS").Value = .Fields("VL_CONTABIL").Value > 0 Then
-                                            vl_Credito_D_I = CInt(0)
-                                            vl_Credito_D2_I = CInt(0)
+                                            vl_Credito_D_I = 0
+                                            vl_Credito_D2_I = 0
                                         End If
 
                                         If .Fields("VL_BASE_ICMS").Value <> .Fields("VL_CONTABIL").Value Then
@@ -1655,16 +1655,16 @@ Partial Public Class frm_Exportar_Contabilidade
                                             '-----------------------------------
                                             If .Fields("CD_INTF_BASE_ICMS").Value = 1 Then
                                                 vl_Credito_D_I = .Fields("VL_CONTABIL").Value - .Fields("VL_BASE_ICMS").Value
-                                                vl_Credito_D2_I = CInt(0)
+                                                vl_Credito_D2_I = 0
                                             Else
                                                 vl_Credito_D2_I = .Fields("VL_CONTABIL").Value - .Fields("VL_BASE_ICMS").Value
-                                                vl_Credito_D_I = CInt(0)
+                                                vl_Credito_D_I = 0
                                             End If
                                         End If
 
                                         If Rst_Notas.Fields("CD_STATUS").Value = 4 Then
-                                            vl_Credito_D_I = CInt(0)
-                                            vl_Credito_D2_I = CInt(0)
+                                            vl_Credito_D_I = 0
+                                            vl_Credito_D2_I = 0
                                         End If
 
                                         '------------------------------------------
@@ -1755,8 +1755,8 @@ Partial Public Class frm_Exportar_Contabilidade
                                             'Trata Cliente com Isenções
                                             '------------------------------------------
                                             If .Fields("VL_BASE_ICMS").Value = .Fields("VL_TOTAL").Value Then
-                                                vl_Debito_D_I = CInt(0)
-                                                vl_Debito_D2_I = CInt(0)
+                                                vl_Debito_D_I = 0
+                                                vl_Debito_D2_I = 0
                                             End If
 
                                             If .Fields("VL_BASE_ICMS").Value <> .Fields("VL_TOTAL").Value Then
@@ -1764,17 +1764,17 @@ Partial Public Class frm_Exportar_Contabilidade
                                                 'Trata Cliente com Isenções
                                                 '-----------------------------------
                                                 If .Fields("CD_INTF_BASE_ICMS").Value = 1 Then
-                                                    vl_Debito_D_I = CInt(0)
-                                                    vl_Debito_D2_I = CInt(0)
+                                                    vl_Debito_D_I = 0
+                                                    vl_Debito_D2_I = 0
                                                 Else
-                                                    vl_Debito_D2_I = CInt(0)
-                                                    vl_Debito_D_I = CInt(0)
+                                                    vl_Debito_D2_I = 0
+                                                    vl_Debito_D_I = 0
                                                 End If
                                             End If
 
                                             If Rst_Notas.Fields("CD_STATUS").Value = 4 Then
-                                                vl_Debito_D2_I = CInt(0)
-                                                vl_Debito_D2_I = CInt(0)
+                                                vl_Debito_D2_I = 0
+                                                vl_Debito_D2_I = 0
                                             End If
 
                                             '------------------------------------------
@@ -1783,12 +1783,12 @@ Partial Public Class frm_Exportar_Contabilidade
                                             If .Fields("VL_BASE_IPI").Value = 0 Then
                                                 vl_Credito_Itens_U = .Fields("VL_TOTAL").Value
                                             Else
-                                                vl_Credito_Itens_I = CInt(0)
+                                                vl_Credito_Itens_I = 0
                                             End If
 
                                             If Rst_Notas.Fields("CD_STATUS").Value = 4 Then
-                                                vl_Credito_Itens_U = CInt(0)
-                                                vl_Credito_Itens_I = CInt(0)
+                                                vl_Credito_Itens_U = 0
+                                                vl_Credito_Itens_I = 0
                                             End If
 
                                             st_CFOP = Replace(.Fields("DS_CFOP").Value, ".", "")

@@ -22,8 +22,8 @@ Partial Public Class frm_Exportar_Inventario
             Dt_Hora_Decorrida = Nothing
 
             ' Define Objetos para Manipualar as ProgressBar usadas para visualização dos Passos dos Processos 
-            Progress_Bar.Minimum = CInt(0)
-            Progress_Bar.Value = CInt(0)
+            Progress_Bar.Minimum = 0
+            Progress_Bar.Value = 0
 
             Dim trc_string As String = ""
             Dim arquivo As String = ""
