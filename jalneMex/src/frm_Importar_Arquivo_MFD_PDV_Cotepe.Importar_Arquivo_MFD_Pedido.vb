@@ -302,7 +302,7 @@ Partial Public Class frm_Importar_Arquivo_MFD_PDV_Cotepe
                                     Data_Emissao2 = Mid(Linha, 59, 8)
                                     Data_Emissao2 = Mid(Data_Emissao2, 7, 2) & "/" & Mid(Data_Emissao2, 5, 2) & "/" & Mid(Data_Emissao2, 1, 4)
 
-                                    rst_Busca.Fields("DT_EMISSAO").Value = CStr(Data_Emissao2)
+                                    rst_Busca.Fields("DT_EMISSAO").Value = Data_Emissao2
                                     ' CDbl drops leading zeros, so "000123" is stored as 123 in
                                     ' CD_INTEGRACAO. The E15 branch matches it with CLng of the
                                     ' same six digits.

@@ -43,16 +43,16 @@ Namespace Boletos
 			Try
 				Select Case NrBancoFormatado
 					Case "001" 'BANCO DO BRASIL S.A
-						Throw New System.ArgumentException("O Banco " & CStr(NrBancoFormatado) & " não está disponível para utilização.")
+						Throw New System.ArgumentException("O Banco " & NrBancoFormatado & " não está disponível para utilização.")
 
 					Case "004"
-						Throw New System.ArgumentException("O Banco " & CStr(NrBancoFormatado) & " não está disponível para utilização.")
+						Throw New System.ArgumentException("O Banco " & NrBancoFormatado & " não está disponível para utilização.")
 
 					Case "237"
-						Throw New System.ArgumentException("O Banco " & CStr(NrBancoFormatado) & " não está disponível para utilização.")
+						Throw New System.ArgumentException("O Banco " & NrBancoFormatado & " não está disponível para utilização.")
 
 					Case "341"
-						Throw New System.ArgumentException("O Banco " & CStr(NrBancoFormatado) & " não está disponível para utilização.")
+						Throw New System.ArgumentException("O Banco " & NrBancoFormatado & " não está disponível para utilização.")
 
 					Case "756"
 
@@ -66,13 +66,13 @@ Namespace Boletos
 						End Select
 
 					Case "070"
-						Throw New System.ArgumentException("O Banco " & CStr(NrBancoFormatado) & " não está disponível para utilização.")
+						Throw New System.ArgumentException("O Banco " & NrBancoFormatado & " não está disponível para utilização.")
 
 					Case "084"
 						Banco = Bancos.BancoUniprime.Inicializar
 
 					Case Else
-						Throw New System.ArgumentException("O Banco " & CStr(NrBancoFormatado) & " não está disponível para utilização.")
+						Throw New System.ArgumentException("O Banco " & NrBancoFormatado & " não está disponível para utilização.")
 				End Select
 			Catch ex As Exception
 				Dim st As New Diagnostics.StackTrace(CBool(True))

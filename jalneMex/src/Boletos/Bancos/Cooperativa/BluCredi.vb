@@ -285,7 +285,7 @@ Namespace Boletos.Bancos.Cooperativa
 				Throw New Exception("Erro ao formatar o Código de Barras.")
 			End Try
 
-			Return CStr(Codigo) & Dac & CodigoDeBarras
+			Return Codigo & Dac & CodigoDeBarras
 		End Function
 
 
