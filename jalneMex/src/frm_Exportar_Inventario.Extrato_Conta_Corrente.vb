@@ -8,7 +8,7 @@ Imports System.IO.File
 Partial Public Class frm_Exportar_Inventario
 
     Inherits System.Windows.Forms.Form
-    Private dg As DateTime
+    Private Dt_Inicio_Extrato As DateTime
 
     Public Sub Extrato_Conta_Corrente()
 
@@ -56,10 +56,10 @@ Partial Public Class frm_Exportar_Inventario
             '** APRESENTA MENSAGEM DE LOADING PARA O USUARIO
             Call Loading_Inicia()
             'localiza hora inicio geracao arquivo
-            dg = Now()
-            ' Static keeps dh between calls. It is assigned at the end before it is used, so the
+            Dt_Inicio_Extrato = Now()
+            ' Static keeps Dt_Fim_Extrato between calls. It is assigned at the end before it is used, so the
             ' carried value never affects the elapsed time.
-            Static dh As Date = Date.MinValue
+            Static Dt_Fim_Extrato As Date = Date.MinValue
             ' Nothing assigned to a TimeSpan gives TimeSpan.Zero.
             ts = Nothing
             Progress_Bar.Minimum = 0
@@ -666,8 +666,8 @@ Partial Public Class frm_Exportar_Inventario
 
             End With
 
-            dh = Now()
-            ts = dh.Subtract(dg)
+            Dt_Fim_Extrato = Now()
+            ts = Dt_Fim_Extrato.Subtract(Dt_Inicio_Extrato)
 
             'fecho o recordset
             rs.Close()
@@ -679,7 +679,7 @@ Partial Public Class frm_Exportar_Inventario
             '***** LOG ******
             TreeView.Nodes.Add("Informações da Geração do Arquivo")
             TreeView.Nodes.Add("Arquivo Gerado: " & Ds_Nome_Arquivo & "")
-            ' The elapsed time runs from dg, set at the start, to dh, and is shown with six
+            ' The elapsed time runs from Dt_Inicio_Extrato, set at the start, to Dt_Fim_Extrato, and is shown with six
             ' decimal places.
             TreeView.Nodes.Add("Tempo decorrido: " & ts.TotalSeconds.ToString("0.000000") & " segundos")
             TreeView.Nodes.Add("Operação Concluída com Sucesso.")

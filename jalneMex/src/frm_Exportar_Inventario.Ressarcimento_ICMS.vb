@@ -2,7 +2,7 @@ Imports System.IO
 
 Partial Public Class frm_Exportar_Inventario
     Inherits Form
-    Private dy As DateTime
+    Private Dt_Inicio_Ressarcimento As DateTime
 
     ''' <summary>
     ''' Rotina responsável por exportar o arquivo de RESSARCIMENTO ICMS.
@@ -14,9 +14,9 @@ Partial Public Class frm_Exportar_Inventario
 
             Loading_Inicia()
 
-            dy = Now
+            Dt_Inicio_Ressarcimento = Now
 
-            Static dz As Date
+            Static Dt_Fim_Ressarcimento As Date
 
             Dim pr_DataSpan As TimeSpan = Nothing
 
@@ -486,10 +486,10 @@ Partial Public Class frm_Exportar_Inventario
 
             Loading_Fim()
 
-            dz = Now
+            Dt_Fim_Ressarcimento = Now
 
-            ' dy is taken at the start, so the span covers the queries and the file writing.
-            pr_DataSpan = dz.Subtract(dy)
+            ' Dt_Inicio_Ressarcimento is taken at the start, so the span covers the queries and the file writing.
+            pr_DataSpan = Dt_Fim_Ressarcimento.Subtract(Dt_Inicio_Ressarcimento)
 
             MsgBox("Processo Concluído Com Sucesso.", MsgBoxStyle.Information, "Mivorio Empresarial")
 
