@@ -135,8 +135,7 @@ Partial Public Class frm_Exportar_RPS
 
             objFileStreamReadXML.Close()
 
-            Dim Ds_Cidade As String = Ds_Software_NFSE
-            Select Case Ds_Cidade
+            Select Case Ds_Software_NFSE
 
                 Case "PRÓPRIO DO MUNICÍPIO"
 
@@ -167,8 +166,7 @@ Partial Public Class frm_Exportar_RPS
 
             End Select
 
-            Dim Ds_Cidade2 As String = Ds_Software_NFSE
-            Select Case Ds_Cidade2
+            Select Case Ds_Software_NFSE
 
                 Case "PRÓPRIO DO MUNICÍPIO"
 
