@@ -302,14 +302,14 @@ Partial Public Class frm_Exportar_Outros
             Case 23
                 Call GerarArquivoAcode()
             Case 24
-                ' The first option calls gerarDadosDown with True and the second with False. Both
+                ' The first option calls gerarDadosDow with True and the second with False. Both
                 ' can run in one click.
                 For I = 0 To ckd_Opcoes.Items.Count - 1
                     If ckd_Opcoes.GetItemChecked(I) = True Then
                         If I = 0 Then
-                            Call gerarDadosDown(True)
+                            Call gerarDadosDow(True)
                         ElseIf I = 1 Then
-                            Call gerarDadosDown(False)
+                            Call gerarDadosDow(False)
                         End If
                     End If
                 Next

@@ -258,7 +258,7 @@ Partial Public Class frm_Exportar_Outros
     ''' and keeps only active materials, then calls gerarMovimentacaoDow. Both dates, the branch and
     ''' the company are required in either case.
     ''' </summary>
-    Private Sub gerarDadosDown(ByVal tipo As Boolean)
+    Private Sub gerarDadosDow(ByVal tipo As Boolean)
         Dim filtro As New StringBuilder
 
         If Not IsDate(txt_DtFinal.Text) Then
