@@ -64,7 +64,7 @@ Namespace Contabilidade
 
 			' Only entries with Cd_Origem 51 go on. An empty result is still passed through, and a
 			' Nothing list throws here, outside the Try.
-			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = 51).ToList)
+			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = ORIGEM_REQUISICAO).ToList)
 
 			Dim lancamento As New nMivorio.IntegracaoContabil.LctoCtbQE
 			Dim integracoes As New List(Of nMivorio.IntegracaoContabil.IntegracaoCtb)
@@ -199,7 +199,7 @@ Namespace Contabilidade
 		Public Shared Sub IntegrarContasAPagarBaixas(Lancamentos As List(Of LancamentoContabil), Optional DesdobrarCentroDeCustos As Boolean = False)
 
 			' Only entries with Cd_Origem 5 are exported as payable settlements.
-			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = 5).ToList)
+			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = ORIGEM_SAIDA_BAIXA_CP).ToList)
 
 			Dim lancamento As New nMivorio.IntegracaoContabil.LctoCtbQE
 			Dim integracoes As New List(Of nMivorio.IntegracaoContabil.IntegracaoCtb)
@@ -249,7 +249,7 @@ Namespace Contabilidade
 		Public Shared Sub IntegrarContasAReceberBaixas(Lancamentos As List(Of LancamentoContabil), Optional DesdobrarCentroDeCustos As Boolean = False)
 
 			' Two origins, 6 and 9, are both exported as receivable settlements.
-			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = 6 Or lcto.Cd_Origem = 9).ToList)
+			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = ORIGEM_ENTRA_BAIXA_CR Or lcto.Cd_Origem = ORIGEM_SAIDA_BAIXA_CR_FAT).ToList)
 
 			Dim lancamento As New nMivorio.IntegracaoContabil.LctoCtbQE
 			Dim integracoes As New List(Of nMivorio.IntegracaoContabil.IntegracaoCtb)
@@ -274,7 +274,7 @@ Namespace Contabilidade
 		Public Shared Sub IntegrarLancamentosDiarios(Lancamentos As List(Of LancamentoContabil), Optional DesdobrarCentroDeCustos As Boolean = False)
 
 			' Two origins, 2 and 3, are both exported as daily entries.
-			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = 3 Or lcto.Cd_Origem = 2).ToList)
+			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = ORIGEM_LANC_DIARIO_ENTRADA Or lcto.Cd_Origem = ORIGEM_LANC_DIARIO_SAIDA).ToList)
 
 			Dim lancamento As New nMivorio.IntegracaoContabil.LctoCtbQE
 			Dim integracoes As New List(Of nMivorio.IntegracaoContabil.IntegracaoCtb)
@@ -345,7 +345,7 @@ Namespace Contabilidade
 			ConsultaSQL = "SEL_EXPORTAR_MIVORIO_COMPRAS_NOTAFISCAL_ENTRADA_CENTRO_CUSTO"
 
 			' Only entries with Cd_Origem 30 are exported as purchase invoices.
-			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = 30).ToList)
+			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = ORIGEM_NOTAFISCAL_ENTRADA).ToList)
 
 			Dim lancamento As New nMivorio.IntegracaoContabil.LctoCtbQE
 			Dim integracoes As New List(Of nMivorio.IntegracaoContabil.IntegracaoCtb)
@@ -373,7 +373,7 @@ Namespace Contabilidade
 			ConsultaSQL = "SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_CENTRO_CUSTOS"
 
 			' Only entries with Cd_Origem 1 are exported as sales invoices.
-			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = 1).ToList)
+			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = ORIGEM_NOTAFISCAL_SAIDA).ToList)
 
 			Dim lancamento As New nMivorio.IntegracaoContabil.LctoCtbQE
 			Dim integracoes As New List(Of nMivorio.IntegracaoContabil.IntegracaoCtb)
@@ -401,7 +401,7 @@ Namespace Contabilidade
 			ConsultaSQL = "SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_CENTRO_CUSTO"
 
 			' Two origins, 31 and 32, are both exported through the issued invoices query.
-			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = 31 Or lcto.Cd_Origem = 32).ToList)
+			Dim LstLancamentosExportar As List(Of LancamentoContabil) = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = ORIGEM_OUTRASNOTAS_ENTRADA Or lcto.Cd_Origem = ORIGEM_OUTRASNOTAS_SAIDA).ToList)
 
 			Dim lancamento As New nMivorio.IntegracaoContabil.LctoCtbQE
 			Dim integracoes As New List(Of nMivorio.IntegracaoContabil.IntegracaoCtb)

@@ -16,7 +16,7 @@ Namespace Contabilidade
         ''' empty filtered list still goes through the same call.
         ''' </summary>
         Public Shared Sub IntegrarTransferenciasEntreContasCorrentes(Lancamentos As List(Of LancamentoContabil), Optional DesdobrarCentroDeCustos As Boolean = False)
-            Dim Lancamentos_Transferencia = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = 4).ToList)
+            Dim Lancamentos_Transferencia = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = ORIGEM_TRANSFERENCIA).ToList)
 
             Dim LC As nMivorio.IntegracaoContabil.LctoCtbQE = New nMivorio.IntegracaoContabil.LctoCtbQE
             Dim LancamentosImportarIntegracao As List(Of nMivorio.IntegracaoContabil.IntegracaoCtb)
@@ -39,7 +39,7 @@ Namespace Contabilidade
         ''' rethrown.
         ''' </summary>
         Public Shared Sub IntegrarRequisicaoContabilizacao(Lancamentos As List(Of LancamentoContabil), Optional DesdobrarCentroDeCustos As Boolean = False)
-            Dim Lancamentos_Contabilizados = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = 51).ToList)
+            Dim Lancamentos_Contabilizados = New List(Of LancamentoContabil)(Lancamentos.Where(Function(lcto) lcto.Cd_Origem = ORIGEM_REQUISICAO).ToList)
 
             Dim LC As nMivorio.IntegracaoContabil.LctoCtbQE = New nMivorio.IntegracaoContabil.LctoCtbQE
             Dim LancamentosImportarIntegracao As List(Of nMivorio.IntegracaoContabil.IntegracaoCtb)
@@ -203,7 +203,7 @@ Namespace Contabilidade
                             End If
                         End If
                     End If
-                    If LctoCtb.X_Referente And LctoCtb.Cd_Origem <> 7 And LctoCtb.Cd_Origem <> 51 And Not String.IsNullOrEmpty(LctoCtb.Ds_Referente) Then
+                    If LctoCtb.X_Referente And LctoCtb.Cd_Origem <> 7 And LctoCtb.Cd_Origem <> ORIGEM_REQUISICAO And Not String.IsNullOrEmpty(LctoCtb.Ds_Referente) Then
                         If ComplementoHistorico = "" Then
                             ComplementoHistorico = LctoCtb.Ds_Referente
                         Else
@@ -212,7 +212,7 @@ Namespace Contabilidade
                     End If
                     If LctoCtb.X_Documento AndAlso IsNumeric(LctoCtb.Nr_Documento) Then
                         ' Origin 51 never receives the document number.
-                        If (LctoCtb.Cd_Origem <> 51) Then
+                        If (LctoCtb.Cd_Origem <> ORIGEM_REQUISICAO) Then
                             If ComplementoHistorico = "" Then
                                 ' A nonzero numeroNfse takes the place of Nr_Documento. Zero means
                                 ' the posting's own document number is used.
