@@ -271,11 +271,11 @@ Partial Public Class frm_Importar_Dados
             .DataCadastro = Dt_Atual,
             .DataAtualizacao = Dt_Atual,
             .DataTransferencia = CType(dataTransferencia, Date),
-            .ValorTransferencia = CType(valorTransferencia, Decimal),
-            .Referente = CType(referrente, String),
-            .NumeroDocumento = CType(numeroDocumento, String),
-            .NumeroCheque = CType(numeroCheque, String),
-            .Observacao = CType(observacao, String),
+            .ValorTransferencia = valorTransferencia,
+            .Referente = referrente,
+            .NumeroDocumento = numeroDocumento,
+            .NumeroCheque = numeroCheque,
+            .Observacao = observacao,
             .TabelaContabil = CType(TabelaContabil, Integer)
             }
 

@@ -342,7 +342,7 @@ Partial Public Class frm_Importar_Dados
                         If array(0) <> "" Then
                             ' The client code is read from characters 146 to 155 of the first
                             ' field, where Mid is 1-based. Val turns a non-numeric code into 0.
-                            Dim codigoClienteFER As String = Trim(CStr(Mid(array(0).ToString, 146, 10)))
+                            Dim codigoClienteFER As String = Trim(Mid(array(0).ToString, 146, 10))
                             Dim codigoClienteMivorio = 0
 
                             Dim bancoEntidade = retornarValorConsulta(Of Integer)(String.Format("SELECT CD_ENTIDADE FROM TBL_ENTIDADES WHERE NR_SEQUENCIAL = {0}", Val(codigoClienteFER)), 0, False)

@@ -67,7 +67,7 @@ Partial Public Class frm_Importar_NFCeSAT
             RsAux.Fields("VL_ENTRADA").Value = p.vPag
             RsAux.Fields("VL_SAIDA").Value = 0
 
-            RsAux.Fields("CD_STATUS_INTEGRACAO_MIVORIO").Value = CInt(0)
+            RsAux.Fields("CD_STATUS_INTEGRACAO_MIVORIO").Value = 0
             ' CD_LANCAMENTO is read right after this for the accounting call, so Update has to
             ' come first.
             RsAux.Update()

@@ -136,7 +136,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             ' "1.500000 minutos e 90.000000 segundos".
             Dim tTempo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
 
-            Call Procedures.Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, Me.TreeView, ex.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name, "Inicio: " & CStr(t_inicioArquivo.ToString) & "  Fim: " & CStr(t_fimArquivo.ToString) & " Tempo Decorido: " & tTempo, False)
+            Call Procedures.Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, Me.TreeView, ex.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name, "Inicio: " & t_inicioArquivo.ToString & "  Fim: " & t_fimArquivo.ToString & " Tempo Decorido: " & tTempo, False)
 
         End Try
 
@@ -223,7 +223,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
                     Integracao.TipoEstoque = CType(db_Local.Fields("NR_TIPO_ESTOQUE").Value, Integer)
                     Integracao.Cod_Material_Produzir = db_Local.Fields("CD_MATERIAL").Value
                     ' A missing owner is sent as 0.
-                    Integracao.CodigoProprietario = If(Not IsDBNull(db_Local.Fields("CD_PROPRIETARIO").Value), CType(db_Local.Fields("CD_PROPRIETARIO").Value, Integer), CType(0, Integer))
+                    Integracao.CodigoProprietario = If(Not IsDBNull(db_Local.Fields("CD_PROPRIETARIO").Value), CType(db_Local.Fields("CD_PROPRIETARIO").Value, Integer), 0)
                     ' A null quantity or correction code throws here. The loop stops and the Catch
                     ' logs it; rows already passed to BlocoKEstoqueApontamento are not undone.
                     Integracao.QuantidadeCorrecaoPositiva = CType(db_Local.Fields("NR_QUANTIDADE_CORRECAO_POSITIVA").Value, Decimal)
@@ -255,7 +255,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
             t_diferencaArquivo = t_fimArquivo.Subtract(t_inicioArquivo)
             Dim tTempo As String = t_diferencaArquivo.TotalMinutes.ToString("0.000000") & " minutos e " & t_diferencaArquivo.TotalSeconds.ToString("0.000000") & " segundos"
 
-            Call Procedures.Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, Me.TreeView, ex.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name, "Inicio: " & CStr(t_inicioArquivo.ToString) & "  Fim: " & CStr(t_fimArquivo.ToString) & " Tempo Decorido: " & tTempo, False)
+            Call Procedures.Gravar_Log_Exportacao(True, Variaveis.Ds_Nome_Arquivo_Log, Me.TreeView, ex.Message, System.Reflection.MethodInfo.GetCurrentMethod.Name, "Inicio: " & t_inicioArquivo.ToString & "  Fim: " & t_fimArquivo.ToString & " Tempo Decorido: " & tTempo, False)
 
         End Try
 
