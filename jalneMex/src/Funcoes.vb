@@ -26,8 +26,7 @@ Partial Public Module Funcoes
     Public Function ObterNaturezaCstAlterada(ByVal codigoNatureza As Integer, ByVal dataInicial As String, dataFinal As String) As Integer
         ' Both dates are parsed with CDate in the current culture, then sent as yyyy-MM-dd. Both
         ' ends of the range are inclusive.
-        Dim qtde As Integer = retornarValorConsulta(Of Integer)($"SELECT COUNT(*) FROM TBL_LOG_CST_NATUREZA WHERE CODIGO_NATUREZA = {codigoNatureza} AND DATA_ALTERACAO >= '{format(CDate(dataInicial), "yyyy-MM-dd")}' AND DATA_ALTERACAO <= '{format(CDate(dataFinal), "yyyy-MM-dd")}' ", 0, False)
-        Return qtde
+        Return retornarValorConsulta(Of Integer)($"SELECT COUNT(*) FROM TBL_LOG_CST_NATUREZA WHERE CODIGO_NATUREZA = {codigoNatureza} AND DATA_ALTERACAO >= '{format(CDate(dataInicial), "yyyy-MM-dd")}' AND DATA_ALTERACAO <= '{format(CDate(dataFinal), "yyyy-MM-dd")}' ", 0, False)
     End Function
 
     Public Function MontarSqlEstadoEntidadeFilial(codigoFilial As Integer) As String
