@@ -17,14 +17,14 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
     ''' </summary>
     Private Function RealizarDesdobramentoDoCentroDeCustos() As Boolean
 
-        Dim llgl As Boolean = False
+        Dim realizarDesdobramento As Boolean = False
 
         Try
 
             For Each item As Integer In ckd_Origem_Lcto_Contabil.CheckedIndices
 
                 If "Desdobramento de Custos".Equals(ckd_Origem_Lcto_Contabil.GetItemText(ckd_Origem_Lcto_Contabil.Items(item))) Then
-                    llgl = True
+                    realizarDesdobramento = True
                 End If
 
             Next
@@ -36,7 +36,7 @@ Partial Public Class frm_Integracao_Mivorio_Tributario
 
         End Try
 
-        Return llgl
+        Return realizarDesdobramento
 
     End Function
 
