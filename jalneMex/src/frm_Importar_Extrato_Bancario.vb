@@ -133,7 +133,7 @@ Public Class frm_Importar_Extrato_Bancario
 
         Dim i As Integer = 0
 
-        For i = 0 To CInt(TreeView.Nodes.Count) - 1
+        For i = 0 To TreeView.Nodes.Count - 1
 
             If Mid(TreeView.Nodes(i).Text, 1, 16) = "Arquivo Gerado: " Then
                 TreeView.Nodes(i).BackColor = Color.Lavender
