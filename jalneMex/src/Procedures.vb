@@ -422,7 +422,7 @@ Partial Public Module Procedures
             End If
 
             Dim cred As System.Net.NetworkCredential = New System.Net.NetworkCredential(emailFrom, Senha, "") 'copiado do parâmetro SMTP.Credentials
-            SMTP.Credentials = CType(cred, System.Net.ICredentialsByHost)
+            SMTP.Credentials = cred
 
             ' The inner Try keeps a send failure from skipping the cleanup below. Failures while
             ' building the message go to the outer Catch.

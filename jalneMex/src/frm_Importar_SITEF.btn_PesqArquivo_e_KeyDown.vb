@@ -14,8 +14,7 @@ Partial Class frm_Importar_SITEF
             ' The text after the pipe is the pattern, so only .csv files are listed.
             open.Filter = "Documento (*.csv) |*.csv"
             If open.ShowDialog = DialogResult.OK Then
-                Dim caminho As String = open.FileName
-                Dim oFile As New IO.FileInfo(caminho)
+                Dim oFile As New IO.FileInfo(open.FileName)
                 ' FullName gives the absolute path, which is what the text box shows.
                 txt_Caminho_Arquivo.Text = oFile.FullName
             End If
