@@ -724,14 +724,11 @@ Public Class frm_Importar_Extrato_Bancario
         Static dtFinal As Date
 
         Dim tsTempo As TimeSpan
-        Dim qdRegistros As Integer
-
-        qdRegistros = CInt(quantidadeRegistrosImportados)
 
         dtFinal = Now()
         tsTempo = dtFinal.Subtract(dtInicial)
 
-        tvNo = TreeView.Nodes.Add("Número de Registros importados: " & qdRegistros)
+        tvNo = TreeView.Nodes.Add("Número de Registros importados: " & quantidadeRegistrosImportados)
         TreeView.SelectedNode = tvNo
 
         TreeView.Nodes.Add("Tempo decorrido: " & tsTempo.TotalMinutes.ToString("0.000000") & " minutos e " & _
