@@ -1157,16 +1157,16 @@ Public Class frm_Importar_IE_SINTEGRA
                     For Each Str_Linha In Linhas_txt_array
                         DS_Linha_OK = Str_Linha.ToString
                         Nr_Linha_Arquivo_Original = Nr_Linha_Arquivo_Original + 1
-                        Dim teste As New StringBuilder(Str_Linha.ToString)
+                        Dim linhaAlterada As New StringBuilder(Str_Linha.ToString)
 
                         ' Only lines with a character at index 34 are inspected. Lines holding "0"
                         ' there are kept and written with it changed to "1", which is the status
                         ' atualiza_banco receives.
                         If DS_Linha_OK.Length > 34 Then
-                            If teste.Chars(34) = "0" Then
-                                teste.Remove(34, 1)
-                                teste.Insert(34, "1")
-                                sw.WriteLine(teste.ToString)
+                            If linhaAlterada.Chars(34) = "0" Then
+                                linhaAlterada.Remove(34, 1)
+                                linhaAlterada.Insert(34, "1")
+                                sw.WriteLine(linhaAlterada.ToString)
                                 Nr_Linha_Arquivo_Novo = Nr_Linha_Arquivo_Novo + 1
                             End If
 
@@ -1303,24 +1303,24 @@ Public Class frm_Importar_IE_SINTEGRA
                     For Each strLinha In Linhas_txt_array
                         DS_Linha_OK = strLinha.ToString
                         Nr_Linha_Arquivo_Original = Nr_Linha_Arquivo_Original + 1
-                        Dim teste As New StringBuilder(strLinha.ToString)
+                        Dim linhaAlterada As New StringBuilder(strLinha.ToString)
 
                         ' Character 28 is swapped, 0 to 1 and 1 to 0, and only lines holding "1"
                         ' afterwards are kept. So the kept lines are those that held "0", and they
                         ' are written with "1". A line shorter than 29 characters throws here and
                         ' ends the filter.
-                        If teste.Chars(28) = "0" Then
-                            teste.Remove(28, 1)
-                            teste.Insert(28, "1")
+                        If linhaAlterada.Chars(28) = "0" Then
+                            linhaAlterada.Remove(28, 1)
+                            linhaAlterada.Insert(28, "1")
 
-                        ElseIf teste.Chars(28) = "1" Then
-                            teste.Remove(28, 1)
-                            teste.Insert(28, "0")
+                        ElseIf linhaAlterada.Chars(28) = "1" Then
+                            linhaAlterada.Remove(28, 1)
+                            linhaAlterada.Insert(28, "0")
 
                         End If
 
-                        If teste.Chars(28) = "1" Then
-                            sw.WriteLine(teste.ToString)
+                        If linhaAlterada.Chars(28) = "1" Then
+                            sw.WriteLine(linhaAlterada.ToString)
                             Nr_Linha_Arquivo_Novo = Nr_Linha_Arquivo_Novo + 1
                         End If
 
