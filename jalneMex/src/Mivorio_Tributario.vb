@@ -170,10 +170,10 @@ Partial Public Class Mivorio_Tributario
         If produtos.Count > 0 Then
             ' Single quotes in each reference are doubled so the list can go inside a Firebird IN
             ' clause as string literals.
-            Dim codigosReferencia = CType(produtos.Select(Function(x) String.Format("'{0}'", Replace(x.CD_REFERENCIA, "'", "''"))).ToList(), List(Of String))
+            Dim codigosReferencia = produtos.Select(Function(x) String.Format("'{0}'", Replace(x.CD_REFERENCIA, "'", "''"))).ToList()
             Dim referenciaQuery = String.Join(",", codigosReferencia.ToArray())
 
-            Dim codigosProdutos = String.Join(",", CType(produtos.Select(Function(x) x.CD_MATERIAL).ToList(), List(Of Integer)).ToArray())
+            Dim codigosProdutos = String.Join(",", produtos.Select(Function(x) x.CD_MATERIAL).ToList().ToArray())
 
             ' Filters by product code or by reference, depending on usarReferencia. The list is
             ' never empty here because the loop runs only when at least one product was found.
