@@ -1,6 +1,6 @@
-' Routines on CnBanco that 004's imports call and no file of this part holds.
-' Transacao_Iniciar/_Cancelar/_Finalizar are copied from 002's Procedures.17.vb: 004 cannot
-' reference 002, and no routine of this part opens a transaction on CnBanco.
+' Routines on CnBanco that jalneMex's imports call and no file of this part holds.
+' Transacao_Iniciar/_Cancelar/_Finalizar are copied from prjPDV's Procedures.Transacoes_Serie_ECF.vb:
+' jalneMex cannot reference prjPDV, and no routine of this part opens a transaction on CnBanco.
 Partial Public Module Procedures
 
     Public Function Transacao_Iniciar(ByVal Formulario As Form) As Boolean
