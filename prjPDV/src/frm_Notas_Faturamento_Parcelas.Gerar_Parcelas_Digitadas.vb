@@ -307,7 +307,7 @@ Partial Public Class frm_Notas_Faturamento_Parcelas
                     Dt_Vencimento_Calculado = CDate(Dados_Cabecalho.Dt_Emissao.Text).AddDays(SplitText(i))
 
                     '[atribui novo prazo para o titulo ser pago]
-                    Calcula_Vencimento_Titulo_Fim_Semana(Me, CStr(X_Metodo_Titulos_Vencidos_Fim_Semana), CStr(ed_FrPagto.Text), Dt_Vencimento_Calculado)
+                    Calcula_Vencimento_Titulo_Fim_Semana(Me, X_Metodo_Titulos_Vencidos_Fim_Semana, ed_FrPagto.Text, Dt_Vencimento_Calculado)
 
                     '[verifica se e para inserir valor na moeda ou no real]
                     If IsDate(Linhas) Then

@@ -24,7 +24,7 @@ Partial Public Class frm_Orcamentos_Parcelas
             If IsDate(ed_DtEmissao.Text) = True Then
                 ' This is only checked when the emission date is valid, and a False result ends
                 ' the save without a message here.
-                If Verifica_Dias_Alterar_Dados(Me, CStr(ed_DtEmissao.Text)) = False Then Exit Sub
+                If Verifica_Dias_Alterar_Dados(Me, ed_DtEmissao.Text) = False Then Exit Sub
             End If
 
             ' The two caller groups run the same checks against their own quote screens. Any
