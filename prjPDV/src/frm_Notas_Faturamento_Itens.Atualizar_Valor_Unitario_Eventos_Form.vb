@@ -308,12 +308,12 @@ Partial Public Class frm_Notas_Faturamento_Itens
 
     Private Sub frm_Notas_Faturamento_Itens_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' AcrossFirst sets the tab order row by row across the form.
-        Dim dica As New nMivorio.TabOrder.TabOrderManager(Me)
+        Dim tabOrderMgr As New nMivorio.TabOrder.TabOrderManager(Me)
         Dim mode As nMivorio.TabOrder.TabOrderManager.TabScheme
         'Set the tab schme to automatic...
         Try
             mode = nMivorio.TabOrder.TabOrderManager.TabScheme.AcrossFirst
-            dica.SetTabOrder(mode)
+            tabOrderMgr.SetTabOrder(mode)
         Catch ex As Exception
             Trata_Erros(ex.Message + vbNewLine + "Natureza do Evento: " + System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name)
         End Try
