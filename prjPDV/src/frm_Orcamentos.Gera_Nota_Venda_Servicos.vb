@@ -81,10 +81,10 @@ Partial Public Class frm_Orcamentos
             ' Uses Val(ed_Filial.Text) rather than Codigo_Filial. CInt throws when NR_IND_PRES is
             ' missing or not numeric, which makes the function return False.
             Dim Cod_Ind_Pres As Integer = CInt(Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod.Name, "", "NR_IND_PRES", "TBL_NOTAS_FATURAMENTO_CONFIGURACOES", "CD_EMPRESA = " & Codigo_Empresa & " AND CD_FILIAL = " & Val(ed_Filial.Text), "", "", False))
-            Dim Rst_ As New Recordset
+            Dim Rst_Dados As New Recordset
             Dim Qry_Temp As String
 
-            With Rst_
+            With Rst_Dados
                 .ActiveConnection = CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
                 ' This filter is meant to match no rows. The recordset is opened only to get the
