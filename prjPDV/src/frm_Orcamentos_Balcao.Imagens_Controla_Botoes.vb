@@ -209,13 +209,13 @@ Partial Public Class frm_Orcamentos_Balcao
                             txt_VlUnitario.Enabled = True
                             txt_VlUnitario.BackColor = SystemColors.Window
                         End If
-                        Dim f As New CancelEventArgs
-                        Dim CancelosVm As New CancelEventArgs
+                        Dim Cancela_FrPagto As New CancelEventArgs
+                        Dim Cancela_Carteira As New CancelEventArgs
                         ' Without a numeric default payment code this block is skipped.
                         ' X_Usa_Desconto_Valor then keeps whatever value it held before.
                         If IsNumeric(Cd_FrPagamento) = True Then
                             txt_FrPagto.Text = Cd_FrPagamento
-                            txt_FrPagto_Validating(Me.Name, f)
+                            txt_FrPagto_Validating(Me.Name, Cancela_FrPagto)
                             Dim vl_Cd_FrPagto As Long
                             ' The TryParse guard makes a blank or non-numeric code count as "no
                             ' linked discount" instead of building an invalid filter.
@@ -234,7 +234,7 @@ Partial Public Class frm_Orcamentos_Balcao
                         End If
                         If IsNumeric(Cd_Carteira) = True Then
                             txt_Carteira.Text = Cd_Carteira
-                            txt_Carteira_Validating(Me.Name, CancelosVm)
+                            txt_Carteira_Validating(Me.Name, Cancela_Carteira)
                         End If
                         If X_Comissao_Orcamento = True Then
                             txt_PrComissao.Enabled = True

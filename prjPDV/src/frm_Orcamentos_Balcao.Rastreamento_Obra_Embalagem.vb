@@ -10,10 +10,10 @@ Partial Public Class frm_Orcamentos_Balcao
             ' code leaves before any lookup runs.
             If Not IsNumeric(lbl_Cod.Text) Then Exit Sub
 
-            Dim Textos1, Textos2, Pedido As String
+            Dim Solicitacao_Transferencia, Outras_Notas, Pedido As String
             Dim Nota_Fiscal, Cupom_Fiscal As String
-            Textos1 = ""
-            Textos2 = ""
+            Solicitacao_Transferencia = ""
+            Outras_Notas = ""
             Nota_Fiscal = ""
             Cupom_Fiscal = ""
             Pedido = ""
@@ -52,8 +52,8 @@ Partial Public Class frm_Orcamentos_Balcao
             End If
 
             frm_Principal.st_Status.Text = "Aguarde... Buscando Solicitação." : Application.DoEvents()
-            Textos1 = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "CD_SOLICITACAO", "TBL_COMPRAS_SOLICITACAO", "CD_ORCAMENTO = " & lbl_Cod.Text, "", "", False)
-            If IsNumeric(Textos1) Then
+            Solicitacao_Transferencia = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "CD_SOLICITACAO", "TBL_COMPRAS_SOLICITACAO", "CD_ORCAMENTO = " & lbl_Cod.Text, "", "", False)
+            If IsNumeric(Solicitacao_Transferencia) Then
                 'Encontrada Solicitação de Transferência
                 frm_Principal.st_Status.Text = "Aguarde... Buscando NF de Transferência." : Application.DoEvents()
                 ' The same recordset is reused for every query, so it has to be closed before it
@@ -61,16 +61,16 @@ Partial Public Class frm_Orcamentos_Balcao
                 If rst.State = 1 Then rst.Close()
                 SQL = "SELECT CD_NOTA, NR_DOCUMENTO " & _
                         "FROM DBO.TBL_NOTAS_EMITIDAS " & _
-                       "WHERE CD_SOLICITACAO = " & Textos1
+                       "WHERE CD_SOLICITACAO = " & Solicitacao_Transferencia
 
                 Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rst, SQL) : SQL = String.Empty
                 ' Only the first matching note is read, even when several rows match.
                 If rst.RecordCount > 0 Then
-                    If IsNumeric(rst("NR_DOCUMENTO").Value) Then Textos2 = "Outras Notas Nr.: " & rst("NR_DOCUMENTO").Value
-                    If Trim(Textos2) <> "" Then
-                        If IsNumeric(rst("CD_NOTA").Value) Then Textos2 = Textos2 & "   Lançamento Nr.: " & rst("CD_NOTA").Value
+                    If IsNumeric(rst("NR_DOCUMENTO").Value) Then Outras_Notas = "Outras Notas Nr.: " & rst("NR_DOCUMENTO").Value
+                    If Trim(Outras_Notas) <> "" Then
+                        If IsNumeric(rst("CD_NOTA").Value) Then Outras_Notas = Outras_Notas & "   Lançamento Nr.: " & rst("CD_NOTA").Value
                     Else
-                        If IsNumeric(rst("CD_NOTA").Value) Then Textos2 = "Outras Notas Lançamento Nr.: " & rst("CD_NOTA").Value
+                        If IsNumeric(rst("CD_NOTA").Value) Then Outras_Notas = "Outras Notas Lançamento Nr.: " & rst("CD_NOTA").Value
                     End If
                 End If
             End If
@@ -126,7 +126,7 @@ Partial Public Class frm_Orcamentos_Balcao
             Txt = ""
             ' The heading is added only when at least one lookup produced text. An empty Txt is
             ' how the "nothing found" branch is chosen.
-            If Trim(Nota_Fiscal) <> "" Or Trim(Textos1) <> "" Or Trim(Textos2) <> "" Or Trim(Cupom_Fiscal) <> "" Or Trim(Pedido) <> "" Or Trim(Documento) <> "" Then
+            If Trim(Nota_Fiscal) <> "" Or Trim(Solicitacao_Transferencia) <> "" Or Trim(Outras_Notas) <> "" Or Trim(Cupom_Fiscal) <> "" Or Trim(Pedido) <> "" Or Trim(Documento) <> "" Then
                 Txt = "Detalhes do Rastreamento." & vbNewLine & vbNewLine
             End If
 
@@ -134,8 +134,8 @@ Partial Public Class frm_Orcamentos_Balcao
                 ' The summary order (invoices, transfer note, request, receipt, order, event)
                 ' differs from the order in which the lookups ran.
                 If Trim(Nota_Fiscal) <> "" Then Txt = Txt & vbNewLine & Nota_Fiscal
-                If Trim(Textos2) <> "" Then Txt = Txt & vbNewLine & Textos2
-                If Trim(Textos1) <> "" Then Txt = Txt & vbNewLine & "Lançamento em Solicitação de Transferência Nr.: " & Textos1
+                If Trim(Outras_Notas) <> "" Then Txt = Txt & vbNewLine & Outras_Notas
+                If Trim(Solicitacao_Transferencia) <> "" Then Txt = Txt & vbNewLine & "Lançamento em Solicitação de Transferência Nr.: " & Solicitacao_Transferencia
                 If Trim(Cupom_Fiscal) <> "" Then Txt = Txt & vbNewLine & Cupom_Fiscal
                 If Trim(Pedido) <> "" Then Txt = Txt & vbNewLine & Pedido
                 If Trim(Documento) <> "" Then Txt = Txt & vbNewLine & Documento
