@@ -590,13 +590,13 @@ Partial Public Class frm_Orcamentos_Itens
 
             End If
 
-            Dim Ds_Dados_X As New DataSet
+            Dim Ds_Dados_Orcamentos As New DataSet
 
-            Ds_Dados_X = Get_Configuracoes_Orcamentos()
+            Ds_Dados_Orcamentos = Get_Configuracoes_Orcamentos()
 
-            If Ds_Dados_X.Tables.Count > 0 Then
+            If Ds_Dados_Orcamentos.Tables.Count > 0 Then
 
-                With Ds_Dados_X.Tables(0)
+                With Ds_Dados_Orcamentos.Tables(0)
 
                     If .Rows.Count > 0 Then
 
@@ -616,13 +616,13 @@ Partial Public Class frm_Orcamentos_Itens
 
             End If
 
-            Dim Ds_Dados_C As New DataSet
+            Dim Ds_Dados_Usuario As New DataSet
 
-            Ds_Dados_C = Get_Configuracoes_Usuario()
+            Ds_Dados_Usuario = Get_Configuracoes_Usuario()
 
-            If Ds_Dados_C.Tables.Count > 0 Then
+            If Ds_Dados_Usuario.Tables.Count > 0 Then
 
-                With Ds_Dados_C.Tables(0)
+                With Ds_Dados_Usuario.Tables(0)
 
                     If .Rows.Count > 0 Then
 
@@ -634,13 +634,13 @@ Partial Public Class frm_Orcamentos_Itens
 
             End If
 
-            Dim Ds_Dados_Z As New DataSet
+            Dim Ds_Dados_Faturamento As New DataSet
 
-            Ds_Dados_Z = Get_Configuracoes_Faturamento()
+            Ds_Dados_Faturamento = Get_Configuracoes_Faturamento()
 
-            If Ds_Dados_Z.Tables.Count > 0 Then
+            If Ds_Dados_Faturamento.Tables.Count > 0 Then
 
-                With Ds_Dados_Z.Tables(0)
+                With Ds_Dados_Faturamento.Tables(0)
 
                     If .Rows.Count > 0 Then
 

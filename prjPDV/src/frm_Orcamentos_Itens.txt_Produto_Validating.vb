@@ -6,7 +6,7 @@ Partial Public Class frm_Orcamentos_Itens
     Inherits System.Windows.Forms.Form
 
     Private Sub txt_Produto_Validating(sender As Object, e As CancelEventArgs) Handles txt_Produto.Validating
-        Dim rRg As Recordset = Nothing
+        Dim Rst_Produto As Recordset = Nothing
         Try
             If txt_Produto.Text = "" Then
                 Provider_Erro(frm_Principal.ErrorProvider, txt_Produto, "Código do Material é Obrigatório.")
@@ -29,8 +29,8 @@ Partial Public Class frm_Orcamentos_Itens
                     System.Windows.Forms.Application.DoEvents()
                     '-----------------------------------------------------------------
 
-                    rRg = New Recordset
-                    With rRg
+                    Rst_Produto = New Recordset
+                    With Rst_Produto
                         .ActiveConnection = CnBanco
                         .CursorLocation = CursorLocationEnum.adUseClient
 
@@ -42,7 +42,7 @@ Partial Public Class frm_Orcamentos_Itens
                                  "(CD_MATERIAL = " & txt_Produto.Text & " OR CD_CODBARRA = '" & txt_Produto.Text & "' OR CD_IDENTIFICACAO = '" & txt_Produto.Text & "' OR CD_IDENTIFICACAO = '" & txt_Produto.Text & "') AND " & _
                                  "(X_ATIVO = 1) AND " & _
                                  "(CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
-                        Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rRg, Mv_Sql)
+                        Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Produto, Mv_Sql)
 
                         Mv_Sql = ""
 
@@ -62,7 +62,7 @@ Partial Public Class frm_Orcamentos_Itens
                                  "(X_ATIVO = 1) AND " &
                                  "(CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
 
-                            Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, rRg, Mv_Sql)
+                            Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Produto, Mv_Sql)
                             Mv_Sql = ""
                         End If
 
@@ -72,8 +72,8 @@ Partial Public Class frm_Orcamentos_Itens
                         Else
 
                             If Not Get_Produto_Autorizado(ed_Cliente.Text, txt_Produto.Text, txt_Produto, Me) Then
-                                rRg.Close()
-                                rRg = Nothing
+                                Rst_Produto.Close()
+                                Rst_Produto = Nothing
                                 Loading_Fim()
                                 Exit Sub
                             End If
@@ -94,8 +94,8 @@ Partial Public Class frm_Orcamentos_Itens
                             If Not Get_Entidade_Especifica(!CD_MATERIAL.Value, frm_Orcamentos.txt_Cliente.Text) Then
                                 txt_Produto.Text = ""
                                 lbl_Produto.Text = ""
-                                rRg.Close()
-                                rRg = Nothing
+                                Rst_Produto.Close()
+                                Rst_Produto = Nothing
                                 Loading_Fim()
                                 Exit Sub
                             End If
@@ -207,7 +207,7 @@ Partial Public Class frm_Orcamentos_Itens
 
                     End With
 
-                    rRg = Nothing
+                    Rst_Produto = Nothing
 
                     Loading_Fim()
 
@@ -338,10 +338,10 @@ Partial Public Class frm_Orcamentos_Itens
             End If
 
         Catch ex As Exception
-            If rRg IsNot Nothing AndAlso rRg.State = 1 Then
-                rRg.Close()
+            If Rst_Produto IsNot Nothing AndAlso Rst_Produto.State = 1 Then
+                Rst_Produto.Close()
             End If
-            rRg = Nothing
+            Rst_Produto = Nothing
             Loading_Fim()
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
