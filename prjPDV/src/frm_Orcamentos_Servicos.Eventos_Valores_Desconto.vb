@@ -17,26 +17,26 @@ Partial Public Class frm_Orcamentos_Servicos
                 frm_Principal.st_Status.Text = "Aguarde... Pesquisando Serviço."
                 Application.DoEvents()
 
-                Dim Msm_Rst_Produtos As New ADODB.Recordset
-                With Msm_Rst_Produtos
+                Dim Rst_Servico As New ADODB.Recordset
+                With Rst_Servico
                     .ActiveConnection = CnBanco
                     .CursorLocation = CursorLocationEnum.adUseClient
                 End With
 
-                Dim Msg_SQL As String
-                Msg_SQL = "SELECT CD_MATERIAL, DS_MATERIAL AS DS_SERVICO, DS_ABREVIATURA, VL_VENDA, X_CALCULA_METRO_QUADRADO, X_CALCULA_METRO_CUBICO, " &
+                Dim Sql_Servico As String
+                Sql_Servico = "SELECT CD_MATERIAL, DS_MATERIAL AS DS_SERVICO, DS_ABREVIATURA, VL_VENDA, X_CALCULA_METRO_QUADRADO, X_CALCULA_METRO_CUBICO, " &
                     "NR_LARGURA_MINIMA, NR_ALTURA_MINIMA, NR_METRO_QUADRADO_MINIMO " &
                     "FROM DBO.SEL_MATERIAIS WHERE X_SERVICO = 1 AND CD_MATERIAL = " & Codigo_Sql(txt_Servico.Text) & " AND (X_ATIVO = 1) " &
                     "AND (CD_FILIAL_MATERIAL IS NULL OR CD_FILIAL_MATERIAL = '" & Codigo_Filial & "' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & ";%' OR CD_FILIAL_MATERIAL LIKE '%;" & Codigo_Filial & "' " &
                     "OR CD_FILIAL_MATERIAL LIKE '" & Codigo_Filial & ";%')"
 
-                Abrir_RecordSet(MethodBase.GetCurrentMethod.Name, Name, Msm_Rst_Produtos, Msg_SQL)
-                Msg_SQL = ""
+                Abrir_RecordSet(MethodBase.GetCurrentMethod.Name, Name, Rst_Servico, Sql_Servico)
+                Sql_Servico = ""
 
                 Try
 
                 ' Setting e.Cancel keeps focus in the code box until a valid service is entered.
-                If Msm_Rst_Produtos.RecordCount = 0 Then
+                If Rst_Servico.RecordCount = 0 Then
                     Provider_Erro(frm_Principal.ErrorProvider, txt_Servico, "Nenhum Serviço com este Código.")
                     e.Cancel = True
                 Else
@@ -60,9 +60,9 @@ Partial Public Class frm_Orcamentos_Servicos
                         End If
                     End If
 
-                    lbl_Servico.Text = Msm_Rst_Produtos.Fields("DS_SERVICO").Value
-                    lbl_Unidade.Text = Msm_Rst_Produtos.Fields("DS_ABREVIATURA").Value
-                    txt_VlUnitario.Text = Msm_Rst_Produtos.Fields("VL_VENDA").Value
+                    lbl_Servico.Text = Rst_Servico.Fields("DS_SERVICO").Value
+                    lbl_Unidade.Text = Rst_Servico.Fields("DS_ABREVIATURA").Value
+                    txt_VlUnitario.Text = Rst_Servico.Fields("VL_VENDA").Value
                     Provider_Erro(frm_Principal.ErrorProvider, txt_Servico, "")
 
                     ' The price is resolved in layers. First comes VL_VENDA, then the branch price
@@ -90,16 +90,16 @@ Partial Public Class frm_Orcamentos_Servicos
 
                     ' These public values come from the same service row and are left for other
                     ' code to read.
-                    Nr_Largura_Minima_Produto = Msm_Rst_Produtos.Fields("NR_LARGURA_MINIMA").Value
-                    Nr_Altura_Minima_Produto = Msm_Rst_Produtos.Fields("NR_ALTURA_MINIMA").Value
-                    Nr_Metro_Quadrado_Minimo_Produto = Msm_Rst_Produtos.Fields("NR_METRO_QUADRADO_MINIMO").Value
+                    Nr_Largura_Minima_Produto = Rst_Servico.Fields("NR_LARGURA_MINIMA").Value
+                    Nr_Altura_Minima_Produto = Rst_Servico.Fields("NR_ALTURA_MINIMA").Value
+                    Nr_Metro_Quadrado_Minimo_Produto = Rst_Servico.Fields("NR_METRO_QUADRADO_MINIMO").Value
 
                     Call Formata_Campos()
                 End If
 
                 Finally
-                    If Msm_Rst_Produtos.State = 1 Then Msm_Rst_Produtos.Close()
-                    Msm_Rst_Produtos = Nothing
+                    If Rst_Servico.State = 1 Then Rst_Servico.Close()
+                    Rst_Servico = Nothing
                 End Try
             Else
                 ' A non-numeric code clears the description and unit and shows the error. It does
