@@ -120,7 +120,7 @@ Partial Public Class frm_Orcamentos_Parcelas
             If Not IsNumeric(Pc_Adicional_Parcelamento) Then Pc_Adicional_Parcelamento = "0"
 
             'Declara o Ajuste de Parcela
-            Dim PJusteParcela As Double = 0
+            Dim Valor_Ajuste_Parcela As Double = 0
 
             ' Example of the surcharge below: 1000 at 2.5% becomes 1025. In value down-payment
             ' mode it is skipped here and applied at item 2 instead.
@@ -306,17 +306,17 @@ Partial Public Class frm_Orcamentos_Parcelas
 
                                     ' The rounding remainder of that split goes only on item 2,
                                     ' since every other item gets 0 below.
-                                    PJusteParcela = Format((Valor_Total - (Valor_Parcela * (Rst_FormaPagamento_Dias.RecordCount - 1))), "0.00")
+                                    Valor_Ajuste_Parcela = Format((Valor_Total - (Valor_Parcela * (Rst_FormaPagamento_Dias.RecordCount - 1))), "0.00")
 
                                 Else
 
-                                    PJusteParcela = 0
+                                    Valor_Ajuste_Parcela = 0
 
                                 End If
 
                             Else
 
-                                PJusteParcela = Funcoes.CalcularValorAjusteParcela(Valor_Parcela_Dif, Rst_FormaPagamento_Dias.Fields("CD_ITEM").Value, Gerar_Diferenca_Primeira_Parcela) 'Calcula o Ajuste de Parcela
+                                Valor_Ajuste_Parcela = Funcoes.CalcularValorAjusteParcela(Valor_Parcela_Dif, Rst_FormaPagamento_Dias.Fields("CD_ITEM").Value, Gerar_Diferenca_Primeira_Parcela) 'Calcula o Ajuste de Parcela
 
                             End If
 
@@ -382,7 +382,7 @@ Partial Public Class frm_Orcamentos_Parcelas
                                                               ", " & _
                                                               "CONVERT(DATETIME, '" & Format(Funcoes.Busca_DataHora_Servidor(4).AddDays(Rst_FormaPagamento_Dias.Fields("Nr_Dias").Value), "yyyy/MM/dd HH:mm:ss") & "',102), " & _
                                                               "CONVERT(DATETIME, '" & Format(CDate(MelhorDiaFinal), "yyyy/MM/dd") & "',102), " & _
-                                                              "" & Replace(CStr(Valor_Parcela + PJusteParcela + CDbl(Vl_Adicional_Parcelamento)), ",", ".") & ")")
+                                                              "" & Replace(CStr(Valor_Parcela + Valor_Ajuste_Parcela + CDbl(Vl_Adicional_Parcelamento)), ",", ".") & ")")
 
                                 Else
 
@@ -416,7 +416,7 @@ Partial Public Class frm_Orcamentos_Parcelas
                                                   ", " & _
                                                   "CONVERT(DATETIME, '" & Format(Funcoes.Busca_DataHora_Servidor(4).AddDays(Rst_FormaPagamento_Dias.Fields("Nr_Dias").Value), "yyyy/MM/dd HH:mm:ss") & "',102), " & _
                                                   "CONVERT(DATETIME, '" & Format(CDate(MelhorDiaFinal), "yyyy/MM/dd") & "',102), " & _
-                                                  "" & Replace(CStr(Valor_Parcela + PJusteParcela + CDbl(Vl_Adicional_Parcelamento)), ",", ".") & ")")
+                                                  "" & Replace(CStr(Valor_Parcela + Valor_Ajuste_Parcela + CDbl(Vl_Adicional_Parcelamento)), ",", ".") & ")")
 
                                     End If
 
@@ -441,7 +441,7 @@ Partial Public Class frm_Orcamentos_Parcelas
                                                   ", " & _
                                                   "CONVERT(DATETIME, '" & Format(Funcoes.Busca_DataHora_Servidor(4).AddDays(Rst_FormaPagamento_Dias.Fields("Nr_Dias").Value), "yyyy/MM/dd HH:mm:ss") & "',102), " & _
                                                   "CONVERT(DATETIME, '" & Format(CDate(MelhorDiaFinal), "yyyy/MM/dd") & "',102), " & _
-                                                  "" & Replace(CStr(Valor_Parcela + PJusteParcela + CDbl(Vl_Adicional_Parcelamento)), ",", ".") & ")")
+                                                  "" & Replace(CStr(Valor_Parcela + Valor_Ajuste_Parcela + CDbl(Vl_Adicional_Parcelamento)), ",", ".") & ")")
 
                                     End If
 
@@ -472,7 +472,7 @@ Partial Public Class frm_Orcamentos_Parcelas
                                       ", " & _
                                       "CONVERT(DATETIME, '" & Format(Funcoes.Busca_DataHora_Servidor(4).AddDays(Rst_FormaPagamento_Dias.Fields("Nr_Dias").Value), "yyyy/MM/dd HH:mm:ss") & "',102), " & _
                                       "CONVERT(DATETIME, '" & Format(CDate(MelhorDiaFinal), "yyyy/MM/dd") & "',102), " & _
-                                      "" & Replace(CStr(Valor_Parcela + PJusteParcela + CDbl(Vl_Adicional_Parcelamento)), ",", ".") & ")")
+                                      "" & Replace(CStr(Valor_Parcela + Valor_Ajuste_Parcela + CDbl(Vl_Adicional_Parcelamento)), ",", ".") & ")")
 
                                 End If
 
@@ -495,7 +495,7 @@ Partial Public Class frm_Orcamentos_Parcelas
                                               ", " & _
                                               "CONVERT(DATETIME, '" & Format(Funcoes.Busca_DataHora_Servidor(4).AddDays(Rst_FormaPagamento_Dias.Fields("Nr_Dias").Value), "yyyy/MM/dd HH:mm:ss") & "',102), " & _
                                               "CONVERT(DATETIME, '" & Format(CDate(MelhorDiaFinal), "yyyy/MM/dd") & "',102), " & _
-                                              "" & Replace(CStr(Valor_Parcela + PJusteParcela + CDbl(Vl_Adicional_Parcelamento)), ",", ".") & ")")
+                                              "" & Replace(CStr(Valor_Parcela + Valor_Ajuste_Parcela + CDbl(Vl_Adicional_Parcelamento)), ",", ".") & ")")
 
                                 End If
                             End If
@@ -554,7 +554,7 @@ Partial Public Class frm_Orcamentos_Parcelas
                     'Zera as Variaveis
                     Valor_Parcela = 0
                     Valor_Parcela_Dif = 0
-                    PJusteParcela = 0
+                    Valor_Ajuste_Parcela = 0
 
                 End If
 
