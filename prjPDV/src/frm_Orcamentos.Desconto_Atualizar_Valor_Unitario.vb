@@ -13,37 +13,37 @@ Partial Public Class frm_Orcamentos
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Desconto Forma de Pagamento."
             Application.DoEvents()
 
-            Dim Tb1 As New ADODB.Recordset
+            Dim TbFrPagto As New ADODB.Recordset
             Dim strSQL As String = ""
 
-            With Tb1
+            With TbFrPagto
                 .ActiveConnection = ConexaoBd.CnBanco
                 .CursorLocation = CursorLocationEnum.adUseClient
                 If .State = 1 Then .Close()
             End With
             strSQL = ("SELECT VL_MAXIMO_DESCONTO, PR_MAXIMO_DESCONTO, PR_DESCONTO_SUGERIDO, VL_MINIMO_VENDA_PERMITIR_DESCONTO FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = " & X_CdFormaPagamento.ToString(System.Globalization.CultureInfo.InvariantCulture)) & " AND (X_SOMENTE_VENDA = 1)"
 
-            Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Tb1, strSQL)
+            Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbFrPagto, strSQL)
             strSQL = String.Empty
-            If Tb1.RecordCount > 0 Then
-                If CDbl(Tb1.Fields("VL_MINIMO_VENDA_PERMITIR_DESCONTO").Value) > 0 _
+            If TbFrPagto.RecordCount > 0 Then
+                If CDbl(TbFrPagto.Fields("VL_MINIMO_VENDA_PERMITIR_DESCONTO").Value) > 0 _
                     AndAlso ((CDbl(txt_PrDesconto.Text) > 0) Or (CDbl(txt_VlDesconto.Text) > 0)) _
-                        AndAlso ((CDbl(ed_VlProdutos.Text) + CDbl(ed_VlServicos.Text)) < CDbl(Tb1.Fields("VL_MINIMO_VENDA_PERMITIR_DESCONTO").Value)) Then
-                    MsgBox("DESCONTO NÃO PERMITIDO!" & vbCrLf & "VALOR DE VENDA INFERIOR AO MINIMO PERMITIDO!" & vbCrLf & "Total Produtos/Serviços: " & Format(CDbl(ed_VlProdutos.Text) + CDbl(ed_VlServicos.Text), "Standard") & vbCrLf & "Valor Mínimo de Venda: " & Format(CDbl(Tb1.Fields("VL_MINIMO_VENDA_PERMITIR_DESCONTO").Value), "Standard"), MsgBoxStyle.Exclamation,
+                        AndAlso ((CDbl(ed_VlProdutos.Text) + CDbl(ed_VlServicos.Text)) < CDbl(TbFrPagto.Fields("VL_MINIMO_VENDA_PERMITIR_DESCONTO").Value)) Then
+                    MsgBox("DESCONTO NÃO PERMITIDO!" & vbCrLf & "VALOR DE VENDA INFERIOR AO MINIMO PERMITIDO!" & vbCrLf & "Total Produtos/Serviços: " & Format(CDbl(ed_VlProdutos.Text) + CDbl(ed_VlServicos.Text), "Standard") & vbCrLf & "Valor Mínimo de Venda: " & Format(CDbl(TbFrPagto.Fields("VL_MINIMO_VENDA_PERMITIR_DESCONTO").Value), "Standard"), MsgBoxStyle.Exclamation,
                              My.Application.Info.Title)
                     txt_PrDesconto.Text = 0
                     txt_VlDesconto.Text = 0
 
                     Formata_Campos()
 
-                    Tb1.Close()
-                    Tb1 = Nothing
+                    TbFrPagto.Close()
+                    TbFrPagto = Nothing
                     frm_Principal.st_Status.Text = "Pronto."
                     Exit Sub
                 End If
 
-                If CDbl(Tb1.Fields("PR_DESCONTO_SUGERIDO").Value) > 0 Then
-                    txt_PrDesconto.Text = Tb1.Fields("PR_DESCONTO_SUGERIDO").Value
+                If CDbl(TbFrPagto.Fields("PR_DESCONTO_SUGERIDO").Value) > 0 Then
+                    txt_PrDesconto.Text = TbFrPagto.Fields("PR_DESCONTO_SUGERIDO").Value
 
                     If CDbl(txt_PrDesconto.Text) > 0 Then
                         txt_VlDesconto.Text = CDbl(Me.ed_VlProdutos.Text) * (CDbl(txt_PrDesconto.Text) / 100)
@@ -56,9 +56,9 @@ Partial Public Class frm_Orcamentos
                 If Not X_Autorizou_Credito Then
                     'Caso a forma de pagamento possua maximo para desconto percentual ou valor.
                     If X_Verifica_Valor Then
-                        If CDbl(Tb1.Fields("VL_MAXIMO_DESCONTO").Value) > 0 Then
-                            If CDbl(txt_VlDesconto.Text) > CDbl(Tb1.Fields("VL_MAXIMO_DESCONTO").Value) Then
-                                MsgBox("O Valor de Desconto Informado não Autorizado para a Forma de Pagamento Atual." & vbCrLf & "Valor Máximo de Desconto Configurado: " & Tb1.Fields("VL_MAXIMO_DESCONTO").Value, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                        If CDbl(TbFrPagto.Fields("VL_MAXIMO_DESCONTO").Value) > 0 Then
+                            If CDbl(txt_VlDesconto.Text) > CDbl(TbFrPagto.Fields("VL_MAXIMO_DESCONTO").Value) Then
+                                MsgBox("O Valor de Desconto Informado não Autorizado para a Forma de Pagamento Atual." & vbCrLf & "Valor Máximo de Desconto Configurado: " & TbFrPagto.Fields("VL_MAXIMO_DESCONTO").Value, MsgBoxStyle.Exclamation, My.Application.Info.Title)
                                 frm_Chamou = Me.Name & "_Desconto"
                                 Centra_Pesquisa_Sem_Maximizar(frm_Autoriza_Credito)
 
@@ -74,9 +74,9 @@ Partial Public Class frm_Orcamentos
                         End If
                     End If
                 If X_Verifica_Percentual Then
-                    If CDbl(Tb1.Fields("PR_MAXIMO_DESCONTO").Value) > 0 Then
-                        If CDbl(txt_PrDesconto.Text) > CDbl(Tb1.Fields("PR_MAXIMO_DESCONTO").Value) Then
-                            MsgBox("O Percentual de Desconto Informado não Autorizado para a Forma de Pagamento Atual." & vbCrLf & "Percentual Máximo de Desconto Configurado: " & Tb1.Fields("PR_MAXIMO_DESCONTO").Value, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                    If CDbl(TbFrPagto.Fields("PR_MAXIMO_DESCONTO").Value) > 0 Then
+                        If CDbl(txt_PrDesconto.Text) > CDbl(TbFrPagto.Fields("PR_MAXIMO_DESCONTO").Value) Then
+                            MsgBox("O Percentual de Desconto Informado não Autorizado para a Forma de Pagamento Atual." & vbCrLf & "Percentual Máximo de Desconto Configurado: " & TbFrPagto.Fields("PR_MAXIMO_DESCONTO").Value, MsgBoxStyle.Exclamation, My.Application.Info.Title)
                             frm_Chamou = Me.Name & "_Desconto"
                             Centra_Pesquisa_Sem_Maximizar(frm_Autoriza_Credito)
 
@@ -96,8 +96,8 @@ Partial Public Class frm_Orcamentos
 
                 Formata_Campos()
             End If
-            Tb1.Close()
-            Tb1 = Nothing
+            TbFrPagto.Close()
+            TbFrPagto = Nothing
 
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception

@@ -33,9 +33,9 @@ Partial Public Class frm_Orcamentos
                     .CursorLocation = 3
                 End With
                 ' Only wallets flagged for sales and active are accepted.
-                Dim X As String = "SELECT DS_CARTEIRA FROM DBO.TBL_FINANCEIRO_CARTEIRA WHERE CD_CARTEIRA = " & txt_Carteira.Text & " AND (X_SOMENTE_VENDA = 1) AND (X_ATIVO = 1)"
-                Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbCarteira, X)
-                X = String.Empty
+                Dim Sql As String = "SELECT DS_CARTEIRA FROM DBO.TBL_FINANCEIRO_CARTEIRA WHERE CD_CARTEIRA = " & txt_Carteira.Text & " AND (X_SOMENTE_VENDA = 1) AND (X_ATIVO = 1)"
+                Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbCarteira, Sql)
+                Sql = String.Empty
                 ' Cancelling keeps focus in the field while the code is unknown. Empty or
                 ' non-numeric input only shows the error and lets focus leave.
                 If TbCarteira.RecordCount = 0 Then
@@ -119,15 +119,15 @@ Partial Public Class frm_Orcamentos
                 frm_Principal.st_Status.Text = "Aguarde... Pesquisando Forma de Pagamento."
                 Application.DoEvents()
                 Dim TbFrPagto As New ADODB.Recordset
-                Dim X As String = ""
+                Dim Sql As String = ""
                 With TbFrPagto
                     .ActiveConnection = CnBanco
                     .CursorLocation = 3
                 End With
                 ' Only payment methods flagged for sales and active are accepted.
-                X = "SELECT DS_FORMA_PAGAMENTO FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = " & txt_FrPagto.Text & " AND (X_SOMENTE_VENDA = 1) AND (X_ATIVO = 1)"
-                Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbFrPagto, X)
-                X = String.Empty
+                Sql = "SELECT DS_FORMA_PAGAMENTO FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = " & txt_FrPagto.Text & " AND (X_SOMENTE_VENDA = 1) AND (X_ATIVO = 1)"
+                Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbFrPagto, Sql)
+                Sql = String.Empty
                 If TbFrPagto.RecordCount = 0 Then
                     Provider_Erro(frm_Principal.ErrorProvider, txt_FrPagto, "Nenhuma Forma de Pagamento com este Código")
                     e.Cancel = True
@@ -240,15 +240,15 @@ Partial Public Class frm_Orcamentos
                 frm_Principal.st_Status.Text = "Aguarde... Pesquisando Filial."
                 Application.DoEvents()
                 Dim TbFilial As New ADODB.Recordset
-                Dim X As String
+                Dim Sql As String
                 With TbFilial
                     .ActiveConnection = CnBanco
                     .CursorLocation = 3
                 End With
                 ' The lookup is limited to branches of the current company.
-                X = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & ed_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa
-                Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbFilial, X)
-                X = String.Empty
+                Sql = "SELECT DS_FILIAL FROM DBO.TBL_EMPRESAS_FILIAIS WHERE CD_FILIAL = " & ed_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa
+                Abrir_RecordSet(Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbFilial, Sql)
+                Sql = String.Empty
                 If TbFilial.RecordCount = 0 Then
                     Provider_Erro(frm_Principal.ErrorProvider, ed_Filial, "Nenhuma Filial com este Código")
                     e.Cancel = True
