@@ -205,38 +205,38 @@ Partial Public Class frm_Orcamentos_Balcao
             End With
 
             '###Dados padroes da Entidades
-            Dim Dt1 As New DataSet
+            Dim Ds_Padrao_Entidade As New DataSet
             ' These entity defaults run even when no customer row was found, and each numeric
             ' value here overrides what was just loaded from SEL_CLIENTES, carrier name included,
             ' without the carrier flag check.
-            Dt1 = Get_Configuracoes_Padrao_Entidade(Me.txt_Cliente.Text)
-            If Dt1.Tables.Count > 0 AndAlso Dt1.Tables(0).Rows.Count > 0 Then
-                If IsNumeric(Dt1.Tables(0).Rows(0)("CD_CARTEIRA").ToString) Then
-                    Me.txt_Carteira.Text = Dt1.Tables(0).Rows(0)("CD_CARTEIRA").ToString
-                    Me.lbl_Carteira.Text = Dt1.Tables(0).Rows(0)("DS_CARTEIRA").ToString
+            Ds_Padrao_Entidade = Get_Configuracoes_Padrao_Entidade(Me.txt_Cliente.Text)
+            If Ds_Padrao_Entidade.Tables.Count > 0 AndAlso Ds_Padrao_Entidade.Tables(0).Rows.Count > 0 Then
+                If IsNumeric(Ds_Padrao_Entidade.Tables(0).Rows(0)("CD_CARTEIRA").ToString) Then
+                    Me.txt_Carteira.Text = Ds_Padrao_Entidade.Tables(0).Rows(0)("CD_CARTEIRA").ToString
+                    Me.lbl_Carteira.Text = Ds_Padrao_Entidade.Tables(0).Rows(0)("DS_CARTEIRA").ToString
                 End If
 
-                If IsNumeric(Dt1.Tables(0).Rows(0)("CD_FORMA_PAGAMENTO").ToString) Then
-                    Me.txt_FrPagto.Text = Dt1.Tables(0).Rows(0)("CD_FORMA_PAGAMENTO").ToString
-                    Me.lbl_FrPagto.Text = Dt1.Tables(0).Rows(0)("DS_FORMA_PAGAMENTO").ToString
+                If IsNumeric(Ds_Padrao_Entidade.Tables(0).Rows(0)("CD_FORMA_PAGAMENTO").ToString) Then
+                    Me.txt_FrPagto.Text = Ds_Padrao_Entidade.Tables(0).Rows(0)("CD_FORMA_PAGAMENTO").ToString
+                    Me.lbl_FrPagto.Text = Ds_Padrao_Entidade.Tables(0).Rows(0)("DS_FORMA_PAGAMENTO").ToString
                 End If
 
-                If IsNumeric(Dt1.Tables(0).Rows(0)("CD_FRETE").ToString) Then
-                    Me.txt_Frete.Text = Dt1.Tables(0).Rows(0)("CD_FRETE").ToString
-                    Me.lbl_Frete.Text = Dt1.Tables(0).Rows(0)("DS_FRETE").ToString
+                If IsNumeric(Ds_Padrao_Entidade.Tables(0).Rows(0)("CD_FRETE").ToString) Then
+                    Me.txt_Frete.Text = Ds_Padrao_Entidade.Tables(0).Rows(0)("CD_FRETE").ToString
+                    Me.lbl_Frete.Text = Ds_Padrao_Entidade.Tables(0).Rows(0)("DS_FRETE").ToString
                 End If
 
-                If IsNumeric(Dt1.Tables(0).Rows(0)("CD_TRANSPORTADOR").ToString) Then
-                    Me.txt_Transportador.Text = Dt1.Tables(0).Rows(0)("CD_TRANSPORTADOR").ToString
-                    Me.lbl_Transportador.Text = Dt1.Tables(0).Rows(0)("DS_TRANSPORTADOR").ToString
+                If IsNumeric(Ds_Padrao_Entidade.Tables(0).Rows(0)("CD_TRANSPORTADOR").ToString) Then
+                    Me.txt_Transportador.Text = Ds_Padrao_Entidade.Tables(0).Rows(0)("CD_TRANSPORTADOR").ToString
+                    Me.lbl_Transportador.Text = Ds_Padrao_Entidade.Tables(0).Rows(0)("DS_TRANSPORTADOR").ToString
                 End If
 
-                If IsNumeric(Dt1.Tables(0).Rows(0)("CD_VENDEDOR").ToString) Then
-                    Me.txt_Vendedor.Text = Dt1.Tables(0).Rows(0)("CD_VENDEDOR").ToString
-                    Me.lbl_Vendedor.Text = Dt1.Tables(0).Rows(0)("DS_VENDEDOR").ToString
+                If IsNumeric(Ds_Padrao_Entidade.Tables(0).Rows(0)("CD_VENDEDOR").ToString) Then
+                    Me.txt_Vendedor.Text = Ds_Padrao_Entidade.Tables(0).Rows(0)("CD_VENDEDOR").ToString
+                    Me.lbl_Vendedor.Text = Ds_Padrao_Entidade.Tables(0).Rows(0)("DS_VENDEDOR").ToString
                 End If
             End If
-            Dt1 = Nothing
+            Ds_Padrao_Entidade = Nothing
 
             '###Valida a forma de pagamento - Vinculo de Autorização do cliente, e mostra carteira.
             Me.lbl_FrPagto.Text = Get_Forma_Pagamento_Autorizada(Me.txt_FrPagto, Me.lbl_FrPagto.Text, Me.txt_Cliente.Text)

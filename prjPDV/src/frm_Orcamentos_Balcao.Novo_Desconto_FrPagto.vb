@@ -70,8 +70,8 @@ Partial Public Class frm_Orcamentos_Balcao
     ''' </summary>
     Private Sub Atualizar_Venda_Indice_FrPagto(Codigo_Lancamento As String)
 
-        Dim Tb1 As New ADODB.Recordset
-        Dim Tb2 As New ADODB.Recordset
+        Dim TbOrcamentoItens As New ADODB.Recordset
+        Dim TbOrcamentoServicos As New ADODB.Recordset
 
         Try
 
@@ -86,7 +86,7 @@ Partial Public Class frm_Orcamentos_Balcao
             Dim Codigo_Orcamento As String = Long.Parse(lbl_Cod.Text, NumberStyles.Integer, CultureInfo.InvariantCulture).ToString(CultureInfo.InvariantCulture)
 
             'PRODUTOS
-            With Tb1
+            With TbOrcamentoItens
                 .ActiveConnection = CnBanco
                 ' A client-side cursor keeps RecordCount reliable for the checks that follow.
                 .CursorLocation = 3
@@ -95,7 +95,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
                 SQL = "SELECT * FROM dbo.TBL_ORCAMENTOS_ITENS WHERE CD_ORCAMENTO = " & Codigo_Orcamento
 
-                Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, Tb1, SQL)
+                Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, TbOrcamentoItens, SQL)
 
                 If .RecordCount > 0 Then
 
@@ -156,10 +156,10 @@ Partial Public Class frm_Orcamentos_Balcao
                 .Close()
 
             End With
-            Tb1 = Nothing
+            TbOrcamentoItens = Nothing
 
             'SERVIÇOS
-            With Tb2
+            With TbOrcamentoServicos
                 .ActiveConnection = CnBanco
                 .CursorLocation = 3
 
@@ -167,7 +167,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
                 SQL = "SELECT * FROM dbo.TBL_ORCAMENTOS_SERVICOS WHERE CD_ORCAMENTO = " & Codigo_Orcamento
 
-                Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, Tb2, SQL)
+                Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, TbOrcamentoServicos, SQL)
 
                 If .RecordCount > 0 Then
 
@@ -199,17 +199,17 @@ Partial Public Class frm_Orcamentos_Balcao
                 .Close()
 
             End With
-            Tb1 = Nothing
+            TbOrcamentoItens = Nothing
 
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
-            If Tb1 IsNot Nothing AndAlso Tb1.State = 1 Then
-                If Tb1.EditMode <> 0 Then Tb1.CancelUpdate()
-                Tb1.Close()
+            If TbOrcamentoItens IsNot Nothing AndAlso TbOrcamentoItens.State = 1 Then
+                If TbOrcamentoItens.EditMode <> 0 Then TbOrcamentoItens.CancelUpdate()
+                TbOrcamentoItens.Close()
             End If
-            If Tb2 IsNot Nothing AndAlso Tb2.State = 1 Then
-                If Tb2.EditMode <> 0 Then Tb2.CancelUpdate()
-                Tb2.Close()
+            If TbOrcamentoServicos IsNot Nothing AndAlso TbOrcamentoServicos.State = 1 Then
+                If TbOrcamentoServicos.EditMode <> 0 Then TbOrcamentoServicos.CancelUpdate()
+                TbOrcamentoServicos.Close()
             End If
         End Try
     End Sub
@@ -231,10 +231,10 @@ Partial Public Class frm_Orcamentos_Balcao
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Desconto Forma de Pagamento."
             Application.DoEvents()
 
-            Dim Tb1 As New ADODB.Recordset
+            Dim TbFrPagto As New ADODB.Recordset
             Dim SQL As String = ""
 
-            With Tb1
+            With TbFrPagto
                 .ActiveConnection = CnBanco
                 .CursorLocation = 3
 
@@ -246,7 +246,7 @@ Partial Public Class frm_Orcamentos_Balcao
                       & "FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO " _
                       & "WHERE CD_FORMA_PAGAMENTO = " & Codigo_Forma_Pagamento.ToString(CultureInfo.InvariantCulture) & " AND (X_SOMENTE_VENDA = 1)"
 
-                Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, Tb1, SQL)
+                Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, TbFrPagto, SQL)
 
                 SQL = String.Empty
 
@@ -367,7 +367,7 @@ Partial Public Class frm_Orcamentos_Balcao
                 .Close()
 
             End With
-            Tb1 = Nothing
+            TbFrPagto = Nothing
 
             frm_Principal.st_Status.Text = "Pronto."
 
