@@ -611,10 +611,9 @@ Partial Public Class frm_Orcamentos_Balcao
             End If
 
             If IsNumeric(Cd_Usuario_Autorizou) Then
-                Dim Cn As Connection = ConexaoBd.CnBanco
                 ' The authorisation stamp is written through the connection after the recordset
                 ' Update, using the server clock.
-                Cn.Execute("UPDATE DBO.TBL_ORCAMENTOS SET CD_USUARIO_AUTORIZOU = " & Cd_Usuario_Autorizou & ", DT_AUTORIZACAO = GETDATE() WHERE CD_ORCAMENTO = " & lbl_Cod.Text)
+                ConexaoBd.CnBanco.Execute("UPDATE DBO.TBL_ORCAMENTOS SET CD_USUARIO_AUTORIZOU = " & Cd_Usuario_Autorizou & ", DT_AUTORIZACAO = GETDATE() WHERE CD_ORCAMENTO = " & lbl_Cod.Text)
                 ' Called after the direct UPDATE, which changes the row outside the recordset.
                 Call Procedures.GravarMD5(String.Format("CD_ORCAMENTO = {0}", lbl_Cod.Text), "TBL_ORCAMENTOS", "")
                 ' The quote is read again so that it names its authoriser.
