@@ -114,15 +114,15 @@ Partial Public Class frm_Orcamentos_Balcao
                     End If
 
                     If IsNumeric(Me.txt_Transportador.Text) Then
-                        Dim Cn1 As New ADODB.Recordset
-                        With Cn1
+                        Dim Rst_Transportador As New ADODB.Recordset
+                        With Rst_Transportador
                             .ActiveConnection = ConexaoBd.CnBanco
                             .CursorLocation = CursorLocationEnum.adUseClient
                             ' The carrier code is read again from the customer row, not from the
                             ' text box, and only an entity flagged as carrier (X_TRANSPORTADOR =
                             ' 1) gives a name; any other code leaves the label blank.
                             Sql = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & Consulta.Fields("CD_TRANSPORTADOR").Value & ")" & " AND (X_TRANSPORTADOR = 1)"
-                            Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Cn1, Sql)
+                            Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Transportador, Sql)
                             Sql = String.Empty
 
                             If .RecordCount > 0 AndAlso Not IsDBNull(.Fields("DS_ENTIDADE").Value) Then
@@ -131,7 +131,7 @@ Partial Public Class frm_Orcamentos_Balcao
                                 Me.lbl_Transportador.Text = ""
                             End If
                             .Close()
-                            Cn1 = Nothing
+                            Rst_Transportador = Nothing
                         End With
                     End If
 
@@ -150,17 +150,17 @@ Partial Public Class frm_Orcamentos_Balcao
 
                     If IsNumeric(Me.txt_Vendedor.Text) Then
                         Provider_Erro(frm_Principal.ErrorProvider, Me.txt_Vendedor, "")
-                        Dim Cn1 As New ADODB.Recordset
-                        With Cn1
+                        Dim Rst_Vendedor As New ADODB.Recordset
+                        With Rst_Vendedor
                             .ActiveConnection = ConexaoBd.CnBanco
                             .CursorLocation = CursorLocationEnum.adUseClient
                             Sql = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & Me.txt_Vendedor.Text
-                            Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Cn1, Sql)
+                            Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Rst_Vendedor, Sql)
                             Sql = String.Empty
 
-                            If Cn1.RecordCount > 0 Then Me.lbl_Vendedor.Text = .Fields("DS_ENTIDADE").Value Else Me.lbl_Vendedor.Text = ""
+                            If Rst_Vendedor.RecordCount > 0 Then Me.lbl_Vendedor.Text = .Fields("DS_ENTIDADE").Value Else Me.lbl_Vendedor.Text = ""
                             .Close()
-                            Cn1 = Nothing
+                            Rst_Vendedor = Nothing
                         End With
                     End If
 
