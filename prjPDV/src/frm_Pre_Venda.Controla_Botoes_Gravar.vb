@@ -391,7 +391,7 @@ Partial Public Class frm_Pre_Venda
             ' flagged above.
             If IsDate(txt_DtEmissao.Text) Then
                 ' Verifica Data de Emissão
-                If Not Verifica_Dias_Alterar_Dados(Me, CStr(txt_DtEmissao.Text)) Then
+                If Not Verifica_Dias_Alterar_Dados(Me, txt_DtEmissao.Text) Then
                     Exit Sub
                 End If
             End If
@@ -498,7 +498,7 @@ Partial Public Class frm_Pre_Venda
                 .Fields("CD_USUARIOAT").Value = Codigo_Usuario
 
                 .Fields("CD_CLIENTE").Value = txt_Cliente.Text
-                .Fields("DT_EMISSAO").Value = CStr(txt_DtEmissao.Text)
+                .Fields("DT_EMISSAO").Value = txt_DtEmissao.Text
                 .Fields("CD_VENDEDOR").Value = txt_Vendedor.Text
                 .Fields("CD_CARTEIRA").Value = txt_Carteira.Text
                 .Fields("CD_FORMA_PAGAMENTO").Value = txt_FrPagto.Text
