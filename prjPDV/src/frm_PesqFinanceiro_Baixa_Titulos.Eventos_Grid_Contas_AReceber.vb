@@ -49,8 +49,8 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
                                                 "( ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ? )"
                         Adicionar_Parametro(Cmd_Inserir, ADODB.DataTypeEnum.adBigInt, CLng(dgv_Contas_AReceber.CurrentRow.Cells("CD_ID").Value))
                         Adicionar_Parametro(Cmd_Inserir, ADODB.DataTypeEnum.adBigInt, CLng(dgv_Contas_AReceber.CurrentRow.Cells("NR_PARCELA").Value))
-                        Adicionar_Parametro(Cmd_Inserir, ADODB.DataTypeEnum.adBigInt, CLng(Codigo_Usuario))
-                        Adicionar_Parametro(Cmd_Inserir, ADODB.DataTypeEnum.adBigInt, CLng(Codigo_Usuario))
+                        Adicionar_Parametro(Cmd_Inserir, ADODB.DataTypeEnum.adBigInt, Codigo_Usuario)
+                        Adicionar_Parametro(Cmd_Inserir, ADODB.DataTypeEnum.adBigInt, Codigo_Usuario)
                         Adicionar_Parametro(Cmd_Inserir, ADODB.DataTypeEnum.adBigInt, CLng(dgv_Contas_AReceber.CurrentRow.Cells("CD_ID").Value))
                         Adicionar_Parametro(Cmd_Inserir, ADODB.DataTypeEnum.adBigInt, CLng(dgv_Contas_AReceber.CurrentRow.Cells("CD_LANCAMENTO").Value))
                         Adicionar_Parametro(Cmd_Inserir, ADODB.DataTypeEnum.adBigInt, CLng(dgv_Contas_AReceber.CurrentRow.Cells("NR_DOCUMENTO").Value))
@@ -151,7 +151,7 @@ Partial Public Class frm_PesqFinanceiro_Baixa_Titulos
         Cmd_Remover.CommandText = " DELETE FROM DBO.TMP_FINANCEIRO_BAIXA_SELECAO WHERE (CD_ID_PARCELA = ? AND NR_PARCELA = ? AND CD_USUARIO = ?) "
         Adicionar_Parametro(Cmd_Remover, ADODB.DataTypeEnum.adBigInt, CLng(dgv_Contas_AReceber.CurrentRow.Cells("CD_ID").Value))
         Adicionar_Parametro(Cmd_Remover, ADODB.DataTypeEnum.adBigInt, CLng(dgv_Contas_AReceber.CurrentRow.Cells("NR_PARCELA").Value))
-        Adicionar_Parametro(Cmd_Remover, ADODB.DataTypeEnum.adBigInt, CLng(Codigo_Usuario))
+        Adicionar_Parametro(Cmd_Remover, ADODB.DataTypeEnum.adBigInt, Codigo_Usuario)
         Cmd_Remover.Execute()
     End Sub
 

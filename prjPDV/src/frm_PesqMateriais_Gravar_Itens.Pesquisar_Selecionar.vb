@@ -498,8 +498,8 @@ Partial Public Class frm_PesqMateriais_Gravar_Itens
                                       "VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, GETDATE(), GETDATE())"
                     Cmd.Parameters.Append(Cmd.CreateParameter("CD_ORCAMENTO", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CLng(Orcamento)))
                     Cmd.Parameters.Append(Cmd.CreateParameter("CD_ITEM", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , Item))
-                    Cmd.Parameters.Append(Cmd.CreateParameter("CD_USUARIO", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CLng(Codigo_Usuario)))
-                    Cmd.Parameters.Append(Cmd.CreateParameter("CD_USUARIOAT", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CLng(Codigo_Usuario)))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("CD_USUARIO", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , Codigo_Usuario))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("CD_USUARIOAT", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , Codigo_Usuario))
                     Cmd.Parameters.Append(Cmd.CreateParameter("CD_MATERIAL", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, , CLng(Material)))
                     Cmd.Parameters.Append(Cmd.CreateParameter("DS_MATERIAL", ADODB.DataTypeEnum.adVarChar, ADODB.ParameterDirectionEnum.adParamInput, 250, Linha.Cells("DS_MATERIAL").Value & ""))
                     Cmd.Parameters.Append(Cmd.CreateParameter("NR_QUANTIDADE", ADODB.DataTypeEnum.adDouble, ADODB.ParameterDirectionEnum.adParamInput, , CDbl(Quantidade)))

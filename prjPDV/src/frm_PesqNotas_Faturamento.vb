@@ -237,7 +237,7 @@ Public Class frm_PesqNotas_Faturamento
                     Dim Cmd As New ADODB.Command
                     Cmd.ActiveConnection = ConexaoBd.CnBanco
                     Cmd.CommandText = "DELETE FROM DBO.TMP_DEVOLUCOES_AUTOMATICAS WHERE CD_USUARIO = ?"
-                    Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, CLng(Codigo_Usuario)))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, Codigo_Usuario))
                     Cmd.Execute()
                     Cmd.CommandText = "INSERT INTO DBO.TMP_DEVOLUCOES_AUTOMATICAS (CD_USUARIO, CD_LANCAMENTO, CD_ITEM, CD_ID_ITEM, NR_QUANTIDADE_IMPORTAR, VL_DESCONTO_RATEADO, " &
                                       "VL_DESCONTO_RATEADO_UNITARIO, PR_LUCRO_CALCULADO_UNITARIO, VL_MARGEM_CALCULADA_UNITARIO, PR_MARGEM_CALCULADA_UNITARIO) " &
