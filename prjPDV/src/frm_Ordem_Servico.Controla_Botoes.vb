@@ -159,8 +159,7 @@ Partial Public Class frm_Ordem_Servico
                         ' The Validating handler is called directly so the default service type
                         ' gets its description and checks without waiting for focus to leave the
                         ' field.
-                        Dim Cancela As New System.ComponentModel.CancelEventArgs
-                        Call txt_Tipo_Atendimento_Validating(Me, Cancela)
+                        Call txt_Tipo_Atendimento_Validating(Me, New System.ComponentModel.CancelEventArgs)
 
 
                         ' The validating handlers called above may have flagged fields, so markers

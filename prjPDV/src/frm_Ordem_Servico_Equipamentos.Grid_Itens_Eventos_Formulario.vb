@@ -417,11 +417,9 @@ Partial Public Class frm_Ordem_Servico_Equipamentos
     End Sub
     Private Sub frm_Ordem_Servico_Equipamentos_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim oTabMgr As New nMivorio.TabOrder.TabOrderManager(Me)
-        Dim TabSchamatic As nMivorio.TabOrder.TabOrderManager.TabScheme
 
         Try
-            TabSchamatic = 1
-            Call oTabMgr.SetTabOrder(TabSchamatic)
+            Call oTabMgr.SetTabOrder(nMivorio.TabOrder.TabOrderManager.TabScheme.AcrossFirst)
 
             Call Get_Permissao_Usuario(TbPermissoes, Me)
 

@@ -190,9 +190,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
                 ' compares against the old price. This branch runs only when the two differ, so
                 ' the guard in the validation does not match.
                 txt_DescCampo = Valor_Unitario_Produto
-                Dim Args As New CancelEventArgs
-
-                txt_VlUnitario_Validating(Me, Args)
+                txt_VlUnitario_Validating(Me, New CancelEventArgs)
 
                 If IsNumeric(TabProd) Then
                     lbl_Tabela_Preco.Text = TabProd

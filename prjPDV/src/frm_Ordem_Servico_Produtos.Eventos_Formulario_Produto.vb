@@ -286,12 +286,10 @@ Partial Public Class frm_Ordem_Servico_Produtos
         End Try
     End Sub
     Private Sub frm_Ordem_Servico_Produtos_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim tos As TabOrderManager.TabScheme
         Dim tom As New TabOrderManager(Me)
         Try
             ' The tab order is fixed at Load, before Shown adds its controls and settings.
-            tos = TabOrderManager.TabScheme.AcrossFirst
-            tom.SetTabOrder(tos)
+            tom.SetTabOrder(TabOrderManager.TabScheme.AcrossFirst)
         Catch Ex As Exception
             Call Trata_Erros(Ex.Message & vbCrLf & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try

@@ -482,13 +482,11 @@ Partial Public Class frm_Ordem_Servico_Servicos
     End Sub
 
     Private Sub frm_Ordem_Servico_Servicos_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
-        Dim oTabOrderManager As New nMivorio.TabOrder.TabOrderManager(Me), oScheme As nMivorio.TabOrder.TabOrderManager.TabScheme
+        Dim oTabOrderManager As New nMivorio.TabOrder.TabOrderManager(Me)
         Try
             ' ColumnsFirst sets the tab order down each column of controls before moving to the
             ' next column; it is set in Load, before Shown runs.
-            oScheme = nMivorio.TabOrder.TabOrderManager.TabScheme.ColumnsFirst
-
-            oTabOrderManager.SetTabOrder(oScheme)
+            oTabOrderManager.SetTabOrder(nMivorio.TabOrder.TabOrderManager.TabScheme.ColumnsFirst)
 
         Catch ex As Exception
             Call Trata_Erros(ex.Message & vbNewLine & _

@@ -343,8 +343,7 @@ Partial Public Class frm_Ordem_Servico_Servicos
                 End If
 
                 txt_DescCampo = Valor_Anterior
-                Dim E1 As New CancelEventArgs
-                Call txt_VlUnitario_Validating(Me, E1)
+                Call txt_VlUnitario_Validating(Me, New CancelEventArgs)
 
                 If IsNumeric(Codigo_Tabela_Preco_Anterior) Then
                     lbl_Tabela_Preco.Text = Codigo_Tabela_Preco_Anterior

@@ -232,8 +232,7 @@ Partial Public Class frm_Outras_Notas
         ' non-numeric field throws, and the catch then skips every later step of Load, including
         ' Novo(0).
         Try
-            Dim Esq_Cima_Baixo_Direita As nMivorio.TabOrder.TabOrderManager.TabScheme = TabOrderManager.TabScheme.TopLeftToBottomRight
-            Ordem.SetTabOrder(Esq_Cima_Baixo_Direita)
+            Ordem.SetTabOrder(TabOrderManager.TabScheme.TopLeftToBottomRight)
 
             ' Clears any return-note origin left by a previous use, so a new note does not inherit
             ' it.
@@ -431,8 +430,7 @@ Partial Public Class frm_Outras_Notas
             ' The validating handler is called directly with a fresh CancelEventArgs. Any Cancel
             ' it sets is not checked here.
             If IsNumeric(txt_SerieNF.Text) Then
-                Dim Args_Validacao As New CancelEventArgs
-                Call txt_SerieNF_Validating(Me, Args_Validacao)
+                Call txt_SerieNF_Validating(Me, New CancelEventArgs)
             End If
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)

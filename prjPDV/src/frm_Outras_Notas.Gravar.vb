@@ -557,8 +557,7 @@ Partial Public Class frm_Outras_Notas
             ' Discards pending field changes on TbNotaEmitida so a failed save does not leave the
             ' row in edit mode. A closed recordset or one with no current row has none.
             If TbNotaEmitida.State = 1 AndAlso Not TbNotaEmitida.EOF Then TbNotaEmitida.CancelUpdate()
-            Dim MyERR As String = ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name
-            Trata_Erros(MyERR, Me.Name, Nothing)
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
             Exit Sub
         End Try
 

@@ -175,8 +175,7 @@ Partial Public Class frm_Outras_Notas
                     End If
                     txt_DescCampo = ""
                     frm_Principal.st_Status.Text = "Definindo Tipo de Frete."
-                    Dim C As New CancelEventArgs
-                    Call txt_Frete_Validating(Me, C)
+                    Call txt_Frete_Validating(Me, New CancelEventArgs)
                     If IsNumeric(txt_Transportador.Text) Then
                         Dim TbAux As New ADODB.Recordset
                         With TbAux

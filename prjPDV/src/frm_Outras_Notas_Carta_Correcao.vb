@@ -1173,8 +1173,7 @@ Public Class frm_Outras_Notas_Carta_Correcao
             ' An authorised result leads straight into the e-mail offer; btn_Email_Click asks
             ' before it sends anything.
             If Mid(ed_Status_CCE.Text, 1, 3) = "135" Then
-                Dim eee As New System.EventArgs
-                btn_Email_Click(Me, eee)
+                btn_Email_Click(Me, New System.EventArgs)
             End If
 
         Catch Ex As Exception
