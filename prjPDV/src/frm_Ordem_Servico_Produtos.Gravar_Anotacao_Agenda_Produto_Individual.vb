@@ -5,13 +5,13 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
     Private Function Gravar_Anotacao_Agenda_Produto_Individual(ByVal Cod_Produto As String) As Boolean
 
-        Dim r_t As Boolean = False
+        Dim Retorno As Boolean = False
 
         ' A non-numeric product code returns False before any status text, loading display or
         ' database access.
         If IsNumeric(Cod_Produto) = False Then
 
-            Return r_t
+            Return Retorno
 
         End If
 
@@ -98,7 +98,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
                 ' This is reached only after Update succeeds, so any failure before it leaves the
                 ' result False.
-                r_t = True
+                Retorno = True
 
                 .Close()
 
@@ -116,7 +116,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
 
         End Try
 
-        Return r_t
+        Return Retorno
 
     End Function
 

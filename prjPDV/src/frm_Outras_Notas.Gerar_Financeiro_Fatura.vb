@@ -75,30 +75,30 @@ Partial Public Class frm_Outras_Notas
             SQL = String.Empty
 
             If rs.RecordCount > 0 Then
-                Dim vsST As String = ""
+                Dim Ds_Obs As String = ""
                 If Trim(txt_OBS.Text) <> "" Then
-                    vsST = txt_OBS.Text
+                    Ds_Obs = txt_OBS.Text
 
                     ' Removes text appended by an earlier run so a rerun does not repeat it. This
                     ' only matches while the sums are unchanged, because the text to remove is
                     ' built from the current totals.
-                    vsST = Replace(vsST, " Valor Pis: " & Format(CDbl(rs.Fields("VL_PIS").Value), "Standard"), "")
-                    vsST = Replace(vsST, " Valor Cofins: " & Format(CDbl(rs.Fields("VL_COFINS").Value), "Standard"), "")
-                    vsST = Replace(vsST, " Valor Outras: " & Format(CDbl(rs.Fields("VL_OUTRAS").Value), "Standard"), "")
+                    Ds_Obs = Replace(Ds_Obs, " Valor Pis: " & Format(CDbl(rs.Fields("VL_PIS").Value), "Standard"), "")
+                    Ds_Obs = Replace(Ds_Obs, " Valor Cofins: " & Format(CDbl(rs.Fields("VL_COFINS").Value), "Standard"), "")
+                    Ds_Obs = Replace(Ds_Obs, " Valor Outras: " & Format(CDbl(rs.Fields("VL_OUTRAS").Value), "Standard"), "")
                 End If
 
                 ' "Standard" gives two decimals with group separators in the current culture, e.g.
                 ' 1234.5 becomes "1,234.50" under en-US.
-                vsST = vsST & " Valor Pis: " & Format(CDbl(rs.Fields("VL_PIS").Value), "Standard")
-                vsST = vsST & " Valor Cofins: " & Format(CDbl(rs.Fields("VL_COFINS").Value), "Standard")
-                vsST = vsST & " Valor Outras: " & Format(CDbl(rs.Fields("VL_OUTRAS").Value), "Standard")
+                Ds_Obs = Ds_Obs & " Valor Pis: " & Format(CDbl(rs.Fields("VL_PIS").Value), "Standard")
+                Ds_Obs = Ds_Obs & " Valor Cofins: " & Format(CDbl(rs.Fields("VL_COFINS").Value), "Standard")
+                Ds_Obs = Ds_Obs & " Valor Outras: " & Format(CDbl(rs.Fields("VL_OUTRAS").Value), "Standard")
 
                 frm_Principal.st_Status.Text = "Aguarde... Atualizando Observações Impostos Adições."
                 Application.DoEvents()
 
                 ' Doubling single quotes keeps observation text containing apostrophes a valid SQL
                 ' literal.
-                CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET DS_OBS = '" & Replace(vsST, "'", "''") & "' WHERE CD_NOTA = " & lbl_Cod.Text)
+                CnBanco.Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS SET DS_OBS = '" & Replace(Ds_Obs, "'", "''") & "' WHERE CD_NOTA = " & lbl_Cod.Text)
 
                 ' Each update of a note row here is followed by GravarMD5 for the same row.
                 GravarMD5(String.Format("CD_NOTA = {0}", lbl_Cod.Text), "TBL_NOTAS_EMITIDAS")

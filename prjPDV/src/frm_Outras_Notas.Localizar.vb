@@ -334,7 +334,7 @@ Partial Public Class frm_Outras_Notas
                 cmb_Nr_Destino_Operacao.SelectedIndex = Convert.ToInt32(TbNotaEmitida.Fields("NR_DESTINO_OPERACAO").Value)
 
                 'Se o número da Série estiver em branco
-                Dim Sr As String = ""
+                Dim Cd_Serie As String = ""
 
                 ' This runs only after every field is filled, because the lookup and the UPDATE
                 ' below use ed_Filial and lbl_Cod set above. A configured default series takes
@@ -343,7 +343,7 @@ Partial Public Class frm_Outras_Notas
 
                     If IsNumeric(Nr_Serie_Padrao_NF) Then
 
-                        Sr = Nr_Serie_Padrao_NF
+                        Cd_Serie = Nr_Serie_Padrao_NF
 
                     Else
 
@@ -352,16 +352,16 @@ Partial Public Class frm_Outras_Notas
 
                         ' The lookup is limited to the current company and to active series of the
                         ' note's branch.
-                        Sr = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "CD_SERIE", "TBL_EMPRESAS_FILIAIS_SERIE_NOTAS", "CD_FILIAL = " & ed_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa & " AND X_ATIVO = 1", "", "", False)
+                        Cd_Serie = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "CD_SERIE", "TBL_EMPRESAS_FILIAIS_SERIE_NOTAS", "CD_FILIAL = " & ed_Filial.Text & " AND CD_EMPRESA = " & Codigo_Empresa & " AND X_ATIVO = 1", "", "", False)
 
                     End If
 
-                    If IsNumeric(Sr) Then
+                    If IsNumeric(Cd_Serie) Then
 
                         frm_Principal.st_Status.Text = "Buscando dados da Série."
                         Application.DoEvents()
 
-                        txt_SerieNF.Text = Sr
+                        txt_SerieNF.Text = Cd_Serie
 
                         ' The handler runs by hand for the new series before it is saved, since
                         ' assigning Text does not trigger validation.

@@ -41,12 +41,12 @@ Public Class frm_PesqNotas_Faturamento
             Dim SQL_Statement As String
             Dim Ds_Pesquisa As New DataSet
             Dim Bind_DataSource As New BindingSource
-            Dim YY(3) As String
+            Dim Formatos_Data(3) As String
 
-            YY(0) = "MM/dd/yyyy"
-            YY(1) = "MM/dd/yy"
-            YY(2) = "ddMMyyyy"
-            YY(3) = "yyyyMMdd"
+            Formatos_Data(0) = "MM/dd/yyyy"
+            Formatos_Data(1) = "MM/dd/yy"
+            Formatos_Data(2) = "ddMMyyyy"
+            Formatos_Data(3) = "yyyyMMdd"
 
             ' Single quotes are removed because the text is placed inside quoted SQL literals
             ' below.
