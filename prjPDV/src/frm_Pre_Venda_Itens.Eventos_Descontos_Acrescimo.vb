@@ -27,7 +27,7 @@ Partial Public Class frm_Pre_Venda_Itens
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Desconto Forma de Pagamento."
             Application.DoEvents()
 
-            Dim X As String = ""
+            Dim Sql_Desconto As String = ""
 
             With RsX
                 .ActiveConnection = ConexaoBd.CnBanco
@@ -35,13 +35,13 @@ Partial Public Class frm_Pre_Venda_Itens
 
                 If RsX.State = 1 Then RsX.Close()
 
-                X = "SELECT VL_MAXIMO_DESCONTO, PR_MAXIMO_DESCONTO " &
+                Sql_Desconto = "SELECT VL_MAXIMO_DESCONTO, PR_MAXIMO_DESCONTO " &
                     "FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO " &
                     "WHERE CD_FORMA_PAGAMENTO = " & Val(frm_Pre_Venda.txt_FrPagto.Text) & " AND (X_SOMENTE_VENDA = 1)"
 
-                Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, RsX, X)
+                Procedures.Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, RsX, Sql_Desconto)
 
-                X = String.Empty
+                Sql_Desconto = String.Empty
 
                 If .RecordCount > 0 Then
                     If Not X_Verifica_Valor And Not X_Verifica_Percentual Then
@@ -187,13 +187,13 @@ Partial Public Class frm_Pre_Venda_Itens
     End Sub
 
     Private Sub txt_VlDesconto_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_VlDesconto.Validating
-        Dim X As String
+        Dim Vl_Maximo_Desconto As String
 
         Try
             If Me.txt_VlDesconto.Text = Variaveis.txt_DescCampo Then
                 Exit Sub
             Else
-                X = String.Empty
+                Vl_Maximo_Desconto = String.Empty
 
                 Call Formata_Campos()
 
@@ -212,17 +212,17 @@ Partial Public Class frm_Pre_Venda_Itens
                     ' This records that the authorization form was already shown, so the final
                     ' percentage check does not ask a second time.
                     Dim X_Liberou_Credito = False
-                    X = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "VL_MAXIMO_DESCONTO",
+                    Vl_Maximo_Desconto = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "VL_MAXIMO_DESCONTO",
                                                   "TBL_FINANCEIRO_FORMAS_PAGAMENTO",
                                                   "CD_FORMA_PAGAMENTO = " & Val(frm_Pre_Venda.txt_FrPagto.Text), "", "", False)
                     ' A non-numeric lookup result counts as 0, which disables the value limit.
-                    If Not IsNumeric(X) Then
-                        X = 0
+                    If Not IsNumeric(Vl_Maximo_Desconto) Then
+                        Vl_Maximo_Desconto = 0
                     End If
-                    If CDbl(X) > 0 Then
-                        If CDbl(Me.txt_VlDesconto.Text) > CDbl(X) Then
+                    If CDbl(Vl_Maximo_Desconto) > 0 Then
+                        If CDbl(Me.txt_VlDesconto.Text) > CDbl(Vl_Maximo_Desconto) Then
                             MsgBox("O Valor de Desconto Informado não Autorizado para a Forma de Pagamento Atual." & vbNewLine &
-                                                  "Valor Máximo de Desconto Configurado: " & X, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                                                  "Valor Máximo de Desconto Configurado: " & Vl_Maximo_Desconto, MsgBoxStyle.Exclamation, My.Application.Info.Title)
                             X_Liberou_Credito = True
                             frm_Chamou = Me.Name
                             Centra_Pesquisa_Sem_Maximizar(frm_Autoriza_Credito)
@@ -298,7 +298,7 @@ Partial Public Class frm_Pre_Venda_Itens
     End Sub
 
     Private Sub txt_PrDesconto_Validating(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles txt_PrDesconto.Validating
-        Dim X As String
+        Dim Pr_Maximo_Desconto As String
         Dim X_Liberou_Credito = False
 
         Try
@@ -323,16 +323,16 @@ Partial Public Class frm_Pre_Venda_Itens
                         Exit Sub
                     End If
 
-                    X = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "PR_MAXIMO_DESCONTO",
+                    Pr_Maximo_Desconto = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "PR_MAXIMO_DESCONTO",
                                                 "TBL_FINANCEIRO_FORMAS_PAGAMENTO",
                                                 "CD_FORMA_PAGAMENTO = " & Val(frm_Pre_Venda.txt_FrPagto.Text), "", "", False)
-                    If Not IsNumeric(X) Then
-                        X = 0
+                    If Not IsNumeric(Pr_Maximo_Desconto) Then
+                        Pr_Maximo_Desconto = 0
                     End If
-                    If CDbl(X) > 0 Then
-                        If CDbl(Me.txt_PrDesconto.Text) > CDbl(X) Then
+                    If CDbl(Pr_Maximo_Desconto) > 0 Then
+                        If CDbl(Me.txt_PrDesconto.Text) > CDbl(Pr_Maximo_Desconto) Then
                             MsgBox("O Percentual de Desconto Informado não Autorizado para a Forma de Pagamento Atual." & vbNewLine &
-                                         "Percentual Máximo de Desconto Configurado: " & X, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                                         "Percentual Máximo de Desconto Configurado: " & Pr_Maximo_Desconto, MsgBoxStyle.Exclamation, My.Application.Info.Title)
 
                             X_Liberou_Credito = True
 
@@ -376,7 +376,7 @@ Partial Public Class frm_Pre_Venda_Itens
 
     Private Sub btn_TabelaPreco_Click(sender As Object, e As EventArgs) Handles btn_TabelaPreco.Click
         Dim X_Valor_Unitario As String
-        Dim X As String
+        Dim Cd_Tabela_Preco As String
 
         Try
             ' Kept so that a price changed by the search can be detected afterwards.
@@ -389,20 +389,20 @@ Partial Public Class frm_Pre_Venda_Itens
             Call Centra_Pesquisa(frm_PesqTabela_Precos_Itens, "frm_Tabela_Precos_Itens")
 
             If X_Valor_Unitario <> Me.txt_VlUnitario.Text Then
-                X = ""
+                Cd_Tabela_Preco = ""
                 ' The table code is captured before the validation runs and written back
                 ' afterwards. Whatever txt_VlUnitario_Validating does to the label, the chosen
                 ' table stays shown and is kept in Cod_Tabela_Preco_Validar.
-                If IsNumeric(lbl_Tabela_Preco.Text) Then X = lbl_Tabela_Preco.Text
+                If IsNumeric(lbl_Tabela_Preco.Text) Then Cd_Tabela_Preco = lbl_Tabela_Preco.Text
 
                 ' The pre-search price becomes the comparison value, so the validation sees the
                 ' new price as a change.
                 Variaveis.txt_DescCampo = X_Valor_Unitario
                 Call txt_VlUnitario_Validating(Me, New System.ComponentModel.CancelEventArgs())
 
-                If IsNumeric(X) Then
-                    lbl_Tabela_Preco.Text = X
-                    Cod_Tabela_Preco_Validar = X
+                If IsNumeric(Cd_Tabela_Preco) Then
+                    lbl_Tabela_Preco.Text = Cd_Tabela_Preco
+                    Cod_Tabela_Preco_Validar = Cd_Tabela_Preco
                 End If
             End If
 
@@ -526,7 +526,7 @@ Partial Public Class frm_Pre_Venda_Itens
     End Sub
 
     Private Sub txt_PrAcrescimo_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txt_PrAcrescimo.KeyDown
-        Dim X As String
+        Dim Nr_Cupom_Fiscal As String
         Try
             If e.KeyCode = Keys.Enter Then
                 ' Enter is the only key that resolves a discount/surcharge conflict and offers to
@@ -546,15 +546,15 @@ Partial Public Class frm_Pre_Venda_Itens
                     ' A pre-sale without a numeric number skips the fiscal-receipt check and is
                     ' saved directly.
                     If IsNumeric(ed_Pedido.Text) Then
-                        X = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "NR_CUPOM_FISCAL",
+                        Nr_Cupom_Fiscal = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, "", "NR_CUPOM_FISCAL",
                                                   "TBL_PDV",
                                                   "CD_PRE_VENDA = " & Val(ed_Pedido.Text), "", "", False)
                         ' Any numeric NR_CUPOM_FISCAL means a receipt is linked. The item is not
                         ' saved, and the pre-sale is reloaded through Localizar so the screen
                         ' shows the stored data again.
-                        If IsNumeric(X) Then
+                        If IsNumeric(Nr_Cupom_Fiscal) Then
                             MsgBox("Existe Cupom Fiscal Vinculado a Pré-Venda Atual! Impossível Alterar." & vbNewLine &
-                                    "Cupom Fiscal Nr.: " & X, MsgBoxStyle.Exclamation, My.Application.Info.Title)
+                                    "Cupom Fiscal Nr.: " & Nr_Cupom_Fiscal, MsgBoxStyle.Exclamation, My.Application.Info.Title)
                             If IsNumeric(ed_Pedido.Text) Then
                                 Codigo_Pesquisado = ed_Pedido.Text
                                 Call Localizar()
