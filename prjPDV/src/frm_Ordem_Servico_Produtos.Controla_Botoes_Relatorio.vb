@@ -293,7 +293,7 @@ Partial Public Class frm_Ordem_Servico_Produtos
             Application.DoEvents()
 
             Dim Nm_Relatorio As String
-            Dim Pedido As String
+            Dim Ds_Titulo As String
 
             ' The print settings screen is shown centred before the report is set up.
             Call Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
@@ -302,9 +302,9 @@ Partial Public Class frm_Ordem_Servico_Produtos
             Ds_Formula_Relatorio = "{SEL_ORDEM_SERVICO.CD_ORDEM} = " & ed_Ordem.Text
 
             Nm_Relatorio = "rel_NotaFiscal_Entrada.lay"
-            Pedido = "DADOS DA NOTA FISCAL DE ENTRADA."
+            Ds_Titulo = "DADOS DA NOTA FISCAL DE ENTRADA."
 
-            Call Centra_Relatorio(Nm_Relatorio, Pedido, "Relatório de Nota Fiscal de Entrada", False, 0)
+            Call Centra_Relatorio(Nm_Relatorio, Ds_Titulo, "Relatório de Nota Fiscal de Entrada", False, 0)
 
 
         Catch ex As Exception

@@ -17,7 +17,6 @@ Partial Public Class frm_Pre_Venda_Itens
         Try
             Dim SqlSelect As String
             Dim Pic_Stream As System.IO.Stream
-            Dim Sql_MemoryStream As System.IO.MemoryStream
             Dim Bin_Image() As Byte
 
             ' Zero means no item was chosen.
@@ -141,8 +140,7 @@ Partial Public Class frm_Pre_Venda_Itens
 
                     If Not IsDBNull(.Fields("IM_FOTO").Value) Then
                         Bin_Image = .Fields("IM_FOTO").Value
-                        Sql_MemoryStream = New IO.MemoryStream(Bin_Image)
-                        Pic_Stream = Sql_MemoryStream
+                        Pic_Stream = New IO.MemoryStream(Bin_Image)
 
                         ' Image.FromStream needs its stream to stay readable for the life of the
                         ' image, so the stream is not closed here.
