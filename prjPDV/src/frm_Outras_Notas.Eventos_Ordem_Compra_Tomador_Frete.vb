@@ -215,23 +215,23 @@ Partial Public Class frm_Outras_Notas
                     MsgBox("STATUS ATUAL DO LANÇAMENTO NÃO PERMITE IMPRESSÃO DE COMPROVANTE!", vbExclamation, My.Application.Info.Title)
                     Exit Sub
                 End If
-                Dim X_E As String = ""
+                Dim Cd_Transferencia As String = ""
 
                 frm_Principal.st_Status.Text = "Aguarde... Verificando se Existe Adiantamento Vinculado"
                 Application.DoEvents()
 
-                X_E = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "CD_TRANSFERENCIA", "TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS", "CD_NOTA = " & lbl_Cod.Text & " AND CD_OPERACAO = 3", "", "", False)
+                Cd_Transferencia = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "CD_TRANSFERENCIA", "TBL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS", "CD_NOTA = " & lbl_Cod.Text & " AND CD_OPERACAO = 3", "", "", False)
 
                 ' A numeric result means a linked transfer exists, and its code filters the
                 ' report.
-                If IsNumeric(X_E) Then
+                If IsNumeric(Cd_Transferencia) Then
 
                     ' frm_Chamou has to be set before the print settings screen opens.
                     frm_Chamou = Me.Name & "_Adiantamento_Cliente"
                     Call Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
 
                     ' The formula has to be set before Centra_Relatorio is called.
-                    Ds_Formula_Relatorio = "{SEL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS.CD_TRANSFERENCIA} = " & X_E
+                    Ds_Formula_Relatorio = "{SEL_FINANCEIRO_CONTA_CORRENTE_TRANSFERENCIAS.CD_TRANSFERENCIA} = " & Cd_Transferencia
                     Call Centra_Relatorio("rel_Financeiro_Comprovante_Adiantamento.lay", "COMPROVANTE ADIANTAMENTO.", "Comprovante Crédito Financeiro - Adiantamento", False, 0)
 
                 Else
