@@ -41,12 +41,12 @@ Public Class frm_PesqNotas_Faturamento
             Dim SQL_Statement As String
             Dim Ds_Pesquisa As New DataSet
             Dim Bind_DataSource As New BindingSource
-            Dim YY(3) As String
+            Dim Formatos_Data(3) As String
 
-            YY(0) = "MM/dd/yyyy"
-            YY(1) = "MM/dd/yy"
-            YY(2) = "ddMMyyyy"
-            YY(3) = "yyyyMMdd"
+            Formatos_Data(0) = "MM/dd/yyyy"
+            Formatos_Data(1) = "MM/dd/yy"
+            Formatos_Data(2) = "ddMMyyyy"
+            Formatos_Data(3) = "yyyyMMdd"
 
             ' Single quotes are removed because the text is placed inside quoted SQL literals
             ' below.
@@ -237,7 +237,7 @@ Public Class frm_PesqNotas_Faturamento
                     Dim Cmd As New ADODB.Command
                     Cmd.ActiveConnection = ConexaoBd.CnBanco
                     Cmd.CommandText = "DELETE FROM DBO.TMP_DEVOLUCOES_AUTOMATICAS WHERE CD_USUARIO = ?"
-                    Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, CLng(Codigo_Usuario)))
+                    Cmd.Parameters.Append(Cmd.CreateParameter("", ADODB.DataTypeEnum.adInteger, ADODB.ParameterDirectionEnum.adParamInput, 4, Codigo_Usuario))
                     Cmd.Execute()
                     Cmd.CommandText = "INSERT INTO DBO.TMP_DEVOLUCOES_AUTOMATICAS (CD_USUARIO, CD_LANCAMENTO, CD_ITEM, CD_ID_ITEM, NR_QUANTIDADE_IMPORTAR, VL_DESCONTO_RATEADO, " &
                                       "VL_DESCONTO_RATEADO_UNITARIO, PR_LUCRO_CALCULADO_UNITARIO, VL_MARGEM_CALCULADA_UNITARIO, PR_MARGEM_CALCULADA_UNITARIO) " &
