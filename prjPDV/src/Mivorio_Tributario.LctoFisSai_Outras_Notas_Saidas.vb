@@ -519,7 +519,7 @@ Partial Public Class Mivorio_Tributario
                         ' chosen by payment type. Type 0 uses the cash extension, and types 1 and
                         ' 2 use DS_EXTENSAO_CONTABIL. Any other type gets no extension. Spaces are
                         ' removed afterwards. Example: "5.102" with extension "01" gives "510201".
-                        Ds_Cfop_copia = CStr(Replace(Rs_Tributario_Saida_Cfop.Fields("DS_CFOP").Value, ".", ""))
+                        Ds_Cfop_copia = Replace(Rs_Tributario_Saida_Cfop.Fields("DS_CFOP").Value, ".", "")
 
                         Select Case Rs_Tributario_Saida_Cfop.Fields("CD_TIPO_PAGAMENTO").Value
                             Case 0
@@ -753,7 +753,7 @@ Partial Public Class Mivorio_Tributario
                             .WriteElementString("CODIGOPRODUTO", CStr(Rs_Itens.Fields("CD_MATERIAL").Value)) '  CD_MATERIAL do Item
                             ' Same CFOP code derivation as in the CFOP totals section, applied to
                             ' the item row.
-                            Ds_Cfop_copia = CStr(Replace(Rs_Itens.Fields("DS_CFOP").Value, ".", ""))
+                            Ds_Cfop_copia = Replace(Rs_Itens.Fields("DS_CFOP").Value, ".", "")
 
                             Select Case Rs_Itens.Fields("CD_TIPO_PAGAMENTO").Value
                                 Case 0
@@ -906,7 +906,7 @@ Partial Public Class Mivorio_Tributario
                             .WriteElementString("CODIGOPRODUTO", CStr(Rs_PisCofins.Fields("CD_MATERIAL").Value)) '  CD_MATERIAL do Item
                             ' Same CFOP code derivation as in the CFOP totals section, applied to
                             ' the PIS/COFINS row.
-                            Ds_Cfop_copia = CStr(Replace(Rs_PisCofins.Fields("DS_CFOP").Value, ".", ""))
+                            Ds_Cfop_copia = Replace(Rs_PisCofins.Fields("DS_CFOP").Value, ".", "")
 
                             Select Case Rs_PisCofins.Fields("CD_TIPO_PAGAMENTO").Value
                                 Case 0
@@ -1004,7 +1004,7 @@ Partial Public Class Mivorio_Tributario
 
                             ' Same CFOP code derivation as in the CFOP totals section, applied to
                             ' the ST row.
-                            Ds_Cfop_copia = CStr(Replace(Rs_St.Fields("DS_CFOP").Value, ".", ""))
+                            Ds_Cfop_copia = Replace(Rs_St.Fields("DS_CFOP").Value, ".", "")
 
                             Select Case Rs_St.Fields("CD_TIPO_PAGAMENTO").Value
                                 Case 0

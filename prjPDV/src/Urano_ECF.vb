@@ -95,7 +95,7 @@ Module Urano_ECF
 
             StrComando = "" & Chr(4) & ""
             Serial.Write(StrComando)
-            Call System.Threading.Thread.Sleep(CInt(1500))
+            Call System.Threading.Thread.Sleep(1500)
             StrValor = Serial.ReadExisting()
             StrValor = Mid(StrValor, 32, 7)
             Serial.Close()

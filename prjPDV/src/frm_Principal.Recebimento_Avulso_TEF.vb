@@ -17,7 +17,7 @@ Partial Public Class frm_Principal
             Lista_Pagamento_TEF_Avulso = New List(Of Titulos_Baixa_TEF_Avulso)
             ' These shared fields are cleared before the payment dialog fills them. The empty
             ' checks below rely on that to detect a dialog that set nothing.
-            Vl_Pagamento_TEF_Avulso = CStr("0")
+            Vl_Pagamento_TEF_Avulso = "0"
             Ds_Forma_Pagamento_Avulso = String.Empty
             Cod_Pagamento_TEF_Avulso = String.Empty
             ' The NFCe title code is cleared too. The model 11 receipt and the PDV lookups read it
@@ -250,7 +250,7 @@ Partial Public Class frm_Principal
                 End If
                 '
                 If Not IsNumeric(Vl_Pagamento_TEF_Avulso) Then _
-                Vl_Pagamento_TEF_Avulso = CStr("0")
+                Vl_Pagamento_TEF_Avulso = "0"
                 '
                 If CDbl(Vl_Pagamento_TEF_Avulso) <= 0 Then
                     ' A non-numeric amount was already forced to "0". Zero or a negative amount
@@ -433,7 +433,7 @@ Envia_NC_TEF_Epson:
                         iRetorno = EPSON_NaoFiscal_Pagamento(vr_Pagamento(1), Replace(Format(CDbl(vr_Valor), "#.00"), ",", ""), _
                                                                2, "", "")
                         '
-                        iRetorno = EPSON_NaoFiscal_Fechar_Comprovante(CBool(True))
+                        iRetorno = EPSON_NaoFiscal_Fechar_Comprovante(True)
                         '
                         If iRetorno <> 0 Then
                             '
@@ -605,7 +605,7 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                         '
                 End Select
                 '
-                Grava_Demais_Documentos("CN", vr_Pagamento(1), CStr(vr_Valor), CBool(False), "", "", CStr(vr_Pagamento(1)), "")
+                Grava_Demais_Documentos("CN", vr_Pagamento(1), CStr(vr_Valor), False, "", "", vr_Pagamento(1), "")
                 '
                 If txt_Codigo_Barra.Enabled Then _
                 txt_Codigo_Barra.Focus()
@@ -686,13 +686,13 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                     TefDedicado.Ds_Forma_Pagamento = vr_Pagamento(1)
                     TefDedicado.Cod_Forma_Pagamento = vr_Pagamento(0)
                     ' Marks the transaction as belonging to a non-fiscal receipt, not a sale.
-                    TefDedicado.X_Recebimento_Nao_Fiscal = CBool(True)
+                    TefDedicado.X_Recebimento_Nao_Fiscal = True
                     '
                     Centra_Pesquisa_Sem_Maximizar(frm_TEF_Dedicado)
                     '
                     If TefDedicado.Cod_Retorno_Sitef <> 0 Then
                         '
-                        TefDedicado.X_Transacao_Efetivada = CBool(False)
+                        TefDedicado.X_Transacao_Efetivada = False
                         '
                     Else
                         '
@@ -781,7 +781,7 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                     Else
                         '
                         Lista_Pagamento_TEF_Avulso = New List(Of Titulos_Baixa_TEF_Avulso)
-                        Vl_Pagamento_TEF_Avulso = CStr("0")
+                        Vl_Pagamento_TEF_Avulso = "0"
                         Ds_Forma_Pagamento_Avulso = Nothing
                         Cod_Pagamento_TEF_Avulso = Nothing
                         Ds_Indice_Totalizador_Nao_Fiscal = Nothing
@@ -890,7 +890,7 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                         ' A non-"0" status is treated as not approved. The shared fields are
                         ' cleared and the advance data removed before the operator sees the
                         ' message.
-                        Vl_Pagamento_TEF_Avulso = CStr("0")
+                        Vl_Pagamento_TEF_Avulso = "0"
                         Ds_Forma_Pagamento_Avulso = Nothing
                         Cod_Pagamento_TEF_Avulso = Nothing
                         Ds_Indice_Totalizador_Nao_Fiscal = Nothing
@@ -969,7 +969,7 @@ RETORNA_NUMERO_CUPOM_Sweda3:
             Lista_Pagamento_TEF_Avulso = New List(Of Titulos_Baixa_TEF_Avulso)
             ' Early exits skip this reset. The reset at the top of the next call clears the same
             ' fields.
-            Vl_Pagamento_TEF_Avulso = CStr("0")
+            Vl_Pagamento_TEF_Avulso = "0"
             Ds_Forma_Pagamento_Avulso = Nothing
             Cod_Pagamento_TEF_Avulso = Nothing
             Cod_Pagamento_TEF_Avulso_NFCe = Nothing

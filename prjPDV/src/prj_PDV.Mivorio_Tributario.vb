@@ -1020,7 +1020,7 @@ Partial Public Class Mivorio_Tributario
             xFile.Close()
 
             Dim xDocument As New XmlDocument
-            xDocument.LoadXml(CStr(val))
+            xDocument.LoadXml(val)
             xNodeXml = xDocument.DocumentElement
             ' The token from Variaveis.CodTkWs travels in the SOAP header. The endpoint is set
             ' from Variaveis.Ds_Endereco_WebService instead of the proxy's default.
