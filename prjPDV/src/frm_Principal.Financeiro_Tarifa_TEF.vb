@@ -126,7 +126,7 @@ Partial Public Class frm_Principal
                 cdLancamento = retornarValorConsulta(Of Integer)(" SELECT MAX(CD_LANCAMENTO) FROM TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", 0, False)
 
                 'Gerar log
-                Dim sdsqLog As String = "Método: " & GetCurrentMethodName() &
+                Dim logDadosAnteriores As String = "Método: " & GetCurrentMethodName() &
                                "CodigoEntidade: " & CodigoEntidade &
                                "Codigo_Usuario: " & Codigo_Usuario &
                                "Codigo_Empresa: " & Codigo_Empresa &
@@ -136,14 +136,14 @@ Partial Public Class frm_Principal
                                IIf(IsNumeric(codigoContaContabilEntidade), codigoContaContabilEntidade, "NULL") &
                                Replace(ValorTarifaTef.ToString, ",", ".") & " FROM DBO.SEL_GERA_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS_PDV " _
                                                                          & "WHERE CD_PDV = " & st_PDV.Text
-                gravarLogsDireto("", sdsqLog, "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", Cod_Conta_Corrente_Tarifa_TEF, Cod_Conta_Corrente_Tarifa_TEF)
+                gravarLogsDireto("", logDadosAnteriores, "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", Cod_Conta_Corrente_Tarifa_TEF, Cod_Conta_Corrente_Tarifa_TEF)
 
                 ' Posts the entry to accounting. From here on a failure still returns the key read
                 ' above, even if posting, logging or cash linking did not finish.
                 RepositorioBaseEmpresarial.ObterInstancia.Query("SP_CONTABIL_CONTABILIZAR " & cdLancamento & ", 2, " & Codigo_Filial & ", 1, 1")
                 ' Queried after the procedure, so the log shows the rows for this PDV as they
                 ' stand after posting.
-                Dim sdsqLog2 As String = "Após procedure SP_CONTABIL_CONTABILIZAR : " & retornarValorConsulta(Of String)("SELECT CONCAT (" _
+                Dim logDadosAtuais As String = "Após procedure SP_CONTABIL_CONTABILIZAR : " & retornarValorConsulta(Of String)("SELECT CONCAT (" _
                                                                                     & "'CD_ENTIDADE :', CD_ENTIDADE," _
                                                                                     & "' | ','CD_PDV: ', CD_PDV," _
                                                                                     & "' | ','CD_USUARIO: ', CD_USUARIO," _
@@ -162,7 +162,7 @@ Partial Public Class frm_Principal
                                                                                     & "' | ','VL_SAIDA: ', VL_SAIDA," _
                                                                                     & "' | ','CD_ORIGEM_DADOS: ', CD_ORIGEM_DADOS)" _
                                                                                     & " from TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS where CD_PDV = " & st_PDV.Text, Nothing, False)
-                gravarLogsDireto(sdsqLog2, "", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", Cod_Conta_Corrente_Tarifa_TEF, Cod_Conta_Corrente_Tarifa_TEF)
+                gravarLogsDireto(logDadosAtuais, "", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", Cod_Conta_Corrente_Tarifa_TEF, Cod_Conta_Corrente_Tarifa_TEF)
                 ' Links the entry to the cash session as a TEF fee. This runs last, so an error in
                 ' posting or logging leaves the entry unlinked.
                 AtualizarCodigoCaixa(TipoPagamento.Tarifa_TEF, cdLancamento)

@@ -23,11 +23,11 @@ Partial Public Class frm_Principal
             Exit Sub
         End If
 
-        Dim TTNFe11 As New nfe
+        Dim NFe_Certificado As New nfe
         ' The current certificate is replaced by an empty X509Certificate2 before selection, so
         ' the previous one is not kept.
         Variaveis.Certificado_Digital = New System.Security.Cryptography.X509Certificates.X509Certificate2
-        TTNFe11.Get_Certificado_NFCe(True)
+        NFe_Certificado.Get_Certificado_NFCe(True)
     End Sub
 
     Private Sub mnu_Fiscal_NFCe_Configuracoes_Click(sender As Object, e As EventArgs) Handles mnu_Fiscal_NFCe_Configuracoes.Click

@@ -323,19 +323,19 @@ Partial Public Class frm_Principal
                 Case 8, 4
                     Dim Retorno_1 As String = String.Empty
                     Dim Retorno_2 As String = String.Empty
-                    Dim Zeti2 As String = String.Empty
+                    Dim Data_Abertura As String = String.Empty
 
                     ' All three values are read before any is compared, and each is stored as
                     ' returned text.
                     Call Urano_ECF.FiscNet_Obtem_Retornos(Retorno_1, "Load Sistema", "LeIndicador", "NomeIndicador", "DiaAberto", 7, True)
                     Call Urano_ECF.FiscNet_Obtem_Retornos(Retorno_2, "Load Sistema", "LeData", "NomeData", "Data", 7, True)
-                    Call Urano_ECF.FiscNet_Obtem_Retornos(Zeti2, "Load Sistema", "LeData", "NomeData", "DataAbertura", 7, True)
+                    Call Urano_ECF.FiscNet_Obtem_Retornos(Data_Abertura, "Load Sistema", "LeData", "NomeData", "DataAbertura", 7, True)
 
                     ' Comparisons chain left to right before And, so this reads (Retorno_2 =
-                    ' Zeti2) = False And Retorno_1 = "1". Z is pending only when the day flag is
+                    ' Data_Abertura) = False And Retorno_1 = "1". Z is pending only when the day flag is
                     ' "1" and the current date text differs from the opening date text. Example:
                     ' opened yesterday, flag "1", pending.
-                    If Retorno_2 = Zeti2 = False And Retorno_1 = "1" Then
+                    If Retorno_2 = Data_Abertura = False And Retorno_1 = "1" Then
                         MsgBox("REDUÇÃO Z PENDENTE! É NECESSÁRIO EMITIR A REDUÇÃO Z PARA EMITIR CUPOM FISCAL!", vbExclamation + vbOKOnly, My.Application.Info.Title)
                     Else
                         MsgBox("REDUÇÃO Z JÁ EMITIDA!", vbInformation + vbOKOnly, My.Application.Info.Title)
