@@ -501,8 +501,7 @@ Partial Public Class frm_Principal
         ' the fraction is dropped. Under SQL Server's default NULL concatenation, a NULL plate or
         ' KM makes the whole result NULL. When no row is found, the Nothing default is returned.
         Dim sql As String = String.Format("SELECT 'OS:' + CONVERT(VARCHAR,CD_ORDEM) + ' PLACA:' + CONVERT(VARCHAR, NR_PLACA) + ' KM:' + CONVERT(VARCHAR, CONVERT(INTEGER,NR_QUILOMETRAGEM)) FROM TBL_ORDEM_SERVICO where CD_ORDEM = {0}", cdOrdem)
-        Dim resultado As String = retornarValorConsulta(Of String)(sql, Nothing, False)
-        Return resultado
+        Return retornarValorConsulta(Of String)(sql, Nothing, False)
     End Function
 
 #End Region

@@ -2083,7 +2083,7 @@ Public Class frm_Sangria_Suprimento
     Private Function ObterContaCorrenteCaixa() As Integer
         Try
             Dim queryContaCaixa As String = String.Format("SELECT COALESCE(CD_CONTA_CORRENTE,0) AS CD_CONTA_CORRENTE FROM TBL_USUARIOS WHERE CD_CODUSUARIO = {0}", Codigo_Usuario)
-            Return RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(queryContaCaixa.ToString)
+            Return RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(queryContaCaixa)
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
