@@ -378,7 +378,7 @@ Partial Module Funcoes
 
             ' The first digit is carried in the start character instead: "0" maps to Chr(35) and
             ' "9" to Chr(44).
-            CodeStart = Chr(CDbl(Val(Left(Barra, 1))) + 35)
+            CodeStart = Chr(Val(Left(Barra, 1)) + 35)
             CodeMiddle = "-"
             CodeEnd = "!"
 
@@ -391,11 +391,11 @@ Partial Module Funcoes
                 Coic = Mid(CharsCode, i, 1)
 
                 If Coic = "A" Then
-                    Bars2 = Bars2 + Chr(CDbl(Val(Mid(Bars1, i, 1))) + 48)
+                    Bars2 = Bars2 + Chr(Val(Mid(Bars1, i, 1)) + 48)
                 ElseIf Coic = "B" Then
-                    Bars2 = Bars2 + Chr(CDbl(Val(Mid(Bars1, i, 1))) + 65)
+                    Bars2 = Bars2 + Chr(Val(Mid(Bars1, i, 1)) + 65)
                 ElseIf Coic = "C" Then
-                    Bars2 = Bars2 + Chr(CDbl(Val(Mid(Bars1, i, 1))) + 97)
+                    Bars2 = Bars2 + Chr(Val(Mid(Bars1, i, 1)) + 97)
                 End If
             Next i
 

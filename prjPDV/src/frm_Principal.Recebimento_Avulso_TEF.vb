@@ -62,7 +62,7 @@ Partial Public Class frm_Principal
                             '
                         End If
                         '
-                        vr_Resultado = CDbl(Val(vr_Resultado))
+                        vr_Resultado = Val(vr_Resultado)
                         '
                         If vr_Resultado <> "0" Then
                             '
