@@ -21,7 +21,7 @@ Public Class NotaFiscalCupom
         GravarMD5(String.Format("CD_LANCAMENTO = {0}", codigoNota), "TBL_NOTAS_FATURAMENTO", "")
 
 
-        Return CInt(codigoNota)
+        Return codigoNota
     End Function
 
     Private Sub CadastrarItensNotaFiscal(ByVal codigoLancamentoNota As Integer, ByVal codigoCupom As Integer)

@@ -347,8 +347,8 @@ Partial Public Class frm_Principal
 
                 ' Assumes the newest CD_LANCAMENTO for this printer is the reduction just recorded
                 ' by GerarReducaoZ.
-                Dim cd_lancamento = CInt(RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(
-                    $"SELECT TOP 1 CD_LANCAMENTO FROM TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = {Variaveis.Cd_Impressora} ORDER BY CD_LANCAMENTO DESC"))
+                Dim cd_lancamento = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(
+                    $"SELECT TOP 1 CD_LANCAMENTO FROM TBL_PDV_REDUCAO_Z WHERE CD_IMPRESSORA = {Variaveis.Cd_Impressora} ORDER BY CD_LANCAMENTO DESC")
                 ' The two rate tables and the main reduction row are each signed through GravarMD5
                 ' for that CD_LANCAMENTO.
                 GravarMD5($"CD_LANCAMENTO = {cd_lancamento}", "TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS", "")
