@@ -162,7 +162,7 @@ Public Class frmIdentificadorPresenca
     End Sub
 
     Private Sub frmIdentificadorPresenca_KeyDown(sender As Object, e As KeyEventArgs) Handles MyBase.KeyDown
-        'APLICAR O F5 EM TODOS OS CAMPOS COM CONSULTA E CRIAR UM ATALHO NO TECLADO PARA CHAMAR O CADASTRO
+        '<VTEXB-590 - APLICAR O F5 EM TODOS OS CAMPOS COM CONSULTA E CRIAR UM ATALHO NO TECLADO PARA CHAMAR O CADASTRO
         If e.Modifiers = Keys.Control AndAlso e.KeyCode = Keys.F5 Then
             ' Ctrl+F5 opens the entity search only when focus is on the carrier box. frm_Nome
             ' tells the search which field called it.
