@@ -49,7 +49,7 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
             ' dialog closes. Nothing is sent to the printer and nothing is written to the
             ' database.
             If Variaveis.Codigo_Modelo_Impressora = 6 Then
-                If Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "X_SERVICO", "TBL_PDV_ITENS", "CD_ITEM = " & CStr(txt_NrItem.Text) & " AND (CD_PDV = " & frm_Principal.st_PDV.Text & ")", "", "", False) Then
+                If Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "X_SERVICO", "TBL_PDV_ITENS", "CD_ITEM = " & txt_NrItem.Text & " AND (CD_PDV = " & frm_Principal.st_PDV.Text & ")", "", "", False) Then
                     MsgBox("A T E N Ç Ã O ! ! !" & vbNewLine & "Em Impressoras Elgin X5, OPERAÇÃO DE CANCELAMENTO DE ACRÉSCIMO/DESCONTO no item só pode ser efetuado sobre PRODUTOS com ICMS.", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
                     Me.Dispose()

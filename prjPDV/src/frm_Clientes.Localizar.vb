@@ -268,7 +268,7 @@ Partial Public Class frm_Clientes
                ' real count that the test below relies on.
                .CursorLocation = 3
 
-               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & CStr(txt_Vendedor.Text) & ")"
+               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Vendedor.Text & ")"
 
                Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Codigo)
                Codigo = String.Empty
@@ -299,7 +299,7 @@ Partial Public Class frm_Clientes
                .ActiveConnection = ConexaoBd.CnBanco
                .CursorLocation = 3
 
-               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & CStr(txt_Vendedor_Indicador_Venda.Text) & ")"
+               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Vendedor_Indicador_Venda.Text & ")"
 
                Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Codigo)
                Codigo = String.Empty
@@ -327,7 +327,7 @@ Partial Public Class frm_Clientes
                .ActiveConnection = ConexaoBd.CnBanco
                .CursorLocation = 3
 
-               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & CStr(txt_Transportador.Text) & ")"
+               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Transportador.Text & ")"
 
                Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Codigo)
                Codigo = String.Empty
@@ -356,7 +356,7 @@ Partial Public Class frm_Clientes
                .ActiveConnection = ConexaoBd.CnBanco
                .CursorLocation = 3
 
-               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & CStr(txt_Empresa_Convenio.Text) & ")"
+               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Empresa_Convenio.Text & ")"
 
                Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Codigo)
                Codigo = String.Empty

@@ -344,7 +344,7 @@ Public Class frm_Clientes_Comentarios
                 .Fields("CD_ITEM").Value = Me.ed_Item.Text
                 .Fields("CD_USUARIOAT").Value = Codigo_Usuario
                 .Fields("DS_COMENTARIO").Value = Me.txt_Comentarios.Text
-                .Fields("DT_ATUALIZACAO").Value = Busca_DataHora_Servidor(CInt(4))
+                .Fields("DT_ATUALIZACAO").Value = Busca_DataHora_Servidor(4)
                 .Update()
             End With
 

@@ -566,7 +566,7 @@ Public Class frm_Consulta_Estoque_Lotes
                 End With
 
                 Dim Sql As String
-                Sql = "SELECT CD_EMPRESA, DS_EMPRESA FROM DBO.TBL_EMPRESAS WHERE CD_EMPRESA = " & CStr(txt_Empresa.Text)
+                Sql = "SELECT CD_EMPRESA, DS_EMPRESA FROM DBO.TBL_EMPRESAS WHERE CD_EMPRESA = " & txt_Empresa.Text
                 'CARREGA EMPRESA NR_EMPRESA
                 Abrir_RecordSet(MethodBase.GetCurrentMethod.Name, Me.Name, TbEmpresa, Sql)
                 Sql = String.Empty

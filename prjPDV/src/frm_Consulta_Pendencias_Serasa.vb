@@ -143,7 +143,7 @@ Public Class frm_Consulta_Pendencias_Serasa
                 ' The adapter opens its own OLE DB connection from CnBanco's connection string.
                 ' The DataMember below is read back from Tables(0), so it follows whatever name
                 ' Fill gave the table.
-                adp.Fill(DsPendenciasFinanceira, CInt(0))
+                adp.Fill(DsPendenciasFinanceira, 0)
                 BsPendenciasFinanceira.DataSource = DsPendenciasFinanceira
                 BsPendenciasFinanceira.DataMember = DsPendenciasFinanceira.Tables(0).TableName
                 ' nav_Bar is reassigned for each category below, so after all four assignments it
@@ -153,7 +153,7 @@ Public Class frm_Consulta_Pendencias_Serasa
 
                 sql = "SELECT CD_ITEM AS ITEM, DT_CONSULTA, DS_AGENCIA AS NUMEROAGENCIA, DS_ORIGEM_OCORRENCIA AS ORIGEMOCORRENCIA, DS_SIGLA AS SIGLA, DS_NUMERO_LOJA_FILIAL AS NUMEROLOJAFILIAL FROM DBO.TBL_ENTIDADES_HISTORICO_CONSULTA_SERASA_VAREJO WHERE CD_ENTIDADE = " & txt_Entidade.Text & " ORDER BY DT_CONSULTA DESC"
                 Dim adp2 As New OleDb.OleDbDataAdapter(sql, CnBanco.ConnectionString)
-                adp2.Fill(DsPendenciasVarejo, CInt(0))
+                adp2.Fill(DsPendenciasVarejo, 0)
                 BsPendenciasVarejo.DataSource = DsPendenciasVarejo
                 BsPendenciasVarejo.DataMember = DsPendenciasVarejo.Tables(0).TableName
                 nav_Bar.BindingSource = BsPendenciasVarejo
@@ -161,7 +161,7 @@ Public Class frm_Consulta_Pendencias_Serasa
 
                 sql = "SELECT CD_ITEM AS ITEM, DT_CONSULTA, DS_TOTAL_CHEQUE_SEM_FUNDO AS TOTALCHEQUESSEMFUNDO, DS_AGENCIA AS NUMEROAGENCIA, DT_OCORRENCIA_ANTIGA AS DATAOCORRENCIAANTIGA, DT_OCORRENCIA_RECENTE AS DATAOCORRENCIARECENTE, DS_BANCO AS NOMEFANTASIABANCO FROM DBO.TBL_ENTIDADES_HISTORICO_CONSULTA_SERASA_BACEN WHERE CD_ENTIDADE = " & txt_Entidade.Text & " ORDER BY DT_CONSULTA DESC"
                 Dim adp3 As New OleDb.OleDbDataAdapter(sql, CnBanco.ConnectionString)
-                adp3.Fill(DsPendenciasBacen, CInt(0))
+                adp3.Fill(DsPendenciasBacen, 0)
                 BsPendenciasBacen.DataSource = DsPendenciasBacen
                 BsPendenciasBacen.DataMember = DsPendenciasBacen.Tables(0).TableName
                 nav_Bar.BindingSource = BsPendenciasBacen
@@ -169,7 +169,7 @@ Public Class frm_Consulta_Pendencias_Serasa
 
                 sql = "SELECT CD_ITEM AS ITEM, DT_CONSULTA, DS_TOTAL_MENSAGEM AS TOTALMENSAGENS, DS_MENSAGEM AS MENSAGEM, DS_DDD AS DDD1, DS_FONE AS FONE1 FROM DBO.TBL_ENTIDADES_HISTORICO_CONSULTA_SERASA_ALERTAS WHERE CD_ENTIDADE = " & txt_Entidade.Text & " ORDER BY DT_CONSULTA DESC"
                 Dim adp4 As New OleDb.OleDbDataAdapter(sql, CnBanco.ConnectionString)
-                adp4.Fill(DsPendenciasAlertas, CInt(0))
+                adp4.Fill(DsPendenciasAlertas, 0)
                 BSPendenciasAlertas.DataSource = DsPendenciasAlertas
                 BSPendenciasAlertas.DataMember = DsPendenciasAlertas.Tables(0).TableName
                 nav_Bar.BindingSource = BSPendenciasAlertas

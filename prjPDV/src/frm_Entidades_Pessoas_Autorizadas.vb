@@ -354,10 +354,10 @@ Public Class frm_Entidades_Pessoas_Autorizadas
 
                 End If
 
-                .Fields("CD_ITEM").Value = CStr(ed_Item.Text)
+                .Fields("CD_ITEM").Value = ed_Item.Text
                 .Fields("CD_USUARIOAT").Value = Codigo_Usuario
-                .Fields("CD_ENTIDADE").Value = CStr(ed_Vendedor.Text)
-                .Fields("CD_ENTIDADE_AUTORIZADA").Value = CStr(txt_Pessoa_Autorizada.Text)
+                .Fields("CD_ENTIDADE").Value = ed_Vendedor.Text
+                .Fields("CD_ENTIDADE_AUTORIZADA").Value = txt_Pessoa_Autorizada.Text
                 .Fields("VL_PERMITIDO").Value = CDbl(txt_vlAutorizado.Text)
 
                 If Trim(txt_OBS.Text) <> "" Then .Fields("DS_OBS").Value = txt_OBS.Text Else .Fields("DS_OBS").Value = DBNull.Value

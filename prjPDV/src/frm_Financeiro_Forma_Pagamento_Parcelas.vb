@@ -1254,7 +1254,7 @@ Public Class frm_Financeiro_Forma_Pagamento_Parcelas
                             ' Cuts the text two digits after the comma, so this depends on the
                             ' comma being the decimal separator.
                             Valor_Parcela = CDbl(Microsoft.VisualBasic.Left(Valor_Parcela, InStr(1,
-                                                                                CStr(Format(Valor_Parcela, "Standard")), ",") + 2))
+                                                                                Format(Valor_Parcela, "Standard"), ",") + 2))
 
                             ' Remainder that makes the instalments add up to the sale, e.g. 100.00
                             ' - 3 x 33.33 = 0.01.
@@ -1287,7 +1287,7 @@ Public Class frm_Financeiro_Forma_Pagamento_Parcelas
                                         Valor_Parcela = Funcoes.Truncate(Valor_Venda / (TB_PagtoDias.RecordCount - 1), 2)
 
                                         Valor_Parcela = CDbl(Microsoft.VisualBasic.Left(Valor_Parcela, InStr(1,
-                                                                    CStr(Format(Valor_Parcela, "Standard")), ",") + 2))
+                                                                    Format(Valor_Parcela, "Standard"), ",") + 2))
 
                                     End If
 
