@@ -655,12 +655,12 @@ TRATA_TOOLBAR:
     End Sub
     Private Function SetarIndiceNaListaDoComboBox(ByVal Controle As System.Windows.Forms.ComboBox, ByVal Objeto As Object) As Integer
         Dim indice As Integer = 0
-        Dim c As String = String.Empty
+        Dim posicao As String = String.Empty
         Try
             ' FindString returns an Integer that is held here as text. A result of -1 (no item
             ' starts with the text) becomes index 0, so an unknown value selects the first entry.
-            c = Controle.FindString(Objeto.ToString())
-            indice = If(CStr(c).Equals("-1"), 0, Convert.ToInt32(c))
+            posicao = Controle.FindString(Objeto.ToString())
+            indice = If(posicao.Equals("-1"), 0, Convert.ToInt32(posicao))
         Catch Erro As Exception
             Call Trata_Erros(Erro.Message & vbCrLf &
                                   "Natureza do Evento: " & Reflection.MethodBase.GetCurrentMethod.Name,

@@ -20,8 +20,8 @@ Partial Public Class frm_Clientes
          Loading_Inicia()
 
          With TbClientes
-            Dim Codigo As String
-            Codigo = ""
+            Dim Sql As String
+            Sql = ""
 
             ' 1 is adStateOpen. Opening a recordset that is already open raises an error, so the
             ' previous search is closed first.
@@ -29,16 +29,16 @@ Partial Public Class frm_Clientes
 
             ' Codigo_Pesquisado is compared with 0 above, so it is numeric and CStr gives plain
             ' digits for the filter.
-            Codigo = "SELECT * FROM DBO.SEL_CLIENTES WHERE (CD_ENTIDADE = " & CStr(Codigo_Pesquisado) & ")"
+            Sql = "SELECT * FROM DBO.SEL_CLIENTES WHERE (CD_ENTIDADE = " & CStr(Codigo_Pesquisado) & ")"
 
             ' The 2, 2 arguments are adOpenDynamic and adLockPessimistic. No connection argument
             ' is passed, so the recordset must already carry one.
-            .Open(Codigo, , 2, 2)
+            .Open(Sql, , 2, 2)
 
             ' Cleared once the query has run, so a repeat call without a new choice exits at the
             ' first test instead of reloading the same record.
             Codigo_Pesquisado = 0
-            Codigo = String.Empty
+            Sql = String.Empty
 
             ' A count of -1, which ADO returns when the cursor cannot report it, also takes this
             ' branch. X_Localizou is not reset here, so it keeps its earlier value on a miss.
@@ -261,17 +261,17 @@ Partial Public Class frm_Clientes
             Dim TbEntidades As New ADODB.Recordset
 
             With TbEntidades
-               Dim Codigo As String
+               Dim Sql As String
 
                .ActiveConnection = ConexaoBd.CnBanco
                ' 3 is adUseClient. A client cursor has fetched the rows, so RecordCount holds the
                ' real count that the test below relies on.
                .CursorLocation = 3
 
-               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Vendedor.Text & ")"
+               Sql = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Vendedor.Text & ")"
 
-               Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Codigo)
-               Codigo = String.Empty
+               Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Sql)
+               Sql = String.Empty
 
                ' On no match the label keeps its previous text.
                If .RecordCount > 0 Then
@@ -294,15 +294,15 @@ Partial Public Class frm_Clientes
             Dim TbEntidades As New ADODB.Recordset
 
             With TbEntidades
-               Dim Codigo As String
+               Dim Sql As String
 
                .ActiveConnection = ConexaoBd.CnBanco
                .CursorLocation = 3
 
-               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Vendedor_Indicador_Venda.Text & ")"
+               Sql = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Vendedor_Indicador_Venda.Text & ")"
 
-               Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Codigo)
-               Codigo = String.Empty
+               Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Sql)
+               Sql = String.Empty
 
                If .RecordCount > 0 Then
                   lbl_Vendedor_Indicador_Venda.Text = .Fields("DS_ENTIDADE").Value
@@ -322,15 +322,15 @@ Partial Public Class frm_Clientes
             Dim TbEntidades As New ADODB.Recordset
 
             With TbEntidades
-               Dim Codigo As String
+               Dim Sql As String
 
                .ActiveConnection = ConexaoBd.CnBanco
                .CursorLocation = 3
 
-               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Transportador.Text & ")"
+               Sql = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Transportador.Text & ")"
 
-               Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Codigo)
-               Codigo = String.Empty
+               Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Sql)
+               Sql = String.Empty
 
                If .RecordCount > 0 Then
                   lbl_Transportador.Text = .Fields("DS_ENTIDADE").Value
@@ -351,15 +351,15 @@ Partial Public Class frm_Clientes
             Dim TbEntidades As New ADODB.Recordset
 
             With TbEntidades
-               Dim Codigo As String
+               Dim Sql As String
 
                .ActiveConnection = ConexaoBd.CnBanco
                .CursorLocation = 3
 
-               Codigo = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Empresa_Convenio.Text & ")"
+               Sql = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Empresa_Convenio.Text & ")"
 
-               Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Codigo)
-               Codigo = String.Empty
+               Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbEntidades, Sql)
+               Sql = String.Empty
 
                If .RecordCount > 0 Then
                   lbl_Empresa_Convenio.Text = .Fields("DS_ENTIDADE").Value

@@ -37,18 +37,18 @@ Partial Public Class frm_Clientes_Simplificado
                     ' No connection is passed to Open, so TbClientes must already have its
                     ' ActiveConnection. Cursor 2 and lock 2 are adOpenDynamic and
                     ' adLockPessimistic.
-                    Dim X As String
+                    Dim Sql As String
                     '=============================================================================== BUSCA REGISTRO POR CÓDIGO
-                    X = "SELECT * FROM DBO.SEL_CLIENTES WHERE (CD_ENTIDADE = " & Codigo_Pesquisado & ")"
+                    Sql = "SELECT * FROM DBO.SEL_CLIENTES WHERE (CD_ENTIDADE = " & Codigo_Pesquisado & ")"
                     'Apenas Codigo Pesquisado ====================================================================================
-                    .Open(X, , 2, 2)
+                    .Open(Sql, , 2, 2)
 
                     ' Cleared right after the query is sent, before the row count is known, so a
                     ' search that finds nothing also consumes the code, and a repeat call without
                     ' a new code stops at the zero check.
                     Codigo_Pesquisado = 0
 
-                    X = String.Empty
+                    Sql = String.Empty
 
                     ' A count of zero or less is treated as not found. The buttons still go to
                     ' state 4, the same as after a successful load.
@@ -115,11 +115,11 @@ Partial Public Class frm_Clientes_Simplificado
 
                                 ' The code is spliced into the SQL only after the IsNumeric test
                                 ' above has passed on this same text.
-                                X = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Vendedor.Text & ")"
+                                Sql = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Vendedor.Text & ")"
                                 'Mostra RecordSet
-                                Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbVendedor, X)
+                                Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbVendedor, Sql)
 
-                                X = String.Empty
+                                Sql = String.Empty
 
                                 If Not .EOF AndAlso Not IsDBNull(.Fields("DS_ENTIDADE").Value) Then lbl_Vendedor.Text = .Fields("DS_ENTIDADE").Value
 
@@ -286,7 +286,7 @@ Partial Public Class frm_Clientes_Simplificado
                 txt_CEP.Text = Mid(txt_CEP.Text, 1, 5) & "-" & Mid(txt_CEP.Text, 6, 8)
 
                 Dim TbCidade As New Recordset
-                Dim X As String
+                Dim Sql As String
                 With TbCidade
 
                     .ActiveConnection = CnBanco
@@ -295,11 +295,11 @@ Partial Public Class frm_Clientes_Simplificado
 
                     ' Both values come from the web response, so single quotes are doubled before
                     ' they enter the SQL.
-                    X = "SELECT CD_CIDADE, DS_CIDADE, X_ESTRANGEIRA FROM DBO.SEL_ENDERECO_CIDADES WHERE DS_CIDADE = '" & Replace(TirarAcento(ds.Tables(0).Rows(0)("CIDADE").ToString.Trim.ToUpper), "'", "''") & "' AND DS_UF = '" & Replace(Ds_UF, "'", "''") & "'"
+                    Sql = "SELECT CD_CIDADE, DS_CIDADE, X_ESTRANGEIRA FROM DBO.SEL_ENDERECO_CIDADES WHERE DS_CIDADE = '" & Replace(TirarAcento(ds.Tables(0).Rows(0)("CIDADE").ToString.Trim.ToUpper), "'", "''") & "' AND DS_UF = '" & Replace(Ds_UF, "'", "''") & "'"
                     'Mostra RecordSet
-                    Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbCidade, X)
+                    Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, TbCidade, Sql)
 
-                    X = String.Empty
+                    Sql = String.Empty
 
                     If .RecordCount = 0 Then
 
