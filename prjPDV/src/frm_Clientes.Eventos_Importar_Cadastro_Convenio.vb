@@ -30,17 +30,17 @@ Partial Public Class frm_Clientes
                 frm_Principal.st_Status.Text = "Aguarde... Pesquisando Vendedor."
                 Application.DoEvents()
 
-                Dim Caminho_Relatorio As String
+                Dim Sql As String
 
                 Dim rst As New Recordset
                 With rst
                     .ActiveConnection = CnBanco
                     .CursorLocation = CursorLocationEnum.adUseClient
 
-                    Caminho_Relatorio = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & txt_Vendedor_Indicador_Venda.Text & " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%" & ";" & Codigo_Filial & ";" & "%')"
+                    Sql = "SELECT DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " & txt_Vendedor_Indicador_Venda.Text & " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%" & ";" & Codigo_Filial & ";" & "%')"
 
-                    Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, rst, Caminho_Relatorio)
-                    Caminho_Relatorio = String.Empty
+                    Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, rst, Sql)
+                    Sql = String.Empty
 
                     If .RecordCount = 0 Then
                         Call Provider_Erro(frm_Principal.ErrorProvider, txt_Vendedor_Indicador_Venda, "Nenhum Registro com este Código.")
@@ -254,14 +254,14 @@ Partial Public Class frm_Clientes
 
                 Dim rst As New Recordset
                 With rst
-                    Dim Caminho_Relatorio As String
+                    Dim Sql As String
 
                     .ActiveConnection = CnBanco
                     .CursorLocation = CursorLocationEnum.adUseClient
 
-                    Caminho_Relatorio = "SELECT DS_CONVENIO FROM DBO.TBL_CONVENIOS WHERE CD_CONVENIO = " & txt_Convenio.Text
-                    Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, rst, Caminho_Relatorio)
-                    Caminho_Relatorio = String.Empty
+                    Sql = "SELECT DS_CONVENIO FROM DBO.TBL_CONVENIOS WHERE CD_CONVENIO = " & txt_Convenio.Text
+                    Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, rst, Sql)
+                    Sql = String.Empty
 
                     If .RecordCount = 0 Then
                         Call Provider_Erro(frm_Principal.ErrorProvider, txt_Convenio, "Nenhuma Registro com este Código.")
@@ -406,11 +406,11 @@ Partial Public Class frm_Clientes
                     .ActiveConnection = CnBanco
                     .CursorLocation = CursorLocationEnum.adUseClient
 
-                    Dim Caminho_Relatorio As String
-                    Caminho_Relatorio = "SELECT CD_ENTIDADE, DS_ENTIDADE " &
+                    Dim Sql As String
+                    Sql = "SELECT CD_ENTIDADE, DS_ENTIDADE " &
                                         " FROM DBO.TBL_ENTIDADES WHERE (CD_ENTIDADE = " & txt_Empresa_Convenio.Text & " OR DBO.LIMPAR_CNPJ_ALFANUMERICO(NR_CPFCNPJ) = '" & txt_Empresa_Convenio.Text & "') AND (X_CLIENTE = 1)"
-                    Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, rst, Caminho_Relatorio)
-                    Caminho_Relatorio = String.Empty
+                    Call Abrir_RecordSet(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, rst, Sql)
+                    Sql = String.Empty
 
                     If .RecordCount = 0 Then
                         Call Provider_Erro(frm_Principal.ErrorProvider, txt_Empresa_Convenio, "Nenhum Fornecedor com este Código")

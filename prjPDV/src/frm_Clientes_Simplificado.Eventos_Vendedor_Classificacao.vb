@@ -20,7 +20,7 @@ Partial Public Class frm_Clientes_Simplificado
             ' When the box holds txt_DescCampo, no lookup runs and the label and error state stay
             ' as they were.
             If txt_Vendedor.Text = txt_DescCampo Then Exit Sub
-            Dim Serie As String
+            Dim Sql As String
             ' Text that is not numeric, including an empty box, clears the name and the error
             ' instead of failing. So an empty salesperson passes validation.
             If IsNumeric(txt_Vendedor.Text) Then
@@ -38,12 +38,12 @@ Partial Public Class frm_Clientes_Simplificado
                     ' code, or holds it as one item of its semicolon list. With branch "3", the
                     ' list "1;3" matches through ';1;3;' LIKE '%;3;%'. Whatever Get_Filtro_Entidade_Filial
                     ' returns is appended after the closing parenthesis exactly as it is.
-                    Serie = "SELECT CD_ENTIDADE, DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " &
+                    Sql = "SELECT CD_ENTIDADE, DS_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = " &
                                                  txt_Vendedor.Text & " AND X_VENDEDOR = 1 AND (DS_FILIAIS_ACESSO IS NULL OR " &
                                                  "DS_FILIAIS_ACESSO = '" & Codigo_Filial & "' OR ';' + DS_FILIAIS_ACESSO + ';' LIKE '%;" & Codigo_Filial &
                                                  ";%')" & Get_Filtro_Entidade_Filial(Me)
-                    Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, Rst, Serie)
-                    Serie = String.Empty
+                    Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, Rst, Sql)
+                    Sql = String.Empty
                     If .RecordCount = 0 Then
                         Provider_Erro(frm_Principal.ErrorProvider, txt_Vendedor, "Nenhum Vendedor com este Código.")
                         ' Cancelling keeps focus in the box until a valid code is typed or the box
@@ -109,7 +109,7 @@ Partial Public Class frm_Clientes_Simplificado
                 frm_Principal.st_Status.Text = "Aguarde... Pesquisando Dados."
                 Application.DoEvents()
 
-                Dim Serie As String
+                Dim Sql As String
                 With Rst
                     .ActiveConnection = CnBanco
                     .CursorLocation = ADODB.CursorLocationEnum.adUseClient
@@ -125,9 +125,9 @@ Partial Public Class frm_Clientes_Simplificado
                         Str_Cod &= Verifica_Vendedores_Entidade()
                     End If
 
-                    Serie = "SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE " & Str_Cod
-                    Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, Rst, Serie)
-                    Serie = String.Empty
+                    Sql = "SELECT CD_ENTIDADE FROM DBO.TBL_ENTIDADES WHERE " & Str_Cod
+                    Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, Rst, Sql)
+                    Sql = String.Empty
 
                     If .RecordCount > 0 Then
                         ' Codigo_Pesquisado is assigned before Localizar is called.
@@ -199,7 +199,7 @@ Partial Public Class frm_Clientes_Simplificado
     Private Sub txt_Classificacao_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txt_Classificacao.Validating
         Try
             If txt_Classificacao.Text = txt_DescCampo Then Exit Sub
-            Dim Serie As String
+            Dim Sql As String
             If IsNumeric(txt_Classificacao.Text) Then
                 frm_Principal.st_Status.Text = "Aguarde... Pesquisando Classificação."
                 Application.DoEvents()
@@ -211,10 +211,10 @@ Partial Public Class frm_Clientes_Simplificado
                     .CursorLocation = ADODB.CursorLocationEnum.adUseClient
                     ' Unlike the salesperson lookup, this one filters by code only, with no branch
                     ' filter.
-                    Serie = "SELECT DS_CLASSIFICACAO FROM DBO.TBL_ENTIDADES_CLASSIFICACAO WHERE" &
+                    Sql = "SELECT DS_CLASSIFICACAO FROM DBO.TBL_ENTIDADES_CLASSIFICACAO WHERE" &
                             " CD_CLASSIFICACAO = " & txt_Classificacao.Text
-                    Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, Rst, Serie)
-                    Serie = String.Empty
+                    Abrir_RecordSet(MethodInfo.GetCurrentMethod.Name, Me.Name, Rst, Sql)
+                    Sql = String.Empty
 
                     ' Cancelling keeps focus here until the code exists or the text is no longer
                     ' numeric.

@@ -329,19 +329,19 @@ Public Class frm_Entidades_Pessoas_Autorizadas
 
             With TbVendedorItens
 
-                Dim RsVendedorItens As String
+                Dim Sql As String
 
                 ' With nothing loaded, the table is opened filtered on CD_ENTIDADE = 0, which
                 ' gives an updatable recordset for AddNew. With a record loaded, the fields below
                 ' are written to the row Localizar left open.
                 If .State = 0 Then
-                    RsVendedorItens = "SELECT * " &
+                    Sql = "SELECT * " &
                                 "FROM DBO.TBL_ENTIDADES_PESSOAS_AUTORIZADAS " &
                                 "WHERE (CD_ENTIDADE = 0)"
 
-                    .Open(RsVendedorItens, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+                    .Open(Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
 
-                    RsVendedorItens = String.Empty
+                    Sql = String.Empty
 
                 End If
 
@@ -450,18 +450,18 @@ Public Class frm_Entidades_Pessoas_Autorizadas
 
                 If .State = 1 Then .Close()
 
-                Dim RsVendedorItens As String = "SELECT * " &
+                Dim Sql As String = "SELECT * " &
                                               "FROM DBO.SEL_ENTIDADES_PESSOAS_AUTORIZADAS " &
                                               "WHERE (CD_ENTIDADE = " & Val(ed_Vendedor.Text) & ") AND " &
                                               "(CD_ITEM = " & Codigo_Pesquisado & ")"
 
-                .Open(RsVendedorItens, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
+                .Open(Sql, , CursorTypeEnum.adOpenDynamic, LockTypeEnum.adLockPessimistic)
 
                 ' This is reset right after use, so a later call without a new code exits at the
                 ' check above.
                 Codigo_Pesquisado = 0
 
-                RsVendedorItens = String.Empty
+                Sql = String.Empty
 
                 If .RecordCount <= 0 Then
 
@@ -605,12 +605,12 @@ Public Class frm_Entidades_Pessoas_Autorizadas
     Private Sub Carrega_Grid_Itens()
         Try
 
-            Dim REC As String
+            Dim Sql As String
             Dim ds As DataSet = New DataSet
 
             Dim BS As BindingSource = New BindingSource
 
-            REC = "SELECT * " &
+            Sql = "SELECT * " &
                   "FROM DBO.SEL_ENTIDADES_PESSOAS_AUTORIZADAS " &
                   "WHERE (CD_ENTIDADE = " & Val(ed_Vendedor.Text) & ") " &
                   "ORDER BY CD_ITEM"
@@ -624,7 +624,7 @@ Public Class frm_Entidades_Pessoas_Autorizadas
 
                 ' The adapter opens its own OLE DB connection from the ADODB connection string. It
                 ' does not share the open ADODB connection.
-                Dim Data_Adapter As OleDbDataAdapter = New OleDbDataAdapter(REC, .ToString())
+                Dim Data_Adapter As OleDbDataAdapter = New OleDbDataAdapter(Sql, .ToString())
                 Data_Adapter.Fill(ds, "SEL_ENTIDADES_PESSOAS_AUTORIZADAS")
 
             End With
@@ -649,7 +649,7 @@ Public Class frm_Entidades_Pessoas_Autorizadas
 
             Loading_Fim()
 
-            REC = String.Empty
+            Sql = String.Empty
 
             st_Status.Text = "Pronto."
 
