@@ -262,7 +262,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
                     iStringNumeroCupom = CStr(CInt(iStringNumeroCupom))
 
-                    frm_Principal.Grava_Demais_Documentos("CN", FormaPagamento, CDec(ValorRecibo), False, "", "", FormaPagamento, "")
+                    frm_Principal.Grava_Demais_Documentos("CN", FormaPagamento, ValorRecibo, False, "", "", FormaPagamento, "")
                     Dim sNUMERO_RELATORIO As String = "0"
                     sNUMERO_RELATORIO = Get_Relatorio("REL. GERENCIAL")
                     Variaveis.iRetorno = Pririro_ECF.Pririro_FI_AbreRelatorioGerencialMFD(sNUMERO_RELATORIO)

@@ -18,7 +18,7 @@ Partial Public Class frm_Importar_Cupom
             btn_Todos.Image = frm_Principal.img_Menus.Images(58)
             btn_Nenhum.Image = frm_Principal.img_Menus.Images(17)
         Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod.Name, CStr(Me.Name), Nothing)
+            Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
 
@@ -43,7 +43,7 @@ Partial Public Class frm_Importar_Cupom
                 Me.Text = Me.Text + " - SOMENTE LEITURA"
             End If
         Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod.Name, CStr(Me.Name), Nothing)
+            Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Function
 
@@ -137,7 +137,7 @@ Partial Public Class frm_Importar_Cupom
 
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod.Name, CStr(Me.Name), Nothing)
+            Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
 
@@ -212,7 +212,7 @@ Partial Public Class frm_Importar_Cupom
             frm_Principal.st_Status.Text = "Pronto."
 
         Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod.Name, CStr(Me.Name), Nothing)
+            Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
 
@@ -232,9 +232,9 @@ Partial Public Class frm_Importar_Cupom
                 Provider_Erro(frm_Principal.ErrorProvider, txt_Entidade, "O Código do Cliente é Obrigatório.")
             End If
 
-            If Verifica_ErrorProvider(CType(Me, Form), frm_Principal.ErrorProvider) = True Then
+            If Verifica_ErrorProvider(Me, frm_Principal.ErrorProvider) = True Then
                 MsgBox("Existem Campos que ainda não Foram Válidados. Favor Corrigir!", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
-                Call Seta_Foco_Erro(frm_Principal.ErrorProvider, CType(Me, Form))
+                Call Seta_Foco_Erro(frm_Principal.ErrorProvider, Me)
                 Exit Sub
             End If
 
@@ -304,7 +304,7 @@ Partial Public Class frm_Importar_Cupom
             frm_Principal.st_Status.Text = "Pronto."
 
         Catch ex As Exception
-            Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod.Name, CStr(Me.Name), Nothing)
+            Call Trata_Erros(ex.Message + vbCrLf + "Natureza do Evento: " + System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
     End Sub
 
