@@ -32,8 +32,8 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
         Dim rsTitulos As Recordset = Nothing
         Try
             'Valida se Alguma Tela da Baixa foi Chamada!
-            Dim guiTab = Me.tab_Titulos.SelectedTab.Text
-            If guiTab = "Contas a Receber" AndAlso Me.dgv_Contas_AReceber.RowCount <= 0 Then
+            Dim Tab_Ativa = Me.tab_Titulos.SelectedTab.Text
+            If Tab_Ativa = "Contas a Receber" AndAlso Me.dgv_Contas_AReceber.RowCount <= 0 Then
                 Exit Sub
             End If
 
@@ -68,7 +68,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             Dim vlDescontoJuro As String = 0
             Dim bl_Menor_DtEmissao As Boolean = False
 
-            If guiTab = "Contas a Receber" Then
+            If Tab_Ativa = "Contas a Receber" Then
                 ' Commits a pending checkbox edit so that CellValueChanged has updated
                 ' listaTitulos before the total label is read.
                 Me.dgv_Contas_AReceber.EndEdit()
@@ -85,8 +85,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
 
             If bl_Menor_DtEmissao Then
 
-                Dim guiTab1 = Me.tab_Titulos.SelectedTab.Text
-                If guiTab1 = "Contas a Receber" AndAlso MsgBox("Existem Títulos com Data de Recebimento Anterior a Data de Emissão!" & vbNewLine &
+                If Me.tab_Titulos.SelectedTab.Text = "Contas a Receber" AndAlso MsgBox("Existem Títulos com Data de Recebimento Anterior a Data de Emissão!" & vbNewLine &
                  "Confirma Baixa dos Títulos?" & vbNewLine &
                  vbNewLine &
                  "Total Selecionado: " & Format(CDbl(vlDescontoJuro), "Standard"), vbCritical + vbQuestion + vbYesNo, My.Application.Info.Title) = vbNo Then
@@ -107,8 +106,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
 
             Dim Vl_Maximo_Baixa_Titulos_CR As String = ""
 
-            Dim guiTab2 = Me.tab_Titulos.SelectedTab.Text
-            If guiTab2 = "Contas a Receber" Then
+            If Me.tab_Titulos.SelectedTab.Text = "Contas a Receber" Then
 
                 frm_Principal.st_Status.Text = "Aguarde... Buscando Limite Baixa Contas a Receber."
                 Application.DoEvents()
@@ -131,8 +129,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             Dim Sql As String = ""
 
             Dim NFCe As New TransmissaoNFCe
-            Dim guiTab3 = Me.tab_Titulos.SelectedTab.Text
-            If guiTab3 = "Contas a Receber" Then
+            If Me.tab_Titulos.SelectedTab.Text = "Contas a Receber" Then
 
                 ' An empty list ends the routine silently, after the user has already confirmed.
                 If Me.listaTitulos.Count <= 0 Then Exit Sub
@@ -288,8 +285,7 @@ Partial Public Class frm_Financeiro_Baixa_Titulos
             MsgBox("Titulos Selecionados Baixados com Sucesso.", MsgBoxStyle.Information, My.Application.Info.Title)
 
 
-            Dim guiTab4 = Me.tab_Titulos.SelectedTab.Text
-            If guiTab4 = "Contas a Receber" Then
+            If Me.tab_Titulos.SelectedTab.Text = "Contas a Receber" Then
                 ' A consumer e-invoice opens only when the payment form is numeric and flagged to
                 ' generate one; otherwise the non-fiscal receipt opens.
                 If IsNumeric(Me.txtFormaPagamento.Text) AndAlso Me._repositorioFinanceiro.ObterFormaPagamento(txtFormaPagamento.Text).GerarNFCe Then
