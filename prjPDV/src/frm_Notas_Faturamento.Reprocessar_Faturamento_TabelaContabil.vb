@@ -43,8 +43,7 @@ Partial Public Class frm_Notas_Faturamento
                     Variaveis.Codigo_Pesquisado = CLng(lbl_Cod.Text)
                     Call Localizar()
 
-                    Dim ee As New System.EventArgs
-                    Call btn_Consulta_ReciboNFE_Click(Me, ee)
+                    Call btn_Consulta_ReciboNFE_Click(Me, New System.EventArgs)
 
                     'Retorno do processamento da Nota Fiscal
                     Procedures.Atualiza_Chave_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, X_Chave, Mid(ed_Status_NFE.Text, 1, 3))

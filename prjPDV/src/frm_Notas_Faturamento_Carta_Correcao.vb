@@ -894,8 +894,7 @@ Public Class frm_Notas_Faturamento_Carta_Correcao
             Me.Cursor = Cursors.Default
             Call Loading_Fim()
             If Mid(ed_Status_CCE.Text, 1, 3) = "135" Then
-                Dim e1 As EventArgs = New EventArgs
-                Call btn_Email_Click(Me, e1)
+                Call btn_Email_Click(Me, New EventArgs)
             End If
         Catch ex As Exception
             Trata_Erros(ex.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
