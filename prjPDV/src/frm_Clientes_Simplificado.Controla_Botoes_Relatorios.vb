@@ -158,19 +158,19 @@ Partial Public Class frm_Clientes_Simplificado
     ''' Reads the company's automatic customer-advance-account settings for Codigo_Empresa.
     ''' </summary>
     Private Sub Carrega_Configuracoes_Empresa()
-        Dim Tb1 As New ADODB.Recordset
+        Dim TbEmpresa As New ADODB.Recordset
         Try
             frm_Principal.st_Status.Text = "Aguarde... Carregando Configurações Empresa."
             System.Windows.Forms.Application.DoEvents()
 
             Dim ssql As String
 
-            With Tb1
+            With TbEmpresa
                 .ActiveConnection = CnBanco
                 .CursorLocation = ADODB.CursorLocationEnum.adUseClient
 
                 ssql = "SELECT X_GERAR_CONTA_ADIANTAMENTO_CLIENTE_AUTOMATICO, CD_CONTA_CTB_ADIANTAMENTO_CLIENTE_AUTOMATICO FROM DBO.TBL_EMPRESAS WHERE CD_EMPRESA = " & Codigo_Empresa
-                Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Tb1, ssql)
+                Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, TbEmpresa, ssql)
 
                 ssql = String.Empty
                 ' If no company row matches or the flag is Null, this read raises, Trata_Erros
@@ -186,13 +186,13 @@ Partial Public Class frm_Clientes_Simplificado
                 End If
 
                 .Close()
-                Tb1 = Nothing
+                TbEmpresa = Nothing
             End With
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, Nothing)
         Finally
-            If Tb1 IsNot Nothing AndAlso Tb1.State = ADODB.ObjectStateEnum.adStateOpen Then
-                Tb1.Close()
+            If TbEmpresa IsNot Nothing AndAlso TbEmpresa.State = ADODB.ObjectStateEnum.adStateOpen Then
+                TbEmpresa.Close()
             End If
         End Try
     End Sub
