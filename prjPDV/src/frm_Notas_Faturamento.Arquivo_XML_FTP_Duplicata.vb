@@ -162,7 +162,7 @@ Partial Public Class frm_Notas_Faturamento
                     Catch e As Net.WebException
                         ' A "File unavailable" reply is reported as a missing client folder on the
                         ' server. Both branches leave without setting the sent flag.
-                        If e.Message.ToString.IndexOf("File unavailable") >= 0 Then
+                        If e.Message.IndexOf("File unavailable") >= 0 Then
                             MsgBox("Pasta não Está Configurada no FTP para o Cliente/Entidade Atual!" & vbCrLf & "Não é Possível Disponibilizar o Arquivo XML/NF-e no FTP." & vbCrLf & "Erro Original: " & e.Message, MsgBoxStyle.Exclamation, My.Application.Info.Title)
                         Else
                             MsgBox("Não é Possível Disponibilizar o Arquivo XML/NF-e no FTP" & vbCrLf & "Motivo: " & e.Message, MsgBoxStyle.Exclamation, My.Application.Info.Title)
