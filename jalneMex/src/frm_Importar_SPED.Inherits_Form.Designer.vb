@@ -1,4 +1,0 @@
-Partial Class frm_Importar_SPED
-    Inherits System.Windows.Forms.Form
-
-End Class
