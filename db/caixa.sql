@@ -1,4 +1,4 @@
--- The till's cash reports (issue 49): the cash closing (frm_Fechamento_Caixa), the operator report
+-- The till's cash reports: the cash closing (frm_Fechamento_Caixa), the operator report
 -- (Procedures.Gera_Relatorio_Operador, and the withdrawal receipt's payment lines), and the PAF-ECF
 -- accreditation per state that the till reads as it starts and as it sends a Z reduction.
 

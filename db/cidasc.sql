@@ -1,4 +1,4 @@
--- The agrochemical transmissions to CIDASC/SIGA (issue 31): 004's FrmTransmitirMovimentacoesAgrotoxicos
+-- The agrochemical transmissions to CIDASC/SIGA: 004's FrmTransmitirMovimentacoesAgrotoxicos
 -- and FrmTransmitirReceituarios, through 005's Cidasc and IntegracaoSigaServico.
 -- The pesticide registrations, the agronomic prescriptions, their technicians' CREA and the
 -- producers have no table in this schema, so the two sources are plain tables under the views'

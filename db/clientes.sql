@@ -1,4 +1,4 @@
--- Customers' other windows (issue 14): contacts, credit analysis, comments, authorised persons and
+-- Customers' other windows: contacts, credit analysis, comments, authorised persons and
 -- the other windows frm_Clientes opens; loaded after schema.sql and seed.sql.
 
 -- Departments (frm_Contatos' department; the departments lookup reads the view).

@@ -1,4 +1,4 @@
--- Documents: notes, quotes, pre-sales, service orders, DAV import, NFC-e and SAT management (issue 16)
+-- Documents: notes, quotes, pre-sales, service orders, DAV import, NFC-e and SAT management
 
 -- T-SQL converts the number to text where a code list (';'-separated, varchar) is matched with
 -- LIKE against a code: frm_Principal's pre-sale import (CD_PRE_VENDAS_IMPORTADAS LIKE CD_PRE_VENDA).

@@ -1,4 +1,4 @@
--- ECF till, PAF-ECF files and settings windows (issue 17)
+-- ECF till, PAF-ECF files and settings windows
 
 -- The vendor-DLL fiscal printer's model (config_pdv.xml's model 10), whose name the PAF-ECF
 -- registers write.
@@ -179,7 +179,7 @@ CREATE FUNCTION procedure_ordem_servico_servicos_paf_ecf(p_ordem integer, p_item
     LEFT JOIN TBL_PDV_IMPRESSORAS p ON p.CD_IMPRESSORA = p_impressora
   WHERE s.CD_ORDEM = p_ordem AND s.CD_ITEM = p_item $$;
 
--- A product taxed at 18 % ICMS (T), for the fiscal printer's rate totalizers (issue 28), in the
+-- A product taxed at 18 % ICMS (T), for the fiscal printer's rate totalizers, in the
 -- seed's subgroup 1 (db/venda.sql) as every product is.
 INSERT INTO TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, DS_MATERIAL_NF, CD_CODBARRA, CD_UNIDADE, CD_NCM, CD_TIPO_ITEM, CD_GENERO, NR_SITTRIBUTARIA_ECF,
                            AL_ICMS_DENTRO_UF, VL_VENDA, NR_ESTOQUE_DISPONIVEL, X_ATIVO, X_EXIBIR_PDV, X_SERVICO, CD_SUBGRUPO)

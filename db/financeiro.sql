@@ -1,4 +1,4 @@
--- Receivables (issue 14): settling titles (frm_Financeiro_Baixa_Titulos_Baixa), grouping them into one
+-- Receivables: settling titles (frm_Financeiro_Baixa_Titulos_Baixa), grouping them into one
 -- (frm_Financeiro_Baixa_Titulos' btn_GeraCR_Agrupado) and the customer's pending installments
 -- (frm_Pendencias_Financeiras).
 

@@ -1,4 +1,4 @@
--- The items', instalments' and finance sub-windows (issue 54); loaded after schema.sql, seed.sql,
+-- The items', instalments' and finance sub-windows; loaded after schema.sql, seed.sql,
 -- clientes.sql and documentos.sql.
 
 -- Subdepartments of a department (frm_PesqSubDepartamentos, the quote's, order's products' and

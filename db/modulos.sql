@@ -1,4 +1,4 @@
--- 004's screens opened by the host (issue 19): the NF-e views of the billing notes
+-- 004's screens opened by the host: the NF-e views of the billing notes
 -- (TBL_NOTAS_FATURAMENTO, by CD_LANCAMENTO) that frm_Exportar_Nota_Paulista writes its file from
 -- (record 20 the note, 30 its products, 40 its totals, 50 its transport, the instalments in its
 -- observation), under the NF-e's own field names; the other notes' are in db/nota_paulista.sql.
@@ -164,7 +164,7 @@ LEFT JOIN TBL_MATERIAIS_UNIDADE u ON u.CD_UNIDADE = m.CD_UNIDADE;
 -- An order's item holds no discount until one is given (the requisition copies both).
 ALTER TABLE TBL_PEDIDOS_ITENS ALTER COLUMN PR_DESCONTO SET DEFAULT 0, ALTER COLUMN VL_DESCONTO SET DEFAULT 0;
 
--- Company 1's accounting-chart settings (issue 32): the classification and code range of the
+-- Company 1's accounting-chart settings: the classification and code range of the
 -- accounts the customers' and suppliers' registers give them, which frm_Importar_Dados and the
 -- customer windows read (TBL_CONTABIL_PLANO_CONTAS_CONFIGURACAO).
 INSERT INTO TBL_CONTABIL_PLANO_CONTAS_CONFIGURACAO (CD_EMPRESA, DS_CLASSIFICACAO_CLIENTE, CD_CONTA_CTB_CLIENTE_INICIAL, CD_CONTA_CTB_CLIENTE_FINAL,
@@ -172,29 +172,29 @@ INSERT INTO TBL_CONTABIL_PLANO_CONTAS_CONFIGURACAO (CD_EMPRESA, DS_CLASSIFICACAO
 VALUES (1, '1.1.03', 1001, 1999, '1.1.04', '2.1.01', 2001, 2999, '2.1.02');
 
 -- The SPED's item types (TBL_MATERIAIS_TIPO_ITEM), which the imports' "Tipo Item" field looks up
--- and the products they register take (issue 32).
+-- and the products they register take.
 INSERT INTO TBL_MATERIAIS_TIPO_ITEM (CD_TIPOITEM, DS_TIPOITEM)
 VALUES ('00', 'MERCADORIA PARA REVENDA'), ('01', 'MATERIA-PRIMA'), ('02', 'EMBALAGEM'), ('03', 'PRODUTO EM PROCESSO'),
        ('04', 'PRODUTO ACABADO'), ('05', 'SUBPRODUTO'), ('06', 'PRODUTO INTERMEDIARIO'), ('07', 'MATERIAL DE USO E CONSUMO'),
        ('08', 'ATIVO IMOBILIZADO'), ('09', 'SERVICOS'), ('10', 'OUTROS INSUMOS'), ('99', 'OUTRAS')
 ON CONFLICT (CD_TIPOITEM) DO NOTHING;
 -- The SPED's genres (TBL_MATERIAIS_GENERO, the NCM's chapter) of the seed's products, which the imports'
--- "Gênero" field looks up (issue 53).
+-- "Gênero" field looks up.
 INSERT INTO TBL_MATERIAIS_GENERO (CD_GENERO, DS_GENERO)
 VALUES ('18', 'CACAU E SUAS PREPARACOES'), ('21', 'PREPARACOES ALIMENTICIAS DIVERSAS'), ('73', 'OBRAS DE FERRO FUNDIDO, FERRO OU ACO')
 ON CONFLICT (CD_GENERO) DO NOTHING;
 -- A text code compared with a number converts the text, as text = number in schema.sql: the searches'
--- CD_TIPOITEM > 0 and CD_GENERO > 0 (frm_PesqPadrao) (issue 53).
+-- CD_TIPOITEM > 0 and CD_GENERO > 0 (frm_PesqPadrao).
 CREATE FUNCTION text_int_gt(text, integer) RETURNS boolean LANGUAGE sql IMMUTABLE STRICT AS 'SELECT COALESCE(NULLIF(btrim($1), ''''), ''0'')::numeric > $2';
 CREATE OPERATOR > (LEFTARG = text, RIGHTARG = integer, FUNCTION = text_int_gt);
 -- A nature of operation that calculates no taxes (X_DESABILITA_CALCULO_IMPOSTOS), the only kind the
 -- COTEPE import's "Natureza ICMS" and "Natureza ICMS ST" fields accept: the ECF's receipts carry
--- their own taxes (issue 32).
+-- their own taxes.
 INSERT INTO TBL_CME (CD_CME, DS_CME, CD_EMPRESA, CD_CFOP_ECF, X_DESABILITA_CALCULO_IMPOSTOS, X_ATIVO, X_ESTOQUE, X_FATURAMENTO)
 VALUES (2, 'VENDA ECF IMPORTADA', 1, '5.102', true, true, true, true);
 -- The deletion triggers (..._REGDELETAR) that deleting a period of imported till data (frm_Importar_NFCeSAT,
 -- frm_Importar_Arquivo_MFD_PDV_Cotepe) switches off around its deletes and on again: the ERP's register of
--- deleted rows they feed is no part of this schema, so each lets its row's deletion through (issue 53).
+-- deleted rows they feed is no part of this schema, so each lets its row's deletion through.
 CREATE FUNCTION trg_regdeletar() RETURNS trigger LANGUAGE plpgsql AS 'BEGIN RETURN OLD; END';
 CREATE TRIGGER TRG_TBL_PDV_ITENS_REGDELETAR BEFORE DELETE ON TBL_PDV_ITENS FOR EACH ROW EXECUTE FUNCTION trg_regdeletar();
 CREATE TRIGGER TRG_TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS_REGDELETAR BEFORE DELETE ON TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS FOR EACH ROW EXECUTE FUNCTION trg_regdeletar();

@@ -1,4 +1,4 @@
--- NFC-e and SAT management (issue 16): voided ranges, the day's receipts listed and their XML
+-- NFC-e and SAT management: voided ranges, the day's receipts listed and their XML
 -- exported, the SAT windows, and the ICMS-rate lookups of the sale and the notes (T-SQL's ISNULL of
 -- text and dates against 0, which the distribution XML reads, is with the others in schema.sql).
 

@@ -1,4 +1,4 @@
--- Quotes, counter quotes, pre-sales and service orders saved, reopened and printed (issue 16)
+-- Quotes, counter quotes, pre-sales and service orders saved, reopened and printed
 
 -- Flags and amounts as SQL Server's bit and numeric columns with their defaults (0): the windows
 -- assign them to Boolean, Double and Long. The flags of the settings rows, payment forms,

@@ -1,4 +1,4 @@
--- Other notes (frm_Outras_Notas, NF-e Outras Notas, issue 44): their items' lookups, taxes and
+-- Other notes (frm_Outras_Notas, NF-e Outras Notas): their items' lookups, taxes and
 -- totals, instalments, DANFE, receivable and invoicing's reads.
 
 -- An entity's Funrural rate is 0 unless set (the items window reads it as a number; no window writes it).

@@ -1,4 +1,4 @@
--- Pre-sales (issue 16): what their import and merge need beyond schema.sql and documentos.sql.
+-- Pre-sales: what their import and merge need beyond schema.sql and documentos.sql.
 
 -- The amounts and flags SQL Server defaults to 0: frm_Mesclar_PreVenda writes the merged
 -- pre-sale's header without its discount and surcharge and its items without X_PROMOCAO, and the

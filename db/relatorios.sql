@@ -1,4 +1,4 @@
--- The NFC-e/SAT till's slips that Centra_Relatorio shows through their layouts (issue 65): the
+-- The NFC-e/SAT till's slips that Centra_Relatorio shows through their layouts: the
 -- withdrawal and supply slip (frm_Sangria_Suprimento, rel_Sangria_Suprimento_NFCESAT.lay) and the
 -- operator report (Outras Funções, Relatório de Operador, rel_Operador_NFCESAT.lay).
 

@@ -125,7 +125,7 @@ WHERE CD_IMPRESSORA = 1;
 -- The country of the seed state (SP, CD_PAIS 1058), whose central-bank code the tax exports read.
 INSERT INTO TBL_ENDERECO_PAIS (CD_PAIS, CD_PAIS_BACEN, DS_PAIS) VALUES (1058, 1058, 'BRASIL');
 
--- Permissions, customers, contacts, credit and receivables (issue 14)
+-- Permissions, customers, contacts, credit and receivables
 -- Every form of 002 and 004 registered by its name (as 004's Verifica_Modulo registers a new
 -- one), and ADMIN holding on each the rights the code gives its master user, for all and for
 -- company 1 / branch 1.
@@ -248,6 +248,6 @@ SELECT setval(pg_get_serial_sequence('dbo.tbl_financeiro_titulos_areceber', 'cd_
 -- ADMIN may search the receivables (frm_Financeiro_Baixa_Titulos checks it before listing).
 UPDATE TBL_USUARIOS SET X_PESQUISA_TITULOS_CR = true WHERE CD_CODUSUARIO = 1;
 
--- Documents (issue 16)
+-- Documents
 -- The seller's maximum discounts (Verifica_Desconto_Vendedor reads them as numbers; 0: no limit).
 UPDATE TBL_ENTIDADES SET PR_MAXIMO_DESCONTO_AVISTA = 0, PR_MAXIMO_DESCONTO_APRAZO = 0 WHERE CD_ENTIDADE = 3;

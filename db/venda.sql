@@ -1,4 +1,4 @@
--- The sale on every till (issue 15): objects and rows of the sale, the cash movements and the
+-- The sale on every till: objects and rows of the sale, the cash movements and the
 -- cash closing, loaded after schema.sql and seed.sql.
 
 -- The resale's CNPJ (11.444.777/0001-61), ciphered with the program's Cryptografia.clsCrypto as
@@ -285,7 +285,7 @@ FROM TBL_PDV_FORMAS_PAGAMENTO_MULTIPLAS M LEFT JOIN TBL_FINANCEIRO_FORMAS_PAGAME
 -- The sale's stock nature (in-state consumer sale of goods under substitution by a Simples Nacional
 -- company: CFOP 5.405 to ICMS-registered customers and others, origin 0 and CSOSN 500, PIS/COFINS CST 49), the products' in-state nature,
 -- and the payment methods' codes (01 cash, 03 credit card). A sale (transaction 2, as natures 20 and
--- 30): a note's items window takes it typed by a user who may change an item's nature (issue 103).
+-- 30): a note's items window takes it typed by a user who may change an item's nature.
 INSERT INTO TBL_CME (CD_CME, DS_CME, CD_EMPRESA, CD_TRANSACAO, CD_CFOP_ECF, CD_CFOP_CONTRIBUINTE, CD_CFOP_NAO_CONTRIBUINTE, DS_SITTRIBUTARIA, CD_SITTRIBUTARIA_PIS_COFINS_SAIDA,
                      CD_SITTRIBUTARIA_COFINS_SAIDA, X_ATIVO, X_ESTOQUE, X_FATURAMENTO)
 VALUES (1, 'VENDA CONSUMIDOR SUBST. TRIBUTARIA', 1, 2, '5.405', 5405, 5405, '0500', 49, 49, true, true, true);

@@ -4,7 +4,7 @@ Imports jalneMex
 Imports Mivorio.Empresarial.IntegracaoTributario
 
 ' 004's screens opened through the host (Conexao.Conectar with the screen's tag), each job run as its
-' button runs it, every question answered Yes (issues 48 and 53).
+' button runs it, every question answered Yes.
 Public Class ModulosHostTests
     Implements IDisposable
 

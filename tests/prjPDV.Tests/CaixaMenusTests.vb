@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports Xunit
 
 ''' <summary>
-''' The till's menus (issue 49), begun behind the licence check as VendaTests does: on the NFC-e
+''' The till's menus, begun behind the licence check as VendaTests does: on the NFC-e
 ''' till (model 9), or on a model-1 ECF till on the printer of stubs/ecf-printer (config_pdv.xml's
 ''' model for the run; the till finds its printer row, 2, by the stand-in's serial). The dialogs the
 ''' program opens are answered as the operator answers them.
