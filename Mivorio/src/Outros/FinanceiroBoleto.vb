@@ -53,7 +53,7 @@ Namespace Mivorio.Empresarial.Negocios.Financeiro
             ' The binary goes through an updatable recordset, as the program stores its other images,
             ' holding the connection as the repository's own commands do.
             SyncLock _repositorio.Conexao
-                If _repositorio.Conexao.State = 0 Then _repositorio.Conexao.Open()
+                If _repositorio.Conexao.State = ADODB.ObjectStateEnum.adStateClosed Then _repositorio.Conexao.Open()
                 For Each id In ids
                     Dim parcela As New ADODB.Recordset
                     parcela.CursorLocation = ADODB.CursorLocationEnum.adUseClient

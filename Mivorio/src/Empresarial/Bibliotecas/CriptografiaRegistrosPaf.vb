@@ -46,7 +46,7 @@ Namespace Mivorio.Empresarial
                     Loop
                 End Using
             Finally
-                If rs.State <> 0 Then rs.Close()
+                If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
             End Try
             Return alterados
         End Function

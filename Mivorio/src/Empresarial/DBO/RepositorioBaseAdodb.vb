@@ -45,7 +45,7 @@ Namespace Mivorio.Empresaria.DBO.Repositorios
 
         Private Function ConexaoAberta() As ADODB.Connection
             Dim cn = Conexao
-            If cn.State = 0 Then cn.Open()
+            If cn.State = ADODB.ObjectStateEnum.adStateClosed Then cn.Open()
             Return cn
         End Function
 
@@ -193,14 +193,14 @@ Namespace Mivorio.Empresaria.DBO.Repositorios
                 rs = CriarComando(sql, parametros).Execute()
             End If
             Try
-                If rs.State = 0 Then Return resultado
-                Dim nomes = Enumerable.Range(0, rs.Fields.Count).Select(Function(i) CStr(rs.Fields(i).Name)).ToArray()
+                If rs.State = ADODB.ObjectStateEnum.adStateClosed Then Return resultado
+                Dim nomes = Enumerable.Range(0, rs.Fields.Count).Select(Function(i) rs.Fields(i).Name).ToArray()
                 Do While Not rs.EOF AndAlso resultado.Count < maximo
                     resultado.Add(CType(Mapear(nomes, Enumerable.Range(0, nomes.Length).Select(Function(i) rs.Fields(i).Value).ToArray(), GetType(T)), T))
                     rs.MoveNext()
                 Loop
             Finally
-                If rs.State <> 0 Then rs.Close()
+                If rs.State <> ADODB.ObjectStateEnum.adStateClosed Then rs.Close()
             End Try
             Return resultado
         End Function

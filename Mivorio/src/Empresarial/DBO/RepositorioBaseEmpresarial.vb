@@ -40,7 +40,7 @@ Namespace Mivorio.Empresarial.DBO
                         Throw New ConfigurationErrorsException("A conexão ""Empresarial"" não foi configurada: faça o login no sistema.")
                     End If
                     If _instancia Is Nothing OrElse _instancia._stringConexao <> configuracao.ConnectionString Then
-                        If _instancia IsNot Nothing AndAlso _instancia._conexao.State <> 0 Then _instancia._conexao.Close()
+                        If _instancia IsNot Nothing AndAlso _instancia._conexao.State <> ADODB.ObjectStateEnum.adStateClosed Then _instancia._conexao.Close()
                         _instancia = New RepositorioBaseEmpresarial(configuracao.ConnectionString)
                     End If
                     Return _instancia
