@@ -318,8 +318,8 @@ SELECT setval(pg_get_serial_sequence('dbo.tbl_tipo_documentos', 'cd_tipodocument
 
 -- A note's future-stock and checked flags, buyer's presence and destination and its discount are 0
 -- and its NF-e type normal (1) unless set, as the billing note's (db/orcamentos.sql): a service
--- order's other note (frm_Ordem_Servico.22.vb, .23.vb) leaves them out, and the note window reads
--- them as Boolean and numbers (frm_Outras_Notas.8.vb Localizar, .19.vb Carrega_Totais_NF).
+-- order's other note (frm_Ordem_Servico.Gera_Nota_Entrada_Outras_NF.vb, .Gera_Nota_Devolucao_Outras_NF.vb) leaves them out, and the note window reads
+-- them as Boolean and numbers (frm_Outras_Notas.Localizar.vb Localizar, .Verifica_Itens_Totais_Cliente.vb Carrega_Totais_NF).
 ALTER TABLE TBL_NOTAS_EMITIDAS ALTER X_ESTOQUE_FUTURO SET DEFAULT false, ALTER X_CONFERIDO SET DEFAULT false,
   ALTER NR_IND_PRES SET DEFAULT 0, ALTER NR_DESTINO_OPERACAO SET DEFAULT 0, ALTER NR_TIPO_NFE SET DEFAULT 1, ALTER VL_DESCONTO SET DEFAULT 0;
 

@@ -610,7 +610,7 @@ CREATE TABLE TBL_EMPRESAS_FILIAIS (
   CD_HISTORICO_DEVOLUCAO integer,
   CD_HISTORICO_RECEITAS integer,
   -- SIGA files of frm_Exportar_Outros (005's Servico.Siga and Servico.EmpresaFilial): the branch's
-  -- technical manager (an entity) and SEAPA registration (NR_SEAPA, as frm_Exportar_Outros.13 names it).
+  -- technical manager (an entity) and SEAPA registration (NR_SEAPA, as frm_Exportar_Outros.Siga_e_ClaCereais names it).
   CD_RESPONSAVEL_TECNICO integer,
   CD_TABELA_PRECO integer,
   DS_FILIAL varchar,
@@ -8009,7 +8009,7 @@ CREATE VIEW SEL_PDV_CONFIGURACOES_FISCO_WEBSERVICE AS SELECT b.*,
 FROM TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE b;
 
 -- ---------------------------------------------------------------------------------------------
--- I-SIMP (ANP) export, 004's frm_Exportar_Outros.5: the control record and the movement sources
+-- I-SIMP (ANP) export, 004's frm_Exportar_Outros.Gerar_Arquivo_ISimp: the control record and the movement sources
 -- it reads, each with the columns its SQL names. The ANP registrations, installations, operation
 -- codes, masses and unit conversions have no table in this schema, so the sources are plain
 -- tables under the views' names, filled with the rows the export is to carry.
@@ -8144,7 +8144,7 @@ CREATE TABLE TMP_ISIMP (
 -- A material's additional data, with the I-SIMP unit conversion and mass the stock lines read.
 CREATE VIEW SEL_MATERIAIS_DADOS_ADICIONAIS AS SELECT b.* FROM TBL_MATERIAIS_DADOS_ADICIONAIS b;
 
--- Payment forms linked to a payment form (002's Procedures.19 reads, for each of the till's forms,
+-- Payment forms linked to a payment form (002's Procedures.Relatorio_DANFE_SATCFe reads, for each of the till's forms,
 -- the form linked to it and that form's name on the fiscal printer).
 CREATE TABLE TBL_FINANCEIRO_FORMAS_PAGAMENTO_VINCULADA (
   CD_FORMA_PAGAMENTO integer,
