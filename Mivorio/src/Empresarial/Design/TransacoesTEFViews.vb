@@ -85,7 +85,7 @@ Namespace Mivorio.Empresarial.Design.ViewModels.Faturamento.TransacoesTEF
             Dim cancelar = AdicionarBotao("Cancelar", 1, Sub() viewModel.Cancelar())
             Dim atualizar = Sub()
                                 lbl_Mensagem.Text = viewModel.Mensagem
-                                buscar.Visible = viewModel.VisibilidadeBotoesTransacao = 0
+                                buscar.Visible = viewModel.VisibilidadeBotoesTransacao = System.Windows.Visibility.Visible
                                 cancelar.Visible = buscar.Visible
                                 buscar.Enabled = viewModel.HabilitaCamposTransacao
                             End Sub
