@@ -116,13 +116,13 @@ Partial Public Class frm_Principal
         ' unset.
         Select Case Codigo_Modelo_Impressora
 
-            Case 1  'ECF
+            Case ModeloImpressora.Pririro  'ECF
                 _Cupom.DT_CUPOM_FISCAL = ImpressoraECF.Informacao.DataHoraUltimoDocumento
                 _Cupom.HR_CUPOM_FISCAL = ImpressoraECF.Informacao.DataHoraUltimoDocumento
                 _Cupom.NR_CUPOM_FISCAL = ImpressoraECF.Cupom.Numero
                 _Cupom.NR_CONTADOR_CUPOM_FISCAL = ImpressoraECF.Informacao.NumeroCuponsEmitidos
 
-            Case 3, 4, 5, 6, 7, 8, 10 'DARUMA/BEM/EP/DR700/SWEDA/DIEBOLD
+            Case ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb 'DARUMA/BEM/EP/DR700/SWEDA/DIEBOLD
 
                 _Cupom.DT_CUPOM_FISCAL = CDate(Format(CDate(DtHr_Ultimo_Cupom), "dd/MM/yyyy HH:mm:ss"))
                 _Cupom.HR_CUPOM_FISCAL = CDate(Format(CDate(DtHr_Ultimo_Cupom), "dd/MM/yyyy HH:mm:ss"))
@@ -131,7 +131,7 @@ Partial Public Class frm_Principal
                 _Cupom.NR_CONTADOR_CUPOM_FISCAL = CInt(Cupom_Emitidos)
 
             ' SAT/NFC-e has no printer number at this point, so number and counter are saved as 0.
-            Case 9, 11, 12     'SAT/NFCE
+            Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe     'SAT/NFCE
                 _Cupom.DT_CUPOM_FISCAL = jalneMex.Variaveis.Dt_Servidor
                 _Cupom.HR_CUPOM_FISCAL = jalneMex.Variaveis.Dt_Servidor
                 _Cupom.NR_CUPOM_FISCAL = 0
@@ -164,7 +164,7 @@ Partial Public Class frm_Principal
         st_PDV.Text = TalneTix.DBO.RepositorioBaseEmpresarial.ObterInstancia.Inserir(New Mivorio.Mapper.GeradorSql().GerarSqlInsercaoControles(_Cupom, "TBL_PDV"))
         st_Ultimo_Cupom.Text = "Últ. Cupom: " & _Cupom.NR_CUPOM_FISCAL
 
-        If Funcoes.Contains(Codigo_Modelo_Impressora, New Long() {9, 11, 12}) Then
+        If Funcoes.Contains(Codigo_Modelo_Impressora, New Long() {ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe}) Then
             X_Cupom_Aberto_NFCE_SAT = True
             st_NrDocumeto.Text = ""
         End If
@@ -184,7 +184,7 @@ Partial Public Class frm_Principal
 
             Select Case Codigo_Modelo_Impressora
 
-                Case 1 'ECF
+                Case ModeloImpressora.Pririro 'ECF
 
                     ' On low paper the method exits before barcode entry is enabled.
                     If ImpressoraECF.VerificarEstado.Status = Pririro.Fiscal.ECF.StatusImpressora.InfoStatus.PouoPapel Then
@@ -193,11 +193,11 @@ Partial Public Class frm_Principal
                     End If
 
 
-                Case 2, 5, 6 'SWEDA/EP/DR700
+                Case ModeloImpressora.Schalter, ModeloImpressora.Epson, ModeloImpressora.ElginX5 'SWEDA/EP/DR700
 
-                Case 3 'DARUMA
+                Case ModeloImpressora.Daruma 'DARUMA
 
-                Case 4 'BEM
+                Case ModeloImpressora.Urano 'BEM
 
             End Select
 

@@ -81,7 +81,7 @@ Partial Public Class frm_Principal
 
             ' Only models 1, 3 to 8 and 10 call printer drivers here, so only they check the
             ' printer configuration. Models 9, 11 and 12 skip it.
-            If Funcoes.Contains(Codigo_Modelo_Impressora, 1, 3, 4, 5, 6, 7, 8, 10) Then
+            If Funcoes.Contains(Codigo_Modelo_Impressora, ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb) Then
                 If Not Verifica_Configuracao_ECF() Then
                     Abrir_Cupom_Global = True
                     Exit Function
@@ -116,7 +116,7 @@ Partial Public Class frm_Principal
             ' display.
             Dim vCupomAberto As Boolean = False
 
-            If Funcoes.Contains(Codigo_Modelo_Impressora, 1, 3, 4, 5, 6, 7, 8, 10) Then
+            If Funcoes.Contains(Codigo_Modelo_Impressora, ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb) Then
                 st_Ultimo_Cupom.Text = "Últ. Cupom: "
 
             End If
@@ -153,16 +153,16 @@ Partial Public Class frm_Principal
                                 If Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade IsNot Nothing Then
 
                                     Select Case Codigo_Modelo_Impressora
-                                        Case 1
+                                        Case ModeloImpressora.Pririro
                                             Dim cliente As New Pririro.Fiscal.ECF.Cliente
                                             cliente.CpfCgc = Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade
                                             cliente.Endereco = Dados_Lancamento_Importar.Ds_Endereco_Entidade
                                             cliente.Nome = Dados_Lancamento_Importar.Ds_Nome_Entidade
                                             ImpressoraECF.Cupom.Abrir(cliente)
                                             cliente = Nothing
-                                        Case 3
+                                        Case ModeloImpressora.Daruma
                                             iRetorno = iCFAbrir_ECF_Daruma(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                                        Case 4, 8
+                                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                                             Call FiscNet_Limpa_Parametros()
                                             ' The address is cut to 80 characters. The remaining
                                             ' consumer parameters must be added before
@@ -172,16 +172,16 @@ Partial Public Class frm_Principal
                                             Call DLLG2_AdicionaParam(iRetorno_FiscNet, "IdConsumidor", Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, 7)
                                             Call DLLG2_AdicionaParam(iRetorno_FiscNet, "NomeConsumidor", Dados_Lancamento_Importar.Ds_Nome_Entidade, 7)
                                             Call DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreCupomFiscal")
-                                        Case 5
+                                        Case ModeloImpressora.Epson
                                             iRetorno = EPSON_Fiscal_Abrir_Cupom(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade, "", 2)
-                                        Case 6
+                                        Case ModeloImpressora.ElginX5
                                             iRetorno = Elgin_ECF.Elgin_AbreCupomMFD(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                                        Case 7
+                                        Case ModeloImpressora.Sweda
                                             iRetorno = ECF_ECF.ECF_AbreCupomMFD(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                                        Case 9, 11, 12
+                                        Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                             Call Montar_Caixa_Venda_Global()
                                             Call Montar_Cabecalho_Cupom_Global()
-                                        Case 10
+                                        Case ModeloImpressora.PririroUsb
                                             Call Pririro_ECF.Pririro_FI_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
 
                                             ' The customer fields are cut to 29, 30 and 80
@@ -203,23 +203,23 @@ Partial Public Class frm_Principal
                                 Else
 
                                     Select Case Codigo_Modelo_Impressora
-                                        Case 1
+                                        Case ModeloImpressora.Pririro
                                             ImpressoraECF.Cupom.Abrir()
-                                        Case 3
+                                        Case ModeloImpressora.Daruma
                                             iRetorno = iCFAbrirPadrao_ECF_Daruma()
-                                        Case 4, 8
+                                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                                             Call FiscNet_Limpa_Parametros()
                                             Call DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreCupomFiscal")
-                                        Case 5
+                                        Case ModeloImpressora.Epson
                                             iRetorno = EPSON_Fiscal_Abrir_Cupom("", "", "", "", 1)
-                                        Case 6
+                                        Case ModeloImpressora.ElginX5
                                             iRetorno = Elgin_ECF.Elgin_AbreCupom("")
-                                        Case 7
+                                        Case ModeloImpressora.Sweda
                                             iRetorno = ECF_ECF.ECF_AbreCupomMFD("", "", "")
-                                        Case 9, 11, 12
+                                        Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                             Call Montar_Caixa_Venda_Global()
                                             Call Montar_Cabecalho_Cupom_Global()
-                                        Case 10
+                                        Case ModeloImpressora.PririroUsb
                                             ' Without customer data, a 29-space string is passed
                                             ' to open the receipt.
                                             iRetorno = Pririro_ECF.Pririro_FI_AbreCupom(Space(29))
@@ -234,23 +234,23 @@ Partial Public Class frm_Principal
                             Else
 
                                 Select Case Codigo_Modelo_Impressora
-                                    Case 1
+                                    Case ModeloImpressora.Pririro
                                         ImpressoraECF.Cupom.Abrir()
-                                    Case 3
+                                    Case ModeloImpressora.Daruma
                                         iRetorno = iCFAbrirPadrao_ECF_Daruma()
-                                    Case 4, 8
+                                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                                         Call FiscNet_Limpa_Parametros()
                                         Call DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreCupomFiscal")
-                                    Case 5
+                                    Case ModeloImpressora.Epson
                                         iRetorno = EPSON_Fiscal_Abrir_Cupom("", "", "", "", 1)
-                                    Case 6
+                                    Case ModeloImpressora.ElginX5
                                         iRetorno = Elgin_ECF.Elgin_AbreCupom("")
-                                    Case 7
+                                    Case ModeloImpressora.Sweda
                                         iRetorno = ECF_ECF.ECF_AbreCupomMFD("", "", "")
-                                    Case 9, 11, 12
+                                    Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                         Call Montar_Caixa_Venda_Global()
                                         Call Montar_Cabecalho_Cupom_Global()
-                                    Case 10
+                                    Case ModeloImpressora.PririroUsb
                                         iRetorno = Pririro_ECF.Pririro_FI_AbreCupom(Space(29))
                                         If iRetorno <> 1 Then
                                             Call Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Abrir Cupom - Pririro_FI_AbreCupom", True)
@@ -272,31 +272,31 @@ Partial Public Class frm_Principal
                             Informou_Nr_CNPJ_Inicio_Venda_Cupom = Nr_CNPJ_Inicia_Venda_Cupom
 
                             Select Case Codigo_Modelo_Impressora
-                                Case 1
+                                Case ModeloImpressora.Pririro
                                     Dim cliente As New Pririro.Fiscal.ECF.Cliente
                                     cliente.CpfCgc = Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade
                                     cliente.Endereco = Dados_Lancamento_Importar.Ds_Endereco_Entidade
                                     cliente.Nome = Dados_Lancamento_Importar.Ds_Nome_Entidade
                                     ImpressoraECF.Cupom.Abrir(cliente)
                                     cliente = Nothing
-                                Case 3
+                                Case ModeloImpressora.Daruma
                                     iRetorno = iCFAbrir_ECF_Daruma(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                                Case 4, 8
+                                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                                     Call FiscNet_Limpa_Parametros()
                                     Call DLLG2_AdicionaParam(iRetorno_FiscNet, "EnderecoConsumidor", Mid(Dados_Lancamento_Importar.Ds_Endereco_Entidade, 1, 80), 7)
                                     Call DLLG2_AdicionaParam(iRetorno_FiscNet, "IdConsumidor", Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, 7)
                                     Call DLLG2_AdicionaParam(iRetorno_FiscNet, "NomeConsumidor", Dados_Lancamento_Importar.Ds_Nome_Entidade, 7)
                                     Call DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreCupomFiscal")
-                                Case 5
+                                Case ModeloImpressora.Epson
                                     iRetorno = EPSON_Fiscal_Abrir_Cupom(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade, "", 2)
-                                Case 6
+                                Case ModeloImpressora.ElginX5
                                     iRetorno = Elgin_ECF.Elgin_AbreCupomMFD(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                                Case 7
+                                Case ModeloImpressora.Sweda
                                     iRetorno = ECF_ECF.ECF_AbreCupomMFD(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                                Case 9, 11, 12
+                                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                     Call Montar_Caixa_Venda_Global()
                                     Call Montar_Cabecalho_Cupom_Global()
-                                Case 10
+                                Case ModeloImpressora.PririroUsb
                                     iRetorno = Pririro_ECF.Pririro_FI_AbreCupomMFD(Mid(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, 1, 29), Mid(Dados_Lancamento_Importar.Ds_Nome_Entidade, 1, 30), Mid(Dados_Lancamento_Importar.Ds_Endereco_Entidade, 1, 80))
                                     If iRetorno <> 1 Then
                                         Call Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Abrir Cupom - Pririro_FI_AbreCupom", True)
@@ -307,23 +307,23 @@ Partial Public Class frm_Principal
                         Else
 
                             Select Case Codigo_Modelo_Impressora
-                                Case 1
+                                Case ModeloImpressora.Pririro
                                     ImpressoraECF.Cupom.Abrir()
-                                Case 3
+                                Case ModeloImpressora.Daruma
                                     iRetorno = iCFAbrirPadrao_ECF_Daruma()
-                                Case 4, 8
+                                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                                     Call FiscNet_Limpa_Parametros()
                                     Call DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreCupomFiscal")
-                                Case 5
+                                Case ModeloImpressora.Epson
                                     iRetorno = EPSON_Fiscal_Abrir_Cupom("", "", "", "", 1)
-                                Case 6
+                                Case ModeloImpressora.ElginX5
                                     iRetorno = Elgin_ECF.Elgin_AbreCupom("")
-                                Case 7
+                                Case ModeloImpressora.Sweda
                                     iRetorno = ECF_ECF.ECF_AbreCupomMFD("", "", "")
-                                Case 9, 11, 12
+                                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                     Call Montar_Caixa_Venda_Global()
                                     Call Montar_Cabecalho_Cupom_Global()
-                                Case 10
+                                Case ModeloImpressora.PririroUsb
                                     iRetorno = Pririro_ECF.Pririro_FI_AbreCupom(Space(29))
                                     If iRetorno <> 1 Then
                                         Call Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Abrir Cupom - Pririro_FI_AbreCupom", True)
@@ -342,31 +342,31 @@ Partial Public Class frm_Principal
                         Informou_Nr_CNPJ_Inicio_Venda_Cupom = Nr_CNPJ_Inicia_Venda_Cupom
 
                         Select Case Codigo_Modelo_Impressora
-                            Case 1
+                            Case ModeloImpressora.Pririro
                                 Dim cliente As New Pririro.Fiscal.ECF.Cliente
                                 cliente.CpfCgc = Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade
                                 cliente.Endereco = Dados_Lancamento_Importar.Ds_Endereco_Entidade
                                 cliente.Nome = Dados_Lancamento_Importar.Ds_Nome_Entidade
                                 ImpressoraECF.Cupom.Abrir(cliente)
                                 cliente = Nothing
-                            Case 3
+                            Case ModeloImpressora.Daruma
                                 iRetorno = iCFAbrir_ECF_Daruma(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                            Case 4, 8
+                            Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                                 Call FiscNet_Limpa_Parametros()
                                 Call DLLG2_AdicionaParam(iRetorno_FiscNet, "EnderecoConsumidor", Mid(Dados_Lancamento_Importar.Ds_Endereco_Entidade, 1, 80), 7)
                                 Call DLLG2_AdicionaParam(iRetorno_FiscNet, "IdConsumidor", Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, 7)
                                 Call DLLG2_AdicionaParam(iRetorno_FiscNet, "NomeConsumidor", Dados_Lancamento_Importar.Ds_Nome_Entidade, 7)
                                 Call DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreCupomFiscal")
-                            Case 5
+                            Case ModeloImpressora.Epson
                                 iRetorno = EPSON_Fiscal_Abrir_Cupom(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade, "", 2)
-                            Case 6
+                            Case ModeloImpressora.ElginX5
                                 iRetorno = Elgin_ECF.Elgin_AbreCupomMFD(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                            Case 7
+                            Case ModeloImpressora.Sweda
                                 iRetorno = ECF_ECF.ECF_AbreCupomMFD(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                            Case 9, 11, 12
+                            Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                 Call Montar_Caixa_Venda_Global()
                                 Call Montar_Cabecalho_Cupom_Global()
-                            Case 10
+                            Case ModeloImpressora.PririroUsb
                                 iRetorno = Pririro_ECF.Pririro_FI_AbreCupomMFD(Mid(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, 1, 29), Mid(Dados_Lancamento_Importar.Ds_Nome_Entidade, 1, 30), Mid(Dados_Lancamento_Importar.Ds_Endereco_Entidade, 1, 80))
                                 If iRetorno <> 1 Then
                                     Call Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Abrir Cupom - Pririro_FI_AbreCupom", True)
@@ -395,28 +395,28 @@ Partial Public Class frm_Principal
                                 Informou_Nr_CNPJ_Inicio_Venda_Cupom = Nr_CNPJ_Inicia_Venda_Cupom
 
                                 Select Case Codigo_Modelo_Impressora
-                                    Case 1
+                                    Case ModeloImpressora.Pririro
                                         Dim cliente As New Pririro.Fiscal.ECF.Cliente
                                         cliente.CpfCgc = Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade
                                         cliente.Endereco = Dados_Lancamento_Importar.Ds_Endereco_Entidade
                                         cliente.Nome = Dados_Lancamento_Importar.Ds_Nome_Entidade
                                         ImpressoraECF.Cupom.Abrir(cliente)
                                         cliente = Nothing
-                                    Case 3
+                                    Case ModeloImpressora.Daruma
                                         iRetorno = iCFAbrir_ECF_Daruma(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                                    Case 4, 8
+                                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                                         Call FiscNet_Limpa_Parametros()
                                         Call DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreCupomFiscal")
-                                    Case 5
+                                    Case ModeloImpressora.Epson
                                         iRetorno = EPSON_Fiscal_Abrir_Cupom(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade, "", 2)
-                                    Case 6
+                                    Case ModeloImpressora.ElginX5
                                         iRetorno = Elgin_ECF.Elgin_AbreCupomMFD(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                                    Case 7
+                                    Case ModeloImpressora.Sweda
                                         iRetorno = ECF_ECF.ECF_AbreCupomMFD(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, Dados_Lancamento_Importar.Ds_Nome_Entidade, Dados_Lancamento_Importar.Ds_Endereco_Entidade)
-                                    Case 9, 11, 12
+                                    Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                         Call Montar_Caixa_Venda_Global()
                                         Call Montar_Cabecalho_Cupom_Global()
-                                    Case 10
+                                    Case ModeloImpressora.PririroUsb
                                         Dim sObservacao As String = Mid(Dados_Lancamento_Importar.Nr_CPFCNPJ_Entidade, 1, 29)
                                         Dim sNomeCliente As String = Mid(Dados_Lancamento_Importar.Ds_Nome_Entidade, 1, 30)
                                         Dim sEnderecoCliente As String = Mid(Dados_Lancamento_Importar.Ds_Endereco_Entidade, 1, 80)
@@ -430,7 +430,7 @@ Partial Public Class frm_Principal
 
                                 ' For these models the customer name in the import data is
                                 ' replaced with the name shown on lbl_Cliente.
-                                If Funcoes.Contains(Codigo_Modelo_Impressora, 9, 11, 12) Then
+                                If Funcoes.Contains(Codigo_Modelo_Impressora, ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe) Then
                                     Dados_Lancamento_Importar.Ds_Nome_Entidade = lbl_Cliente.Text
                                 End If
 
@@ -438,23 +438,23 @@ Partial Public Class frm_Principal
                             Else
 
                                 Select Case Codigo_Modelo_Impressora
-                                    Case 1
+                                    Case ModeloImpressora.Pririro
                                         ImpressoraECF.Cupom.Abrir()
-                                    Case 3
+                                    Case ModeloImpressora.Daruma
                                         iRetorno = iCFAbrirPadrao_ECF_Daruma()
-                                    Case 4, 8
+                                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                                         Call FiscNet_Limpa_Parametros()
                                         Call DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreCupomFiscal")
-                                    Case 5
+                                    Case ModeloImpressora.Epson
                                         iRetorno = EPSON_Fiscal_Abrir_Cupom("", "", "", "", 1)
-                                    Case 6
+                                    Case ModeloImpressora.ElginX5
                                         iRetorno = Elgin_ECF.Elgin_AbreCupom("")
-                                    Case 7
+                                    Case ModeloImpressora.Sweda
                                         iRetorno = ECF_ECF.ECF_AbreCupomMFD("", "", "")
-                                    Case 9, 11, 12
+                                    Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                         Call Montar_Caixa_Venda_Global()
                                         Call Montar_Cabecalho_Cupom_Global()
-                                    Case 10
+                                    Case ModeloImpressora.PririroUsb
                                         iRetorno = Pririro_ECF.Pririro_FI_AbreCupom(Space(29))
                                         If iRetorno <> 1 Then
                                             Call Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Abrir Cupom - Pririro_FI_AbreCupom", True)
@@ -467,26 +467,26 @@ Partial Public Class frm_Principal
                         Else
 
                             Select Case Codigo_Modelo_Impressora
-                                Case 1
+                                Case ModeloImpressora.Pririro
                                     ImpressoraECF.Cupom.Abrir()
-                                Case 3
+                                Case ModeloImpressora.Daruma
                                     iRetorno = iCFAbrirPadrao_ECF_Daruma()
-                                Case 4, 8
+                                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                                     Call FiscNet_Limpa_Parametros()
                                     Call DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreCupomFiscal")
-                                Case 5
+                                Case ModeloImpressora.Epson
                                     iRetorno = EPSON_Fiscal_Abrir_Cupom("", "", "", "", 1)
-                                Case 6
+                                Case ModeloImpressora.ElginX5
                                     iRetorno = Elgin_ECF.Elgin_AbreCupom("")
-                                Case 7
+                                Case ModeloImpressora.Sweda
                                     iRetorno = ECF_ECF.ECF_AbreCupomMFD("", "", "")
-                                Case 9, 11, 12
+                                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                     ' The start-of-sale CPF flag is cleared again before the
                                     ' header is built without a customer.
                                     X_Informou_Nr_CNPJ_Inicio_Venda_Cupom = False
                                     Call Montar_Caixa_Venda_Global()
                                     Call Montar_Cabecalho_Cupom_Global()
-                                Case 10
+                                Case ModeloImpressora.PririroUsb
                                     iRetorno = Pririro_ECF.Pririro_FI_AbreCupom(Space(29))
                                     If iRetorno <> 1 Then
                                         Call Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Abrir Cupom - Pririro_FI_AbreCupom", True)
@@ -501,24 +501,24 @@ Partial Public Class frm_Principal
                     ' This branch runs when the CPF prompt is disabled or a pre-sale is being
                     ' cancelled. The receipt always opens without customer data.
                     Select Case Codigo_Modelo_Impressora
-                        Case 1
+                        Case ModeloImpressora.Pririro
                             ImpressoraECF.Cupom.Abrir()
-                        Case 3
+                        Case ModeloImpressora.Daruma
                             iRetorno = iCFAbrirPadrao_ECF_Daruma()
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             Call FiscNet_Limpa_Parametros()
                             Call DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreCupomFiscal")
-                        Case 5
+                        Case ModeloImpressora.Epson
                             iRetorno = EPSON_Fiscal_Abrir_Cupom("", "", "", "", 1)
-                        Case 6
+                        Case ModeloImpressora.ElginX5
                             iRetorno = Elgin_ECF.Elgin_AbreCupom("")
-                        Case 7
+                        Case ModeloImpressora.Sweda
                             iRetorno = ECF_ECF.ECF_AbreCupomMFD("", "", "")
-                        Case 9, 11, 12
+                        Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                             X_Informou_Nr_CNPJ_Inicio_Venda_Cupom = False
                             Call Montar_Caixa_Venda_Global()
                             Call Montar_Cabecalho_Cupom_Global()
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             iRetorno = Pririro_ECF.Pririro_FI_AbreCupom(Space(29))
                             If iRetorno <> 1 Then
                                 Call Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Abrir Cupom - Pririro_FI_AbreCupom", True)
@@ -543,7 +543,7 @@ Partial Public Class frm_Principal
             ' Hardware models build the sale box and header only after the device has opened the
             ' receipt. Models 9, 11 and 12 already built them inside the opening branches, so they
             ' are excluded to avoid building them twice.
-            If Funcoes.Contains(Codigo_Modelo_Impressora, 1, 3, 4, 5, 6, 7, 8, 10) Then
+            If Funcoes.Contains(Codigo_Modelo_Impressora, ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb) Then
 
                 Call Montar_Caixa_Venda_Global()
                 Call Montar_Cabecalho_Cupom_Global()
@@ -568,7 +568,7 @@ Partial Public Class frm_Principal
 
             Select Case Codigo_Modelo_Impressora
 
-                Case 1
+                Case ModeloImpressora.Pririro
                     If ImpressoraECF.Cupom.Status.Aberto Then
 
                         If Trim(Nr_Fabricacao) = "" Then
@@ -591,7 +591,7 @@ Partial Public Class frm_Principal
                     ' The receipt number is read even when the status shows no open receipt.
                     vContadorCupom = ImpressoraECF.Cupom.Numero
 
-                Case 3 'DARUMA
+                Case ModeloImpressora.Daruma 'DARUMA
 
                     If iRetorno <> 1 Then
                         Dados_Lancamento_Importar = New Dados_Importar_Cupom
@@ -696,7 +696,7 @@ Partial Public Class frm_Principal
 ' statement of the Case 3 block, so jumping here ends the Select. The Case 4, 8 code below is not
 ' run.
 Grava_Demais_Documentos:
-                Case 4, 8 'URANO
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'URANO
 
                     Dim sRetorno As String = String.Empty
                     Dim dt_Ultimo_Doc, hr_Ultimo_Doc As String
@@ -785,7 +785,7 @@ Grava_Demais_Documentos:
 ' The GoTo in the Urano branch lands here when no document is open. Being the last statement of
 ' the Case 4, 8 block, it ends the Select without running the Epson code.
 Grava_Demais_Documentos_Urano:
-                Case 5 'EPSON
+                Case ModeloImpressora.Epson 'EPSON
                     Dim sRetorno As String
 
                     sRetorno = String.Empty
@@ -900,7 +900,7 @@ Grava_Demais_Documentos_Urano:
 ' The GoTo lands here after the Epson header data has been read. It ends the Select, so the Elgin
 ' code below is not run.
 Grava_Demais_Documentos_Epson:
-                Case 6 'ELGIN MFD
+                Case ModeloImpressora.ElginX5 'ELGIN MFD
 
                     ' The serial number and GT are blanked before the checks below, so for Elgin
                     ' both are always re-read from the device. Any value cached from an earlier
@@ -976,7 +976,7 @@ Grava_Demais_Documentos_Epson:
 
                     End If
 
-                Case 7 'SWEDA MFD
+                Case ModeloImpressora.Sweda 'SWEDA MFD
 
                     ' As with Elgin, the serial number and GT are blanked here, so Sweda always
                     ' re-reads them from the device instead of reusing cached values.
@@ -1056,7 +1056,7 @@ Grava_Demais_Documentos_Epson:
 
                 ' These models read nothing from a device. The serial number and GT default to "0"
                 ' so the header still has values.
-                Case 9, 11, 12
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
 
                     If Trim(Nr_Fabricacao) = "" Then
                         Nr_Fabricacao = Trim("0")
@@ -1086,7 +1086,7 @@ Grava_Demais_Documentos_Epson:
 ' This label closes the Case 9, 11, 12 block, so reaching it ends the Select. The Pririro status
 ' query below belongs to Case 10 only.
 Grava_Demais_Documentos_Pririro_Gerador:
-                Case 10 'PRIRIRO
+                Case ModeloImpressora.PririroUsb 'PRIRIRO
 
                     'CUPOM ABERTO
                     iRetorno = Pririro_ECF.Pririro_FI_FlagsFiscais(iInfo)
@@ -1100,7 +1100,7 @@ Grava_Demais_Documentos_Pririro_Gerador:
 
             End Select
 
-            If Not Funcoes.Contains(Codigo_Modelo_Impressora, 9, 11, 12) Then
+            If Not Funcoes.Contains(Codigo_Modelo_Impressora, ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe) Then
                 ' The counter text must convert to an integer. If the conversion fails, the
                 ' exception goes to the outer Catch, which returns False before the header is
                 ' recorded. Models 9, 11 and 12 are excluded because vContadorCupom is never
@@ -1117,9 +1117,9 @@ Grava_Demais_Documentos_Pririro_Gerador:
 
                     ' For models 9, 11 and 12 the last-receipt display gets 0. Model 1 reads the
                     ' number straight from the printer instead of using the string read earlier.
-                    vContadorCupom = If(Funcoes.Contains(Codigo_Modelo_Impressora, 9, 11, 12), 0, vContadorCupom)
+                    vContadorCupom = If(Funcoes.Contains(Codigo_Modelo_Impressora, ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe), 0, vContadorCupom)
 
-                    Ultimo_Cupom(True, If(Codigo_Modelo_Impressora = 1, ImpressoraECF.Cupom.Numero, vContadorCupom))
+                    Ultimo_Cupom(True, If(Codigo_Modelo_Impressora = ModeloImpressora.Pririro, ImpressoraECF.Cupom.Numero, vContadorCupom))
                 Catch ex As Exception
                     ' If recording the header fails, the receipt just opened is cancelled, so the
                     ' printer is not left with an open receipt that has no header record.

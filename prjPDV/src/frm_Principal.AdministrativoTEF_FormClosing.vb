@@ -77,7 +77,7 @@ Partial Public Class frm_Principal
 
                 ' The request is sent only for the printer models listed.
                 Select Case Codigo_Modelo_Impressora
-                    Case 1, 3, 4, 5, 6, 7, 8, 10
+                    Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                         retorno = ImpressoraECF.TEF.EnviarSolicitacao(solicitacao)
                 End Select
 
@@ -134,7 +134,7 @@ Partial Public Class frm_Principal
             Me.lbl_Produto.Text = "Aguarde... Voltando Para Frente De Caixa."
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 9
+                Case ModeloImpressora.Nfce
                     Me.mnu_Fiscal_LeituraX.Visible = False
                     Me.mnu_Fiscal_Arq_AC_1704.Visible = False
                     Me.mnu_Fiscal_LMF.Visible = False
@@ -171,7 +171,7 @@ Partial Public Class frm_Principal
                     Me.cr_DemaisFuncoes.Visible = False
                 ' Models 11 and 12 also hide the NFe registration menus and PafNfceSc, which model
                 ' 9 leaves untouched.
-                Case 11, 12
+                Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     Me.mnu_Fiscal_Registros_PafNfceSc.Visible = False
                     Me.mnu_Fiscal_LeituraX.Visible = False
                     Me.mnu_Fiscal_Arq_AC_1704.Visible = False
@@ -240,30 +240,30 @@ Partial Public Class frm_Principal
                 Else
                     ' Models 1, 3, 9, 11 and 12 have no port to close here.
                     Select Case Codigo_Modelo_Impressora
-                        Case 4, 8 'FISCNET
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'FISCNET
                             ' FiscNet clears its parameters before ending the driver, then checks
                             ' the driver's return code.
                             FiscNet_Limpa_Parametros()
                             DLLG2_EncerraDriver(CInt(iRetorno_FiscNet))
                             FiscNet_Verifica_iRetorno_Impressora("Fechando Sistema - DLLG2_IniciaDriver", True)
-                        Case 5 'EPSON
+                        Case ModeloImpressora.Epson 'EPSON
                             iRetorno = EPSON_Serial_Fechar_Porta()
                             ' Epson routines report success as 0. Elgin, Sweda and Pririro below
                             ' report success as 1.
                             If iRetorno <> 0 Then
                                 Epson_Verifica_iRetorno_Impressora("Fechando Sistema - EPSON_Serial_Fechar_Porta")
                             End If
-                        Case 6 'ELGIN
+                        Case ModeloImpressora.ElginX5 'ELGIN
                             iRetorno = Elgin_FechaPortaSerial()
                             If iRetorno <> 1 Then
                                 Elgin_Verifica_iRetorno_Impressora("Fechando Sistema - Elgin_FechaPortaSerial")
                             End If
-                        Case 7 'SWEDA
+                        Case ModeloImpressora.Sweda 'SWEDA
                             iRetorno = ECF_FechaPortaSerial()
                             If iRetorno <> 1 Then
                                 Sweda_Verifica_iRetorno_Impressora("Fechando Sistema - ECF_FechaPortaSerial")
                             End If
-                        Case 10 'PRIRIRO
+                        Case ModeloImpressora.PririroUsb 'PRIRIRO
                             iRetorno = Pririro_FI_FechaPortaSerial()
                             If iRetorno <> 1 Then
                                 Pririro_Verifica_iRetorno_Impressora("Fechando Sistema - Pririro_FI_FechaPortaSerial", False)
@@ -298,7 +298,7 @@ Partial Public Class frm_Principal
                         Me.lbl_Produto.Text = "Aguarde... Verificando Estado da Impressora."
 
                         Select Case Codigo_Modelo_Impressora
-                            Case 1
+                            Case ModeloImpressora.Pririro
                                 Try
                                     If ImpressoraECF.VerificarEstado().CupomFiscalAberto Then
                                         MsgBox("CUPOM FISCAL ABERTO! FINALIZE OU CANCELE O CUPOM.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
@@ -309,7 +309,7 @@ Partial Public Class frm_Principal
                                 Catch ex As Exception
 
                                 End Try
-                            Case 3 'DARUMA
+                            Case ModeloImpressora.Daruma 'DARUMA
                                 ' The two-character buffer is allocated before the call so the
                                 ' Daruma routine has room to write the state into it.
                                 Dim X_Estado As String = Space(2)
@@ -330,7 +330,7 @@ Partial Public Class frm_Principal
                                 Else
                                     e.Cancel = False
                                 End If
-                            Case 4, 8 'FISCNET
+                            Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'FISCNET
                                 Dim X_Retorno As String = String.Empty
 
                                 If Not FiscNet_Obtem_Retornos(X_Retorno, "Fechando Sistema", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) Then
@@ -345,7 +345,7 @@ Partial Public Class frm_Principal
                                 Else
                                     e.Cancel = False
                                 End If
-                            Case 5 'EPSON
+                            Case ModeloImpressora.Epson 'EPSON
                                 ' The state buffer is 56 characters, but only its first two
                                 ' characters are tested below.
                                 Dim X_Estado As String = Space(56)
@@ -361,7 +361,7 @@ Partial Public Class frm_Principal
                                 Else
                                     e.Cancel = False
                                 End If
-                            Case 6 'ELGIN
+                            Case ModeloImpressora.ElginX5 'ELGIN
                                 iRetorno = Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                                 If iRetorno <> 1 Then
                                     If Elgin_Verifica_iRetorno_Impressora("Fechando Sistema - Elgin_VerificaEstadoImpressoraMFD") = False Then
@@ -377,7 +377,7 @@ Partial Public Class frm_Principal
                                 Else
                                     e.Cancel = False
                                 End If
-                            Case 7 'SWEDA
+                            Case ModeloImpressora.Sweda 'SWEDA
                                 iRetorno = ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                                 If iRetorno <> 1 Then
                                     If Sweda_Verifica_iRetorno_Impressora("Fechando Sistema - ECF_VerificaEstadoImpressoraMFD") = False Then
@@ -393,7 +393,7 @@ Partial Public Class frm_Principal
                                     e.Cancel = False
                                 End If
 
-                            Case 9, 11, 12
+                            Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                 If Variaveis.X_Cupom_Aberto_NFCE_SAT Then
                                     MsgBox("CUPOM FISCAL ABERTO! FINALIZE OU CANCELE O CUPOM", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                                     e.Cancel = True
@@ -407,7 +407,7 @@ Partial Public Class frm_Principal
                                     End If
                                 End If
 
-                            Case 10
+                            Case ModeloImpressora.PririroUsb
                                 iRetorno = Pririro_FI_FlagsFiscais(X_iEstado)
                                 If iRetorno <> 1 Then
                                     Pririro_Verifica_iRetorno_Impressora("Fechando Sistema - Pririro_FI_FlagsFiscais", False)

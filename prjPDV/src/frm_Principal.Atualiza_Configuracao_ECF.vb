@@ -39,7 +39,7 @@ Tentar:
             ' Recuperar informações 
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     Variaveis.Nr_Fabricacao = Variaveis.ImpressoraECF.Informacao.NumeroSerie
                     ' A serial of "EMULADOR" stores a grand total of 0 and skips asking the
                     ' printer for it.
@@ -49,7 +49,7 @@ Tentar:
                     End If
                     Vl_GT = Variaveis.ImpressoraECF.Informacao.GrandeTotal
 
-                Case 3
+                Case ModeloImpressora.Daruma
 
                     ' The serial is read into a 21-space string, and Trim removes any padding left
                     ' in it.
@@ -75,7 +75,7 @@ Tentar:
 
                     bResp = vbNullString
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     Urano_ECF.FiscNet_Obtem_Retornos(Variaveis.Nr_Fabricacao, "Atualiza Configuracao ECF", "LeTexto", "NomeTexto", "NumeroSerieECF", 7, True)
                     If Trim(Variaveis.Nr_Fabricacao) = "EMULADOR" Then
                         Vl_GT = 0
@@ -84,7 +84,7 @@ Tentar:
 
                     Vl_GT = ""
                     Urano_ECF.FiscNet_Obtem_Retornos(Vl_GT, "Atualiza Configuracao ECF", "LeMoeda", "NomeDadoMonetario", "GT", 7, True)
-                Case 5
+                Case ModeloImpressora.Epson
                     Dim Retorno As String = Space(108)
                     Variaveis.iRetorno = EPSON_Obter_Dados_Impressora(Retorno)
                     If Not Variaveis.iRetorno = 0 Then
@@ -106,7 +106,7 @@ Tentar:
 
                     Retorno = vbNullString
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     ' The serial is read into a 20-space string, so it may keep trailing padding.
                     Variaveis.Nr_Fabricacao = Space(20)
                     Variaveis.iRetorno = Elgin_NumeroSerie(Variaveis.Nr_Fabricacao)
@@ -125,7 +125,7 @@ Tentar:
                         Elgin_Verifica_iRetorno_Impressora("Atualiza Configuracao ECF - Elgin_GrandeTotal")
                     End If
 
-                Case 7
+                Case ModeloImpressora.Sweda
                     Variaveis.Nr_Fabricacao = Space(20)
                     Variaveis.iRetorno = ECF_NumeroSerieMFD(Variaveis.Nr_Fabricacao)
                     If Not Variaveis.iRetorno = 1 Then
@@ -143,7 +143,7 @@ Tentar:
                         Sweda_Verifica_iRetorno_Impressora("Atualiza Configuracao ECF - ECF_GrandeTotal")
                     End If
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Variaveis.Nr_Fabricacao = Space(20)
                     Variaveis.iRetorno = Pririro_FI_NumeroSerieMFD(Variaveis.Nr_Fabricacao)
                     If Not Variaveis.iRetorno = 1 Then

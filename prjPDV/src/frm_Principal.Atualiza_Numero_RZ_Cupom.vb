@@ -35,10 +35,10 @@ Partial Public Class frm_Principal
             lbl_Produto.Text = "Aguarde... Buscando Número Da Redução Z Dos Lançamentos"
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     Numero_Reducao_Z = Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao.NumeroCupomReducao
                     Data_Movimento_RZ = Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao.DataMovimento
-                Case 3
+                Case ModeloImpressora.Daruma
                     'Impressora Daruma
                     DadosECF = Space(8)
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.rRetornarInformacao_ECF_Daruma(70, DadosECF)
@@ -59,7 +59,7 @@ Partial Public Class frm_Principal
                     Data_Movimento_RZ = Mid(Dados(0), 1, 2) & "/" & Mid(Dados(0), 3, 2) & "/" & Mid(Dados(0), 5, 4)
                     Data_Movimento_RZ = Format(CDate(Data_Movimento_RZ), "dd/MM/yyyy")
                 ' Both model codes share the same library path.
-                Case 8, 4
+                Case ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.Urano
                     Impressora_Buffer = ""
                     'Chama funcao generica para retornar informacoes sobre a impressora.
                     If Urano_ECF.FiscNet_Obtem_Retornos(Impressora_Buffer,
@@ -93,7 +93,7 @@ Partial Public Class frm_Principal
                     ' The report number comes from a second read of the COO integer, not from the
                     ' report text.
                     Numero_Reducao_Z = Impressora_Buffer_Milenium
-                Case 5
+                Case ModeloImpressora.Epson
                     'Impressora Epson
                     DadosECF = Space(1167)
                     Variaveis.iRetorno = Epson_ECF.EPSON_Obter_Dados_Ultima_RZ(DadosECF)
@@ -107,7 +107,7 @@ Partial Public Class frm_Principal
                     ' buffer. The report number takes characters 21 to 26.
                     Data_Movimento_RZ = Mid(DadosECF, 1160, 2) & "/" & Mid(DadosECF, 1162, 2) & "/" & Mid(DadosECF, 1164, 4)
                     Data_Movimento_RZ = Format(CDate(Data_Movimento_RZ), "dd/MM/yyyy")
-                Case 6
+                Case ModeloImpressora.ElginX5
                     'Impressora Elgin
                     DadosECF = Space(631)
                     Variaveis.iRetorno = Elgin_ECF.Elgin_DadosUltimaReducao(DadosECF)
@@ -121,7 +121,7 @@ Partial Public Class frm_Principal
                     ' digits. Field 10 is the report number.
                     Data_Movimento_RZ = Mid(Dados(13), 1, 2) & "/" & Mid(Dados(13), 3, 2) & "/" & Mid(Dados(13), 5, 2)
                     Data_Movimento_RZ = Format(CDate(Data_Movimento_RZ), "dd/MM/yyyy")
-                Case 7
+                Case ModeloImpressora.Sweda
                     'Impressora Sweda
                     DadosECF = Space(631)
                     Variaveis.iRetorno = ECF_ECF.ECF_DadosUltimaReducao(DadosECF)
@@ -133,9 +133,9 @@ Partial Public Class frm_Principal
                     Numero_Reducao_Z = Dados(10)
                     Data_Movimento_RZ = Mid(Dados(13), 1, 2) & "/" & Mid(Dados(13), 3, 2) & "/" & Mid(Dados(13), 5, 2)
                     Data_Movimento_RZ = Format(CDate(Data_Movimento_RZ), "dd/MM/yyyy")
-                Case 9
+                Case ModeloImpressora.Nfce
                     'Equação Fiscal
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     'Impressora Pririro MP25 MFD
                     Impressora_Dados_DadosUltimaRZ_Dataregis = Space(1279)
                     Variaveis.iRetorno = Pririro_ECF.Pririro_FI_DadosUltimaReducaoMFD(Impressora_Dados_DadosUltimaRZ_Dataregis)

@@ -32,22 +32,22 @@ Partial Public Class frm_Principal
             Dim sComando_SQL As String = String.Empty
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 '---SWEDA - IF 2000 FI - II
+                Case ModeloImpressora.Pririro '---SWEDA - IF 2000 FI - II
                     sNr_Coo = Space(6)
                     ' Each model fills a space-padded buffer with the current COO. Every model
                     ' except 10 uses a 6-character buffer, and the DLL call overwrites that
                     ' padding.
                     sNr_Coo = Variaveis.ImpressoraECF.Informacao.NumeroCupom
-                Case 3 '---DARUMA TECNOLOGIA FISCAL
+                Case ModeloImpressora.Daruma '---DARUMA TECNOLOGIA FISCAL
                     sNr_Coo = Space(6)
                     Variaveis.iRetorno = rRetornarInformacao_ECF_Daruma(26, sNr_Coo)
                     If Variaveis.iRetorno <> 1 Then
                         Call DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                     End If
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     MsgBox("FUNÇÃO NÃO DISPONÍVEL PARA ESTE MODELO DE ECF!", 48, My.Application.Info.Title)
                     Exit Sub
-                Case 5 ' EPSON
+                Case ModeloImpressora.Epson ' EPSON
                     Dim Epson As String
                     Epson = Space(84)
                     sNr_Coo = Space(6)
@@ -58,22 +58,22 @@ Partial Public Class frm_Principal
                     If Variaveis.iRetorno <> 1 Then
                         Call Epson_Verifica_iRetorno_Impressora("Grava Demais Documentos - EPSON_Obter_Contadores")
                     End If
-                Case 6
+                Case ModeloImpressora.ElginX5
                     sNr_Coo = Space(6)
                     Variaveis.iRetorno = Elgin_NumeroCupom(sNr_Coo)
                     If Variaveis.iRetorno <> 1 Then
                         Call Elgin_Verifica_iRetorno_Impressora("Grava Demais Documentos - Elgin_NumeroCupom")
                     End If
-                Case 7
+                Case ModeloImpressora.Sweda
                     sNr_Coo = Space(6)
                     Variaveis.iRetorno = ECF_RetornaCOO(sNr_Coo)
                     If Variaveis.iRetorno <> 1 Then
                         Call Sweda_Verifica_iRetorno_Impressora("Grava Demais Documentos - ECF_RetornaCOO")
                     End If
-                Case 9
+                Case ModeloImpressora.Nfce
                     MsgBox("FUNÇÃO NÃO DISPONÍVEL!", 48, My.Application.Info.Title)
                     Exit Sub
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     sNr_Coo = Space(7)
                     Variaveis.iRetorno = Pririro_FI_NumeroCupom(sNr_Coo)
                     If Variaveis.iRetorno <> 1 Then
@@ -83,7 +83,7 @@ Partial Public Class frm_Principal
                     ' "0001234" becomes "1234". A non-numeric buffer throws here and ends in
                     ' Trata_Erros.
                     sNr_Coo = CInt(sNr_Coo)
-                Case 11, 12
+                Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     MsgBox("FUNÇÃO NÃO DISPONÍVEL!", 48, My.Application.Info.Title)
                     Exit Sub
             End Select
@@ -158,7 +158,7 @@ Partial Public Class frm_Principal
             End If
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 '---SWEDA - IF 2000 FI - II
+                Case ModeloImpressora.Pririro '---SWEDA - IF 2000 FI - II
                     ' If a fiscal coupon is still open, the method leaves silently with no message
                     ' and nothing recorded.
                     If Variaveis.ImpressoraECF.VerificarEstado().CupomFiscalAberto Then
@@ -169,20 +169,20 @@ Partial Public Class frm_Principal
                     End If
 
                     Variaveis.iRetorno = Pririro_FI_CancelaRecebimentoNaoFiscalMFD("", "", "")
-                Case 3 '---DARUMA TECNOLOGIA FISCAL
+                Case ModeloImpressora.Daruma '---DARUMA TECNOLOGIA FISCAL
                     Variaveis.iRetorno = iCNFCancelar_ECF_Daruma()
                     If Variaveis.iRetorno <> 1 Then
                         Call DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                         Exit Sub
                     End If
-                Case 5 ' EPSON
+                Case ModeloImpressora.Epson ' EPSON
                     Variaveis.iRetorno = EPSON_NaoFiscal_Cancelar_Comprovante()
                     ' Epson signals success with 0, while the other models use 1.
                     If Variaveis.iRetorno <> 0 Then
                         Call Epson_Verifica_iRetorno_Impressora("Cancela Recebimento Nao Fiscal - EPSON_NaoFiscal_Cancelar_Comprovante")
                         Exit Sub
                     End If
-                Case 6
+                Case ModeloImpressora.ElginX5
                     Variaveis.iRetorno = Elgin_CancelaRecebimentoNaoFiscalMFD("", "", "")
                     If Variaveis.iRetorno <> 1 Then
                         ' Execution stops only when the verifier returns False. Otherwise the
@@ -191,14 +191,14 @@ Partial Public Class frm_Principal
                             Exit Sub
                         End If
                     End If
-                Case 7
+                Case ModeloImpressora.Sweda
                     Variaveis.iRetorno = ECF_CancelaRecebimentoNaoFiscalMFD("", "", "")
                     If Variaveis.iRetorno <> 1 Then
                         If Not Sweda_Verifica_iRetorno_Impressora("Cancela Recebimento Nao Fiscal - ECF_CancelaRecebimentoNaoFiscalMFD") Then
                             Exit Sub
                         End If
                     End If
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Variaveis.iRetorno = Pririro_FI_CancelaRecebimentoNaoFiscalMFD("", "", "")
                     If Variaveis.iRetorno <> 1 Then
                         If Not Pririro_Verifica_iRetorno_Impressora("Cancela Recebimento Nao Fiscal - Pririro_FI_CancelaRecebimentoNaoFiscalMFD", False) Then
@@ -280,9 +280,9 @@ Partial Public Class frm_Principal
 
         Try
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 '---SWEDA - IF 2000 FI - II
+                Case ModeloImpressora.Pririro '---SWEDA - IF 2000 FI - II
                     Dt_Atual_Hora_ECF = Variaveis.ImpressoraECF.Informacao.DataHoraAtual
-                Case 3 '---DARUMA TECNOLOGIA FISCAL
+                Case ModeloImpressora.Daruma '---DARUMA TECNOLOGIA FISCAL
                     Data = Space(8)
                     Hora = Space(6)
                     Variaveis.iRetorno = rDataHoraImpressora_ECF_Daruma(Data, Hora)
@@ -293,9 +293,9 @@ Partial Public Class frm_Principal
                     ' year, so the result reads dd/MM/yy HH:mm:ss. A time of "143005" becomes
                     ' "14:30:05".
                     Dt_Atual_Hora_ECF = Mid(Data, 1, 2) & "/" & Mid(Data, 3, 2) & "/" & Mid(Data, 7, 2) & " " & Mid(Hora, 1, 2) & ":" & Mid(Hora, 3, 2) & ":" & Mid(Hora, 5, 2)
-                Case 4
+                Case ModeloImpressora.Urano
                     Dt_Atual_Hora_ECF = Date.Now
-                Case 5
+                Case ModeloImpressora.Epson
                     Data_Epson = Space(14)
                     Variaveis.iRetorno = EPSON_Obter_Hora_Relogio(Data_Epson)
                     If Variaveis.iRetorno <> 0 Then
@@ -304,7 +304,7 @@ Partial Public Class frm_Principal
                     ' Epson returns 14 characters, ddMMyyyyHHmmss, which keep the four-digit year.
                     Dt_Atual_Hora_ECF = Mid(Data_Epson, 1, 2) & "/" & Mid(Data_Epson, 3, 2) & "/" & Mid(Data_Epson, 5, 4) & " " &
                                         Mid(Data_Epson, 9, 2) & ":" & Mid(Data_Epson, 11, 2) & ":" & Mid(Data_Epson, 13, 2)
-                Case 6
+                Case ModeloImpressora.ElginX5
                     Variaveis.iRetorno = Elgin_DataHoraImpressora(Data, Hora)
                     If Variaveis.iRetorno <> 1 Then
                         Call Elgin_Verifica_iRetorno_Impressora("Verifica_Data_PC_ECF - Elgin_DataHoraImpressora")
@@ -312,23 +312,23 @@ Partial Public Class frm_Principal
                     ' Elgin, Sweda and Pririro return a 6-character ddMMyy date and a 6-character
                     ' HHmmss time.
                     Dt_Atual_Hora_ECF = Mid(Data, 1, 2) & "/" & Mid(Data, 3, 2) & "/" & Mid(Data, 5, 2) & " " & Mid(Hora, 1, 2) & ":" & Mid(Hora, 3, 2) & ":" & Mid(Hora, 5, 2)
-                Case 7
+                Case ModeloImpressora.Sweda
                     Variaveis.iRetorno = ECF_DataHoraImpressora(Data, Hora)
                     If Variaveis.iRetorno <> 1 Then
                         Call Sweda_Verifica_iRetorno_Impressora("Verifica_Data_PC_ECF - ECF_DataHoraImpressora")
                     End If
                     Dt_Atual_Hora_ECF = Mid(Data, 1, 2) & "/" & Mid(Data, 3, 2) & "/" & Mid(Data, 5, 2) & " " & Mid(Hora, 1, 2) & ":" & Mid(Hora, 3, 2) & ":" & Mid(Hora, 5, 2)
-                Case 8
+                Case ModeloImpressora.ElginFitPadraoFiscnet
                     Dt_Atual_Hora_ECF = Date.Now
-                Case 9
+                Case ModeloImpressora.Nfce
                     Dt_Atual_Hora_ECF = Date.Now
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Variaveis.iRetorno = Pririro_FI_DataHoraImpressora(Data, Hora)
                     If Variaveis.iRetorno <> 1 Then
                         Call Pririro_Verifica_iRetorno_Impressora("Verifica_Data_PC_ECF - Pririro_FI_DataHoraImpressora", False)
                     End If
                     Dt_Atual_Hora_ECF = Mid(Data, 1, 2) & "/" & Mid(Data, 3, 2) & "/" & Mid(Data, 5, 2) & " " & Mid(Hora, 1, 2) & ":" & Mid(Hora, 3, 2) & ":" & Mid(Hora, 5, 2)
-                Case 11, 12
+                Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     Dt_Atual_Hora_ECF = Date.Now
 
             End Select
@@ -374,9 +374,9 @@ Partial Public Class frm_Principal
 
         Try
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 '---SWEDA - IF 2000 FI - II
+                Case ModeloImpressora.Pririro '---SWEDA - IF 2000 FI - II
                     Dt_Atual_Hora_ECF = Variaveis.ImpressoraECF.Informacao.DataHoraAtual
-                Case 3 '---DARUMA TECNOLOGIA FISCAL
+                Case ModeloImpressora.Daruma '---DARUMA TECNOLOGIA FISCAL
                     Data = Space(8)
                     Hora = Space(6)
                     Variaveis.iRetorno = rDataHoraImpressora_ECF_Daruma(Data, Hora)
@@ -384,9 +384,9 @@ Partial Public Class frm_Principal
                         Call DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                     End If
                     Dt_Atual_Hora_ECF = Mid(Data, 1, 2) & "/" & Mid(Data, 3, 2) & "/" & Mid(Data, 5, 4) & " " & Mid(Hora, 1, 2) & ":" & Mid(Hora, 3, 2) & ":" & Mid(Hora, 5, 2)
-                Case 4
+                Case ModeloImpressora.Urano
                     Dt_Atual_Hora_ECF = Date.Now
-                Case 5
+                Case ModeloImpressora.Epson
                     Data_Epson = Space(14)
                     Variaveis.iRetorno = EPSON_Obter_Hora_Relogio(Data_Epson)
                     If Variaveis.iRetorno <> 0 Then
@@ -394,29 +394,29 @@ Partial Public Class frm_Principal
                     End If
                     Dt_Atual_Hora_ECF = Mid(Data_Epson, 1, 2) & "/" & Mid(Data_Epson, 3, 2) & "/" & Mid(Data_Epson, 5, 4) & " " &
                                         Mid(Data_Epson, 9, 2) & ":" & Mid(Data_Epson, 11, 2) & ":" & Mid(Data_Epson, 13, 2)
-                Case 6
+                Case ModeloImpressora.ElginX5
                     Variaveis.iRetorno = Elgin_DataHoraImpressora(Data, Hora)
                     If Variaveis.iRetorno <> 1 Then
                         Call Elgin_Verifica_iRetorno_Impressora("Verifica_Data_PC_ECF - Elgin_DataHoraImpressora")
                     End If
                     Dt_Atual_Hora_ECF = Mid(Data, 1, 2) & "/" & Mid(Data, 3, 2) & "/" & Mid(Data, 5, 2) & " " & Mid(Hora, 1, 2) & ":" & Mid(Hora, 3, 2) & ":" & Mid(Hora, 5, 2)
-                Case 7
+                Case ModeloImpressora.Sweda
                     Variaveis.iRetorno = ECF_DataHoraImpressora(Data, Hora)
                     If Variaveis.iRetorno <> 1 Then
                         Call Sweda_Verifica_iRetorno_Impressora("Verifica_Data_PC_ECF - ECF_DataHoraImpressora")
                     End If
                     Dt_Atual_Hora_ECF = Mid(Data, 1, 2) & "/" & Mid(Data, 3, 2) & "/" & Mid(Data, 5, 2) & " " & Mid(Hora, 1, 2) & ":" & Mid(Hora, 3, 2) & ":" & Mid(Hora, 5, 2)
-                Case 8
+                Case ModeloImpressora.ElginFitPadraoFiscnet
                     Dt_Atual_Hora_ECF = Date.Now
-                Case 9
+                Case ModeloImpressora.Nfce
                     Dt_Atual_Hora_ECF = Date.Now
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Variaveis.iRetorno = Pririro_FI_DataHoraImpressora(Data, Hora)
                     If Variaveis.iRetorno <> 1 Then
                         Call Pririro_Verifica_iRetorno_Impressora("Verifica_Data_PC_ECF - Pririro_FI_DataHoraImpressora", False)
                     End If
                     Dt_Atual_Hora_ECF = Mid(Data, 1, 2) & "/" & Mid(Data, 3, 2) & "/" & Mid(Data, 5, 2) & " " & Mid(Hora, 1, 2) & ":" & Mid(Hora, 3, 2) & ":" & Mid(Hora, 5, 2)
-                Case 11, 12
+                Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     Dt_Atual_Hora_ECF = Date.Now
             End Select
 

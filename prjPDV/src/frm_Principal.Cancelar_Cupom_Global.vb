@@ -34,7 +34,7 @@ Partial Public Class frm_Principal
 
             ' The model 10 printer status is checked first. A failure here ends the routine before
             ' authorization is requested or the screen is locked.
-            If Variaveis.Codigo_Modelo_Impressora = 10 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.PririroUsb Then
 
                 If Not Pririro_ECF.Pririro_Verifica_iRetorno_Impressora(Mensagem, True) Then
                     Exit Sub
@@ -42,7 +42,7 @@ Partial Public Class frm_Principal
 
             End If
 
-            If Variaveis.Codigo_Modelo_Impressora = 5 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Epson Then
 
                 ' On model 5, a set gerouCarne means there is no receipt to cancel.
                 If Variaveis.gerouCarne = True Then
@@ -55,7 +55,7 @@ Partial Public Class frm_Principal
             ' Models 9, 11 and 12 identify the open document by st_PDV rather than by a printer
             ' counter. A blank value or "0" means there is no open sale, so the routine stops
             ' before asking for authorization.
-            If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {9, 11, 12}) Then
+            If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe}) Then
                 If Trim(st_PDV.Text) = "" Then Exit Sub
                 If Trim(st_PDV.Text) = "0" Then Exit Sub
             End If
@@ -75,7 +75,7 @@ Partial Public Class frm_Principal
 
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 9
+                Case ModeloImpressora.Nfce
                     ' For model 9, a True status check at the start means the document was never
                     ' transmitted, so no electronic cancellation is tried. Otherwise the
                     ' transmission form opens with frm_Nome ending in "_Cancelar" and the status
@@ -111,7 +111,7 @@ Partial Public Class frm_Principal
                 ' Model 11 follows model 9 but retries only once. On Yes the transmission form
                 ' opens again and the status is checked once more. If it still fails, the routine
                 ' ends with the document still authorized, before the local reversal.
-                Case 11
+                Case ModeloImpressora.SatCfe
                     If Not Verificar_Status_NFCe_SAT_CFe(Me, st_PDV.Text, True) Then
                         'TENTAR CANCELAÇÃO NOVAMENTE
                         Variaveis.frm_Nome = Me.Name & "_Cancelar"
@@ -153,10 +153,10 @@ Partial Public Class frm_Principal
 
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 1
+                Case ModeloImpressora.Pririro
                     iCOO = Variaveis.ImpressoraECF.Cupom.Numero
 
-                Case 3
+                Case ModeloImpressora.Daruma
 
                     iCOO = Space(6)
                     iCOOBemafi = Space(6)
@@ -183,7 +183,7 @@ Partial Public Class frm_Principal
                         Exit Sub
                     End If
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     iCOO = Space(6)
                     If Not Urano_ECF.FiscNet_Obtem_Retornos(iCOO, "Cancelar Cupom", "LeInteiro", "NomeInteiro", "COO", 7, True) Then
                         pnl_Dados_Produto.Enabled = True
@@ -192,7 +192,7 @@ Partial Public Class frm_Principal
                         X_Erro_Cancela_Cupom = True
                     End If
 
-                Case 5
+                Case ModeloImpressora.Epson
                     iCOO = Space(6)
                     mCOOSweda = Space(84)
                     Variaveis.iRetorno = EPSON_Obter_Contadores(mCOOSweda)
@@ -208,7 +208,7 @@ Partial Public Class frm_Principal
                         X_Erro_Cancela_Cupom = True
                     End If
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     iCOO = Space(6)
                     Variaveis.iRetorno = Elgin_NumeroCupom(iCOO)
                     If Not Variaveis.iRetorno = 1 Then
@@ -217,7 +217,7 @@ Partial Public Class frm_Principal
                         Elgin_ECF.Elgin_Verifica_iRetorno_Impressora("Montar Itens Perdidos - Elgin_NumeroCupom")
                         X_Erro_Cancela_Cupom = True
                     End If
-                Case 7
+                Case ModeloImpressora.Sweda
                     iCOO = Space(6)
                     Variaveis.iRetorno = ECF_ECF.ECF_NumeroCupom(iCOO)
                     If Not Variaveis.iRetorno = 1 Then
@@ -228,7 +228,7 @@ Partial Public Class frm_Principal
                         X_Erro_Cancela_Cupom = True
                     End If
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     iCOO = Space(7)
                     Variaveis.iRetorno = Pririro_FI_NumeroCupom(iCOO)
                     ' The printer returns 7 characters, converted once the read succeeds. For
@@ -272,7 +272,7 @@ Partial Public Class frm_Principal
 
             ' For printer-counter models iCOO is normalized so it matches NR_CUPOM_FISCAL. For
             ' example, "000123" becomes 123 and is stored back into the string as "123".
-            iCOO = If(Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {1, 3, 4, 5, 6, 7, 8, 10}),
+            iCOO = If(Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb}),
                      CInt(iCOO),
                      iCOO)
 
@@ -291,7 +291,7 @@ Partial Public Class frm_Principal
                                      " CD_IMPRESSORA," &
                                      " NR_CUPOM_FISCAL" &
                                      " FROM DBO.TBL_PDV WITH (NOLOCK) WHERE {0} " &
-                                     " AND CD_IMPRESSORA = ", If(Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {9, 11, 12}), "CD_PDV = " & st_PDV.Text, "NR_CUPOM_FISCAL = " & iCOO)) &
+                                     " AND CD_IMPRESSORA = ", If(Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe}), "CD_PDV = " & st_PDV.Text, "NR_CUPOM_FISCAL = " & iCOO)) &
                                  Variaveis.Cd_Impressora)
 
             If dtResult IsNot Nothing Then
@@ -306,7 +306,7 @@ Partial Public Class frm_Principal
 
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 1
+                Case ModeloImpressora.Pririro
                     Try
                         Variaveis.ImpressoraECF.Cupom.Cancelar()
                     Catch ex As Exception
@@ -317,7 +317,7 @@ Partial Public Class frm_Principal
                         X_Falha_Cancela_Cupom = True
                     End Try
 
-                Case 3
+                Case ModeloImpressora.Daruma
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.iCFCancelar_ECF_Daruma()
                     If Not Variaveis.iRetorno = 1 Then
                         Loading_Fim()
@@ -327,7 +327,7 @@ Partial Public Class frm_Principal
                         X_Falha_Cancela_Cupom = True
                     End If
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     FiscNet_Limpa_Parametros()
                     Call DLLG2_ExecutaComando(Variaveis.iRetorno_FiscNet, "CancelaCupom")
                     If Not FiscNet_Verifica_iRetorno_Impressora("CancelaCupom - DLLG2_ExecutaComando: CancelaCupom", True) Then
@@ -336,7 +336,7 @@ Partial Public Class frm_Principal
                         X_Falha_Cancela_Cupom = True
                     End If
 
-                Case 5
+                Case ModeloImpressora.Epson
                     Variaveis.iRetorno = EPSON_Fiscal_Cancelar_Cupom()
                     If Not Variaveis.iRetorno = 0 Then
                         Loading_Fim()
@@ -345,7 +345,7 @@ Partial Public Class frm_Principal
                         X_Falha_Cancela_Cupom = True
                     End If
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     Variaveis.iRetorno = Elgin_CancelaCupom()
                     If Not Variaveis.iRetorno = 1 Then
                         Loading_Fim()
@@ -353,7 +353,7 @@ Partial Public Class frm_Principal
                         Elgin_ECF.Elgin_Verifica_iRetorno_Impressora("Cancelar Cupom - Elgin_CancelaCupom")
                         X_Falha_Cancela_Cupom = True
                     End If
-                Case 7
+                Case ModeloImpressora.Sweda
                     Variaveis.iRetorno = ECF_ECF.ECF_CancelaCupom()
                     If Not Variaveis.iRetorno = 1 Then
                         Loading_Fim()
@@ -362,7 +362,7 @@ Partial Public Class frm_Principal
                         X_Falha_Cancela_Cupom = True
                     End If
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     ' Status byte 1 selects the cancel call. When iSt1 = 2 the routine uses
                     ' Pririro_FI_CancelaCupom. Otherwise it uses Pririro_FI_CancelaCupomCV0909
                     ' with the normalized receipt number.
@@ -492,7 +492,7 @@ Partial Public Class frm_Principal
 
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 9, 11, 12
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     SQL_Columns = "SELECT CD_PDV, CD_STATUS, NR_CUPOM_FISCAL FROM DBO.TBL_PDV WITH (NOLOCK)" &
                                      " WHERE CD_PDV = " & st_PDV.Text &
                                      " AND CD_IMPRESSORA = " & Variaveis.Cd_Impressora
@@ -512,7 +512,7 @@ Partial Public Class frm_Principal
             If RsMovimento.RecordCount > 0 Then
                 Select Case Variaveis.Codigo_Modelo_Impressora
 
-                    Case 9, 11, 12
+                    Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                         Variaveis.X_Cupom_Aberto_NFCE_SAT = False
 
                     Case Else
@@ -532,7 +532,7 @@ Partial Public Class frm_Principal
                 ' reversal block below.
                 Select Case Variaveis.Codigo_Modelo_Impressora
 
-                    Case 9, 11, 12
+                    Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                         Variaveis.X_Cupom_Aberto_NFCE_SAT = False
 
                     Case Else
@@ -551,7 +551,7 @@ Partial Public Class frm_Principal
 
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     If Variaveis.X_Gerar_XML_Cupom Then Gera_XML_Cupom_StandAlone(True)
 
             End Select
@@ -565,7 +565,7 @@ Partial Public Class frm_Principal
                 ' Model 12 uses gerarXmlCancelamentoMFe instead of Cancelar_Lancamento_Cupom_PDV.
                 Dim x_Count As Integer = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Integer)(String.Format("SELECT COUNT(*) FROM TBL_PDV_DEMAIS_DOCUMENTOS WHERE CD_PDV = {0}", st_PDV.Text))
 
-                If Variaveis.Codigo_Modelo_Impressora = 12 Then
+                If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                     Call gerarXmlCancelamentoMFe(CInt(st_PDV.Text), "C")
 
                 ElseIf x_Count = 0 Then
@@ -603,7 +603,7 @@ Partial Public Class frm_Principal
 
                 ' Electronic models always clear st_PDV and the document number, even after a
                 ' reversal, so the next document starts from zero.
-                Case 9, 11, 12
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     st_PDV.Text = "0"
                     st_NrDocumeto.Text = ""
 
@@ -626,7 +626,7 @@ Partial Public Class frm_Principal
             Call GravarMD5CupomFiscal()
 
             'GRAVAR NOVA ALIQUOTA DO ICMS CUPOM PARA IMPRESSORAS ECF SEM CONTROLE HW
-            If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {1, 3, 4, 5, 6, 7, 8, 10}) Then
+            If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb}) Then
 
                 Atualiza_Configuracao_ECF()
 

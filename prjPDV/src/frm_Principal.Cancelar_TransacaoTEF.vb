@@ -85,7 +85,7 @@ Partial Public Class frm_Principal
                     ' document is still recorded and the advance cleared.
                     Select Case Variaveis.Codigo_Modelo_Impressora
                         ' Pririro
-                        Case 1
+                        Case ModeloImpressora.Pririro
                             ' An already-open managerial report is closed first, so this receipt
                             ' starts in a report of its own.
                             If Variaveis.ImpressoraECF.OperacaoNaoFiscal.Status.GerencialAberto Then
@@ -109,7 +109,7 @@ Partial Public Class frm_Principal
 
                             Variaveis.ImpressoraECF.OperacaoNaoFiscal.Relatorio.Fechar()
                             ' Daruma
-                        Case 3
+                        Case ModeloImpressora.Daruma
                             Dim Param As String
                             Param = "REL. GERENCIAL"
                             Variaveis.iRetorno = Daruma_ECF_FrameWork.iRGAbrir_ECF_Daruma(Param)
@@ -146,7 +146,7 @@ Partial Public Class frm_Principal
                                 Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                             End If
                             ' FiscNet
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                             Urano_ECF.FiscNet_Limpa_Parametros()
                             Urano_ECF.DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "NomeGerencial", "REL. GERENCIAL", 7)
@@ -171,7 +171,7 @@ Partial Public Class frm_Principal
 
                             Urano_ECF.FiscNet_Verifica_iRetorno_Impressora("GERAR RECIBO ADIANTAMENTO TEF - DLLG2_ExecutaComando: EncerraDocumento", True)
                             'Epson
-                        Case 5
+                        Case ModeloImpressora.Epson
                             Dim Param As String = "1"
                             Variaveis.iRetorno = Epson_ECF.EPSON_NaoFiscal_Abrir_Relatorio_Gerencial(Param)
 
@@ -202,7 +202,7 @@ Partial Public Class frm_Principal
                                 Epson_ECF.Epson_Verifica_iRetorno_Impressora("GERAR RECIBO ADIANTAMENTO TEF - EPSON_NaoFiscal_Fechar_Relatorio_Gerencial")
                             End If
                             ' Elgin
-                        Case 6
+                        Case ModeloImpressora.ElginX5
                             Variaveis.iRetorno = Elgin_ECF.Elgin_AbreRelatorioGerencial()
 
                             If Variaveis.iRetorno <> 1 Then
@@ -226,7 +226,7 @@ Partial Public Class frm_Principal
                             End If
 
                             'ECF
-                        Case 7
+                        Case ModeloImpressora.Sweda
                             Variaveis.iRetorno = ECF_ECF.ECF_AbreRelatorioGerencial()
 
                             If Variaveis.iRetorno <> 1 Then
@@ -249,7 +249,7 @@ Partial Public Class frm_Principal
                                 Err.Raise(1)
                             End If
 
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             Dim Param As String = "0"
                             ' Get_Relatorio's result replaces the initial "0" before the report is
                             ' opened.

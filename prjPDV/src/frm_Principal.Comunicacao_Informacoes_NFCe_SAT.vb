@@ -240,7 +240,7 @@ Partial Public Class frm_Principal
     Private Sub AlteraNomeMenuQuandoNfce(codigoImpressora As Long)
         Try
             Select Case codigoImpressora
-                Case 9
+                Case ModeloImpressora.Nfce
                     ' The menu text changes from ECF to NFCe only for model 9 and when the state's
                     ' PAF configuration code is 2.
                     If _entidadeRepositorio.ObterCodigoConfiguracaoPafEcPorEstado(st_UF.Text) = 2 Then
@@ -530,7 +530,7 @@ Partial Public Class frm_Principal
 
         ' Pending Z checks apply only to these printer models, outside DF and TO, and only when
         ' VerificarCNAE returns True.
-        If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {1, 3, 4, 5, 6, 7, 8, 10}) AndAlso Not Funcoes.Contains(st_UF.Text, New String() {"DF", "TO"}) AndAlso VerificarCNAE() Then
+        If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb}) AndAlso Not Funcoes.Contains(st_UF.Text, New String() {"DF", "TO"}) AndAlso VerificarCNAE() Then
 
             lbl_Produto.Text = "VALIDANDO RZ PENDENTES PAF-ECF"
             st_Status.Text = "VALIDANDO RZ PENDENTES PAF-ECF"
@@ -653,17 +653,17 @@ Partial Public Class frm_Principal
 
         ' For these models the order is: load the printer configuration, send stock to the tax
         ' authority, then open the till.
-        If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {1, 3, 4, 5, 6, 7, 8, 10}) Then
+        If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb}) Then
             Get_Configuracoes_Impressoras()
             EnviarEstoqueFisco(False, 0, False)
             Abrir_Caixa_Global()
-        ElseIf Variaveis.Codigo_Modelo_Impressora = 9 Then
+        ElseIf Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Nfce Then
             ObterMarcaImpressora()
             Variaveis.Nr_Caixa_ECF = CStr(BuscarCodigoCaixa())
         End If
 
         ' Model 6 also sets the printer path, after the steps for its group have run.
-        If Variaveis.Codigo_Modelo_Impressora = 6 Then
+        If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.ElginX5 Then
             Set_Path_ECF()
         End If
 

@@ -123,20 +123,20 @@ Partial Public Class frm_Principal
 
         ' Exchange receipts are shown for models 9, 11 and 12, the NFC-e, SAT and MFE branches of
         ' ConfigurarInterface.
-        mnu_Fiscal_ImprimirTrocaMercadoria.Visible = (Codigo_Modelo_Impressora = 9) Or (Codigo_Modelo_Impressora = 11) Or (Codigo_Modelo_Impressora = 12)
+        mnu_Fiscal_ImprimirTrocaMercadoria.Visible = (Codigo_Modelo_Impressora = ModeloImpressora.Nfce) Or (Codigo_Modelo_Impressora = ModeloImpressora.SatCfe) Or (Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe)
         mnu_Fiscal_ImprimirCarne.Visible = True
 
         ' X_Permite_Alterar_Valor_Unitario_SAT is loaded by BuscarConfiguracoesUsuario, so that
         ' must run before this. The unit price is only enabled here for models 9 and 11, never 12,
         ' and this code never disables it.
-        If (X_Permite_Alterar_Valor_Unitario_SAT And (Codigo_Modelo_Impressora = 11 Or Codigo_Modelo_Impressora = 9)) Then
+        If (X_Permite_Alterar_Valor_Unitario_SAT And (Codigo_Modelo_Impressora = ModeloImpressora.SatCfe Or Codigo_Modelo_Impressora = ModeloImpressora.Nfce)) Then
             txt_VlUnitario.Enabled = True
         End If
     End Sub
 
     Private Sub VerificarIntegradorMFE()
         ' This only warns; sales are not blocked here.
-        If (Codigo_Modelo_Impressora = 12) AndAlso Not verificarAppIntegrador() Then
+        If (Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe) AndAlso Not verificarAppIntegrador() Then
             MsgBox($"Será necessário iniciar o aplicativo do {If(IntegradorCanceladoLeiEstadual, "Monitor", "Integrador")} MFE para efetuar vendas no PDV.", vbInformation, "Atenção")
         End If
 
@@ -239,7 +239,7 @@ Partial Public Class frm_Principal
     End Sub
 
     Private Sub ConfigurarInterface()
-        If (Codigo_Modelo_Impressora = 9) Then
+        If (Codigo_Modelo_Impressora = ModeloImpressora.Nfce) Then
             mnu_Fiscal_NFCe.Visible = True
             mnu_Fiscal_SAT_CFE.Visible = False
             lbl_Cancelar_Cupom.Text = "F6 - CANCELAR VENDA"
@@ -247,12 +247,12 @@ Partial Public Class frm_Principal
             lbl_Menu_Fiscal.Text = "[ CTRL + F12 - MENU GERAL ]"
 
             Label4.Text = "NFCE - MIVORIO"
-        ElseIf (Codigo_Modelo_Impressora = 11) Then
+        ElseIf (Codigo_Modelo_Impressora = ModeloImpressora.SatCfe) Then
 
             ConfigurarInterfaceCFE(mfe:=False)
 
             Label4.Text = "SAT CFE - MIVORIO"
-        ElseIf (Codigo_Modelo_Impressora = 12) Then
+        ElseIf (Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe) Then
             ' IsMfe is kept for later steps such as VerificarIntegradorMFE, not only for this
             ' call.
             IsMfe = True
@@ -290,7 +290,7 @@ Partial Public Class frm_Principal
                 Application.Exit()
             Case "RJ"
                 ' In RJ the NF-e registration menus stay only for model 9.
-                If (Codigo_Modelo_Impressora <> 9) Then
+                If (Codigo_Modelo_Impressora <> ModeloImpressora.Nfce) Then
                     mnu_Cadastros_NFe.Visible = False
                     mnu_Cadastros_NFe_Outras.Visible = False
                 End If
@@ -376,13 +376,13 @@ Partial Public Class frm_Principal
 
         ' This overrides what ConfigurarInterfaceCFE set. For model 12 it hides the SAT menu again
         ' and shows mnuMFE instead, so whichever routine runs last decides the visibility.
-        If Codigo_Modelo_Impressora = 11 Then
+        If Codigo_Modelo_Impressora = ModeloImpressora.SatCfe Then
             mnu_Fiscal_SAT_CFE.Visible = True
         Else
             mnu_Fiscal_SAT_CFE.Visible = False
         End If
 
-        If Codigo_Modelo_Impressora = 12 Then
+        If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
             mnuMFE.Visible = True
         Else
             mnuMFE.Visible = False
@@ -390,7 +390,7 @@ Partial Public Class frm_Principal
 
         ' Example: model 9 gives False, model 5 gives True. TEF advance is offered only outside
         ' the NFC-e, SAT and MFE models.
-        Dim Mostra_Adiantamento = (Codigo_Modelo_Impressora <> 9) AndAlso (Codigo_Modelo_Impressora <> 11) AndAlso (Codigo_Modelo_Impressora <> 12)
+        Dim Mostra_Adiantamento = (Codigo_Modelo_Impressora <> ModeloImpressora.Nfce) AndAlso (Codigo_Modelo_Impressora <> ModeloImpressora.SatCfe) AndAlso (Codigo_Modelo_Impressora <> ModeloImpressora.MfeCfe)
         mnu_Fiscal_TEF_Adiantamento.Visible = Mostra_Adiantamento
 
     End Sub

@@ -26,11 +26,11 @@ Partial Public Class frm_Principal
             Try
                 Select Case Codigo_Modelo_Impressora
 
-                    Case 1
+                    Case ModeloImpressora.Pririro
 
                         ImpressoraECF.TEF.Imprimir(transacaoCancelamento, True)
 
-                    Case 3, 4, 5, 6, 7, 8
+                    Case ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet
 
                         Dim mEcf As New TEF
 

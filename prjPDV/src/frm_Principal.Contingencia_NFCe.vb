@@ -276,10 +276,10 @@ Partial Public Class frm_Principal
     Private Function VerificarStatusCupom(Optional CD_ID_Item As Integer = 0) As Boolean
         'Verifica se o Cupom Fiscal está Aberto ou Fechado
         If (Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora,
-            New Long() {9, 11}) And CD_ID_Item <> 0) OrElse IsNumeric(txt_Codigo_Barra.Text) Then
+            New Long() {ModeloImpressora.Nfce, ModeloImpressora.SatCfe}) And CD_ID_Item <> 0) OrElse IsNumeric(txt_Codigo_Barra.Text) Then
 
             ' Model 12 sells only while the integrator application is running.
-            If Variaveis.Codigo_Modelo_Impressora = 12 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 If Not verificarAppIntegrador() Then
                     MsgBox($"Inicie o aplicativo do {(If(Variaveis.IntegradorCanceladoLeiEstadual, "Monitor", "Integrador"))} MFE para efetuar vendas no PDV.", vbInformation + vbOKOnly, "Atenção")
                     Return False
@@ -287,7 +287,7 @@ Partial Public Class frm_Principal
             End If
 
             If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora,
-                New Long() {1, 3, 4, 5, 6, 7, 8, 9, 10}) Then
+                New Long() {ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.Nfce, ModeloImpressora.PririroUsb}) Then
 
                 ' A failed ECF configuration cancels the open coupon before refusing the sale;
                 ' model 9 passes through this check too.

@@ -195,7 +195,7 @@ Partial Public Class frm_Principal
                             ' message. Model 12: 6010 or 6000 returns True, and only 6000 shows
                             ' the message. Any other status returns False.
                             Select Case Variaveis.Codigo_Modelo_Impressora
-                                Case 9
+                                Case ModeloImpressora.Nfce
                                     If .Fields("CD_STATUS_NFE_RETORNO").Value = 101 Then
                                         Verificar_Status_NFCe_SAT_CFe = True
                                     Else
@@ -208,7 +208,7 @@ Partial Public Class frm_Principal
                                                        "Status NFC-e: " & .Fields("CD_STATUS_NFE_RETORNO").Value & " - " & .Fields("DS_STATUS_NFE_RETORNO").Value, vbExclamation, My.Application.Info.Title)
                                         End If
                                     End If
-                                Case 11
+                                Case ModeloImpressora.SatCfe
                                     If .Fields("CD_STATUS_NFE_RETORNO").Value = 6010 Then
                                         Verificar_Status_NFCe_SAT_CFe = True
                                     Else
@@ -220,7 +220,7 @@ Partial Public Class frm_Principal
                                         End If
                                     End If
 
-                                Case 12
+                                Case ModeloImpressora.MfeCfe
 
                                     If .Fields("CD_STATUS_NFE_RETORNO").Value = 6010 Then
                                         Verificar_Status_NFCe_SAT_CFe = True
@@ -242,15 +242,15 @@ Partial Public Class frm_Principal
                             ' other type returns True.
                             If .Fields("NR_TIPO_NFE").Value = 1 Then
                                 Select Case Variaveis.Codigo_Modelo_Impressora
-                                    Case 9
+                                    Case ModeloImpressora.Nfce
                                         If .Fields("CD_STATUS_NFE_RETORNO").Value = 100 Then
                                             Verificar_Status_NFCe_SAT_CFe = True
                                         End If
-                                    Case 11
+                                    Case ModeloImpressora.SatCfe
                                         If .Fields("CD_STATUS_NFE_RETORNO").Value = 6000 Then
                                             Verificar_Status_NFCe_SAT_CFe = True
                                         End If
-                                    Case 12
+                                    Case ModeloImpressora.MfeCfe
 
                                         ' For model 12, CD_STATUS = 4 returns True whatever the
                                         ' return status is.
@@ -329,14 +329,14 @@ Partial Public Class frm_Principal
 
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 1 'BEMA
+                Case ModeloImpressora.Pririro 'BEMA
                     For i = 0 To Variaveis.ImpressoraECF.Informacao.FormasPagamento.Count - 1
                         Vl_Descricao = Trim(Variaveis.ImpressoraECF.Informacao.FormasPagamento(i).Descricao)
                         Vetor_Forma_Pagamento_ECF(i) = Vl_Descricao
 
                     Next i
 
-                Case 3  'DARUMA
+                Case ModeloImpressora.Daruma  'DARUMA
                     Dados_ECF = Space(300)
                     Variaveis.iRetorno = rRetornarInformacao_ECF_Daruma(126, Dados_ECF)
 
@@ -364,7 +364,7 @@ Partial Public Class frm_Principal
                         End If
                     Next
 
-                Case 4, 8 'URANO
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'URANO
 
                     Dim Nr_Retorno As String = String.Empty
 
@@ -393,7 +393,7 @@ Partial Public Class frm_Principal
                     Nr_Retorno = Nothing
 
 
-                Case 5 'EPSON
+                Case ModeloImpressora.Epson 'EPSON
                     W_Contador = 3
                     Dados_ECF = Space(881)
                     Variaveis.iRetorno = EPSON_Obter_Tabela_Pagamentos(Dados_ECF)
@@ -413,7 +413,7 @@ Partial Public Class frm_Principal
                     Next
 
 
-                Case 6 'ELGIN
+                Case ModeloImpressora.ElginX5 'ELGIN
                     Dados_ECF = Space(3016)
                     Variaveis.iRetorno = Elgin_VerificaFormasPagamento(Dados_ECF)
 
@@ -434,7 +434,7 @@ Partial Public Class frm_Principal
                     Dados_ECF = Nothing
 
 
-                Case 7 'SWEDA
+                Case ModeloImpressora.Sweda 'SWEDA
                     Dados_ECF = Space(919)
                     Variaveis.iRetorno = ECF_VerificaFormasPagamentoMFD(Dados_ECF)
 
@@ -454,7 +454,7 @@ Partial Public Class frm_Principal
                     Next
 
 
-                Case 9
+                Case ModeloImpressora.Nfce
                     ' The list mirrors Vetor_Forma_Pagamento, which must be loaded beforehand. If
                     ' it is Nothing, Count throws, which ends in Trata_Erros.
                     ReDim Vetor_Forma_Pagamento_ECF(Vetor_Forma_Pagamento.Count - 1)
@@ -465,7 +465,7 @@ Partial Public Class frm_Principal
                     Next
 
 
-                Case 10 'BEMA
+                Case ModeloImpressora.PririroUsb 'BEMA
                     Dados_ECF = Space(3017)
 
                     Variaveis.iRetorno = Pririro_FI_VerificaFormasPagamento(Dados_ECF)
@@ -483,7 +483,7 @@ Partial Public Class frm_Principal
                     Next
 
                     Dados_ECF = Nothing
-                Case 11, 12
+                Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     ' As for model 9, the list is copied from Vetor_Forma_Pagamento and sized to
                     ' match it.
                     ReDim Vetor_Forma_Pagamento_ECF(Vetor_Forma_Pagamento.Count - 1)

@@ -70,9 +70,9 @@ Partial Public Class frm_Principal
             If CDbl(lbl_VlSubTotal_Venda.Text) <= 0 Then Exit Sub
             If pnl_Dados_Produto.Enabled = False Then Exit Sub
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 'BEMA
+                Case ModeloImpressora.Pririro 'BEMA
                     If Variaveis.ImpressoraECF.VerificarEstado().CupomFiscalAberto = False Then Exit Sub
-                Case 3 'DARUMA_FS600/2100
+                Case ModeloImpressora.Daruma 'DARUMA_FS600/2100
                     ' Retorno is sized to two characters before the status call and compared after
                     ' it.
                     Retorno = Space(2)
@@ -92,7 +92,7 @@ Partial Public Class frm_Principal
                     Else
                         Retorno = Nothing : iEstado = 0
                     End If
-                Case 4, 8 'FISCNET
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'FISCNET
                     Retorno = String.Empty
                     ' A False result or any value other than exactly "1" stops the discount.
                     If Urano_ECF.FiscNet_Obtem_Retornos(Retorno, "Desconto_Item", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) = False Then Exit Sub
@@ -100,7 +100,7 @@ Partial Public Class frm_Principal
                         Retorno = Nothing
                         Exit Sub
                     End If
-                Case 5 'EPSON
+                Case ModeloImpressora.Epson 'EPSON
                     Retorno = Space(56)
                     Variaveis.iRetorno = EPSON_Obter_Estado_Cupom(Retorno)
                     ' A nonzero return only calls the handler, and its result is ignored. The "01"
@@ -111,7 +111,7 @@ Partial Public Class frm_Principal
                         Exit Sub
                     End If
                     Retorno = Nothing
-                Case 6 'Elgin 
+                Case ModeloImpressora.ElginX5 'Elgin 
                     'VERIFICA DOCUMENTO ABERTO
                     Variaveis.iRetorno = Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                     If Variaveis.iRetorno <> 1 Then
@@ -119,13 +119,13 @@ Partial Public Class frm_Principal
                     End If
                     ' Elgin accepts iSt1 values 2 or 66, while Sweda below accepts only 2.
                     If iSt1 <> 2 And iSt1 <> 66 Then Exit Sub
-                Case 7 'SWEDA
+                Case ModeloImpressora.Sweda 'SWEDA
                     Variaveis.iRetorno = ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                     If Variaveis.iRetorno <> 1 Then
                         If Not Sweda_Verifica_iRetorno_Impressora("Desconto_Item - ECF_VerificaEstadoImpressoraMFD") Then Exit Sub
                     End If
                     If iSt1 <> 2 Then Exit Sub
-                Case 10 'BEMA MP-4000 TH FI MFD
+                Case ModeloImpressora.PririroUsb 'BEMA MP-4000 TH FI MFD
                     Dim Estado_Cupom As Integer
                     Variaveis.iRetorno = Pririro_FI_FlagsFiscais(Estado_Cupom)
                     If Not Pririro_Verifica_iRetorno_Impressora("Desconto Item - Pririro_FI_FlagsFiscais", True) Then Exit Sub
@@ -163,9 +163,9 @@ Partial Public Class frm_Principal
             If CDbl(lbl_VlSubTotal_Venda.Text) <= 0 Then Exit Sub
             If pnl_Dados_Produto.Enabled = False Then Exit Sub
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 'BEMA
+                Case ModeloImpressora.Pririro 'BEMA
                     If Variaveis.ImpressoraECF.VerificarEstado().CupomFiscalAberto = False Then Exit Sub
-                Case 3 'DARUMA_FS600/2100
+                Case ModeloImpressora.Daruma 'DARUMA_FS600/2100
                     Retorno = Space(2)
                     Variaveis.iRetorno = rCFVerificarStatus_ECF_Daruma(Retorno, iEstado)
                     If Variaveis.iRetorno <> 1 Then
@@ -174,30 +174,30 @@ Partial Public Class frm_Principal
                     Retorno = Val(Retorno)
                     If Retorno <> "1" Then Exit Sub
                     Retorno = Nothing : iEstado = 0
-                Case 4, 8 'FISCNET
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'FISCNET
                     Retorno = String.Empty
                     If Urano_ECF.FiscNet_Obtem_Retornos(Retorno, "Acrescimo_Item", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) = False Then Exit Sub
                     If Retorno <> "1" Then Exit Sub
-                Case 5 'EPSON
+                Case ModeloImpressora.Epson 'EPSON
                     Retorno = Space(56)
                     Variaveis.iRetorno = EPSON_Obter_Estado_Cupom(Retorno)
                     If Variaveis.iRetorno <> 0 Then Epson_Verifica_iRetorno_Impressora("Acrescimo_Item - EPSON_Obter_Estado_Cupom")
                     If Mid(Retorno, 1, 2) <> "01" Then Exit Sub
                     Retorno = Nothing
-                Case 6 'Elgin 
+                Case ModeloImpressora.ElginX5 'Elgin 
                     'VERIFICA DOCUMENTO ABERTO
                     Variaveis.iRetorno = Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                     If Variaveis.iRetorno <> 1 Then
                         If Not Elgin_Verifica_iRetorno_Impressora("Acrescimo_Item - Elgin_VerificaEstadoImpressoraMFD") Then Exit Sub
                     End If
                     If iSt1 <> 2 And iSt1 <> 66 Then Exit Sub
-                Case 7 'SWEDA
+                Case ModeloImpressora.Sweda 'SWEDA
                     Variaveis.iRetorno = ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                     If Variaveis.iRetorno <> 1 Then
                         If Not Sweda_Verifica_iRetorno_Impressora("Acrescimo_Item - ECF_VerificaEstadoImpressoraMFD") Then Exit Sub
                     End If
                     If iSt1 <> 2 Then Exit Sub
-                Case 10 'BEMA MP-4000 TH FI MFD
+                Case ModeloImpressora.PririroUsb 'BEMA MP-4000 TH FI MFD
                     Variaveis.iRetorno = Pririro_FI_FlagsFiscais(Estado_Cupom)
                     If Not Pririro_Verifica_iRetorno_Impressora("Acrescimo Item - Pririro_FI_FlagsFiscais", True) Then Exit Sub
                     If Estado_Cupom <> 33 And Estado_Cupom <> 35 And Estado_Cupom <> 37 And Estado_Cupom <> 39 Then Exit Sub
@@ -222,9 +222,9 @@ Partial Public Class frm_Principal
             If CDbl(lbl_VlSubTotal_Venda.Text) <= 0 Then Exit Sub
             If pnl_Dados_Produto.Enabled = False Then Exit Sub
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 'BEMA
+                Case ModeloImpressora.Pririro 'BEMA
                     If Variaveis.ImpressoraECF.VerificarEstado().CupomFiscalAberto = False Then Exit Sub
-                Case 3 'DARUMA_FS600/2100
+                Case ModeloImpressora.Daruma 'DARUMA_FS600/2100
                     Retorno = Space(2)
                     Variaveis.iRetorno = rCFVerificarStatus_ECF_Daruma(Retorno, iEstado)
                     If Variaveis.iRetorno <> 1 Then
@@ -237,14 +237,14 @@ Partial Public Class frm_Principal
                     Else
                         Retorno = Nothing : iEstado = 0
                     End If
-                Case 4, 8 'FISCNET
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'FISCNET
                     Retorno = String.Empty
                     If Urano_ECF.FiscNet_Obtem_Retornos(Retorno, "Cancela Desconto Item", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) = False Then Exit Sub
                     If Retorno <> "1" Then
                         Retorno = Nothing
                         Exit Sub
                     End If
-                Case 5 'EPSON
+                Case ModeloImpressora.Epson 'EPSON
                     Retorno = Space(56)
                     Variaveis.iRetorno = EPSON_Obter_Estado_Cupom(Retorno)
                     If Variaveis.iRetorno <> 0 Then Epson_Verifica_iRetorno_Impressora("Cancela Desconto Item - EPSON_Obter_Estado_Cupom")
@@ -253,19 +253,19 @@ Partial Public Class frm_Principal
                         Exit Sub
                     End If
                     Retorno = Nothing
-                Case 6 'Elgin
+                Case ModeloImpressora.ElginX5 'Elgin
                     Variaveis.iRetorno = Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                     If Variaveis.iRetorno <> 1 Then
                         If Not Elgin_Verifica_iRetorno_Impressora("Cancela Desconto Item - Elgin_VerificaEstadoImpressoraMFD") Then Exit Sub
                     End If
                     If iSt1 <> 2 And iSt1 <> 66 Then Exit Sub
-                Case 7 'SWEDA
+                Case ModeloImpressora.Sweda 'SWEDA
                     Variaveis.iRetorno = ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                     If Variaveis.iRetorno <> 1 Then
                         If Not Sweda_Verifica_iRetorno_Impressora("Cancela Desconto Item - ECF_VerificaEstadoImpressoraMFD") Then Exit Sub
                     End If
                     If iSt1 <> 2 Then Exit Sub
-                Case 10 'BEMA MP-4000 TH FI MFD 
+                Case ModeloImpressora.PririroUsb 'BEMA MP-4000 TH FI MFD 
                     Variaveis.iRetorno = Pririro_FI_FlagsFiscais(Estado_Cupom)
                     If Not Pririro_Verifica_iRetorno_Impressora("Cancela Desconto Item - Pririro_FI_FlagsFiscais", True) Then Exit Sub
                     ' The cancel routines accept only 33, 35 or 37; unlike the discount and
@@ -294,9 +294,9 @@ Partial Public Class frm_Principal
             If CDbl(lbl_VlSubTotal_Venda.Text) <= 0 Then Exit Sub
             If pnl_Dados_Produto.Enabled = False Then Exit Sub
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 'BEMA
+                Case ModeloImpressora.Pririro 'BEMA
                     If Variaveis.ImpressoraECF.VerificarEstado().CupomFiscalAberto = False Then Exit Sub
-                Case 3 'DARUMA_FS600/2100
+                Case ModeloImpressora.Daruma 'DARUMA_FS600/2100
                     Retorno = Space(2)
                     Variaveis.iRetorno = rCFVerificarStatus_ECF_Daruma(Retorno, iEstado)
                     If Variaveis.iRetorno <> 1 Then
@@ -309,29 +309,29 @@ Partial Public Class frm_Principal
                     Else
                         Retorno = Nothing : iEstado = 0
                     End If
-                Case 4, 8 'FISCNET
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'FISCNET
                     Retorno = String.Empty
                     If Urano_ECF.FiscNet_Obtem_Retornos(Retorno, "Cancela Acrescimo Item", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) = False Then Exit Sub
                     If Retorno <> "1" Then Exit Sub
-                Case 5 'EPSON
+                Case ModeloImpressora.Epson 'EPSON
                     Retorno = Space(56)
                     Variaveis.iRetorno = EPSON_Obter_Estado_Cupom(Retorno)
                     If Variaveis.iRetorno <> 0 Then Epson_Verifica_iRetorno_Impressora("Cancela Acrescimo Item - EPSON_Obter_Estado_Cupom")
                     If Mid(Retorno, 1, 2) <> "01" Then Exit Sub
                     Retorno = Nothing
-                Case 6 'Elgin
+                Case ModeloImpressora.ElginX5 'Elgin
                     Variaveis.iRetorno = Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                     If Variaveis.iRetorno <> 1 Then
                         If Not Elgin_Verifica_iRetorno_Impressora("Cancela Acrescimo Item - Elgin_VerificaEstadoImpressoraMFD") Then Exit Sub
                     End If
                     If iSt1 <> 2 And iSt1 <> 66 Then Exit Sub
-                Case 7 'SWEDA
+                Case ModeloImpressora.Sweda 'SWEDA
                     Variaveis.iRetorno = ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                     If Variaveis.iRetorno <> 1 Then
                         If Not Sweda_Verifica_iRetorno_Impressora("Cancela Acrescimo Item - ECF_VerificaEstadoImpressoraMFD") Then Exit Sub
                     End If
                     If iSt1 <> 2 Then Exit Sub
-                Case 10 'BEMA MP-4000 TH FI MFD
+                Case ModeloImpressora.PririroUsb 'BEMA MP-4000 TH FI MFD
                     Variaveis.iRetorno = Pririro_FI_FlagsFiscais(Estado_Cupom)
                     If Not Pririro_Verifica_iRetorno_Impressora("Cancela Acrescimo Item - Pririro_FI_FlagsFiscais", True) Then Exit Sub
                     If Estado_Cupom <> 33 And Estado_Cupom <> 35 And Estado_Cupom <> 37 Then

@@ -223,7 +223,7 @@ Partial Public Class frm_Principal
             ' Each printer model has its own open, print and close sequence. A model that matches
             ' no case prints nothing, but still reaches the RG record below.
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     ' A report index that is non-numeric or 0 opens the default management report.
                     ' Any error while opening with an index retries the default.
                     iRetorno = Funcoes.Get_Relatorio("P. Configuracao")
@@ -238,7 +238,7 @@ Partial Public Class frm_Principal
                     End Try
                     Variaveis.ImpressoraECF.OperacaoNaoFiscal.Relatorio.Imprimir(Texto)
                     Variaveis.ImpressoraECF.OperacaoNaoFiscal.Relatorio.Fechar()
-                Case 3
+                Case ModeloImpressora.Daruma
                     AbreGerencial = "P. Configuracao"
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.iRGAbrir_ECF_Daruma(AbreGerencial)
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.iRGImprimirTexto_ECF_Daruma(Texto)
@@ -249,7 +249,7 @@ Partial Public Class frm_Principal
                         Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                         Exit Sub
                     End If
-                Case 4,
+                Case ModeloImpressora.Urano,
                      8
                     iRetorno = Funcoes.Get_Relatorio("P. Configuracao")
                     ' The 120 timeout is set before the report is opened, so it covers the whole
@@ -273,7 +273,7 @@ Partial Public Class frm_Principal
                     System.Threading.Thread.Sleep(2000)
                     Urano_ECF.DLLG2_ExecutaComando(Variaveis.iRetorno_FiscNet, "EncerraDocumento")
                     Call Urano_ECF.FiscNet_Limpa_Parametros()
-                Case 5
+                Case ModeloImpressora.Epson
                     iRetorno = Funcoes.Get_Relatorio("P. Configuracao")
                     Try
                         If Not IsNumeric(iRetorno) Or CDbl(iRetorno) = 0 Then
@@ -294,7 +294,7 @@ Partial Public Class frm_Principal
                     If Variaveis.iRetorno <> 1 Then
                         Epson_ECF.Epson_Verifica_iRetorno_Impressora("Parâmetros de Configuração - Elgin_FechaRelatorioGerencial")
                     End If
-                Case 6
+                Case ModeloImpressora.ElginX5
                     iRetorno = Funcoes.Get_Relatorio("P. Configuracao")
                     Try
                         ' With a numeric, non-zero index nothing is opened here. Printing goes
@@ -313,7 +313,7 @@ Partial Public Class frm_Principal
                     If Variaveis.iRetorno <> 1 Then
                         Elgin_ECF.Elgin_Verifica_iRetorno_Impressora("Parâmetros de Configuração - Elgin_FechaRelatorioGerencial")
                     End If
-                Case 7
+                Case ModeloImpressora.Sweda
                     Dim Rel_Mfd As String = String.Empty
                     iRetorno = Funcoes.Get_Relatorio("P. Configuracao")
                     Variaveis.iRetorno = ECF_ECF.ECF_AbreRelatorioGerencial()
@@ -322,7 +322,7 @@ Partial Public Class frm_Principal
                     If Variaveis.iRetorno <> 1 Then
                         ECF_ECF.Sweda_Verifica_iRetorno_Impressora("Parâmetros de Configuração - ECF_FechaRelatorioGerencial")
                     End If
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     iRetorno = Get_Relatorio("P. Configuracao")
                     ' A non-numeric index falls back to report 1.
                     If Not IsNumeric(iRetorno) Then iRetorno = 1

@@ -35,7 +35,7 @@ Partial Public Class frm_Principal
                 Nr_CCF = CInt(Val(Ccf))
                 Dt_Documento = Date.ParseExact(Data_Hora, "ddMMyyHHmmss", Globalization.CultureInfo.InvariantCulture)
             ' The NFC-e/SAT tills (9, 11, 12) have no fiscal printer: their documents keep the server's date.
-            ElseIf Variaveis.ImpressoraECF IsNot Nothing AndAlso Not (Variaveis.Codigo_Modelo_Impressora = 9 Or Variaveis.Codigo_Modelo_Impressora = 11 Or Variaveis.Codigo_Modelo_Impressora = 12) Then
+            ElseIf Variaveis.ImpressoraECF IsNot Nothing AndAlso Not (Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Nfce Or Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.SatCfe Or Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe) Then
                 With Variaveis.ImpressoraECF.Informacao
                     Nr_COO = .NumeroCupom
                     Nr_GNF = .NumeroOperacoesNaoFiscais

@@ -320,7 +320,7 @@ Partial Public Class frm_Principal
 
     Private Sub mnuConsultaStatus_Click(sender As Object, e As EventArgs) Handles mnuConsultaStatus.Click
         ' The status query runs only for printer models 11 and 12. Any other model does nothing.
-        If Variaveis.Codigo_Modelo_Impressora = 12 OrElse Variaveis.Codigo_Modelo_Impressora = 11
+        If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe OrElse Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.SatCfe
             ConsultarStatusSatMfe()
         End If
     End Sub

@@ -52,7 +52,7 @@ Partial Public Class frm_Principal
                                          Variaveis.ImpressoraECF)
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 0
+                Case ModeloImpressora.Nenhum
                     ' Model 0 means no device, so the till opens in query-only mode.
                     X_Somente_Consulta = True
 
@@ -83,7 +83,7 @@ Partial Public Class frm_Principal
                 Case CdModeloSAT
                     ObterInformacoesSat()
 
-                Case 12
+                Case ModeloImpressora.MfeCfe
                     ObterInformacoesMFE()
             End Select
 
@@ -504,7 +504,7 @@ Partial Public Class frm_Principal
 
                     Vender_Item_Global(False, Not txt_VlUnitario.Enabled, False, 0, False, "")
 
-                Case 12
+                Case ModeloImpressora.MfeCfe
                     If Variaveis.X_Cupom_Aberto_NFCE_SAT = False Then
                         Abrir_Cupom_Global(False)
 

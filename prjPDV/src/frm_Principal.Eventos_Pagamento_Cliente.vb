@@ -69,7 +69,7 @@ Partial Public Class frm_Principal
                 Formata_Campos()
 
                 Select Case Codigo_Modelo_Impressora
-                    Case 4, 8
+                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                         Dim mStr2 As String = String.Empty
                         If Not FiscNet_Obtem_Retornos(mStr2, "Codigo Produto", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) Then Loading_Fim() : Exit Sub
 
@@ -89,7 +89,7 @@ Partial Public Class frm_Principal
                         'Cupom Aberto = Status & 4=4
                         'Caso esteja aberto resultado é 6. ( quando a soma dá 6 = 4 + 2 )
 
-                    Case 5 ' EPSON
+                    Case ModeloImpressora.Epson ' EPSON
                         Dim lStr As String
                         lStr = Space(56)
 
@@ -102,7 +102,7 @@ Partial Public Class frm_Principal
                             Epson_Verifica_iRetorno_Impressora("Iniciando Pagamento - EPSON_Obter_Estado_Cupom")
                         End If
 
-                    Case 6 ' ELGIN
+                    Case ModeloImpressora.ElginX5 ' ELGIN
                         iRetorno = Elgin_ECF.Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                         ' For these printer libraries a return of 1 means success. Any other value
                         ' stops the sale when the check routine returns False.
@@ -111,14 +111,14 @@ Partial Public Class frm_Principal
                             If Not Elgin_Verifica_iRetorno_Impressora("Iniciando Pagamento - Elgin_VerificaEstadoImpressoraMFD") Then Loading_Fim() : Exit Sub
                         End If
 
-                    Case 7 '"SWEDA/DARUMA"
+                    Case ModeloImpressora.Sweda '"SWEDA/DARUMA"
                         iRetorno = ECF_ECF.ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                         If iRetorno <> 1 Then
                             'VERIFICO SE HOUVE ALGUM ERRO
                             If Not Sweda_Verifica_iRetorno_Impressora("Iniciando Pagamento - ECF_VerificaEstadoImpressoraMFD") Then Loading_Fim() : Exit Sub
                         End If
 
-                    Case 10 'PRIRIRO
+                    Case ModeloImpressora.PririroUsb 'PRIRIRO
                         Dim mStr1 As String
                         mStr1 = Space(300)
                         ' The serial number is read and checked before the printer state. Either
@@ -146,7 +146,7 @@ Partial Public Class frm_Principal
                 ' model is 12, and the method has no dedicated TEF. The sale then finishes only if
                 ' frmBuscaPos sets prosseguirVendaMfe; otherwise it is left open.
                 If retornarValorConsulta(Of Integer)($"SELECT COUNT(CD_FORMA_PAGAMENTO) FROM TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = {formaPagamento(0)} AND X_TEF_POS = 1", 0, False) > 0 AndAlso
-                    Codigo_Modelo_Impressora = 12 AndAlso tefDedicadoFormaPagamento() = False Then
+                    Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe AndAlso tefDedicadoFormaPagamento() = False Then
 
                     Centra_Pesquisa_Sem_Maximizar(frmBuscaPos)
                     If prosseguirVendaMfe Then

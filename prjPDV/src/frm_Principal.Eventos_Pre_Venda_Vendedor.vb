@@ -73,7 +73,7 @@ Partial Public Class frm_Principal
             Importar_Pre_Venda(True)
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     Call Iniciar_Fechamento_Global()
 
                     If Not Variaveis.ImpressoraECF.Cupom.Status.EmPagamento Then
@@ -88,7 +88,7 @@ Partial Public Class frm_Principal
 
                     Call Cancelar_Cupom_Global(True, False)
 
-                Case 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
 
                     If (CDbl(lbl_VlSubTotal_Venda.Text) > 0) Then
                         Iniciar_Fechamento_Global()
@@ -96,7 +96,7 @@ Partial Public Class frm_Principal
                     End If
                     Cancelar_Cupom_Global(True, False)
 
-                Case 9, 11, 12
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
 
                     Cancelar_Cupom_Global(True, False)
 

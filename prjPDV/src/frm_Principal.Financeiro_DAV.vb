@@ -327,7 +327,7 @@ Partial Public Class frm_Principal
             Select Case Codigo_Modelo_Impressora
                 Case 1 To 10
                     Select Case Codigo_Modelo_Impressora
-                        Case 1
+                        Case ModeloImpressora.Pririro
                             If Variaveis.ImpressoraECF.Cupom.Status.Aberto = True Or Variaveis.ImpressoraECF.Cupom.Status.EmPagamento = True Then
                                 MsgBox("CUPOM FISCAL ABERTO! TRANSAÇÃO NÃO PODE SER REALIZADA.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                                 ' Leaving on an open coupon also skips Grava_Demais_Documentos, so
@@ -337,7 +337,7 @@ Partial Public Class frm_Principal
                                 Variaveis.ImpressoraECF.RelatoriosFiscais.ImprimirLeituraX()
                             End If
                             '------------------------------------------------------
-                        Case 3
+                        Case ModeloImpressora.Daruma
                             Dim iCFA As String = String.Empty
 
                             ' Two-character buffer that the Daruma call writes the coupon state
@@ -366,7 +366,7 @@ Partial Public Class frm_Principal
                             iCFA = Nothing
                             iStatus = 0
                             '------------------------------------------------------
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             'SE A IMPRESSORA ESTIVER LIGADA TENTA PEGAR O ESTADO DO CUPOM PARA VER SE ESTA ABERTO OU NÃO
                             Dim Estado_Cupom As String = String.Empty
 
@@ -388,7 +388,7 @@ Partial Public Class frm_Principal
                                 Exit Sub
                             End If
                             '------------------------------------------------------
-                        Case 5
+                        Case ModeloImpressora.Epson
                             Dim Estado_Cupom As String = String.Empty
 
                             ' Buffer for the driver to fill. Only its first two characters are
@@ -416,7 +416,7 @@ Partial Public Class frm_Principal
 
                             Estado_Cupom = Nothing
                             '------------------------------------------------------
-                        Case 6
+                        Case ModeloImpressora.ElginX5
                             iRetorno = Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
 
                             If iRetorno <> 1 Then
@@ -434,7 +434,7 @@ Partial Public Class frm_Principal
                                 End If
                             End If
                             '------------------------------------------------------
-                        Case 7
+                        Case ModeloImpressora.Sweda
                             iRetorno = ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
 
                             If iRetorno <> 1 Then
@@ -454,7 +454,7 @@ Partial Public Class frm_Principal
                                 End If
                             End If
                             '------------------------------------------------------
-                        Case 9, 10
+                        Case ModeloImpressora.Nfce, ModeloImpressora.PririroUsb
                             iRetorno = Pririro_FI_FlagsFiscais(iFlag)
 
                             If iRetorno <> 1 Then

@@ -221,7 +221,7 @@ Partial Public Class frm_Principal
             st_Status.Text = "Aguarde.. Verificando Série da Impressora."
             ' montando a sql com o parametro switch
             Dim sqlImpressora = "SELECT * FROM DBO.TBL_PDV_IMPRESSORAS WITH (NOLOCK) WHERE" &
-            If(Funcoes.Contains(Codigo_Modelo_Impressora, {9, 11, 12}), " CD_IMPRESSORA = " & Nr_Codigo_Impressora_PDV, " NR_SERIE = '" & Trim(Mid(Ds_NumeroSerie, 1, 20)).Replace("'", "''") & "'")
+            If(Funcoes.Contains(Codigo_Modelo_Impressora, {ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe}), " CD_IMPRESSORA = " & Nr_Codigo_Impressora_PDV, " NR_SERIE = '" & Trim(Mid(Ds_NumeroSerie, 1, 20)).Replace("'", "''") & "'")
 
             Dim impressora = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(sqlImpressora)
 
@@ -281,7 +281,7 @@ Partial Public Class frm_Principal
                 End If
                 ' For models 9, 11 and 12 the serial comes from the database row, since they were
                 ' not matched by serial. A null serial leaves Nr_Fabricacao unchanged.
-                If Funcoes.Contains(Codigo_Modelo_Impressora, {9, 11, 12}) Then
+                If Funcoes.Contains(Codigo_Modelo_Impressora, {ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe}) Then
                     If impressora.NR_SERIE IsNot Nothing Then
                         Nr_Fabricacao = impressora.NR_SERIE
                     End If

@@ -156,7 +156,7 @@ Partial Public Class frm_Principal
             ' Only printer codes 1, 3 to 8 and 10 print anything. For any other code the Select
             ' falls through, but the document is still recorded and the SC dialog is still shown.
             Select Case Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     _NomeCertificadora = Get_Relatorio("IDENT PAF-ECF")
                     ' A non-numeric report index from Get_Relatorio is replaced by 1 before
                     ' opening the report. The same rule is used for code 10.
@@ -190,7 +190,7 @@ Partial Public Class frm_Principal
                     'Fechar Gerencial
                     ImpressoraECF.OperacaoNaoFiscal.Relatorio.Fechar()
 
-                Case 3
+                Case ModeloImpressora.Daruma
                     Dim _Nome_Relatorio As String = "IDENT PAF-ECF"
                     ' Only the return code of the last text call and of the close is checked.
                     ' Failures of the open or of earlier blocks are overwritten in iRetorno.
@@ -209,7 +209,7 @@ Partial Public Class frm_Principal
                         Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                     End If
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     Dim _RetornoMetodo As String = String.Empty
 
                     ' The timeout is set before the report is opened, so it covers every command
@@ -250,7 +250,7 @@ Partial Public Class frm_Principal
                     Urano_ECF.FiscNet_Limpa_Parametros()
                     Urano_ECF.DLLG2_ExecutaComando(iRetorno_FiscNet, "EncerraDocumento")
 
-                Case 5
+                Case ModeloImpressora.Epson
                     _NomeCertificadora = Get_Relatorio("IDENT PAF-ECF")
                     ' This passes the Get_Relatorio result unchanged. Unlike codes 1 and 10, there
                     ' is no numeric fallback here.
@@ -263,7 +263,7 @@ Partial Public Class frm_Principal
                     iRetorno = Epson_ECF.EPSON_NaoFiscal_Imprimir_LinhaEX(mdBemaBiblioteca004)
                     iRetorno = Epson_ECF.EPSON_NaoFiscal_Fechar_Relatorio_Gerencial(True)
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     iRetorno = Elgin_ECF.Elgin_AbreRelatorioGerencial()
                     If iRetorno <> 1 Then
                         Elgin_ECF.Elgin_Verifica_iRetorno_Impressora("Identificação PAF-ECF - Elgin_AbreRelatorioGerencial")
@@ -284,7 +284,7 @@ Partial Public Class frm_Principal
                         Elgin_ECF.Elgin_Verifica_iRetorno_Impressora("Identificação PAF-ECF - Elgin_FechaRelatorioGerencial")
                     End If
 
-                Case 7
+                Case ModeloImpressora.Sweda
                     iRetorno = ECF_ECF.ECF_AbreRelatorioGerencial()
                     If iRetorno <> 1 Then
                         ECF_ECF.Sweda_Verifica_iRetorno_Impressora("Identificação PAF-ECF - ECF_AbreRelatorioGerencial")
@@ -311,7 +311,7 @@ Partial Public Class frm_Principal
                         ECF_ECF.Sweda_Verifica_iRetorno_Impressora("Identificação PAF-ECF - ECF_FechaRelatorioGerencial")
                     End If
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     _NomeCertificadora = Get_Relatorio("IDENT PAF-ECF")
                     If Not IsNumeric(_NomeCertificadora) Then
                         _NomeCertificadora = 1
@@ -448,9 +448,9 @@ Partial Public Class frm_Principal
                 ' Codes 1, 3 to 8 and 10 all make the same call. Any other printer code generates
                 ' nothing, even after a Yes.
                 Select Case Codigo_Modelo_Impressora
-                    Case 1, 3, 4, 5, 6, 7, 8
+                    Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet
                         GerarReducaoZ(True, False, True)
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
                         GerarReducaoZ(True, False, True)
                 End Select
 

@@ -111,40 +111,40 @@ Partial Public Class frm_Principal
                 Abrir_Cupom_Global(False)
 
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case 1 'PRIRIRO
+                    Case ModeloImpressora.Pririro 'PRIRIRO
                         If Variaveis.iRetorno <> 1 Then
                             Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV - Pririro_FI_AberturaDoDia", False)
                             Exit Sub
                         End If
-                    Case 3 'DARUMA FRAMEWORK
+                    Case ModeloImpressora.Daruma 'DARUMA FRAMEWORK
                         If Variaveis.iRetorno <> 1 Then
                             DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                         End If
                         If Variaveis.iRetorno <> 1 Then
                             Exit Sub
                         End If
-                    Case 5 'EPSON
+                    Case ModeloImpressora.Epson 'EPSON
                         If Variaveis.iRetorno <> 0 Then
                             Epson_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV - EPSON_Obter_Estado_Cupom")
                         End If
                         If Variaveis.iRetorno <> 0 Then
                             Exit Sub
                         End If
-                    Case 6 'ELGIN
+                    Case ModeloImpressora.ElginX5 'ELGIN
                         If Variaveis.iRetorno <> 1 Then
                             Elgin_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV - Elgin_VerificaEstadoImpressoraMFD")
                         End If
                         If Variaveis.iRetorno <> 1 Then
                             Exit Sub
                         End If
-                    Case 7 'SWEDA
+                    Case ModeloImpressora.Sweda 'SWEDA
                         If Variaveis.iRetorno <> 1 Then
                             Sweda_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV - ECF_VerificaEstadoImpressoraMFD")
                         End If
                         If Variaveis.iRetorno <> 1 Then
                             Exit Sub
                         End If
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
                         If Variaveis.iRetorno <> 1 Then
                             Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV - Pririro_FI_AberturaDoDia", False)
                             Exit Sub
@@ -159,7 +159,7 @@ Partial Public Class frm_Principal
 
                 ' The DAV's header discount (Get_Dados_DAV) is kept on the sale of models 9, 11 and 12,
                 ' as the DAV-OS's and the pre-sale's are, for its total, its items' shares and its note.
-                If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, 9, 11, 12) AndAlso IsNumeric(Variaveis.Vl_Desconto) AndAlso CDec(Variaveis.Vl_Desconto) > 0 Then
+                If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe) AndAlso IsNumeric(Variaveis.Vl_Desconto) AndAlso CDec(Variaveis.Vl_Desconto) > 0 Then
                     RepositorioBaseEmpresarial.ObterInstancia.ExecutarComando("UPDATE DBO.TBL_PDV SET VL_DESCONTO = ? WHERE CD_PDV = ?", CDec(Variaveis.Vl_Desconto), CInt(st_PDV.Text))
                 End If
 
@@ -177,19 +177,19 @@ Partial Public Class frm_Principal
                     ' the surcharge in TBL_PDV instead. Model 10 subtotals through the MFD call
                     ' and exits on any return other than 1.
                     Select Case Variaveis.Codigo_Modelo_Impressora
-                        Case 1 'PRIRIRO
+                        Case ModeloImpressora.Pririro 'PRIRIRO
                             If CDbl(lbl_VlSubTotal_Venda.Text) > 0 Then
                                 If Not Variaveis.ImpressoraECF.Cupom.Status.SubTotalizado Then
                                     Variaveis.ImpressoraECF.Cupom.SubTotalizar()
                                 End If
                             End If
-                        Case 9, 11, 12
+                        Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                             ' CDbl turns into text with the current culture's decimal separator,
                             ' so a comma becomes a dot for the SQL literal. For example, 12,5 is
                             ' written as 12.5.
                             RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV SET VL_ACRESCIMO  = " & Replace(CDbl(Variaveis.Vl_Acrescimo), ",", ".") & "  WHERE CD_PDV = " & st_PDV.Text)
                             Variaveis.X_Acrescimo_Importado = True
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             If CDbl(lbl_VlSubTotal_Venda.Text) > 0 Then
                                 Variaveis.iRetorno = Pririro_FI_SubTotalizaCupomMFD()
                                 If Variaveis.iRetorno <> 1 Then
@@ -366,36 +366,36 @@ Partial Public Class frm_Principal
                 Abrir_Cupom_Global(False)
 
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case 1 'PRIRIRO
+                    Case ModeloImpressora.Pririro 'PRIRIRO
                         If Variaveis.iRetorno <> 1 Then
                             Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV OS - Pririro_FI_AberturaDoDia", False)
                             Exit Sub
                         End If
-                    Case 3 'DARUMA FRAMEWORK
+                    Case ModeloImpressora.Daruma 'DARUMA FRAMEWORK
                         If Variaveis.iRetorno <> 1 Then
                             DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                         End If
                         If Variaveis.iRetorno <> 1 Then Exit Sub
-                    Case 5 'EPSON
+                    Case ModeloImpressora.Epson 'EPSON
                         If Variaveis.iRetorno <> 0 Then
                             Epson_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV OS - EPSON_Obter_Estado_Cupom")
                         End If
                         If Variaveis.iRetorno <> 0 Then Exit Sub
-                    Case 6 'ELGIN
+                    Case ModeloImpressora.ElginX5 'ELGIN
                         If Variaveis.iRetorno <> 1 Then
                             Elgin_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV OS - Elgin_VerificaEstadoImpressoraMFD")
                         End If
                         If Variaveis.iRetorno <> 1 Then
                             Exit Sub
                         End If
-                    Case 7 'SWEDA
+                    Case ModeloImpressora.Sweda 'SWEDA
                         If Variaveis.iRetorno <> 1 Then
                             Sweda_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV OS - ECF_VerificaEstadoImpressoraMFD")
                         End If
                         If Variaveis.iRetorno <> 1 Then
                             Exit Sub
                         End If
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
                         If Variaveis.iRetorno <> 1 Then
                             Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar DAV OS - Pririro_FI_AberturaDoDia", False)
                             Exit Sub
@@ -426,18 +426,18 @@ Partial Public Class frm_Principal
                     ' Unlike the DAV freight path, Pririro here subtotals without first checking
                     ' whether the receipt is already subtotalized.
                     Select Case Variaveis.Codigo_Modelo_Impressora
-                        Case 1 'PRIRIRO
+                        Case ModeloImpressora.Pririro 'PRIRIRO
                             If CDbl(lbl_VlSubTotal_Venda.Text) > 0 Then
                                 Variaveis.ImpressoraECF.Cupom.SubTotalizar()
 
                             End If
-                        Case 9, 11, 12
+                        Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
 
                             ' The comma becomes a dot for the SQL literal, as in the freight
                             ' update.
                             RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV SET VL_DESCONTO  = " & Replace(CDbl(Vl_DescontoItem), ",", ".") & "  WHERE CD_PDV = " & st_PDV.Text)
                             Variaveis.X_Desconto_Importado = True
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             If CDbl(lbl_VlSubTotal_Venda.Text) > 0 Then
                                 Variaveis.iRetorno = Pririro_FI_SubTotalizaCupomMFD()
                                 If Variaveis.iRetorno <> 1 Then

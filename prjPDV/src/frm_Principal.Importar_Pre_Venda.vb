@@ -185,29 +185,29 @@ Partial Public Class frm_Principal
                     ' 1, and model 5 succeeds on 0. Models 2, 4, 8, 9 and any other model are not
                     ' checked here and rely only on Get_Cupom_Aberto below.
                     Select Case Variaveis.Codigo_Modelo_Impressora
-                        Case 1
+                        Case ModeloImpressora.Pririro
                             If Not Variaveis.iRetorno = 1 Then
                                 Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - Pririro_FI_AberturaDoDia", False)
                                 Rst_PDV_IT.Close() : Rst_DAV.Close()
                                 Exit Sub
                             End If
-                        Case 2
-                        Case 3
+                        Case ModeloImpressora.Schalter
+                        Case ModeloImpressora.Daruma
                             If Not Variaveis.iRetorno = 1 Then DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                             If Not Variaveis.iRetorno = 1 Then Rst_PDV_IT.Close() : Rst_DAV.Close() : Exit Sub
-                        Case 4
-                        Case 5
+                        Case ModeloImpressora.Urano
+                        Case ModeloImpressora.Epson
                             If Not Variaveis.iRetorno = 0 Then Epson_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - EPSON_Obter_Estado_Cupom")
                             If Not Variaveis.iRetorno = 0 Then Rst_PDV_IT.Close() : Rst_DAV.Close() : Exit Sub
-                        Case 6
+                        Case ModeloImpressora.ElginX5
                             If Not Variaveis.iRetorno = 1 Then Elgin_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - Elgin_VerificaEstadoImpressoraMFD")
                             If Not Variaveis.iRetorno = 1 Then Rst_PDV_IT.Close() : Rst_DAV.Close() : Exit Sub
-                        Case 7
+                        Case ModeloImpressora.Sweda
                             If Not Variaveis.iRetorno = 1 Then Sweda_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - ECF_VerificaEstadoImpressoraMFD")
                             If Not Variaveis.iRetorno = 1 Then Rst_PDV_IT.Close() : Rst_DAV.Close() : Exit Sub
-                        Case 8
-                        Case 9
-                        Case 10
+                        Case ModeloImpressora.ElginFitPadraoFiscnet
+                        Case ModeloImpressora.Nfce
+                        Case ModeloImpressora.PririroUsb
                             If Not Variaveis.iRetorno = 1 Then
                                 Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - Pririro_FI_AberturaDoDia", False)
                                 Rst_PDV_IT.Close() : Rst_DAV.Close()
@@ -235,9 +235,9 @@ Partial Public Class frm_Principal
                         If Vl_Desconto > 0 Then
                             Variaveis.Vl_Desconto = Vl_Desconto
                             Select Case Variaveis.Codigo_Modelo_Impressora
-                                Case 1
+                                Case ModeloImpressora.Pririro
                                     If lbl_VlSubTotal_Venda.Text > 0 Then Variaveis.ImpressoraECF.Cupom.SubTotalizar()
-                                Case 9, 11, 12
+                                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                     ' CDbl turned back into text uses the current decimal
                                     ' separator, so the comma is swapped for the dot the SQL
                                     ' literal needs. For example, 12,5 is written as 12.5.
@@ -245,7 +245,7 @@ Partial Public Class frm_Principal
                                                                   & Replace(CDbl(Variaveis.Vl_Desconto), ",", ".") _
                                                                   & "  WHERE CD_PDV = " & st_PDV.Text)
                                     Variaveis.X_Desconto_Importado = True
-                                Case 10
+                                Case ModeloImpressora.PririroUsb
                                     If lbl_VlSubTotal_Venda.Text > 0 Then
                                         Variaveis.iRetorno = Pririro_FI_SubTotalizaCupomMFD()
                                         If Not Variaveis.iRetorno = 1 Then Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar PRE VENDA - Pririro_FI_SubTotalizaCupomMFD", False)
@@ -274,7 +274,7 @@ Partial Public Class frm_Principal
                             End If
                             Variaveis.Vl_Acrescimo = Vl_Acrescimo
                             Select Case Variaveis.Codigo_Modelo_Impressora
-                                Case 1
+                                Case ModeloImpressora.Pririro
                                     If lbl_VlSubTotal_Venda.Text > 0 Then
                                         ' The discount step may already have subtotalized this
                                         ' receipt, so SubTotalizar is called only when the receipt
@@ -283,12 +283,12 @@ Partial Public Class frm_Principal
                                             Variaveis.ImpressoraECF.Cupom.SubTotalizar()
                                         End If
                                     End If
-                                Case 9, 11, 12
+                                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                     RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_PDV SET VL_ACRESCIMO  = " _
                                                                   & Replace(CDbl(Variaveis.Vl_Acrescimo), ",", ".") _
                                                                   & "  WHERE CD_PDV = " & st_PDV.Text)
                                     Variaveis.X_Acrescimo_Importado = True
-                                Case 10
+                                Case ModeloImpressora.PririroUsb
                                     If lbl_VlSubTotal_Venda.Text > 0 AndAlso Not X_SubTotalizado_Cupom Then
                                         Variaveis.iRetorno = Pririro_FI_SubTotalizaCupomMFD()
                                         If Not Variaveis.iRetorno = 1 Then
@@ -347,28 +347,28 @@ Partial Public Class frm_Principal
                                 Dim Codigo_Pre_Venda As Long = Variaveis.Codigo_Pesquisado
                                 Abrir_Cupom_Global(X_Cancelar_Pre_Venda)
                                 Select Case Variaveis.Codigo_Modelo_Impressora
-                                    Case 1
+                                    Case ModeloImpressora.Pririro
                                         If Not Variaveis.iRetorno = 1 Then
                                             Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - Pririro_FI_AberturaDoDia", False)
                                             Exit Sub
                                         End If
-                                    Case 2
-                                    Case 3
+                                    Case ModeloImpressora.Schalter
+                                    Case ModeloImpressora.Daruma
                                         If Not Variaveis.iRetorno = 1 Then DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                                         If Not Variaveis.iRetorno = 1 Then Exit Sub
-                                    Case 4
-                                    Case 5
+                                    Case ModeloImpressora.Urano
+                                    Case ModeloImpressora.Epson
                                         If Not Variaveis.iRetorno = 0 Then Epson_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - EPSON_Obter_Estado_Cupom")
                                         If Not Variaveis.iRetorno = 0 Then Exit Sub
-                                    Case 6
+                                    Case ModeloImpressora.ElginX5
                                         If Not Variaveis.iRetorno = 1 Then Elgin_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - Elgin_VerificaEstadoImpressoraMFD")
                                         If Not Variaveis.iRetorno = 1 Then Exit Sub
-                                    Case 7
+                                    Case ModeloImpressora.Sweda
                                         If Not Variaveis.iRetorno = 1 Then Sweda_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - ECF_VerificaEstadoImpressoraMFD")
                                         If Not Variaveis.iRetorno = 1 Then Exit Sub
-                                    Case 8
-                                    Case 9
-                                    Case 10
+                                    Case ModeloImpressora.ElginFitPadraoFiscnet
+                                    Case ModeloImpressora.Nfce
+                                    Case ModeloImpressora.PririroUsb
                                         If Not Variaveis.iRetorno = 1 Then
                                             Pririro_Verifica_iRetorno_Impressora("Abrir Cupom Importar PreVenda - Pririro_FI_AberturaDoDia", False)
                                             Exit Sub

@@ -159,7 +159,7 @@ Partial Public Class frm_Principal
                             ' Each case drives a different printer library. Any model number not
                             ' listed prints nothing, but the recordsets are still closed.
                             Select Case Codigo_Modelo_Impressora
-                                Case Is = 1
+                                Case Is = ModeloImpressora.Pririro
 
                                     ' Msg_Cabecalho holds the header and is printed once. Msg_ECF
                                     ' collects the discount, addition and cancel lines of every
@@ -312,7 +312,7 @@ Partial Public Class frm_Principal
 
                                     ImpressoraECF.OperacaoNaoFiscal.Relatorio.Fechar()
 
-                                Case Is = 3
+                                Case Is = ModeloImpressora.Daruma
 
                                     Dim Data_Movimento As String = Space(6)
                                     Dim Hora_Movimento As String = Space(14)
@@ -450,7 +450,7 @@ Partial Public Class frm_Principal
                                         DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                                     End If
 
-                                Case Is = 4, Is = 8
+                                Case Is = ModeloImpressora.Urano, Is = ModeloImpressora.ElginFitPadraoFiscnet
 
                                     Dim flags = String.Empty
 
@@ -620,7 +620,7 @@ Partial Public Class frm_Principal
                                     Call Urano_ECF.DLLG2_ExecutaComando(iRetorno_FiscNet, "EncerraDocumento")
 
 
-                                Case Is = 5
+                                Case Is = ModeloImpressora.Epson
 
                                     ' RetornoECF_Parcial_Analitico is reused three times: as an
                                     ' 84-character buffer for the counters, then as a 30-character
@@ -765,7 +765,7 @@ Partial Public Class frm_Principal
                                         Epson_Verifica_iRetorno_Impressora("Copia Cupom - EPSON_NaoFiscal_Fechar_Relatorio_Gerencial")
                                     End If
 
-                                Case Is = 6
+                                Case Is = ModeloImpressora.ElginX5
 
                                     Dim Numero_cupom_fiscal_mfd As String = Space(6)
 
@@ -900,7 +900,7 @@ Partial Public Class frm_Principal
                                         Elgin_Verifica_iRetorno_Impressora("Cópia Cupom - Elgin_FechaComprovanteNaoFiscalVinculado")
                                     End If
 
-                                Case Is = 7
+                                Case Is = ModeloImpressora.Sweda
                                     Dim Numero_cupom_fiscal_mfd As String = Space(6)
 
                                     iRetorno = ECF_NumeroCupom(Numero_cupom_fiscal_mfd)
@@ -1052,7 +1052,7 @@ Partial Public Class frm_Principal
                                         Err.Raise(1)
                                     End If
 
-                                Case Is = 9
+                                Case Is = ModeloImpressora.Nfce
 
                                     st_Status.Text = "Aguarde... Buscando Dados NFC-e."
 
@@ -1098,7 +1098,7 @@ Partial Public Class frm_Principal
 
                                     RsNFCE = Nothing
 
-                                Case Is = 10
+                                Case Is = ModeloImpressora.PririroUsb
 
                                     Dim Numero_cupom_fiscal_mfd As String = Space(7)
 
@@ -1235,7 +1235,7 @@ Partial Public Class frm_Principal
 
                                 ' SAT reuses the NFC-e view, the same status-100 rule and the same
                                 ' DANFE call. Only the status text and the refusal message differ.
-                                Case 11, 12
+                                Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
 
                                     st_Status.Text = "Aguarde... Buscando Dados SAT CF-e."
 

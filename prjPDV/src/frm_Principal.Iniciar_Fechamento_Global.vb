@@ -25,7 +25,7 @@ Partial Public Class frm_Principal
             ' Model 1 counts the items held by the printer object itself. Every other model counts
             ' the rows saved in TBL_PDV_ITENS for the till shown in st_PDV, so that label must
             ' hold a numeric code.
-            If Variaveis.Codigo_Modelo_Impressora = 1 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Pririro Then
                 Itens_ECF = Variaveis.ImpressoraECF.Cupom.ItensVendidos.Count
             Else
                 Itens_ECF = Funcoes.Busca_Count("TBL_PDV_ITENS", "CD_PDV = " & st_PDV.Text)
@@ -49,7 +49,7 @@ Partial Public Class frm_Principal
             ' without the configuration check. A failed check cancels the open coupon through
             ' Cancelar_Cupom_Global(False, False) and ends the close.
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     If Verifica_Configuracao_ECF() = False Then
                         Cancelar_Cupom_Global(False, False)
                         Exit Sub
@@ -61,9 +61,9 @@ Partial Public Class frm_Principal
 
             '### iniciar o fechamento da venda'
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     Formata_Campos()
-                Case 3
+                Case ModeloImpressora.Daruma
                     ' The printer library writes into the string it receives, so the buffer is
                     ' pre-filled with spaces to the size the call needs. Daruma, Elgin and Sweda
                     ' return 1 on success; Epson returns 0.
@@ -72,29 +72,29 @@ Partial Public Class frm_Principal
                     If Not Variaveis.iRetorno = 1 Then
                         DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                     End If
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     ' For models 4 and 8 a False result from FiscNet_Obtem_Retornos ends the close
                     ' here. The other models report a bad return code and carry on.
                     If Not FiscNet_Obtem_Retornos(Vrt_Subtotal, "Iniciar Fechamento", "LeMoeda", "NomeDadoMonetario", "TotalDocLiquido", 7, True) Then Exit Sub
-                Case 5 'Epson'
+                Case ModeloImpressora.Epson 'Epson'
                     Vrt_Subtotal = Space(20)
                     Variaveis.iRetorno = EPSON_Fiscal_Obter_SubTotal(Vrt_Subtotal)
                     If Not Variaveis.iRetorno = 0 Then
                         Epson_Verifica_iRetorno_Impressora("Inicia Fechamento - EPSON_Fiscal_Obter_SubTotal")
                     End If
-                Case 6 'Elgin'
+                Case ModeloImpressora.ElginX5 'Elgin'
                     Vrt_Subtotal = Space(14)
                     Variaveis.iRetorno = Elgin_SubTotal(Vrt_Subtotal)
                     If Not Variaveis.iRetorno = 1 Then
                         Elgin_Verifica_iRetorno_Impressora("Inicia Fechamento - Elgin_SubTotal")
                     End If
-                Case 7 'ECF Sweda'
+                Case ModeloImpressora.Sweda 'ECF Sweda'
                     Vrt_Subtotal = Space(14)
                     Variaveis.iRetorno = ECF_SubTotal(Vrt_Subtotal)
                     If Not Variaveis.iRetorno = 1 Then
                         Sweda_Verifica_iRetorno_Impressora("Inicia Fechamento - ECF_SubTotal")
                     End If
-                Case 10 'Pririro'
+                Case ModeloImpressora.PririroUsb 'Pririro'
                     If Not Variaveis.iRetorno = 1 Then
                         Pririro_Verifica_iRetorno_Impressora("Inicia Fechamento - Pririro_FI_SubTotal", False)
                     End If
@@ -200,7 +200,7 @@ Partial Public Class frm_Principal
             ' Models 1, 3 to 8 and 10 are the fiscal printer models; 9 and 11 hide most fiscal
             ' items. Any other code leaves the menus as they are.
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     mnu_Outras_Funcoes_Recarregar_Forma_Pagto.Visible = True
 
                     ' This block only hides or disables items, and nothing in this method makes
@@ -217,7 +217,7 @@ Partial Public Class frm_Principal
                         Case Else
                             mnu_Outras_Funcoes_Informar_NF_Emitida_Manualmente.Enabled = False
                     End Select
-                Case 9
+                Case ModeloImpressora.Nfce
                     mnu_Fiscal_LeituraX.Visible = False
                     mnu_Fiscal_Arq_AC_1704.Visible = False
                     mnu_Fiscal_LMF.Visible = False
@@ -259,7 +259,7 @@ Partial Public Class frm_Principal
                     cr_DemaisFuncoes.Visible = False
 
                 ' Model 11 hides every fiscal item and the NF-e registrations, whatever the state.
-                Case 11
+                Case ModeloImpressora.SatCfe
                     mnu_Fiscal_LeituraX.Visible = False
                     mnu_Fiscal_Arq_AC_1704.Visible = False
                     mnu_Fiscal_LMF.Visible = False
@@ -380,7 +380,7 @@ Partial Public Class frm_Principal
             '=== Preencher os Dados do Cabeçalho do Cupom Fiscal ==='
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 3 'Daruma'
+                Case ModeloImpressora.Daruma 'Daruma'
                     ' Buffers are filled with spaces because the printer library writes into them,
                     ' and each length is the room given to that call.
                     Nr_CNPJ_Empresa = Space(20)
@@ -411,12 +411,12 @@ Partial Public Class frm_Principal
                     ' The trimmed header is cut to its first 19 characters.
                     Ds_Cabecalho_Empresa = Mid(Ds_Cabecalho_Empresa, 1, 19)
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     If Not FiscNet_Obtem_Retornos(Nr_CNPJ_Empresa, "Montar Cabeçalho Cupom", "LeTexto", "NomeTexto", "CNPJ", 7, True) Then Exit Sub
                     If Not FiscNet_Obtem_Retornos(Nr_Inscricao_Estadual_Empresa, "Montar Cabeçalho Cupom", "LeTexto", "NomeTexto", "IE", 7, True) Then Exit Sub
                     If Not FiscNet_Obtem_Retornos(Ds_Cabecalho_Empresa, "Montar Cabeçalho Cupom", "LeTexto", "NomeTexto", "Cliche", 7, True) Then Exit Sub
 
-                Case 5 'Epson'
+                Case ModeloImpressora.Epson 'Epson'
                     Nr_CNPJ_Empresa = Space(20)
                     Nr_Inscricao_Estadual_Empresa = Space(20)
                     Ds_Cabecalho_Empresa = Space(438)
@@ -440,7 +440,7 @@ Partial Public Class frm_Principal
                     End If
                     ' Only the first 40 of the 161 header characters are kept.
                     Ds_Cabecalho_Empresa = Mid(Ds_Retorno_Cabecalho, 1, 40)
-                Case 6 'Elgin'
+                Case ModeloImpressora.ElginX5 'Elgin'
                     Nr_CNPJ_Empresa = Space(18)
                     Nr_Inscricao_Estadual_Empresa = Space(15)
                     Ds_Cabecalho_Empresa = Space(186)
@@ -457,7 +457,7 @@ Partial Public Class frm_Principal
                         Elgin_Verifica_iRetorno_Impressora("Montar Cabecalho Cupom - Elgin_ClicheProprietario")
                     End If
 
-                Case 7   ' Sweda'
+                Case ModeloImpressora.Sweda   ' Sweda'
                     Nr_CNPJ_Empresa = Space(20)
                     Nr_Inscricao_Estadual_Empresa = Space(20)
                     Ds_Cabecalho_Empresa = Space(420)

@@ -33,9 +33,9 @@ Partial Public Class frm_Principal
             ' The printer model code only picks the document name in the warning. The receipt is
             ' cancelled before the warning shows, whatever the model.
             Select Case Codigo_Modelo_Impressora
-                Case 9
+                Case ModeloImpressora.Nfce
                     MsgBox("DAV NÃO IMPORTADO! TOTAL DE ITENS DA NOTA FISCAL CONSUMIDOR ELETRÔNICA NÃO CONFEREM COM O DAV.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                Case 11
+                Case ModeloImpressora.SatCfe
                     MsgBox("DAV NÃO IMPORTADO! TOTAL DE ITENS DO CUPOM FISCAL ELETRÔNICO NÃO CONFEREM COM O DAV.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 Case Else
                     MsgBox("DAV NÃO IMPORTADO! TOTAL DE ITENS DO CUPOM FISCAL NÃO CONFEREM COM O DAV.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
@@ -63,9 +63,9 @@ Partial Public Class frm_Principal
             'Cancela o cupom aberto
             Cancelar_Cupom_Global(True, False)
             Select Case Codigo_Modelo_Impressora
-                Case 9
+                Case ModeloImpressora.Nfce
                     MsgBox("DAV-OS NÃO IMPORTADO! TOTAL DE ITENS DA NOTA FISCAL CONSUMIDOR ELETRÔNICA NÃO CONFEREM COM O DAV-OS.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                Case 11
+                Case ModeloImpressora.SatCfe
                     MsgBox("DAV-OS NÃO IMPORTADO! TOTAL DE ITENS DO CUPOM FISCAL ELETRÔNICO NÃO CONFEREM COM O DAV-OS.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                 Case Else
                     MsgBox("DAV-OS NÃO IMPORTADO! TOTAL DE ITENS DO CUPOM FISCAL NÃO CONFEREM COM O DAV-OS.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
@@ -96,9 +96,9 @@ Partial Public Class frm_Principal
                 'Cancela o cupom aberto
                 Cancelar_Cupom_Global(True, False)
                 Select Case Codigo_Modelo_Impressora
-                    Case 9
+                    Case ModeloImpressora.Nfce
                         MsgBox("PRÉ-VENDA NÃO IMPORTADA! TOTAL DE ITENS DA NOTA FISCAL CONSUMIDOR ELETRÔNICA NÃO CONFEREM COM A PRÉ-VENDA.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                    Case 11
+                    Case ModeloImpressora.SatCfe
                         MsgBox("PRÉ-VENDA NÃO IMPORTADA! TOTAL DE ITENS DO CUPOM FISCAL ELETRÔNICO NÃO CONFEREM COM A PRÉ-VENDA.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                     Case Else
                         MsgBox("PRÉ-VENDA NÃO IMPORTADA! TOTAL DE ITENS DO CUPOM FISCAL NÃO CONFEREM COM A PRÉ-VENDA.", MsgBoxStyle.Exclamation, My.Application.Info.Title)

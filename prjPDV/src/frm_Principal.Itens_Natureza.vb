@@ -16,12 +16,12 @@ Partial Public Class frm_Principal
             ' Models not listed here send nothing to a printer, but the cancel flag, stock and
             ' ledger steps after End Select still run.
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     ImpressoraECF.Cupom.CancelarItem(CShort(Cod_Item))
                     Dim Cd_ItemCancel As Integer = ImpressoraECF.Cupom.UltimoItemCancelado
                     Atualiza_SubTotal()
 
-                Case 3 'DARUMA
+                Case ModeloImpressora.Daruma 'DARUMA
                     Dim Sub_Total As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "VL_TOTAL", "TBL_PDV_ITENS",
                                                                  "CD_ITEM = " & Cod_Item & " AND CD_PDV = " & Me.st_PDV.Text, "", "", False)
                     ' On a non-numeric total the printer command is skipped, yet the steps after
@@ -40,7 +40,7 @@ Partial Public Class frm_Principal
                     End If
                     Atualiza_SubTotal()
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     Dim Sub_Total As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "VL_TOTAL", "TBL_PDV_ITENS", "CD_ITEM = " & Cod_Item & " AND CD_PDV = " & Me.st_PDV.Text, "", "", False)
                     If Not IsNumeric(Sub_Total) Then Exit Select
                     Urano_ECF.FiscNet_Limpa_Parametros()
@@ -51,7 +51,7 @@ Partial Public Class frm_Principal
                     If Not Urano_ECF.FiscNet_Verifica_iRetorno_Impressora("Cancelar Item - DLLG2_ExecutaComando: CancelaItemFiscal", True) Then Exit Sub
                     Atualiza_SubTotal()
 
-                Case 5 ' EPSON 
+                Case ModeloImpressora.Epson ' EPSON 
                     Dim Sub_Total As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "VL_TOTAL", "TBL_PDV_ITENS",
                                                                  "CD_ITEM = " & Cod_Item & " AND CD_PDV = " & Me.st_PDV.Text, "", "", False)
                     If Not IsNumeric(Sub_Total) Then Exit Select
@@ -61,7 +61,7 @@ Partial Public Class frm_Principal
                     If Not iRetorno = 0 Then Call Epson_Verifica_iRetorno_Impressora("Cancelar Item - EPSON_Fiscal_Cancelar_Item")
                     Atualiza_SubTotal()
 
-                Case 6 ' ELGIN
+                Case ModeloImpressora.ElginX5 ' ELGIN
                     Dim Sub_Total As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "VL_TOTAL", "TBL_PDV_ITENS",
                                                                  "CD_ITEM = " & Cod_Item & " AND CD_PDV = " & Me.st_PDV.Text, "", "", False)
                     'Cancelar Item Generico
@@ -69,7 +69,7 @@ Partial Public Class frm_Principal
                     If Not iRetorno = 0 Then Call Elgin_Verifica_iRetorno_Impressora("Cancelar Item - Elgin_CancelaItemGenerico")
                     Atualiza_SubTotal()
 
-                Case 7 ' SWEDA
+                Case ModeloImpressora.Sweda ' SWEDA
                     Dim Sub_Total As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "VL_TOTAL", "TBL_PDV_ITENS",
                                                                  "CD_ITEM = " & Cod_Item & " AND CD_PDV = " & Me.st_PDV.Text, "", "", False)
                     If Not IsNumeric(Sub_Total) Then Exit Select
@@ -80,13 +80,13 @@ Partial Public Class frm_Principal
                     Atualiza_SubTotal()
 
                 ' These models issue no printer command; only the on-screen subtotal is refreshed.
-                Case 9, 11, 12
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     Dim Sub_Total As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "VL_TOTAL", "TBL_PDV_ITENS",
                                                                  "CD_ITEM = " & Cod_Item & " AND CD_PDV = " & Me.st_PDV.Text, "", "", False)
                     If Not IsNumeric(Sub_Total) Then Exit Select
                     Atualiza_SubTotal()
 
-                Case 10 ' PRIRIRO
+                Case ModeloImpressora.PririroUsb ' PRIRIRO
                     Dim Sub_Total As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "VL_TOTAL", "TBL_PDV_ITENS", "CD_ITEM = " & Cod_Item & " AND CD_PDV = " & Me.st_PDV.Text, "", "", False)
                     ' Takes at most the first three characters with no padding, unlike the other
                     ' models, so "7" is sent as "7", not "007".

@@ -44,7 +44,7 @@ Partial Public Class frm_Principal
             If e.Modifiers = Keys.Control And e.KeyCode = Keys.R Then
                 If Cd_Impressora > 0 Then
                     If Codigo_Modelo_Impressora <= 10 Then
-                        If Codigo_Modelo_Impressora <> 9 Then
+                        If Codigo_Modelo_Impressora <> ModeloImpressora.Nfce Then
                             Centra_Pesquisa_Sem_Maximizar(frmProcessarReducoesPendentes)
                             If Trim(dataInicialRZ).Length > 0 Then
                                 Dim rzPendente As New ReducaoZ(Cd_Impressora, Codigo_Modelo_Impressora, dataInicialRZ, dataFinalRZ)
@@ -85,7 +85,7 @@ Partial Public Class frm_Principal
                             & "O CUPOM FISCAL CONTÉM DESCONTO/ACRÉSCIMO SUBTOTALIZADO.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                         Exit Sub
                     End If
-                    If ((Codigo_Modelo_Impressora = 9) Or (Codigo_Modelo_Impressora = 11)) Then
+                    If ((Codigo_Modelo_Impressora = ModeloImpressora.Nfce) Or (Codigo_Modelo_Impressora = ModeloImpressora.SatCfe)) Then
                         RecalcularDescontosQuantidade()
                         If Convert.ToBoolean(permiteFechamento) Then
                             If (Cd_Pre_Venda > 0 Or Cd_DAV > 0) Or Cd_DAV_OS Then
@@ -154,14 +154,14 @@ Partial Public Class frm_Principal
                     If Get_Cupom_Aberto(True) Then
                         Exit Sub
                     End If
-                    If Codigo_Modelo_Impressora = 11 Then
+                    If Codigo_Modelo_Impressora = ModeloImpressora.SatCfe Then
                         mnu_Fiscal_SATCFe_Gerenciar_Click(Me, Nothing)
-                    ElseIf Codigo_Modelo_Impressora = 9 Then
+                    ElseIf Codigo_Modelo_Impressora = ModeloImpressora.Nfce Then
                         mnu_Fiscal_NFCe_Gerenciar_Click(Me, Nothing)
                     End If
                 End If
                 If e.KeyCode = Keys.F9 Then
-                    If Codigo_Modelo_Impressora = 9 Then
+                    If Codigo_Modelo_Impressora = ModeloImpressora.Nfce Then
                         If Get_Cupom_Aberto(True) Then
                             Exit Sub
                         End If
@@ -179,13 +179,13 @@ Partial Public Class frm_Principal
                 If e.KeyCode = Keys.F12 Then Cancela_Acrescimo_Total_Cupom()
                 If e.KeyCode = Keys.A Then Cancela_Acrescimo_Item()
                 If e.KeyCode = Keys.C Then
-                    If Codigo_Modelo_Impressora = 9 Then
+                    If Codigo_Modelo_Impressora = ModeloImpressora.Nfce Then
                         Dim nfce As New nfe
                         nfce.Get_Certificado_NFCe()
                     End If
                 End If
                 If e.KeyCode = Keys.D Then Cancela_Desconto_Item()
-                If e.KeyCode = Keys.E Then If Codigo_Modelo_Impressora = 9 Then Procedures.Centra_Detalhamento(frm_NFCe_Configuracoes, 1)
+                If e.KeyCode = Keys.E Then If Codigo_Modelo_Impressora = ModeloImpressora.Nfce Then Procedures.Centra_Detalhamento(frm_NFCe_Configuracoes, 1)
                 If e.KeyCode = Keys.F Then
                     If Get_Cupom_Aberto(True) Then
                         Exit Sub
@@ -288,12 +288,12 @@ Partial Public Class frm_Principal
                     If mnu_Fiscal_PreVenda.Enabled = False Then Exit Sub
                     If pnl_Dados_Produto.Enabled = False Then Exit Sub
                     Select Case Codigo_Modelo_Impressora
-                        Case 1 'PRIRIRO
+                        Case ModeloImpressora.Pririro 'PRIRIRO
                             If ImpressoraECF.Cupom.Status.Aberto Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR PRÉ-VENDA.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 3 'ELGIN NOVA
+                        Case ModeloImpressora.Daruma 'ELGIN NOVA
                             Dim st_Fiscal As String
                             Dim Retaguarda As Integer
                             st_Fiscal = Space(2)
@@ -304,7 +304,7 @@ Partial Public Class frm_Principal
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR PRÉ-VENDA.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             Dim Documento_Aberto As String
                             Documento_Aberto = String.Empty
                             If Not FiscNet_Obtem_Retornos(Documento_Aberto, "Load Sistema", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) Then Exit Sub
@@ -312,7 +312,7 @@ Partial Public Class frm_Principal
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR PRÉ-VENDA.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 5 'EPSON
+                        Case ModeloImpressora.Epson 'EPSON
                             Dim st_Fiscal As String
                             st_Fiscal = Space(56)
                             iRetorno = EPSON_Obter_Estado_Cupom(st_Fiscal)
@@ -322,26 +322,26 @@ Partial Public Class frm_Principal
                                 Exit Sub
                             End If
 
-                        Case 6 'ELGIN
+                        Case ModeloImpressora.ElginX5 'ELGIN
                             iRetorno = Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                             If iRetorno <> 1 Then Elgin_Verifica_iRetorno_Impressora("PréVenda - Elgin_VerificaEstadoImpressoraMFD")
                             If iSt1 = 2 Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR PRÉ-VENDA.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 7 ' SWEDA
+                        Case ModeloImpressora.Sweda ' SWEDA
                             iRetorno = ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                             If iRetorno <> 1 Then Sweda_Verifica_iRetorno_Impressora("PréVenda - ECF_VerificaEstadoImpressoraMFD")
                             If iSt1 = 2 Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR PRÉ-VENDA.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 9, 11, 12
+                        Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                             If X_Cupom_Aberto_NFCE_SAT Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR PRÉ-VENDA.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 10 'Pririro para Testes...
+                        Case ModeloImpressora.PririroUsb 'Pririro para Testes...
                             Dim Status_Ecf As Integer
                             iRetorno = Pririro_FI_FlagsFiscais(Status_Ecf)
                             If iRetorno <> 1 Then Pririro_Verifica_iRetorno_Impressora("PreVenda - Pririro_FI_FlagsFiscais", False)
@@ -396,7 +396,7 @@ Partial Public Class frm_Principal
                     'DESCONTOS EM DAV'S, PRÉ VENDA'S, OS, ETC. ABERTA INDEPENDENTE DE ESTAR FECHANDO TUDO
                     Dim vTotalCupom As String
                     Select Case Codigo_Modelo_Impressora
-                        Case 1 'PRIRIRO
+                        Case ModeloImpressora.Pririro 'PRIRIRO
                             If ImpressoraECF.Cupom.Status.Aberto Then
                                 If ImpressoraECF.Cupom.SubTotal <= 0 Then Exit Sub
                                 vTotalCupom = String.Empty
@@ -409,7 +409,7 @@ Partial Public Class frm_Principal
                                 End If
                                 descontoDemaisDocumentos = Vl_Desconto
                             End If
-                        Case 3 'ELGIN NOVA
+                        Case ModeloImpressora.Daruma 'ELGIN NOVA
                             Dim st_Fiscal As String
                             st_Fiscal = Space(12)
                             iRetorno = rCFSubTotal_ECF_Daruma(st_Fiscal)
@@ -430,7 +430,7 @@ Partial Public Class frm_Principal
                                 SendKeys.Send("{F5}")
                             End If
                             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text) - Vl_Desconto + Vl_Acrescimo, "#,##0.00")
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             Dim Total_CF_Bruto, Total_CF_Liquido As String
                             Total_CF_Bruto = String.Empty
                             Total_CF_Liquido = String.Empty
@@ -447,7 +447,7 @@ Partial Public Class frm_Principal
                                 SendKeys.Send("{F5}")
                             End If
                             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text) - Vl_Desconto + Vl_Acrescimo, "#,##0.00")
-                        Case 5 'EPSON
+                        Case ModeloImpressora.Epson 'EPSON
                             Dim st_SubTotal_Saida As String
                             st_SubTotal_Saida = Space(20)
                             iRetorno = EPSON_Fiscal_Obter_SubTotal(st_SubTotal_Saida)
@@ -475,7 +475,7 @@ Partial Public Class frm_Principal
                                 SendKeys.Send("{F5}")
                             End If
                             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text) - Vl_Desconto + Vl_Acrescimo, "#,##0.00")
-                        Case 6 'ELGIN
+                        Case ModeloImpressora.ElginX5 'ELGIN
                             Dim st_SubTotal As String
                             st_SubTotal = Space(14)
                             iRetorno = Elgin_SubTotal(st_SubTotal)
@@ -493,7 +493,7 @@ Partial Public Class frm_Principal
                                 SendKeys.Send("{F5}")
                             End If
                             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text) - Vl_Desconto + Vl_Acrescimo, "#,##0.00")
-                        Case 7 ' SWEDA
+                        Case ModeloImpressora.Sweda ' SWEDA
                             Dim st_SubTotal As String
                             st_SubTotal = Space(14)
                             iRetorno = ECF_SubTotal(st_SubTotal)
@@ -510,7 +510,7 @@ Partial Public Class frm_Principal
                                 SendKeys.Send("{F5}")
                             End If
                             descontoDemaisDocumentos = Vl_Desconto
-                        Case 9 'Urano(PRIRIRO)
+                        Case ModeloImpressora.Nfce 'Urano(PRIRIRO)
                             If lbl_VlSubTotal_Venda.Text <= 0 Then Exit Sub
                             Centra_Pesquisa_Sem_Maximizar(frm_Descontos)
                             If Vetor_Dados_Anterior.Length = 1 Then Vetor_Dados_Anterior = CType(CarregaVetorDadosTelaDefault(), String())
@@ -527,7 +527,7 @@ Partial Public Class frm_Principal
                             End If
                             descontoDemaisDocumentos = Vl_Desconto
 
-                        Case 10 'Pririro para TESTES...
+                        Case ModeloImpressora.PririroUsb 'Pririro para TESTES...
                             Dim N_Fabricacao As String = Space(300)
                             iRetorno = Pririro_FI_NumeroSerieMFD(Nr_Fabricacao)
                             If Not Pririro_Verifica_iRetorno_Impressora(N_Fabricacao, True) Then Exit Sub
@@ -543,7 +543,7 @@ Partial Public Class frm_Principal
                             End If
                             descontoDemaisDocumentos = Vl_Desconto
 
-                        Case 11, 12
+                        Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                             If lbl_VlSubTotal_Venda.Text <= 0 Then Exit Sub
                             Centra_Pesquisa_Sem_Maximizar(frm_Descontos)
                             If Vl_Desconto > 0 Then
@@ -569,7 +569,7 @@ Partial Public Class frm_Principal
                     Dim vTotalCupom As String
                     Select Case Codigo_Modelo_Impressora
 
-                        Case 1 'PRIRIRO
+                        Case ModeloImpressora.Pririro 'PRIRIRO
                             If ImpressoraECF.Cupom.Status.Aberto Then
                                 If ImpressoraECF.Cupom.SubTotal <= 0 Then Exit Sub
                                 vTotalCupom = String.Empty
@@ -586,7 +586,7 @@ Partial Public Class frm_Principal
                                 acrescimoDemaisDocumentos = Vl_Acrescimo
                             End If
 
-                        Case 3 'ELGIN NOVA
+                        Case ModeloImpressora.Daruma 'ELGIN NOVA
 
                             Dim st_Fiscal As String
                             st_Fiscal = Space(12)
@@ -609,7 +609,7 @@ Partial Public Class frm_Principal
                             End If
                             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text) + CDbl(Vl_Acrescimo) - CDbl(Vl_Desconto), "#,##0.00")
 
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             Dim Total_CF_Bruto, Total_CF_Liquido As String
                             Total_CF_Bruto = String.Empty
                             Total_CF_Liquido = String.Empty
@@ -627,7 +627,7 @@ Partial Public Class frm_Principal
                             End If
                             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text) + CDbl(Vl_Acrescimo) - CDbl(Vl_Desconto), "#,##0.00")
 
-                        Case 5 'EPSON
+                        Case ModeloImpressora.Epson 'EPSON
                             Dim st_SubTotal_Saida As String
                             st_SubTotal_Saida = Space(20)
                             iRetorno = EPSON_Fiscal_Obter_SubTotal(st_SubTotal_Saida)
@@ -658,7 +658,7 @@ Partial Public Class frm_Principal
 
                             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text) + CDbl(Vl_Acrescimo) - CDbl(Vl_Desconto), "#,##0.00")
 
-                        Case 6 'ELGIN
+                        Case ModeloImpressora.ElginX5 'ELGIN
                             Dim st_SubTotal As String
                             st_SubTotal = Space(14)
                             iRetorno = Elgin_SubTotal(st_SubTotal)
@@ -677,7 +677,7 @@ Partial Public Class frm_Principal
                             End If
                             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text) + CDbl(Vl_Acrescimo) - CDbl(Vl_Desconto), "#,##0.00")
 
-                        Case 7 ' SWEDA
+                        Case ModeloImpressora.Sweda ' SWEDA
                             Dim st_SubTotal As String
                             st_SubTotal = Space(14)
                             iRetorno = ECF_SubTotal(st_SubTotal)
@@ -695,7 +695,7 @@ Partial Public Class frm_Principal
                                 SendKeys.Send("{F5}")
                             End If
                             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text) + CDbl(Vl_Acrescimo) - CDbl(Vl_Desconto), "#,##0.00")
-                        Case 9
+                        Case ModeloImpressora.Nfce
                             If lbl_VlSubTotal_Venda.Text <= 0 Then Exit Sub
                             Centra_Pesquisa_Sem_Maximizar(frm_Acrescimos)
                             If Vl_Acrescimo > 0 Then
@@ -707,7 +707,7 @@ Partial Public Class frm_Principal
                                 End If
                             End If
                             acrescimoDemaisDocumentos = Vl_Acrescimo
-                        Case 10 'Pririro para TESTES...
+                        Case ModeloImpressora.PririroUsb 'Pririro para TESTES...
                             Dim N_Fabricacao As String = Space(300)
                             iRetorno = Pririro_FI_NumeroSerieMFD(Nr_Fabricacao)
                             If Not Pririro_Verifica_iRetorno_Impressora(N_Fabricacao, True) Then Exit Sub
@@ -723,7 +723,7 @@ Partial Public Class frm_Principal
                             lbl_VlTotal_Venda.Text = Format(CDbl(lbl_VlSubTotal_Venda.Text) + CDbl(Vl_Acrescimo) - CDbl(Vl_Desconto), "#,##0.00")
                             acrescimoDemaisDocumentos = Vl_Acrescimo
 
-                        Case 11, 12
+                        Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                             If lbl_VlSubTotal_Venda.Text <= 0 Then Exit Sub
                             Centra_Pesquisa_Sem_Maximizar(frm_Acrescimos)
                             If Vl_Acrescimo > 0 Then
@@ -743,12 +743,12 @@ Partial Public Class frm_Principal
                     If mnu_Fiscal_AbrirDAV.Enabled = False Then Exit Sub
                     If pnl_Dados_Produto.Enabled = False Then Exit Sub
                     Select Case Codigo_Modelo_Impressora
-                        Case 1 'PRIRIRO
+                        Case ModeloImpressora.Pririro 'PRIRIRO
                             If ImpressoraECF.Cupom.Status.Aberto Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 3 ' ELGIN NOVA
+                        Case ModeloImpressora.Daruma ' ELGIN NOVA
                             Dim st_Fiscal As String
                             Dim Retaguarda As Integer
                             st_Fiscal = Space(2)
@@ -760,7 +760,7 @@ Partial Public Class frm_Principal
                                 Exit Sub
                             End If
 
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             Dim Documento_Aberto As String
                             Documento_Aberto = String.Empty
                             If Not FiscNet_Obtem_Retornos(Documento_Aberto, "Load Sistema", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) Then Exit Sub
@@ -768,7 +768,7 @@ Partial Public Class frm_Principal
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 5 'EPSON
+                        Case ModeloImpressora.Epson 'EPSON
                             Dim st_Fiscal As String
                             st_Fiscal = Space(56)
                             iRetorno = EPSON_Obter_Estado_Cupom(st_Fiscal)
@@ -777,26 +777,26 @@ Partial Public Class frm_Principal
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 6 'ELGIN
+                        Case ModeloImpressora.ElginX5 'ELGIN
                             iRetorno = Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                             If iRetorno <> 1 Then Elgin_Verifica_iRetorno_Impressora("DAV - Elgin_VerificaEstadoImpressoraMFD")
                             If iSt1 = 2 Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 7 'SWEDA
+                        Case ModeloImpressora.Sweda 'SWEDA
                             iRetorno = ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                             If iRetorno <> 1 Then Sweda_Verifica_iRetorno_Impressora("DAV - ECF_VerificaEstadoImpressoraMFD")
                             If iSt1 = 2 Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 9, 11, 12
+                        Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                             If X_Cupom_Aberto_NFCE_SAT Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             Dim iStatus_Cupom_Fiscal As Integer
                             iRetorno = Pririro_FI_FlagsFiscais(iStatus_Cupom_Fiscal)
                             If iRetorno <> 1 Then Pririro_Verifica_iRetorno_Impressora("Pririro_FI_FlagsFiscais", False)
@@ -829,13 +829,13 @@ Partial Public Class frm_Principal
                     If mnu_Fiscal_AbrirDAVOS.Enabled = False Then Exit Sub
                     If pnl_Dados_Produto.Enabled = False Then Exit Sub
                     Select Case Codigo_Modelo_Impressora
-                        Case 1 'PRIRIRO
+                        Case ModeloImpressora.Pririro 'PRIRIRO
                             If ImpressoraECF.Cupom.Status.Aberto Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV-OS.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
 
-                        Case 3 'ELGIN NOVA
+                        Case ModeloImpressora.Daruma 'ELGIN NOVA
                             Dim st_Fiscal As String
                             Dim Retaguarda As Integer
                             st_Fiscal = Space(2)
@@ -846,7 +846,7 @@ Partial Public Class frm_Principal
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV-OS.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             Dim Documento_Aberto As String
                             Documento_Aberto = String.Empty
                             If Not FiscNet_Obtem_Retornos(Documento_Aberto, "Abrir Dav", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) Then Exit Sub
@@ -854,7 +854,7 @@ Partial Public Class frm_Principal
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV-OS.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 5 'EPSON
+                        Case ModeloImpressora.Epson 'EPSON
                             Dim st_Fiscal As String
                             st_Fiscal = Space(56)
                             iRetorno = EPSON_Obter_Estado_Cupom(st_Fiscal)
@@ -863,7 +863,7 @@ Partial Public Class frm_Principal
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV-OS.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 6 'ELGIN
+                        Case ModeloImpressora.ElginX5 'ELGIN
                             iRetorno = Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                             If iRetorno <> 1 Then Elgin_Verifica_iRetorno_Impressora("Abrir Dav - Elgin_VerificaEstadoImpressoraMFD")
                             If iSt1 = 2 Then
@@ -871,19 +871,19 @@ Partial Public Class frm_Principal
                                 Exit Sub
                             End If
 
-                        Case 7 'SWEDA
+                        Case ModeloImpressora.Sweda 'SWEDA
                             iRetorno = ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                             If iRetorno <> 1 Then Sweda_Verifica_iRetorno_Impressora("Abrir Dav - ECF_VerificaEstadoImpressoraMFD")
                             If iSt1 >= 2 Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV-OS.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 9, 11, 12
+                        Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                             If X_Cupom_Aberto_NFCE_SAT Then
                                 MsgBox("CUPOM FISCAL ABERTO! IMPOSSÍVEL IMPORTAR DAV-OS.", vbCritical + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
                             End If
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             Dim Status_Ecf As Integer
                             iRetorno = Pririro_FI_FlagsFiscais(Status_Ecf)
                             If iRetorno <> 1 Then Pririro_Verifica_iRetorno_Impressora("Pririro_FI_FlagsFiscais", False)
@@ -957,7 +957,7 @@ Partial Public Class frm_Principal
                             Exit Sub
                         End If
                     End If
-                    If Codigo_Modelo_Impressora = 9 Then
+                    If Codigo_Modelo_Impressora = ModeloImpressora.Nfce Then
                         Dim descontoQuantidade As Double
                         descontoQuantidade = (From valor As System.Windows.Forms.DataGridViewRow In dgv_Produtos.Rows
                                               Where valor.Cells("X_CANCELADO").Value = "NÃO"
@@ -985,9 +985,9 @@ Partial Public Class frm_Principal
                     End If
                     If lbl_Fechar_Venda.Enabled Then
                         Select Case Codigo_Modelo_Impressora
-                            Case 1, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12
+                            Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.Nfce, ModeloImpressora.PririroUsb, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                 Dim N_Fabricacao As String = Space(300)
-                                If Codigo_Modelo_Impressora = 10 Then
+                                If Codigo_Modelo_Impressora = ModeloImpressora.PririroUsb Then
                                     iRetorno = Pririro_FI_NumeroSerieMFD(Nr_Fabricacao)
                                     If Not Pririro_Verifica_iRetorno_Impressora(N_Fabricacao, True) Then Exit Sub
                                 End If
@@ -1014,7 +1014,7 @@ Partial Public Class frm_Principal
                     If mnu_Outras_Funcoes_AdministracaoTEF.Enabled = False Then Exit Sub
                     TefDedicado = New TEF_Dedicado(ImpressoraECF, st_PDV.Text, False)
                     Select Case Codigo_Modelo_Impressora
-                        Case 1 'PRIRIRO
+                        Case ModeloImpressora.Pririro 'PRIRIRO
                             Dim Status As Pririro.Fiscal.ECF.StatusImpressora
                             Do
                                 Try
@@ -1051,7 +1051,7 @@ Partial Public Class frm_Principal
                                 If txt_Codigo_Barra.Enabled Then txt_Codigo_Barra.Focus()
                                 If pnl_Pagamento.Visible Then If txt_VlPagar.Enabled Then txt_VlPagar.Focus()
                             End If
-                        Case 3 'ELGIN NOVA
+                        Case ModeloImpressora.Daruma 'ELGIN NOVA
                             Dim St_Fiscal As String
                             Dim Retaguarda As Integer
                             St_Fiscal = Space(2)
@@ -1079,7 +1079,7 @@ Partial Public Class frm_Principal
                                 If txt_Codigo_Barra.Enabled Then txt_Codigo_Barra.Focus()
                                 If pnl_Pagamento.Visible Then If txt_VlPagar.Enabled Then txt_VlPagar.Focus()
                             End If
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             Dim Documento_Aberto As String
                             Documento_Aberto = String.Empty
                             If Not FiscNet_Obtem_Retornos(Documento_Aberto, "TEF", "LeIndicador", "NomeIndicador", "DocumentoAberto", 7, True) Then Exit Sub
@@ -1101,7 +1101,7 @@ Partial Public Class frm_Principal
                             End If
                             If txt_Codigo_Barra.Enabled Then txt_Codigo_Barra.Focus()
                             If pnl_Pagamento.Visible Then If txt_VlPagar.Enabled Then txt_VlPagar.Focus()
-                        Case 5 'EPSON
+                        Case ModeloImpressora.Epson 'EPSON
                             Dim st_Fiscal As String = Space(56)
                             iRetorno = EPSON_Obter_Estado_Cupom(st_Fiscal)
                             If iRetorno <> 0 Then Epson_Verifica_iRetorno_Impressora("TEF - EPSON_Obter_Estado_Cupom")
@@ -1125,7 +1125,7 @@ Partial Public Class frm_Principal
                                 If txt_Codigo_Barra.Enabled Then txt_Codigo_Barra.Focus()
                                 If pnl_Pagamento.Visible Then If txt_VlPagar.Enabled Then txt_VlPagar.Focus()
                             End If
-                        Case 6 'ELGIN
+                        Case ModeloImpressora.ElginX5 'ELGIN
                             iRetorno = Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                             If iRetorno <> 1 Then Elgin_Verifica_iRetorno_Impressora("TEF - Elgin_VerificaEstadoImpressoraMFD")
                             If iSt1 = 2 Then
@@ -1147,7 +1147,7 @@ Partial Public Class frm_Principal
                                 If txt_Codigo_Barra.Enabled Then txt_Codigo_Barra.Focus()
                                 If pnl_Pagamento.Visible Then If txt_VlPagar.Enabled Then txt_VlPagar.Focus()
                             End If
-                        Case 7 ' SWEDA
+                        Case ModeloImpressora.Sweda ' SWEDA
                             iRetorno = ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                             If iRetorno <> 1 Then Sweda_Verifica_iRetorno_Impressora("TEF - ECF_VerificaEstadoImpressoraMFD")
                             If iSt1 = 2 Then
@@ -1168,7 +1168,7 @@ Partial Public Class frm_Principal
                             End If
                             If txt_Codigo_Barra.Enabled Then txt_Codigo_Barra.Focus()
                             If pnl_Pagamento.Visible Then If txt_VlPagar.Enabled Then txt_VlPagar.Focus()
-                        Case 9, 11, 12
+                        Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                             If X_Cupom_Aberto_NFCE_SAT Then
                                 MsgBox("CUPOM FISCAL ABERTO! FUNÇÃO ADMINISTRATIVA TEF NÃO PODE PROSSEGUIR.", vbExclamation + vbOKOnly, My.Application.Info.Title)
                                 Exit Sub
@@ -1190,7 +1190,7 @@ Partial Public Class frm_Principal
                             If txt_Codigo_Barra.Enabled Then txt_Codigo_Barra.Focus()
                             If pnl_Pagamento.Visible Then If txt_VlPagar.Enabled Then txt_VlPagar.Focus()
 
-                        Case 10 'Pririro para Testes...
+                        Case ModeloImpressora.PririroUsb 'Pririro para Testes...
                             Dim iStatus_Cupom_Fiscal As Integer
                             iRetorno = Pririro_FI_FlagsFiscais(iStatus_Cupom_Fiscal)
                             If iRetorno <> 1 Then Pririro_Verifica_iRetorno_Impressora("TEF - Pririro_FI_FlagsFiscais", False)
@@ -1233,7 +1233,7 @@ Partial Public Class frm_Principal
                 End If
                 If e.KeyCode = Keys.F10 Then
                     Select Case Codigo_Modelo_Impressora
-                        Case 1, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12
+                        Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.Nfce, ModeloImpressora.PririroUsb, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                             If mnu_Outras_Funcoes_AbrirCaixa.Enabled Then Abrir_Caixa_Global()
                     End Select
                 End If

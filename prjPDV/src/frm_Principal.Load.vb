@@ -193,7 +193,7 @@ Partial Public Class frm_Principal
                     ' For model codes outside this list, the file is still recreated but left
                     ' empty, so the read below yields 0.
                     Select Case Codigo_Modelo_Impressora
-                        Case 1, 3, 4, 5, 6, 7, 8, 9, 10, 11
+                        Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.Nfce, ModeloImpressora.PririroUsb, ModeloImpressora.SatCfe
                             streamWriterObj.Write(Nr_Cupom)
                     End Select
                     streamWriterObj.Close()
@@ -225,7 +225,7 @@ Partial Public Class frm_Principal
     Private Sub CarregarConfiguracoesTokenNFCE()
         ' Only printer model 9 loads the tokens. For other models NR_TOKEN and NR_TOKEN_CSC keep
         ' whatever values they already had.
-        If Codigo_Modelo_Impressora = 9 Then
+        If Codigo_Modelo_Impressora = ModeloImpressora.Nfce Then
 
             st_Status.Text = "Aguarde... Carregando Configurações da NFCe."
             lbl_Produto.Text = "Aguarde... Carregando Configurações da NFCe."

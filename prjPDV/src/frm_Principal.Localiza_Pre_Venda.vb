@@ -116,7 +116,7 @@ Partial Public Class frm_Principal
 
                         ' Models 4 and 8 pause half a second per item before the discount and
                         ' surcharge commands, so 20 items add 10 seconds.
-                        If Funcoes.Contains(Codigo_Modelo_Impressora, New Long() {4, 8}) Then Thread.Sleep(500)
+                        If Funcoes.Contains(Codigo_Modelo_Impressora, New Long() {ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet}) Then Thread.Sleep(500)
 
                         '########## INICIO - DESCONTO DE ITEM OU CUPOM ###################################################################################################
                         If Not X_CancelaDesconto_Item Then
@@ -127,10 +127,10 @@ Partial Public Class frm_Principal
 
                             If CDbl(Rc_Pre_Venda.Fields("VL_DESCONTO").Value) > 0.0 Then
                                 Select Case Codigo_Modelo_Impressora
-                                    Case 1 'Pririro.
+                                    Case ModeloImpressora.Pririro 'Pririro.
                                         ImpressoraECF.Cupom.DescontarItem(Nr_Item, ECF.TipoAcrescimoDesconto.Valor, CDbl(Rc_Pre_Venda.Fields("VL_DESCONTO").Value))
 
-                                    Case 3 'Daruma.
+                                    Case ModeloImpressora.Daruma 'Daruma.
                                         iRetorno = iCFLancarDescontoItem_ECF_Daruma(CStr(Nr_Item), "D$", Format(CDbl(Rc_Pre_Venda.Fields("VL_DESCONTO").Value), "#,##0.00"))
 
                                         ' A return of 1 is success. Any other value is shown to
@@ -139,7 +139,7 @@ Partial Public Class frm_Principal
                                             DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                                         End If
 
-                                    Case 4, 8 '[ URANO / URANO_USB ]
+                                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet '[ URANO / URANO_USB ]
 
                                         FiscNet_Limpa_Parametros()
                                         DLLG2_AdicionaParam(iRetorno_FiscNet, "Cancelar", "False", 0)
@@ -157,7 +157,7 @@ Partial Public Class frm_Principal
                                         ' and the final grid reload does not run.
                                         If Not FiscNet_Verifica_iRetorno_Impressora("Localiza Pre_Venda - DLLG2_ExecutaComando: AcresceItemFiscal", True) Then Exit Sub
 
-                                    Case 5 'Epson.
+                                    Case ModeloImpressora.Epson 'Epson.
 
                                         ' Both separators are stripped so that only digits are
                                         ' sent, e.g. "1.234,50" becomes "123450".
@@ -170,21 +170,21 @@ Partial Public Class frm_Principal
                                         If iRetorno <> 0 Then Epson_Verifica_iRetorno_Impressora("Localiza Pre_Venda - EPSON_Fiscal_Desconto_Acrescimo_Item")
                                         Epson_Desconto = Nothing
 
-                                    Case 6 'Elgin.
+                                    Case ModeloImpressora.ElginX5 'Elgin.
                                         Valor_Desconto_Item = Format(CDbl(Rc_Pre_Venda.Fields("VL_DESCONTO").Value), "#,##0.00")
                                         iRetorno = Elgin_AcrescimoDescontoItemMFD(CStr(Nr_Item), "D", "$", Valor_Desconto_Item)
                                         If iRetorno <> 1 Then Elgin_Verifica_iRetorno_Impressora("Localiza Pre_Venda - Elgin_AcrescimoDescontoItemMFD")
 
-                                    Case 7 'Sweda.
+                                    Case ModeloImpressora.Sweda 'Sweda.
                                         Valor_Desconto_Item = Format(CDbl(Rc_Pre_Venda.Fields("VL_DESCONTO").Value), "#,##0.00")
                                         iRetorno = ECF_AcrescimoDescontoItemMFD(CStr(Nr_Item), "D", "$", Valor_Desconto_Item)
                                         If iRetorno <> 1 Then Sweda_Verifica_iRetorno_Impressora("Localiza Pre_Venda - ECF_AcrescimoDescontoItemMFD")
 
-                                    Case 9
+                                    Case ModeloImpressora.Nfce
 
                                         Valor_Desconto_Item = Format(CDbl(Rc_Pre_Venda.Fields("VL_DESCONTO").Value), "#,##0.00")
 
-                                    Case 10 'Pririro - 4200TH / MP4200TH
+                                    Case ModeloImpressora.PririroUsb 'Pririro - 4200TH / MP4200TH
                                         Dim Pririro_Desconto As String = String.Empty
 
                                         Pririro_Desconto = Space(14)
@@ -197,7 +197,7 @@ Partial Public Class frm_Principal
                                         If iRetorno <> 1 Then Pririro_Verifica_iRetorno_Impressora("Localiza Pre_Venda - Pririro_FI_AcrescimoDescontoItemMFD", False)
                                         Pririro_Desconto = Nothing
 
-                                    Case 11
+                                    Case ModeloImpressora.SatCfe
 
                                         Valor_Desconto_Item = Format(CDbl(Rc_Pre_Venda.Fields("VL_DESCONTO").Value), "#,##0.00")
 
@@ -234,17 +234,17 @@ Partial Public Class frm_Principal
                             Nr_Item = Rc_Pre_Venda.Fields("CD_ITEM").Value
 
                             Select Case Codigo_Modelo_Impressora
-                                Case 1 'Pririro.
+                                Case ModeloImpressora.Pririro 'Pririro.
                                     ImpressoraECF.Cupom.AcrescerItem(Nr_Item, ECF.TipoAcrescimoDesconto.Valor, CDbl(Rc_Pre_Venda.Fields("VL_ACRESCIMO").Value))
 
-                                Case 3 'Daruma.
+                                Case ModeloImpressora.Daruma 'Daruma.
                                     iRetorno = iCFLancarAcrescimoItem_ECF_Daruma(CStr(Nr_Item), "A$", Format(CDbl(Rc_Pre_Venda.Fields("VL_ACRESCIMO").Value), "#,##0.00"))
 
                                     If iRetorno <> 1 Then
                                         DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                                     End If
 
-                                Case 4, 8 '[ URANO / URANO_USB ]
+                                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet '[ URANO / URANO_USB ]
 
                                     FiscNet_Limpa_Parametros()
                                     DLLG2_AdicionaParam(iRetorno_FiscNet, "Cancelar", "False", 0)
@@ -256,7 +256,7 @@ Partial Public Class frm_Principal
 
                                     If Not FiscNet_Verifica_iRetorno_Impressora("Localiza Pre_Venda - DLLG2_ExecutaComando: AcresceItemFiscal", True) Then Exit Sub
 
-                                Case 5 'Epson.
+                                Case ModeloImpressora.Epson 'Epson.
 
                                     Dim Epson_Acrescimo As String = Replace(Rc_Pre_Venda.Fields("VL_ACRESCIMO").Value, ",", "")
                                     Epson_Acrescimo = Replace(Epson_Acrescimo, ".", "")
@@ -265,20 +265,20 @@ Partial Public Class frm_Principal
                                     If iRetorno <> 0 Then Epson_Verifica_iRetorno_Impressora("Localiza Pre_Venda - EPSON_Fiscal_Desconto_Acrescimo_Item")
                                     Epson_Acrescimo = Nothing
 
-                                Case 6 'Elgin.
+                                Case ModeloImpressora.ElginX5 'Elgin.
                                     Valor_Acrescimo_Item = Format(CDbl(Rc_Pre_Venda.Fields("VL_ACRESCIMO").Value), "#,##0.00")
                                     iRetorno = Elgin_AcrescimoDescontoItemMFD(CStr(Nr_Item), "A", "$", Valor_Acrescimo_Item)
                                     If iRetorno <> 1 Then Elgin_Verifica_iRetorno_Impressora("Localiza Pre_Venda - Elgin_AcrescimoDescontoItemMFD")
 
-                                Case 7 'Sweda.
+                                Case ModeloImpressora.Sweda 'Sweda.
                                     Valor_Acrescimo_Item = Format(CDbl(Rc_Pre_Venda.Fields("VL_ACRESCIMO").Value), "#,##0.00")
                                     iRetorno = ECF_AcrescimoDescontoItemMFD(CStr(Nr_Item), "A", "$", Valor_Acrescimo_Item)
                                     If iRetorno <> 1 Then Sweda_Verifica_iRetorno_Impressora("Localiza Pre_Venda - ECF_AcrescimoDescontoItemMFD")
 
-                                Case 9
+                                Case ModeloImpressora.Nfce
                                     Valor_Acrescimo_Item = Format(CDbl(Rc_Pre_Venda.Fields("VL_ACRESCIMO").Value), "#,##0.00")
 
-                                Case 10 'Pririro - 4200TH / MP4200TH
+                                Case ModeloImpressora.PririroUsb 'Pririro - 4200TH / MP4200TH
                                     Dim Pririro_Acrescimo As String = String.Empty
 
                                     Pririro_Acrescimo = Space(14)
@@ -288,7 +288,7 @@ Partial Public Class frm_Principal
                                     If iRetorno <> 1 Then Pririro_Verifica_iRetorno_Impressora("Localiza Pre_Venda - Pririro_FI_AcrescimoDescontoItemMFD", False)
                                     Pririro_Acrescimo = Nothing
 
-                                Case 11
+                                Case ModeloImpressora.SatCfe
                                     Valor_Acrescimo_Item = Format(CDbl(Rc_Pre_Venda.Fields("VL_ACRESCIMO").Value), "#,##0.00")
 
                             End Select

@@ -108,7 +108,7 @@ Partial Public Class frm_Principal
 
                                 ' Only printer models 4 and 8 pause here, between selling the row
                                 ' and sending its discount through the FiscNet calls.
-                                If Funcoes.Contains(Codigo_Modelo_Impressora, New Int64() {8, 4}) Then
+                                If Funcoes.Contains(Codigo_Modelo_Impressora, New Int64() {ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.Urano}) Then
                                     Thread.Sleep(500)
                                 End If
 
@@ -231,7 +231,7 @@ Partial Public Class frm_Principal
 
                                 Vender_Item_Global(X_Cancelar_Pre_Venda, False, False, 0, False, "")
 
-                                If Funcoes.Contains(Codigo_Modelo_Impressora, New Int64() {8, 4}) Then
+                                If Funcoes.Contains(Codigo_Modelo_Impressora, New Int64() {ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.Urano}) Then
                                     Thread.Sleep(500)
                                 End If
 
@@ -315,11 +315,11 @@ Partial Public Class frm_Principal
 
         Select Case Codigo_Modelo_Impressora
 
-            Case 1
+            Case ModeloImpressora.Pririro
                 ' The item number comes from the grid's row count. The discount must therefore
                 ' follow the sale at once, before any other row is added.
                 ImpressoraECF.Cupom.DescontarItem(dgv_Produtos.Rows.Count - 1, CType(1, Pririro.Fiscal.ECF.TipoAcrescimoDesconto), valorDesconto)
-            Case 3
+            Case ModeloImpressora.Daruma
                 Dim Item As String = dgv_Produtos.Rows.Count - 1
                 Dim tipoDesconto = "D$"
                 Dim valor = Format(valorDesconto, "#,##0.00")
@@ -332,7 +332,7 @@ Partial Public Class frm_Principal
                     Exit Select
 
                 End If
-            Case 4, 8
+            Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                 FiscNet_Limpa_Parametros()
 
@@ -351,7 +351,7 @@ Partial Public Class frm_Principal
                     Return 0
                 End If
 
-            Case 5
+            Case ModeloImpressora.Epson
                 ' Sent in cents with the separators stripped, e.g. 12.34 becomes "1234".
                 Dim Item As String = Replace(valorDesconto * 100, ",", "")
                 Item = Replace(Item, ".", "")
@@ -364,7 +364,7 @@ Partial Public Class frm_Principal
 
                 Item = Nothing
 
-            Case 6
+            Case ModeloImpressora.ElginX5
                 Dim Item As String = dgv_Produtos.Rows.Count - 1
                 Dim tipoDesconto = "D"
                 Dim tipoValor = "$"
@@ -375,7 +375,7 @@ Partial Public Class frm_Principal
                 If iRetorno <> 1 Then
                     Call Elgin_Verifica_iRetorno_Impressora("Localiza DAV - Elgin_AcrescimoDescontoItemMFD")
                 End If
-            Case 7
+            Case ModeloImpressora.Sweda
                 Dim Item As String = dgv_Produtos.Rows.Count - 1
                 Dim tipoDesconto = "D"
                 Dim tipoValor = "$"
@@ -386,7 +386,7 @@ Partial Public Class frm_Principal
                 If iRetorno <> 1 Then
                     Call Sweda_Verifica_iRetorno_Impressora("Localiza DAV - ECF_AcrescimoDescontoItemMFD")
                 End If
-            Case 10
+            Case ModeloImpressora.PririroUsb
 
                 Dim Item As String = dgv_Produtos.Rows.Count - 1
                 Dim tipoDesconto = "D"
@@ -414,7 +414,7 @@ Partial Public Class frm_Principal
     ''' </summary>
     Private Function ObterFormaFaturamentoNfce(TipoDocumento As TipoDocumentoImportar) As FormaFaturamentoNfce
 
-        If Not Funcoes.Contains(Codigo_Modelo_Impressora, New Int64() {9, 11, 12}) Then
+        If Not Funcoes.Contains(Codigo_Modelo_Impressora, New Int64() {ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe}) Then
             Return FormaFaturamentoNfce.ProdutosServicos
         End If
 

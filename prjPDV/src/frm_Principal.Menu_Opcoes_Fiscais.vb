@@ -88,11 +88,11 @@ Partial Public Class frm_Principal
                 ' payments and calls Controla_Fechamento(True).
                 Select Case Variaveis.Codigo_Modelo_Impressora
 
-                    Case 1, 3, 4, 5, 6, 7, 8, 9, 10, 11
+                    Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.Nfce, ModeloImpressora.PririroUsb, ModeloImpressora.SatCfe
                         ' Model 9 recalculates quantity promotions first.
                         ' listaProdutosDescontoQuantidade lists the products whose quantity falls
                         ' outside the discount range.
-                        If Variaveis.Codigo_Modelo_Impressora = 9 Then
+                        If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Nfce Then
                             Call RecalcularProdutosPromocaoQuantidade()
                             If listaProdutosDescontoQuantidade.Length > 0 Then
                                 ' DefaultButton2 makes No the default, so pressing Enter cancels
@@ -147,7 +147,7 @@ Partial Public Class frm_Principal
             Select Case Variaveis.Codigo_Modelo_Impressora
 
                 ' Models 2, 9 and 11 are excluded, so the menu does nothing for them.
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
 
                     Recarregar_Forma_Pagamento(True)
 
@@ -193,7 +193,7 @@ Partial Public Class frm_Principal
 
                     ' Models 9 and 11 use the Crystal Reports NFC-e/SAT operator report instead of
                     ' Gera_Relatorio_Operador.
-                    If Variaveis.Codigo_Modelo_Impressora <> 9 And Variaveis.Codigo_Modelo_Impressora <> 11 Then
+                    If Variaveis.Codigo_Modelo_Impressora <> ModeloImpressora.Nfce And Variaveis.Codigo_Modelo_Impressora <> ModeloImpressora.SatCfe Then
 
                         Gera_Relatorio_Operador()
 
@@ -255,7 +255,7 @@ Partial Public Class frm_Principal
             ' appears.
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 1
+                Case ModeloImpressora.Pririro
                     'PROGRAMAÇÃO DO ARREDONDAMENTO
                     Call Variaveis.ImpressoraECF.Inicializacao.HabilitarArredondamento()
 
@@ -267,9 +267,9 @@ Partial Public Class frm_Principal
 
                     MsgBox("PROGRAMAÇÃO EFETUADA COM SUCESSO!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
 
-                Case 3, 4, 5, 8
+                Case ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginFitPadraoFiscnet
                     MsgBox("FUNÇÃO NÃO SUPORTADA PARA ESTE MODELO DE ECF!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                Case 6
+                Case ModeloImpressora.ElginX5
                     Variaveis.iRetorno = Elgin_ECF.Elgin_ProgramaArredondamento()
 
                     If Variaveis.iRetorno <> 1 Then
@@ -278,7 +278,7 @@ Partial Public Class frm_Principal
                         Exit Sub
                     End If
                     MsgBox("PROGRAMAÇÃO EFETUADA COM SUCESSO!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                Case 7
+                Case ModeloImpressora.Sweda
                     Variaveis.iRetorno = ECF_ECF.ECF_ProgramaArredondamento()
 
                     If Variaveis.iRetorno <> 1 Then
@@ -287,7 +287,7 @@ Partial Public Class frm_Principal
                         Exit Sub
                     End If
                     MsgBox("PROGRAMAÇÃO EFETUADA COM SUCESSO!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     ConfigurarFucaoArredondamentoPririroUsb()
 
             End Select
@@ -347,7 +347,7 @@ Partial Public Class frm_Principal
             GravarMD5(String.Format("CD_IMPRESSORA = {0}", jalneMex.Variaveis.Codigo_Impressora), "TBL_PDV_IMPRESSORAS", "")
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 1
+                Case ModeloImpressora.Pririro
 
                     'PROGRAMAÇÃO DO TRUNCAMANTO
                     Call Variaveis.ImpressoraECF.Inicializacao.HabilitarTruncamento()
@@ -358,10 +358,10 @@ Partial Public Class frm_Principal
                         Exit Sub
                     End If
                     MsgBox("PROGRAMAÇÃO EFETUADA COM SUCESSO!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                Case 3, 4, 5, 8
+                Case ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginFitPadraoFiscnet
                     MsgBox("FUNÇÃO NÃO SUPORTADA PARA ESTE MODELO DE ECF!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     Variaveis.iRetorno = Elgin_ECF.Elgin_ProgramaTruncamento()
 
                     If Variaveis.iRetorno <> 1 Then
@@ -370,7 +370,7 @@ Partial Public Class frm_Principal
                         Exit Sub
                     End If
                     MsgBox("PROGRAMAÇÃO EFETUADA COM SUCESSO!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                Case 7
+                Case ModeloImpressora.Sweda
                     Variaveis.iRetorno = ECF_ECF.ECF_ProgramaTruncamento()
 
                     If Variaveis.iRetorno <> 1 Then
@@ -379,7 +379,7 @@ Partial Public Class frm_Principal
                         Exit Sub
                     End If
                     MsgBox("PROGRAMAÇÃO EFETUADA COM SUCESSO!", MsgBoxStyle.Exclamation, My.Application.Info.Title)
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     ConfigurarFucaoTruncamentoPririroUsb()
             End Select
         Catch ex As Exception
@@ -458,9 +458,9 @@ Partial Public Class frm_Principal
             ' VL_IPI and the database update below needs the original.
             bc_icms = VL_IPI
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     Call Variaveis.ImpressoraECF.Cupom.AcrescerItem(Cod_Item, Pririro.Fiscal.ECF.TipoAcrescimoDesconto.ValorMonetario, VL_IPI)
-                Case 3
+                Case ModeloImpressora.Daruma
                     Dim i_lTipoAcrescimo As String
                     i_lTipoAcrescimo = "A$"
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.iCFLancarAcrescimoItem_ECF_Daruma(Cod_Item, i_lTipoAcrescimo, VL_IPI)
@@ -470,7 +470,7 @@ Partial Public Class frm_Principal
                         Call Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                     End If
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     Call FiscNet_Limpa_Parametros()
                     Call DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "Cancelar", "False", 0)
                     Call DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "NumItem", Cod_Item, 0)
@@ -487,7 +487,7 @@ Partial Public Class frm_Principal
                         ' the surcharge.
                         Exit Sub
                     End If
-                Case 5
+                Case ModeloImpressora.Epson
                     ' Epson receives the amount with both separators removed, e.g. "1.234,50"
                     ' becomes "123450".
                     VL_IPI = Replace(VL_IPI, ".", "")
@@ -500,7 +500,7 @@ Partial Public Class frm_Principal
                     If Variaveis.iRetorno <> 0 Then
                         Call Epson_Verifica_iRetorno_Impressora("Acrescimo IPI - EPSON_Fiscal_Desconto_Acrescimo_Item")
                     End If
-                Case 6
+                Case ModeloImpressora.ElginX5
                     Dim DECO As String = "A"
                     Dim DECP As String = "$"
                     Call Elgin_ECF.Elgin_AcrescimoDescontoItemMFD(Cod_Item, DECO, DECP, VL_IPI)
@@ -510,7 +510,7 @@ Partial Public Class frm_Principal
                         Exit Sub
                     End If
 
-                Case 7
+                Case ModeloImpressora.Sweda
                     Dim DECO As String = "A"
                     Dim DECP As String = "$"
                     Call ECF_ECF.ECF_AcrescimoDescontoItemMFD(Cod_Item, DECO, DECP, VL_IPI)
@@ -519,7 +519,7 @@ Partial Public Class frm_Principal
                         Call ECF_ECF.Sweda_Verifica_iRetorno_Impressora("Acrescimo IPI - ECF_AcrescimoDescontoItemMFD")
                     End If
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Dim DECO As String = "A"
                     Dim DECP As String = "$"
                     Call Pririro_FI_AcrescimoDescontoItemMFD(Cod_Item, DECO, DECP, VL_IPI)

@@ -140,7 +140,7 @@ Partial Public Class frm_Principal
 
                 ' Only these printer model codes open the drawer. Any other code, including 2 and
                 ' 9, silently does nothing.
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     Abrir_Gaveta("")
 
             End Select
@@ -155,7 +155,7 @@ Partial Public Class frm_Principal
         Try
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     If mnu_Outras_Funcoes_AbrirCaixa.Enabled = True Then
                         Abrir_Caixa_Global()
                     End If
@@ -207,7 +207,7 @@ Partial Public Class frm_Principal
 
                 Select Case Variaveis.Codigo_Modelo_Impressora
 
-                    Case 1, 3, 4, 5, 6, 7, 8, 10
+                    Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                         Cancelar_Cupom_Global(False, False)
                 End Select
             End If

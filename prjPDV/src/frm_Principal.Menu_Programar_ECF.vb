@@ -59,7 +59,7 @@ Partial Public Class frm_Principal
                 ' The printer model code chooses the vendor library. Codes 1 and 10 run the same
                 ' Pririro calls, and a code with no Case here does nothing and shows nothing.
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case 1 ' Pririro
+                    Case ModeloImpressora.Pririro ' Pririro
                         Variaveis.iRetorno = pririro_ECF.Pririro_FI_ProgramaHorarioVerao()
                         ' Pririro, Elgin, the ECF library and the Daruma framework report success
                         ' as 1, but Epson reports it as 0. The empty branch leaves success silent,
@@ -70,9 +70,9 @@ Partial Public Class frm_Principal
                                 "mnu_Programar_ECF_Horario_Verao_Click - Pririro_FI_ProgramaHorarioVerao", False)
                         End If
                     ' Models 3, 4 and 8 only get a notice, and the printer is left unchanged.
-                    Case 3, 4, 8 ' Sweda / Urano / Diebold
+                    Case ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet ' Sweda / Urano / Diebold
                         MsgBox("FUNÇÃO NÃO SUPORTADA PARA ESTE MODELO DE ECF!", vbExclamation, My.Application.Info.Title)
-                    Case 5 ' Epson
+                    Case ModeloImpressora.Epson ' Epson
                         Variaveis.iRetorno = epson_ecf.EPSON_Config_Horario_Verao()
                         ' Epson success is 0, unlike the other vendors.
                         If Variaveis.iRetorno = 0 Then
@@ -80,14 +80,14 @@ Partial Public Class frm_Principal
                             epson_ecf.Epson_Verifica_iRetorno_Impressora(
                                 "mnu_Programar_ECF_Horario_Verao_Click - EPSON_Config_Horario_Verao")
                         End If
-                    Case 6 ' Elgin
+                    Case ModeloImpressora.ElginX5 ' Elgin
                         Variaveis.iRetorno = elgin_ecf.Elgin_ProgramaHorarioVerao()
                         If Variaveis.iRetorno = 1 Then
                         Else
                             elgin_ecf.Elgin_Verifica_iRetorno_Impressora(
                                 "mnu_Programar_ECF_Horario_Verao_Click - Elgin_ProgramaHorarioVerao")
                         End If
-                    Case 7 ' ECF
+                    Case ModeloImpressora.Sweda ' ECF
 
                         Variaveis.iRetorno = ECF_ECF.ECF_ProgramaHorarioVerao()
                         If Variaveis.iRetorno = 1 Then
@@ -95,7 +95,7 @@ Partial Public Class frm_Principal
                             ECF_ECF.Sweda_Verifica_iRetorno_Impressora(
                                 "mnu_Programar_ECF_Horario_Verao_Click - ECF_ProgramaHorarioVerao")
                         End If
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
                         Variaveis.iRetorno = pririro_ECF.Pririro_FI_ProgramaHorarioVerao()
                         If Variaveis.iRetorno = 1 Then
                         Else
@@ -130,7 +130,7 @@ Partial Public Class frm_Principal
             Retorno_Impressora = Space(70)
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 ' Pririro
+                Case ModeloImpressora.Pririro ' Pririro
 
                     Variaveis.iRetorno = pririro_ECF.Pririro_FI_DataMovimentoUltimaReducaoMFD(Data_Ultimo_Movimento)
                     ' The date box appears before the return code is checked, so on failure it
@@ -143,7 +143,7 @@ Partial Public Class frm_Principal
                         pririro_ECF.Pririro_Verifica_iRetorno_Impressora(
                             "mnu_Programar_ECF_Data_Ultimo_Movimento_RZ_Click - Pririro_FI_DataMovimentoUltimaReducaoMFD", False)
                     End If
-                Case 3 ' Sweda / Urano / Diebold
+                Case ModeloImpressora.Daruma ' Sweda / Urano / Diebold
 
                     Dim Cod_Retorno As String
                     ' The information code goes to the Daruma call in its text form, "134".
@@ -160,7 +160,7 @@ Partial Public Class frm_Principal
                         "DATA ÚLTIMO MOVIMENTO DE REDUÇÃO Z: " & Mid(Data_Ultimo_Movimento, 1, 2) & "/" &
                         Mid(Data_Ultimo_Movimento, 3, 2) & "/" & Mid(Data_Ultimo_Movimento, 5, 4), vbInformation,
                         My.Application.Info.Title)
-                Case 4, 8 ' Sweda / Urano / Diebold
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet ' Sweda / Urano / Diebold
 
                     ' When the Urano read fails, the handler ends without showing any date.
                     If Urano_ECF.FiscNet_Obtem_Retornos(Retorno_Impressora, "Reducao Z", "LeTexto",
@@ -174,7 +174,7 @@ Partial Public Class frm_Principal
                     Data_Ultimo_Movimento = Mid(Retorno_Impressora, 583, 2) & "/" & Mid(Retorno_Impressora, 585, 2) & "/" & Mid(Retorno_Impressora, 587, 2)
                     Data_Ultimo_Movimento = Format(CDate(Data_Ultimo_Movimento), "dd/MM/yyyy")
                     MsgBox("DATA ÚLTIMO MOVIMENTO DE REDUÇÃO Z: " & Data_Ultimo_Movimento, vbInformation, My.Application.Info.Title)
-                Case 5 ' Epson
+                Case ModeloImpressora.Epson ' Epson
 
                     ' The Epson reply carries the day at 15–16, the month at 17–18 and a
                     ' four-digit year at 19–22.
@@ -187,7 +187,7 @@ Partial Public Class frm_Principal
                         epson_ecf.Epson_Verifica_iRetorno_Impressora(
                             "mnu_Programar_ECF_Data_Ultimo_Movimento_RZ_Click - EPSON_Obter_Dados_Jornada")
                     End If
-                Case 6 ' Elgin
+                Case ModeloImpressora.ElginX5 ' Elgin
 
                     Variaveis.iRetorno = elgin_ecf.Elgin_DataMovimentoUltimaReducaoMFD(Data_Ultimo_Movimento)
                     MsgBox(
@@ -198,7 +198,7 @@ Partial Public Class frm_Principal
                         elgin_ecf.Elgin_Verifica_iRetorno_Impressora(
                             "mnu_Programar_ECF_Data_Ultimo_Movimento_RZ_Click - Elgin_DataMovimentoUltimaReducaoMFD")
                     End If
-                Case 7 ' ECF
+                Case ModeloImpressora.Sweda ' ECF
 
                     Variaveis.iRetorno = ECF_ECF.ECF_DataMovimentoUltimaReducaoMFD(Data_Ultimo_Movimento)
                     MsgBox(
@@ -209,7 +209,7 @@ Partial Public Class frm_Principal
                         ECF_ECF.Sweda_Verifica_iRetorno_Impressora(
                             "mnu_Programar_ECF_Data_Ultimo_Movimento_RZ_Click - ECF_DataMovimentoUltimaReducaoMFD")
                     End If
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Variaveis.iRetorno = pririro_ECF.Pririro_FI_DataMovimentoUltimaReducaoMFD(Data_Ultimo_Movimento)
                     MsgBox(
                         "DATA ÚLTIMA REDUÇÃO Z: " & Mid(Data_Ultimo_Movimento, 1, 2) & "/" & Mid(Data_Ultimo_Movimento, 3, 2) & "/" &
@@ -240,7 +240,7 @@ Partial Public Class frm_Principal
             Retorno_Impressora = Space(2)
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 ' Pririro
+                Case ModeloImpressora.Pririro ' Pririro
                     Variaveis.iRetorno = pririro_ECF.Pririro_FI_FlagsFiscais(Flags_Fiscais)
                     ' Only a flags value with bit 4 set counts as programmed, whatever else it
                     ' holds.
@@ -257,7 +257,7 @@ Partial Public Class frm_Principal
                             "mnu_Programar_ECF_Verifica_Horario_Verao_Click - Pririro_FI_FlagsFiscais", False)
                     End If
 
-                Case 3 ' Sweda / Urano / Diebold
+                Case ModeloImpressora.Daruma ' Sweda / Urano / Diebold
 
                     ' The buffer is cut to one character for this call; "0" means not programmed
                     ' and any other reply counts as programmed.
@@ -276,10 +276,10 @@ Partial Public Class frm_Principal
                     Else
                         Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                     End If
-                Case 4, 8 ' Sweda / Urano / Diebold
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet ' Sweda / Urano / Diebold
 
                     MsgBox("FUNÇÃO NÃO SUPORTADA PARA ESTE MODELO DE ECF!", vbExclamation, My.Application.Info.Title)
-                Case 5 ' Epson
+                Case ModeloImpressora.Epson ' Epson
                     Variaveis.iRetorno = epson_ecf.EPSON_Obter_Estado_Horario_Verao(Horario_Verao)
                     ' An Integer compared with Nothing is compared with 0, so only a zero state
                     ' reads as not programmed.
@@ -294,7 +294,7 @@ Partial Public Class frm_Principal
                         epson_ecf.Epson_Verifica_iRetorno_Impressora(
                             "mnu_Programar_ECF_Verifica_Horario_Verao_Click - EPSON_Obter_Estado_Horario_Verao")
                     End If
-                Case 6 ' Elgin
+                Case ModeloImpressora.ElginX5 ' Elgin
                     Variaveis.iRetorno = elgin_ecf.Elgin_FlagsFiscais(Flags_Fiscais)
                     If (Flags_Fiscais And 4) = 0 Then
                         MsgBox("RELÓGIO DA IMPRESSORA NÃO PROGRAMADO PARA HORÁRIO DE VERÃO.", vbInformation,
@@ -309,7 +309,7 @@ Partial Public Class frm_Principal
                             "mnu_Programar_ECF_Verifica_Horario_Verao_Click - Elgin_FlagsFiscais")
                     End If
 
-                Case 7 ' ECF
+                Case ModeloImpressora.Sweda ' ECF
 
                     Variaveis.iRetorno = ECF_ECF.ECF_VerificaHorarioVerao(Retorno_Impressora)
                     ' Only an exact "0" in the two-character buffer reads as not programmed.
@@ -325,7 +325,7 @@ Partial Public Class frm_Principal
                         ECF_ECF.Sweda_Verifica_iRetorno_Impressora(
                             "mnu_Programar_ECF_Verifica_Horario_Verao_Click - ECF_VerificaHorarioVerao")
                     End If
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Variaveis.iRetorno = pririro_ECF.Pririro_FI_FlagsFiscais(Flags_Fiscais)
                     If (Flags_Fiscais And 4) = 0 Then
                         MsgBox("RELÓGIO DA IMPRESSORA NÃO PROGRAMADO PARA HORÁRIO DE VERÃO.", vbInformation,

@@ -25,9 +25,9 @@ Partial Public Class frm_Principal
                     ' Models 4, 6 and 8 fall back to the standard booklet after a notice. A model
                     ' code not listed in either case prints nothing.
                     Select Case Variaveis.Codigo_Modelo_Impressora
-                        Case 1, 3, 5, 7, 9, 10, 11
+                        Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Epson, ModeloImpressora.Sweda, ModeloImpressora.Nfce, ModeloImpressora.PririroUsb, ModeloImpressora.SatCfe
                             Gera_Carne_Contrato_Compra(Variaveis.Codigo_Pesquisado)
-                        Case 4, 6, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginX5, ModeloImpressora.ElginFitPadraoFiscnet
                             MsgBox("FUNÇÃO NÃO DISPONÍVEL PARA ESSE MODELO DE ECF!" & vbCr & vbCr & "SERÁ IMPRESSO O MODELO PADRÃO DE CARNÊ.", vbInformation + vbOKOnly, My.Application.Info.Title)
                             Gera_Carne(Variaveis.Codigo_Pesquisado)
                     End Select
@@ -58,17 +58,17 @@ Partial Public Class frm_Principal
             Select Case Variaveis.Codigo_Modelo_Impressora
                 ' These models are driven through the shared ImpressoraECF object. The models
                 ' below call their brand's own functions, and any other model code does nothing.
-                Case 1, 3, 4, 8
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     Variaveis.ImpressoraECF.Inicializacao.ProgramarIdAplicativo("WWW.SISTEMAPDV.EXAMPLE")
 
-                Case 5 'EPSON
+                Case ModeloImpressora.Epson 'EPSON
                     Variaveis.iRetorno = EPSON_Config_Mensagem_Aplicacao_Auto("WWW.SISTEMAPDV.EXAMPLE", "")
 
                     ' Unlike the other brands, the EPSON return is always passed to the check
                     ' routine, which decides success itself.
                     If Not EPSON_Verifica_iRetorno_Impressora("Programa Aplicação ECF - EPSON_Config_Mensagem_Aplicacao") Then Exit Sub
 
-                Case 6 'ELGIN ECF 8100
+                Case ModeloImpressora.ElginX5 'ELGIN ECF 8100
                     Variaveis.iRetorno = Elgin_ProgramaIdAplicativoMFD("WWW.SISTEMAPDV.EXAMPLE")
                     ' A return of 1 means success and leaves before the error check. Any other
                     ' value is passed to the Elgin check routine.
@@ -76,14 +76,14 @@ Partial Public Class frm_Principal
 
                     Elgin_Verifica_iRetorno_Impressora("Programa Aplicação ECF - Elgin_ProgramaIdAplicativoMFD")
 
-                Case 7 'SWEDA
+                Case ModeloImpressora.Sweda 'SWEDA
                     Variaveis.iRetorno = ECF_Registry_AplMensagem1("WWW.SISTEMAPDV.EXAMPLE")
                     ' As with Elgin, 1 is success; anything else goes to the Sweda check routine.
                     If Variaveis.iRetorno = 1 Then Exit Sub
 
                     Sweda_Verifica_iRetorno_Impressora("Programa Aplicação ECF - ECF_Registry_AplMensagem1")
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Variaveis.iRetorno = Pririro_FI_ProgramaIdAplicativoMFD("WWW.SISTEMAPDV.EXAMPLE")
                     ' The False argument is passed through unchanged from the other Pririro
                     ' checks in this form.
@@ -149,32 +149,32 @@ Partial Public Class frm_Principal
             st_Status.Text = "Aguarde... Imprimindo Configurações da Impressora."
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 ' '---- Pririro_ECF_ - Compatível com ECFs Pririro.
+                Case ModeloImpressora.Pririro ' '---- Pririro_ECF_ - Compatível com ECFs Pririro.
                     Variaveis.iRetorno = Pririro_FI_ImprimeConfiguracoesImpressora()
                     If Variaveis.iRetorno <> 1 Then Pririro_Verifica_iRetorno_Impressora("Imprime Configuracao Impressora - Pririro_FI_ImprimeConfiguracoesImpressora", False)
 
-                Case 3 ' as novas Daruma
+                Case ModeloImpressora.Daruma ' as novas Daruma
                     Variaveis.iRetorno = iRelatorioConfiguracao_ECF_Daruma()
                     If Variaveis.iRetorno <> 1 Then DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
 
                 ' These models only get a notice. A model code not listed in any case sends
                 ' nothing but still resets the status text.
-                Case 4, 5, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginFitPadraoFiscnet
                     MsgBox("FUNÇÃO NÃO SUPORTADA PARA ESTE MODELO DE ECF!", vbExclamation + vbOKOnly, My.Application.Info.Title)
 
-                Case 6 'ELGIN 8100
+                Case ModeloImpressora.ElginX5 'ELGIN 8100
                     Variaveis.iRetorno = Elgin_ImprimeConfiguracoesImpressora()
 
                     If Variaveis.iRetorno <> 1 Then Elgin_Verifica_iRetorno_Impressora("Imprime Configuracao Impressora - Elgin_ImprimeConfiguracoesImpressora")
 
-                Case 7 'Sweda ECF
+                Case ModeloImpressora.Sweda 'Sweda ECF
                     Variaveis.iRetorno = ECF_ImprimeConfiguracoesImpressora()
                     ' Sweda reports success as 0, unlike the other brands here, which use 1.
                     ' Exiting on a failed check skips the reset to "Pronto.", so the status bar
                     ' keeps the waiting text.
                     If Variaveis.iRetorno <> 0 AndAlso Not Sweda_Verifica_iRetorno_Impressora("Imprime Configuracao Impressora - ECF_ImprimeConfiguracoesImpressora") Then Exit Sub
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Variaveis.iRetorno = Pririro_FI_ImprimeConfiguracoesImpressora()
                     If Variaveis.iRetorno <> 1 Then Pririro_Verifica_iRetorno_Impressora("Imprime Configuracao Impressora - Pririro_FI_ImprimeConfiguracoesImpressora", False)
 
@@ -189,7 +189,7 @@ Partial Public Class frm_Principal
     Private Sub mnu_OutrasFuncoes_StatusDaImpressora_Click(sender As Object, e As EventArgs) Handles mnu_Programar_ECF_StatusDaImpressora.Click
         Try
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 ' pririro
+                Case ModeloImpressora.Pririro ' pririro
                     ' Only one status is shown per click, the first matching case. Any status not
                     ' listed is reported as OK.
                     Select Case Variaveis.ImpressoraECF.VerificarEstado().Status
@@ -213,7 +213,7 @@ Partial Public Class frm_Principal
 
                     End Select
 
-                Case 3 ' daruma
+                Case ModeloImpressora.Daruma ' daruma
                     Variaveis.iRetorno = rStatusImpressora_DUAL_DarumaFramework()
 
                     ' Any return not listed below is reported as unexpected.
@@ -230,7 +230,7 @@ Partial Public Class frm_Principal
                             Case Else : MsgBox("Retorno não esperado", MsgBoxStyle.Information, "Daruma DLL Framework")
                         End Select
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Dim Flags As Integer
                     Variaveis.iRetorno = Pririro_FI_FlagsFiscais(Flags)
 

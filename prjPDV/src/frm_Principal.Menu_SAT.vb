@@ -46,28 +46,28 @@ Partial Public Class frm_Principal
             ' Each printer model reports the coupon number (COO) differently. A model not listed
             ' leaves COO as six spaces, so CDbl fails when the "PB" message is built.
             Select Case Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     COO = ImpressoraECF.Cupom.Numero
-                Case 3 'Daruma
+                Case ModeloImpressora.Daruma 'Daruma
                     ' The printer call receives this index as text ("26"), and lMFD receives the
                     ' value.
                     MF_Adicional = 26
                     iRetorno = rRetornarInformacao_ECF_Daruma(MF_Adicional, lMFD)
                     COO = lMFD
-                Case 4, 8 'Elgin/Urano
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'Elgin/Urano
                     ' A failed Urano read leaves the method without building any message.
                     If Not Urano_ECF.FiscNet_Obtem_Retornos(Retorno_Urano, "Abrir Cupom", "LeInteiro", "NomeInteiro", "COO", 7, True) Then Exit Sub
                     COO = Retorno_Urano
-                Case 5 'Epson
+                Case ModeloImpressora.Epson 'Epson
                     iRetorno = EPSON_Obter_Contadores(Texto)
                     ' The coupon number is taken from the first six characters of the Epson
                     ' counters text.
                     COO = Mid(Texto, 1, 6)
-                Case 6 'Elgin
+                Case ModeloImpressora.ElginX5 'Elgin
                     iRetorno = Elgin_NumeroCupom(COO)
-                Case 7
+                Case ModeloImpressora.Sweda
                     iRetorno = ECF_RetornaCOO(COO)
-                Case 10 'Pririro
+                Case ModeloImpressora.PririroUsb 'Pririro
                     ' Pririro writes seven characters. CInt drops the leading zeros, so "0001234"
                     ' becomes "1234".
                     COO = Space(7)
@@ -80,7 +80,7 @@ Partial Public Class frm_Principal
             Select Case UF_PDV
                 Case "PB"
                     Select Case Codigo_Modelo_Impressora
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             ' Models 4 and 8 get a one-line text without accents; the others get
                             ' two lines with accents. The COO is zero-padded to six digits (1234
                             ' gives "001234"). The total gets seven integer digits and two

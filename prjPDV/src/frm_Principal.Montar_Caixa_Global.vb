@@ -21,12 +21,12 @@ Partial Public Class frm_Principal
             Select Case (Variaveis.Codigo_Modelo_Impressora)
                 ' These models only show the message. lbl_Produto keeps whatever text it already
                 ' had.
-                Case 9, 11, 12
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     MsgBox("Caixa Fechado.", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
                 ' Model 10 ignores X_ReducaoZ for the label and the Redução Z menu and uses the
                 ' printer check instead. Abrir Caixa below still follows X_ReducaoZ, so the two
                 ' can differ for this model.
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     'Verifico se já emitiu a redução Z
                     If VerificarBloqueioPorRzPririro() Then
                         lbl_Produto.Text = "BLOQUEADO POR REDUÇÃO Z"
@@ -60,7 +60,7 @@ Partial Public Class frm_Principal
                 ' Model 9 keeps only the PAF-ECF records, the CPF/CNPJ sales and the operator
                 ' report. It also keeps the two separators around them. Unlike model 11, the NF-e
                 ' registration items are left as they were.
-                Case 9
+                Case ModeloImpressora.Nfce
                     mnu_Fiscal_LeituraX.Visible = False
                     mnu_Fiscal_Arq_AC_1704.Visible = False
                     mnu_Fiscal_LMF.Visible = False
@@ -100,7 +100,7 @@ Partial Public Class frm_Principal
                     cr_DemaisFuncoes.Visible = False
                 ' Model 11 hides every fiscal and registration item except the operator report,
                 ' including both NF-e registration items and every separator.
-                Case 11
+                Case ModeloImpressora.SatCfe
                     mnu_Fiscal_LeituraX.Visible = False
                     mnu_Fiscal_Arq_AC_1704.Visible = False
                     mnu_Fiscal_LMF.Visible = False
@@ -183,7 +183,7 @@ Partial Public Class frm_Principal
             '
             Select Case (Variaveis.Codigo_Modelo_Impressora)
                 ' Same menu layout for model 9 as in the closed-register step.
-                Case 9
+                Case ModeloImpressora.Nfce
                     mnu_Fiscal_LeituraX.Visible = False
                     mnu_Fiscal_Arq_AC_1704.Visible = False
                     mnu_Fiscal_LMF.Visible = False
@@ -222,7 +222,7 @@ Partial Public Class frm_Principal
                     cr_MenuFiscal.Visible = True
                     cr_DemaisFuncoes.Visible = False
                 ' Model 12 is grouped with 11 here but not in the closed-register step.
-                Case 11, 12
+                Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     mnu_Fiscal_LeituraX.Visible = False
                     mnu_Fiscal_Arq_AC_1704.Visible = False
                     mnu_Fiscal_LMF.Visible = False
@@ -336,7 +336,7 @@ Partial Public Class frm_Principal
             Select Case (Variaveis.Codigo_Modelo_Impressora)
                 ' Model 12 and any model not listed fall through with no menu changes in this
                 ' step.
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     mnu_Outras_Funcoes_Recarregar_Forma_Pagto.Visible = True
 
                     ' The state comes from the status bar text, so it must match these two-letter
@@ -353,7 +353,7 @@ Partial Public Class frm_Principal
                             ' visibility stays as it already was.
                             mnu_Outras_Funcoes_Informar_NF_Emitida_Manualmente.Enabled = True
                     End Select
-                Case 9
+                Case ModeloImpressora.Nfce
                     mnu_Fiscal_LeituraX.Visible = False
                     mnu_Fiscal_Arq_AC_1704.Visible = False
                     mnu_Fiscal_LMF.Visible = False
@@ -391,7 +391,7 @@ Partial Public Class frm_Principal
 
                     cr_MenuFiscal.Visible = True
                     cr_DemaisFuncoes.Visible = False
-                Case 11
+                Case ModeloImpressora.SatCfe
                     mnu_Fiscal_LeituraX.Visible = False
                     mnu_Fiscal_Arq_AC_1704.Visible = False
                     mnu_Fiscal_LMF.Visible = False
@@ -446,8 +446,8 @@ Partial Public Class frm_Principal
             ' method combo below.
             txt_Cliente.Focus()
             '
-            If (Variaveis.Codigo_Modelo_Impressora = 11 Or
-                  Variaveis.Codigo_Modelo_Impressora = 12) Then
+            If (Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.SatCfe Or
+                  Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe) Then
                 ' Models 11 and 12 call ZerarCmbFormaPagamento before the payment methods are
                 ' loaded.
                 Call ZerarCmbFormaPagamento()

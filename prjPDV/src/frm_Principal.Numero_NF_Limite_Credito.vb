@@ -23,13 +23,13 @@ Partial Public Class frm_Principal
 
                 Select Case Variaveis.Codigo_Modelo_Impressora
 
-                    Case 9
+                    Case ModeloImpressora.Nfce
 
                         _Sql = "SELECT ISNULL(NR_ULTIMA_NOTA,0) AS NR_DOCUMENTO FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE (CD_SERIE = " & Variaveis.Cd_Serie_NFCe & ")" & _
                         " AND (CD_EMPRESA = " & Variaveis.Codigo_Empresa & ")" & _
                         " AND (CD_FILIAL = " & Variaveis.Codigo_Filial & ")"
 
-                    Case 11,
+                    Case ModeloImpressora.SatCfe,
                          12
 
                         _Sql = "SELECT ISNULL(NR_ULTIMA_NOTA,0) AS NR_DOCUMENTO FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE (CD_SERIE = " & Variaveis.Cd_Serie_SAT_CFe & ")" & _
@@ -59,12 +59,12 @@ Partial Public Class frm_Principal
                         st_Status.Text = "Aguarde... Atualizando Última NF Emitida."
 
                         Select Case Variaveis.Codigo_Modelo_Impressora
-                            Case 9
+                            Case ModeloImpressora.Nfce
                                 RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NOTA = " & .Fields("NR_DOCUMENTO").Value + 1 & " WHERE (CD_SERIE = " & Variaveis.Cd_Serie_NFCe & ")" & _
                                        " AND (CD_EMPRESA = " & Variaveis.Codigo_Empresa & ")" & _
                                        " AND (CD_FILIAL = " & Variaveis.Codigo_Filial & ")")
 
-                            Case 11,
+                            Case ModeloImpressora.SatCfe,
                                  12
 
                                 RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NOTA = " & .Fields("NR_DOCUMENTO").Value + 1 & " WHERE (CD_SERIE = " & Variaveis.Cd_Serie_SAT_CFe & ")" & _
@@ -104,7 +104,7 @@ Partial Public Class frm_Principal
 
                     Select Case Variaveis.Codigo_Modelo_Impressora
 
-                        Case 9
+                        Case ModeloImpressora.Nfce
 
                             ' The NSU is taken from the same series row as the document number and
                             ' is picked by the same printer model switch.
@@ -112,7 +112,7 @@ Partial Public Class frm_Principal
                                     " AND (CD_EMPRESA = " & Variaveis.Codigo_Empresa & ")" & _
                                     " AND (CD_FILIAL = " & Variaveis.Codigo_Filial & ")"
 
-                        Case 11,
+                        Case ModeloImpressora.SatCfe,
                          12
 
                             _Sql = "SELECT ISNULL(NR_ULTIMA_NSU,0) AS NR_NSU FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE (CD_SERIE = " & Variaveis.Cd_Serie_SAT_CFe & ")" & _
@@ -133,12 +133,12 @@ Partial Public Class frm_Principal
                         st_Status.Text = "Aguarde... Atualizando Última NF Emitida."
 
                         Select Case Variaveis.Codigo_Modelo_Impressora
-                            Case 9
+                            Case ModeloImpressora.Nfce
 
                                 Call RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = " & .Fields("NR_NSU").Value + 1 & " WHERE (CD_SERIE = " & Variaveis.Cd_Serie_NFCe & ")" & _
                                                                      " AND (CD_EMPRESA = " & Variaveis.Codigo_Empresa & ")" & _
                                                                      " AND (CD_FILIAL = " & Variaveis.Codigo_Filial & ")")
-                            Case 11,
+                            Case ModeloImpressora.SatCfe,
                                  12
 
                                 Call RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS SET NR_ULTIMA_NSU = " & .Fields("NR_NSU").Value + 1 & " WHERE (CD_SERIE = " & Variaveis.Cd_Serie_SAT_CFe & ")" & _
@@ -348,7 +348,7 @@ Partial Public Class frm_Principal
             Select Case Variaveis.Codigo_Modelo_Impressora
                 ' These models compare descriptions case-sensitively, which is what the message
                 ' below asks the user to match. All other models ignore case.
-                Case 1,
+                Case ModeloImpressora.Pririro,
                      4,
                      6,
                      8,

@@ -69,7 +69,7 @@ Partial Public Class frm_Principal
 
             ' Each branch closes sw itself. A model code that is not listed writes nothing.
             Select Case Codigo_Modelo_Impressora
-                Case Is = 1
+                Case Is = ModeloImpressora.Pririro
                     sw.WriteLine("TOTALIZADOR GERAL")
                     sw.WriteLine(ImpressoraECF.Informacao.DadosUltimaReducao.GrandeTotal)
                     sw.WriteLine("TOTALIZADOR CANCELAMENTO")
@@ -149,7 +149,7 @@ Partial Public Class frm_Principal
                     sw.WriteLine("DATA DO MOVIMENTO")
                     sw.WriteLine(DataMovimento)
                     sw.Close()
-                Case Is = 3 'DARUMA
+                Case Is = ModeloImpressora.Daruma 'DARUMA
                     Dim TipoRetornoReducao As String
                     Dim DadosRZ As String = String.Empty
 
@@ -233,7 +233,7 @@ Partial Public Class frm_Principal
                     sw.WriteLine("DATA DO MOVIMENTO")
                     sw.WriteLine(DataMovimento)
                     sw.Close()
-                Case Is = 4, Is = 8 'URANO
+                Case Is = ModeloImpressora.Urano, Is = ModeloImpressora.ElginFitPadraoFiscnet 'URANO
                     strDadosUltimaReducaoMFD = String.Empty
                     Numero_Reducao = String.Empty
                     dtDataReducao = String.Empty
@@ -309,7 +309,7 @@ Partial Public Class frm_Principal
                     sw.WriteLine("DATA DO MOVIMENTO")
                     sw.WriteLine(DataMovimento)
                     sw.Close()
-                Case Is = 5 'EPSON
+                Case Is = ModeloImpressora.Epson 'EPSON
                     Dim Dados_Reducao As String = String.Empty
                     Dim Total_Cancelados As String = String.Empty
                     Dim Total_Acrescimos As String = String.Empty
@@ -372,7 +372,7 @@ Partial Public Class frm_Principal
 
                     sw.Close()
 
-                Case Is = 6 'ELGIN
+                Case Is = ModeloImpressora.ElginX5 'ELGIN
                     Dim DadosReducaoZ As String = String.Empty
                     Dim DataMov As String = String.Empty
                     Dim HoraMov As String = String.Empty
@@ -402,7 +402,7 @@ Partial Public Class frm_Principal
 
                     sw.Close()
 
-                Case Is = 7 'SWEDA
+                Case Is = ModeloImpressora.Sweda 'SWEDA
                     Dim NumeroReducao As String = String.Empty
                     Dim DadosReducao As String = String.Empty
                     Dim DataMov As String = String.Empty
@@ -484,7 +484,7 @@ Partial Public Class frm_Principal
 
                     sw.Close()
 
-                Case Is = 10 'PRIRIRO
+                Case Is = ModeloImpressora.PririroUsb 'PRIRIRO
                     Dim DadosReducaoZ As String = String.Empty
                     Dim DataMov As String = String.Empty
                     Dim HoraMov As String = String.Empty
@@ -631,21 +631,21 @@ Partial Public Class frm_Principal
             ' Every listed model opens the receipt the same way. Any other model code does
             ' nothing.
             Select Case Codigo_Modelo_Impressora
-                Case Is = 1
+                Case Is = ModeloImpressora.Pririro
                     Call Abrir_Cupom_Global(False)
-                Case Is = 3
+                Case Is = ModeloImpressora.Daruma
                     Call Abrir_Cupom_Global(False)
-                Case Is = 4
+                Case Is = ModeloImpressora.Urano
                     Call Abrir_Cupom_Global(False)
-                Case Is = 5
+                Case Is = ModeloImpressora.Epson
                     Call Abrir_Cupom_Global(False)
-                Case Is = 6
+                Case Is = ModeloImpressora.ElginX5
                     Call Abrir_Cupom_Global(False)
-                Case Is = 7
+                Case Is = ModeloImpressora.Sweda
                     Call Abrir_Cupom_Global(False)
-                Case Is = 8
+                Case Is = ModeloImpressora.ElginFitPadraoFiscnet
                     Call Abrir_Cupom_Global(False)
-                Case Is = 10
+                Case Is = ModeloImpressora.PririroUsb
                     Call Abrir_Cupom_Global(False)
             End Select
         Catch ex As Exception

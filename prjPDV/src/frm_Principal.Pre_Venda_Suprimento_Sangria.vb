@@ -56,10 +56,10 @@ Partial Public Class frm_Principal
             Qtd_Pre_Vendas = Busca_Count("TBL_PDV_PRE_VENDA", String.Format("CD_STATUS = 1 AND DT_EMISSAO BETWEEN CONVERT(Date, '{0}') AND CONVERT(DATE, '{1}') ", Dt_Inicio.ToString("yyyyMMdd", CultureInfo.InvariantCulture), Dt_Fim.ToString("yyyyMMdd", CultureInfo.InvariantCulture)))
 
             Select Case Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     Data_Impressora = CStr(ImpressoraECF.Informacao.DataHoraAtual.Date)
 
-                Case 3
+                Case ModeloImpressora.Daruma
                     ' The native call writes into the string in place, so the buffer is pre-sized.
                     ' The first eight characters are sliced as ddMMyyyy into dd/MM/yyyy.
                     Data_Impressora = Space(8)
@@ -70,14 +70,14 @@ Partial Public Class frm_Principal
                     End If
                     Data_Impressora = Mid(Data_Impressora, 1, 2) & "/" & Mid(Data_Impressora, 3, 2) & "/" & Mid(Data_Impressora, 5, 4)
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     ' A failed date read on these models leaves the whole routine before any
                     ' pre-sale is touched and before the flag is set.
                     If Not Urano_ECF.FiscNet_Obtem_Retornos(Data_Impressora, "Cancelar Pre-Venda", "LeData", "NomeData", "Data", 7, True) Then
                         Exit Sub
                     End If
 
-                Case 5
+                Case ModeloImpressora.Epson
                     Data_Impressora = Space(14)
                     iRetorno = Epson_ECF.EPSON_Obter_Hora_Relogio(Data_Impressora)
                     If iRetorno <> 0 Then
@@ -87,7 +87,7 @@ Partial Public Class frm_Principal
                     ' used as the date.
                     Data_Impressora = Mid(Data_Impressora, 1, 2) & "/" & Mid(Data_Impressora, 3, 2) & "/" & Mid(Data_Impressora, 5, 4)
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     Data_Impressora = Space(6)
                     Hora_Impressora = Space(6)
                     iRetorno = Elgin_ECF.Elgin_DataHoraImpressora(Data_Impressora, Hora_Impressora)
@@ -97,7 +97,7 @@ Partial Public Class frm_Principal
                     ' This model returns a two-digit year, and it is kept as dd/MM/yy.
                     Data_Impressora = Mid(Data_Impressora, 1, 2) & "/" & Mid(Data_Impressora, 3, 2) & "/" & Mid(Data_Impressora, 5, 2)
 
-                Case 7
+                Case ModeloImpressora.Sweda
                     Data_Impressora = ""
                     Data_Impressora = Space(6)
                     Hora_Impressora = Space(6)
@@ -108,7 +108,7 @@ Partial Public Class frm_Principal
                     ' Two-digit year, so "20" is prefixed to give dd/MM/20yy.
                     Data_Impressora = Mid(Data_Impressora, 1, 2) & "/" & Mid(Data_Impressora, 3, 2) & "/20" & Mid(Data_Impressora, 5, 2)
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Data_Impressora = Space(7)
                     Hora_Impressora = Space(7)
                     iRetorno = Pririro_ECF.Pririro_FI_DataHoraImpressora(Data_Impressora, Hora_Impressora)
@@ -165,7 +165,7 @@ Partial Public Class frm_Principal
                         Select Case Codigo_Modelo_Impressora
                             ' On this model the fiscal day is opened before the pre-sale is
                             ' imported and printed.
-                            Case 5
+                            Case ModeloImpressora.Epson
                                 iRetorno = Epson_ECF.EPSON_RelatorioFiscal_Abrir_Dia()
                         End Select
 
@@ -174,7 +174,7 @@ Partial Public Class frm_Principal
                         Importar_Pre_Venda(True)
 
                         Select Case Codigo_Modelo_Impressora
-                            Case 1
+                            Case ModeloImpressora.Pririro
                                 Iniciar_Fechamento_Global()
 
                                 ' Closing runs only when the coupon is not already in payment.
@@ -193,7 +193,7 @@ Partial Public Class frm_Principal
                                     Cancelar_Cupom_Global(True, False)
                                 End If
 
-                            Case 3, 4, 5, 6, 7, 8, 10
+                            Case ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                                 ' A zero subtotal means no coupon needs to be emitted and
                                 ' cancelled. The pre-sale is still marked cancelled below.
                                 If CDbl(lbl_VlSubTotal_Venda.Text) > 0 Then

@@ -78,7 +78,7 @@ Partial Public Class frm_Principal
 
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 6 'Elgin
+                Case ModeloImpressora.ElginX5 'Elgin
 
                     If System.IO.File.Exists(My.Application.Info.DirectoryPath + "\ELGIN.INI") Then
 
@@ -196,7 +196,7 @@ Partial Public Class frm_Principal
 
             ' Unit price is rounded to 2 decimals for display, except for models 9, 11 and 12. For
             ' those the stored value is shown as is.
-            Dim X_Arredonda_Preco_Unitario As Boolean = Not (Variaveis.Codigo_Modelo_Impressora = 9 Or Variaveis.Codigo_Modelo_Impressora = 11 Or Variaveis.Codigo_Modelo_Impressora = 12)
+            Dim X_Arredonda_Preco_Unitario As Boolean = Not (Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Nfce Or Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.SatCfe Or Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe)
 
             ' st_PDV.Text is placed into the WHERE clause unquoted, so it must hold a numeric PDV
             ' code. Any other text makes the query fail and end in the Catch.
@@ -355,13 +355,13 @@ Partial Public Class frm_Principal
 
         Try
 
-            lbl_Produto.Text = If(Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, 9, 11, 12),
+            lbl_Produto.Text = If(Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe),
                                   "Aguarde... Verificando Cupom Aberto.",
                                   "Aguarde... Verificando Estado Da Impressora.")
 
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 1
+                Case ModeloImpressora.Pririro
 
                     Try
 
@@ -380,7 +380,7 @@ Partial Public Class frm_Principal
 
                     End Try
 
-                Case 3 'Daruma
+                Case ModeloImpressora.Daruma 'Daruma
 
                     Dim X_St1 As Integer
 
@@ -409,7 +409,7 @@ Partial Public Class frm_Principal
 
                     Status = Nothing
 
-                Case 4, 8 'URANO
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'URANO
 
                     Dim Erro_cupom_aberto As String = String.Empty
 
@@ -431,7 +431,7 @@ Partial Public Class frm_Principal
 
                     Erro_cupom_aberto = Nothing
 
-                Case 5 'EPSON
+                Case ModeloImpressora.Epson 'EPSON
 
                     Dim Status_Cupom As String = String.Empty
 
@@ -455,7 +455,7 @@ Partial Public Class frm_Principal
 
                     Status_Cupom = Nothing
 
-                Case 6 'ELGIN
+                Case ModeloImpressora.ElginX5 'ELGIN
 
                     Variaveis.iRetorno = Elgin_VerificaEstadoImpressoraMFD(Variaveis.iAck, Variaveis.iSt1, Variaveis.iSt2, Variaveis.iSt3)
 
@@ -478,7 +478,7 @@ Partial Public Class frm_Principal
 
                     End If
 
-                Case 7 'SWEDA
+                Case ModeloImpressora.Sweda 'SWEDA
 
                     Variaveis.iRetorno = ECF_VerificaEstadoImpressoraMFD(Variaveis.iAck, Variaveis.iSt1, Variaveis.iSt2, Variaveis.iSt3)
 
@@ -500,7 +500,7 @@ Partial Public Class frm_Principal
 
                     End If
 
-                Case 9, 11, 12
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
 
                     ' For these models the state comes from the X_Cupom_Aberto_NFCE_SAT flag; the
                     ' printer is not asked.
@@ -510,7 +510,7 @@ Partial Public Class frm_Principal
 
                     End If
 
-                Case 10 'BEMA
+                Case ModeloImpressora.PririroUsb 'BEMA
 
                     Dim Status As Integer
 
@@ -607,15 +607,15 @@ Partial Public Class frm_Principal
 
                 Select Case Variaveis.Codigo_Modelo_Impressora
 
-                    Case 1 'Mivorio
+                    Case ModeloImpressora.Pririro 'Mivorio
 
                         Variaveis.ImpressoraECF.AbrirGavetaDinheiro()
 
-                    Case 3
+                    Case ModeloImpressora.Daruma
 
                         Variaveis.iRetorno = eAbrirGaveta_ECF_Daruma()
 
-                    Case 4, 8
+                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                         FiscNet_Limpa_Parametros()
 
@@ -629,7 +629,7 @@ Partial Public Class frm_Principal
 
                         End If
 
-                    Case 5
+                    Case ModeloImpressora.Epson
 
                         Variaveis.iRetorno = EPSON_Impressora_Abrir_Gaveta()
 
@@ -639,7 +639,7 @@ Partial Public Class frm_Principal
 
                         End If
 
-                    Case 6
+                    Case ModeloImpressora.ElginX5
 
                         Variaveis.iRetorno = Elgin_AcionaGaveta()
 
@@ -649,7 +649,7 @@ Partial Public Class frm_Principal
 
                         End If
 
-                    Case 7
+                    Case ModeloImpressora.Sweda
 
                         Variaveis.iRetorno = ECF_AcionaGaveta()
 
@@ -659,7 +659,7 @@ Partial Public Class frm_Principal
 
                         End If
 
-                    Case 9
+                    Case ModeloImpressora.Nfce
 
                         ' For model 9 a drawer command is sent only when the brand is PRIRIRO.
                         If Variaveis.Ds_Marca_ECF <> "PRIRIRO" Then
@@ -672,7 +672,7 @@ Partial Public Class frm_Principal
                         ' it reflects only the decision to open.
                         X_Abre_Gaveta = bemaNaoFiscal.AbrirGaveta()
 
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
 
                         Variaveis.iRetorno = Pririro_FI_AcionaGaveta()
 
@@ -735,7 +735,7 @@ Partial Public Class frm_Principal
 
         Select Case Variaveis.Codigo_Modelo_Impressora
 
-            Case 4, 5, 8 'URANO, EPSON e BEMA
+            Case ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginFitPadraoFiscnet 'URANO, EPSON e BEMA
 
                 'Carrega o Arquivo
                 Dim docOutrasConfig As New System.Xml.XmlDocument
@@ -746,12 +746,12 @@ Partial Public Class frm_Principal
 
                 Select Case Variaveis.Codigo_Modelo_Impressora
 
-                    Case 4, 8
+                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                         ' Models 4 and 8 share the fiscnet section.
                         xndList = docOutrasConfig.SelectSingleNode("//fiscnet")
 
-                    Case 5
+                    Case ModeloImpressora.Epson
 
                         xndList = docOutrasConfig.SelectSingleNode("//epson")
 

@@ -35,7 +35,7 @@ Partial Public Class frm_Principal
                     ' Each model reports an open fiscal receipt differently. Any open receipt
                     ' stops the method before anything is printed. Models 9 and 11 have no case
                     ' here and skip this check.
-                    Case Is = 1
+                    Case Is = ModeloImpressora.Pririro
                         'PRIRIRO
                         If ImpressoraECF.VerificarEstado().CupomFiscalAberto = True Then
                             '
@@ -48,7 +48,7 @@ Partial Public Class frm_Principal
                             '
                         End If
                         '
-                    Case Is = 3
+                    Case Is = ModeloImpressora.Daruma
                         'DARUMA
                         Dim vr_Resultado As String = String.Empty
                         '
@@ -79,7 +79,7 @@ Partial Public Class frm_Principal
                         '
                         vr_Resultado = Nothing
                         '
-                    Case Is = 4, 8
+                    Case Is = ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                         ' A failed status read ends the method with no message of its own here.
                         Dim vr_Resposta As String = String.Empty
                         '
@@ -106,7 +106,7 @@ Partial Public Class frm_Principal
                             '
                         End If
                         '
-                    Case Is = 5
+                    Case Is = ModeloImpressora.Epson
                         'EPSON
                         Dim lRetorno As String = String.Empty
                         '
@@ -135,7 +135,7 @@ Partial Public Class frm_Principal
                         '
                         lRetorno = Nothing
                         '
-                    Case Is = 6
+                    Case Is = ModeloImpressora.ElginX5
                         'Sweda 720 WLS ou EMBRATECH G5P COM WINDOWS
                         iRetorno = Elgin_ECF.Elgin_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                         '
@@ -156,7 +156,7 @@ Partial Public Class frm_Principal
                             '
                         End If
                         '
-                    Case Is = 7
+                    Case Is = ModeloImpressora.Sweda
                         'Sweda 3
                         iRetorno = ECF_ECF.ECF_VerificaEstadoImpressoraMFD(iAck, iSt1, iSt2, iSt3)
                         '
@@ -177,7 +177,7 @@ Partial Public Class frm_Principal
                             '
                         End If
                         '
-                    Case Is = 10
+                    Case Is = ModeloImpressora.PririroUsb
                         'PRIRIRO
                         Dim vr_Sts_Fiscal As Integer
                         '
@@ -229,7 +229,7 @@ Partial Public Class frm_Principal
                     End If
                 End If
                 '
-                If Codigo_Modelo_Impressora <> 9 Then
+                If Codigo_Modelo_Impressora <> ModeloImpressora.Nfce Then
                     ' Only model 9 goes on without a non-fiscal totalizer index.
                     If Ds_Indice_Totalizador_Nao_Fiscal = "" Then
                         Loading_Fim()
@@ -285,7 +285,7 @@ Partial Public Class frm_Principal
                 ' That number later becomes the card request's receipt number and the advance's
                 ' document number.
                 Select Case Codigo_Modelo_Impressora
-                    Case Is = 1
+                    Case Is = ModeloImpressora.Pririro
                         ' PRIRIRO
                         Dim X_Valor As String
                         '
@@ -317,7 +317,7 @@ Retorna_Numero_NC_TEF:
                             '
                         End If
                         '
-                    Case Is = 3
+                    Case Is = ModeloImpressora.Daruma
                         ' DARUMA
                         Dim X_Descricao As String
                         Dim X_Valor As String
@@ -397,7 +397,7 @@ Busca_Cupom_Caixa:
                             '
                         End If
                         ' 
-                    Case Is = 4, 8
+                    Case Is = ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                         ' [NAO USADO]
                         MsgBox("FUNÇÃO NÃO DISPONÍVEL NESSA VERSÃO!", vbExclamation + vbOKOnly, My.Application.Info.Title)
                         Me.Cursor = Cursors.Default
@@ -405,7 +405,7 @@ Busca_Cupom_Caixa:
                         ' Models 4 and 8 stop here, before anything is recorded or sent to TEF.
                         Exit Sub
                         ' 
-                    Case Is = 5
+                    Case Is = ModeloImpressora.Epson
                         ' EPSON
                         Dim sComprovante As String
                         Dim lValor As String
@@ -461,7 +461,7 @@ Envia_NC_TEF_Epson:
                         vr_NumeroCupom = Mid$(vr_Contadores, 1, 6)
                         vr_Contadores = Nothing
                         '
-                    Case Is = 6
+                    Case Is = ModeloImpressora.ElginX5
                         'Sweda 720 WLS ou EMBRATECH G5P COM WINDOWS
                         Dim X_Valor As String
                         '
@@ -480,7 +480,7 @@ RETORNA_NUMERO_CUPOM_Sweda720WlsEmbratechG5P:
                         vr_NumeroCupom = Space(6)
                         iRetorno = Elgin_NumeroCupom(vr_NumeroCupom)
                         '
-                    Case Is = 7
+                    Case Is = ModeloImpressora.Sweda
                         'Sweda 3
                         Dim X_Valor As String
                         '
@@ -499,7 +499,7 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                         vr_NumeroCupom = Space(6)
                         iRetorno = ECF_NumeroCupom(vr_NumeroCupom)
                         '
-                    Case Is = 9
+                    Case Is = ModeloImpressora.Nfce
                         ' Model 9 only builds the receipt text here. Imprimir_Direto sends it near
                         ' the end, so any early exit leaves it unprinted.
                         Dim vr_Data_Emissao As String = String.Empty
@@ -538,7 +538,7 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                         vr_Data_Emissao = Nothing
                         vr_Hora_Emissao = Nothing
                         '
-                    Case Is = 10
+                    Case Is = ModeloImpressora.PririroUsb
                         'Pririro MP4000 TH FI II
                         'ENVIO PARA ECF
                         iRetorno = Pririro_FI_RecebimentoNaoFiscal(Mid$(Ds_Indice_Totalizador_Nao_Fiscal, 1, 2), Mid$(Format(CDbl(vr_Valor), "#.00"), 1, 14), Mid$(vr_Pagamento(1), 1, 16))
@@ -564,7 +564,7 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                         ' CInt drops the leading zeros of the seven-character buffer, e.g.
                         ' "0001234" becomes "1234".
                         vr_NumeroCupom = CInt(vr_NumeroCupom)
-                    Case Is = 11
+                    Case Is = ModeloImpressora.SatCfe
                         Dim dDataEmissao As String = String.Empty
                         Dim dHoraEmissao As String = String.Empty
                         ' 
@@ -701,48 +701,48 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                         Select Case Codigo_Modelo_Impressora
                             ' Finaliza runs only when Cod_Retorno_Sitef is 0. Any other code marks
                             ' the transaction as not done.
-                            Case Is = 1, 10
+                            Case Is = ModeloImpressora.Pririro, ModeloImpressora.PririroUsb
                                 'PRIRIRO
                                 Dim Objeto_TEF_Dedicado_Pririro As TEF_Dedicado_Pririro
                                 '
                                 Objeto_TEF_Dedicado_Pririro = New TEF_Dedicado_Pririro(TefDedicado, ImpressoraECF)
                                 Objeto_TEF_Dedicado_Pririro.Finaliza()
                                 '
-                            Case Is = 3
+                            Case Is = ModeloImpressora.Daruma
                                 'DARUMA
                                 Dim Objeto_TEF_Dedicado_Daruma As TEF_Dedicado_Daruma
                                 '
                                 Objeto_TEF_Dedicado_Daruma = New TEF_Dedicado_Daruma(TefDedicado, ImpressoraECF)
                                 Objeto_TEF_Dedicado_Daruma.Finaliza()
                                 '
-                            Case Is = 4, 8
+                            Case Is = ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                                 'FISCNET
                                 Dim Objeto_TEF_Dedicado_FiscNet As TEF_Dedicado_FiscNet
                                 '
                                 Objeto_TEF_Dedicado_FiscNet = New TEF_Dedicado_FiscNet(TefDedicado, ImpressoraECF)
                                 Objeto_TEF_Dedicado_FiscNet.Finaliza()
                                 '
-                            Case Is = 5
+                            Case Is = ModeloImpressora.Epson
                                 Dim Objeto_TEF_Dedicado_Epson As TEF_Dedicado_Epson
                                 '
                                 Objeto_TEF_Dedicado_Epson = New TEF_Dedicado_Epson(TefDedicado, ImpressoraECF)
                                 Objeto_TEF_Dedicado_Epson.Finaliza()
                                 '
-                            Case Is = 6
+                            Case Is = ModeloImpressora.ElginX5
                                 'Sweda 720 WLS ou EMBRATECH G5P COM WINDOWS
                                 Dim Objeto_TEF_Dedicado_Elgin As TEF_Dedicado_Elgin
                                 '
                                 Objeto_TEF_Dedicado_Elgin = New TEF_Dedicado_Elgin(TefDedicado, ImpressoraECF)
                                 Objeto_TEF_Dedicado_Elgin.Finaliza()
                                 '
-                            Case Is = 7
+                            Case Is = ModeloImpressora.Sweda
 
                                 'Sweda 3
                                 Dim Objeto_TEF_Dedicado_Sweda As TEF_Dedicado_Sweda
                                 '
                                 Objeto_TEF_Dedicado_Sweda = New TEF_Dedicado_Sweda(TefDedicado, ImpressoraECF)
                                 Objeto_TEF_Dedicado_Sweda.Finaliza()
-                            Case Is = 9
+                            Case Is = ModeloImpressora.Nfce
                                 ' For model 9, a TipoTef of Cferede skips Finaliza entirely.
                                 If TefDedicado.TipoTef <> Mivorio.Empresarial.Entities.Faturamento.Enumeradores.TipoTef.Cferede Then
                                     Dim Objeto_TEF_Dedicado_NFCe As TEF_Dedicado_NFCe
@@ -750,7 +750,7 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                                     Objeto_TEF_Dedicado_NFCe = New TEF_Dedicado_NFCe(TefDedicado, ImpressoraECF, True)
                                     Objeto_TEF_Dedicado_NFCe.Finaliza()
                                 End If
-                            Case Is = 11
+                            Case Is = ModeloImpressora.SatCfe
                                 Dim objeto_TEF_Dedicado_SAT_CFe As TEF_Dedicado_SAT_CFe
                                 '
                                 objeto_TEF_Dedicado_SAT_CFe = New TEF_Dedicado_SAT_CFe(TefDedicado, ImpressoraECF, True)
@@ -793,7 +793,7 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                         '
                         Excluir_Dados_Adiantamento()
                         '
-                        If Codigo_Modelo_Impressora <> 9 Then
+                        If Codigo_Modelo_Impressora <> ModeloImpressora.Nfce Then
                             ' Every model except 9 has already printed a non-fiscal receipt, so a
                             ' declined card must be cancelled there too. If the authorization form
                             ' is refused, the method exits and the receipt stays uncancelled.
@@ -910,7 +910,7 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                         '
                         Me.Cursor = Cursors.Default
                         '
-                        If Codigo_Modelo_Impressora <> 9 Then
+                        If Codigo_Modelo_Impressora <> ModeloImpressora.Nfce Then
                             ' Same rule as the dedicated path: a printed non-fiscal receipt needs
                             ' authorization before Cancela_Recebimento_Nao_Fiscal runs. Without it
                             ' the method exits and the receipt is left as printed.

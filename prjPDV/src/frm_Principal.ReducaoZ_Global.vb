@@ -73,11 +73,11 @@ Partial Public Class frm_Principal
         Try
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 'pririro
+                Case ModeloImpressora.Pririro 'pririro
 
                     Variaveis.ImpressoraECF.RelatoriosFiscais.ImprimirReducaoZ(100)
 
-                Case 3 'daruma
+                Case ModeloImpressora.Daruma 'daruma
 
                     Dim parametros As String
                     Dim resposta As String
@@ -95,7 +95,7 @@ Partial Public Class frm_Principal
 
                     Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
 
-                Case 4, 8 'urano
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'urano
 
                     FiscNet_Limpa_Parametros()
                     ' The timeout is set before the command so it applies to the reduction call.
@@ -116,7 +116,7 @@ Partial Public Class frm_Principal
                     End If
 
 
-                Case 5 'epson
+                Case ModeloImpressora.Epson 'epson
 
                     Dim parametros As String
                     Dim resposta As String
@@ -138,7 +138,7 @@ Partial Public Class frm_Principal
 
                     wTipo_RZ = Nothing
 
-                Case 6 'Elgin
+                Case ModeloImpressora.ElginX5 'Elgin
 
                     Data = Space(6)
                     Hora = Space(6)
@@ -156,7 +156,7 @@ Partial Public Class frm_Principal
 
                     Elgin_ECF.Elgin_Verifica_iRetorno_Impressora("Redução Z - Elgin_ReducaoZ")
 
-                Case 7 'Biblioteca da Sweda (ECFSweda DLL)
+                Case ModeloImpressora.Sweda 'Biblioteca da Sweda (ECFSweda DLL)
 
                     Data = ""
                     Hora = ""
@@ -176,7 +176,7 @@ Partial Public Class frm_Principal
                     ECF_ECF.Sweda_Verifica_iRetorno_Impressora("Redução Z - ECF_ReducaoZ")
 
 
-                Case 10 'pririro
+                Case ModeloImpressora.PririroUsb 'pririro
 
                     Data = Space(6)
                     Hora = Space(6)
@@ -223,9 +223,9 @@ Partial Public Class frm_Principal
                 Dim dataUltimaReducao As String = String.Empty
                 Select Case Variaveis.Codigo_Modelo_Impressora
 
-                    Case 1 'Pririro
+                    Case ModeloImpressora.Pririro 'Pririro
                         dataUltimaReducao = Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao.DataMovimento
-                    Case 3 'Daruma
+                    Case ModeloImpressora.Daruma 'Daruma
                         Dim resposta As String = String.Empty
                         resposta = Space(1164)
                         wEntrada_Conteudo = 140
@@ -239,7 +239,7 @@ Partial Public Class frm_Principal
                         dataUltimaReducao = Mid(resposta, 1, 2) & "/" & _
                                             Mid(resposta, 3, 2) & "/" & _
                                             Mid(resposta, 5, 4)
-                    Case 4, 8 'Urano
+                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'Urano
 
                         Dim conteudoResposta As String = ""
                         If Not FiscNet_Obtem_Retornos(conteudoResposta, "Load Sistema",
@@ -250,7 +250,7 @@ Partial Public Class frm_Principal
                         ' Characters 583 to 588 hold ddMMyy, giving a two-digit year, dd/MM/yy.
                         dataUltimaReducao = $"{Mid(conteudoResposta, 583, 2)}/{Mid(conteudoResposta, 585, 2)}/{Mid(conteudoResposta, 587, 2)}"
 
-                    Case 5 'Epson
+                    Case ModeloImpressora.Epson 'Epson
                         Dim conteudoResposta As String = Space(1167)
                         Variaveis.iRetorno = EPSON_Obter_Dados_Ultima_RZ(conteudoResposta)
 
@@ -270,7 +270,7 @@ Partial Public Class frm_Principal
                         ' Characters 1160 to 1167 hold ddMMyyyy.
                         dataUltimaReducao = $"{Mid(conteudoResposta, 1160, 2)}/{Mid(conteudoResposta, 1162, 2)}/{Mid(conteudoResposta, 1164, 4)}"
 
-                    Case 6 'Elgin
+                    Case ModeloImpressora.ElginX5 'Elgin
                         dataUltimaReducao = Space(6)
                         Variaveis.iRetorno = Elgin_ECF.Elgin_DataMovimentoUltimaReducaoMFD(dataUltimaReducao)
                         If Variaveis.iRetorno <> 1 Then
@@ -282,7 +282,7 @@ Partial Public Class frm_Principal
                                           Mid(dataUltimaReducao, 3, 2) & "/" & _
                                           Mid(dataUltimaReducao, 5, 2)
 
-                    Case 7 'Sweda DLL
+                    Case ModeloImpressora.Sweda 'Sweda DLL
 
                         dataUltimaReducao = Space(6)
                         Variaveis.iRetorno = ECF_ECF.ECF_DataMovimentoUltimaReducaoMFD(dataUltimaReducao)
@@ -295,7 +295,7 @@ Partial Public Class frm_Principal
                                             Mid(dataUltimaReducao, 5, 2)
 
 
-                    Case 10 ' Pririro
+                    Case ModeloImpressora.PririroUsb ' Pririro
 
                         ' Seven characters are reserved, but only the first six are used as the
                         ' date.
@@ -315,7 +315,7 @@ Partial Public Class frm_Principal
 
                 'Demanda 14345 - Ao emitir Redução Z, não está trazendo data certa nas telas.
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case 1 'Bematec
+                    Case ModeloImpressora.Pririro 'Bematec
                         ' For model 1, these two values are treated as having no reduction date
                         ' and are replaced by the server date. Other models fall back to the
                         ' server date whenever the text is not a valid date.
@@ -370,7 +370,7 @@ Partial Public Class frm_Principal
             Dim wData_Impressora As String = Space(6)
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 3 ' Daruma
+                Case ModeloImpressora.Daruma ' Daruma
 
                     Dim conteudoResposta As String = String.Empty
                     conteudoResposta = Space(1209)
@@ -410,7 +410,7 @@ Partial Public Class frm_Principal
                     conteudoResposta = Nothing
 
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                     If Not FiscNet_Obtem_Retornos(Data_RZ, "Reducao Z", "LeTexto", "NomeTexto",
                                                   "DadosUltimaReducaoZ", 7, True) Then
@@ -433,7 +433,7 @@ Partial Public Class frm_Principal
                     If Not IsDate(Data_RZ_Temp) Then Data_RZ_Temp = "01/01/1900"
                     Data_RZ_Temp = Format(CDate(Data_RZ_Temp), "dd/MM/yyyy")
 
-                Case 5    'Epson
+                Case ModeloImpressora.Epson    'Epson
 
                     Dim conteudoResposta As String = Space(1167)
                     Variaveis.iRetorno = Epson_ECF.EPSON_Obter_Dados_Ultima_RZ(conteudoResposta)
@@ -466,7 +466,7 @@ Partial Public Class frm_Principal
             Dim retornoRz As String = String.Empty
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 'pririro server
+                Case ModeloImpressora.Pririro 'pririro server
 
                     'Se não for feita uma nova redução Z ou emitir uma nota-fiscal,
                     'a data não é atualizada. Por este motivo quando é feita uma venda,
@@ -487,7 +487,7 @@ Partial Public Class frm_Principal
                         Montar_Caixa_Aberto_Global(False)
                     End If
 
-                Case 6 'Elgin
+                Case ModeloImpressora.ElginX5 'Elgin
                     'IDENTIFICAR COM QUE A IMPRESSORA CONTINUA OU NÃO BLOQUEADA
                     wZPendente = 0
                     Variaveis.iRetorno = Elgin_ECF.Elgin_VerificaZPendente(wZPendente)
@@ -498,7 +498,7 @@ Partial Public Class frm_Principal
                         Montar_Caixa_Aberto_Global(False)
                     End If
 
-                Case 7 'Sweda DLL
+                Case ModeloImpressora.Sweda 'Sweda DLL
 
                     retornoRz = 0
                     Variaveis.iRetorno = ECF_ECF.ECF_VerificaZPendente(retornoRz)
@@ -509,7 +509,7 @@ Partial Public Class frm_Principal
                         Montar_Caixa_Aberto_Global(False)
                     End If
 
-                Case 10 'Pririro
+                Case ModeloImpressora.PririroUsb 'Pririro
 
                     'necessário em caso de impressora travar com RZ pendente
                     If VerificarBloqueioPorRzPririro() Then

@@ -374,7 +374,7 @@ Partial Public Class frm_Principal
     Private Function Verifica_Configuracao_ECF() As Boolean
         Try
             ' Models 9, 11 and 12 skip the check and need no configuration file.
-            If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, 9, 11, 12) Then
+            If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe) Then
                 Return True
             End If
             ' A missing file returns False but, unlike a mismatch, does not switch the
@@ -432,7 +432,7 @@ Partial Public Class frm_Principal
 
             End If
 
-            If Not VerificarCroImpressora AndAlso Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, 10) Then
+            If Not VerificarCroImpressora AndAlso Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, ModeloImpressora.PririroUsb) Then
                 VerificarCroImpressora = True
 
                 If AjustarCROArquivo(arrayArquivoAuxiliar, serieImpressoraCrypto, vlGtImpressoraCrypto) Then Return True

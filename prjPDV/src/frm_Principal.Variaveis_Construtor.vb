@@ -289,7 +289,7 @@ Partial Public Class frm_Principal
 
             ' Model codes with no Case here, such as 2 or 9, show no message at all.
             Select Case Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     Dim Resposta_1 As String = Space(1)
 
                     ' The reply buffer is sized in advance because the call writes into it. A
@@ -304,7 +304,7 @@ Partial Public Class frm_Principal
                         MsgBox("REDUÇÃO Z JÁ EMITIDA!", vbInformation + vbOKOnly, My.Application.Info.Title)
                     End If
 
-                Case 3
+                Case ModeloImpressora.Daruma
                     Dim Resposta_2 As String = String.Empty
 
                     Resposta_2 = Space(1)
@@ -320,7 +320,7 @@ Partial Public Class frm_Principal
                         MsgBox("REDUÇÃO Z JÁ EMITIDA!", vbInformation + vbOKOnly, My.Application.Info.Title)
                     End If
 
-                Case 8, 4
+                Case ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.Urano
                     Dim Retorno_1 As String = String.Empty
                     Dim Retorno_2 As String = String.Empty
                     Dim Data_Abertura As String = String.Empty
@@ -341,7 +341,7 @@ Partial Public Class frm_Principal
                         MsgBox("REDUÇÃO Z JÁ EMITIDA!", vbInformation + vbOKOnly, My.Application.Info.Title)
                     End If
 
-                Case 5
+                Case ModeloImpressora.Epson
 
                     Dim Resposta_5 As String = String.Empty
 
@@ -363,7 +363,7 @@ Partial Public Class frm_Principal
                         Call Epson_ECF.Epson_Verifica_iRetorno_Impressora("Get Verifica Z Pendente - EPSON_RelatorioFiscal_Abrir_Dia")
                     End If
 
-                Case 6
+                Case ModeloImpressora.ElginX5
 
                     Dim Resposta_6 As Long
 
@@ -381,7 +381,7 @@ Partial Public Class frm_Principal
                         MsgBox("REDUÇÃO Z JÁ EMITIDA!", vbInformation + vbOKOnly, My.Application.Info.Title)
                     End If
 
-                Case 7
+                Case ModeloImpressora.Sweda
 
                     Dim Resposta_7 As String = String.Empty
 
@@ -401,7 +401,7 @@ Partial Public Class frm_Principal
                         MsgBox("REDUÇÃO Z JÁ EMITIDA!", vbInformation + vbOKOnly, My.Application.Info.Title)
                     End If
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     '*** 10 - TANCA 750
 
                     Dim Tc750_Verifica_Zdia As String = String.Empty

@@ -17,7 +17,7 @@ Partial Public Class frm_Principal
                 Variaveis.Vl_Desconto = CStr(Aberta.VL_DESCONTO)
                 Variaveis.Vl_Acrescimo = CStr(Aberta.VL_ACRESCIMO)
                 ' An NFC-e, SAT or MF-e till knows its sale is open by this flag (Get_Cupom_Aberto).
-                If Funcoes.Contains(Codigo_Modelo_Impressora, 9, 11, 12) Then X_Cupom_Aberto_NFCE_SAT = True
+                If Funcoes.Contains(Codigo_Modelo_Impressora, ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe) Then X_Cupom_Aberto_NFCE_SAT = True
             End If
 
             st_Status.Text = "Aguarde... Carregando Itens do Cupom em Aberto."
@@ -122,11 +122,11 @@ Partial Public Class frm_Principal
             ' taxed item by its ICMS rate (1800 for 18,00 %).
             Dim Aliquota_ECF As String = If(Nr_Sittributaria.Length = 1 AndAlso "FIN".Contains(Nr_Sittributaria), Nr_Sittributaria & Nr_Sittributaria,
                                             Format(Valor_Campo(Produto.AL_ICMS_DENTRO_UF) * 100, "0000"))
-            If Variaveis.Codigo_Modelo_Impressora = 10 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.PririroUsb Then
                 Variaveis.iRetorno = Pririro_ECF.Pririro_FI_VendeItem(CStr(Produto.CD_MATERIAL), Ds_Material, Aliquota_ECF, "F", Format(Nr_Quantidade, "0.000"), 2, Format(Vl_Unitario, "0.00"), "$", Format(Vl_Desconto_Item, "0.00"))
                 If Variaveis.iRetorno <> 1 Then Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Vender Item - Pririro_FI_VendeItem", True)
             End If
-            If Variaveis.Codigo_Modelo_Impressora = 1 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Pririro Then
                 Variaveis.ImpressoraECF.Cupom.Vender(CStr(Produto.CD_MATERIAL), Ds_Material, Aliquota_ECF, Pririro.Fiscal.ECF.TipoQuantidade.Fracionaria, CDec(Nr_Quantidade), 2, CDec(Vl_Unitario), Pririro.Fiscal.ECF.TipoAcrescimoDesconto.Valor, CDec(Vl_Desconto_Item))
             End If
 
@@ -227,7 +227,7 @@ Partial Public Class frm_Principal
             End If
 
             st_Status.Text = "Aguarde... Registrando Pagamento."
-            If Variaveis.Codigo_Modelo_Impressora = 1 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Pririro Then
                 ' The printer takes payments once the receipt is subtotalled, with the sale's
                 ' discount or surcharge (Ctrl+F4), and totalled.
                 With Variaveis.ImpressoraECF.Cupom
@@ -239,7 +239,7 @@ Partial Public Class frm_Principal
                     End If
                     .EfetuarPagamento(Pagamento.Ds_Forma_Pagamento_ECF, CDec(Vl_Pagamento))
                 End With
-            ElseIf Variaveis.Codigo_Modelo_Impressora = 10 Then
+            ElseIf Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.PririroUsb Then
                 ' The first payment starts the closing, with the sale's discount or else its surcharge;
                 ' once started the receipt stays totalled (Nr_Pagamento_Utilizados), its payment taken or not.
                 Variaveis.iRetorno = 1
@@ -281,7 +281,7 @@ Partial Public Class frm_Principal
             ' The CPF/CNPJ the customer gave (Shift+I, or as the receipt opened) stays on the receipt,
             ' with the name and address typed with it.
             Dim Ds_CpfCnpj As String = If(Informou_Nr_CNPJ_Termina_Venda_Cupom <> "", Informou_Nr_CNPJ_Termina_Venda_Cupom, Informou_Nr_CNPJ_Inicio_Venda_Cupom)
-            If Variaveis.Codigo_Modelo_Impressora = 1 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Pririro Then
                 ' One given once the receipt was open is printed with the closing's message; one
                 ' given as it opened went to the printer with the opening.
                 Dim Cliente_ECF As Pririro.Fiscal.ECF.Cliente = Variaveis.ImpressoraECF.Cupom.Cliente
@@ -290,7 +290,7 @@ Partial Public Class frm_Principal
                 Else
                     Variaveis.ImpressoraECF.Cupom.Fechar()
                 End If
-            ElseIf Variaveis.Codigo_Modelo_Impressora = 10 Then
+            ElseIf Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.PririroUsb Then
                 Variaveis.iRetorno = Pririro_ECF.Pririro_FI_TerminaFechamentoCupom(If(Ds_CpfCnpj <> "", "CPF/CNPJ CONSUMIDOR: " & Ds_CpfCnpj, ""))
                 If Variaveis.iRetorno <> 1 Then
                     ' Refused by the printer, with its message: the receipt stays open and payable.
@@ -323,15 +323,15 @@ Partial Public Class frm_Principal
             Call GravarMD5CupomFiscal()
             ' The printer's grand total after the receipt into ConfigECF.txt, as Cancelar_Cupom_Global
             ' keeps it, so that the next start finds the printer's.
-            If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {1, 3, 4, 5, 6, 7, 8, 10}) Then Atualiza_Configuracao_ECF()
+            If Funcoes.Contains(Variaveis.Codigo_Modelo_Impressora, New Long() {ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb}) Then Atualiza_Configuracao_ECF()
             ' The NFC-e/SAT receipt is no longer open: the window may close again.
             Variaveis.X_Cupom_Aberto_NFCE_SAT = False
 
             ' On an NFC-e till the note of the sale takes the next number of the till's series and is
             ' issued now: sent to SEFAZ or kept in contingency; on a SAT till the CF-e goes to the SAT
             ' device through frm_SATCFe_Transmitir.
-            If Variaveis.Codigo_Modelo_Impressora = 9 AndAlso Documento_NotaFiscal_Numero_NFCe_SAT_CFe() = 1 Then TransmitirNfceAutomaticamente()
-            If Variaveis.Codigo_Modelo_Impressora = 11 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Nfce AndAlso Documento_NotaFiscal_Numero_NFCe_SAT_CFe() = 1 Then TransmitirNfceAutomaticamente()
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.SatCfe Then
                 Variaveis.frm_Nome = Me.Name & "_Transmitir"
                 Centra_Pesquisa_Sem_Maximizar(frm_SATCFe_Transmitir)
             End If

@@ -55,7 +55,7 @@ Partial Public Class frm_Principal
 			' the open receipt is cancelled and then the pending TEF is cancelled. Model 2 does
 			' nothing.
 			Select Case Variaveis.Codigo_Modelo_Impressora
-				Case 1
+				Case ModeloImpressora.Pririro
 					If Variaveis.X_TEF_Dedicado = "True" Then
 
 						If X_Confirmacao_Transacao Then
@@ -88,8 +88,8 @@ Partial Public Class frm_Principal
 
 						End If
 					End If
-				Case 2
-				Case 3
+				Case ModeloImpressora.Schalter
+				Case ModeloImpressora.Daruma
 					Dim X_Estado As String = String.Empty
 					Dim iEstado As Integer
 
@@ -128,7 +128,7 @@ Partial Public Class frm_Principal
 
 						End If
 					End If
-				Case 4, 8
+				Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 					Dim X_Retorno As String = String.Empty
 
 					If Variaveis.X_TEF_Dedicado = "True" Then
@@ -158,7 +158,7 @@ Partial Public Class frm_Principal
 
 						End If
 					End If
-				Case 5
+				Case ModeloImpressora.Epson
 					' Preallocated 56-character buffer for the Epson call to write into.
 					Dim X_Resultado As String = Space(56)
 
@@ -201,7 +201,7 @@ Partial Public Class frm_Principal
 
 						End If
 					End If
-				Case 6
+				Case ModeloImpressora.ElginX5
 
 					If Variaveis.X_TEF_Dedicado = "True" Then
 
@@ -238,7 +238,7 @@ Partial Public Class frm_Principal
 
 						End If
 					End If
-				Case 7
+				Case ModeloImpressora.Sweda
 
 					If Variaveis.X_TEF_Dedicado = "True" Then
 
@@ -272,7 +272,7 @@ Partial Public Class frm_Principal
 
 						End If
 					End If
-				Case 9
+				Case ModeloImpressora.Nfce
 
 					If Variaveis.X_TEF_Dedicado = "True" Then
 
@@ -297,7 +297,7 @@ Partial Public Class frm_Principal
 
 						End If
 					End If
-				Case 10
+				Case ModeloImpressora.PririroUsb
 					If Variaveis.X_TEF_Dedicado = "True" Then
 
 						If X_Confirmacao_Transacao Then
@@ -333,7 +333,7 @@ Partial Public Class frm_Principal
 						End If
 					End If
 
-				Case 11
+				Case ModeloImpressora.SatCfe
 					If Variaveis.X_TEF_Dedicado = "True" Then
 
 						If X_Confirmacao_Transacao Then
@@ -355,7 +355,7 @@ Partial Public Class frm_Principal
 						End If
 					End If
 
-				Case 12
+				Case ModeloImpressora.MfeCfe
 
 					If Variaveis.X_TEF_Dedicado = "True" Then
 
