@@ -245,7 +245,7 @@ Partial Module Funcoes
                     If sRetorno = 1 Then Verifica_RZ_Pendente = True Else Verifica_RZ_Pendente = False
 
                 ' Non-fiscal printers never have a pending report.
-                Case 9, 11, 12 'não fiscal
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe 'não fiscal
 
                     Verifica_RZ_Pendente = False
 

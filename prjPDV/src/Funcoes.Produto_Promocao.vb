@@ -46,7 +46,7 @@ Partial Module Funcoes
 
             ' For printer model 9, an extra condition on NR_QUANTIDADE_MINIMA is appended to both
             ' promotion queries. For other models it adds nothing.
-            Dim x_Filtro As String = If(Variaveis.Codigo_Modelo_Impressora = 9, "AND (NR_QUANTIDADE_MINIMA IS NULL OR NR_QUANTIDADE_MINIMA = 0)", "")
+            Dim x_Filtro As String = If(Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Nfce, "AND (NR_QUANTIDADE_MINIMA IS NULL OR NR_QUANTIDADE_MINIMA = 0)", "")
 
             X_Produto_Promocao = False
             Pr_Desconto_Maximo = "0"

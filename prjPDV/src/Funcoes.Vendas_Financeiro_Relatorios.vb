@@ -303,7 +303,7 @@ Partial Module Funcoes
             ' Pesquisando Relatório Gerencial...
             '-----------------------------------------------------------------------------
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1     ' Pririro
+                Case ModeloImpressora.Pririro     ' Pririro
                     ' The DLL fills this buffer in place, so it must already hold 660 characters
                     ' before the call.
                     Dim Relatorios As String = Space(660)
@@ -381,7 +381,7 @@ Partial Module Funcoes
                     '-----------------------------------------------------------------------------
                     If Not IsNumeric(Tabela) Then Tabela = 1
 
-                Case 3  ' Daruma
+                Case ModeloImpressora.Daruma  ' Daruma
                     Dim Relatorios As String = Space(360)
 
                     ' Função para verificar os relatórios gerenciais cadastrados
@@ -411,7 +411,7 @@ Partial Module Funcoes
                         End If
                     End If
 
-                Case 5  ' Epson
+                Case ModeloImpressora.Epson  ' Epson
                     ' 421 characters hold 20 blocks of 21 (420).
                     Dim Relatorios As String = Space(421)
 
@@ -476,7 +476,7 @@ Partial Module Funcoes
 
                 ' Gertec is driven through the same Pririro calls, buffer size and slot logic as
                 ' case 1; the two branches need to change together to stay alike.
-                Case 10   ' Gertec
+                Case ModeloImpressora.PririroUsb   ' Gertec
                     Dim Relatorios As String = Space(660)
                     ' Função para verificar os relatórios gerenciais cadastrados em MFD
                     ' O protótipo da função Pririro_FI_VerificaRelatorioGerencialMFD é:

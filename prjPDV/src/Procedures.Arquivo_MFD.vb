@@ -39,7 +39,7 @@ Partial Module Procedures
             ' This is a direct MFD download for model 10, skipped when the caller is
             ' frm_ArqAC_1704 or frm_MemoriaFical_Total. Execution then continues into the Select
             ' Case, where model 10 may write another file under the underscored name.
-            If Nr_Tipo_Arquivo = "MFD" AndAlso frm_Chamou <> "frm_ArqAC_1704" AndAlso Codigo_Modelo_Impressora = 10 AndAlso frm_Chamou <> "frm_MemoriaFical_Total" Then
+            If Nr_Tipo_Arquivo = "MFD" AndAlso frm_Chamou <> "frm_ArqAC_1704" AndAlso Codigo_Modelo_Impressora = ModeloImpressora.PririroUsb AndAlso frm_Chamou <> "frm_MemoriaFical_Total" Then
                 Dim Chave_Publica As String = "0"
                 Dim Chave_Privada As String = "1"
                 Dim Chave_Sh_Bytes As String = "10000"
@@ -64,12 +64,12 @@ Partial Module Procedures
                     ' The file is opened with its associated program even when signing failed.
                     Process.Start(My.Application.Info.DirectoryPath & "\PafEcf\\" & Nm_Arquivo)
                 End If
-            ElseIf Nr_Tipo_Arquivo = "MF" AndAlso Codigo_Modelo_Impressora = 10 Then
+            ElseIf Nr_Tipo_Arquivo = "MF" AndAlso Codigo_Modelo_Impressora = ModeloImpressora.PririroUsb Then
                 Nm_Arquivo = "MF" & Nr_Fabricacao_ECF & "_" & Format(Busca_DataHora_Servidor(4), "yyyyMMdd HHmmss") & ".txt"
                 Pririro_ECF.Pririro_FI_DownloadMF(My.Application.Info.DirectoryPath & "\PafEcf\" & Nm_Arquivo.Replace(".txt", ".MF"))
-            ElseIf Nr_Tipo_Arquivo = "TDM" AndAlso Codigo_Modelo_Impressora = 10 Then
+            ElseIf Nr_Tipo_Arquivo = "TDM" AndAlso Codigo_Modelo_Impressora = ModeloImpressora.PririroUsb Then
                 Nm_Arquivo = "TDM" & Nr_Fabricacao_ECF & "_" & Format(Busca_DataHora_Servidor(4), "yyyyMMdd HHmmss") & ".txt"
-            ElseIf Nr_Tipo_Arquivo = "CAT52" AndAlso Codigo_Modelo_Impressora = 10 Then
+            ElseIf Nr_Tipo_Arquivo = "CAT52" AndAlso Codigo_Modelo_Impressora = ModeloImpressora.PririroUsb Then
                 Nm_Arquivo = "CAT52" & Nr_Fabricacao_ECF & "_" & Format(Busca_DataHora_Servidor(4), "yyyyMMdd HHmmss") & ".txt"
             End If
 
@@ -90,7 +90,7 @@ Partial Module Procedures
             ' file, so the existence check after the Select skips every follow-up step.
             Select Case Codigo_Modelo_Impressora
 
-                Case 1
+                Case ModeloImpressora.Pririro
                     If frm_Chamou = "frm_MemoriaFical_Total" Then
                         If frm_MemoriaFical_Total.X_GerarArquivo.Checked Then
                             ' Old copies are removed from every place first, so the moves below
@@ -224,7 +224,7 @@ Partial Module Procedures
 
                     End If
 
-                Case 3
+                Case ModeloImpressora.Daruma
                     If frm_Chamou = "frm_MF" Then
                         If frm_MF.X_GerarArquivo_Cotepe.Checked Then
                             If frm_MF.X_Data.Checked Then
@@ -371,7 +371,7 @@ Partial Module Procedures
                     If File.Exists(My.Application.Info.DirectoryPath & "\" + "ATO_TDM_CRZ.txt") Then File.Move(My.Application.Info.DirectoryPath & "\" + "ATO_TDM_CRZ.txt", My.Application.Info.DirectoryPath & "\PafEcf\" & Nm_Arquivo)
                     If File.Exists(My.Application.Info.DirectoryPath & "\" + "ATO_MFD_COO.txt") Then File.Move(My.Application.Info.DirectoryPath & "\" + "ATO_MFD_COO.txt", My.Application.Info.DirectoryPath & "\PafEcf\" & Nm_Arquivo)
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     ' The memory is first read into PafEcf\DOWNLOAD.TDM, and DLLATO17GeraArquivo
                     ' builds Nm_Arquivo from that file using a yyyyMMdd range.
                     iRetorno = Urano_ECF.DLLG2_IniciaDriver(Nr_Porta)
@@ -393,7 +393,7 @@ Partial Module Procedures
                                                                  Replace(Format(CDate(Dt_Inicio), "yyyyMMdd"), "/", ""), Replace(Format(CDate(Dt_Fim), "yyyyMMdd"), "/", ""), Ind_Escolha, "", "TDM")
                     End If
 
-                Case 5
+                Case ModeloImpressora.Epson
                     If frm_Chamou = "frm_ArqAC_1704" Then
                         If frm_ArqAC_1704.X_Data.Checked Then
                             ' Here dates only lose their slashes, without CDate, so the typed text
@@ -438,7 +438,7 @@ Partial Module Procedures
                     ' that base name plus "_CTP.txt", so every later step uses this name.
                     Nm_Arquivo = Nm_Arquivo.Replace(".txt", "_CTP.txt")
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     Dim Buffer_Retorno As String = Space(256)
                     If frm_Chamou = "frm_ArqAC_1704" Then
                         If frm_ArqAC_1704.X_COO.Checked Then
@@ -474,7 +474,7 @@ Partial Module Procedures
                     ' ".txt" and moved into PafEcf under Nm_Arquivo.
                     If File.Exists(My.Application.Info.DirectoryPath & "\" & Nr_Fabricacao & ".txt") Then File.Move(My.Application.Info.DirectoryPath & "\" & Nr_Fabricacao & ".txt", My.Application.Info.DirectoryPath & "\PAFECF\" & Nm_Arquivo)
 
-                Case 7
+                Case ModeloImpressora.Sweda
                     ' Every file in this folder is deleted before generation, so the first file
                     ' found there afterwards is the new output. GetFiles raises if the folder does
                     ' not exist.
@@ -542,7 +542,7 @@ Partial Module Procedures
                         Exit For
                     Next
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     If frm_Chamou = "frm_ArqAC_1704" Then
                         If frm_ArqAC_1704.X_Data.Checked Then
                             iRetorno = Pririro_ECF.Pririro_FI_ArquivoMFDPath("", My.Application.Info.DirectoryPath & "\PafEcf\" & Nm_Arquivo, Dt_Inicio, Dt_Fim, "D", "0", _

@@ -69,7 +69,7 @@ Partial Module Procedures
                                                     "CD_IMPRESSORA = " & Cd_Impressora, "", "", False)
 
             Select Case Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     'Pririro
                     Thread.Sleep(1000)
                     Nome_Arquivo_MF = Nr_Fabricacao_ECF & "_" & Format(Busca_DataHora_Servidor(4), "yyyyMMdd HHmmss") & ".txt"
@@ -146,7 +146,7 @@ Partial Module Procedures
                         File.Copy(My.Application.Info.DirectoryPath & "\PafEcf\Download.txt", My.Application.Info.DirectoryPath & "\PafEcf\" & Nome_Arquivo_MFD)
                     End If
 
-                Case 3
+                Case ModeloImpressora.Daruma
                     'Daruma
 
                     Nome_Arquivo_MF = Montar_Nome_Arquivo_ECF()
@@ -167,7 +167,7 @@ Partial Module Procedures
                     End If
 
                 ' Model codes 4 and 8 share the same Urano sequence.
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     'Urano
 
                     iRetorno = DLLG2_IniciaDriver(Nr_Porta)
@@ -182,7 +182,7 @@ Partial Module Procedures
                                                 Replace(Format(CDate(Dt_Inicio), "yyyyMMdd"), "/", ""),
                                                 Replace(Format(CDate(Dt_Fim), "yyyyMMdd"), "/", ""), 77, "", "TDM")
 
-                Case 5
+                Case ModeloImpressora.Epson
                     'Epson
 
                     iRetorno = EPSON_Obter_Dados_MF_MFD(Replace(CDate(Dt_Inicio), "/", ""), Replace(CDate(Dt_Fim), "/", ""), 0, 65535, 2, 0, My.Application.Info.DirectoryPath & "\PAFECF\ArquivoMFD")
@@ -199,7 +199,7 @@ Partial Module Procedures
                         File.Delete(My.Application.Info.DirectoryPath & "\PAFECF\ArquivoMFD_ESP.txt")
                     End If
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     'Elgin
 
                     Dim TotParcial As String = Space(256)
@@ -214,7 +214,7 @@ Partial Module Procedures
                         File.Move(My.Application.Info.DirectoryPath & "\" & Nr_Fabricacao & ".txt", My.Application.Info.DirectoryPath & "\PAFECF\" & Nome_Arquivo_MFD)
                     End If
 
-                Case 7
+                Case ModeloImpressora.Sweda
                     'Sweda
 
                     If Nome_Arquivo_MF = "" Then
@@ -326,7 +326,7 @@ Partial Module Procedures
 
                 ' Both calls differ only in the target file and the seventh argument, 0 for the MF
                 ' file and 1 for the MFD file.
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     'Pririro
 
                     Nome_Arquivo_MF = Montar_Nome_Arquivo_ECF()

@@ -372,7 +372,7 @@ Partial Module Procedures
                                         ' header, instalments, acknowledgement footer.
                                         Select Case Codigo_Modelo_Impressora
 
-                                            Case 1
+                                            Case ModeloImpressora.Pririro
 
                                                 Dim Acbr As Pririro.Fiscal.ECF.ImpressoraFiscal
 
@@ -403,7 +403,7 @@ Partial Module Procedures
                                                 Acbr.OperacaoNaoFiscal.Relatorio.Imprimir(Ds_Rodape_Confissao_Divida)
                                                 Acbr.OperacaoNaoFiscal.Relatorio.Fechar()
 
-                                            Case 3 'Daruma
+                                            Case ModeloImpressora.Daruma 'Daruma
                                                 .MoveFirst()
 
                                                 Dim sRet As String
@@ -442,7 +442,7 @@ Partial Module Procedures
                                                     Call Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                                                 End If
 
-                                            Case 4, 8 'Urano
+                                            Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'Urano
                                                 .MoveFirst()
 
                                                 ' Parameters still set from an earlier FiscNet
@@ -503,7 +503,7 @@ Partial Module Procedures
                                                 Call DLLG2_ExecutaComando(iRetorno_FiscNet, "EncerraDocumento")
                                                 Call FiscNet_Verifica_iRetorno_Impressora("Gerar Carne - DLLG2_IniciaDriver: EncerraDocumento", True)
 
-                                            Case 5 'Epson
+                                            Case ModeloImpressora.Epson 'Epson
 
                                                 .MoveFirst()
 
@@ -536,7 +536,7 @@ Partial Module Procedures
                                                     Epson_Verifica_iRetorno_Impressora("GERA CARNE - EPSON_NAOFISCAL_FECHAR_RELATORIO_GERENCIAL")
                                                 End If
 
-                                            Case 6 'Elgin
+                                            Case ModeloImpressora.ElginX5 'Elgin
 
                                                 .MoveFirst()
 
@@ -570,7 +570,7 @@ Partial Module Procedures
                                                     Call Elgin_Verifica_iRetorno_Impressora("Gera Carne - Elgin_FechaRelatorioGerencial")
                                                 End If
 
-                                            Case 7 'Sweda
+                                            Case ModeloImpressora.Sweda 'Sweda
 
                                                 .MoveFirst()
 
@@ -606,7 +606,7 @@ Partial Module Procedures
                                             ' These models print nothing through an ECF. A print
                                             ' settings form and a report are opened instead,
                                             ' filtered by the formula below.
-                                            Case 9, 11, 12
+                                            Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                                 Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
 
                                                 frm_Chamou = "frm_Carne"
@@ -622,7 +622,7 @@ Partial Module Procedures
 
                                                 Call Centra_Relatorio("rel_Carne_PDV.lay", "Carnê.", "Carnê", True, 0)
 
-                                            Case 10 'Pririro Não fiscal e fiscal
+                                            Case ModeloImpressora.PririroUsb 'Pririro Não fiscal e fiscal
 
                                                 .MoveFirst()
 

@@ -499,7 +499,7 @@ Partial Module Procedures
                                             Select Case Codigo_Modelo_Impressora
 
                                                 'Carnê Cru
-                                                Case 1 'Pririro MP-2100 TH FI
+                                                Case ModeloImpressora.Pririro 'Pririro MP-2100 TH FI
                                                     'Cabeçalho
                                                     With Global.Pririro.Fiscal.ECF.ImpressoraFiscal.Construir
                                                         ' Each strip model prints two management reports:
@@ -545,7 +545,7 @@ Partial Module Procedures
 
 
 
-                                                Case 3 'Daruma FS600-MFD - SAT - NFC-e
+                                                Case ModeloImpressora.Daruma 'Daruma FS600-MFD - SAT - NFC-e
                                                     Rst_Vcto.MoveFirst()
                                                     iRetorno = iRGAbrir_ECF_Daruma("REL. GERENCIAL")
                                                     iRetorno = iRGImprimirTexto_ECF_Daruma(Cabecalho_Cru)
@@ -577,7 +577,7 @@ Partial Module Procedures
 
                                                     If iRetorno <> 1 Then DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
 
-                                                Case 4, 8 'Urano US-2000 TH FI - 'EPSON TM-U220 FI 'Epson M200
+                                                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'Urano US-2000 TH FI - 'EPSON TM-U220 FI 'Epson M200
 
                                                     'CRÚ
                                                     'DLL Genérica.
@@ -678,7 +678,7 @@ Partial Module Procedures
                                                     DLLG2_ExecutaComando(iRetorno_FiscNet, "EncerraDocumento")
                                                     FiscNet_Verifica_iRetorno_Impressora("Gera Carne Contrato Compra - DLLG2_IniciaDriver: EncerraDocumento", True)
 
-                                                Case 5 'Epson TM-U220 DC
+                                                Case ModeloImpressora.Epson 'Epson TM-U220 DC
                                                     'CRU
                                                     'Epson
 
@@ -745,7 +745,7 @@ Partial Module Procedures
                                                         Epson_Verifica_iRetorno_Impressora("GERA CARNE - EPSON_NAOFISCAL_FECHAR_RELATORIO_GERENCIAL")
                                                     End If
 
-                                                Case 6 'Elgin i9-ECF-MFD
+                                                Case ModeloImpressora.ElginX5 'Elgin i9-ECF-MFD
                                                     'Cabeçalho
                                                     Rst_Vcto.MoveFirst()
                                                     ' The Elgin booklet is printed without a barcode.
@@ -781,7 +781,7 @@ Partial Module Procedures
                                                     If iRetorno <> 1 Then Elgin_Verifica_iRetorno_Impressora("Gera Carne Contrato Compra - Elgin_FechaRelatorioGerencial")
 
 
-                                                Case 7 'Sweda SI-150 MFD TH FI
+                                                Case ModeloImpressora.Sweda 'Sweda SI-150 MFD TH FI
                                                     'Cabeçalho
 
                                                     Rst_Vcto.MoveFirst()
@@ -820,7 +820,7 @@ Partial Module Procedures
 
                                                     If iRetorno <> 1 Then Sweda_Verifica_iRetorno_Impressora("Gera Carne Contrato Compra - ECF_FechaRelatorioGerencial")
 
-                                                Case 9, 11, 12
+                                                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
 
                                                     'Formulário Padrão Pririro.
                                                     Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
@@ -843,7 +843,7 @@ Partial Module Procedures
                                                     Centra_Relatorio("rel_Carne_Contrato_Compra_PDV.lay", "Contrato Carnê.", "Contrato Carnê", True, 0)
 
 
-                                                Case 10
+                                                Case ModeloImpressora.PririroUsb
                                                     'Gera Carnê Preguiça.
                                                     Rst_Vcto.MoveFirst()
 

@@ -66,7 +66,7 @@ Partial Module Procedures
                     ' of them must change together.
                     Restricao = "SELECT CD_CLIENTE, DS_ENTIDADE, NR_CPFCNPJ_ENTIDADE, DS_ENDERECO_ENTIDADE_PDV, DS_CIDADE_CLIENTE, DS_UF_CLIENTE, " &
                                 "CD_VENDEDOR, DS_VENDEDOR, NR_CONTADOR_CUPOM_FISCAL, VL_TOTAL_CUPOM, CD_STATUS " &
-                                "FROM DBO.SEL_PDV WHERE " & IIf(Codigo_Modelo_Impressora = 9, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL") & " = " & Cod_Cupom & " AND NR_SERIE = '" & Replace(Nr_Fabricacao_ECF, "'", "''") & "'"
+                                "FROM DBO.SEL_PDV WHERE " & IIf(Codigo_Modelo_Impressora = ModeloImpressora.Nfce, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL") & " = " & Cod_Cupom & " AND NR_SERIE = '" & Replace(Nr_Fabricacao_ECF, "'", "''") & "'"
                 End If
 
                 ' When neither code is numeric, nothing is queried and no message is shown.
@@ -171,7 +171,7 @@ Partial Module Procedures
                                                             "FROM DBO.SEL_PDV_ITENS WHERE CD_PDV = " & Cod_Lancamento & " AND NR_SERIE = '" & Replace(Nr_Fabricacao_ECF, "'", "''") & "'"
                                             ElseIf IsNumeric(Cod_Cupom) Then
                                                 Restricao = "SELECT CD_MATERIAL, DS_MATERIAL, NR_QUANTIDADE, DS_UNIDADE, VL_UNITARIO, VL_TOTAL_CUPOM, X_CANCELADO " &
-                                                            "FROM DBO.SEL_PDV_ITENS WHERE " & IIf(Codigo_Modelo_Impressora = 9, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL") & " = " & Cod_Cupom & " AND NR_SERIE = '" & Replace(Nr_Fabricacao_ECF, "'", "''") & "'"
+                                                            "FROM DBO.SEL_PDV_ITENS WHERE " & IIf(Codigo_Modelo_Impressora = ModeloImpressora.Nfce, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL") & " = " & Cod_Cupom & " AND NR_SERIE = '" & Replace(Nr_Fabricacao_ECF, "'", "''") & "'"
                                             End If
 
                                             Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, "", Rst_Itens_Cupom, Restricao)
@@ -299,7 +299,7 @@ Partial Module Procedures
                                                 ' message.
                                                 Select Case Codigo_Modelo_Impressora
 
-                                                    Case 1
+                                                    Case ModeloImpressora.Pririro
 
                                                         Dim ecf As ImpressoraFiscal = ImpressoraFiscal.Construir
 
@@ -327,7 +327,7 @@ Partial Module Procedures
                                                         ecf.OperacaoNaoFiscal.Relatorio.Imprimir(Documento_Comprovante_Entrega_Final)
                                                         ecf.OperacaoNaoFiscal.Relatorio.Fechar()
 
-                                                    Case 3
+                                                    Case ModeloImpressora.Daruma
 
                                                         .MoveFirst()
 
@@ -361,7 +361,7 @@ Partial Module Procedures
                                                             DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                                                         End If
 
-                                                    Case 4, 8
+                                                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                                                         .MoveFirst()
 
@@ -411,7 +411,7 @@ Partial Module Procedures
 
                                                         Call FiscNet_Verifica_iRetorno_Impressora("Gera Comprovante Entrega - DLLG2_IniciaDriver: EncerraDocumento", True)
 
-                                                    Case 5
+                                                    Case ModeloImpressora.Epson
 
                                                         .MoveFirst()
 
@@ -446,7 +446,7 @@ Partial Module Procedures
                                                             Call Epson_Verifica_iRetorno_Impressora("GERA COMPROVANTE ENTREGA - EPSON_NAOFISCAL_FECHAR_RELATORIO_GERENCIAL")
                                                         End If
 
-                                                    Case 6
+                                                    Case ModeloImpressora.ElginX5
 
                                                         .MoveFirst()
 
@@ -474,7 +474,7 @@ Partial Module Procedures
                                                             Call Elgin_Verifica_iRetorno_Impressora("Gera Comprovante Entrega - Elgin_FechaRelatorioGerencial")
                                                         End If
 
-                                                    Case 7
+                                                    Case ModeloImpressora.Sweda
 
                                                         .MoveFirst()
 
@@ -503,7 +503,7 @@ Partial Module Procedures
                                                             Call Sweda_Verifica_iRetorno_Impressora("Gera Comprovante Entrega - ECF_FechaRelatorioGerencial")
                                                         End If
 
-                                                    Case 9, 11
+                                                    Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe
 
                                                         frm_Principal.st_Status.Text = "Aguarde... Imprimindo Relatório."
 
@@ -522,12 +522,12 @@ Partial Module Procedures
                                                             ' chosen by model, and always the ECF serial.
                                                             Ds_Formula_Relatorio = "{SEL_PDV.CD_PDV} = " & Cod_Lancamento & " AND {SEL_PDV.NR_SERIE} = '" & Nr_Fabricacao_ECF & "'"
                                                         ElseIf IsNumeric(Cod_Cupom) Then
-                                                            Ds_Formula_Relatorio = "{SEL_PDV." & String.Format("{0}", IIf(Codigo_Modelo_Impressora = 9, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL")) & "} = " & Cod_Cupom & " AND {SEL_PDV.NR_SERIE} = '" & Nr_Fabricacao_ECF & "'"
+                                                            Ds_Formula_Relatorio = "{SEL_PDV." & String.Format("{0}", IIf(Codigo_Modelo_Impressora = ModeloImpressora.Nfce, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL")) & "} = " & Cod_Cupom & " AND {SEL_PDV.NR_SERIE} = '" & Nr_Fabricacao_ECF & "'"
                                                         End If
 
                                                         Centra_Relatorio("rel_Comprovante_Entrega_PDV.lay", "Comprovante Entrega.", "Comprovante Entrega", True, 0)
 
-                                                    Case 10
+                                                    Case ModeloImpressora.PririroUsb
 
                                                         .MoveFirst()
 
@@ -630,7 +630,7 @@ Partial Module Procedures
                                                     "FROM DBO.SEL_PDV_ITENS WHERE CD_PDV = " & Cod_Lancamento & " AND NR_SERIE = '" & Replace(Nr_Fabricacao_ECF, "'", "''") & "'"
                                     ElseIf IsNumeric(Cod_Cupom) Then
                                         Restricao = "SELECT CD_MATERIAL, DS_MATERIAL, NR_QUANTIDADE, DS_UNIDADE, VL_UNITARIO, VL_TOTAL_CUPOM, X_CANCELADO " &
-                                                    "FROM DBO.SEL_PDV_ITENS WHERE " & IIf(Codigo_Modelo_Impressora = 9, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL") & " = " & Cod_Cupom & " AND NR_SERIE = '" & Replace(Nr_Fabricacao_ECF, "'", "''") & "'"
+                                                    "FROM DBO.SEL_PDV_ITENS WHERE " & IIf(Codigo_Modelo_Impressora = ModeloImpressora.Nfce, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL") & " = " & Cod_Cupom & " AND NR_SERIE = '" & Replace(Nr_Fabricacao_ECF, "'", "''") & "'"
                                     End If
 
                                     Abrir_RecordSet(System.Reflection.MethodBase.GetCurrentMethod().Name, "", Rst_Itens_Cupom, Restricao)
@@ -722,7 +722,7 @@ Partial Module Procedures
 
                                         Select Case Codigo_Modelo_Impressora
 
-                                            Case 1
+                                            Case ModeloImpressora.Pririro
 
                                                 Dim ecf As ImpressoraFiscal = ImpressoraFiscal.Construir
 
@@ -747,7 +747,7 @@ Partial Module Procedures
                                                 ecf.OperacaoNaoFiscal.Relatorio.Imprimir(Documento_Comprovante_Entrega_Final)
                                                 ecf.OperacaoNaoFiscal.Relatorio.Fechar()
 
-                                            Case 3
+                                            Case ModeloImpressora.Daruma
 
                                                 .MoveFirst()
 
@@ -775,7 +775,7 @@ Partial Module Procedures
                                                     DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                                                 End If
 
-                                            Case 4, 8
+                                            Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                                                 .MoveFirst()
 
@@ -825,7 +825,7 @@ Partial Module Procedures
 
                                                 Call FiscNet_Verifica_iRetorno_Impressora("Gera Comprovante Entrega - DLLG2_IniciaDriver: EncerraDocumento", True)
 
-                                            Case 5
+                                            Case ModeloImpressora.Epson
 
                                                 .MoveFirst()
 
@@ -860,7 +860,7 @@ Partial Module Procedures
                                                     Call Epson_Verifica_iRetorno_Impressora("GERA COMPROVANTE ENTREGA - EPSON_NAOFISCAL_FECHAR_RELATORIO_GERENCIAL")
                                                 End If
 
-                                            Case 6
+                                            Case ModeloImpressora.ElginX5
 
                                                 .MoveFirst()
 
@@ -886,7 +886,7 @@ Partial Module Procedures
                                                     Call Elgin_Verifica_iRetorno_Impressora("Gera Comprovante Entrega - Elgin_FechaRelatorioGerencial")
                                                 End If
 
-                                            Case 7
+                                            Case ModeloImpressora.Sweda
 
                                                 .MoveFirst()
 
@@ -913,7 +913,7 @@ Partial Module Procedures
                                                     Call Sweda_Verifica_iRetorno_Impressora("Gera Comprovante Entrega - ECF_FechaRelatorioGerencial")
                                                 End If
 
-                                            Case 9, 11
+                                            Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe
 
                                                 frm_Principal.st_Status.Text = "Aguarde... Imprimindo Relatório."
 
@@ -928,12 +928,12 @@ Partial Module Procedures
                                                     ' chosen by model, and always the ECF serial.
                                                     Ds_Formula_Relatorio = "{SEL_PDV.CD_PDV} = " & Cod_Lancamento & " AND {SEL_PDV.NR_SERIE} = '" & Nr_Fabricacao_ECF & "'"
                                                 ElseIf IsNumeric(Cod_Cupom) Then
-                                                    Ds_Formula_Relatorio = "{SEL_PDV." & String.Format("{0}", IIf(Codigo_Modelo_Impressora = 9, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL")) & "} = " & Cod_Cupom & " AND {SEL_PDV.NR_SERIE} = '" & Nr_Fabricacao_ECF & "'"
+                                                    Ds_Formula_Relatorio = "{SEL_PDV." & String.Format("{0}", IIf(Codigo_Modelo_Impressora = ModeloImpressora.Nfce, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL")) & "} = " & Cod_Cupom & " AND {SEL_PDV.NR_SERIE} = '" & Nr_Fabricacao_ECF & "'"
                                                 End If
 
                                                 Centra_Relatorio("rel_Comprovante_Entrega_PDV.lay", "Comprovante Entrega.", "Comprovante Entrega", True, 0)
 
-                                            Case 10
+                                            Case ModeloImpressora.PririroUsb
 
                                                 .MoveFirst()
 

@@ -60,35 +60,35 @@ Partial Module Procedures
                 ' through a report, so they match on CD_PDV. Models 1, 3 to 8 and 10 match on the
                 ' fiscal coupon counter.
                 Select Case Codigo_Modelo_Impressora
-                    Case 1
+                    Case ModeloImpressora.Pririro
                         exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & Cod_Lancamento
-                    Case 2
-                    Case 3
+                    Case ModeloImpressora.Schalter
+                    Case ModeloImpressora.Daruma
                         exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & Cod_Lancamento
-                    Case 4
+                    Case ModeloImpressora.Urano
                         exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & Cod_Lancamento
-                    Case 5
-                        exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & Cod_Lancamento
-
-                    Case 6
+                    Case ModeloImpressora.Epson
                         exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & Cod_Lancamento
 
-                    Case 7
+                    Case ModeloImpressora.ElginX5
                         exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & Cod_Lancamento
 
-                    Case 8
+                    Case ModeloImpressora.Sweda
                         exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & Cod_Lancamento
 
-                    Case 9
+                    Case ModeloImpressora.ElginFitPadraoFiscnet
+                        exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & Cod_Lancamento
+
+                    Case ModeloImpressora.Nfce
                         exibir = "CD_PDV" & " = " & Cod_Lancamento
 
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
                         exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & Cod_Lancamento
 
-                    Case 11
+                    Case ModeloImpressora.SatCfe
                         exibir = "CD_PDV" & " = " & Cod_Lancamento
 
-                    Case 12
+                    Case ModeloImpressora.MfeCfe
                         exibir = "CD_PDV" & " = " & Cod_Lancamento
                 End Select
 
@@ -205,35 +205,35 @@ Partial Module Procedures
                                         ' the parameter. This way items are fetched for exactly
                                         ' the sale being printed.
                                         Select Case Codigo_Modelo_Impressora
-                                            Case 1
+                                            Case ModeloImpressora.Pririro
                                                 exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & RdStgv.Fields("NR_CONTADOR_CUPOM_FISCAL").Value
-                                            Case 2
-                                            Case 3
+                                            Case ModeloImpressora.Schalter
+                                            Case ModeloImpressora.Daruma
                                                 exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & RdStgv.Fields("NR_CONTADOR_CUPOM_FISCAL").Value
-                                            Case 4
+                                            Case ModeloImpressora.Urano
                                                 exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & RdStgv.Fields("NR_CONTADOR_CUPOM_FISCAL").Value
-                                            Case 5
-                                                exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & RdStgv.Fields("NR_CONTADOR_CUPOM_FISCAL").Value
-
-                                            Case 6
+                                            Case ModeloImpressora.Epson
                                                 exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & RdStgv.Fields("NR_CONTADOR_CUPOM_FISCAL").Value
 
-                                            Case 7
+                                            Case ModeloImpressora.ElginX5
                                                 exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & RdStgv.Fields("NR_CONTADOR_CUPOM_FISCAL").Value
 
-                                            Case 8
+                                            Case ModeloImpressora.Sweda
                                                 exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & RdStgv.Fields("NR_CONTADOR_CUPOM_FISCAL").Value
 
-                                            Case 9
+                                            Case ModeloImpressora.ElginFitPadraoFiscnet
+                                                exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & RdStgv.Fields("NR_CONTADOR_CUPOM_FISCAL").Value
+
+                                            Case ModeloImpressora.Nfce
                                                 exibir = "CD_PDV" & " = " & RdStgv.Fields("CD_PDV").Value
 
-                                            Case 10
+                                            Case ModeloImpressora.PririroUsb
                                                 exibir = "NR_CONTADOR_CUPOM_FISCAL" & " = " & RdStgv.Fields("NR_CONTADOR_CUPOM_FISCAL").Value
 
-                                            Case 11
+                                            Case ModeloImpressora.SatCfe
                                                 exibir = "CD_PDV" & " = " & RdStgv.Fields("CD_PDV").Value
 
-                                            Case 12
+                                            Case ModeloImpressora.MfeCfe
                                                 exibir = "CD_PDV" & " = " & RdStgv.Fields("CD_PDV").Value
                                         End Select
 
@@ -310,7 +310,7 @@ Partial Module Procedures
                                         ' line. The recordset position is not read again while
                                         ' printing.
                                         Select Case Codigo_Modelo_Impressora
-                                            Case 1 'PRIRIRO_MP20
+                                            Case ModeloImpressora.Pririro 'PRIRIRO_MP20
                                                 Dim ECF As Pririro.Fiscal.ECF.ImpressoraFiscal
                                                 ECF = Pririro.Fiscal.ECF.ImpressoraFiscal.Construir()
 
@@ -350,7 +350,7 @@ Partial Module Procedures
 
                                                 End With
 
-                                            Case 3 'DARUMA_FS600 
+                                            Case ModeloImpressora.Daruma 'DARUMA_FS600 
                                                 With RdStLc_Itens
                                                     .MoveFirst()
 
@@ -392,7 +392,7 @@ Partial Module Procedures
 
                                             ' Models 4 and 8 share the FiscNet DLLG2 command
                                             ' interface.
-                                            Case 4, 8 'DARUMA_FS2100 / G2
+                                            Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'DARUMA_FS2100 / G2
                                                 With RdStLc_Itens
                                                     .MoveFirst()
                                                     ' Parameters are cleared after every command, so
@@ -440,7 +440,7 @@ Partial Module Procedures
 
                                                 End With
 
-                                            Case 5 'EPSON_TM_T20
+                                            Case ModeloImpressora.Epson 'EPSON_TM_T20
                                                 With RdStLc_Itens
                                                     .MoveFirst()
 
@@ -484,7 +484,7 @@ Partial Module Procedures
 
                                                 End With
 
-                                            Case 6 'Elgin I9 TECPRINT_SOFTWARE
+                                            Case ModeloImpressora.ElginX5 'Elgin I9 TECPRINT_SOFTWARE
                                                 With RdStLc_Itens
 
                                                     .MoveFirst()
@@ -521,7 +521,7 @@ Partial Module Procedures
                                                     End If
                                                 End With
 
-                                            Case 7 'SWEDA_620_IFS
+                                            Case ModeloImpressora.Sweda 'SWEDA_620_IFS
                                                 With RdStLc_Itens
                                                     .MoveFirst()
 
@@ -561,7 +561,7 @@ Partial Module Procedures
                                             ' These models do not use a fiscal printer. The ticket
                                             ' comes from the Crystal report layout instead of the
                                             ' strings built above.
-                                            Case 9, 11, 12
+                                            Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                                 'RITTER_IDT_7000_USB, GERTEC_MP800FI, EPSON_LX
                                                 frm_Principal.st_Status.Text = "Aguarde... Imprimindo Relatório."
                                                 ' The print settings form is shown before the report
@@ -581,7 +581,7 @@ Partial Module Procedures
 
                                                 Call Centra_Relatorio("rel_Comprovante_Troca_Mercadoria_PDV.lay", "Comprovante Troca Mercadoria.", "Comprovante Troca Mercadoria", True, 0)
 
-                                            Case 10
+                                            Case ModeloImpressora.PririroUsb
                                                 'Pririro_MP4200TH_FI_LOJA
                                                 With RdStLc_Itens
                                                     .MoveFirst()

@@ -267,7 +267,7 @@ Partial Module Procedures
 
                 ' Printer model 12 uses the MFE folder and every other model uses SAT. The result
                 ' is only used for the SAT caller.
-                If Codigo_Modelo_Impressora = 12 Then
+                If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                     vDiretorioImpCupom = "MFE"
                 Else
                     vDiretorioImpCupom = "SAT"

@@ -113,7 +113,7 @@ Partial Module Procedures
             ' here but not in the layout choice below. Both calls receive the same image path, and
             ' with printer model 12 only the QR code call runs.
             If (Mid(Opcoes.Nr_Status_NFe, 1, 5) = "06000" Or Mid(Opcoes.Nr_Status_NFe, 1, 5) = "6000") AndAlso Trim(Opcoes.Nr_Chave_NFE) <> "" Then
-                If Codigo_Modelo_Impressora <> 12 Then NotaFiscal.Gera_Codigo_Barra_SAT(Opcoes.Nr_Chave_NFE, My.Application.Info.DirectoryPath & "\NFe\Imagens\Barras.jpeg")
+                If Codigo_Modelo_Impressora <> ModeloImpressora.MfeCfe Then NotaFiscal.Gera_Codigo_Barra_SAT(Opcoes.Nr_Chave_NFE, My.Application.Info.DirectoryPath & "\NFe\Imagens\Barras.jpeg")
                 NotaFiscal.Gera_QRCode_SAT(Opcoes.Nr_Chave_NFE, My.Application.Info.DirectoryPath & "\NFe\Imagens\Barras.jpeg")
             End If
 
@@ -148,7 +148,7 @@ Partial Module Procedures
             Dim SuffixNomeArquivoLayout As String = ""
             ' Printer model 12 selects the MFE layouts, e.g. rel_Danfe_Normal_MFE.lay, and every
             ' other model selects the SATCFe ones.
-            If Codigo_Modelo_Impressora = 12 Then SuffixNomeArquivoLayout = "MFE" Else SuffixNomeArquivoLayout = "SATCFe"
+            If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then SuffixNomeArquivoLayout = "MFE" Else SuffixNomeArquivoLayout = "SATCFe"
 
             ' The layout follows the same status and type rules as above. When no branch matches,
             ' no report is opened and the staged rows stay until the next call.

@@ -272,11 +272,11 @@ Partial Module Procedures
             frm_Principal.lbl_Produto.Text = "Pesquisando Número de Fabricação do ECF."
 
             Select Case Codigo_Modelo_Impressora
-                Case 1 'Pririro
+                Case ModeloImpressora.Pririro 'Pririro
                     'Pririro - Verifica Algumas informações/numero de serie ECF
                     Nr_Fabricacao = ImpressoraECF.Informacao.NumeroSerie
 
-                Case 3 'Sweda - Daruma
+                Case ModeloImpressora.Daruma 'Sweda - Daruma
                     Dim Aux As String
                     Dim Strings_Auxiliar As String = Space(1084)
 
@@ -289,10 +289,10 @@ Partial Module Procedures
 
                     Nr_Fabricacao = Trim(Strings_Auxiliar)
 
-                Case 4, 8 'Urano - Elgin/FiscNet
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'Urano - Elgin/FiscNet
                     Urano_ECF.FiscNet_Obtem_Retornos(Nr_Fabricacao, "Obter Numero Fabricacao ECF ", "LeTexto", "NomeTexto", "NumeroSerieECF", 7, True)
 
-                Case 5 'Epson (Olivetti/Sweda/EB2000/DR700)
+                Case ModeloImpressora.Epson 'Epson (Olivetti/Sweda/EB2000/DR700)
                     'Epson - Verifica Algumas informações da impressora
                     'ECF - Verifica Número de Série de ECF (MFD:Memória Fiscal Detalhada)
                     iRetorno = EPSON_Obter_Dados_Impressora(Vl_Retorno)
@@ -307,7 +307,7 @@ Partial Module Procedures
                     ' block.
                     Nr_Fabricacao = Mid(Vl_Retorno, 1, 20)
 
-                Case 6 'Elgin
+                Case ModeloImpressora.ElginX5 'Elgin
                     'Elgin - Verifica Algumas informações da impressora
                     'ECF - Verifica Número de Série de ECF (MFD:Memória Fiscal Detalhada)
                     iRetorno = Elgin_NumeroSerie(Nr_Fabricacao)
@@ -316,7 +316,7 @@ Partial Module Procedures
                         Elgin_Verifica_iRetorno_Impressora("Obter Numero Fabricacao ECF - Elgin_NumeroSerie")
                     End If
 
-                Case 7 'Sweda
+                Case ModeloImpressora.Sweda 'Sweda
                     'Sweda - Verifica Algumas informações da impressora
                     iRetorno = ECF_NumeroSerieMFD(Nr_Fabricacao)
 
@@ -324,7 +324,7 @@ Partial Module Procedures
                         Sweda_Verifica_iRetorno_Impressora("Obter Numero Fabricacao ECF - ECF_NumeroSerieMFD")
                     End If
 
-                Case 10 'Pririro Mp 4000 TH, MC +TH
+                Case ModeloImpressora.PririroUsb 'Pririro Mp 4000 TH, MC +TH
                     ' Nr_Fabricacao is reset to 20 spaces before being passed to the Pririro MFD
                     ' routine.
                     Nr_Fabricacao = Space(20)
@@ -369,7 +369,7 @@ Partial Module Procedures
             frm_Principal.lbl_Produto.Text = "Pesquisando Marca/Modelo do ECF."
 
             Select Case Codigo_Modelo_Impressora
-                Case 1 'Pririro
+                Case ModeloImpressora.Pririro 'Pririro
                     'MFD - Obtém o tipo de impressora
                     iRetorno = Pririro_FI_ModeloImpressora(Marca)
 
@@ -378,7 +378,7 @@ Partial Module Procedures
 
                     Vl_MFD = str_Marca & " " & Vl_MFD
 
-                Case 3  'Sweda
+                Case ModeloImpressora.Daruma  'Sweda
                     Dim Aux As String
                     Dim Strings_Auxiliar As String = Space(6)
 
@@ -415,13 +415,13 @@ Partial Module Procedures
 
                     Vl_MFD = str_Marca & " " & Vl_MFD
 
-                Case 4, 8 'Urano
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'Urano
                     Urano_ECF.FiscNet_Obtem_Retornos(Vl_MFD, "Obter Marca Modelo do ECF ", "LeTexto", "NomeTexto", "Modelo", 7, True)
                     str_Marca = "URANO/ELGIN PADRAO FISCNET"
 
                     Vl_MFD = str_Marca & " " & Vl_MFD
 
-                Case 5 'Epson Modelo TM-T20
+                Case ModeloImpressora.Epson 'Epson Modelo TM-T20
                     'EPSON - Verifica Algumas informações da impressora
                     iRetorno = EPSON_Obter_Dados_Impressora(Vl_Retorno)
 
@@ -433,7 +433,7 @@ Partial Module Procedures
                     ' Takes up to 79 characters starting at position 60 of the Epson data block.
                     Vl_MFD = str_Marca & " " & Mid(Vl_Retorno, 60, 79)
 
-                Case 6 'Elgin
+                Case ModeloImpressora.ElginX5 'Elgin
                     'MFD - Obtém o tipo de impressora
                     iRetorno = Elgin_MarcaModeloTipoImpressoraMFD(Modelo, Tipo, TipoECF)
 
@@ -443,7 +443,7 @@ Partial Module Procedures
 
                     Vl_MFD = Modelo & " " & Tipo & " " & TipoECF
 
-                Case 7 'Sweda
+                Case ModeloImpressora.Sweda 'Sweda
                     'MFD - Obtém o tipo de impressora
                     iRetorno = ECF_MarcaModeloTipoImpressoraMFD(Modelo, Tipo, TipoECF)
 
@@ -453,7 +453,7 @@ Partial Module Procedures
 
                     Vl_MFD = Modelo & " " & Tipo & " " & TipoECF
 
-                Case 10 'Pririro MP 4000 TH, MP2000 TH FI
+                Case ModeloImpressora.PririroUsb 'Pririro MP 4000 TH, MP2000 TH FI
                     'MFD - Obtém o tipo de impressora
                     iRetorno = Pririro_FI_MarcaModeloTipoImpressoraMFD(str_Marca, str_Modelo, TipoECF)
 

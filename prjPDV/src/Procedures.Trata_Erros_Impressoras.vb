@@ -212,7 +212,7 @@ Partial Module Procedures
     End Sub
 
     Private Sub BuscarNumeroFabricacaoECF()
-        If Codigo_Modelo_Impressora = 10 Then
+        If Codigo_Modelo_Impressora = ModeloImpressora.PririroUsb Then
 
             ' The native call writes into a preallocated string, so the buffer must already be 20
             ' characters long. A return other than 1 is reported, but the buffer is still copied.
@@ -392,14 +392,14 @@ Partial Module Procedures
 
             Select Case Codigo_Modelo_Impressora
 
-                Case 5
+                Case ModeloImpressora.Epson
                     ' Each buffer is sized with Space(n) before the call because the native
                     ' function fills the string in place. Unknown model codes leave everything
                     ' untouched.
                     VB5 = Space(9)
                     VB6 = Space(9)
                     iRetorno = Epson_ECF.EPSON_Obter_Versao_SWBasico(VB5, VB6)
-                Case 6
+                Case ModeloImpressora.ElginX5
                     VB5 = Space(8)
                     iRetorno = Elgin_ECF.Elgin_VersaoFirmware(VB5)
                     VB6 = Space(6)
@@ -407,9 +407,9 @@ Partial Module Procedures
                     ' iRetorno keeps only this second call's result; the first call's return code
                     ' is overwritten.
                     iRetorno = Elgin_ECF.Elgin_DataHoraSoftwareBasico(VB6, VB7)
-                Case 7
+                Case ModeloImpressora.Sweda
                     iRetorno = ECF_ECF.ECF_DataHoraGravacaoUsuarioSWBasicoMFAdicional(VB10, VB11, VB12)
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     VB5 = Space(6)
                     iRetorno = Pririro_ECF.Pririro_FI_VersaoFirmwareCV0909(VB5)
                     VB6 = Space(21)

@@ -460,7 +460,7 @@ Partial Module Procedures
                 ' In every printer branch the nine blocks are sent in this fixed order, sb
                 ' through sb10 (there is no sb8). A model code with no matching Case prints
                 ' nothing, but the document is still recorded below.
-                Case 1
+                Case ModeloImpressora.Pririro
 
                     Dim oImpressora As Pririro.Fiscal.ECF.ImpressoraFiscal = Pririro.Fiscal.ECF.ImpressoraFiscal.Construir()
 
@@ -482,7 +482,7 @@ Partial Module Procedures
                     oImpressora.OperacaoNaoFiscal.Relatorio.Imprimir(sb10)
                     oImpressora.OperacaoNaoFiscal.Relatorio.Fechar()
 
-                Case 3
+                Case ModeloImpressora.Daruma
 
                     ' The Daruma calls return 1 on success; any other value is shown through
                     ' DarumaFramework_Mostrar_Retorno_ECF.
@@ -513,7 +513,7 @@ Partial Module Procedures
 
                     End If
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                     'Limpa os parametros anteriores
                     Urano_ECF.FiscNet_Limpa_Parametros()
@@ -575,7 +575,7 @@ Partial Module Procedures
                     Urano_ECF.DLLG2_ExecutaComando(Variaveis.iRetorno_FiscNet, "EncerraDocumento")
                     Urano_ECF.FiscNet_Verifica_iRetorno_Impressora("Imprime Relatorio Sangria - " & NameOf(Urano_ECF.DLLG2_IniciaDriver) & ": EncerraDocumento", True)
 
-                Case 5
+                Case ModeloImpressora.Epson
                     ' Invocação da função
                     Variaveis.iRetorno = Epson_ECF.EPSON_NaoFiscal_Abrir_Relatorio_Gerencial("1")
 
@@ -611,7 +611,7 @@ Partial Module Procedures
 
                     End If
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     ' Invocação da função
                     Variaveis.iRetorno = Elgin_ECF.Elgin_AbreRelatorioGerencial()
 
@@ -648,7 +648,7 @@ Partial Module Procedures
 
                     End If
 
-                Case 7
+                Case ModeloImpressora.Sweda
                     ' Invocação da função
                     Variaveis.iRetorno = ECF_ECF.ECF_AbreRelatorioGerencial()
 
@@ -684,7 +684,7 @@ Partial Module Procedures
 
                     End If
 
-                Case 9, 11
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe
 
                     'Mostra mensagem de Espera
                     frm_Principal.st_Status.Text = "Aguarde... Imprimindo Sangria."
@@ -703,7 +703,7 @@ Partial Module Procedures
 
                     Imprimir_Direto()
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
 
                     Dim sRelatorio As String = "0"
                     ' The report identifier passed to the open call is looked up by
