@@ -266,10 +266,10 @@ Public Class IntegracaoLogin
 
         ' Model 5 gets the Epson file and models 8 and 4 the Fisc Net file; any other model
         ' creates no file.
-        If Variaveis.Codigo_Modelo_Impressora = 5 Then
+        If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Epson Then
             CriarArquivoConfiguracaoEpson()
-        ElseIf Variaveis.Codigo_Modelo_Impressora = 8 OrElse
-            Variaveis.Codigo_Modelo_Impressora = 4 Then
+        ElseIf Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.ElginFitPadraoFiscnet OrElse
+            Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Urano Then
             CriarArquivoConfiguracaoFiscNet()
         End If
 

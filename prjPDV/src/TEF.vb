@@ -12,7 +12,7 @@ Public Class TEF
                 ' returns 0, and the G2 models (4, 8) are checked through
                 ' FiscNet_Verifica_iRetorno_Impressora.
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case 3 'Daruma
+                    Case ModeloImpressora.Daruma 'Daruma
                         ' A management report is opened when there is no linked coupon number or
                         ' the header is "CNC". Otherwise a credit/debit voucher is opened for the
                         ' coupon in CupomVinculado.
@@ -100,7 +100,7 @@ Public Class TEF
                             Return False
                         End If
 
-                    Case 4, 8 'COMANDO G2
+                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'COMANDO G2
                         If TransacaoTEF.CupomVinculado = "" Or TransacaoTEF.Header = "CNC" Then
                             frm_Principal.st_Status.Text = "Aguarde... Abrindo Relatório Gerencial."
                             frm_Principal.lbl_Produto.Text = "Aguarde... Abrindo Relatório Gerencial."
@@ -173,7 +173,7 @@ Public Class TEF
                             Return False
                         End If
 
-                    Case 5 'EPSON
+                    Case ModeloImpressora.Epson 'EPSON
 
                         If TransacaoTEF.CupomVinculado = "" Or TransacaoTEF.Header = "CNC" Then
                             frm_Principal.st_Status.Text = "Aguarde... Abrindo Relatório Gerencial."
@@ -242,7 +242,7 @@ Public Class TEF
                             Return False
                         End If
 
-                    Case 6 'ELGIN antigas
+                    Case ModeloImpressora.ElginX5 'ELGIN antigas
 
                         If TransacaoTEF.CupomVinculado = "" Or TransacaoTEF.Header = "CNC" Then
                             frm_Principal.st_Status.Text = "Aguarde... Abrindo Relatório Gerencial."
@@ -314,7 +314,7 @@ Public Class TEF
                             Return False
                         End If
 
-                    Case 7
+                    Case ModeloImpressora.Sweda
 
                         If TransacaoTEF.CupomVinculado = "" Or TransacaoTEF.Header = "CNC" Then
                             frm_Principal.st_Status.Text = "Aguarde... Abrindo Relatório Gerencial."

@@ -61,7 +61,7 @@ Public Class frm_Acrescimos
                 ' A model code not listed here also leaves Variaveis.Vl_Acrescimo unchanged.
                 Select Case Codigo_Modelo_Impressora
 
-                    Case 1 'PRIRIRO
+                    Case ModeloImpressora.Pririro 'PRIRIRO
 #Region "PRIRIRO"
 
                         If X_DescPercentual.Checked = True Then
@@ -89,7 +89,7 @@ Public Class frm_Acrescimos
                         End If
 
 #End Region
-                    Case 3 'Daruma
+                    Case ModeloImpressora.Daruma 'Daruma
 #Region "DARUMA"
 
                         Dim __Acrescimo As String = txt_Acrescimo.Text
@@ -129,7 +129,7 @@ Public Class frm_Acrescimos
                         End If
 #End Region
 
-                    Case 4, 8 'STONE / URANO
+                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'STONE / URANO
 
 #Region "URANO"
 
@@ -185,7 +185,7 @@ Public Class frm_Acrescimos
                         End If
 #End Region
 
-                    Case 5 'EPSON
+                    Case ModeloImpressora.Epson 'EPSON
 #Region "EPSON"
 
                         __Valor = Space(20)
@@ -227,7 +227,7 @@ Public Class frm_Acrescimos
                             Variaveis.Vl_Acrescimo = txt_Acrescimo.Text
                         End If
 #End Region
-                    Case 6 'ELGIN
+                    Case ModeloImpressora.ElginX5 'ELGIN
 #Region "ELGIN"
 
                         If Me.txt_Acrescimo.Text > 0 Then
@@ -289,7 +289,7 @@ Public Class frm_Acrescimos
 
                         End If
 #End Region
-                    Case 7 'SWEDA
+                    Case ModeloImpressora.Sweda 'SWEDA
 
                         __Valor = Space(14)
 
@@ -319,7 +319,7 @@ Public Class frm_Acrescimos
 
                         End If
 
-                    Case 9
+                    Case ModeloImpressora.Nfce
 
                         ' No printer is queried here. The base is the main form's subtotal plus
                         ' the stored surcharge minus the discount. For example, 100 + 0 - 10 = 90,
@@ -344,7 +344,7 @@ Public Class frm_Acrescimos
 
                         End If
 
-                    Case 11, 12
+                    Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
 
                         ' This uses the same base as model 9: form subtotal plus stored surcharge
                         ' minus discount.
@@ -368,7 +368,7 @@ Public Class frm_Acrescimos
 
                         End If
 
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
                         If Me.txt_Acrescimo.Text > 0 Then
 
                             frm_Principal.st_Status.Text = "Aguarde... Verificando Desconto no SubTotal do Cupom."

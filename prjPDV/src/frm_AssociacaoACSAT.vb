@@ -162,7 +162,7 @@ Public Class frm_AssociacaoACSAT
 
             ' MFe: an empty signature stops here. Otherwise it is saved with the True flag and
             ' without checking the other required fields.
-            If Codigo_Modelo_Impressora = 12 Then
+            If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 ' No caso do MFe, não é necessário associar com o Equipamento de forma fixa
                 If Trim(txt_Assinatura.Text) = "" Then Call Provider_Erro(frm_Principal.ErrorProvider, txt_Assinatura, "Assinatura é obrigatória") : Exit Sub
                 SATCFe.AssociacaoACSAT.Gravar(SAT, True)
@@ -190,7 +190,7 @@ Public Class frm_AssociacaoACSAT
             ' Cd_Ativacao, which the association sends.
             Localizar()
 
-            If Codigo_Modelo_Impressora <> 12 Then
+            If Codigo_Modelo_Impressora <> ModeloImpressora.MfeCfe Then
                 AssociarAssinatura()
             End If
 
@@ -417,7 +417,7 @@ Public Class frm_AssociacaoACSAT
             ' reopening this form keeps the same number.
             If SessaoSAT = Nothing Then SessaoSAT = New Random().Next(0, 1000000)
 
-            If Codigo_Modelo_Impressora = 12 Then
+            If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 Me.Text = "Cadastro da Assinatura MFe"
             Else
                 Me.Text = "Cadastro da Assinatura AC/SAT"

@@ -193,10 +193,10 @@ Public Class frm_Autoriza_Credito
             If Not IsNumeric(frm_Principal.st_PDV.Text) Then
                 Dim sNumero_Ultimo_Cupom_Impressora As String = ""
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case 1
+                    Case ModeloImpressora.Pririro
                         Dim X_ImpressoraFiscal As ImpressoraFiscal = ImpressoraFiscal.Construir()
                         sNumero_Ultimo_Cupom_Impressora = Busca_Campo_Tabela(Reflection.MethodBase.GetCurrentMethod().Name, "", "CD_PDV", "TBL_PDV", "NR_CUPOM_FISCAL = " & X_ImpressoraFiscal.Cupom.Numero & " AND CD_IMPRESSORA = " & Variaveis.Cd_Impressora, "", "", False)
-                    Case 3
+                    Case ModeloImpressora.Daruma
                         Dim xMensagem As String = Space(6)
                         Dim xRetorno As String = 26
                         Variaveis.iRetorno = rRetornarInformacao_ECF_Daruma(xRetorno, xMensagem)
@@ -204,23 +204,23 @@ Public Class frm_Autoriza_Credito
                             DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                         End If
                         sNumero_Ultimo_Cupom_Impressora = Busca_Campo_Tabela(Reflection.MethodBase.GetCurrentMethod().Name, "", "CD_PDV", "TBL_PDV", "NR_CUPOM_FISCAL = " & xMensagem & " AND CD_IMPRESSORA = " & Variaveis.Cd_Impressora, "", "", False)
-                    Case 5
+                    Case ModeloImpressora.Epson
                         Dim xSubTotal As String = Space(84)
                         Variaveis.iRetorno = EPSON_Obter_Contadores(xSubTotal)
                         If Not Variaveis.iRetorno = 0 Then Call Epson_Verifica_iRetorno_Impressora("Autoriza Credito - EPSON_Obter_Contadores")
                         Dim xCupomVendas As String = Mid(xSubTotal, 1, 6)
                         sNumero_Ultimo_Cupom_Impressora = Busca_Campo_Tabela(Reflection.MethodBase.GetCurrentMethod().Name, "", "CD_PDV", "TBL_PDV", "NR_CUPOM_FISCAL = " & xCupomVendas & " AND CD_IMPRESSORA = " & Variaveis.Cd_Impressora, "", "", False)
-                    Case 6
+                    Case ModeloImpressora.ElginX5
                         Dim X_NumeroCupom As String = Space(6)
                         Variaveis.iRetorno = Elgin_NumeroCupom(X_NumeroCupom)
                         Call Elgin_Verifica_iRetorno_Impressora("Autoriza Credito - Elgin_NumeroCupom")
                         sNumero_Ultimo_Cupom_Impressora = Busca_Campo_Tabela(Reflection.MethodBase.GetCurrentMethod().Name, "", "CD_PDV", "TBL_PDV", "NR_CUPOM_FISCAL = " & X_NumeroCupom & " AND CD_IMPRESSORA = " & Variaveis.Cd_Impressora, "", "", False)
-                    Case 7
+                    Case ModeloImpressora.Sweda
                         Dim X_NumeroCupom As String = Space(6)
                         Variaveis.iRetorno = ECF_NumeroCupom(X_NumeroCupom)
                         Call Sweda_Verifica_iRetorno_Impressora("Autoriza Credito - ECF_NumeroCupom")
                         sNumero_Ultimo_Cupom_Impressora = Busca_Campo_Tabela(Reflection.MethodBase.GetCurrentMethod().Name, "", "CD_PDV", "TBL_PDV", "NR_CUPOM_FISCAL = " & X_NumeroCupom & " AND CD_IMPRESSORA = " & Variaveis.Cd_Impressora, "", "", False)
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
                         Dim X_NumeroCupom As String = Space(7)
                         Variaveis.iRetorno = Pririro_FI_NumeroCupom(X_NumeroCupom)
                         Call Pririro_Verifica_iRetorno_Impressora("Autoriza Credito - Pririro_FI_NumeroCupom", False)

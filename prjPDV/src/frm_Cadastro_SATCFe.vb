@@ -180,7 +180,7 @@ TRATA_TOOLBAR:
 
             ' For model 12 (the one Load titles MFe) the SAT-only fields are disabled again even
             ' in edit mode. For every other model cmbAtivo is always left disabled.
-            If Codigo_Modelo_Impressora = 12 Then
+            If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 HabilitarCamposSat(False)
             Else
                 cmbAtivo.Enabled = False
@@ -251,7 +251,7 @@ TRATA_TOOLBAR:
 
             ' Model 12 skips the equipment and certificate-type checks and forces equipment 2.
             ' Every other model takes the equipment from the combo's bound value.
-            If Not Codigo_Modelo_Impressora = 12 Then
+            If Not Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
 
                 If tipoEquipamento = 0 Then
                     Call Provider_Erro(frm_Principal.ErrorProvider, cmb_Equipamentos, EquipamentoVinculadoSAT.ValidarCampo(EquipamentoVinculadoSAT, "Cd_Equipamento"))
@@ -274,7 +274,7 @@ TRATA_TOOLBAR:
             ' selected, also converts to True.
             EquipamentoVinculadoSAT.Ativo = CBool(cmbAtivo.SelectedIndex)
 
-            If Codigo_Modelo_Impressora = 12 Then
+            If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
 
                 ' For model 12, validity is judged only by the errors already set on the
                 ' ErrorProvider. ValidarDados is not called on this path.
@@ -314,7 +314,7 @@ TRATA_TOOLBAR:
             End If
 
             'Ativando/Registrando o Equipamento
-            If Not Codigo_Modelo_Impressora = 12 Then
+            If Not Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 AtivarEquipamento()
             End If
 
@@ -621,7 +621,7 @@ TRATA_TOOLBAR:
     Private Sub CarregarEquipamentos()
         Try
 
-            If Not Codigo_Modelo_Impressora = 12 Then
+            If Not Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 ' Models other than 12 reload the stored activation data before filling the
                 ' equipment list.
                 EquipamentoVinculadoSAT = EquipamentoVinculadoSAT.CarregarDadosAtivacao(Codigo_Empresa, Codigo_Filial)
@@ -749,7 +749,7 @@ TRATA_TOOLBAR:
             CarregarDados()
 
             ' The title depends on the model, with code 12 titled MFe.
-            If Codigo_Modelo_Impressora = 12 Then
+            If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 Me.Text = "Cadastro e Ativação MFe CF-e"
             Else
                 Me.Text = "Cadastro e Ativação SAT CF-e"

@@ -48,7 +48,7 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
             ' For model code 6, an item whose X_SERVICO lookup is true gets a warning and the
             ' dialog closes. Nothing is sent to the printer and nothing is written to the
             ' database.
-            If Variaveis.Codigo_Modelo_Impressora = 6 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.ElginX5 Then
                 If Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "X_SERVICO", "TBL_PDV_ITENS", "CD_ITEM = " & txt_NrItem.Text & " AND (CD_PDV = " & frm_Principal.st_PDV.Text & ")", "", "", False) Then
                     MsgBox("A T E N Ç Ã O ! ! !" & vbNewLine & "Em Impressoras Elgin X5, OPERAÇÃO DE CANCELAMENTO DE ACRÉSCIMO/DESCONTO no item só pode ser efetuado sobre PRODUTOS com ICMS.", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
@@ -61,7 +61,7 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
             ' Model code 5 checks the total of the row X_No_Item, not the typed item. Its printer
             ' call further down receives no item number.
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 5
+                Case ModeloImpressora.Epson
                     X_Total_Item = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "VL_TOTAL", "TBL_PDV_ITENS", "(CD_PDV = " & frm_Principal.st_PDV.Text & ") AND (CD_ITEM = " & X_No_Item & ")", "", "", False)
                 Case Else
                     X_Total_Item = Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "VL_TOTAL", "TBL_PDV_ITENS", "(CD_PDV = " & frm_Principal.st_PDV.Text & ") AND (CD_ITEM = " & txt_NrItem.Text & ")", "", "", False)
@@ -116,11 +116,11 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
                 ' other value always stops. Codes 4 and 8 always stop. Codes not listed send
                 ' nothing to a printer and go straight to the update.
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case 1
+                    Case ModeloImpressora.Pririro
 
                         ImpressoraECF.Cupom.CancelarAcrescimoDescontoItem(txt_NrItem.Text, TipoOperacao.Desconto)
 
-                    Case 3
+                    Case ModeloImpressora.Daruma
 
                         iRetorno = iCFCancelarDescontoItem_ECF_Daruma(txt_NrItem.Text)
 
@@ -130,13 +130,13 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
                             End If
                         End If
 
-                    Case 4, 8
+                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                         MsgBox("FUNÇÃO NÃO DISPONÍVEL PARA ESTE MODELO DE ECF!", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
                         Exit Sub
 
-                    Case 5
+                    Case ModeloImpressora.Epson
 
                         iRetorno = EPSON_Fiscal_Cancelar_Desconto_Acrescimo_Item(True)
 
@@ -146,7 +146,7 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
                             Exit Sub
                         End If
 
-                    Case 6
+                    Case ModeloImpressora.ElginX5
 
                         iRetorno = Elgin_CancelaAcrescimoDescontoItemMFD("D", txt_NrItem.Text)
 
@@ -156,7 +156,7 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
                             End If
                         End If
 
-                    Case 7
+                    Case ModeloImpressora.Sweda
 
                         iRetorno = ECF_CancelaAcrescimoDescontoItemMFD("D", txt_NrItem.Text)
 
@@ -166,7 +166,7 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
                             End If
                         End If
 
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
 
                         iRetorno = Pririro_FI_CancelaAcrescimoDescontoItemMFD("D", txt_NrItem.Text)
 
@@ -204,11 +204,11 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
                 Application.DoEvents()
 
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case 1
+                    Case ModeloImpressora.Pririro
 
                         ImpressoraECF.Cupom.CancelarAcrescimoDescontoItem(txt_NrItem.Text, TipoOperacao.Acrescimo)
 
-                    Case 3
+                    Case ModeloImpressora.Daruma
 
                         iRetorno = iCFCancelarAcrescimoItem_ECF_Daruma(txt_NrItem.Text)
 
@@ -218,13 +218,13 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
                             End If
                         End If
 
-                    Case 4, 8
+                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                         MsgBox("FUNÇÃO NÃO DISPONÍVEL PARA ESTE MODELO DE ECF!", MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, My.Application.Info.Title)
 
                         Exit Sub
 
-                    Case 5
+                    Case ModeloImpressora.Epson
 
                         iRetorno = EPSON_Fiscal_Cancelar_Desconto_Acrescimo_Item(False)
 
@@ -234,7 +234,7 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
                             Exit Sub
                         End If
 
-                    Case 6
+                    Case ModeloImpressora.ElginX5
 
                         iRetorno = Elgin_CancelaAcrescimoDescontoItemMFD("A", txt_NrItem.Text)
 
@@ -244,7 +244,7 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
                             End If
                         End If
 
-                    Case 7
+                    Case ModeloImpressora.Sweda
 
                         iRetorno = ECF_CancelaAcrescimoDescontoItemMFD("A", txt_NrItem.Text)
 
@@ -254,7 +254,7 @@ Public Class frm_Cancela_Descontos_Acrescimo_Item
                             End If
                         End If
 
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
 
                         iRetorno = Pririro_FI_CancelaAcrescimoDescontoItemMFD("A", txt_NrItem.Text)
 

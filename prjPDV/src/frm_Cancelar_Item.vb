@@ -20,12 +20,12 @@ Public Class frm_Cancelar_Item
             iCancelar = Funcoes.Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "VL_TOTAL", "TBL_PDV_ITENS", "CD_ITEM = " & CShort(txt_NrItem.Text) & " AND CD_PDV = " & frm_Principal.st_PDV.Text, "", "", False)
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1 ' Pririro
+                Case ModeloImpressora.Pririro ' Pririro
                     ImpressoraECF.Cupom.CancelarItem(CShort(txt_NrItem.Text))
                     If ImpressoraECF.Cupom.UltimoItemCancelado Is Nothing Then
                     End If
                     frm_Principal.Atualiza_SubTotal()
-                Case 3 ' Daruma
+                Case ModeloImpressora.Daruma ' Daruma
                     If IsNumeric(iCancelar) Then
                         Variaveis.iRetorno = iCFCancelarItem_ECF_Daruma(txt_NrItem.Text)
                         If Variaveis.iRetorno <> 1 Then
@@ -33,7 +33,7 @@ Public Class frm_Cancelar_Item
                         End If
                         frm_Principal.Atualiza_SubTotal()
                     End If
-                Case 4, 8 ' SchalterMP4200TH FiscNet ou SchalterBlueTooth
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet ' SchalterMP4200TH FiscNet ou SchalterBlueTooth
                     If IsNumeric(iCancelar) Then
 
                         FiscNet_Limpa_Parametros()
@@ -46,7 +46,7 @@ Public Class frm_Cancelar_Item
                         End If
                         frm_Principal.Atualiza_SubTotal()
                     End If
-                Case 5     ' EPSON
+                Case ModeloImpressora.Epson     ' EPSON
                     If IsNumeric(iCancelar) Then
                         Variaveis.iRetorno = EPSON_Fiscal_Cancelar_Item(Format(CDbl(txt_NrItem.Text), "000"))
                         If Variaveis.iRetorno <> 0 Then
@@ -54,13 +54,13 @@ Public Class frm_Cancelar_Item
                         End If
                         frm_Principal.Atualiza_SubTotal()
                     End If
-                Case 6     ' ELGIN
+                Case ModeloImpressora.ElginX5     ' ELGIN
                     Variaveis.iRetorno = Elgin_CancelaItemGenerico(txt_NrItem.Text)
                     If Variaveis.iRetorno <> 0 Then
                         Call Elgin_Verifica_iRetorno_Impressora("Cancelar Item - Elgin_CancelaItemGenerico")
                     End If
                     frm_Principal.Atualiza_SubTotal()
-                Case 7     ' SWEDA ou ECF_PRIRIRO
+                Case ModeloImpressora.Sweda     ' SWEDA ou ECF_PRIRIRO
                     If IsNumeric(iCancelar) Then
                         Variaveis.iRetorno = ECF_CancelaItemGenerico(Format(CDbl(txt_NrItem.Text), "000"))
                         If Variaveis.iRetorno <> 1 Then
@@ -69,7 +69,7 @@ Public Class frm_Cancelar_Item
 
                         frm_Principal.Atualiza_SubTotal()
                     End If
-                Case 9 'Urano
+                Case ModeloImpressora.Nfce 'Urano
                     If IsNumeric(iCancelar) Then
                         frm_Principal.st_Status.Text = "Aguarde... Cancelando Item."
                         Application.DoEvents()
@@ -78,13 +78,13 @@ Public Class frm_Cancelar_Item
                         frm_Principal.Atualiza_SubTotal()
                     End If
 
-                Case 10 'Pririro
+                Case ModeloImpressora.PririroUsb 'Pririro
                     Variaveis.iRetorno = Pririro_ECF.Pririro_FI_CancelaItemGenerico(txt_NrItem.Text)
                     If Variaveis.iRetorno <> 1 Then
                         Call Pririro_ECF.Pririro_Verifica_iRetorno_Impressora("Cancelar Item - Pririro_FI_CancelaItemGenerico", False)
                     End If
                     frm_Principal.Atualiza_SubTotal()
-                Case 11, 12
+                Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                     If IsNumeric(iCancelar) Then
                         frm_Principal.st_Status.Text = "Aguarde... Cancelando Item."
                         Application.DoEvents()
@@ -96,7 +96,7 @@ Public Class frm_Cancelar_Item
             End Select
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 1, 2, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Schalter, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     frm_Principal.st_Status.Text = "Aguarde... Cancelando Item."
                     Application.DoEvents()
                     CnBanco.Execute("UPDATE TBL_PDV_ITENS SET X_CANCELADO = 1 WHERE (CD_PDV = " & frm_Principal.st_PDV.Text & ") AND (CD_ITEM = " & CShort(txt_NrItem.Text) & ")")
@@ -154,7 +154,7 @@ Public Class frm_Cancelar_Item
             ' ---------------------------------------------------------------------------
 
             Select Case Variaveis.Codigo_Modelo_Impressora
-                Case 9   'Urano
+                Case ModeloImpressora.Nfce   'Urano
                     frm_Principal.st_Status.Text = "Aguarde... Excluíndo Item."
                     Application.DoEvents()
 

@@ -193,7 +193,7 @@ Public Class frm_Descontos
                 ' Variaveis.Vl_Desconto. A model number not listed runs none of this.
                 Select Case Variaveis.Codigo_Modelo_Impressora
 
-                    Case 1  '###PRIRIRO###
+                    Case ModeloImpressora.Pririro  '###PRIRIRO###
 
                         If X_DescPercentual.Checked = True Then
                             '###PERCENTUAL###
@@ -302,7 +302,7 @@ Public Class frm_Descontos
                     ' The buffer is pre-sized to 12 characters for the printer call to write into.
                     ' A return code of 1 means success. Any other code is only shown, and the code
                     ' carries on with whatever the buffer holds.
-                    Case 3  '###DARUMA###
+                    Case ModeloImpressora.Daruma  '###DARUMA###
 
                         '###OBTENDO SUBTOTAL###
                         Dim Str_Subtotal_Venda As String = Space(12)
@@ -418,7 +418,7 @@ Public Class frm_Descontos
 
                     ' On Urano models a receipt with a surcharge cannot take a discount. This exit
                     ' disposes of the dialog instead of returning to it, and clears frm_Chamou.
-                    Case 4, 8   '###URANO###
+                    Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet   '###URANO###
 
                         If CDbl(txt_Desconto.Text) > 0 Then
 
@@ -546,7 +546,7 @@ Public Class frm_Descontos
 
                     ' Epson reports success with a return code of 0. Daruma, Elgin and Sweda use
                     ' 1.
-                    Case 5  '###EPSON###
+                    Case ModeloImpressora.Epson  '###EPSON###
 
                         '###OBTENDO SUBTOTAL###
                         Dim Str_Subtotal_Venda As String = Space(20)
@@ -657,7 +657,7 @@ Public Class frm_Descontos
 
                     ' Elgin also refuses a discount when the receipt has any item with X_SERVICO =
                     ' 1. No other case checks for services.
-                    Case 6  '###ELGIN###
+                    Case ModeloImpressora.ElginX5  '###ELGIN###
 
                         If CDbl(txt_Desconto.Text) > 0 Then
 
@@ -797,7 +797,7 @@ Public Class frm_Descontos
                             Variaveis.Vl_Desconto = txt_Desconto.Text
                         End If
 
-                    Case 7  '###SWEDA###
+                    Case ModeloImpressora.Sweda  '###SWEDA###
 
                         '###OBTENDO SUBTOTAL###
                         Dim Str_Subtotal_Venda As String
@@ -904,7 +904,7 @@ Public Class frm_Descontos
 
                     ' Model 9 reads no printer. With the flag True the base is the main form's
                     ' subtotal label.
-                    Case 9
+                    Case ModeloImpressora.Nfce
 
                         '###OBTENDO SUBTOTAL###
                         Dim Str_Cupom_SubTotal As String
@@ -1003,7 +1003,7 @@ Public Class frm_Descontos
 
                     ' Model 10 applies the same surcharge rule as Urano and Elgin. It then takes
                     ' its subtotal from the main form label instead of the printer.
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
 
                         If CDbl(txt_Desconto.Text) > 0 Then
 
@@ -1126,7 +1126,7 @@ Public Class frm_Descontos
 
                     ' Models 11 and 12 follow the same path as model 9: base from the promotion
                     ' calculation or from the subtotal label.
-                    Case 11, 12
+                    Case ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
 
                         Dim Vl_Cupom_Subtotal As String
 

@@ -38,7 +38,7 @@ Public Class frm_Descontos_Acrescimo_Item
 
             Dim NrLastItem As String = String.Empty
 
-            If Variaveis.Codigo_Modelo_Impressora = 5 Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Epson Then
                 NrLastItem = Busca_MaxItem("CD_ITEM", "TBL_PDV_ITENS", "(CD_PDV = " & prj_PDV.frm_Principal.st_PDV.Text & ")") - 1
             Else
                 NrLastItem = txt_NrItem.Text
@@ -49,7 +49,7 @@ Public Class frm_Descontos_Acrescimo_Item
                 Exit Sub
             End If
 
-            If Variaveis.Codigo_Modelo_Impressora = 6 AndAlso Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "X_SERVICO", "TBL_PDV_ITENS", "CD_ITEM = " & NrLastItem & " AND (CD_PDV = " & prj_PDV.frm_Principal.st_PDV.Text & ")", "", "", False) Then
+            If Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.ElginX5 AndAlso Busca_Campo_Tabela(System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, "X_SERVICO", "TBL_PDV_ITENS", "CD_ITEM = " & NrLastItem & " AND (CD_PDV = " & prj_PDV.frm_Principal.st_PDV.Text & ")", "", "", False) Then
                 MsgBox("A T E N Ç Ã O ! ! !" & vbNewLine & "Em Impressoras Elgin X5, OPERAÇÃO DE ACRÉSCIMO/DESCONTO no item só pode ser efetuado sobre PRODUTOS com ICMS.", MsgBoxStyle.Information, My.Application.Info.Title)
                 Me.Dispose()
                 Exit Sub
@@ -183,7 +183,7 @@ Public Class frm_Descontos_Acrescimo_Item
                 End If
 
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case Is = 5
+                    Case Is = ModeloImpressora.Epson
                         If CDbl(txt_NrItem.Text) > CDbl(NrLastItem) Then
                             MsgBox("Desconto/Acréscimo não aplicado!" & vbNewLine & "O Item Informado não existe no Cupom Fiscal.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                             Exit Sub
@@ -231,7 +231,7 @@ Public Class frm_Descontos_Acrescimo_Item
                             Exit Sub
                         Else
                             Select Case Variaveis.Codigo_Modelo_Impressora
-                                Case Is = 1 ' Impressoras PRIRIRO automação
+                                Case Is = ModeloImpressora.Pririro ' Impressoras PRIRIRO automação
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
                                             Valor_Desconto = Math.Truncate(CDec(txt_Desconto.Text) * CDec(Valor_Item)) / 100
@@ -315,7 +315,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     End If
 
-                                Case Is = 3 ' Impressoras Daruma
+                                Case Is = ModeloImpressora.Daruma ' Impressoras Daruma
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
                                             Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
@@ -425,7 +425,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     End If
 
-                                Case Is = 4, 8 ' Impressoras Urano FiscNet
+                                Case Is = ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet ' Impressoras Urano FiscNet
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
                                             Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
@@ -551,7 +551,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     End If
 
-                                Case Is = 5 ' Impressoras EPSON
+                                Case Is = ModeloImpressora.Epson ' Impressoras EPSON
                                     If CDbl(txt_NrItem.Text) > CDbl(NrLastItem) Then
                                         MsgBox("Desconto/Acréscimo não aplicado!" & vbNewLine & "O Item Informado não existe no Cupom Fiscal.", MsgBoxStyle.Exclamation, My.Application.Info.Title)
                                         Exit Sub
@@ -660,7 +660,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     End If
 
-                                Case Is = 6 ' Impressoras Elgin
+                                Case Is = ModeloImpressora.ElginX5 ' Impressoras Elgin
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
                                             Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
@@ -770,7 +770,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     End If
 
-                                Case Is = 7
+                                Case Is = ModeloImpressora.Sweda
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
                                             Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
@@ -860,7 +860,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     End If
 
-                                Case Is = 9
+                                Case Is = ModeloImpressora.Nfce
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
                                             Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
@@ -944,7 +944,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     End If
 
-                                Case Is = 10 ' Impressoras Pririro MFD
+                                Case Is = ModeloImpressora.PririroUsb ' Impressoras Pririro MFD
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
                                             Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)
@@ -1052,7 +1052,7 @@ Public Class frm_Descontos_Acrescimo_Item
                                         Call prj_PDV.frm_Principal.Atualiza_SubTotal()
                                     End If
 
-                                Case Is = 11, 12
+                                Case Is = ModeloImpressora.SatCfe, ModeloImpressora.MfeCfe
                                     If X_Desconto Then
                                         If X_DescPercentual.Checked Then
                                             Valor_Desconto = Math.Round(CDec(txt_Desconto.Text) * CDec(Valor_Item) / 100, 2, MidpointRounding.AwayFromZero)

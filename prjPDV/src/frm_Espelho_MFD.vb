@@ -116,7 +116,7 @@ Public Class frm_Espelho_MFD
             ' calls.
             If X_Cupom.Checked Then
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case 1
+                    Case ModeloImpressora.Pririro
                         Variaveis.iRetorno = Pririro_FI_DownloadMFD("Download.MFD", "2", Format(CDbl(txt_Inicial.Text), "000000"), Format(CDbl(txt_Final.Text), "000000"), "1")
                         If Not Variaveis.iRetorno = 1 Or Variaveis.iRetorno = -27 Then
                             Pririro_Verifica_iRetorno_Impressora("Pririro_FI_DownloadMFD", False)
@@ -125,7 +125,7 @@ Public Class frm_Espelho_MFD
                         If Not Variaveis.iRetorno = 1 Or Variaveis.iRetorno = -27 Then
                             Pririro_Verifica_iRetorno_Impressora("VerificaRetornoFuncaoImpressoraMFD", False)
                         End If
-                    Case 3
+                    Case ModeloImpressora.Daruma
                         Variaveis.iRetorno = Daruma_ECF_FrameWork.rGerarEspelhoMFD_ECF_Daruma("2", Format(CDbl(txt_Inicial.Text), "000000"), Format(CDbl(txt_Final.Text), "000000"))
                         If Variaveis.iRetorno <> 1 Then
                             If Not DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno) Then
@@ -138,7 +138,7 @@ Public Class frm_Espelho_MFD
                         If File.Exists(My.Application.Info.DirectoryPath & "\Espelho_MFD.txt") Then
                             File.Move(My.Application.Info.DirectoryPath & "\Espelho_MFD.txt", My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho)
                         End If
-                    Case 4, _
+                    Case ModeloImpressora.Urano, _
                          8
                         ' The timeout and the cleared parameter list must come before the
                         ' parameters are added, so values from an earlier command are not sent
@@ -165,7 +165,7 @@ Public Class frm_Espelho_MFD
                             ' below relies on.
                             LerEspelhoMFDFiscNet(Retornos, NomeAquivoEspelho)
                         End If
-                    Case 5
+                    Case ModeloImpressora.Epson
                         ' The output path is passed without an extension, and the name is then
                         ' switched to the _ESP.txt form, so the existence check, signing and
                         ' opening below look for that file rather than the plain .txt name.
@@ -176,7 +176,7 @@ Public Class frm_Espelho_MFD
                             Epson_Verifica_iRetorno_Impressora("EPSON_Obter_Dados_MF_MFD")
                         End If
                         NomeAquivoEspelho = NomeAquivoEspelho.Replace(".txt", "_ESP.txt")
-                    Case 6
+                    Case ModeloImpressora.ElginX5
                         Variaveis.iRetorno = Elgin_DownloadMFD("Download.MFD", "2", Format(CDbl(txt_Inicial.Text), "000000"), Format(CDbl(txt_Final.Text), "000000"), "1")
                         If Variaveis.iRetorno <> 1 Then
                             If Not Elgin_Verifica_iRetorno_Impressora("Espelho MFD - Elgin_DownloadMFD") Then Loading_Fim() : frm_Principal.lbl_Produto.Text = "Pronto." : Exit Sub
@@ -194,7 +194,7 @@ Public Class frm_Espelho_MFD
                         If File.Exists("C:\" & NomeAquivoEspelho) Then
                             File.Move("C:\" & NomeAquivoEspelho, My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho)
                         End If
-                    Case 7
+                    Case ModeloImpressora.Sweda
                         ' Sweda downloads into a .MFD file beside the target, and then formats
                         ' that file into the .txt.
                         Variaveis.iRetorno = ECF_DownloadMFD(My.Application.Info.DirectoryPath & "\PafEcf\" & Replace(NomeAquivoEspelho, ".txt", ".MFD"), "2", Format(CDbl(txt_Inicial.Text), "000000"), Format(CDbl(txt_Final.Text), "000000"), "1")
@@ -208,7 +208,7 @@ Public Class frm_Espelho_MFD
                         If File.Exists("C:\" & NomeAquivoEspelho) Then
                             File.Move("C:\" & NomeAquivoEspelho, My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho)
                         End If
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
                         ' This call takes the raw field text; "C" selects the receipt range and
                         ' "D" selects the date range.
                         Variaveis.iRetorno = Pririro_FI_EspelhoMFD(My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho, txt_Inicial.Text, txt_Final.Text,
@@ -221,7 +221,7 @@ Public Class frm_Espelho_MFD
 
             If X_Data.Checked Then
                 Select Case Variaveis.Codigo_Modelo_Impressora
-                    Case 1
+                    Case ModeloImpressora.Pririro
                         ' CStr(CDate(...)) follows the current culture's short date, so with
                         ' dd/MM/yyyy the value becomes eight digits ddMMyyyy after the slashes are
                         ' removed.
@@ -233,7 +233,7 @@ Public Class frm_Espelho_MFD
                         If Not Variaveis.iRetorno = 1 Or Variaveis.iRetorno = -27 Then
                             Pririro_Verifica_iRetorno_Impressora("VerificaRetornoFuncaoImpressoraMFD", False)
                         End If
-                    Case 3
+                    Case ModeloImpressora.Daruma
                         Dim DataIni As String = Format(CDate(txt_Inicial.Text), "dd/MM/yy")
                         Dim DataFin As String = Format(CDate(txt_Final.Text), "dd/MM/yy")
                         ' Unlike the other drivers, Daruma always gets six digits ddMMyy,
@@ -250,7 +250,7 @@ Public Class frm_Espelho_MFD
                         If File.Exists(My.Application.Info.DirectoryPath & "\Espelho_MFD.txt") Then
                             File.Move(My.Application.Info.DirectoryPath & "\Espelho_MFD.txt", My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho)
                         End If
-                    Case 4, _
+                    Case ModeloImpressora.Urano, _
                          8
                         DLLG2_DefineTimeout(Variaveis.iRetorno_FiscNet, 120)
                         FiscNet_Limpa_Parametros()
@@ -270,7 +270,7 @@ Public Class frm_Espelho_MFD
                         Else
                             LerEspelhoMFDFiscNet(Retornos, NomeAquivoEspelho)
                         End If
-                    Case 5
+                    Case ModeloImpressora.Epson
                         ' Epson gets the typed text with slashes removed, so the digits depend on
                         ' exactly what was entered.
                         Variaveis.iRetorno = EPSON_Obter_Dados_MF_MFD(Replace(txt_Inicial.Text, "/", ""), Replace(txt_Final.Text, "/", ""),
@@ -280,7 +280,7 @@ Public Class frm_Espelho_MFD
                             Epson_Verifica_iRetorno_Impressora("EPSON_Obter_Dados_MF_MFD")
                         End If
                         NomeAquivoEspelho = NomeAquivoEspelho.Replace(".txt", "_ESP.txt")
-                    Case 6
+                    Case ModeloImpressora.ElginX5
                         Variaveis.iRetorno = Elgin_DownloadMFD("Download.MFD", "1", Replace(CStr(CDate(txt_Inicial.Text)), "/", ""), Replace(CStr(CDate(txt_Final.Text)), "/", ""), "")
                         If Variaveis.iRetorno <> 1 Then
                             If Not Elgin_Verifica_iRetorno_Impressora("Suprimento/Sangria - Elgin_Sangria") Then Loading_Fim() : frm_Principal.lbl_Produto.Text = "Pronto." : Exit Sub
@@ -292,7 +292,7 @@ Public Class frm_Espelho_MFD
                         If File.Exists("C:\" & NomeAquivoEspelho) Then
                             File.Move("C:\" & NomeAquivoEspelho, My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho)
                         End If
-                    Case 7
+                    Case ModeloImpressora.Sweda
                         Variaveis.iRetorno = ECF_DownloadMFD(My.Application.Info.DirectoryPath & "\PafEcf\" & Replace(NomeAquivoEspelho, ".txt", ".MFD"), "1", Replace(CStr(CDate(txt_Inicial.Text)), "/", ""), Replace(CStr(CDate(txt_Final.Text)), "/", ""), "1")
                         If Variaveis.iRetorno <> 1 Then
                             Sweda_Verifica_iRetorno_Impressora("ECF_DownloadMFD")
@@ -304,7 +304,7 @@ Public Class frm_Espelho_MFD
                         If File.Exists("C:\" & NomeAquivoEspelho) Then
                             File.Move("C:\" & NomeAquivoEspelho, My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho)
                         End If
-                    Case 10
+                    Case ModeloImpressora.PririroUsb
                         '==========> Gera o Arquivo do Espelho da MFD 
                         Variaveis.iRetorno = Pririro_FI_EspelhoMFD(My.Application.Info.DirectoryPath & "\PafEcf\" & NomeAquivoEspelho, txt_Inicial.Text, txt_Final.Text,
                                                                     "D", "0", Variaveis.Ds_Chave_Publica, Variaveis.Ds_Chave_Privada)

@@ -901,7 +901,7 @@ Public Class frm_Fechamento_Caixa
                             ' Each model uses its own driver. Daruma, Elgin, Sweda and Pririro FI
                             ' report success with 1; Epson reports success with 0.
                             Select Case Codigo_Modelo_Impressora
-                                Case 1 'Pririro
+                                Case ModeloImpressora.Pririro 'Pririro
                                     '------------------------------------------------------------------
                                     'ECF
                                     '------------------------------------------------------------------
@@ -932,7 +932,7 @@ Public Class frm_Fechamento_Caixa
                                     ' Encerrar o relatório gerencial
                                     ecf.OperacaoNaoFiscal.Relatorio.Fechar()
 
-                                Case 3 'Daruma
+                                Case ModeloImpressora.Daruma 'Daruma
                                     Variaveis.iRetorno = iRGAbrir_ECF_Daruma("REL. GERENCIAL")
                                     ' Each print call overwrites iRetorno, so the check below sees
                                     ' only the result of the last text call. The other models
@@ -950,7 +950,7 @@ Public Class frm_Fechamento_Caixa
                                         DarumaFramework_Mostrar_Retorno_ECF(Variaveis.iRetorno)
                                     End If
 
-                                Case 4, 8 'FiscNet
+                                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'FiscNet
                                     FiscNet_Limpa_Parametros()
                                     Call DLLG2_AdicionaParam(Variaveis.iRetorno_FiscNet, "NomeGerencial", "REL. GERENCIAL", 7)
                                     Call DLLG2_ExecutaComando(Variaveis.iRetorno_FiscNet, "AbreGerencial")
@@ -984,7 +984,7 @@ Public Class frm_Fechamento_Caixa
                                     Call DLLG2_ExecutaComando(Variaveis.iRetorno_FiscNet, "EncerraDocumento")
                                     FiscNet_Verifica_iRetorno_Impressora("Impressao Comprovante Fechamento de Caixa - DLLG2_IniciaDriver: EncerraDocumento", True)
 
-                                Case 5 'Epson
+                                Case ModeloImpressora.Epson 'Epson
                                     Variaveis.iRetorno = EPSON_NaoFiscal_Abrir_Relatorio_Gerencial("1")
                                     If Variaveis.iRetorno <> 0 Then
                                         Epson_Verifica_iRetorno_Impressora("Impressao Comprovante Fechamento de Caixa - EPSON_NaoFiscal_Abrir_Relatorio_Gerencial")
@@ -1002,7 +1002,7 @@ Public Class frm_Fechamento_Caixa
                                         Epson_Verifica_iRetorno_Impressora("Impressao Comprovante Fechamento de Caixa - EPSON_NAOFISCAL_FECHAR_RELATORIO_GERENCIAL")
                                     End If
 
-                                Case 6 'Elgin
+                                Case ModeloImpressora.ElginX5 'Elgin
                                     Variaveis.iRetorno = Elgin_AbreRelatorioGerencial()
                                     If Variaveis.iRetorno <> 1 Then
                                         Elgin_Verifica_iRetorno_Impressora("Impressao Comprovante Fechamento de Caixa - Elgin_AbreRelatorioGerencial")
@@ -1019,7 +1019,7 @@ Public Class frm_Fechamento_Caixa
                                     If Variaveis.iRetorno <> 1 Then
                                         Elgin_Verifica_iRetorno_Impressora("Impressao Comprovante Fechamento de Caixa - Elgin_FechaRelatorioGerencial")
                                     End If
-                                Case 7 'Sweda
+                                Case ModeloImpressora.Sweda 'Sweda
                                     Variaveis.iRetorno = ECF_AbreRelatorioGerencial()
                                     If Variaveis.iRetorno <> 1 Then
                                         Sweda_Verifica_iRetorno_Impressora("Impressao Comprovante Fechamento de Caixa - ECF_AbreRelatorioGerencial")
@@ -1038,7 +1038,7 @@ Public Class frm_Fechamento_Caixa
                                     End If
                                 ' By this point the closing has already been saved by the caller.
                                 ' For NFCe and SAT, no receipt is printed.
-                                Case 9 'NFCe
+                                Case ModeloImpressora.Nfce 'NFCe
                                     frm_Principal.st_Status.Text = "Função Não Disponível Para NFCe."
                                     Application.DoEvents()
                                     MsgBox("Função Não Disponível Para NFCe.", vbExclamation + vbOKOnly, My.Application.Info.Title)
@@ -1047,7 +1047,7 @@ Public Class frm_Fechamento_Caixa
                                     If Rst_Detalhe.State = 1 Then Rst_Detalhe.Close()
                                     If Rst_Moeda.State = 1 Then Rst_Moeda.Close()
                                     Exit Sub
-                                Case 10 'Pririro FI
+                                Case ModeloImpressora.PririroUsb 'Pririro FI
                                     '-----------------------------------------------------------------------------------------------------
                                     Dim X_Retorno As String = "0"
                                     X_Retorno = Get_Relatorio("REL. GERENCIAL")
@@ -1062,7 +1062,7 @@ Public Class frm_Fechamento_Caixa
                                     Variaveis.iRetorno = Pririro_FI_FechaRelatorioGerencial()
                                     If Variaveis.iRetorno <> 1 Then Pririro_Verifica_iRetorno_Impressora("Impressao Comprovante Fechamento de Caixa - Pririro_FI_FechaRelatorioGerencial", False)
                                     '-----------------------------------------------------------------------------------------------------
-                                Case 11 'SATCFe
+                                Case ModeloImpressora.SatCfe 'SATCFe
                                     frm_Principal.st_Status.Text = "Função Não Disponível Para SAT CFe."
                                     Application.DoEvents()
                                     MsgBox("Função Não Disponível Para SAT CFe.", vbExclamation + vbOKOnly, My.Application.Info.Title)

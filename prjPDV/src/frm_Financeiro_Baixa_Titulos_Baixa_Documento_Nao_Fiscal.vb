@@ -56,7 +56,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
             frm_Principal.st_Status.Text = "Aguarde... Imprimindo Recibo."
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 1 '========================================================= FS345 - Ok
+                Case ModeloImpressora.Pririro '========================================================= FS345 - Ok
 
                     ' Option Strict Off turns the Decimal into a string in the current culture, so
                     ' 104.5 is passed as "104,5".
@@ -81,7 +81,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
                     ImpressoraECF.OperacaoNaoFiscal.Relatorio.Fechar()
                     frm_Principal.Grava_Demais_Documentos("RG", FormaPagamento, ValorRecibo, False, "", "", "", "")
 
-                Case 3 '========================================================== Daruma - Ok
+                Case ModeloImpressora.Daruma '========================================================== Daruma - Ok
 
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.iCNFAbrirPadrao_ECF_Daruma
                     ' Daruma calls return 1 on success. Failures are only displayed and the
@@ -134,7 +134,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
                     frm_Principal.Grava_Demais_Documentos("RG", FormaPagamento, ValorRecibo, False, "", "", "", "")
 
-                Case 5 '========================================================== EPSON - Ok
+                Case ModeloImpressora.Epson '========================================================== EPSON - Ok
 
                     Dim Param1 As String = ""
                     Dim Param2 As String = ""
@@ -188,7 +188,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
                     frm_Principal.Grava_Demais_Documentos("RG", FormaPagamento, ValorRecibo, False, "", "", "", "")
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     iStringTipoPagamento = ValorRecibo
                     Variaveis.iRetorno = Elgin_ECF.Elgin_RecebimentoNaoFiscal(IndiceTotalizadorNaoFiscal, iStringTipoPagamento, FormaPagamento)
 
@@ -211,7 +211,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
                     frm_Principal.Grava_Demais_Documentos("RG", FormaPagamento, ValorRecibo, False, "", "", "", "")
 
-                Case 7
+                Case ModeloImpressora.Sweda
                     iStringTipoPagamento = ValorRecibo
 
                     Variaveis.iRetorno = ECF_ECF.ECF_RecebimentoNaoFiscal(IndiceTotalizadorNaoFiscal, iStringTipoPagamento, FormaPagamento)
@@ -239,7 +239,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
                 ' These models send no printer command and need no totalizer. The text is queued
                 ' in the shared sbImprimir_Direto buffer and printed by Imprimir_Direto, and the
                 ' "CN" record is written before printing.
-                Case 9, 11 '========================================================= SwedaMF4200
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe '========================================================= SwedaMF4200
 
                     frm_Principal.Grava_Demais_Documentos("CN", FormaPagamento, ValorRecibo, False, "", "", FormaPagamento, "")
 
@@ -250,7 +250,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
                     frm_Principal.Grava_Demais_Documentos("RG", FormaPagamento, ValorRecibo, False, "", "", "", "")
 
-                Case 10 '========================================================== Pririro - Ok
+                Case ModeloImpressora.PririroUsb '========================================================== Pririro - Ok
 
                     iStringTipoPagamento = ValorRecibo
                     Variaveis.iRetorno = Pririro_ECF.Pririro_FI_RecebimentoNaoFiscal(IndiceTotalizadorNaoFiscal, iStringTipoPagamento, FormaPagamento)
@@ -326,7 +326,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
             ' Daruma takes the totalizer description and every other model takes the two-digit
             ' index. For "03 - RECEBIMENTO" that gives " RECEBIMENTO" (trimmed later) or "03".
             ' Both rely on the "NN - description" layout that Load builds.
-            Dim TipoPagamento As String = IIf(Variaveis.Codigo_Modelo_Impressora = 3,
+            Dim TipoPagamento As String = IIf(Variaveis.Codigo_Modelo_Impressora = ModeloImpressora.Daruma,
                                               Mid$(cmb_Tipo_Pagamento.Text, 5, Len(cmb_Tipo_Pagamento.Text)),
                                               Mid$(cmb_Tipo_Pagamento.Text, 1, 2))
 
@@ -430,7 +430,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
             Select Case Variaveis.Codigo_Modelo_Impressora
 
-                Case 1 '========================================================= FS345 - OK
+                Case ModeloImpressora.Pririro '========================================================= FS345 - OK
 
                     ImpressoraECF = Pririro.Fiscal.ECF.ImpressoraFiscal.Construir()
                     Dim TotalizadorNaoSujeitoICMS As Pririro.Fiscal.ECF.Informacoes.TotalizadoresNaoSujeitosICMS = ImpressoraECF.Informacao.TotalizadoresNaoSujeitosICMS
@@ -446,7 +446,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
                     Next
 
-                Case 3 '========================================================= Daruma - Ok
+                Case ModeloImpressora.Daruma '========================================================= Daruma - Ok
 
                     Dim sCNF As String = Space(360)
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.rLerCNF_ECF_Daruma(sCNF)
@@ -464,7 +464,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
                     Next
 
-                Case 4, 8 '========================================================= B2000 / FS2000 - Ok
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet '========================================================= B2000 / FS2000 - Ok
 
                     Dim sNUMERO_CUPOM As String = "", nCodNaoFiscal As Long = 0
                     Do
@@ -489,7 +489,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
                         nCodNaoFiscal += 1
                     Loop While nCodNaoFiscal <= 14
 
-                Case 5 '========================================================= EPSON - Ok
+                Case ModeloImpressora.Epson '========================================================= EPSON - Ok
 
                     Dim sSCRO_Epson As String = Space(681)
                     Variaveis.iRetorno = EPSON_Obter_Tabela_NaoFiscais(sSCRO_Epson)
@@ -516,7 +516,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
                     Next
 
-                Case 6 '========================================================= Elgin - Ok
+                Case ModeloImpressora.ElginX5 '========================================================= Elgin - Ok
 
                     Dim sRetorno As String = Space(179)
                     Variaveis.iRetorno = Elgin_ECF.Elgin_VerificaTotalizadoresNaoFiscais(sRetorno)
@@ -533,7 +533,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
                     Next
 
-                Case 7 '========================================================= ECF - Ok
+                Case ModeloImpressora.Sweda '========================================================= ECF - Ok
 
                     Dim sRetorno As String = Space(179)
                     Variaveis.iRetorno = ECF_ECF.ECF_VerificaTotalizadoresNaoFiscais(sRetorno)
@@ -548,7 +548,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
 
                     Next
 
-                Case 10 '========================================================= Pririro - Ok
+                Case ModeloImpressora.PririroUsb '========================================================= Pririro - Ok
 
                     Dim sRetorno As String = Space(179)
                     Variaveis.iRetorno = Pririro_ECF.Pririro_FI_VerificaTotalizadoresNaoFiscais(sRetorno)
@@ -568,7 +568,7 @@ Public Class frm_Financeiro_Baixa_Titulos_Baixa_Documento_Nao_Fiscal
             Select Case Variaveis.Codigo_Modelo_Impressora
                 ' With no usable totalizer the form disposes itself. Models 9 and 11 use none and
                 ' skip this check.
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     If cmb_Tipo_Pagamento.Items.Count <= 0 Then
                         MsgBox($"Nenhum Totalizador Configurado Para Recebimento Não Fiscal!{vbCrLf}{vbCrLf}Verifique Os Totalizadores Não Fiscais Da ECF.",
                                     MsgBoxStyle.Exclamation,

@@ -232,7 +232,7 @@ Public Class frm_Importar_DAV_OS
               Cabecalho_04 = Cabecalho_04 & "E COMO GARANTIA DE MERCADORIA NAO COMPROVA" & vbNewLine
               Cabecalho_04 = Cabecalho_04 & "PAGAMENTO EXIJA O CUPOM FISCAL NA COMPRA"
               Select Case Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                   If ImpressoraECF.OperacaoNaoFiscal.Status.GerencialAberto Then ImpressoraECF.OperacaoNaoFiscal.Relatorio.Fechar()
                   ImpressoraECF.OperacaoNaoFiscal.AbrirGerencial()
                   Texto = Space(6)
@@ -250,7 +250,7 @@ Public Class frm_Importar_DAV_OS
                   '***********************************************************************************************
                   ImpressoraECF.OperacaoNaoFiscal.Relatorio.Imprimir(Cabecalho_03)
                   ImpressoraECF.OperacaoNaoFiscal.Relatorio.Imprimir(Cabecalho_04)
-                Case 3
+                Case ModeloImpressora.Daruma
                   iRetorno = iRGAbrir_ECF_Daruma("REL. GERENCIAL")
                   If iRetorno <> 1 Then DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                   Texto = Space(6)
@@ -272,7 +272,7 @@ Public Class frm_Importar_DAV_OS
                   If iRetorno <> 1 Then DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                   iRetorno = iRGFechar_ECF_Daruma()
                   If iRetorno <> 1 Then DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                   FiscNet_Limpa_Parametros()
                   DLLG2_AdicionaParam(iRetorno_FiscNet, "NomeGerencial", "REL. GERENCIAL", 7)
                   DLLG2_ExecutaComando(iRetorno_FiscNet, "AbreGerencial")
@@ -312,7 +312,7 @@ Public Class frm_Importar_DAV_OS
                   FiscNet_Limpa_Parametros()
                   DLLG2_ExecutaComando(iRetorno_FiscNet, "EncerraDocumento")
                   FiscNet_Verifica_iRetorno_Impressora("Imprimir DAV-OS - DLLG2_ExecutaComando: EncerraDocumento", True)
-                Case 5
+                Case ModeloImpressora.Epson
                   Texto = Get_Relatorio("DAVs GERADOS")
                   iRetorno = EPSON_NaoFiscal_Abrir_Relatorio_Gerencial(Texto)
                   If iRetorno <> 0 Then Epson_Verifica_iRetorno_Impressora("Imprimir DAV-OS - EPSON_NaoFiscal_Abrir_Relatorio_Gerencial")
@@ -336,7 +336,7 @@ Public Class frm_Importar_DAV_OS
                   If iRetorno <> 0 Then Epson_Verifica_iRetorno_Impressora("Imprimir DAV-OS - EPSON_NaoFiscal_Imprimir_LinhaEX")
                   iRetorno = EPSON_NaoFiscal_Fechar_Relatorio_Gerencial(True)
                   If iRetorno <> 0 Then Epson_Verifica_iRetorno_Impressora("Imprimir DAV-OS - EPSON_NaoFiscal_Fechar_Relatorio_Gerencial")
-                Case 6
+                Case ModeloImpressora.ElginX5
                   iRetorno = Elgin_AbreRelatorioGerencial()
                   If iRetorno <> 0 Then Elgin_Verifica_iRetorno_Impressora("Imprimir DAV-OS - Elgin_AbreRelatorioGerencial")
                   Texto = Space(6)
@@ -358,7 +358,7 @@ Public Class frm_Importar_DAV_OS
                   If iRetorno <> 0 Then Elgin_Verifica_iRetorno_Impressora("Imprimir DAV-OS - Elgin_RelatorioGerencial")
                   iRetorno = Elgin_FechaRelatorioGerencial()
                   If iRetorno <> 0 Then Elgin_Verifica_iRetorno_Impressora("Imprimir DAV-OS - Elgin_FechaRelatorioGerencial")
-                Case 7
+                Case ModeloImpressora.Sweda
                   iRetorno = ECF_AbreRelatorioGerencial()
                   If iRetorno <> 0 Then Sweda_Verifica_iRetorno_Impressora("Imprimir DAV-OS - ECF_AbreRelatorioGerencial")
                   Texto = Space(6)
@@ -380,14 +380,14 @@ Public Class frm_Importar_DAV_OS
                   If iRetorno <> 0 Then Sweda_Verifica_iRetorno_Impressora("Imprimir DAV-OS - ECF_RelatorioGerencial")
                   iRetorno = ECF_FechaRelatorioGerencial()
                   If iRetorno <> 0 Then Sweda_Verifica_iRetorno_Impressora("Imprimir DAV-OS - ECF_FechaRelatorioGerencial")
-                Case 9, 11
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe
                   frm_Principal.st_Status.Text = "Aguarde... Configurando Relatório."
                   Application.DoEvents()
                   Centra_Pesquisa_Sem_Maximizar(frm_Configuracoes_Impressao)
                   frm_Chamou = Me.Name & "_DAV"
                   Ds_Formula_Relatorio = "{SEL_ORDEM_SERVICO.CD_ORDEM} = " & Codigo
                   Centra_Relatorio("rel_DAV_OS.lay", "DAV.", "DAV-OS - Documento Auxiliar de Venda", True, 0)
-                Case 10
+                Case ModeloImpressora.PririroUsb
                   Texto = 0
                   Texto = Get_Relatorio("REL. GERENCIAL")
                   iRetorno = Pririro_FI_AbreRelatorioGerencialMFD(Texto)

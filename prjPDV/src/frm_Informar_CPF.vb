@@ -108,7 +108,7 @@ Public Class frm_Informar_CPF
 
                 ' Model 9 has no name field. Here the flags depend only on whether a number is
                 ' present, which only the foreign path can leave empty.
-                Case 9
+                Case ModeloImpressora.Nfce
                     If Trim(txt_NrCNPJ.Text) = "" Then
                         X_Informou_Nr_CNPJ_Inicio_Venda_Cupom = False
                         InformouCPFCNPJFinalVenda = False
@@ -261,7 +261,7 @@ Public Class frm_Informar_CPF
         Select Case Codigo_Modelo_Impressora
 
             ' Model 9 shows only the number field, so the form shrinks and the buttons move up.
-            Case 9
+            Case ModeloImpressora.Nfce
                 Me.Size = New Size(618, 140)
                 txt_Nome.Visible = False
                 Label2.Visible = False

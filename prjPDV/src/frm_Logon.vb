@@ -440,7 +440,7 @@ Public Class frm_Logon
 
             Select Case Codigo_Modelo_Impressora
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                     If Not File.Exists(My.Application.Info.DirectoryPath + "\" & "OutrasConfig.xml") Then
 
@@ -457,7 +457,7 @@ Public Class frm_Logon
 
                     End If
 
-                Case 5
+                Case ModeloImpressora.Epson
 
                     If Not File.Exists(My.Application.Info.DirectoryPath + "\" & "OutrasConfig.xml") Then
 
@@ -798,7 +798,7 @@ Public Class frm_Logon
                     X_Usa_Comissao_Meta = True
                 End If
 
-                If X_Permite_Alterar_Valor_Unitario_SAT And Codigo_Modelo_Impressora = 11 Then
+                If X_Permite_Alterar_Valor_Unitario_SAT And Codigo_Modelo_Impressora = ModeloImpressora.SatCfe Then
                     prj_PDV.frm_Principal.txt_VlUnitario.Enabled = True
                 Else
                     prj_PDV.frm_Principal.txt_VlUnitario.Enabled = False

@@ -108,7 +108,7 @@ Public Class frm_MF
                     ' VB cases do not fall through. Case 9 has an empty body, so model 9 writes
                     ' nothing here and leaves an empty file.
                     Select Case Variaveis.Codigo_Modelo_Impressora
-                        Case 1 'PRIRIRO
+                        Case ModeloImpressora.Pririro 'PRIRIRO
                             If X_Data.Checked = True Then
                                 ' Each LF becomes CRLF, so text that already uses CRLF ends up
                                 ' with CR CR LF. True is passed on the simplified paths and False
@@ -119,7 +119,7 @@ Public Class frm_MF
                                 ' 9999.
                                 Arquivo_MF.Write(Replace(ImpressoraECF.RelatoriosFiscais.ReceberLeituraMemoriaFiscal(CInt(txt_DtInicial.Text), CInt(txt_DtFinal.Text), True), Chr(10), Chr(13) + Chr(10)))
                             End If
-                        Case 3 'DARUMA
+                        Case ModeloImpressora.Daruma 'DARUMA
                             ' ECF\LMFCompleta is written before every Daruma read. This path
                             ' writes "0", the simplified paths also write "0", and the complete
                             ' paths write "1", so each read sets the value it needs.
@@ -153,7 +153,7 @@ Public Class frm_MF
                                 Arquivo_MF.Write(Replace(iRetorno_MF, Chr(10), Chr(13) + Chr(10)))
                                 Sr.Close()
                             End If
-                        Case 4, 8 'URANO OU FISCNET
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'URANO OU FISCNET
                             ' Every FiscNet branch starts here and then adds its own range,
                             ' Destino and LeituraSimplificada before EmiteLeituraMF.
                             Call FiscNet_Limpa_Parametros()
@@ -235,7 +235,7 @@ Public Class frm_MF
                                     End Try
                                 End If
                             End If
-                        Case 5 'EPSON
+                        Case ModeloImpressora.Epson 'EPSON
                             ' The EPSON call gets a mode number that differs per branch: 19/18
                             ' here, 17/16 for the complete file, 7/6 and 5/4 for printing, date
                             ' first and reduction second. Each number must stay with its branch.
@@ -262,7 +262,7 @@ Public Class frm_MF
                                 Arquivo_MF.Write(Replace(Retorno_Arquivo_Daruma, Chr(10), Chr(13) + Chr(10)))
                                 Sr.Close()
                             End If
-                        Case 6 'ELGIN
+                        Case ModeloImpressora.ElginX5 'ELGIN
                             If X_Data.Checked = True Then
                                 ' Elgin, model 7 and model 10 receive the date as CDate converted
                                 ' to text with the slashes kept, unlike the Daruma and EPSON
@@ -299,7 +299,7 @@ Public Class frm_MF
                             End If
                         ' Model 7 uses the ECF_ calls and reports errors through
                         ' Sweda_Verifica_iRetorno_Impressora.
-                        Case 7
+                        Case ModeloImpressora.Sweda
                             If X_Data.Checked = True Then
                                 Retorno_Arquivo_Daruma = (CDate(txt_DtInicial.Text))
                                 Retorno_Arquivo = (CDate(txt_DtFinal.Text))
@@ -324,10 +324,10 @@ Public Class frm_MF
                                 Arquivo_MF.Write(Replace(Retorno_Arquivo_Daruma, Chr(10), Chr(13) + Chr(10)))
                                 Sr.Close()
                             End If
-                        Case 9
+                        Case ModeloImpressora.Nfce
                         ' Model 10 calls the Pririro_FI_ functions directly, unlike model 1,
                         ' which goes through ImpressoraECF.
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             If X_Data.Checked = True Then
                                 Retorno_Arquivo_Daruma = (CDate(txt_DtInicial.Text))
                                 Retorno_Arquivo = (CDate(txt_DtFinal.Text))
@@ -385,13 +385,13 @@ Public Class frm_MF
                     ' On the print path nothing is written to disk. The reading goes to the
                     ' printer.
                     Select Case Variaveis.Codigo_Modelo_Impressora
-                        Case 1 'PRIRIRO
+                        Case ModeloImpressora.Pririro 'PRIRIRO
                             If X_Data.Checked = True Then 'TRABALHA AQUI SE A OPCAO FOR RELATRICO SIMPLIFICADO
                                 ImpressoraECF.RelatoriosFiscais.ImprimirLeituraMemoriaFiscal(CDate(txt_DtInicial.Text), CDate(txt_DtFinal.Text), True)
                             Else
                                 ImpressoraECF.RelatoriosFiscais.ImprimirLeituraMemoriaFiscal(CInt(txt_DtInicial.Text), CInt(txt_DtFinal.Text), True)
                             End If
-                        Case 3 'DARUMA
+                        Case ModeloImpressora.Daruma 'DARUMA
                             Retorno_Arquivo = "ECF\LMFCompleta"
                             Retorno_Arquivo_Daruma = "0"
                             iRetorno = regAlterarValor_Daruma(Retorno_Arquivo, Retorno_Arquivo_Daruma)
@@ -409,7 +409,7 @@ Public Class frm_MF
                                 iRetorno = iMFLer_ECF_Daruma(Retorno_Arquivo_Daruma, Retorno_Arquivo)
                                 If iRetorno <> 1 Then DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                             End If
-                        Case 4, 8 'URANO OU FISCNET
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'URANO OU FISCNET
                             Call FiscNet_Limpa_Parametros()
 
                             If X_Data.Checked = True Then
@@ -427,7 +427,7 @@ Public Class frm_MF
                                 Exit Sub
                             End If
 
-                        Case 5 'EPSON
+                        Case ModeloImpressora.Epson 'EPSON
                             If X_Data.Checked = True Then
                                 Retorno_Arquivo_Daruma = Replace(CDate(txt_DtInicial.Text), "/", "")
                                 Retorno_Arquivo = Replace(CDate(txt_DtFinal.Text), "/", "")
@@ -440,7 +440,7 @@ Public Class frm_MF
                                 iRetorno = EPSON_RelatorioFiscal_Leitura_MF(Contador_Aux_Completo, Retorno_Arquivo, 6, "", "", "", 1024)
                             End If
                             If Not iRetorno = 0 Then Epson_Verifica_iRetorno_Impressora("EPSON_RelatorioFiscal_Leitura_MF")
-                        Case 6 'ELGIN
+                        Case ModeloImpressora.ElginX5 'ELGIN
                             If X_Data.Checked = True Then
                                 Retorno_Arquivo_Daruma = (CDate(txt_DtInicial.Text))
                                 Retorno_Arquivo = (CDate(txt_DtFinal.Text))
@@ -458,7 +458,7 @@ Public Class frm_MF
                                     Elgin_Verifica_iRetorno_Impressora("Elgin_LeituraMemoriaFiscalReducao")
                                 End If
                             End If
-                        Case 7
+                        Case ModeloImpressora.Sweda
                             If X_Data.Checked = True Then
                                 Retorno_Arquivo_Daruma = (CDate(txt_DtInicial.Text))
                                 Retorno_Arquivo = (CDate(txt_DtFinal.Text))
@@ -476,8 +476,8 @@ Public Class frm_MF
                                     Sweda_Verifica_iRetorno_Impressora("ECF_LeituraMemoriaFiscalDataMFD")
                                 End If
                             End If
-                        Case 9
-                        Case 10
+                        Case ModeloImpressora.Nfce
+                        Case ModeloImpressora.PririroUsb
                             If X_Data.Checked = True Then
                                 Retorno_Arquivo_Daruma = (CDate(txt_DtInicial.Text))
                                 Retorno_Arquivo = (CDate(txt_DtFinal.Text))
@@ -554,7 +554,7 @@ Public Class frm_MF
                                     ' branch below, which passes the reduction numbers unchanged.
                                     ' Model 9 matches no case, so nothing is generated and no
                                     ' message is shown.
-                                    Case 1, 4, 5, 6, 7, 10, 8
+                                    Case ModeloImpressora.Pririro, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.PririroUsb, ModeloImpressora.ElginFitPadraoFiscnet
                                         ' ORDER BY DT_MOVIMENTO makes the first row the earliest
                                         ' date and MoveLast the latest, which turns the reduction
                                         ' range into a date range for Arquivo_MFD. With one
@@ -572,7 +572,7 @@ Public Class frm_MF
                                         If X_GerarArquivo_CotepeTDM.Checked = True Then
                                             Call Procedures.Arquivo_MFD("TDM", False, True, False, False, Data_Movimento, Tamanho_String_MFD)
                                         End If
-                                    Case 3
+                                    Case ModeloImpressora.Daruma
                                         Variaveis.frm_Chamou = "frm_MF"
                                         If X_GerarArquivo_Cotepe.Checked = True Then
                                             Call Procedures.Arquivo_MFD("MF", False, True, False, False, txt_DtInicial.Text, txt_DtFinal.Text)
@@ -613,13 +613,13 @@ Public Class frm_MF
                         ' mark.
                         Arquivo_MF = New StreamWriter(My.Application.Info.DirectoryPath + "\PafEcf\" + Local_Arquivo, False, System.Text.Encoding.UTF8)
                         Select Case Variaveis.Codigo_Modelo_Impressora
-                            Case 1 'PRIRIRO
+                            Case ModeloImpressora.Pririro 'PRIRIRO
                                 If X_Data.Checked = True Then
                                     Arquivo_MF.Write(Replace(ImpressoraECF.RelatoriosFiscais.ReceberLeituraMemoriaFiscal(CDate(txt_DtInicial.Text), CDate(txt_DtFinal.Text), False), Chr(10), Chr(13) + Chr(10)))
                                 Else
                                     Arquivo_MF.Write(Replace(ImpressoraECF.RelatoriosFiscais.ReceberLeituraMemoriaFiscal(CInt(txt_DtInicial.Text), CInt(txt_DtFinal.Text), False), Chr(10), Chr(13) + Chr(10)))
                                 End If
-                            Case 3 'DARUMA
+                            Case ModeloImpressora.Daruma 'DARUMA
                                 ' "1" is written for the complete reading, while the simplified
                                 ' paths write "0".
                                 Retorno_Arquivo = "ECF\LMFCompleta"
@@ -643,7 +643,7 @@ Public Class frm_MF
                                     Arquivo_MF.Write(Replace(Retorno_Arquivo, Chr(10), Chr(13) + Chr(10)))
                                     Sr.Close()
                                 End If
-                            Case 4, 8 'URANO OU FISCNET
+                            Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'URANO OU FISCNET
                                 Call FiscNet_Limpa_Parametros()
 
                                 If X_Data.Checked = True Then
@@ -707,7 +707,7 @@ Public Class frm_MF
                                         End Try
                                     End If
                                 End If
-                            Case 5 'EPSON
+                            Case ModeloImpressora.Epson 'EPSON
                                 Retorno_Arquivo_EPSON = Space(1024) & vbCrLf
                                 If X_Data.Checked = True Then
                                     Retorno_Arquivo = Replace(CDate(txt_DtInicial.Text), "/", "")
@@ -728,7 +728,7 @@ Public Class frm_MF
                                     Arquivo_MF.Write(Replace(Retorno_Arquivo, Chr(10), Chr(13) + Chr(10)))
                                     Sr.Close()
                                 End If
-                            Case 6 'ELGIN
+                            Case ModeloImpressora.ElginX5 'ELGIN
                                 If X_Data.Checked = True Then
                                     Retorno_Arquivo = CDate(txt_DtInicial.Text)
                                     Retorno_Arquivo_Daruma = CDate(txt_DtFinal.Text)
@@ -755,7 +755,7 @@ Public Class frm_MF
                                     Arquivo_MF.Write(Replace(iRetorno_MF, Chr(10), Chr(13) + Chr(10)))
                                     Sr.Close()
                                 End If
-                            Case 7
+                            Case ModeloImpressora.Sweda
                                 If X_Data.Checked = True Then
                                     Retorno_Arquivo = CDate(txt_DtInicial.Text)
                                     Retorno_Arquivo_Daruma = CDate(txt_DtFinal.Text)
@@ -780,8 +780,8 @@ Public Class frm_MF
                                     Arquivo_MF.Write(Replace(Retorno_Arquivo, Chr(10), Chr(13) + Chr(10)))
                                     Sr.Close()
                                 End If
-                            Case 9
-                            Case 10
+                            Case ModeloImpressora.Nfce
+                            Case ModeloImpressora.PririroUsb
                                 If X_Data.Checked = True Then
                                     Retorno_Arquivo = CDate(txt_DtInicial.Text)
                                     Retorno_Arquivo_Daruma = CDate(txt_DtFinal.Text)
@@ -828,13 +828,13 @@ Public Class frm_MF
                         End If
                     Else
                         Select Case Variaveis.Codigo_Modelo_Impressora
-                            Case 1 'PRIRIRO
+                            Case ModeloImpressora.Pririro 'PRIRIRO
                                 If X_Data.Checked = True Then
                                     ImpressoraECF.RelatoriosFiscais.ImprimirLeituraMemoriaFiscal(CDate(txt_DtInicial.Text), CDate(txt_DtFinal.Text), False)
                                 Else
                                     ImpressoraECF.RelatoriosFiscais.ImprimirLeituraMemoriaFiscal(CInt(txt_DtInicial.Text), CInt(txt_DtFinal.Text), False)
                                 End If
-                            Case 3 'DARUMA
+                            Case ModeloImpressora.Daruma 'DARUMA
                                 Retorno_Arquivo = "ECF\LMFCompleta"
                                 Retorno_Arquivo_Daruma = "1"
                                 iRetorno = regAlterarValor_Daruma(Retorno_Arquivo, Retorno_Arquivo_Daruma)
@@ -849,7 +849,7 @@ Public Class frm_MF
                                     iRetorno = iMFLer_ECF_Daruma(Retorno_Arquivo, Retorno_Arquivo_Daruma)
                                     If iRetorno <> 1 Then DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                                 End If
-                            Case 4, 8 'URANO OU FISCNET
+                            Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'URANO OU FISCNET
                                 Call FiscNet_Limpa_Parametros()
                                 ' Only the complete printed FiscNet reading sets a timeout of
                                 ' 12000 before the command.
@@ -871,7 +871,7 @@ Public Class frm_MF
                                     Exit Sub
                                 End If
 
-                            Case 5 'EPSON
+                            Case ModeloImpressora.Epson 'EPSON
                                 If X_Data.Checked = True Then
                                     Retorno_Arquivo_Daruma = Replace(CDate(txt_DtInicial.Text), "/", "")
                                     Retorno_Arquivo = Replace(CDate(txt_DtFinal.Text), "/", "")
@@ -882,7 +882,7 @@ Public Class frm_MF
                                     iRetorno = EPSON_RelatorioFiscal_Leitura_MF(Contador_Aux_Completo, Retorno_Arquivo, 4, "", "", "", 1024)
                                 End If
                                 If Not iRetorno = 0 Then Epson_Verifica_iRetorno_Impressora("EPSON_RelatorioFiscal_Leitura_MF")
-                            Case 6 'ELGIN
+                            Case ModeloImpressora.ElginX5 'ELGIN
                                 If X_Data.Checked = True Then
                                     Retorno_Arquivo_Daruma = (CDate(txt_DtInicial.Text))
                                     Retorno_Arquivo = (CDate(txt_DtFinal.Text))
@@ -900,7 +900,7 @@ Public Class frm_MF
                                         Elgin_Verifica_iRetorno_Impressora("ECF_LeituraMemoriaFiscalDataMFD")
                                     End If
                                 End If
-                            Case 7
+                            Case ModeloImpressora.Sweda
                                 If X_Data.Checked = True Then
                                     Retorno_Arquivo_Daruma = (CDate(txt_DtInicial.Text))
                                     Retorno_Arquivo = (CDate(txt_DtFinal.Text))
@@ -918,8 +918,8 @@ Public Class frm_MF
                                         Sweda_Verifica_iRetorno_Impressora("ECF_LeituraMemoriaFiscalDataMFD")
                                     End If
                                 End If
-                            Case 9
-                            Case 10
+                            Case ModeloImpressora.Nfce
+                            Case ModeloImpressora.PririroUsb
                                 If X_Data.Checked = True Then
                                     Retorno_Arquivo_Daruma = (CDate(txt_DtInicial.Text))
                                     Retorno_Arquivo = (CDate(txt_DtFinal.Text))

@@ -343,7 +343,7 @@ Public Class frm_MemoriaFical_Total
                     ' the Select the file is closed, signed and opened.
                     Select Case Codigo_Modelo_Impressora
 
-                        Case 1
+                        Case ModeloImpressora.Pririro
 
                             If X_Data.Checked Then
                                 ' The last argument is True in the simplified branch and False in
@@ -359,7 +359,7 @@ Public Class frm_MemoriaFical_Total
 
                             End If
 
-                        Case 3
+                        Case ModeloImpressora.Daruma
 
                             '************************************************************************************************************DARUMA************************************************************************************************************************************************
                             Dim VtDados As String = "0"
@@ -407,7 +407,7 @@ Public Class frm_MemoriaFical_Total
                             End If
                             '************************************************************************************************************DARUMA************************************************************************************************************************************************
 
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             ' Parameters are cleared first so none left from an earlier command go
                             ' along with EmiteLeituraMF.
                             Call FiscNet_Limpa_Parametros()
@@ -491,7 +491,7 @@ Public Class frm_MemoriaFical_Total
 
                             End Try
 
-                        Case 5
+                        Case ModeloImpressora.Epson
 
                             ' Reply buffer of 1024 spaces plus CRLF. The same size, 1024, is
                             ' passed as the last argument.
@@ -533,7 +533,7 @@ Public Class frm_MemoriaFical_Total
                             End If
 
 
-                        Case 6
+                        Case ModeloImpressora.ElginX5
 
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
@@ -570,7 +570,7 @@ Public Class frm_MemoriaFical_Total
                                 VlArquivoTXT.Close()
                             End If
 
-                        Case 7
+                        Case ModeloImpressora.Sweda
 
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
@@ -602,7 +602,7 @@ Public Class frm_MemoriaFical_Total
                                 VlArquivoTXT.Close()
                             End If
 
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
                                 VtDados2 = CDate(txt_DtFinal.Text)
@@ -664,7 +664,7 @@ Public Class frm_MemoriaFical_Total
                     ' branch.
                     Select Case Codigo_Modelo_Impressora
 
-                        Case 1
+                        Case ModeloImpressora.Pririro
                             If X_Data.Checked Then
                                 ImpressoraECF.RelatoriosFiscais.ImprimirLeituraMemoriaFiscal(CDate(txt_DtInicial.Text), CDate(txt_DtFinal.Text), True)
 
@@ -672,7 +672,7 @@ Public Class frm_MemoriaFical_Total
                                 ImpressoraECF.RelatoriosFiscais.ImprimirLeituraMemoriaFiscal(CInt(CDbl(txt_DtInicial.Text)), CInt(CDbl(txt_DtFinal.Text)), True)
 
                             End If
-                        Case 3
+                        Case ModeloImpressora.Daruma
 
                             '************************************************************************************************************DARUMA************************************************************************************************************************************************
                             Dim VtDados As String
@@ -700,7 +700,7 @@ Public Class frm_MemoriaFical_Total
                             End If
                             '************************************************************************************************************DARUMA************************************************************************************************************************************************
 
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             Call FiscNet_Limpa_Parametros()
                             If X_Data.Checked Then
                                 DLLG2_AdicionaParam(CInt(iRetorno_FiscNet), "DataInicial", txt_DtInicial.Text, 2)
@@ -716,7 +716,7 @@ Public Class frm_MemoriaFical_Total
                             If Not FiscNet_Verifica_iRetorno_Impressora("Leitura MFD - DLLG2_ExecutaComando: EmiteLeituraMF", True) Then Exit Sub
 
 
-                        Case 5
+                        Case ModeloImpressora.Epson
 
                             If X_Data.Checked Then
                                 VtDados1 = Replace(CDate(txt_DtInicial.Text), "/", "")
@@ -738,7 +738,7 @@ Public Class frm_MemoriaFical_Total
                                 Epson_Verifica_iRetorno_Impressora("EPSON_RelatorioFiscal_Leitura_MF")
                             End If
 
-                        Case 6
+                        Case ModeloImpressora.ElginX5
 
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
@@ -760,7 +760,7 @@ Public Class frm_MemoriaFical_Total
                                 End If
                             End If
 
-                        Case 7
+                        Case ModeloImpressora.Sweda
 
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
@@ -783,7 +783,7 @@ Public Class frm_MemoriaFical_Total
                             End If
 
 
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
                                 VtDados2 = CDate(txt_DtFinal.Text)
@@ -867,7 +867,7 @@ Public Class frm_MemoriaFical_Total
 
                             Select Case Codigo_Modelo_Impressora
 
-                                Case 1, 4, 5, 6, 7, 8, 10
+                                Case ModeloImpressora.Pririro, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                                     ' The rows are ordered by DT_MOVIMENTO, so the first row gives
                                     ' the earliest date and MoveLast gives the latest. Both are
                                     ' formatted dd/MM/yyyy.
@@ -889,7 +889,7 @@ Public Class frm_MemoriaFical_Total
 
                                 ' Model 3 gets the typed reduction numbers unchanged rather than
                                 ' the dates looked up above.
-                                Case 3
+                                Case ModeloImpressora.Daruma
                                     frm_Chamou = "frm_MemoriaFical_Total"
                                     If X_GerarArquivo_Cotepe.Checked = True Then
                                         Arquivo_MFD("MF", False, True, False, False, txt_DtInicial.Text, txt_DtFinal.Text)
@@ -950,7 +950,7 @@ Public Class frm_MemoriaFical_Total
 
                     Select Case Codigo_Modelo_Impressora
 
-                        Case 1
+                        Case ModeloImpressora.Pririro
 
                             If X_Data.Checked Then
 
@@ -964,7 +964,7 @@ Public Class frm_MemoriaFical_Total
 
                             End If
 
-                        Case 3
+                        Case ModeloImpressora.Daruma
 
                             '************************************************************************************************************DARUMA************************************************************************************************************************************************
                             Dim VtChave As String
@@ -1003,7 +1003,7 @@ Public Class frm_MemoriaFical_Total
                             End If
                             '************************************************************************************************************DARUMA************************************************************************************************************************************************
 
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             Call FiscNet_Limpa_Parametros()
                             If X_Data.Checked Then
                                 DLLG2_AdicionaParam(CInt(iRetorno_FiscNet), "DataInicial", txt_DtInicial.Text, 2)
@@ -1069,7 +1069,7 @@ Public Class frm_MemoriaFical_Total
 
                             End Try
 
-                        Case 5
+                        Case ModeloImpressora.Epson
                             Dim VlRetornoEpson As String = Space(1024) & vbCrLf
                             Dim VlSaidaEpson As Integer
 
@@ -1098,7 +1098,7 @@ Public Class frm_MemoriaFical_Total
                                 VlArquivoTXT.Close()
                             End If
 
-                        Case 6
+                        Case ModeloImpressora.ElginX5
 
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
@@ -1131,7 +1131,7 @@ Public Class frm_MemoriaFical_Total
                                 VlArquivoTXT.Close()
                             End If
 
-                        Case 7
+                        Case ModeloImpressora.Sweda
 
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
@@ -1162,7 +1162,7 @@ Public Class frm_MemoriaFical_Total
                                 VlArquivoTXT.Close()
                             End If
 
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
                                 VtDados2 = CDate(txt_DtFinal.Text)
@@ -1219,7 +1219,7 @@ Public Class frm_MemoriaFical_Total
                     ' branch.
                     Select Case Codigo_Modelo_Impressora
 
-                        Case 1
+                        Case ModeloImpressora.Pririro
 
                             If X_Data.Checked Then
                                 ImpressoraECF.RelatoriosFiscais.ImprimirLeituraMemoriaFiscal(CDate(txt_DtInicial.Text), CDate(txt_DtFinal.Text), False)
@@ -1229,7 +1229,7 @@ Public Class frm_MemoriaFical_Total
 
                             End If
 
-                        Case 3
+                        Case ModeloImpressora.Daruma
 
                             '************************************************************************************************************DARUMA************************************************************************************************************************************************
                             Dim VtDados As String
@@ -1257,7 +1257,7 @@ Public Class frm_MemoriaFical_Total
                             End If
                             '************************************************************************************************************DARUMA************************************************************************************************************************************************
 
-                        Case 4, 8
+                        Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                             Call FiscNet_Limpa_Parametros()
                             If X_Data.Checked Then
                                 DLLG2_AdicionaParam(CInt(iRetorno_FiscNet), "DataInicial", txt_DtInicial.Text, 2)
@@ -1273,7 +1273,7 @@ Public Class frm_MemoriaFical_Total
                             If Not FiscNet_Verifica_iRetorno_Impressora("Leitura MFD - DLLG2_ExecutaComando: EmiteLeituraMF", True) Then Exit Sub
 
 
-                        Case 5
+                        Case ModeloImpressora.Epson
 
                             If X_Data.Checked Then
                                 VtDados1 = Replace(CDate(txt_DtInicial.Text), "/", "")
@@ -1295,7 +1295,7 @@ Public Class frm_MemoriaFical_Total
                                 Epson_Verifica_iRetorno_Impressora("EPSON_RelatorioFiscal_Leitura_MF")
                             End If
 
-                        Case 6
+                        Case ModeloImpressora.ElginX5
 
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
@@ -1317,7 +1317,7 @@ Public Class frm_MemoriaFical_Total
                                 End If
                             End If
 
-                        Case 7
+                        Case ModeloImpressora.Sweda
 
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
@@ -1340,7 +1340,7 @@ Public Class frm_MemoriaFical_Total
                             End If
 
 
-                        Case 10
+                        Case ModeloImpressora.PririroUsb
                             If X_Data.Checked Then
                                 VtDados1 = CDate(txt_DtInicial.Text)
                                 VtDados2 = CDate(txt_DtFinal.Text)

@@ -73,7 +73,7 @@ Public Class frm_Pagamento_Avuslo_TEF
                     ' Keeps the two-digit index prefix built at load. For example, "03 - TITULOS"
                     ' gives "03".
                     Ds_Indice_Totalizador_Nao_Fiscal = Mid(cmb_Tipo_Pagamento.Text, 1, 2)
-                Case 3
+                Case ModeloImpressora.Daruma
                     ' Skips the "NN - " prefix (4 characters) and keeps only the totalizer
                     ' description, starting at character 5.
                     Ds_Indice_Totalizador_Nao_Fiscal = Mid(cmb_Tipo_Pagamento.Text, 5, Len(cmb_Tipo_Pagamento.Text))
@@ -98,7 +98,7 @@ Public Class frm_Pagamento_Avuslo_TEF
             Carrega_Configuracoes_Formulario(Me)
 
             Select Case Codigo_Modelo_Impressora
-                Case 1
+                Case ModeloImpressora.Pririro
                     ImpressoraECF = ImpressoraFiscal.Construir()
 
                     Dim totalizadores As Pririro.Fiscal.ECF.Informacoes.TotalizadoresNaoSujeitosICMS
@@ -110,7 +110,7 @@ Public Class frm_Pagamento_Avuslo_TEF
                             cmb_Tipo_Pagamento.Items.Add(Format(CDbl(totalizadores(i).Indice), "00") & " - " & totalizadores(i).Descricao)
                         End If
                     Next
-                Case 3
+                Case ModeloImpressora.Daruma
                     ' The buffer is pre-sized for the native call to fill.
                     Dim RetornoLeitura As String = Space(360)
                     iRetorno = Daruma_ECF_FrameWork.rLerCNF_ECF_Daruma(RetornoLeitura)
@@ -126,7 +126,7 @@ Public Class frm_Pagamento_Avuslo_TEF
                             cmb_Tipo_Pagamento.Items.Add(Format(I + 1, "00") & " - " & VetRetornoLeitura(I).ToString)
                         End If
                     Next
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     Dim RetornoLeitura As String = ""
                     Dim Index As Long = 0
 
@@ -146,7 +146,7 @@ Public Class frm_Pagamento_Avuslo_TEF
                         End If
                         Index += 1
                     Loop
-                Case 5
+                Case ModeloImpressora.Epson
                     Dim RetornoLeituraFormas As String = Space(681)
 
                     iRetorno = EPSON_Obter_Tabela_NaoFiscais(RetornoLeituraFormas)
@@ -175,7 +175,7 @@ Public Class frm_Pagamento_Avuslo_TEF
                             End If
                         End If
                     Next
-                Case 6
+                Case ModeloImpressora.ElginX5
                     Dim RetornoTotalizadores = Space(179)
 
                     iRetorno = Elgin_VerificaTotalizadoresNaoFiscais(RetornoTotalizadores)
@@ -193,7 +193,7 @@ Public Class frm_Pagamento_Avuslo_TEF
                             cmb_Tipo_Pagamento.Items.Add(Format(I + 1, "00") & " - " & retornoSplit(I).ToString)
                         End If
                     Next
-                Case 7
+                Case ModeloImpressora.Sweda
 
                     Dim RetornoTotalizadores = Space(179)
 
@@ -212,7 +212,7 @@ Public Class frm_Pagamento_Avuslo_TEF
                         End If
                     Next
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     Dim RetornoTotalizadores = Space(600)
 
                     iRetorno = Pririro_FI_VerificaTotalizadoresNaoFiscaisMFD(RetornoTotalizadores)

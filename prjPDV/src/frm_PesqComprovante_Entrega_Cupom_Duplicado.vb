@@ -31,7 +31,7 @@ Public Class frm_PesqComprovante_Entrega_Cupom_Duplicado
             cmd = String.Format("SELECT CD_PDV, CD_FILIAL, CD_CLIENTE, DS_ENTIDADE, NR_CPFCNPJ_ENTIDADE, " & _
                   "DS_ENDERECO_ENTIDADE_PDV, CD_VENDEDOR, DS_VENDEDOR, DT_LANCAMENTO, CD_STATUS, " & _
                   "NR_CONTADOR_CUPOM_FISCAL, VL_TOTAL_CUPOM FROM DBO.SEL_PDV WHERE {0} = ", _
-                  IIf(Codigo_Modelo_Impressora = 9, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL")) & _
+                  IIf(Codigo_Modelo_Impressora = ModeloImpressora.Nfce, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL")) & _
                   CStr(Codigo_Pesquisado_Cupom_Duplicado) & " AND CD_STATUS <> 1 " & _
                   "AND NR_SERIE = '" & Replace(Nr_Fabricacao_ECF, "'", "''") & "' ORDER BY " & _
                   "NR_CONTADOR_CUPOM_FISCAL DESC"

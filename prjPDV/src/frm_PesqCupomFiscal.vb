@@ -37,9 +37,9 @@ Public Class frm_PesqCupomFiscal
             ' and 10 use NR_CONTADOR_CUPOM_FISCAL, models 9 and 11 use NR_CUPOM_FISCAL. Any other
             ' model code appends a condition that is always true.
             Select Case Codigo_Modelo_Impressora
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     SWHERE.AppendLine("(NR_CONTADOR_CUPOM_FISCAL > 0)")
-                Case 9, 11
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe
                     SWHERE.AppendLine("(NR_CUPOM_FISCAL > 0)")
                 Case Else
                     SWHERE.AppendLine("(1 = 1)")
@@ -50,11 +50,11 @@ Public Class frm_PesqCupomFiscal
                 Select Case cmb_Campos.SelectedIndex
                     Case 0
                         Select Case Codigo_Modelo_Impressora
-                            Case 1, 3, 4, 5, 6, 7, 8, 10
+                            Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                                 ' Val reads leading digits, so "00457" gives 457 and "12A" gives
                                 ' 12.
                                 SWHERE.AppendLine($" AND (NR_CONTADOR_CUPOM_FISCAL = {CLng(Val(txt_Texto.Text))})")
-                            Case 9, 11
+                            Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe
                                 SWHERE.AppendLine($" AND (NR_CUPOM_FISCAL = {CLng(Val(txt_Texto.Text))})")
                         End Select
                     Case 1
@@ -84,7 +84,7 @@ Public Class frm_PesqCupomFiscal
                 SWHERE.AppendLine(Monta_Filtro_Like(vWhere, txt_Texto))
             End If
             SSQL.AppendLine("SELECT CD_PDV, CD_FILIAL, CD_CLIENTE, DS_ENTIDADE, NR_CPFCNPJ_ENTIDADE, DS_ENDERECO_ENTIDADE_PDV, CD_VENDEDOR, DS_VENDEDOR, DT_LANCAMENTO, CD_STATUS,")
-            SSQL.AppendLine($"{IIf(Codigo_Modelo_Impressora = 9 OrElse Codigo_Modelo_Impressora = 11, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL")} AS NR_CUPOM, VL_TOTAL_CUPOM ")
+            SSQL.AppendLine($"{IIf(Codigo_Modelo_Impressora = ModeloImpressora.Nfce OrElse Codigo_Modelo_Impressora = ModeloImpressora.SatCfe, "NR_CUPOM_FISCAL", "NR_CONTADOR_CUPOM_FISCAL")} AS NR_CUPOM, VL_TOTAL_CUPOM ")
             SSQL.AppendLine("  FROM SEL_PDV")
             ' Rows with CD_STATUS 1 are always excluded, and only receipts whose NR_SERIE equals
             ' this device's Nr_Fabricacao are listed.
@@ -127,7 +127,7 @@ Public Class frm_PesqCupomFiscal
             Dim DSt_Itens As New DataSet
             Dim Bst_Itens As New BindingSource
             Select Case Codigo_Modelo_Impressora
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     ' With no receipt rows the filter asks for number 0, which the main search
                     ' never lists since it requires a number above 0.
                     If dgv_Pesquisa.RowCount <= 0 Then
@@ -135,7 +135,7 @@ Public Class frm_PesqCupomFiscal
                     Else
                         vCUpom = "(NR_CONTADOR_CUPOM_FISCAL = " & dgv_Pesquisa.CurrentRow.Cells("NR_CUPOM").Value & ")"
                     End If
-                Case 9, 11
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe
                     If dgv_Pesquisa.RowCount <= 0 Then
                         vCUpom = "(NR_CUPOM_FISCAL = 0)"
                     Else
@@ -196,9 +196,9 @@ Public Class frm_PesqCupomFiscal
                         Codigo_Pesquisado = dgv_Pesquisa.CurrentRow.Cells(8).Value
                     Case "frm_Troca_Mercadoria"
                         Select Case Codigo_Modelo_Impressora
-                            Case 1, 3, 4, 5, 6, 7, 8, 10
+                            Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                                 Codigo_Pesquisado = dgv_Pesquisa.CurrentRow.Cells(5).Value
-                            Case 9, 11
+                            Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe
                                 Codigo_Pesquisado = dgv_Pesquisa.CurrentRow.Cells(8).Value
                         End Select
                 End Select

@@ -41,7 +41,7 @@ Public Class frm_Programa_Aliquotas_ICMS
             End If
 
             Select Case Codigo_Modelo_Impressora
-                Case 1 '----------------------------------------------------------------------------------------------
+                Case ModeloImpressora.Pririro '----------------------------------------------------------------------------------------------
 
                     If X_ICMS.Checked = True Then
                         ' Formats to two integer and two decimal digits, then drops the comma,
@@ -57,7 +57,7 @@ Public Class frm_Programa_Aliquotas_ICMS
                         If Not iRetorno = 1 Then Pririro_Verifica_iRetorno_Impressora("Programa Aliquota ISSQN - Pririro_FI_ProgramaAliquota", False)
                     End If
 
-                Case 3 '----------------------------------------------------------------------------------------------
+                Case ModeloImpressora.Daruma '----------------------------------------------------------------------------------------------
 
                     If X_ICMS.Checked = True Then
                         Dim NomeAliquota As String = "ALIQUOTA"
@@ -74,7 +74,7 @@ Public Class frm_Programa_Aliquotas_ICMS
                     ' returns False, the method exits before the success message.
                     If Not iRetorno = 1 Then If Not iRetorno = 1 Then If DarumaFramework_Mostrar_Retorno_ECF(iRetorno) = False Then Exit Sub
 
-                Case 4, 8 '-------------------------------------------------------------------------------------------
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet '-------------------------------------------------------------------------------------------
 
                     Dim Nome_do_Parametro As String
                     Dim Valor_do_Parametro As String
@@ -112,7 +112,7 @@ Public Class frm_Programa_Aliquotas_ICMS
                         Exit Sub
                     End If
 
-                Case 5 '----------------------------------------------------------------------------------------------
+                Case ModeloImpressora.Epson '----------------------------------------------------------------------------------------------
 
                     If X_ICMS.Checked = True Then
                         Dim Valor_Aliquota As String
@@ -135,7 +135,7 @@ Public Class frm_Programa_Aliquotas_ICMS
                         GoTo Fim
                     End If
 
-                Case 6 '----------------------------------------------------------------------------------------------
+                Case ModeloImpressora.ElginX5 '----------------------------------------------------------------------------------------------
 
                     If X_ICMS.Checked = True Then
                         Dim Aliquota As String = Replace(Format(CDbl(txt_PrAliquota.Text), "##00.00"), ",", "")
@@ -147,7 +147,7 @@ Public Class frm_Programa_Aliquotas_ICMS
                     End If
                     If Not iRetorno = 1 Then If Not Elgin_Verifica_iRetorno_Impressora("Alíquota ICMS - Elgin_ProgramaAliquota") Then Exit Sub
 
-                Case 7 '----------------------------------------------------------------------------------------------
+                Case ModeloImpressora.Sweda '----------------------------------------------------------------------------------------------
 
                     If X_ICMS.Checked = True Then
                         Dim Aliquota As String = Replace(Format(CDbl(txt_PrAliquota.Text), "##00.00"), ",", "")
@@ -159,7 +159,7 @@ Public Class frm_Programa_Aliquotas_ICMS
                     End If
                     If Not iRetorno = 1 Then If Not Sweda_Verifica_iRetorno_Impressora("Alíquota ICMS - ECF_ProgramaAliquota") Then Exit Sub
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
                     If X_ICMS.Checked = True Then
                         Dim Aliquota As String = Replace(Format(CDbl(txt_PrAliquota.Text), "##00.00"), ",", "")
                         iRetorno = Pririro_FI_ProgramaAliquota(Aliquota, 0)
@@ -197,7 +197,7 @@ Fim:
         ' For model 3, keys pass through unchanged. For every other model, each key goes through
         ' NumerosD along with the current text, and Enter moves focus to the next control.
         Select Case Codigo_Modelo_Impressora
-            Case 3
+            Case ModeloImpressora.Daruma
 
             Case Else
 

@@ -21,7 +21,7 @@ Public Class frm_Programa_Forma_Pagamento
             ' message below.
             Select Case Codigo_Modelo_Impressora
 
-                Case 1
+                Case ModeloImpressora.Pririro
 
                     If X_Tef.Checked Then
 
@@ -39,7 +39,7 @@ Public Class frm_Programa_Forma_Pagamento
                         Exit Sub
                     End If
 
-                Case 3
+                Case ModeloImpressora.Daruma
                     iRetorno = confCadastrarPadrao_ECF_Daruma("FPGTO", txt_Forma_Pagamento.Text)
 
                     ' Here a return of 1 means success, and the check runs only for other values.
@@ -53,7 +53,7 @@ Public Class frm_Programa_Forma_Pagamento
                         End If
                     End If
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
 
                     ' The parameters must be cleared and added before DefineMeioPagamento is
                     ' executed, because ExecutaComando is the step that sends the command.
@@ -76,7 +76,7 @@ Public Class frm_Programa_Forma_Pagamento
                         Exit Sub
                     End If
 
-                Case 5
+                Case ModeloImpressora.Epson
                     If X_Tef.Checked Then
                         ' Only this branch cuts the description to 15 characters, so a
                         ' 20-character name is sent as its first 15; other branches send the full
@@ -95,7 +95,7 @@ Public Class frm_Programa_Forma_Pagamento
                         End If
                     End If
 
-                Case 6
+                Case ModeloImpressora.ElginX5
                     If X_Tef.Checked Then
                         iRetorno = Elgin_ProgramaFormaPagamentoMFD(txt_Forma_Pagamento.Text, "1")    '======> Permitir TEF - Sim
                     Else
@@ -108,7 +108,7 @@ Public Class frm_Programa_Forma_Pagamento
                         Exit Sub
                     End If
 
-                Case 7
+                Case ModeloImpressora.Sweda
                     iRetorno = ECF_ProgramaFormasPagamento(txt_Forma_Pagamento.Text)
 
                     If Not Sweda_Verifica_iRetorno_Impressora("Programa Forma De Pagamento - ECF_ProgramaFormasPagamento") Then
@@ -118,7 +118,7 @@ Public Class frm_Programa_Forma_Pagamento
                         Exit Sub
                     End If
 
-                Case 10
+                Case ModeloImpressora.PririroUsb
 
                     ' The Load handler enables X_Tef for code 10, so this branch sends "1" when the
                     ' box is checked and "0" otherwise.
@@ -221,7 +221,7 @@ Public Class frm_Programa_Forma_Pagamento
 
             ' These are the codes whose Confirm branch reads X_Tef. Codes 3 and 7 never send a
             ' card-payment permission.
-            Case 1, 4, 5, 6, 8, 10
+            Case ModeloImpressora.Pririro, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
 
                 Me.X_Tef.Enabled = True
 

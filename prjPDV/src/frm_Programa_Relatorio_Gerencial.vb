@@ -20,7 +20,7 @@ Public Class frm_Programa_Relatorio_Gerencial
             ' Each printer brand has its own driver call. The name is capped at 15 characters by
             ' the text box, and the untrimmed text is what gets sent.
             Select Case Codigo_Modelo_Impressora
-                Case 1 'PRIRIRO
+                Case ModeloImpressora.Pririro 'PRIRIRO
                     iRetorno = Pririro_FI_NomeiaRelatorioGerencialMFD(txt_Numero_Relatorio.Text, txt_Nome_Relatorio.Text)
                     ' Any return other than 1 counts as failure. Exit Sub keeps the success
                     ' message from showing.
@@ -29,7 +29,7 @@ Public Class frm_Programa_Relatorio_Gerencial
                         Exit Sub
                     End If
 
-                Case 3 'DARUMA
+                Case ModeloImpressora.Daruma 'DARUMA
 
                     ' Daruma registers only the name, under the "RG" key; the number field is not
                     ' sent.
@@ -38,7 +38,7 @@ Public Class frm_Programa_Relatorio_Gerencial
                         Call DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                     End If
 
-                Case 4, 8 'URANO
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet 'URANO
                     ' Parameters are cleared first so values left from an earlier command are not
                     ' sent with DefineGerencial.
                     FiscNet_Limpa_Parametros()
@@ -48,25 +48,25 @@ Public Class frm_Programa_Relatorio_Gerencial
                     DLLG2_ExecutaComando(iRetorno_FiscNet, "DefineGerencial")
 
 
-                Case 5 'EPSON
+                Case ModeloImpressora.Epson 'EPSON
                     ' Epson takes only the name.
                     iRetorno = EPSON_Config_Relatorio_Gerencial(txt_Nome_Relatorio.Text)
 
-                Case 6 'ELGIN
+                Case ModeloImpressora.ElginX5 'ELGIN
                     iRetorno = Elgin_NomeiaRelatorioGerencialMFD(txt_Numero_Relatorio.Text, txt_Nome_Relatorio.Text)
                     If iRetorno <> 1 Then
                         Call Elgin_Verifica_iRetorno_Impressora("Programa Relatório Gerencial - Elgin_NomeiaRelatorioGerencialMFD")
                         Exit Sub
                     End If
 
-                Case 7
+                Case ModeloImpressora.Sweda
                     iRetorno = ECF_ProgramaRelatoriosGerenciais(txt_Nome_Relatorio.Text)
                     If iRetorno <> 1 Then
                         Call Sweda_Verifica_iRetorno_Impressora("Programa Relatório Gerencial - ECF_ProgramaRelatoriosGerenciais")
                         Exit Sub
                     End If
 
-                Case 10 'VOX
+                Case ModeloImpressora.PririroUsb 'VOX
                     ' VOX uses the Pririro call and the Pririro error check.
                     iRetorno = Pririro_FI_NomeiaRelatorioGerencialMFD(txt_Numero_Relatorio.Text, txt_Nome_Relatorio.Text)
 

@@ -28,7 +28,7 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                 ' Success codes differ by brand: Daruma, Elgin, Sweda and Pririro FS return 1,
                 ' and Epson returns 0. This branch checks no return code, so only a
                 ' PririroException reaches the Catch below.
-                Case 1 ' Pririro MP4200 TH FI Termica
+                Case ModeloImpressora.Pririro ' Pririro MP4200 TH FI Termica
                     If ImpressoraECF Is Nothing Then
                         Try
                             ImpressoraECF = Pririro.Fiscal.ECF.ImpressoraFiscal.Construir()
@@ -39,7 +39,7 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                     End If
                     ImpressoraECF.Inicializacao.ProgramarTotalizadorNaoFiscal(CShort(txt_NrTotalizador.Text), txt_Totalizador.Text)
 
-                Case 3  ' Daruma
+                Case ModeloImpressora.Daruma  ' Daruma
                     ' Daruma is given only the name; the typed number is not sent.
                     Variaveis.iRetorno = Daruma_ECF_FrameWork.confCadastrarPadrao_ECF_Daruma("TNF", txt_Totalizador.Text)
                     Select Case Variaveis.iRetorno
@@ -49,7 +49,7 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                             Exit Sub
                     End Select
 
-                Case 4, 8
+                Case ModeloImpressora.Urano, ModeloImpressora.ElginFitPadraoFiscnet
                     ' Clears earlier parameters so that only the ones added below go with
                     ' DefineNaoFiscal.
                     Urano_ECF.FiscNet_Limpa_Parametros()
@@ -64,7 +64,7 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                     Urano_ECF.DLLG2_ExecutaComando(Variaveis.iRetorno_FiscNet, "DefineNaoFiscal")
                     If Urano_ECF.FiscNet_Verifica_iRetorno_Impressora("Totalizador Não Fiscal - DLLG2_ExecutaComando: DefineNaoFiscal", True) = False Then Exit Sub
 
-                Case 5 ' EPSON
+                Case ModeloImpressora.Epson ' EPSON
 
                     ' Epson takes the name first and the number second, while Elgin and Sweda take
                     ' the number first.
@@ -76,7 +76,7 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                             Exit Sub
                     End Select
 
-                Case 6 ' Elgin
+                Case ModeloImpressora.ElginX5 ' Elgin
 
                     Variaveis.iRetorno = Elgin_ECF.Elgin_NomeiaTotalizadorNaoSujeitoIcms(txt_NrTotalizador.Text, txt_Totalizador.Text)
                     Select Case Variaveis.iRetorno
@@ -87,7 +87,7 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                     End Select
 
 
-                Case 7 ' Sweda
+                Case ModeloImpressora.Sweda ' Sweda
                     Variaveis.iRetorno = ECF_ECF.ECF_NomeiaTotalizadorNaoSujeitoIcms(txt_NrTotalizador.Text, txt_Totalizador.Text)
                     Select Case Variaveis.iRetorno
                         Case 1
@@ -96,7 +96,7 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                             Exit Sub
                     End Select
 
-                Case 10 ' Pririro FS - 600
+                Case ModeloImpressora.PririroUsb ' Pririro FS - 600
                     Variaveis.iRetorno = Pririro_ECF.Pririro_FI_NomeiaTotalizadorNaoSujeitoIcms(CInt(txt_NrTotalizador.Text), txt_Totalizador.Text)
                     Select Case Variaveis.iRetorno
                         Case 1

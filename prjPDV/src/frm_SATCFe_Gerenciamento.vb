@@ -168,7 +168,7 @@ Public Class frm_SATCFe_Gerenciamento
 
             ' Printer model 12 filters by printer, company and branch. Every other model filters
             ' by species SAT instead.
-            If Codigo_Modelo_Impressora = 12 Then
+            If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 X_Filtro = $"(CD_IMPRESSORA = {Nr_Codigo_Impressora_PDV}) AND (NR_CUPOM_FISCAL > 0) AND (CD_EMPRESA = {Codigo_Empresa}) AND (CD_FILIAL = {Codigo_Filial})"
             Else
                 X_Filtro = "(DS_ESPECIE_NF = 'SAT') AND (CD_PDV > 0) AND (NR_CUPOM_FISCAL > 0)"
@@ -249,7 +249,7 @@ Public Class frm_SATCFe_Gerenciamento
             ' This runs after the status radio handlers have set X_CONSULTA, so it has the last
             ' word. For printer models 11 and 12 the consult column stays hidden under every
             ' status filter.
-            If Codigo_Modelo_Impressora <> 12 AndAlso Codigo_Modelo_Impressora <> 11 Then
+            If Codigo_Modelo_Impressora <> ModeloImpressora.MfeCfe AndAlso Codigo_Modelo_Impressora <> ModeloImpressora.SatCfe Then
                 X_CONSULTA.Visible = True
             Else
                 X_CONSULTA.Visible = False
@@ -719,7 +719,7 @@ Public Class frm_SATCFe_Gerenciamento
                 ' Printer model 12 always goes to the cancel form. Other models go there only when
                 ' the receipt has a key. A receipt without a key was never transmitted, so it is
                 ' cancelled only in the local data.
-                If Codigo_Modelo_Impressora = 12 Then
+                If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                     Funcoes.retornarValorConsulta(Of DateTime)($"SELECT HR_LANCAMENTO FROM TBL_PDV WHERE CD_PDV = {dgv_Pesquisa.Rows(e.RowIndex).Cells("CD_PDV").Value}", DateTime.Now, False)
 
                     frm_Nome = Me.Name & "_Cancelar"

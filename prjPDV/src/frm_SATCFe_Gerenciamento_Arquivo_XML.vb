@@ -62,7 +62,7 @@ Public Class frm_SATCFe_Gerenciamento_Arquivo_XML
             ' The same model test picks the "MFE" folder in Gerar_Arquivos and
             ' btn_Abrir_Diretorio. In this branch there is no DS_ESPECIE_NF restriction and only
             ' status 6000 is accepted. The other branch also accepts 7000.
-            If Codigo_Modelo_Impressora = 12 Then
+            If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 _strFiltro = "(CD_PDV > 0) AND (NR_CUPOM_FISCAL > 0) AND (CD_STATUS_NFE_RETORNO = 6000)"
             Else
                 _strFiltro = "(DS_ESPECIE_NF = 'SAT') AND (CD_PDV > 0) AND (NR_CUPOM_FISCAL > 0) AND (CD_STATUS_NFE_RETORNO = 6000 OR CD_STATUS_NFE_RETORNO = 7000)"
@@ -204,7 +204,7 @@ Public Class frm_SATCFe_Gerenciamento_Arquivo_XML
             ' An empty grid, such as before any search, ends the export silently.
             If Me.dgv_Pesquisa.RowCount <= 0 Then Exit Sub
             Dim _Pasta As String = ""
-            If Codigo_Modelo_Impressora = 12 Then
+            If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 _Pasta = "MFE"
             Else
                 _Pasta = "SAT"
@@ -418,7 +418,7 @@ Public Class frm_SATCFe_Gerenciamento_Arquivo_XML
             ' Dicas_BarraMenu and overrides the designer images.
             Get_Permissao_Usuario(TbPermissoes, Me) : Dicas_BarraMenu(Me, nav_Bar) : Carrega_Imagens()
             Carrega_Configuracoes_Formulario(Me) : Cria_TxtFoco(Me)
-            If Codigo_Modelo_Impressora = 12 Then
+            If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                 Me.txt_Diretorio.Text = My.Application.Info.DirectoryPath & "\MFE\Distribuicao"
             Else
                 Me.txt_Diretorio.Text = My.Application.Info.DirectoryPath & "\SAT\Distribuicao"
@@ -648,7 +648,7 @@ Public Class frm_SATCFe_Gerenciamento_Arquivo_XML
             Else
                 ' Cancelling the dialog resets the field to the model's default folder under the
                 ' application directory instead of keeping what was typed.
-                If Codigo_Modelo_Impressora = 12 Then
+                If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then
                     Me.txt_Diretorio.Text = My.Application.Info.DirectoryPath & "\MFE\Distribuicao"
                 Else
                     Me.txt_Diretorio.Text = My.Application.Info.DirectoryPath & "\SAT\Distribuicao"

@@ -93,7 +93,7 @@ Public Class frm_SATCFe_Transmitir
                 For Each codCupom As Integer In listaCupom
                     ' Model 12 skips the database, key and file steps here. gerarXmlEnvioMFe
                     ' receives the cupom and the print model text.
-                    If Codigo_Modelo_Impressora = 12 Then  'IMPRESSORA MFe
+                    If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then  'IMPRESSORA MFe
                         gerarXmlEnvioMFe(codCupom, cmb_Modelo_Impressao.Text)
 
                         Me.Close()
@@ -228,7 +228,7 @@ Public Class frm_SATCFe_Transmitir
                 Next
 
             Else
-                If Codigo_Modelo_Impressora = 12 Then  'IMPRESSORA MFe
+                If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then  'IMPRESSORA MFe
                     gerarXmlEnvioMFe(Cod_Lancamento, cmb_Modelo_Impressao.Text)
 
                     Me.Close()
@@ -450,7 +450,7 @@ Public Class frm_SATCFe_Transmitir
     End Sub
 
     Private Sub Cancelar_SATCFe()
-        If Codigo_Modelo_Impressora = 12 Then  'IMPRESSORA MFe
+        If Codigo_Modelo_Impressora = ModeloImpressora.MfeCfe Then  'IMPRESSORA MFe
             gerarXmlCancelamentoMFe(Cod_Lancamento, cmb_Modelo_Impressao.Text)
 
             Me.Close()

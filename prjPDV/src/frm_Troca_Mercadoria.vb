@@ -97,11 +97,11 @@ Public Class frm_Troca_Mercadoria
             ' Models 9 and 11 match the code on CD_PDV; every other listed model matches it on the
             ' fiscal receipt counter. Both filter by this register's serial number.
             Select Case Codigo_Modelo_Impressora
-                Case 1, 3, 4, 5, 6, 7, 8, 10
+                Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                     SQL_Pesq = "SELECT CD_PDV, NR_CONTADOR_CUPOM_FISCAL FROM DBO.SEL_PDV WHERE " & _
                                "(NR_CONTADOR_CUPOM_FISCAL = " & Codigo_Pesquisado & ") " & _
                                "AND (NR_SERIE = '" & Replace(Nr_Fabricacao, "'", "''") & "')"
-                Case 9, 11
+                Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe
                     SQL_Pesq = "SELECT CD_PDV, NR_CONTADOR_CUPOM_FISCAL FROM DBO.SEL_PDV WHERE " & _
                                "(CD_PDV = " & Codigo_Pesquisado & ") " & _
                                "AND (NR_SERIE = '" & Replace(Nr_Fabricacao, "'", "''") & "')"
@@ -127,10 +127,10 @@ Public Class frm_Troca_Mercadoria
             SQL_Pesq = String.Empty
             If Rst.RecordCount > 0 Then
                 Select Case Codigo_Modelo_Impressora
-                    Case 1, 3, 4, 5, 6, 7, 8, 10
+                    Case ModeloImpressora.Pririro, ModeloImpressora.Daruma, ModeloImpressora.Urano, ModeloImpressora.Epson, ModeloImpressora.ElginX5, ModeloImpressora.Sweda, ModeloImpressora.ElginFitPadraoFiscnet, ModeloImpressora.PririroUsb
                         If IsNumeric(Rst.Fields("NR_CONTADOR_CUPOM_FISCAL").Value) = True Then _
                             ed_Lancamento.Text = Rst.Fields("NR_CONTADOR_CUPOM_FISCAL").Value
-                    Case 9, 11
+                    Case ModeloImpressora.Nfce, ModeloImpressora.SatCfe
                         If IsNumeric(Rst.Fields("CD_PDV").Value) Then _
                              ed_Lancamento.Text = Rst.Fields("CD_PDV").Value
                 End Select
