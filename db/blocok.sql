@@ -1,4 +1,4 @@
--- SPED Fiscal block K (004's GeracaoBlocoK and 005's BlocoK) and the 0190/0200/0210 lines of its
+-- SPED Fiscal block K (jalneMex's GeracaoBlocoK and Mivorio's BlocoK) and the 0190/0200/0210 lines of its
 -- items (GeracaoBloco0). What the branch makes is the production orders (TBL_ORDEM_PRODUCAO, made
 -- from a quote or a service order), as frm_Integracao_Mivorio_Tributario's "Produção e Estoque"
 -- options also send it to the tax system: an order is dated on its entry (DT_ENTRADA, as the kardex

@@ -1,5 +1,5 @@
--- The agrochemical transmissions to CIDASC/SIGA: 004's FrmTransmitirMovimentacoesAgrotoxicos
--- and FrmTransmitirReceituarios, through 005's Cidasc and IntegracaoSigaServico.
+-- The agrochemical transmissions to CIDASC/SIGA: jalneMex's FrmTransmitirMovimentacoesAgrotoxicos
+-- and FrmTransmitirReceituarios, through Mivorio's Cidasc and IntegracaoSigaServico.
 -- The pesticide registrations, the agronomic prescriptions, their technicians' CREA and the
 -- producers have no table in this schema, so the two sources are plain tables under the views'
 -- names, filled with the records to send. Each holds the columns the screens show and the

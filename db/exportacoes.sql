@@ -1,4 +1,4 @@
--- exportacoes: what 004's exports and imports read that the schema and seed lack.
+-- exportacoes: what jalneMex's exports and imports read that the schema and seed lack.
 -- Loaded after schema.sql, seed.sql and the earlier area files.
 
 -- A date compared with a date's text (DT_ENTRADA BETWEEN CONVERT(VARCHAR, '2025-10-01', 102) AND ...),
@@ -524,7 +524,7 @@ CREATE TABLE TMP_COMPRAS_ORDEM_COMPRA (
   VL_UNITARIO numeric(18,4), VL_TOTAL numeric(18,4), VL_FRETE numeric(18,4)
 );
 
--- frm_Exportar_Inventario type 14 (requisição por cliente): the requisitions (002's service order
+-- frm_Exportar_Inventario type 14 (requisição por cliente): the requisitions (prjPDV's service order
 -- looks for its own among them, and the accounting of origin 51 reads their items and services),
 -- each item and service with its requisition's customer, seller and dates; the run's rows per
 -- user, read with the customer's name and the requisition's status (TBL_STATUS_GLOBAL).
@@ -1139,7 +1139,7 @@ CREATE VIEW SEL_EXPORTAR_MIVORIO_REQUISICAO_CENTRO_CUSTOS AS
 SELECT b.*, NULL::bigint AS CD_CONTA_CTB FROM TBL_CUSTOS_DESDOBRADOS b WHERE b.CD_ORIGEM = 51;
 
 -- The purchase notes with their supplier's name and the login of the user who entered them (the
--- tax-system integration's "Entradas - Compras" lists them, 002's cost split reads them).
+-- tax-system integration's "Entradas - Compras" lists them, prjPDV's cost split reads them).
 CREATE VIEW SEL_COMPRAS_NOTAFISCAL_ENTRADA AS
 SELECT n.*, e.DS_ENTIDADE AS DS_FORNECEDOR, u.DS_LOGIN
 FROM TBL_COMPRAS_NOTAFISCAL_ENTRADA n

@@ -1,11 +1,11 @@
--- 004's screens opened by the host: the NF-e views of the billing notes
+-- jalneMex's screens opened by the host: the NF-e views of the billing notes
 -- (TBL_NOTAS_FATURAMENTO, by CD_LANCAMENTO) that frm_Exportar_Nota_Paulista writes its file from
 -- (record 20 the note, 30 its products, 40 its totals, 50 its transport, the instalments in its
 -- observation), under the NF-e's own field names; the other notes' are in db/nota_paulista.sql.
--- 002 reads the billing note's company from the header view too.
+-- prjPDV reads the billing note's company from the header view too.
 
 -- The header: the series printed on the DANFE, number, issue date, exit date and time and the NF-e type
--- (tpNF 1: a billing note is a sale, an exit, as 002 writes it in its XML; NR_TIPO_NFE is its emission type).
+-- (tpNF 1: a billing note is a sale, an exit, as prjPDV writes it in its XML; NR_TIPO_NFE is its emission type).
 CREATE VIEW SEL_NFE_FATURAMENTO_CABECALHO AS
 SELECT b.*, s.NR_SERIE_DANFE AS serie, b.NR_DOCUMENTO AS nNF, b.DT_EMISSAO AS dEmi, b.DT_SAIDA::date + COALESCE(b.HR_SAIDA::time, '00:00') AS dSaiEnt,
   1 AS tpNF

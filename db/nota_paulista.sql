@@ -1,4 +1,4 @@
--- The Nota Fiscal Paulista export of other notes (004 frm_Exportar_Nota_Paulista): the
+-- The Nota Fiscal Paulista export of other notes (jalneMex frm_Exportar_Nota_Paulista): the
 -- note's header, issuer, recipient, products, totals, transport and installments under the NF-e
 -- field names the export reads, computed from TBL_NOTAS_EMITIDAS, its items and installments, the
 -- branch's and the entities' registers. tpNF: 0 for an incoming document type (operation 1), else 1.

@@ -98,7 +98,7 @@ CREATE OPERATOR = (LEFTARG = boolean, RIGHTARG = integer, FUNCTION = bit_eq, NEG
 CREATE OPERATOR <> (LEFTARG = boolean, RIGHTARG = integer, FUNCTION = bit_ne, NEGATOR = =);
 
 -- ---------------------------------------------------------------------------------------------
--- Tables: the login, the settings it loads, the PDV sale path, 004's Sintegra and SPED Fiscal
+-- Tables: the login, the settings it loads, the PDV sale path, jalneMex's Sintegra and SPED Fiscal
 -- exports and the Mivorio repositories (columns as their SQL names them).
 -- ---------------------------------------------------------------------------------------------
 CREATE TABLE TBL_ANALISE_CREDITO (
@@ -162,7 +162,7 @@ CREATE TABLE TBL_CME (
   CD_OPERACAO_FISCAL_BENEFICIO integer,
   CD_SITTRIBUTARIA_COFINS_ENTRADA integer,
   CD_SITTRIBUTARIA_COFINS_SAIDA integer,
-  -- The IPI CST of entries and of exits (the nature screen's fields, as 002's search
+  -- The IPI CST of entries and of exits (the nature screen's fields, as prjPDV's search
   -- frm_CME_SitTributaria_IPI_Entrada_IPI/_Saida_IPI names them).
   CD_SITTRIBUTARIA_IPI_ENTRADA integer,
   CD_SITTRIBUTARIA_IPI_SAIDA integer,
@@ -575,7 +575,7 @@ CREATE TABLE TBL_EMPRESAS (
   NR_DIAS_LIBERAR_VENDAS integer,
   NR_PADRAO_LEI_TRANSPARENCIA integer,
   NR_PREFIXO_EAN varchar,
-  -- The line of business (005's Empresa.RamoAtividade; 5, fuel retail, makes the I-SIMP invoice
+  -- The line of business (Mivorio's Empresa.RamoAtividade; 5, fuel retail, makes the I-SIMP invoice
   -- lines carry the product's dosage).
   NR_RAMO_ATIVIDADE integer,
   NR_REGIME_TRIBUTACAO integer,
@@ -609,7 +609,7 @@ CREATE TABLE TBL_EMPRESAS_FILIAIS (
   CD_HISTORICO_ADIANTAMENTO_FORNECEDOR integer,
   CD_HISTORICO_DEVOLUCAO integer,
   CD_HISTORICO_RECEITAS integer,
-  -- SIGA files of frm_Exportar_Outros (005's Servico.Siga and Servico.EmpresaFilial): the branch's
+  -- SIGA files of frm_Exportar_Outros (Mivorio's Servico.Siga and Servico.EmpresaFilial): the branch's
   -- technical manager (an entity) and SEAPA registration (NR_SEAPA, as frm_Exportar_Outros.Siga_e_ClaCereais names it).
   CD_RESPONSAVEL_TECNICO integer,
   CD_TABELA_PRECO integer,
@@ -3469,7 +3469,7 @@ CREATE TABLE TBL_PEDIDOS_ITENS (
   DT_ATUALIZACAO timestamp,
   DT_CADASTRO timestamp,
   NR_PESO_BRUTO numeric(18,4),
-  -- The item's weight (004 frm_Importar_Dados, order import).
+  -- The item's weight (jalneMex frm_Importar_Dados, order import).
   NR_PESO_LIQUIDO numeric(18,4),
   NR_QUANTIDADE numeric(18,4),
   PR_DESCONTO numeric(18,4),
@@ -5512,7 +5512,7 @@ CREATE VIEW SEL_NOTAS_EMITIDAS_ITENS AS SELECT b.*,
   (SELECT l.DS_ALMOXARIFADO FROM TBL_MATERIAIS_ALMOXARIFADO l WHERE l.CD_ALMOXARIFADO = b.CD_ALMOXARIFADO) AS DS_ALMOXARIFADO,
   NULL::varchar AS DS_OBRA
 FROM TBL_NOTAS_EMITIDAS_ITENS b;
--- The works table 004 ExportacaoNfseRioDeJaneiro (RPS of Rio de Janeiro) reads, with the name the
+-- The works table jalneMex ExportacaoNfseRioDeJaneiro (RPS of Rio de Janeiro) reads, with the name the
 -- documents' works-site search and boxes show; the carriers' vehicles, the service orders' attendance
 -- types and the products' models (their searches and boxes in the document windows, db/pesquisas.sql):
 -- here, ahead of the document views that name them, as the freight and quote types are.
@@ -7118,7 +7118,7 @@ BEGIN
 END $$;
 
 -- ---------------------------------------------------------------------------------------------
--- 004's Sintegra export (frm_Exportar_Sintegra.Gera_Arquivo_Sintegra).
+-- jalneMex's Sintegra export (frm_Exportar_Sintegra.Gera_Arquivo_Sintegra).
 -- ---------------------------------------------------------------------------------------------
 -- LIMPAR_CNPJ_ALFANUMERICO(text): a CNPJ/CPF with its punctuation dropped (letters and digits
 -- stay, as the alphanumeric CNPJ has letters).
@@ -7446,7 +7446,7 @@ LEFT JOIN TBL_ENTIDADES e ON e.CD_ENTIDADE = n.CD_CLIENTE
 LEFT JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = e.CD_CIDADE;
 
 -- ---------------------------------------------------------------------------------------------
--- SPED Fiscal views of the tax-bookkeeping integration (004's Mivorio_Tributario, 005's
+-- SPED Fiscal views of the tax-bookkeeping integration (jalneMex's Mivorio_Tributario, Mivorio's
 -- ViewExportaSpedFiscalC113/C110/OutrasNotas0450). 0450 and C110: the messages of an invoice,
 -- the standard messages of its items' CMEs (and a sale invoice's own message); C113: the
 -- documents an other-invoice refers to (the imported sale or purchase invoice, or the purchase
@@ -7517,7 +7517,7 @@ JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_EMPRESA = n.CD_EMPRESA AND f.CD_FILIAL = n.C
 JOIN TBL_COMPRAS_NOTAFISCAL_ENTRADA c ON c.CD_ENTRADA = n.CD_LANCAMENTO_DEVOLUCAO;
 
 -- ---------------------------------------------------------------------------------------------
--- Search forms of 004 (frm_PesqCME, frm_PesqMateriais_SubGrupo).
+-- Search forms of jalneMex (frm_PesqCME, frm_PesqMateriais_SubGrupo).
 -- ---------------------------------------------------------------------------------------------
 CREATE VIEW SEL_CME AS SELECT * FROM TBL_CME;
 CREATE VIEW SEL_MATERIAIS_SUBGRUPO AS
@@ -7575,7 +7575,7 @@ CREATE TABLE TBL_ORDEM_PRODUCAO_CONSUMO (
   VL_CUSTO_TOTAL_QUANTIDADE_APONTADA numeric(18,4),
   VL_CUSTO_TOTAL_QUANTIDADE_FT numeric(18,4)
 );
--- SPED Fiscal K290-K292 (005's BlocoK): joint production, the orders that make more than one
+-- SPED Fiscal K290-K292 (Mivorio's BlocoK): joint production, the orders that make more than one
 -- product, with their products (K291) and the items they consumed (K292).
 CREATE VIEW SEL_EXPORTA_SPED_FISCAL_K290 AS
 SELECT o.CD_EMPRESA, o.CD_FILIAL, o.CD_ENTRADA::varchar AS COD_DOC_OP, o.DT_ENTRADA AS DT_INI_OP, o.DT_ENTREGA AS DT_FIM_OP
@@ -7589,7 +7589,7 @@ SELECT k.CD_EMPRESA, k.CD_FILIAL, k.COD_DOC_OP, k.DT_FIM_OP, c.CD_MATERIAL::bigi
 FROM SEL_EXPORTA_SPED_FISCAL_K290 k JOIN TBL_ORDEM_PRODUCAO_CONSUMO c ON c.CD_ENTRADA::varchar = k.COD_DOC_OP;
 
 -- ---------------------------------------------------------------------------------------------
--- Lookups of the search forms (004's frm_PesqPadrao, frm_PesqContabil_*, 002's
+-- Lookups of the search forms (jalneMex's frm_PesqPadrao, frm_PesqContabil_*, prjPDV's
 -- frm_PesqTabela_Contabil) and the import screens.
 -- ---------------------------------------------------------------------------------------------
 CREATE TABLE TBL_CONTABIL_TABELA_CONTABIL (
@@ -7623,7 +7623,7 @@ CREATE VIEW SEL_CONTABIL_HISTORICOS AS SELECT * FROM TBL_CONTABIL_HISTORICO;
 CREATE VIEW SEL_CONTABIL_TABELA_CONTABIL AS SELECT * FROM TBL_CONTABIL_TABELA_CONTABIL;
 CREATE VIEW SEL_CONTABIL_MODELO_RATEIO AS SELECT * FROM TBL_CONTABIL_MODELO_RATEIO;
 
--- Boletos (004 Boleto.Gerar_Boleto_Bancario, VerificarOrigem, LimparTemporaria; 002 frm_Notas_Faturamento).
+-- Boletos (jalneMex Boleto.Gerar_Boleto_Bancario, VerificarOrigem, LimparTemporaria; prjPDV frm_Notas_Faturamento).
 CREATE TABLE TBL_FINANCEIRO_BOLETOS_CONVENIOS (
   CD_CONVENIO integer GENERATED BY DEFAULT AS IDENTITY PRIMARY KEY,
   CD_BANCO_CORRESPONDENTE integer,
@@ -7655,7 +7655,7 @@ FROM TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS P
 JOIN TBL_FINANCEIRO_TITULOS_ARECEBER T ON T.CD_LANCAMENTO = P.CD_LANCAMENTO;
 
 -- ---------------------------------------------------------------------------------------------
--- SPED Fiscal (004's frm_Exportar_SPED_Fiscal and GeracaoBloco0/1/H/K).
+-- SPED Fiscal (jalneMex's frm_Exportar_SPED_Fiscal and GeracaoBloco0/1/H/K).
 -- SEL_EXPORTA_SPED_FISCAL_ABERTURA_ARQUIVO_DIGITAL, the opening of the file: the branch with its
 -- SPED settings, its entity (records 0000 and 0005) and its accounting office (record 0100); a
 -- branch without SPED settings has no row.
@@ -7706,7 +7706,7 @@ WHERE COALESCE(VL_CARTAO_CREDITO, 0) + COALESCE(VL_CARTAO_DEBITO, 0) > 0;
 
 
 -- ---------------------------------------------------------------------------------------------
--- Tax bookkeeping integration (004's frm_Integracao_Mivorio_Tributario / Mivorio_Tributario):
+-- Tax bookkeeping integration (jalneMex's frm_Integracao_Mivorio_Tributario / Mivorio_Tributario):
 -- the company's export settings and the documents' headers and totals per CFOP and ICMS rate
 -- that the fiscal exports (sales, purchases, incoming other notes, CT-e) read.
 -- ---------------------------------------------------------------------------------------------
@@ -7949,15 +7949,15 @@ CREATE VIEW SEL_EXPORTA_SPED_FISCAL_H010 AS SELECT b.CD_EMPRESA, b.CD_ENTIDADE_P
   (SELECT l.CD_CME_DUF FROM TBL_MATERIAIS l WHERE l.CD_MATERIAL = b.CD_MATERIAL) AS CD_CME_DUF
 FROM TMP_INVENTARIO b;
 
--- 004 frm_Importar_Dados (order import): the status flow of the company.
+-- jalneMex frm_Importar_Dados (order import): the status flow of the company.
 CREATE TABLE TBL_EMPRESAS_FLUXOGRAMA_FATURAMENTO (
   CD_EMPRESA integer,
   CD_ITEM integer,
   CD_STATUS integer
 );
 
--- 004 NFS-e settings of a branch (nfse_proprio.Ambiente_NFSE and Get_Configuracoes_NFSE, which
--- nfse's sending reads; the RPS exports; 002's settings search): environment (1 production,
+-- jalneMex NFS-e settings of a branch (nfse_proprio.Ambiente_NFSE and Get_Configuracoes_NFSE, which
+-- nfse's sending reads; the RPS exports; prjPDV's settings search): environment (1 production,
 -- 2 homologation), the municipal login and the service address.
 CREATE TABLE TBL_NFSE_CONFIGURACOES (
   CD_CONFIGURACAO integer GENERATED BY DEFAULT AS IDENTITY PRIMARY KEY,
@@ -7988,7 +7988,7 @@ CREATE TABLE TBL_EMPRESAS_CONFIGURACOES_INTEGRACAO (
 );
 
 
--- NF-e/NFS-e web-service addresses of a branch (002's frm_Fisco_WebServices; read by the NF-e
+-- NF-e/NFS-e web-service addresses of a branch (prjPDV's frm_Fisco_WebServices; read by the NF-e
 -- and NFS-e sending through DS_URL).
 CREATE TABLE TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE (
   CD_WEBSERVICE integer GENERATED BY DEFAULT AS IDENTITY PRIMARY KEY,
@@ -8009,7 +8009,7 @@ CREATE VIEW SEL_PDV_CONFIGURACOES_FISCO_WEBSERVICE AS SELECT b.*,
 FROM TBL_PDV_CONFIGURACOES_FISCO_WEBSERVICE b;
 
 -- ---------------------------------------------------------------------------------------------
--- I-SIMP (ANP) export, 004's frm_Exportar_Outros.Gerar_Arquivo_ISimp: the control record and the movement sources
+-- I-SIMP (ANP) export, jalneMex's frm_Exportar_Outros.Gerar_Arquivo_ISimp: the control record and the movement sources
 -- it reads, each with the columns its SQL names. The ANP registrations, installations, operation
 -- codes, masses and unit conversions have no table in this schema, so the sources are plain
 -- tables under the views' names, filled with the rows the export is to carry.
@@ -8120,7 +8120,7 @@ CREATE TABLE SEL_EXPORTA_ISIMP_REGISTRO_MOVIMENTACAO_OUTRAS_SAIDAS (
   VL_TOTAL numeric(18,4),
   VL_UNITARIO numeric(18,4)
 );
--- Production orders (005's IsimpRepositorio): what the orders produce (entries) and consume (exits).
+-- Production orders (Mivorio's IsimpRepositorio): what the orders produce (entries) and consume (exits).
 CREATE TABLE SEL_EXPORTA_ISIMP_REGISTRO_MOVIMENTACAO_ORDEM_PRODUCAO_ENTRADAS (
   LIKE SEL_EXPORTA_ISIMP_REGISTRO_MOVIMENTACAO_ENTRADAS,
   CD_MATERIAL integer
@@ -8144,7 +8144,7 @@ CREATE TABLE TMP_ISIMP (
 -- A material's additional data, with the I-SIMP unit conversion and mass the stock lines read.
 CREATE VIEW SEL_MATERIAIS_DADOS_ADICIONAIS AS SELECT b.* FROM TBL_MATERIAIS_DADOS_ADICIONAIS b;
 
--- Payment forms linked to a payment form (002's Procedures.Relatorio_DANFE_SATCFe reads, for each of the till's forms,
+-- Payment forms linked to a payment form (prjPDV's Procedures.Relatorio_DANFE_SATCFe reads, for each of the till's forms,
 -- the form linked to it and that form's name on the fiscal printer).
 CREATE TABLE TBL_FINANCEIRO_FORMAS_PAGAMENTO_VINCULADA (
   CD_FORMA_PAGAMENTO integer,
@@ -8156,8 +8156,8 @@ FROM TBL_FINANCEIRO_FORMAS_PAGAMENTO_VINCULADA b
 JOIN TBL_FINANCEIRO_FORMAS_PAGAMENTO f ON f.CD_FORMA_PAGAMENTO = b.CD_FORMA_PAGAMENTO_VINCULADA;
 
 -- ---------------------------------------------------------------------------------------------
--- Tax bookkeeping export of outgoing other notes (004 Mivorio_Tributario.LctoFisSai_Outras_Notas_Saidas,
--- 005 BuscarTributarioServico/IntegracaoContabilBancoDados, frm_Exportar_Contabilidade): the note's
+-- Tax bookkeeping export of outgoing other notes (jalneMex Mivorio_Tributario.LctoFisSai_Outras_Notas_Saidas,
+-- Mivorio BuscarTributarioServico/IntegracaoContabilBancoDados, frm_Exportar_Contabilidade): the note's
 -- participant, header, items, totals per CFOP, PIS/COFINS, DIFAL, tax substitution, cost split and
 -- RS annexes. Outgoing notes are those of operation 2 (the entry view takes 1); their cost split is
 -- TBL_CUSTOS_DESDOBRADOS origin 7 (frm_Outras_Notas deletes it with the note).
@@ -8291,7 +8291,7 @@ SELECT i.CD_LANCAMENTO, i.DT_EMISSAO, i.CD_GRUPO_MIVORIO_TRIBUTARIO, i.CD_FILIAL
 FROM SEL_EXPORTAR_MIVORIO_NOTAS_EMITIDAS_ITENS i
 WHERE false;
 
--- SPED record C114 of a note (004 LctoFisSai_Outras_Notas_Saidas): the PDV coupons its items
+-- SPED record C114 of a note (jalneMex LctoFisSai_Outras_Notas_Saidas): the PDV coupons its items
 -- reference (NR_CUPOM_REF, a coupon number of the note's branch) with the coupon's printer; and the
 -- printer as the tax database's IMPRESSORAFISCAL takes it.
 CREATE VIEW SEL_EXPORTA_SPED_FISCAL_C114 AS
@@ -8324,12 +8324,12 @@ CREATE VIEW SEL_EXPORTAR_ITEC_SAIDAS_FATURAMENTO_PARCELAS AS
 SELECT b.CD_LANCAMENTO, h.CD_EMPRESA, h.CD_FILIAL, h.CD_CLIENTE, h.NR_DOCUMENTO, h.DT_EMISSAO, b.NR_PARCELA, b.DT_VENCIMENTO, b.VL_PARCELA
 FROM TBL_NOTAS_FATURAMENTO_PARCELAS b JOIN TBL_NOTAS_FATURAMENTO h ON h.CD_LANCAMENTO = b.CD_LANCAMENTO;
 
--- Z reduction export to the tax bookkeeping (004 Mivorio_Tributario.LctoFisSai_Reducao_Z): the
+-- Z reduction export to the tax bookkeeping (jalneMex Mivorio_Tributario.LctoFisSai_Reducao_Z): the
 -- reduction's totals per ICMS and ISSQN rate.
 CREATE VIEW SEL_EXPORTAR_MIVORIO_REDUCAO_Z_TOTAIS_ICMS AS SELECT b.* FROM TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS b;
 CREATE VIEW SEL_EXPORTAR_MIVORIO_REDUCAO_Z_TOTAIS_ISSQN AS SELECT b.* FROM TBL_PDV_REDUCAO_Z_ALIQUOTAS_ISSQN b;
 
--- 002's NFC-e and SAT XML distribution screens (frm_NFCe_/frm_SATCFe_Gerenciamento_Arquivo_XML):
+-- prjPDV's NFC-e and SAT XML distribution screens (frm_NFCe_/frm_SATCFe_Gerenciamento_Arquivo_XML):
 -- the user's selection of receipts copied from SEL_PDV_PESQUISA_NFCE, ticked (X_GERAR) for export.
 CREATE TABLE TMP_NFE_DISTRIBUICAO (
   CD_ID integer GENERATED BY DEFAULT AS IDENTITY PRIMARY KEY,
@@ -8357,7 +8357,7 @@ CREATE TABLE TMP_SAT_DISTRIBUICAO (
   DS_CHAVE_CONSULTA_SAT varchar
 );
 
--- A customer's delivery addresses (002 Procedures_Lancamentos.Get_Endereco_Entrega and
+-- A customer's delivery addresses (prjPDV Procedures_Lancamentos.Get_Endereco_Entrega and
 -- frm_PesqEntidades_Endereco_Entrega): no table holds a delivery address apart from the
 -- customer's own, so each customer lists none (CD_CIDADE_ENTREGA empty) and no search opens.
 CREATE VIEW SEL_ENTIDADES_ENDERECO_ENTREGA AS
@@ -8366,7 +8366,7 @@ SELECT e.CD_ENTIDADE, e.DS_ENTIDADE, e.NR_CPFCNPJ, NULL::integer AS CD_CIDADE_EN
 FROM TBL_ENTIDADES e;
 
 -- ---------------------------------------------------------------------------------------------
--- Tax bookkeeping export of PDV receipts (NFC-e/SAT/coupons, 004 Mivorio_Tributario.LctoFisSai_NFCe,
+-- Tax bookkeeping export of PDV receipts (NFC-e/SAT/coupons, jalneMex Mivorio_Tributario.LctoFisSai_NFCe,
 -- frm_Exportar_Contabilidade): the receipt (CD_LANCAMENTO = CD_PDV) with its series, printer and
 -- customer, its items (cancelled items left out), totals per CFOP and rate, PIS/COFINS and tax
 -- substitution. No table holds a receipt's insurance, other expenses, IPI or untaxed rebate (0),
@@ -8464,7 +8464,7 @@ SELECT i.CD_PDV, i.CD_LANCAMENTO, i.CD_ITEM, i.CD_MATERIAL, i.CD_REFERENCIA, i.C
 FROM SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_ITENS i
 WHERE COALESCE(i.VL_ICMS_SUBST, 0) > 0;
 
--- The messages of a note (002 frm_Outras_Notas / frm_Notas_Faturamento generate them from the
+-- The messages of a note (prjPDV frm_Outras_Notas / frm_Notas_Faturamento generate them from the
 -- natures' standard messages, the DANFE and the tax exports' observations read them), and
 -- SPED record C197 of an other note: its complementary ICMS entries (their fiscal operation in CD_OPERACAO)
 -- with the branch's tax code.
@@ -8505,7 +8505,7 @@ FROM TBL_NOTAS_EMITIDAS_COMPLEMENTARES c
 JOIN TBL_NOTAS_EMITIDAS n ON n.CD_NOTA = c.CD_NOTA
 JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_FILIAL = n.CD_FILIAL;
 
--- The Z reduction and its printer as 004 LctoFisSai_Reducao_Z exports them; nothing records the
+-- The Z reduction and its printer as jalneMex LctoFisSai_Reducao_Z exports them; nothing records the
 -- non-fiscal operations' cancellations, discounts, surcharges and IOF of a reduction (0).
 CREATE VIEW SEL_EXPORTAR_MIVORIO_REDUCAO_Z AS
 SELECT z.*, f.CD_FILIAL_MIVORIO, NULL::varchar AS DS_OBS,
@@ -8519,7 +8519,7 @@ FROM TBL_PDV_REDUCAO_Z z
 JOIN TBL_PDV_IMPRESSORAS m ON m.CD_IMPRESSORA = z.CD_IMPRESSORA
 JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_FILIAL = z.CD_FILIAL;
 
--- The accounting entries (TBL_CONTABIL_LANCAMENTOS_CTB) as 004 frm_Exportar_Contabilidade writes them
+-- The accounting entries (TBL_CONTABIL_LANCAMENTOS_CTB) as jalneMex frm_Exportar_Contabilidade writes them
 -- to Lanc_CTB_TabCtb.txt and Lanc_CTB_Desp.txt: the history's flags choose which texts make the
 -- complement (the entry's own referent, its complement, document, entity, instalment); no column
 -- holds a cheque number of an entry (NULL, the code skips it).
@@ -8538,7 +8538,7 @@ LEFT JOIN TBL_EMPRESAS_FILIAIS f ON f.CD_FILIAL = b.CD_FILIAL;
 CREATE VIEW SEL_EXPORTAR_MIVORIO_CONTABILIDADE_LANC_CTB_CENTRO_CUSTOS AS
 SELECT b.*, b.VL_TOTAL AS VL_LANCAMENTO
 FROM TBL_CUSTOS_DESDOBRADOS b;
--- The entries of purchase notes (origin 30, NOTAS_COMPRAS of 002 Contabilizacao) and their cost
+-- The entries of purchase notes (origin 30, NOTAS_COMPRAS of prjPDV Contabilizacao) and their cost
 -- splits (origin 1, the split origin the table export gives entries of origin 30).
 CREATE VIEW SEL_EXPORTAR_MIVORIO_CONTABILIDADE_DESPESAS_COMPRAS AS
 SELECT b.CD_ID, b.CD_LANCAMENTO, b.CD_ORIGEM, b.CD_EMPRESA, b.CD_FILIAL, b.CD_ENTIDADE, b.CD_CONTA_DEBITO, b.CD_CONTA_CREDITO,
@@ -8562,8 +8562,8 @@ FROM TBL_CONTABIL_PLANO_CONTAS b
 LEFT JOIN TBL_EMPRESAS e ON e.CD_EMPRESA = b.CD_EMPRESA;
 
 -- The cost splits (TBL_CUSTOS_DESDOBRADOS) of each accounting origin, as the accounting
--- integration (004 LancamentoContabil, Mivorio_Tributario.DesdobrarCentroDeCusto) and its file
--- export read them; the split's origin is the one 002 frm_Custos_Desdobramentos and the
+-- integration (jalneMex LancamentoContabil, Mivorio_Tributario.DesdobrarCentroDeCusto) and its file
+-- export read them; the split's origin is the one prjPDV frm_Custos_Desdobramentos and the
 -- settlement screens give it (1 purchase notes, 2 billed notes, 3 payables, 4 receivables,
 -- 5 daily cash book, 6 transfers, 10 payables settlements, 11 receivables settlements). A split
 -- names no accounting account of its own (CD_CONTA_CTB NULL: the entry's own accounts apply).
@@ -8592,7 +8592,7 @@ FROM TBL_CUSTOS_DESDOBRADOS b
 LEFT JOIN TBL_COMPRAS_NOTAFISCAL_ENTRADA n ON n.CD_ENTRADA = b.CD_LANCAMENTO
 WHERE b.CD_ORIGEM = 1;
 
--- The Z reductions of the PDV and their ICMS totals per rate, as 004 frm_Exportar_Contabilidade
+-- The Z reductions of the PDV and their ICMS totals per rate, as jalneMex frm_Exportar_Contabilidade
 -- writes them (J and K lines); the reduction's emission date is the day of its movement.
 CREATE VIEW SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_REDUCAO_Z AS
 SELECT b.*, b.DT_MOVIMENTO AS DT_EMISSAO
@@ -8601,7 +8601,7 @@ CREATE VIEW SEL_EXPORTAR_MIVORIO_SAIDAS_PDV_REDUCAO_Z_TOTAIS AS
 SELECT b.*
 FROM TBL_PDV_REDUCAO_Z_ALIQUOTAS_ICMS b;
 
--- The PDV receipts as 004 frm_Exportar_Contabilidade writes them (C lines of the coupons' file):
+-- The PDV receipts as jalneMex frm_Exportar_Contabilidade writes them (C lines of the coupons' file):
 -- the receipt number as text (the export filters NR_DOCUMENTO <> ''), the series in the layout's
 -- series column (CD_MODELO), the customer's state and city; the export replaces and compares the
 -- customer's document, registration and the observation as text, so a missing one is blank, and a
@@ -8619,7 +8619,7 @@ LEFT JOIN TBL_ENDERECO_CIDADES c ON c.CD_CIDADE = e.CD_CIDADE
 LEFT JOIN TBL_EMPRESAS_FILIAIS_SERIE_NOTAS s ON s.CD_SERIE = p.CD_SERIE_NF
 LEFT JOIN TBL_FINANCEIRO_FORMAS_PAGAMENTO fp ON fp.CD_FORMA_PAGAMENTO = p.CD_FORMA_PAGAMENTO;
 
--- SPED record 1600 for the tax system (004 frm_Integracao_Mivorio_Tributario / Mivorio_Tributario.SPED_1600):
+-- SPED record 1600 for the tax system (jalneMex frm_Integracao_Mivorio_Tributario / Mivorio_Tributario.SPED_1600):
 -- the card sales of the receivables per card operator (the title's customer), as
 -- SEL_EXPORTA_SPED_FISCAL_1600 takes them, with the month as 'MM/YYYY' (the screen compares and
 -- groups it as that text), and the operator as a participant of the tax system. The participant's
@@ -8645,7 +8645,7 @@ LEFT JOIN TBL_ENDERECO_ESTADOS s ON s.CD_ESTADO = c.CD_ESTADO
 LEFT JOIN TBL_ENDERECO_PAIS p ON p.CD_PAIS = s.CD_PAIS;
 
 -- An entity's client and supplier accounts for the tax system's people-accounts integration
--- (004 Mivorio_Tributario.Pessoa_Conta_Ctb_Tabela_Entidade): the chart's accounts tied to the
+-- (jalneMex Mivorio_Tributario.Pessoa_Conta_Ctb_Tabela_Entidade): the chart's accounts tied to the
 -- entity as client (X_ATRIBUTO 1) and as supplier (2), as frm_Exportar_Contabilidade looks them up.
 CREATE VIEW SEL_EXPORTAR_MIVORIO_CONTABILIDADE_CONTAS_CTB_DETALHAMENTO AS
 SELECT e.CD_ENTIDADE, e.NR_CPFCNPJ, e.NR_SEQUENCIAL, c.DS_UF, p.CD_PAIS_BACEN, (COALESCE(e.NR_IE_PRODUTOR_RURAL, '') <> '') AS X_PRODUTOR_RURAL,
@@ -8704,9 +8704,9 @@ FROM TBL_NOTAS_FATURAMENTO_SERVICOS v
 JOIN TBL_NOTAS_FATURAMENTO n ON n.CD_LANCAMENTO = v.CD_LANCAMENTO
 LEFT JOIN TBL_FINANCEIRO_FORMAS_PAGAMENTO fp ON fp.CD_FORMA_PAGAMENTO = n.CD_FORMA_PAGAMENTO;
 
--- The detail registers of 004 frm_Exportar_Contabilidade's purchase, billing-note and CT-e files
+-- The detail registers of jalneMex frm_Exportar_Contabilidade's purchase, billing-note and CT-e files
 -- (F items, G PIS/COFINS, H tax substitution, M a CT-e's notes, O cost centres, R withheld taxes),
--- whose item views 004 Mivorio_Tributario's tax-reform integration (.19) and IPI split (.31) also
+-- whose item views jalneMex Mivorio_Tributario's tax-reform integration (.19) and IPI split (.31) also
 -- read. No table holds the accounting extensions (NULL), where a value outside the ICMS base goes
 -- (0, other: the exports compare it with 1), nor an ISS situation or an ST anticipation (NULL).
 -- A purchase item's CFOP is its nature's; the situations are the nature's and the material's.
@@ -8775,7 +8775,7 @@ CREATE VIEW SEL_EXPORTAR_MIVORIO_NOTAS_FATURAMENTO_SUBSTITUICAO_TRIBUTARIA AS
 SELECT i.CD_LANCAMENTO, i.CD_MATERIAL, i.DS_CFOP, i.AL_ICMS, i.VL_BASE_ICMS_SUBST, i.VL_ICMS_SUBST, COALESCE(i.VL_OUTRAS, 0) AS VL_DESPESAS_ACESSORIAS,
   (SELECT MIN(c.CD_OPERACAO) FROM TBL_NOTAS_FATURAMENTO_COMPLEMENTARES c WHERE c.CD_LANCAMENTO = i.CD_LANCAMENTO AND c.CD_MATERIAL = i.CD_MATERIAL) AS CD_OPERACAO_FISCAL,
   NULL::integer AS CD_ANTECIPACAO, COALESCE(fe.NR_CPFCNPJ, '') AS NR_CPFCNPJ_FILIAL,
-  -- 004's LctoFisSai_Faturamento (LCTOFISSAISUBTRIBUT): the item, the branch, the product's reference and reduction, the ST rate; no retained ST is held (NULL).
+  -- jalneMex's LctoFisSai_Faturamento (LCTOFISSAISUBTRIBUT): the item, the branch, the product's reference and reduction, the ST rate; no retained ST is held (NULL).
   i.CD_ITEM, f.CD_FILIAL_MIVORIO, m.CD_REFERENCIA, i.AL_ICMS_SUBST AS PR_ST, m.NR_PERCENTUAL_RED_ICMS,
   NULL::numeric(18,4) AS VL_BASE_ICMS_SUBST_RETIDO, NULL::numeric(18,4) AS VL_ICMS_SUBST_RETIDO
 FROM TBL_NOTAS_FATURAMENTO_ITENS i
@@ -8818,7 +8818,7 @@ SELECT n.CD_CONHECIMENTO, n.CD_ITEM, COALESCE(n.NR_CPFCNPJ, '') AS NR_CPFCNPJ_NO
   n.DT_EMISSAO AS DT_EMISSAO_NOTA, n.CD_SINTEGRA AS CD_SINTEGRA_NOTA, n.NR_DOCUMENTO AS NR_DOCUMENTO_NOTA, NULL::varchar AS DS_ESPECIE_NOTA,
   n.DS_SERIE AS CD_SERIE_NOTA, n.VL_TOTAL AS VL_TOTAL_NOTA
 FROM TBL_TRANSPORTES_CONHECIMENTO_FRETE_NOTAS_FISCAIS n;
--- No cost-split origin names a freight bill (002 frm_Custos_Desdobramentos has none), so the view lists none.
+-- No cost-split origin names a freight bill (prjPDV frm_Custos_Desdobramentos has none), so the view lists none.
 CREATE VIEW SEL_EXPORTAR_MIVORIO_CONHECIMENTO_FRETE_CENTRO_CUSTO AS
 SELECT b.CD_LANCAMENTO AS CD_CONHECIMENTO, b.CD_CENTRO_CUSTO, b.NR_PERCENTUAL
 FROM TBL_CUSTOS_DESDOBRADOS b
@@ -8893,7 +8893,7 @@ WHERE b.X_CLIENTE;
 -- The digits of a text (the duplicate CPF/CNPJ and IE check compares them).
 CREATE FUNCTION numeros_string(text) RETURNS text LANGUAGE sql IMMUTABLE
   AS $$SELECT regexp_replace($1, '[^0-9]', '', 'g')$$;
--- 004's exports, imports and boletos
+-- jalneMex's exports, imports and boletos
 -- The SITEF card-sales import: the file's lines per user, grouped into receivable titles.
 CREATE TABLE TMP_FINANCEIRO_SITEF (
   CD_USUARIO integer,

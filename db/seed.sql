@@ -1,7 +1,7 @@
 -- The plainest data a first start needs: one company and branch, one user, one PDV (cash
 -- register) with its printer model, and the settings rows the login reads.
 -- Passwords are stored as the program compares them: Cryptografia.clsCrypto(text, True)
--- (frm_Logon.Conectar; 005's CriptografiaServico.Cifra is the same cipher). The values below
+-- (frm_Logon.Conectar; Mivorio's CriptografiaServico.Cifra is the same cipher). The values below
 -- were produced by running the program's own prjPDV/src/Cryptografia.vb.
 -- User ADMIN, password admin.
 
@@ -126,7 +126,7 @@ WHERE CD_IMPRESSORA = 1;
 INSERT INTO TBL_ENDERECO_PAIS (CD_PAIS, CD_PAIS_BACEN, DS_PAIS) VALUES (1058, 1058, 'BRASIL');
 
 -- Permissions, customers, contacts, credit and receivables
--- Every form of 002 and 004 registered by its name (as 004's Verifica_Modulo registers a new
+-- Every form of prjPDV and jalneMex registered by its name (as jalneMex's Verifica_Modulo registers a new
 -- one), and ADMIN holding on each the rights the code gives its master user, for all and for
 -- company 1 / branch 1.
 INSERT INTO TBL_FORMULARIOS (CD_MODULO, CD_USUARIO, CD_USUARIOAT, DS_FORMULARIO, DS_NOMEFORM, DT_CADASTRO, DT_ATUALIZACAO)
