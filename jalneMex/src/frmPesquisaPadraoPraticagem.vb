@@ -2,7 +2,7 @@
 ' open with the ParametrosPesquisa they fill (title, grid columns, searchable fields, SQL and
 ' filter); no file of the first commit holds it. Written from those callers in the manner of
 ' frm_PesqMateriais_Grupo: the chosen row's first column goes back in Codigo_Pesquisado, and, for
-' callers that keep the form (002's TransmissaoNFCe), in CodigosPesquisados with
+' callers that keep the form (prjPDV's TransmissaoNFCe), in CodigosPesquisados with
 ' SelecionouRegistroPesquisa set (with multiple selection, the codes of every selected row joined by
 ' commas).
 Public Class frmPesquisaPadraoPraticagem

@@ -1,4 +1,4 @@
-' The library's own copy of this settings screen, which the point-of-sale program (002) holds too:
+' The library's own copy of this settings screen, which the point-of-sale program (prjPDV) holds too:
 ' the library's toolbars open it (Procedures), and its cases for the program's screens are left out.
 Imports System.Data.OleDb
 

@@ -1,5 +1,5 @@
 ' Search form of this part that its callers open (Centra_Pesquisa) and no file of the first commit
-' holds; written from those callers in the manner of frm_PesqMateriais_Grupo. Like 002's
+' holds; written from those callers in the manner of frm_PesqMateriais_Grupo. Like prjPDV's
 ' frm_PesqPadrao, one form serves many small tables: the caller key (frm_Nome) picks the table,
 ' whose code and name are shown as CD_CODIGO and DS_NOME.
 Public Class frm_PesqPadrao
