@@ -98,7 +98,7 @@ Public Class ReducaoZ
         cmd.Execute()
     End Sub
 
-    ' The last reduction as 001's ImpressoraFiscal reads it (model 1).
+    ' The last reduction as PririroFiscal's ImpressoraFiscal reads it (model 1).
     Private Function CamposImpressoraFiscal() As List(Of KeyValuePair(Of String, Object))
         Dim dados = prj_PDV.Variaveis.ImpressoraECF.Informacao.DadosUltimaReducao
         For Each aliquota As Pririro.Fiscal.ECF.Informacoes.Aliquota In dados.TotalizadoresTributados

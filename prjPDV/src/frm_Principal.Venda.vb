@@ -355,7 +355,7 @@ Partial Public Class frm_Principal
     ''' <summary>
     ''' Takes the card payment Pagamento of the receipt (Vl_Total_Venda in all) through the TEF the
     ''' licence grants: dedicated (CliSiTef, frm_TEF_Dedicado) or dial-up (frm_TEF_Discado chooses the
-    ''' network, 001's TEF sends the request). True once the transaction was approved.
+    ''' network, PririroFiscal's TEF sends the request). True once the transaction was approved.
     ''' </summary>
     Private Function Pagar_Cartao_TEF(ByVal Pagamento As Pagamentos_Terminar_Venda, ByVal Vl_Total_Venda As Double) As Boolean
         If CStr(X_TEF_Dedicado) = "True" Then
