@@ -58,7 +58,7 @@ Module Programa
             End If
         End With
 
-        ' The ERP's installation folder, where 004's imports write their logs ("C:\nMivorioEmp\…"); Mono's
+        ' The ERP's installation folder, where jalneMex's imports write their logs ("C:\nMivorioEmp\…"); Mono's
         ' MONO_IOMAP writes those paths under the working folder's "C:" folder.
         IO.Directory.CreateDirectory(IO.Path.Combine("C:", "nMivorioEmp"))
         ' The exports' default folder ("C:\Exp"): under MONO_IOMAP their own CreateDirectory makes a folder

@@ -1,5 +1,5 @@
 ' Stand-in for one member of Visual Basic's runtime, Microsoft.VisualBasic.Strings.Format, compiled
-' into 004 (jalneMex.vbproj links this file; Stubs.vbproj leaves it out), where it comes before the
+' into jalneMex (jalneMex.vbproj links this file; Stubs.vbproj leaves it out), where it comes before the
 ' runtime's Format. The runtime here gives a numeric string formatted with a digit pattern as zeros
 ' (Format("11222333000181", "00000000000000") = "00000000000000"), and the exports that pad a CNPJ
 ' that way (I-SIMP, Genexis, BASF) write zeros in its place. A numeric string is formatted as its

@@ -1,5 +1,5 @@
 ' Stand-in for WPF (PresentationFramework/PresentationCore), which Mono lacks: only the members
-' 002 calls. There is no XAML here: LoadComponent hands back an empty ResourceDictionary that
+' prjPDV calls. There is no XAML here: LoadComponent hands back an empty ResourceDictionary that
 ' remembers the Uri it was loaded from, and merged dictionaries are only kept in a list.
 Imports System.Collections.ObjectModel
 

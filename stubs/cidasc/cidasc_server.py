@@ -2,7 +2,7 @@
 """Stand-in for the CIDASC and SIGA servers (Santa Catarina's agricultural defence agency) -- an
 outside server, not the agency's.
 
-It answers what 005's clients send (Mivorio.Empresarial.Servico.Cidasc.ApiCidasc under /cidasc,
+It answers what Mivorio's clients send (Mivorio.Empresarial.Servico.Cidasc.ApiCidasc under /cidasc,
 IntegracaoSigaServico under /siga) from what it received, as JSON {"Codigo": ..., "Mensagem": [...]}:
   POST /cidasc/login             {"login", "senha"}: a session token as Codigo (both given), else 400
   POST /<api>/movimentacoes      a pesticide movement (a row of SEL_CIDASC_MOVIMENTACOES_AGROTOXICOS)

@@ -1,6 +1,6 @@
 -- Stand-in for the tax bookkeeping system's database (Firebird or PostgreSQL), which is another
--- program's and can't be had: the tables and columns that 004's frm_Integracao_Mivorio_Tributario,
--- Mivorio_Tributario and Funcoes_Firebird and 005's IntegracaoTributario name, no more, with
+-- program's and can't be had: the tables and columns that jalneMex's frm_Integracao_Mivorio_Tributario,
+-- Mivorio_Tributario and Funcoes_Firebird and Mivorio's IntegracaoTributario name, no more, with
 -- company 1's establishment (its open period in CFGESTABFIS), accounting histories and accounts.
 -- db/setup.sh creates it as the database "tributario" on the same server (date style day-first,
 -- as the code writes its dates: '01.11.2026'); db/tributario.sql registers it as company 1's
@@ -148,7 +148,7 @@ CREATE TABLE LCTOGER (CHAVELCTOCTB integer, CODIGOEMPRESA integer, CODIGOCENTROC
 CREATE TABLE CCTOCTBQ100 (CODIGOEMPRESA integer, CHAVELCTOCTB integer, CODIGOESTAB integer, DATALCTOCTB date, NUMERODCTO varchar(20), COMPLHIST varchar(150),
   VALORENTRADA numeric(18,2), VALORSAIDA numeric(18,2), CODIGOUSUARIO integer, ORIGEMDADO varchar(20));
 
--- Firebird converts a text parameter to its column's type when it compares them (004 looks up an
+-- Firebird converts a text parameter to its column's type when it compares them (jalneMex looks up an
 -- other note's complements by its key bound as text): an integer equals a text as integers.
 CREATE FUNCTION INTEIRO_IGUAL_TEXTO(integer, text) RETURNS boolean LANGUAGE sql IMMUTABLE AS 'SELECT $1 = $2::integer';
 CREATE OPERATOR = (LEFTARG = integer, RIGHTARG = text, FUNCTION = INTEIRO_IGUAL_TEXTO);

@@ -54,7 +54,7 @@ R(1, Pririro_FI_SubTotalizaCupomMFD)
  *
  * Two printers answer through this driver, as config_pdv.xml beside this library names the till's
  * model (the file the program reads beside its exe): model 1 is the printer on the port
- * (stubs/ecf-printer), which 001 drives for the sale, and to which the calls the program makes of
+ * (stubs/ecf-printer), which PririroFiscal drives for the sale, and to which the calls the program makes of
  * this driver there are passed on (envia and troca, below); any other model (10) is this library's
  * own device, plain: serial PRIRIRO0000000000001. It keeps the receipt it is told to open, sell,
  * pay and close or cancel (below), the grand total and the day's totals of what it sold (per
@@ -119,8 +119,8 @@ static int na_porta(void)
     return (m = strstr(xml, "<modelo>")) && atoi(m + 8) == 1;
 }
 
-/* The printer on the port: each command goes in the frame 001's ComunicacaoFiscal builds (STX,
- * length, protocol 0x1C, command and parameters as 001 writes them, checksum) to the port that
+/* The printer on the port: each command goes in the frame PririroFiscal's ComunicacaoFiscal builds (STX,
+ * length, protocol 0x1C, command and parameters as PririroFiscal writes them, checksum) to the port that
  * PririroFiscal.xml in the working folder names, once the input is flushed; the reply's data (its
  * first `fixos` bytes whatever they are, then up to the closing ETX) is kept in resposta (NUL
  * after it). 1 when the printer acknowledged it, 0 (communication error) when it did not answer
