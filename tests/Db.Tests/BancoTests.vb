@@ -5,7 +5,7 @@ Imports prj_PDV
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' The point-of-sale program (002) on the database of db/ (schema.sql and seed.sql loaded by
+''' The point-of-sale program (prjPDV) on the database of db/ (schema.sql and seed.sql loaded by
 ''' db/setup.sh on localhost:5432): the login through frm_Principal.ChamarTelaLogin (the login view,
 ''' then IntegracaoLogin.IntegrarDados), a sale written as the program
 ''' writes it, and the program's own T-SQL through the ADODB stand-in.

@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 
 ''' <summary>
-''' 002's modules (Variaveis, ConexaoBd, Funcoes) are Friend to prjPDV.exe: the tests read their
+''' prjPDV's modules (Variaveis, ConexaoBd, Funcoes) are Friend to prjPDV.exe: the tests read their
 ''' fields and call their functions by name.
 ''' </summary>
 Friend Module Programa

@@ -3,7 +3,7 @@ Imports Mivorio.Empresarial.DBO
 Imports Mivorio.Empresarial.Entities.Financeiro
 Imports Mivorio.Empresarial.Negocios.Financeiro
 
-' 004's Centra_Relatorio_Adicional stores the exported slip's PDF through FinanceiroServico in the
+' jalneMex's Centra_Relatorio_Adicional stores the exported slip's PDF through FinanceiroServico in the
 ' receivable's installments, of the logged company and branch only.
 Public Class BoletoTests
 

@@ -21,7 +21,7 @@ Public Class CustoEInscricaoTests
         End Try
     End Sub
 
-    ' CheckIE (002, 004) takes the state registration with its punctuation stripped; each state has its own check digits.
+    ' CheckIE (prjPDV, jalneMex) takes the state registration with its punctuation stripped; each state has its own check digits.
     <Theory>
     <InlineData("110042490114", "SP", True)>
     <InlineData("110042490115", "SP", False)>

@@ -5,7 +5,7 @@ Imports jalneMex
 Imports Mivorio.Empresarial.DBO
 Imports Mivorio.Empresarial.Entities.Exportacoes.Sicofa
 
-' The exports of 004's frm_Exportar_Outros that 005 writes (SICCA, SIGA, SIPROQUIM 2, SICOFA,
+' The exports of jalneMex's frm_Exportar_Outros that Mivorio writes (SICCA, SIGA, SIPROQUIM 2, SICOFA,
 ' ACCERA, ACODE), run on one purchase and one sales invoice of a pesticide that is also a
 ' controlled product, in March 2019, of company 1 branch 1 (db/seed.sql), through the screen's
 ' own routines as its Executar button runs them.

@@ -5,8 +5,8 @@ Imports Mivorio.Empresarial.DBO
 Imports Mivorio.Empresarial.Repositorio
 Imports nMivorio.IntegracaoContabil
 
-' The connection to the tax bookkeeping database as 004's integration uses it, here a PostgreSQL
-' one (db/setup.sh's "tributario", the stand-in of stubs/tributario): the values 004 hands over as
+' The connection to the tax bookkeeping database as jalneMex's integration uses it, here a PostgreSQL
+' one (db/setup.sh's "tributario", the stand-in of stubs/tributario): the values jalneMex hands over as
 ' text (dates "dd-MM-yyyy", numbers with "." and five decimals) are written in the types of the
 ' table's columns.
 Public Class IntegracaoTributarioTests
@@ -37,7 +37,7 @@ Public Class IntegracaoTributarioTests
         End Try
     End Sub
 
-    ' A connection to the tax database registered as 004's screen picks it (txtConexao).
+    ' A connection to the tax database registered as jalneMex's screen picks it (txtConexao).
     Private Const CodigoConexao As Integer = 9301
 
     Private Shared Sub RegistrarConexao()

@@ -2,7 +2,7 @@ Imports Mivorio.Empresarial.DBO
 Imports TalneTix.Entities.Exportacoes.Prosoft.Enums
 Imports TalneTix.Negocios.Exportacoes.Prosoft
 
-' 004's frm_Exportar_Contabilidade_Layout_Fixo writes the accounting entries of the checked
+' jalneMex's frm_Exportar_Contabilidade_Layout_Fixo writes the accounting entries of the checked
 ' options in the fixed layout: the accounts first (CTA, under their linked code), then the entries (LC1).
 Public Class ProsoftTests
 

@@ -11,7 +11,7 @@ using Xunit;
 namespace PririroFiscal.Tests
 {
     /// <summary>
-    /// The library's jobs as 002 and 003 call them, through ImpressoraFiscal.Construir() and the
+    /// The library's jobs as prjPDV and nConfigECFPDV call them, through ImpressoraFiscal.Construir() and the
     /// fiscal-printer stand-in on a pseudo-terminal: a new printer on the port for each test, as a
     /// printer refuses sales for the rest of the day of its Z reduction.
     /// </summary>
@@ -36,7 +36,7 @@ namespace PririroFiscal.Tests
             var cupom = ecf.Impressora.Cupom;
             int inicio = ecf.Comandos().Length;
 
-            // A customer with CPF and address and no name, as 002 fills one from an import.
+            // A customer with CPF and address and no name, as prjPDV fills one from an import.
             cupom.Abrir(new Cliente { CpfCgc = "123.456.789-09", Nome = "", Endereco = "RUA UM, 10" });
             cupom.Vender("123", "ARROZ", "01", 2, 5.50m);
             cupom.Vender("456", "FEIJAO", "02", 1, 8.00m);

@@ -1,4 +1,4 @@
-' The OLE DB and SqlClient stand-ins (stubs/AdoNet) as 004's own routines use them, against the
+' The OLE DB and SqlClient stand-ins (stubs/AdoNet) as jalneMex's own routines use them, against the
 ' database of db/setup.sh: OleDbDataAdapter filled from a SELECT and a connection string, from an
 ' ADODB Recordset, and a SqlConnection opened on the program's server settings.
 Imports jalneMex

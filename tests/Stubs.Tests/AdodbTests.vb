@@ -1,4 +1,4 @@
-' The ADODB stand-in as 004's own lookups use it: Busca_Campo_Tabela and Busca_Count open a
+' The ADODB stand-in as jalneMex's own lookups use it: Busca_Campo_Tabela and Busca_Count open a
 ' Recordset on Variaveis.CnBanco, here the PostgreSQL database that db/setup.sh starts
 ' (localhost:5432, database pdv, role pdv).
 Imports jalneMex

@@ -38,7 +38,7 @@ Public NotInheritable Class ServidorCidasc
     End Sub
 End Class
 
-' 004's agrochemical screens opened by their tags for company 1, branch 1 (the seed's CIDASC login),
+' jalneMex's agrochemical screens opened by their tags for company 1, branch 1 (the seed's CIDASC login),
 ' on movements and prescriptions of our own in the sources (plain tables, db/cidasc.sql): the
 ' records listed are ticked (Todos) and sent (Executar) to the stand-in, and the protocol each
 ' answer carries is what the program records.

@@ -3,7 +3,7 @@ Imports System.Windows.Forms
 Imports jalneMex
 Imports Mivorio.Empresarial.IntegracaoTributario
 
-' 004's screens opened through the host (Conexao.Conectar with the screen's tag), each job run as its
+' jalneMex's screens opened through the host (Conexao.Conectar with the screen's tag), each job run as its
 ' button runs it, every question answered Yes.
 Public Class ModulosHostTests
     Implements IDisposable
@@ -276,7 +276,7 @@ Public Class ModulosHostTests
         Assert.Equal("Dados excluídos com sucesso!", respostas.Textos.Last())
     End Sub
 
-    ' An outgoing other note as 002's note window saves its header (no species, no CD_LANCAMENTO),
+    ' An outgoing other note as prjPDV's note window saves its header (no species, no CD_LANCAMENTO),
     ' authorised with one item of 150,00 (nature 20), through "Saídas - Outras": its header goes to the
     ' tax system with its series' species (NFE) and the note's value.
     <Fact>

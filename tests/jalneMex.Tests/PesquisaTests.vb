@@ -1,7 +1,7 @@
 Imports System.Windows.Forms
 Imports jalneMex
 
-' 004's product search window, opened as its callers open it (Centra_Pesquisa, with the screen's
+' jalneMex's product search window, opened as its callers open it (Centra_Pesquisa, with the screen's
 ' name, on which the seed's ADMIN holds a permission row), on the seed's
 ' product through the OLE DB stand-in.
 Public Class PesquisaTests

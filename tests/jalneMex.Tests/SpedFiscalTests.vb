@@ -203,7 +203,7 @@ Public Class SpedFiscalTests
 
 End Class
 
-' Bloco X: the reduction Z file the till (002) generates through 004's Estoque_RZ, from the
+' Bloco X: the reduction Z file the till (prjPDV) generates through jalneMex's Estoque_RZ, from the
 ' reduction's counters and totalizers and the coupons' items of that reduction.
 Public Class BlocoXTests
 

@@ -34,7 +34,7 @@ Public NotInheritable Class ImpressoraNoStandIn
 End Class
 
 ''' <summary>
-''' 003 as a user starts it: config_pdv.xml beside the exe names the printer model, the start
+''' nConfigECFPDV as a user starts it: config_pdv.xml beside the exe names the printer model, the start
 ''' window reads it and builds the PririroFiscal printer, and the test and programming windows
 ''' send their commands to the stand-in printer.
 ''' </summary>

@@ -229,7 +229,7 @@ Public Class EcfTests
         Assert.Contains("Caixa bloqueado por Redução Z.", Textos)
     End Sub
 
-    ' A day on the fiscal printer of stubs/ecf-printer (001): the whole sale of the NFC-e till (three
+    ' A day on the fiscal printer of stubs/ecf-printer (PririroFiscal): the whole sale of the NFC-e till (three
     ' items, an item discount with Ctrl+D, the third item cancelled with F4, the customer's CPF with
     ' Shift+I, a total discount with Ctrl+F4, paid in cash), a second receipt cancelled (F6), then
     ' Leitura X and Redução Z; the reduction is recorded and the day's PAF-ECF file written.
