@@ -118,7 +118,7 @@ Public Class SerasaTests
         Assert.StartsWith("00RELATO COMP NEGOCIOS112223330001812025100120251031M", linhas(0))
         Assert.Equal("013344455500018101" & Now.ToString("yyyyMMdd") & "2", linhas(1).Substring(0, 27)) ' registered today (the column's default): a customer of under a year
         Assert.Equal({"013344455500018105000977010120251003000000001502520251013", "013344455500018105000977020020251003000000000805020251103"},
-                     linhas.Skip(2).Take(2).Select(Function(l) l.Substring(0, 57)))
+                     linhas.Skip(2).Take(2).Select(Function(l) l.Substring(0, 57)).OrderBy(Function(l) l, StringComparer.Ordinal))
         Assert.Equal("9900000000001" & Space(44) & "00000000002", linhas(4).Substring(0, 68))
     End Sub
 

@@ -175,7 +175,8 @@ Public Class InventarioTests
         Dim nota = Array.FindIndex(linhas, Function(l) l.StartsWith("|1|741|"))
         Assert.Equal({"|1|741|6|1|9741|ARRUELA 97|NFV||2,0000|10,0000|3,6000|18,0000|0,0000|0,0000|1,0000|21,0000|",
                       "|1|741|6|1|9742|BUCHA 97|NFV||1,0000|5,0000|0,0000|0,0000|0,0000|0,0000|0,0000|5,0000|",
-                      "|2|3,0000|25,0000|3,6000|0,0000|0,0000|1,0000|26,0000|"}, linhas.Skip(nota).Take(3))
+                      "|2|3,0000|25,0000|3,6000|0,0000|0,0000|1,0000|26,0000|"},
+                     linhas.Skip(nota).Take(2).OrderBy(Function(l) l, StringComparer.Ordinal).Concat(linhas.Skip(nota + 2).Take(1)))
     End Sub
 
     ' A supplier's two instalments due in the period, one partly paid, give a line each with what
@@ -199,7 +200,8 @@ Public Class InventarioTests
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9721)
 
         Dim fornecedor = Array.IndexOf(linhas, "|1|9721|FORNECEDOR 97|")
-        Dim parcelas = linhas.Skip(fornecedor + 1).Take(3).Select(Function(l) l.Split("|"c)).ToArray()
+        ' The file orders the lines by supplier only, so the two instalments are compared in parcel order.
+        Dim parcelas = linhas.Skip(fornecedor + 1).Take(2).Select(Function(l) l.Split("|"c)).OrderBy(Function(p) p(5)).Append(linhas(fornecedor + 3).Split("|"c)).ToArray()
         Assert.Equal({"9721", "97", "1/2", "MERCADORIAS", "10/10/2025 ", "100,0000", "40,0000", "60,0000"}, parcelas(0).Skip(3).Take(4).Concat(parcelas(0).Skip(9).Take(4)))
         Assert.Equal({"2/2", "20/10/2025 ", "50,0000", "0,0000", "50,0000"}, parcelas(1).Skip(5).Take(1).Concat(parcelas(1).Skip(9).Take(4)))
         Assert.Equal("|3|150,0000|40,0000|110,0000|", String.Join("|", parcelas(2)))
@@ -251,7 +253,8 @@ Public Class InventarioTests
         Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9731)
 
         Dim cliente = Array.IndexOf(linhas, "|1|9731|CLIENTE 97|")
-        Dim parcelas = linhas.Skip(cliente + 1).Take(3).Select(Function(l) l.Split("|"c)).ToArray()
+        ' The file orders the lines by customer only, so the two instalments are compared in parcel order.
+        Dim parcelas = linhas.Skip(cliente + 1).Take(2).Select(Function(l) l.Split("|"c)).OrderBy(Function(p) p(5)).Append(linhas(cliente + 3).Split("|"c)).ToArray()
         Assert.Equal({"9731", "98", "1/2", "VENDA 98", "10/10/2025 ", "80,0000", "30,0000", "50,0000"}, parcelas(0).Skip(3).Take(4).Concat(parcelas(0).Skip(9).Take(4)))
         Assert.Equal({"2/2", "25/10/2025 ", "20,0000", "0,0000", "20,0000"}, parcelas(1).Skip(5).Take(1).Concat(parcelas(1).Skip(9).Take(4)))
         Assert.Equal("|3|100,0000|30,0000|70,0000|", String.Join("|", parcelas(2)))
@@ -390,7 +393,8 @@ Public Class InventarioTests
         Assert.Equal({"|2|9781|DEPOSITO 97",
                       "|3|1|1|NF ENTRADA|9781|05/10/2025|10,0000|0,0000|",
                       "|3|1|1|NF VENDA|9781|20/10/2025|0,0000|4,0000|",
-                      "|9|9781|9781|10,0000|4,0000|6,0000|"}, linhas.Skip(produto + 1).Take(4))
+                      "|9|9781|9781|10,0000|4,0000|6,0000|"},
+                     linhas.Skip(produto + 1).Take(1).Concat(linhas.Skip(produto + 2).Take(2).OrderBy(Function(l) l, StringComparer.Ordinal)).Concat(linhas.Skip(produto + 4).Take(1)))
     End Sub
 
     ' A finished production order making 5 of a product from 10 and 2 of two materials gives the
@@ -450,7 +454,8 @@ Public Class InventarioTests
                       "|5|3,0000|30,0000|0|5,4000|0,0000|30,0000|",
                       "|9|3,0000|30,0000|5,4000|0,0000|30,0000|31,0000",
                       "|10|1,0000",
-                      "|7|18,0000|30,0000|"}, linhas.Skip(impressora + 1).Take(8))
+                      "|7|18,0000|30,0000|"},
+                     linhas.Skip(impressora + 1).Take(2).Concat(linhas.Skip(impressora + 3).Take(2).OrderBy(Function(l) l, StringComparer.Ordinal)).Concat(linhas.Skip(impressora + 5).Take(4)))
     End Sub
 
     ' Two coupons of a product in the period give the product's line, a line per coupon with its
@@ -617,8 +622,9 @@ Public Class InventarioTests
         Dim movimentos = {"|2|1|841|06/10/2025||ESCRITORIO CONTABIL PADRAO|60,0000|0,0000|120,0000|",
                           "|2|1|842|07/10/2025||EMPRESA PADRAO LTDA|100,0000|75,5000|0,0000|",
                           "|3|75,5000|120,0000|"}
-        Assert.Equal(movimentos, linhas.Skip(Array.IndexOf(linhas, "|1|9841|MANUTENCAO 98") + 1).Take(3))
-        Assert.Equal(movimentos, centros.Skip(Array.IndexOf(centros, "|1|98||") + 1).Take(3))
+        Dim custo = Array.IndexOf(linhas, "|1|9841|MANUTENCAO 98") + 1, centro = Array.IndexOf(centros, "|1|98||") + 1
+        Assert.Equal(movimentos, linhas.Skip(custo).Take(2).OrderBy(Function(l) l, StringComparer.Ordinal).Concat(linhas.Skip(custo + 2).Take(1)))
+        Assert.Equal(movimentos, centros.Skip(centro).Take(2).OrderBy(Function(l) l, StringComparer.Ordinal).Concat(centros.Skip(centro + 2).Take(1)))
     End Sub
 
     ' An account that held 100 before the period, a receipt of 150,25 on the 10th and a payment of 40
@@ -724,7 +730,7 @@ Public Class InventarioTests
         Dim linhas = Exportar(19, Path.Combine(Path.GetTempPath(), "jalneMex_validar_estoque"))
 
         Assert.Equal({"|1|1|9942|7,0000|4,0000|99422|3,0000|", "|2|9943| MATERIAL NÃO ENCONTRADO NA TABELA DE KARDEX | QUANTIDADE NO ESTOQUE: 2,0000"},
-                     linhas.Where(Function(l) l.Contains("|994")).ToArray())
+                     linhas.Where(Function(l) l.Contains("|994")).OrderBy(Function(l) l, StringComparer.Ordinal).ToArray())
         Assert.DoesNotContain(linhas, Function(l) {"1", "2", "20"}.Any(Function(m) l.StartsWith("|1|1|" & m & "|") OrElse l.StartsWith("|2|" & m & "|")))
         Assert.StartsWith("|3|", linhas.Last())
     End Sub
