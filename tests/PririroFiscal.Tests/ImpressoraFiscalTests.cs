@@ -174,6 +174,11 @@ namespace PririroFiscal.Tests
                 Assert.Equal(Cheque.StatusCheque.AguardandoCheque, ecf.Impressora.Cheque.Status);
                 ecf.Impressora.Cheque.CancelarImpressao();
                 Assert.Equal(Cheque.StatusCheque.ImpressoraOK, ecf.Impressora.Cheque.Status);
+                // The currency's singular and plural names, each with its own command.
+                int inicio = ecf.Comandos().Length;
+                ecf.Impressora.Cheque.ProgramarMoedaSingular("REAL");
+                ecf.Impressora.Cheque.ProgramarMoedaPlural("REAIS");
+                Assert.Equal(new[] { "3a " + "REAL".PadRight(19), "3b " + "REAIS".PadRight(19) }, ecf.ComandosDesde(inicio).Where(c => c.StartsWith("3a ") || c.StartsWith("3b ")).ToArray());
             }
             finally
             {

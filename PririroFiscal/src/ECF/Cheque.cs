@@ -392,9 +392,9 @@ namespace Pririro.Fiscal.ECF
                 {
                     throw new ParametroInvalidoException(PririroException.OrigemException.exceptionCheque, PririroException.CodigoErro.ParametroInvalido);
                 }
-				// Uses command 0x3A with the name padded to 19 characters, e.g. "REAIS" plus 14
+				// Uses command 0x3B with the name padded to 19 characters, e.g. "REAIS" plus 14
 				// spaces.
-				Comando comando = new Comando (0x3A, nome.PadRight (19, ' '));
+				Comando comando = new Comando (0x3B, nome.PadRight (19, ' '));
 				comando.Origem = PririroException.OrigemException.exceptionCheque;
 				comunicacao.Envia (comando);
 			}
@@ -419,8 +419,7 @@ namespace Pririro.Fiscal.ECF
                 {
                     throw new ParametroInvalidoException(PririroException.OrigemException.exceptionCheque, PririroException.CodigoErro.ParametroInvalido);
                 }
-                // Sends the same command 0x3A as ProgramarMoedaPlural, so both methods produce the
-                // same frame for the same name.
+                // Sends command 0x3A; ProgramarMoedaPlural sends 0x3B.
                 Comando comando = new Comando(0x3A, nome.PadRight(19, ' '));
                 comando.Origem = PririroException.OrigemException.exceptionCheque;
                 comunicacao.Envia(comando);
