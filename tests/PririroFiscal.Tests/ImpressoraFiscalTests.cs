@@ -248,11 +248,14 @@ namespace PririroFiscal.Tests
         }
 
         [Fact]
-        public void PagamentoSemFormaERecusadoAntesDeChegarAImpressora()
+        public void ItemEPagamentoInvalidosRecusadosAntesDeChegarAImpressora()
         {
             var cupom = ecf.Impressora.Cupom;
             cupom.Abrir();
             cupom.Vender("123", "ARROZ", "01", 1, 5.50m);
+            // A rounding item's unit takes 2 characters.
+            var arredondamento = new Pririro.Fiscal.ECF.CupomFiscal.ItemArredondamento { Codigo = "456", Descricao = "FEIJAO", Aliquota = "01", Quantidade = 1, ValorUnitario = 8.00m, UnidadeMedida = "KGS" };
+            Assert.Throws<ParametroInvalidoException>(() => cupom.Vender(arredondamento));
             cupom.Totalizar();
             int inicio = ecf.Comandos().Length;
 

@@ -15,7 +15,6 @@ namespace Pririro.Fiscal.ECF.CupomFiscal {
         #endregion
         #region Atributos
         private bool m_Arredondamento;
-        private string unidadeMedida;
         #endregion
 
         #region Override

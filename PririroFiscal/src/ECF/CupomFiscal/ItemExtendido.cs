@@ -35,7 +35,7 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
 		/// </summary>
 		public const short TAMANHO_UNIDADE_MEDIDA = 2;
 
-		private string unidadeMedida;
+		protected string unidadeMedida;
 		/// <summary>
 		/// Clona o item indicado.
 		/// </summary>
