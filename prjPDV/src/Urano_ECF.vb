@@ -160,15 +160,13 @@ Module Urano_ECF
     End Function
 
     Public Sub FiscNet_Limpa_Parametros()
-        iRetorno_FiscNet = 0
-
         'Limpa os parametros enviados no caso de já existirem
         Call DLLG2_LimpaParams(iRetorno_FiscNet)
     End Sub
 
     Public Function FiscNet_Obtem_Retornos(ByRef Retorno As String, ByVal Funcao As String, ByVal Comando As String, ByVal Parametro As String, ByVal Variavel As String, ByVal Tipo As Long, Optional ByVal X_Mostrar_MSG As Boolean = True) As Boolean
         Try
-            Call DLLG2_IniciaDriver(Nr_Porta)
+            iRetorno_FiscNet = DLLG2_IniciaDriver(Nr_Porta)
 
             frm_Principal.lbl_Produto.Text = "Aguarde... Lendo Retornos da ECF."
             frm_Principal.st_Status.Text = "Aguarde... Lendo Retornos da ECF."
