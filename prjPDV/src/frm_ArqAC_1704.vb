@@ -72,7 +72,7 @@ Public Class frm_ArqAC_1704
             ' "Pronto.".
             If X_GerarArquivo_Cotepe.Checked = True Or X_GerarArquivo_CotepeMFD.Checked = True Or X_GerarArquivo_CotepeTDM.Checked = True Then
                 ' This is set for the duration of the Arquivo_MFD calls. If an exception reaches
-                ' the Catch, the reset to "" below is skipped.
+                ' the Catch, it is reset there.
                 Variaveis.frm_Chamou = "frm_ArqAC_1704"
 
                 If X_Data.Checked = True Then
@@ -107,7 +107,8 @@ Public Class frm_ArqAC_1704
 
             Variaveis.frm_Chamou = ""
             frm_Principal.lbl_Produto.Text = "Pronto."
-        Catch ex As PririroException
+        Catch ex As Exception
+            Variaveis.frm_Chamou = ""
             Try
                 sArquivo.Close()
                 sArquivo = Nothing
