@@ -87,6 +87,8 @@ Module Procedures
                                      Optional Valor_Cancelamento As String = "",
                                      Optional Ds_Forma_Pagamento_ECF As String = "")
         Try
+            ' Every row inserted below gets a CD_ID above the highest one now in the table.
+            Dim Primeiro_ID As Long = Busca_MaxItem("CD_ID", "TBL_PDV_MEIO_PAGAMENTO", "")
             ' An Origem value not listed here (7, 8 or any other) runs no statement.
             Select Case Origem
                 Case 0
@@ -313,9 +315,9 @@ Module Procedures
                                                                           "FROM DBO.SEL_PDV_MEIOS_DE_PAGAMENTO " &
                                                                     "WHERE CD_LANCAMENTO = " & Cod_Lancamento)
             End Select
-            ' This runs once after the Select, so it has to stay after the INSERT of each case.
-            ' Its row key comes from Busca_Identity on TBL_PDV_MEIO_PAGAMENTO.
-            GravarMD5($"CD_ID = {Busca_Identity("TBL_PDV_MEIO_PAGAMENTO")}", "TBL_PDV_MEIO_PAGAMENTO", "")
+            ' This runs once after the Select, so it has to stay after the INSERT of each case. It
+            ' hashes each row the case inserted, and none when it inserted none.
+            GravarMD5($"CD_ID >= {Primeiro_ID}", "TBL_PDV_MEIO_PAGAMENTO", "")
         Catch ex As Exception
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try

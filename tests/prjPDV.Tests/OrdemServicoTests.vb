@@ -636,6 +636,7 @@ Public Class OrdemServicoTests
     End Sub
 
     Private Shared Sub Nota_Lida(Emitir As Action(Of Form))
+        Dim Antes = VendaTests.Banco().Execute("SELECT COALESCE(MAX(CD_ID), 0) FROM DBO.TBL_PDV_MEIO_PAGAMENTO").Fields(0).Value
         Dim Ate = Now.AddSeconds(30)
         While Lancamento = "" AndAlso Now < Ate
             Application.DoEvents()
@@ -658,6 +659,10 @@ Public Class OrdemServicoTests
         VendaTests.AnotarLinhas("Nota: ", "SELECT CD_SERIE_NF, VL_PRODUTOS, VL_DESCONTO_ITENS, VL_SERVICOS, VL_DESCONTO_SERVICOS, VL_TOTAL FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo)
         VendaTests.AnotarLinhas("Serviço da nota: ", "SELECT CD_SERVICO, VL_TOTAL, VL_DESCONTO_ITEM, AL_ISS, VL_BASE_ISS, VL_ISS FROM DBO.TBL_NOTAS_FATURAMENTO_SERVICOS WHERE CD_LANCAMENTO = " & Codigo)
         VendaTests.AnotarLinhas("Caixa: ", "SELECT SUM(VL_ENTRADA) FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_NOTA_FATURAMENTO = " & Codigo)
+        ' The payment lines the issue wrote for the PAF-ECF (TBL_PDV_MEIO_PAGAMENTO), and those whose hash the PAF check finds altered.
+        Dim Meios = "SELECT * FROM DBO.TBL_PDV_MEIO_PAGAMENTO WHERE CD_ID > " & Antes & " ORDER BY CD_ID"
+        VendaTests.AnotarLinhas("Meios: ", Meios.Replace("*", "VL_LANCAMENTO"))
+        Programa.Anotar("Meios alterados: " & String.Join(",", Mivorio.Empresarial.CriptografiaRegistrosPaf.VerificarAlteracoesTabela(Of Integer)("CD_ID", Meios, VendaTests.Banco())))
         ' The note and any copy made of it after.
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_NOTA_FATURAMENTO >= " & Codigo)
         VendaTests.Banco().Execute("DELETE FROM DBO.TBL_ORDEM_SERVICO_SERVICOS WHERE CD_ORDEM IN (SELECT CD_ORDEM_SERVICO FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo & ")")
@@ -709,8 +714,9 @@ Public Class OrdemServicoTests
                                        End Sub)
         SemErros(Textos)
         Assert.Equal({"Janela da nota: 1 22,50 80,00 97,50", "Nota: CD_SERIE_NF 1,00, VL_PRODUTOS 22,50, VL_DESCONTO_ITENS 0,00, VL_SERVICOS 80,00, VL_DESCONTO_SERVICOS 5,00, VL_TOTAL 97,50",
-                      "Serviço da nota: CD_SERVICO 90,00, VL_TOTAL 80,00, VL_DESCONTO_ITEM 5,00, AL_ISS 5,00, VL_BASE_ISS 80,00, VL_ISS 4,00", "Caixa: SUM 97,50"},
-                     Textos.Where(Function(t) {"Janela da nota: ", "Nota: ", "Serviço da nota: ", "Caixa: "}.Any(Function(r) t.StartsWith(r))))
+                      "Serviço da nota: CD_SERVICO 90,00, VL_TOTAL 80,00, VL_DESCONTO_ITEM 5,00, AL_ISS 5,00, VL_BASE_ISS 80,00, VL_ISS 4,00", "Caixa: SUM 97,50",
+                      "Meios: VL_LANCAMENTO 22,50", "Meios: VL_LANCAMENTO 75,00", "Meios alterados: "},
+                     Textos.Where(Function(t) {"Janela da nota: ", "Nota: ", "Serviço da nota: ", "Caixa: ", "Meios"}.Any(Function(r) t.StartsWith(r))))
         Assert.Equal({"Xml: NCM 21069090 21069090 00", "Xml: vProd 10.00 12.50 80.00", "Xml: *[1] ICMS ICMS ISSQN", "Xml: vBC 80.00", "Xml: vISSQN 4.00", "Xml: vProd 22.50", "Xml: vDesc 5.00",
                       "Xml: vServ 80.00", "Xml: vISS 4.00", "Xml: vNF 97.50", "Xml: vPag 97.50", "Danfe: CD_STATUS_NFE_RETORNO 100,00, VL_TOTAL 97,50"},
                      Textos.Where(Function(t) t.StartsWith("Xml: ") OrElse t.StartsWith("Danfe: ")))
