@@ -66,10 +66,10 @@ Public Class Moeda
 
             'Carrega todos dados vinculados a entidade
             ComParam = CarregarMoeda(Cd_Moeda, Vl_Ultima_Cotacao)
-            ' The list is reloaded from the database only when it is already loaded and non-empty.
-            ' Otherwise an empty MoedaCotacao is returned.
-            If Not IsNothing(Cotacoes) Then
-                If Cotacoes.Count > 0 Then
+            ' The rates just loaded replace the list when there are any. Otherwise an empty
+            ' MoedaCotacao is returned.
+            If Not IsNothing(ComParam.Cotacoes) Then
+                If ComParam.Cotacoes.Count > 0 Then
                     Me.Cotacoes = ComParam.Cotacoes
 
                     ' The newest rate is the one with the latest Dt_Cotacao. OrderBy is stable, so
