@@ -249,11 +249,6 @@ Partial Module Funcoes
                                     Variaveis.txt_DescCampo = Variaveis.txt_DescCampo & "PRODUTO: " & .Fields("CD_MATERIAL").Value & " - " & .Fields("DS_MATERIAL").Value & vbNewLine _
                                                             & "ALMOXARIFADO: " & .Fields("CD_ALMOXARIFADO").Value & " - " & .Fields("DS_ALMOXARIFADO").Value & vbNewLine _
                                                             & "Estoque Disponível: " & .Fields("NR_ESTOQUE_DISPONIVEL").Value & "     Quantidade Solicitada: " & Nr_Quantidade & vbNewLine
-                                    ' This removes every row this user has in
-                                    ' TMP_VALIDACAO_ESTOQUE, including one written earlier in this
-                                    ' same call by the lot or overall check. Afterwards only the
-                                    ' warehouse row remains for this user.
-                                    CnBanco.Execute("DELETE FROM DBO.TMP_VALIDACAO_ESTOQUE WHERE CD_USUARIO = " & Codigo_Usuario)
                                     frm_Principal.st_Status.Text = "Aguarde... Gravando Dados Validação Estoque."
                                     CnBanco.Execute("INSERT INTO DBO.TMP_VALIDACAO_ESTOQUE (    CD_USUARIO," _
                                                   & "             CD_MATERIAL," _
@@ -290,10 +285,6 @@ Partial Module Funcoes
                                 Variaveis.txt_DescCampo = Variaveis.txt_DescCampo & "PRODUTO: " & Cd_Material & vbNewLine _
                                                         & "ALMOXARIFADO: " & Cod_Almoxarifado & vbNewLine _
                                                         & "Estoque Disponível: 0,00     Quantidade Solicitada: " & Nr_Quantidade & vbNewLine
-                                ' The same delete as the warehouse shortfall case: every earlier
-                                ' row for this user is removed before the not-found row is
-                                ' written.
-                                CnBanco.Execute("DELETE FROM DBO.TMP_VALIDACAO_ESTOQUE WHERE CD_USUARIO = " & Codigo_Usuario)
                                 frm_Principal.st_Status.Text = "Aguarde... Gravando Dados Validação Estoque."
                                 CnBanco.Execute("INSERT INTO DBO.TMP_VALIDACAO_ESTOQUE (    CD_USUARIO," _
                                               & "             CD_MATERIAL," _
