@@ -50,11 +50,9 @@ Partial Module Procedures
 
           frm_Principal.st_Status.Text = "AGUARDE... CANCELANDO LANÇAMENTOS DIÁRIOS."
 
-          ' VL_ENTRADA is read from the first row only, before the loop, so every row deleted
-          ' below passes that same amount to Atualiza_Saldo_Dia_Sangria.
-          vlr_entrada = .Fields("VL_ENTRADA").Value
-
+          ' Each row deleted below passes its own VL_ENTRADA to Atualiza_Saldo_Dia_Sangria.
           Do While Not .EOF
+            vlr_entrada = .Fields("VL_ENTRADA").Value
             RepositorioBaseEmpresarial.ObterInstancia.Query("DELETE FROM " &
                                                             "DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS " &
                                                             "WHERE CD_LANCAMENTO = " & .Fields("CD_LANCAMENTO").Value)
