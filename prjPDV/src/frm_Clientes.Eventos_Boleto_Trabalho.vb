@@ -177,7 +177,7 @@ Partial Public Class frm_Clientes
             ' A press of the key held in Variaveis.Cd_Campo_Pesq runs a button click handler
             ' directly, passing this key event on as its arguments.
             If e.KeyCode = Variaveis.Cd_Campo_Pesq Then
-                Call btn_Cidade_Entrega_Click(sender, e)
+                Call btn_Cidade_Trabalho_Click(sender, e)
             End If
 
         Catch Ex As Exception

@@ -34,8 +34,9 @@ Public Class PesquisasTests
         ClientesTests.Digitar(Janela, Nome, Texto)
     End Sub
 
-    ' A button of the window clicked (a plain button, or an item of its tool strip), its tab brought
-    ' up first as the user brings it up.
+    ' A button of the window clicked (a plain button, or an item of its tool strip), or the search
+    ' key (the user's Cd_Campo_Pesq) pressed in a box; its tab brought up first as the user brings
+    ' it up.
     Private Shared Sub Clicar(Janela As Form, Nome As String)
         Dim Achados = Janela.Controls.Find(Nome, True)
         If Achados.Length = 0 Then
@@ -45,6 +46,11 @@ Public Class PesquisasTests
             Return
         End If
         Mostrar(Achados(0))
+        If TypeOf Achados(0) Is TextBox Then
+            Dim Tecla = CType(CInt(GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("Cd_Campo_Pesq").GetValue(Nothing)), Keys)
+            GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Achados(0), {New KeyEventArgs(Tecla)})
+            Return
+        End If
         ' Raised as its click (a dialog disposed under Mono leaves its owner disabled: Procedures.Centra_Pesquisa_Sem_Maximizar).
         GetType(Button).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Achados(0), {EventArgs.Empty})
     End Sub
@@ -149,8 +155,9 @@ Public Class PesquisasTests
     Private Shared ReadOnly Caixas_Cliente As String() = {"txt_Cidade", "txt_Cidade_Entrega", "lbl_Cidade_Entrega", "txt_Cidade_Trabalho", "lbl_Cidade_Trabalho", "txt_Cidade_Trabalho_Conjuge", "lbl_Cidade_Trabalho_Conjuge",
                                                           "txt_Frete", "lbl_Frete", "txt_Vendedor_Indicador_Venda", "lbl_Vendedor_Indicador_Venda", "txt_Atividade", "lbl_Atividade"}
 
-    ' The seed's NF-e customer (20) found in frm_Clientes and edited: its delivery, work and spouse's
-    ' work cities, freight, sales indicator and federal activity chosen in their searches and saved;
+    ' The seed's NF-e customer (20) found in frm_Clientes and edited: its delivery, work (the search
+    ' key in its box) and spouse's work cities, freight, sales indicator and federal activity chosen
+    ' in their searches and saved;
     ' found again; its advances searched. The customer is then given back its seed values.
     Private Shared Sub Cadastrar(Logon As Form)
         Programa.Principal().Show()
@@ -159,7 +166,7 @@ Public Class PesquisasTests
         Try
             Digitar(Clientes, "txt_Codigo", "20")
             ClientesTests.Tecla(Clientes, "Cd_Editar")
-            For Each Busca In {({"btn_Cidade_Entrega", "frm_PesqCidade", "DS_CIDADE", "SAO PAULO"}), ({"btn_Cidade_Trabalho", "frm_PesqCidade", "DS_CIDADE", "SAO PAULO"}),
+            For Each Busca In {({"btn_Cidade_Entrega", "frm_PesqCidade", "DS_CIDADE", "SAO PAULO"}), ({"txt_Cidade_Trabalho", "frm_PesqCidade", "DS_CIDADE", "SAO PAULO"}),
                                ({"btn_Cidade_Trabalho_Conjuge", "frm_PesqCidade", "DS_CIDADE", "SAO PAULO"}), ({"btn_Frete", "frm_PesqPadrao", "DS_NOME", "POR CONTA DO DESTINATÁRIO"}),
                                ({"btn_Indicador_Venda", "frm_PesqEntidades", "DS_ENTIDADE", "VENDEDOR PADRAO"}), ({"btn_Atividade", "frm_PesqPadrao_Tres_Colunas", "DS_CAMPO_DOIS", "COMERCIO VAREJISTA DE MERCADORIAS EM GERAL"})}
                 Buscar(Busca(1), Busca(2), Busca(3))
@@ -184,7 +191,8 @@ Public Class PesquisasTests
     End Sub
 
     ' Each search hands its row back into its own box (the spouse's work city no longer into the
-    ' customer's city), the indicator lists sellers only, and the customer reopens with them.
+    ' customer's city, the work city's key no longer into the delivery city), the indicator lists
+    ' sellers only, and the customer reopens with them.
     <Fact>
     Public Sub Cliente_BuscasDevolvemNasSuasCaixas()
         Dim Textos = Programa.Executar(AddressOf Cadastrar)
