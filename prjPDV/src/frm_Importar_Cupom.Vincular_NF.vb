@@ -223,6 +223,8 @@ Partial Public Class frm_Importar_Cupom
                 .Fields("CD_USUARIO").Value = Codigo_Usuario
                 .Fields("CD_USUARIOAT").Value = Codigo_Usuario
                 .Fields("CD_TIPODOCUMENTO").Value = frm_Outras_Notas.txt_TipoDoc.Text
+                ' The note window's series, whose model the referenced receipts take below.
+                If IsNumeric(frm_Outras_Notas.txt_SerieNF.Text) Then .Fields("CD_SERIE_NF").Value = frm_Outras_Notas.txt_SerieNF.Text
                 .Fields("CD_FILIAL").Value = Codigo_Filial
                 .Fields("CD_EMPRESA").Value = Codigo_Empresa
                 .Fields("CD_CARTEIRA").Value = txt_Carteira.Text
@@ -263,7 +265,7 @@ Partial Public Class frm_Importar_Cupom
             frm_Principal.st_Status.Text = "Aguarde... Buscando Modelo Sintegra."
             Application.DoEvents()
 
-            Dim CD_MODELO As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_SINTEGRA", "TBL_EMPRESAS_FILIAIS_SERIE_NOTAS", Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_SERIE_NF", "TBL_NOTAS_EMITIDAS", "CD_NOTA = " & CodigoImportacao, "", "", False) & "", "", "", False)
+            Dim CD_MODELO As String = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_SINTEGRA", "TBL_EMPRESAS_FILIAIS_SERIE_NOTAS", "CD_SERIE = " & Val(Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_SERIE_NF", "TBL_NOTAS_EMITIDAS", "CD_NOTA = " & CodigoImportacao, "", "", False)), "", "", False)
 
             ' Any empty or non-numeric model lookup falls back to 1.
             If Not IsNumeric(CD_MODELO) Then
