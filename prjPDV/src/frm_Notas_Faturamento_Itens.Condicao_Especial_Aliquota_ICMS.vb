@@ -306,7 +306,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
                             txt_PrMargem_ST.Text = Busca_Campo_Tabela(MethodBase.GetCurrentMethod.Name, Me.Name, "NR_MARGEM_SITUACAO_TRIBUTARIA", "TBL_MATERIAIS", "CD_MATERIAL = " & txt_Produto.Text, "", "", False)
                         End If
                     Else
-                        If Nr_Metodo_Calculo_ST_Base = 1 Then
+                        If Nr_Metodo_Calculo_ST_Base <> 1 Then
                             If Cd_Tributacao = 4 Then
                                 If Ds_UF_Entidade = Ds_UF_Filial Then
                                     st_Status.Text = "Aguarde... Pesquisando Margem ST Simples."

@@ -497,7 +497,7 @@ Partial Public Class frm_Notas_Faturamento_Itens
                                                                                           False)
                             End If
 
-                        ElseIf Nr_Metodo_Calculo_ST_Base = 1 Then
+                        Else
 
                             If Nr_Tributacao = 4 Then
 

@@ -283,7 +283,7 @@ Partial Public Class frm_Outras_Notas_Itens
 
                         End If
 
-                    ElseIf Nr_Metodo_Calculo_ST_Base = 1 Then
+                    Else
 
                         'Verifica se é Simples Nacional.
                         If CD_TRIBUTACAO = 4 Then
