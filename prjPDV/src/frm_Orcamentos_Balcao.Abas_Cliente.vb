@@ -404,7 +404,7 @@ Partial Public Class frm_Orcamentos_Balcao
 
     Private Sub Carrega_Grid_Ultima_Venda(ByVal Cod_Produto As String)
         Try
-            If Not IsNumeric(Cod_Produto) Then
+            If Not IsNumeric(Cod_Produto) OrElse Not IsNumeric(txt_Cliente.Text) Then
                 Exit Sub
             End If
 
@@ -457,7 +457,7 @@ Partial Public Class frm_Orcamentos_Balcao
                 Case "Últimos Orç. do Cliente"
                     Pesquisar_Orcamentos_Clientes()
                 Case "Últimas NF"
-                    Carrega_Grid_Ultima_Venda(txt_Cliente.Text)
+                    Carrega_Grid_Ultima_Venda(txt_Produto.Text)
                 Case "Observações"
                     If IsNumeric(txt_Cliente.Text) Then
                         ed_Comentarios.Text = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod.Name, "", "DS_COMENTARIO", "TBL_ENTIDADES", "CD_ENTIDADE = " & txt_Cliente.Text, "", "", False)
