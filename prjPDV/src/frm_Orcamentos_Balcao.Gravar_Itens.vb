@@ -258,7 +258,7 @@ Partial Public Class frm_Orcamentos_Balcao
                 ' empty set, used only as the target of AddNew. An existing item is reopened by
                 ' quote and CD_ITEM.
                 With TbItens
-                    If .State = 0 Then
+                    If .State = 0 AndAlso Not IsNumeric(lbl_ID.Text) Then
                         SQL = "SELECT CD_ID, CD_ORCAMENTO, DS_DESCONTO_CASCATA, CD_TIPO_EMBALAGEM, CD_USUARIO, CD_USUARIOAT, CD_NOME_PROMOCAO, DT_INICIO_PROMOCAO, DT_FIM_PROMOCAO, CD_TABELA_PRECO, CD_ITEM, " & _
                               "CD_CME, DS_CME, VL_CUSTO_DIGITADO, AL_ICMS, AL_PIS, AL_COFINS, AL_ICMS_SUBST, AL_MARGEM_SUBST, PR_REDUCAO, PR_COMISSAO, AL_IPI, DS_OBS, CD_MATERIAL, NR_QUANTIDADE, " & _
                               "VL_UNITARIO, VL_TOTAL, VL_DESCONTO, PR_DESCONTO, DT_CADASTRO, DT_ATUALIZACAO, DS_MOTIVO_VL_UNITARIO, DS_UNIDADE, DS_MATERIAL, X_PROMOCAO, CD_ALMOXARIFADO, NR_INDICADOR_DESCONTO, " & _
@@ -269,7 +269,7 @@ Partial Public Class frm_Orcamentos_Balcao
                         .Open(SQL, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
                         SQL = String.Empty
                     Else
-                        .Close()
+                        If .State = 1 Then .Close()
                         If Not IsNumeric(lbl_ID.Text) Then
                             SQL = "SELECT CD_ID, CD_ORCAMENTO, DS_DESCONTO_CASCATA, CD_TIPO_EMBALAGEM, CD_USUARIO, CD_USUARIOAT, CD_NOME_PROMOCAO, DT_INICIO_PROMOCAO, DT_FIM_PROMOCAO, CD_TABELA_PRECO, CD_ITEM, " & _
                                   "CD_CME, DS_CME, VL_CUSTO_DIGITADO, AL_ICMS, AL_PIS, AL_COFINS, AL_ICMS_SUBST, AL_MARGEM_SUBST, PR_REDUCAO, PR_COMISSAO, AL_IPI, DS_OBS, CD_MATERIAL, NR_QUANTIDADE, " & _
@@ -518,14 +518,14 @@ Partial Public Class frm_Orcamentos_Balcao
                 If Me.TbItens.Source.ToString.IndexOf("TBL_ORCAMENTOS_ITENS") >= 0 AndAlso Me.TbItens.State = 1 Then Me.TbItens.Close()
 
                 With TbItens
-                    If .State = 0 Then
+                    If .State = 0 AndAlso Not IsNumeric(lbl_ID.Text) Then
                         SQL = "SELECT CD_ORCAMENTO, CD_ID, CD_USUARIO, CD_USUARIOAT, CD_TABELA_PRECO, CD_CME, DS_CME, CD_ITEM, CD_SERVICO, DS_SERVICO, DS_UNIDADE, NR_QUANTIDADE, " & _
                               "VL_UNITARIO, VL_TOTAL, VL_CUSTO_DIGITADO, AL_ISS, PR_COMISSAO, DS_OBS, DT_ATUALIZACAO, NR_ALTURA_ITEM, NR_LARGURA_ITEM, VL_M2, VL_M2_CALCULADO, " & _
                               "VL_DESCONTO, PR_DESCONTO FROM DBO.TBL_ORCAMENTOS_SERVICOS WHERE (CD_ORCAMENTO = 0)"
                         .Open(SQL, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
                         SQL = String.Empty
                     Else
-                        .Close()
+                        If .State = 1 Then .Close()
                         If Not IsNumeric(lbl_ID.Text) Then
                             SQL = "SELECT CD_ORCAMENTO, CD_ID, CD_USUARIO, CD_USUARIOAT, CD_TABELA_PRECO, CD_CME, DS_CME, CD_ITEM, CD_SERVICO, DS_SERVICO, DS_UNIDADE, NR_QUANTIDADE, " & _
                                   "VL_UNITARIO, VL_TOTAL, VL_CUSTO_DIGITADO, AL_ISS, PR_COMISSAO, DS_OBS, DT_ATUALIZACAO, NR_ALTURA_ITEM, NR_LARGURA_ITEM, VL_M2, VL_M2_CALCULADO, " & _
