@@ -70,8 +70,8 @@ Partial Public Class frm_Orcamentos_Balcao
             If Not (IsDBNull(TbCabecalho.Fields("X_GERAR_NF_TRANSFERENCIA_AUTOMATICA").Value)) Then
                 If TbCabecalho.Fields("X_GERAR_NF_TRANSFERENCIA_AUTOMATICA").Value = True Then
 
-                    ' If a row exists in SEL_ORCAMENTO_VINCULO_CANCELAMENTO, this branch only
-                    ' applies the one-day limit. It asks for no reason and runs no UPDATE.
+                    ' If a row exists in SEL_ORCAMENTO_VINCULO_CANCELAMENTO, the one-day limit
+                    ' applies first; then the reason is asked and the quote cancelled as below.
                     If Funcoes.Busca_Count("dbo.SEL_ORCAMENTO_VINCULO_CANCELAMENTO", "CD_ORCAMENTO  = " & Me.lbl_Cod.Text) > 0 Then
                         X_Data_Hora = CStr(Funcoes.Busca_DataHora_Servidor(4))
                         'Dia
@@ -88,7 +88,7 @@ Partial Public Class frm_Orcamentos_Balcao
                             Exit Sub
                         End If
 
-                    Else
+                    End If
 
                         ' A blank or whitespace-only reason aborts before any transaction is
                         ' opened, so nothing is written.
@@ -124,7 +124,6 @@ Partial Public Class frm_Orcamentos_Balcao
                         If Not Transacao_Finalizar(Me) Then
                             Exit Sub
                         End If
-                    End If
                 Else
 
                     ' The one-day limit applies only when the linked invoice is to be cancelled.
