@@ -377,10 +377,9 @@ Partial Public Class frm_Outras_Notas
             Strsql = String.Empty
             If temp2.RecordCount > 0 Then
                 Do While Not temp2.EOF
-                    ' Each statement runs on its own, with no transaction. If one insert fails,
-                    ' the header and earlier installments stay, and a later call stops at the
-                    ' existence check. The due date is sent as yyyy-MM-dd with CONVERT style 102,
-                    ' so the Windows date format is never used. The comma is swapped for a dot so
+                    ' Each statement runs in the caller's transaction. If one insert fails, the
+                    ' caller rolls back the header and earlier installments. The due date is sent
+                    ' as yyyy-MM-dd with CONVERT style 102, so the Windows date format is never used. The comma is swapped for a dot so
                     ' a value shown as 1234,56 under a comma-decimal culture reaches SQL as
                     ' 1234.56. CLng on txt_Carteira throws when the box is empty or not numeric,
                     ' and that ends in the catch with False.
@@ -504,8 +503,8 @@ Partial Public Class frm_Outras_Notas
 
             If temp2.RecordCount > 0 Then
                 Do While Not temp2.EOF
-                    ' Same date and decimal-separator handling as in receivables. Each insert is
-                    ' separate, so a failure midway keeps what was already written.
+                    ' Same date and decimal-separator handling as in receivables. A failure midway
+                    ' makes the caller roll back what was already written.
                     CnBanco.Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS(CD_LANCAMENTO, " &
                                       "                       NR_PARCELA, " &
                                        "                       CD_USUARIO, " &

@@ -6,7 +6,7 @@ Partial Public Class frm_Outras_Notas
 
     ''' <summary>
     ''' Opens one transaction for payables and receivables. A failure in either one does not stop
-    ''' the other or the commit. The single flag collects failures from both and from the commit.
+    ''' the other, but rolls both back. The single flag collects failures from both and from the commit.
     ''' </summary>
     Private Function Gerar_Financeiro_Tipo_Documento() As Boolean
         Dim X_Gerou_Financeiro_CP As Boolean = True
@@ -27,9 +27,13 @@ Partial Public Class frm_Outras_Notas
             End If
         End If
 
-        ' The commit happens whatever the two generations returned. The installment check below
-        ' runs after it.
-        If Transacao_Finalizar(Me) = False Then X_Gerou_Financeiro_CP = False
+        ' A failed generation rolls back what either one wrote, so no title stays half made and a
+        ' later run generates it whole. The installment check below runs after it.
+        If X_Gerou_Financeiro_CP = False Then
+            Transacao_Cancelar(Me)
+        ElseIf Transacao_Finalizar(Me) = False Then
+            X_Gerou_Financeiro_CP = False
+        End If
 
         If X_GERA_FIN_CP = True Or X_GERA_FIN_CR = True Then
             ' Payment type 1 requires at least one installment row for the note; without one the
