@@ -162,7 +162,7 @@ Public Class Moeda
 
                 ' The whole batch of UPDATE statements is sent in a single Execute call.
                 ConexaoBd.CnBanco.Execute(sql.ToString)
-                GravarMD5($"{NomeCampoCodigo} = {Variaveis.Codigo_Campo}", TabelaCabecalho, "")
+                GravarMD5($"{NomeCampoCodigo} = {Codigo}", TabelaCabecalho, "")
 
                 Ret = True
             Else
