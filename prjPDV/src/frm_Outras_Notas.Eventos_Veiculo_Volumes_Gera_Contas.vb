@@ -379,8 +379,9 @@ Partial Public Class frm_Outras_Notas
                 Do While Not temp2.EOF
                     ' Each statement runs in the caller's transaction. If one insert fails, the
                     ' caller rolls back the header and earlier installments. The due date is sent
-                    ' as yyyy-MM-dd with CONVERT style 102, so the Windows date format is never used. The comma is swapped for a dot so
-                    ' a value shown as 1234,56 under a comma-decimal culture reaches SQL as
+                    ' as yyyy-MM-dd with CONVERT style 102, so the Windows date format is never
+                    ' used. The comma is swapped for a dot so a value shown as 1234,56 under a
+                    ' comma-decimal culture reaches SQL as
                     ' 1234.56. CLng on txt_Carteira throws when the box is empty or not numeric,
                     ' and that ends in the catch with False.
                     CnBanco.Execute("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS(CD_LANCAMENTO, " &

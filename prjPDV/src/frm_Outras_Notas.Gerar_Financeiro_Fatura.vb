@@ -6,7 +6,8 @@ Partial Public Class frm_Outras_Notas
 
     ''' <summary>
     ''' Opens one transaction for payables and receivables. A failure in either one does not stop
-    ''' the other, but rolls both back. The single flag collects failures from both and from the commit.
+    ''' the other, but rolls both back. The single flag collects failures from both and from the
+    ''' commit.
     ''' </summary>
     Private Function Gerar_Financeiro_Tipo_Documento() As Boolean
         Dim X_Gerou_Financeiro_CP As Boolean = True
