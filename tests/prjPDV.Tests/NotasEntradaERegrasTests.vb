@@ -22,11 +22,25 @@ Public Class NotasEntradaERegrasTests
                                                         For Each Tag In {"tpNF", "CFOP"}
                                                             Programa.Anotar("Assinado: " & Tag & " " & String.Join(" ", Assinado.GetElementsByTagName(Tag).Cast(Of Xml.XmlNode).Select(Function(x) x.InnerText)))
                                                         Next
+                                                        ' Its type then set to future stock, the note (with no exit date) reloaded and its arrival reversed.
+                                                        VendaTests.Banco().Execute("UPDATE DBO.TBL_TIPO_DOCUMENTOS SET X_ESTOQUE_FUTURO = true WHERE CD_TIPODOCUMENTO = 5")
+                                                        OutrasNotasTests.Quando("frm_PesqOutras_Notas", Sub(Notas)
+                                                                                                           CType(Notas.Controls.Find("cmb_Campos", True).Single(), ComboBox).SelectedIndex = 0
+                                                                                                           Notas.Controls.Find("txt_Texto", True).Single().Text = CStr(Val(Codigo))
+                                                                                                           ClientesTests.Menu(Notas, "btn_Pesquisar")
+                                                                                                           ClientesTests.Menu(Notas, "btn_MultiSelecao")
+                                                                                                       End Sub)
+                                                        ClientesTests.Tecla(Nota, "Cd_Pesquisar")
+                                                        Programa.Sim.Add("Confirma Estornar Chegada da Mercadoria?")
+                                                        ClientesTests.Menu(Nota, "btn_Estornar_Chegada_Mercadoria")
+                                                        VendaTests.AnotarLinhas("Estornada: ", "SELECT X_ESTOQUE_FUTURO, DT_SAIDA FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Codigo))
+                                                        VendaTests.AnotarLinhas("Estornada: ", "SELECT CD_MATERIAL, NR_ESTOQUE_DISPONIVEL FROM DBO.TBL_MATERIAIS_ESTOQUE WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_MATERIAL IN (1, 20) ORDER BY CD_MATERIAL")
                                                         OutrasNotasTests.Fechar(Nota)
                                                     End Sub)
         Try
             OutrasNotasTests.Abrir()
         Finally
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_TIPO_DOCUMENTOS SET X_ESTOQUE_FUTURO = false WHERE CD_TIPODOCUMENTO = 5")
             Licenca.SetValue(Nothing, "")
             OutrasNotasTests.Relogio.Dispose()
             Programa.Sim.Clear()
@@ -42,6 +56,10 @@ Public Class NotasEntradaERegrasTests
         Assert.Contains("Nfe: CD_STATUS 2,00, LENGTH 44,00, CD_STATUS_NFE_RETORNO 100,00, DS_STATUS_NFE_RETORNO Autorizado o uso da NF-e, LENGTH 15,00", Textos)
         Assert.Contains("Assinada: True", Textos)
         Assert.Equal({"Assinado: tpNF 0", "Assinado: CFOP 1102 1102"}, Textos.Where(Function(t) t.StartsWith("Assinado: ")))
+        ' Its arrival reversed with no exit date: its stock taken back out (100 of product 1 and 500 of 20 before it), its arrival pending.
+        Assert.Contains("ESTORNO DOS PRODUTOS REALIZADO COM SUCESSO!", Textos)
+        Assert.Equal({"Estornada: X_ESTOQUE_FUTURO True, DT_SAIDA ", "Estornada: CD_MATERIAL 1,00, NR_ESTOQUE_DISPONIVEL 100,00", "Estornada: CD_MATERIAL 20,00, NR_ESTOQUE_DISPONIVEL 500,00"},
+                     Textos.Where(Function(t) t.StartsWith("Estornada: ")))
     End Sub
 
     ' "Regra OBS" on an other note of two items of the sale nature (20), whose note rule is kept on the
