@@ -60,10 +60,10 @@ Public Class frm_PesqOrdem_Servico
                     Application.DoEvents()
 
                     'Cria um filtro para não pesquisar os Status de Agrupamento.
-                    Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_STATUS", "TBL_STATUS",
+                    Filtro_Importacao = Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name, "CD_STATUS", "TBL_STATUS",
                                        "X_AGRUPAMENTO = 1", "", "", False)
                     If Filtro_Importacao <> "" Then
-                        Variaveis = Variaveis & Filtro_Importacao
+                        Variaveis = Variaveis & " AND (CD_STATUS <> " & Filtro_Importacao & ")"
                     End If
 
             End Select
