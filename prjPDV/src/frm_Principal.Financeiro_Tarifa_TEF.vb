@@ -18,8 +18,8 @@ Partial Public Class frm_Principal
 
     ''' <summary>
     ''' Books the TEF fee as an outflow on the configured bank account and returns the new
-    ''' CD_LANCAMENTO. Returns 0 when a guard fails, when the value is zero or negative, or when an
-    ''' error is raised before the key is read.
+    ''' CD_LANCAMENTO. Returns 0 when a guard fails, when the value is zero or negative, when
+    ''' nothing is inserted, or when an error is raised before the key is read.
     ''' </summary>
     Private Function GerarFinanceiroTarifaTef(ValorTarifaTef As Double, CodigoEntidade As String, codigoContaContabilEntidade As Integer, numeroDocumento As String) As Long
 
@@ -38,6 +38,9 @@ Partial Public Class frm_Principal
                 ' This call throws for an entity code that is neither numeric nor "NULL". The
                 ' Catch below then reports it, nothing is inserted and 0 is returned.
                 Dim entidadeSql As String = FormatarCodigoEntidadeSql(CodigoEntidade)
+                ' The entry inserted below gets a CD_LANCAMENTO above the highest one now in the
+                ' table.
+                Dim primeiroLancamento As Long = Busca_MaxItem("CD_LANCAMENTO", "TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", "")
 
                 ' With a PDV, the PDV code, dates and NR_DOCUMENTO are copied from the view's rows
                 ' for that PDV, and numeroDocumento is not used. One row is inserted per view row,
@@ -120,10 +123,10 @@ Partial Public Class frm_Principal
 
                 End If
 
-                ' Takes the highest CD_LANCAMENTO in the table as the entry just inserted. Posting
-                ' and cash linking below depend on this key, so it must be read after the insert
-                ' and before them.
-                cdLancamento = retornarValorConsulta(Of Integer)(" SELECT MAX(CD_LANCAMENTO) FROM TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS", 0, False)
+                ' Takes the highest TEF fee this user inserted from that key on as the entry just
+                ' inserted, and 0 when none was. Posting and cash linking below depend on this key,
+                ' so it must be read after the insert and before them.
+                cdLancamento = retornarValorConsulta(Of Integer)(" SELECT MAX(CD_LANCAMENTO) FROM TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_LANCAMENTO >= " & primeiroLancamento & " AND CD_USUARIO = " & Codigo_Usuario & " AND DS_REFERENTE = 'TARIFA TEF'", 0, False)
 
                 'Gerar log
                 Dim logDadosAnteriores As String = "Método: " & GetCurrentMethodName() &
