@@ -875,10 +875,10 @@ RETORNA_NUMERO_CUPOM_Sweda3:
                     lbl_Produto.Text = "Aguarde... Iniciando Solicitação TEF."
                     '
                     Dim solicitacaoCartao As Pririro.Fiscal.TEF.SolicitacaoCartao
-                    ' CInt needs vr_NumeroCupom to hold a number, since it goes out as the card
-                    ' request's receipt number. An empty or blank buffer throws, and the Catch
-                    ' ends the method after the receipt is already printed.
-                    solicitacaoCartao = ImpressoraECF.TEF.CriarSolicitacaoCartao(vr_Pagamento(1), vr_Valor, CInt(vr_NumeroCupom))
+                    ' vr_NumeroCupom goes out as the card request's receipt number. Model 9 reads
+                    ' none, so 0 goes out for it. Any other model's must hold a number, or CInt
+                    ' throws and the Catch ends the method after the receipt is already printed.
+                    solicitacaoCartao = ImpressoraECF.TEF.CriarSolicitacaoCartao(vr_Pagamento(1), vr_Valor, If(Codigo_Modelo_Impressora = ModeloImpressora.Nfce, 0, CInt(vr_NumeroCupom)))
                     Dim resposta As Pririro.Fiscal.TEF.Transacao
                     resposta = Nothing
                     '
