@@ -322,10 +322,9 @@ Partial Public Class frm_Principal
 
                 Try
                     ' CLng fails on a blank or non-numeric NSU or PDV code. The error is swallowed
-                    ' so the receipt flow continues without the update. Every receivable with this
-                    ' CD_PDV gets the value, so each transaction overwrites the NSU written by the
-                    ' one before it.
-                    RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET NR_SITEF_NSU = " & CLng(Trim(ImpressoraECF.TEF.Transacoes.Item(i).NSU)) & " WHERE CD_PDV = " & CLng(st_PDV.Text))
+                    ' so the receipt flow continues without the update. Only receivables with this
+                    ' CD_PDV and no NSU yet get the value, so an NSU written before stays.
+                    RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET NR_SITEF_NSU = " & CLng(Trim(ImpressoraECF.TEF.Transacoes.Item(i).NSU)) & " WHERE CD_PDV = " & CLng(st_PDV.Text) & " AND ISNULL(NR_SITEF_NSU, 0) = 0")
                 Catch ex As System.Exception
                 End Try
 
