@@ -175,13 +175,12 @@ Continuar:
             Ln_Escrever.WriteLine("GT ECF Conectada: " & WsCrypto.clsCrypto(Vl_GT, True))
 
             For Each Campo In Ln_Linhas
-                ' Only the parts before and after the first colon are written back, so text after
-                ' a second colon is dropped. A line with no colon, including an empty one, has no
-                ' second part and throws, which sends control to the Catch.
+                ' Every other line is written back as it was read, a line with no colon or an
+                ' empty one included.
                 Ln_Campos_Lidos = Split(Campo.ToString, ":")
                 If Trim(Ln_Campos_Lidos(0)) <> "Serie ECF Conectada" And
                    Trim(Ln_Campos_Lidos(0)) <> "GT ECF Conectada" Then
-                    Ln_Escrever.WriteLine(Ln_Campos_Lidos(0) & ":" & Ln_Campos_Lidos(1))
+                    Ln_Escrever.WriteLine(Campo)
                 End If
             Next
 

@@ -438,11 +438,17 @@ Public Class EcfTests
     End Sub
 
     ' A till started again after a sale, its ConfigECF.txt as the sale left it: the grand total it
-    ' recorded is the printer's, and the start goes on without the GT message.
+    ' recorded is the printer's, and the start goes on without the GT message. The file holds an
+    ' empty line (an edit by hand), which the sale's rewrite keeps with every line after it.
     <Fact>
     Public Sub Modelo1_ReiniciaDepoisDeUmaVendaComOGTDaImpressora()
+        Dim ConfigECF = Path.Combine(Path.GetDirectoryName(New Uri(GetType(EcfTests).Assembly.CodeBase).LocalPath), "ConfigECF.txt")
+        Dim Linhas = File.ReadAllLines(Path.Combine(Path.GetDirectoryName(ConfigECF), "../../../../../db/ConfigECF.txt")).ToList()
+        Linhas.Insert(Linhas.Count - 1, "")
+        File.WriteAllLines(ConfigECF, Linhas)
         Try
             Dim Venda = NoCaixa(1, "BE030123456789012345", "UmCupom", True)
+            Assert.Equal(Linhas.Skip(2), File.ReadAllLines(ConfigECF).Skip(2))
             Dim Reinicio = NoCaixa(1, "BE030123456789012345", "", True)
             Assert.Contains("Fechado: CD_STATUS 2,00", Venda)
             Assert.DoesNotContain(Venda.Concat(Reinicio), Function(t) t.StartsWith("VALOR DO GRANDE TOTAL"))
