@@ -34,9 +34,11 @@ Partial Public Class frm_Principal
     ''' <summary>
     ''' Rebuilds the receivable installments of the PDV's open non-TEF title from the installments
     ''' of the current DAV quote. Nothing happens when Cd_DAV is 0 or the quote has no installments.
-    ''' Errors go to Trata_Erros and are not rethrown.
+    ''' Errors go to Trata_Erros and are not rethrown; the title's deletion and new installments
+    ''' run in one transaction, rolled back on an error.
     ''' </summary>
     Private Sub Gera_Financeiro_DAV()
+        Dim X_Transacao As Boolean = False
         Try
             Dim Cd_CarteiraDAV As Integer
 
@@ -99,11 +101,14 @@ Partial Public Class frm_Principal
                         lbl_Produto.Text = "Aguarde... Excluindo Financeiro CR Anterior."
                         ' The title's previous installments are deleted before the quote ones are
                         ' inserted, so running this again does not duplicate them. After the
-                        ' confirmation there is no further chance to cancel.
+                        ' confirmation there is no further chance to cancel; a failed insert rolls
+                        ' the deletion back.
+                        X_Transacao = Transacao_Iniciar(Me)
+                        If X_Transacao = False Then Exit Sub
                         Deleta_RegTabela("TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS", "CD_LANCAMENTO", Cd_LancamentoReceber)
 
                         If Cd_CarteiraDAV > 0 Then
-                            RepositorioBaseEmpresarial.ObterInstancia.Query(String.Format("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET CD_CARTEIRA = {0} WHERE CD_LANCAMENTO = {1}", Cd_CarteiraDAV, Cd_LancamentoReceber))
+                            CnBanco.Execute(String.Format("UPDATE DBO.TBL_FINANCEIRO_TITULOS_ARECEBER SET CD_CARTEIRA = {0} WHERE CD_LANCAMENTO = {1}", Cd_CarteiraDAV, Cd_LancamentoReceber))
                         End If
 
                         Dim rsParcela As Recordset = New RecordsetClass
@@ -126,7 +131,7 @@ Partial Public Class frm_Principal
                                     ' One INSERT ... SELECT per quote installment, copied into the
                                     ' receivable title. The compound-interest value is used when
                                     ' it is above zero; otherwise the plain VL_PARCELA is used.
-                                    RepositorioBaseEmpresarial.ObterInstancia.Query("INSERT INTO TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (" &
+                                    CnBanco.Execute("INSERT INTO TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (" &
                                                                                 "        CD_LANCAMENTO,             " &
                                                                                 "CD_USUARIO,           " &
                                                                                 "CD_USUARIOAT, " &
@@ -154,6 +159,8 @@ Partial Public Class frm_Principal
                             End If
                             rsParcela.Close() : rsParcela = Nothing
                         End With
+                        Transacao_Finalizar(Me)
+                        X_Transacao = False
                     End If
 
                     Cd_LancamentoReceber = 0
@@ -163,6 +170,7 @@ Partial Public Class frm_Principal
                 End If
             End If
         Catch ex As Exception
+            If X_Transacao Then Transacao_Cancelar(Me)
             Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & MethodInfo.GetCurrentMethod().Name, Me.Name, Nothing)
         End Try
     End Sub
