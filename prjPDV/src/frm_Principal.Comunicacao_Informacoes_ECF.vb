@@ -493,6 +493,20 @@ Partial Public Class frm_Principal
 
         End If
 
+        ' Characters 1160 to 1167 of the last Z reduction's data hold its ddMMyyyy date.
+        Vetor_Data_Ultima_Reducao = Space(1167)
+        iRetorno = EPSON_Obter_Dados_Ultima_RZ(Vetor_Data_Ultima_Reducao)
+
+        If CInt(iRetorno) <> 0 Then
+            Epson_Verifica_iRetorno_Impressora("Load Sistema - EPSON_Obter_Dados_Ultima_RZ")
+        End If
+
+        Vetor_Data_Ultima_Reducao = Mid(Vetor_Data_Ultima_Reducao, 1160, 2) & "/" & Mid(Vetor_Data_Ultima_Reducao, 1162, 2) & "/" & Mid(Vetor_Data_Ultima_Reducao, 1164, 4)
+
+        If IsDate(Vetor_Data_Ultima_Reducao) Then
+            Vetor_Data_Ultima_Reducao = Format(CDate(Vetor_Data_Ultima_Reducao), "dd/MM/yyyy")
+        End If
+
         Try
 
             iRetorno = EPSON_Obter_Hora_Relogio(Vetor_Data_Aberta_Caixa)
