@@ -45,7 +45,7 @@ Public Class ExportacaoNfseRioDeJaneiro
     ''' <summary>
     ''' The count is taken from the same list that produced the detail lines, so it always equals
     ''' the number of "20" records written. The sums come from one query over that list; an empty
-    ''' list produces "IN ()", which SQL Server rejects.
+    ''' list is queried as "IN (NULL)", which selects no invoice, so its count and sums are zero.
     ''' </summary>
     Private Function GerarTrailer(notas As List(Of Integer)) As String
         Dim trailer As Trailer = RepositorioBaseEmpresarial.ObterInstancia.BuscarPorQuery(Of Trailer)(RetornarSqlTrailler(notas))
@@ -189,7 +189,7 @@ Public Class ExportacaoNfseRioDeJaneiro
         sqlTrailerTipo90.AppendLine("	    (SUM(VL_ISS_RETIDO+VL_INSS_RETIDO+TBL_NOTAS_FATURAMENTO_SERVICOS.VL_IRRF+TBL_NOTAS_FATURAMENTO_SERVICOS.VL_CSLL+TBL_NOTAS_FATURAMENTO_SERVICOS.VL_PIS+TBL_NOTAS_FATURAMENTO_SERVICOS.VL_COFINS)) AS Total_Impostos")
         sqlTrailerTipo90.AppendLine("FROM TBL_NOTAS_FATURAMENTO")
         sqlTrailerTipo90.AppendLine("LEFT JOIN TBL_NOTAS_FATURAMENTO_SERVICOS ON TBL_NOTAS_FATURAMENTO_SERVICOS.CD_LANCAMENTO = TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO")
-        sqlTrailerTipo90.AppendLine($"WHERE TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO in ({String.Join(",", notas)}) ")
+        sqlTrailerTipo90.AppendLine($"WHERE TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO in ({If(notas.Count > 0, String.Join(",", notas), "NULL")}) ")
 
         Return sqlTrailerTipo90.ToString
     End Function
