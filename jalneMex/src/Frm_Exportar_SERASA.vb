@@ -469,11 +469,11 @@ Public Class frm_Exportar_SERASA
         Dim sNomeArq As String
 
         sNomeArq = txt_Caminho_Arquivo.Text & "\" & "Arquivo_SERASARelato.txt"
-        sr = New System.IO.StreamWriter(sNomeArq, False, System.Text.Encoding.UTF7)
 
         Try
 
             If System.IO.Directory.Exists(txt_Caminho_Arquivo.Text) = False Then System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            sr = New System.IO.StreamWriter(sNomeArq, False, System.Text.Encoding.UTF7)
 
             If IsDate(txt_DtInicial.Text) = False Then Call Provider_Erro(ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
             If IsDate(txt_DtFinal.Text) = False Then Call Provider_Erro(ErrorProvider, txt_DtFinal, "O Data Final é Obrigatória.")
@@ -827,7 +827,7 @@ Public Class frm_Exportar_SERASA
             st_Status.Text = "Pronto." : Application.DoEvents()
 
         Catch ex As Exception
-            sr.Close()
+            If sr IsNot Nothing Then sr.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub
@@ -838,11 +838,11 @@ Public Class frm_Exportar_SERASA
         Dim sNomeArq As String
 
         sNomeArq = txt_Caminho_Arquivo.Text & "\" & "Arquivo_PEFIN_" & Codigo_Usuario & "_" & Format(DateTime.Now, "yyyyMMdd") & ".txt"
-        sr = New System.IO.StreamWriter(sNomeArq, False, System.Text.Encoding.ASCII)
 
         Try
 
             If System.IO.Directory.Exists(txt_Caminho_Arquivo.Text) = False Then System.IO.Directory.CreateDirectory(txt_Caminho_Arquivo.Text)
+            sr = New System.IO.StreamWriter(sNomeArq, False, System.Text.Encoding.ASCII)
 
             If IsDate(txt_DtInicial.Text) = False Then Call Provider_Erro(ErrorProvider, txt_DtInicial, "O Data Inicial é Obrigatória.")
             If IsDate(txt_DtFinal.Text) = False Then Call Provider_Erro(ErrorProvider, txt_DtFinal, "O Data Final é Obrigatória.")
@@ -1798,7 +1798,7 @@ Public Class frm_Exportar_SERASA
             st_Status.Text = "Pronto." : Application.DoEvents()
 
         Catch ex As Exception
-            sr.Close()
+            If sr IsNot Nothing Then sr.Close()
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name, Me.Name)
         End Try
     End Sub

@@ -93,9 +93,8 @@ Public Class SerasaTests
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_LANCAMENTO, CD_EMPRESA, CD_FILIAL, CD_CLIENTE, DT_EMISSAO, NR_DOCUMENTO, NR_PARCELAS) VALUES (?, 1, 1, 9771, '2025-10-03', 977, 2)", 9771)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS (CD_LANCAMENTO, NR_PARCELA, DT_VENCIMENTO, VL_PARCELA) VALUES (?, 1, '2025-10-13', 150.25), (?, 2, '2025-11-03', 80.5)", 9771, 9771)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_BAIXAS (CD_LANCAMENTO, NR_PARCELA, CD_ITEM, DT_PAGAMENTO, VL_PAGAMENTO) VALUES (?, 1, 1, '2025-10-12', 150.25)", 9771)
-        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_serasa")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_serasa") ' a folder not made yet: the screen makes it
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
-        Directory.CreateDirectory(pasta)
 
         Using New FechaMensagens
             Dim tela As New Frm_Exportar_SERASA
@@ -157,9 +156,8 @@ Public Class SerasaTests
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_PEFIN_OCORRENCIAS (CD_EMPRESA, CD_FILIAL, CD_ENTIDADE, CD_LANCAMENTO, NR_PARCELA, NR_OPERACAO, DS_NATUREZA, NR_CONTRATO, DT_OCORRENCIA, VL_OCORRENCIA) " &
                  "VALUES (1, 1, ?, ?, 1, 1, 'DP', 'CT979', '2025-10-01', 150.25), (1, 1, ?, ?, 2, 1, 'DP', 'CT979', '2025-10-15', 80.5)", 9791, 9791, 9791, 9791)
         Executar("UPDATE DBO.TBL_FINANCEIRO_PEFIN_OCORRENCIAS SET NR_TIPO_COMUNICADO = 1 WHERE CD_ENTIDADE = ? AND NR_PARCELA = 2", 9791)
-        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_pefin")
+        Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_pefin") ' a folder not made yet: the screen makes it
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
-        Directory.CreateDirectory(pasta)
 
         Using New FechaMensagens
             Dim tela As New Frm_Exportar_SERASA
