@@ -116,7 +116,7 @@ Partial Public Class frm_Importar_NFCeSAT
                 If _retornoSEFAZ.cStat <> "100" Then
                     .Fields("CD_STATUS").Value = 4
                     .Fields("DS_MOTIVO_CANCELAMENTO").Value = _retornoSEFAZ.xMotivo
-                    .Fields("NR_PROTOCOLO_NFE_CANCELAMENTO").Value = _retornoSEFAZ.cStat
+                    .Fields("NR_PROTOCOLO_NFE_CANCELAMENTO").Value = _retornoSEFAZ.nProt
                     If DataAut_Str <> "" AndAlso Hora_Aut_Str <> "" Then
                         .Fields("DT_PROTOCOLO_NFE_CANCELAMENTO").Value = DataAut_Str & " " & Hora_Aut_Str
                     End If

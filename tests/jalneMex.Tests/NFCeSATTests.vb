@@ -131,8 +131,9 @@ Public Class NFCeSATTests
 
     ' Two NFC-e of the till's folder (nfeProc with SEFAZ's authorisation), imported from the screen
     ' as the host opens it with its NFC-e option, then, in a second run of the same screen, the
-    ' cancellation event of the second: the sales keep their protocol and digest, the cancelled one
-    ' turns to status 4 with its reason.
+    ' cancellation event of the second and the cancelled nfeProc (cStat 101) of a third: the sales
+    ' keep their protocol and digest, the cancelled ones turn to status 4 with their reason, the
+    ' third with its cancellation protocol.
     <Fact>
     Public Sub Importar_DuasNFCeECancelamento_GravaCuponsECancelaOSegundo()
         Const Chave As String = "3526111122233300018165002000"
@@ -144,7 +145,7 @@ Public Class NFCeSATTests
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
         Directory.CreateDirectory(pasta)
         Const Nfe As String = "xmlns=""http://www.portalfiscal.inf.br/nfe"""
-        For Each nota In {"1", "2"}
+        For Each nota In {"1", "2", "3"}
             File.WriteAllText(Path.Combine(pasta, "nfce" & nota & ".xml"),
                 "<nfeProc " & Nfe & " versao=""4.00""><NFe><infNFe Id=""NFe" & Chave & "7390" & nota & "1"" versao=""4.00"">" &
                 "<ide><cUF>35</cUF><cNF>1</cNF><natOp>VENDA</natOp><mod>65</mod><serie>1</serie><nNF>7390" & nota & "</nNF><dhEmi>2026-11-13T10:1" & nota & ":00-03:00</dhEmi><tpAmb>2</tpAmb></ide>" &
@@ -156,6 +157,7 @@ Public Class NFCeSATTests
                 "<protNFe versao=""4.00""><infProt><tpAmb>2</tpAmb><verAplic>SP_NFE_PL009_V4</verAplic><chNFe>" & Chave & "7390" & nota & "1</chNFe><dhRecbto>2026-11-13T10:20:00-03:00</dhRecbto>" &
                 "<nProt>13526000073900" & nota & "</nProt><digVal>RElHRVNU" & nota & "</digVal><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></nfeProc>")
         Next
+        Dim cancelada = File.ReadAllText(Path.Combine(pasta, "nfce3.xml")).Replace("<nProt>135260000739003", "<nProt>135260000739903").Replace("<cStat>100</cStat><xMotivo>Autorizado o uso da NF-e", "<cStat>101</cStat><xMotivo>Cancelamento de NF-e homologado")
         Dim lidos As New List(Of String)
         Try
             Using mensagens As New FechaMensagens
@@ -174,6 +176,7 @@ Public Class NFCeSATTests
                 For Each arquivo In Directory.GetFiles(pasta, "*.xml")
                     File.Delete(arquivo)
                 Next
+                File.WriteAllText(Path.Combine(pasta, "nfce3.xml"), cancelada)
                 File.WriteAllText(Path.Combine(pasta, Chave & "73902" & "1_Canc.xml"),
                     "<procEventoNFe " & Nfe & " versao=""1.00""><evento versao=""1.00""><infEvento Id=""ID110111" & Chave & "7390211""><cOrgao>35</cOrgao><tpAmb>2</tpAmb><CNPJ>11222333000181</CNPJ>" &
                     "<chNFe>" & Chave & "73902" & "1</chNFe><dhEvento>2026-11-13T11:00:00-03:00</dhEvento><tpEvento>110111</tpEvento><nSeqEvento>1</nSeqEvento><verEvento>1.00</verEvento>" &
@@ -185,10 +188,10 @@ Public Class NFCeSATTests
                 sessao.frm_Pai_Principal.Close()
             End Using
             Dim cupons As New ADODB.Recordset
-            cupons.Open("SELECT NR_CUPOM_FISCAL, CD_STATUS, VL_TOTAL_CUPOM, NR_PROTOCOLO_NFE, DS_DIGEST_VALUE_NFE, DS_MOTIVO_CANCELAMENTO, (SELECT SUM(I.NR_QUANTIDADE) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) " &
+            cupons.Open("SELECT NR_CUPOM_FISCAL, CD_STATUS, VL_TOTAL_CUPOM, NR_PROTOCOLO_NFE, DS_DIGEST_VALUE_NFE, DS_MOTIVO_CANCELAMENTO, NR_PROTOCOLO_NFE_CANCELAMENTO, (SELECT SUM(I.NR_QUANTIDADE) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) " &
                         "FROM DBO.TBL_PDV P WHERE NR_CHAVE_NFE LIKE '" & Chave & "%' ORDER BY NR_CUPOM_FISCAL", Variaveis.CnBanco)
             Do Until cupons.EOF
-                lidos.Add(String.Join(" ", Enumerable.Range(0, 7).Select(Function(i) CStr(cupons.Fields(i).Value & ""))))
+                lidos.Add(String.Join(" ", Enumerable.Range(0, 8).Select(Function(i) CStr(cupons.Fields(i).Value & ""))))
                 cupons.MoveNext()
             Loop
         Finally
@@ -196,7 +199,8 @@ Public Class NFCeSATTests
             Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", Chave & "%")
             Executar("DELETE FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?", Chave & "%")
         End Try
-        Assert.Equal({"73901 2 10,0000 135260000739001 RElHRVNU1  2,0000", "73902 4 10,0000 135260000739002 RElHRVNU2 CLIENTE DESISTIU DA COMPRA 2,0000"}, lidos)
+        Assert.Equal({"73901 2 10,0000 135260000739001 RElHRVNU1   2,0000", "73902 4 10,0000 135260000739002 RElHRVNU2 CLIENTE DESISTIU DA COMPRA  2,0000",
+                      "73903 4 10,0000 135260000739003 RElHRVNU3 Cancelamento de NF-e homologado 135260000739903 2,0000"}, lidos)
     End Sub
 
 End Class
