@@ -30,17 +30,15 @@ Partial Public Class frm_Importar_NFCeSAT
 
             If RsAux.State = 1 Then RsAux.Close()
 
-            ' Rows with CD_PDV = 0 are the only candidates for reuse; the query is meant to
-            ' pick up such a row, not to read history.
-            SqlPesq = "SELECT * FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE (CD_PDV = 0)"
+            ' No entry has CD_LANCAMENTO 0: the query only provides a recordset to add to.
+            SqlPesq = "SELECT * FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE (CD_LANCAMENTO = 0)"
             RsAux.Open(SqlPesq, , 2, 2)
 
             st_Status.Text = "Aguarde... Gravando Caixa Diário do Cupom-Fiscal - " & ide.nNF
             ' Lets the form repaint the status text before the database writes start.
             Application.DoEvents()
 
-            ' A new row is added only when no CD_PDV = 0 row exists; otherwise the first such
-            ' row is overwritten with this payment.
+            ' Each payment is added as a new row.
             If RsAux.RecordCount <= 0 Then
                 RsAux.AddNew()
             End If

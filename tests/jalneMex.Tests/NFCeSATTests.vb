@@ -133,7 +133,8 @@ Public Class NFCeSATTests
     ' as the host opens it with its NFC-e option, then, in a second run of the same screen, the
     ' cancellation event of the second and the cancelled nfeProc (cStat 101) of a third: the sales
     ' keep their protocol and digest, the cancelled ones turn to status 4 with their reason, the
-    ' third with its cancellation protocol.
+    ' third with its cancellation protocol; the first's payment goes to a ledger entry of its own
+    ' beside a manual one (no sale, CD_PDV 0).
     <Fact>
     Public Sub Importar_DuasNFCeECancelamento_GravaCuponsECancelaOSegundo()
         Const Chave As String = "3526111122233300018165002000"
@@ -157,6 +158,7 @@ Public Class NFCeSATTests
                 "<protNFe versao=""4.00""><infProt><tpAmb>2</tpAmb><verAplic>SP_NFE_PL009_V4</verAplic><chNFe>" & Chave & "7390" & nota & "1</chNFe><dhRecbto>2026-11-13T10:20:00-03:00</dhRecbto>" &
                 "<nProt>13526000073900" & nota & "</nProt><digVal>RElHRVNU" & nota & "</digVal><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></nfeProc>")
         Next
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS (CD_PDV, NR_DOCUMENTO, DS_REFERENTE, VL_ENTRADA) VALUES (0, ?, 'LANCAMENTO MANUAL', 25)", 7390)
         Dim cancelada = File.ReadAllText(Path.Combine(pasta, "nfce3.xml")).Replace("<nProt>135260000739003", "<nProt>135260000739903").Replace("<cStat>100</cStat><xMotivo>Autorizado o uso da NF-e", "<cStat>101</cStat><xMotivo>Cancelamento de NF-e homologado")
         Dim lidos As New List(Of String)
         Try
@@ -164,7 +166,7 @@ Public Class NFCeSATTests
                 sessao.Conectar()
                 Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
                 Campo(Of ComboBox)(tela, "cmb_CadastraProduto").SelectedIndex = 0
-                Campo(Of ComboBox)(tela, "cmb_GeraFinanceiro").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_GeraFinanceiro").SelectedIndex = 1
                 Campo(Of ComboBox)(tela, "cmbTipoPagamento").SelectedIndex = 0
                 Campo(Of ComboBox)(tela, "cmb_TipoArquivoImportar").SelectedIndex = 0
                 For Each caixa In {"txt_Natureza", "txt_Natureza_ST", "txt_Impressora"}
@@ -194,13 +196,19 @@ Public Class NFCeSATTests
                 lidos.Add(String.Join(" ", Enumerable.Range(0, 8).Select(Function(i) CStr(cupons.Fields(i).Value & ""))))
                 cupons.MoveNext()
             Loop
+            Dim diario = Variaveis.CnBanco.Execute("SELECT NR_DOCUMENTO, VL_ENTRADA FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (7390, 73901, 73902, 73903) ORDER BY NR_DOCUMENTO")
+            Do Until diario.EOF
+                lidos.Add(diario.Fields(0).Value & " " & diario.Fields(1).Value)
+                diario.MoveNext()
+            Loop
         Finally
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO = ?", 7390)
             Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", Chave & "%")
             Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", Chave & "%")
             Executar("DELETE FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?", Chave & "%")
         End Try
         Assert.Equal({"73901 2 10,0000 135260000739001 RElHRVNU1   2,0000", "73902 4 10,0000 135260000739002 RElHRVNU2 CLIENTE DESISTIU DA COMPRA  2,0000",
-                      "73903 4 10,0000 135260000739003 RElHRVNU3 Cancelamento de NF-e homologado 135260000739903 2,0000"}, lidos)
+                      "73903 4 10,0000 135260000739003 RElHRVNU3 Cancelamento de NF-e homologado 135260000739903 2,0000", "7390 25,0000", "73901 10,0000"}, lidos)
     End Sub
 
 End Class
