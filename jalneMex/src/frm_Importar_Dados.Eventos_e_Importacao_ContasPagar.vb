@@ -482,7 +482,7 @@ Partial Public Class frm_Importar_Dados
             Dim Jvl_Tit As Decimal = CDec(ConteudoLinha(8))
 
             lancamento.dataLancamento = JunteUm_Emi
-            lancamento.dataEmissao = JunteUm_Ven
+            lancamento.dataEmissao = JunteUm_Emi
             lancamento.valorTitulo = Jvl_Tit
 
             Return lancamento
