@@ -496,9 +496,9 @@ Partial Public Class frm_Importar_NFCeSAT
                                     Dim CD_CARTEIRA_PDV As String = Funcoes.Busca_Campo_Tabela(Me.Name, "CD_CARTEIRA_PDV", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " & CD_FORMA_PAGAMENTO, "")
 
                                     If .State = 1 Then .Close()
-                                    ' The filter on CD_PDV 0 only provides a recordset to add to.
-                                    ' A title is added only while that filter returns no rows.
-                                    SqlPesq = "SELECT * FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE (CD_PDV = 0)"
+                                    ' No title has CD_LANCAMENTO 0: the query only provides a
+                                    ' recordset to add to.
+                                    SqlPesq = "SELECT * FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE (CD_LANCAMENTO = 0)"
                                     .Open(SqlPesq, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
 
                                     st_Status.Text = "Aguarde... Gravando Contas à Receber do Cupom-Fiscal - " & ide.nNF
