@@ -363,20 +363,20 @@ Public Class ConexaoTests
         End Try
     End Sub
 
-    ' CONTAS A RECEBER: the title line (C) of a registered customer is stored with its issue date,
+    ' CONTAS A PAGAR: the title line (C) of a registered supplier is stored with its issue date,
     ' its installment line (D) with its own due date.
     <Fact>
-    Public Sub ImportarContasReceber_GravaTituloComEmissaoEParcelaComVencimento()
+    Public Sub ImportarContasPagar_GravaTituloComEmissaoEParcelaComVencimento()
         Dim sessao = ConexaoTests.Sessao("frm_Importar_Dados", "01/11/2026 a 30/11/2026")
         Variaveis.CnBanco = sessao.CnBanco_Principal
-        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_contas_receber.txt")
-        IO.File.WriteAllLines(arquivo, {"C;94600946000100;1;1;20261103;20261203;946001;1;250,50;;;VENDA CR;", "D;946001;1;20261203;250,50", "E;1"})
-        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, X_ATIVO, X_CLIENTE) VALUES (?, 'CLIENTE CR 946', '94.600.946/0001-00', 1, 1)", 9460)
+        Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_contas_pagar.txt")
+        IO.File.WriteAllLines(arquivo, {"C;94600946000100;1;1;20261103;20261203;946001;1;250,50;;;COMPRA CP;", "D;946001;1;20261203;250,50", "E;1"})
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, X_ATIVO, X_FORNECEDOR) VALUES (?, 'FORNECEDOR CP 946', '94.600.946/0001-00', 1, 1)", 9460)
         Try
             Using mensagens As New FechaMensagens
                 sessao.Conectar()
                 Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
-                Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 2
+                Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 3
                 Campo(Of TextBox)(tela, "txt_Carteira").Text = "1"
                 Campo(Of TextBox)(tela, "txt_FormaPagamento").Text = "1"
                 Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = arquivo
@@ -385,15 +385,15 @@ Public Class ConexaoTests
                 tela.Close()
                 sessao.frm_Pai_Principal.Close()
             End Using
-            Dim titulo = Variaveis.CnBanco.Execute("SELECT T.DT_EMISSAO, T.DT_LANCAMENTO, T.VL_TITULO, P.DT_VENCIMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER T " &
-                                                   "INNER JOIN DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS P ON P.CD_LANCAMENTO = T.CD_LANCAMENTO WHERE T.CD_CLIENTE = 9460")
+            Dim titulo = Variaveis.CnBanco.Execute("SELECT T.DT_EMISSAO, T.DT_LANCAMENTO, T.VL_TITULO, P.DT_VENCIMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR T " &
+                                                   "INNER JOIN DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS P ON P.CD_LANCAMENTO = T.CD_LANCAMENTO WHERE T.CD_FORNECEDOR = 9460")
             Assert.Equal(#11/3/2026#, CDate(titulo.Fields("DT_EMISSAO").Value))
             Assert.Equal(#11/3/2026#, CDate(titulo.Fields("DT_LANCAMENTO").Value))
             Assert.Equal(250.5D, CDec(titulo.Fields("VL_TITULO").Value))
             Assert.Equal(#12/3/2026#, CDate(titulo.Fields("DT_VENCIMENTO").Value))
         Finally
-            Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_CLIENTE = ?)", 9460)
-            Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE CD_CLIENTE = ?", 9460)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_FORNECEDOR = ?)", 9460)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_APAGAR WHERE CD_FORNECEDOR = ?", 9460)
             Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9460)
         End Try
     End Sub
