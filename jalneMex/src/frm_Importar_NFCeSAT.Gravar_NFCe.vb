@@ -116,7 +116,7 @@ Partial Public Class frm_Importar_NFCeSAT
                 If _retornoSEFAZ.cStat <> "100" Then
                     .Fields("CD_STATUS").Value = 4
                     .Fields("DS_MOTIVO_CANCELAMENTO").Value = _retornoSEFAZ.xMotivo
-                    .Fields("NR_PROTOCOLO_NFE_CANCELAMENTO").Value = _retornoSEFAZ.cStat
+                    .Fields("NR_PROTOCOLO_NFE_CANCELAMENTO").Value = _retornoSEFAZ.nProt
                     If DataAut_Str <> "" AndAlso Hora_Aut_Str <> "" Then
                         .Fields("DT_PROTOCOLO_NFE_CANCELAMENTO").Value = DataAut_Str & " " & Hora_Aut_Str
                     End If
@@ -496,9 +496,9 @@ Partial Public Class frm_Importar_NFCeSAT
                                     Dim CD_CARTEIRA_PDV As String = Funcoes.Busca_Campo_Tabela(Me.Name, "CD_CARTEIRA_PDV", "TBL_FINANCEIRO_FORMAS_PAGAMENTO", "CD_FORMA_PAGAMENTO = " & CD_FORMA_PAGAMENTO, "")
 
                                     If .State = 1 Then .Close()
-                                    ' The filter on CD_PDV 0 only provides a recordset to add to.
-                                    ' A title is added only while that filter returns no rows.
-                                    SqlPesq = "SELECT * FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE (CD_PDV = 0)"
+                                    ' No title has CD_LANCAMENTO 0: the query only provides a
+                                    ' recordset to add to.
+                                    SqlPesq = "SELECT * FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE (CD_LANCAMENTO = 0)"
                                     .Open(SqlPesq, , ADODB.CursorTypeEnum.adOpenDynamic, ADODB.LockTypeEnum.adLockPessimistic)
 
                                     st_Status.Text = "Aguarde... Gravando Contas à Receber do Cupom-Fiscal - " & ide.nNF

@@ -131,8 +131,10 @@ Public Class NFCeSATTests
 
     ' Two NFC-e of the till's folder (nfeProc with SEFAZ's authorisation), imported from the screen
     ' as the host opens it with its NFC-e option, then, in a second run of the same screen, the
-    ' cancellation event of the second: the sales keep their protocol and digest, the cancelled one
-    ' turns to status 4 with its reason.
+    ' cancellation event of the second and the cancelled nfeProc (cStat 101) of a third: the sales
+    ' keep their protocol and digest, the cancelled ones turn to status 4 with their reason, the
+    ' third with its cancellation protocol; the first's cash goes to a ledger entry and its card to a
+    ' receivable of their own beside manual ones (no sale, CD_PDV 0).
     <Fact>
     Public Sub Importar_DuasNFCeECancelamento_GravaCuponsECancelaOSegundo()
         Const Chave As String = "3526111122233300018165002000"
@@ -144,7 +146,7 @@ Public Class NFCeSATTests
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
         Directory.CreateDirectory(pasta)
         Const Nfe As String = "xmlns=""http://www.portalfiscal.inf.br/nfe"""
-        For Each nota In {"1", "2"}
+        For Each nota In {"1", "2", "3"}
             File.WriteAllText(Path.Combine(pasta, "nfce" & nota & ".xml"),
                 "<nfeProc " & Nfe & " versao=""4.00""><NFe><infNFe Id=""NFe" & Chave & "7390" & nota & "1"" versao=""4.00"">" &
                 "<ide><cUF>35</cUF><cNF>1</cNF><natOp>VENDA</natOp><mod>65</mod><serie>1</serie><nNF>7390" & nota & "</nNF><dhEmi>2026-11-13T10:1" & nota & ":00-03:00</dhEmi><tpAmb>2</tpAmb></ide>" &
@@ -152,17 +154,20 @@ Public Class NFCeSATTests
                 "<det nItem=""1""><prod><cProd>2</cProd><cEAN>7891234567901</cEAN><xProd>REFRIGERANTE LATA</xProd><NCM>22021000</NCM><CFOP>5102</CFOP><uCom>UN</uCom><qCom>2.0000</qCom><vUnCom>5.00</vUnCom><vProd>10.00</vProd><indTot>1</indTot></prod>" &
                 "<imposto><ICMS><ICMS00><orig>0</orig><CST>00</CST><vBC>10.00</vBC><pICMS>18.00</pICMS><vICMS>1.80</vICMS></ICMS00></ICMS><PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>" &
                 "<total><ICMSTot><vBC>10.00</vBC><vICMS>1.80</vICMS><vBCST>0.00</vBCST><vST>0.00</vST><vProd>10.00</vProd><vDesc>0.00</vDesc><vNF>10.00</vNF></ICMSTot></total>" &
-                "<transp><modFrete>9</modFrete></transp><pag><detPag><tPag>01</tPag><vPag>10.00</vPag></detPag></pag></infNFe></NFe>" &
+                "<transp><modFrete>9</modFrete></transp><pag><detPag><tPag>01</tPag><vPag>" & If(nota = "1", "6.00</vPag></detPag><detPag><tPag>03</tPag><vPag>4.00", "10.00") & "</vPag></detPag></pag></infNFe></NFe>" &
                 "<protNFe versao=""4.00""><infProt><tpAmb>2</tpAmb><verAplic>SP_NFE_PL009_V4</verAplic><chNFe>" & Chave & "7390" & nota & "1</chNFe><dhRecbto>2026-11-13T10:20:00-03:00</dhRecbto>" &
                 "<nProt>13526000073900" & nota & "</nProt><digVal>RElHRVNU" & nota & "</digVal><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></nfeProc>")
         Next
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS (CD_PDV, NR_DOCUMENTO, DS_REFERENTE, VL_ENTRADA) VALUES (0, ?, 'LANCAMENTO MANUAL', 25)", 7390)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_PDV, NR_DOCUMENTO, CD_EMPRESA, CD_FILIAL, VL_TITULO) VALUES (0, ?, 1, 1, 25)", 7390)
+        Dim cancelada = File.ReadAllText(Path.Combine(pasta, "nfce3.xml")).Replace("<nProt>135260000739003", "<nProt>135260000739903").Replace("<cStat>100</cStat><xMotivo>Autorizado o uso da NF-e", "<cStat>101</cStat><xMotivo>Cancelamento de NF-e homologado")
         Dim lidos As New List(Of String)
         Try
             Using mensagens As New FechaMensagens
                 sessao.Conectar()
                 Dim tela = sessao.frm_Pai_Principal.ActiveMdiChild
                 Campo(Of ComboBox)(tela, "cmb_CadastraProduto").SelectedIndex = 0
-                Campo(Of ComboBox)(tela, "cmb_GeraFinanceiro").SelectedIndex = 0
+                Campo(Of ComboBox)(tela, "cmb_GeraFinanceiro").SelectedIndex = 1
                 Campo(Of ComboBox)(tela, "cmbTipoPagamento").SelectedIndex = 0
                 Campo(Of ComboBox)(tela, "cmb_TipoArquivoImportar").SelectedIndex = 0
                 For Each caixa In {"txt_Natureza", "txt_Natureza_ST", "txt_Impressora"}
@@ -174,6 +179,7 @@ Public Class NFCeSATTests
                 For Each arquivo In Directory.GetFiles(pasta, "*.xml")
                     File.Delete(arquivo)
                 Next
+                File.WriteAllText(Path.Combine(pasta, "nfce3.xml"), cancelada)
                 File.WriteAllText(Path.Combine(pasta, Chave & "73902" & "1_Canc.xml"),
                     "<procEventoNFe " & Nfe & " versao=""1.00""><evento versao=""1.00""><infEvento Id=""ID110111" & Chave & "7390211""><cOrgao>35</cOrgao><tpAmb>2</tpAmb><CNPJ>11222333000181</CNPJ>" &
                     "<chNFe>" & Chave & "73902" & "1</chNFe><dhEvento>2026-11-13T11:00:00-03:00</dhEvento><tpEvento>110111</tpEvento><nSeqEvento>1</nSeqEvento><verEvento>1.00</verEvento>" &
@@ -185,18 +191,28 @@ Public Class NFCeSATTests
                 sessao.frm_Pai_Principal.Close()
             End Using
             Dim cupons As New ADODB.Recordset
-            cupons.Open("SELECT NR_CUPOM_FISCAL, CD_STATUS, VL_TOTAL_CUPOM, NR_PROTOCOLO_NFE, DS_DIGEST_VALUE_NFE, DS_MOTIVO_CANCELAMENTO, (SELECT SUM(I.NR_QUANTIDADE) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) " &
+            cupons.Open("SELECT NR_CUPOM_FISCAL, CD_STATUS, VL_TOTAL_CUPOM, NR_PROTOCOLO_NFE, DS_DIGEST_VALUE_NFE, DS_MOTIVO_CANCELAMENTO, NR_PROTOCOLO_NFE_CANCELAMENTO, (SELECT SUM(I.NR_QUANTIDADE) FROM DBO.TBL_PDV_ITENS I WHERE I.CD_PDV = P.CD_PDV) " &
                         "FROM DBO.TBL_PDV P WHERE NR_CHAVE_NFE LIKE '" & Chave & "%' ORDER BY NR_CUPOM_FISCAL", Variaveis.CnBanco)
             Do Until cupons.EOF
-                lidos.Add(String.Join(" ", Enumerable.Range(0, 7).Select(Function(i) CStr(cupons.Fields(i).Value & ""))))
+                lidos.Add(String.Join(" ", Enumerable.Range(0, 8).Select(Function(i) CStr(cupons.Fields(i).Value & ""))))
                 cupons.MoveNext()
             Loop
+            Dim diario = Variaveis.CnBanco.Execute("SELECT NR_DOCUMENTO, VL_ENTRADA FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO IN (7390, 73901, 73902, 73903) " &
+                                                   "UNION ALL SELECT NR_DOCUMENTO, VL_TITULO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_DOCUMENTO IN (7390, 73901, 73902, 73903) ORDER BY 1, 2")
+            Do Until diario.EOF
+                lidos.Add(diario.Fields(0).Value & " " & diario.Fields(1).Value)
+                diario.MoveNext()
+            Loop
         Finally
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE NR_DOCUMENTO = ?", 7390)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER_PARCELAS WHERE CD_LANCAMENTO IN (SELECT CD_LANCAMENTO FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_DOCUMENTO IN (?, ?))", 7390, 73901)
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_TITULOS_ARECEBER WHERE NR_DOCUMENTO IN (?, ?)", 7390, 73901)
             Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", Chave & "%")
             Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", Chave & "%")
             Executar("DELETE FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?", Chave & "%")
         End Try
-        Assert.Equal({"73901 2 10,0000 135260000739001 RElHRVNU1  2,0000", "73902 4 10,0000 135260000739002 RElHRVNU2 CLIENTE DESISTIU DA COMPRA 2,0000"}, lidos)
+        Assert.Equal({"73901 2 10,0000 135260000739001 RElHRVNU1   2,0000", "73902 4 10,0000 135260000739002 RElHRVNU2 CLIENTE DESISTIU DA COMPRA  2,0000",
+                      "73903 4 10,0000 135260000739003 RElHRVNU3 Cancelamento de NF-e homologado 135260000739903 2,0000", "7390 25,0000", "7390 25,0000", "73901 4,0000", "73901 6,0000"}, lidos)
     End Sub
 
 End Class
