@@ -448,6 +448,7 @@ Partial Public Class frm_Importar_NFCeSAT
                 infProt.cStat = "101"
                 infProt.dhRecbto = xml_canceloNFCe.Descendants("{http://www.portalfiscal.inf.br/nfe}dhEvento").FirstOrDefault()
                 infProt.xMotivo = xml_canceloNFCe.Descendants("{http://www.portalfiscal.inf.br/nfe}xJust").FirstOrDefault()
+                infProt.nProt = xmlRetCancNFe.Descendants("{http://www.portalfiscal.inf.br/nfe}retEvento").Descendants("{http://www.portalfiscal.inf.br/nfe}nProt").FirstOrDefault()
 
             End If
 

@@ -132,8 +132,8 @@ Public Class NFCeSATTests
     ' Two NFC-e of the till's folder (nfeProc with SEFAZ's authorisation), imported from the screen
     ' as the host opens it with its NFC-e option, then, in a second run of the same screen, the
     ' cancellation event of the second and the cancelled nfeProc (cStat 101) of a third: the sales
-    ' keep their protocol and digest, the cancelled ones turn to status 4 with their reason, the
-    ' third with its cancellation protocol; the first's cash goes to a ledger entry and its card to a
+    ' keep their protocol and digest, the cancelled ones turn to status 4 with their reason and their
+    ' cancellation protocol; the first's cash goes to a ledger entry and its card to a
     ' receivable of their own beside manual ones (no sale, CD_PDV 0).
     <Fact>
     Public Sub Importar_DuasNFCeECancelamento_GravaCuponsECancelaOSegundo()
@@ -183,7 +183,8 @@ Public Class NFCeSATTests
                 File.WriteAllText(Path.Combine(pasta, Chave & "73902" & "1_Canc.xml"),
                     "<procEventoNFe " & Nfe & " versao=""1.00""><evento versao=""1.00""><infEvento Id=""ID110111" & Chave & "7390211""><cOrgao>35</cOrgao><tpAmb>2</tpAmb><CNPJ>11222333000181</CNPJ>" &
                     "<chNFe>" & Chave & "73902" & "1</chNFe><dhEvento>2026-11-13T11:00:00-03:00</dhEvento><tpEvento>110111</tpEvento><nSeqEvento>1</nSeqEvento><verEvento>1.00</verEvento>" &
-                    "<detEvento versao=""1.00""><descEvento>Cancelamento</descEvento><nProt>1352600007390002</nProt><xJust>CLIENTE DESISTIU DA COMPRA</xJust></detEvento></infEvento></evento></procEventoNFe>")
+                    "<detEvento versao=""1.00""><descEvento>Cancelamento</descEvento><nProt>1352600007390002</nProt><xJust>CLIENTE DESISTIU DA COMPRA</xJust></detEvento></infEvento></evento>" &
+                    "<retEvento versao=""1.00""><infEvento><tpAmb>2</tpAmb><cStat>135</cStat><chNFe>" & Chave & "73902" & "1</chNFe><tpEvento>110111</tpEvento><nProt>135260000739902</nProt></infEvento></retEvento></procEventoNFe>")
                 Campo(Of ToolStrip)(tela, "bar_Menu").Items("btn_Executar").PerformClick()
                 Assert.Equal("Importação dos arquivos concluído!", mensagens.Textos.Last())
                 Assert.Equal(4, mensagens.Fechadas)
@@ -211,7 +212,7 @@ Public Class NFCeSATTests
             Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", Chave & "%")
             Executar("DELETE FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?", Chave & "%")
         End Try
-        Assert.Equal({"73901 2 10,0000 135260000739001 RElHRVNU1   2,0000", "73902 4 10,0000 135260000739002 RElHRVNU2 CLIENTE DESISTIU DA COMPRA  2,0000",
+        Assert.Equal({"73901 2 10,0000 135260000739001 RElHRVNU1   2,0000", "73902 4 10,0000 135260000739002 RElHRVNU2 CLIENTE DESISTIU DA COMPRA 135260000739902 2,0000",
                       "73903 4 10,0000 135260000739003 RElHRVNU3 Cancelamento de NF-e homologado 135260000739903 2,0000", "7390 25,0000", "7390 25,0000", "73901 4,0000", "73901 6,0000"}, lidos)
     End Sub
 
