@@ -99,16 +99,17 @@ Partial Public Class frm_Exportar_Outros
                 sql.AppendLine("       END AS X_INTEIRA,")
                 sql.AppendLine("       ISNULL(TBL_MATERIAIS_DADOS_ADICIONAIS.NR_DIAS_VALIDADE, 0) AS NR_DIAS_VALIDADE,")
                 ' ISNULL makes a material with no price-table item come through as 0.
-                ' BuscarValorVenda turns that into "0000000" unless a promotion exists.
-                sql.AppendLine("       ISNULL(TBL_TABELA_PRECOS_ITENS.VL_UNITARIO,0) AS VL_UNITARIO")
+                ' BuscarValorVenda turns that into "0000000" unless a promotion exists. The base
+                ' price joins no price-table item, so a material in several tables comes once.
+                sql.AppendLine(IIf(cmb_UsarTabelaPreco.SelectedIndex = 1, "       ISNULL(TBL_TABELA_PRECOS_ITENS.VL_UNITARIO,0) AS VL_UNITARIO", "       0 AS VL_UNITARIO"))
                 sql.AppendLine("FROM TBL_MATERIAIS")
                 sql.AppendLine("JOIN TBL_MATERIAIS_UNIDADE ON TBL_MATERIAIS.CD_UNIDADE = TBL_MATERIAIS_UNIDADE.CD_UNIDADE")
                 sql.AppendLine("LEFT JOIN TBL_MATERIAIS_DADOS_ADICIONAIS ON TBL_MATERIAIS.CD_MATERIAL = TBL_MATERIAIS_DADOS_ADICIONAIS.CD_MATERIAL")
-                sql.AppendLine("LEFT JOIN TBL_TABELA_PRECOS_ITENS ON dbo.TBL_MATERIAIS.CD_MATERIAL = TBL_TABELA_PRECOS_ITENS.CD_MATERIAL")
 
-                ' This join must stay under the same condition as the company and branch filters,
+                ' These joins must stay under the same condition as the company and branch filters,
                 ' because those filters name TBL_TABELA_PRECOS and need it.
                 If cmb_UsarTabelaPreco.SelectedIndex = 1 Then
+                    sql.AppendLine("LEFT JOIN TBL_TABELA_PRECOS_ITENS ON dbo.TBL_MATERIAIS.CD_MATERIAL = TBL_TABELA_PRECOS_ITENS.CD_MATERIAL")
                     sql.AppendLine("LEFT JOIN TBL_TABELA_PRECOS ON TBL_TABELA_PRECOS.CD_TABELA_PRECO = TBL_TABELA_PRECOS_ITENS.CD_TABELA_PRECO")
                 End If
 

@@ -18,10 +18,10 @@ Public Class OutrosTests
     End Sub
 
     ' Two weighed products (a unit sold by weight, X_INTEIRA off) with their prices, one with a
-    ' bar code and a shelf life: "PREÇOS" (3) writes PRICETAB.txt, a line each with the bar code
-    ' (or the code), name and price; "BALANÇA FILIZOLA" (4) writes CADTXT.txt and "BALANÇA TOLEDO
-    ' PRIX5" (13) TXITENS.txt, a line each with the code, the weighed flag, the name, the price in
-    ' cents and the shelf life in days.
+    ' bar code, a shelf life and items in two price tables: "PREÇOS" (3) writes PRICETAB.txt, a
+    ' line each with the bar code (or the code), name and price; "BALANÇA FILIZOLA" (4) writes
+    ' CADTXT.txt and "BALANÇA TOLEDO PRIX5" (13) TXITENS.txt, a line each with the code, the
+    ' weighed flag, the name, the base price in cents and the shelf life in days.
     <Fact>
     Public Sub PrecosEBalancas_GravamCadaProdutoComSeuPreco()
         Variaveis.CnBanco = New ADODB.Connection
@@ -31,12 +31,16 @@ Public Class OutrosTests
         Variaveis.Codigo_Empresa = 1
         Variaveis.Codigo_Filial = 1
         Executar("DELETE FROM DBO.TBL_MATERIAIS_DADOS_ADICIONAIS WHERE CD_MATERIAL IN (?, ?)", 9921, 9922)
+        Executar("DELETE FROM DBO.TBL_TABELA_PRECOS_ITENS WHERE CD_TABELA_PRECO IN (?, ?)", 9921, 9922)
+        Executar("DELETE FROM DBO.TBL_TABELA_PRECOS WHERE CD_TABELA_PRECO IN (?, ?)", 9921, 9922)
         Executar("DELETE FROM DBO.TBL_MATERIAIS WHERE CD_MATERIAL IN (?, ?)", 9921, 9922)
         Executar("DELETE FROM DBO.TBL_MATERIAIS_UNIDADE WHERE CD_UNIDADE = ?", 9921)
         Executar("INSERT INTO DBO.TBL_MATERIAIS_UNIDADE (CD_UNIDADE, DS_UNIDADE, DS_ABREVIATURA, X_INTEIRA) VALUES (9921, 'QUILO', 'KG', false)")
         Executar("INSERT INTO DBO.TBL_MATERIAIS (CD_MATERIAL, DS_MATERIAL, CD_UNIDADE, CD_CODBARRA, VL_VENDA, X_ATIVO, X_SERVICO) VALUES " &
                  "(9921, 'QUEIJO 99', 9921, '7890000099213', 32.9, true, false), (9922, 'PAO 99', 9921, NULL, 12.5, true, false)")
         Executar("INSERT INTO DBO.TBL_MATERIAIS_DADOS_ADICIONAIS (CD_MATERIAL, NR_DIAS_VALIDADE) VALUES (9921, 15)")
+        Executar("INSERT INTO DBO.TBL_TABELA_PRECOS (CD_TABELA_PRECO, CD_EMPRESA, CD_FILIAL, DS_TABELA_PRECO) VALUES (9921, 1, 1, 'VAREJO 99'), (9922, 1, 1, 'ATACADO 99')")
+        Executar("INSERT INTO DBO.TBL_TABELA_PRECOS_ITENS (CD_TABELA_PRECO, CD_MATERIAL, CD_FORMA_PAGAMENTO, VL_UNITARIO) VALUES (9921, 9921, 1, 31.5), (9922, 9921, 1, 29.9)")
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_precos")
         If Directory.Exists(pasta) Then Directory.Delete(pasta, True)
         Directory.CreateDirectory(pasta)
