@@ -986,10 +986,12 @@ Partial Public Class frm_Exportar_Outros
                     lbDataFinal.Enabled = False
                     txt_DtInicial.Enabled = False
                     lbDataInicial.Enabled = False
-                    ' The month combo and its label are enabled only for this type. Case 28
-                    ' disables and hides them.
+                    ' The month combo and its label are enabled only for this type, and shown
+                    ' again where case 28 disabled and hid them.
                     lbDataMovimentacao.Enabled = True
                     cmbMeses.Enabled = True
+                    lbDataMovimentacao.Visible = True
+                    cmbMeses.Visible = True
                     ' The combo must hold at least as many items as the current month number, in
                     ' calendar order. If the index is out of range, the setter throws
                     ' ArgumentOutOfRangeException. The Catch below then reports it, and the date
@@ -1058,9 +1060,8 @@ Partial Public Class frm_Exportar_Outros
                     ' state affects the screen.
                     lbDataMovimentacao.Enabled = True
                     cmbMeses.Enabled = False
-                    ' Case 28 hides the month controls instead of only disabling them. No case in
-                    ' this method sets Visible back to True, so they stay hidden for later
-                    ' selections, including case 26.
+                    ' Case 28 hides the month controls instead of only disabling them. Case 26
+                    ' shows them again.
                     lbDataMovimentacao.Visible = False
                     cmbMeses.Visible = False
 
@@ -1069,8 +1070,8 @@ Partial Public Class frm_Exportar_Outros
                     ' month it is False, giving 0, the first item. The combo is hidden just above,
                     ' so neither value shows on screen.
                     cmbMeses.SelectedIndex = CInt(DateTime.Now.Month = 1)
-                    ' Like the month controls, these are hidden and no case here makes them
-                    ' visible again. Cases 21 to 23 change only their Enabled state.
+                    ' These are hidden too, and no case here makes them visible again. Cases 21
+                    ' to 23 change only their Enabled state.
                     ckd_Opcoes.Visible = False
                     Label2.Visible = False
 

@@ -140,6 +140,14 @@ Public Class ExportacoesTests
     <Fact>
     Public Sub Siproquim_EmpresaComAtividadesEMovimentosDosControlados()
         Dim tela = AbrirTela(26)
+        ' Picked after "CONTAS A RECEBER - FER" (28), the type shows its month again.
+        Using New FechaDialogos
+            tela.Show()
+            Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 28
+            Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 26
+        End Using
+        Assert.True(Campo(Of ComboBox)(tela, "cmbMeses").Visible)
+        Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = _pasta
         For Each atividade In {"ckb_Comercializacao_Internacional", "ckb_Consumo", "ckb_Fabricacao", "ckb_Producao", "ckb_Transformacao", "ckb_Transporte"}
             Campo(Of CheckBox)(tela, atividade).Checked = False
         Next
