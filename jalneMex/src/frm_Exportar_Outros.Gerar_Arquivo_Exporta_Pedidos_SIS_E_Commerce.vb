@@ -95,98 +95,97 @@ Partial Public Class frm_Exportar_Outros
                         ln_NR_CPFCNPJ = Replace(ln_NR_CPFCNPJ, "/", "", 1, -1, CompareMethod.Binary)
 
                         'Pedidos
-                        wr_Arquivo.Write("pedido_codigo=" & .Fields("CD_PEDIDO").Value) 'pedido_codigo, 
-                        ' Write adds no separator or line break, so every key=value pair of the
-                        ' order and its items runs together on one line. That line ends only with
-                        ' "--fim--" and the single WriteLine.
-                        wr_Arquivo.Write("pedido_status_codigo=" & .Fields("CD_STATUS").Value) 'pedido_status_codigo,1
-                        wr_Arquivo.Write("pedido_status=" & .Fields("DS_STATUS").Value) 'pedido_status
-                        wr_Arquivo.Write("pedido_data_hora=" & .Fields("DT_EMISSAO").Value) 'pedido_data_hora
-                        wr_Arquivo.Write("pedido_canal_venda_codigo=1")
-                        wr_Arquivo.Write("cliente_codigo=" & .Fields("CD_CLIENTE").Value) 'cliente_codigo
+                        wr_Arquivo.WriteLine("pedido_codigo=" & .Fields("CD_PEDIDO").Value) 'pedido_codigo, 
+                        ' Each key=value pair of the order and of its items takes a line of its
+                        ' own, and a "--fim--" line ends the order.
+                        wr_Arquivo.WriteLine("pedido_status_codigo=" & .Fields("CD_STATUS").Value) 'pedido_status_codigo,1
+                        wr_Arquivo.WriteLine("pedido_status=" & .Fields("DS_STATUS").Value) 'pedido_status
+                        wr_Arquivo.WriteLine("pedido_data_hora=" & .Fields("DT_EMISSAO").Value) 'pedido_data_hora
+                        wr_Arquivo.WriteLine("pedido_canal_venda_codigo=1")
+                        wr_Arquivo.WriteLine("cliente_codigo=" & .Fields("CD_CLIENTE").Value) 'cliente_codigo
 
                         ' An email that is blank or only spaces is written as an empty value.
                         If Not IsDBNull(.Fields("DS_EMAIL_ENTIDADE").Value) AndAlso Trim(.Fields("DS_EMAIL_ENTIDADE").Value) <> "" Then
-                            wr_Arquivo.Write("cliente_email=" & .Fields("DS_EMAIL_ENTIDADE").Value) 'cliente_email
+                            wr_Arquivo.WriteLine("cliente_email=" & .Fields("DS_EMAIL_ENTIDADE").Value) 'cliente_email
                         Else
-                            wr_Arquivo.Write("cliente_email=")
+                            wr_Arquivo.WriteLine("cliente_email=")
                         End If
 
-                        wr_Arquivo.Write("cliente_nome=" & .Fields("DS_CLIENTE").Value) 'cliente_nome
-                        wr_Arquivo.Write("cliente_endereco=" & .Fields("DS_ENDERECO_ENTIDADE").Value) 'cliente_endereco
-                        wr_Arquivo.Write("cliente_numero=" & .Fields("NR_NUMERO_ENTIDADE").Value) 'cliente_numero
-                        wr_Arquivo.Write("cliente_complemento=" & .Fields("DS_COMPLEMENTO_ENTIDADE").Value) 'cliente_complemento
-                        wr_Arquivo.Write("cliente_bairro=" & .Fields("DS_BAIRRO_ENTIDADE").Value) 'cliente_bairro
-                        wr_Arquivo.Write("cliente_cidade=" & .Fields("DS_CIDADE_ENTIDADE").Value) 'cliente_cidade
-                        wr_Arquivo.Write("cliente_estado=" & .Fields("DS_UF_ENTIDADE").Value) 'cliente_estado
-                        wr_Arquivo.Write("cliente_cep=" & .Fields("NR_CEP_ENTIDADE").Value) 'cliente_cep
-                        wr_Arquivo.Write("cliente_telefone_1=" & .Fields("NR_TELEFONE_ENTIDADE").Value) 'cliente_telefone_1
-                        wr_Arquivo.Write("cliente_telefone_2=" & .Fields("NR_CELULAR_ENTIDADE").Value) 'cliente_telefone_2
-                        wr_Arquivo.Write("cliente_apelido=") 'cliente_apelido
+                        wr_Arquivo.WriteLine("cliente_nome=" & .Fields("DS_CLIENTE").Value) 'cliente_nome
+                        wr_Arquivo.WriteLine("cliente_endereco=" & .Fields("DS_ENDERECO_ENTIDADE").Value) 'cliente_endereco
+                        wr_Arquivo.WriteLine("cliente_numero=" & .Fields("NR_NUMERO_ENTIDADE").Value) 'cliente_numero
+                        wr_Arquivo.WriteLine("cliente_complemento=" & .Fields("DS_COMPLEMENTO_ENTIDADE").Value) 'cliente_complemento
+                        wr_Arquivo.WriteLine("cliente_bairro=" & .Fields("DS_BAIRRO_ENTIDADE").Value) 'cliente_bairro
+                        wr_Arquivo.WriteLine("cliente_cidade=" & .Fields("DS_CIDADE_ENTIDADE").Value) 'cliente_cidade
+                        wr_Arquivo.WriteLine("cliente_estado=" & .Fields("DS_UF_ENTIDADE").Value) 'cliente_estado
+                        wr_Arquivo.WriteLine("cliente_cep=" & .Fields("NR_CEP_ENTIDADE").Value) 'cliente_cep
+                        wr_Arquivo.WriteLine("cliente_telefone_1=" & .Fields("NR_TELEFONE_ENTIDADE").Value) 'cliente_telefone_1
+                        wr_Arquivo.WriteLine("cliente_telefone_2=" & .Fields("NR_CELULAR_ENTIDADE").Value) 'cliente_telefone_2
+                        wr_Arquivo.WriteLine("cliente_apelido=") 'cliente_apelido
 
                         ' This checks the formatted value, not the stripped one. A formatted CPF
                         ' has 14 characters and a formatted CNPJ has 18, so only a length over 14
                         ' is treated as a company.
                         If Len(Trim(.Fields("NR_CPFCNPJ").Value)) > 14 Then
-                            wr_Arquivo.Write("cliente_tipo=" & "PESSOA JURÍDICA") 'cliente_tipo
-                            wr_Arquivo.Write("cliente_tipo_documento=" & "CNPJ") 'cliente_tipo_documento,
+                            wr_Arquivo.WriteLine("cliente_tipo=" & "PESSOA JURÍDICA") 'cliente_tipo
+                            wr_Arquivo.WriteLine("cliente_tipo_documento=" & "CNPJ") 'cliente_tipo_documento,
                         Else
-                            wr_Arquivo.Write("cliente_tipo=" & "PESSOA FÍSICA") 'cliente_tipo
-                            wr_Arquivo.Write("cliente_tipo_documento=" & "CPF") 'cliente_tipo_documento,
+                            wr_Arquivo.WriteLine("cliente_tipo=" & "PESSOA FÍSICA") 'cliente_tipo
+                            wr_Arquivo.WriteLine("cliente_tipo_documento=" & "CPF") 'cliente_tipo_documento,
                         End If
-                        wr_Arquivo.Write("cliente_documento=" & ln_NR_CPFCNPJ) 'cliente_documento
+                        wr_Arquivo.WriteLine("cliente_documento=" & ln_NR_CPFCNPJ) 'cliente_documento
 
                         ' Only the exact value "ISENTO" switches to the RG branch. A null RG is
                         ' then written as "0".
                         If IsDBNull(.Fields("NR_IE_ENTIDADE").Value) OrElse .Fields("NR_IE_ENTIDADE").Value <> "ISENTO" Then
-                            wr_Arquivo.Write("cliente_ie_rg=" & "IE") 'cliente_ie_rg,
-                            wr_Arquivo.Write("cliente_ie_rg_documento=" & .Fields("NR_IE_ENTIDADE").Value) 'cliente_ie_rg_documento
+                            wr_Arquivo.WriteLine("cliente_ie_rg=" & "IE") 'cliente_ie_rg,
+                            wr_Arquivo.WriteLine("cliente_ie_rg_documento=" & .Fields("NR_IE_ENTIDADE").Value) 'cliente_ie_rg_documento
                         Else
-                            wr_Arquivo.Write("cliente_ie_rg=" & "RG") 'cliente_ie_rg,
+                            wr_Arquivo.WriteLine("cliente_ie_rg=" & "RG") 'cliente_ie_rg,
                             If Not IsDBNull(.Fields("NR_RG_ENTIDADE").Value) Then
-                                wr_Arquivo.Write("cliente_ie_rg_documento=" & .Fields("NR_RG_ENTIDADE").Value) 'cliente_ie_rg_documento
+                                wr_Arquivo.WriteLine("cliente_ie_rg_documento=" & .Fields("NR_RG_ENTIDADE").Value) 'cliente_ie_rg_documento
                             Else
-                                wr_Arquivo.Write("cliente_ie_rg_documento=" & "0") 'cliente_ie_rg_documento
+                                wr_Arquivo.WriteLine("cliente_ie_rg_documento=" & "0") 'cliente_ie_rg_documento
                             End If
                         End If
 
-                        wr_Arquivo.Write("pedido_frete_codigo=" & .Fields("CD_FRETE").Value) 'pedido_frete_codigo
-                        wr_Arquivo.Write("pedido_frete_forma=" & .Fields("DS_FRETE").Value) 'pedido_frete_forma
-                        wr_Arquivo.Write("pedido_frete_valor=" & .Fields("VL_FRETE").Value) 'pedido_frete_valor,
-                        wr_Arquivo.Write("pedido_frete_valor_real=" & .Fields("VL_FRETE").Value) 'pedido_frete_valor_real
-                        wr_Arquivo.Write("pedido_frete_peso=" & .Fields("VL_PESO_BRUTO").Value) 'pedido_frete_peso
-                        wr_Arquivo.Write("pedido_frete_peso_cubico=" & "0") 'pedido_frete_peso_cubico
-                        wr_Arquivo.Write("pedido_frete_data_envio=" & .Fields("DT_ENTREGA").Value) 'pedido_frete_data_envio
-                        wr_Arquivo.Write("pedido_frete_codigo_rastreamento=") 'pedido_frete_codigo_rastreamento,
+                        wr_Arquivo.WriteLine("pedido_frete_codigo=" & .Fields("CD_FRETE").Value) 'pedido_frete_codigo
+                        wr_Arquivo.WriteLine("pedido_frete_forma=" & .Fields("DS_FRETE").Value) 'pedido_frete_forma
+                        wr_Arquivo.WriteLine("pedido_frete_valor=" & .Fields("VL_FRETE").Value) 'pedido_frete_valor,
+                        wr_Arquivo.WriteLine("pedido_frete_valor_real=" & .Fields("VL_FRETE").Value) 'pedido_frete_valor_real
+                        wr_Arquivo.WriteLine("pedido_frete_peso=" & .Fields("VL_PESO_BRUTO").Value) 'pedido_frete_peso
+                        wr_Arquivo.WriteLine("pedido_frete_peso_cubico=" & "0") 'pedido_frete_peso_cubico
+                        wr_Arquivo.WriteLine("pedido_frete_data_envio=" & .Fields("DT_ENTREGA").Value) 'pedido_frete_data_envio
+                        wr_Arquivo.WriteLine("pedido_frete_codigo_rastreamento=") 'pedido_frete_codigo_rastreamento,
 
-                        wr_Arquivo.Write("pedido_pagamento_codigo=" & .Fields("CD_FORMA_PAGAMENTO").Value) 'pedido_pagamento_codigo
-                        wr_Arquivo.Write("pedido_pagamento_forma=" & .Fields("DS_FORMA_PAGAMENTO").Value) 'pedido_pagamento_forma
-                        wr_Arquivo.Write("pedido_pagamento_valor=" & .Fields("VL_TOTAL").Value) 'pedido_pagamento_valor
+                        wr_Arquivo.WriteLine("pedido_pagamento_codigo=" & .Fields("CD_FORMA_PAGAMENTO").Value) 'pedido_pagamento_codigo
+                        wr_Arquivo.WriteLine("pedido_pagamento_forma=" & .Fields("DS_FORMA_PAGAMENTO").Value) 'pedido_pagamento_forma
+                        wr_Arquivo.WriteLine("pedido_pagamento_valor=" & .Fields("VL_TOTAL").Value) 'pedido_pagamento_valor
 
-                        wr_Arquivo.Write("pedido_total_produto=" & .Fields("VL_TOTAL_PRODUTOS").Value) 'pedido_total_produto
+                        wr_Arquivo.WriteLine("pedido_total_produto=" & .Fields("VL_TOTAL_PRODUTOS").Value) 'pedido_total_produto
 
                         ' When both are positive, the discount wins. When neither is positive,
                         ' both fields are left out, but VL_OUTRAS is still written further down in
                         ' every case.
                         If .Fields("VL_DESCONTO").Value > 0 Then
-                            wr_Arquivo.Write("pedido_total_desconto_acrescimo=" & "DESCONTO") 'pedido_total_desconto_acrescimo
-                            wr_Arquivo.Write("pedido_total_desconto_acrescimo_valor=" & .Fields("VL_DESCONTO").Value) 'pedido_total_desconto_acrescimo_valor
+                            wr_Arquivo.WriteLine("pedido_total_desconto_acrescimo=" & "DESCONTO") 'pedido_total_desconto_acrescimo
+                            wr_Arquivo.WriteLine("pedido_total_desconto_acrescimo_valor=" & .Fields("VL_DESCONTO").Value) 'pedido_total_desconto_acrescimo_valor
                         ElseIf .Fields("VL_OUTRAS").Value > 0 Then
-                            wr_Arquivo.Write("pedido_total_desconto_acrescimo=" & "ACRESCIMO") 'pedido_total_desconto_acrescimo
-                            wr_Arquivo.Write("pedido_total_desconto_acrescimo_valor=" & .Fields("VL_OUTRAS").Value) 'pedido_total_desconto_acrescimo_valor
+                            wr_Arquivo.WriteLine("pedido_total_desconto_acrescimo=" & "ACRESCIMO") 'pedido_total_desconto_acrescimo
+                            wr_Arquivo.WriteLine("pedido_total_desconto_acrescimo_valor=" & .Fields("VL_OUTRAS").Value) 'pedido_total_desconto_acrescimo_valor
                         End If
-                        wr_Arquivo.Write("pedido_total_frete=" & .Fields("VL_FRETE").Value) 'pedido_total_frete
-                        wr_Arquivo.Write("pedido_total_acrescimo_adicional_valor=" & .Fields("VL_OUTRAS").Value) 'pedido_total_acrescimo_adicional_valor
-                        wr_Arquivo.Write("pedido_total_sub_total=" & .Fields("VL_TOTAL").Value) 'pedido_total_sub_total
+                        wr_Arquivo.WriteLine("pedido_total_frete=" & .Fields("VL_FRETE").Value) 'pedido_total_frete
+                        wr_Arquivo.WriteLine("pedido_total_acrescimo_adicional_valor=" & .Fields("VL_OUTRAS").Value) 'pedido_total_acrescimo_adicional_valor
+                        wr_Arquivo.WriteLine("pedido_total_sub_total=" & .Fields("VL_TOTAL").Value) 'pedido_total_sub_total
 
-                        wr_Arquivo.Write("pedido_info_obs_cliente=" & .Fields("DS_OBS").Value) 'pedido_info_obs_cliente
-                        wr_Arquivo.Write("pedido_info_obs_loja=" & .Fields("DS_OBS_INTERNA").Value) 'pedido_info_obs_loja
-                        wr_Arquivo.Write("pedido_info_adicional_1=") 'pedido_info_adicional_1
-                        wr_Arquivo.Write("pedido_info_adicional_2=") 'pedido_info_adicional_2
-                        wr_Arquivo.Write("pedido_info_cupom_codigo=") 'pedido_info_cupom_codigo
-                        wr_Arquivo.Write("pedido_info_parceiro_codigo=" & .Fields("CD_VENDEDOR").Value) 'pedido_info_parceiro_codigo,
-                        wr_Arquivo.Write("pedido_info_quantidade_produtos=" & "0") 'pedido_info_quantidade_produtos
-                        wr_Arquivo.Write("pedido_info_quantidade_itens=" & .Fields("NR_ITENS").Value) 'pedido_info_quantidade_itens
+                        wr_Arquivo.WriteLine("pedido_info_obs_cliente=" & .Fields("DS_OBS").Value) 'pedido_info_obs_cliente
+                        wr_Arquivo.WriteLine("pedido_info_obs_loja=" & .Fields("DS_OBS_INTERNA").Value) 'pedido_info_obs_loja
+                        wr_Arquivo.WriteLine("pedido_info_adicional_1=") 'pedido_info_adicional_1
+                        wr_Arquivo.WriteLine("pedido_info_adicional_2=") 'pedido_info_adicional_2
+                        wr_Arquivo.WriteLine("pedido_info_cupom_codigo=") 'pedido_info_cupom_codigo
+                        wr_Arquivo.WriteLine("pedido_info_parceiro_codigo=" & .Fields("CD_VENDEDOR").Value) 'pedido_info_parceiro_codigo,
+                        wr_Arquivo.WriteLine("pedido_info_quantidade_produtos=" & "0") 'pedido_info_quantidade_produtos
+                        wr_Arquivo.WriteLine("pedido_info_quantidade_itens=" & .Fields("NR_ITENS").Value) 'pedido_info_quantidade_itens
 
                         'Itens do Pedido
                         With rs_Origem_Itens
@@ -208,23 +207,23 @@ Partial Public Class frm_Exportar_Outros
 
                                     ' Each item starts with a bare "produto_" marker before its
                                     ' fields.
-                                    wr_Arquivo.Write("produto_") 'produto_codigo,
-                                    wr_Arquivo.Write("produto_codigo=" & .Fields("CD_MATERIAL").Value) 'produto_codigo,
-                                    wr_Arquivo.Write("produto_nome=" & .Fields("DS_MATERIAL").Value) 'produto_nome,
-                                    wr_Arquivo.Write("produto_quantidade=" & .Fields("NR_QUANTIDADE").Value) 'produto_quantidade,
-                                    wr_Arquivo.Write("produto_preco=" & .Fields("VL_UNITARIO").Value) 'produto_preco,
-                                    wr_Arquivo.Write("produto_preco_custo=" & .Fields("VL_CUSTO_FINAL").Value) 'produto_preco_custo
-                                    wr_Arquivo.Write("produto_preco_total=" & .Fields("VL_TOTAL").Value) 'produto_preco_total
-                                    wr_Arquivo.Write("produto_codigo_variacao=") 'produto_codigo_variacao,
-                                    wr_Arquivo.Write("produto_variacao_informacao=") 'produto_variacao_informacao,
-                                    wr_Arquivo.Write("produto_referencia=" & .Fields("CD_IDENTIFICACAO").Value) 'produto_referencia,
+                                    wr_Arquivo.WriteLine("produto_") 'produto_codigo,
+                                    wr_Arquivo.WriteLine("produto_codigo=" & .Fields("CD_MATERIAL").Value) 'produto_codigo,
+                                    wr_Arquivo.WriteLine("produto_nome=" & .Fields("DS_MATERIAL").Value) 'produto_nome,
+                                    wr_Arquivo.WriteLine("produto_quantidade=" & .Fields("NR_QUANTIDADE").Value) 'produto_quantidade,
+                                    wr_Arquivo.WriteLine("produto_preco=" & .Fields("VL_UNITARIO").Value) 'produto_preco,
+                                    wr_Arquivo.WriteLine("produto_preco_custo=" & .Fields("VL_CUSTO_FINAL").Value) 'produto_preco_custo
+                                    wr_Arquivo.WriteLine("produto_preco_total=" & .Fields("VL_TOTAL").Value) 'produto_preco_total
+                                    wr_Arquivo.WriteLine("produto_codigo_variacao=") 'produto_codigo_variacao,
+                                    wr_Arquivo.WriteLine("produto_variacao_informacao=") 'produto_variacao_informacao,
+                                    wr_Arquivo.WriteLine("produto_referencia=" & .Fields("CD_IDENTIFICACAO").Value) 'produto_referencia,
 
                                     .MoveNext()
                                 Loop
                             End If
                             If .State = ObjectStateEnum.adStateOpen Then .Close()
                         End With
-                        ' "--fim--" and the line break close the order's one record line.
+                        ' The "--fim--" line closes the order's record.
                         wr_Arquivo.Write("--fim--")
                         wr_Arquivo.WriteLine()
 
