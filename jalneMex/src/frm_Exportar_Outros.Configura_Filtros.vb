@@ -25,13 +25,16 @@ Partial Public Class frm_Exportar_Outros
 
             ' Desabilitar tudo e depois gerar de acordo com o tipo do arquivo
             gb_Detalhamento_Livro.Visible = False
-            ' These two group boxes are the only controls reset before the Select. Every case that
-            ' shows one of them relies on this reset to hide it again when another type is picked.
+            ' These two group boxes and the export options are the only controls reset before the
+            ' Select. Every case that shows a group box relies on this reset to hide it again when
+            ' another type is picked, and the options hidden by case 28 come back the same way.
             gb_Ramo_Atividade.Visible = False
+            ckd_Opcoes.Visible = True
+            Label2.Visible = True
 
             ' Each case changes only the controls it names. Every other control keeps the Enabled
-            ' or Visible state left by the previous selection. The only exceptions are the two
-            ' group boxes reset above. For example, after choosing index 17 the initial date stays
+            ' or Visible state left by the previous selection. The only exceptions are the controls
+            ' reset above. For example, after choosing index 17 the initial date stays
             ' disabled until index 28 is chosen. When adding or changing a case, set every filter
             ' it depends on explicitly.
             Select Case cmb_TipoArquivo.SelectedIndex
@@ -904,8 +907,8 @@ Partial Public Class frm_Exportar_Outros
                     gb_Detalhamento_Livro.Enabled = False
                     gb_Detalhamento_Livro.Visible = False
                     txt_Cod_Revenda.Enabled = False
-                    ' Unlike cases 21 to 23, this case does not touch ckd_Opcoes or Label2. Their
-                    ' state comes from the previous selection.
+                    ' Unlike cases 21 to 23, this case does not enable or disable ckd_Opcoes or
+                    ' Label2. That state comes from the previous selection.
                     lab_Cod_Revenda.Enabled = False
 
 
@@ -1070,8 +1073,8 @@ Partial Public Class frm_Exportar_Outros
                     ' month it is False, giving 0, the first item. The combo is hidden just above,
                     ' so neither value shows on screen.
                     cmbMeses.SelectedIndex = CInt(DateTime.Now.Month = 1)
-                    ' These are hidden too, and no case here makes them visible again. Cases 21
-                    ' to 23 change only their Enabled state.
+                    ' These are hidden too, until the reset at the top shows them for the next
+                    ' type picked. Cases 21 to 23 change only their Enabled state.
                     ckd_Opcoes.Visible = False
                     Label2.Visible = False
 

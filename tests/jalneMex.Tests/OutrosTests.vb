@@ -286,7 +286,19 @@ Public Class OutrosTests
     Public Sub CreditosTributarios_GravaAsNotasDeExportacaoDoPeriodo()
         ProdutosENotasDeMarco()
         Dim pasta = Path.Combine(Path.GetTempPath(), "jalneMex_outros_dcpa")
+        ' Picked after "CONTAS A RECEBER - FER" (28), the type shows its options again.
+        Dim opcoesVisiveis As Boolean
+        Preencher = Sub(tela)
+                        Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 28
+                        Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 29
+                        opcoesVisiveis = Campo(Of CheckedListBox)(tela, "ckd_Opcoes").Visible
+                        Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(0, True)
+                        Campo(Of CheckedListBox)(tela, "ckd_Opcoes").SetItemChecked(1, True)
+                        Campo(Of TextBox)(tela, "txt_DtInicial").Text = "01/03/2028"
+                        Campo(Of TextBox)(tela, "txt_DtFinal").Text = "31/03/2028"
+                    End Sub
         Gerar(29, pasta, "01/03/2028", "31/03/2028", 0, 1)
+        Assert.True(opcoesVisiveis)
 
         Assert.Equal({"11222333000181;202803; 9801;001;05/03/2028;1200,0000;     2800012345"}, File.ReadAllLines(Path.Combine(pasta, "DCPA1_3_2028.txt")))
         Assert.Equal({"11222333000181;  2800012345;202803;" & "AGROPECUARIA 980".PadRight(115) & ";    158;     2800098765;08/03/2028;     1200,0000;    790"},
