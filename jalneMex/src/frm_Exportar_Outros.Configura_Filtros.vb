@@ -25,13 +25,16 @@ Partial Public Class frm_Exportar_Outros
 
             ' Desabilitar tudo e depois gerar de acordo com o tipo do arquivo
             gb_Detalhamento_Livro.Visible = False
-            ' These two group boxes are the only controls reset before the Select. Every case that
-            ' shows one of them relies on this reset to hide it again when another type is picked.
+            ' These two group boxes and the export options are the only controls reset before the
+            ' Select. Every case that shows a group box relies on this reset to hide it again when
+            ' another type is picked, and the options hidden by case 28 come back the same way.
             gb_Ramo_Atividade.Visible = False
+            ckd_Opcoes.Visible = True
+            Label2.Visible = True
 
             ' Each case changes only the controls it names. Every other control keeps the Enabled
-            ' or Visible state left by the previous selection. The only exceptions are the two
-            ' group boxes reset above. For example, after choosing index 17 the initial date stays
+            ' or Visible state left by the previous selection. The only exceptions are the controls
+            ' reset above. For example, after choosing index 17 the initial date stays
             ' disabled until index 28 is chosen. When adding or changing a case, set every filter
             ' it depends on explicitly.
             Select Case cmb_TipoArquivo.SelectedIndex
@@ -904,8 +907,8 @@ Partial Public Class frm_Exportar_Outros
                     gb_Detalhamento_Livro.Enabled = False
                     gb_Detalhamento_Livro.Visible = False
                     txt_Cod_Revenda.Enabled = False
-                    ' Unlike cases 21 to 23, this case does not touch ckd_Opcoes or Label2. Their
-                    ' state comes from the previous selection.
+                    ' Unlike cases 21 to 23, this case does not enable or disable ckd_Opcoes or
+                    ' Label2. That state comes from the previous selection.
                     lab_Cod_Revenda.Enabled = False
 
 
@@ -986,10 +989,12 @@ Partial Public Class frm_Exportar_Outros
                     lbDataFinal.Enabled = False
                     txt_DtInicial.Enabled = False
                     lbDataInicial.Enabled = False
-                    ' The month combo and its label are enabled only for this type. Case 28
-                    ' disables and hides them.
+                    ' The month combo and its label are enabled only for this type, and shown
+                    ' again where case 28 disabled and hid them.
                     lbDataMovimentacao.Enabled = True
                     cmbMeses.Enabled = True
+                    lbDataMovimentacao.Visible = True
+                    cmbMeses.Visible = True
                     ' The combo must hold at least as many items as the current month number, in
                     ' calendar order. If the index is out of range, the setter throws
                     ' ArgumentOutOfRangeException. The Catch below then reports it, and the date
@@ -1058,9 +1063,8 @@ Partial Public Class frm_Exportar_Outros
                     ' state affects the screen.
                     lbDataMovimentacao.Enabled = True
                     cmbMeses.Enabled = False
-                    ' Case 28 hides the month controls instead of only disabling them. No case in
-                    ' this method sets Visible back to True, so they stay hidden for later
-                    ' selections, including case 26.
+                    ' Case 28 hides the month controls instead of only disabling them. Case 26
+                    ' shows them again.
                     lbDataMovimentacao.Visible = False
                     cmbMeses.Visible = False
 
@@ -1069,8 +1073,8 @@ Partial Public Class frm_Exportar_Outros
                     ' month it is False, giving 0, the first item. The combo is hidden just above,
                     ' so neither value shows on screen.
                     cmbMeses.SelectedIndex = CInt(DateTime.Now.Month = 1)
-                    ' Like the month controls, these are hidden and no case here makes them
-                    ' visible again. Cases 21 to 23 change only their Enabled state.
+                    ' These are hidden too, until the reset at the top shows them for the next
+                    ' type picked. Cases 21 to 23 change only their Enabled state.
                     ckd_Opcoes.Visible = False
                     Label2.Visible = False
 
