@@ -149,8 +149,8 @@ Partial Public Class frm_Importar_Dados
                                                    " AND CD_CLIENTE = " & codigo_entidade & " AND DS_OBS_INTERNA = " & Texto_Sql(Rst.Fields("NRO_PEDIDO").Value), "")
 
                     ' Items must be imported before the deletes below, because the item import
-                    ' reads SGV_ITEM_PED for this order. It catches and reports its own errors, so
-                    ' the staging rows are still deleted when an item fails.
+                    ' reads SGV_ITEM_PED for this order. It reports its own errors and throws them
+                    ' on, so an item that fails leaves this order's staging rows in place.
                     Importar_Bluelynx_Pedidos_Itens(cd_pedido, Rst.Fields("NRO_PEDIDO").Value)
 
                     ' The staging rows are deleted only after the header and its items are
@@ -187,6 +187,7 @@ Partial Public Class frm_Importar_Dados
         Catch ex As Exception
 
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+            Throw
 
         Finally
 
@@ -335,6 +336,7 @@ Partial Public Class frm_Importar_Dados
         Catch ex As Exception
 
             Call Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, Me.Name)
+            Throw
 
         Finally
 
