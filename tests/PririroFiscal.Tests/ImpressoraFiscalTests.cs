@@ -163,7 +163,10 @@ namespace PririroFiscal.Tests
             File.WriteAllText(Path.Combine(ecf.Pasta, "bancos.xml"),
                 "<Bancos><ModeloImpressora modelo=\"MP20FI\"> <Cheque banco=\"001\"> " +
                 "<Colunas a=\"1\" b=\"2\" c=\"3\" d=\"4\" e=\"5\" f=\"6\" g=\"7\" h=\"8\"/> " +
-                "<Linhas><Linha a=\"1\" b=\"2\" c=\"3\" d=\"4\" e=\"5\"/></Linhas></Cheque></ModeloImpressora></Bancos>");
+                "<Linhas><Linha a=\"1\" b=\"2\" c=\"3\" d=\"4\" e=\"5\"/></Linhas></Cheque></ModeloImpressora>" +
+                "<ModeloImpressora modelo=\"Fiscal\"> <Cheque banco=\"002\"> " +
+                "<Colunas a=\"9\" b=\"9\" c=\"9\" d=\"9\" e=\"9\" f=\"9\" g=\"9\" h=\"9\"/> " +
+                "<Linhas><Linha a=\"9\" b=\"9\" c=\"9\" d=\"9\" e=\"9\"/></Linhas></Cheque></ModeloImpressora></Bancos>");
             var modelo = ecf.Impressora.Modelo;
             ecf.Impressora.Modelo = ModeloImpressora.MP20FI;
             try
@@ -174,6 +177,8 @@ namespace PririroFiscal.Tests
                 Assert.Equal(Cheque.StatusCheque.AguardandoCheque, ecf.Impressora.Cheque.Status);
                 ecf.Impressora.Cheque.CancelarImpressao();
                 Assert.Equal(Cheque.StatusCheque.ImpressoraOK, ecf.Impressora.Cheque.Status);
+                // Bank 002 is only in another model's section: an error, not that model's positions.
+                Assert.Throws<FiscalException>(() => ecf.Impressora.Cheque.Imprimir(2, 150.00m, "FULANO DE TAL", "SAO PAULO", new DateTime(2024, 5, 10), ""));
                 // The currency's singular and plural names, each with its own command.
                 int inicio = ecf.Comandos().Length;
                 ecf.Impressora.Cheque.ProgramarMoedaSingular("REAL");

@@ -488,6 +488,8 @@ namespace Pririro.Fiscal.ECF
 				modeloImpressora = comunicacao.ModeloImpressora.ToString();
 			}
 
+			bool achou = false;
+
 			try
 			{
 				while (xml.Read())
@@ -496,6 +498,8 @@ namespace Pririro.Fiscal.ECF
 					{						
 						while (xml.Read())
 						{
+							if ((xml.MoveToContent() == XmlNodeType.EndElement) && (xml.Name == "ModeloImpressora"))
+								break;
 							if ((xml.MoveToContent() == XmlNodeType.Element) && (xml.Name == "Cheque") && (xml.GetAttribute (0) == CodigoBanco.ToString().PadLeft (3,'0')))
 							{
 								// The two Reads step over the whitespace to the child holding the
@@ -525,13 +529,13 @@ namespace Pririro.Fiscal.ECF
 								this.posicoes.LinhaFavorecido = Convert.ToByte (xml.GetAttribute(3));
 								this.posicoes.LinhaCidadeData = Convert.ToByte (xml.GetAttribute(4));
 
+								achou = true;
 								break;
 							}
 						}
 
-						// Stops after the first matching model element. If no bank matches,
-						// posicoes keeps its earlier values, all zero on first use, and no error
-						// is raised.
+						// Stops after the first matching model element; a bank missing from it
+						// raises the error below.
 						break;
 					}
 				}
@@ -546,6 +550,10 @@ namespace Pririro.Fiscal.ECF
 				// Closing the reader also closes the underlying FileStream.
 				xml.Close ();
 			}
+
+			if (!achou)
+				throw new FiscalException (PririroException.OrigemException.exceptionCheque , 
+					PririroException.CodigoErro.ErroDeArquivo, "Banco nao encontrado no arquivo de configuracao dos bancos");
 		}
             #endregion
 
