@@ -303,8 +303,8 @@ Partial Public Class frm_ECF_Teste
             ' text stays visible in those cases.
             st_Status.Text = "Pronto."
 
-        Catch
-
+        Catch ex As Exception
+            Trata_Erros(ex.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod.Name)
         End Try
 
     End Sub

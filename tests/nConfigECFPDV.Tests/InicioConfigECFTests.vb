@@ -63,9 +63,18 @@ Public Class InicioConfigECFTests
             Teste.NumeroSerieToolStripMenuItem.PerformClick()
             Teste.AbreGavetaToolStripMenuItem.PerformClick()
             Teste.GavetaAbertaToolStripMenuItem.PerformClick()
+            ' The X reading with the printer's port gone: the error goes to the main window's log.
+            Dim Porta As String = Path.Combine(Ecf.Pasta, "ttyECF")
+            File.Move(Porta, Porta & ".fora")
+            Try
+                Teste.mnu_Relatorios_LX.PerformClick()
+            Finally
+                File.Move(Porta & ".fora", Porta)
+            End Try
             Teste.mnu_Cupom_Fiscal_Abre_Cupom.PerformClick()
-            Assert.Equal({"Número de Série: BE030123456789012345", "Gaveta Aberta: NaoSuportado"}, Caixas.Textos)
+            Assert.Equal({"Número de Série: BE030123456789012345", "Gaveta Aberta: NaoSuportado", "CONFIRMA EMITIR A LEITURA X?"}, Caixas.Textos)
         End Using
+        Assert.Contains(n_ConfigECF_PDV.My.MyProject.Forms.frm_ConfigECF_PDV.lb_Log.Items.Cast(Of String)(), Function(l) l.Contains("mnu_Relatorios_LX_Click"))
         Dim Codigos = Ecf.Comandos().Skip(Inicio).Select(Function(c) c.Split(" "c)(0)).ToArray()
         Assert.Equal({"2328", "16", "00"}, Codigos.Where(Function(c) c = "2328" Or c = "16" Or c = "00").ToArray())
     End Sub
