@@ -274,34 +274,6 @@ Partial Module Procedures
                                 iRetorno = Daruma_ECF_FrameWork.rGerarRelatorio_ECF_Daruma("MFD+", "DATAM", Replace(CStr(CDate(Dt_Inicio)), "/", ""), Replace(CStr(CDate(Dt_Fim)), "/", ""))
                                 If iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
                             ElseIf frm_MemoriaFical_Total.X_Reducao.Checked Then
-                                iRetorno = Daruma_ECF_FrameWork.rGerarRelatorio_ECF_Daruma("MFD+", "CRZ", CStr(CDbl(Dt_Inicio)), CStr(CDbl(Dt_Fim)))
-                                If iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
-                            End If
-                        ElseIf frm_MemoriaFical_Total.X_GerarArquivo_CotepeTDM.Checked Then
-                            If frm_MemoriaFical_Total.X_Data.Checked Then
-                                iRetorno = Daruma_ECF_FrameWork.rGerarRelatorio_ECF_Daruma("TDM+", "DATAM", Replace(CStr(CDate(Dt_Inicio)), "/", ""), Replace(CStr(CDate(Dt_Fim)), "/", ""))
-                                If iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
-                            ElseIf frm_MemoriaFical_Total.X_Reducao.Checked Then
-                                iRetorno = Daruma_ECF_FrameWork.rGerarRelatorio_ECF_Daruma("TDM+", "CRZ", Format(CDbl(Dt_Inicio), "0000"), Format(CDbl(Dt_Fim), "0000"))
-                                If iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
-                            End If
-                        End If
-                    End If
-
-                    If frm_Chamou = "frm_MemoriaFical_Total" Then
-                        If frm_MemoriaFical_Total.X_GerarArquivo_Cotepe.Checked Then
-                            If frm_MemoriaFical_Total.X_Data.Checked Then
-                                iRetorno = Daruma_ECF_FrameWork.rGerarRelatorio_ECF_Daruma("MF+", "DATAM", Replace(CStr(CDate(Dt_Inicio)), "/", ""), Replace(CStr(CDate(Dt_Fim)), "/", ""))
-                                If iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
-                            ElseIf frm_MemoriaFical_Total.X_Reducao.Checked Then
-                                iRetorno = Daruma_ECF_FrameWork.rGerarRelatorio_ECF_Daruma("MF+", "CRZ", Format(CDbl(Dt_Inicio), "0000"), Format(CDbl(Dt_Fim), "0000"))
-                                If iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
-                            End If
-                        ElseIf frm_MemoriaFical_Total.X_GerarArquivo_CotepeMFD.Checked Then
-                            If frm_MemoriaFical_Total.X_Data.Checked Then
-                                iRetorno = Daruma_ECF_FrameWork.rGerarRelatorio_ECF_Daruma("MFD+", "DATAM", Replace(CStr(CDate(Dt_Inicio)), "/", ""), Replace(CStr(CDate(Dt_Fim)), "/", ""))
-                                If iRetorno <> 1 Then Daruma_ECF_FrameWork.DarumaFramework_Mostrar_Retorno_ECF(iRetorno)
-                            ElseIf frm_MemoriaFical_Total.X_Reducao.Checked Then
                                 MsgBox("O relatório não pode ser gerado por esse tipo de intervalo!", 64, "Atenção")
                             End If
                         ElseIf frm_MemoriaFical_Total.X_GerarArquivo_CotepeTDM.Checked Then
