@@ -212,7 +212,7 @@ Partial Public Class GeracaoRegistrosPaf
                 End If
 
                 _arquivoPAF.Write($"{Mid(If(registro.DS_ENTIDADE, Space(40)), 1, 40),-40}") '14 NOME DO CLIENTE DESTINATÁRIO (40 CARACTERES)
-                _arquivoPAF.Write($"{Mid(TratarCpfCnpj(_dadosFilial.NR_CPFCNPJ), 1, 14),-14}") '14 CPF/CNPJ DO CLIENTE DESTINATÁRIO (14 CARACTERES)
+                _arquivoPAF.Write($"{Mid(TratarCpfCnpj(registro.NR_CPFCNPJ_ENTIDADE), 1, 14),-14}") '14 CPF/CNPJ DO CLIENTE DESTINATÁRIO (14 CARACTERES)
 
                 ' vbNewLine is CR+LF, which ends each record.
                 _arquivoPAF.Write(vbNewLine) 'FINALIZAR REGISTRO
@@ -255,7 +255,7 @@ Partial Public Class GeracaoRegistrosPaf
                 End If
 
                 _arquivoPAF.Write($"{Mid(If(registro.DS_ENTIDADE, Space(40)), 1, 40),-40}") '07 NOME DO CLIENTE DESTINATÁRIO (40 CARACTERES)
-                _arquivoPAF.Write($"{Mid(TratarCpfCnpj(_dadosFilial.NR_CPFCNPJ), 1, 14),-14}") '07 CPF/CNPJ DO CLIENTE DESTINATÁRIO (14 CARACTERES)
+                _arquivoPAF.Write($"{Mid(TratarCpfCnpj(registro.NR_CPFCNPJ_ENTIDADE), 1, 14),-14}") '07 CPF/CNPJ DO CLIENTE DESTINATÁRIO (14 CARACTERES)
 
                 _arquivoPAF.Write(vbNewLine) 'FINALIZAR REGISTRO
             Next

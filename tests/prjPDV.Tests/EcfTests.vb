@@ -744,6 +744,8 @@ Public Class EcfTests
         ' (S) at the ISS rate of 5,00 %.
         Assert.Equal({"1 0002000UN 00001250 00000100 00000000 00000000002400 T0700N32I", "9 0001000UN 00003000 00000000 00000000 00000000003000 S0500N32I"}, Registros.Where(Function(l) l.StartsWith("D4")).Select(Function(l) Trim(l.Substring(29, 14)) & " " & l.Substring(143, 18) & " " & l.Substring(161, 8) & " " & l.Substring(169, 8) & " " & l.Substring(177, 14) & " " & l.Substring(191)).OrderBy(Function(t) t))
         Assert.Equal({"T0700N32", "S0500N32"}, Registros.Where(Function(l) l.StartsWith("D3")).Select(Function(l) Right(l, 8)))
+        ' The DAV's D2 ends with its customer's name and CPF/CNPJ, not the company's.
+        Assert.Equal({"CONSUMIDOR FINAL".PadRight(40) & "00000000000".PadRight(14)}, Registros.Where(Function(l) l.StartsWith("D2")).Select(Function(l) Right(l, 54)))
         ' With no reduction nor balance in the period, the stock's date (E3) is the receipt's.
         Assert.Equal({Today.ToString("yyyyMMdd")}, Registros.Where(Function(l) l.StartsWith("E3")).Select(Function(l) l.Substring(70, 8)))
         Assert.Equal({"PRODUTO PADRAO"}, Registros.Where(Function(l) l.StartsWith("R05")).Select(Function(l) Trim(l.Substring(81, 100))))
