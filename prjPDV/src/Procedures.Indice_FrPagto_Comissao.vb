@@ -139,7 +139,7 @@ Partial Module Procedures
 
             frm_Principal.st_Status.Text = "Aguarde... Buscando Grupo Material - " & Cod_Material
 
-            Dim Cod_Grupo As String = Funcoes.Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Formulario.Name, "CD_SUBGRUPO", "TBL_MATERIAIS_SUBGRUPO", "CD_SUBGRUPO = " & Cod_Sub_Grupo, "", "", False)
+            Dim Cod_Grupo As String = Funcoes.Busca_Campo_Tabela(System.Reflection.MethodBase.GetCurrentMethod().Name, Formulario.Name, "CD_GRUPO", "TBL_MATERIAIS_SUBGRUPO", "CD_SUBGRUPO = " & Cod_Sub_Grupo, "", "", False)
 
             frm_Principal.st_Status.Text = "Aguarde... Pesquisando Dados."
 

@@ -239,6 +239,37 @@ Public Class NotasTests
         Assert.Equal({"Item: CD_MATERIAL 1,00, CD_CME 1,00, DS_CFOP 5405", "Item: CD_MATERIAL 20,00, CD_CME 1,00, DS_CFOP 5405"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
     End Sub
 
+    ' Commission by target: a tier of 3 % for group 1, product 20 moved to a subgroup 2 of that
+    ' group; both items of a note are saved and their commissions read back.
+    Private Shared Sub Comissao_Meta(Logon As Form)
+        Dim Meta = GetType(prj_PDV.frm_Principal).Assembly.GetType("prj_PDV.Variaveis").GetField("X_Usa_Comissao_Meta")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_MATERIAIS_SUBGRUPO (CD_SUBGRUPO, CD_GRUPO, DS_SUBGRUPO) VALUES (2, 1, 'FIXACAO')")
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_MATERIAIS SET CD_SUBGRUPO = 2 WHERE CD_MATERIAL = 20")
+        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_EMPRESAS_FILIAIS_METAS_COMISSAO (CD_GRUPO, PR_DESCONTO, PR_COMISSAO) VALUES (1, 100, 3)")
+        Meta.SetValue(Nothing, True)
+        Quando("frm_Notas_Faturamento", Sub(Nota)
+                                             Dim Codigo = NotaComDoisItens(Nota)
+                                             VendaTests.AnotarLinhas("Item: ", "SELECT CD_MATERIAL, PR_COMISSAO FROM DBO.TBL_NOTAS_FATURAMENTO_ITENS WHERE CD_LANCAMENTO = " & Codigo & " ORDER BY CD_ITEM")
+                                             Fechar(Nota)
+                                         End Sub)
+        Try
+            AbrirNotas()
+        Finally
+            Relogio.Dispose()
+            Meta.SetValue(Nothing, False)
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_EMPRESAS_FILIAIS_METAS_COMISSAO")
+            VendaTests.Banco().Execute("UPDATE DBO.TBL_MATERIAIS SET CD_SUBGRUPO = 1 WHERE CD_MATERIAL = 20")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_MATERIAIS_SUBGRUPO WHERE CD_SUBGRUPO = 2")
+        End Try
+    End Sub
+
+    ' The tier is looked up by the product's group (its subgroup's CD_GRUPO), so both items take it.
+    <Fact>
+    Public Sub Nota_ComissaoPorMeta_PeloGrupoDoProduto()
+        Dim Textos = Programa.Executar(AddressOf Comissao_Meta)
+        Assert.Equal({"Item: CD_MATERIAL 1,00, PR_COMISSAO 3,00", "Item: CD_MATERIAL 20,00, PR_COMISSAO 3,00"}, Textos.Where(Function(t) t.StartsWith("Item: ")))
+    End Sub
+
     ' The NFC-e settings (Fiscal > NFC-e > Configurações): the seed's branch configuration opened by
     ' its code, its token typed and saved; "Cadastrado em" and the token read back.
     Private Shared Sub ConfiguracaoNFCe(Logon As Form)
