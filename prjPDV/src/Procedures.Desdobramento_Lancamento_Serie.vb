@@ -303,14 +303,12 @@ Partial Module Procedures
         End Try
     End Function
 
-    Public Sub Atualiza_Chave_Lancamento_Serie(ByVal Serie As String, ByVal Documento As String, ByVal ChaveNFe As String, ByVal StatusNFe As String)
+    Public Sub Atualiza_Chave_Lancamento_Serie(ByVal Serie As String, ByVal Documento As String, ByVal ChaveNFe As String, ByVal StatusNFe As String, ByVal CodEmpresa As String, ByVal CodFilial As String)
 
         Try
             frm_Principal.st_Status.Text = "Aguarde... Atualizando Chave de Acesso."
-            ' Only series and number are filtered here, not company or branch, so every row with
-            ' that pair gets the key and status. Quotes in the key are doubled to keep the literal
-            ' intact.
-            RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_LANCAMENTOS_SERIE SET NR_CHAVE_NFE = '" & Replace(ChaveNFe, "'", "''") & "', CD_STATUS_NFE = " & Numero_Sql_Lancamento_Serie(StatusNFe) & " WHERE CD_SERIE = " & Numero_Sql_Lancamento_Serie(Serie) & " AND NR_DOCUMENTO = " & Numero_Sql_Lancamento_Serie(Documento))
+            ' Quotes in the key are doubled to keep the literal intact.
+            RepositorioBaseEmpresarial.ObterInstancia.Query("UPDATE DBO.TBL_LANCAMENTOS_SERIE SET NR_CHAVE_NFE = '" & Replace(ChaveNFe, "'", "''") & "', CD_STATUS_NFE = " & Numero_Sql_Lancamento_Serie(StatusNFe) & " WHERE CD_EMPRESA = " & Numero_Sql_Lancamento_Serie(CodEmpresa) & " AND CD_FILIAL = " & Numero_Sql_Lancamento_Serie(CodFilial) & " AND CD_SERIE = " & Numero_Sql_Lancamento_Serie(Serie) & " AND NR_DOCUMENTO = " & Numero_Sql_Lancamento_Serie(Documento))
         Catch Excecao As Exception
             Trata_Erros(Excecao.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)
         End Try

@@ -46,7 +46,7 @@ Partial Public Class frm_Notas_Faturamento
                     Call btn_Consulta_ReciboNFE_Click(Me, New System.EventArgs)
 
                     'Retorno do processamento da Nota Fiscal
-                    Procedures.Atualiza_Chave_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, X_Chave, Mid(ed_Status_NFE.Text, 1, 3))
+                    Procedures.Atualiza_Chave_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, X_Chave, Mid(ed_Status_NFE.Text, 1, 3), Codigo_Empresa, ed_Filial.Text)
                     ' Only the first three characters of the status text are passed; a shorter
                     ' text is passed whole.
                     Procedures.Atualiza_Status_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, Mid(ed_Status_NFE.Text, 1, 3))

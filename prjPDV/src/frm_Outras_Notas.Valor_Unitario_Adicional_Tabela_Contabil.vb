@@ -146,7 +146,9 @@ Partial Public Class frm_Outras_Notas
                     Call Atualiza_Chave_Lancamento_Serie(txt_SerieNF.Text, _
                                                          ed_Documento.Text, _
                                                          ChaveNFe, _
-                                                         Mid(ed_Status_NFE.Text, 1, 3))
+                                                         Mid(ed_Status_NFE.Text, 1, 3), _
+                                                         CStr(Codigo_Empresa), _
+                                                         ed_Filial.Text)
 
                     Call Atualiza_Status_Lancamento_Serie(txt_SerieNF.Text, _
                                                           ed_Documento.Text, _
