@@ -44,14 +44,14 @@ Partial Module Procedures
 
     ''' <summary>
     ''' Writes the tax authority's status (the first three characters of the return) on the
-    ''' register rows of that series and number. A status that is not a number changes nothing.
+    ''' register rows of that company, branch, series and number. A status that is not a number changes nothing.
     ''' </summary>
-    Public Sub Atualiza_Status_Lancamento_Serie(ByVal Serie As String, ByVal Documento As String, ByVal StatusNFe As String)
+    Public Sub Atualiza_Status_Lancamento_Serie(ByVal Serie As String, ByVal Documento As String, ByVal StatusNFe As String, ByVal CodEmpresa As String, ByVal CodFilial As String)
         Try
             If Not IsNumeric(Serie) OrElse Not IsNumeric(Documento) OrElse Not IsNumeric(StatusNFe) Then Exit Sub
             frm_Principal.st_Status.Text = "Aguarde... Atualizando Status do Documento."
-            Consulta_Lancamentos("UPDATE DBO.TBL_LANCAMENTOS_SERIE SET CD_STATUS_NFE = ? WHERE CD_SERIE = ? AND NR_DOCUMENTO = ?",
-                                 CLng(StatusNFe), CLng(Serie), CLng(Documento))
+            Consulta_Lancamentos("UPDATE DBO.TBL_LANCAMENTOS_SERIE SET CD_STATUS_NFE = ? WHERE CD_EMPRESA = ? AND CD_FILIAL = ? AND CD_SERIE = ? AND NR_DOCUMENTO = ?",
+                                 CLng(StatusNFe), CLng(CodEmpresa), CLng(CodFilial), CLng(Serie), CLng(Documento))
             frm_Principal.st_Status.Text = "Pronto."
         Catch Excecao As Exception
             Trata_Erros(Excecao.Message & vbCrLf & "Natureza do Evento: " & System.Reflection.MethodBase.GetCurrentMethod().Name, "", Nothing)

@@ -583,7 +583,7 @@ Partial Public Class frm_Notas_Faturamento
 
             ' The first three characters of the NF-e status, such as 101, are passed to the series
             ' update.
-            Atualiza_Status_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, Mid(ed_Status_NFE.Text, 1, 3))
+            Atualiza_Status_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, Mid(ed_Status_NFE.Text, 1, 3), Codigo_Empresa, ed_Filial.Text)
 
             ' The transaction starts only here. Everything before this line is already final when
             ' a later step fails: the NF-e or NFS-e cancellation at the tax authority, the motive

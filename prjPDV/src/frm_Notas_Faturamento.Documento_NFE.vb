@@ -109,7 +109,7 @@ Partial Public Class frm_Notas_Faturamento
             Call Localizar()
             Cursor.Current = Cursors.Default
             Call Procedures.Atualiza_Chave_Lancamento_Serie(Me.txt_SerieNF.Text, Me.ed_Documento.Text, Me.ed_NFE.Text, Mid(Me.ed_Status_NFE.Text, 1, 3), Codigo_Empresa, Me.ed_Filial.Text)
-            Call Atualiza_Status_Lancamento_Serie(Me.txt_SerieNF.Text, Me.ed_Documento.Text, Mid(Me.ed_Status_NFE.Text, 1, 3))
+            Call Atualiza_Status_Lancamento_Serie(Me.txt_SerieNF.Text, Me.ed_Documento.Text, Mid(Me.ed_Status_NFE.Text, 1, 3), Codigo_Empresa, Me.ed_Filial.Text)
             If Mid(Me.ed_Status_NFE.Text, 1, 3) = "100" Then Call Relatorio_Danfe(False)
             frm_Principal.st_Status.Text = "Pronto."
         Catch ex As Exception

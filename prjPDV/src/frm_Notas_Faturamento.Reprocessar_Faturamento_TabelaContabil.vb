@@ -49,7 +49,7 @@ Partial Public Class frm_Notas_Faturamento
                     Procedures.Atualiza_Chave_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, X_Chave, Mid(ed_Status_NFE.Text, 1, 3), Codigo_Empresa, ed_Filial.Text)
                     ' Only the first three characters of the status text are passed; a shorter
                     ' text is passed whole.
-                    Procedures.Atualiza_Status_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, Mid(ed_Status_NFE.Text, 1, 3))
+                    Procedures.Atualiza_Status_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, Mid(ed_Status_NFE.Text, 1, 3), Codigo_Empresa, ed_Filial.Text)
 
                     frm_Principal.st_Status.Text = "Pronto."
                     ' Lets the status label repaint before the buttons are enabled again.

@@ -340,7 +340,7 @@ Partial Public Class frm_Outras_Notas
             frm_Principal.st_Status.Text = "Aguarde... Verificando Documento."
             Application.DoEvents()
 
-            Atualiza_Status_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, Mid(ed_Status_NFE.Text, 1, 3))
+            Atualiza_Status_Lancamento_Serie(txt_SerieNF.Text, ed_Documento.Text, Mid(ed_Status_NFE.Text, 1, 3), Codigo_Empresa, ed_Filial.Text)
 
             If Not Transacao_Iniciar(Me) Then Exit Sub
 

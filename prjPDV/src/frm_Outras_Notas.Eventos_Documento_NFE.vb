@@ -199,7 +199,7 @@ Partial Public Class frm_Outras_Notas
             ConexaoBd.CnBanco.Execute("INSERT INTO DBO.TBL_NFE_HISTORICOS (CD_ORIGEM, CD_USUARIO, NR_CHAVE_NFE, NR_DOCUMENTO) VALUES (2, " & Codigo_Usuario & ", '" & Replace(Nome_Arquivo_Nfe, "'", "''") & "', " & Me.ed_Documento.Text & ")")
             Call Atualiza_Chave_Lancamento_Serie(Me.txt_SerieNF.Text, Me.ed_Documento.Text, Nome_Arquivo_Nfe, Mid(Me.ed_Status_NFE.Text, 1, 3), CStr(Codigo_Empresa), Me.ed_Filial.Text)
             '***** Atualiza Status da Série *****
-            Call Atualiza_Status_Lancamento_Serie(Me.txt_SerieNF.Text, Me.ed_Documento.Text, Mid(Me.ed_Status_NFE.Text, 1, 3))
+            Call Atualiza_Status_Lancamento_Serie(Me.txt_SerieNF.Text, Me.ed_Documento.Text, Mid(Me.ed_Status_NFE.Text, 1, 3), CStr(Codigo_Empresa), Me.ed_Filial.Text)
             Call Gera_Entrada_Transferencia()
             If Mid(Me.ed_Status_NFE.Text, 1, 3) = "100" Then
                 Call Relatorio_Danfe(False)

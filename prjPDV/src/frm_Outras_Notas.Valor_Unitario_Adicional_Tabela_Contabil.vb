@@ -152,7 +152,9 @@ Partial Public Class frm_Outras_Notas
 
                     Call Atualiza_Status_Lancamento_Serie(txt_SerieNF.Text, _
                                                           ed_Documento.Text, _
-                                                          Mid(ed_Status_NFE.Text, 1, 3))
+                                                          Mid(ed_Status_NFE.Text, 1, 3), _
+                                                          CStr(Codigo_Empresa), _
+                                                          ed_Filial.Text)
 
 
                     ' This runs after every change to the TBL_NOTAS_EMITIDAS row in this flow.

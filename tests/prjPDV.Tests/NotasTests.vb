@@ -501,7 +501,7 @@ Public Class NotasTests
                                              ' Branch 2 already holds the series' next number, with a key of its own.
                                              VendaTests.Banco().Execute("INSERT INTO DBO.TBL_LANCAMENTOS_SERIE (CD_EMPRESA, CD_FILIAL, CD_SERIE, NR_DOCUMENTO, NR_CHAVE_NFE, CD_STATUS_NFE) SELECT 1, 2, 1, NR_ULTIMA_NOTA + 1, 'FILIAL 2', 0 FROM DBO.TBL_EMPRESAS_FILIAIS_SERIE_NOTAS WHERE CD_EMPRESA = 1 AND CD_FILIAL = 1 AND CD_SERIE = 1")
                                              Dim Codigo = Faturar(Nota, "1,50")
-                                             VendaTests.AnotarLinhas("Série: ", "SELECT S.CD_FILIAL, LEFT(S.NR_CHAVE_NFE, 8) AS NR_CHAVE_NFE FROM DBO.TBL_LANCAMENTOS_SERIE S JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.NR_DOCUMENTO = S.NR_DOCUMENTO AND S.CD_SERIE = 1 WHERE N.CD_LANCAMENTO = " & Codigo & " ORDER BY S.CD_FILIAL")
+                                             VendaTests.AnotarLinhas("Série: ", "SELECT S.CD_FILIAL, LEFT(S.NR_CHAVE_NFE, 8) AS NR_CHAVE_NFE, S.CD_STATUS_NFE FROM DBO.TBL_LANCAMENTOS_SERIE S JOIN DBO.TBL_NOTAS_FATURAMENTO N ON N.NR_DOCUMENTO = S.NR_DOCUMENTO AND S.CD_SERIE = 1 WHERE N.CD_LANCAMENTO = " & Codigo & " ORDER BY S.CD_FILIAL")
                                              VendaTests.AnotarLinhas("Complementar: ", "SELECT CD_ITEM, CD_OPERACAO, AL_COMPLEMENTAR, VL_BASE_COMPLEMENTAR, VL_COMPLEMENTAR FROM DBO.TBL_NOTAS_FATURAMENTO_COMPLEMENTARES WHERE CD_LANCAMENTO = " & Codigo)
                                              Dim Chave = CStr(VendaTests.Banco().Execute("SELECT NR_CHAVE_NFE FROM DBO.TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO = " & Codigo).Fields(0).Value)
                                              Dim Xml As New Xml.XmlDocument
@@ -581,8 +581,8 @@ Public Class NotasTests
         ' nature's fiscal operation, of the items' ST (none: the ST columns the window leaves are 0).
         Assert.Equal({"Complementar: CD_ITEM 1,00, CD_OPERACAO 51,00, AL_COMPLEMENTAR 0,00, VL_BASE_COMPLEMENTAR 0,00, VL_COMPLEMENTAR 0,00"}, Textos.Where(Function(t) t.StartsWith("Complementar: ")))
         Assert.Matches("^Número: [1-9][0-9]*$", Textos.Single(Function(t) t.StartsWith("Número: ")))
-        ' The key goes to this branch's row of the series and number; branch 2's keeps its own.
-        Assert.Equal({"Série: CD_FILIAL 1,00, NR_CHAVE_NFE 35" & Today.ToString("yyMM") & "11", "Série: CD_FILIAL 2,00, NR_CHAVE_NFE FILIAL 2"}, Textos.Where(Function(t) t.StartsWith("Série: ")))
+        ' The key and status go to this branch's row of the series and number; branch 2's keeps its own.
+        Assert.Equal({"Série: CD_FILIAL 1,00, NR_CHAVE_NFE 35" & Today.ToString("yyMM") & "11, CD_STATUS_NFE 100,00", "Série: CD_FILIAL 2,00, NR_CHAVE_NFE FILIAL 2, CD_STATUS_NFE 0,00"}, Textos.Where(Function(t) t.StartsWith("Série: ")))
         ' The issuer by the company's name, with its address and exempt IE; the customer's address; paid in cash;
         ' the items' freight, insurance, discount and other costs their stored shares (not spread again, which parts the insurance by a cent);
         ' the items' origin, CSOSN (the company is in the Simples Nacional), IPI and PIS/COFINS CSTs of their natures (1, 20).
