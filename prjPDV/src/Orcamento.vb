@@ -448,12 +448,12 @@ Public Class Orcamento
     End Property
 
     'Implementação da propriedade _Ds_Uf_Filial com encapsulamento
-    Private _Ds_Uf_Filial As Char
-    Public Property Ds_Uf_Filial As Char
+    Private _Ds_Uf_Filial As String
+    Public Property Ds_Uf_Filial As String
         Get
             Return _Ds_Uf_Filial
         End Get
-        Set(ByVal value As Char)
+        Set(ByVal value As String)
             _Ds_Uf_Filial = value
         End Set
     End Property
@@ -624,12 +624,12 @@ Public Class Orcamento
     End Property
 
     'Implementação da propriedade _Ds_Uf_Entidade com encapsulamento
-    Private _Ds_Uf_Entidade As Char
-    Public Property Ds_Uf_Entidade As Char
+    Private _Ds_Uf_Entidade As String
+    Public Property Ds_Uf_Entidade As String
         Get
             Return _Ds_Uf_Entidade
         End Get
-        Set(ByVal value As Char)
+        Set(ByVal value As String)
             _Ds_Uf_Entidade = value
         End Set
     End Property
