@@ -43,20 +43,16 @@ Public Class OrcamentoServicos
     Property Cd_Tabela_Preco As Integer
     Property Ds_Tabela_Preco As String
     Property Vl_Venda As Decimal
-    ''' <summary>
-    ''' These discount, profit and margin fields are Integer. Fractional database values are rounded
-    ''' on assignment using banker's rounding: 12.5 becomes 12, 13.5 becomes 14 and 7.25 becomes 7.
-    ''' </summary>
-    Property Vl_Desconto_Rateado As Integer
+    Property Vl_Desconto_Rateado As Decimal
     Property Nr_Lucro_Estimado As Decimal
     Property Nr_Lucro_Minimo_Estimado As Decimal
-    Property Vl_Desconto As Integer
-    Property Pr_Desconto As Integer
+    Property Vl_Desconto As Decimal
+    Property Pr_Desconto As Decimal
     Property Vl_Unitario_Liquido As Decimal
     Property Vl_Total_Liquido As Decimal
-    Property Pr_Lucro_Calculado As Integer
-    Property Vl_Margem_Calculada As Integer
-    Property Pr_Margem_Calculada As Integer
+    Property Pr_Lucro_Calculado As Decimal
+    Property Vl_Margem_Calculada As Decimal
+    Property Pr_Margem_Calculada As Decimal
     Property Cd_Cme As Integer
     Property Ds_Cme As String
     Property Vl_Custo_Os As Decimal
