@@ -97,11 +97,13 @@ Public Class frm_Comprovante_Entrega
             loRs.CursorLocation = CursorLocationEnum.adUseClient
 
             ' The one value is matched against both the coupon counter and the register code. Only
-            ' the first returned row is read.
+            ' the first returned row is read, so the register-code match, what the search hands
+            ' back, comes first.
             Sql = "SELECT CD_PDV, NR_CONTADOR_CUPOM_FISCAL" _
             & " FROM DBO.SEL_PDV" _
             & " WHERE (NR_CONTADOR_CUPOM_FISCAL = " & Codigo_Pesquisado & ")" _
-            & " OR (CD_PDV = " & Codigo_Pesquisado & ")"
+            & " OR (CD_PDV = " & Codigo_Pesquisado & ")" _
+            & " ORDER BY CASE WHEN CD_PDV = " & Codigo_Pesquisado & " THEN 0 ELSE 1 END"
 
             ' Retries only while Get_DeadLock returns True. A successful open or any other failure
             ' ends the loop.

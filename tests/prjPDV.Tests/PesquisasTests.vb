@@ -14,7 +14,7 @@ Public Class PesquisasTests
 
     ' When the search window Nome opens, its search is run (its Pesquisar button), what it lists in
     ' the column Coluna is noted, and the row holding Escolha there chosen with Enter.
-    Private Shared Sub Buscar(Nome As String, Coluna As String, Escolha As String)
+    Friend Shared Sub Buscar(Nome As String, Coluna As String, Escolha As String)
         ClientesTests.NaJanela(Nome, Sub(Pesquisa)
                                          Dim Botao = Pesquisa.GetType().GetProperty("btn_Pesquisar", Todos)?.GetValue(Pesquisa)
                                          If TypeOf Botao Is ToolStripItem Then CType(Botao, ToolStripItem).PerformClick() Else CType(Botao, Button)?.PerformClick()

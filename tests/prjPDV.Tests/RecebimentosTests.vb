@@ -466,16 +466,24 @@ Public Class RecebimentosTests
 
     ' A receipt of the NFC-e till sold to the seed's credit customer: its exchange voucher (by the
     ' receipt's code) and its delivery voucher (by the receipt's number) asked for from the Fiscal
-    ' menu.
+    ' menu. The delivery window's search first picks that receipt while an earlier one's counter
+    ' is the same number as its code.
     Private Shared Sub Comprovantes(Logon As Form)
         Programa.Principal().Show()
-        VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, NR_CUPOM_FISCAL, NR_CONTADOR_CUPOM_FISCAL, CD_VENDEDOR, DT_LANCAMENTO, CD_CLIENTE, CD_STATUS, NR_SERIE, CD_FORMA_PAGAMENTO, VL_TOTAL_CUPOM) " &
-                                   "VALUES (990005, 1, 1, 1, 78, 78, 2, now(), 6, 2, 'EMULADOR', 1, 20)")
+        For Each Valores In {"990006, 1, 1, 1, 79, 990005", "990005, 1, 1, 1, 78, 78"}
+            VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV (CD_PDV, CD_IMPRESSORA, CD_EMPRESA, CD_FILIAL, NR_CUPOM_FISCAL, NR_CONTADOR_CUPOM_FISCAL, CD_VENDEDOR, DT_LANCAMENTO, CD_CLIENTE, CD_STATUS, NR_SERIE, CD_FORMA_PAGAMENTO, VL_TOTAL_CUPOM) " &
+                                       "VALUES (" & Valores & ", 2, now(), 6, 2, 'EMULADOR', 1, 20)")
+        Next
         VendaTests.Banco().Execute("INSERT INTO DBO.TBL_PDV_ITENS (CD_PDV, CD_ITEM, CD_MATERIAL, DS_MATERIAL, DS_UNIDADE, NR_QUANTIDADE, VL_UNITARIO, VL_TOTAL, X_CANCELADO) VALUES (990005, 1, 1, 'PRODUTO PADRAO', 'UN', 2, 10, 20, false)")
         Programa.Sim.AddRange({"CONFIRMA IMPRESSÃO DO COMPROVANTE DE TROCA DE MERCADORIA?", "CONFIRMA IMPRESSÃO DO COMPROVANTE DE ENTREGA?"})
         Try
             For Each Par In {({"frm_Troca_Mercadoria", "mnu_Fiscal_ImprimirTrocaMercadoria", "990005"}), ({"frm_Comprovante_Entrega", "mnu_Fiscal_ImprimirComprovanteEntrega", "78"})}
                 ClientesTests.NaJanela(Par(0), Sub(Comprovante)
+                                                   If Par(0) = "frm_Comprovante_Entrega" Then
+                                                       PesquisasTests.Buscar("frm_PesqCupomFiscal", "CD_PDV", "990005")
+                                                       CType(Comprovante.Controls.Find("btn_Pesquisar", True).Single(), Button).PerformClick()
+                                                       Programa.Anotar("Localizado: " & ClientesTests.Texto(Comprovante, "ed_Lancamento") & " " & ClientesTests.Texto(Comprovante, "lbl_Cod_PDV"))
+                                                   End If
                                                    Comprovante.Controls.Find("ed_Lancamento", True).Single().Text = Par(2)
                                                    CType(Comprovante.Controls.Find("btn_Confirmar", True).Single(), Button).PerformClick()
                                                End Sub)
@@ -484,7 +492,7 @@ Public Class RecebimentosTests
         Finally
             Programa.Sim.Clear()
             VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV = 990005")
-            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV = 990005")
+            VendaTests.Banco().Execute("DELETE FROM DBO.TBL_PDV WHERE CD_PDV IN (990005, 990006)")
         End Try
     End Sub
 
@@ -494,8 +502,9 @@ Public Class RecebimentosTests
         Dim Textos = Programa.Executar(AddressOf Comprovantes)
         Assert.True(Not Textos.Any(Function(t) t.StartsWith("Erro: ") OrElse (t.StartsWith("Exceção: ") AndAlso Not t.Contains("ToolStripDropDown.OnHandleCreated"))), String.Join(vbLf, Textos))
         Assert.Equal({"Aberta: REIMPRESSÃO DE TROCA DE MERCADORIA", "CONFIRMA IMPRESSÃO DO COMPROVANTE DE TROCA DE MERCADORIA?", "Relatório: Impressão - Comprovante Troca Mercadoria.",
-                      "Aberta: IMPRESSÃO COMPROVANTE DE ENTREGA", "CONFIRMA IMPRESSÃO DO COMPROVANTE DE ENTREGA?", "Relatório: Impressão - Comprovante Entrega."},
+                      "Aberta: IMPRESSÃO COMPROVANTE DE ENTREGA", "Aberta: Pesquisa Cupom Fiscal", "CONFIRMA IMPRESSÃO DO COMPROVANTE DE ENTREGA?", "Relatório: Impressão - Comprovante Entrega."},
                      Textos.Where(Function(t) t.StartsWith("Aberta: ") OrElse t.StartsWith("CONFIRMA ") OrElse t.StartsWith("Relatório: ")))
+        Assert.Contains("Localizado: 78 990005", Textos)
     End Sub
 
 End Class
