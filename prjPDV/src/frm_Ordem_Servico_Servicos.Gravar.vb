@@ -210,8 +210,8 @@ Partial Public Class frm_Ordem_Servico_Servicos
                     .Fields("VL_TOTAL_MOEDA").Value = CDbl(ed_Vl_Total_Item_Moeda.Text)
                 End If
 
-                .Fields("VL_UNITARIO_MOEDA").Value = CDbl(txt_Vl_Unitario_Moeda.Text)
-                .Fields("VL_TOTAL_MOEDA").Value = CDbl(ed_Vl_Total_Item_Moeda.Text)
+                If IsNumeric(txt_Vl_Unitario_Moeda.Text) Then .Fields("VL_UNITARIO_MOEDA").Value = CDbl(txt_Vl_Unitario_Moeda.Text)
+                If IsNumeric(ed_Vl_Total_Item_Moeda.Text) Then .Fields("VL_TOTAL_MOEDA").Value = CDbl(ed_Vl_Total_Item_Moeda.Text)
                 .Fields("VL_TOTAL").Value = CDbl(ed_VlTotal.Text)
                 ' Timestamp comes from the server clock, not the local machine.
                 .Fields("DT_ATUALIZACAO").Value = Busca_DataHora_Servidor(4)
