@@ -301,10 +301,10 @@ Partial Public Class frm_Ordem_Servico_Produtos
             ' The report filter uses ed_Ordem.Text as a bare number, not lbl_ID.
             Ds_Formula_Relatorio = "{SEL_ORDEM_SERVICO.CD_ORDEM} = " & ed_Ordem.Text
 
-            Nm_Relatorio = "rel_NotaFiscal_Entrada.lay"
-            Ds_Titulo = "DADOS DA NOTA FISCAL DE ENTRADA."
+            Nm_Relatorio = "rel_Ordem_Servico.lay"
+            Ds_Titulo = "DADOS DA ORDEM DE SERVIÇO."
 
-            Call Centra_Relatorio(Nm_Relatorio, Ds_Titulo, "Relatório de Nota Fiscal de Entrada", False, 0)
+            Call Centra_Relatorio(Nm_Relatorio, Ds_Titulo, "Relatório da Ordem de Serviço", False, 0)
 
 
         Catch ex As Exception

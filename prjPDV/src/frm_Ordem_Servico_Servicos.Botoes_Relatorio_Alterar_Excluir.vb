@@ -393,7 +393,7 @@ L_Sair:
 
             Variaveis.Ds_Formula_Relatorio = "{SEL_ORDEM_SERVICO.CD_ORDEM} = " & ed_Pedido.Text
 
-            Centra_Relatorio("rel_NotaFiscal_Entrada.lay", "DADOS DA NOTA FISCAL DE ENTRADA.", "Relatório de Nota Fiscal de Entrada", False, 0)
+            Centra_Relatorio("rel_Ordem_Servico.lay", "DADOS DA ORDEM DE SERVIÇO.", "Relatório da Ordem de Serviço", False, 0)
 
 L_Sair:
 
