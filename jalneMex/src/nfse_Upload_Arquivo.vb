@@ -45,10 +45,10 @@ Public Class nfse_Upload_Arquivo
         wr.Method = "POST"
         wr.KeepAlive = True
         wr.Credentials = CredentialCache.DefaultCredentials
-        Dim rs As Stream = wr.GetRequestStream()
         For Each headerKey As String In _headers.Keys
             wr.Headers.Add(headerKey, _headers(headerKey))
         Next
+        Dim rs As Stream = wr.GetRequestStream()
         ' The blank line from the two CRLFs separates the part headers from the field value,
         ' which is written as UTF-8.
         Dim formdataTemplate As String = "Content-Disposition: form-data; name=""{0}""" + vbCr & vbLf & vbCr & vbLf & "{1}"
