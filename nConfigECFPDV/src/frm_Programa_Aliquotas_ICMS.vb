@@ -67,6 +67,7 @@ Public Class frm_Programa_Aliquotas_ICMS
                         End If
                     End If
                 Case 2
+                    MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
                 Case 3
                     If X_ICMS.Checked = True Then
                         Dim AcFormaPagamento As String = "ALIQUOTA"

@@ -40,6 +40,7 @@ Public Class frm_Programa_Forma_Pagamento
                                 Exit Sub
                             End If
                         Case 2
+                            MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
                         Case 3
                             Variaveis.iRetorno = Daruma_ECF_FrameWork.confCadastrarPadrao_ECF_Daruma("FPGTO", txt_Forma_Pagamento.Text)
                             ' For this driver a return of 1 is success. Any other value goes to
@@ -128,6 +129,7 @@ Public Class frm_Programa_Forma_Pagamento
                                 Exit Sub
                             End If
                         Case 11
+                            MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
                         Case Else
                             MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
                     End Select

@@ -36,6 +36,7 @@ Public Class frm_Programa_Relatorio_Gerencial
                         Exit Sub
                     End If
                 Case 2
+                    MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
                     '**************************************DARUMA***********************************************************************'
                 Case 3
                     ' Only the name is passed on this path; the report number is not sent.

@@ -44,6 +44,7 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                     ImpressoraECF.Inicializacao.ProgramarTotalizadorNaoFiscal(CShort(txt_NrTotalizador.Text), txt_Totalizador.Text)
 
                 Case 2
+                    MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
 
                 Case 3
 
@@ -102,6 +103,7 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                     End If
 
                 Case 9
+                    MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
 
                 Case 10
 
@@ -113,12 +115,13 @@ Public Class frm_Programa_Totalizador_Nao_Fiscal
                     End If
 
                 Case 11
+                    MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
 
                 Case Else
                     MsgBox("Modelo de impressora não configurado.", MsgBoxStyle.Exclamation, My.Application.Info.Title) : Exit Sub
             End Select
 
-            ' Also shown for model codes whose branch sends nothing.
+            ' Reached only by the branches that send the command.
             MsgBox("Totalizador Cadastrado Com Sucesso!", MsgBoxStyle.Information, My.Application.Info.Title)
 
         Catch ex As Pririro.PririroException

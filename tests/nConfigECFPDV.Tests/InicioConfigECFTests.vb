@@ -100,6 +100,12 @@ Public Class InicioConfigECFTests
             Assert.True(Principal.Enabled)
         End Using
         Assert.Equal("28 05TROCO              ", Ecf.Comandos().Last())
+        Iniciar(2)
+        Using Tela As New frm_Programa_Totalizador_Nao_Fiscal, Caixas As New Mensagens
+            Tela.Show() : Tela.txt_NrTotalizador.Text = "6" : Tela.txt_Totalizador.Text = "SANGRIA"
+            Tela.btn_Confirmar.PerformClick()
+            Assert.Equal({"Modelo de impressora não configurado."}, Caixas.Textos)
+        End Using
     End Sub
 
     <Fact>
@@ -125,6 +131,9 @@ Public Class InicioConfigECFTests
             Tela.X_Tef.Checked = True
             Tela.btn_Confirmar.PerformClick()
             Assert.Equal("Nova Forma De Pagamento Cadastrada Com Sucesso!", Caixas.Textos.Last())
+            Iniciar(2)
+            Tela.btn_Confirmar.PerformClick()
+            Assert.Equal("Modelo de impressora não configurado.", Caixas.Textos.Last())
         End Using
         Assert.Equal("47 Cheque          1", Ecf.Comandos().Last())
     End Sub
@@ -137,7 +146,9 @@ Public Class InicioConfigECFTests
             Tela.txt_Numero_Relatorio.Text = "2"
             Tela.txt_Nome_Relatorio.Text = "CONFERENCIA"
             Tela.btn_Confirmar.PerformClick()
-            Assert.Equal({"Relatório Gerencial Cadastrado com Sucesso!"}, Caixas.Textos)
+            Iniciar(2)
+            Tela.btn_Confirmar.PerformClick()
+            Assert.Equal({"Relatório Gerencial Cadastrado com Sucesso!", "Modelo de impressora não configurado."}, Caixas.Textos)
         End Using
         Assert.Equal("52 02CONFERENCIA      ", Ecf.Comandos().Last())
     End Sub
@@ -151,7 +162,10 @@ Public Class InicioConfigECFTests
             Tela.btn_Confirmar.PerformClick()
             Tela.txt_PrAliquota.Text = "18"
             Tela.btn_Confirmar.PerformClick()
-            Assert.Equal({"Alíquota de ICMS deve ser Informada.", "Modelo de impressora não configurado."}, Caixas.Textos)
+            ' Model 2 has no rate programming here: no success for what was never sent.
+            Iniciar(2)
+            Tela.btn_Confirmar.PerformClick()
+            Assert.Equal({"Alíquota de ICMS deve ser Informada.", "Modelo de impressora não configurado.", "Modelo de impressora não configurado."}, Caixas.Textos)
         End Using
     End Sub
 End Class
