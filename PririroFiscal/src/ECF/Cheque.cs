@@ -747,10 +747,16 @@ namespace Pririro.Fiscal.ECF
                     comando = new Comando(new byte[] { 0x3E, 0x30 }, null, parametrosRetorno, Comando.PosicaoST1.posicao1, 15);
 					comando.Origem = PririroException.OrigemException.exceptionCheque;
 					// SkipEvent is set around the query so the status read does not raise the
-					// usual event; an exception in Envia leaves it set to true.
+					// usual event; it is cleared even when Envia throws.
 					ImpressoraFiscal.SkipEvent = true;
-					comunicacao.Envia (comando);
-					ImpressoraFiscal.SkipEvent = false;
+					try
+					{
+						comunicacao.Envia (comando);
+					}
+					finally
+					{
+						ImpressoraFiscal.SkipEvent = false;
+					}
 
 					byte bytePosicionado;
 
