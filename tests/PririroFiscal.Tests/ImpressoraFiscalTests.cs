@@ -261,6 +261,10 @@ namespace PririroFiscal.Tests
             // A rounding item's unit takes 2 characters.
             var arredondamento = new Pririro.Fiscal.ECF.CupomFiscal.ItemArredondamento { Codigo = "456", Descricao = "FEIJAO", Aliquota = "01", Quantidade = 1, ValorUnitario = 8.00m, UnidadeMedida = "KGS" };
             Assert.Throws<ParametroInvalidoException>(() => cupom.Vender(arredondamento));
+            // With no unit it goes out as "UN", and the command ends at its description's newline and 0 byte.
+            arredondamento.UnidadeMedida = null;
+            cupom.Vender(arredondamento);
+            Assert.Matches("^3e57 456 {11}01UNT[0-9]+0000\00000\0FEIJAO\\\\n\0$", ecf.Comandos().Last(c => c.StartsWith("3e57 ")));
             cupom.Totalizar();
             int inicio = ecf.Comandos().Length;
 

@@ -3353,10 +3353,11 @@ namespace Pririro.Fiscal.ECF.CupomFiscal
                 }
                 lenght += 14;
                 lenght += item.Aliquota.Length;
-                lenght += ((ItemArredondamento)item).UnidadeMedida.Length + 1;
+                lenght += ItemArredondamento.TAMANHO_UNIDADE_MEDIDA + 1;
                 lenght += item.QuantidadeFormatada.Length - 1;
                 lenght += item.ValorUnitarioFormatado.Length + 1;
-                lenght += valorDesconto.Length + valorAcrescimo.Length + item.Descricao.Length + 2;
+                // The 'W', the 0 bytes after the discount and the surcharge, the newline and the last 0 byte.
+                lenght += item.Descricao.Length + 5;
 
                 byte[] parametros = new byte[lenght];
                 int i = 0;
