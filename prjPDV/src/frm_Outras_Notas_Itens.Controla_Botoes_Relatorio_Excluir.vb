@@ -77,6 +77,7 @@ Partial Public Class frm_Outras_Notas_Itens
 						End If
 
 						lbl_VlCusto_Unitario_PreCalculo.Visible = False
+						lbl_VlCusto_Unitario_PreCalculo.Tag = Nothing
 						txt_Motivo_VlUnitario.Visible = False
 						lab_Motivo_VlUnitario.Visible = False
 
@@ -277,6 +278,7 @@ Partial Public Class frm_Outras_Notas_Itens
 
 						' A non-numeric cost is turned into "0" so the CDbl below cannot throw.
 						If IsNumeric(lbl_VlCusto_Unitario_PreCalculo.Text) = False Then lbl_VlCusto_Unitario_PreCalculo.Text = "0"
+						lbl_VlCusto_Unitario_PreCalculo.Tag = Nothing
 
 						If CDbl(lbl_VlCusto_Unitario_PreCalculo.Text) > 0 Then
 							lbl_VlCusto_Unitario_PreCalculo.Visible = True

@@ -378,7 +378,9 @@ Partial Public Class frm_Outras_Notas_Itens
                     MsgBox("Cotação da Moeda não pode ser Maior que 100! Custo [Pré-Cálculo não Importado]", vbExclamation + vbOKOnly, My.Application.Info.Title)
                     Exit Sub
                 Else
-                    lbl_VlCusto_Unitario_PreCalculo.Text = lbl_VlCusto_Unitario_PreCalculo.Text * cotacao_moeda
+                    ' The cost before the first conversion stays in Tag, so a rate typed again replaces the last one.
+                    If lbl_VlCusto_Unitario_PreCalculo.Tag Is Nothing Then lbl_VlCusto_Unitario_PreCalculo.Tag = lbl_VlCusto_Unitario_PreCalculo.Text
+                    lbl_VlCusto_Unitario_PreCalculo.Text = lbl_VlCusto_Unitario_PreCalculo.Tag * cotacao_moeda
                     lbl_VlCusto_Unitario_PreCalculo.Visible = True
 
                     Busca_Natureza_Tipo_Documento()

@@ -198,6 +198,8 @@ Public Class OutrasNotasTests
         ' Its copy has its totals, and each of the copy's items opens in the items window with its cost (at the average cost, 6).
         Assert.Equal({"Copia: NR_ITENS 2,00, VL_PRODUTOS 61,00, VL_BASE_ICMS 66,50, VL_TOTAL 66,50", "Copia: NR_ITENS 2,00, VL_PRODUTOS 61,00, VL_BASE_ICMS 66,50, VL_TOTAL 66,50"}, Textos.Where(Function(t) t.StartsWith("Copia: ")))
         Assert.Equal({"Aberto: PRODUTO PADRAO, custo 6,0000", "Aberto: PARAFUSO SEXTAVADO, custo 24,0000"}, Textos.Where(Function(t) t.StartsWith("Aberto: ")))
+        ' The rate typed again converts the item's pre-calculation cost (1,50) once more, not the cost already converted.
+        Assert.Equal({"Pre-calculo: 3,00"}, Textos.Where(Function(t) t.StartsWith("Pre-calculo: ")))
         ' The header names the customer with its CPF, IE, city and state.
         Assert.Contains("Entidade: CLIENTE NOTA FISCAL  CNPJ: 123.456.789-09  INSC. ESTADUAL: ISENTO  -  SAO PAULO/SP", Textos)
         Assert.DoesNotContain(Textos, Function(t) t.StartsWith("Erro: ") OrElse t.StartsWith("Aberta: ") OrElse t.StartsWith("Falha: ") OrElse t.StartsWith("Campo: "))
@@ -449,6 +451,8 @@ Public Class OutrasNotasTests
     Private Shared Sub Copiada(Nota As Form, Excluir As Boolean)
         Programa.Sim.Add("Confirma Copiar Registro Atual?")
         Botao(Nota, "btn_Copiar").PerformClick()
+        ' The ERP's pre-calculation cost of the copy's items (no window of prjPDV writes it).
+        VendaTests.Banco().Execute("UPDATE DBO.TBL_NOTAS_EMITIDAS_ITENS SET VL_CUSTO_UNITARIO_PRE_CALCULO = 1.5 WHERE CD_NOTA = " & Val(Campo(Nota, "lbl_Cod").Text))
         Dim Copia = "SELECT NR_ITENS, VL_PRODUTOS, VL_BASE_ICMS, VL_TOTAL FROM DBO.TBL_NOTAS_EMITIDAS WHERE CD_NOTA = " & Val(Campo(Nota, "lbl_Cod").Text)
         VendaTests.AnotarLinhas("Copia: ", Copia)
         Quando("frm_Outras_Notas_Itens", Sub(Itens)
@@ -458,6 +462,19 @@ Public Class OutrasNotasTests
                                                  GetType(Control).GetMethod("OnDoubleClick", Todos).Invoke(Grade, {EventArgs.Empty})
                                                  Programa.Anotar("Aberto: " & Campo(Itens, "lbl_Produto").Text & ", custo " & Campo(Itens, "ed_TotalVl_Custo_Operacao").Text)
                                              Next
+                                             ' The pre-calculation import at the rate 2 typed in the input box, twice.
+                                             Dim Cotacao As New Timer With {.Interval = 200}
+                                             AddHandler Cotacao.Tick, Sub()
+                                                                          Dim Caixa = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Cotação da Moeda")
+                                                                          If Caixa Is Nothing Then Return
+                                                                          Caixa.Controls.OfType(Of TextBox)().Single().Text = "2"
+                                                                          Caixa.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                                                      End Sub
+                                             Cotacao.Start()
+                                             Botao(Itens, "btn_ImportarPreCalculo").PerformClick()
+                                             Botao(Itens, "btn_ImportarPreCalculo").PerformClick()
+                                             Cotacao.Dispose()
+                                             Programa.Anotar("Pre-calculo: " & Campo(Itens, "lbl_VlCusto_Unitario_PreCalculo").Text)
                                              If Excluir Then
                                                  Programa.Sim.Add("Confirma Exclusão do Item : " & Campo(Itens, "lbl_Produto").Text & "?")
                                                  ClientesTests.Tecla(Itens, "Cd_Editar")
