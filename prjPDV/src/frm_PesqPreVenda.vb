@@ -389,7 +389,7 @@ Public Class frm_PesqPreVenda
 
     Private Sub btn_MultiSelecao_Click(sender As Object, e As EventArgs) Handles btn_CancelaPreVenda.Click
         Try
-            Call Selecionar()
+            Call Cancela_PreVenda_Pendentes()
         Catch Except As Exception
             Trata_Erros(Except.Message & vbNewLine & "Natureza do Evento: " & System.Reflection.MethodInfo.GetCurrentMethod.Name, Me.Name, Nothing)
         End Try
