@@ -155,12 +155,12 @@ Partial Module Procedures
                         If File.Exists(My.Application.Info.DirectoryPath & "Download.MFD") Then File.Move(My.Application.Info.DirectoryPath & "Download.MFD", My.Application.Info.DirectoryPath & "\PafEcf\" & "Download.MFD")
 
                         File.Copy(My.Application.Info.DirectoryPath & "\PafEcf\" & "Download.MFD", My.Application.Info.DirectoryPath & "\PafEcf\" & Replace("Download.MFD", ".MFD", ".txt"), True)
-                        ' The copy to Nm_Arquivo is made before Download.txt is signed, so the
-                        ' signature is applied to Download.txt only.
-                        If File.Exists(My.Application.Info.DirectoryPath & "\PafEcf\" & "Download.txt") Then File.Copy(My.Application.Info.DirectoryPath & "\PafEcf\" & "Download.txt", My.Application.Info.DirectoryPath & "\PafEcf\" & Nm_Arquivo)
-
                         iRetorno = Pririro_ECF.generateEAD(My.Application.Info.DirectoryPath & "\PafEcf\\" & "Download.txt", Ds_Chave_Publica, Ds_Chave_Privada, sSigla_Filial, 1)
                         If iRetorno = 0 Then MsgBox("Assinatura EAD do Arquivo [Download.txt] Falhou!", 64, "Atenção")
+
+                        ' The copy to Nm_Arquivo is made after Download.txt is signed, so the
+                        ' delivered file carries the signature.
+                        If File.Exists(My.Application.Info.DirectoryPath & "\PafEcf\" & "Download.txt") Then File.Copy(My.Application.Info.DirectoryPath & "\PafEcf\" & "Download.txt", My.Application.Info.DirectoryPath & "\PafEcf\" & Nm_Arquivo)
 
                     ElseIf frm_Chamou = "frm_ArqAC_1704" Then
                         If frm_ArqAC_1704.X_Data.Checked Then
