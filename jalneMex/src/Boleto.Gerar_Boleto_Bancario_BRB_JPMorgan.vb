@@ -379,8 +379,9 @@ Partial Public Class Boleto
                 DV = Modulo_10(StrChave.Trim.Replace("-", "").Replace(" ", ""))
                 StrChave = String.Format("{0}{1}", StrChave, DV)
 
-                DVGeral = Modulo11BRB(StrChave.Trim.Replace("-", "").Replace(" ", ""), "")
-                StrChave = String.Format("{0}{1}", StrChave, DVGeral)
+                Dim ChaveDV As String = StrChave.Trim.Replace("-", "").Replace(" ", "")
+                DVGeral = Modulo11BRB(ChaveDV, "")
+                StrChave = String.Format("{0}{1}{2}", StrChave.Remove(StrChave.Length - 1), ChaveDV.Substring(ChaveDV.Length - 1), DVGeral)
 
                 Return StrChave
 

@@ -20,7 +20,7 @@ Partial Public Class Boleto
     ''' Two modes in one routine. A non-blank Chave selects the slip-number digit, and CodigoBarras
     ''' is then ignored. A blank Chave selects the barcode digit computed over CodigoBarras.
     ''' </summary>
-    Public Shared Function Modulo11BRB(ByVal Chave As String, ByVal CodigoBarras As String) As String
+    Public Shared Function Modulo11BRB(ByRef Chave As String, ByVal CodigoBarras As String) As String
 
         Try
 
@@ -96,8 +96,8 @@ Partial Public Class Boleto
                     End If
 
                     Chave = Chave.Substring(0, 23) & Ultimo
-                    ' The recursion sees the changed key, but the returned value is the digit
-                    ' alone.
+                    ' The recursion sees the changed key, and Chave is ByRef, so the caller
+                    ' gets the changed key back with its digit.
                     Return Modulo11BRB(Chave, "")
                 Else
                     Codigo = 11 - Digito
