@@ -177,19 +177,21 @@ Public Class ExportacaoNfseRioDeJaneiro
     End Function
 
     ''' <summary>
-    ''' The sums run over every service row of every listed invoice.
+    ''' The sums run over every service row of every listed invoice; the invoices' own services
+    ''' and discount are summed over the invoices alone.
     ''' </summary>
     Private Function RetornarSqlTrailler(notas As List(Of Integer)) As String
         Dim sqlTrailerTipo90 As StringBuilder = New StringBuilder
+        Dim listaNotas As String = If(notas.Count > 0, String.Join(",", notas), "NULL")
 
         sqlTrailerTipo90.AppendLine("SELECT SUM(TBL_NOTAS_FATURAMENTO.NR_QUANTIDADE) as NumeroQuantidade,")
-        sqlTrailerTipo90.AppendLine("	    SUM(VL_SERVICOS) as ValorServicos,")
-        sqlTrailerTipo90.AppendLine("	    SUM(VL_DESCONTO) as ValorDesconto,")
+        sqlTrailerTipo90.AppendLine($"	    (SELECT SUM(VL_SERVICOS) FROM TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO in ({listaNotas})) as ValorServicos,")
+        sqlTrailerTipo90.AppendLine($"	    (SELECT SUM(VL_DESCONTO) FROM TBL_NOTAS_FATURAMENTO WHERE CD_LANCAMENTO in ({listaNotas})) as ValorDesconto,")
         sqlTrailerTipo90.AppendLine("	    SUM(VL_OUTRAS_DEDUCOES) as ValorOutrasDeducoes,")
         sqlTrailerTipo90.AppendLine("	    (SUM(VL_ISS_RETIDO+VL_INSS_RETIDO+TBL_NOTAS_FATURAMENTO_SERVICOS.VL_IRRF+TBL_NOTAS_FATURAMENTO_SERVICOS.VL_CSLL+TBL_NOTAS_FATURAMENTO_SERVICOS.VL_PIS+TBL_NOTAS_FATURAMENTO_SERVICOS.VL_COFINS)) AS Total_Impostos")
         sqlTrailerTipo90.AppendLine("FROM TBL_NOTAS_FATURAMENTO")
         sqlTrailerTipo90.AppendLine("LEFT JOIN TBL_NOTAS_FATURAMENTO_SERVICOS ON TBL_NOTAS_FATURAMENTO_SERVICOS.CD_LANCAMENTO = TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO")
-        sqlTrailerTipo90.AppendLine($"WHERE TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO in ({If(notas.Count > 0, String.Join(",", notas), "NULL")}) ")
+        sqlTrailerTipo90.AppendLine($"WHERE TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO in ({listaNotas}) ")
 
         Return sqlTrailerTipo90.ToString
     End Function
@@ -221,7 +223,7 @@ Public Class ExportacaoNfseRioDeJaneiro
         sqlDetalheNotaFiscal.AppendLine("	   DS_EMAIL AS EmailTomador,")
         sqlDetalheNotaFiscal.AppendLine("	   X_ENVIAR_DANFE_PDF AS DanfePDF,")
         sqlDetalheNotaFiscal.AppendLine("	   TBL_NOTAS_FATURAMENTO.VL_SERVICOS as ValorServicos,")
-        sqlDetalheNotaFiscal.AppendLine("	   SUM(VL_DESCONTO) as ValorDesconto,	  ")
+        sqlDetalheNotaFiscal.AppendLine("	   TBL_NOTAS_FATURAMENTO.VL_DESCONTO as ValorDesconto,	  ")
         sqlDetalheNotaFiscal.AppendLine("	   NR_DOCUMENTO as NumeroDocumento,")
         sqlDetalheNotaFiscal.AppendLine("	   SUM(TBL_NOTAS_FATURAMENTO_SERVICOS.NR_QUANTIDADE) AS NumeroQuantidadeServico,")
         sqlDetalheNotaFiscal.AppendLine("	   SUM(TBL_NOTAS_FATURAMENTO_SERVICOS.VL_UNITARIO) as ValorUnitario,")
@@ -258,6 +260,7 @@ Public Class ExportacaoNfseRioDeJaneiro
         sqlDetalheNotaFiscal.AppendLine("       TBL_NOTAS_FATURAMENTO.CD_LANCAMENTO,")
         sqlDetalheNotaFiscal.AppendLine("	   DT_EMISSAO,")
         sqlDetalheNotaFiscal.AppendLine("	   TBL_NOTAS_FATURAMENTO.VL_SERVICOS,")
+        sqlDetalheNotaFiscal.AppendLine("	   TBL_NOTAS_FATURAMENTO.VL_DESCONTO,")
         sqlDetalheNotaFiscal.AppendLine("       DS_CODIGO_LISTA,")
         sqlDetalheNotaFiscal.AppendLine("	   NR_SERIE_DANFE,")
         sqlDetalheNotaFiscal.AppendLine("	   TBL_ENTIDADES.NR_CPFCNPJ,")
