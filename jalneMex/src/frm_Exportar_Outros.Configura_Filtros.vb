@@ -25,18 +25,22 @@ Partial Public Class frm_Exportar_Outros
 
             ' Desabilitar tudo e depois gerar de acordo com o tipo do arquivo
             gb_Detalhamento_Livro.Visible = False
-            ' These two group boxes and the export options are the only controls reset before the
-            ' Select. Every case that shows a group box relies on this reset to hide it again when
-            ' another type is picked, and the options hidden by case 28 come back the same way.
+            ' These two group boxes, the export options and the period are the only controls reset
+            ' before the Select. Every case that shows a group box relies on this reset to hide it
+            ' again when another type is picked, the options hidden by case 28 come back the same
+            ' way, and so do the dates that cases 15, 16, 17 and 26 disable.
             gb_Ramo_Atividade.Visible = False
             ckd_Opcoes.Visible = True
             Label2.Visible = True
+            txt_DtInicial.Enabled = True
+            lbDataInicial.Enabled = True
+            txt_DtFinal.Enabled = True
+            lbDataFinal.Enabled = True
 
             ' Each case changes only the controls it names. Every other control keeps the Enabled
             ' or Visible state left by the previous selection. The only exceptions are the controls
-            ' reset above. For example, after choosing index 17 the initial date stays
-            ' disabled until index 28 is chosen. When adding or changing a case, set every filter
-            ' it depends on explicitly.
+            ' reset above. When adding or changing a case, set every filter it depends on
+            ' explicitly.
             Select Case cmb_TipoArquivo.SelectedIndex
 
                 Case 0 ' Relação de Produtos
@@ -109,8 +113,8 @@ Partial Public Class frm_Exportar_Outros
                     txt_Cod_Revenda.Enabled = False
                     lab_Cod_Revenda.Enabled = False
 
-                ' Cases 2, 3, 5 to 8, 10, 11 and 18 disable every filter listed. They leave dates,
-                ' branch, ckd_Opcoes and Label7 as they were.
+                ' Cases 2, 3, 5 to 8, 10, 11 and 18 disable every filter listed. They leave the dates
+                ' enabled, and branch, ckd_Opcoes and Label7 as they were.
                 Case 2 ' Serviço de saída
 
                     lab_Produto.Enabled = False
@@ -561,8 +565,7 @@ Partial Public Class frm_Exportar_Outros
                     txt_Entidade.Enabled = False
                     lbl_Entidade.Enabled = False
 
-                    ' Only the final date box is disabled, not its label lbDataFinal. The initial
-                    ' date keeps whatever state the previous selection left.
+                    ' Only the final date box is disabled, not its label lbDataFinal.
                     txt_DtFinal.Enabled = False
 
                     txt_Unidade.Enabled = False
@@ -610,9 +613,8 @@ Partial Public Class frm_Exportar_Outros
 
                 Case 17 ' Mov de Produtos de Terceiros
 
-                    ' Both date fields and their labels are disabled here. Only case 28 re-enables
-                    ' txt_DtInicial and lbDataInicial, and only cases 25 and 28 re-enable
-                    ' txt_DtFinal.
+                    ' Both date fields and their labels are disabled here, until the reset at the
+                    ' top enables them for the next type picked.
                     txt_DtInicial.Enabled = False
                     lbDataInicial.Enabled = False
                     txt_DtFinal.Enabled = False
@@ -913,9 +915,6 @@ Partial Public Class frm_Exportar_Outros
 
 
                 Case 25 ' Produtos Inicial Com Codigo de Revenda
-                    ' Only the final date box is re-enabled here. Its label lbDataFinal and the
-                    ' initial date keep their previous state, for example disabled after case 16,
-                    ' 17 or 26.
                     txt_DtFinal.Enabled = True
                     lbl_Entidade.Enabled = False
                     txt_Entidade.Enabled = False
@@ -1039,8 +1038,7 @@ Partial Public Class frm_Exportar_Outros
                     lbl_Marca.Enabled = False
 
 
-                    ' Entity is the only product or entity filter enabled for this type. The dates
-                    ' are re-enabled here after cases 15, 16, 17 or 26 may have disabled them.
+                    ' Entity is the only product or entity filter enabled for this type.
                     lab_Entidade.Enabled = True
                     btn_Entidade.Enabled = True
                     txt_Entidade.Enabled = True
@@ -1054,7 +1052,6 @@ Partial Public Class frm_Exportar_Outros
                     gb_Ramo_Atividade.Visible = False
                     txt_Cod_Revenda.Enabled = False
                     lab_Cod_Revenda.Enabled = False
-                    ' This is the only case that re-enables both date fields and both date labels.
                     txt_DtFinal.Enabled = True
                     lbDataFinal.Enabled = True
                     txt_DtInicial.Enabled = True

@@ -98,8 +98,11 @@ Public Class OutrosTests
         Using New FechaMensagens
             Dim tela As New frm_Exportar_Outros
             tela.Show()
+            ' Picked after "BLUELYNX DOWNLOAD - MOBILE" (17), which takes no period, they take one again.
+            Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = 17
             For Each tipo In {8, 9}
                 Campo(Of ComboBox)(tela, "cmb_TipoArquivo").SelectedIndex = tipo
+                Assert.True(Campo(Of TextBox)(tela, "txt_DtInicial").Enabled AndAlso Campo(Of TextBox)(tela, "txt_DtFinal").Enabled)
                 Campo(Of TextBox)(tela, "txt_Caminho_Arquivo").Text = pasta
                 Campo(Of TextBox)(tela, "txt_Empresa").Text = "1"
                 Campo(Of TextBox)(tela, "txt_Filial").Text = "1"
