@@ -51,6 +51,7 @@ Public Class ItemSaida
     Public VL_ICMS_SUBST_DESCONTAR As Decimal
     Public VL_FCP As Decimal
     Public VL_ICMS_DESONERADO As Decimal
+    Public PR_FCP As Decimal
     Public PR_FCP_ST As Decimal
     Public VL_FCP_ICMS As Decimal
     ''' <summary>

@@ -353,7 +353,7 @@ Partial Public Class Mivorio_Tributario
 
                 Comando = Comando.Replace("@BASECALCULOICMS", FormatarValorIntegracao(itensCoFinsIcms.VL_BASE_ICMS))
                 ' Both the ICMS rate and the ICMS value include the FCP portion.
-                Comando = Comando.Replace("@ALIQICMS", FormatarValorIntegracao(itensCoFinsIcms.AL_ICMS + itensCoFinsIcms.PR_FCP_ST))
+                Comando = Comando.Replace("@ALIQICMS", FormatarValorIntegracao(itensCoFinsIcms.AL_ICMS + itensCoFinsIcms.PR_FCP))
                 Comando = Comando.Replace("@VALORICMS", FormatarValorIntegracao(itensCoFinsIcms.VL_ICMS + itensCoFinsIcms.VL_FCP_ICMS))
                 ' Exactly one of exempt ICMS and other ICMS receives the computed difference,
                 ' chosen by the interface flag. The other one gets 0.
