@@ -1222,7 +1222,7 @@ Partial Public Class Mivorio_Tributario
 
                                 Dim chaveLancamento As Long = Get_Chave_Lcto_Fis_Sai_Firebird(Chave_Historico, Codigo_Empresa_Mivorio_Tributario)
 
-                                SQL = "SELECT * FROM LCTOFISSAIANEXORS WHERE CODIGOEMPRESA = " & Codigo_Empresa_Mivorio_Tributario & " AND CHAVELCTOFISSAI = " & chaveLancamento & " AND CODIGOCFOP = " & Registros_Notas_Fiscais_Anexos.Fields("DS_CFOP").Value
+                                SQL = "SELECT * FROM LCTOFISSAIANEXORS WHERE CODIGOEMPRESA = " & Codigo_Empresa_Mivorio_Tributario & " AND CHAVELCTOFISSAI = " & chaveLancamento & " AND CODIGOCFOP = " & Ds_Cfop
 
                                 Dim adaptador = ConexaoBancoDadosFireBird.ObterAdapter(SQL)
 
