@@ -26,8 +26,7 @@ Partial Public Class Mivorio_Tributario
     ''' Posts one entry at most once per company and origin key: if a row with the same CHAVEORIGEM
     ''' already exists, nothing is written and True is returned. Returns False only when an
     ''' exception is caught and logged. If the insert succeeds but the cost centre split throws, the
-    ''' row stays and False is returned. A retry then finds that row and skips both the insert and
-    ''' the split.
+    ''' row is removed again and False is returned, so that a retry inserts and splits it anew.
     ''' </summary>
     Public Function LctoCtb_Integracao(Lcto As IntegracaoCtb, DesdobrarCentroCusto As Boolean) As Boolean
 
@@ -37,6 +36,7 @@ Partial Public Class Mivorio_Tributario
         Dim Lct_Ok As Boolean = True
 
         Dim PossuiCentroCusto As Boolean = False
+        Dim Lct_Inserido As Boolean = False
 
         Try
 
@@ -165,6 +165,7 @@ Partial Public Class Mivorio_Tributario
                 ConexaoBancoDadosFireBird.AdicionarParametro(Comm, "@ORIGEMDADO", Lcto.OrigemDado, DT_Lct)
                 ConexaoBancoDadosFireBird.AdicionarParametro(Comm, "@CODIGOESTABORI", Lcto.CodigoEstabOri, DT_Lct)
                 ConexaoBancoDadosFireBird.ExecutarComando(Comm)
+                Lct_Inserido = True
 
                 ' Runs only after a new row was inserted; an existing entry is never split. It
                 ' uses the linked account when one was set above, else the raw account, and treats
@@ -207,6 +208,15 @@ Partial Public Class Mivorio_Tributario
                                   Ds_Nome_Arquivo_Log, _
                                   frm_Integracao_Mivorio_Tributario.TreeView, _
                       (String.Format("{0} {1} Código do lançamento no Empresarial = {2}.", _tratamentoMensagensServico.TratarMensagens(ex), Chr(13), Lcto.CodigoLancamento)), System.Reflection.MethodInfo.GetCurrentMethod.Name, "Inicio: " & t_inicioArquivo.ToString & "  Fim: " & t_fimArquivo.ToString & " Tempo Decorido: " & t_totalDecorrido, False)
+
+            ' The entry inserted above whose split then failed goes too, so that a retry does not
+            ' find it and skip the split.
+            If Lct_Inserido Then
+                Dim Comm As DbCommand = ConexaoBancoDadosFireBird.CriarComando("DELETE FROM LCTOCTB WHERE CODIGOEMPRESA = @CODIGOEMPRESA AND CHAVELCTOCTB = @CHAVELCTOCTB")
+                ConexaoBancoDadosFireBird.AdicionarParametro(Comm, "@CODIGOEMPRESA", Lcto.CodigoEmpresa, Nothing)
+                ConexaoBancoDadosFireBird.AdicionarParametro(Comm, "@CHAVELCTOCTB", Lcto.ChaveLctoCtb, Nothing)
+                ConexaoBancoDadosFireBird.ExecutarComando(Comm)
+            End If
         End Try
 
         Return Lct_Ok
