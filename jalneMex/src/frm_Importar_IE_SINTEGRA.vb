@@ -1562,7 +1562,8 @@ Public Class frm_Importar_IE_SINTEGRA
 
     ''' <summary>
     ''' Appends a not-found warning, stamped with server time, to the comment of every entity of UF
-    ''' that is absent from the found list and whose NR_IE is not 'ISENTO', and logs each change.
+    ''' that is absent from the found list and whose NR_IE is not 'ISENTO' (a comment of five
+    ''' characters or fewer is replaced by it), and logs each change.
     ''' When the list is "()" (length 2), every such entity of the UF is marked.
     ''' </summary>
     Public Sub Definir_nao_encontrados(ByVal Cod_Form As String, ByVal UF As String)
@@ -1657,13 +1658,13 @@ Public Class frm_Importar_IE_SINTEGRA
                                                   Formata_Texto_SQL(DS_COMENTARIO_ANT) & "', '" & Formata_Texto_SQL(DS_COMENTARIO_RETORNO) & _
                                                   "', 'TBL_ENTIDADES', '" & Formata_Texto_SQL(frm_Principal.st_Usuario.Text) & " - " & Ds_Nome_Usuario & "')")
                 Else
-                    ' This UPDATE matches only a NULL comment, and the log records the previous
-                    ' value as the text "NULO".
+                    ' A NULL or short comment is replaced by the warning, and the log records the
+                    ' previous value, a NULL one as the text "NULO".
                     Variaveis.CnBanco.Execute(" UPDATE DBO.TBL_ENTIDADES SET DS_COMENTARIO =  " & _
                                               "'||>> Atenção!  >> Registro Não Encontrado Na Lista de IE ativas de " & UF & _
                                               " na rotina realizada em " & _
                                               dt_atual & "' " & _
-                                              " WHERE (DS_COMENTARIO IS NULL AND CD_ENTIDADE = " & Cd_Entidade & ")")
+                                              " WHERE (CD_ENTIDADE = " & Cd_Entidade & ")")
 
                     Variaveis.CnBanco_Log.Execute("INSERT INTO DBO.TBL_LOG " & _
                                               "(    CD_USUARIO           " & _
@@ -1683,7 +1684,7 @@ Public Class frm_Importar_IE_SINTEGRA
                                               "' ,  '" & Me.Text & _
                                               "', '" & Variaveis.CnBanco.DefaultDatabase & _
                                               "', GETDATE() , 'X_Comentários' ,               '" & _
-                                              "NULO" & "' ,  '" & _
+                                              IIf(IsDBNull(findCns(0)("COMENTARIO_ANT")), "NULO", Formata_Texto_SQL(findCns(0)("COMENTARIO_ANT"))) & "' ,  '" & _
                                               "||>> Atenção!  >> Registro Não Encontrado Na Lista de IE ativas de " & UF & _
                                               " na rotina realizada em " & _
                                               dt_atual & "' , 'TBL_ENTIDADES', '" & Formata_Texto_SQL(frm_Principal.st_Usuario.Text) & " - " & Ds_Nome_Usuario & "')")

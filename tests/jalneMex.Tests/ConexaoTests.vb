@@ -67,15 +67,17 @@ Public Class ConexaoTests
 
     ' The IE check of Sintegra's register (Rondônia's file: CNPJ and IE, 14 digits each): choosing
     ' the state and running the file updates the state's entity whose CNPJ the file names with the
-    ' masked IE, active, and says so in its comment.
+    ' masked IE, active, and says so in its comment; one the file lacks, whose comment is short, gets
+    ' the not-found warning.
     <Fact>
     Public Sub ImportarIeSintegra_AtualizaIeDaEntidadeDoEstado()
         Dim sessao = ConexaoTests.Sessao("frm_Importar_IE_SINTEGRA", "01/11/2026 a 30/11/2026")
         Variaveis.CnBanco = sessao.CnBanco_Principal
-        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9190)
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (?, ?)", 9190, 9191)
         Executar("DELETE FROM DBO.TBL_ENDERECO_CIDADES WHERE CD_CIDADE = ?", 1100205)
         Executar("INSERT INTO DBO.TBL_ENDERECO_CIDADES (CD_CIDADE, CD_ESTADO, DS_CIDADE, DS_UF) VALUES (?, 23, 'PORTO VELHO', 'RO')", 1100205)
         Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_IE, CD_CIDADE, X_ATIVO) VALUES (?, 'CLIENTE RO', '19.190.190/0001-90', '', 1100205, 0)", 9190)
+        Executar("INSERT INTO DBO.TBL_ENTIDADES (CD_ENTIDADE, DS_ENTIDADE, NR_CPFCNPJ, NR_IE, CD_CIDADE, X_ATIVO, DS_COMENTARIO) VALUES (?, 'FORA DO ARQUIVO', '91.919.191/0001-91', '1', 1100205, 1, 'OK')", 9191)
         Dim arquivo = IO.Path.Combine(IO.Path.GetTempPath(), "jalneMex_ie_ro.txt")
         IO.File.WriteAllLines(arquivo, {"19190190000190" & "00000000625213", "11111111000111" & "00000000625213", "22222222000122" & "00000000625213"})
 
@@ -95,7 +97,8 @@ Public Class ConexaoTests
         Assert.Equal("0000000062521-3", entidade.Fields("NR_IE").Value)
         Assert.True(CBool(entidade.Fields("X_ATIVO").Value))
         Assert.Contains("Rotina Validadora", CStr(entidade.Fields("DS_COMENTARIO").Value))
-        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = ?", 9190)
+        Assert.Contains("Não Encontrado", CStr(Variaveis.CnBanco.Execute("SELECT DS_COMENTARIO FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE = 9191").Fields(0).Value))
+        Executar("DELETE FROM DBO.TBL_ENTIDADES WHERE CD_ENTIDADE IN (?, ?)", 9190, 9191)
         Executar("DELETE FROM DBO.TBL_ENDERECO_CIDADES WHERE CD_CIDADE = ?", 1100205)
     End Sub
 
