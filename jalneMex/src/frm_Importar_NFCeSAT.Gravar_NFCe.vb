@@ -511,7 +511,7 @@ Partial Public Class frm_Importar_NFCeSAT
                                         .Fields("CD_FILIAL").Value = impressoraStr.Filial
                                         ' When the payment form has a TEF entity, the title is
                                         ' charged to that entity instead of the customer.
-                                        .Fields("CD_CLIENTE").Value = If(padraoPagamento?.Codigo <> 0 AndAlso padraoPagamento.CodigoEntidadeTEF IsNot Nothing, padraoPagamento.CodigoEntidadeTEF, Cliente.Codigo)
+                                        .Fields("CD_CLIENTE").Value = If(padraoPagamento IsNot Nothing AndAlso padraoPagamento.Codigo <> 0 AndAlso padraoPagamento.CodigoEntidadeTEF IsNot Nothing, padraoPagamento.CodigoEntidadeTEF, Cliente.Codigo)
                                         .Fields("CD_CARTEIRA").Value = IIf(CD_CARTEIRA_PDV <> "", CD_CARTEIRA_PDV, DBNull.Value)
                                         .Fields("CD_FORMA_PAGAMENTO").Value = CD_FORMA_PAGAMENTO
                                         .Fields("CD_PDV").Value = CD_PDV

@@ -133,8 +133,9 @@ Public Class NFCeSATTests
     ' as the host opens it with its NFC-e option, then, in a second run of the same screen, the
     ' cancellation event of the second and the cancelled nfeProc (cStat 101) of a third: the sales
     ' keep their protocol and digest, the cancelled ones turn to status 4 with their reason and their
-    ' cancellation protocol; the first's cash goes to a ledger entry and its card to a
-    ' receivable of their own beside manual ones (no sale, CD_PDV 0).
+    ' cancellation protocol; the first's cash goes to a ledger entry and its card, and its debit
+    ' card whose default form is inactive, to receivables of their own beside manual ones (no sale,
+    ' CD_PDV 0).
     <Fact>
     Public Sub Importar_DuasNFCeECancelamento_GravaCuponsECancelaOSegundo()
         Const Chave As String = "3526111122233300018165002000"
@@ -154,12 +155,13 @@ Public Class NFCeSATTests
                 "<det nItem=""1""><prod><cProd>2</cProd><cEAN>7891234567901</cEAN><xProd>REFRIGERANTE LATA</xProd><NCM>22021000</NCM><CFOP>5102</CFOP><uCom>UN</uCom><qCom>2.0000</qCom><vUnCom>5.00</vUnCom><vProd>10.00</vProd><indTot>1</indTot></prod>" &
                 "<imposto><ICMS><ICMS00><orig>0</orig><CST>00</CST><vBC>10.00</vBC><pICMS>18.00</pICMS><vICMS>1.80</vICMS></ICMS00></ICMS><PIS><PISNT><CST>07</CST></PISNT></PIS><COFINS><COFINSNT><CST>07</CST></COFINSNT></COFINS></imposto></det>" &
                 "<total><ICMSTot><vBC>10.00</vBC><vICMS>1.80</vICMS><vBCST>0.00</vBCST><vST>0.00</vST><vProd>10.00</vProd><vDesc>0.00</vDesc><vNF>10.00</vNF></ICMSTot></total>" &
-                "<transp><modFrete>9</modFrete></transp><pag><detPag><tPag>01</tPag><vPag>" & If(nota = "1", "6.00</vPag></detPag><detPag><tPag>03</tPag><vPag>4.00", "10.00") & "</vPag></detPag></pag></infNFe></NFe>" &
+                "<transp><modFrete>9</modFrete></transp><pag><detPag><tPag>01</tPag><vPag>" & If(nota = "1", "6.00</vPag></detPag><detPag><tPag>03</tPag><vPag>3.00</vPag></detPag><detPag><tPag>04</tPag><vPag>1.00", "10.00") & "</vPag></detPag></pag></infNFe></NFe>" &
                 "<protNFe versao=""4.00""><infProt><tpAmb>2</tpAmb><verAplic>SP_NFE_PL009_V4</verAplic><chNFe>" & Chave & "7390" & nota & "1</chNFe><dhRecbto>2026-11-13T10:20:00-03:00</dhRecbto>" &
                 "<nProt>13526000073900" & nota & "</nProt><digVal>RElHRVNU" & nota & "</digVal><cStat>100</cStat><xMotivo>Autorizado o uso da NF-e</xMotivo></infProt></protNFe></nfeProc>")
         Next
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS (CD_PDV, NR_DOCUMENTO, DS_REFERENTE, VL_ENTRADA) VALUES (0, ?, 'LANCAMENTO MANUAL', 25)", 7390)
         Executar("INSERT INTO DBO.TBL_FINANCEIRO_TITULOS_ARECEBER (CD_PDV, NR_DOCUMENTO, CD_EMPRESA, CD_FILIAL, VL_TITULO) VALUES (0, ?, 1, 1, 25)", 7390)
+        Executar("INSERT INTO DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO (CD_FORMA_PAGAMENTO, DS_FORMA_PAGAMENTO, CD_TIPO_PAGAMENTO, X_ATIVO, NR_TIPO_PADRAO_IMPORTACAO) VALUES (?, 'DEBITO', 1, 0, 4)", 7390)
         Dim cancelada = File.ReadAllText(Path.Combine(pasta, "nfce3.xml")).Replace("<nProt>135260000739003", "<nProt>135260000739903").Replace("<cStat>100</cStat><xMotivo>Autorizado o uso da NF-e", "<cStat>101</cStat><xMotivo>Cancelamento de NF-e homologado")
         Dim lidos As New List(Of String)
         Try
@@ -211,9 +213,10 @@ Public Class NFCeSATTests
             Executar("DELETE FROM DBO.TBL_FINANCEIRO_CONTA_CORRENTE_LANCAMENTOS_DIARIOS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", Chave & "%")
             Executar("DELETE FROM DBO.TBL_PDV_ITENS WHERE CD_PDV IN (SELECT CD_PDV FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?)", Chave & "%")
             Executar("DELETE FROM DBO.TBL_PDV WHERE NR_CHAVE_NFE LIKE ?", Chave & "%")
+            Executar("DELETE FROM DBO.TBL_FINANCEIRO_FORMAS_PAGAMENTO WHERE CD_FORMA_PAGAMENTO = ?", 7390)
         End Try
         Assert.Equal({"73901 2 10,0000 135260000739001 RElHRVNU1   2,0000", "73902 4 10,0000 135260000739002 RElHRVNU2 CLIENTE DESISTIU DA COMPRA 135260000739902 2,0000",
-                      "73903 4 10,0000 135260000739003 RElHRVNU3 Cancelamento de NF-e homologado 135260000739903 2,0000", "7390 25,0000", "7390 25,0000", "73901 4,0000", "73901 6,0000"}, lidos)
+                      "73903 4 10,0000 135260000739003 RElHRVNU3 Cancelamento de NF-e homologado 135260000739903 2,0000", "7390 25,0000", "7390 25,0000", "73901 1,0000", "73901 3,0000", "73901 6,0000"}, lidos)
     End Sub
 
 End Class
